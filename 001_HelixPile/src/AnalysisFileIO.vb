@@ -404,7 +404,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives displacements of a pile.
     ''' </summary>
-    Public Sub getDisplacements(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single)
+    Public Sub getDisplacements(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single)
         Dim s As String = folderPath & "\DYdisplacements.txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -416,14 +416,14 @@ Module AnalysisFileIO
                 If angle = 0 Then
                     result.PYpileRES(display).DX = CDbl(parts(0))
                     result.PYpileRES(display).DZ = CDbl(parts(1))
-                    result.PYpileRES(display).DeflectionY = CDbl(parts(2))
+                    result.PYpileRES(display).RY = CDbl(parts(2))
                     result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
                     result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
                 Else
                     result.PYpileRES(display).DX = CDbl(parts(0)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(1)) * Math.Sin(angle * (-2) * Math.PI / 180)
                     result.PYpileRES(display).DZ = CDbl(parts(1)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(0)) * Math.Sin(angle * (-2) * Math.PI / 180)
-                    result.PYpileRES(display).DeflectionY = CDbl(parts(2))
+                    result.PYpileRES(display).RY = CDbl(parts(2))
                     result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
                     result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
@@ -435,7 +435,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives stress and strain of a pile.
     ''' </summary>
-    Public Function getPYstress(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
+    Public Function getPYstress(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
         Dim rezullst As Object
         Dim s As String = folderPath & "\Apress.txt"
         If Not My.Computer.FileSystem.FileExists(s) Then
@@ -447,8 +447,8 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
-                result.PYpileRES(display).SoilForce = CDbl(parts(0))
+                result.PYpileRES(display).HReaction_XX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).FReaction_XX = CDbl(parts(0))
                 display += 1
             End While
             reader.Dispose()
@@ -458,7 +458,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives the stress of the pile.
     ''' </summary>
-    Public Function getPileStress(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint)
+    Public Function getPileStress(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint)
         Dim rezullst As Object
         Dim s As String = folderPath & "\Massres.txt"
         If Not My.Computer.FileSystem.FileExists(s) Then
@@ -471,12 +471,12 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).AxialLoad = -CDbl(parts(3))
-                result.PYpileRES(display).MomentBottom = CDbl(parts(2))
+                result.PYpileRES(display).PaxialBot = -CDbl(parts(3))
+                result.PYpileRES(display).MBOT_XX = CDbl(parts(2))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(5))
 
-                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
-                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(4))
+                result.PYpileRES(display).VBOT_XX = CDbl(parts(1))
+                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(4))
                 display += 1
             End While
             reader.Dispose()
@@ -486,7 +486,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retrives the plastic force/plastic moment ratio in different depth for a strain controlled pile. 
     ''' </summary>
-    Public Sub getPushoverFY(ByVal folderPath As String, ByRef points() As PileResultCopier.LateralPoint, Optional ByVal mode As Integer = 0)
+    Public Sub getPushoverFY(ByVal folderPath As String, ByRef points() As MOD_HelicalPileResults.LateralPilePushOverResult, Optional ByVal mode As Integer = 0)
         Dim s As String = folderPath & "\force.txt"
         Dim parts() As String
         Dim display As Integer
@@ -496,8 +496,8 @@ Module AnalysisFileIO
             While Not forceReader.EndOfStream
                 Dim line As String = forceReader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                points(display).ForceValue = CDbl(parts(0))
-                points(display).Displacement = CDbl(parts(1)) / MOD_3D_Project.GeneralInfo.x
+                points(display).Fx = CDbl(parts(0))
+                points(display).DX = CDbl(parts(1)) / MOD_3D_Project.GeneralInfo.x
                 display += 1
             End While
             forceReader.Dispose()
@@ -524,7 +524,7 @@ Module AnalysisFileIO
                         maxMoment = CSng(parts(secondColumn))
                     End If
                 End While
-                points(i - 1).MomentValue = maxMoment
+                points(i - 1).M = maxMoment
                 displReader.Dispose()
             Next
         End If
@@ -556,7 +556,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives Displacements of the pilegroup.
     ''' </summary>
-    Public Sub getDisplacementsPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single, Optional ByVal offset As Single = 0)
+    Public Sub getDisplacementsPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single, Optional ByVal offset As Single = 0)
         Dim s As String = folderPath & "\" & prefix & "Loaddisp.txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -568,9 +568,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = CDbl(parts(0))
                 result.PYpileRES(display).DY = CDbl(parts(1))
                 result.PYpileRES(display).DZ = CDbl(parts(2))
-                result.PYpileRES(display).Deflection = CDbl(parts(4))
-                result.PYpileRES(display).DeflectionY = CDbl(parts(3))
-                result.PYpileRES(display).Result9 = CDbl(parts(5))
+                result.PYpileRES(display).RX = CDbl(parts(4))
+                result.PYpileRES(display).RY = CDbl(parts(3))
+                result.PYpileRES(display).RZ = CDbl(parts(5))
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
@@ -585,7 +585,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreivess eigen values diplacements for pile groups.
     ''' </summary>
-    Public Sub getDisplacementsPilegroupEigen(ByVal prefix As String, ByRef modeNumber As Integer, ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single, Optional ByVal offset As Single = 0)
+    Public Sub getDisplacementsPilegroupEigen(ByVal prefix As String, ByRef modeNumber As Integer, ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single, Optional ByVal offset As Single = 0)
         Dim s As String = folderPath & "\" & CStr(modeNumber) & "Eigendispmode" & prefix & ".txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -594,12 +594,12 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"        ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).ProfileT(modeNumber - 1) = CDbl(parts(0))
-                result.PYpileRES(display).ProfileU(modeNumber - 1) = CDbl(parts(1))
-                result.PYpileRES(display).ProfileV(modeNumber - 1) = CDbl(parts(2))
-                result.PYpileRES(display).ProfileT(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileT(modeNumber - 1), 12)
-                result.PYpileRES(display).ProfileU(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileU(modeNumber - 1), 12)
-                result.PYpileRES(display).ProfileV(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileV(modeNumber - 1), 12)
+                result.PYpileRES(display).DxEigen(modeNumber - 1) = CDbl(parts(0))
+                result.PYpileRES(display).DyEigen(modeNumber - 1) = CDbl(parts(1))
+                result.PYpileRES(display).DzEigen(modeNumber - 1) = CDbl(parts(2))
+                result.PYpileRES(display).DxEigen(modeNumber - 1) = Math.Round(result.PYpileRES(display).DxEigen(modeNumber - 1), 12)
+                result.PYpileRES(display).DyEigen(modeNumber - 1) = Math.Round(result.PYpileRES(display).DyEigen(modeNumber - 1), 12)
+                result.PYpileRES(display).DzEigen(modeNumber - 1) = Math.Round(result.PYpileRES(display).DzEigen(modeNumber - 1), 12)
                 display += 1
             End While
             reader.Dispose()
@@ -608,7 +608,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives displacements of a single pile in 3d analysis.
     ''' </summary>
-    Public Sub getDisplacements3dsingle(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single)
+    Public Sub getDisplacements3dsingle(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single)
         Dim s As String = folderPath & "\Loaddisp.txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -620,9 +620,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = CDbl(parts(0))
                 result.PYpileRES(display).DY = CDbl(parts(1))
                 result.PYpileRES(display).DZ = CDbl(parts(2))
-                result.PYpileRES(display).Deflection = CDbl(parts(4))
-                result.PYpileRES(display).DeflectionY = CDbl(parts(3))
-                result.PYpileRES(display).Result9 = CDbl(parts(5))
+                result.PYpileRES(display).RX = CDbl(parts(4))
+                result.PYpileRES(display).RY = CDbl(parts(3))
+                result.PYpileRES(display).RZ = CDbl(parts(5))
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
@@ -637,7 +637,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives displacement for dynamic analysis for a single pile in 3d.
     ''' </summary>
-    Public Sub getDisplacements3dsingleDyna(ByVal folderPath As String, ByRef stepIndex As Integer, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single)
+    Public Sub getDisplacements3dsingleDyna(ByVal folderPath As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single)
         Dim s As String = folderPath & "\DyLoaddisp" & CStr(stepIndex) & ".txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -646,18 +646,18 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"                ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).DX = CDbl(parts(0))
-                result.PYpileResultLists(stepIndex)(display).DY = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).DZ = CDbl(parts(2))
-                result.PYpileResultLists(stepIndex)(display).Deflection = CDbl(parts(4))
-                result.PYpileResultLists(stepIndex)(display).DeflectionY = CDbl(parts(3))
-                result.PYpileResultLists(stepIndex)(display).Result9 = CDbl(parts(5))
-                result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
-                result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
-                result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
-                result.PYpileResultLists(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DX = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).DY = CDbl(parts(1))
+                result.PYpileRESDyn(stepIndex)(display).DZ = CDbl(parts(2))
+                result.PYpileRESDyn(stepIndex)(display).RX = CDbl(parts(4))
+                result.PYpileRESDyn(stepIndex)(display).RY = CDbl(parts(3))
+                result.PYpileRESDyn(stepIndex)(display).RZ = CDbl(parts(5))
+                result.PYpileRESDyn(stepIndex)(display).DX = Math.Round(result.PYpileRESDyn(stepIndex)(display).DX, 12)
+                result.PYpileRESDyn(stepIndex)(display).DY = Math.Round(result.PYpileRESDyn(stepIndex)(display).DY, 12)
+                result.PYpileRESDyn(stepIndex)(display).DZ = Math.Round(result.PYpileRESDyn(stepIndex)(display).DZ, 12)
+                result.PYpileRESDyn(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()
@@ -666,7 +666,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives displacements of a group of piles in dynamic analysis.
     ''' </summary>
-    Public Sub getDisplacementsgroupDyna(ByVal folderPath As String, ByRef prefix As String, ByRef stepIndex As Integer, ByRef result As PileResultCopier.StressPoint, ByVal angle As Single)
+    Public Sub getDisplacementsgroupDyna(ByVal folderPath As String, ByRef prefix As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint, ByVal angle As Single)
         Dim s As String = folderPath & "\" & prefix & "LoadDyna" & CStr(stepIndex) & ".txt"
         If My.Computer.FileSystem.FileExists(s) Then
             Dim reader As StreamReader = New StreamReader(s)
@@ -675,18 +675,18 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"         ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).DX = CDbl(parts(0))
-                result.PYpileResultLists(stepIndex)(display).DY = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).DZ = CDbl(parts(2))
-                result.PYpileResultLists(stepIndex)(display).Deflection = CDbl(parts(4))
-                result.PYpileResultLists(stepIndex)(display).DeflectionY = CDbl(parts(3))
-                result.PYpileResultLists(stepIndex)(display).Result9 = CDbl(parts(5))
-                result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
-                result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
-                result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
-                result.PYpileResultLists(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DX = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).DY = CDbl(parts(1))
+                result.PYpileRESDyn(stepIndex)(display).DZ = CDbl(parts(2))
+                result.PYpileRESDyn(stepIndex)(display).RX = CDbl(parts(4))
+                result.PYpileRESDyn(stepIndex)(display).RY = CDbl(parts(3))
+                result.PYpileRESDyn(stepIndex)(display).RZ = CDbl(parts(5))
+                result.PYpileRESDyn(stepIndex)(display).DX = Math.Round(result.PYpileRESDyn(stepIndex)(display).DX, 12)
+                result.PYpileRESDyn(stepIndex)(display).DY = Math.Round(result.PYpileRESDyn(stepIndex)(display).DY, 12)
+                result.PYpileRESDyn(stepIndex)(display).DZ = Math.Round(result.PYpileRESDyn(stepIndex)(display).DZ, 12)
+                result.PYpileRESDyn(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRESDyn(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()
@@ -695,7 +695,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives strain and stress of a pilegroup.
     ''' </summary>
-    Public Function getPYstressPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
+    Public Function getPYstressPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
         Dim rezullst As Object
         Dim s As String = folderPath & "\" & prefix & "AppPress.txt"
         Dim parts() As String
@@ -707,17 +707,17 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"        ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).HReaction_XX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileRES(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).HReaction_YY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileRES(display).SoilForce = CDbl(parts(0))
-                result.PYpileRES(display).af = CDbl(parts(1))
-                result.PYpileRES(display).SoilReactionX = Math.Round(result.PYpileRES(display).SoilReactionX, 8)
-                result.PYpileRES(display).SoilReactionY = Math.Round(result.PYpileRES(display).SoilReactionY, 8)
-                result.PYpileRES(display).SoilForce = Math.Round(result.PYpileRES(display).SoilForce, 8)
-                result.PYpileRES(display).af = Math.Round(result.PYpileRES(display).af, 8)
+                result.PYpileRES(display).FReaction_XX = CDbl(parts(0))
+                result.PYpileRES(display).FReaction_YY = CDbl(parts(1))
+                result.PYpileRES(display).HReaction_XX = Math.Round(result.PYpileRES(display).HReaction_XX, 8)
+                result.PYpileRES(display).HReaction_YY = Math.Round(result.PYpileRES(display).HReaction_YY, 8)
+                result.PYpileRES(display).FReaction_XX = Math.Round(result.PYpileRES(display).FReaction_XX, 8)
+                result.PYpileRES(display).FReaction_YY = Math.Round(result.PYpileRES(display).FReaction_YY, 8)
                 display += 1
             End While
             reader.Dispose()
@@ -727,7 +727,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives strain and stress of a single pile in 3d analysis.
     ''' </summary>
-    Public Function getPYstress3dsingle(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
+    Public Function getPYstress3dsingle(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
         Dim rezullst As Object
         Dim s As String = folderPath & "\App_pre.txt"
         Dim parts() As String
@@ -739,17 +739,17 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"             ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).HReaction_XX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileRES(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).HReaction_YY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileRES(display).SoilForce = CDbl(parts(0))
-                result.PYpileRES(display).af = CDbl(parts(1))
-                result.PYpileRES(display).SoilReactionX = Math.Round(result.PYpileRES(display).SoilReactionX, 8)
-                result.PYpileRES(display).SoilReactionY = Math.Round(result.PYpileRES(display).SoilReactionY, 8)
-                result.PYpileRES(display).SoilForce = Math.Round(result.PYpileRES(display).SoilForce, 8)
-                result.PYpileRES(display).af = Math.Round(result.PYpileRES(display).af, 8)
+                result.PYpileRES(display).FReaction_XX = CDbl(parts(0))
+                result.PYpileRES(display).FReaction_YY = CDbl(parts(1))
+                result.PYpileRES(display).HReaction_XX = Math.Round(result.PYpileRES(display).HReaction_XX, 8)
+                result.PYpileRES(display).HReaction_YY = Math.Round(result.PYpileRES(display).HReaction_YY, 8)
+                result.PYpileRES(display).FReaction_XX = Math.Round(result.PYpileRES(display).FReaction_XX, 8)
+                result.PYpileRES(display).FReaction_YY = Math.Round(result.PYpileRES(display).FReaction_YY, 8)
                 display += 1
             End While
             reader.Dispose()
@@ -759,7 +759,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives strain and stress of a single pile in 3d dynamic analysis.
     ''' </summary>
-    Public Function getPYstress3dsingleDyna(ByVal folderPath As String, ByRef stepIndex As Integer, ByRef result As PileResultCopier.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
+    Public Function getPYstress3dsingleDyna(ByVal folderPath As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
         Dim rezullst As Object
         Dim s As String = folderPath & "\DyApp_pre" & CStr(stepIndex) & ".txt"
         Dim parts() As String
@@ -771,17 +771,17 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRESDyn(stepIndex)(display).HReaction_XX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRESDyn(stepIndex)(display).HReaction_YY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileResultLists(stepIndex)(display).SoilForce = CDbl(parts(0))
-                result.PYpileResultLists(stepIndex)(display).af = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).SoilReactionX = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionX, 8)
-                result.PYpileResultLists(stepIndex)(display).SoilReactionY = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionY, 8)
-                result.PYpileResultLists(stepIndex)(display).SoilForce = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilForce, 8)
-                result.PYpileResultLists(stepIndex)(display).af = Math.Round(result.PYpileResultLists(stepIndex)(display).af, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_XX = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).FReaction_YY = CDbl(parts(1))
+                result.PYpileRESDyn(stepIndex)(display).HReaction_XX = Math.Round(result.PYpileRESDyn(stepIndex)(display).HReaction_XX, 8)
+                result.PYpileRESDyn(stepIndex)(display).HReaction_YY = Math.Round(result.PYpileRESDyn(stepIndex)(display).HReaction_YY, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_XX = Math.Round(result.PYpileRESDyn(stepIndex)(display).FReaction_XX, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_YY = Math.Round(result.PYpileRESDyn(stepIndex)(display).FReaction_YY, 8)
 
                 display += 1
             End While
@@ -792,7 +792,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives strain and stress of the pilegroup in the dynamic analysis
     ''' </summary>
-    Public Function getPYstressGroupDyna(ByVal folderPath As String, ByRef prefix As String, ByRef stepIndex As Integer, ByRef result As PileResultCopier.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
+    Public Function getPYstressGroupDyna(ByVal folderPath As String, ByRef prefix As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of HelixPile.meshNodePY))
         Dim rezullst As Object
         Dim s As String = folderPath & "\" & prefix & "AppPressDyna" & CStr(stepIndex) & ".txt"
         Dim parts() As String
@@ -805,16 +805,16 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRESDyn(stepIndex)(display).HReaction_XX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRESDyn(stepIndex)(display).HReaction_YY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).SoilForce = CDbl(parts(0))
-                result.PYpileResultLists(stepIndex)(display).af = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).SoilReactionX = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionX, 8)
-                result.PYpileResultLists(stepIndex)(display).SoilReactionY = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionY, 8)
-                result.PYpileResultLists(stepIndex)(display).SoilForce = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilForce, 8)
-                result.PYpileResultLists(stepIndex)(display).af = Math.Round(result.PYpileResultLists(stepIndex)(display).af, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_XX = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).FReaction_YY = CDbl(parts(1))
+                result.PYpileRESDyn(stepIndex)(display).HReaction_XX = Math.Round(result.PYpileRESDyn(stepIndex)(display).HReaction_XX, 8)
+                result.PYpileRESDyn(stepIndex)(display).HReaction_YY = Math.Round(result.PYpileRESDyn(stepIndex)(display).HReaction_YY, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_XX = Math.Round(result.PYpileRESDyn(stepIndex)(display).FReaction_XX, 8)
+                result.PYpileRESDyn(stepIndex)(display).FReaction_YY = Math.Round(result.PYpileRESDyn(stepIndex)(display).FReaction_YY, 8)
 
 
                 display += 1
@@ -826,7 +826,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives the stress of a pilegroup.
     ''' </summary>
-    Public Function getPileStressPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint)
+    Public Function getPileStressPilegroup(ByVal prefix As String, ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint)
         Dim rezullst As Object
         Dim s As String = folderPath & "\" & prefix & "Mass.txt"
         Dim parts() As String
@@ -839,23 +839,23 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).AxialLoad = -CDbl(parts(6))
-                result.PYpileRES(display).MomentBottom = CDbl(parts(5))
+                result.PYpileRES(display).PaxialBot = -CDbl(parts(6))
+                result.PYpileRES(display).MBOT_XX = CDbl(parts(5))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(11))
-                result.PYpileRES(display).MomentYYBottom = CDbl(parts(4))
-                result.PYpileRES(display + 1).MomentYYTop = -CDbl(parts(10))
-                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
-                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(7))
-                result.PYpileRES(display).ShearYYBottom = CDbl(parts(2))
-                result.PYpileRES(display + 1).ShearYYTop = -CDbl(parts(8))
-                result.PYpileRES(display).MomentBottom = Math.Round(result.PYpileRES(display).MomentBottom, 8)
+                result.PYpileRES(display).MBOT_YY = CDbl(parts(4))
+                result.PYpileRES(display + 1).MTOP_YY = -CDbl(parts(10))
+                result.PYpileRES(display).VBOT_XX = CDbl(parts(1))
+                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(7))
+                result.PYpileRES(display).VBOT_YY = CDbl(parts(2))
+                result.PYpileRES(display + 1).VTOP_YY = -CDbl(parts(8))
+                result.PYpileRES(display).MBOT_XX = Math.Round(result.PYpileRES(display).MBOT_XX, 8)
                 result.PYpileRES(display + 1).MTOP_XX = Math.Round(result.PYpileRES(display + 1).MTOP_XX, 8)
-                result.PYpileRES(display).MomentYYBottom = Math.Round(result.PYpileRES(display).MomentYYBottom, 8)
-                result.PYpileRES(display + 1).MomentYYTop = Math.Round(result.PYpileRES(display + 1).MomentYYTop, 8)
-                result.PYpileRES(display).ShearBottom = Math.Round(result.PYpileRES(display).ShearBottom, 8)
-                result.PYpileRES(display + 1).ShearTop = Math.Round(result.PYpileRES(display + 1).ShearTop, 8)
-                result.PYpileRES(display).ShearYYBottom = Math.Round(result.PYpileRES(display).ShearYYBottom, 8)
-                result.PYpileRES(display + 1).ShearYYTop = Math.Round(result.PYpileRES(display + 1).ShearYYTop, 8)
+                result.PYpileRES(display).MBOT_YY = Math.Round(result.PYpileRES(display).MBOT_YY, 8)
+                result.PYpileRES(display + 1).MTOP_YY = Math.Round(result.PYpileRES(display + 1).MTOP_YY, 8)
+                result.PYpileRES(display).VBOT_XX = Math.Round(result.PYpileRES(display).VBOT_XX, 8)
+                result.PYpileRES(display + 1).VTOP_XX = Math.Round(result.PYpileRES(display + 1).VTOP_XX, 8)
+                result.PYpileRES(display).VBOT_YY = Math.Round(result.PYpileRES(display).VBOT_YY, 8)
+                result.PYpileRES(display + 1).VTOP_YY = Math.Round(result.PYpileRES(display + 1).VTOP_YY, 8)
                 display += 1
             End While
             reader.Dispose()
@@ -865,7 +865,7 @@ Module AnalysisFileIO
     ''' <summary>
     ''' This sub retreives the stress of a single pile in 3d.
     ''' </summary>
-    Public Function getPileStress3dsingle(ByVal folderPath As String, ByRef result As PileResultCopier.StressPoint)
+    Public Function getPileStress3dsingle(ByVal folderPath As String, ByRef result As MOD_HelicalPileResults.StressPoint)
         Dim rezullst As Object
         Dim s As String = folderPath & "\Mass.txt"
         Dim parts() As String
@@ -878,23 +878,23 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"              ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).AxialLoad = -CDbl(parts(6))
-                result.PYpileRES(display).MomentBottom = CDbl(parts(5))
+                result.PYpileRES(display).PaxialBot = -CDbl(parts(6))
+                result.PYpileRES(display).MBOT_XX = CDbl(parts(5))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(11))
-                result.PYpileRES(display).MomentYYBottom = CDbl(parts(4))
-                result.PYpileRES(display + 1).MomentYYTop = -CDbl(parts(10))
-                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
-                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(7))
-                result.PYpileRES(display).ShearYYBottom = CDbl(parts(2))
-                result.PYpileRES(display + 1).ShearYYTop = -CDbl(parts(8))
-                result.PYpileRES(display).MomentBottom = Math.Round(result.PYpileRES(display).MomentBottom, 8)
+                result.PYpileRES(display).MBOT_YY = CDbl(parts(4))
+                result.PYpileRES(display + 1).MTOP_YY = -CDbl(parts(10))
+                result.PYpileRES(display).VBOT_XX = CDbl(parts(1))
+                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(7))
+                result.PYpileRES(display).VBOT_YY = CDbl(parts(2))
+                result.PYpileRES(display + 1).VTOP_YY = -CDbl(parts(8))
+                result.PYpileRES(display).MBOT_XX = Math.Round(result.PYpileRES(display).MBOT_XX, 8)
                 result.PYpileRES(display + 1).MTOP_XX = Math.Round(result.PYpileRES(display + 1).MTOP_XX, 8)
-                result.PYpileRES(display).MomentYYBottom = Math.Round(result.PYpileRES(display).MomentYYBottom, 8)
-                result.PYpileRES(display + 1).MomentYYTop = Math.Round(result.PYpileRES(display + 1).MomentYYTop, 8)
-                result.PYpileRES(display).ShearBottom = Math.Round(result.PYpileRES(display).ShearBottom, 8)
-                result.PYpileRES(display + 1).ShearTop = Math.Round(result.PYpileRES(display + 1).ShearTop, 8)
-                result.PYpileRES(display).ShearYYBottom = Math.Round(result.PYpileRES(display).ShearYYBottom, 8)
-                result.PYpileRES(display + 1).ShearYYTop = Math.Round(result.PYpileRES(display + 1).ShearYYTop, 8)
+                result.PYpileRES(display).MBOT_YY = Math.Round(result.PYpileRES(display).MBOT_YY, 8)
+                result.PYpileRES(display + 1).MTOP_YY = Math.Round(result.PYpileRES(display + 1).MTOP_YY, 8)
+                result.PYpileRES(display).VBOT_XX = Math.Round(result.PYpileRES(display).VBOT_XX, 8)
+                result.PYpileRES(display + 1).VTOP_XX = Math.Round(result.PYpileRES(display + 1).VTOP_XX, 8)
+                result.PYpileRES(display).VBOT_YY = Math.Round(result.PYpileRES(display).VBOT_YY, 8)
+                result.PYpileRES(display + 1).VTOP_YY = Math.Round(result.PYpileRES(display + 1).VTOP_YY, 8)
 
                 display += 1
             End While

@@ -107,7 +107,7 @@ Partial Module BoreholeImport
 
                         nsec.Pile.Index = helicalndx
 
-                        nsec.Pile.Sections.Add(lsec)
+                        nsec.Pile.Li.Add(lsec)
                         nsec.Pile.Lfix = p.Length - 17.5
                         nsec.Pile.Lfree = 17.5
 
@@ -130,7 +130,7 @@ Partial Module BoreholeImport
                             lsec.UpperBound = CSng(p.Length)
                             lsec.Increment = CSng(p.Length)
                             lsec.NonHelicalIndex = nonhelicindex
-                            nsec.Pile.Sections.Add(lsec)
+                            nsec.Pile.Li.Add(lsec)
 
                         Else
                             'ADD 2 LAYERS
@@ -152,7 +152,7 @@ Partial Module BoreholeImport
                                         .Increment = .UpperBound - .LowerBound,
                                         .NonHelicalIndex = iii
                                     }
-                                    nsec.Pile.Sections.Add(l)
+                                    nsec.Pile.Li.Add(l)
                                     lstart = lstart + lsleeve
                                 Next
                             Else
@@ -164,7 +164,7 @@ Partial Module BoreholeImport
                                 l.UpperBound = CSng(lstart + p.Length - lsleeve)
                                 l.Increment = l.UpperBound - l.LowerBound
                                 l.NonHelicalIndex = countold + 1
-                                nsec.Pile.Sections.Add(l)
+                                nsec.Pile.Li.Add(l)
 
 
 
@@ -174,7 +174,7 @@ Partial Module BoreholeImport
                                 l2.Increment = l2.UpperBound - l2.LowerBound
                                 l2.NonHelicalIndex = countnew
 
-                                nsec.Pile.Sections.Add(l2)
+                                nsec.Pile.Li.Add(l2)
                                 lstart += lsleeve
 
                             End If
@@ -214,12 +214,12 @@ Partial Module BoreholeImport
                         End If
                     End If
                     If p.Width IsNot Nothing Then
-                        nsec.Pile.CoordZ = p.Width
-                        If nsec.Pile.CoordZ = 0 Then
+                        nsec.Pile.Z = p.Width
+                        If nsec.Pile.Z = 0 Then
                             If dd.ProjectInfo.Contractor <> "" Then
                                 Try
                                     Dim Planea As Double = dd.ProjectInfo.Contractor
-                                    nsec.Pile.CoordZ = Planea
+                                    nsec.Pile.Z = Planea
                                 Catch ex As Exception
 
                                 End Try
@@ -228,12 +228,12 @@ Partial Module BoreholeImport
                     Else
                         If dd.ProjectInfo.Contractor IsNot Nothing Then
                             If dd.ProjectInfo.Contractor <> "" Then
-                                nsec.Pile.CoordZ = CDbl(dd.ProjectInfo.Contractor)
+                                nsec.Pile.Z = CDbl(dd.ProjectInfo.Contractor)
                             End If
                         End If
                     End If
-                    Dim planeinitial As Double = nsec.Pile.CoordZ
-                    nsec.Pile.CoordZ += Len
+                    Dim planeinitial As Double = nsec.Pile.Z
+                    nsec.Pile.Z += Len
 
                     index = index + 1
 
@@ -243,10 +243,10 @@ Partial Module BoreholeImport
 
                     d.BoringIndex = Math.Max(1, BoringHelpers.Boring.ReturnIndexFromName(ee.Borings, nsec.Pile.Name))
                     If p.Width IsNot Nothing Then
-                        If nsec.Pile.CoordZ < 0 Then
+                        If nsec.Pile.Z < 0 Then
                             If ee.Borings(d.BoringIndex).EL(1) > 0 Then
-                                nsec.Pile.CoordZ = ee.Borings(d.BoringIndex).EL(1) + nsec.Pile.CoordZ
-                                planeinitial = nsec.Pile.CoordZ
+                                nsec.Pile.Z = ee.Borings(d.BoringIndex).EL(1) + nsec.Pile.Z
+                                planeinitial = nsec.Pile.Z
                             End If
                         End If
                     End If
@@ -280,10 +280,10 @@ Partial Module BoreholeImport
 
                     d.Stages(0).GeneralInfo.PerformDepthAnalysis = False
                     d.Stages(0).GeneralInfo.BearingCapEquation = 1
-                    d.Stages(0).GeneralInfo.DfrCurrent = 2.0
+                    d.Stages(0).GeneralInfo.DFRC = 2.0
                     'change DFRC
                     If d.Anchors3(0).Pile.PileInstallMethod = 3 Then
-                        d.Stages(0).GeneralInfo.DfrCurrent = 1.8
+                        d.Stages(0).GeneralInfo.DFRC = 1.8
                     End If
 
                     Dim indexenvelope As Integer = -1
@@ -313,8 +313,8 @@ Partial Module BoreholeImport
 
                     d.Stages(0).LoadTestIndex = LoadTestModule.LoadTestData.ReturnIndexFromPileID(CountryLookup.LoadTestRecords, p.Id)
                     If ee.Borings(d.BoringIndex).EL(1) = 0 Then
-                        If nsec.Pile.CoordZ > 0 Then
-                            ee.Borings(d.BoringIndex).Move(0, nsec.Pile.CoordZ)
+                        If nsec.Pile.Z > 0 Then
+                            ee.Borings(d.BoringIndex).Move(0, nsec.Pile.Z)
                         End If
                     End If
 
@@ -378,8 +378,8 @@ Partial Module BoreholeImport
                     d.Geometry = d.ProjectInfo
 
                     If PhiDouble Then
-                        d.Stages(0).GeneralInfo.Adhesion.Adhesion_Mode = 1
-                        d.Stages(0).GeneralInfo.Adhesion.Cmult = 2.0
+                        d.Stages(0).GeneralInfo.MyTB.Adhesion_Mode = 1
+                        d.Stages(0).GeneralInfo.MyTB.Cmult = 2.0
                     End If
 
                     Dim newL As List(Of Integer)

@@ -68,7 +68,7 @@ Partial Module BoreholeImport
                 Dim CategoryText As String = Sec.Category.ToLower
                 Dim DrilledInType As Integer = 0
                 For k As Integer = 1 To BinaryResources.GetInt(19)
-                    If CategoryText.Contains(CodeTables.PileModel.GetDrilledInDescription(k).ToLower) Then
+                    If CategoryText.Contains(MOD_Helical.Helical_Pile.GetDrilledInDescription(k).ToLower) Then
                         DrilledInType = k
                         Exit For
                     End If
@@ -81,9 +81,9 @@ Partial Module BoreholeImport
             End If
 
             If Not Sec.Width.HasValue Then
-                lpSection.Pile.CoordZ = sSoilProf.Layers(1).EL
+                lpSection.Pile.Z = sSoilProf.Layers(1).EL
             Else
-                lpSection.Pile.CoordZ = Sec.Width.Value
+                lpSection.Pile.Z = Sec.Width.Value
             End If
             lpSection.Pile.Angle = BinaryResources.GetDouble(198)
 

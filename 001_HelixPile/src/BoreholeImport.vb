@@ -430,34 +430,34 @@ Partial Friend Module BoreholeImport
             End If
 
         End Sub
-        Private Function ExtractPYDataFromDingoTests(TestList As List(Of StaticLoadTest)) As PileResultCopier.PYCurve
+        Private Function ExtractPYDataFromDingoTests(TestList As List(Of StaticLoadTest)) As MOD_HelicalPileResults.PYresponse
             ' A reading the test lacks is taken as 0, and the curve is started at the origin (as the
             ' other Dingo reader does); INCH is the millimetres in an inch the settlement is divided by.
             Const BAD_NUM As Double = 0
             Const INCH As Double = 25.4
-            Dim LoadSet As PileResultCopier.PYCurve = Nothing
+            Dim LoadSet As MOD_HelicalPileResults.PYresponse = Nothing
             With TestList
 
-                ReDim LoadSet.Pressure(.Count - 1)
-                ReDim LoadSet.Displacement(.Count - 1)
+                ReDim LoadSet.P(.Count - 1)
+                ReDim LoadSet.y(.Count - 1)
                 For i = 0 To .Count - 1
                     If .Item(i).MoistureBefore.HasValue Then
-                        LoadSet.Pressure(i) = Math.Abs(.Item(i).MoistureBefore.Value)
+                        LoadSet.P(i) = Math.Abs(.Item(i).MoistureBefore.Value)
                     Else
-                        LoadSet.Pressure(i) = BAD_NUM
+                        LoadSet.P(i) = BAD_NUM
                     End If
                     If .Item(i).MoistureAfter.HasValue Then
-                        LoadSet.Displacement(i) = .Item(i).MoistureAfter.Value / INCH
+                        LoadSet.y(i) = .Item(i).MoistureAfter.Value / INCH
 
                     Else
 
-                        LoadSet.Displacement(i) = BAD_NUM
+                        LoadSet.y(i) = BAD_NUM
                     End If
 
                 Next
-                If LoadSet.Pressure(0) <> BAD_NUM Then
-                    Array_InsertPoint(LoadSet.Pressure, BAD_NUM, 0)
-                    Array_InsertPoint(LoadSet.Displacement, BAD_NUM, 0)
+                If LoadSet.P(0) <> BAD_NUM Then
+                    Array_InsertPoint(LoadSet.P, BAD_NUM, 0)
+                    Array_InsertPoint(LoadSet.y, BAD_NUM, 0)
 
                 End If
 

@@ -1117,13 +1117,13 @@ Partial Module BoringReassignment
 
                         If Not loadTest.IsCompressionTest AndAlso Not loadTest.IsTensionTest Then
 
-                            Dim qLTtrimmed As PileResultCopier.PYCurve = loadTest.ExtractEnvelopeWithMaxSettlement(60)
+                            Dim qLTtrimmed As MOD_HelicalPileResults.PYresponse = loadTest.ExtractEnvelopeWithMaxSettlement(60)
 
                             If u.Stages(i).IsCalculated AndAlso u.Anchors3.Count > 0 Then
 
-                                u.Stages(i).GeneralInfo.Settlement_Ymax = qLTtrimmed.Displacement(qLTtrimmed.Displacement.GetUpperBound(0))
+                                u.Stages(i).GeneralInfo.Settlement_Ymax = qLTtrimmed.y(qLTtrimmed.y.GetUpperBound(0))
 
-                                Dim qSim As PileResultCopier.PYCurve = u.Anchors3(0).Results.br(i)
+                                Dim qSim As MOD_HelicalPileResults.PYresponse = u.Anchors3(0).Results.PYresponse(i)
 
                                 Dim assignElevation As Double = 8
 

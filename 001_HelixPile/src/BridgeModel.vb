@@ -77,10 +77,10 @@ Friend Class BridgeModel
                 db.Anchors3(0).Copy(section, True, True)
                 section.Pile.Index = 0
                 section.Pile.GeneralType = 0
-                section.Pile.Sections(0).LowerBound = 3.048 / 2
-                section.Pile.Sections(0).UpperBound = 3.048 / 2
-                section.Pile.Sections(0).Increment = 3.048 - 3.048 / 2
-                section.Pile.Sections(0).NonHelicalIndex = 0
+                section.Pile.Li(0).LowerBound = 3.048 / 2
+                section.Pile.Li(0).UpperBound = 3.048 / 2
+                section.Pile.Li(0).Increment = 3.048 - 3.048 / 2
+                section.Pile.Li(0).NonHelicalIndex = 0
                 section.Pile.Lfix = 1305 / 3.28084
                 section.Pile.Lfree = 1 / 3.28084
                 PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.Pile))
@@ -96,10 +96,10 @@ Friend Class BridgeModel
             db.Anchors3(0).Copy(beamsection, True, True)
             beamsection.Pile.Index = 0
             beamsection.Pile.GeneralType = 0 'general
-            beamsection.Pile.Sections(0).LowerBound = 3.048 / 2
-            beamsection.Pile.Sections(0).UpperBound = 3.048 / 2
-            beamsection.Pile.Sections(0).Increment = 3.048 - 3.048 / 2
-            beamsection.Pile.Sections(0).NonHelicalIndex = 0
+            beamsection.Pile.Li(0).LowerBound = 3.048 / 2
+            beamsection.Pile.Li(0).UpperBound = 3.048 / 2
+            beamsection.Pile.Li(0).Increment = 3.048 - 3.048 / 2
+            beamsection.Pile.Li(0).NonHelicalIndex = 0
             beamsection.Pile.Lfix = 1305 / 3.28084
             beamsection.Pile.Lfree = 1 / 3.28084
             PierComponents(C).PileCap = db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, beamsection.Pile)
@@ -162,10 +162,10 @@ Friend Class BridgeModel
                 db.Anchors3(0).Copy(section, True, True)
                 section.Pile.Index = 0
                 section.Pile.GeneralType = 0
-                section.Pile.Sections.Add(New Lsection(0, 0))
-                section.Pile.Sections(0).LowerBound = 3.048 / 2
-                section.Pile.Sections(0).UpperBound = 3.048 / 2
-                section.Pile.Sections(0).NonHelicalIndex = 0
+                section.Pile.Li.Add(New Lsection(0, 0))
+                section.Pile.Li(0).LowerBound = 3.048 / 2
+                section.Pile.Li(0).UpperBound = 3.048 / 2
+                section.Pile.Li(0).NonHelicalIndex = 0
                 section.Pile.Lfix = 15
                 section.Pile.Lfree = 1 / 3.28084
                 PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.Pile))

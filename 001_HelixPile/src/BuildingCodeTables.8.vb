@@ -87,7 +87,7 @@ Partial Module BuildingCodeTables
             Me.Set_AASHTO_LRFD6_Steel_NonDriven()
         End Sub
 
-        Public Function ReturnDesignFy_Material(ByRef installMethod As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef fy As Double, ByRef pile As CodeTables.PileModel, ByRef designValue As Double, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean, ByRef str_GeneralLimitStateTitle As String, ByRef str_GeneralDFDF As String, ByRef myDesignFtable As FormulaFormatting.FractionBuilder) As Double
+        Public Function ReturnDesignFy_Material(ByRef installMethod As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef fy As Double, ByRef pile As MOD_Helical.Helical_Pile, ByRef designValue As Double, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean, ByRef str_GeneralLimitStateTitle As String, ByRef str_GeneralDFDF As String, ByRef myDesignFtable As FormulaFormatting.FractionBuilder) As Double
             ReturnDesignFy_Material = fy
 
             Dim Sdf As Boolean
@@ -110,7 +110,7 @@ Partial Module BuildingCodeTables
         End Function
 
 
-        Public Function ReturnDesignAlpha(ByRef installMethod As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef fy As Double, ByRef pile As CodeTables.PileModel, ByRef designValue As Double, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean, ByRef str_GeneralLimitStateTitle As String, ByRef str_GeneralDFDF As String, ByRef myDesignFtable As FormulaFormatting.FractionBuilder) As Double
+        Public Function ReturnDesignAlpha(ByRef installMethod As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef fy As Double, ByRef pile As MOD_Helical.Helical_Pile, ByRef designValue As Double, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean, ByRef str_GeneralLimitStateTitle As String, ByRef str_GeneralDFDF As String, ByRef myDesignFtable As FormulaFormatting.FractionBuilder) As Double
             ReturnDesignAlpha = BinaryResources.GetDouble(9)
             If Me.Entries.Count > BinaryResources.GetInt(1) Then
                 For Di = BinaryResources.GetInt(1) To Me.Entries.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -199,7 +199,7 @@ Partial Module BuildingCodeTables
             Me.UnitSystem = CountryLookup.GeneralInfo().UnitSystem
         End Sub
 
-        Public Function IsApplicable(ByRef pile As CodeTables.PileModel, ByRef installMethod As Integer, ByRef designValue As Double, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean) As Boolean
+        Public Function IsApplicable(ByRef pile As MOD_Helical.Helical_Pile, ByRef installMethod As Integer, ByRef designValue As Double, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef pileMaterial As Integer, ByRef isAlternateSoil As Boolean) As Boolean
 
 
             IsApplicable = BinaryResources.GetInt(0) <> 0

@@ -181,8 +181,8 @@ Partial Module CalculationModule
             su_syz_s(n).Footing.Element.Pile.Type = 0
             su_syz_s(n).Footing.Element.Pile.GeneralType = 1
             su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
-            su_syz_s(n).Footing.Element.Pile.CoordX = su_syz_s(n).BaseOffset
-            su_syz_s(n).Footing.Element.Pile.CoordZ = su_syz_s(n).Elevation
+            su_syz_s(n).Footing.Element.Pile.X = su_syz_s(n).BaseOffset
+            su_syz_s(n).Footing.Element.Pile.Z = su_syz_s(n).Elevation
             su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
             su_syz_s(n).Type = elmPileL2
             su_syz_s(n).Footing.Element.Pile.PileInstallMethod = 0
@@ -192,7 +192,7 @@ Partial Module CalculationModule
             Dim Length As New HelixPile.Lsection(Ltotal, 1)
             su_syz_s(n).Footing.Element.Pile.Lfree = su_syz_s(n).Lfree
             su_syz_s(n).Footing.Element.Pile.Lfix = su_syz_s(n).Lfix
-            su_syz_s(n).Footing.Element.Pile.Sections.Add(Length)
+            su_syz_s(n).Footing.Element.Pile.Li.Add(Length)
             su_syz_s(n).Footing.ResetDetailedSection(pr)
             'to change section
             su_syz_s(n).Type = elmPileL2

@@ -34,8 +34,8 @@ Partial Module CalculationModule
                         newSP.Footing.Element.Pile.Type = 1
                         newSP.Footing.Element.Pile.GeneralType = 0
                         newSP.Footing.Element.Pile.Angle = newSP.Angle
-                        newSP.Footing.Element.Pile.CoordX = newSP.StartX
-                        newSP.Footing.Element.Pile.CoordZ = newSP.StartZ
+                        newSP.Footing.Element.Pile.X = newSP.StartX
+                        newSP.Footing.Element.Pile.Z = newSP.StartZ
                         newSP.Footing.Element.Pile.Angle = newSP.Angle
                         newSP.Type = 36
                         newSP.LOff1 = 0.5
@@ -47,7 +47,7 @@ Partial Module CalculationModule
                         newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
                         newSP.Lfree = newSP.Footing.Element.Lfree
                         newSP.Lfix = newSP.Footing.Element.Lfix
-                        newSP.Footing.Element.Pile.Sections.Add(newSection)
+                        newSP.Footing.Element.Pile.Li.Add(newSection)
 
                         newSP.Footing.ResetDetailedSection(af)
                         newSP.SetStages(Sp.GetNumberOfStages)
@@ -89,8 +89,8 @@ Partial Module CalculationModule
                             newSP.Footing.Element.Pile.Type = 1
                             newSP.Footing.Element.Pile.GeneralType = 0
                             newSP.Footing.Element.Pile.Angle = newSP.Angle
-                            newSP.Footing.Element.Pile.CoordX = newSP.StartX
-                            newSP.Footing.Element.Pile.CoordZ = newSP.StartZ
+                            newSP.Footing.Element.Pile.X = newSP.StartX
+                            newSP.Footing.Element.Pile.Z = newSP.StartZ
                             newSP.Footing.Element.Pile.Angle = newSP.Angle
                             newSP.Type = 36
                             newSP.LOff1 = Abs((newSP.StartX - s.BaseOffset) / Cos(GeometryHelpers.ToRadians(s.Angle)))
@@ -102,7 +102,7 @@ Partial Module CalculationModule
                             newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
                             newSP.Lfree = newSP.Footing.Element.Lfree
                             newSP.Lfix = newSP.Footing.Element.Lfix
-                            newSP.Footing.Element.Pile.Sections.Add(newSection)
+                            newSP.Footing.Element.Pile.Li.Add(newSection)
 
                             newSP.Footing.ResetDetailedSection(af)
                             newSP.SetStages(Sp.GetNumberOfStages)
@@ -146,8 +146,8 @@ Partial Module CalculationModule
                             newSP.Footing.Element.Pile.Type = 1
                             newSP.Footing.Element.Pile.GeneralType = 0
                             newSP.Footing.Element.Pile.Angle = newSP.Angle
-                            newSP.Footing.Element.Pile.CoordX = newSP.StartX
-                            newSP.Footing.Element.Pile.CoordZ = newSP.StartZ
+                            newSP.Footing.Element.Pile.X = newSP.StartX
+                            newSP.Footing.Element.Pile.Z = newSP.StartZ
                             newSP.Footing.Element.Pile.Angle = newSP.Angle
                             newSP.Type = 36
 
@@ -158,7 +158,7 @@ Partial Module CalculationModule
                             newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
                             newSP.Lfree = newSP.Footing.Element.Lfree
                             newSP.Lfix = newSP.Footing.Element.Lfix
-                            newSP.Footing.Element.Pile.Sections.Add(newSection)
+                            newSP.Footing.Element.Pile.Li.Add(newSection)
 
                             newSP.Footing.ResetDetailedSection(af)
                             newSP.SetStages(Sp.GetNumberOfStages)
@@ -196,8 +196,8 @@ Partial Module CalculationModule
                         newSP.Footing.Element.Pile.Type = 1
                         newSP.Footing.Element.Pile.GeneralType = 0
                         newSP.Footing.Element.Pile.Angle = newSP.Angle
-                        newSP.Footing.Element.Pile.CoordX = newSP.StartX
-                        newSP.Footing.Element.Pile.CoordZ = newSP.StartZ
+                        newSP.Footing.Element.Pile.X = newSP.StartX
+                        newSP.Footing.Element.Pile.Z = newSP.StartZ
                         newSP.Footing.Element.Pile.Angle = newSP.Angle
                         newSP.Type = 36
                         newSP.LOff1 = 0.5
@@ -209,7 +209,7 @@ Partial Module CalculationModule
                         newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
                         newSP.Lfree = newSP.Footing.Element.Lfree
                         newSP.Lfix = newSP.Footing.Element.Lfix
-                        newSP.Footing.Element.Pile.Sections.Add(newSection)
+                        newSP.Footing.Element.Pile.Li.Add(newSection)
 
                         newSP.Footing.ResetDetailedSection(af)
                         newSP.SetStages(Sp.GetNumberOfStages)

@@ -47,10 +47,10 @@ Partial Module CodeTables
         Catch ex As Exception
         End Try
     End Function
-    Public Sub CreateDefaultHelicalPile(ByRef PI As PileModel, ByRef A As SummaryTableBuilder.DesignSection)
-        PI = New PileModel
-        PI.CoordX = (A.ProjectInfo.Right + A.ProjectInfo.Left) / 2
-        PI.CoordZ = A.Stages(0).Boundaries(0).Y
+    Public Sub CreateDefaultHelicalPile(ByRef PI As Helical_Pile, ByRef A As SummaryTableBuilder.DesignSection)
+        PI = New Helical_Pile
+        PI.X = (A.ProjectInfo.Right + A.ProjectInfo.Left) / 2
+        PI.Z = A.Stages(0).Boundaries(0).Y
         PI.Type = 0
         PI.Index = 0
         PI.Angle = 0.17 * (2 * Math.PI)
@@ -62,7 +62,7 @@ Partial Module CodeTables
             PI.Lfix = 0.6 * 120 * in2ft
             PI.Lfree = 18 * in2ft
         End If
-        PI.Sections.Add(New HelixPile.Lsection(PI.Lfree + PI.Lfix, 0))
+        PI.Li.Add(New HelixPile.Lsection(PI.Lfree + PI.Lfix, 0))
 
         PI.Redim_Support_Nstages(A.Stages.Count - 1)
         For i = 0 To PI.IsActive.GetUpperBound(0)

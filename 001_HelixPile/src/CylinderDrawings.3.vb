@@ -6,7 +6,7 @@ Partial Module CylinderDrawings
 
 #Region "Vector arows"
 
-        Public Sub ReturnMaxMinDZ(ByRef MinDZ As Double, ByRef MaxDZ As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDZ(ByRef MinDZ As Double, ByRef MaxDZ As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             MinDZ = 0
             MaxDZ = 0
             For i As Integer = 0 To INP.GetUpperBound(0)
@@ -14,7 +14,7 @@ Partial Module CylinderDrawings
                 MinDZ = Math.Min(MinDZ, INP(i).PYpileRES(0).DZ)
             Next
         End Sub
-        Public Sub ReturnMaxMinDZ(ByRef at As Integer, ByRef MinDZ As Double, ByRef MaxDZ As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDZ(ByRef at As Integer, ByRef MinDZ As Double, ByRef MaxDZ As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinDZ = 0
             MaxDZ = 0
 
@@ -23,7 +23,7 @@ Partial Module CylinderDrawings
                 MinDZ = Math.Min(MinDZ, RES.PYpileRES(i).DZ)
             Next
         End Sub
-        Public Sub ReturnMaxMinDX(ByRef at As Integer, ByRef MinDX As Double, ByRef MaxDX As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDX(ByRef at As Integer, ByRef MinDX As Double, ByRef MaxDX As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinDX = 0
             MaxDX = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
@@ -34,7 +34,7 @@ Partial Module CylinderDrawings
         Public Function ReturnMaxDispDX() As Double
             Return ReturnMaxDispDX(Results.StressPoints)
         End Function
-        Public Function ReturnMaxDispDX(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
+        Public Function ReturnMaxDispDX(ByRef DzVectors() As MOD_HelicalPileResults.StressPoint) As Double
             'Returns the absolute maximum displacement
 
             Dim min As Double, max As Double
@@ -42,7 +42,7 @@ Partial Module CylinderDrawings
             Return Math.Max(Math.Abs(min), Math.Abs(max))
 
         End Function
-        Public Sub ReturnMaxMinDX(ByRef MinDX As Double, ByRef MaxDX As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDX(ByRef MinDX As Double, ByRef MaxDX As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             MaxDX = 0
             MinDX = 0
             Dim MaxDXt As Double
@@ -58,14 +58,14 @@ Partial Module CylinderDrawings
         Public Function ReturnMaxDispDY() As Double
             Return ReturnMaxDispDY(Results.StressPoints)
         End Function
-        Public Function ReturnMaxDispDY(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
+        Public Function ReturnMaxDispDY(ByRef DzVectors() As MOD_HelicalPileResults.StressPoint) As Double
             'Returns the absolute maximum displacement
             Dim min As Double, max As Double
             ReturnMaxMinDy(min, max, DzVectors)
             Return Math.Max(Math.Abs(min), Math.Abs(max))
 
         End Function
-        Public Sub ReturnMaxMinDy(ByRef MinDy As Double, ByRef MaxDy As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDy(ByRef MinDy As Double, ByRef MaxDy As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             MaxDy = 0
             MinDy = 0
 
@@ -81,7 +81,7 @@ Partial Module CylinderDrawings
         End Sub
 
 
-        Public Sub ReturnMaxMinDy(ByRef at As Integer, ByRef MinDY As Double, ByRef MaxDY As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinDy(ByRef at As Integer, ByRef MinDY As Double, ByRef MaxDY As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinDY = 0
             MaxDY = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
@@ -89,18 +89,18 @@ Partial Module CylinderDrawings
                 MinDY = Math.Min(MinDY, RES.PYpileRES(i).DY)
             Next
         End Sub
-        Public Sub ReturnMaxMinRY(ByRef at As Integer, ByRef MinRY As Double, ByRef MaxRY As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinRY(ByRef at As Integer, ByRef MinRY As Double, ByRef MaxRY As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinRY = 0
             MaxRY = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                MaxRY = Math.Max(MaxRY, RES.PYpileRES(i).DeflectionY)
-                MinRY = Math.Min(MinRY, RES.PYpileRES(i).DeflectionY)
+                MaxRY = Math.Max(MaxRY, RES.PYpileRES(i).RY)
+                MinRY = Math.Min(MinRY, RES.PYpileRES(i).RY)
             Next
         End Sub
         Public Function ReturnMaxDispRY() As Double
             Return ReturnMaxDispRY(Results.StressPoints)
         End Function
-        Public Function ReturnMaxDispRY(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
+        Public Function ReturnMaxDispRY(ByRef DzVectors() As MOD_HelicalPileResults.StressPoint) As Double
             'Returns the absolute maximum displacement
 
             Dim min As Double, max As Double
@@ -109,7 +109,7 @@ Partial Module CylinderDrawings
 
         End Function
 
-        Public Sub ReturnMaxMinRY(ByRef MinRY As Double, ByRef MaxRY As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinRY(ByRef MinRY As Double, ByRef MaxRY As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             MaxRY = 0
             MinRY = 0
             Dim MaxRYt As Double
@@ -122,18 +122,18 @@ Partial Module CylinderDrawings
                 Next
             End If
         End Sub
-        Public Sub ReturnMaxMinRX(ByRef at As Integer, ByRef MinRX As Double, ByRef MaxRX As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinRX(ByRef at As Integer, ByRef MinRX As Double, ByRef MaxRX As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinRX = 0
             MaxRX = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                MaxRX = Math.Max(MaxRX, RES.PYpileRES(i).Deflection)
-                MinRX = Math.Min(MinRX, RES.PYpileRES(i).Deflection)
+                MaxRX = Math.Max(MaxRX, RES.PYpileRES(i).RX)
+                MinRX = Math.Min(MinRX, RES.PYpileRES(i).RX)
             Next
         End Sub
         Public Function ReturnMaxDispRX() As Double
             Return ReturnMaxDispRX(Results.StressPoints)
         End Function
-        Public Function ReturnMaxDispRX(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
+        Public Function ReturnMaxDispRX(ByRef DzVectors() As MOD_HelicalPileResults.StressPoint) As Double
             'Returns the absolute maximum displacement
 
             Dim min As Double, max As Double
@@ -141,7 +141,7 @@ Partial Module CylinderDrawings
             Return Math.Max(Math.Abs(min), Math.Abs(max))
 
         End Function
-        Public Sub ReturnMaxMinRX(ByRef MinRX As Double, ByRef MaxRX As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinRX(ByRef MinRX As Double, ByRef MaxRX As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             MaxRX = 0
             MinRX = 0
             Dim MaxRXt As Double
@@ -155,16 +155,16 @@ Partial Module CylinderDrawings
             End If
         End Sub
 
-        Public Sub ReturnMaxDxMax(ByRef at As Integer, ByRef DxMax As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxDxMax(ByRef at As Integer, ByRef DxMax As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             DxMax = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                DxMax = Math.Max(DxMax, RES.PYpileRES(i).ResultantS)
+                DxMax = Math.Max(DxMax, RES.PYpileRES(i).DxMax)
             Next
         End Sub
-        Public Sub ReturnMaxRotMax(ByRef at As Integer, ByRef RotMax As Double, ByRef resInp As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxRotMax(ByRef at As Integer, ByRef RotMax As Double, ByRef resInp As MOD_HelicalPileResults.StressPoint)
             RotMax = 0
             For i As Integer = 0 To resInp.PYpileRES.GetUpperBound(0)
-                RotMax = Math.Max(RotMax, Math.Sqrt(resInp.PYpileRES(i).Deflection ^ 2 + resInp.PYpileRES(i).DeflectionY ^ 2))
+                RotMax = Math.Max(RotMax, Math.Sqrt(resInp.PYpileRES(i).RX ^ 2 + resInp.PYpileRES(i).RY ^ 2))
             Next
         End Sub
 
@@ -179,7 +179,7 @@ Partial Module CylinderDrawings
         Public Sub ReturnMaxMinAxial(ByRef MinPY As Double, ByRef MaxPY As Double)
             ReturnMaxMinAxial(MinPY, MaxPY, Results.StressPoints)
         End Sub
-        Public Sub ReturnMaxMinAxial(ByRef MinPY As Double, ByRef MaxPY As Double, ByRef INP() As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinAxial(ByRef MinPY As Double, ByRef MaxPY As Double, ByRef INP() As MOD_HelicalPileResults.StressPoint)
             Dim max As Double
             Dim min As Double
             MaxPY = 0
@@ -194,37 +194,37 @@ Partial Module CylinderDrawings
             End If
 
         End Sub
-        Public Sub ReturnMaxMinP(ByRef at As Integer, ByRef MinP As Double, ByRef MaxP As Double, ByRef RES As PileResultCopier.StressPoint, [Case] As Boolean)
+        Public Sub ReturnMaxMinP(ByRef at As Integer, ByRef MinP As Double, ByRef MaxP As Double, ByRef RES As MOD_HelicalPileResults.StressPoint, [Case] As Boolean)
             MinP = 0
             MaxP = 0
             If [Case] = True Then
                 For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
                     MaxP = Math.Max(MaxP, RES.PYpileRES(i).Paxial)
-                    MinP = Math.Min(MinP, RES.PYpileRES(i).AxialLoad)
+                    MinP = Math.Min(MinP, RES.PYpileRES(i).PaxialBot)
                     If RES.PYpileRES(i).Paxial >= 0 Then MaxP = Math.Max(MaxP, RES.PYpileRES(i).Pcap) Else MinP = Math.Min(MinP, -RES.PYpileRES(i).Pcap)
 
                 Next
             ElseIf [Case] = False Then
                 For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
                     MaxP = Math.Max(MaxP, RES.PYpileRES(i).Paxial)
-                    MinP = Math.Min(MinP, RES.PYpileRES(i).AxialLoad)
+                    MinP = Math.Min(MinP, RES.PYpileRES(i).PaxialBot)
                 Next
             End If
 
         End Sub
 
-        Public Sub ReturnMaxMinSideShear(ByRef at As Integer, ByRef MinShear As Double, ByRef MaxShear As Double, ByRef RES As PileResultCopier.StressPoint)
-            MinShear = GeometryHelpers.Array_FindMin(RES.d)
-            MaxShear = GeometryHelpers.Array_FindMax(RES.d)
+        Public Sub ReturnMaxMinSideShear(ByRef at As Integer, ByRef MinShear As Double, ByRef MaxShear As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
+            MinShear = GeometryHelpers.Array_FindMin(RES.tf_shaft)
+            MaxShear = GeometryHelpers.Array_FindMax(RES.tf_shaft)
 
         End Sub
-        Public Sub ReturnMaxMinSuOrC(ByRef at As Integer, ByRef MinSuorC As Double, ByRef MaxSuorC As Double, ByRef RES As PileResultCopier.StressPoint)
+        Public Sub ReturnMaxMinSuOrC(ByRef at As Integer, ByRef MinSuorC As Double, ByRef MaxSuorC As Double, ByRef RES As MOD_HelicalPileResults.StressPoint)
             MinSuorC = GeometryHelpers.Array_FindMin(RES.c)
             MaxSuorC = GeometryHelpers.Array_FindMax(RES.c)
 
         End Sub
 
-        Public Sub Draw_Along_Points(ByRef gr As Graphics, ByRef sgBoundary As PileResultCopier.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean)
+        Public Sub Draw_Along_Points(ByRef gr As Graphics, ByRef sgBoundary As MOD_HelicalPileResults.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean)
             Dim newFont As New Font("Arial", 5, FontStyle.Regular)
             Dim i As Integer
             Dim j As Integer
@@ -247,29 +247,29 @@ Partial Module CylinderDrawings
 
                 ''Find the direction of the pile
                 i = DrawPoints.GetUpperBound(0)
-                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.XCoord(i), sgBoundary.ZCoord(i), sgBoundary.XCoord(0), sgBoundary.ZCoord(0))
+                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.X(i), sgBoundary.Z(i), sgBoundary.X(0), sgBoundary.Z(0))
 
                 diraction += Math.PI / 2
 
                 j = 0
-                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
 
                 For j = 0 To i
-                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
-                    nextYpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
+                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
+                    nextYpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
                     DrawScalePath.AddLine(YpointsY, XpointsY, nextYpointsY, nextXpointsY)
 
-                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + DrawPointsPerp(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
+                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + DrawPointsPerp(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsPerp = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
                     DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsPerp, XpointsPerp)
                     YpointsY = YpointsPerp
                     XpointsY = XpointsPerp
                 Next
 
                 j = i
-                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
                 DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsY, XpointsY)
 
                 DrawScalePath.CloseFigure()
@@ -287,7 +287,7 @@ Partial Module CylinderDrawings
 
             End If
         End Sub
-        Public Sub Draw_Along_Points_Perp(ByRef gr As Graphics, ByRef sgBoundary As PileResultCopier.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean)
+        Public Sub Draw_Along_Points_Perp(ByRef gr As Graphics, ByRef sgBoundary As MOD_HelicalPileResults.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean)
             Dim newFont As New Font("Arial", 5, FontStyle.Regular)
             Dim i As Integer
             Dim j As Integer
@@ -310,21 +310,21 @@ Partial Module CylinderDrawings
             Try
 
                 i = DrawPoints.GetUpperBound(0)
-                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.XCoord(i), sgBoundary.ZCoord(i), sgBoundary.XCoord(0), sgBoundary.ZCoord(0))
+                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.X(i), sgBoundary.Z(i), sgBoundary.X(0), sgBoundary.Z(0))
 
                 diraction += Math.PI / 2
 
                 j = 0
-                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
 
                 For j = 0 To i
-                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    nextYpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPoints(j) * mult - BasePointX * xc * Math.Cos(diraction))
+                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    nextYpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPoints(j) * mult - BasePointX * xc * Math.Cos(diraction))
                     DrawScalePath.AddLine(YpointsY, XpointsY, nextYpointsY, nextXpointsY)
 
-                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult - BasePointX * xc * Math.Cos(diraction))
+                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsPerp = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult - BasePointX * xc * Math.Cos(diraction))
                     DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsPerp, XpointsPerp)
                     YpointsY = YpointsPerp
                     XpointsY = XpointsPerp
@@ -332,8 +332,8 @@ Partial Module CylinderDrawings
 
 
                 j = i
-                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
                 DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsY, XpointsY)
 
                 DrawScalePath.CloseFigure()
@@ -352,7 +352,7 @@ Partial Module CylinderDrawings
             End If
         End Sub
 
-        Public Sub Draw_Along_Points(ByRef gr As Graphics, ByRef sgBoundary As PileResultCopier.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean, ClosedFigure As Boolean)
+        Public Sub Draw_Along_Points(ByRef gr As Graphics, ByRef sgBoundary As MOD_HelicalPileResults.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByVal UnitChar As String, ByRef Crit As Boolean, ByRef label As Boolean, ClosedFigure As Boolean)
             Dim newFont As New Font("Arial", 5, FontStyle.Regular)
             Dim i As Integer
             Dim j As Integer
@@ -375,36 +375,36 @@ Partial Module CylinderDrawings
 
                 ''Find the direction of the pile
                 i = DrawPoints.GetUpperBound(0)
-                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.XCoord(i), sgBoundary.ZCoord(i), sgBoundary.XCoord(0), sgBoundary.ZCoord(0))
+                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.X(i), sgBoundary.Z(i), sgBoundary.X(0), sgBoundary.Z(0))
 
                 diraction += Math.PI / 2
 
                 If ClosedFigure = True Then
                     j = 0
-                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
                 Else
                     j = 1
-                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
+                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
 
                 End If
 
                 For j = 0 To i
-                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
-                    nextYpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
+                    nextXpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + DrawPoints(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
+                    nextYpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPoints(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
                     DrawScalePath.AddLine(YpointsY, XpointsY, nextYpointsY, nextXpointsY)
 
-                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + DrawPointsPerp(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
+                    XpointsPerp = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + DrawPointsPerp(j) * mult * Math.Sin(diraction) + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsPerp = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - DrawPointsPerp(j) * mult * Math.Cos(diraction) - BasePointX * Math.Cos(diraction) * xc)
                     DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsPerp, XpointsPerp)
                     YpointsY = YpointsPerp
                     XpointsY = XpointsPerp
                 Next
                 If ClosedFigure = True Then
                     j = i
-                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    YpointsY = CInt(BasePointY + (sgBoundary.XCoord(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
+                    XpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(j)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    YpointsY = CInt(BasePointY + (sgBoundary.X(j) - scale.Xmin) * xc - BasePointX * Math.Cos(diraction) * xc)
                     DrawScalePath.AddLine(nextYpointsY, nextXpointsY, YpointsY, XpointsY)
                 End If
                 If ClosedFigure = True Then
@@ -429,7 +429,7 @@ Partial Module CylinderDrawings
         End Sub
 
 
-        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef gr As Graphics, ByRef sgBoundary As PileResultCopier.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByRef UnitChar As String, ByRef OnlyCrit As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef gr As Graphics, ByRef sgBoundary As MOD_HelicalPileResults.StressPoint, ByVal scale As GraphDrawing2.GraphSettings, ByVal mult As Double, ByVal BasePointY As Double, ByVal BasePointZ As Double, ByRef fb As SolidBrush, ByVal SGpen As Pen, ByRef BasePointX As Double, ByRef DrawPoints() As Double, ByRef DrawPointsPerp() As Double, ByVal multDec As Integer, ByRef UnitChar As String, ByRef OnlyCrit As Boolean)
             Dim xc As Double = scale.XScale
             Dim yc As Double = scale.YScale
             Dim i As Integer
@@ -447,8 +447,8 @@ Partial Module CylinderDrawings
 
             Try
                 ''Find the direction of the pile
-                j = sgBoundary.ZCoord.GetUpperBound(0)
-                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.XCoord(j), sgBoundary.ZCoord(j), sgBoundary.XCoord(0), sgBoundary.ZCoord(0))
+                j = sgBoundary.Z.GetUpperBound(0)
+                Dim diraction As Double = GeometryHelpers.FindAnglefromX(sgBoundary.X(j), sgBoundary.Z(j), sgBoundary.X(0), sgBoundary.Z(0))
 
                 diraction += Math.PI / 2
                 If OnlyCrit = False Then
@@ -460,8 +460,8 @@ Partial Module CylinderDrawings
 
                         If Math.Abs(DrawPoints(i)) > Math.Abs(DrawPoints(i - 1)) And Math.Abs(DrawPoints(i)) > Math.Abs(DrawPoints(i + 1)) AndAlso ((i = 1) = False Or Math.Abs(DrawPoints(i)) > Math.Abs(DrawPointsPerp(i - 1))) Then
 
-                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
                             Ulabel = Math.Round(DrawPoints(i), multDec) & UnitChar
 
                             gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)
@@ -472,8 +472,8 @@ Partial Module CylinderDrawings
 
                     If OnlyCrit = False Then
                         i = 0
-                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                         If DrawPointsPerp(i) <> 0 And Math.Abs(DrawPointsPerp(0)) >= Math.Abs(DrawPoints(1)) = True Then
                             Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
@@ -481,8 +481,8 @@ Partial Module CylinderDrawings
                         End If
 
                         i = j
-                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                         If DrawPointsPerp(i) <> 0 Then
                             Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
@@ -491,8 +491,8 @@ Partial Module CylinderDrawings
                     Else
                         If DrawPoints(0) <> 0 Then
                             i = 0
-                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                             Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
                             gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)
@@ -500,8 +500,8 @@ Partial Module CylinderDrawings
 
                         'last point
                         i = j
-                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                        YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                        nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                         If DrawPointsPerp(i) <> 0 Then
                             Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
@@ -513,8 +513,8 @@ Partial Module CylinderDrawings
                 Else
 
                     i = 0
-                    YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                    YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                     Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
                     gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)
@@ -523,14 +523,14 @@ Partial Module CylinderDrawings
 
                     For i = 1 To j - 1
                         If DrawPoints(i) <> DrawPointsPerp(i) Then
-                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                             Ulabel = Math.Round(DrawPoints(i), multDec) & UnitChar
                             gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)
 
-                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                            YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                            nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPointsPerp(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                             Ulabel = Math.Round(DrawPointsPerp(i), multDec) & UnitChar
                             gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)
@@ -539,8 +539,8 @@ Partial Module CylinderDrawings
                     Next
 
                     i = j
-                    YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.ZCoord(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
-                    nextXpointsPerp = CInt(BasePointY + (sgBoundary.XCoord(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
+                    YpointsY = CInt(BasePointZ + (scale.Ymax - sgBoundary.Z(i)) * yc + BasePointX * Math.Sin(diraction) * yc)
+                    nextXpointsPerp = CInt(BasePointY + (sgBoundary.X(i) - scale.Xmin) * xc - DrawPoints(i) * mult - BasePointX * xc * Math.Cos(diraction))
 
                     Ulabel = Math.Round(DrawPoints(i), multDec) & UnitChar
                     gr.DrawString(Ulabel, UnitConversions.TitleFont, Brushes.Black, nextXpointsPerp, YpointsY)

@@ -8,19 +8,19 @@ Partial Module CylinderDrawings
         ''' shears must have at least as many entries as ZCoord, because lastIndex comes from
         ''' ZCoord. Any exception ends the labelling for this point without reaching the caller.
         ''' </summary>
-        Sub PlotValuesLocalMaximaMin(ByRef canvas As System.Drawing.Graphics, ByRef stressPoint As PileResultCopier.StressPoint, ByVal settings As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef textBrush As SolidBrush, ByVal linePen As Pen, ByRef offset As Double, ByRef moments As Double(), ByRef shears As Double(), ByVal digits As Integer, ByRef unitText As String, ByRef singleLoad As Boolean)
+        Sub PlotValuesLocalMaximaMin(ByRef canvas As System.Drawing.Graphics, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByVal settings As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef textBrush As SolidBrush, ByVal linePen As Pen, ByRef offset As Double, ByRef moments As Double(), ByRef shears As Double(), ByVal digits As Integer, ByRef unitText As String, ByRef singleLoad As Boolean)
             Dim xScale As Double = settings.XScale
             Dim yScale As Double = settings.YScale
             Dim idx, lastIndex, textX, textY As Integer
             Dim label As String
             Dim found As Boolean
             Try
-                lastIndex = stressPoint.ZCoord.GetUpperBound(0)
+                lastIndex = stressPoint.Z.GetUpperBound(0)
                 Dim value, level As Double
                 Dim shift As Integer
                 ' The angle runs from the last point back to the first, so every label in this
                 ' call is pushed along the same direction whatever the local slope.
-                Dim angle As Double = GeometryHelpers.FindAnglefromX(stressPoint.XCoord(lastIndex), stressPoint.ZCoord(lastIndex), stressPoint.XCoord(0), stressPoint.ZCoord(0))
+                Dim angle As Double = GeometryHelpers.FindAnglefromX(stressPoint.X(lastIndex), stressPoint.Z(lastIndex), stressPoint.X(0), stressPoint.Z(0))
                 'φ(x) is the angle of the beam to the horizon
                 angle += BinaryResources.GetDouble(12)
                 ' With several loads only envelope extremes get labels. With a single load every
@@ -36,14 +36,14 @@ Partial Module CylinderDrawings
                             ' this loop.
                             shift = 0
                             value = moments(idx)
-                            level = stressPoint.ZCoord(idx)
+                            level = stressPoint.Z(idx)
                             'Moment cursor offset for near zero moment in supports
                             If idx = 1 AndAlso Math.Abs(shears(0)) > Math.Abs(value) Then
                                 ' A peak at the first interior point that is smaller than the
                                 ' shear at the support is replaced by that shear, placed at the
                                 ' support level.
                                 value = shears(0)
-                                level = stressPoint.ZCoord(0)
+                                level = stressPoint.Z(0)
                                 ' This shift is subtracted from textY, so the support label moves
                                 ' up the screen and does not sit on the diagram line.
                                 shift = BinaryResources.GetInt(42)
@@ -52,7 +52,7 @@ Partial Module CylinderDrawings
                             ' Ymax 5, level 2 and yScale 20 give 70 before the value and offset
                             ' terms are added along the angle.
                             textY = CInt(originY + (settings.Ymax - level) * yScale - shift + value * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                            textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - value * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                            textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - value * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
 
                             'draws text and values for local maximum/minimum shear/moment
                             label = Math.Round(value, digits) & unitText
@@ -66,8 +66,8 @@ Partial Module CylinderDrawings
                         'if the moment has no local maximum/minimum then we check whether the shear has a local maximum/minimum value
                         'for the beginning
                         idx = 0
-                        textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                        textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                        textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                        textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                         ' The end label is skipped when the shear equals the resource-8 value.
                         If shears(idx) <> BinaryResources.GetDouble(8) Then
                             label = Math.Round(shears(idx), digits) & unitText
@@ -78,8 +78,8 @@ Partial Module CylinderDrawings
                         Dim maxShear As Double = Math.Abs(shears(idx))
                         'for the end of moment/shear arrays
                         idx = lastIndex
-                        textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                        textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                        textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                        textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                         If shears(idx) <> BinaryResources.GetDouble(8) Then
                             label = Math.Round(shears(idx), digits) & unitText
                             canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
@@ -98,8 +98,8 @@ Partial Module CylinderDrawings
                         Next candidate
                         ' idx > 0 here means an interior shear larger than both ends was found.
                         If idx > 0 Then
-                            textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                            textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                            textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                            textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                             If shears(idx) <> BinaryResources.GetDouble(8) Then
                                 label = Math.Round(shears(idx), digits) & unitText
                                 canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
@@ -111,15 +111,15 @@ Partial Module CylinderDrawings
                             ' In this branch the start label is gated on moments(0), but the shear
                             ' value is what gets printed.
                             idx = 0
-                            textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                            textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                            textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                            textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                             label = Math.Round(shears(idx), digits) & unitText
                             canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
                         End If
                         'Shear cursor values of the end of the beam/arrays
                         idx = lastIndex
-                        textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                        textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                        textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                        textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                         If shears(idx) <> BinaryResources.GetDouble(8) Then
                             label = Math.Round(shears(idx), digits) & unitText
                             canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
@@ -129,8 +129,8 @@ Partial Module CylinderDrawings
                     'For special cases of only one external load acting in the beam (special dimensioning cases)
                     idx = 0
                     ' The start shear label is drawn unconditionally in the single-load case.
-                    textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                    textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                    textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                    textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                     label = Math.Round(shears(idx), digits) & unitText
                     canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
                     For idx = 1 To lastIndex - 1
@@ -138,12 +138,12 @@ Partial Module CylinderDrawings
                         If moments(idx) <> shears(idx) Then
                             ' Interior points where moment and shear are equal get no label. Where
                             ' they differ, both values are written at the same level.
-                            textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + moments(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                            textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - moments(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                            textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + moments(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                            textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - moments(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                             label = Math.Round(moments(idx), digits) & unitText
                             canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
-                            textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                            textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                            textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                            textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                             label = Math.Round(shears(idx), digits) & unitText
                             canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
                         End If
@@ -151,8 +151,8 @@ Partial Module CylinderDrawings
                     'moment cursor values at end of the beam
                     idx = lastIndex
                     ' The end of the beam gets the moment value, not the shear.
-                    textY = CInt(originY + (settings.Ymax - stressPoint.ZCoord(idx)) * yScale + moments(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
-                    textX = CInt(originX + (stressPoint.XCoord(idx) - settings.Xmin) * xScale - moments(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
+                    textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + moments(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
+                    textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - moments(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
                     label = Math.Round(moments(idx), digits) & unitText
                     canvas.DrawString(label, UnitConversions.TitleFont, Drawing.Brushes.Black, textX, textY)
                 End If
@@ -166,7 +166,7 @@ Partial Module CylinderDrawings
         ''' shear and a linear DX. With a single element, lastIndex is 0 and idx / lastIndex gives
         ''' NaN.
         ''' </summary>
-        Sub PassSampleDataToMomentShearDX(ByRef stressPoint As PileResultCopier.StressPoint)
+        Sub PassSampleDataToMomentShearDX(ByRef stressPoint As MOD_HelicalPileResults.StressPoint)
             'assign sample moment/shear/displacement values to the pile results
             Dim idx, lastIndex As Integer
             lastIndex = stressPoint.PYpileRES.GetUpperBound(0)
@@ -176,9 +176,9 @@ Partial Module CylinderDrawings
                 stressPoint.PYpileRES(idx).MTOP_XX = BinaryResources.GetDouble(359) * Math.Sin(idx / lastIndex * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
                 ' a and b mirror MTOP_XX and VTOP_XX, so readers of either field see the same
                 ' sample values.
-                stressPoint.PYpileRES(idx).MomentBottom = stressPoint.PYpileRES(idx).MTOP_XX
-                stressPoint.PYpileRES(idx).ShearTop = lastIndex / BinaryResources.GetDouble(11) - idx
-                stressPoint.PYpileRES(idx).ShearBottom = stressPoint.PYpileRES(idx).ShearTop
+                stressPoint.PYpileRES(idx).MBOT_XX = stressPoint.PYpileRES(idx).MTOP_XX
+                stressPoint.PYpileRES(idx).VTOP_XX = lastIndex / BinaryResources.GetDouble(11) - idx
+                stressPoint.PYpileRES(idx).VBOT_XX = stressPoint.PYpileRES(idx).VTOP_XX
                 stressPoint.PYpileRES(idx).DX = BinaryResources.GetDouble(11) - BinaryResources.GetInt(3) * idx / lastIndex
             Next idx
         End Sub
@@ -271,7 +271,7 @@ Partial Module CylinderDrawings
         Public Sub update3Dhelical(ByVal x As Object, ByVal y As Object, ByVal z As Object, ByVal angle As Object)
             Dim ji As Integer = Me.Pile.Index
             Dim k As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(ji)
-            z += Me.Pile.CoordZ
+            z += Me.Pile.Z
             Select Case k.SectionType
                 Case 0
                     _cachedObjects.Add(FunDrawPipe(k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z, 0,
@@ -337,7 +337,7 @@ Partial Module CylinderDrawings
             Dim jk As Double = BinaryResources.GetDouble(8)
             Dim ji As Integer = Me.Pile.Index
             Dim k As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(ji)
-            z += Me.Pile.CoordZ
+            z += Me.Pile.Z
             If k.SectionType = 0 Then
                 _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z,
                                              0, Lfree() + Lfix(), jk))

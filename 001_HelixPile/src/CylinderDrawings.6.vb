@@ -51,9 +51,9 @@ Partial Module CylinderDrawings
             d1 = Results.StressPoints(CInt(pileIndex)).X3D(l(0)) + scale * bn
             d2 = Results.StressPoints(CInt(pileIndex)).Y3D(l(0)) + scale * bm
             d3 = Results.StressPoints(CInt(pileIndex)).Z3D(l(0)) + scale * bl
-            d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).Deflection
-            d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).DeflectionY
-            d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).Result9
+            d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).RX
+            d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).RY
+            d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).RZ
             Dim ls As SectionGraphicsStorage = DrawSection3DPipe(diameter, diameter - 2 * thickness, segmentLength, d1, d2, d3, 0, False, d4, d5, d6, sectionColor, no)
 
 
@@ -86,9 +86,9 @@ Partial Module CylinderDrawings
                 d1 = Results.StressPoints(CInt(pileIndex)).X3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
                 d2 = Results.StressPoints(CInt(pileIndex)).Y3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
                 d3 = Results.StressPoints(CInt(pileIndex)).Z3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
-                d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).Deflection
-                d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DeflectionY
-                d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).Result9
+                d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).RX
+                d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).RY
+                d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).RZ
                 ls = DrawSection3DPipe(diameter, diameter - 2 * thickness, segmentLength, d1, d2, d3, vertexcount / BinaryResources.GetDouble(43) + vertexcount / BinaryResources.GetDouble(43) * (bj1 - 1), True, d4, d5, d6, sectionColor, no)
 
 

@@ -43,9 +43,9 @@ Partial Module CylinderDrawings
             Dim G As Double = Results.StressPoints(pileIndex).X3D(IncludeNode(0)) + scale * DX
             Dim H As Double = Results.StressPoints(pileIndex).Y3D(IncludeNode(0)) + scale * DY
             Dim M As Double = Results.StressPoints(pileIndex).Z3D(IncludeNode(0)) + scale * DZ
-            Dim D1 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).Deflection
-            Dim D2 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).DeflectionY
-            Dim D3 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).Result9
+            Dim D1 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).RX
+            Dim D2 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).RY
+            Dim D3 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).RZ
             Dim An As HelixPile.SectionGraphicsStorage = PlotRenderer.DrawSection3Dhsquare(sectionWidth, sectionHeight, G, H, M, 0, False, D1, D2, D3, drawMode, 0)
             Sec.renderingStyle = An.renderingstyle
             For i1 = 0 To An.Sectionvertices.Count - 1
@@ -79,9 +79,9 @@ Partial Module CylinderDrawings
                 H = Results.StressPoints(pileIndex).Y3D(IncludeNode(cont)) + scale * DY
                 M = Results.StressPoints(pileIndex).Z3D(IncludeNode(cont)) + scale * DZ
 
-                D1 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).Deflection
-                D2 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).DeflectionY
-                D3 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).Result9
+                D1 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).RX
+                D2 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).RY
+                D3 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).RZ
 
                 An = PlotRenderer.DrawSection3Dhsquare(sectionWidth, sectionHeight, G, H, M, nsec / 7 + nsec / 7 * (cont - 1), True, D1, D2, D3, drawMode, 0)
 

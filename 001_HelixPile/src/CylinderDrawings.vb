@@ -2,8 +2,8 @@ Imports System.Drawing.Drawing2D
 
 Partial Module CylinderDrawings
     Partial Public Class PileRenderer
-        Public Pile As New CodeTables.PileModel
-        Public Results As New PileResultCopier.PileAnalysis 'dim the element for analysis results from analysis
+        Public Pile As New MOD_Helical.Helical_Pile
+        Public Results As New MOD_HelicalPileResults.HelicalPileResults 'dim the element for analysis results from analysis
         Public MyLoads As New Loads.LoadGroup
         Public Calculation As New SummaryTableBuilder.LoadCalculator 'store list of  foundation distributed load object definitions
         Public Loads As New Loads.LoadGroup
@@ -15,13 +15,13 @@ Partial Module CylinderDrawings
             Name = Pile.Name
         End Function
         Function ZCoordinate() As Double
-            ZCoordinate = Pile.CoordZ
+            ZCoordinate = Pile.Z
         End Function
         Function XCoordinate() As Double
-            XCoordinate = Pile.CoordX
+            XCoordinate = Pile.X
         End Function
         Function YCoordinate()
-            YCoordinate = Pile.CoordY
+            YCoordinate = Pile.Y
         End Function
         Function Angle() As Double
             Angle = Pile.Angle
@@ -69,22 +69,22 @@ Partial Module CylinderDrawings
                 rk = -1
                 tk = settings.Ymax
             End If
-            lk = originX + (Pile.CoordX - sk) * qk * nk
-            pk = originY + (Pile.CoordZ - tk) * rk * ok
+            lk = originX + (Pile.X - sk) * qk * nk
+            pk = originY + (Pile.Z - tk) * rk * ok
 
             'in case we draw header plate
             If drawHeader = True Then
                 Dim a1 As Double
                 a1 = headerOffset * info.Span
-                lk = originX + (Pile.CoordX - a1 * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-                pk = originY + (Pile.CoordZ + a1 * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+                lk = originX + (Pile.X - a1 * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+                pk = originY + (Pile.Z + a1 * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
             End If
 
-            freeX = originX + (Pile.CoordX - (Pile.Lfree) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-            freeY = originY + (Pile.CoordZ - (Pile.Lfree) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+            freeX = originX + (Pile.X - (Pile.Lfree) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+            freeY = originY + (Pile.Z - (Pile.Lfree) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
 
-            toeX = originX + (Pile.CoordX - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-            toeY = originY + (Pile.CoordZ - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+            toeX = originX + (Pile.X - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+            toeY = originY + (Pile.Z - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
 
             kk.Color = Color.DimGray
             kk.DashStyle = BinaryResources.GetInt(0)
@@ -121,8 +121,8 @@ Partial Module CylinderDrawings
                     ol = toeX
                     ql = toeY
                     If Pile.ShaftGroutLimitLength Then
-                        ol = originX + (Pile.CoordX - Math.Max(Pile.Lfree + Pile.Lfix - Pile.ShaftGrout_Offset, BinaryResources.GetDouble(8)) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-                        ql = originY + (Pile.CoordZ - Math.Max(Pile.Lfree + Pile.Lfix - Pile.ShaftGrout_Offset, BinaryResources.GetDouble(8)) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+                        ol = originX + (Pile.X - Math.Max(Pile.Lfree + Pile.Lfix - Pile.ShaftGrout_Offset, BinaryResources.GetDouble(8)) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+                        ql = originY + (Pile.Z - Math.Max(Pile.Lfree + Pile.Lfix - Pile.ShaftGrout_Offset, BinaryResources.GetDouble(8)) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
                     End If
                     gr.DrawLine(ml, ol, ql, freeX, freeY)
 
@@ -144,8 +144,8 @@ Partial Module CylinderDrawings
                 If (anchor.HasExternalRC = True) And Pile.LrcONLY > BinaryResources.GetDouble(8) Then
                     'has external rc portion
                     il = CBool(BinaryResources.GetInt(0))
-                    nl = originX + (Pile.CoordX - Pile.LrcONLY * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-                    pl = originY + (Pile.CoordZ - Pile.LrcONLY * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+                    nl = originX + (Pile.X - Pile.LrcONLY * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+                    pl = originY + (Pile.Z - Pile.LrcONLY * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
 
                     rcl.X = nl - fl * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11)
                     rcl.Y = pl - fl * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11) * xk
@@ -172,8 +172,8 @@ Partial Module CylinderDrawings
                         fl = Math.Max(anchor.ConcreteSection.Height * info.Span * nk, BinaryResources.GetDouble(11))
                     End If
 
-                    extX = originX + (Pile.CoordX - Pile.Lexternal * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
-                    extY = originY + (Pile.CoordZ - Pile.Lexternal * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
+                    extX = originX + (Pile.X - Pile.Lexternal * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
+                    extY = originY + (Pile.Z - Pile.Lexternal * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - tk) * rk * ok
 
                     extHeadL.X = lk - fl * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11)
                     extHeadL.Y = pk - fl * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11) * xk
@@ -264,7 +264,7 @@ Partial Module CylinderDrawings
 
             'Draw the helix vertical plates
             For gm = BinaryResources.GetInt(1) To (anchor.Nhelix - BinaryResources.GetInt(0)) Step BinaryResources.GetInt(0)
-                Pile.HelixPlates(gm).Draw(stage, gr, Pile, originX, originY, settings, info, kk)
+                Pile.MyPlates(gm).Draw(stage, gr, Pile, originX, originY, settings, info, kk)
             Next
 
             If drawHeader Then
@@ -298,13 +298,13 @@ Partial Module CylinderDrawings
 
             If Pile.IsActive(stage) And showStress And UnitConversions.ShowMeshLines Then
                 cl = Math.Round(Me.Results.StageRatioA(stage), BinaryResources.GetInt(2))
-                If UnitConversions.IsMetric Then cl = Math.Round(Me.Results.CriticalCompression, BinaryResources.GetInt(2))
+                If UnitConversions.IsMetric Then cl = Math.Round(Me.Results.StressCheckMaxGEO, BinaryResources.GetInt(2))
                 If UnitConversions.IsSolving Then cl = Math.Round(Me.Results.EnvelopeRatioA, BinaryResources.GetInt(2))
 
 
                 cl = TextDecoder.Decode("", 62062) & cl
                 el = Math.Round(Me.Results.StageRatioB(stage), BinaryResources.GetInt(2))
-                If UnitConversions.IsMetric Then el = Math.Round(Me.Results.CriticalStructural, BinaryResources.GetInt(2))
+                If UnitConversions.IsMetric Then el = Math.Round(Me.Results.StressCheckMaxSTR, BinaryResources.GetInt(2))
                 If UnitConversions.IsSolving Then el = Math.Round(Me.Results.EnvelopeRatioB, BinaryResources.GetInt(2))
 
 
@@ -326,14 +326,14 @@ Partial Module CylinderDrawings
         Sub DrawHeaderPlate(ByRef gr As Graphics, ByRef stage As Integer, ByRef offset As Double, ByRef thickness As Double, ByRef width As Double, ByRef originX As Integer, ByRef originY As Integer,
                             ByRef settings As GraphDrawing2.GraphSettings, ByRef pen As Pen, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef planCos As Double)
 
-            Dim P = New CodeTables.HelixPlate2, c1 As Double = offset * info.Span
+            Dim P = New MOD_Helical.HelicPlatePositioned, c1 As Double = offset * info.Span
 
-            P.Width = width
-            P.Depth = width
-            P.PlateThickness = thickness
-            P.PositionX = Pile.CoordX - c1 * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planCos
-            P.TopElevation = Pile.CoordZ + c1 * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + thickness * info.Span / BinaryResources.GetDouble(11)
-            P.PositionY = Pile.CoordY
+            P.B = width
+            P.D = width
+            P.T = thickness
+            P.X = Pile.X - c1 * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planCos
+            P.Z = Pile.Z + c1 * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + thickness * info.Span / BinaryResources.GetDouble(11)
+            P.Y = Pile.Y
             P.IsRectangular = BinaryResources.GetInt(0)
 
             P.Draw(stage, gr, Pile, originX, originY, settings, info, pen)
@@ -510,10 +510,10 @@ Partial Module CylinderDrawings
                     vk = -1
                     xk = settings.Ymax
                 End If
-                rk = originX + (Pile.CoordX - Pile.Lfree * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - wk) * uk * nk
-                tk = originY + (Pile.CoordZ - Pile.Lfree * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - xk) * vk * ok
-                qk = originX + (Pile.CoordX - wk) * uk * nk
-                sk = originY + (Pile.CoordZ - xk) * vk * ok
+                rk = originX + (Pile.X - Pile.Lfree * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - wk) * uk * nk
+                tk = originY + (Pile.Z - Pile.Lfree * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - xk) * vk * ok
+                qk = originX + (Pile.X - wk) * uk * nk
+                sk = originY + (Pile.Z - xk) * vk * ok
 
                 qk = (qk + rk) / BinaryResources.GetDouble(11)
                 sk = (sk + tk) / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(60)
@@ -521,10 +521,10 @@ Partial Module CylinderDrawings
 
                 Dim vk1 As String, jj As Integer, kj As Double, wk1 As Integer
                 kj = BinaryResources.GetDouble(8)
-                For jj = BinaryResources.GetInt(0) To Pile.Sections.Count Step BinaryResources.GetInt(0)
+                For jj = BinaryResources.GetInt(0) To Pile.Li.Count Step BinaryResources.GetInt(0)
                     'in case there a many lengths with possibly different section diamater
                     'find he largest diameter
-                    kj = Math.Max(kj, CDbl(CallByName(CountryLookup.NonHelicalSections(Pile.Sections(jj - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 61794), CallType.Get)))
+                    kj = Math.Max(kj, CDbl(CallByName(CountryLookup.NonHelicalSections(Pile.Li(jj - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 61794), CallType.Get)))
                 Next
                 'measure from the largest diameter section and lengths
                 wk1 = Math.Max(kj * info.Span * nk, BinaryResources.GetDouble(11))

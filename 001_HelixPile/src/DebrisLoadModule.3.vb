@@ -2,7 +2,7 @@ Imports System.Math
 
 Partial Friend Module DebrisLoadModule
     Partial Public Class Context
-        Public Shared Sub CalculateFloodPressuresOnPileElement(ByRef proj As SummaryTableBuilder.DesignSection, ByRef stage_index As Integer, ByRef PileTypingObj As CodeTables.PileModel, ByRef Acx As Double, ByRef A_PileWidth As Double, ByRef BrPle As Double, ByRef OutputPileStructure As PileResultCopier.PileAnalysis, ByRef ScourCase As SoilCodeDefaults.SoilCodeCase, ByVal bHydrostatic As Boolean, ByVal SagingVelocity As Double, ByVal IsDistributedLoad As Boolean, ByVal bIsnotUsingAerialBoring As Boolean, ByRef render As FormulaFormatting.FractionBuilder, ByRef PileElement_y_F As Double, ByRef A_PileWidth_FloodArea As Double, ByRef A_PileWidth_FloodUnit As Double, ByRef A_ContributionByCenterlineAng As Double)
+        Public Shared Sub CalculateFloodPressuresOnPileElement(ByRef proj As SummaryTableBuilder.DesignSection, ByRef stage_index As Integer, ByRef PileTypingObj As MOD_Helical.Helical_Pile, ByRef Acx As Double, ByRef A_PileWidth As Double, ByRef BrPle As Double, ByRef OutputPileStructure As MOD_HelicalPileResults.HelicalPileResults, ByRef ScourCase As SoilCodeDefaults.SoilCodeCase, ByVal bHydrostatic As Boolean, ByVal SagingVelocity As Double, ByVal IsDistributedLoad As Boolean, ByVal bIsnotUsingAerialBoring As Boolean, ByRef render As FormulaFormatting.FractionBuilder, ByRef PileElement_y_F As Double, ByRef A_PileWidth_FloodArea As Double, ByRef A_PileWidth_FloodUnit As Double, ByRef A_ContributionByCenterlineAng As Double)
             '-----------------FLOOD STAGE---------------------
             Dim CurrentStage As StageListHelpers.StageSettings = proj.Stages(stage_index)
 
@@ -28,7 +28,7 @@ Partial Friend Module DebrisLoadModule
             Dim VDebrisDamming As Double
 
             Dim Y_Water As Double = FlowBoundaryHelpers.Y_water(stage_index, proj.Stages(stage_index).WaterData, X_Acx, X_Acx)
-            Dim Elevation_TopPile As Double = OutputPileStructure.StressPoints(stage_index).ZCoord(iBrPle_GroundIndex)
+            Dim Elevation_TopPile As Double = OutputPileStructure.StressPoints(stage_index).Z(iBrPle_GroundIndex)
             Dim Elevation_waterSurface As Double = Y_Water
             If Elevation_waterSurface <= Elevation_TopPile Then Exit Sub
 
@@ -41,7 +41,7 @@ Partial Friend Module DebrisLoadModule
             Call render.Add_TwoParameterSubtract(TextDecoder.Decode("", 60672), "_{ ExposedTop}", TextDecoder.Decode("", 58888), TextDecoder.Decode("", 62213), TextDecoder.Decode("", 58888), TextDecoder.Decode("", 61139), Round(H_ExposedTop_F, BinaryResources.GetInt(2)), proj.ProjectInfo.Panel)
 
             FloodVelocityMax = GetFloodVelocityMax(CurrentStage.FloodSettings, H_ExposedTop_F, proj.ProjectInfo, render)
-            SplitIndex = OutputPileStructure.StressPoints(stage_index).ZCoord.GetUpperBound(0)
+            SplitIndex = OutputPileStructure.StressPoints(stage_index).Z.GetUpperBound(0)
             ReDim FloodVelocityAtDepth(SplitIndex), FloodPressureAtDepth(SplitIndex)
 
             '=============FLOOD PRESSURE======
@@ -81,22 +81,22 @@ Partial Friend Module DebrisLoadModule
                 Call GeometryHelpers.ArraySetVal(CDrag_EachPoint, CDrag_Bearing)
 
                 For ii As Integer = 0 To SplitIndex
-                    If OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile Then
+                    If OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile Then
                         CDrag_EachPoint(ii) = GetDragCoefficientPileType(PileTypingObj, stage_index, OutputPileStructure, ii)
                     End If
                 Next
 
                 For ii As Integer = 0 To SplitIndex
-                    If OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile Then
-                        FloodVelocityAtDepth(ii) = GeometryHelpers.Find_VALinBetweenX(OutputPileStructure.StressPoints(stage_index).ZCoord(ii), Elevation_TopPile, FloodVelocityAtDepthBase, Elevation_waterSurface, FloodVelocityMax)
-                        FloodPressureAtDepth(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_EachPoint(ii), g, render, OutputPileStructure.StressPoints(stage_index).ZCoord(ii))
+                    If OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile Then
+                        FloodVelocityAtDepth(ii) = GeometryHelpers.Find_VALinBetweenX(OutputPileStructure.StressPoints(stage_index).Z(ii), Elevation_TopPile, FloodVelocityAtDepthBase, Elevation_waterSurface, FloodVelocityMax)
+                        FloodPressureAtDepth(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_EachPoint(ii), g, render, OutputPileStructure.StressPoints(stage_index).Z(ii))
                     End If
                 Next
             Else
                 For ii As Integer = 0 To SplitIndex
-                    If OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile Then
-                        FloodVelocityAtDepth(ii) = GeometryHelpers.Find_VALinBetweenX(OutputPileStructure.StressPoints(stage_index).ZCoord(ii), Elevation_TopPile, FloodVelocityAtDepthBase, Elevation_waterSurface, FloodVelocityMax)
-                        FloodPressureAtDepth(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_Piling, g, render, OutputPileStructure.StressPoints(stage_index).ZCoord(ii))
+                    If OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile Then
+                        FloodVelocityAtDepth(ii) = GeometryHelpers.Find_VALinBetweenX(OutputPileStructure.StressPoints(stage_index).Z(ii), Elevation_TopPile, FloodVelocityAtDepthBase, Elevation_waterSurface, FloodVelocityMax)
+                        FloodPressureAtDepth(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_Piling, g, render, OutputPileStructure.StressPoints(stage_index).Z(ii))
                     End If
                 Next
             End If
@@ -122,14 +122,14 @@ Partial Friend Module DebrisLoadModule
                 End Select
                 CDrag_Debris = BinaryResources.GetDouble(11)
                 For ii As Integer = 0 To SplitIndex
-                    If OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= ElevationDebris Then
-                        pressureDragExtra(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_Debris, g, render, OutputPileStructure.StressPoints(stage_index).ZCoord(ii)) * ClosureRatio * VDebrisDamming
+                    If OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface And OutputPileStructure.StressPoints(stage_index).Z(ii) >= ElevationDebris Then
+                        pressureDragExtra(ii) = WaterDragPressure(proj.ProjectInfo, FloodVelocityAtDepth(ii), CDrag_Debris, g, render, OutputPileStructure.StressPoints(stage_index).Z(ii)) * ClosureRatio * VDebrisDamming
                     End If
                 Next
             End If
             '---------------FLOOD IN UNIT LOAD---------------------
             For ii As Integer = 0 To SplitIndex
-                OutputPileStructure.StressPoints(stage_index).ar(ii) = BinaryResources.GetDouble(8)
+                OutputPileStructure.StressPoints(stage_index).uFlowX(ii) = BinaryResources.GetDouble(8)
                 OutputPileStructure.StressPoints(stage_index).[as](ii) = BinaryResources.GetDouble(8)
             Next
             If IsDistributedLoad = True Then
@@ -139,9 +139,9 @@ Partial Friend Module DebrisLoadModule
                 Call render.Add_SimpleEqual(TextDecoder.Decode("", 60509), TextDecoder.Decode("", 63139), Round(Factor_Debris, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60176))
                 Call render.Add_SimpleText(TextDecoder.Decode("", 62271))
                 For ii As Integer = 0 To SplitIndex
-                    If (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile) Then
-                        OutputPileStructure.StressPoints(stage_index).ap(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
-                        OutputPileStructure.StressPoints(stage_index).aq(ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
+                    If (OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile) Then
+                        OutputPileStructure.StressPoints(stage_index).uWaveX(ii) += (OutputPileStructure.StressPoints(stage_index).xWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).uWaveY(ii) += (OutputPileStructure.StressPoints(stage_index).yWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
                     End If
                 Next
             Else
@@ -151,9 +151,9 @@ Partial Friend Module DebrisLoadModule
                 Call render.Add_SimpleEqual(TextDecoder.Decode("", 60509), TextDecoder.Decode("", 63139), Round(Factor_Debris, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60176))
                 Call render.Add_SimpleText(TextDecoder.Decode("", 62271))
                 For ii As Integer = 0 To SplitIndex
-                    If (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile) Then
-                        OutputPileStructure.StressPoints(stage_index).ar(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
-                        OutputPileStructure.StressPoints(stage_index).[as](ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
+                    If (OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile) Then
+                        OutputPileStructure.StressPoints(stage_index).uFlowX(ii) += (OutputPileStructure.StressPoints(stage_index).xWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).[as](ii) += (OutputPileStructure.StressPoints(stage_index).yWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
                     End If
                 Next
             End If

@@ -291,13 +291,13 @@ Partial Module DebrisLoadModule
         ''' <param name="Beam_i">beam i of Beam</param>
         ''' <param name="bm">Beam</param>
         ''' <param name="spanInd">Span index of span i</param>
-        Public Shared Function GetDragCoefficientPileType(ByRef p As CodeTables.PileModel, ByRef Beam_i As Integer, ByRef bm As PileResultCopier.PileAnalysis, ByRef spanInd As Integer)
+        Public Shared Function GetDragCoefficientPileType(ByRef p As MOD_Helical.Helical_Pile, ByRef Beam_i As Integer, ByRef bm As MOD_HelicalPileResults.HelicalPileResults, ByRef spanInd As Integer)
             Dim Cd As Double = BinaryResources.GetDouble(11)
             If p.IsHelical() Then
                 GetDragCoefficientPileType = Cd
             Else
                 'find the appropriate drag coefficient if the pile is a non-helical pile
-                Dim shp As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(bm.StressPoints(Beam_i).ab(spanInd)), TextDecoder.Decode("", 57633), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}), SectionModule.ConcreteSection)
+                Dim shp As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(bm.StressPoints(Beam_i).NHsectionID(spanInd)), TextDecoder.Decode("", 57633), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}), SectionModule.ConcreteSection)
 
                 Dim endseg = BinaryResources.GetInt(1) <> 0
                 Cd = DragCoefficientConcreteShape(shp.Type, BinaryResources.GetInt(1) <> 0, endseg)

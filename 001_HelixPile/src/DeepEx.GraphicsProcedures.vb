@@ -205,7 +205,7 @@ Partial Module SummaryTableBuilder
                 Dim gtotalx As Integer = 1
                 If MyCase.Anchors3.Count > 1 Then
 
-                    AdjustingFactor = (MyCase.Anchors3.Item(1).Pile.CoordX - Sc.Xmin) * Sc.XScale - 88 - x0
+                    AdjustingFactor = (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 88 - x0
 
                 Else
 
@@ -281,7 +281,7 @@ Partial Module SummaryTableBuilder
                     Dim gtotalx As Integer = 1
 
                     If MyCase.Anchors3.Count > 1 Then
-                        If (MyCase.Anchors3.Item(1).Pile.CoordX - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
+                        If (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
                             gtotalx = 37
                         End If
                     End If
@@ -316,7 +316,7 @@ Partial Module SummaryTableBuilder
 
                     Dim gtotalx As Integer = 1
                     If MyCase.Anchors3.Count > 1 Then
-                        If (MyCase.Anchors3.Item(1).Pile.CoordX - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
+                        If (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
                             gtotalx = 37
                         End If
                     End If

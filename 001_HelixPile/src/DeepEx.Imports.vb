@@ -12,9 +12,9 @@ Partial Module BoreholeImport
             Dim SectionThickness As Double
 
             If helixBasicData.Width Is Nothing Then
-                helixBar.Pile.CoordZ = soilLayers.Layers(BinaryResources.GetInt(0)).EL
+                helixBar.Pile.Z = soilLayers.Layers(BinaryResources.GetInt(0)).EL
             Else
-                helixBar.Pile.CoordZ = helixBasicData.Width
+                helixBar.Pile.Z = helixBasicData.Width
 
             End If
             helixBar.Pile.Angle = BinaryResources.GetDouble(198)

@@ -869,7 +869,7 @@ Module PathDetection
         Public Sub New()
 
         End Sub
-        Sub GenerateFromSupport(ByRef Support As CodeTables.PileModel, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer, ByVal CurDrag As Double, ByRef Pro As SummaryTableBuilder.DesignSection)
+        Sub GenerateFromSupport(ByRef Support As MOD_Helical.Helical_Pile, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer, ByVal CurDrag As Double, ByRef Pro As SummaryTableBuilder.DesignSection)
             Select Case Support.GeneralType
                 Case 1
                     GenerateFromHelical(Support, CountryLookup.HelicalAnchors(Support.Index), sn, SC, tr, DPath, SecNum, PY)
@@ -954,7 +954,7 @@ Module PathDetection
             Path.AddLines(PTS)
             Path.CloseFigure()
         End Sub
-        Sub GenerateFromHelical(ByRef Support As CodeTables.PileModel, ByRef HSupport As CodeTables.HelicalAnchor, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
+        Sub GenerateFromHelical(ByRef Support As MOD_Helical.Helical_Pile, ByRef HSupport As CodeTables.HelicalAnchor, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
 
             Dim xs As Integer
             Dim YS As Integer
@@ -972,11 +972,11 @@ Module PathDetection
             Dim bval As Double
             bval = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
 
-            DPath.ReferenceX = Support.CoordX
-            DPath.ReferenceY = Support.CoordZ
+            DPath.ReferenceX = Support.X
+            DPath.ReferenceY = Support.Z
 
-            xs = SecNum + (Support.CoordX - SC.Xmin) * auftx
-            YS = PY + (SC.Ymax - Support.CoordZ) * ofty
+            xs = SecNum + (Support.X - SC.Xmin) * auftx
+            YS = PY + (SC.Ymax - Support.Z) * ofty
 
             xE = xs - Support.Lfree * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval * auftx
             YE = YS + Support.Lfree * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * ofty
@@ -1032,7 +1032,7 @@ Module PathDetection
 
 
         End Sub
-        Sub GenerateFromHelicalNH(ByRef Support As CodeTables.PileModel, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
+        Sub GenerateFromHelicalNH(ByRef Support As MOD_Helical.Helical_Pile, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
 
             Dim z As New Pen(Color.DimGray)
             Dim i As Integer
@@ -1043,71 +1043,71 @@ Module PathDetection
 
             Dim angle1 As Double
             angle1 = BinaryResources.GetDouble(90) - Support.Angle
-            DPath.ReferenceX = Support.CoordX
-            DPath.ReferenceY = Support.CoordZ
+            DPath.ReferenceX = Support.X
+            DPath.ReferenceY = Support.Z
             Dim tc As Single
             If Support.UseBelledCaisson Then
-                tc = BinaryResources.GetInt(3) * Support.Sections.Count + BinaryResources.GetInt(3)
+                tc = BinaryResources.GetInt(3) * Support.Li.Count + BinaryResources.GetInt(3)
             Else
-                tc = BinaryResources.GetInt(3) * Support.Sections.Count
+                tc = BinaryResources.GetInt(3) * Support.Li.Count
             End If
             Dim xTEN1(tc), yTEN1(tc) As Single
             Dim xTEN2(tc), yTEN2(tc) As Single
             Dim xfix, yfix As Single
             Dim Cfix, Tfix As Single
-            xfix = SecNum + (Support.CoordX - SC.Xmin) * auftx
-            yfix = PY + (SC.Ymax - Support.CoordZ) * ofty
+            xfix = SecNum + (Support.X - SC.Xmin) * auftx
+            yfix = PY + (SC.Ymax - Support.Z) * ofty
 
-            For i = BinaryResources.GetInt(0) To Support.Sections.Count
+            For i = BinaryResources.GetInt(0) To Support.Li.Count
 
-                Cfix = tr.Span * CountryLookup.NonHelicalSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetInt(3)
+                Cfix = tr.Span * CountryLookup.NonHelicalSections(Support.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetInt(3)
 
-                If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = tr.Span * CountryLookup.NonHelicalSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetInt(3)
+                If Support.Li(i - BinaryResources.GetInt(0)).IsTampered Then
+                    Tfix = tr.Span * CountryLookup.NonHelicalSections(Support.Li(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetInt(3)
                 Else
                     Tfix = Cfix
                 End If
 
-                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Tfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
-                If i = Support.Sections.Count And Support.UseBelledCaisson Then
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Tfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                If i = Support.Li.Count And Support.UseBelledCaisson Then
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 Else
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 End If
             Next
 
-            For i = BinaryResources.GetInt(0) To Support.Sections.Count
+            For i = BinaryResources.GetInt(0) To Support.Li.Count
 
-                Cfix = tr.Span * CountryLookup.NonHelicalSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetInt(3)
+                Cfix = tr.Span * CountryLookup.NonHelicalSections(Support.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetInt(3)
 
-                If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = tr.Span * CountryLookup.NonHelicalSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetInt(3)
+                If Support.Li(i - BinaryResources.GetInt(0)).IsTampered Then
+                    Tfix = tr.Span * CountryLookup.NonHelicalSections(Support.Li(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetInt(3)
                 Else
                     Tfix = Cfix
                 End If
-                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
-                If i = Support.Sections.Count And Support.UseBelledCaisson Then
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                If i = Support.Li.Count And Support.UseBelledCaisson Then
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 Else
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
                 End If
             Next
@@ -1126,7 +1126,7 @@ Module PathDetection
             Path.CloseFigure()
 
         End Sub
-        Sub GenerateFromSoneColumn(ByRef Support As CodeTables.PileModel, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
+        Sub GenerateFromSoneColumn(ByRef Support As MOD_Helical.Helical_Pile, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
 
             Dim z As New Pen(Color.DimGray)
             Dim i As Integer
@@ -1137,71 +1137,71 @@ Module PathDetection
 
             Dim angle1 As Double
             angle1 = BinaryResources.GetDouble(90) - Support.Angle
-            DPath.ReferenceX = Support.CoordX
-            DPath.ReferenceY = Support.CoordZ
+            DPath.ReferenceX = Support.X
+            DPath.ReferenceY = Support.Z
             Dim tc As Single
             If Support.UseBelledCaisson Then
-                tc = BinaryResources.GetInt(3) * Support.Sections.Count + BinaryResources.GetInt(3)
+                tc = BinaryResources.GetInt(3) * Support.Li.Count + BinaryResources.GetInt(3)
             Else
-                tc = BinaryResources.GetInt(3) * Support.Sections.Count
+                tc = BinaryResources.GetInt(3) * Support.Li.Count
             End If
             Dim xTEN1(tc), yTEN1(tc) As Single
             Dim xTEN2(tc), yTEN2(tc) As Single
             Dim xfix, yfix As Single
             Dim Cfix, Tfix As Single
-            xfix = SecNum + (Support.CoordX - SC.Xmin) * auftx
-            yfix = PY + (SC.Ymax - Support.CoordZ) * ofty
+            xfix = SecNum + (Support.X - SC.Xmin) * auftx
+            yfix = PY + (SC.Ymax - Support.Z) * ofty
 
-            For i = BinaryResources.GetInt(0) To Support.Sections.Count
+            For i = BinaryResources.GetInt(0) To Support.Li.Count
 
-                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
+                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
 
-                If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
+                If Support.Li(i - BinaryResources.GetInt(0)).IsTampered Then
+                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Li(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
                 Else
                     Tfix = Cfix
                 End If
 
-                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
-                If i = Support.Sections.Count And Support.UseBelledCaisson Then
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                If i = Support.Li.Count And Support.UseBelledCaisson Then
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 Else
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 End If
             Next
 
-            For i = BinaryResources.GetInt(0) To Support.Sections.Count
+            For i = BinaryResources.GetInt(0) To Support.Li.Count
 
-                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
+                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
 
-                If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
+                If Support.Li(i - BinaryResources.GetInt(0)).IsTampered Then
+                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Li(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
                 Else
                     Tfix = Cfix
                 End If
-                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
-                If i = Support.Sections.Count And Support.UseBelledCaisson Then
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                If i = Support.Li.Count And Support.UseBelledCaisson Then
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Sections(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
                 Else
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Sections(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
 
                 End If
             Next
@@ -1612,7 +1612,7 @@ Module PathDetection
             GenerateFromLeader(g, PScZ1, PScZ2, PXsqlZsq * PXX, angleauftX, Angleinx, BinaryResources.GetDouble(8), CStr(PXsqlZsq), DPath)
 
         End Sub
-        Sub GenerateFromLoadGroup(ByRef g As Graphics, ByVal Sn As Loads.LoadGroup, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As CodeTables.PileModel)
+        Sub GenerateFromLoadGroup(ByRef g As Graphics, ByVal Sn As Loads.LoadGroup, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As MOD_Helical.Helical_Pile)
 
             Dim auftx, ofty As Double
             Dim PXX As Double
@@ -1648,7 +1648,7 @@ Module PathDetection
 
 
         End Sub
-        Sub GenerateFromLoadGroupTrap(ByRef g As Graphics, ByVal SnInd As Integer, ByRef Sn As SummaryTableBuilder.LoadCalculator, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As CodeTables.PileModel)
+        Sub GenerateFromLoadGroupTrap(ByRef g As Graphics, ByVal SnInd As Integer, ByRef Sn As SummaryTableBuilder.LoadCalculator, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As MOD_Helical.Helical_Pile)
 
             Dim i As Integer
             Dim sdad As Loads.StagedLoad = Sn.StageSegments(SnInd)
@@ -1691,14 +1691,14 @@ Module PathDetection
 
                 Case 0
                     hmaxz = BinaryResources.GetFloat(20)
-                    For i = BinaryResources.GetInt(0) To Wal.Sections.Count
-                        If CountryLookup.NonHelicalSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D > hmaxz Then hmaxz = CountryLookup.NonHelicalSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D
+                    For i = BinaryResources.GetInt(0) To Wal.Li.Count
+                        If CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D > hmaxz Then hmaxz = CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D
                     Next
                 Case 2
                     hmaxz = BinaryResources.GetFloat(20)
 
-                    For i = BinaryResources.GetInt(0) To Wal.Sections.Count
-                        If CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter > hmaxz Then hmaxz = CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
+                    For i = BinaryResources.GetInt(0) To Wal.Li.Count
+                        If CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter > hmaxz Then hmaxz = CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
                     Next
                     hmaxz *= tr.Scale
 
@@ -1723,23 +1723,23 @@ Module PathDetection
                 Dim aws As Single = Math.Max(hmaxz, BinaryResources.GetDouble(98) / tr.Span / auftx) * tr.Span / BinaryResources.GetDouble(11)
                 Pn.Color = Color.Red
                 Dim ufhg As Single = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj - aws * sdad.Qxs(bxf) / maxQ
-                Dim dfssq As Single = sdad.Li(bxf) - Wal.CoordZ - aws * sdad.Qzs(bxf) / maxQ
+                Dim dfssq As Single = sdad.Li(bxf) - Wal.Z - aws * sdad.Qzs(bxf) / maxQ
 
                 PTS(BinaryResources.GetInt(1)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
                 PTS(BinaryResources.GetInt(1)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
                 ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj
-                dfssq = sdad.Li(bxf) - Wal.CoordZ
+                dfssq = sdad.Li(bxf) - Wal.Z
                 PTS(BinaryResources.GetInt(0)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
                 PTS(BinaryResources.GetInt(0)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
                 ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj - aws * sdad.Qxf(bxf) / maxQ
-                dfssq = sdad.Lf(bxf) - Wal.CoordZ - aws * sdad.Qzf(bxf) / maxQ
+                dfssq = sdad.Lf(bxf) - Wal.Z - aws * sdad.Qzf(bxf) / maxQ
                 PTS(BinaryResources.GetInt(2)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
                 PTS(BinaryResources.GetInt(2)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
                 ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj
-                dfssq = sdad.Lf(bxf) - Wal.CoordZ
+                dfssq = sdad.Lf(bxf) - Wal.Z
                 PTS(BinaryResources.GetInt(3)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
                 PTS(BinaryResources.GetInt(3)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
             End If

@@ -426,7 +426,7 @@ Partial Module DeformationPlotHelpers
     End Class
 
     Public Structure NodePoint
-        Public Origin, Start, [End] As PileResultCopier.LateralStageResult
+        Public Origin, Start, [End] As MOD_HelicalPileResults.LateralPileStagePYresults
 
     End Structure
 End Module

@@ -5,7 +5,7 @@ Partial Module DeformationPlotHelpers
 
     Partial Public Class PileCapResults
 
-        Public RES() As PileResultCopier.LateralStageResult
+        Public RES() As MOD_HelicalPileResults.LateralPileStagePYresults
         Public Summary As PileResultCopier.PileMaxValues
         Public Stages() As PileResultCopier.PileMaxValues
         Public Axial As New AxialCapacityTotals
@@ -246,13 +246,13 @@ Partial Module DeformationPlotHelpers
                 Dim xSin As Double = Math.Sin(GeometryHelpers.ToRadians(pAngle))
 
                 results.Stages(stage).ac += pile.Element.Results.Pall(stage) * xSin
-                results.Stages(stage).ad += pile.Element.Results.y(stage) * xSin
+                results.Stages(stage).ad += pile.Element.Results.PallTension(stage) * xSin
                 results.Stages(stage).y += pile.Element.Results.PallGEO(stage) * xSin
-                results.Stages(stage).aa += pile.Element.Results.u(stage) * xSin
+                results.Stages(stage).aa += pile.Element.Results.PallGEOtension(stage) * xSin
                 results.Stages(stage).z += pile.Element.Results.PultGEO(stage) * xSin
-                results.Stages(stage).ab += pile.Element.Results.v(stage) * xSin
+                results.Stages(stage).ab += pile.Element.Results.PultGEOtension(stage) * xSin
                 results.Stages(stage).ae += pile.Element.Results.Pult(stage) * xSin
-                results.Stages(stage).af += pile.Element.Results.z(stage) * xSin
+                results.Stages(stage).af += pile.Element.Results.PultTension(stage) * xSin
                 results.Stages(stage).ag += pile.Element.Results.Fx(stage) * xSin
 
             Next

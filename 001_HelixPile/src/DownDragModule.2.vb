@@ -6,24 +6,24 @@ Partial Module DownDragModule
     Public Class DownDragLoadCalculator
 
 #Region "Add down drag"
-        Public Shared Sub PassDownDragFromShaftResistance(ByRef disp As PileResultCopier.StressPoint)
-            Dim uppb As Integer = disp.d.GetUpperBound(0)
+        Public Shared Sub PassDownDragFromShaftResistance(ByRef disp As MOD_HelicalPileResults.StressPoint)
+            Dim uppb As Integer = disp.tf_shaft.GetUpperBound(0)
             Dim Ldown(uppb) As Double
 
             For H = 0 To uppb
-                disp.PointValue4(H) = disp.d(H)
-                Ldown(H) = Math.Sqrt((disp.XCoord(H) - disp.XCoord(0)) ^ 2 + (disp.YCoord(H) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(H) - disp.ZCoord(0)) ^ 2)
+                disp.tf_down(H) = disp.tf_shaft(H)
+                Ldown(H) = Math.Sqrt((disp.X(H) - disp.X(0)) ^ 2 + (disp.Y(H) - disp.Y(0)) ^ 2 + (disp.Z(H) - disp.Z(0)) ^ 2)
             Next
 
-            disp.F_Down = New Double(uppb) {}
+            disp.PdownDrag = New Double(uppb) {}
             For H = 1 To uppb
-                disp.F_Down(H) = 2 * (disp.PointValue4(H) * disp.PileEccentricityRatio(H) + disp.PointValue4(H - 1) * disp.PileEccentricityRatio(H - 1))
+                disp.PdownDrag(H) = 2 * (disp.tf_down(H) * disp.PER(H) + disp.tf_down(H - 1) * disp.PER(H - 1))
             Next
 
         End Sub
-        Public Shared Function GenerateDownDragLoads(ByRef nset As DownDragAnalysisSettings, ByRef disp As PileResultCopier.StressPoint, ByVal DoAdjustSprings As Boolean,
+        Public Shared Function GenerateDownDragLoads(ByRef nset As DownDragAnalysisSettings, ByRef disp As MOD_HelicalPileResults.StressPoint, ByVal DoAdjustSprings As Boolean,
                     ByRef DownDrag_IAT As Integer,
-            ByRef uliti As PileResultCopier.PileAnalysis, ByRef Node_ As Integer, ByRef PY_ As PileAnalysisModule4.PileAnalyzer, ByRef NPseries_ As SummaryTableBuilder.DesignSection, ByRef GWT As CodeTables.PileModel, ByRef HS_ As PileAnalysisModule3.PileAnalysisSettings, ByRef LoadGroupLoadCase As Loads.LoadGroup, ByRef AllLoadGroups As SummaryTableBuilder.LoadCalculator, ByRef Den As SoilCodeDefaults.SoilCodeSet, ByRef AllLoadCases As CountryLookup.ProjectModel) As SummaryTableBuilder.LoadCalculator
+            ByRef uliti As MOD_HelicalPileResults.HelicalPileResults, ByRef Node_ As Integer, ByRef PY_ As PileAnalysisModule4.PileAnalyzer, ByRef NPseries_ As SummaryTableBuilder.DesignSection, ByRef GWT As MOD_Helical.Helical_Pile, ByRef HS_ As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef LoadGroupLoadCase As Loads.LoadGroup, ByRef AllLoadGroups As SummaryTableBuilder.LoadCalculator, ByRef Den As SoilCodeDefaults.SoilCodeSet, ByRef AllLoadCases As CountryLookup.ProjectModel) As SummaryTableBuilder.LoadCalculator
             Dim L_DOWN As Double
 
             Dim drag_group As New SummaryTableBuilder.LoadCalculator
@@ -39,8 +39,8 @@ Partial Module DownDragModule
                         Case DownDragAnalysisSettings.NeutralZoneFromElevation
 
                             Dim Down_drag_location As Integer = -1
-                            For H = 1 To disp.ZCoord.GetUpperBound(0)
-                                If disp.ZCoord(H) <= nset.NeutralZoneElevation Then
+                            For H = 1 To disp.Z.GetUpperBound(0)
+                                If disp.Z(H) <= nset.NeutralZoneElevation Then
                                     Down_drag_location = H
                                     Exit For
                                 End If
@@ -48,7 +48,7 @@ Partial Module DownDragModule
                             If Down_drag_location < 0 Then
                                 Return drag_group
                             Else
-                                L_DOWN = Math.Sqrt((disp.XCoord(Down_drag_location) - disp.XCoord(0)) ^ 2 + (disp.YCoord(Down_drag_location) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(Down_drag_location) - disp.ZCoord(0)) ^ 2)
+                                L_DOWN = Math.Sqrt((disp.X(Down_drag_location) - disp.X(0)) ^ 2 + (disp.Y(Down_drag_location) - disp.Y(0)) ^ 2 + (disp.Z(Down_drag_location) - disp.Z(0)) ^ 2)
                                 IAT = Down_drag_location
 
                             End If
@@ -58,7 +58,7 @@ Partial Module DownDragModule
 
                     IAT = UnifiedMethod(uliti, Node_, nset.InitialDepth, PY_, NPseries_, GWT, HS_, LoadGroupLoadCase, AllLoadGroups, Den, AllLoadCases)
                     If IAT > 0 Then
-                        L_DOWN = Math.Sqrt((disp.XCoord(IAT) - disp.XCoord(0)) ^ 2 + (disp.YCoord(IAT) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(IAT) - disp.ZCoord(0)) ^ 2)
+                        L_DOWN = Math.Sqrt((disp.X(IAT) - disp.X(0)) ^ 2 + (disp.Y(IAT) - disp.Y(0)) ^ 2 + (disp.Z(IAT) - disp.Z(0)) ^ 2)
                     End If
             End Select
             DownDrag_IAT = IAT
@@ -73,17 +73,17 @@ Partial Module DownDragModule
             Return drag_group
 
         End Function
-        Public Shared Sub AdjustShaftSpringsForDownDrag(ByRef disp As PileResultCopier.StressPoint, ByRef DownDrag_IAT As Integer)
+        Public Shared Sub AdjustShaftSpringsForDownDrag(ByRef disp As MOD_HelicalPileResults.StressPoint, ByRef DownDrag_IAT As Integer)
             Const rr As Double = 1 - kINCREMENT_FORCE
             If DownDrag_IAT > 0 Then
                 For H = 1 To DownDrag_IAT
                     'adjust spring response
-                    Array_Multiply(disp.PYResponsesP(H).Pressure, rr)
-                    Array_Multiply(disp.PYResponsesR(H).Pressure, rr)
+                    Array_Multiply(disp.AxialSpring(H).P, rr)
+                    Array_Multiply(disp.AxialSpringTension(H).P, rr)
                 Next
             End If
         End Sub
-        Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef disp As PileResultCopier.StressPoint, ByRef L_Down As Double) As SummaryTableBuilder.LoadCalculator
+        Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef disp As MOD_HelicalPileResults.StressPoint, ByRef L_Down As Double) As SummaryTableBuilder.LoadCalculator
             Dim lg As New SummaryTableBuilder.LoadCalculator
             Dim lgx As New List(Of Loads.StagedLoad)
             lgx = GenerateTrapezoidalLoadListForDownDrag(disp, L_Down)
@@ -93,13 +93,13 @@ Partial Module DownDragModule
             End If
             Return lg
         End Function
-        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef disp As PileResultCopier.StressPoint, ByRef L_Down As Double) As List(Of Loads.StagedLoad)
+        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef disp As MOD_HelicalPileResults.StressPoint, ByRef L_Down As Double) As List(Of Loads.StagedLoad)
 
-            Dim uppb As Integer = disp.d.GetUpperBound(0)
+            Dim uppb As Integer = disp.tf_shaft.GetUpperBound(0)
             Dim Ldown(uppb) As Double
 
             For H = 0 To uppb
-                Ldown(H) = Math.Sqrt((disp.XCoord(H) - disp.XCoord(0)) ^ 2 + (disp.YCoord(H) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(H) - disp.ZCoord(0)) ^ 2)
+                Ldown(H) = Math.Sqrt((disp.X(H) - disp.X(0)) ^ 2 + (disp.Y(H) - disp.Y(0)) ^ 2 + (disp.Z(H) - disp.Z(0)) ^ 2)
             Next
             'down drag
             'skin friction
@@ -122,8 +122,8 @@ Partial Module DownDragModule
                 Dl.Lf(0) = Ldown(h)
 
                 dx = Ldown(h) - Ldown(h - 1)
-                Dl.Qzs(0) = disp.F_Down(h - 1) / (dx)
-                Dl.Qzf(0) = disp.F_Down(h) / (dx)
+                Dl.Qzs(0) = disp.PdownDrag(h - 1) / (dx)
+                Dl.Qzf(0) = disp.PdownDrag(h) / (dx)
 
                 Dl.LoadIsULT = True
                 Dl.name = cDown_Drag_Load_at & h
@@ -139,23 +139,23 @@ Partial Module DownDragModule
         End Function
 #End Region
 
-        Public Shared Function UnifiedMethod(ByRef uliti As PileResultCopier.PileAnalysis, ByRef Node_ As Integer, ByRef NdragDepth As Double, ByRef PY_ As PileAnalysisModule4.PileAnalyzer, ByRef NPseries_ As SummaryTableBuilder.DesignSection, ByRef GWT As CodeTables.PileModel, ByRef HS_ As PileAnalysisModule3.PileAnalysisSettings, ByRef LoadGroupLoadCase As Loads.LoadGroup, ByRef AllLoadGroups As SummaryTableBuilder.LoadCalculator, ByRef Den As SoilCodeDefaults.SoilCodeSet, ByRef AllLoadCases As CountryLookup.ProjectModel) As Integer
+        Public Shared Function UnifiedMethod(ByRef uliti As MOD_HelicalPileResults.HelicalPileResults, ByRef Node_ As Integer, ByRef NdragDepth As Double, ByRef PY_ As PileAnalysisModule4.PileAnalyzer, ByRef NPseries_ As SummaryTableBuilder.DesignSection, ByRef GWT As MOD_Helical.Helical_Pile, ByRef HS_ As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef LoadGroupLoadCase As Loads.LoadGroup, ByRef AllLoadGroups As SummaryTableBuilder.LoadCalculator, ByRef Den As SoilCodeDefaults.SoilCodeSet, ByRef AllLoadCases As CountryLookup.ProjectModel) As Integer
             Dim IAT As Integer, DownDrag As Double = NdragDepth
             DownDrag = Math.Max(DownDrag, GWT.Lfree + kINCREMENT_Depth_Imperial) 'not less than Lfree
             IAT = FindIatDepth(uliti.StressPoints(Node_), DownDrag)
-            Dim uppbnd As Integer = uliti.StressPoints(Node_).ZCoord.GetUpperBound(0), ShaftDisps(uppbnd) As Double, TipDisp(uppbnd) As Double
-            Dim p1(uppbnd) As PileResultCopier.PYCurve, r1(uppbnd) As PileResultCopier.PYCurve
+            Dim uppbnd As Integer = uliti.StressPoints(Node_).Z.GetUpperBound(0), ShaftDisps(uppbnd) As Double, TipDisp(uppbnd) As Double
+            Dim p1(uppbnd) As MOD_HelicalPileResults.PYresponse, r1(uppbnd) As MOD_HelicalPileResults.PYresponse
             Dim I As Integer, WORK1 As Double, WORK2 As Double, T_C_O_N(uppbnd) As Double, DIFFAT2 As Double, S1 As Double
             For I = 0 To uppbnd
-                ShaftDisps(I) = uliti.StressPoints(Node_).LateralResult4(I) - uliti.StressPoints(Node_).LateralResult4(uppbnd)
+                ShaftDisps(I) = uliti.StressPoints(Node_).dz_soil(I) - uliti.StressPoints(Node_).dz_soil(uppbnd)
                 TipDisp(I) = uliti.StressPoints(Node_).PYpileRES(I).DZ - uliti.StressPoints(Node_).PYpileRES(uppbnd).DZ
 
-                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).PYResponsesP(I), p1(I))
-                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).PYResponsesR(I), r1(I))
+                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).AxialSpring(I), p1(I))
+                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).AxialSpringTension(I), r1(I))
 
                 'distance to first node
 
-                T_C_O_N(I) = Math.Sqrt((uliti.StressPoints(Node_).XCoord(I) - uliti.StressPoints(Node_).XCoord(0)) ^ 2 + (uliti.StressPoints(Node_).YCoord(I) - uliti.StressPoints(Node_).YCoord(0)) ^ 2 + (uliti.StressPoints(Node_).ZCoord(I) - uliti.StressPoints(Node_).ZCoord(0)) ^ 2)
+                T_C_O_N(I) = Math.Sqrt((uliti.StressPoints(Node_).X(I) - uliti.StressPoints(Node_).X(0)) ^ 2 + (uliti.StressPoints(Node_).Y(I) - uliti.StressPoints(Node_).Y(0)) ^ 2 + (uliti.StressPoints(Node_).Z(I) - uliti.StressPoints(Node_).Z(0)) ^ 2)
             Next
 
             Dim K As Integer = 45
@@ -191,14 +191,14 @@ Partial Module DownDragModule
                     If Find_VALatX(uliti.SS.Curves(Node_).Displacement, uliti.SS.Curves(Node_).Pressure, WORK2, DIFFAT2, 0) Then
                         If VAL_IsWithinTolerance(DIFFAT2, S1, S1 * RATIO) = True Then
                             For J = 0 To uppbnd
-                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).PYResponsesP(J))
-                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).AxialSpring(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).AxialSpringTension(J))
                             Next
                             Return IAT
                         Else
                             For J = 0 To uppbnd
-                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).PYResponsesP(J))
-                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).AxialSpring(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).AxialSpringTension(J))
                             Next
                             If DIFFAT2 > S1 Then
                                 DownDrag += INC
@@ -219,11 +219,11 @@ Partial Module DownDragModule
 
 
         End Function
-        Public Shared Function FindIatDepth(ByRef uliti As PileResultCopier.StressPoint, ByRef DownDrag As Double) As Integer
+        Public Shared Function FindIatDepth(ByRef uliti As MOD_HelicalPileResults.StressPoint, ByRef DownDrag As Double) As Integer
 
             Dim L_ As Double
-            For K = 1 To uliti.ZCoord.GetUpperBound(0)
-                L_ = Math.Sqrt((uliti.XCoord(K) - uliti.XCoord(0)) ^ 2 + (uliti.YCoord(K) - uliti.YCoord(0)) ^ 2 + (uliti.ZCoord(K) - uliti.ZCoord(0)) ^ 2)
+            For K = 1 To uliti.Z.GetUpperBound(0)
+                L_ = Math.Sqrt((uliti.X(K) - uliti.X(0)) ^ 2 + (uliti.Y(K) - uliti.Y(0)) ^ 2 + (uliti.Z(K) - uliti.Z(0)) ^ 2)
                 If L_ >= DownDrag Then
                     Return K
                 End If
@@ -231,7 +231,7 @@ Partial Module DownDragModule
             Return -1
         End Function
 
-        Public Shared Sub SetGlobalSettlement(ByRef nset As DownDragAnalysisSettings, ByRef disp As PileResultCopier.StressPoint)
+        Public Shared Sub SetGlobalSettlement(ByRef nset As DownDragAnalysisSettings, ByRef disp As MOD_HelicalPileResults.StressPoint)
             'this will assign to disp.SoilSettlement() when the settlement is user defined
 
             Dim iMode As Integer
@@ -241,14 +241,14 @@ Partial Module DownDragModule
             End If
 
         End Sub
-        Public Shared Sub SetGlobalSettlementUser(ByRef nset As DownDragAnalysisSettings, ByRef disp As PileResultCopier.StressPoint)
+        Public Shared Sub SetGlobalSettlementUser(ByRef nset As DownDragAnalysisSettings, ByRef disp As MOD_HelicalPileResults.StressPoint)
             If nset.SettlementPoints Is Nothing Then Exit Sub
             If nset.SettlementPoints.Count = 0 Then Exit Sub
 
             'first get the Length to each node
-            Dim uppb As Integer = disp.ZCoord.GetUpperBound(0), Ldown(uppb) As Double
+            Dim uppb As Integer = disp.Z.GetUpperBound(0), Ldown(uppb) As Double
             For H = 0 To uppb
-                Ldown(H) = Math.Sqrt((disp.XCoord(H) - disp.XCoord(0)) ^ 2 + (disp.YCoord(H) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(H) - disp.ZCoord(0)) ^ 2)
+                Ldown(H) = Math.Sqrt((disp.X(H) - disp.X(0)) ^ 2 + (disp.Y(H) - disp.Y(0)) ^ 2 + (disp.Z(H) - disp.Z(0)) ^ 2)
             Next
             'load depth vs settlement
             Dim uppbnd As Integer = nset.SettlementPoints.Count - 1, ypt(uppbnd) As Double, xpt(uppbnd) As Double
@@ -260,7 +260,7 @@ Partial Module DownDragModule
             Dim RES As Double
             For I = 0 To uppb
                 If Find_VALatX(xpt, ypt, Ldown(I), RES, 0) = True Then
-                    disp.LateralResult4(I) = RES
+                    disp.dz_soil(I) = RES
                 End If
             Next
 

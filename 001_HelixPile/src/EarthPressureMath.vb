@@ -261,7 +261,7 @@ Module EarthPressureMath
 
         End Function
 
-        Public Shared Function CriticalPult(ByRef point As PileResultCopier.StressPoint, ByRef index As Int32)
+        Public Shared Function CriticalPult(ByRef point As MOD_HelicalPileResults.StressPoint, ByRef index As Int32)
 
         End Function
 

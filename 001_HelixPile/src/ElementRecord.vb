@@ -3,7 +3,7 @@ Friend Class ElementRecord
     Public id As Single
     Public LocalY, LocalZ As Single
     Public Kind As Integer
-    Public Profile As PileResultCopier.PYCurve, Counterpart As PileResultCopier.PYCurve
+    Public Profile As MOD_HelicalPileResults.PYresponse, Counterpart As MOD_HelicalPileResults.PYresponse
     Public matId As Integer
     Public IsRigid As Boolean = BinaryResources.GetInt(0) <> 0
     Public Weight As Double
@@ -188,11 +188,11 @@ Friend Class ElementRecord
     End Sub
 
     Public Sub recordUniaxialMaterials()
-        If Profile.Pressure.Length = BinaryResources.GetInt(3) Then
+        If Profile.P.Length = BinaryResources.GetInt(3) Then
             IsRigid = BinaryResources.GetInt(1) <> 0
             Exit Sub
         Else
-            If Double.IsInfinity(Profile.Displacement(BinaryResources.GetInt(0))) Then
+            If Double.IsInfinity(Profile.y(BinaryResources.GetInt(0))) Then
                 IsRigid = BinaryResources.GetInt(1) <> 0
                 Exit Sub
             End If
@@ -200,16 +200,16 @@ Friend Class ElementRecord
         End If
         Dim rev1 As String
         Dim rev2 As String
-        If Counterpart.Pressure.Length + Profile.Pressure.Length > BinaryResources.GetInt(312) Then
+        If Counterpart.P.Length + Profile.P.Length > BinaryResources.GetInt(312) Then
             rev1 = TextDecoder.Decode("", 57569)
             rev2 = TextDecoder.Decode("", 61514)
-            For i As Integer = BinaryResources.GetInt(0) To Counterpart.Pressure.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(3)
-                rev1 = rev1 & TextDecoder.Decode("", 60097) & Counterpart.Displacement(Counterpart.Pressure.Length - i)
-                rev2 = rev2 & TextDecoder.Decode("", 60097) & Counterpart.Pressure(Counterpart.Pressure.Length - i)
+            For i As Integer = BinaryResources.GetInt(0) To Counterpart.P.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(3)
+                rev1 = rev1 & TextDecoder.Decode("", 60097) & Counterpart.y(Counterpart.P.Length - i)
+                rev2 = rev2 & TextDecoder.Decode("", 60097) & Counterpart.P(Counterpart.P.Length - i)
             Next
-            For i = BinaryResources.GetInt(0) To Profile.Pressure.Length Step BinaryResources.GetInt(3)
-                rev1 = rev1 & TextDecoder.Decode("", 60097) & Profile.Displacement(i - BinaryResources.GetInt(0))
-                rev2 = rev2 & TextDecoder.Decode("", 60097) & Profile.Pressure(i - BinaryResources.GetInt(0))
+            For i = BinaryResources.GetInt(0) To Profile.P.Length Step BinaryResources.GetInt(3)
+                rev1 = rev1 & TextDecoder.Decode("", 60097) & Profile.y(i - BinaryResources.GetInt(0))
+                rev2 = rev2 & TextDecoder.Decode("", 60097) & Profile.P(i - BinaryResources.GetInt(0))
             Next
 
             Dim fo As Integer = BinaryResources.GetInt(0)
@@ -221,13 +221,13 @@ Friend Class ElementRecord
         Else
             rev1 = TextDecoder.Decode("", 57569)
             rev2 = TextDecoder.Decode("", 61514)
-            For i As Integer = BinaryResources.GetInt(0) To Counterpart.Pressure.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                rev1 = rev1 & TextDecoder.Decode("", 60097) & Counterpart.Displacement(Counterpart.Pressure.Length - i)
-                rev2 = rev2 & TextDecoder.Decode("", 60097) & Counterpart.Pressure(Counterpart.Pressure.Length - i)
+            For i As Integer = BinaryResources.GetInt(0) To Counterpart.P.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                rev1 = rev1 & TextDecoder.Decode("", 60097) & Counterpart.y(Counterpart.P.Length - i)
+                rev2 = rev2 & TextDecoder.Decode("", 60097) & Counterpart.P(Counterpart.P.Length - i)
             Next
-            For i = BinaryResources.GetInt(0) To Profile.Pressure.Length Step BinaryResources.GetInt(0)
-                rev1 = rev1 & TextDecoder.Decode("", 60097) & Profile.Displacement(i - BinaryResources.GetInt(0))
-                rev2 = rev2 & TextDecoder.Decode("", 60097) & Profile.Pressure(i - BinaryResources.GetInt(0))
+            For i = BinaryResources.GetInt(0) To Profile.P.Length Step BinaryResources.GetInt(0)
+                rev1 = rev1 & TextDecoder.Decode("", 60097) & Profile.y(i - BinaryResources.GetInt(0))
+                rev2 = rev2 & TextDecoder.Decode("", 60097) & Profile.P(i - BinaryResources.GetInt(0))
             Next
 
             Dim fo As Integer = BinaryResources.GetInt(0)
@@ -252,13 +252,13 @@ Friend Class ElementRecord
 
     Public Function recordUniaxialMaterialsDeepFEM(ByRef Px() As Double, ByRef Py() As Double) As Boolean
 
-        ReDim Px(Counterpart.Pressure.Length - BinaryResources.GetInt(0) + Profile.Pressure.Length - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
-        ReDim Py(Counterpart.Pressure.Length - BinaryResources.GetInt(0) + Profile.Pressure.Length - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
-        If Profile.Pressure.Length = BinaryResources.GetInt(3) Then
+        ReDim Px(Counterpart.P.Length - BinaryResources.GetInt(0) + Profile.P.Length - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
+        ReDim Py(Counterpart.P.Length - BinaryResources.GetInt(0) + Profile.P.Length - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
+        If Profile.P.Length = BinaryResources.GetInt(3) Then
             recordUniaxialMaterialsDeepFEM = BinaryResources.GetInt(1) <> 0
             Exit Function
         Else
-            If Double.IsInfinity(Profile.Displacement(BinaryResources.GetInt(0))) Then
+            If Double.IsInfinity(Profile.y(BinaryResources.GetInt(0))) Then
                 recordUniaxialMaterialsDeepFEM = BinaryResources.GetInt(1) <> 0
                 Exit Function
             End If
@@ -266,15 +266,15 @@ Friend Class ElementRecord
         End If
 
 
-        For i = BinaryResources.GetInt(0) To Profile.Pressure.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+        For i = BinaryResources.GetInt(0) To Profile.P.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-            Py(i - BinaryResources.GetInt(0)) = -Profile.Displacement(Profile.Pressure.Length - i)
-            Px(i - BinaryResources.GetInt(0)) = -Profile.Pressure(Profile.Pressure.Length - i)
+            Py(i - BinaryResources.GetInt(0)) = -Profile.y(Profile.P.Length - i)
+            Px(i - BinaryResources.GetInt(0)) = -Profile.P(Profile.P.Length - i)
 
         Next
-        For i = BinaryResources.GetInt(0) To Counterpart.Pressure.Length Step BinaryResources.GetInt(0)
-            Py(i + Profile.Pressure.Length - BinaryResources.GetInt(3)) = -Counterpart.Displacement(i - BinaryResources.GetInt(0))
-            Px(i + Profile.Pressure.Length - BinaryResources.GetInt(3)) = -Counterpart.Pressure(i - BinaryResources.GetInt(0))
+        For i = BinaryResources.GetInt(0) To Counterpart.P.Length Step BinaryResources.GetInt(0)
+            Py(i + Profile.P.Length - BinaryResources.GetInt(3)) = -Counterpart.y(i - BinaryResources.GetInt(0))
+            Px(i + Profile.P.Length - BinaryResources.GetInt(3)) = -Counterpart.P(i - BinaryResources.GetInt(0))
         Next
 
         recordUniaxialMaterialsDeepFEM = BinaryResources.GetInt(0) <> 0

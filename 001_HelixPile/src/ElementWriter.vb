@@ -2,8 +2,8 @@ Module ElementWriter
     Public Class ElementRecord
         Public id, CoordX, CoordY As Single
         Public ElementKind As Int32
-        Public PositiveCurve As PileResultCopier.PYCurve
-        Public NegativeCurve As PileResultCopier.PYCurve
+        Public PositiveCurve As MOD_HelicalPileResults.PYresponse
+        Public NegativeCurve As MOD_HelicalPileResults.PYresponse
         Public matId As Integer
         Public IsInvalid As Boolean = True
         Public Magnitudes As List(Of Single) = New List(Of Single)
@@ -51,20 +51,20 @@ Module ElementWriter
         End Sub
 
         Sub recordUniaxialMaterials()
-            If PositiveCurve.Pressure.Length = 2 Then
+            If PositiveCurve.P.Length = 2 Then
                 IsInvalid = False
-            ElseIf Double.IsInfinity(PositiveCurve.Displacement(1)) Then
+            ElseIf Double.IsInfinity(PositiveCurve.y(1)) Then
                 IsInvalid = False
             Else
                 Dim displacementPos As String = "displacement 0.0"
                 Dim forcePos As String = "force 0.0"
-                For i As Integer = 1 To NegativeCurve.Pressure.Length - 1
-                    displacementPos = displacementPos & " " & NegativeCurve.Displacement(NegativeCurve.Pressure.Length - i)
-                    forcePos = forcePos & " " & NegativeCurve.Pressure(NegativeCurve.Pressure.Length - i)
+                For i As Integer = 1 To NegativeCurve.P.Length - 1
+                    displacementPos = displacementPos & " " & NegativeCurve.y(NegativeCurve.P.Length - i)
+                    forcePos = forcePos & " " & NegativeCurve.P(NegativeCurve.P.Length - i)
                 Next
-                For i As Integer = 1 To PositiveCurve.Pressure.Length
-                    displacementPos = displacementPos & " " & PositiveCurve.Displacement(i - 1)
-                    forcePos = forcePos & " " & PositiveCurve.Pressure(i - 1)
+                For i As Integer = 1 To PositiveCurve.P.Length
+                    displacementPos = displacementPos & " " & PositiveCurve.y(i - 1)
+                    forcePos = forcePos & " " & PositiveCurve.P(i - 1)
                 Next
 
                 PrintLine(1, "material backbone " & matId & displacementPos & forcePos)

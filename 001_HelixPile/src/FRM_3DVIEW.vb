@@ -286,7 +286,7 @@ Public Class FRM_3DVIEW
             End If
 
             Try
-                Dim scalocal = 0.05 * pileFooting.Piles(jpile).Element.Pile.Sections(pileFooting.Piles(jpile).Element.Pile.Sections.Count - 1).Lf
+                Dim scalocal = 0.05 * pileFooting.Piles(jpile).Element.Pile.Li(pileFooting.Piles(jpile).Element.Pile.Li.Count - 1).Lf
 
                 renderPlotMQdxNonFEM(pileFooting.Piles(jpile).Element.Results.Forces(currentStage).X, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Y, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Z, pileFooting.Piles(jpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
             Catch ex As Exception
@@ -394,7 +394,7 @@ Public Class FRM_3DVIEW
                             End If
 
                             Try
-                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Sections(currentfooting.Piles(Eachpile).Element.Pile.Sections.Count - 1).Lf
+                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
 
                                 renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).X, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Y, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Z, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
@@ -410,7 +410,7 @@ Public Class FRM_3DVIEW
                             End If
 
                             Try
-                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Sections(currentfooting.Piles(Eachpile).Element.Pile.Sections.Count - 1).Lf
+                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
 
                                 renderPlotMQdx(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception

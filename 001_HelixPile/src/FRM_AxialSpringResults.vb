@@ -46,24 +46,24 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="MyTable"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateDGV_PY(ByRef a As PileResultCopier.StressPoint, ByRef MyTable As DataGridView)
+    Private Sub UpdateDGV_PY(ByRef a As MOD_HelicalPileResults.StressPoint, ByRef MyTable As DataGridView)
 
         MyTable.Rows.Clear()
 
-        If a.PYResponsesP Is Nothing = False AndAlso
-           a.PYResponsesP.Count >= 0 Then
-            For i = 0 To a.PYResponsesP.Count - 1
+        If a.AxialSpring Is Nothing = False AndAlso
+           a.AxialSpring.Count >= 0 Then
+            For i = 0 To a.AxialSpring.Count - 1
                 ResultsGrid.Rows.Add()
 
                 ResultsGrid.Rows(i).HeaderCell.Value = i
                 ResultsGrid(0, i).Value = 0
-                ResultsGrid(1, i).Value = Math.Round(a.ZCoord(i), 2)
-                ResultsGrid(2, i).Value = a.SoilLayers(i).Name
-                ResultsGrid(3, i).Value = Math.Round(a.SoilLayers(i).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                ResultsGrid(1, i).Value = Math.Round(a.Z(i), 2)
+                ResultsGrid(2, i).Value = a.SL(i).Name
+                ResultsGrid(3, i).Value = Math.Round(a.SL(i).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 'qui calcolo il fattore di sicurezza come l'integrale della linea di risposta...
                 Try
-                    ResultsGrid(4, i).Value = Math.Round(a.PYResponsesP(i).Pressure(a.PYResponsesP(i).Pressure.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
+                    ResultsGrid(4, i).Value = Math.Round(a.AxialSpring(i).P(a.AxialSpring(i).P.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
                 Catch ex As Exception
                     ResultsGrid(4, i).Value = "err"
                 End Try
@@ -79,7 +79,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' </summary>
     ''' <param name="a"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateDGV_PY_LAT(ByRef a() As PileResultCopier.PYCurve)
+    Private Sub UpdateDGV_PY_LAT(ByRef a() As MOD_HelicalPileResults.PYresponse)
 
         LateralGrid.Rows.Clear()
 
@@ -203,10 +203,10 @@ Partial Public Class FRM_AxialSpringResults
             If AxialOnXCheck.Checked = True Then
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z(k), 2)
+                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).AxialSpring(k), c)
                     End If
                 Next
 
@@ -218,10 +218,10 @@ Partial Public Class FRM_AxialSpringResults
             Else
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z(k), 2)
+                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).AxialSpring(k), c)
                     End If
                 Next
 
@@ -255,7 +255,7 @@ Partial Public Class FRM_AxialSpringResults
             'plotto la linea dei p vs y
             For k = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
+                    Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
                     UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).Results.PYCurves2(k), c)
                 End If
             Next
@@ -274,9 +274,9 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="b"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateMyGraphsYP(ByRef a As PileResultCopier.PYCurve, ByRef b As String)
+    Private Sub UpdateMyGraphsYP(ByRef a As MOD_HelicalPileResults.PYresponse, ByRef b As String)
 
-        If a.Pressure.Count > 0 Then
+        If a.P.Count > 0 Then
 
             Dim MyString As String = b
             Dim MyColor As Color
@@ -287,7 +287,7 @@ Partial Public Class FRM_AxialSpringResults
             MyColor = Color.FromArgb(Me.SEL_GRAPH_index * 26, Me.seed2 * 5, Me.seed2)
             If Me.SEL_GRAPH_index = 22 Then Me.SEL_GRAPH_index = 0
 
-            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.Pressure, a.Displacement)
+            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.P, a.y)
             myCurve1.ShowMarker = True
             myCurve1.Symbol = Me.SEL_GRAPH_index
 
@@ -303,9 +303,9 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="b"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateMyGraphsPY(ByRef a As PileResultCopier.PYCurve, ByRef b As String)
+    Private Sub UpdateMyGraphsPY(ByRef a As MOD_HelicalPileResults.PYresponse, ByRef b As String)
 
-        If a.Pressure.Count > 0 Then
+        If a.P.Count > 0 Then
 
             Dim MyString As String = b
             Dim MyColor As Color
@@ -316,7 +316,7 @@ Partial Public Class FRM_AxialSpringResults
             MyColor = Color.FromArgb(Me.SEL_GRAPH_index * 26, Me.seed2 * 5, Me.seed2)
             If Me.SEL_GRAPH_index = 22 Then Me.SEL_GRAPH_index = 0
 
-            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.Displacement, a.Pressure)
+            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.y, a.P)
             myCurve1.ShowMarker = True
             myCurve1.Symbol = Me.SEL_GRAPH_index
 
@@ -332,9 +332,9 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="b"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateMyGraphsPY_lat(ByRef a As PileResultCopier.PYCurve, ByRef b As String)
+    Private Sub UpdateMyGraphsPY_lat(ByRef a As MOD_HelicalPileResults.PYresponse, ByRef b As String)
 
-        If a.Pressure.Count > 0 Then
+        If a.P.Count > 0 Then
 
             Dim MyString As String = b
             Dim MyColor As Color
@@ -345,7 +345,7 @@ Partial Public Class FRM_AxialSpringResults
             MyColor = Color.FromArgb(Me.SEL_GRAPH_index * 26, Me.seed2 * 5, Me.seed2)
             If Me.SEL_GRAPH_index = 22 Then Me.SEL_GRAPH_index = 0
 
-            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.Displacement, a.Pressure)
+            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.y, a.P)
             myCurve1.ShowMarker = True
             myCurve1.Symbol = Me.SEL_GRAPH_index
 
@@ -405,26 +405,26 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="MyTable"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateDGV_PLATES(ByRef a As PileResultCopier.PileAnalysis, ByRef MyTable As DataGridView, ByRef c As Integer)
+    Private Sub UpdateDGV_PLATES(ByRef a As MOD_HelicalPileResults.HelicalPileResults, ByRef MyTable As DataGridView, ByRef c As Integer)
 
         MyTable.Rows.Clear()
 
         Dim indexer As Integer = -1
 
-        If a.bh Is Nothing = False Then
+        If a.MyTipPlate Is Nothing = False Then
             MyTable.Rows.Add()
             indexer += 1
-            UpdatePlateRow(a.bh, indexer, c, PlatesGrid, True, 0)
+            UpdatePlateRow(a.MyTipPlate, indexer, c, PlatesGrid, True, 0)
         End If
 
 
-        If a.ar Is Nothing = False AndAlso a.ar.GetUpperBound(0) > -1 Then
+        If a.MyPlates Is Nothing = False AndAlso a.MyPlates.GetUpperBound(0) > -1 Then
 
-            For k = 0 To a.ar.GetUpperBound(0)
+            For k = 0 To a.MyPlates.GetUpperBound(0)
 
                 MyTable.Rows.Add()
                 indexer += 1
-                UpdatePlateRow(a.ar(k), indexer, c, PlatesGrid, False, k + 1)
+                UpdatePlateRow(a.MyPlates(k), indexer, c, PlatesGrid, False, k + 1)
 
 
             Next
@@ -439,9 +439,9 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="b"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateMyGraphsYP_PLATES(ByRef a As PileResultCopier.PYCurve, ByRef b As String)
+    Private Sub UpdateMyGraphsYP_PLATES(ByRef a As MOD_HelicalPileResults.PYresponse, ByRef b As String)
 
-        If a.Pressure.Count > 0 Then
+        If a.P.Count > 0 Then
 
             Dim MyString As String = b
             Dim MyColor As Color
@@ -452,7 +452,7 @@ Partial Public Class FRM_AxialSpringResults
             MyColor = Color.FromArgb(Me.SEL_GRAPH_index * 26, Me.seed2 * 5, Me.seed2)
             If Me.SEL_GRAPH_index = 22 Then Me.SEL_GRAPH_index = 0
 
-            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.Displacement, a.Pressure)
+            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.y, a.P)
             myCurve1.ShowMarker = True
             myCurve1.Symbol = Me.SEL_GRAPH_index
 
@@ -472,7 +472,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="e"></param>
     ''' <param name="f"></param>
     ''' <remarks></remarks>
-    Private Sub UpdatePlateRow(ByRef a As CodeTables.PileStages, ByRef b As Integer, ByRef c As Integer, ByRef d As DataGridView, ByVal e As Boolean, ByRef f As Integer)
+    Private Sub UpdatePlateRow(ByRef a As MOD_Helical.HelicPlateResults, ByRef b As Integer, ByRef c As Integer, ByRef d As DataGridView, ByVal e As Boolean, ByRef f As Integer)
 
         'qui riempio le cose...
         If e = True Then
@@ -481,12 +481,12 @@ Partial Public Class FRM_AxialSpringResults
             d.Rows(b).HeaderCell.Value = "dx" & f
         End If
         d(0, b).Value = 0
-        d(1, b).Value = Math.Round(a.TopElevation, 2)
-        d(2, b).Value = a.StageSoilLayers(c).Name
-        d(3, b).Value = Math.Round(a.StageSoilLayers(c).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+        d(1, b).Value = Math.Round(a.Z, 2)
+        d(2, b).Value = a.MySL(c).Name
+        d(3, b).Value = Math.Round(a.MySL(c).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
         Try
-            d(4, b).Value = Math.Round(a.PyResponsesTop(c).Pressure(a.PyResponsesTop(c).Pressure.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
+            d(4, b).Value = Math.Round(a.MyPY(c).P(a.MyPY(c).P.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
         Catch ex As Exception
             d(4, b).Value = "N.A."
         End Try
@@ -499,9 +499,9 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="a"></param>
     ''' <param name="b"></param>
     ''' <remarks></remarks>
-    Private Sub UpdateMyGraphsPY_PLATE(ByRef a As PileResultCopier.PYCurve, ByRef b As String)
+    Private Sub UpdateMyGraphsPY_PLATE(ByRef a As MOD_HelicalPileResults.PYresponse, ByRef b As String)
 
-        If a.Pressure.Count > 0 Then
+        If a.P.Count > 0 Then
 
             Dim MyString As String = b
             Dim MyColor As Color
@@ -512,7 +512,7 @@ Partial Public Class FRM_AxialSpringResults
             MyColor = Color.FromArgb(Me.SEL_GRAPH_index * 26, Me.seed2 * 5, Me.seed2)
             If Me.SEL_GRAPH_index = 22 Then Me.SEL_GRAPH_index = 0
 
-            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.Pressure, a.Displacement)
+            Dim myCurve1 As New correlationControl.GraphCurve(MyString, MyColor, a.P, a.y)
             myCurve1.ShowMarker = True
             myCurve1.Symbol = Me.SEL_GRAPH_index
 
@@ -537,23 +537,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'plotto la linea dei p vs y
                 Dim z As Integer = -1
-                If a(MyDesign).Anchors3(0).Results.bh Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).Results.MyTipPlate Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.bh.PyResponsesTop(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyTipPlate.MyPY(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).Anchors3(0).Results.ar Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.ar.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).Results.MyPlates Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.MyPlates.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.ar(k).PyResponsesTop(MyStage), c1)
+                                UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyPlates(k).MyPY(MyStage), c1)
 
                             End If
                         Next
@@ -570,23 +570,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'PECK - plotto la linea dei P/y vc Z
                 Dim z As Integer = -1
-                If a(MyDesign).Anchors3(0).Results.bh Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).Results.MyTipPlate Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.bh.PyResponsesTop(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyTipPlate.MyPY(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).Anchors3(0).Results.ar Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.ar.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).Results.MyPlates Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.MyPlates.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsYP_PLATES(a(MyDesign).Anchors3(0).Results.ar(k).PyResponsesTop(MyStage), c1)
+                                UpdateMyGraphsYP_PLATES(a(MyDesign).Anchors3(0).Results.MyPlates(k).MyPY(MyStage), c1)
 
                             End If
                         Next
@@ -645,10 +645,10 @@ Partial Public Class FRM_AxialSpringResults
 
                     b(k).Add("P" & pos & vbTab & "y" & pos & vbTab)
 
-                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure.Count)
+                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.PYCurves2(k).P.Count)
 
-                    For i = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure.GetUpperBound(0)
-                        b(k).Add(a(MyDesign).Anchors3(0).Results.PYCurves2(k).Displacement(i) & vbTab & a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure(i) & vbTab)
+                    For i = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2(k).P.GetUpperBound(0)
+                        b(k).Add(a(MyDesign).Anchors3(0).Results.PYCurves2(k).y(i) & vbTab & a(MyDesign).Anchors3(0).Results.PYCurves2(k).P(i) & vbTab)
                     Next
 
                 End If

@@ -1,13 +1,13 @@
 Public Class FRM_BelledCaisson
     Dim Graphingbc As GraphicsBelledCaisson = New GraphicsBelledCaisson
-    Dim oBC As CodeTables.PileModel = New CodeTables.PileModel
+    Dim oBC As MOD_Helical.Helical_Pile = New MOD_Helical.Helical_Pile
     Dim sc As Single
 
-    Friend Sub New(ByRef pile As CodeTables.PileModel)
+    Friend Sub New(ByRef pile As MOD_Helical.Helical_Pile)
         InitializeComponent()
 
         UpdateMyUnits(CountryLookup.GeneralInfo())
-        sc = CallByName(CountryLookup.NonHelicalSections(pile.Sections(pile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 59576), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}) * CountryLookup.GeneralInfo().Span
+        sc = CallByName(CountryLookup.NonHelicalSections(pile.Li(pile.Li.Count - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 59576), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}) * CountryLookup.GeneralInfo().Span
         oBC = pile
 
 

@@ -20,14 +20,14 @@ Public Class FRM_CPT_AdvancedTipMethods
 
     End Sub
 
-    Private Sub UpdateFRM(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub UpdateFRM(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         TipSearchComboBox.SelectedIndex = settings.CPT_TipSearchMethod
         AboveTipTextBox.Text = settings.CPT_SearchD_aboveTip
         BelowTipTextBox.Text = settings.CPT_SearchD_belowTip
         GeometricAverageCheckBox.Checked = settings.CPT_TipUseGeometricAverage
     End Sub
 
-    Private Sub GetFRM(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub GetFRM(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         settings.CPT_TipSearchMethod = TipSearchComboBox.SelectedIndex
         settings.CPT_SearchD_aboveTip = AboveTipTextBox.Text
         settings.CPT_SearchD_belowTip = BelowTipTextBox.Text

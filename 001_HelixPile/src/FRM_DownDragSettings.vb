@@ -50,7 +50,7 @@ Public Class FRM_DownDragSettings
             GridPoints.Item(0, z).Value = lp.Y
         Next
     End Sub
-    Private Sub GetForm(ByRef a As DownDragModule.DownDragAnalysisSettings, ByRef b As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub GetForm(ByRef a As DownDragModule.DownDragAnalysisSettings, ByRef b As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
         a.ANALYSIS_TYPE = CbxAnalysisType.SelectedIndex
         a.NeutralZoneDefinition = (CbxNeutralZone.SelectedIndex)

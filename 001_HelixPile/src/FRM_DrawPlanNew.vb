@@ -507,8 +507,8 @@ Public Class FRM_DrawPlanNew
         ' ==================MOVE PILE OR FOOTING=========================================
         If DeepCommandManager.IsActive(cmdMOVEFOOTING) Then
             'Move Top View
-            tempPile.Element.Pile.CoordX = mouseX
-            tempPile.Element.Pile.CoordY = mouseY
+            tempPile.Element.Pile.X = mouseX
+            tempPile.Element.Pile.Y = mouseY
             itemChanged = False
         End If
 

@@ -219,7 +219,7 @@ Partial Public Class FRM_HelicalWizard
         CmbSecond.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.CPT_TipMethod
         MainTextBox.Text = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.CPT_fs_PercentToUpper
         '3) update risk settings
-        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.PileRiskRating.RiskMethod
+        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.RiskSettings.RiskMethod
 
         'gray out location tab 
         If UnitConversions.UseSecondaryMethod Then
@@ -266,7 +266,7 @@ Partial Public Class FRM_HelicalWizard
             End If
         End If
 
-        _settingsSource.Pile.CoordZ = 0
+        _settingsSource.Pile.Z = 0
         'define the design section from real coordinates
         _profileStore.Top = _profileStore.Right
         _profileStore.Bottom = -_settingsSource.Lfree() - _settingsSource.Lfix() - _profileStore.Right

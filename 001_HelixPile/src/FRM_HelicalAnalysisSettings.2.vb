@@ -3,7 +3,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
 
     Public Sub New(ByRef H As Object, ByRef nDES As Integer, ByRef iST As Integer)
         InitializeComponent()
-        _analysisSettings = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo())
+        _analysisSettings = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo())
         H.Update(_analysisSettings, CountryLookup.GeneralInfo())
         UpdateMyUnits(CountryLookup.GeneralInfo())
         UpdateForm(H)
@@ -42,7 +42,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         End If
     End Sub
 
-    Private Sub UpdateForm(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub UpdateForm(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         If settings.UseTorqueRatingMethod = True Then
             TorqueRadio.Checked = True
         Else
@@ -57,12 +57,12 @@ Partial Public Class FRM_HelicalAnalysisSettings
         BearingTextBox.Text = settings.TimeDesign
         CorrosionApproachBox.SelectedIndex = settings.CorrosionApproach
         UseSoilBondsCheck.Checked = settings.UseSoilBonds
-        IsPressuredCheck.Checked = settings.Adhesion.IsPressured
-        DfrpBox.Text = settings.DfrPrimary
-        DfrcBox.Text = settings.DfrCurrent
+        IsPressuredCheck.Checked = settings.MyTB.IsPressured
+        DfrpBox.Text = settings.DFRP
+        DfrcBox.Text = settings.DFRC
         CorrosionOptionCheck.Checked = settings.IncludeTipResistance
         ShaftDisturbanceCheck.Checked = settings.UseShaftDisturbanceFactor
-        ShaftDisturbTextBox.Text = settings.ReferenceLoad
+        ShaftDisturbTextBox.Text = settings.ShaftDistrurbanceFactor
         CylinderCombo.SelectedIndex = settings.Shaft_Friction_Method
         DepthTextBox.Text = settings.LimitFactorBearingDgamma
         BearingLimitCheck.Checked = settings.OptionLimitBearingDgamma
@@ -70,7 +70,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         DepthAnalysisCheck.Checked = settings.PerformDepthAnalysis
         DeltaDepthBox.Text = settings.DeltaDepth
         ForceTextBox.Text = settings.MaxDepth
-        UpdateTBform(settings.Adhesion)
+        UpdateTBform(settings.MyTB)
 
         EnableItems(settings)
 
@@ -88,7 +88,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         EstimateSuCheck.Checked = settings.Soil_EstimateSu_FromSPT
         EstimateOcrCheck.Checked = settings.Soil_EstimateOCR_FromSPT
         BearingFormulationBox.SelectedIndex = settings.BearingCapacityFormulation
-        AdhesionModeBox.SelectedIndex = settings.Adhesion.Adhesion_Mode
+        AdhesionModeBox.SelectedIndex = settings.MyTB.Adhesion_Mode
         SteelAdhBox.Text = settings.DrilledPile_SteelADH
         CfactorRockBox.Text = settings.DrilledPile_Cfactor_Rock
         NcrRockBox.Text = settings.DrilledPile_NcrRock

@@ -34,7 +34,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.Hide()
 
     End Sub
-    Private Sub GetFormValues(ByRef S As SummaryTableBuilder.DesignSection, ByRef gen As PileAnalysisSettings)
+    Private Sub GetFormValues(ByRef S As SummaryTableBuilder.DesignSection, ByRef gen As Helical_Analysis_Settings)
         Dim HI As Integer = S.Stages.Count - 1
 
         ' Limiting Effective Stress
@@ -49,17 +49,17 @@ Partial Public Class FRM_HelicalAnalysisSettings
         _analysisSettings.CorrosionApproach = CorrosionApproachBox.SelectedIndex
 
         _analysisSettings.UseSoilBonds = UseSoilBondsCheck.Checked
-        _analysisSettings.Adhesion.IsPressured = IsPressuredCheck.Checked
+        _analysisSettings.MyTB.IsPressured = IsPressuredCheck.Checked
 
-        _analysisSettings.DfrPrimary = DfrpBox.Text
-        _analysisSettings.DfrCurrent = DfrcBox.Text
+        _analysisSettings.DFRP = DfrpBox.Text
+        _analysisSettings.DFRC = DfrcBox.Text
 
         _analysisSettings.IncludeTipResistance = CorrosionOptionCheck.Checked
         _analysisSettings.Shaft_Friction_Method = Math.Max(CylinderCombo.SelectedIndex, 0)
 
 
         _analysisSettings.UseShaftDisturbanceFactor = ShaftDisturbanceCheck.Checked
-        _analysisSettings.ReferenceLoad = ShaftDisturbTextBox.Text
+        _analysisSettings.ShaftDistrurbanceFactor = ShaftDisturbTextBox.Text
 
 
         _analysisSettings.LimitFactorBearingDgamma = DepthTextBox.Text
@@ -95,7 +95,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         _analysisSettings.NorlandAdjustmentMethod = NorlandMethodBox.SelectedIndex
 
         ' Tieback extraction  
-        Call GetTiebackParam(_analysisSettings.Adhesion)
+        Call GetTiebackParam(_analysisSettings.MyTB)
 
         _analysisSettings.IntegrityTestSoilForPY(CountryLookup.Project3D.Helix)
 
@@ -140,8 +140,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
         t_forces = CType(a, Object).Text
 
         Try
-            _analysisSettings.Adhesion.GeoSafetyFactor = Math.Max(t_forces, 2)
-            FsGeoTextBox.Text = _analysisSettings.Adhesion.GeoSafetyFactor
+            _analysisSettings.MyTB.GeoSafetyFactor = Math.Max(t_forces, 2)
+            FsGeoTextBox.Text = _analysisSettings.MyTB.GeoSafetyFactor
         Catch ex As Exception
 
         End Try
@@ -194,9 +194,9 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub CHK_IsPressured_Click(a As Object, b As System.EventArgs) Handles IsPressuredCheck.Click
         Select Case CType(a, Object).Checked
             Case 0
-                _analysisSettings.Adhesion.IsPressured = False
+                _analysisSettings.MyTB.IsPressured = False
             Case Else
-                _analysisSettings.Adhesion.IsPressured = True
+                _analysisSettings.MyTB.IsPressured = True
         End Select
         EnableItems(_analysisSettings)
     End Sub
@@ -210,7 +210,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         EnableItems(_analysisSettings)
     End Sub
 
-    Private Sub EnableItems(ByRef g As PileAnalysisSettings)
+    Private Sub EnableItems(ByRef g As Helical_Analysis_Settings)
 
         Me.GeoGroup.Enabled = True
         Me.GeneralBondGroup.Enabled = True
@@ -223,13 +223,13 @@ Partial Public Class FRM_HelicalAnalysisSettings
             Me.FsGeoGroup.Enabled = True
 
             If g.IncludeShaftFriction Then
-                If g.UseSoilBonds Or g.Adhesion.IsPressured Then
+                If g.UseSoilBonds Or g.MyTB.IsPressured Then
                     If g.UseSoilBonds Then
                         Me.IsPressuredCheck.Enabled = False
                         Me.PressureBox.Enabled = False
                     Else
                         Me.IsPressuredCheck.Enabled = True
-                        Me.PressureBox.Enabled = g.Adhesion.IsPressured
+                        Me.PressureBox.Enabled = g.MyTB.IsPressured
                     End If
                 Else
                     Me.LimitSveBox.Enabled = g.UseLimitingEffectiveStress
@@ -240,7 +240,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim adhStr As Boolean = Nothing
         Dim adhAlpha As Boolean = Nothing
 
-        Select Case g.Adhesion.Adhesion_Mode
+        Select Case g.MyTB.Adhesion_Mode
             Case 0
                 adhStr = True
             Case 1
@@ -254,9 +254,9 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub CHK_UserGeoCap_Click(a As Object, b As System.EventArgs) Handles UserGeoCapCheck.Click
         Select Case CType(a, Object).Checked
             Case 0
-                _analysisSettings.Adhesion.UserGeoCap = False
+                _analysisSettings.MyTB.UserGeoCap = False
             Case Else
-                _analysisSettings.Adhesion.UserGeoCap = True
+                _analysisSettings.MyTB.UserGeoCap = True
         End Select
         EnableItems(_analysisSettings)
     End Sub
@@ -265,7 +265,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim strText As String
         strText = CType(a, Object).Text
         Dim t_forces As Double = CType(a, Object).Text
-        _analysisSettings.Adhesion.FmaxGEO = t_forces
+        _analysisSettings.MyTB.FmaxGEO = t_forces
     End Sub
     Private Sub TXT_FmaxGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FmaxGeoBox.Validating
         Try
@@ -281,7 +281,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim strText As String
         strText = CType(a, Object).Text
         Dim t_forces As Double = CType(a, Object).Text
-        _analysisSettings.Adhesion.FallGEO = t_forces
+        _analysisSettings.MyTB.FallGEO = t_forces
     End Sub
     Private Sub TXT_FallGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FallGeoBox.Validating
         Try
@@ -297,7 +297,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim strText As String
         strText = CType(a, Object).Text
         Dim t_forces As Double = CType(a, Object).Text
-        _analysisSettings.Adhesion.AllSTR = t_forces
+        _analysisSettings.MyTB.AllSTR = t_forces
     End Sub
 
     Private Sub TXT_AllSTR_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles AllStrBox.Validating
@@ -332,7 +332,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         MyDialog.ShowDialog()
         FixColorButton.BackColor = MyDialog.Color
 
-        _analysisSettings.Adhesion.FixColor = FixColorButton.BackColor
+        _analysisSettings.MyTB.FixColor = FixColorButton.BackColor
     End Sub
 
     Private Sub BTN_FreeColor_Click(a As Object, b As System.EventArgs) Handles FreeColorButton.Click
@@ -349,7 +349,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         MyDialog.ShowDialog()
         FreeColorButton.BackColor = MyDialog.Color
 
-        _analysisSettings.Adhesion.StrandColor = FreeColorButton.BackColor
+        _analysisSettings.MyTB.StrandColor = FreeColorButton.BackColor
     End Sub
 
 

@@ -56,7 +56,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     ''' The settings object is private. Code outside this class can only reach it through members
     ''' that this class declares.
     ''' </summary>
-    Private _analysisSettings As PileAnalysisModule3.PileAnalysisSettings
+    Private _analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
     Private _currentPageIndex As Integer
     ''' <summary>
     ''' GetValues is a public field, not a property. Any caller can set or clear it, and no code

@@ -22,23 +22,23 @@ Partial Public Class FRM_HelicalPileSupport
                     Dim PreviousNewIndexPrev As Integer = LayerTypeColumn.Items.IndexOf(CellGrid.Rows(e.RowIndex - 1).Cells(1).Value)
                     If CountryLookup.NonHelicalSections(NewIndexPrev).NonHelicalSections = 2 And CountryLookup.NonHelicalSections(PreviousNewIndexPrev).NonHelicalSections = 2 Then
                         If CellGrid.Rows(e.RowIndex).Cells(2).EditedFormattedValue = True Then
-                            HelixEnd.Sections(e.RowIndex).IsTampered = True
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = PreviousNewIndexPrev
+                            HelixEnd.Li(e.RowIndex).IsTampered = True
+                            HelixEnd.Li(e.RowIndex).PreviousSection = PreviousNewIndexPrev
                             GraphicsUpdate()
                         Else
-                            HelixEnd.Sections(e.RowIndex).IsTampered = False
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = 0
+                            HelixEnd.Li(e.RowIndex).IsTampered = False
+                            HelixEnd.Li(e.RowIndex).PreviousSection = 0
                             GraphicsUpdate()
                         End If
 
                     ElseIf CountryLookup.NonHelicalSections(NewIndexPrev).NonHelicalSections = 15 And CountryLookup.NonHelicalSections(PreviousNewIndexPrev).NonHelicalSections = 15 Then
                         If CellGrid.Rows(e.RowIndex).Cells(2).EditedFormattedValue = True Then
-                            HelixEnd.Sections(e.RowIndex).IsTampered = True
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = PreviousNewIndexPrev
+                            HelixEnd.Li(e.RowIndex).IsTampered = True
+                            HelixEnd.Li(e.RowIndex).PreviousSection = PreviousNewIndexPrev
                             GraphicsUpdate()
                         Else
-                            HelixEnd.Sections(e.RowIndex).IsTampered = False
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = 0
+                            HelixEnd.Li(e.RowIndex).IsTampered = False
+                            HelixEnd.Li(e.RowIndex).PreviousSection = 0
                             GraphicsUpdate()
                         End If
 
@@ -89,11 +89,11 @@ Partial Public Class FRM_HelicalPileSupport
         Next
 
 
-        For P = 0 To HelixStart.Sections.Count - 1
-            Dim NewIndex As Integer = HelixStart.Sections(P).NonHelicalIndex
+        For P = 0 To HelixStart.Li.Count - 1
+            Dim NewIndex As Integer = HelixStart.Li(P).NonHelicalIndex
             If NewIndex > AllSCNames Then
                 NewIndex = 0
-                HelixStart.Sections(P).NonHelicalIndex = 0
+                HelixStart.Li(P).NonHelicalIndex = 0
             End If
             If NewIndex = -1 Then
             Else
@@ -125,7 +125,7 @@ Partial Public Class FRM_HelicalPileSupport
             Dim inData As Integer
             If TypeOf activeDGV.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
                 If Not ScGrid.Rows(e.RowIndex).IsNewRow Then
-                    inData = HelixStart.Sections(e.RowIndex).NonHelicalIndex
+                    inData = HelixStart.Li(e.RowIndex).NonHelicalIndex
                     Dim NewSecSel As New FRM_StoneColumnSections(CountryLookup.Project3D.StoneColumnSections, inData)
                     If NewSecSel.GetVALS Then
                         InitiateDataGridSC(ScGrid)
@@ -154,12 +154,12 @@ Partial Public Class FRM_HelicalPileSupport
                     Dim PreviousNewIndex As Integer = LayerTypeColumn.Items.IndexOf(ScGrid.Rows(e.RowIndex - 1).Cells(1).Value)
 
                     If ScGrid.Rows(e.RowIndex).Cells(2).EditedFormattedValue = True Then
-                        HelixEnd.Sections(e.RowIndex).IsTampered = True
-                        HelixEnd.Sections(e.RowIndex).PreviousSection = PreviousNewIndex
+                        HelixEnd.Li(e.RowIndex).IsTampered = True
+                        HelixEnd.Li(e.RowIndex).PreviousSection = PreviousNewIndex
                         GraphicsUpdate()
                     Else
-                        HelixEnd.Sections(e.RowIndex).IsTampered = False
-                        HelixEnd.Sections(e.RowIndex).PreviousSection = 0
+                        HelixEnd.Li(e.RowIndex).IsTampered = False
+                        HelixEnd.Li(e.RowIndex).PreviousSection = 0
                     End If
                 End If
 
@@ -206,11 +206,11 @@ Partial Public Class FRM_HelicalPileSupport
     End Sub
     Private Sub UpdateFHWADFLTOpts()
         For I = 0 To 28
-            DeepFoundationTypeComboBox.Items.Add(CodeTables.PileModel.DeepFoundationTypeCodeShort(I) & " - " & CodeTables.PileModel.DeepFoundationTypeDescription(I))
+            DeepFoundationTypeComboBox.Items.Add(MOD_Helical.Helical_Pile.DeepFoundationTypeCodeShort(I) & " - " & MOD_Helical.Helical_Pile.DeepFoundationTypeDescription(I))
         Next
 
         For I = 0 To 28
-            FhwaTipTreatmentBox.Items.Add(CodeTables.PileModel.GetPileTipTreatmentCode(I) & " - " & CodeTables.PileModel.GetPileTipTreatmentDescription(I))
+            FhwaTipTreatmentBox.Items.Add(MOD_Helical.Helical_Pile.GetPileTipTreatmentCode(I) & " - " & MOD_Helical.Helical_Pile.GetPileTipTreatmentDescription(I))
         Next
         For I = 0 To 19
             DriveSequenceBox.Items.Add(CodeTables.WorkHandler.DriveSequenceDescription(I))

@@ -28,7 +28,7 @@ Partial Public Class FRM_HelicalPileSupport
         'Bring drilled in capacity list
         ExtraBox.Items.Clear()
         For i = 0 To 20
-            ExtraBox.Items.Add(CodeTables.PileModel.GetDrilledInDescription(i))
+            ExtraBox.Items.Add(MOD_Helical.Helical_Pile.GetDrilledInDescription(i))
         Next
 
         CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.Copy(HelixStart)
@@ -43,13 +43,13 @@ Partial Public Class FRM_HelicalPileSupport
             MainTabControl2.TabPages.Remove(FirstTabPage)
         End If
 
-        HelixEnd = New CodeTables.PileModel
-        If HelixStart.Sections.Count <= 0 Then
-            HelixStart.Sections.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
+        HelixEnd = New MOD_Helical.Helical_Pile
+        If HelixStart.Li.Count <= 0 Then
+            HelixStart.Li.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
         End If
 
-        For i = 1 To HelixStart.Sections.Count
-            Call HelixEnd.Sections.Add(HelixStart.Sections(i - 1).clone)
+        For i = 1 To HelixStart.Li.Count
+            Call HelixEnd.Li.Add(HelixStart.Li(i - 1).clone)
         Next
 
         HelixEnd.BelledDiam = HelixStart.BelledDiam
@@ -193,7 +193,7 @@ Partial Public Class FRM_HelicalPileSupport
         Call UpdateMyUnits(CountryLookup.DesignSections(RowCount).Geometry)
 
         UpdateHelicalAnchorList()
-        HelixStart = New CodeTables.PileModel
+        HelixStart = New MOD_Helical.Helical_Pile
 
         HelixStart.CopySupport(MyCurrentSP, HelixStart, False, False)
 
@@ -201,13 +201,13 @@ Partial Public Class FRM_HelicalPileSupport
         ShaftLength = CountryLookup.DesignSections(RowCount).ProjectInfo.Left
         ShaftDiameter = CountryLookup.DesignSections(RowCount).ProjectInfo.Right
 
-        HelixEnd = New CodeTables.PileModel
-        If HelixStart.Sections.Count <= 0 Then
-            HelixStart.Sections.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
+        HelixEnd = New MOD_Helical.Helical_Pile
+        If HelixStart.Li.Count <= 0 Then
+            HelixStart.Li.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
         End If
 
-        For i = 1 To HelixStart.Sections.Count
-            Call HelixEnd.Sections.Add(HelixStart.Sections(i - 1).clone)
+        For i = 1 To HelixStart.Li.Count
+            Call HelixEnd.Li.Add(HelixStart.Li(i - 1).clone)
         Next
 
         HelixEnd.BelledDiam = HelixStart.BelledDiam
@@ -306,7 +306,7 @@ Partial Public Class FRM_HelicalPileSupport
         For i = 1 To N
             If CellGrid.Rows(i - 1).IsNewRow Then Continue For
             If CellGrid(1, i - 1).Value Is Nothing Then
-                If HelixEnd.Sections.Count - 1 > i - 1 Then CellGrid(1, i - 1).Value = LayerTypeColumn.Items.IndexOf(Me.HelixEnd.Sections.Item(i - 1).NonHelicalIndex)
+                If HelixEnd.Li.Count - 1 > i - 1 Then CellGrid(1, i - 1).Value = LayerTypeColumn.Items.IndexOf(Me.HelixEnd.Li.Item(i - 1).NonHelicalIndex)
             End If
             If (CellGrid(1, i - 1).Value.ToString <> "") Then
                 MyListLinksTypes(i) = LayerTypeColumn.Items.IndexOf(CellGrid(1, i - 1).Value)

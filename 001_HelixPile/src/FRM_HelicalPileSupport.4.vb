@@ -83,7 +83,7 @@ Partial Public Class FRM_HelicalPileSupport
     ''' <summary>
     ''' Updates the fields related to support calculation in the corresponding form.
     ''' </summary>
-    Private Sub UpdateSupportForm(ByVal hSupport As CodeTables.PileModel, ByVal anIndex As Integer, ByRef HelX As PileResultCopier.PileAnalysis)
+    Private Sub UpdateSupportForm(ByVal hSupport As MOD_Helical.Helical_Pile, ByVal anIndex As Integer, ByRef HelX As MOD_HelicalPileResults.HelicalPileResults)
 
         IsDirty = False
         Me.ShaftOptionCheckBox.Checked = hSupport.IsActive(anIndex)  ' Check if support is active or not
@@ -119,16 +119,16 @@ Partial Public Class FRM_HelicalPileSupport
         Me.UseBellCheckBox.Checked = Me.HelixStart.UseBelledCaisson
 
 
-        Me.XTextBox.Text = hSupport.CoordX
-        Me.ZTextBox.Text = hSupport.CoordZ
+        Me.XTextBox.Text = hSupport.X
+        Me.ZTextBox.Text = hSupport.Z
         Me.AngleTextBox.Text = hSupport.Angle
 
-        Me.XTextBox2.Text = hSupport.CoordX
-        Me.ZTextBox2.Text = hSupport.CoordZ
+        Me.XTextBox2.Text = hSupport.X
+        Me.ZTextBox2.Text = hSupport.Z
         Me.AngleTextBox2.Text = hSupport.Angle
 
-        Me.PileXTextBox.Text = hSupport.CoordX
-        Me.PileZTextBox.Text = hSupport.CoordZ
+        Me.PileXTextBox.Text = hSupport.X
+        Me.PileZTextBox.Text = hSupport.Z
 
 
         If (CountryLookup.DesignSections(Me.RowCount).Nstages >= 1) Then
@@ -152,8 +152,8 @@ Partial Public Class FRM_HelicalPileSupport
             Me.UserTextBox.Enabled = False
         End If
 
-        Me.HeightTextBox.Text = hSupport.UltimateHorizontalLoad
-        Me.UserTextBox.Text = hSupport.UltimateVerticalLoad
+        Me.HeightTextBox.Text = hSupport.LuH
+        Me.UserTextBox.Text = hSupport.LuV
 
         Me.BellOptionCheckBox.Checked = hSupport.UnbracedMainShaftDoNotUse
 
@@ -223,15 +223,15 @@ Partial Public Class FRM_HelicalPileSupport
                 If HelX.ResultsExist(anIndex) = True Then
 
                     Try
-                        If HelX.br(anIndex).Displacement IsNot Nothing Then
+                        If HelX.PYresponse(anIndex).y IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.br(anIndex).Displacement.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.PYresponse(anIndex).y.GetUpperBound(0)
                                 Me.CorrelationGrid2.Rows.Add()
-                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.br(anIndex).Pressure(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.br(anIndex).Displacement(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.PYresponse(anIndex).P(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.PYresponse(anIndex).y(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                             Next
 
-                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.br(anIndex).Pressure, HelX.br(anIndex).Displacement)
+                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.PYresponse(anIndex).P, HelX.PYresponse(anIndex).y)
                             Me.CorrelationPicker2.addCurve(gcurve000, True)
                             Me.CorrelationPicker2.showPanel(False)
                             Me.CorrelationPicker2.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
@@ -244,20 +244,20 @@ Partial Public Class FRM_HelicalPileSupport
                     'LOAD_3 Data
 
                     Try
-                        If HelX.LateralResultsX(anIndex).LateralPoints IsNot Nothing Then
+                        If HelX.LateralPY(anIndex).PY IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.LateralResultsX(anIndex).LateralPoints.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.LateralPY(anIndex).PY.GetUpperBound(0)
                                 Me.SecondCorrelationGrid.Rows.Add()
-                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralPY(anIndex).PY(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralPY(anIndex).PY(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralPY(anIndex).PY(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
                             Me.SecondCorrelationGrid.Columns.Item(0).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Finish + TextDecoder.Decode("", 59694)
                             Me.SecondCorrelationGrid.Columns.Item(1).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Material + TextDecoder.Decode("", 59694)
                             Me.SecondCorrelationGrid.Columns.Item(3).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Packaging + TextDecoder.Decode("", 59694)
 
-                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralResultsX(anIndex),
+                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralPY(anIndex),
                                                                    Me.SecondCorrelationPicker,
                                                                    anIndex)
                             If CountryLookup.LoadTestRecordsLat IsNot Nothing Then
@@ -276,13 +276,13 @@ Partial Public Class FRM_HelicalPileSupport
                     End Try
 
                     Try
-                        If HelX.LateralResultsY(anIndex).LateralPoints IsNot Nothing Then
+                        If HelX.LateralPY_YY(anIndex).PY IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.LateralResultsY(anIndex).LateralPoints.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.LateralPY_YY(anIndex).PY.GetUpperBound(0)
                                 Me.ValueGrid.Rows.Add()
-                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralPY_YY(anIndex).PY(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralPY_YY(anIndex).PY(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralPY_YY(anIndex).PY(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
 
@@ -290,7 +290,7 @@ Partial Public Class FRM_HelicalPileSupport
                             Me.ValueGrid.Columns.Item(1).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Material + TextDecoder.Decode("", 59694)
                             Me.ValueGrid.Columns.Item(3).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Packaging + TextDecoder.Decode("", 59694)
 
-                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralResultsY(anIndex),
+                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralPY_YY(anIndex),
                                                                    Me.CorrelationPicker3,
                                                                    anIndex)
 
@@ -334,7 +334,7 @@ Partial Public Class FRM_HelicalPileSupport
         End Try
 
     End Sub
-    Private Sub UpdateDataGridsFromPileType(aType As Integer, ByRef hPile As CodeTables.PileModel)
+    Private Sub UpdateDataGridsFromPileType(aType As Integer, ByRef hPile As MOD_Helical.Helical_Pile)
 
         Select Case aType
 
@@ -342,16 +342,16 @@ Partial Public Class FRM_HelicalPileSupport
                 Me.CellGrid.Rows.Clear()
 
                 IsDirty = False
-                For i As Integer = 1 To hPile.Sections.Count
+                For i As Integer = 1 To hPile.Li.Count
 
                     Me.CellGrid.Rows.Add()
 
                     With Me.CellGrid
-                        .Rows(i - 1).Cells(0).Value = hPile.Sections(i - 1).Increment
+                        .Rows(i - 1).Cells(0).Value = hPile.Li(i - 1).Increment
 
-                        .Rows(i - 1).Cells(1).Value = Me.LayerTypeColumn.Items.Item(hPile.Sections(i - 1).NonHelicalIndex)
+                        .Rows(i - 1).Cells(1).Value = Me.LayerTypeColumn.Items.Item(hPile.Li(i - 1).NonHelicalIndex)
                         .Rows(i - 1).Cells(3).Value = TextDecoder.Decode("", 62130)
-                        .Rows(i - 1).Cells(2).Value = hPile.Sections(i - 1).IsTampered
+                        .Rows(i - 1).Cells(2).Value = hPile.Li(i - 1).IsTampered
                     End With
                 Next
                 IsDirty = True
@@ -360,18 +360,18 @@ Partial Public Class FRM_HelicalPileSupport
                 Me.ScGrid.Rows.Clear()
 
                 IsDirty = False
-                For i As Integer = 1 To hPile.Sections.Count
+                For i As Integer = 1 To hPile.Li.Count
 
                     Me.ScGrid.Rows.Add()
 
-                    hPile.Sections(i - 1).NonHelicalIndex = Min(hPile.Sections(i - 1).NonHelicalIndex, CountryLookup.Project3D.StoneColumnSections.Count - 1)
-                    hPile.Sections(i - 1).NonHelicalIndex = Max(0, hPile.Sections(i - 1).NonHelicalIndex)
+                    hPile.Li(i - 1).NonHelicalIndex = Min(hPile.Li(i - 1).NonHelicalIndex, CountryLookup.Project3D.StoneColumnSections.Count - 1)
+                    hPile.Li(i - 1).NonHelicalIndex = Max(0, hPile.Li(i - 1).NonHelicalIndex)
 
-                    Me.ScGrid.Item(0, i - 1).Value = hPile.Sections(i - 1).Increment
+                    Me.ScGrid.Item(0, i - 1).Value = hPile.Li(i - 1).Increment
 
-                    Me.ScGrid.Item(1, i - 1).Value = Me.LayerSoilColumn.Items.Item(hPile.Sections(i - 1).NonHelicalIndex)
+                    Me.ScGrid.Item(1, i - 1).Value = Me.LayerSoilColumn.Items.Item(hPile.Li(i - 1).NonHelicalIndex)
                     Me.ScGrid.Item(3, i - 1).Value = TextDecoder.Decode("", 62130)
-                    Me.ScGrid.Item(2, i - 1).Value = hPile.Sections(i - 1).IsTampered
+                    Me.ScGrid.Item(2, i - 1).Value = hPile.Li(i - 1).IsTampered
 
                 Next
                 IsDirty = True
@@ -379,8 +379,8 @@ Partial Public Class FRM_HelicalPileSupport
         End Select
     End Sub
 
-    Private Sub UpdateResults(ByVal hSupport As CodeTables.PileModel, ByVal anIndex As Integer,
-                              ByRef HelX As PileResultCopier.PileAnalysis)
+    Private Sub UpdateResults(ByVal hSupport As MOD_Helical.Helical_Pile, ByVal anIndex As Integer,
+                              ByRef HelX As MOD_HelicalPileResults.HelicalPileResults)
 
         Dim i_PL As Integer = CountryLookup.GeneralInfo().Style
         Dim j_PL As Integer = CountryLookup.GeneralInfo().Alignment
@@ -392,9 +392,9 @@ Partial Public Class FRM_HelicalPileSupport
             If HelX.ResultsExist(anIndex) = True Then
 
                 Me.LoadLabel09.Text = Round(HelX.Fx(anIndex), 1)
-                Me.LoadLabel07.Text = Round(HelX.Moment(anIndex), 1)
-                Me.LoadLabel06.Text = Round(HelX.StageValue1(anIndex), 1)
-                Me.SoilLabel06.Text = Round(HelX.StageValue1(anIndex) / hSupport.Spacing, 3)
+                Me.LoadLabel07.Text = Round(HelX.M(anIndex), 1)
+                Me.LoadLabel06.Text = Round(HelX.Flat(anIndex), 1)
+                Me.SoilLabel06.Text = Round(HelX.Flat(anIndex) / hSupport.S, 3)
 
 
                 Me.LoadLabel06.Visible = False
@@ -465,14 +465,14 @@ Partial Public Class FRM_HelicalPileSupport
 
 
                 Me.SummaryLabel.Text = Round(HelX.Ztot(anIndex), 15)
-                Me.ResultValueLabel.Text = Round(HelX.StageValue14(anIndex), 3)
+                Me.ResultValueLabel.Text = Round(HelX.TlossProtect(anIndex), 3)
 
 
                 Me.ResultGroup.Visible = True
                 If hSupport.ProtectionType = 0 Then
                     Me.ResultPanel2.Visible = True
 
-                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.StageValue14(anIndex), 3) Then
+                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.TlossProtect(anIndex), 3) Then
                         Me.ResultValueLabel.ForeColor = Color.Red
                     End If
 

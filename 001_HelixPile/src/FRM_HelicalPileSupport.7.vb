@@ -59,16 +59,16 @@ Partial Public Class FRM_HelicalPileSupport
 
         End Select
         Dim tlen As Single = Convert.ToSingle(FreeLengthTextBox3.Text) + Convert.ToSingle(FixedLengthTextBox2.Text)
-        Dim ilast As Single = HelixEnd.Sections.Item(HelixEnd.Sections.Count - 1).UpperBound
+        Dim ilast As Single = HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound
         Select Case SectionComboBox.SelectedIndex
             Case PileType.TOWER
                 If tlen <> ilast Then
-                    If HelixEnd.Sections.Item(HelixEnd.Sections.Count - 1).UpperBound > FreeLengthTextBox3.Text Then
-                        FixedLengthTextBox2.Text = HelixEnd.Sections.Item(HelixEnd.Sections.Count - 1).UpperBound - FreeLengthTextBox3.Text
+                    If HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound > FreeLengthTextBox3.Text Then
+                        FixedLengthTextBox2.Text = HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound - FreeLengthTextBox3.Text
 
                     Else
-                        FreeLengthTextBox3.Text = HelixEnd.Sections.Item(HelixEnd.Sections.Count - 1).UpperBound / secOA.AREA
-                        FixedLengthTextBox2.Text = HelixEnd.Sections.Item(HelixEnd.Sections.Count - 1).UpperBound * secOA.Acorr / secOA.AREA
+                        FreeLengthTextBox3.Text = HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound / secOA.AREA
+                        FixedLengthTextBox2.Text = HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound * secOA.Acorr / secOA.AREA
 
                     End If
                 End If
@@ -101,7 +101,7 @@ Partial Public Class FRM_HelicalPileSupport
         Me.Hide()
 
     End Sub
-    Private Sub GetSupport(ByRef tHST As CodeTables.PileModel, ByVal tEMP As Integer)
+    Private Sub GetSupport(ByRef tHST As MOD_Helical.Helical_Pile, ByVal tEMP As Integer)
 
         tHST.IsActive(tEMP) = ShaftOptionCheckBox.Checked
         ''IS STAGE BASED ?
@@ -131,9 +131,9 @@ Partial Public Class FRM_HelicalPileSupport
                 tHST.Angle = tDBASE
 
                 tHST.Lexternal = CDbl(FreeLengthTextBox.Text)
-                tHST.Spacing = tLrc
-                tHST.CoordX = CDbl(XTextBox.Text)
-                tHST.CoordZ = CDbl(ZTextBox.Text)
+                tHST.S = tLrc
+                tHST.X = CDbl(XTextBox.Text)
+                tHST.Z = CDbl(ZTextBox.Text)
                 tHST.ProtectionType = ProtectTypeComboBox.SelectedIndex
                 tHST.UseProtection = IncludeCorrosionCheckBox.Checked
                 tHST.Tgalvanize = CDbl(ProtectTextBox.Text)
@@ -142,8 +142,8 @@ Partial Public Class FRM_HelicalPileSupport
                 Else
                     tHST.UseCustomUnbraced = False
                 End If
-                tHST.UltimateHorizontalLoad = CDbl(HeightTextBox.Text)
-                tHST.UltimateVerticalLoad = CDbl(UserTextBox.Text)
+                tHST.LuH = CDbl(HeightTextBox.Text)
+                tHST.LuV = CDbl(UserTextBox.Text)
                 HelixStart.Lexternal = CDbl(FreeLengthTextBox.Text)
 
                 If PileTypeComboBox.SelectedIndex = 0 Then
@@ -169,30 +169,30 @@ Partial Public Class FRM_HelicalPileSupport
                 tLf = CDbl(FreeLengthTextBox3.Text)
                 tLd = CDbl(FixedLengthTextBox2.Text)
                 tDBASE = CDbl(AngleTextBox2.Text)
-                ReDim tHST.HelixPlates(0)
+                ReDim tHST.MyPlates(0)
                 tHST.Lfree = tLf
                 tHST.Lfix = tLd
                 tHST.Angle = tDBASE
 
-                tHST.Spacing = tLrc
-                tHST.CoordX = CDbl(XTextBox2.Text)
-                tHST.CoordZ = CDbl(ZTextBox2.Text)
+                tHST.S = tLrc
+                tHST.X = CDbl(XTextBox2.Text)
+                tHST.Z = CDbl(ZTextBox2.Text)
                 If PileTypeComboBox.SelectedIndex = 0 Then
                     tHST.IsPermanent = True
                 Else
                     tHST.IsPermanent = False
                 End If
-                tHST.Sections.Clear()
-                For i As Integer = 1 To HelixEnd.Sections.Count
-                    tHST.Sections.Add(HelixEnd.Sections(i - 1).clone)
+                tHST.Li.Clear()
+                For i As Integer = 1 To HelixEnd.Li.Count
+                    tHST.Li.Add(HelixEnd.Li(i - 1).clone)
                 Next
                 If UserCheckBox.Checked Then
                     tHST.UseCustomUnbraced = True
                 Else
                     tHST.UseCustomUnbraced = False
                 End If
-                tHST.UltimateHorizontalLoad = CDbl(UserTextBox.Text)
-                tHST.UltimateVerticalLoad = CDbl(UserTextBox.Text)
+                tHST.LuH = CDbl(UserTextBox.Text)
+                tHST.LuV = CDbl(UserTextBox.Text)
                 tHST.PileTypeDD = ExtraBox.SelectedIndex
             Case PileType.SecantPile
                 tHST.GeneralType = PileType.TOWER
@@ -201,30 +201,30 @@ Partial Public Class FRM_HelicalPileSupport
                 tLd = CDbl(FixedLengthTextBox2.Text)
                 tDBASE = CDbl(AngleTextBox2.Text)
                 tLd = tHST.GetLength - tLf
-                ReDim tHST.HelixPlates(0)
+                ReDim tHST.MyPlates(0)
                 tHST.Lfree = tLf
                 tHST.Lfix = tLd
                 tHST.Angle = tDBASE
 
-                tHST.Spacing = tLrc
-                tHST.CoordX = CDbl(PileXTextBox.Text)
-                tHST.CoordZ = CDbl(PileZTextBox.Text)
+                tHST.S = tLrc
+                tHST.X = CDbl(PileXTextBox.Text)
+                tHST.Z = CDbl(PileZTextBox.Text)
                 If PileTypeComboBox.SelectedIndex = 0 Then
                     tHST.IsPermanent = True
                 Else
                     tHST.IsPermanent = False
                 End If
-                tHST.Sections.Clear()
-                For i As Integer = 1 To HelixEnd.Sections.Count
-                    tHST.Sections.Add(HelixEnd.Sections(i - 1).clone)
+                tHST.Li.Clear()
+                For i As Integer = 1 To HelixEnd.Li.Count
+                    tHST.Li.Add(HelixEnd.Li(i - 1).clone)
                 Next
                 If UserCheckBox.Checked Then
                     tHST.UseCustomUnbraced = True
                 Else
                     tHST.UseCustomUnbraced = False
                 End If
-                tHST.UltimateHorizontalLoad = CDbl(UserTextBox.Text)
-                tHST.UltimateVerticalLoad = CDbl(UserTextBox.Text)
+                tHST.LuH = CDbl(UserTextBox.Text)
+                tHST.LuV = CDbl(UserTextBox.Text)
         End Select
         tHST.UnbracedMainShaftDoNotUse = BellOptionCheckBox.Checked
         tHST.PrecastTypeDriven = Me.MethodComboBox.SelectedIndex
@@ -389,7 +389,7 @@ Partial Public Class FRM_HelicalPileSupport
                 tCaption = "_Plate Design Calculations"
                 Dim IRW As Integer = e.RowIndex
                 Dim tWindow As FRM_XMLcalcReview
-                tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).Results.ar(IRW).MyXML(ColumnCount), _
+                tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).Results.MyPlates(IRW).MyXML(ColumnCount), _
                                      UnitConversions.HeaderText, tCaption)
             Catch ex As Exception
                 MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & "_error")
@@ -436,8 +436,8 @@ Partial Public Class FRM_HelicalPileSupport
                     End With
                 End If
             Case 1
-                If (HelixEnd.Sections.Count > 0) Then
-                    SectionSetting.addLandIndex(HelixEnd.Sections)
+                If (HelixEnd.Li.Count > 0) Then
+                    SectionSetting.addLandIndex(HelixEnd.Li)
                     Call SectionSetting.DrawSectionPlotNH(PilePictureBox, e.Graphics, 9 - ScaleSlider.Value / ScaleSlider.Maximum, HelixEnd)
                 Else
                     With SectionSetting

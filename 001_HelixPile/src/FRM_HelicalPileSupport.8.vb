@@ -14,16 +14,16 @@ Partial Public Class FRM_HelicalPileSupport
                     SectionSetting.DrawEmpty(SectionPictureBox, e.Graphics)
                 End If
             Case Is = 1
-                If HelixEnd.Sections.Count > GetInt(1) Then
-                    SectionSetting.addLandIndex(HelixEnd.Sections)
-                    SectionSetting.DrawSidePlotNH(HelixEnd, SectionPictureBox, e.Graphics, HelixEnd.Sections, ScaleSlider.Value / ScaleSlider.Maximum, ScaleToFitCheckBox.Checked)
+                If HelixEnd.Li.Count > GetInt(1) Then
+                    SectionSetting.addLandIndex(HelixEnd.Li)
+                    SectionSetting.DrawSidePlotNH(HelixEnd, SectionPictureBox, e.Graphics, HelixEnd.Li, ScaleSlider.Value / ScaleSlider.Maximum, ScaleToFitCheckBox.Checked)
                 Else
                     SectionSetting.DrawEmpty(SectionPictureBox, e.Graphics)
                 End If
             Case Is = 2
-                If HelixEnd.Sections.Count > GetInt(1) Then
-                    SectionSetting.addLandIndex(HelixEnd.Sections)
-                    SectionSetting.DrawSidePlotStoneC(HelixEnd, SectionPictureBox, e.Graphics, HelixEnd.Sections, ScaleSlider.Value / ScaleSlider.Maximum, ScaleToFitCheckBox.Checked)
+                If HelixEnd.Li.Count > GetInt(1) Then
+                    SectionSetting.addLandIndex(HelixEnd.Li)
+                    SectionSetting.DrawSidePlotStoneC(HelixEnd, SectionPictureBox, e.Graphics, HelixEnd.Li, ScaleSlider.Value / ScaleSlider.Maximum, ScaleToFitCheckBox.Checked)
                 Else
                     SectionSetting.DrawEmpty(SectionPictureBox, e.Graphics)
                 End If
@@ -91,13 +91,13 @@ Partial Public Class FRM_HelicalPileSupport
             Select Case wTps
                 Case Is = 0 : Dim IndexOfTamp As Integer = CountryLookup.NonHelicalSections.Count - GetInt(0)
                     AdjustForEmptyLI()
-                    For Each irwLi As Lsection In HelixEnd.Sections
+                    For Each irwLi As Lsection In HelixEnd.Li
                         irwLi.NonHelicalIndex = Math.Min(irwLi.NonHelicalIndex, IndexOfTamp)
                     Next
                     InitiateDataGrid()
                     UpdateDataGridsFromPileType(HelixEnd.GeneralType, HelixEnd)
                 Case Is = GetInt(3) : Dim IndexOfSCTamp As Integer = CountryLookup.Project3D.StoneColumnSections.Count - GetInt(0)
-                    For Each irwLi As Lsection In HelixEnd.Sections
+                    For Each irwLi As Lsection In HelixEnd.Li
                         irwLi.NonHelicalIndex = Math.Min(irwLi.NonHelicalIndex, IndexOfSCTamp)
                     Next
                     InitiateDataGridSC(ScGrid)
@@ -109,7 +109,7 @@ Partial Public Class FRM_HelicalPileSupport
 
     Friend Sub updateFormToPile(ByRef grid As System.Windows.Forms.DataGridView, ByRef column As System.Windows.Forms.DataGridViewComboBoxColumn)
         IsDirty = GetInt(1)
-        HelixEnd.Sections.Clear()
+        HelixEnd.Li.Clear()
         For im = 1 To grid.RowCount
             If IsNumeric(grid.Rows(im - GetInt(0)).Cells(GetInt(1)).Value) And IsNothing(grid.Rows(im - GetInt(0)).Cells(GetInt(0)).Value) = GetInt(1) Then
                 Dim irwLi1 As New Lsection(GetInt(1), GetInt(1))
@@ -117,10 +117,10 @@ Partial Public Class FRM_HelicalPileSupport
                 irwLi1.NonHelicalIndex = column.Items.IndexOf(grid.Rows(im - GetInt(0)).Cells(GetInt(0)).Value)
                 irwLi1.IsTampered = grid.Rows(im - GetInt(0)).Cells(GetInt(2)).Value
                 If irwLi1.IsTampered And (im < GetInt(3)) = GetInt(1) Then irwLi1.PreviousSection = column.Items.IndexOf(grid.Rows(im - GetInt(3)).Cells(GetInt(0)).Value)
-                HelixEnd.Sections.Add(irwLi1)
+                HelixEnd.Li.Add(irwLi1)
             End If
         Next
-        updateLi(HelixEnd.Sections)
+        updateLi(HelixEnd.Li)
         IsDirty = GetInt(0)
     End Sub
 
@@ -210,16 +210,16 @@ Partial Public Class FRM_HelicalPileSupport
                 AA.Dispose()
                 UpdateCheckboxStatus()
                 updateFormToPile(CellGrid, LayerTypeColumn)
-                For t = GetInt(0) To Me.HelixStart.Sections.Count
-                    If Me.HelixStart.Sections(t - GetInt(0)).IsTampered And t - GetInt(0) > GetInt(1) Then
-                        If CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(0)).NonHelicalIndex).PType = GetInt(15) And CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(3)).NonHelicalIndex).PType = GetInt(15) Then
-                        ElseIf CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(0)).NonHelicalIndex).PType = GetInt(2) And CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(3)).NonHelicalIndex).PType = GetInt(2) Then
-                            If CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(0)).NonHelicalIndex).IsPilotPipe = GetInt(0) And CountryLookup.NonHelicalSections(Me.HelixStart.Sections(t - GetInt(3)).NonHelicalIndex).IsPilotPipe = GetInt(0) Then
+                For t = GetInt(0) To Me.HelixStart.Li.Count
+                    If Me.HelixStart.Li(t - GetInt(0)).IsTampered And t - GetInt(0) > GetInt(1) Then
+                        If CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(0)).NonHelicalIndex).PType = GetInt(15) And CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(3)).NonHelicalIndex).PType = GetInt(15) Then
+                        ElseIf CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(0)).NonHelicalIndex).PType = GetInt(2) And CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(3)).NonHelicalIndex).PType = GetInt(2) Then
+                            If CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(0)).NonHelicalIndex).IsPilotPipe = GetInt(0) And CountryLookup.NonHelicalSections(Me.HelixStart.Li(t - GetInt(3)).NonHelicalIndex).IsPilotPipe = GetInt(0) Then
                             Else
-                                Me.HelixStart.Sections(t - GetInt(0)).IsTampered = GetInt(1)
+                                Me.HelixStart.Li(t - GetInt(0)).IsTampered = GetInt(1)
                             End If
                         Else
-                            Me.HelixStart.Sections(t - GetInt(0)).IsTampered = GetInt(1)
+                            Me.HelixStart.Li(t - GetInt(0)).IsTampered = GetInt(1)
                         End If
                     End If
                 Next
@@ -240,12 +240,12 @@ Partial Public Class FRM_HelicalPileSupport
                     If CountryLookup.NonHelicalSections(thisIndex).PType = GetInt(2) And CountryLookup.NonHelicalSections(previousIndex).PType = GetInt(2) Then
                         If CountryLookup.NonHelicalSections(thisIndex).IsPilotPipe = GetInt(0) And CountryLookup.NonHelicalSections(previousIndex).IsPilotPipe = GetInt(0) Then
                             If CellGrid.Rows(e.RowIndex).Cells(GetInt(2)).EditedFormattedValue = CBool(GetInt(0)) Then
-                                HelixEnd.Sections(e.RowIndex).IsTampered = GetInt(0)
-                                HelixEnd.Sections(e.RowIndex).PreviousSection = previousIndex
+                                HelixEnd.Li(e.RowIndex).IsTampered = GetInt(0)
+                                HelixEnd.Li(e.RowIndex).PreviousSection = previousIndex
                                 GraphicsUpdate()                     'Should update graphics at the "DataGridView1_cell_update" Event. butn  works differently when the cell is property is a checkbox.
                             Else
-                                HelixEnd.Sections(e.RowIndex).IsTampered = GetInt(1)
-                                HelixEnd.Sections(e.RowIndex).PreviousSection = GetInt(1)
+                                HelixEnd.Li(e.RowIndex).IsTampered = GetInt(1)
+                                HelixEnd.Li(e.RowIndex).PreviousSection = GetInt(1)
 
                             End If
                         Else
@@ -254,12 +254,12 @@ Partial Public Class FRM_HelicalPileSupport
                         End If
                     ElseIf CountryLookup.NonHelicalSections(thisIndex).PType = GetInt(15) And CountryLookup.NonHelicalSections(previousIndex).PType = GetInt(15) Then
                         If CellGrid.Rows(e.RowIndex).Cells(GetInt(2)).EditedFormattedValue = CBool(GetInt(0)) Then
-                            HelixEnd.Sections(e.RowIndex).IsTampered = GetInt(0)
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = previousIndex
+                            HelixEnd.Li(e.RowIndex).IsTampered = GetInt(0)
+                            HelixEnd.Li(e.RowIndex).PreviousSection = previousIndex
                             GraphicsUpdate()                     'Should update graphics at the "DataGridView1_cell_update" Event. butn  works differently when the cell is property is a checkbox.
                         Else
-                            HelixEnd.Sections(e.RowIndex).IsTampered = GetInt(1)
-                            HelixEnd.Sections(e.RowIndex).PreviousSection = GetInt(1)
+                            HelixEnd.Li(e.RowIndex).IsTampered = GetInt(1)
+                            HelixEnd.Li(e.RowIndex).PreviousSection = GetInt(1)
 
                         End If
                     Else

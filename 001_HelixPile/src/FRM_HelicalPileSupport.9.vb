@@ -13,17 +13,17 @@ Partial Public Class FRM_HelicalPileSupport
         Dim CB As ComboBox
         CB = CType(A, ComboBox)
         Dim index As Integer = CB.SelectedIndex()
-        If Me.HelixEnd.Sections.Count - 1 > CellGrid.CurrentCell.RowIndex Then
+        If Me.HelixEnd.Li.Count - 1 > CellGrid.CurrentCell.RowIndex Then
 
             If CountryLookup.NonHelicalSections(CB.SelectedIndex).SectionType = 3 Then
                 'nonhelical
                 If CountryLookup.NonHelicalSections(CB.SelectedIndex).NonHelicalIndex <> 1 Then
-                    Me.HelixEnd.Sections(CellGrid.CurrentCell.RowIndex + 1).IsTampered = False
+                    Me.HelixEnd.Li(CellGrid.CurrentCell.RowIndex + 1).IsTampered = False
                     CellGrid.Rows(CellGrid.CurrentCell.RowIndex + 1).Cells(3).Value = False
                 End If
 
             ElseIf Not (CountryLookup.NonHelicalSections(CB.SelectedIndex).SectionType = 4) Then
-                Me.HelixEnd.Sections(CellGrid.CurrentCell.RowIndex + 1).IsTampered = False
+                Me.HelixEnd.Li(CellGrid.CurrentCell.RowIndex + 1).IsTampered = False
                 CellGrid.Rows(CellGrid.CurrentCell.RowIndex + 1).Cells(3).Value = False
             End If
         End If
@@ -46,13 +46,13 @@ Partial Public Class FRM_HelicalPileSupport
     Friend Sub AdjustForEmptyLI()
         'Check if the section list contains records. If not, create one.
 
-        If Me.HelixEnd.Sections.Count = 0 Then
+        If Me.HelixEnd.Li.Count = 0 Then
             Dim L As New Lsection(3, 0)
             L.NonHelicalIndex = 0
             L.LowerBound = 20
             L.UpperBound = HelixEnd.Lfix + Me.HelixStart.Lfree
             L.Increment = L.UpperBound
-            Me.HelixEnd.Sections.Add(L)
+            Me.HelixEnd.Li.Add(L)
         End If
 
     End Sub

@@ -59,9 +59,9 @@ Partial Public Class FRM_HelicalPileSupport
     Friend WithEvents ExtraBox As System.Windows.Forms.ComboBox
     Friend WithEvents ExtraLabel As System.Windows.Forms.Label
 
-    Private HelixStart As CodeTables.PileModel
+    Private HelixStart As MOD_Helical.Helical_Pile
 
-    Private HelixEnd As CodeTables.PileModel
+    Private HelixEnd As MOD_Helical.Helical_Pile
     ''' <summary>
     ''' Point is a structure, so this holds (0, 0) until assigned, and an unset location looks the
     ''' same as the top-left corner.
@@ -104,6 +104,6 @@ Partial Public Class FRM_HelicalPileSupport
     ''' </summary>
     Private Const ModeAdvanced As Integer = 2
 
-    Private SupportResult As PileResultCopier.PileAnalysis
+    Private SupportResult As MOD_HelicalPileResults.HelicalPileResults
 
 End Class

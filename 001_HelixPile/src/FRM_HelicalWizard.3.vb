@@ -223,10 +223,10 @@ Partial Public Class FRM_HelicalWizard
 
 
         xx.Anchors3(0).Pile.Index = PileSectionComboBox.SelectedIndex
-        xx.Anchors3(0).Pile.UltimateVerticalLoad = Lfree
+        xx.Anchors3(0).Pile.LuV = Lfree
         xx.Anchors3(0).Pile.UseCustomUnbraced = UserUnbracedCheckBox.Checked
         If UserUnbracedCheckBox.Checked Then
-            xx.Anchors3(0).Pile.UltimateVerticalLoad = CDbl(FifthTextBox.Text)
+            xx.Anchors3(0).Pile.LuV = CDbl(FifthTextBox.Text)
         End If
 
         If ExamineCorrosionCheckBox.Checked Then
@@ -245,8 +245,8 @@ Partial Public Class FRM_HelicalWizard
 
         If Not TypeSquareShaftRadio.Checked Then xx.Anchors3(0).Pile.IncludeShaftFriction = True
         xx.Anchors3(0).Pile.ShaftIsGrouted = False
-        xx.Anchors3(0).Pile.CoordZ = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
-        xx.Anchors3(0).Pile.CoordX = BinaryResources.GetDouble(8)
+        xx.Anchors3(0).Pile.Z = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
+        xx.Anchors3(0).Pile.X = BinaryResources.GetDouble(8)
 
         xx.Anchors3(0).Pile.ShaftGroutLimitLength = False
 
@@ -318,7 +318,7 @@ Partial Public Class FRM_HelicalWizard
             xx.Walls(0).Stages(h).RightSurface = Nothing
             xx.Walls(0).Stages(h).Name = My.Resources.S_StageNamemini & CStr(h)
             cd = CountryLookup.GeneralInfo()
-            xx.Walls(0).Stages(h).GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(cd)
+            xx.Walls(0).Stages(h).GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(cd)
             xx.Walls(0).Stages(h).GeneralInfo.PerformDepthAnalysis = AutoDepthRadio.Checked
             xx.Walls(0).Stages(h).GeneralInfo.PerformSettlementAnalysis = EstimatePyCheckBox.Checked
             xx.Walls(0).Stages(h).GeneralInfo.ExamineDesignLife = ExamineCorrosionCheckBox.Checked
@@ -327,16 +327,16 @@ Partial Public Class FRM_HelicalWizard
 
             xx.Walls(0).Stages(h).GeneralInfo.ConsiderDisturbanceEffects = ConsiderDisturbanceEffectsCheckBox.Checked
 
-            xx.Walls(0).Stages(h).GeneralInfo.UseAlternateBearingLimit = True
+            xx.Walls(0).Stages(h).GeneralInfo.ConsiderUnbracedLength = True
             xx.Walls(0).Stages(h).GeneralInfo.IncludeShaftFriction = SecondCheckBox.Checked
             If PipeSquareGroutedRadio.Checked Then xx.Walls(0).Stages(h).GeneralInfo.IncludeShaftFriction = True
             xx.Walls(0).Stages(h).GeneralInfo.Shaft_Friction_Method = CfaTypeCombo.SelectedIndex
             xx.Walls(0).Stages(h).GeneralInfo.UseShaftDisturbanceFactor = False
-            xx.Walls(0).Stages(h).GeneralInfo.ReferenceLoad = BinaryResources.GetDouble(9)
+            xx.Walls(0).Stages(h).GeneralInfo.ShaftDistrurbanceFactor = BinaryResources.GetDouble(9)
 
-            xx.Walls(0).Stages(h).GeneralInfo.Adhesion.Adhesion_Mode = OffsetComboBox.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.MyTB.Adhesion_Mode = OffsetComboBox.SelectedIndex
 
-            xx.Walls(0).Stages(h).GeneralInfo.PileRiskRating.RiskMethod = CmbRiskBased.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.RiskSettings.RiskMethod = CmbRiskBased.SelectedIndex
 
             xx.Walls(0).Stages(h).IncludeInReport = True
 
@@ -381,10 +381,10 @@ Partial Public Class FRM_HelicalWizard
             xx.Walls(0).Stages(h).GeneralInfo.Settlement_Shaft_RM = BinaryResources.GetDouble(15)
             xx.Walls(0).Stages(h).GeneralInfo.Settlement_Shaft_EXP = BinaryResources.GetDouble(9)
 
-            xx.Walls(0).Stages(h).GeneralInfo.Multipliers.HeadIsFixedForRotation = LoadCheckBox2.Checked
-            xx.Walls(0).Stages(h).GeneralInfo.Multipliers.AnalysisType = 0
+            xx.Walls(0).Stages(h).GeneralInfo.LateralAssume.HeadIsFixedForRotation = LoadCheckBox2.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.LateralAssume.AnalysisType = 0
             If LoadCheckBox1.Checked Then
-                xx.Walls(0).Stages(h).GeneralInfo.Multipliers.AnalysisType = 1
+                xx.Walls(0).Stages(h).GeneralInfo.LateralAssume.AnalysisType = 1
             End If
 
             xx.Walls(0).Stages(h).GeneralInfo.CPT_fsSideMethod = CmbBm.SelectedIndex

@@ -385,7 +385,7 @@ Partial Public Class FRM_HelicalWizard
         SlabDesign.UploadARebarCBX(CmbRebarSize, CountryLookup.Rebars(), 0)
     End Sub
 
-    Friend Sub WizardpileNH(ByRef Pilez As CodeTables.PileModel, ByRef cs As List(Of Object), ByRef p As SummaryTableBuilder.DesignSection)
+    Friend Sub WizardpileNH(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef cs As List(Of Object), ByRef p As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         If CmbRebarGrade.SelectedIndex < 0 AndAlso CmbRebarGrade.Text <> "" Then
             i = 0
@@ -442,7 +442,7 @@ Partial Public Class FRM_HelicalWizard
 
     End Sub
 
-    Friend Sub WizardpileDrivenH(ByRef Pilez As CodeTables.PileModel, ByRef name As String, ByRef cs As List(Of Object))
+    Friend Sub WizardpileDrivenH(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef name As String, ByRef cs As List(Of Object))
         Pilez.GeneralType = 0
         Pilez.UseBelledCaisson = False
         Dim CSection As New BeamElement("H-shape " & CStr(cs.Count))
@@ -456,19 +456,19 @@ Partial Public Class FRM_HelicalWizard
         CSection.WizardInput(0, 0, oss, False)
         CSection.ParametrizationConcreteSection()
 
-        Pilez.Sections.Clear()
+        Pilez.Li.Clear()
         cs.Clear()
-        Pilez.Sections.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, 0))
+        Pilez.Li.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, 0))
         cs.Add(CSection)
 
-        Pilez.Sections(Pilez.Sections.Count - 1).NonHelicalIndex = cs.Count - 1
+        Pilez.Li(Pilez.Li.Count - 1).NonHelicalIndex = cs.Count - 1
         Pilez.PileInstallMethod = BinaryResources.GetInt(3)
 
 
     End Sub
 
 
-    Friend Sub WizardpileDrivenPipe(ByRef Pilez As CodeTables.PileModel, ByRef cs As List(Of Object))
+    Friend Sub WizardpileDrivenPipe(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef cs As List(Of Object))
         Pilez.GeneralType = 0
         Pilez.UseBelledCaisson = False
         Dim CSection As New BeamElement("Pipe Pile " & CStr(cs.Count))
@@ -494,7 +494,7 @@ Partial Public Class FRM_HelicalWizard
         CSection.ParametrizationConcreteSection()
 
 
-        Pilez.Sections.Clear()
+        Pilez.Li.Clear()
         cs.Clear()
 
         If CSection.Name = "" Then
@@ -503,12 +503,12 @@ Partial Public Class FRM_HelicalWizard
 
         cs.Add(CSection)
         Dim defindex As Integer = cs.Count - 1
-        Pilez.Sections.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
+        Pilez.Li.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
         Pilez.PileInstallMethod = BinaryResources.GetInt(3)
 
 
     End Sub
-    Friend Sub WizardpileDrivenRC(ByRef Pilez As CodeTables.PileModel, ByRef cs As List(Of Object))
+    Friend Sub WizardpileDrivenRC(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef cs As List(Of Object))
         Pilez.GeneralType = 0
         Pilez.UseBelledCaisson = False
         Dim CSection As New ReinforcedConcreteSection3("Rectangular Concrete " & CStr(cs.Count))
@@ -522,17 +522,17 @@ Partial Public Class FRM_HelicalWizard
         CSection.Name = TextDecoder.Decode("", 61441) & ResultTextBox.Text & "x" & ResultTextBox.Text
         CSection.ParametrizationConcreteSection()
 
-        Pilez.Sections.Clear()
+        Pilez.Li.Clear()
         cs.Clear()
 
         cs.Add(CSection)
         Dim defindex As Integer = cs.Count - 1
-        Pilez.Sections.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
+        Pilez.Li.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
         Pilez.PileInstallMethod = BinaryResources.GetInt(3)
 
     End Sub
 
-    Friend Sub WizardpileDrilledPipe(ByRef Pilez As CodeTables.PileModel, ByRef cs As List(Of Object))
+    Friend Sub WizardpileDrilledPipe(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef cs As List(Of Object))
         Pilez.GeneralType = 0
         Pilez.UseBelledCaisson = False
         Dim CSection As New BeamElement("Pipe Pile " & CStr(cs.Count))
@@ -549,16 +549,16 @@ Partial Public Class FRM_HelicalWizard
 
         CSection.ParametrizationConcreteSection()
 
-        Pilez.Sections.Clear()
+        Pilez.Li.Clear()
         cs.Clear()
         cs.Add(CSection)
 
         Dim defindex As Integer = cs.Count - 1
-        Pilez.Sections.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
+        Pilez.Li.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
         Pilez.PileInstallMethod = 1
 
     End Sub
-    Friend Sub WizardpileDrilledRC(ByRef Pilez As CodeTables.PileModel, ByRef cs As List(Of Object))
+    Friend Sub WizardpileDrilledRC(ByRef Pilez As MOD_Helical.Helical_Pile, ByRef cs As List(Of Object))
         Pilez.GeneralType = 0
         Pilez.UseBelledCaisson = False
         Dim CSection As New CircularConcreteSection("Circular Concrete " & CStr(cs.Count))
@@ -574,13 +574,13 @@ Partial Public Class FRM_HelicalWizard
         CSection.ParametrizationConcreteSection()
         CSection.Name = GeometryHelpers.ConfigTextTwo & ResultTextBox.Text
 
-        Pilez.Sections.Clear()
+        Pilez.Li.Clear()
         cs.Clear()
 
         cs.Add(CSection)
 
         Dim defindex As Integer = cs.Count - 1
-        Pilez.Sections.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
+        Pilez.Li.Add(New Lsection(Pilez.Lfree + Pilez.Lfix, defindex))
         Pilez.PileInstallMethod = 1
         If ChkIsCfa.Checked = True Then Pilez.PileInstallMethod = BinaryResources.GetInt(16)
         If ChkIsDd.Checked = True Then Pilez.PileInstallMethod = BinaryResources.GetInt(17)

@@ -1,7 +1,7 @@
 Partial Public Class FRM_HelicalWizard
     Inherits System.Windows.Forms.Form
 
-    Friend Sub WizardpileDrilledRCbelled(ByRef P As CodeTables.PileModel, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileDrilledRCbelled(ByRef P As MOD_Helical.Helical_Pile, ByRef Pileparts As List(Of Object))
 
         P.GeneralType = 0
 
@@ -20,9 +20,9 @@ Partial Public Class FRM_HelicalWizard
         R.ParametrizationConcreteSection()
         R.Name = GeometryHelpers.ConfigTextTwo & ResultTextBox.Text
 
-        P.Sections.Clear() : Pileparts.Clear() : Pileparts.Add(R)
+        P.Li.Clear() : Pileparts.Clear() : Pileparts.Add(R)
         Dim i As Integer = Pileparts.Count - 1
-        P.Sections.Add(New Lsection(P.Lfree + P.Lfix, i))
+        P.Li.Add(New Lsection(P.Lfree + P.Lfix, i))
 
         P.PileInstallMethod = 1
         If DetailsExtraBox.Text > 0.4 And DetailsInputBox.Text > 0.4 Then
@@ -32,7 +32,7 @@ Partial Public Class FRM_HelicalWizard
             P.BelledTbase = DetailsTextBox.Text
         End If
     End Sub
-    Friend Sub WizardpileMicroPile(ByRef P As CodeTables.PileModel, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileMicroPile(ByRef P As MOD_Helical.Helical_Pile, ByRef Pileparts As List(Of Object))
 
         P.GeneralType = 0
         P.UseBelledCaisson = False
@@ -45,7 +45,7 @@ Partial Public Class FRM_HelicalWizard
         Pileparts.Clear()
 
         'najpierw rura główna
-        P.Sections.Clear()
+        P.Li.Clear()
         Pileparts.Clear()
 
         'rura mocna stalowa
@@ -71,7 +71,7 @@ Partial Public Class FRM_HelicalWizard
         Rstiff.ParametrizationConcreteSection()
 
         Pileparts.Add(Rstiff)
-        P.Sections.Add(New Lsection(Lhelical, Pileparts.Count - 1))
+        P.Li.Add(New Lsection(Lhelical, Pileparts.Count - 1))
 
         Dim Rgrout As CircularConcreteSection
         Rgrout = New CircularConcreteSection("Tubular Grout")
@@ -86,11 +86,11 @@ Partial Public Class FRM_HelicalWizard
         ReducedSectionL.UpperBound = LceS
         ReducedSectionL.Increment = ReducedSectionL.UpperBound - ReducedSectionL.LowerBound
         ReducedSectionL.NonHelicalIndex = Pileparts.Count - 1
-        P.Sections.Add(ReducedSectionL)
+        P.Li.Add(ReducedSectionL)
 
         P.PileInstallMethod = 4
     End Sub
-    Friend Sub WizardpileCaissonH(ByRef P As CodeTables.PileModel, ByRef Dbase As String, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileCaissonH(ByRef P As MOD_Helical.Helical_Pile, ByRef Dbase As String, ByRef Pileparts As List(Of Object))
 
         P.GeneralType = 0
         P.UseBelledCaisson = False
@@ -103,7 +103,7 @@ Partial Public Class FRM_HelicalWizard
         Pileparts.Clear()
 
         'najpierw rura mocna na głowice
-        P.Sections.Clear()
+        P.Li.Clear()
         Pileparts.Clear()
 
         'rura mocna stalowa
@@ -136,7 +136,7 @@ Partial Public Class FRM_HelicalWizard
             Rstiff.ParametrizationConcreteSection()
 
             Pileparts.Add(Rstiff)
-            P.Sections.Add(New Lsection(Lhelical, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(Lhelical, Pileparts.Count - 1))
             Dim PoleProfil As BeamElement = New BeamElement("Flange")
             PoleProfil.WizardInput(0, 0, Profil, False)
             PoleProfil.ParametrizationConcreteSection()
@@ -144,7 +144,7 @@ Partial Public Class FRM_HelicalWizard
             Dim RedSecL As New Lsection(3, 0)
             RedSecL.LowerBound = Lhelical : RedSecL.UpperBound = LceS - Lciezny : RedSecL.Increment = RedSecL.UpperBound - RedSecL.LowerBound
             RedSecL.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(RedSecL)
+            P.Li.Add(RedSecL)
             Dim SteelPlate As BeamElement = New BeamElement("Reinforcement")
             SteelPlate.WizardInput(ResultTextBox.Text, CmbConcreteGrade.SelectedIndex, Profil, False)
             SteelPlate.ParametrizationConcreteSection()
@@ -152,7 +152,7 @@ Partial Public Class FRM_HelicalWizard
             Dim ReducedSectionL2 As New Lsection(3, 0)
             ReducedSectionL2.LowerBound = LceS - Lciezny : ReducedSectionL2.UpperBound = LceS : ReducedSectionL2.Increment = ReducedSectionL2.UpperBound - ReducedSectionL2.LowerBound
             ReducedSectionL2.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(ReducedSectionL2)
+            P.Li.Add(ReducedSectionL2)
 
         Else
             'Jeżeli uchwyt stalowy jest dłuższy niz rura główna
@@ -174,7 +174,7 @@ Partial Public Class FRM_HelicalWizard
             Rstiff.ParametrizationConcreteSection()
 
             Pileparts.Add(Rstiff)
-            P.Sections.Add(New Lsection(Lhelical, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(Lhelical, Pileparts.Count - 1))
 
 
             Dim ProfilFirst As BeamElement = New BeamElement(GeometryHelpers.ConfigTextTwo & ResultTextBox.Text & " + RC D=" & Profil.Section)
@@ -188,12 +188,12 @@ Partial Public Class FRM_HelicalWizard
             Dim ReducedSectionLL As New Lsection(3, 0)
             ReducedSectionLL.LowerBound = Lhelical : ReducedSectionLL.UpperBound = LceS : ReducedSectionLL.Increment = ReducedSectionLL.UpperBound - ReducedSectionLL.LowerBound
             ReducedSectionLL.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(ReducedSectionLL)
+            P.Li.Add(ReducedSectionLL)
         End If
         P.PileInstallMethod = 3
     End Sub
 
-    Friend Sub WizardpileCaissonRC(ByRef P As CodeTables.PileModel, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileCaissonRC(ByRef P As MOD_Helical.Helical_Pile, ByRef Pileparts As List(Of Object))
 
         P.GeneralType = 0
         P.UseBelledCaisson = False
@@ -205,7 +205,7 @@ Partial Public Class FRM_HelicalWizard
         Pileparts.Clear()
 
         'najpierw rura mocna na głowice
-        P.Sections.Clear()
+        P.Li.Clear()
         Pileparts.Clear()
 
         'rura stalowa
@@ -232,7 +232,7 @@ Partial Public Class FRM_HelicalWizard
             Rstiff.ParametrizationConcreteSection()
 
             Pileparts.Add(Rstiff)
-            P.Sections.Add(New Lsection(Lhelical, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(Lhelical, Pileparts.Count - 1))
 
             Dim Rstiffreduced As CircularConcreteSection
             Rstiffreduced = New CircularConcreteSection("RC Caisson Head")
@@ -245,7 +245,7 @@ Partial Public Class FRM_HelicalWizard
             Dim ReducedSectionL2 As New Lsection(3, 0)
             ReducedSectionL2.LowerBound = Lhelical : ReducedSectionL2.UpperBound = LceS - Lciezny : ReducedSectionL2.Increment = ReducedSectionL2.UpperBound - ReducedSectionL2.LowerBound
             ReducedSectionL2.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(ReducedSectionL2)
+            P.Li.Add(ReducedSectionL2)
             Dim Rgrout As CircularConcreteSection
             Rgrout = New CircularConcreteSection("RC Caisson Tip")
 
@@ -257,7 +257,7 @@ Partial Public Class FRM_HelicalWizard
             Dim ReducedSectionL As New Lsection(3, 0)
             ReducedSectionL.LowerBound = LceS - Lciezny : ReducedSectionL.UpperBound = LceS : ReducedSectionL.Increment = ReducedSectionL.UpperBound - ReducedSectionL.LowerBound
             ReducedSectionL.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(ReducedSectionL)
+            P.Li.Add(ReducedSectionL)
         Else
             'Jeżeli uchwyt stalowy jest dłuższy niz rura główna
             Dim Rstiff As CircularConcreteSection
@@ -269,7 +269,7 @@ Partial Public Class FRM_HelicalWizard
             Rstiff.ParametrizationConcreteSection()
 
             Pileparts.Add(Rstiff)
-            P.Sections.Add(New Lsection(Lhelical, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(Lhelical, Pileparts.Count - 1))
 
             Dim ProfilFirst As CircularConcreteSection
             ProfilFirst = New CircularConcreteSection("RC Caisson Head")
@@ -283,13 +283,13 @@ Partial Public Class FRM_HelicalWizard
             Dim ReducedSectionLL As New Lsection(3, 0)
             ReducedSectionLL.LowerBound = Lhelical : ReducedSectionLL.UpperBound = LceS : ReducedSectionLL.Increment = ReducedSectionLL.UpperBound - ReducedSectionLL.LowerBound
             ReducedSectionLL.NonHelicalIndex = Pileparts.Count - 1
-            P.Sections.Add(ReducedSectionLL)
+            P.Li.Add(ReducedSectionLL)
 
         End If
         P.PileInstallMethod = 3
     End Sub
 
-    Friend Sub WizardpileTapered(ByRef P As CodeTables.PileModel, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileTapered(ByRef P As MOD_Helical.Helical_Pile, ByRef Pileparts As List(Of Object))
         P.GeneralType = 0
         P.UseBelledCaisson = False
 
@@ -305,7 +305,7 @@ Partial Public Class FRM_HelicalWizard
 
         Main.ParametrizationConcreteSection()
 
-        P.Sections.Clear() : Pileparts.Clear()
+        P.Li.Clear() : Pileparts.Clear()
 
 
         Dim MaxConcIndex As Integer = CmbConcreteGrade.SelectedIndex
@@ -326,24 +326,24 @@ Partial Public Class FRM_HelicalWizard
             Tapered.ParametrizationConcreteSection()
 
             Pileparts.Add(Main)
-            P.Sections.Add(New Lsection(P.Lfree + P.Lfix - InputTextBox2.Text, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(P.Lfree + P.Lfix - InputTextBox2.Text, Pileparts.Count - 1))
 
             Pileparts.Add(Tapered)
-            P.Sections.Add(New Lsection(InputTextBox2.Text, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(InputTextBox2.Text, Pileparts.Count - 1))
 
-            P.Sections(1).LowerBound = P.Sections(0).UpperBound
-            P.Sections(1).UpperBound = P.Sections(1).LowerBound + P.Sections(1).Increment
+            P.Li(1).LowerBound = P.Li(0).UpperBound
+            P.Li(1).UpperBound = P.Li(1).LowerBound + P.Li(1).Increment
 
-            P.Sections(1).IsTampered = True
-            P.Sections(1).NonHelicalIndex = Pileparts.Count - 1
+            P.Li(1).IsTampered = True
+            P.Li(1).NonHelicalIndex = Pileparts.Count - 1
         Else
             Pileparts.Add(Main)
-            P.Sections.Add(New Lsection(P.Lfree + P.Lfix, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(P.Lfree + P.Lfix, Pileparts.Count - 1))
         End If
         P.PileInstallMethod = 2
     End Sub
 
-    Friend Sub WizardpileTimber(ByRef P As CodeTables.PileModel, ByRef Pileparts As List(Of Object))
+    Friend Sub WizardpileTimber(ByRef P As MOD_Helical.Helical_Pile, ByRef Pileparts As List(Of Object))
         P.GeneralType = 0
         P.UseBelledCaisson = False
 
@@ -351,7 +351,7 @@ Partial Public Class FRM_HelicalWizard
         Main.Diameter = DetailTextBox.Text
         Main.TimberId = CmbTimberGrade.SelectedIndex
         Main.ParametrizationConcreteSection()
-        P.Sections.Clear() : Pileparts.Clear()
+        P.Li.Clear() : Pileparts.Clear()
         If InputTextBox2.Text > 0.4 And InputTextBox2.Text < P.Lfree + P.Lfix Then
             Dim Tapered As New CircularSection("Tapered Timber Pile")
 
@@ -360,18 +360,18 @@ Partial Public Class FRM_HelicalWizard
 
             Tapered.ParametrizationConcreteSection()
             Pileparts.Add(Main)
-            P.Sections.Add(New Lsection(P.Lfree + P.Lfix - InputTextBox2.Text, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(P.Lfree + P.Lfix - InputTextBox2.Text, Pileparts.Count - 1))
 
             Pileparts.Add(Tapered)
-            P.Sections.Add(New Lsection(InputTextBox2.Text, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(InputTextBox2.Text, Pileparts.Count - 1))
 
-            P.Sections(1).LowerBound = P.Sections(0).UpperBound
-            P.Sections(1).UpperBound = P.Sections(1).LowerBound + P.Sections(1).Increment
+            P.Li(1).LowerBound = P.Li(0).UpperBound
+            P.Li(1).UpperBound = P.Li(1).LowerBound + P.Li(1).Increment
 
-            P.Sections(1).IsTampered = True
+            P.Li(1).IsTampered = True
         Else
             Pileparts.Add(Main)
-            P.Sections.Add(New Lsection(P.Lfree + P.Lfix, Pileparts.Count - 1))
+            P.Li.Add(New Lsection(P.Lfree + P.Lfix, Pileparts.Count - 1))
         End If
         P.PileInstallMethod = 2
     End Sub

@@ -114,13 +114,13 @@ Public Class FRM_LoadTest
 
         Try
             With a.Curve
-                For i1 = 0 To .Pressure.GetUpperBound(0)
+                For i1 = 0 To .P.GetUpperBound(0)
                     RowCount = GridPoints.Rows.Count - 1
                     If KeepRows = False Or i1 > RowCount Then
                         GridPoints.Rows.Add()
                     End If
-                    GridPoints(0, i1).Value = .Pressure(i1)
-                    GridPoints(1, i1).Value = .Displacement(i1)
+                    GridPoints(0, i1).Value = .P(i1)
+                    GridPoints(1, i1).Value = .y(i1)
                 Next
             End With
 
@@ -152,8 +152,8 @@ Public Class FRM_LoadTest
 
         If u > 0 Then
             BL(u - 1).CopyTo(BL(u))
-            ReDim Preserve BL(u).Curve.Pressure(0)
-            ReDim Preserve BL(u).Curve.Displacement(0)
+            ReDim Preserve BL(u).Curve.P(0)
+            ReDim Preserve BL(u).Curve.y(0)
         End If
         BL(u).Name = "new_" + CStr(u + 1)
         ListLoadTests.Items.Add(BL(u).Name)
@@ -189,7 +189,7 @@ Public Class FRM_LoadTest
         Dim RowCount = GridPoints.Rows.Count
         IsDeletingRow = True
         Try
-            If RowCount > 1 And i < 0 = False And BL(j).Curve.Pressure.GetUpperBound(0) > 1 Then
+            If RowCount > 1 And i < 0 = False And BL(j).Curve.P.GetUpperBound(0) > 1 Then
                 BL(j).DeletePoint(i)
                 GridPoints.Rows.RemoveAt(i)
             Else
@@ -212,7 +212,7 @@ Public Class FRM_LoadTest
         Dim E As Double
         Dim P As Double
         i = Math.Max(0, i)
-        i = Math.Min(i, BL(N).Curve.Pressure.GetUpperBound(0))
+        i = Math.Min(i, BL(N).Curve.P.GetUpperBound(0))
         If i = 0 Then
             P = GridPoints(0, 0).Value
             If E = P Then Exit Sub
@@ -224,8 +224,8 @@ Public Class FRM_LoadTest
                 BL(j).InsertPoint(i, E, P)
             Else
                 i = i + 1
-                ReDim Preserve BL(j).Curve.Pressure(i)
-                ReDim Preserve BL(j).Curve.Displacement(i)
+                ReDim Preserve BL(j).Curve.P(i)
+                ReDim Preserve BL(j).Curve.y(i)
             End If
         End If
         If i = 0 Then Exit Sub
@@ -260,19 +260,19 @@ Public Class FRM_LoadTest
             Select Case j
                 Case 0
                     Dim Val As Double = CType(CellVal, Double)
-                    BL(BoringIndex).Curve.Pressure(i) = CType(CellVal, Double)
+                    BL(BoringIndex).Curve.P(i) = CType(CellVal, Double)
                     UpdateSPTgrid(BL(BoringIndex))
                 Case 1
-                    BL(BoringIndex).Curve.Displacement(i) = CType(CellVal, Double)
+                    BL(BoringIndex).Curve.y(i) = CType(CellVal, Double)
             End Select
         Catch ex As Exception
             'the input data width wrong format. get old value
             Try
                 Select Case j
                     Case 0
-                        CellVal = BL(BoringIndex).Curve.Pressure(i)
+                        CellVal = BL(BoringIndex).Curve.P(i)
                     Case 1
-                        CellVal = BL(BoringIndex).Curve.Displacement(i)
+                        CellVal = BL(BoringIndex).Curve.y(i)
                 End Select
                 GridPoints(j, i).Value = CellVal
 
@@ -293,16 +293,16 @@ Public Class FRM_LoadTest
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then NewValPp = 85
 
         Try
-            ReDim Preserve BL(bj).Curve.Pressure(RowCount)
-            ReDim Preserve BL(bj).Curve.Displacement(RowCount)
+            ReDim Preserve BL(bj).Curve.P(RowCount)
+            ReDim Preserve BL(bj).Curve.y(RowCount)
             SuspendDataEntry = True
             Try
                 i = RowCount
-                BL(bj).Curve.Pressure(i) = BL(bj).Curve.Pressure(i - 1)
-                BL(bj).Curve.Displacement(i) = BL(bj).Curve.Displacement(i - 1)
+                BL(bj).Curve.P(i) = BL(bj).Curve.P(i - 1)
+                BL(bj).Curve.y(i) = BL(bj).Curve.y(i - 1)
 
-                GridPoints(0, i).Value = BL(bj).Curve.Pressure(i) + NewValPp
-                GridPoints(1, i).Value = BL(bj).Curve.Displacement(i)
+                GridPoints(0, i).Value = BL(bj).Curve.P(i) + NewValPp
+                GridPoints(1, i).Value = BL(bj).Curve.y(i)
             Catch ex As Exception
 
             End Try
@@ -341,12 +341,12 @@ Public Class FRM_LoadTest
             If b.Rows(i2).IsNewRow = True Then
                 i2 = i2 - 1
             End If
-            ReDim Preserve a.Curve.Pressure(i2)
-            ReDim Preserve a.Curve.Displacement(i2)
+            ReDim Preserve a.Curve.P(i2)
+            ReDim Preserve a.Curve.y(i2)
             Dim n As Integer = i2 - 1
             For i = 0 To n
-                a.Curve.Pressure(i) = b.Item(0, i).Value
-                a.Curve.Displacement(i) = b.Item(1, i).Value
+                a.Curve.P(i) = b.Item(0, i).Value
+                a.Curve.y(i) = b.Item(1, i).Value
             Next
 
         Catch ex As Exception
@@ -427,8 +427,8 @@ Public Class FRM_LoadTest
             FileClose(35)
         End Try
         If loads.Count = 0 Then Exit Sub
-        BL(ListLoadTests.SelectedIndex).Curve.Pressure = loads.ToArray
-        BL(ListLoadTests.SelectedIndex).Curve.Displacement = displacements.ToArray
+        BL(ListLoadTests.SelectedIndex).Curve.P = loads.ToArray
+        BL(ListLoadTests.SelectedIndex).Curve.y = displacements.ToArray
         UpdateSPTgrid(BL(ListLoadTests.SelectedIndex))
     End Sub
     Private Sub ExamineDSforLST(ByRef a() As SummaryTableBuilder.DesignSection, ByRef b() As Integer)
@@ -458,8 +458,8 @@ Public Class FRM_LoadTest
     End Sub
     Private Sub BTN_DeleteAll_Click(a As Object, b As EventArgs) Handles BtnDeleteAll.Click
         Dim ii As Integer = ListLoadTests.SelectedIndex
-        BL(ii).Curve.Pressure = Nothing
-        BL(ii).Curve.Displacement = Nothing
+        BL(ii).Curve.P = Nothing
+        BL(ii).Curve.y = Nothing
         GridPoints.Rows.Clear()
     End Sub
 
@@ -531,15 +531,15 @@ Public Class FRM_LoadTest
 
             Dim GBL As LoadTestModule.LoadTestData = BL(BoringIndex)
             Dim maxNewRow As Integer = startRow + lines.Length
-            If GBL.Curve.Pressure Is Nothing Then
+            If GBL.Curve.P Is Nothing Then
 
-                ReDim GBL.Curve.Pressure(maxNewRow - 1)
-                ReDim GBL.Curve.Displacement(maxNewRow - 1)
+                ReDim GBL.Curve.P(maxNewRow - 1)
+                ReDim GBL.Curve.y(maxNewRow - 1)
             Else
-                Dim currentUpperBound As Integer = GBL.Curve.Pressure.GetUpperBound(0) + 1
+                Dim currentUpperBound As Integer = GBL.Curve.P.GetUpperBound(0) + 1
                 If maxNewRow > currentUpperBound Then
-                    ReDim Preserve GBL.Curve.Pressure(maxNewRow - 1)
-                    ReDim Preserve GBL.Curve.Displacement(maxNewRow - 1)
+                    ReDim Preserve GBL.Curve.P(maxNewRow - 1)
+                    ReDim Preserve GBL.Curve.y(maxNewRow - 1)
                 End If
             End If
 
@@ -551,11 +551,11 @@ Public Class FRM_LoadTest
                 End While
                 If fields.Length > 0 AndAlso IsNumeric(fields(0).Trim()) Then
                     Dim val As Double = CDbl(fields(0).Trim())
-                    GBL.Curve.Pressure(ir) = val
+                    GBL.Curve.P(ir) = val
                 End If
                 If fields.Length > 1 AndAlso IsNumeric(fields(1).Trim()) Then
                     Dim val As Double = CDbl(fields(1).Trim())
-                    GBL.Curve.Displacement(ir) = val
+                    GBL.Curve.y(ir) = val
                 End If
             Next
 

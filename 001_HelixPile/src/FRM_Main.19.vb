@@ -72,7 +72,7 @@ Partial Public Class FRM_Main
 
             DFRC = Math.Max(DFRC, 8)
             DFRC = Math.Min(DFRC, 88)
-            If DFRC = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DfrCurrent Then
+            If DFRC = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRC Then
                 Exit Sub
             End If
             Dim StartStageIndex As Integer = n
@@ -83,7 +83,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DfrCurrent = DFRC
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DFRC = DFRC
                 Next
             Catch ex As Exception
 
@@ -91,7 +91,7 @@ Partial Public Class FRM_Main
             DfrcBox.Text = DFRC
         Catch ex As Exception
             Try
-                DfrcBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DfrCurrent
+                DfrcBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRC
             Catch ex2 As Exception
                 DfrcBox.Text = 321 'would be an error!
             End Try
@@ -118,7 +118,7 @@ Partial Public Class FRM_Main
 
             DFRP = Math.Max(DFRP, 8)
             DFRP = Math.Min(DFRP, 88)
-            If DFRP = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DfrPrimary Then Exit Sub
+            If DFRP = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRP Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -127,7 +127,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DfrPrimary = DFRP
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DFRP = DFRP
                 Next
             Catch ex As Exception
 
@@ -135,7 +135,7 @@ Partial Public Class FRM_Main
             DfrpBox.Text = DFRP
         Catch ex As Exception
             Try
-                DfrpBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DfrPrimary
+                DfrpBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRP
             Catch ex2 As Exception
                 DfrpBox.Text = 54
             End Try
@@ -262,7 +262,7 @@ Partial Public Class FRM_Main
 
             Cmult = Math.Max(Cmult, 8)
             Cmult = Math.Min(Cmult, 88)
-            If Cmult = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.Adhesion.Cmult Then Exit Sub
+            If Cmult = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MyTB.Cmult Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -271,7 +271,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.Adhesion.Cmult = Cmult
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.MyTB.Cmult = Cmult
                 Next
             Catch ex As Exception
 
@@ -279,7 +279,7 @@ Partial Public Class FRM_Main
             CdensTextBox.Text = Cmult
         Catch ex As Exception
             Try
-                CdensTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.Adhesion.Cmult
+                CdensTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MyTB.Cmult
             Catch ex2 As Exception
                 CdensTextBox.Text = 54
             End Try
@@ -305,7 +305,7 @@ Partial Public Class FRM_Main
 
             ShaftDisturbFactor = Math.Max(ShaftDisturbFactor, 8)
             ShaftDisturbFactor = Math.Min(ShaftDisturbFactor, 9)
-            If ShaftDisturbFactor = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ReferenceLoad Then Exit Sub
+            If ShaftDisturbFactor = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ShaftDistrurbanceFactor Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -314,7 +314,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.ReferenceLoad = ShaftDisturbFactor
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.ShaftDistrurbanceFactor = ShaftDisturbFactor
                 Next
             Catch ex As Exception
 
@@ -322,7 +322,7 @@ Partial Public Class FRM_Main
             ShaftDisturbCTextBox.Text = ShaftDisturbFactor
         Catch ex As Exception
             Try
-                ShaftDisturbCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ReferenceLoad
+                ShaftDisturbCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ShaftDistrurbanceFactor
             Catch ex2 As Exception
                 ShaftDisturbCTextBox.Text = 54
             End Try
@@ -361,7 +361,7 @@ Partial Public Class FRM_Main
                     For i = StartStageIndex To n2
                         CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.BearingCapacityFormulation = 22
                         CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.Shaft_Friction_Method = 20
-                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.Adhesion.Adhesion_Mode = 25
+                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.MyTB.Adhesion_Mode = 25
                     Next
                 End If
             End If

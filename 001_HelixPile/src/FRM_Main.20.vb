@@ -147,7 +147,7 @@ Partial Public Class FRM_Main
 
                 Dim index2 = Me.AdhesionModeBox.SelectedIndex
 
-                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.Adhesion.Adhesion_Mode <> index2 Then
+                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.MyTB.Adhesion_Mode <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
                     If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
@@ -155,7 +155,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.Adhesion.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.MyTB.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
                     Next
                     Dim kl = CStr(Me.AdhesionModeBox.Items(index2))
                     Me.AdhesionModeBox.SelectedItem = kl

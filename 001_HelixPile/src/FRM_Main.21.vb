@@ -156,7 +156,7 @@ Partial Public Class FRM_Main
 
         FileUtilities.DefaultLog.StartFile()
         BATCH.PerformLateralAnalysisOneStageBasic(curvetype, _
-                                                    CountryLookup.Project3D.DesignSections(cct).Stages(curvetype).GeneralInfo.Multipliers.AnalysisType, _
+                                                    CountryLookup.Project3D.DesignSections(cct).Stages(curvetype).GeneralInfo.LateralAssume.AnalysisType, _
                                                     CountryLookup.Project3D.DesignSections(cct), _
                                                     BinaryResources.GetDouble(9), _
                                                     -1, _
@@ -190,7 +190,7 @@ Partial Public Class FRM_Main
                 x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.Multipliers.HeadIsFixedForRotation
+                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralAssume.HeadIsFixedForRotation
 
                 value_selected = Me.FixityComboBox.SelectedIndex
                 If value_selected = 1 Then myvalue = True
@@ -204,7 +204,7 @@ Partial Public Class FRM_Main
                     End If
 
                     For i03 = i01 To i02
-                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Multipliers.HeadIsFixedForRotation = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralAssume.HeadIsFixedForRotation = myvalue
                     Next
                     myvaluetext = Me.FixityComboBox.Items(value_selected)
                     Me.LateralNoCyclesTextBox.Visible = myvalue
@@ -230,7 +230,7 @@ Partial Public Class FRM_Main
                 x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.Multipliers.MomentDirectionXX
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralAssume.MomentDirectionXX
 
                 myvalue = Me.MomentXXComboBox.SelectedIndex - 1
 
@@ -244,7 +244,7 @@ Partial Public Class FRM_Main
                     End If
 
                     For i03 = i01 To i02
-                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Multipliers.MomentDirectionXX = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralAssume.MomentDirectionXX = myvalue
                     Next
                     value_selected = Me.MomentXXComboBox.SelectedIndex
                     myvaluetext = Me.MomentXXComboBox.Items(value_selected)
@@ -270,7 +270,7 @@ Partial Public Class FRM_Main
                 x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.Multipliers.MomentDirectionYY
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralAssume.MomentDirectionYY
 
                 myvalue = Me.MomentYYComboBox.SelectedIndex - 1
 
@@ -284,7 +284,7 @@ Partial Public Class FRM_Main
                     End If
 
                     For i03 = i01 To i02
-                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Multipliers.MomentDirectionYY = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralAssume.MomentDirectionYY = myvalue
                     Next
                     value_selected = Me.MomentYYComboBox.SelectedIndex
                     myvaluetext = Me.MomentYYComboBox.Items(value_selected)
@@ -311,7 +311,7 @@ Partial Public Class FRM_Main
                 x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.Multipliers.IsCyclicLoading
+                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralAssume.IsCyclicLoading
 
                 value_selected = Me.LateralLoadTypeComboBox.SelectedIndex
                 If value_selected = 1 Then myvalue = True
@@ -325,7 +325,7 @@ Partial Public Class FRM_Main
                     End If
 
                     For i03 = i01 To i02
-                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Multipliers.IsCyclicLoading = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralAssume.IsCyclicLoading = myvalue
                     Next
                     myvaluetext = Me.LateralLoadTypeComboBox.Items(value_selected)
                     Me.LateralLoadTypeComboBox.Text = myvaluetext
@@ -357,7 +357,7 @@ Partial Public Class FRM_Main
                 ccurvetype = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
 
-                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Multipliers.NoCycles
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.LateralAssume.NoCycles
                 Ymax = CInt(Me.LateralNoCyclesTextBox.Text)
 
                 If Not currentvalue = Ymax Then
@@ -370,7 +370,7 @@ Partial Public Class FRM_Main
                     End If
 
                     For i03 = i01 To i02
-                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Multipliers.NoCycles = Ymax
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralAssume.NoCycles = Ymax
                     Next
 
                     SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)

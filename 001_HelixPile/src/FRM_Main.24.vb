@@ -62,9 +62,9 @@ Partial Public Class FRM_Main
         Try
             ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.PileRiskRating.RiskMethod
+            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.RiskSettings.RiskMethod
             Dim new_val = Math.Max(RiskMethodComboBox.SelectedIndex, 0)
-            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.PileRiskRating.RiskMethod Then Exit Sub
+            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.RiskSettings.RiskMethod Then Exit Sub
             Dim i As Integer = stage
             Dim j As Integer = i
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ds)) Then
@@ -73,7 +73,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For s = i To j
-                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.PileRiskRating.RiskMethod = new_val
+                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.RiskSettings.RiskMethod = new_val
                 Next
             Catch ex As Exception
             End Try
@@ -127,7 +127,7 @@ Partial Public Class FRM_Main
         Invalidate()
     End Sub
     Private Sub UpdateEXPbutton(ByRef exposureClass As Integer)
-        MenuSplitButton.Text = "Exposure Classification: " & PileAnalysisModule3.PileAnalysisSettings.ReturnExposureClassDescribe(exposureClass)
+        MenuSplitButton.Text = "Exposure Classification: " & MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.ReturnExposureClassDescribe(exposureClass)
         Select Case exposureClass
             Case 0 : ExposureNonToggle1.Pressed = True
             Case 1 : ExposureNonToggle2.Pressed = True

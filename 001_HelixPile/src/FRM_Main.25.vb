@@ -48,44 +48,44 @@ Partial Public Class FRM_Main
             End If
         End If
     End Sub
-    Friend Sub copypileStressComponents(ByRef a() As PileResult, ByRef b() As PileResult)
+    Friend Sub copypileStressComponents(ByRef a() As MOD_HelicalPileResults.PYpileResult, ByRef b() As MOD_HelicalPileResults.PYpileResult)
         For i As Integer = 0 To a.GetUpperBound(0)
             a(i).MTOP_XX = b(i).MTOP_XX
-            a(i).MomentBottom = b(i).MomentBottom
-            a(i).ShearTop = b(i).ShearTop
-            a(i).ShearBottom = b(i).ShearBottom
-            a(i).MomentYYTop = b(i).MomentYYTop
-            a(i).MomentYYBottom = b(i).MomentYYBottom
-            a(i).ShearYYTop = b(i).ShearYYTop
-            a(i).ShearYYBottom = b(i).ShearYYBottom
-            a(i).Result1 = b(i).Result1
-            a(i).Result2 = b(i).Result2
-            a(i).Result3 = b(i).Result3
-            a(i).Result4 = b(i).Result4
-            a(i).Result5 = b(i).Result5
-            a(i).Result6 = b(i).Result6
-            a(i).Result7 = b(i).Result7
-            a(i).Result8 = b(i).Result8
-            a(i).MomentCombTop = b(i).MomentCombTop
-            a(i).MomentCombBottom = b(i).MomentCombBottom
-            a(i).ShearCombTop = b(i).ShearCombTop
-            a(i).ShearCombBottom = b(i).ShearCombBottom
+            a(i).MBOT_XX = b(i).MBOT_XX
+            a(i).VTOP_XX = b(i).VTOP_XX
+            a(i).VBOT_XX = b(i).VBOT_XX
+            a(i).MTOP_YY = b(i).MTOP_YY
+            a(i).MBOT_YY = b(i).MBOT_YY
+            a(i).VTOP_YY = b(i).VTOP_YY
+            a(i).VBOT_YY = b(i).VBOT_YY
+            a(i).MTOP_XX_global = b(i).MTOP_XX_global
+            a(i).MBOT_XX_global = b(i).MBOT_XX_global
+            a(i).VTOP_XX_global = b(i).VTOP_XX_global
+            a(i).VBOT_XX_global = b(i).VBOT_XX_global
+            a(i).MTOP_YY_global = b(i).MTOP_YY_global
+            a(i).MBOT_YY_global = b(i).MBOT_YY_global
+            a(i).VTOP_YY_global = b(i).VTOP_YY_global
+            a(i).VBOT_YY_global = b(i).VBOT_YY_global
+            a(i).MTOP_COMB = b(i).MTOP_COMB
+            a(i).MBOT_COMB = b(i).MBOT_COMB
+            a(i).VTOP_COMB = b(i).VTOP_COMB
+            a(i).VBOT_COMB = b(i).VBOT_COMB
             a(i).DX = b(i).DX
             a(i).DY = b(i).DY
             a(i).DZ = b(i).DZ
-            a(i).ResultantS = b(i).ResultantS
-            a(i).Deflection = b(i).Deflection
-            a(i).DeflectionY = b(i).DeflectionY
-            a(i).Result9 = b(i).Result9
-            a(i).SoilReactionX = b(i).SoilReactionX
-            a(i).SoilReactionY = b(i).SoilReactionY
-            a(i).Result10 = b(i).Result10
-            a(i).Result11 = b(i).Result11
-            a(i).SoilReactionComb = b(i).SoilReactionComb
-            a(i).SoilForce = b(i).SoilForce
-            a(i).af = b(i).af
+            a(i).DxMax = b(i).DxMax
+            a(i).RX = b(i).RX
+            a(i).RY = b(i).RY
+            a(i).RZ = b(i).RZ
+            a(i).HReaction_XX = b(i).HReaction_XX
+            a(i).HReaction_YY = b(i).HReaction_YY
+            a(i).HReaction_XX_global = b(i).HReaction_XX_global
+            a(i).HReaction_YY_global = b(i).HReaction_YY_global
+            a(i).HReaction_COMB = b(i).HReaction_COMB
+            a(i).FReaction_XX = b(i).FReaction_XX
+            a(i).FReaction_YY = b(i).FReaction_YY
             a(i).Paxial = b(i).Paxial
-            a(i).AxialLoad = b(i).AxialLoad
+            a(i).PaxialBot = b(i).PaxialBot
         Next
     End Sub
     Sub updateDynamicPropertieS()

@@ -6,7 +6,7 @@ Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
 #Region "Updates"
-    Private Sub UpdateHelicalPileAnalysisSettings(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub UpdateHelicalPileAnalysisSettings(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         BearingMethodBox.SelectedIndex = settings.BearingCapEquation
 
         BearingFormulaBox.SelectedIndex = settings.BearingCapacityFormulation
@@ -16,22 +16,22 @@ Partial Public Class FRM_Main
 
         IncludeShaftFrictionBox.Checked = settings.IncludeShaftFriction
 
-        DfrpBox.Text = settings.DfrPrimary
-        DfrcBox.Text = settings.DfrCurrent
+        DfrpBox.Text = settings.DFRP
+        DfrcBox.Text = settings.DFRC
         AdditionalMultCheckBox.Checked = settings.Use_AdditionalMultipliersOnShaft
         AdditionalMultipliersPanel.Visible = settings.Use_AdditionalMultipliersOnShaft
 
         MultCTextBox.Text = settings.MULT_Shaft_Cohesion
         MultFrTextBox.Text = settings.MULT_Shaft_Friction
 
-        CdensTextBox.Text = settings.Adhesion.Cmult
+        CdensTextBox.Text = settings.MyTB.Cmult
         ShaftDisturbBox.Checked = settings.UseShaftDisturbanceFactor
-        ShaftDisturbCTextBox.Text = settings.ReferenceLoad
+        ShaftDisturbCTextBox.Text = settings.ShaftDistrurbanceFactor
 
         'update approaches----
-        AdhesionModeBox.SelectedIndex = settings.Adhesion.Adhesion_Mode
+        AdhesionModeBox.SelectedIndex = settings.MyTB.Adhesion_Mode
         Dim ShowSoilAdhesionInput As Boolean
-        Select Case settings.Adhesion.Adhesion_Mode
+        Select Case settings.MyTB.Adhesion_Mode
             Case eAdhesion.Traditional
                 ShowSoilAdhesionInput = True
             Case eAdhesion.AlpahWertman, eAdhesion.SPT_Aoki
@@ -59,30 +59,30 @@ Partial Public Class FRM_Main
         AxialLoadUnitLabel.Text = CountryLookup.GeneralInfo.d
 
         ''-----------Head selection
-        If settings.Multipliers.HeadIsFixedForRotation Then
+        If settings.LateralAssume.HeadIsFixedForRotation Then
             FixityComboBox.SelectedIndex = 1
         Else
             FixityComboBox.SelectedIndex = 0
         End If
 
         '------consider moment
-        MomentXXComboBox.SelectedIndex = settings.Multipliers.MomentDirectionXX + 1
-        MomentYYComboBox.SelectedIndex = settings.Multipliers.MomentDirectionYY + 1
+        MomentXXComboBox.SelectedIndex = settings.LateralAssume.MomentDirectionXX + 1
+        MomentYYComboBox.SelectedIndex = settings.LateralAssume.MomentDirectionYY + 1
 
         '------head loading
-        If settings.Multipliers.AnalysisType = AnalysisTypes.HeadLoading Then
+        If settings.LateralAssume.AnalysisType = AnalysisTypes.HeadLoading Then
             LatDefinedToggle.Pressed = True
             LatAnalysisTypeButton.Text = LatDefinedToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatDefinedToggle.DefaultLargeImage
             LatAnalysisTypeButton.DefaultSmallImage = LatDefinedToggle.DefaultSmallImage
             VideoRibbonGroup.Enabled = False
-        ElseIf settings.Multipliers.AnalysisType = AnalysisTypes.HeadDesignLoad Then
+        ElseIf settings.LateralAssume.AnalysisType = AnalysisTypes.HeadDesignLoad Then
             LatPushoverToggle.Pressed = True
             LatAnalysisTypeButton.Text = LatPushoverToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatPushoverToggle.DefaultLargeImage
             LatAnalysisTypeButton.DefaultSmallImage = LatPushoverToggle.DefaultSmallImage
             VideoRibbonGroup.Enabled = False
-        ElseIf settings.Multipliers.AnalysisType = AnalysisTypes.Combined Then
+        ElseIf settings.LateralAssume.AnalysisType = AnalysisTypes.Combined Then
             LatDynamicToggle.Pressed = True
             LatAnalysisTypeButton.Text = LatDynamicToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatDynamicToggle.DefaultLargeImage
@@ -95,13 +95,13 @@ Partial Public Class FRM_Main
 
         End If
 
-        If settings.Multipliers.IsCyclicLoading Then
+        If settings.LateralAssume.IsCyclicLoading Then
             LateralLoadTypeComboBox.SelectedIndex = 1
         Else
             LateralLoadTypeComboBox.SelectedIndex = 0
         End If
-        LateralNoCyclesTextBox.Visible = settings.Multipliers.IsCyclicLoading
-        LateralNoCyclesTextBox.Text = settings.Multipliers.NoCycles
+        LateralNoCyclesTextBox.Visible = settings.LateralAssume.IsCyclicLoading
+        LateralNoCyclesTextBox.Text = settings.LateralAssume.NoCycles
 
         Try
             PileStrMethodBox.SelectedIndex = Math.Max(settings.PileSTRcode + 1, 0)
@@ -125,7 +125,7 @@ Partial Public Class FRM_Main
 
         TipMethodComboBox.SelectedIndex = settings.CPT_TipMethod
 
-        UpdateForRiskSettings(settings.PileRiskRating)
+        UpdateForRiskSettings(settings.RiskSettings)
 
         UpdateEXPbutton(settings.ExposureClassification)
 

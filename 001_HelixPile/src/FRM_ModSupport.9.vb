@@ -166,13 +166,13 @@ Partial Public Class FRM_ModSupport
 
                 spacing = STextBox.Text
                 'get angle at support
-                support.Footing.Element.Pile.CoordX = support.BaseOffset
-                support.Footing.Element.Pile.CoordZ = support.Elevation
+                support.Footing.Element.Pile.X = support.BaseOffset
+                support.Footing.Element.Pile.Z = support.Elevation
                 support.Angle = angle
                 support.Footing.Element.Pile.Angle = support.Angle
                 'get length at support
 
-                support.Footing.Element.Pile.Sections(0).Lf = support.Lfix + support.Lfree
+                support.Footing.Element.Pile.Li(0).Lf = support.Lfix + support.Lfree
                 support.Footing.Element.Pile.Lfree = lFree
                 support.Footing.Element.Pile.Lfix = lFix
                 support.Footing.Element.Pile.Index = support.Index

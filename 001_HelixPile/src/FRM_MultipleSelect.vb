@@ -305,7 +305,7 @@ Public Class FRM_MultipleSelect
             End If
             '
             If RadioSupports.Checked Then
-                Dim NewSupport As New CodeTables.PileModel
+                Dim NewSupport As New MOD_Helical.Helical_Pile
                 ' 
                 NewSupport.Erase_HelicalSupport(HelicalSupports(i), CountryLookup.DesignSections(nSection).Anchors3, CountryLookup.DesignSections(nSection), True)
                 mStages = CountryLookup.DesignSections(nSection).Stages()

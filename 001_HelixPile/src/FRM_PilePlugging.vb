@@ -69,7 +69,7 @@ Public Class FRM_PilePlugging
 
 #Region "FORM"
 
-    Private Sub updateFRM(ByRef stage As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub updateFRM(ByRef stage As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
         AnalysisMethodComboBox.SelectedIndex = stage.PlugAnalysisMethod 'initialized to Pile Axis
         DepthModeComboBox.SelectedIndex = stage.PlugDepthMode
@@ -79,7 +79,7 @@ Public Class FRM_PilePlugging
 
     End Sub
 
-    Private Sub GetForm(ByRef stage As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub GetForm(ByRef stage As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
         stage.PlugAnalysisMethod = AnalysisMethodComboBox.SelectedIndex
         stage.PlugDepthMode = DepthModeComboBox.SelectedIndex 'initialized to Pile Axis

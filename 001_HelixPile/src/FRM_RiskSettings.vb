@@ -9,7 +9,7 @@ Public Class FRM_RiskSettings
 
         'Initialize the form to start on
         For i = BinaryResources.GetInt(1) To BinaryResources.GetInt(17) Step BinaryResources.GetInt(0)
-            TestingMethodCombo.Items.Add(PileAnalysisModule3.PileAnalysisSettings.ReturnTestDescribe(i))
+            TestingMethodCombo.Items.Add(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.ReturnTestDescribe(i))
         Next
         UpdateFrm(DS, MyN)
 
@@ -40,7 +40,7 @@ Public Class FRM_RiskSettings
         TestingMethodCombo.SelectedIndex = DS.Stages(StageNo).GeneralInfo.PileTestingMethod
 
         'Get Risk Rating
-        Dim Rsk As PileRiskModule.PileRiskRating = DS.Stages(StageNo).GeneralInfo.PileRiskRating
+        Dim Rsk As MOD_RiskRatingClass.PileRiskRating = DS.Stages(StageNo).GeneralInfo.RiskSettings
 
         GeotechDataBox.Text = Rsk.AmountAndQualityOfGeotechnicalData
         DesignMethodBox.Text = Rsk.DesignAdoptedMethod
@@ -80,7 +80,7 @@ Public Class FRM_RiskSettings
         Stage.GeneralInfo.PileTestingMethod = TestingMethodCombo.SelectedIndex
 
         'Get Risk Rating
-        Dim Rsk As PileRiskModule.PileRiskRating = Stage.GeneralInfo.PileRiskRating
+        Dim Rsk As MOD_RiskRatingClass.PileRiskRating = Stage.GeneralInfo.RiskSettings
 
         Rsk.AmountAndQualityOfGeotechnicalData = GeotechDataBox.Text
         Rsk.DesignAdoptedMethod = DesignMethodBox.Text

@@ -32,7 +32,7 @@ Public Class FRM_TipResponseFactors
         End If
     End Sub
 
-    Private Sub updateFRM(ByRef myFRM As PileAnalysisSettings)
+    Private Sub updateFRM(ByRef myFRM As Helical_Analysis_Settings)
         ConsiderFactorsCheckBox.Checked = myFRM.ConsiderCustomTipResponse
         BaseResistanceTextBox.Text = myFRM.mTipBaseResistance
         ElasticResponseTextBox.Text = myFRM.mTipElasticResponse
@@ -49,7 +49,7 @@ Public Class FRM_TipResponseFactors
         Me.Hide()
     End Sub
 
-    Private Sub getFRM(ByRef myFRM As PileAnalysisSettings)
+    Private Sub getFRM(ByRef myFRM As Helical_Analysis_Settings)
         myFRM.ConsiderCustomTipResponse = ConsiderFactorsCheckBox.Checked
         Double.TryParse(BaseResistanceTextBox.Text, myFRM.mTipBaseResistance)
         Double.TryParse(ElasticResponseTextBox.Text, myFRM.mTipElasticResponse)

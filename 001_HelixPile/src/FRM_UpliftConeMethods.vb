@@ -34,12 +34,12 @@ Public Class FRM_UpliftConeMethods
         SummaryTableBuilder.ResetCalculatedDesignSection(DS, False)
 
     End Sub
-    Private Sub UpdateFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub UpdateFRM(ByRef LIC As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         MethodComboBox.SelectedIndex = LIC.UpliftConeMethod + 1
         DiameterMethodComboBox.SelectedIndex = LIC.UpliftDiameterMethod
         DiameterLimitTextBox.Text = LIC.UpliftDiameterLimit
     End Sub
-    Private Sub GetFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub GetFRM(ByRef LIC As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
         LIC.UpliftConeMethod = MethodComboBox.SelectedIndex - 1
         LIC.UpliftDiameterMethod = DiameterMethodComboBox.SelectedIndex
         LIC.UpliftDiameterLimit = CDbl(DiameterLimitTextBox.Text)

@@ -8,7 +8,7 @@ Public Class FRM_pushoveroptions
         Me.sectionIndex = Nd
         Me.ist = ist
         ' Add any initialization after the InitializeComponent() call.
-        UpdateDXgrid(CountryLookup.DesignSections(Nd).Stages(ist).GeneralInfo.Multipliers, Me.ValuesGrid)
+        UpdateDXgrid(CountryLookup.DesignSections(Nd).Stages(ist).GeneralInfo.LateralAssume, Me.ValuesGrid)
 
         Me.ValuesGrid.AllowUserToAddRows = True
         Me.ValuesGrid.AllowUserToDeleteRows = True
@@ -17,12 +17,12 @@ Public Class FRM_pushoveroptions
 
     Private Sub GetDS_PY(ByRef dp As SummaryTableBuilder.DesignSection, ByRef ist As Integer)
         For ii = ist To ist
-            GetDXgrid(dp.Stages(ii).GeneralInfo.Multipliers, Me.ValuesGrid)
+            GetDXgrid(dp.Stages(ii).GeneralInfo.LateralAssume, Me.ValuesGrid)
         Next
 
     End Sub
 
-    Private Sub GetDXgrid(ByRef a As DepthMultiplierTable, ByRef B As DataGridView)
+    Private Sub GetDXgrid(ByRef a As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef B As DataGridView)
         a.DX = Nothing
         If B.Rows.Count = 0 Then Exit Sub
         Dim jj As Integer = -1
@@ -38,7 +38,7 @@ Public Class FRM_pushoveroptions
     End Sub
 
 
-    Private Sub UpdateDXgrid(ByRef a As DepthMultiplierTable, ByRef B As DataGridView)
+    Private Sub UpdateDXgrid(ByRef a As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef B As DataGridView)
         B.Rows.Clear()
         If a.DX Is Nothing Then Exit Sub
         Dim Nrows As Integer = a.DX.GetUpperBound(0)
@@ -52,7 +52,7 @@ Public Class FRM_pushoveroptions
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        Call GetDXgrid(CountryLookup.DesignSections(sectionIndex).Stages(ist).GeneralInfo.Multipliers, ValuesGrid)
+        Call GetDXgrid(CountryLookup.DesignSections(sectionIndex).Stages(ist).GeneralInfo.LateralAssume, ValuesGrid)
         Me.Close()
     End Sub
 

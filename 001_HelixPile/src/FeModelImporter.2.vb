@@ -43,17 +43,17 @@ Partial Friend Class FeModelImporter
                 beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Element.Pile, beamSections)
             Else
                 beamelements = ListOfPileElements(pilegroup.Piles(kp).Element.Pile) 'list of pile elements ..divided by sections
-                beamSections = pilegroup.Piles(kp).Element.Pile.Sections
+                beamSections = pilegroup.Piles(kp).Element.Pile.Li
                 For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Element.Pile.Sections(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
+                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Element.Pile.Li(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
                 Next
             End If
 
             For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 Dim Sp As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).LowerBound)
                 Dim Ep As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).UpperBound)
-                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.CoordZ
-                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.CoordZ
+                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.Z
+                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.Z
 
                 Dim S As Graphics3DbeamSection = segmentSecs(i)
                 Dim segment As New FEgenericBeam3D(TextDecoder.Decode("", 62597) & kp & TextDecoder.Decode("", 61367) & i, BinaryResources.GetInt(0), Math.Round(Sp.x, dgt), Math.Round(Sp.y, dgt), Math.Round(Sp.z, dgt), Math.Round(Ep.x, dgt), Math.Round(Ep.y, dgt), Math.Round(Ep.z, dgt), pilegroup.IsActive, S, BinaryResources.GetInt(0) <> 0)
@@ -138,45 +138,45 @@ Partial Friend Class FeModelImporter
     Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As CylinderDrawings.PileRenderer)
         ParsePilePropertiesToStressPoint(pile.Results.StressPoints(nStep), Piles(BinaryResources.GetInt(1)))
     End Sub
-    Sub ParsePilePropertiesToStressPoint(ByRef PYmodel As PileResultCopier.StressPoint, ByRef Pile As FEpile3D)
+    Sub ParsePilePropertiesToStressPoint(ByRef PYmodel As MOD_HelicalPileResults.StressPoint, ByRef Pile As FEpile3D)
         Dim distance_to_section_z As Double = BinaryResources.GetDouble(241)
 
-        For i As Integer = BinaryResources.GetInt(1) To PYmodel.XCoord.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            Dim vpcT As Double = Math.Sqrt((PYmodel.XCoord(i) - PYmodel.XCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.YCoord(i) - PYmodel.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.ZCoord(i) - PYmodel.ZCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11)) / Math.Sqrt((PYmodel.XCoord.Last - PYmodel.XCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.YCoord.Last - PYmodel.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.ZCoord.Last - PYmodel.ZCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+        For i As Integer = BinaryResources.GetInt(1) To PYmodel.X.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+            Dim vpcT As Double = Math.Sqrt((PYmodel.X(i) - PYmodel.X(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.Y(i) - PYmodel.Y(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.Z(i) - PYmodel.Z(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11)) / Math.Sqrt((PYmodel.X.Last - PYmodel.X(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.Y.Last - PYmodel.Y(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (PYmodel.Z.Last - PYmodel.Z(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
             Dim xpc As Double = Pile.pileSegments(BinaryResources.GetInt(1)).xs + vpcT * (Pile.pileSegments.Last.xf - Pile.pileSegments(BinaryResources.GetInt(1)).xs)
             Dim ypc As Double = Pile.pileSegments(BinaryResources.GetInt(1)).ys + vpcT * (Pile.pileSegments.Last.yf - Pile.pileSegments(BinaryResources.GetInt(1)).ys)
             Dim zpc As Double = Pile.pileSegments(BinaryResources.GetInt(1)).zs + vpcT * (Pile.pileSegments.Last.zf - Pile.pileSegments(BinaryResources.GetInt(1)).zs)
 
             For Each segm As FEgenericBeam3D In Pile.pileSegments
-                Dim vpc As Double = Math.Sqrt((PYmodel.XCoord(i) - segm.xs) ^ BinaryResources.GetDouble(11) + (PYmodel.YCoord(i) - segm.ys) ^ BinaryResources.GetDouble(11) + (PYmodel.ZCoord(i) - segm.zs) ^ BinaryResources.GetDouble(11))
+                Dim vpc As Double = Math.Sqrt((PYmodel.X(i) - segm.xs) ^ BinaryResources.GetDouble(11) + (PYmodel.Y(i) - segm.ys) ^ BinaryResources.GetDouble(11) + (PYmodel.Z(i) - segm.zs) ^ BinaryResources.GetDouble(11))
                 If segm.Line.isInLineSegment(xpc, ypc, zpc) = True Then
                     PYmodel.PYpileRES(i).Paxial = -segm.GetN(vpc)
-                    PYmodel.PYpileRES(i).AxialLoad = -segm.GetN(vpc)
-                    PYmodel.PYpileRES(i).MomentBottom = segm.GetM1(vpc + distance_to_section_z)
+                    PYmodel.PYpileRES(i).PaxialBot = -segm.GetN(vpc)
+                    PYmodel.PYpileRES(i).MBOT_XX = segm.GetM1(vpc + distance_to_section_z)
                     PYmodel.PYpileRES(i).MTOP_XX = segm.GetM1(vpc - distance_to_section_z)
-                    PYmodel.PYpileRES(i).ShearBottom = segm.GetQ2(vpc + distance_to_section_z)
-                    PYmodel.PYpileRES(i).ShearTop = segm.GetQ2(vpc - distance_to_section_z)
-                    PYmodel.PYpileRES(i).MomentYYBottom = segm.GetM2(vpc + distance_to_section_z)
-                    PYmodel.PYpileRES(i).MomentYYTop = segm.GetM2(vpc - distance_to_section_z)
-                    PYmodel.PYpileRES(i).ShearYYBottom = segm.GetQ1(vpc + distance_to_section_z)
-                    PYmodel.PYpileRES(i).ShearYYTop = segm.GetQ1(vpc - distance_to_section_z)
+                    PYmodel.PYpileRES(i).VBOT_XX = segm.GetQ2(vpc + distance_to_section_z)
+                    PYmodel.PYpileRES(i).VTOP_XX = segm.GetQ2(vpc - distance_to_section_z)
+                    PYmodel.PYpileRES(i).MBOT_YY = segm.GetM2(vpc + distance_to_section_z)
+                    PYmodel.PYpileRES(i).MTOP_YY = segm.GetM2(vpc - distance_to_section_z)
+                    PYmodel.PYpileRES(i).VBOT_YY = segm.GetQ1(vpc + distance_to_section_z)
+                    PYmodel.PYpileRES(i).VTOP_YY = segm.GetQ1(vpc - distance_to_section_z)
                     PYmodel.PYpileRES(i).DX = segm.GetDX(vpc)
                     PYmodel.PYpileRES(i).DY = segm.GetDY(vpc)
                     PYmodel.PYpileRES(i).DZ = segm.GetDZ(vpc)
-                    PYmodel.PYpileRES(i).Deflection = segm.GetRX(vpc)
-                    PYmodel.PYpileRES(i).DeflectionY = segm.GetRY(vpc)
-                    PYmodel.PYpileRES(i).Result9 = segm.GetRZ(vpc)
+                    PYmodel.PYpileRES(i).RX = segm.GetRX(vpc)
+                    PYmodel.PYpileRES(i).RY = segm.GetRY(vpc)
+                    PYmodel.PYpileRES(i).RZ = segm.GetRZ(vpc)
                     Exit For
                 End If
             Next
         Next
     End Sub
-    Public Function ListOfPileElements(ByRef Pile As CodeTables.PileModel) As List(Of FEbeamEuler3D)
+    Public Function ListOfPileElements(ByRef Pile As MOD_Helical.Helical_Pile) As List(Of FEbeamEuler3D)
         Dim lp As New List(Of FEbeamEuler3D)
         Dim pilematIndex As Integer = -1
         Dim startNode As FEnode3D = Nothing
         Dim endNode As FEnode3D = Nothing
-        For Each Sec As Lsection In Pile.Sections
+        For Each Sec As Lsection In Pile.Li
             Dim pSEC As ParentSection = CountryLookup.Project3D.NonHelicalSections(Sec.NonHelicalIndex)
             Dim slopecor As Double = Math.Pow(CountryLookup.Project3D.GeneralInfo.UnitScale, BinaryResources.GetDouble(ArgSlotFifteen))
             Dim uLength As Double = Math.Pow(CountryLookup.Project3D.GeneralInfo.UnitScale, BinaryResources.GetDouble(11))

@@ -128,7 +128,7 @@ Partial Friend Class FeModelImporter
             For Each j In Josc.Items
                 If j.Type = BinaryResources.GetInt(ArgSlotFifteen) Then
                     If j.Results Is Nothing Then
-                        j.Results = New PileResultCopier.PileAnalysis
+                        j.Results = New MOD_HelicalPileResults.HelicalPileResults
                     End If
                     Dim NPLATE = j.Footing.Element.nPlates()
                     j.Results.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
@@ -158,9 +158,9 @@ Partial Friend Class FeModelImporter
         j.Results.IsActive(nfi) = j.IsActive(nfi)
         Call ParseFEgenericBeamToHelicalPileResults(Pile3D, nfi, j.Results, NPLATE)
     End Sub
-    Public Sub ParseFEgenericBeamToHelicalPileResults(ByRef Pile3D As FEpile3D, ByRef nfi As Integer, ByRef DeepWaSoilMesh As PileResultCopier.PileAnalysis, ByRef NPLATE As Integer)
+    Public Sub ParseFEgenericBeamToHelicalPileResults(ByRef Pile3D As FEpile3D, ByRef nfi As Integer, ByRef DeepWaSoilMesh As MOD_HelicalPileResults.HelicalPileResults, ByRef NPLATE As Integer)
         Dim PileBeamElementsKountaktou = Pile3D.pileSegments(0).beamNodes.Count - 1
-        If DeepWaSoilMesh Is Nothing Then DeepWaSoilMesh = New PileResultCopier.PileAnalysis
+        If DeepWaSoilMesh Is Nothing Then DeepWaSoilMesh = New MOD_HelicalPileResults.HelicalPileResults
         If nfi = 0 Then DeepWaSoilMesh.RedimStressPoints(DeepWaSoilMesh.StressPoints, PileBeamElementsKountaktou)
         Dim lkatw = 0
         Dim ypsos = PileBeamElementsKountaktou
@@ -173,9 +173,9 @@ Partial Friend Class FeModelImporter
         Dim indice = -1
         For i = lkatw To ypsos Step reversi
             indice = indice + 1
-            DeepWaSoilMesh.StressPoints(nfi).XCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).x
-            DeepWaSoilMesh.StressPoints(nfi).YCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).y
-            DeepWaSoilMesh.StressPoints(nfi).ZCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).z
+            DeepWaSoilMesh.StressPoints(nfi).X(indice) = Pile3D.pileSegments(0).beamNodes(i).x
+            DeepWaSoilMesh.StressPoints(nfi).Y(indice) = Pile3D.pileSegments(0).beamNodes(i).y
+            DeepWaSoilMesh.StressPoints(nfi).Z(indice) = Pile3D.pileSegments(0).beamNodes(i).z
         Next
         If DeepWaSoilMesh.IsActive(nfi) Then
             indice = -1
@@ -185,35 +185,35 @@ Partial Friend Class FeModelImporter
                 L = Math.Sqrt((Pile3D.pileSegments(0).beamNodes(0).x - Pile3D.pileSegments(0).beamNodes(i).x) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).y - Pile3D.pileSegments(0).beamNodes(i).y) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).z - Pile3D.pileSegments(0).beamNodes(i).z) ^ 2)
 
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).Paxial = -Pile3D.pileSegments(0).GetN(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).AxialLoad = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).PaxialBot = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MTOP_XX = Pile3D.pileSegments(0).GetM1(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentBottom = Pile3D.pileSegments(0).GetM1(L + MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentYYTop = Pile3D.pileSegments(0).GetM2(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentYYBottom = Pile3D.pileSegments(0).GetM2(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MBOT_XX = Pile3D.pileSegments(0).GetM1(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MTOP_YY = Pile3D.pileSegments(0).GetM2(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MBOT_YY = Pile3D.pileSegments(0).GetM2(L + MeshTolerance)
 
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DX = Pile3D.pileSegments(0).GetDX(L) * reduceToGroundWaterFactor
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DY = Pile3D.pileSegments(0).GetDY(L) * reduceToGroundWaterFactor
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DZ = Pile3D.pileSegments(0).GetDZ(L) * reduceToGroundWaterFactor
 
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearTop = Pile3D.pileSegments(0).GetQ1(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearBottom = Pile3D.pileSegments(0).GetQ1(L + MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYTop = Pile3D.pileSegments(0).GetQ2(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYBottom = Pile3D.pileSegments(0).GetQ2(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).VTOP_XX = Pile3D.pileSegments(0).GetQ1(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).VBOT_XX = Pile3D.pileSegments(0).GetQ1(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).VTOP_YY = Pile3D.pileSegments(0).GetQ2(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).VBOT_YY = Pile3D.pileSegments(0).GetQ2(L + MeshTolerance)
             Next
-            DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).AxialLoad
+            DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).PaxialBot
             DeepWaSoilMesh.Fx(nfi) = Math.Max(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
-            DeepWaSoilMesh.Deflection(nfi) = Math.Min(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
+            DeepWaSoilMesh.FxTension(nfi) = Math.Min(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
 
-            DeepWaSoilMesh.Stiffness(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ShearBottom
-            DeepWaSoilMesh.ShearScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ShearYYBottom
-            DeepWaSoilMesh.ForceScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MomentBottom
-            DeepWaSoilMesh.MomentScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MomentYYBottom
+            DeepWaSoilMesh.LoadVx(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).VBOT_XX
+            DeepWaSoilMesh.LoadVy(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).VBOT_YY
+            DeepWaSoilMesh.LoadMxx(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MBOT_XX
+            DeepWaSoilMesh.LoadMyy(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MBOT_YY
         End If
     End Sub
     Public Sub ParseResizeDKfootingPileResults(ByRef NfazaTotal As Integer)
         For Each Isa In Project.Footings
             For Each j In Isa.Piles
-                If j.Element.Results Is Nothing Then j.Element.Results = New PileResultCopier.PileAnalysis
+                If j.Element.Results Is Nothing Then j.Element.Results = New MOD_HelicalPileResults.HelicalPileResults
                 Dim NPLATE = j.Element.nPlates()
                 j.Element.Results.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
             Next j
@@ -245,7 +245,7 @@ Partial Friend Class FeModelImporter
         For Each Bd In Project.FoundationElements
             For Each Isa As FootingModule.Footing In Bd.Foot
                 For Each j In Isa.Piles
-                    If j.Element.Results Is Nothing Then j.Element.Results = New PileResultCopier.PileAnalysis
+                    If j.Element.Results Is Nothing Then j.Element.Results = New MOD_HelicalPileResults.HelicalPileResults
                     Dim NPLATE = j.Element.nPlates()
                     j.Element.Results.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
                 Next j

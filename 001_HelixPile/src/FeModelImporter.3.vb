@@ -7,7 +7,7 @@ Partial Friend Class FeModelImporter
     ''' gets one graphic per segment, in the same order as the elements, and outSections is replaced
     ''' with the segments sorted so that the smaller bound comes first.
     ''' </summary>
-    Friend Function ListOfPileElementsHelical(ByRef helical As CodeTables.HelicalAnchor, ByRef beamSections As List(Of Graphics3DbeamSection), ByRef pile As CodeTables.PileModel, ByRef outSections As List(Of Lsection)) As List(Of FEbeamEuler3D)
+    Friend Function ListOfPileElementsHelical(ByRef helical As CodeTables.HelicalAnchor, ByRef beamSections As List(Of Graphics3DbeamSection), ByRef pile As MOD_Helical.Helical_Pile, ByRef outSections As List(Of Lsection)) As List(Of FEbeamEuler3D)
         Dim sections As New List(Of Section)
         Dim lSections As New List(Of Lsection)
         Dim beamGraphics As New List(Of Graphics3DbeamSection)
@@ -326,7 +326,7 @@ Partial Friend Class FeModelImporter
         'B5. REDIM NULL RESULT MATRICES TO ALLOW IMPORT OF RESULTS OUTSIDE OF DeepEX2
         Dim StagesNlist As Integer = Nstages
         For i = 0 To Fo.Piles.Count() - 1
-            Fo.Piles(i).Element.Results.bh.RedimStages(StagesNlist) 'multiple stages
+            Fo.Piles(i).Element.Results.MyTipPlate.RedimStages(StagesNlist) 'multiple stages
             Fo.Piles(i).Element.Pile.Redim_InputDataNstages(StagesNlist, True)
             Fo.Piles(i).Element.Pile.IsNotRedundant = True
             Dim NPlates As Integer = Fo.Piles(i).Element.nPlates()

@@ -176,9 +176,9 @@ Partial Friend Class FeModelImporter
             elements = ListOfPileElementsHelical(anchor, sections, renderer.Pile, lengths)
         Else
             elements = ListOfPileElements(renderer.Pile)
-            lengths = renderer.Pile.Sections
+            lengths = renderer.Pile.Li
             For segment As Integer = BinaryResources.GetInt(1) To elements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                sections.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(renderer.Pile.Sections(segment).NonHelicalIndex), Color.IndianRed))
+                sections.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(renderer.Pile.Li(segment).NonHelicalIndex), Color.IndianRed))
             Next
         End If
         For segment As Integer = BinaryResources.GetInt(1) To elements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)

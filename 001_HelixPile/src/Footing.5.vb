@@ -137,17 +137,17 @@ Partial Module FootingModule
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
                 returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                If Math.Abs(Me.Piles(i).Element.Results.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.Results.Deflection(CurrentStage)) Then
+                If Math.Abs(Me.Piles(i).Element.Results.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.Results.FxTension(CurrentStage)) Then
                     returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Fx(CurrentStage), ProjInfo.Style))
                 Else
-                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Deflection(CurrentStage), ProjInfo.Style))
+                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.FxTension(CurrentStage), ProjInfo.Style))
 
                 End If
 
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).ShearBottom, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Precision, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PrecisionY, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_XX, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_YY, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Mxmax, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Mymax, ProjInfo.Style))
                 returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DZ, ProjInfo.Alignment))
                 returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DX, ProjInfo.Alignment))
                 returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DY, ProjInfo.Alignment))
@@ -182,10 +182,10 @@ Partial Module FootingModule
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
                 returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries3.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries4.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries1.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries2.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Pz_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Pz_Bearing_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Px_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Py_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
                 returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Lfree, BinaryResources.GetInt(2)))
                 returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Pile.GetLength, BinaryResources.GetInt(2)))
 

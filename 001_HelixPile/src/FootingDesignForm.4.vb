@@ -458,8 +458,8 @@ Partial Friend Class FootingDesignForm
                 Dim NewyLocal As Double = tempstring(BinaryResources.GetInt(3))
                 Me._footing.Piles.Last.localX = NewxLocal
                 Me._footing.Piles.Last.localY = NewyLocal
-                Me._footing.Piles.Last.Element.Pile.Sections.Clear()
-                Me._footing.Piles.Last.Element.Pile.Sections.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), CountryLookup.NonHelicalSections.Count - BinaryResources.GetInt(0))))
+                Me._footing.Piles.Last.Element.Pile.Li.Clear()
+                Me._footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), CountryLookup.NonHelicalSections.Count - BinaryResources.GetInt(0))))
                 Me._footing.Piles.Last.Element.Pile.Lfree = BinaryResources.GetDouble(16) * tempstring(BinaryResources.GetInt(2))
                 Me._footing.Piles.Last.Element.Pile.Lfix = BinaryResources.GetDouble(247) * tempstring(BinaryResources.GetInt(2))
                 Me.PilesGrid.Rows.Add()

@@ -202,13 +202,13 @@ Partial Friend Class FootingDesignForm
 
         lold = pile.Element.Lfix
         pile.Element.Pile.Lfix = length - pile.Element.Pile.Lfree
-        If pile.Element.Pile.Sections.Count = 1 Then
-            pile.Element.Pile.Sections(0).Lf = length
-            pile.Element.Pile.Sections(0).dL = pile.Element.Pile.Sections(0).Lf - pile.Element.Pile.Sections(0).Li
+        If pile.Element.Pile.Li.Count = 1 Then
+            pile.Element.Pile.Li(0).Lf = length
+            pile.Element.Pile.Li(0).dL = pile.Element.Pile.Li(0).Lf - pile.Element.Pile.Li(0).Li
         Else
-            Dim i As Integer = pile.Element.Pile.Sections.Count - 1
-            pile.Element.Pile.Sections(i).Lf += (pile.Element.Pile.Lfix - lold)
-            pile.Element.Pile.Sections(i).dL = pile.Element.Pile.Sections(i).Lf - pile.Element.Pile.Sections(i).Li
+            Dim i As Integer = pile.Element.Pile.Li.Count - 1
+            pile.Element.Pile.Li(i).Lf += (pile.Element.Pile.Lfix - lold)
+            pile.Element.Pile.Li(i).dL = pile.Element.Pile.Li(i).Lf - pile.Element.Pile.Li(i).Li
         End If
     End Sub
 

@@ -160,8 +160,8 @@ Partial Friend Class FootingDesignForm
                     _footing.Piles.Last.localX = xx
                     _footing.Piles.Last.localY = yy
 
-                    _footing.Piles.Last.Element.Pile.Sections.Clear()
-                    _footing.Piles.Last.Element.Pile.Sections.Add(New HelixPile.Lsection(values1(3), Math.Min(Convert.ToInt32(values1(4)) - 1, CountryLookup.NonHelicalSections().Count - 1)))
+                    _footing.Piles.Last.Element.Pile.Li.Clear()
+                    _footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(values1(3), Math.Min(Convert.ToInt32(values1(4)) - 1, CountryLookup.NonHelicalSections().Count - 1)))
 
 
                     _footing.Piles.Last.Element.Pile.Lfree = BinaryResources.GetDouble(16) * CDbl(values1(3))

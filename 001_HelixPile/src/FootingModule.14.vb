@@ -65,7 +65,7 @@ Partial Module FootingModule
                 nvp.Element.Pile.Name = "Pile " & pp + 2
             Else
                 Dim xp As New HelixPile.Lsection(If(CountryLookup.GeneralInfo().UnitSystem > 0, 85.0, 195.0), 0)
-                nvp.Element.Pile.Sections.Add(xp)
+                nvp.Element.Pile.Li.Add(xp)
             End If
             nvp.ResetDetailedSection(r)
             Piles.Add(nvp)
@@ -94,9 +94,9 @@ Partial Module FootingModule
             Dim nvp As New FootingPile
             oen.Copy(nvp)
             nvp.ResetDetailedSection(r)
-            nvp.Element.Pile.CoordX = x
-            nvp.Element.Pile.CoordY = y
-            nvp.Element.Pile.CoordZ = BaseElevation
+            nvp.Element.Pile.X = x
+            nvp.Element.Pile.Y = y
+            nvp.Element.Pile.Z = BaseElevation
             '' transform coordinates to local system
             Dim xin(0) As Double
             Dim yin(0) As Double
@@ -125,9 +125,9 @@ Partial Module FootingModule
                 If THETA <> 0 Then
                     GeometryHelpers.Rotate_Coordinates(lx, ly, 0, 0, ba)
                 End If
-                Piles(c).Element.Pile.CoordX = CenterX + lx
-                Piles(c).Element.Pile.CoordY = CenterY + ly
-                Piles(c).Element.Pile.CoordZ = BaseElevation
+                Piles(c).Element.Pile.X = CenterX + lx
+                Piles(c).Element.Pile.Y = CenterY + ly
+                Piles(c).Element.Pile.Z = BaseElevation
                 Piles(c).Element.Pile.AnglePlan = THETA + Piles(c).localROT
                 Piles(c).ResetDetailedSection(r)
             Next
@@ -143,7 +143,7 @@ Partial Module FootingModule
         Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As CodeTables.HelicalAnchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef YommiLimit As Double, ByRef YommiMIN As Double, ByVal SHEARWALL As Boolean)
             If JOINTLO = True Then
                 For c As Integer = 0 To Piles.Count - 1
-                    If (Piles(c).Element.Pile.CoordY >= YommiLimit) And (Piles(c).Element.Pile.CoordY <= YommiMIN) Then
+                    If (Piles(c).Element.Pile.Y >= YommiLimit) And (Piles(c).Element.Pile.Y <= YommiMIN) Then
                         Piles(c).DrawSide(ct, i, scala, XD, YD, im, dss, cont, ISCAD, conète, OTR, Y, THETA, SHEARWALL)
                     End If
                 Next
@@ -272,7 +272,7 @@ Partial Module FootingModule
         End Function
 
 
-        Public Sub GenerateRectPileCap(ByRef ilines As Integer, ByRef ictrs As Integer, ByRef xdistance As Double, ByRef ydistance As Double, ByRef THETA As Double, ByRef tp As CodeTables.PileModel)
+        Public Sub GenerateRectPileCap(ByRef ilines As Integer, ByRef ictrs As Integer, ByRef xdistance As Double, ByRef ydistance As Double, ByRef THETA As Double, ByRef tp As MOD_Helical.Helical_Pile)
             Me.Piles.Clear()
 
             Dim ecc_xcenter As Double = xdistance * (ilines - 1) / 2
@@ -299,7 +299,7 @@ Partial Module FootingModule
 
         End Sub
 
-        Public Sub AddListOfPilesAtPositions(ByRef lop As List(Of SlabReinforcement.SlabPoint), ByRef tp As CodeTables.PileModel, ByRef counter As Integer)
+        Public Sub AddListOfPilesAtPositions(ByRef lop As List(Of SlabReinforcement.SlabPoint), ByRef tp As MOD_Helical.Helical_Pile, ByRef counter As Integer)
             Dim c As Integer = counter
             For Each h As SlabReinforcement.SlabPoint In lop
                 Dim oen As New FootingPile
@@ -315,7 +315,7 @@ Partial Module FootingModule
         End Sub
 
 
-        Public Sub AddListOfPilesAtAngularIntervals(ByRef xcenter As Double, ByRef ycenter As Double, ByRef pilepositionsonradialintervals As Double(), ByRef radius As Double, ByRef tp As CodeTables.PileModel, ByRef counter As Integer)
+        Public Sub AddListOfPilesAtAngularIntervals(ByRef xcenter As Double, ByRef ycenter As Double, ByRef pilepositionsonradialintervals As Double(), ByRef radius As Double, ByRef tp As MOD_Helical.Helical_Pile, ByRef counter As Integer)
             If pilepositionsonradialintervals Is Nothing Then Exit Sub
             Dim c As Integer = counter
 

@@ -290,7 +290,7 @@ Partial Friend Module FootingModule
 
                     If FD4.Element.Pile.Details Is Nothing Then FD4.Element.Pile.Details = New PathDetection.PathShape(UnitConversions.SelectedLoadCase, 1, fd3, 0)
 
-                    If FD4.Element.Pile.CoordY >= YBar - Elev1.ViewWidth / 2 And FD4.Element.Pile.CoordY <= YBar + Elev1.ViewWidth / 2 Then
+                    If FD4.Element.Pile.Y >= YBar - Elev1.ViewWidth / 2 And FD4.Element.Pile.Y <= YBar + Elev1.ViewWidth / 2 Then
                         'Start Maping Piles
                         FD4.Element.Pile.Details.GenerateFromSupport(FD4.Element.Pile, ViewFlag, DR1, GF1, FD4.Element.Pile.Details, im2, iLL, np1, Elev1)
                     Else

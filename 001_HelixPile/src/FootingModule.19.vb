@@ -41,7 +41,7 @@ Partial Module FootingModule
             Dim maxReinf As Boolean
 
             Dim NewCSEC As New SectionModule.ConcreteSection(BinaryResources.GetInt(0))
-            SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Sections(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 63699), CallType.Get), NewCSEC)
+            SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 63699), CallType.Get), NewCSEC)
 
             If NewCSEC.Type = BinaryResources.GetInt(18) Then maxReinf = CBool(BinaryResources.GetInt(0))
             ConcreteSectionDrawer.SetFromConcreteSection(NewCSEC, BinaryResources.GetDouble(8), CBool(BinaryResources.GetInt(0)), maxReinf, CBool(BinaryResources.GetInt(1)), BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetInt(1), project.Concrete, project.RebarSteel, project.GeneralInfo, project)
@@ -49,7 +49,7 @@ Partial Module FootingModule
         End Sub
 
         Sub Draw(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
-            Draw(gr, graph, stage, x0, y0, info, Element.Pile.CoordX, Element.Pile.CoordY, RotDEG)
+            Draw(gr, graph, stage, x0, y0, info, Element.Pile.X, Element.Pile.Y, RotDEG)
         End Sub
 
         Sub Draw(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef DEEPEXrotX As Double, ByRef DEEPEXrotY As Double, Optional ByVal RotDEG As Double = 0)
@@ -79,7 +79,7 @@ Partial Module FootingModule
             Else
 
                 Dim RotCSEC As New SectionModule.ConcreteSection(BinaryResources.GetInt(0))
-                SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Sections(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59750), CallType.Get), RotCSEC)
+                SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59750), CallType.Get), RotCSEC)
 
                 ConcreteSectionDrawer.Outline = New GraphicsPath
                 ConcreteSectionDrawer.SetFromConcreteSection(RotCSEC, BinaryResources.GetDouble(8), CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(0)), BinaryResources.GetInt(1), RotCSEC.IsEnabled, BinaryResources.GetInt(0), CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
@@ -121,7 +121,7 @@ Partial Module FootingModule
                         Element.Pile.drawStoneColumn(gr, CountryLookup.Project3D.StoneColumnSections, stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                 End Select
 
-                If DrawText Then gr.DrawString(Element.Pile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.Pile.CoordX - Element.Pile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.ZCoordinate() - Element.Pile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
+                If DrawText Then gr.DrawString(Element.Pile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.Pile.X - Element.Pile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.ZCoordinate() - Element.Pile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
             Catch ex As Exception
 
             End Try
@@ -201,7 +201,7 @@ Partial Module FootingModule
                     GetPileName = CountryLookup.HelicalAnchors(Element.Pile.Index).Name
                 Else
 
-                    GetPileName = CStr(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Sections(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59883), CallType.Get))
+                    GetPileName = CStr(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59883), CallType.Get))
 
                 End If
             Catch ex As Exception

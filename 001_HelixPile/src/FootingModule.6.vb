@@ -292,7 +292,7 @@ Partial Module FootingModule
                     For i2 = 0 To Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D.Count - 1
                         Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D(i2) = Piles(i1).localY
                     Next
-                    Dim q1 As Double = Piles(i1).Element.Pile.Sections(Piles(i1).Element.Pile.Sections.Count - 1).Lf
+                    Dim q1 As Double = Piles(i1).Element.Pile.Li(Piles(i1).Element.Pile.Li.Count - 1).Lf
 
                 Next
             End If

@@ -86,7 +86,7 @@ Friend Module FootingPileAnalysis
             Next
             Return ab
         End Function
-        Public Function CalculateInteractionEffectBetweenPileAndPileList(ByRef cc As CodeTables.PileModel, ByRef aa As List(Of FootingModule.FootingPile),
+        Public Function CalculateInteractionEffectBetweenPileAndPileList(ByRef cc As MOD_Helical.Helical_Pile, ByRef aa As List(Of FootingModule.FootingPile),
                                                                   ByRef i As Integer, ByRef d As Double, ByRef e As Double, ByRef f As Double,
                                                                   ByRef g As Double, ByRef h As Double, ByRef ConC As ProjectInfoHelper.ProjectInfo2, ByRef ai As CountryLookup.ProjectModel) As Double
 
@@ -114,7 +114,7 @@ Friend Module FootingPileAnalysis
             b = Math.Max(b, BinaryResources.GetDouble(82))
             Return b
         End Function
-        Public Function CalculateInteractionEffectBetweenTwoPiles(ByRef a As CodeTables.PileModel, ByRef b As CodeTables.PileModel,
+        Public Function CalculateInteractionEffectBetweenTwoPiles(ByRef a As MOD_Helical.Helical_Pile, ByRef b As MOD_Helical.Helical_Pile,
                                                                ByRef c As Double, ByRef d As Double, ByRef e As Double, ByRef f As Double, ByRef g As Double, ByRef h As ProjectInfoHelper.ProjectInfo2, ByRef i As CountryLookup.ProjectModel) As Double
 
             'Calculates effect of pile "a" on "B" in lateral direction of pile group, where alpha_sngrp is the angle of the pile group one positive X-axis
@@ -122,7 +122,7 @@ Friend Module FootingPileAnalysis
             Dim ab As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), h, i.ExtraSettings, i.NonHelicalSections) * d
             Dim bb As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), h, i.ExtraSettings, i.NonHelicalSections) * d
 
-            Dim c1 As Double = GeometryHelpers.Area_InteresectionCircles(ab, bb, a.CoordX, a.CoordY, b.CoordX, b.CoordY)
+            Dim c1 As Double = GeometryHelpers.Area_InteresectionCircles(ab, bb, a.X, a.Y, b.X, b.Y)
             If c1 = BinaryResources.GetDouble(8) Then Return BinaryResources.GetDouble(8)
 
             Dim d1 As Double
@@ -132,7 +132,7 @@ Friend Module FootingPileAnalysis
             Dim h1 As Double
             d1 = BinaryResources.GetDouble(231) * bb ^ BinaryResources.GetDouble(11)
             Dim j As Double = c1 / d1
-            Dim n As Double = (GeometryHelpers.FindAnglefromX(b.CoordX, b.CoordY, a.CoordX, a.CoordY) - c)
+            Dim n As Double = (GeometryHelpers.FindAnglefromX(b.X, b.Y, a.X, a.Y) - c)
             Dim i1 As Double = e * Math.Abs(Math.Sin(n))
             If Math.Cos(n) >= BinaryResources.GetDouble(8) Then
                 i1 += f * Math.Cos(n)
@@ -147,7 +147,7 @@ Friend Module FootingPileAnalysis
 
         End Function
 
-        Public Function Calculate2ndTrailingPileReduction(ByRef a As CodeTables.PileModel, ByRef b As CodeTables.PileModel,
+        Public Function Calculate2ndTrailingPileReduction(ByRef a As MOD_Helical.Helical_Pile, ByRef b As MOD_Helical.Helical_Pile,
                                                                ByRef c As Double, ByRef d As Double,
                                                                ByRef e As Double, ByRef f As Double,
                                                                ByRef g As Double, ByRef h As ProjectInfoHelper.ProjectInfo2, ByRef i As CountryLookup.ProjectModel) As Object
@@ -157,13 +157,13 @@ Friend Module FootingPileAnalysis
             Dim j As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), i) * d * BinaryResources.GetDouble(11)
             Dim k As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), i) * d * BinaryResources.GetDouble(11)
 
-            Dim l As Double = Math.Sqrt((b.CoordX - a.CoordX) ^ BinaryResources.GetDouble(11) + (b.CoordY - a.CoordY) ^ BinaryResources.GetDouble(11)) 'Distance of 2nd pile center from 1st pile center
+            Dim l As Double = Math.Sqrt((b.X - a.X) ^ BinaryResources.GetDouble(11) + (b.Y - a.Y) ^ BinaryResources.GetDouble(11)) 'Distance of 2nd pile center from 1st pile center
             If l < BinaryResources.GetDouble(17) * j Then Return BinaryResources.GetInt(1)
 
-            Dim m As Double = GeometryHelpers.Area_InteresectionCircles(j, k, a.CoordX, a.CoordY, b.CoordX, b.CoordY)
+            Dim m As Double = GeometryHelpers.Area_InteresectionCircles(j, k, a.X, a.Y, b.X, b.Y)
             If m <= BinaryResources.GetDouble(8) Then Return BinaryResources.GetInt(1)
 
-            Dim n As Double = GeometryHelpers.FindAnglefromX(b.CoordX, b.CoordY, a.CoordX, a.CoordY)
+            Dim n As Double = GeometryHelpers.FindAnglefromX(b.X, b.Y, a.X, a.Y)
             Dim o As Double = n - c
             If Math.Cos(o) > BinaryResources.GetDouble(464) Then Return BinaryResources.GetInt(1)
 
@@ -512,11 +512,11 @@ Friend Module FootingPileAnalysis
         End Sub
 
         Public Shared Sub CalculatePileEffectOnWall(ByRef a As FootingModule.Footing, ByRef b As WallAnalysis.WallSolver, ByRef c As StageListHelpers.StageSettings, ByRef d As Integer, ByRef e As SummaryTableBuilder.DesignSection, ByRef f As SoilCodeDefaults.SoilCodeSet, ByRef g As Integer, ByRef h As String, ByRef i As Integer, ByRef j As Boolean, ByRef k As Double, ByRef l As Integer, ByRef m As Integer, ByRef n As List(Of EarthPressure.SoilLayer2), ByRef o As WallAnalysis.WallSolver, ByRef p As WallAnalysis.RetainingWall,
-                                                        ByRef q As PileResultCopier.PileAnalysis, ByRef r As Integer, ByRef s As CodeTables.PileModel, ByRef t As Boolean, ByRef u As FileUtilities.LogFile, ByRef v As CountryLookup.ProjectModel)
+                                                        ByRef q As MOD_HelicalPileResults.HelicalPileResults, ByRef r As Integer, ByRef s As MOD_Helical.Helical_Pile, ByRef t As Boolean, ByRef u As FileUtilities.LogFile, ByRef v As CountryLookup.ProjectModel)
             'd is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If q.IsActive(r) = False Then Exit Sub
-            Dim w As Double = q.StressPoints(r).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim w As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(w) Step BinaryResources.GetInt(0)
                 Dim x As Double = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - q.StressPoints(r).PYpileRES(z).Paxial
                 If (If(Not (x >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = w Then
@@ -524,24 +524,24 @@ Friend Module FootingPileAnalysis
                     y.RedimStages(d, BinaryResources.GetInt(1) <> 0)
 
                     y.IsActive(d) = BinaryResources.GetInt(0) <> 0
-                    y.CenterX = q.StressPoints(r).XCoord(z)
-                    y.BaseElevation = q.StressPoints(r).ZCoord(z)
+                    y.CenterX = q.StressPoints(r).X(z)
+                    y.BaseElevation = q.StressPoints(r).Z(z)
                     y.IsSurface = BinaryResources.GetInt(0) <> 0
                     y.DepthX = BinaryResources.GetDouble(17)
                     y.DepthY = BinaryResources.GetDouble(17)
                     y.ElasticityEquation = a.ElasticityEquation
-                    Dim dd As Double = q.StressPoints(r).PileEccentricityRatio(z) / BinaryResources.GetDouble(10)
+                    Dim dd As Double = q.StressPoints(r).PER(z) / BinaryResources.GetDouble(10)
                     Dim aa As Double = BinaryResources.GetDouble(231) * dd ^ BinaryResources.GetDouble(11)
                     If z = w Then
                         'Last pile is considered a point load
-                        aa = q.bh.CorrectionFactor
+                        aa = q.MyTipPlate.Ah
                         x = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim ch As Double = Math.Sqrt(aa)
                     y.BaseWidthX = ch
                     y.BaseWidthY = ch
 
-                    y.CenterY = s.CoordY
+                    y.CenterY = s.Y
                     y.Pressures(d) = x
                     Dim parts(BinaryResources.GetInt(19) - 1) As String
                     parts(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 61788)
@@ -562,22 +562,22 @@ Friend Module FootingPileAnalysis
         End Sub
 
         Public Shared Sub CalculateLateralPileEffectOnWall(ByRef a As FootingModule.Footing, ByRef b As WallAnalysis.WallSolver, ByRef c As StageListHelpers.StageSettings, ByRef d As Integer, ByRef e As SummaryTableBuilder.DesignSection, ByRef f As SoilCodeDefaults.SoilCodeSet, ByRef g As Integer, ByRef h As String, ByRef i As Integer, ByRef j As Boolean, ByRef k As Double, ByRef l As Integer, ByRef m As Integer, ByRef n As List(Of EarthPressure.SoilLayer2), ByRef o As WallAnalysis.WallSolver, ByRef p As WallAnalysis.RetainingWall,
-    ByRef q As PileResultCopier.PileAnalysis, ByRef r As Integer, ByRef s As CodeTables.PileModel, ByRef t As CountryLookup.ProjectModel)
+    ByRef q As MOD_HelicalPileResults.HelicalPileResults, ByRef r As Integer, ByRef s As MOD_Helical.Helical_Pile, ByRef t As CountryLookup.ProjectModel)
             'Calculates lateral forces on wall due to pile group of ftg
 
             'd is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR
 
             If q.IsActive(r) = False Then Exit Sub
-            Dim Zn As Double = q.StressPoints(r).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim Zn As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
             Dim iSur As Integer = FindIsurPile(q, r)
             Dim Ysurf As Double
             If iSur >= BinaryResources.GetInt(1) Then
-                Ysurf = q.StressPoints(r).ZCoord(iSur)
+                Ysurf = q.StressPoints(r).Z(iSur)
             Else
-                Ysurf = SurfaceCalculations.Y_SurfaceGeneral(d, s.CoordX, e, t)
+                Ysurf = SurfaceCalculations.Y_SurfaceGeneral(d, s.X, e, t)
             End If
-            Dim ac As Double = q.StressPoints(r).PYpileRES(BinaryResources.GetInt(1)).ShearBottom
+            Dim ac As Double = q.StressPoints(r).PYpileRES(BinaryResources.GetInt(1)).VBOT_XX
             Dim v, aa, ab, af, ad, ae As Double
             Dim ZZ As Double = BinaryResources.GetDouble(8)
             Dim yy As Double = BinaryResources.GetDouble(8)
@@ -590,14 +590,14 @@ Friend Module FootingPileAnalysis
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
                 If q.StressPoints(d).SVeff(z) > BinaryResources.GetDouble(8) Then
-                    v = q.StressPoints(r).PYpileRES(z).ShearBottom
+                    v = q.StressPoints(r).PYpileRES(z).VBOT_XX
                     aa = ac - v
 
                     If aa <> BinaryResources.GetDouble(8) Then
 
-                        Dim x As Double = q.StressPoints(r).XCoord(z) + q.StressPoints(r).i(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
-                        Dim ab1 As Double = s.CoordY
-                        Dim z1 As Double = q.StressPoints(r).ZCoord(z)
+                        Dim x As Double = q.StressPoints(r).X(z) + q.StressPoints(r).D_Shaft(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim ab1 As Double = s.Y
+                        Dim z1 As Double = q.StressPoints(r).Z(z)
                         ab = aa * Math.Cos(ad)
                         af = aa * Math.Sin(ad)
 
@@ -612,10 +612,10 @@ Friend Module FootingPileAnalysis
 
         End Sub
 
-        Public Shared Function FindIsurPile(ByRef a As PileResultCopier.PileAnalysis, ByRef b As Integer) As Integer
+        Public Shared Function FindIsurPile(ByRef a As MOD_HelicalPileResults.HelicalPileResults, ByRef b As Integer) As Integer
             '1 is first soil above surface
-            For z = BinaryResources.GetInt(1) To a.StressPoints(b).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If a.StressPoints(b).SoilLayers(z).Cohesion > BinaryResources.GetDouble(8) Or a.StressPoints(b).FrictionResistance(z) > BinaryResources.GetDouble(8) Then
+            For z = BinaryResources.GetInt(1) To a.StressPoints(b).Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If a.StressPoints(b).SL(z).Cohesion > BinaryResources.GetDouble(8) Or a.StressPoints(b).fr(z) > BinaryResources.GetDouble(8) Then
                     Return z
                 End If
             Next
@@ -747,11 +747,11 @@ Friend Module FootingPileAnalysis
 
         Public Shared Sub CalculatePileEffectOnWall(ByRef a As WallAnalysis.WallSolver, ByRef b As StageListHelpers.StageSettings, ByRef c As Integer, ByRef d As SummaryTableBuilder.DesignSection, ByRef e As SoilCodeDefaults.SoilCodeSet, ByRef f As Integer, ByRef g As String, ByRef h As Integer, ByRef i As Boolean,
                                                      ByRef j1 As Double, ByRef k As Integer, ByRef l As List(Of EarthPressure.SoilLayer2),
-                                                     ByRef m As WallAnalysis.RetainingWall, ByRef n As PileResultCopier.PileAnalysis, ByRef o As Integer, ByRef p As CodeTables.PileModel, ByRef q As FileUtilities.LogFile, ByRef r As CountryLookup.ProjectModel)
+                                                     ByRef m As WallAnalysis.RetainingWall, ByRef n As MOD_HelicalPileResults.HelicalPileResults, ByRef o As Integer, ByRef p As MOD_Helical.Helical_Pile, ByRef q As FileUtilities.LogFile, ByRef r As CountryLookup.ProjectModel)
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If n.IsActive(o) = False Then Exit Sub
-            Dim s As Double = n.StressPoints(o).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim s As Double = n.StressPoints(o).Z.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(s) Step BinaryResources.GetInt(0)
                 Dim t As Double = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - n.StressPoints(o).PYpileRES(z).Paxial
                 If (If(Not (t >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = s Then
@@ -759,24 +759,24 @@ Friend Module FootingPileAnalysis
                     u.RedimStages(c, BinaryResources.GetInt(1) <> 0)
 
                     u.IsActive(c) = BinaryResources.GetInt(0) <> 0
-                    u.CenterX = n.StressPoints(o).XCoord(z)
-                    u.BaseElevation = n.StressPoints(o).ZCoord(z)
+                    u.CenterX = n.StressPoints(o).X(z)
+                    u.BaseElevation = n.StressPoints(o).Z(z)
                     u.IsSurface = BinaryResources.GetInt(0) <> 0
                     u.DepthX = BinaryResources.GetDouble(17)
                     u.DepthY = BinaryResources.GetDouble(17)
                     u.ElasticityEquation = BinaryResources.GetInt(1)
-                    Dim v1 As Double = n.StressPoints(o).PileEccentricityRatio(z) / BinaryResources.GetDouble(10)
+                    Dim v1 As Double = n.StressPoints(o).PER(z) / BinaryResources.GetDouble(10)
                     Dim v As Double = BinaryResources.GetDouble(231) * v1 ^ BinaryResources.GetDouble(11)
                     If z = s Then
                         'Last pile is considered a point load
-                        v = n.bh.CorrectionFactor
+                        v = n.MyTipPlate.Ah
                         t = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim v2 As Double = Math.Sqrt(v)
                     u.BaseWidthX = v2
                     u.BaseWidthY = v2
 
-                    u.CenterY = p.CoordY
+                    u.CenterY = p.Y
                     u.Pressures(c) = t
                     Dim parts(BinaryResources.GetInt(19) - 1) As String
                     parts(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59633)
@@ -797,23 +797,23 @@ Friend Module FootingPileAnalysis
         End Sub
 
         Public Shared Sub CalculateLateralPileEffectOnWall(ByRef a As WallAnalysis.WallSolver, ByRef b As StageListHelpers.StageSettings, ByRef c As Integer, ByRef d As SummaryTableBuilder.DesignSection, ByRef e As SoilCodeDefaults.SoilCodeSet, ByRef f As Integer, ByRef g As String, ByRef h As Integer, ByRef i As Boolean, ByRef j1 As Double,
-                                                             ByRef s1 As Integer, ByRef i7 As List(Of EarthPressure.SoilLayer2), ByRef b1 As WallAnalysis.RetainingWall, ByRef w As PileResultCopier.PileAnalysis, ByRef x As Integer, ByRef ad As CodeTables.PileModel,
+                                                             ByRef s1 As Integer, ByRef i7 As List(Of EarthPressure.SoilLayer2), ByRef b1 As WallAnalysis.RetainingWall, ByRef w As MOD_HelicalPileResults.HelicalPileResults, ByRef x As Integer, ByRef ad As MOD_Helical.Helical_Pile,
                                                              ByRef ft As CountryLookup.ProjectModel)
             'Calculates the stress on wall due to pile group lateral force
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR
             If w.IsActive(x) = False Then Exit Sub
-            Dim ac As Double = w.StressPoints(x).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim ac As Double = w.StressPoints(x).Z.GetUpperBound(BinaryResources.GetInt(1))
             Dim y As Integer = FindIsurPile(w, x)
 
             Dim z As Double
             If y >= BinaryResources.GetInt(1) Then
-                z = w.StressPoints(x).ZCoord(y)
+                z = w.StressPoints(x).Z(y)
             Else
-                z = SurfaceCalculations.Y_SurfaceGeneral(c, ad.CoordX, d, ft)
+                z = SurfaceCalculations.Y_SurfaceGeneral(c, ad.X, d, ft)
             End If
 
-            Dim aa As Double = w.StressPoints(x).PYpileRES(BinaryResources.GetInt(1)).ShearBottom
+            Dim aa As Double = w.StressPoints(x).PYpileRES(BinaryResources.GetInt(1)).VBOT_XX
             Dim ab, ag, ah As Double
             Dim ai As Double = BinaryResources.GetDouble(8)
             Dim am As Double = BinaryResources.GetDouble(9)
@@ -821,12 +821,12 @@ Friend Module FootingPileAnalysis
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
                 If w.StressPoints(c).SVeff(j) > BinaryResources.GetDouble(8) Then
-                    ab = w.StressPoints(x).PYpileRES(j).ShearBottom
+                    ab = w.StressPoints(x).PYpileRES(j).VBOT_XX
                     ag = -(aa - ab)
                     If ag <> BinaryResources.GetDouble(8) Then
-                        Dim aj As Double = w.StressPoints(x).XCoord(j) + w.StressPoints(x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
-                        Dim ak As Double = ad.CoordY
-                        Dim al As Double = w.StressPoints(x).ZCoord(j)
+                        Dim aj As Double = w.StressPoints(x).X(j) + w.StressPoints(x).D_Shaft(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim ak As Double = ad.Y
+                        Dim al As Double = w.StressPoints(x).Z(j)
                         ah = ag * Math.Cos(ai)
                         ag *= Math.Sin(ai)
 

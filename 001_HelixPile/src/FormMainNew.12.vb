@@ -123,8 +123,8 @@ Partial Public Class FormMainNew
         Dim nSt As Integer = proj.Stages.Count - 1
 
         _support.Pile.Redim_Support_Nstages(nSt)
-        _support.Pile.CoordX = MouseX
-        _support.Pile.CoordZ = MouseY
+        _support.Pile.X = MouseX
+        _support.Pile.Z = MouseY
         For iStg = 0 To nSt
             _support.Pile.IsActive(iStg) = True
         Next

@@ -537,7 +537,7 @@ adjustloads6:
                             foundIndex = MsgBox(TextDecoder.Decode("", 57598), BinaryResources.GetInt(15), TextDecoder.Decode("", 61180))
                         End If
                         If foundIndex = BinaryResources.GetInt(17) Then
-                            Dim helicalModel As New CodeTables.PileModel()
+                            Dim helicalModel As New MOD_Helical.Helical_Pile()
                             helicalModel.Erase_HelicalSupport(closenessNode, CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3, CountryLookup.Project3D.DesignSections(sectionIndex), BinaryResources.GetInt(0) <> 0)
                             UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
                             UnitConversions.FirstDigit = BinaryResources.GetInt(1)

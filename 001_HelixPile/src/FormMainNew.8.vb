@@ -59,10 +59,10 @@ Partial Public Class FormMainNew
                                 Select Case CountryLookup.Project3D.DesignSections(DSmodel).Geometry.UnitSystem
                                     Case 1
                                         strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1303", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection), 1) & TextDecoder.Decode("E1304", 58086) &
-                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.Spacing, 2) & TextDecoder.Decode("E1305", 57355)
+                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.S, 2) & TextDecoder.Decode("E1305", 57355)
                                     Case 2
                                         strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1306", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection), 1) & TextDecoder.Decode("E1304", 60462) &
-                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.Spacing, 2) & TextDecoder.Decode("E1305", 61229)
+                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.S, 2) & TextDecoder.Decode("E1305", 61229)
                                 End Select
                             Catch ex As Exception
                             End Try

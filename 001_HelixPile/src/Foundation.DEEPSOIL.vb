@@ -97,7 +97,7 @@ goToExit:
                 stepSize = 2
             End If
             For Each pile As CylinderDrawings.PileRenderer In Me.Anchors3
-                modelBottom = Math.Min(pile.Pile.CoordZ - Stages(0).Excavation.MaxDepth * Math.Sin(pile.Pile.Angle * Math.PI / 180), modelBottom)
+                modelBottom = Math.Min(pile.Pile.Z - Stages(0).Excavation.MaxDepth * Math.Sin(pile.Pile.Angle * Math.PI / 180), modelBottom)
                 modelBottom = Int(modelBottom / stepSize) * stepSize - stepSize
             Next
             If modelBottom < ProjectInfo.Bottom Then

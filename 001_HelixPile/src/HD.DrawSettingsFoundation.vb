@@ -192,14 +192,14 @@ Partial Module LateralPileDrawing
 
             For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
 
-                If If(Not (fnd.Piles(i).Element.Pile.CoordY >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.CoordY <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                If If(Not (fnd.Piles(i).Element.Pile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
                     DrawLateralAnalysisResults(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, fnd.Piles(i).Element.Pile, fnd.Piles(i).Element.Results, gsf, xtypef, rescat)
                 End If
 
             Next
         End Sub
 
-        Public Shared Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef fpile As CodeTables.PileModel, ByRef apileres As PileResultCopier.PileAnalysis, ByRef gsf As List(Of GraphDrawing2.GraphSettings), ByRef xtypef As List(Of Integer), ByRef rescat As Integer)
+        Public Shared Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef fpile As MOD_Helical.Helical_Pile, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gsf As List(Of GraphDrawing2.GraphSettings), ByRef xtypef As List(Of Integer), ByRef rescat As Integer)
             Dim momentMult As Double, shearMult As Double, dispMult As Double, fxMult As Double, yadd As Double
             Dim fxaddl As Double = BinaryResources.GetDouble(8)
             Dim fx As Double, fxmin As Double
@@ -213,9 +213,9 @@ Partial Module LateralPileDrawing
             End If
             'Soil Stress at Pile Cap
             If nodedrawingoptions(BinaryResources.GetInt(71)) Then
-                Dim tempint2 As Integer = apileres.StressPoints(loadcase).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                Dim xtemp As Integer = leftadj + (apileres.StressPoints(loadcase).XCoord(tempint2) - gs.Xmin) * gs.XScale
-                Dim ytemp As Integer = topadj + (gs.Ymax - apileres.StressPoints(loadcase).ZCoord(tempint2)) * gs.YScale + BinaryResources.GetDouble(60)
+                Dim tempint2 As Integer = apileres.StressPoints(loadcase).Z.GetUpperBound(BinaryResources.GetInt(1))
+                Dim xtemp As Integer = leftadj + (apileres.StressPoints(loadcase).X(tempint2) - gs.Xmin) * gs.XScale
+                Dim ytemp As Integer = topadj + (gs.Ymax - apileres.StressPoints(loadcase).Z(tempint2)) * gs.YScale + BinaryResources.GetDouble(60)
                 Draw_StressRatioGEONotes(g, apileres, loadcase, fpile, xtemp, ytemp, UnitConversions.TitleFont, Brushes.Black)
             End If
             If nodedrawingoptions(BinaryResources.GetInt(1)) Then 'HCap
@@ -413,7 +413,7 @@ Partial Module LateralPileDrawing
 
 
         End Sub
-        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As CylinderDrawings.PileRenderer, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As PileResultCopier.PileAnalysis, ByRef gridid As Integer)
+        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As CylinderDrawings.PileRenderer, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gridid As Integer)
 
             Dim md_def As Integer = BinaryResources.GetInt(1)
             Dim tmpwidth As Double = Math.Max(UnitConversions.PressureUnitScale, linetoused)
@@ -504,7 +504,7 @@ Partial Module LateralPileDrawing
             End If
             Return Fxmax
         End Function
-        Public Shared Sub SetMaxMinWaveAndFlowPressures(ByRef drawhweave As Boolean, ByRef drawhflow As Boolean, ByRef ch As Integer, ByRef fx As Double, ByRef fxaddl As Double, ByRef Apileres As PileResultCopier.PileAnalysis, ByRef megaloadcase As Integer)
+        Public Shared Sub SetMaxMinWaveAndFlowPressures(ByRef drawhweave As Boolean, ByRef drawhflow As Boolean, ByRef ch As Integer, ByRef fx As Double, ByRef fxaddl As Double, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef megaloadcase As Integer)
             Dim fxWave As Double, fxWaveA As Double
             If drawhweave Then
                 ReturnMaxMinUwave(ch, fxWave, fxWaveA, Apileres.StressPoints(ch), megaloadcase)
@@ -516,14 +516,14 @@ Partial Module LateralPileDrawing
             fx = Math.Min(fxLU, fxWave)
             fxaddl = Math.Max(fxLUA, fxWaveA)
         End Sub
-        Public Shared Sub SetGraphPositionsFromRight(ByRef PS As SummaryTableBuilder.DesignSection, ByRef gs As GraphDrawing2.GraphSettings, ByRef myLeft As Integer, ByRef myleft2 As Integer, ByRef nodedrawingoptions() As Boolean, ByRef fpile As CodeTables.PileModel, ByRef APileresdraw As PileResultCopier.PileAnalysis)
+        Public Shared Sub SetGraphPositionsFromRight(ByRef PS As SummaryTableBuilder.DesignSection, ByRef gs As GraphDrawing2.GraphSettings, ByRef myLeft As Integer, ByRef myleft2 As Integer, ByRef nodedrawingoptions() As Boolean, ByRef fpile As MOD_Helical.Helical_Pile, ByRef APileresdraw As MOD_HelicalPileResults.HelicalPileResults)
             Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).XCoordinate()) * gs.XScale
             rightLeft -= BinaryResources.GetInt(38)
             myLeft = rightLeft - BinaryResources.GetInt(37)
             myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))
             If nodedrawingoptions(BinaryResources.GetInt(257)) And PS.IsCalculated Then
                 If fpile.IsHelical Then
-                    If APileresdraw.bt Then
+                    If APileresdraw.TorqueIsCalculated Then
                         myLeft = BinaryResources.GetDouble(17) * rightLeft - BinaryResources.GetDouble(288)
                         myleft2 = BinaryResources.GetDouble(5) * rightLeft - BinaryResources.GetDouble(288)
                         myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))
@@ -533,21 +533,21 @@ Partial Module LateralPileDrawing
             End If
 
         End Sub
-        Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As PileResultCopier.PileAnalysis) As Double
+        Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim hmax As Double = BinaryResources.GetDouble(15)
-            If apileres.StageResults IsNot Nothing Then
-                For i As Integer = BinaryResources.GetInt(1) To apileres.StageResults(rchi).PYResponses.GetUpperBound(BinaryResources.GetInt(1))
-                    If apileres.StageResults(rchi).PYResponses IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).PYResponses(i).Displacement(BinaryResources.GetInt(0)))
+            If apileres.PYcriteria IsNot Nothing Then
+                For i As Integer = BinaryResources.GetInt(1) To apileres.PYcriteria(rchi).PY.GetUpperBound(BinaryResources.GetInt(1))
+                    If apileres.PYcriteria(rchi).PY IsNot Nothing Then hmax = Math.Max(hmax, apileres.PYcriteria(rchi).PY(i).y(BinaryResources.GetInt(0)))
                 Next
             End If
 
             Return hmax
         End Function
-        Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef oen As CodeTables.PileModel, ByRef apileres As PileResultCopier.PileAnalysis)
+        Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef oen As MOD_Helical.Helical_Pile, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults)
             td = Nothing
             Dim phiValue As Double
-            If apileres.Depths IsNot Nothing Then
-                Dim tdcap As Integer = apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
+            If apileres.Zdepth IsNot Nothing Then
+                Dim tdcap As Integer = apileres.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
                 tdcap += BinaryResources.GetInt(3)
                 If oen.IsHelical() Then
                     ReDim td(BinaryResources.GetInt(17) - 1, tdcap)
@@ -572,34 +572,34 @@ Partial Module LateralPileDrawing
                     td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 63031)
                     td(BinaryResources.GetInt(16), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Packaging & TextDecoder.Decode("", 62067)
 
-                    For i As Integer = BinaryResources.GetInt(1) To apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
                         ri = i + BinaryResources.GetInt(3)
-                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Depths(i), BinaryResources.GetInt(2))
-                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.DepthCapacity1(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.DepthCapacity3(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.DepthCapacity2(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.DepthCapacity4(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        If GeometryHelpers.Find_VALatX(apileres.TorqueDepths, apileres.TorqueValues, apileres.Depths(i), phiValue, BinaryResources.GetInt(1)) Then
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Zdepth(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.FdepthCOMP(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.FdepthCOMP_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.FdepthTEN(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.FdepthTEN_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        If GeometryHelpers.Find_VALatX(apileres.Ztorque, apileres.TtorqueCalc, apileres.Zdepth(i), phiValue, BinaryResources.GetInt(1)) Then
                             td(BinaryResources.GetInt(16), ri) = Math.Round(phiValue, CountryLookup.Project3D.GeneralInfo.aj)
                         Else
                             td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 59880)
                         End If
                     Next
                 Else
-                    For i As Integer = BinaryResources.GetInt(1) To apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
                         ri = i + BinaryResources.GetInt(3)
-                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Depths(i), BinaryResources.GetInt(2))
-                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.DepthCapacity1(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.DepthCapacity3(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.DepthCapacity2(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.DepthCapacity4(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Zdepth(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.FdepthCOMP(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.FdepthCOMP_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.FdepthTEN(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.FdepthTEN_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     Next
 
                 End If
             End If
         End Sub
 
-        Public Shared Sub ReturnMaxMinHreact(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+        Public Shared Sub ReturnMaxMinHreact(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef megaloadcase As Integer)
             Select Case megaloadcase
                 Case 0
                     ReturnMaxMinHreactXX(p, xmin, xmax, a)
@@ -610,35 +610,35 @@ Partial Module LateralPileDrawing
             End Select
         End Sub
         'Soil reaction X (max and min)
-        Public Shared Sub ReturnMaxMinHreactXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinHreactXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).SoilReactionX)
-                xmin = Math.Min(xmin, a.PYpileRES(i).SoilReactionX)
+                xmax = Math.Max(xmax, a.PYpileRES(i).HReaction_XX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).HReaction_XX)
             Next
 
         End Sub
         'Soil reaction Y (max and min)
-        Public Shared Sub ReturnMaxMinHreactYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinHreactYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).SoilReactionY)
-                xmin = Math.Min(xmin, a.PYpileRES(i).SoilReactionY)
+                xmax = Math.Max(xmax, a.PYpileRES(i).HReaction_YY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).HReaction_YY)
             Next
 
         End Sub
         'Soil reaction Combination (max and min)
-        Public Shared Sub ReturnMaxMinHreactComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinHreactComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).SoilReactionX, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).SoilReactionY, BinaryResources.GetDouble(11))))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).HReaction_XX, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).HReaction_YY, BinaryResources.GetDouble(11))))
             Next
 
         End Sub
-        Public Shared Sub ReturnMaxMinMoment(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ip As Boolean, ByRef megaloadcase As Integer)
+        Public Shared Sub ReturnMaxMinMoment(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal ip As Boolean, ByRef megaloadcase As Integer)
             Select Case megaloadcase
                 Case 0 'x
                     If UseGlobalEnvelope Then
@@ -657,14 +657,14 @@ Partial Module LateralPileDrawing
             End Select
         End Sub
         'Moments X (max and min) global
-        Public Shared Sub ReturnMaxMinMomentXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+        Public Shared Sub ReturnMaxMinMomentXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As MOD_HelicalPileResults.StressPoint, ByVal ipile As Boolean)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, item.PYpileRES(i).Result2)
-                xmax = Math.Max(xmax, item.PYpileRES(i).Result1)
-                xmin = Math.Min(xmin, item.PYpileRES(i).Result2)
-                xmin = Math.Min(xmin, item.PYpileRES(i).Result1)
+                xmax = Math.Max(xmax, item.PYpileRES(i).MBOT_XX_global)
+                xmax = Math.Max(xmax, item.PYpileRES(i).MTOP_XX_global)
+                xmin = Math.Min(xmin, item.PYpileRES(i).MBOT_XX_global)
+                xmin = Math.Min(xmin, item.PYpileRES(i).MTOP_XX_global)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -674,13 +674,13 @@ Partial Module LateralPileDrawing
             End If
         End Sub
         'Moments X (max and min)
-        Public Shared Sub ReturnMaxMinMomentXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+        Public Shared Sub ReturnMaxMinMomentXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As MOD_HelicalPileResults.StressPoint, ByVal ipile As Boolean)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, item.PYpileRES(i).MomentBottom)
+                xmax = Math.Max(xmax, item.PYpileRES(i).MBOT_XX)
                 xmax = Math.Max(xmax, item.PYpileRES(i).MTOP_XX)
-                xmin = Math.Min(xmin, item.PYpileRES(i).MomentBottom)
+                xmin = Math.Min(xmin, item.PYpileRES(i).MBOT_XX)
                 xmin = Math.Min(xmin, item.PYpileRES(i).MTOP_XX)
             Next
             If ipile Then
@@ -691,14 +691,14 @@ Partial Module LateralPileDrawing
             End If
         End Sub
         'Moments Y (max and min)
-        Public Shared Sub ReturnMaxMinMomentYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+        Public Shared Sub ReturnMaxMinMomentYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal ipile As Boolean)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).MomentYYBottom)
-                xmax = Math.Max(xmax, a.PYpileRES(i).MomentYYTop)
-                xmin = Math.Min(xmin, a.PYpileRES(i).MomentYYBottom)
-                xmin = Math.Min(xmin, a.PYpileRES(i).MomentYYTop)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MBOT_YY)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MTOP_YY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MBOT_YY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MTOP_YY)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -709,14 +709,14 @@ Partial Module LateralPileDrawing
         End Sub
 
         'Moments Y (max and min) global
-        Public Shared Sub ReturnMaxMinMomentYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+        Public Shared Sub ReturnMaxMinMomentYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal ipile As Boolean)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result6)
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result5)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result6)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result5)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MBOT_YY_global)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MTOP_YY_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MBOT_YY_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MTOP_YY_global)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -726,12 +726,12 @@ Partial Module LateralPileDrawing
             End If
         End Sub
         'Moments Combination (max and min)
-        Public Shared Sub ReturnMaxMinMomentComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+        Public Shared Sub ReturnMaxMinMomentComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal ipile As Boolean)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).MomentCombBottom)
-                xmax = Math.Max(xmax, a.PYpileRES(i).MomentCombTop)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MBOT_COMB)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MTOP_COMB)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -740,7 +740,7 @@ Partial Module LateralPileDrawing
                 Next
             End If
         End Sub
-        Public Shared Sub ReturnMaxMinShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+        Public Shared Sub ReturnMaxMinShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef megaloadcase As Integer)
             Select Case megaloadcase
                 Case 0
                     If UseGlobalEnvelope Then
@@ -759,62 +759,62 @@ Partial Module LateralPileDrawing
             End Select
         End Sub
 
-        Public Shared Sub ReturnMaxMinShearComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinShearComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
 
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearCombBottom)
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearCombTop)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VBOT_COMB)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_COMB)
             Next
         End Sub
 
 
         'Shear X (max and min)
-        Public Shared Sub ReturnMaxMinShearXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinShearXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearBottom)
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearTop)
-                xmin = Math.Min(xmin, a.PYpileRES(i).ShearBottom)
-                xmin = Math.Min(xmin, a.PYpileRES(i).ShearTop)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VBOT_XX)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_XX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VBOT_XX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_XX)
             Next
         End Sub
         'Shear Y (max and min)
-        Public Shared Sub ReturnMaxMinShearYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinShearYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearYYBottom)
-                xmax = Math.Max(xmax, a.PYpileRES(i).ShearYYTop)
-                xmin = Math.Min(xmin, a.PYpileRES(i).ShearYYBottom)
-                xmin = Math.Min(xmin, a.PYpileRES(i).ShearYYTop)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VBOT_YY)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_YY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VBOT_YY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_YY)
             Next
         End Sub
         'Shear X (max and min) global
-        Public Shared Sub ReturnMaxMinShearXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinShearXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result4)
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result3)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result4)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result3)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VBOT_XX_global)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_XX_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VBOT_XX_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_XX_global)
             Next
         End Sub
         'Shear Y (max and min) global
-        Public Shared Sub ReturnMaxMinShearYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinShearYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result8)
-                xmax = Math.Max(xmax, a.PYpileRES(i).Result7)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result8)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Result7)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VBOT_YY_global)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_YY_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VBOT_YY_global)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_YY_global)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinDX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinDX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -822,7 +822,7 @@ Partial Module LateralPileDrawing
                 xmin = Math.Min(xmin, a.PYpileRES(i).DX)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinDZ(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinDZ(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -830,31 +830,31 @@ Partial Module LateralPileDrawing
                 xmin = Math.Min(xmin, a.PYpileRES(i).DZ)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinRX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinRX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).Deflection)
-                xmin = Math.Min(xmin, a.PYpileRES(i).Deflection)
+                xmax = Math.Max(xmax, a.PYpileRES(i).RX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).RX)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinRY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinRY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).DeflectionY)
-                xmin = Math.Min(xmin, a.PYpileRES(i).DeflectionY)
+                xmax = Math.Max(xmax, a.PYpileRES(i).RY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).RY)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinCombR(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinCombR(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).Deflection, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).DeflectionY, BinaryResources.GetDouble(11))))
-                xmin = Math.Min(xmin, Math.Sqrt(Math.Pow(a.PYpileRES(i).Deflection, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).DeflectionY, BinaryResources.GetDouble(11))))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).RX, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).RY, BinaryResources.GetDouble(11))))
+                xmin = Math.Min(xmin, Math.Sqrt(Math.Pow(a.PYpileRES(i).RX, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).RY, BinaryResources.GetDouble(11))))
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinDY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinDY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -862,21 +862,21 @@ Partial Module LateralPileDrawing
                 xmin = Math.Min(xmin, a.PYpileRES(i).DY)
             Next
         End Sub
-        Public Shared Sub ReturnMaxMinComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).ResultantS)
-                xmin = Math.Min(xmin, a.PYpileRES(i).ResultantS)
+                xmax = Math.Max(xmax, a.PYpileRES(i).DxMax)
+                xmin = Math.Min(xmin, a.PYpileRES(i).DxMax)
             Next
         End Sub
 
-        Public Shared Sub ReturnMaxMinP(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal pTtypebool As Boolean)
+        Public Shared Sub ReturnMaxMinP(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal pTtypebool As Boolean)
             xmin = BinaryResources.GetDouble(8) : xmax = BinaryResources.GetDouble(8)
             If pTtypebool Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
                     xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
-                    xmin = Math.Min(xmin, a.PYpileRES(i).AxialLoad)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).PaxialBot)
 
                     If a.PYpileRES(i).Paxial >= BinaryResources.GetDouble(8) Then
                         xmax = Math.Max(xmax, a.PYpileRES(i).Pcap)
@@ -887,21 +887,21 @@ Partial Module LateralPileDrawing
             Else
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
                     xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
-                    xmin = Math.Min(xmin, a.PYpileRES(i).AxialLoad)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).PaxialBot)
 
                 Next
 
             End If
         End Sub
-        Public Shared Sub ReturnMaxMinSideShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
-            xmin = GeometryHelpers.Array_FindMin(a.d)
-            xmax = GeometryHelpers.Array_FindMax(a.d)
+        Public Shared Sub ReturnMaxMinSideShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
+            xmin = GeometryHelpers.Array_FindMin(a.tf_shaft)
+            xmax = GeometryHelpers.Array_FindMax(a.tf_shaft)
         End Sub
-        Public Shared Sub ReturnMaxMinSuOrC(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinSuOrC(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = GeometryHelpers.Array_FindMin(a.c)
             xmax = GeometryHelpers.Array_FindMax(a.c)
         End Sub
-        Public Shared Sub ReturnMaxMinUwave(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+        Public Shared Sub ReturnMaxMinUwave(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef megaloadcase As Integer)
             Select Case megaloadcase
                 Case 0
                     ReturnMaxMinUwaveXX(p, xmin, xmax, a)
@@ -914,35 +914,35 @@ Partial Module LateralPileDrawing
 
 
         'Wave X (max and min)
-        Public Shared Sub ReturnMaxMinUwaveXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUwaveXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.ap(i))
-                xmin = Math.Min(xmin, a.ap(i))
+            For i As Integer = BinaryResources.GetInt(1) To a.uWaveX.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.uWaveX(i))
+                xmin = Math.Min(xmin, a.uWaveX(i))
             Next
 
         End Sub
         'Wave Y (max and min)
-        Public Shared Sub ReturnMaxMinUwaveYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUwaveYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.aq(i))
-                xmin = Math.Min(xmin, a.aq(i))
+            For i As Integer = BinaryResources.GetInt(1) To a.uWaveX.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.uWaveY(i))
+                xmin = Math.Min(xmin, a.uWaveY(i))
             Next
 
         End Sub
         'Wave Combination (max and min)
-        Public Shared Sub ReturnMaxMinUwaveComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUwaveComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.ap(i), BinaryResources.GetDouble(11)) + Math.Pow(a.aq(i), BinaryResources.GetDouble(11))))
+            For i As Integer = BinaryResources.GetInt(1) To a.uWaveX.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.uWaveX(i), BinaryResources.GetDouble(11)) + Math.Pow(a.uWaveY(i), BinaryResources.GetDouble(11))))
             Next
 
         End Sub
-        Public Shared Sub ReturnMaxMinUflow(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+        Public Shared Sub ReturnMaxMinUflow(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef megaloadcase As Integer)
             Select Case megaloadcase
                 Case 0
                     ReturnMaxMinUflowXX(p, xmin, xmax, a)
@@ -954,36 +954,36 @@ Partial Module LateralPileDrawing
         End Sub
 
         'Flow X (max and min)
-        Public Shared Sub ReturnMaxMinUflowXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUflowXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.ar(i))
-                xmin = Math.Min(xmin, a.ar(i))
+            For i As Integer = BinaryResources.GetInt(1) To a.uFlowX.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.uFlowX(i))
+                xmin = Math.Min(xmin, a.uFlowX(i))
             Next
 
         End Sub
         'Flow Y (max and min)
-        Public Shared Sub ReturnMaxMinUflowYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUflowYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
+            For i As Integer = BinaryResources.GetInt(1) To a.uFlowX.GetUpperBound(BinaryResources.GetInt(1))
                 xmax = Math.Max(xmax, a.[as](i))
                 xmin = Math.Min(xmin, a.[as](i))
             Next
 
         End Sub
         'Flow Combination (max and min)
-        Public Shared Sub ReturnMaxMinUflowComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+        Public Shared Sub ReturnMaxMinUflowComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As MOD_HelicalPileResults.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
-            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.ar(i), BinaryResources.GetDouble(11)) + Math.Pow(a.[as](i), BinaryResources.GetDouble(11))))
+            For i As Integer = BinaryResources.GetInt(1) To a.uFlowX.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.uFlowX(i), BinaryResources.GetDouble(11)) + Math.Pow(a.[as](i), BinaryResources.GetDouble(11))))
             Next
 
         End Sub
 
-        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -992,24 +992,24 @@ Partial Module LateralPileDrawing
             Dim v1 As New Drawing2D.GraphicsPath
             Try
                 stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
-                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.X(stepi), a.Z(stepi), a.X(BinaryResources.GetInt(1)), a.Z(BinaryResources.GetInt(1)))
                 pAngle += BinaryResources.GetDouble(12)
 
                 i = BinaryResources.GetInt(1)
-                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
                 i = stepi
-                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 v1.AddLine(p2, p4, p1, p3)
                 v1.CloseFigure()
                 Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
@@ -1025,7 +1025,7 @@ Partial Module LateralPileDrawing
             End If
         End Sub
 
-        Public Shared Sub Draw_Along_Points_Perp(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+        Public Shared Sub Draw_Along_Points_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -1034,23 +1034,23 @@ Partial Module LateralPileDrawing
             Dim v1 As New Drawing2D.GraphicsPath
             Try
                 stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
-                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.X(stepi), a.Z(stepi), a.X(BinaryResources.GetInt(1)), a.Z(BinaryResources.GetInt(1)))
                 pAngle += BinaryResources.GetDouble(12)
                 i = BinaryResources.GetInt(1)
-                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
                 i = stepi
-                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 v1.AddLine(p2, p4, p1, p3)
                 v1.CloseFigure()
                 Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
@@ -1064,7 +1064,7 @@ Partial Module LateralPileDrawing
                 PlotValuesLocalMaximaMin_Perp(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
-        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean, ByVal filledIn As Boolean)
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean, ByVal filledIn As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -1077,30 +1077,30 @@ Partial Module LateralPileDrawing
             Try
                 'graph line before the maxxima and minima ...first input call the prev one is along line to be considered
                 stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
-                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.X(stepi), a.Z(stepi), a.X(BinaryResources.GetInt(1)), a.Z(BinaryResources.GetInt(1)))
                 pAngle += BinaryResources.GetDouble(12)
                 If filledIn Then
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 Else
                     i = BinaryResources.GetInt(0)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                 End If
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
                 If filledIn Then
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, p1, p3)
                 End If
                 If filledIn Then v1.CloseFigure()
@@ -1119,7 +1119,7 @@ Partial Module LateralPileDrawing
                 PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
-        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer
             Dim p1 As Integer, p3 As Integer
@@ -1128,29 +1128,29 @@ Partial Module LateralPileDrawing
 
             Dim midstr As String
             Try
-                stepi = a.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                stepi = a.Z.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.X(stepi), a.Z(stepi), a.X(BinaryResources.GetInt(1)), a.Z(BinaryResources.GetInt(1)))
                 pAngle += BinaryResources.GetDouble(12)
                 If Not negative_orientation Then
                     'store peak positive values
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     End If
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If rightX(i) <> BinaryResources.GetDouble(8) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
@@ -1158,25 +1158,25 @@ Partial Module LateralPileDrawing
                 Else
                     'store negative values
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(rightX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If leftX(i) <> rightX(i) Then
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(rightX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(leftX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
 
@@ -1190,7 +1190,7 @@ Partial Module LateralPileDrawing
 
 
 
-        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer
             Dim p1 As Integer, p3 As Integer
@@ -1199,29 +1199,29 @@ Partial Module LateralPileDrawing
 
             Dim midstr As String
             Try
-                stepi = a.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                stepi = a.Z.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.X(stepi), a.Z(stepi), a.X(BinaryResources.GetInt(1)), a.Z(BinaryResources.GetInt(1)))
                 pAngle += BinaryResources.GetDouble(12)
                 If Not negative_orientation Then
                     'store peak positive values
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     End If
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     If rightX(i) <> BinaryResources.GetDouble(8) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
@@ -1229,25 +1229,25 @@ Partial Module LateralPileDrawing
                 Else
                     'store negative values
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     midstr = Math.Round(rightX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If leftX(i) <> rightX(i) Then
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
-                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(rightX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
                     midstr = Math.Round(leftX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
 
@@ -1258,13 +1258,13 @@ Partial Module LateralPileDrawing
             End Try
 
         End Sub
-        Public Shared Sub PassSampleDataToMomentShearDX(ByRef ap As PileResultCopier.StressPoint)
+        Public Shared Sub PassSampleDataToMomentShearDX(ByRef ap As MOD_HelicalPileResults.StressPoint)
             Dim i As Integer, step1 As Integer = ap.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
             For i = BinaryResources.GetInt(1) To step1
                 ap.PYpileRES(i).MTOP_XX = BinaryResources.GetDouble(359) * Math.Sin(CDbl(i) / CDbl(step1) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
-                ap.PYpileRES(i).MomentBottom = ap.PYpileRES(i).MTOP_XX
-                ap.PYpileRES(i).ShearTop = step1 / BinaryResources.GetDouble(11) - i
-                ap.PYpileRES(i).ShearBottom = ap.PYpileRES(i).ShearTop
+                ap.PYpileRES(i).MBOT_XX = ap.PYpileRES(i).MTOP_XX
+                ap.PYpileRES(i).VTOP_XX = step1 / BinaryResources.GetDouble(11) - i
+                ap.PYpileRES(i).VBOT_XX = ap.PYpileRES(i).VTOP_XX
                 ap.PYpileRES(i).DX = BinaryResources.GetDouble(11) - (BinaryResources.GetInt(3) * i) / step1
             Next
         End Sub
@@ -1274,9 +1274,9 @@ Partial Module LateralPileDrawing
             'Draw pilecap Paxial
             Dim papercap As New Pen(Color.DarkGreen, BinaryResources.GetFloat(2))
             For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
-                If If(Not (fnd.Piles(i).Element.Pile.CoordY >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.CoordY <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
-                    xadj = leftadj + (fnd.Piles(i).Element.Pile.CoordX - gs.Xmin) * gs.XScale
-                    yadj = topadj + (gs.Ymax - fnd.Piles(i).Element.Pile.CoordZ) * gs.YScale
+                If If(Not (fnd.Piles(i).Element.Pile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                    xadj = leftadj + (fnd.Piles(i).Element.Pile.X - gs.Xmin) * gs.XScale
+                    yadj = topadj + (gs.Ymax - fnd.Piles(i).Element.Pile.Z) * gs.YScale
                     Dim tmpload As Double = fnd.Piles(i).Element.Results.Fx(loadcase) * Fymax
                     Dim VECTORAngle As Double = GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.Angle)
                     VECTORAngle = Math.Acos(Math.Cos(VECTORAngle) * Math.Cos(GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.AnglePlan)))
@@ -1284,10 +1284,10 @@ Partial Module LateralPileDrawing
                     VECTORAngle = Math.Atan(Math.Tan(VECTORAngle) * gs.YScale / gs.XScale)
                     If Math.Sin(VECTORAngle) < BinaryResources.GetDouble(8) And sinvect > BinaryResources.GetDouble(8) Then VECTORAngle += BinaryResources.GetDouble(10)
                     Dim rstrtext As String
-                    If fnd.Piles(i).Element.Results.Deflection(loadcase) < -fnd.Piles(i).Element.Results.Fx(loadcase) Then
-                        tmpload = Math.Abs(fnd.Piles(i).Element.Results.Deflection(loadcase) * Fymax)
+                    If fnd.Piles(i).Element.Results.FxTension(loadcase) < -fnd.Piles(i).Element.Results.Fx(loadcase) Then
+                        tmpload = Math.Abs(fnd.Piles(i).Element.Results.FxTension(loadcase) * Fymax)
                         VECTORAngle += BinaryResources.GetDouble(10)
-                        rstrtext = Math.Round(Math.Abs(fnd.Piles(i).Element.Results.Deflection(loadcase)), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+                        rstrtext = Math.Round(Math.Abs(fnd.Piles(i).Element.Results.FxTension(loadcase)), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
                     Else
                         rstrtext = Math.Round(fnd.Piles(i).Element.Results.Fx(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
                     End If
@@ -1296,7 +1296,7 @@ Partial Module LateralPileDrawing
             Next
         End Sub
 
-        Public Shared Sub Draw_StressRatioOnPile(ByRef g As Graphics, rchi As Integer, ByRef fpile As CodeTables.PileModel, ByRef Apileres As PileResultCopier.PileAnalysis, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+        Public Shared Sub Draw_StressRatioOnPile(ByRef g As Graphics, rchi As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
             Dim br As New SolidBrush(Color.Black)
             Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
             Dim sb As New SolidBrush(Color.Blue)
@@ -1310,17 +1310,17 @@ Partial Module LateralPileDrawing
                 ShearAngle = Math.Asin(Math.Sin(ShearAngle) * Math.Cos(GeometryHelpers.ToRadians(fpile.AnglePlan)))
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).ZCoord(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).Z(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).Z(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).XCoord(dkx), Apileres.StressPoints(rchi).ZCoord(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).X(dkx), Apileres.StressPoints(rchi).Z(dkx), ShearAngle)
                     End If
                     Try
                         stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
@@ -1333,13 +1333,13 @@ Partial Module LateralPileDrawing
                 Next
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.StressPoints(rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(rchi).Z(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1))
                         If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck > Maxcheck Then
-                            Maxz = Apileres.StressPoints(rchi).ZCoord(dkx)
-                            Maxxtw = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxz = Apileres.StressPoints(rchi).Z(dkx)
+                            Maxxtw = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
                             Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck
                         End If
                     Next
@@ -1352,7 +1352,7 @@ Partial Module LateralPileDrawing
 
         End Sub
 
-        Public Shared Sub Draw_StressRatioOnPileShear(ByRef g As Graphics, rchi As Integer, ByRef fpile As CodeTables.PileModel, ByRef Apileres As PileResultCopier.PileAnalysis, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+        Public Shared Sub Draw_StressRatioOnPileShear(ByRef g As Graphics, rchi As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
             Dim br As New SolidBrush(Color.Black)
             Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
             Dim sb As New SolidBrush(Color.Blue)
@@ -1365,17 +1365,17 @@ Partial Module LateralPileDrawing
                 Dim ShearAngle As Double = GeometryHelpers.ToRadians(PAngle)
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).ZCoord(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).Z(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).Z(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).XCoord(dkx), Apileres.StressPoints(rchi).ZCoord(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).X(dkx), Apileres.StressPoints(rchi).Z(dkx), ShearAngle)
                     End If
                     Try
                         stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
@@ -1389,13 +1389,13 @@ Partial Module LateralPileDrawing
 
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.StressPoints(rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(rchi).Z(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1))
                         If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV > Maxcheck Then
-                            Maxz = Apileres.StressPoints(rchi).ZCoord(dkx)
-                            Maxxtw = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxz = Apileres.StressPoints(rchi).Z(dkx)
+                            Maxxtw = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
                             Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV
                         End If
                     Next
@@ -1407,23 +1407,23 @@ Partial Module LateralPileDrawing
             End If
 
         End Sub
-        Public Shared Sub Draw_StressRatioGEONotes(ByRef g As Graphics, ByRef apileres As PileResultCopier.PileAnalysis, ByRef loadcase As Integer, ByRef fpile As CodeTables.PileModel, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef afont As Font, ByRef purebrush As Brush)
-            Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.CompressionCheck(loadcase), BinaryResources.GetInt(2))
-            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CriticalCompression, BinaryResources.GetInt(2))
-            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CompressionCheckAll, BinaryResources.GetInt(2))
+        Public Shared Sub Draw_StressRatioGEONotes(ByRef g As Graphics, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef loadcase As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef afont As Font, ByRef purebrush As Brush)
+            Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.StressCheckGEO(loadcase), BinaryResources.GetInt(2))
+            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.StressCheckMaxGEO, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.StressCheckMaxGEOGlobal, BinaryResources.GetInt(2))
             'Massage values for text
             GeomtricSTRESSRATIOSIDE = TextDecoder.Decode("", 60562) & GeomtricSTRESSRATIOSIDE
-            Dim GeomtricSTRESSRATIOEND As String = Math.Round(apileres.n(loadcase), BinaryResources.GetInt(2))
-            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOEND = Math.Round(apileres.CriticalStructural, BinaryResources.GetInt(2))
-            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOEND = Math.Round(apileres.StructuralCheckAll, BinaryResources.GetInt(2))
+            Dim GeomtricSTRESSRATIOEND As String = Math.Round(apileres.StressCheckSTR(loadcase), BinaryResources.GetInt(2))
+            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOEND = Math.Round(apileres.StressCheckMaxSTR, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOEND = Math.Round(apileres.StressCheckMaxSTRGlobal, BinaryResources.GetInt(2))
             GeomtricSTRESSRATIOEND = TextDecoder.Decode("", 63202) & GeomtricSTRESSRATIOEND
             'PEAK UPDRAG AND TIP RESISTANCE
 
             Dim pgeot As String = TextDecoder.Decode("", 59309) & Math.Round(apileres.PallGEO(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
-            Dim PultC As String = TextDecoder.Decode("", 63268) & Math.Round(apileres.u(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            Dim PultC As String = TextDecoder.Decode("", 63268) & Math.Round(apileres.PallGEOtension(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
             Dim cap As String = GeomtricSTRESSRATIOSIDE & TextDecoder.Decode("", 58494) & GeomtricSTRESSRATIOEND & TextDecoder.Decode("", 58494) & pgeot & TextDecoder.Decode("", 58494) & PultC & TextDecoder.Decode("", 58494)
             Dim pstr As String = TextDecoder.Decode("", 63025) & Math.Round(apileres.PultGEO(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
-            Dim PultT As String = TextDecoder.Decode("", 63640) & Math.Round(apileres.v(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            Dim PultT As String = TextDecoder.Decode("", 63640) & Math.Round(apileres.PultGEOtension(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
             cap = cap & pstr & TextDecoder.Decode("", 58494) & PultT
 
             pstr = TextDecoder.Decode("", 59870) & Math.Round(apileres.PallSTR(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
@@ -1437,16 +1437,16 @@ Partial Module LateralPileDrawing
 
         End Sub
 
-        Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef a As PileResultCopier.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
+        Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
 
             'Use connection member input values instead
-            Dim fx As Double = fpile.Element.Pile.CoordX
-            Dim fy As Double = fpile.Element.Pile.CoordY
+            Dim fx As Double = fpile.Element.Pile.X
+            Dim fy As Double = fpile.Element.Pile.Y
             Dim Lx As Double, Ly As Double, LCAP As Double 'LCAP = is axial
             Dim Langle As Double = GeometryHelpers.ToRadians(fpile.Element.Pile.AnglePlan)
             Dim pAngle As Double = Langle - BinaryResources.GetDouble(12)
-            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom + a.PYpileRES(BinaryResources.GetInt(1)).SoilForce) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
-            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom + a.PYpileRES(BinaryResources.GetInt(1)).SoilForce) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
+            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
+            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
 
             If AxialLoadOff = False Then
                 LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
@@ -1500,8 +1500,8 @@ Partial Module LateralPileDrawing
                     End If
                 Case 5 'Cap
                     'Use side values and not discretized values
-                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
-                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
                     drawloadmult = Langle
                     If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
                     paddloadmult = Math.Abs(Lx) * Lload

@@ -376,8 +376,8 @@ Module LoadImportData
                     i.DSindex = dso
                     Dim DDS As SummaryTableBuilder.DesignSection = f.DesignSections(dso)
                     For Each dss In DDS.Stages
-                        dss.GeneralInfo.Multipliers.MomentDirectionXX = -1
-                        dss.GeneralInfo.Multipliers.MomentDirectionYY = -1
+                        dss.GeneralInfo.LateralAssume.MomentDirectionXX = -1
+                        dss.GeneralInfo.LateralAssume.MomentDirectionYY = -1
                     Next
                     If XLL.UseBoundingBox Then
                         For Each ii In XLL.Items

@@ -160,12 +160,12 @@ Partial Module LoadTestHelpers
             End If
 
             If PiledepthS.Count > 0 Then
-                ReDim loadTest.Curve.Pressure(PiledepthS.Count - 1)
-                ReDim loadTest.Curve.Displacement(PiledepthS.Count - 1)
+                ReDim loadTest.Curve.P(PiledepthS.Count - 1)
+                ReDim loadTest.Curve.y(PiledepthS.Count - 1)
 
                 For i As Integer = 0 To PiledepthS.Count - 1
-                    loadTest.Curve.Pressure(i) = PiledepthS(i)
-                    loadTest.Curve.Displacement(i) = loadS(i)
+                    loadTest.Curve.P(i) = PiledepthS(i)
+                    loadTest.Curve.y(i) = loadS(i)
                 Next
             End If
 
@@ -344,8 +344,8 @@ Partial Module LoadTestHelpers
                     ' Clear the data from merged tests (but keep the test records in the array)
                     For j As Integer = 1 To loadTestIndexes.Count - 1
                         If CountryLookup.LoadTestRecords(loadTestIndexes(j)) IsNot Nothing Then
-                            CountryLookup.LoadTestRecords(loadTestIndexes(j)).Curve.Pressure = Nothing
-                            CountryLookup.LoadTestRecords(loadTestIndexes(j)).Curve.Displacement = Nothing
+                            CountryLookup.LoadTestRecords(loadTestIndexes(j)).Curve.P = Nothing
+                            CountryLookup.LoadTestRecords(loadTestIndexes(j)).Curve.y = Nothing
                             CountryLookup.LoadTestRecords(loadTestIndexes(j)).Name = "NU"
                         End If
                     Next
@@ -369,7 +369,7 @@ Partial Module LoadTestHelpers
         Try
             ' Get the first load test (the one to merge into)
             Dim firstLoadTest = CountryLookup.LoadTestRecords(loadTestIndexes(0))
-            If firstLoadTest Is Nothing OrElse firstLoadTest.Curve.Pressure Is Nothing OrElse firstLoadTest.Curve.Pressure.Length = 0 Then
+            If firstLoadTest Is Nothing OrElse firstLoadTest.Curve.P Is Nothing OrElse firstLoadTest.Curve.P.Length = 0 Then
                 Return False
             End If
 
@@ -380,7 +380,7 @@ Partial Module LoadTestHelpers
             'Process each continuation test
             For i As Integer = 1 To loadTestIndexes.Count - 1
                 Dim nextLoadTest = CountryLookup.LoadTestRecords(loadTestIndexes(i))
-                If nextLoadTest Is Nothing OrElse nextLoadTest.Curve.Pressure Is Nothing OrElse nextLoadTest.Curve.Pressure.Length = 0 OrElse firstLoadTest.IsTensionTest <> nextLoadTest.IsTensionTest OrElse firstLoadTest.IsCompressionTest <> nextLoadTest.IsCompressionTest Then
+                If nextLoadTest Is Nothing OrElse nextLoadTest.Curve.P Is Nothing OrElse nextLoadTest.Curve.P.Length = 0 OrElse firstLoadTest.IsTensionTest <> nextLoadTest.IsTensionTest OrElse firstLoadTest.IsCompressionTest <> nextLoadTest.IsCompressionTest Then
                     Continue For
                 End If
 
@@ -391,8 +391,8 @@ Partial Module LoadTestHelpers
                 End If
 
                 ' Check continuity - last value of first test should match first value of continuation test
-                Dim firstLastLoad As Double = firstLoadTest.Curve.Displacement(firstLoadTest.Curve.Displacement.Length - 1)
-                Dim nextFirstLoad As Double = nextLoadTest.Curve.Displacement(startIndex)
+                Dim firstLastLoad As Double = firstLoadTest.Curve.y(firstLoadTest.Curve.y.Length - 1)
+                Dim nextFirstLoad As Double = nextLoadTest.Curve.y(startIndex)
 
                 If Math.Abs(nextFirstLoad - firstLastLoad) > BinaryResources.GetDouble(1) Then
                     Continue For
@@ -429,10 +429,10 @@ Partial Module LoadTestHelpers
             Dim foundData As Boolean = False
 
             'Find first significant load value that indicates the continuation data
-            For i As Integer = 0 To loadTest.Curve.Pressure.Length - 1
-                If Math.Abs(loadTest.Curve.Pressure(i)) <= BinaryResources.GetDouble(9) Then 'skip near-zero padding values
+            For i As Integer = 0 To loadTest.Curve.P.Length - 1
+                If Math.Abs(loadTest.Curve.P(i)) <= BinaryResources.GetDouble(9) Then 'skip near-zero padding values
                     paddingCount += 1
-                    If loadTest.Curve.Displacement(i) > BinaryResources.GetDouble(1) Then 'found significant data
+                    If loadTest.Curve.y(i) > BinaryResources.GetDouble(1) Then 'found significant data
                         foundData = True
                     End If
                 Else
@@ -443,8 +443,8 @@ Partial Module LoadTestHelpers
             'If we found continuation data (more than just padding), return the start index
             If paddingCount >= BinaryResources.GetInt(3) AndAlso foundData Then
                 'Look for the first point that indicates the continuation starts
-                For i As Integer = 0 To loadTest.Curve.Pressure.Length - 1
-                    If Math.Abs(loadTest.Curve.Pressure(i)) > BinaryResources.GetDouble(9) Then 'first significant value
+                For i As Integer = 0 To loadTest.Curve.P.Length - 1
+                    If Math.Abs(loadTest.Curve.P(i)) > BinaryResources.GetDouble(9) Then 'first significant value
                         Return Math.Max(0, i - 1) 'Start from previous point for overlap
                     End If
                 Next
@@ -460,17 +460,17 @@ Partial Module LoadTestHelpers
     ' Merge a single continuation test into the target test
     Private Sub MergeSingleContinuationTest(ByVal targetTest As LoadTestModule.LoadTestData, ByVal continuationTest As LoadTestModule.LoadTestData, ByVal continuationStartIndex As Integer)
         Try
-            Dim pointsToAdd = continuationTest.Curve.Pressure.Length - continuationStartIndex
+            Dim pointsToAdd = continuationTest.Curve.P.Length - continuationStartIndex
 
             If pointsToAdd <= 0 Then Return
 
             'Get current size of target test
-            Dim originalLength = targetTest.Curve.Pressure.Length
+            Dim originalLength = targetTest.Curve.P.Length
 
             'Resize target test arrays to accommodate new data
             Dim newLength = originalLength + pointsToAdd
-            ReDim Preserve targetTest.Curve.Pressure(newLength - 1)
-            ReDim Preserve targetTest.Curve.Displacement(newLength - 1)
+            ReDim Preserve targetTest.Curve.P(newLength - 1)
+            ReDim Preserve targetTest.Curve.y(newLength - 1)
 
             'Copy data from continuation test (starting from continuationStartIndex to avoid duplicate at merge point)
             For k As Integer = 0 To pointsToAdd - 1
@@ -478,8 +478,8 @@ Partial Module LoadTestHelpers
                 Dim targetIndex = originalLength + k
 
                 'Copy depth and load values
-                targetTest.Curve.Pressure(targetIndex) = continuationTest.Curve.Pressure(cIndex)
-                targetTest.Curve.Displacement(targetIndex) = continuationTest.Curve.Displacement(cIndex)
+                targetTest.Curve.P(targetIndex) = continuationTest.Curve.P(cIndex)
+                targetTest.Curve.y(targetIndex) = continuationTest.Curve.y(cIndex)
             Next
             Console.WriteLine($"Merged {pointsToAdd} data points from continuation test starting at index {continuationStartIndex}")
         Catch ex As Exception

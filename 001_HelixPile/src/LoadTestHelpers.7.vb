@@ -188,7 +188,7 @@ Partial Module LoadTestHelpers
 
                     Dim NonHelicalSectionIndex As Integer = CountryLookup.NonHelicalSections().Count - 1 'For the last uncasingrd segment
 
-                    newPile.Pile.CoordX = BinaryResources.GetDouble(8)
+                    newPile.Pile.X = BinaryResources.GetDouble(8)
 
                     Dim NonHelical_AllowableDepth As Double = BinaryResources.GetDouble(8)
 
@@ -198,7 +198,7 @@ Partial Module LoadTestHelpers
                         Lnh.UpperBound = newPile.Pile.Lfix
                         Lnh.Increment = newPile.Pile.Lfix
                         Lnh.NonHelicalIndex = NonHelicalSectionIndex
-                        newPile.Pile.Sections.Add(Lnh) 'This is all uncased soil
+                        newPile.Pile.Li.Add(Lnh) 'This is all uncased soil
                     Else
                         'Since it can be done only with single pile will do it here (but there are other configurations as well...
                         Dim PileStartElevation As Double = BinaryResources.GetDouble(8)
@@ -216,7 +216,7 @@ Partial Module LoadTestHelpers
                             L1.UpperBound = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
                             L1.Increment = L1.UpperBound - L1.LowerBound
                             L1.NonHelicalIndex = (numSections_End - 1)
-                            newPile.Pile.Sections.Add(L1) 'This is all uncased soil
+                            newPile.Pile.Li.Add(L1) 'This is all uncased soil
                             PileStartElevation = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length
                             Dim L2 As New HelixPile.Lsection(3, 0)
                             L2.LowerBound = PileStartElevation 'This is the updated cased part
@@ -224,7 +224,7 @@ Partial Module LoadTestHelpers
                             L2.Increment = L2.UpperBound - L2.LowerBound
                             L2.NonHelicalIndex = numSections_End
                             L2.IsTampered = True
-                            newPile.Pile.Sections.Add(L2) 'This is the cased part
+                            newPile.Pile.Li.Add(L2) 'This is the cased part
 
                         ElseIf PILOT.Section.Contains("Pilot Helical over Casing with Interior Auger over Helical") AndAlso numSections_End - numSections_Start = 2 Then
                             'Update the cased portion
@@ -238,7 +238,7 @@ Partial Module LoadTestHelpers
                             L1.UpperBound = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
                             L1.Increment = L1.UpperBound - L1.LowerBound
                             L1.NonHelicalIndex = (numSections_End - 1)
-                            newPile.Pile.Sections.Add(L1) 'This is all uncased soil
+                            newPile.Pile.Li.Add(L1) 'This is all uncased soil
                             PileStartElevation = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length
                             Dim L2 As New HelixPile.Lsection(3, 0)
                             L2.LowerBound = PileStartElevation 'This is the updated cased part
@@ -246,7 +246,7 @@ Partial Module LoadTestHelpers
                             L2.Increment = L2.UpperBound - L2.LowerBound
                             L2.NonHelicalIndex = numSections_End
                             L2.IsTampered = True
-                            newPile.Pile.Sections.Add(L2) 'This is the cased part
+                            newPile.Pile.Li.Add(L2) 'This is the cased part
 
                         Else
                             For nnn As Integer = numSections_End To numSections_Start + 1 Step -1
@@ -255,14 +255,14 @@ Partial Module LoadTestHelpers
                                 Lnh.UpperBound = PileStartElevation + Last_Casing_Length
                                 Lnh.Increment = Lnh.UpperBound - Lnh.LowerBound
                                 Lnh.NonHelicalIndex = nnn
-                                newPile.Pile.Sections.Add(Lnh)
+                                newPile.Pile.Li.Add(Lnh)
                                 PileStartElevation = PileStartElevation + Last_Casing_Length
                             Next
 
                         End If
 
-                        If newPile.Pile.Sections.Count > 1 Then
-                            newPile.Pile.Sections(newPile.Pile.Sections.Count - 1).IsTampered = Active_Casing
+                        If newPile.Pile.Li.Count > 1 Then
+                            newPile.Pile.Li(newPile.Pile.Li.Count - 1).IsTampered = Active_Casing
                         End If
 
                         If PileStartElevation >= newPile.Pile.Lfix Then
@@ -286,10 +286,10 @@ Partial Module LoadTestHelpers
                         If targetDepth > BaselineDepth Then
                             Dim AdditionalDepth As Double = targetDepth - BaselineDepth
                             newPile.Pile.Lfree += AdditionalDepth
-                            newPile.Pile.CoordZ += AdditionalDepth
-                            Dim numSections As Integer = newPile.Pile.Sections.Count - 1
-                            newPile.Pile.Sections(numSections).Increment += AdditionalDepth
-                            newPile.Pile.Sections(numSections).UpperBound += AdditionalDepth
+                            newPile.Pile.Z += AdditionalDepth
+                            Dim numSections As Integer = newPile.Pile.Li.Count - 1
+                            newPile.Pile.Li(numSections).Increment += AdditionalDepth
+                            newPile.Pile.Li(numSections).UpperBound += AdditionalDepth
                         End If
                     End If
 
@@ -309,7 +309,7 @@ Partial Module LoadTestHelpers
                     Next
 
                     Dim UserDesignSection_Bottom_Elevation As Double = Project.Borings(UserDesignSection.BoringIndex).ReturnBottomElevation(UserDesignSection.ProjectInfo.Bottom)
-                    UserDesignSection_Bottom_Elevation = Math.Min(UserDesignSection_Bottom_Elevation, UserDesignSection.Anchors3(0).Pile.CoordZ - UserDesignSection.Anchors3(0).Pile.Lfix)
+                    UserDesignSection_Bottom_Elevation = Math.Min(UserDesignSection_Bottom_Elevation, UserDesignSection.Anchors3(0).Pile.Z - UserDesignSection.Anchors3(0).Pile.Lfix)
                     UserDesignSection_Bottom_Elevation = UserDesignSection_Bottom_Elevation - BinaryResources.GetDouble(15)
                     UserDesignSection.ProjectInfo.Bottom = UserDesignSection_Bottom_Elevation
                     UserDesignSection.Geometry.Bottom = UserDesignSection_Bottom_Elevation

@@ -104,14 +104,14 @@ Partial Module LoadTestHelpers
                 Next
             End With
             Dim orgtopZ As Double
-            Pile.Pile.CoordZ = Math.Round(Pile.Pile.CoordZ)
-            orgtopZ = Math.Round(Pile.Pile.CoordZ, 2)
-            Pile.Pile.CoordZ += Z_Design
+            Pile.Pile.Z = Math.Round(Pile.Pile.Z)
+            orgtopZ = Math.Round(Pile.Pile.Z, 2)
+            Pile.Pile.Z += Z_Design
 
 
             With MyProject.ProjectInfo
-                .Top = Pile.Pile.CoordZ + BinaryResources.GetDouble(288)
-                .Bottom = Pile.Pile.CoordZ - Pile.Pile.Lfix - Pile.Pile.Lfree - BinaryResources.GetDouble(85)
+                .Top = Pile.Pile.Z + BinaryResources.GetDouble(288)
+                .Bottom = Pile.Pile.Z - Pile.Pile.Lfix - Pile.Pile.Lfree - BinaryResources.GetDouble(85)
                 .Right = BinaryResources.GetDouble(96)
                 .Left = BinaryResources.GetDouble(381)
                 .UnitSystem = 1
@@ -130,7 +130,7 @@ Partial Module LoadTestHelpers
             If pileLength > BinaryResources.GetDouble(8) Then
                 If Math.Round(Pile.ZCoordinate(), 3) = Math.Round(orgtopZ, 3) Then
                     Dim v2 As Double = Math.Max(Pile.Pile.GetLength() - pileLength, BinaryResources.GetDouble(8))
-                    Pile.Pile.CoordZ += Math.Round(v2, 3)
+                    Pile.Pile.Z += Math.Round(v2, 3)
                 End If
             End If
 
@@ -148,7 +148,7 @@ Partial Module LoadTestHelpers
             MyProject.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
             MyProject.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(198)
             MyProject.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(17)
-            MyProject.Stages(0).GeneralInfo.DfrCurrent = If(Pile.Pile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
+            MyProject.Stages(0).GeneralInfo.DFRC = If(Pile.Pile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
 
             MyProject.ConcCodeIndex = BinaryResources.GetInt(71)
             MyProject.SteelCodeIndex = BinaryResources.GetInt(82)

@@ -2,8 +2,8 @@ Partial Module LoadTestHelpers
 
     Private Sub SetPILOTPilePosition(ByRef pile As CylinderDrawings.PileRenderer, ByVal row As ImportContext)
         Try
-            pile.Pile.CoordX = BinaryResources.GetDouble(8)
-            pile.Pile.CoordY = BinaryResources.GetDouble(8)
+            pile.Pile.X = BinaryResources.GetDouble(8)
+            pile.Pile.Y = BinaryResources.GetDouble(8)
 
             ' Calculate depth
             Dim baseDepth As Double = BinaryResources.GetDouble(8)
@@ -12,14 +12,14 @@ Partial Module LoadTestHelpers
             Dim offset As Double = row.Length
 
             Dim calculatedZ As Double = baseDepth + offset
-            pile.Pile.CoordZ = calculatedZ
+            pile.Pile.Z = calculatedZ
 
-            Console.WriteLine($"  Position: Z = {calculatedZ:F2} m (Pile Z={pile.Pile.CoordZ:F2})")
+            Console.WriteLine($"  Position: Z = {calculatedZ:F2} m (Pile Z={pile.Pile.Z:F2})")
         Catch ex As Exception
             Console.WriteLine($"  Warning: Error setting pile position: {ex.Message}")
-            pile.Pile.CoordX = BinaryResources.GetDouble(8)
-            pile.Pile.CoordY = BinaryResources.GetDouble(8)
-            pile.Pile.CoordZ = BinaryResources.GetDouble(8)
+            pile.Pile.X = BinaryResources.GetDouble(8)
+            pile.Pile.Y = BinaryResources.GetDouble(8)
+            pile.Pile.Z = BinaryResources.GetDouble(8)
         End Try
     End Sub
 

@@ -6,7 +6,7 @@ Module LoadTestModule
         Public MyOperator As String
         Public MyCompany As String
         Public IsTensionTest As Boolean
-        Public Curve As PileResultCopier.PYCurve
+        Public Curve As MOD_HelicalPileResults.PYresponse
         Public IsCompressionTest As Boolean
         Public LoadTestType As Integer = 0
         Public SortOrder As Integer = 0
@@ -19,15 +19,15 @@ Module LoadTestModule
             MyCompany = ":New"
             IsTensionTest = False
             IsCompressionTest = False
-            Curve.Pressure = Nothing
-            Curve.Displacement = Nothing
+            Curve.P = Nothing
+            Curve.y = Nothing
         End Sub
         Public Sub CopyTo(ByRef T As LoadTestData)
             If T Is Nothing Then T = New LoadTestData
             T.Name = Name : T.MyDate = MyDate : T.MyOperator = MyOperator : T.MyCompany = MyCompany
             T.IsTensionTest = IsTensionTest : T.IsCompressionTest = IsCompressionTest
             T.LoadTestType = LoadTestType : T.SortOrder = SortOrder : T.PileID = PileID
-            T.Curve = New PileResultCopier.PYCurve
+            T.Curve = New MOD_HelicalPileResults.PYresponse
             PileResultCopier.CopyPYresponse(Curve, T.Curve)
         End Sub
 
@@ -72,8 +72,8 @@ Module LoadTestModule
 
             Dim ub As Integer
 
-            If Curve.Pressure IsNot Nothing Then
-                ub = Curve.Pressure.GetUpperBound(0)
+            If Curve.P IsNot Nothing Then
+                ub = Curve.P.GetUpperBound(0)
             Else
                 ub = -1
             End If
@@ -85,8 +85,8 @@ Module LoadTestModule
                 For i = 0 To ub
                     w.WriteStartElement("pt")
                     w.WriteAttributeString("ID", i)
-                    w.WriteElementString("x", Curve.Pressure(i))
-                    w.WriteElementString("y", Curve.Displacement(i))
+                    w.WriteElementString("x", Curve.P(i))
+                    w.WriteElementString("y", Curve.y(i))
                     w.WriteEndElement()
                 Next
                 w.WriteEndElement()
@@ -124,11 +124,11 @@ Module LoadTestModule
                     Case "ub"
                         i = x.InnerText
                         If i >= 0 Then
-                            Curve.Pressure = New Double(i) {}
-                            Curve.Displacement = New Double(i) {}
+                            Curve.P = New Double(i) {}
+                            Curve.y = New Double(i) {}
                         Else
-                            Curve.Pressure = Nothing
-                            Curve.Displacement = Nothing
+                            Curve.P = Nothing
+                            Curve.y = Nothing
                         End If
 
                     Case "P"
@@ -141,10 +141,10 @@ Module LoadTestModule
 
                                         Select Case qx.LocalName
                                             Case "x"
-                                                Curve.Pressure(i) = qx.InnerText
+                                                Curve.P(i) = qx.InnerText
 
                                             Case "y"
-                                                Curve.Displacement(i) = qx.InnerText
+                                                Curve.y(i) = qx.InnerText
 
                                         End Select
 
@@ -162,20 +162,20 @@ Module LoadTestModule
             Try
                 Dim i As Integer, j As Integer
 
-                i = Curve.Pressure.GetUpperBound(0)
+                i = Curve.P.GetUpperBound(0)
 
                 If index >= 0 Then
                     i += 1
-                    ReDim Preserve Curve.Pressure(i)
-                    ReDim Preserve Curve.Displacement(i)
+                    ReDim Preserve Curve.P(i)
+                    ReDim Preserve Curve.y(i)
 
                     For j = i To index + 1 Step -1
-                        Curve.Pressure(j) = Curve.Pressure(j - 1)
-                        Curve.Displacement(j) = Curve.Displacement(j - 1)
+                        Curve.P(j) = Curve.P(j - 1)
+                        Curve.y(j) = Curve.y(j - 1)
                     Next
 
-                    Curve.Pressure(index) = pValue
-                    Curve.Displacement(index) = yValue
+                    Curve.P(index) = pValue
+                    Curve.y(index) = yValue
                 End If
             Catch ex As Exception 'Protection
 
@@ -183,65 +183,65 @@ Module LoadTestModule
         End Sub
 
         Public Sub DeletePoint(ByVal index As Integer)
-            If Curve.Pressure IsNot Nothing Then
+            If Curve.P IsNot Nothing Then
                 Dim IFig As Integer, i As Integer
 
                 If index >= 0 Then
-                    If index <= Curve.Pressure.Length - 1 Then
-                        IFig = Curve.Pressure.Length
+                    If index <= Curve.P.Length - 1 Then
+                        IFig = Curve.P.Length
 
                         For i = index To IFig - 2
-                            Curve.Pressure(i) = Curve.Pressure(i + 1)
-                            Curve.Displacement(i) = Curve.Displacement(i + 1)
+                            Curve.P(i) = Curve.P(i + 1)
+                            Curve.y(i) = Curve.y(i + 1)
                         Next
 
-                        ReDim Preserve Curve.Pressure(IFig - 2)
-                        ReDim Preserve Curve.Displacement(IFig - 2)
+                        ReDim Preserve Curve.P(IFig - 2)
+                        ReDim Preserve Curve.y(IFig - 2)
                     End If
                 End If
             End If
         End Sub
 
         Public Sub RemoveDuplicateConsecutivePoints()
-            If Curve.Pressure IsNot Nothing AndAlso Curve.Pressure.Length >= 2 Then
+            If Curve.P IsNot Nothing AndAlso Curve.P.Length >= 2 Then
                 Dim newP As New List(Of Double)
                 Dim newY As New List(Of Double)
 
-                newP.Add(Curve.Pressure(0))
-                newY.Add(Curve.Displacement(0))
+                newP.Add(Curve.P(0))
+                newY.Add(Curve.y(0))
 
-                For i As Integer = 1 To Curve.Pressure.Length - 1
-                    If Curve.Pressure(i) <> Curve.Pressure(i - 1) OrElse Curve.Displacement(i) <> Curve.Displacement(i - 1) Then
-                        newP.Add(Curve.Pressure(i))
-                        newY.Add(Curve.Displacement(i))
+                For i As Integer = 1 To Curve.P.Length - 1
+                    If Curve.P(i) <> Curve.P(i - 1) OrElse Curve.y(i) <> Curve.y(i - 1) Then
+                        newP.Add(Curve.P(i))
+                        newY.Add(Curve.y(i))
                     Else
-                        Console.WriteLine($"Duplicate consecutive point removed at index {i}: P={Curve.Pressure(i)}, y={Curve.Displacement(i)}")
+                        Console.WriteLine($"Duplicate consecutive point removed at index {i}: P={Curve.P(i)}, y={Curve.y(i)}")
                     End If
                 Next
 
-                If newP.Count < Curve.Pressure.Length Then
-                    Console.WriteLine($"Removed {Curve.Pressure.Length - newP.Count} duplicate consecutive points")
-                    Curve.Pressure = newP.ToArray()
-                    Curve.Displacement = newY.ToArray()
+                If newP.Count < Curve.P.Length Then
+                    Console.WriteLine($"Removed {Curve.P.Length - newP.Count} duplicate consecutive points")
+                    Curve.P = newP.ToArray()
+                    Curve.y = newY.ToArray()
                 End If
             End If
         End Sub
 
         Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-            If Curve.Pressure IsNot Nothing Then
+            If Curve.P IsNot Nothing Then
                 Dim i As Integer, ub As Integer
 
-                ub = Curve.Pressure.GetUpperBound(0)
+                ub = Curve.P.GetUpperBound(0)
 
                 For i = 0 To ub
-                    Curve.Pressure(i) *= U.PoissonRatio
-                    Curve.Displacement(i) *= U.Dx
+                    Curve.P(i) *= U.PoissonRatio
+                    Curve.y(i) *= U.Dx
                 Next
 
                 If DoRound Then
-                    For i = 0 To Curve.Pressure.GetUpperBound(0)
-                        Curve.Pressure(i) = Math.Round(Curve.Pressure(i), U.rF)
-                        Curve.Displacement(i) = Math.Round(Curve.Displacement(i), U.j)
+                    For i = 0 To Curve.P.GetUpperBound(0)
+                        Curve.P(i) = Math.Round(Curve.P(i), U.rF)
+                        Curve.y(i) = Math.Round(Curve.y(i), U.j)
                     Next
                 End If
             End If
@@ -251,8 +251,8 @@ Module LoadTestModule
             Dim i As Integer
             Dim ub As Integer = -1
 
-            If Curve.Pressure IsNot Nothing Then
-                ub = Curve.Pressure.GetUpperBound(0)
+            If Curve.P IsNot Nothing Then
+                ub = Curve.P.GetUpperBound(0)
             End If
 
             ReDim Preserve table(0 To 2, 0 To ub + 1)
@@ -268,8 +268,8 @@ Module LoadTestModule
                     Dim j As Integer = i + 1
 
                     table(0, j) = i
-                    table(1, j) = Math.Round(Curve.Pressure(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                    table(2, j) = Math.Round(Curve.Displacement(i), CountryLookup.Project3D.GeneralInfo.ah + 1)
+                    table(1, j) = Math.Round(Curve.P(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    table(2, j) = Math.Round(Curve.y(i), CountryLookup.Project3D.GeneralInfo.ah + 1)
 
                 Next
 
@@ -301,15 +301,15 @@ Module LoadTestModule
         Public Sub UpdateCorrelationControlPYlateral(ByRef picker As correlationControl.CorrelationValuePicker, ByRef index As Integer)
             Try
 
-                If Curve.Pressure IsNot Nothing Then
+                If Curve.P IsNot Nothing Then
                     Dim i As Integer, ub As Integer
-                    ub = Curve.Pressure.GetUpperBound(0)
+                    ub = Curve.P.GetUpperBound(0)
 
                     Dim P(0 To ub), y(0 To ub) As Double
 
                     For i = 0 To ub
-                        P(i) = Curve.Pressure(i)
-                        y(i) = Curve.Displacement(i)
+                        P(i) = Curve.P(i)
+                        y(i) = Curve.y(i)
                     Next
 
                     Dim CurveP As New correlationControl.GraphCurve("Test: " & Name, Color.Black, y, P) With {.ShowMarker = True, .Symbol = ZedGraph.SymbolType.Circle}
@@ -456,25 +456,25 @@ Module LoadTestModule
         ''' Attempts to find the load type based on the sum of displacements for all of the points in a test
         ''' </summary>
         Public Function GetLoadTypeFromDisplacementSum() As Integer
-            If Curve.Displacement Is Nothing Then
+            If Curve.y Is Nothing Then
                 Return LoadTestData.DirectionCompression
             End If
 
             Dim SumValPositive As Double
 
-            SumValPositive = GeometryHelpers.ArraySum(Curve.Displacement)
+            SumValPositive = GeometryHelpers.ArraySum(Curve.y)
             If SumValPositive >= 0 Then Return LoadTestData.DirectionCompression
 
             Return LoadTestData.DirectionTension
         End Function
 
 
-        Public Function ExtractVirginCurve() As PileResultCopier.PYCurve
+        Public Function ExtractVirginCurve() As MOD_HelicalPileResults.PYresponse
             Dim UB As Integer
 
-            UB = Curve.Displacement.GetUpperBound(0)
+            UB = Curve.y.GetUpperBound(0)
 
-            If Curve.Displacement(UB) >= 0 Then
+            If Curve.y(UB) >= 0 Then
                 Return ExtractVirginCurveShared(Curve)
             Else
                 Return ExtractVirginCurveTension(Curve)
@@ -483,16 +483,16 @@ Module LoadTestModule
         End Function
 
 
-        Public Shared Function ExtractVirginCurveShared(source As PileResultCopier.PYCurve) As PileResultCopier.PYCurve
-            Dim newe As New PileResultCopier.PYCurve
+        Public Shared Function ExtractVirginCurveShared(source As MOD_HelicalPileResults.PYresponse) As MOD_HelicalPileResults.PYresponse
+            Dim newe As New MOD_HelicalPileResults.PYresponse
             Dim l = New List(Of Double)
             Dim ly = New List(Of Double)
             Dim lastY As Double = 100000
             Dim lastX As Double = 100000
 
-            For i As Integer = 0 To source.Pressure.Length - 1
-                Dim x = source.Pressure(i)
-                Dim y = source.Displacement(i)
+            For i As Integer = 0 To source.P.Length - 1
+                Dim x = source.P(i)
+                Dim y = source.y(i)
 
                 If i = 0 Then
                     l.Add(x)
@@ -510,23 +510,23 @@ Module LoadTestModule
                 End If
             Next
 
-            newe.Pressure = l.ToArray()
-            newe.Displacement = ly.ToArray()
+            newe.P = l.ToArray()
+            newe.y = ly.ToArray()
             newe.Name = source.Name
             newe.POS = source.POS
             Return newe
         End Function
 
 
-        Public Shared Function ExtractVirginCurveTension(source As PileResultCopier.PYCurve) As PileResultCopier.PYCurve
-            Dim newe As New PileResultCopier.PYCurve
+        Public Shared Function ExtractVirginCurveTension(source As MOD_HelicalPileResults.PYresponse) As MOD_HelicalPileResults.PYresponse
+            Dim newe As New MOD_HelicalPileResults.PYresponse
             Dim l As New List(Of Double)
             Dim ly As New List(Of Double)
             Dim lastY As Double = 100000
 
-            For i As Integer = 0 To source.Pressure.Length - 1
-                Dim x = source.Pressure(i)
-                Dim y = source.Displacement(i)
+            For i As Integer = 0 To source.P.Length - 1
+                Dim x = source.P(i)
+                Dim y = source.y(i)
 
                 If i = 0 Then
                     l.Add(x)
@@ -541,66 +541,66 @@ Module LoadTestModule
                 End If
             Next
 
-            newe.Pressure = l.ToArray()
-            newe.Displacement = ly.ToArray()
+            newe.P = l.ToArray()
+            newe.y = ly.ToArray()
             newe.Name = source.Name
             newe.POS = source.POS
             Return newe
         End Function
 
-        Public Function ExtractEnvelopeWithMaxSettlement(Optional smax As Double = 5) As PileResultCopier.PYCurve
+        Public Function ExtractEnvelopeWithMaxSettlement(Optional smax As Double = 5) As MOD_HelicalPileResults.PYresponse
             Dim UB As Integer
 
-            UB = Curve.Displacement.GetUpperBound(0)
+            UB = Curve.y.GetUpperBound(0)
 
-            If Curve.Displacement(UB) >= 0 Then
+            If Curve.y(UB) >= 0 Then
                 Return ExtractEnvelopeWithMaxSettlementShared(Curve, smax)
             Else
                 Return ExtractEnvelopeWithMaxSettlementTension(Curve, smax)
             End If
         End Function
 
-        Public Shared Function ExtractEnvelopeWithMaxSettlementShared(source As PileResultCopier.PYCurve, Optional smax As Double = 5) As PileResultCopier.PYCurve
-            Dim newe As New PileResultCopier.PYCurve()
+        Public Shared Function ExtractEnvelopeWithMaxSettlementShared(source As MOD_HelicalPileResults.PYresponse, Optional smax As Double = 5) As MOD_HelicalPileResults.PYresponse
+            Dim newe As New MOD_HelicalPileResults.PYresponse()
             Dim l = New List(Of Double)
             Dim ly = New List(Of Double)
 
-            l.Add(source.Pressure(0))
-            ly.Add(source.Displacement(0))
+            l.Add(source.P(0))
+            ly.Add(source.y(0))
 
-            For i As Integer = 1 To source.Pressure.Length - 1
-                Dim dx = source.Pressure(i) - l(l.Count - 1)
-                Dim dy = source.Displacement(i) - ly(ly.Count - 1)
+            For i As Integer = 1 To source.P.Length - 1
+                Dim dx = source.P(i) - l(l.Count - 1)
+                Dim dy = source.y(i) - ly(ly.Count - 1)
 
-                If source.Pressure(i) > l(l.Count - 1) Then 'Forces the envelope to go forward
-                    l.Add(source.Pressure(i))
-                    ly.Add(source.Displacement(i))
+                If source.P(i) > l(l.Count - 1) Then 'Forces the envelope to go forward
+                    l.Add(source.P(i))
+                    ly.Add(source.y(i))
                 Else
                     If Math.Abs(dx) <= smax AndAlso dy > 0.000000001 Then
-                        l.Add(source.Pressure(i))
-                        ly.Add(source.Displacement(i))
+                        l.Add(source.P(i))
+                        ly.Add(source.y(i))
                     End If
                 End If
             Next
 
             'Find last failure point and points after
-            Dim Pcutoff As Double = source.Pressure.Max * 0.75
+            Dim Pcutoff As Double = source.P.Max * 0.75
             Dim failBeginPosY As Integer = -1
             Dim failBeginPosV As Double = 100000
-            For i As Integer = 0 To source.Displacement.Length - 1
-                If source.Pressure(i) >= Pcutoff AndAlso source.Displacement(i) > failBeginPosV Then
-                    failBeginPosV = source.Displacement(i)
+            For i As Integer = 0 To source.y.Length - 1
+                If source.P(i) >= Pcutoff AndAlso source.y(i) > failBeginPosV Then
+                    failBeginPosV = source.y(i)
                     failBeginPosY = i
                 End If
             Next
             If failBeginPosY < 0 Then
                 failBeginPosY = 0
-                For i As Integer = 1 To source.Displacement.Length - 1
-                    If source.Displacement(i) > source.Displacement(failBeginPosY) Then failBeginPosY = i
+                For i As Integer = 1 To source.y.Length - 1
+                    If source.y(i) > source.y(failBeginPosY) Then failBeginPosY = i
                 Next
-                failBeginPosV = source.Displacement(failBeginPosY)
+                failBeginPosV = source.y(failBeginPosY)
             End If
-            Dim failBeginPosX As Double = source.Pressure(failBeginPosY)
+            Dim failBeginPosX As Double = source.P(failBeginPosY)
 
             If failBeginPosV > ly(ly.Count - 1) Then
                 l.Add(failBeginPosX)
@@ -613,46 +613,46 @@ Module LoadTestModule
             Next
 
 
-            newe.Pressure = l.ToArray()
-            newe.Displacement = ly.ToArray()
+            newe.P = l.ToArray()
+            newe.y = ly.ToArray()
             newe.POS = source.POS
             newe.Name = source.Name
             Return newe
         End Function
 
-        Public Shared Function ExtractEnvelopeWithMaxSettlementTension(source As PileResultCopier.PYCurve, Optional smax As Double = 5) As PileResultCopier.PYCurve
-            Dim newe As New PileResultCopier.PYCurve()
+        Public Shared Function ExtractEnvelopeWithMaxSettlementTension(source As MOD_HelicalPileResults.PYresponse, Optional smax As Double = 5) As MOD_HelicalPileResults.PYresponse
+            Dim newe As New MOD_HelicalPileResults.PYresponse()
             Dim l = New List(Of Double)
             Dim ly = New List(Of Double)
 
-            l.Add(source.Pressure(0))
-            ly.Add(source.Displacement(0))
+            l.Add(source.P(0))
+            ly.Add(source.y(0))
 
-            For i As Integer = 1 To source.Pressure.Length - 1
-                Dim dx = source.Pressure(i) - l(l.Count - 1)
-                Dim dy = source.Displacement(i) - ly(ly.Count - 1)
+            For i As Integer = 1 To source.P.Length - 1
+                Dim dx = source.P(i) - l(l.Count - 1)
+                Dim dy = source.y(i) - ly(ly.Count - 1)
 
-                If source.Pressure(i) > l(l.Count - 1) Then 'Forces the envelope to go forward
-                    l.Add(source.Pressure(i))
-                    ly.Add(source.Displacement(i))
+                If source.P(i) > l(l.Count - 1) Then 'Forces the envelope to go forward
+                    l.Add(source.P(i))
+                    ly.Add(source.y(i))
                 Else
                     If Math.Abs(dx) <= smax AndAlso dy < -0.000000001 Then
-                        l.Add(source.Pressure(i))
-                        ly.Add(source.Displacement(i))
+                        l.Add(source.P(i))
+                        ly.Add(source.y(i))
                     End If
                 End If
             Next
 
             Dim maxPt As Integer = 0
 
-            For i As Integer = 1 To source.Displacement.Length - 1
-                If (source.Displacement(i) < source.Displacement(maxPt)) Then
+            For i As Integer = 1 To source.y.Length - 1
+                If (source.y(i) < source.y(maxPt)) Then
                     maxPt = i
                 End If
             Next
 
-            Dim xFail As Double = source.Pressure(maxPt)
-            Dim yFail As Double = source.Displacement(maxPt)
+            Dim xFail As Double = source.P(maxPt)
+            Dim yFail As Double = source.y(maxPt)
 
             If yFail < ly(ly.Count - 1) Then
                 l.Add(xFail)
@@ -665,16 +665,16 @@ Module LoadTestModule
             Next
 
 
-            newe.Pressure = l.ToArray()
-            newe.Displacement = ly.ToArray()
+            newe.P = l.ToArray()
+            newe.y = ly.ToArray()
             newe.POS = source.POS
             newe.Name = source.Name
             Return newe
         End Function
 
         Public Function HasPileReachedFailure(Optional min As Double = 0.2, Optional toZero As Double = 0.05) As Boolean
-            Dim x As Double() = Curve.Pressure
-            Dim y As Double() = Curve.Displacement
+            Dim x As Double() = Curve.P
+            Dim y As Double() = Curve.y
 
             If x Is Nothing OrElse y Is Nothing OrElse x.Length < 16 OrElse y.Length < 16 Then
                 Return False
@@ -717,31 +717,31 @@ Module LoadTestModule
         ''' Forcibly moves all of the curve to zero if the first pt is not zero. Does nothing if there is nothing in the curve.
         ''' </summary>
         Public Sub MoveToZeroPt()
-            If Curve.Displacement Is Nothing Then Exit Sub
+            If Curve.y Is Nothing Then Exit Sub
             Dim initialPt As Double
 
-            initialPt = Curve.Displacement(0)
+            initialPt = Curve.y(0)
             If initialPt = 0 Then Exit Sub
 
-            GeometryHelpers.Array_AddVal(Curve.Displacement, -initialPt)
+            GeometryHelpers.Array_AddVal(Curve.y, -initialPt)
         End Sub
 
         ''' <summary>
         ''' Negates all Y values.
         ''' </summary>
         Public Sub ReverseY()
-            If Curve.Displacement Is Nothing Then Exit Sub
+            If Curve.y Is Nothing Then Exit Sub
 
-            GeometryHelpers.Array_Multiply(Curve.Displacement, -1)
+            GeometryHelpers.Array_Multiply(Curve.y, -1)
         End Sub
 
         ''' <summary>
         ''' Negates all P values.
         ''' </summary>
         Public Sub ReverseP()
-            If Curve.Displacement Is Nothing Then Exit Sub
+            If Curve.y Is Nothing Then Exit Sub
 
-            GeometryHelpers.Array_Multiply(Curve.Pressure, -1)
+            GeometryHelpers.Array_Multiply(Curve.P, -1)
         End Sub
 
         Public Function GenerateLoadTestJSON(tl As LoadTestData) As Dictionary(Of String, Object)
@@ -761,14 +761,14 @@ Module LoadTestModule
                     ldt.Add("piletype", tl.PileID)
                 End If
 
-                If tl.Curve.Pressure IsNot Nothing AndAlso tl.Curve.Pressure.Length > 0 Then
+                If tl.Curve.P IsNot Nothing AndAlso tl.Curve.P.Length > 0 Then
                     Dim LdtList As New List(Of Dictionary(Of String, Double))
 
-                    For i As Integer = 0 To tl.Curve.Pressure.GetUpperBound(0)
+                    For i As Integer = 0 To tl.Curve.P.GetUpperBound(0)
                         Dim newDict As New Dictionary(Of String, Double)
 
-                        newDict.Add("x", tl.Curve.Pressure(i))
-                        newDict.Add("y", tl.Curve.Displacement(i))
+                        newDict.Add("x", tl.Curve.P(i))
+                        newDict.Add("y", tl.Curve.y(i))
 
                         LdtList.Add(newDict)
                     Next
@@ -777,17 +777,17 @@ Module LoadTestModule
 
                     Dim newsumm As New Dictionary(Of String, Double)
 
-                    Dim maxP As Double = tl.Curve.Pressure.Max()
-                    Dim maxY As Double = tl.Curve.Displacement.Max()
+                    Dim maxP As Double = tl.Curve.P.Max()
+                    Dim maxY As Double = tl.Curve.y.Max()
 
-                    Dim minP As Double = tl.Curve.Pressure.Min()
-                    Dim minY As Double = tl.Curve.Displacement.Min()
+                    Dim minP As Double = tl.Curve.P.Min()
+                    Dim minY As Double = tl.Curve.y.Min()
 
                     newsumm.Add("ultimatecapacitycompression", maxP)
                     newsumm.Add("ultimatedisplacementcompression", maxY)
 
-                    Dim maxPId As Integer = Array.IndexOf(tl.Curve.Pressure, maxP)
-                    newsumm.Add("sdfatmaxp", tl.Curve.Displacement(maxPId))
+                    Dim maxPId As Integer = Array.IndexOf(tl.Curve.P, maxP)
+                    newsumm.Add("sdfatmaxp", tl.Curve.y(maxPId))
 
                     If IsTensionTest = True AndAlso minP < 0 Then
 
@@ -795,14 +795,14 @@ Module LoadTestModule
                         newsumm.Add("ultimatedisplacementtension", minY)
                     End If
 
-                    If tl.Curve.Pressure.Length >= 3 Then
-                        Dim istart = Math.Min(3, tl.Curve.Pressure.Length)
+                    If tl.Curve.P.Length >= 3 Then
+                        Dim istart = Math.Min(3, tl.Curve.P.Length)
                         Dim xf As New List(Of Double)
                         Dim yf As New List(Of Double)
 
                         For i As Integer = 0 To istart - 1
-                            xf.Add(tl.Curve.Pressure(i))
-                            yf.Add(tl.Curve.Displacement(i))
+                            xf.Add(tl.Curve.P(i))
+                            yf.Add(tl.Curve.y(i))
                         Next
 
                         Dim initialStiffness = CalculateInitialStiffness(xf.ToArray(), yf.ToArray())
@@ -844,10 +844,10 @@ Module LoadTestModule
         End Function
 
         Public Function ReturnMaxY(ByRef defaultValue As Double) As Double
-            If Curve.Displacement Is Nothing Then Return defaultValue
-            If Curve.Displacement.GetUpperBound(0) < 0 Then Return defaultValue
+            If Curve.y Is Nothing Then Return defaultValue
+            If Curve.y.GetUpperBound(0) < 0 Then Return defaultValue
 
-            Dim maxv As Double = GeometryHelpers.Array_FindMax(Curve.Displacement)
+            Dim maxv As Double = GeometryHelpers.Array_FindMax(Curve.y)
 
             If maxv = 0 Then Return defaultValue
 

@@ -4,10 +4,10 @@ Module Loads
         Sub New()
 
         End Sub
-        Sub New(ByRef BasePoint As CodeTables.PileModel)
-            X = BasePoint.CoordX
-            Z = BasePoint.CoordZ
-            Y = BasePoint.CoordY
+        Sub New(ByRef BasePoint As MOD_Helical.Helical_Pile)
+            X = BasePoint.X
+            Z = BasePoint.Z
+            Y = BasePoint.Y
             MyLoads = New List(Of BasicLoad)
             'We set the new point load at the variable OutLoad
             MyLoads.Add(New BasicLoad)
@@ -478,7 +478,7 @@ Module Loads
         End Sub
 
 
-        Public Sub Draw(ByRef g As Graphics, ByVal i As Integer, ByVal xc0 As Integer, ByVal yc0 As Integer, ByRef MyScaleXY As GraphDrawing2.GraphSettings, ByVal drawAllScale As ProjectInfoHelper.ProjectInfo2, ByVal LoadFactor As Double, ByRef printing As Boolean, ByRef extcolor As Integer, ByRef TheFontX As System.Drawing.Font, ByRef bd4 As CodeTables.PileModel, ByRef dr3d As Boolean, ByRef MyForcesIsChecked As Boolean, ByRef angleID As Integer)
+        Public Sub Draw(ByRef g As Graphics, ByVal i As Integer, ByVal xc0 As Integer, ByVal yc0 As Integer, ByRef MyScaleXY As GraphDrawing2.GraphSettings, ByVal drawAllScale As ProjectInfoHelper.ProjectInfo2, ByVal LoadFactor As Double, ByRef printing As Boolean, ByRef extcolor As Integer, ByRef TheFontX As System.Drawing.Font, ByRef bd4 As MOD_Helical.Helical_Pile, ByRef dr3d As Boolean, ByRef MyForcesIsChecked As Boolean, ByRef angleID As Integer)
             Dim xc, yc As Integer
             Dim Factor As Double
 
@@ -576,7 +576,7 @@ Module Loads
         End Sub
 
 
-        Public Function DetermineLoadDirection(ByRef Stage As Integer, ByRef PROJreport As SummaryTableBuilder.DesignSection, ByRef Report As PileResultCopier.PileAnalysis, ByRef VerReverseUps As Boolean, ByRef VerReverseDowns As Boolean) As Boolean
+        Public Function DetermineLoadDirection(ByRef Stage As Integer, ByRef PROJreport As SummaryTableBuilder.DesignSection, ByRef Report As MOD_HelicalPileResults.HelicalPileResults, ByRef VerReverseUps As Boolean, ByRef VerReverseDowns As Boolean) As Boolean
             Dim LoadDirectionIsUp As Boolean = False
             If PROJreport.IsCalculated = False Then Return LoadDirectionIsUp
 
@@ -586,7 +586,7 @@ Module Loads
                 Return True
             Else
                 If VerReverseUps = True Then
-                    If Report.l(Stage) < Report.m(Stage) Then
+                    If Report.StressCheckGEOcomp(Stage) < Report.m(Stage) Then
                         Return True
                     End If
                 End If

@@ -51,10 +51,10 @@ Friend Class Pile
             CountryLookup.Project3D.DesignSections(0).Anchors3(0).Copy(fg27, False, False)
             fg27.Pile.Index = 0
             fg27.Pile.GeneralType = 0
-            fg27.Pile.Sections(0).Li = BinaryResources.GetFloat(20)
-            fg27.Pile.Sections(0).Lf = BinaryResources.GetFloat(14)
-            fg27.Pile.Sections(0).dL = BinaryResources.GetFloat(14)
-            fg27.Pile.Sections(0).NonHelicalIndex = 0
+            fg27.Pile.Li(0).Li = BinaryResources.GetFloat(20)
+            fg27.Pile.Li(0).Lf = BinaryResources.GetFloat(14)
+            fg27.Pile.Li(0).dL = BinaryResources.GetFloat(14)
+            fg27.Pile.Li(0).NonHelicalIndex = 0
             fg27.Pile.Lfix = BinaryResources.GetDouble(690)
             fg27.Pile.Lfree = BinaryResources.GetDouble(9)
             Me.PileCaps.Add(CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), fg27.Pile))
@@ -68,10 +68,10 @@ Friend Class Pile
         CountryLookup.DesignSections(0).Anchors3(0).Copy(tyu, False, False)
         tyu.Pile.Index = 0
         tyu.Pile.GeneralType = 0
-        tyu.Pile.Sections(0).Li = BinaryResources.GetFloat(20)
-        tyu.Pile.Sections(0).Lf = BinaryResources.GetFloat(14)
-        tyu.Pile.Sections(0).dL = BinaryResources.GetFloat(14)
-        tyu.Pile.Sections(0).NonHelicalIndex = 0
+        tyu.Pile.Li(0).Li = BinaryResources.GetFloat(20)
+        tyu.Pile.Li(0).Lf = BinaryResources.GetFloat(14)
+        tyu.Pile.Li(0).dL = BinaryResources.GetFloat(14)
+        tyu.Pile.Li(0).NonHelicalIndex = 0
         tyu.Pile.Lfix = BinaryResources.GetDouble(690)
         tyu.Pile.Lfree = BinaryResources.GetDouble(9)
         Me.PileCap = CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), tyu.Pile)
@@ -604,7 +604,7 @@ Friend Class Pile
                     If foot.Piles(j).Element.Results.StressPoints Is Nothing Then
                         Exit For
                     End If
-                    Dim TotalPileLength As Double = foot.Piles(j).Element.Pile.Sections(foot.Piles(j).Element.Pile.Sections.Count() - 1).Lf
+                    Dim TotalPileLength As Double = foot.Piles(j).Element.Pile.Li(foot.Piles(j).Element.Pile.Li.Count() - 1).Lf
                 Next
             End If
         Next

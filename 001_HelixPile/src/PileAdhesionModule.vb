@@ -257,7 +257,7 @@ Friend Module PileAdhesionModule
 		''' <summary>
 		''' Kd and Cd come from the fitted curves held by MOD_Norlund_Method.NorlundMethod; the pile itself is not read there.
 		''' </summary>
-		Public Function getKdvalues(ByRef pile As CodeTables.PileModel, frictionAngle As Double, NorlundPileType As Integer, ByVal V As Double, ByVal omega As Double, ByRef proj As ProjectInfoHelper.ProjectInfo2) As Double
+		Public Function getKdvalues(ByRef pile As MOD_Helical.Helical_Pile, frictionAngle As Double, NorlundPileType As Integer, ByVal V As Double, ByVal omega As Double, ByRef proj As ProjectInfoHelper.ProjectInfo2) As Double
 			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getKdvalues(Nothing, frictionAngle, NorlundPileType, V, omega, proj))
 		End Function
 

@@ -31,8 +31,8 @@ Module PileAnalysisModule
             End If
 
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.Multipliers.AnalysisType = AnalysisType
-            AP.Options.Multipliers.HeadIsFixedForRotation = section.Footing.PileIsFixed
+            AP.Options.LateralAssume.AnalysisType = AnalysisType
+            AP.Options.LateralAssume.HeadIsFixedForRotation = section.Footing.PileIsFixed
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
 
@@ -64,8 +64,8 @@ Module PileAnalysisModule
                 section.MySupport.PultSTR(i) = section.Results.PultSTR(i)
                 section.MySupport.PallSTR(i) = section.Results.PallSTR(i)
                 section.MySupport.StressCheck(i) = section.Results.StressCheck(i)
-                section.MySupport.SubgradeReactions(i) = section.Results.CompressionCheck(i)
-                section.MySupport.UtilizationStr(i) = section.Results.n(i)
+                section.MySupport.SubgradeReactions(i) = section.Results.StressCheckGEO(i)
+                section.MySupport.UtilizationStr(i) = section.Results.StressCheckSTR(i)
                 section.MySupport.ResultsExist(i) = section.Results.ResultsExist(i)
 
             Next
@@ -107,8 +107,8 @@ Module PileAnalysisModule
         End Function
 
 
-        Public Function PerformePilePushOverAllStagesAtLengthFromTop(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SupportElements.SupportElement, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef LoadHeightAboveGround As Double, ByRef Stage As Integer, ByRef pr As CountryLookup.ProjectModel, ByRef Histoo As Integer) As PileResultCopier.PileAnalysis
-            Dim outputCurve As New PileResultCopier.PileAnalysis
+        Public Function PerformePilePushOverAllStagesAtLengthFromTop(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SupportElements.SupportElement, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef LoadHeightAboveGround As Double, ByRef Stage As Integer, ByRef pr As CountryLookup.ProjectModel, ByRef Histoo As Integer) As MOD_HelicalPileResults.HelicalPileResults
+            Dim outputCurve As New MOD_HelicalPileResults.HelicalPileResults
             Dim ActiveStage As Integer = wall.GetNumberOfStages
             Dim LoadGroup As Loads.LoadGroup = PassLoadsToLoadGroup(section)
 
@@ -128,8 +128,8 @@ Module PileAnalysisModule
             End If
 
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.Multipliers.AnalysisType = 5
-            AP.Options.Multipliers.HeadIsFixedForRotation = section.Footing.PileIsFixed
+            AP.Options.LateralAssume.AnalysisType = 5
+            AP.Options.LateralAssume.HeadIsFixedForRotation = section.Footing.PileIsFixed
 
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = False
@@ -143,25 +143,25 @@ Module PileAnalysisModule
             Dim LengthOfpile As Double = dwall / System.Math.Sin(GeometryHelpers.ToRadians(section.Footing.Element.Angle()))
             Dim axialforceAtpilehead As Double = BinaryResources.GetDouble(9)
 
-            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(4) {}
-            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(8)
-            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(1).Diameter = Math.Max(LengthOfpile - L, BinaryResources.GetDouble(241))
-            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(8)
-            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(3).Diameter = Math.Max(LengthOfpile, BinaryResources.GetDouble(241))
-            AP.Options.Multipliers.PYmult(3).PushForce = axialforceAtpilehead
-            AP.Options.Multipliers.PYmult(3).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult = New MOD_HelicalPileResults.LateralPYmult(4) {}
+            AP.Options.LateralAssume.PYmult(0).P = BinaryResources.GetDouble(8)
+            AP.Options.LateralAssume.PYmult(0).y = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(1).D = Math.Max(LengthOfpile - L, BinaryResources.GetDouble(241))
+            AP.Options.LateralAssume.PYmult(1).P = BinaryResources.GetDouble(8)
+            AP.Options.LateralAssume.PYmult(1).y = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(3).D = Math.Max(LengthOfpile, BinaryResources.GetDouble(241))
+            AP.Options.LateralAssume.PYmult(3).P = axialforceAtpilehead
+            AP.Options.LateralAssume.PYmult(3).y = BinaryResources.GetDouble(9)
 
-            AP.Options.Multipliers.PYmult(2).Diameter = section.Footing.Element.Pile.GetLength
-            AP.Options.Multipliers.PYmult(2).PushForce = axialforceAtpilehead
-            AP.Options.Multipliers.PYmult(2).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(2).D = section.Footing.Element.Pile.GetLength
+            AP.Options.LateralAssume.PYmult(2).P = axialforceAtpilehead
+            AP.Options.LateralAssume.PYmult(2).y = BinaryResources.GetDouble(9)
 
 
-            AP.Options.Multipliers.UsePYmultipliers = True
-            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.Multipliers.DX(0) = 0.25
-            AP.Options.Multipliers.AnalysisType = 5
+            AP.Options.LateralAssume.UsePYmultipliers = True
+            AP.Options.LateralAssume.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.LateralAssume.DX(0) = 0.25
+            AP.Options.LateralAssume.AnalysisType = 5
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}
 
             For ss = 0 To wall.GetNumberOfStages
@@ -170,7 +170,7 @@ Module PileAnalysisModule
             NHbar.SafetyFactor = LengthOfpile
 
             If LengthOfpile = BinaryResources.GetDouble(8) Then
-                AP.Options.Multipliers.AnalysisType = 1
+                AP.Options.LateralAssume.AnalysisType = 1
             End If
             Try
                 Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
@@ -179,8 +179,8 @@ Module PileAnalysisModule
             Return outputCurve
         End Function
 
-        Public Shared Function PerformSupportPileAnalysisOneStage(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SoilReinforcement.Support, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef Stage As Integer, ByRef combination As Boolean, ByRef pr As CountryLookup.ProjectModel, ByRef Histoo As Integer) As PileResultCopier.PileAnalysis
-            Dim outputCurve As New PileResultCopier.PileAnalysis
+        Public Shared Function PerformSupportPileAnalysisOneStage(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SoilReinforcement.Support, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef Stage As Integer, ByRef combination As Boolean, ByRef pr As CountryLookup.ProjectModel, ByRef Histoo As Integer) As MOD_HelicalPileResults.HelicalPileResults
+            Dim outputCurve As New MOD_HelicalPileResults.HelicalPileResults
             Dim ActiveStage As Integer = wall.GetNumberOfStages
             Dim LoadGroup As Loads.LoadGroup = PassLoadsToLoadGroup(section)
             Dim wbh As SummaryTableBuilder.LoadCalculator
@@ -204,8 +204,8 @@ Module PileAnalysisModule
                 section.Footing.Element.Pile.PileInstallMethod = 1
             End If
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.Multipliers.AnalysisType = 0
-            AP.Options.Multipliers.HeadIsFixedForRotation = False
+            AP.Options.LateralAssume.AnalysisType = 0
+            AP.Options.LateralAssume.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             NHbar.SupportElements = section.FemResults
@@ -214,41 +214,41 @@ Module PileAnalysisModule
             cult.Values.Add(BinaryResources.GetDouble(9))
 
 
-            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(2) {}
-            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(1).Diameter = section.Lfix + section.Lfree
-            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult = New MOD_HelicalPileResults.LateralPYmult(2) {}
+            AP.Options.LateralAssume.PYmult(0).P = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(0).y = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(1).D = section.Lfix + section.Lfree
+            AP.Options.LateralAssume.PYmult(1).P = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(1).y = BinaryResources.GetDouble(9)
 
-            AP.Options.Multipliers.UsePYmultipliers = False
-            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.Multipliers.DX(0) = 0.25
+            AP.Options.LateralAssume.UsePYmultipliers = False
+            AP.Options.LateralAssume.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.LateralAssume.DX(0) = 0.25
 
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}
             outputCurve.Fx = New Double(wall.GetNumberOfStages) {}
-            outputCurve.Deflection = New Double(wall.GetNumberOfStages) {}
+            outputCurve.FxTension = New Double(wall.GetNumberOfStages) {}
 
             For ss = 0 To wall.GetNumberOfStages
                 outputCurve.IsActive(ss) = section.IsActive(ss)
 
                 outputCurve.Fx(ss) = section.AxialForces(ss)
-                outputCurve.Deflection(ss) = Math.Min(section.AxialForces(ss), BinaryResources.GetDouble(8))
+                outputCurve.FxTension(ss) = Math.Min(section.AxialForces(ss), BinaryResources.GetDouble(8))
             Next
 
-            section.Footing.Element.Pile.UltimateVerticalLoad = section.LuV
+            section.Footing.Element.Pile.LuV = section.LuV
 
 
             Try
-                section.Footing.Element.Pile.Sections(0).NonHelicalIndex = section.Index
+                section.Footing.Element.Pile.Li(0).NonHelicalIndex = section.Index
                 Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
             Catch ex As Exception
             End Try
 
             Return outputCurve
         End Function
-        Public Shared Function PerformSupportPileAnalysisAllStages(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SoilReinforcement.Support, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef combination As Boolean, ByRef pr As CountryLookup.ProjectModel) As PileResultCopier.PileAnalysis
-            Dim outputCurve As New PileResultCopier.PileAnalysis
+        Public Shared Function PerformSupportPileAnalysisAllStages(ByRef wall As SummaryTableBuilder.DesignSection, ByRef section As SoilReinforcement.Support, ByRef BH As List(Of EarthPressure.SoilLayer2), ByRef combination As Boolean, ByRef pr As CountryLookup.ProjectModel) As MOD_HelicalPileResults.HelicalPileResults
+            Dim outputCurve As New MOD_HelicalPileResults.HelicalPileResults
             Dim ActiveStage As Integer = wall.GetNumberOfStages
             Dim LoadGroup As Loads.LoadGroup = PassLoadsToLoadGroup(section)
             Dim wbh As SummaryTableBuilder.LoadCalculator
@@ -271,9 +271,9 @@ Module PileAnalysisModule
                 section.Footing.Element.Pile.PileInstallMethod = 1
             End If
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.Multipliers.AnalysisType = -1
+            AP.Options.LateralAssume.AnalysisType = -1
             AP.Options.PerformDepthAnalysis = False
-            AP.Options.Multipliers.HeadIsFixedForRotation = False
+            AP.Options.LateralAssume.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             section.Footing.Element.Pile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
@@ -281,16 +281,16 @@ Module PileAnalysisModule
             cult.Values.Add(BinaryResources.GetDouble(9))
 
 
-            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(2) {}
-            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(1).Diameter = section.Lfix + section.Lfree
-            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult = New MOD_HelicalPileResults.LateralPYmult(2) {}
+            AP.Options.LateralAssume.PYmult(0).P = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(0).y = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(1).D = section.Lfix + section.Lfree
+            AP.Options.LateralAssume.PYmult(1).P = BinaryResources.GetDouble(9)
+            AP.Options.LateralAssume.PYmult(1).y = BinaryResources.GetDouble(9)
 
-            AP.Options.Multipliers.UsePYmultipliers = False
-            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.Multipliers.DX(0) = 0.25
+            AP.Options.LateralAssume.UsePYmultipliers = False
+            AP.Options.LateralAssume.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.LateralAssume.DX(0) = 0.25
 
 
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}

@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule2
     Partial Public Class PileModel
 
-        Public Function ModelTclPilegroup(ByRef p As CodeTables.PileModel, ByRef lastmatID As Integer, ByRef LastSectionID As Integer, ByRef SpringType As Integer, ByRef slope As Double) As Object
+        Public Function ModelTclPilegroup(ByRef p As MOD_Helical.Helical_Pile, ByRef lastmatID As Integer, ByRef LastSectionID As Integer, ByRef SpringType As Integer, ByRef slope As Double) As Object
 
             Dim i As Integer
             Dim j As Integer
@@ -13,9 +13,9 @@ Partial Module PileAnalysisModule2
                     For i = 1 To Me.Nodes.Count
                         If Me.Nodes(i - 1).z <= Me.GroundLevel Then
                             If Me.PrimaryResults.UsePYmultipliers Then
-                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.Z) ^ 2 + (-Me.Nodes(i - 1).x + p.X) ^ 2)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
                             Else
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -26,9 +26,9 @@ Partial Module PileAnalysisModule2
                     For i = 1 To Me.Nodes.Count
                         For j = 1 To Me._layers.Count
                             If Me._layers(j - 1).StartDepth >= Me.Nodes(i - 1).z And Me.Nodes(i - 1).z > Me._layers(j - 1).EndDepth Then
-                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.Z) ^ 2 + (-Me.Nodes(i - 1).x + p.X) ^ 2)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
                                 Exit For
                             End If
                         Next
@@ -50,9 +50,9 @@ Partial Module PileAnalysisModule2
                     For i = 1 To Me.Nodes.Count
                         If Me.Nodes(i - 1).z <= Me.GroundLevel Then
                             If Me.PrimaryResults.UsePYmultipliers Then
-                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.Z) ^ 2 + (-Me.Nodes(i - 1).x + p.X) ^ 2)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
                             Else
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -63,9 +63,9 @@ Partial Module PileAnalysisModule2
                     For i = 1 To Me.Nodes.Count
                         For j = 1 To Me._layers.Count
                             If Me._layers(j - 1).StartDepth >= Me.Nodes(i - 1).z And Me.Nodes(i - 1).z > Me._layers(j - 1).EndDepth Then
-                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.Z) ^ 2 + (-Me.Nodes(i - 1).x + p.X) ^ 2)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
                                 Exit For
                             End If
                         Next

@@ -13,7 +13,7 @@ Partial Module PileAnalysisModule2
 
     Partial Public Class PileModel
 
-        Public Sub analysisResults(ByRef ppp As PileResultCopier.StressPoint, analysisname As String, ByRef Dyn_FY() As PileResultCopier.LateralPoint)
+        Public Sub analysisResults(ByRef ppp As MOD_HelicalPileResults.StressPoint, analysisname As String, ByRef Dyn_FY() As MOD_HelicalPileResults.LateralPilePushOverResult)
             Dim AddFile As String
             Dim pwd10 As Single
             Dim pwd40 As Single
@@ -92,7 +92,7 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Function analysisResultsSingle3D(ByRef ppp As PileResultCopier.StressPoint, analysisname As String, ByRef Dyn_FY() As PileResultCopier.LateralPoint, Optional ByVal istep As Integer = 0) As Integer
+        Public Function analysisResultsSingle3D(ByRef ppp As MOD_HelicalPileResults.StressPoint, analysisname As String, ByRef Dyn_FY() As MOD_HelicalPileResults.LateralPilePushOverResult, Optional ByVal istep As Integer = 0) As Integer
             Dim AddFile As String
             If Me.PrimaryResults.AnalysisType = 0 Then
 
@@ -178,11 +178,11 @@ Partial Module PileAnalysisModule2
 
                 'dynamic
 
-                ppp.PYpileResultLists = New List(Of PileResultCopier.PileResult())
+                ppp.PYpileRESDyn = New List(Of MOD_HelicalPileResults.PYpileResult())
 
                 For i As Integer = BinaryResources.GetInt(1) To Me.PrimaryResults.DYN_N - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Dim PYpileRES(ppp.PYpileRES.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1) As PileResultCopier.PileResult
-                    ppp.PYpileResultLists.Add(PYpileRES)
+                    Dim PYpileRES(ppp.PYpileRES.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1) As MOD_HelicalPileResults.PYpileResult
+                    ppp.PYpileRESDyn.Add(PYpileRES)
                 Next
 
                 'displacements
@@ -220,7 +220,7 @@ Partial Module PileAnalysisModule2
             Return BinaryResources.GetInt(1)
         End Function
 
-        Public Sub analysisResultsPilegroup(ByRef pilegroupName As String, ByRef bl As PileResultCopier.StressPoint, analysisname As String, ByRef Dyn_FY() As PileResultCopier.LateralPoint)
+        Public Sub analysisResultsPilegroup(ByRef pilegroupName As String, ByRef bl As MOD_HelicalPileResults.StressPoint, analysisname As String, ByRef Dyn_FY() As MOD_HelicalPileResults.LateralPilePushOverResult)
             Dim AddFile As String
             UnitConversions.WaitFileToOpen(analysisname & "D_" & pilegroupName & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             AddFile = analysisname & "D_" & pilegroupName & ".ssd"
@@ -253,7 +253,7 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Sub analysisResultsPilegroupEigen(ByRef pilegroupName As String, ByRef nmode As Integer, ByRef bl As PileResultCopier.StressPoint, analysisname As String, ByRef Dyn_FY() As PileResultCopier.LateralPoint)
+        Public Sub analysisResultsPilegroupEigen(ByRef pilegroupName As String, ByRef nmode As Integer, ByRef bl As MOD_HelicalPileResults.StressPoint, analysisname As String, ByRef Dyn_FY() As MOD_HelicalPileResults.LateralPilePushOverResult)
             Dim AddFile As String
             Dim openParts(BinaryResources.GetInt(17) - 1) As String
             openParts(BinaryResources.GetInt(1)) = analysisname

@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule2
     Partial Public Class PileModel
 
-        Public Sub analysisResultsPilegroupdyna(ByRef pileName As String, ByRef stepIndex As Integer, ByRef point As PileResultCopier.StressPoint, ByVal folder As String, ByRef lateralPoints() As PileResultCopier.LateralPoint)
+        Public Sub analysisResultsPilegroupdyna(ByRef pileName As String, ByRef stepIndex As Integer, ByRef point As MOD_HelicalPileResults.StressPoint, ByVal folder As String, ByRef lateralPoints() As MOD_HelicalPileResults.LateralPilePushOverResult)
 
             Dim keepFiles As Boolean = UnitConversions.ShowHints
 
@@ -62,7 +62,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub analysisResultsPilegroupLORNETIA(ByRef offsetX As Double, ByRef offsetY As Double, ByRef offsetZ As Double, ByRef pileName As String, ByRef point As PileResultCopier.StressPoint, ByVal folder As String, ByRef lateralPoints() As PileResultCopier.LateralPoint)
+        Public Sub analysisResultsPilegroupLORNETIA(ByRef offsetX As Double, ByRef offsetY As Double, ByRef offsetZ As Double, ByRef pileName As String, ByRef point As MOD_HelicalPileResults.StressPoint, ByVal folder As String, ByRef lateralPoints() As MOD_HelicalPileResults.LateralPilePushOverResult)
             Dim keepFiles As Boolean = UnitConversions.ShowHints
 
             Dim filePath As String = folder & "/pystress_pileGroup_" & pileName & ".txt"
@@ -126,7 +126,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub analysisResultsPilegroupFEM(ByRef pileName As String, ByRef femPoint As PileResultCopier.StressPoint, ByRef point As PileResultCopier.StressPoint, ByVal folder As String, ByRef lateralPoints() As PileResultCopier.LateralPoint)
+        Public Sub analysisResultsPilegroupFEM(ByRef pileName As String, ByRef femPoint As MOD_HelicalPileResults.StressPoint, ByRef point As MOD_HelicalPileResults.StressPoint, ByVal folder As String, ByRef lateralPoints() As MOD_HelicalPileResults.LateralPilePushOverResult)
 
             Dim keepFiles As Boolean = UnitConversions.ShowHints
 
@@ -166,13 +166,13 @@ Partial Module PileAnalysisModule2
                 For sourceIndex As Integer = 0 To femPoint.PYpileRES.GetUpperBound(0) - 1
 
 
-                    If Math.Round(femPoint.ZCoord(sourceIndex + 1), 4) <= Math.Round(point.ZCoord(targetIndex), 4) = True And Math.Round(femPoint.ZCoord(sourceIndex), 4) >= Math.Round(point.ZCoord(targetIndex), 4) = True Then
-                        point.PYpileRES(targetIndex).DX = (femPoint.PYpileRES(sourceIndex).DX + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DX - femPoint.PYpileRES(sourceIndex).DX))
-                        point.PYpileRES(targetIndex).DY = (femPoint.PYpileRES(sourceIndex).DY + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DY - femPoint.PYpileRES(sourceIndex).DY))
-                        point.PYpileRES(targetIndex).DZ = (femPoint.PYpileRES(sourceIndex).DZ + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DZ - femPoint.PYpileRES(sourceIndex).DZ))
-                        point.PYpileRES(targetIndex).Deflection = (femPoint.PYpileRES(sourceIndex).Deflection + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).Deflection - femPoint.PYpileRES(sourceIndex).Deflection))
-                        point.PYpileRES(targetIndex).Deflection = (femPoint.PYpileRES(sourceIndex).Deflection + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).Deflection - femPoint.PYpileRES(sourceIndex).Deflection))
-                        point.PYpileRES(targetIndex).DeflectionY = (femPoint.PYpileRES(sourceIndex).DeflectionY + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DeflectionY - femPoint.PYpileRES(sourceIndex).DeflectionY))
+                    If Math.Round(femPoint.Z(sourceIndex + 1), 4) <= Math.Round(point.Z(targetIndex), 4) = True And Math.Round(femPoint.Z(sourceIndex), 4) >= Math.Round(point.Z(targetIndex), 4) = True Then
+                        point.PYpileRES(targetIndex).DX = (femPoint.PYpileRES(sourceIndex).DX + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DX - femPoint.PYpileRES(sourceIndex).DX))
+                        point.PYpileRES(targetIndex).DY = (femPoint.PYpileRES(sourceIndex).DY + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DY - femPoint.PYpileRES(sourceIndex).DY))
+                        point.PYpileRES(targetIndex).DZ = (femPoint.PYpileRES(sourceIndex).DZ + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DZ - femPoint.PYpileRES(sourceIndex).DZ))
+                        point.PYpileRES(targetIndex).RX = (femPoint.PYpileRES(sourceIndex).RX + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).RX - femPoint.PYpileRES(sourceIndex).RX))
+                        point.PYpileRES(targetIndex).RX = (femPoint.PYpileRES(sourceIndex).RX + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).RX - femPoint.PYpileRES(sourceIndex).RX))
+                        point.PYpileRES(targetIndex).RY = (femPoint.PYpileRES(sourceIndex).RY + ((point.Z(targetIndex) - femPoint.Z(sourceIndex)) / (femPoint.Z(sourceIndex + 1) - femPoint.Z(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).RY - femPoint.PYpileRES(sourceIndex).RY))
                     End If
 
                 Next
@@ -195,26 +195,26 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Sub loadStressFromFEM(ByRef target As PileResultCopier.StressPoint, ByRef source As PileResultCopier.StressPoint)
+        Public Sub loadStressFromFEM(ByRef target As MOD_HelicalPileResults.StressPoint, ByRef source As MOD_HelicalPileResults.StressPoint)
 
         End Sub
 
-        Public Sub SetMaxMinStressPointVals(ByRef point As PileResultCopier.StressPoint)
+        Public Sub SetMaxMinStressPointVals(ByRef point As MOD_HelicalPileResults.StressPoint)
 
             For idx As Integer = 0 To point.PYpileRES.GetUpperBound(0)
-                point.Precision = Math.Max(point.Precision, Math.Abs(point.PYpileRES(idx).MTOP_XX))
-                point.PrecisionY = Math.Max(point.PrecisionY, Math.Abs(point.PYpileRES(idx).MomentYYTop))
-                point.Amplifier = Math.Max(point.Amplifier, Math.Abs(point.PYpileRES(idx).ShearTop))
-                point.AmplifierY = Math.Max(point.AmplifierY, Math.Abs(point.PYpileRES(idx).ShearYYTop))
+                point.Mxmax = Math.Max(point.Mxmax, Math.Abs(point.PYpileRES(idx).MTOP_XX))
+                point.Mymax = Math.Max(point.Mymax, Math.Abs(point.PYpileRES(idx).MTOP_YY))
+                point.Vxmax = Math.Max(point.Vxmax, Math.Abs(point.PYpileRES(idx).VTOP_XX))
+                point.Vymax = Math.Max(point.Vymax, Math.Abs(point.PYpileRES(idx).VTOP_YY))
                 point.Dxmax = Math.Max(point.Dxmax, Math.Abs(point.PYpileRES(idx).DX))
                 point.Dymax = Math.Max(point.Dymax, Math.Abs(point.PYpileRES(idx).DY))
-                point.Tolerance = Math.Max(point.Tolerance, point.PYpileRES(idx).DZ)
-                point.ToleranceY = Math.Min(point.ToleranceY, point.PYpileRES(idx).DZ)
+                point.DzMax = Math.Max(point.DzMax, point.PYpileRES(idx).DZ)
+                point.DzMin = Math.Min(point.DzMin, point.PYpileRES(idx).DZ)
             Next
 
         End Sub
 
-        Public Sub updateGlobalStresses(ByRef point As PileResultCopier.StressPoint)
+        Public Sub updateGlobalStresses(ByRef point As MOD_HelicalPileResults.StressPoint)
             Dim cosA As Double
             Dim sinA As Double
             Dim idx As Integer
@@ -222,55 +222,55 @@ Partial Module PileAnalysisModule2
             For idx = 0 To point.PYpileRES.GetUpperBound(0)
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).Result2 = point.PYpileRES(idx).MomentBottom * cosA - sinA * point.PYpileRES(idx).MomentYYBottom
-                point.PYpileRES(idx).Result1 = point.PYpileRES(idx).MTOP_XX * cosA - sinA * point.PYpileRES(idx).MomentYYTop
-                point.PYpileRES(idx).Result6 = point.PYpileRES(idx).MomentBottom * sinA + cosA * point.PYpileRES(idx).MomentYYBottom
-                point.PYpileRES(idx).Result5 = point.PYpileRES(idx).MTOP_XX * sinA + cosA * point.PYpileRES(idx).MomentYYTop
+                point.PYpileRES(idx).MBOT_XX_global = point.PYpileRES(idx).MBOT_XX * cosA - sinA * point.PYpileRES(idx).MBOT_YY
+                point.PYpileRES(idx).MTOP_XX_global = point.PYpileRES(idx).MTOP_XX * cosA - sinA * point.PYpileRES(idx).MTOP_YY
+                point.PYpileRES(idx).MBOT_YY_global = point.PYpileRES(idx).MBOT_XX * sinA + cosA * point.PYpileRES(idx).MBOT_YY
+                point.PYpileRES(idx).MTOP_YY_global = point.PYpileRES(idx).MTOP_XX * sinA + cosA * point.PYpileRES(idx).MTOP_YY
 
                 cosA = Math.Cos(-_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).Result4 = point.PYpileRES(idx).ShearBottom * cosA - sinA * point.PYpileRES(idx).ShearYYBottom
-                point.PYpileRES(idx).Result3 = point.PYpileRES(idx).ShearTop * cosA - sinA * point.PYpileRES(idx).ShearYYTop
+                point.PYpileRES(idx).VBOT_XX_global = point.PYpileRES(idx).VBOT_XX * cosA - sinA * point.PYpileRES(idx).VBOT_YY
+                point.PYpileRES(idx).VTOP_XX_global = point.PYpileRES(idx).VTOP_XX * cosA - sinA * point.PYpileRES(idx).VTOP_YY
 
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).Result8 = point.PYpileRES(idx).ShearBottom * sinA + cosA * point.PYpileRES(idx).ShearYYBottom
-                point.PYpileRES(idx).Result7 = point.PYpileRES(idx).ShearTop * sinA + cosA * point.PYpileRES(idx).ShearYYTop
+                point.PYpileRES(idx).VBOT_YY_global = point.PYpileRES(idx).VBOT_XX * sinA + cosA * point.PYpileRES(idx).VBOT_YY
+                point.PYpileRES(idx).VTOP_YY_global = point.PYpileRES(idx).VTOP_XX * sinA + cosA * point.PYpileRES(idx).VTOP_YY
 
-                point.PYpileRES(idx).Result10 = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
-                point.PYpileRES(idx).Result11 = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
+                point.PYpileRES(idx).HReaction_XX_global = point.PYpileRES(idx).HReaction_XX * sinA + cosA * (-point.PYpileRES(idx).HReaction_YY)
+                point.PYpileRES(idx).HReaction_YY_global = point.PYpileRES(idx).HReaction_XX * sinA + cosA * (-point.PYpileRES(idx).HReaction_YY)
 
             Next idx
         End Sub
 
-        Public Sub updateGlobalStressesDyna(ByRef stepIndex As Integer, ByRef point As PileResultCopier.StressPoint)
+        Public Sub updateGlobalStressesDyna(ByRef stepIndex As Integer, ByRef point As MOD_HelicalPileResults.StressPoint)
             Dim cosA As Double, sinA As Double
             Dim idx As Integer
 
-            For idx = 0 To point.PYpileResultLists(stepIndex).GetUpperBound(0)
+            For idx = 0 To point.PYpileRESDyn(stepIndex).GetUpperBound(0)
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).Result2 = point.PYpileResultLists(stepIndex)(idx).MomentBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
-                point.PYpileResultLists(stepIndex)(idx).Result1 = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
-                point.PYpileResultLists(stepIndex)(idx).Result6 = point.PYpileResultLists(stepIndex)(idx).MomentBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
-                point.PYpileResultLists(stepIndex)(idx).Result5 = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
+                point.PYpileRESDyn(stepIndex)(idx).MBOT_XX_global = point.PYpileRESDyn(stepIndex)(idx).MBOT_XX * cosA - sinA * point.PYpileRESDyn(stepIndex)(idx).MBOT_YY
+                point.PYpileRESDyn(stepIndex)(idx).MTOP_XX_global = point.PYpileRESDyn(stepIndex)(idx).MTOP_XX * cosA - sinA * point.PYpileRESDyn(stepIndex)(idx).MTOP_YY
+                point.PYpileRESDyn(stepIndex)(idx).MBOT_YY_global = point.PYpileRESDyn(stepIndex)(idx).MBOT_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).MBOT_YY
+                point.PYpileRESDyn(stepIndex)(idx).MTOP_YY_global = point.PYpileRESDyn(stepIndex)(idx).MTOP_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).MTOP_YY
 
                 cosA = Math.Cos(-_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).Result4 = point.PYpileResultLists(stepIndex)(idx).ShearBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
-                point.PYpileResultLists(stepIndex)(idx).Result3 = point.PYpileResultLists(stepIndex)(idx).ShearTop * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
+                point.PYpileRESDyn(stepIndex)(idx).VBOT_XX_global = point.PYpileRESDyn(stepIndex)(idx).VBOT_XX * cosA - sinA * point.PYpileRESDyn(stepIndex)(idx).VBOT_YY
+                point.PYpileRESDyn(stepIndex)(idx).VTOP_XX_global = point.PYpileRESDyn(stepIndex)(idx).VTOP_XX * cosA - sinA * point.PYpileRESDyn(stepIndex)(idx).VTOP_YY
 
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).Result8 = point.PYpileResultLists(stepIndex)(idx).ShearBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
-                point.PYpileResultLists(stepIndex)(idx).Result7 = point.PYpileResultLists(stepIndex)(idx).ShearTop * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
+                point.PYpileRESDyn(stepIndex)(idx).VBOT_YY_global = point.PYpileRESDyn(stepIndex)(idx).VBOT_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).VBOT_YY
+                point.PYpileRESDyn(stepIndex)(idx).VTOP_YY_global = point.PYpileRESDyn(stepIndex)(idx).VTOP_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).VTOP_YY
 
-                point.PYpileResultLists(stepIndex)(idx).Result10 = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
-                point.PYpileResultLists(stepIndex)(idx).Result11 = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
+                point.PYpileRESDyn(stepIndex)(idx).HReaction_XX_global = point.PYpileRESDyn(stepIndex)(idx).HReaction_XX * sinA + cosA * (-point.PYpileRESDyn(stepIndex)(idx).HReaction_YY)
+                point.PYpileRESDyn(stepIndex)(idx).HReaction_YY_global = point.PYpileRESDyn(stepIndex)(idx).HReaction_XX * sinA + cosA * (-point.PYpileRESDyn(stepIndex)(idx).HReaction_YY)
             Next idx
         End Sub
 
-        Public Sub InterpolateStresspointfromFEM(ByVal count As Integer, ByRef point As PileResultCopier.StressPoint, Optional ByRef offsetX As Double = 0, Optional ByRef offsetY As Double = 0, Optional ByRef offsetZ As Double = 0)
+        Public Sub InterpolateStresspointfromFEM(ByVal count As Integer, ByRef point As MOD_HelicalPileResults.StressPoint, Optional ByRef offsetX As Double = 0, Optional ByRef offsetY As Double = 0, Optional ByRef offsetZ As Double = 0)
             'Interpolates the stress (displacement) values of PYpileRES onto the evenly spaced points of PYpileRES3D.
             ReDim point.X3D(count - 1)
             ReDim point.Y3D(count - 1)
@@ -284,12 +284,12 @@ Partial Module PileAnalysisModule2
             Dim endY As Double
 
 
-            startX = point.XCoord(0) + offsetX
-            endX = point.XCoord(point.XCoord.GetUpperBound(0)) + offsetX
-            startZ = point.ZCoord(0) + offsetZ
-            endZ = point.ZCoord(point.ZCoord.GetUpperBound(0)) + offsetZ
-            startY = point.YCoord(0) + offsetY
-            endY = point.YCoord(point.YCoord.GetUpperBound(0)) + offsetY
+            startX = point.X(0) + offsetX
+            endX = point.X(point.X.GetUpperBound(0)) + offsetX
+            startZ = point.Z(0) + offsetZ
+            endZ = point.Z(point.Z.GetUpperBound(0)) + offsetZ
+            startY = point.Y(0) + offsetY
+            endY = point.Y(point.Y.GetUpperBound(0)) + offsetY
 
 
             For idx As Integer = 0 To count - 1
@@ -299,65 +299,65 @@ Partial Module PileAnalysisModule2
 
                 Dim exact As Double, upper As Integer, lower As Integer
                 Dim wLower As Double, wUpper As Double
-                exact = idx / (count - 1) * point.XCoord.GetUpperBound(0)
-                upper = Math.Ceiling(idx / (count - 1) * point.XCoord.GetUpperBound(0))
-                lower = Math.Floor(idx / (count - 1) * point.XCoord.GetUpperBound(0))
+                exact = idx / (count - 1) * point.X.GetUpperBound(0)
+                upper = Math.Ceiling(idx / (count - 1) * point.X.GetUpperBound(0))
+                lower = Math.Floor(idx / (count - 1) * point.X.GetUpperBound(0))
                 wLower = upper - exact
                 wUpper = exact - lower
                 If upper = lower Then wLower = 1
                 point.PYpileRES3D(idx).DX = wUpper * point.PYpileRES(upper).DX + wLower * point.PYpileRES(lower).DX
                 point.PYpileRES3D(idx).DY = wUpper * point.PYpileRES(upper).DY + wLower * point.PYpileRES(lower).DY
                 point.PYpileRES3D(idx).DZ = wUpper * point.PYpileRES(upper).DZ + wLower * point.PYpileRES(lower).DZ
-                point.PYpileRES3D(idx).MomentBottom = wUpper * point.PYpileRES(upper).MomentBottom + wLower * point.PYpileRES(lower).MomentBottom
+                point.PYpileRES3D(idx).MBOT_XX = wUpper * point.PYpileRES(upper).MBOT_XX + wLower * point.PYpileRES(lower).MBOT_XX
                 point.PYpileRES3D(idx).MTOP_XX = wUpper * point.PYpileRES(upper).MTOP_XX + wLower * point.PYpileRES(lower).MTOP_XX
-                point.PYpileRES3D(idx).MomentYYBottom = wUpper * point.PYpileRES(upper).MomentYYBottom + wLower * point.PYpileRES(lower).MomentYYBottom
-                point.PYpileRES3D(idx).MomentYYTop = wUpper * point.PYpileRES(upper).MomentYYTop + wLower * point.PYpileRES(lower).MomentYYTop
-                point.PYpileRES3D(idx).ShearBottom = wUpper * point.PYpileRES(upper).ShearBottom + wLower * point.PYpileRES(lower).ShearBottom
-                point.PYpileRES3D(idx).ShearTop = wUpper * point.PYpileRES(upper).ShearTop + wLower * point.PYpileRES(lower).ShearTop
-                point.PYpileRES3D(idx).ShearYYBottom = wUpper * point.PYpileRES(upper).ShearYYBottom + wLower * point.PYpileRES(lower).ShearYYBottom
-                point.PYpileRES3D(idx).ShearYYTop = wUpper * point.PYpileRES(upper).ShearYYTop + wLower * point.PYpileRES(lower).ShearYYTop
+                point.PYpileRES3D(idx).MBOT_YY = wUpper * point.PYpileRES(upper).MBOT_YY + wLower * point.PYpileRES(lower).MBOT_YY
+                point.PYpileRES3D(idx).MTOP_YY = wUpper * point.PYpileRES(upper).MTOP_YY + wLower * point.PYpileRES(lower).MTOP_YY
+                point.PYpileRES3D(idx).VBOT_XX = wUpper * point.PYpileRES(upper).VBOT_XX + wLower * point.PYpileRES(lower).VBOT_XX
+                point.PYpileRES3D(idx).VTOP_XX = wUpper * point.PYpileRES(upper).VTOP_XX + wLower * point.PYpileRES(lower).VTOP_XX
+                point.PYpileRES3D(idx).VBOT_YY = wUpper * point.PYpileRES(upper).VBOT_YY + wLower * point.PYpileRES(lower).VBOT_YY
+                point.PYpileRES3D(idx).VTOP_YY = wUpper * point.PYpileRES(upper).VTOP_YY + wLower * point.PYpileRES(lower).VTOP_YY
                 point.PYpileRES3D(idx).Paxial = wUpper * point.PYpileRES(upper).Paxial + wLower * point.PYpileRES(lower).Paxial
-                point.PYpileRES3D(idx).AxialLoad = wUpper * point.PYpileRES(upper).AxialLoad + wLower * point.PYpileRES(lower).AxialLoad
+                point.PYpileRES3D(idx).PaxialBot = wUpper * point.PYpileRES(upper).PaxialBot + wLower * point.PYpileRES(lower).PaxialBot
 
-                point.Precision = Math.Max(point.Precision, Math.Abs(point.PYpileRES3D(idx).MTOP_XX))
-                point.PrecisionY = Math.Max(point.PrecisionY, Math.Abs(point.PYpileRES3D(idx).MomentYYTop))
-                point.Amplifier = Math.Max(point.Amplifier, Math.Abs(point.PYpileRES3D(idx).ShearTop))
-                point.AmplifierY = Math.Max(point.AmplifierY, Math.Abs(point.PYpileRES3D(idx).ShearYYTop))
+                point.Mxmax = Math.Max(point.Mxmax, Math.Abs(point.PYpileRES3D(idx).MTOP_XX))
+                point.Mymax = Math.Max(point.Mymax, Math.Abs(point.PYpileRES3D(idx).MTOP_YY))
+                point.Vxmax = Math.Max(point.Vxmax, Math.Abs(point.PYpileRES3D(idx).VTOP_XX))
+                point.Vymax = Math.Max(point.Vymax, Math.Abs(point.PYpileRES3D(idx).VTOP_YY))
                 point.Dxmax = Math.Max(point.Dxmax, Math.Abs(point.PYpileRES3D(idx).DX))
                 point.Dymax = Math.Max(point.Dymax, Math.Abs(point.PYpileRES3D(idx).DY))
-                point.Tolerance = Math.Max(point.Tolerance, point.PYpileRES3D(idx).DZ)
-                point.ToleranceY = Math.Min(point.ToleranceY, point.PYpileRES3D(idx).DZ)
+                point.DzMax = Math.Max(point.DzMax, point.PYpileRES3D(idx).DZ)
+                point.DzMin = Math.Min(point.DzMin, point.PYpileRES3D(idx).DZ)
             Next
         End Sub
 
-        Public Sub InterpolateStresspointforFEM(ByRef target As PileResultCopier.StressPoint, ByRef source As PileResultCopier.StressPoint, Optional ByRef offsetX As Double = 0, Optional ByRef offsetY As Double = 0, Optional ByRef offsetZ As Double = 0)
+        Public Sub InterpolateStresspointforFEM(ByRef target As MOD_HelicalPileResults.StressPoint, ByRef source As MOD_HelicalPileResults.StressPoint, Optional ByRef offsetX As Double = 0, Optional ByRef offsetY As Double = 0, Optional ByRef offsetZ As Double = 0)
 
-            Dim total As Double = target.XCoord.GetUpperBound(0) + 1
+            Dim total As Double = target.X.GetUpperBound(0) + 1
 
             For pos As Double = 0 To total - 1
                 Dim exact As Double, upper As Integer, lower As Integer
                 Dim wLower As Double, wUpper As Double
-                exact = pos / (total - 1) * source.XCoord.GetUpperBound(0)
-                upper = Math.Ceiling(pos / (total - 1) * source.XCoord.GetUpperBound(0))
-                lower = Math.Floor(pos / (total - 1) * source.XCoord.GetUpperBound(0))
+                exact = pos / (total - 1) * source.X.GetUpperBound(0)
+                upper = Math.Ceiling(pos / (total - 1) * source.X.GetUpperBound(0))
+                lower = Math.Floor(pos / (total - 1) * source.X.GetUpperBound(0))
                 wLower = upper - exact
                 wUpper = exact - lower
                 If upper = lower Then wLower = 1
-                target.PYpileRES(CInt(pos)).MomentBottom = wUpper * source.PYpileRES(upper).MomentBottom + wLower * source.PYpileRES(lower).MomentBottom
+                target.PYpileRES(CInt(pos)).MBOT_XX = wUpper * source.PYpileRES(upper).MBOT_XX + wLower * source.PYpileRES(lower).MBOT_XX
                 target.PYpileRES(CInt(pos)).MTOP_XX = wUpper * source.PYpileRES(upper).MTOP_XX + wLower * source.PYpileRES(lower).MTOP_XX
-                target.PYpileRES(CInt(pos)).MomentYYBottom = wUpper * source.PYpileRES(upper).MomentYYBottom + wLower * source.PYpileRES(lower).MomentYYBottom
-                target.PYpileRES(CInt(pos)).MomentYYTop = wUpper * source.PYpileRES(upper).MomentYYTop + wLower * source.PYpileRES(lower).MomentYYTop
-                target.PYpileRES(CInt(pos)).ShearBottom = wUpper * source.PYpileRES(upper).ShearBottom + wLower * source.PYpileRES(lower).ShearBottom
-                target.PYpileRES(CInt(pos)).ShearTop = wUpper * source.PYpileRES(upper).ShearTop + wLower * source.PYpileRES(lower).ShearTop
-                target.PYpileRES(CInt(pos)).ShearYYBottom = wUpper * source.PYpileRES(upper).ShearYYBottom + wLower * source.PYpileRES(lower).ShearYYBottom
-                target.PYpileRES(CInt(pos)).ShearYYTop = wUpper * source.PYpileRES(upper).ShearYYTop + wLower * source.PYpileRES(lower).ShearYYTop
+                target.PYpileRES(CInt(pos)).MBOT_YY = wUpper * source.PYpileRES(upper).MBOT_YY + wLower * source.PYpileRES(lower).MBOT_YY
+                target.PYpileRES(CInt(pos)).MTOP_YY = wUpper * source.PYpileRES(upper).MTOP_YY + wLower * source.PYpileRES(lower).MTOP_YY
+                target.PYpileRES(CInt(pos)).VBOT_XX = wUpper * source.PYpileRES(upper).VBOT_XX + wLower * source.PYpileRES(lower).VBOT_XX
+                target.PYpileRES(CInt(pos)).VTOP_XX = wUpper * source.PYpileRES(upper).VTOP_XX + wLower * source.PYpileRES(lower).VTOP_XX
+                target.PYpileRES(CInt(pos)).VBOT_YY = wUpper * source.PYpileRES(upper).VBOT_YY + wLower * source.PYpileRES(lower).VBOT_YY
+                target.PYpileRES(CInt(pos)).VTOP_YY = wUpper * source.PYpileRES(upper).VTOP_YY + wLower * source.PYpileRES(lower).VTOP_YY
                 target.PYpileRES(CInt(pos)).Paxial = wUpper * source.PYpileRES(upper).Paxial + wLower * source.PYpileRES(lower).Paxial
-                target.PYpileRES(CInt(pos)).AxialLoad = wUpper * source.PYpileRES(upper).AxialLoad + wLower * source.PYpileRES(lower).AxialLoad
+                target.PYpileRES(CInt(pos)).PaxialBot = wUpper * source.PYpileRES(upper).PaxialBot + wLower * source.PYpileRES(lower).PaxialBot
 
-                target.Precision = Math.Max(target.Precision, Math.Abs(target.PYpileRES(CInt(pos)).MTOP_XX))
-                target.PrecisionY = Math.Max(target.PrecisionY, Math.Abs(target.PYpileRES(CInt(pos)).MomentYYTop))
-                target.Amplifier = Math.Max(target.Amplifier, Math.Abs(target.PYpileRES(CInt(pos)).ShearTop))
-                target.AmplifierY = Math.Max(target.AmplifierY, Math.Abs(target.PYpileRES(CInt(pos)).ShearYYTop))
+                target.Mxmax = Math.Max(target.Mxmax, Math.Abs(target.PYpileRES(CInt(pos)).MTOP_XX))
+                target.Mymax = Math.Max(target.Mymax, Math.Abs(target.PYpileRES(CInt(pos)).MTOP_YY))
+                target.Vxmax = Math.Max(target.Vxmax, Math.Abs(target.PYpileRES(CInt(pos)).VTOP_XX))
+                target.Vymax = Math.Max(target.Vymax, Math.Abs(target.PYpileRES(CInt(pos)).VTOP_YY))
             Next
         End Sub
 

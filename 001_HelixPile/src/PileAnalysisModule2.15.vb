@@ -1,85 +1,85 @@
 Partial Module PileAnalysisModule2
     Partial Public Class PileModel
 
-        Friend Sub InterpolateStresspointfor3D(ByVal n As Integer, ByRef pnt As PileResultCopier.StressPoint, Optional ByRef offsetX As Double = 0.0, Optional ByRef offsetY As Double = 0.0, Optional ByRef offsetZ As Double = 0.0)
+        Friend Sub InterpolateStresspointfor3D(ByVal n As Integer, ByRef pnt As MOD_HelicalPileResults.StressPoint, Optional ByRef offsetX As Double = 0.0, Optional ByRef offsetY As Double = 0.0, Optional ByRef offsetZ As Double = 0.0)
 
             ReDim pnt.X3D(n - 1)
             ReDim pnt.Y3D(n - 1)
             ReDim pnt.Z3D(n - 1)
             ReDim pnt.PYpileRES3D(n - 1)
-            Dim lo = pnt.XCoord(0) + offsetX
-            Dim ln = pnt.XCoord(pnt.XCoord.GetUpperBound(0)) + offsetX
-            Dim lp1 = pnt.ZCoord(0) + offsetZ
-            Dim lp2 = pnt.ZCoord(pnt.ZCoord.GetUpperBound(0)) + offsetZ
-            Dim lq1 = pnt.YCoord(0) + offsetY
-            Dim lq2 = pnt.YCoord(pnt.YCoord.GetUpperBound(0)) + offsetY
+            Dim lo = pnt.X(0) + offsetX
+            Dim ln = pnt.X(pnt.X.GetUpperBound(0)) + offsetX
+            Dim lp1 = pnt.Z(0) + offsetZ
+            Dim lp2 = pnt.Z(pnt.Z.GetUpperBound(0)) + offsetZ
+            Dim lq1 = pnt.Y(0) + offsetY
+            Dim lq2 = pnt.Y(pnt.Y.GetUpperBound(0)) + offsetY
             For i = 0 To n - 1
                 pnt.X3D(i) = lo + (ln - lo) * (i) / (n - 1)
                 pnt.Z3D(i) = lp1 + (lp2 - lp1) * (i) / (n - 1)
                 pnt.Y3D(i) = lq1 + (lq2 - lq1) * (i) / (n - 1)
-                Dim j = i / (n - 1) * pnt.XCoord.GetUpperBound(0)
-                Dim JUP = CInt(System.Math.Ceiling(i / (n - 1) * pnt.XCoord.GetUpperBound(0)))
-                Dim jdown = CInt(System.Math.Floor(i / (n - 1) * pnt.XCoord.GetUpperBound(0)))
+                Dim j = i / (n - 1) * pnt.X.GetUpperBound(0)
+                Dim JUP = CInt(System.Math.Ceiling(i / (n - 1) * pnt.X.GetUpperBound(0)))
+                Dim jdown = CInt(System.Math.Floor(i / (n - 1) * pnt.X.GetUpperBound(0)))
                 Dim plj = JUP - j
                 Dim pj = j - jdown
                 If JUP = jdown Then plj = 1
                 pnt.PYpileRES3D(i).DX = pj * pnt.PYpileRES(JUP).DX + plj * pnt.PYpileRES(jdown).DX
                 pnt.PYpileRES3D(i).DY = pj * pnt.PYpileRES(JUP).DY + plj * pnt.PYpileRES(jdown).DY
                 pnt.PYpileRES3D(i).DZ = pj * pnt.PYpileRES(JUP).DZ + plj * pnt.PYpileRES(jdown).DZ
-                pnt.PYpileRES3D(i).MomentBottom = pj * pnt.PYpileRES(JUP).MomentBottom + plj * pnt.PYpileRES(jdown).MomentBottom
+                pnt.PYpileRES3D(i).MBOT_XX = pj * pnt.PYpileRES(JUP).MBOT_XX + plj * pnt.PYpileRES(jdown).MBOT_XX
                 pnt.PYpileRES3D(i).MTOP_XX = pj * pnt.PYpileRES(JUP).MTOP_XX + plj * pnt.PYpileRES(jdown).MTOP_XX
-                pnt.PYpileRES3D(i).MomentYYBottom = pj * pnt.PYpileRES(JUP).MomentYYBottom + plj * pnt.PYpileRES(jdown).MomentYYBottom
-                pnt.PYpileRES3D(i).MomentYYTop = pj * pnt.PYpileRES(JUP).MomentYYTop + plj * pnt.PYpileRES(jdown).MomentYYTop
-                pnt.PYpileRES3D(i).ShearBottom = pj * pnt.PYpileRES(JUP).ShearBottom + plj * pnt.PYpileRES(jdown).ShearBottom
-                pnt.PYpileRES3D(i).ShearTop = pj * pnt.PYpileRES(JUP).ShearTop + plj * pnt.PYpileRES(jdown).ShearTop
-                pnt.PYpileRES3D(i).ShearYYBottom = pj * pnt.PYpileRES(JUP).ShearYYBottom + plj * pnt.PYpileRES(jdown).ShearYYBottom
-                pnt.PYpileRES3D(i).ShearYYTop = pj * pnt.PYpileRES(JUP).ShearYYTop + plj * pnt.PYpileRES(jdown).ShearYYTop
+                pnt.PYpileRES3D(i).MBOT_YY = pj * pnt.PYpileRES(JUP).MBOT_YY + plj * pnt.PYpileRES(jdown).MBOT_YY
+                pnt.PYpileRES3D(i).MTOP_YY = pj * pnt.PYpileRES(JUP).MTOP_YY + plj * pnt.PYpileRES(jdown).MTOP_YY
+                pnt.PYpileRES3D(i).VBOT_XX = pj * pnt.PYpileRES(JUP).VBOT_XX + plj * pnt.PYpileRES(jdown).VBOT_XX
+                pnt.PYpileRES3D(i).VTOP_XX = pj * pnt.PYpileRES(JUP).VTOP_XX + plj * pnt.PYpileRES(jdown).VTOP_XX
+                pnt.PYpileRES3D(i).VBOT_YY = pj * pnt.PYpileRES(JUP).VBOT_YY + plj * pnt.PYpileRES(jdown).VBOT_YY
+                pnt.PYpileRES3D(i).VTOP_YY = pj * pnt.PYpileRES(JUP).VTOP_YY + plj * pnt.PYpileRES(jdown).VTOP_YY
                 pnt.PYpileRES3D(i).Paxial = pj * pnt.PYpileRES(JUP).Paxial + plj * pnt.PYpileRES(jdown).Paxial
-                pnt.PYpileRES3D(i).AxialLoad = pj * pnt.PYpileRES(JUP).AxialLoad + plj * pnt.PYpileRES(jdown).AxialLoad
+                pnt.PYpileRES3D(i).PaxialBot = pj * pnt.PYpileRES(JUP).PaxialBot + plj * pnt.PYpileRES(jdown).PaxialBot
                 'envelope
-                pnt.Precision = Math.Max(pnt.Precision, Math.Abs(pnt.PYpileRES3D(i).MTOP_XX))
-                pnt.PrecisionY = Math.Max(pnt.PrecisionY, Math.Abs(pnt.PYpileRES3D(i).MomentYYTop))
-                pnt.Amplifier = Math.Max(pnt.Amplifier, Math.Abs(pnt.PYpileRES3D(i).ShearTop))
-                pnt.AmplifierY = Math.Max(pnt.AmplifierY, Math.Abs(pnt.PYpileRES3D(i).ShearYYTop))
+                pnt.Mxmax = Math.Max(pnt.Mxmax, Math.Abs(pnt.PYpileRES3D(i).MTOP_XX))
+                pnt.Mymax = Math.Max(pnt.Mymax, Math.Abs(pnt.PYpileRES3D(i).MTOP_YY))
+                pnt.Vxmax = Math.Max(pnt.Vxmax, Math.Abs(pnt.PYpileRES3D(i).VTOP_XX))
+                pnt.Vymax = Math.Max(pnt.Vymax, Math.Abs(pnt.PYpileRES3D(i).VTOP_YY))
                 pnt.Dxmax = Math.Max(pnt.Dxmax, Math.Abs(pnt.PYpileRES3D(i).DX))
                 pnt.Dymax = Math.Max(pnt.Dymax, Math.Abs(pnt.PYpileRES3D(i).DY))
-                pnt.Tolerance = Math.Max(pnt.Tolerance, pnt.PYpileRES3D(i).DZ)
-                pnt.ToleranceY = Math.Min(pnt.ToleranceY, pnt.PYpileRES3D(i).DZ)
+                pnt.DzMax = Math.Max(pnt.DzMax, pnt.PYpileRES3D(i).DZ)
+                pnt.DzMin = Math.Min(pnt.DzMin, pnt.PYpileRES3D(i).DZ)
             Next i
 
 
         End Sub
-        Public Shared Sub InterpolateStresspointfor3Dcapacities(ByVal n As Integer, ByRef pnt As PileResultCopier.StressPoint)
+        Public Shared Sub InterpolateStresspointfor3Dcapacities(ByVal n As Integer, ByRef pnt As MOD_HelicalPileResults.StressPoint)
             ReDim pnt.X3D(n - 1)
             ReDim pnt.Y3D(n - 1)
             ReDim pnt.Z3D(n - 1)
             ReDim pnt.PYpileRES3D(n - 1)
-            Dim lo = pnt.XCoord(0)
-            Dim ln = pnt.XCoord(pnt.XCoord.GetUpperBound(0))
-            Dim lp1 = pnt.ZCoord(0)
-            Dim lp2 = pnt.ZCoord(pnt.ZCoord.GetUpperBound(0))
+            Dim lo = pnt.X(0)
+            Dim ln = pnt.X(pnt.X.GetUpperBound(0))
+            Dim lp1 = pnt.Z(0)
+            Dim lp2 = pnt.Z(pnt.Z.GetUpperBound(0))
             For i = 0 To n - 1
                 Dim index = CInt(i * (pnt.PYpileRES.GetUpperBound(0)) / (n - 1))
                 pnt.PYpileRES3D(i).McapXX = pnt.PYpileRES(index).McapXX
                 pnt.PYpileRES3D(i).McapYY = pnt.PYpileRES(index).McapYY
-                pnt.PYpileRES3D(i).Vcap = pnt.PYpileRES(index).Vcap
-                pnt.PYpileRES3D(i).MinorAxisShearCap = pnt.PYpileRES(index).MinorAxisShearCap
+                pnt.PYpileRES3D(i).VcapXX = pnt.PYpileRES(index).VcapXX
+                pnt.PYpileRES3D(i).VcapYY = pnt.PYpileRES(index).VcapYY
             Next i
 
 
         End Sub
-        Public Function Run3DFEMSinglePileAnalysis(ByRef pile As CodeTables.PileModel, ByRef projInfo As ProjectInfoHelper.ProjectInfo2, ByRef pointst As PileResultCopier.StressPoint, ByRef springs() As PileResultCopier.LateralPoint, ByRef dirIndex As Integer) As Object
+        Public Function Run3DFEMSinglePileAnalysis(ByRef pile As MOD_Helical.Helical_Pile, ByRef projInfo As ProjectInfoHelper.ProjectInfo2, ByRef pointst As MOD_HelicalPileResults.StressPoint, ByRef springs() As MOD_HelicalPileResults.LateralPilePushOverResult, ByRef dirIndex As Integer) As Object
 
             Dim nPrecision = 3
             Dim mynmeshPile As Integer
             Select Case Me.PrimaryResults.AnalysisType
-                Case PileResultCopier.StressPoint.Analysistype.STATIC
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.STATIC
                     mynmeshPile = 0
-                Case PileResultCopier.StressPoint.Analysistype.STATICImposedDisp
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.STATICImposedDisp
                     mynmeshPile = Me.PrimaryResults.DX.GetUpperBound(0)
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMIC
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMICwithEarthquake
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMICImposedDisp
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMIC
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICwithEarthquake
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICImposedDisp
                     mynmeshPile = Me.PrimaryResults.DX.GetUpperBound(0)
             End Select
             Dim PileFixityPYsin(mynmeshPile) As Boolean
@@ -105,10 +105,10 @@ Partial Module PileAnalysisModule2
             If pile.IsHelical Then
                 Listofelems = np.ListOfPileElementsHelical(CountryLookup.HelicalAnchors(pile.Index), myGRAPHICSDB, pile, ListofLanlysis)
             Else
-                ListofLanlysis = pile.Sections
+                ListofLanlysis = pile.Li
                 Listofelems = np.ListOfPileElements(pile)
                 For i = 0 To Listofelems.Count - 1
-                    myGRAPHICSDB.Add(np.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pile.Sections(i).NonHelicalIndex), Color.IndianRed))
+                    myGRAPHICSDB.Add(np.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pile.Li(i).NonHelicalIndex), Color.IndianRed))
                 Next
             End If
 
@@ -151,15 +151,15 @@ Partial Module PileAnalysisModule2
             If Me.PrimaryResults.HeadIsFixedForRotation Then pile.getNodeAtL(10 ^ -8)
             recordUniaxialMatsDeepFEM(np, np.Piles(np.Piles.Count - 1), pile, nPrecision, 10 ^ -8)
             Select Case Me.PrimaryResults.AnalysisType
-                Case PileResultCopier.StressPoint.Analysistype.STATIC
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.STATIC
                     'impose point load
                     For i = 0 To Me.PointLoads.Count - 1
-                        Dim lNode = pile.getNodeAtL(pile.CoordZ - Me.PointLoads(i).CoordZ)
+                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).Z)
                         Dim myload = New FEpointload3D(Math.Round(lNode.x, nPrecision), Math.Round(lNode.y, nPrecision), Math.Round(lNode.z, nPrecision), {Me.PointLoads(i).ForceX}, {Me.PointLoads(i).ForceY}, {Me.PointLoads(i).ForceZ}, {Me.PointLoads(i).MomentXX}, {Me.PointLoads(i).MomentYY}, {0.0}, New Boolean(0) {True})
                         np.Piles(0).addpointload(myload)
                     Next i
 
-                Case PileResultCopier.StressPoint.Analysistype.STATICImposedDisp
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.STATICImposedDisp
 
                     Dim lNode = pile.getNodeAtL(10 ^ -8)
                     Dim myimposeddisp As Double()
@@ -171,19 +171,19 @@ Partial Module PileAnalysisModule2
                     Dim mydisp = New FEpointImposedDisp3D(Math.Round(lNode.x, nPrecision), Math.Round(lNode.y, nPrecision), Math.Round(lNode.z, nPrecision), PileFixityPYsin, myimposeddisp, dirIndex + 1)
                     np.Piles(0).addImposedDisp(mydisp)
 
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMIC
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMIC
 
                     np.StageProperties(0).AnalysisType = FEMmodelbase.TypeOfStage.DYNAMIC
                     np.StageProperties(0).dynaDt = Me.PrimaryResults.DYN_dt
                     np.StageProperties(0).dynaN = Me.PrimaryResults.DYN_N
                     For i = 0 To Me.PointLoads.Count - 1
-                        Dim lNode = pile.getNodeAtL(pile.CoordZ - Me.PointLoads(i).CoordZ)
+                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).Z)
                         Dim myload = New FEpointload3D(Math.Round(lNode.x, nPrecision), Math.Round(lNode.y, nPrecision), Math.Round(lNode.z, nPrecision), {Me.PointLoads(i).ForceX}, {Me.PointLoads(i).ForceY}, {Me.PointLoads(i).ForceZ}, {Me.PointLoads(i).MomentXX}, {Me.PointLoads(i).MomentYY}, {0.0}, New Boolean(0) {True})
                         np.Piles(0).addpointload(myload)
                     Next i
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMICwithEarthquake
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICwithEarthquake
 
-                Case PileResultCopier.StressPoint.Analysistype.DYNAMICImposedDisp
+                Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICImposedDisp
                     Dim lNodeIndex = NodeIndexAtDepth(Me.MaxDepth)
                     If lNodeIndex < 0 Then Return 175
                     Dim myimposeddisp As Double()
@@ -209,43 +209,43 @@ Partial Module PileAnalysisModule2
                 ParsePilePropertiesToStressPoint(pointst, np.Piles(0), projInfo)
                 ParsePYspringPropertiesToStressPoint(pointst, np.Piles(0), projInfo)
                 Select Case Me.PrimaryResults.AnalysisType
-                    Case PileResultCopier.StressPoint.Analysistype.STATICImposedDisp
+                    Case MOD_HelicalPileResults.StressPoint.Analysistype.STATICImposedDisp
                         If dirIndex = 0 Then
                             For i = 0 To mynmeshPile
                                 np.readResults(i)
-                                springs(i).Displacement = np.Piles(0).pileSegments(0).GetDX(10 ^ -8)
-                                springs(i).ForceValue = np.Piles(0).pileSegments(0).GetQ2(10 ^ -8)
+                                springs(i).DX = np.Piles(0).pileSegments(0).GetDX(10 ^ -8)
+                                springs(i).Fx = np.Piles(0).pileSegments(0).GetQ2(10 ^ -8)
                                 'get abs max
                                 For Each x In np.Piles(0).pileSegments
-                                    springs(i).MomentValue = Math.Max(springs(i).MomentValue, Math.Max(Math.Abs(x.GetM1min), (x.GetM1max)))
+                                    springs(i).M = Math.Max(springs(i).M, Math.Max(Math.Abs(x.GetM1min), (x.GetM1max)))
                                 Next
                             Next i
                         ElseIf dirIndex = 1 Then
                             For i = 0 To mynmeshPile
                                 np.readResults(i)
-                                springs(i).Displacement = np.Piles(0).pileSegments(0).GetDY(10 ^ -8)
-                                springs(i).ForceValue = np.Piles(0).pileSegments(0).GetQ1(10 ^ -8)
+                                springs(i).DX = np.Piles(0).pileSegments(0).GetDY(10 ^ -8)
+                                springs(i).Fx = np.Piles(0).pileSegments(0).GetQ1(10 ^ -8)
                                 'get abs max
                                 For Each x In np.Piles(0).pileSegments
-                                    springs(i).MomentValue = Math.Max(springs(i).MomentValue, Math.Max(Math.Abs(x.GetM2min), (x.GetM2max)))
+                                    springs(i).M = Math.Max(springs(i).M, Math.Max(Math.Abs(x.GetM2min), (x.GetM2max)))
                                 Next
                             Next i
                         End If
 
-                    Case PileResultCopier.StressPoint.Analysistype.DYNAMIC
-                        pointst.PYpileResultLists = New List(Of PileResultCopier.PileResult())
+                    Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMIC
+                        pointst.PYpileRESDyn = New List(Of MOD_HelicalPileResults.PYpileResult())
                         For j = 0 To Me.PrimaryResults.DYN_N - 1
-                            Dim PysS0(pointst.PYpileRES.GetUpperBound(0)) As PileResultCopier.PileResult
-                            pointst.PYpileResultLists.Add(PysS0)
+                            Dim PysS0(pointst.PYpileRES.GetUpperBound(0)) As MOD_HelicalPileResults.PYpileResult
+                            pointst.PYpileRESDyn.Add(PysS0)
                         Next
                         For j = 0 To Me.PrimaryResults.DYN_N - 1
                             np.readResultsDyna(mynmeshPile, j)
-                            ParsePilePropertiesToStressPointDyna(pointst, pointst.PYpileResultLists(j), np.Piles(0), projInfo)
+                            ParsePilePropertiesToStressPointDyna(pointst, pointst.PYpileRESDyn(j), np.Piles(0), projInfo)
                             ParsePYspringPropertiesToStressPoint(pointst, np.Piles(0), projInfo)
                         Next
 
-                    Case PileResultCopier.StressPoint.Analysistype.DYNAMICwithEarthquake
-                    Case PileResultCopier.StressPoint.Analysistype.DYNAMICImposedDisp
+                    Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICwithEarthquake
+                    Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMICImposedDisp
 
                         Dim lNodeIndex = NodeIndexAtDepth(Me.MaxDepth)
                         Dim myelementAtD As FEgenericBeam3D = Nothing
@@ -262,8 +262,8 @@ Partial Module PileAnalysisModule2
                         End If
                         For i = 0 To mynmeshPile
                             np.readResults(i)
-                            springs(i).Displacement = myelementAtD.GetDX(myd)
-                            springs(i).ForceValue = myelementAtD.GetQ2(myd + 10 ^ -nPrecision) - myelementAtD.GetQ2(myd - 10 ^ -nPrecision)
+                            springs(i).DX = myelementAtD.GetDX(myd)
+                            springs(i).Fx = myelementAtD.GetQ2(myd + 10 ^ -nPrecision) - myelementAtD.GetQ2(myd - 10 ^ -nPrecision)
                         Next i
 
                 End Select

@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule2
 #Region "Friend MEMBERS"
 #End Region
 #Region "Friend FUNCTIONS"
-        Public Sub steelPipeInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub steelPipeInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             Dim esf1 As Double, esf2 As Double
             If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(2) Then esf1 = BinaryResources.GetDouble(9) / System.Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11)) Else esf1 = CountryLookup.GeneralInfo.s
             esf2 = CountryLookup.GeneralInfo.x
@@ -64,7 +64,7 @@ Partial Module PileAnalysisModule2
                 sect.InputPipe(_materials(BinaryResources.GetInt(1)).id, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1) : _sections.Add(sect)
             End If
         End Sub
-        Public Sub squareSolidInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub squareSolidInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             Dim esf1 As Double, esf2 As Double
             If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(2) Then esf1 = BinaryResources.GetDouble(9) / System.Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11)) Else esf1 = CountryLookup.GeneralInfo.s
             esf2 = CountryLookup.GeneralInfo.x
@@ -113,7 +113,7 @@ Partial Module PileAnalysisModule2
                 Dim esfx As Double = anchor.PipeDiameter * esf2 : sect.InputSqPatch(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(42), BinaryResources.GetInt(42), -esfx / BinaryResources.GetDouble(11), -esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11)) : sect._momentOfInertia = sect._momentOfInertia + anchor.ElasticModulus * esf1 / BinaryResources.GetDouble(230) * (BinaryResources.GetDouble(138) * esfx ^ BinaryResources.GetDouble(15)) : _sections.Add(sect)
             End If
         End Sub
-        Public Sub squareHollowInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub squareHollowInput(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             Dim esf1 As Double, esf2 As Double
             If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(2) Then esf1 = BinaryResources.GetDouble(9) / System.Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11)) Else esf1 = CountryLookup.GeneralInfo.s
             esf2 = CountryLookup.GeneralInfo.x

@@ -110,7 +110,7 @@ Partial Module PileAnalysisModule2
         Public Sub addmesh()
 
         End Sub
-        Sub ParseMeshsingle3D(ByRef a As PileResultCopier.StressPoint, b As Integer, ByRef c As CodeTables.PileStages, ByRef d As CodeTables.PileStages(), ByRef e As Boolean)
+        Sub ParseMeshsingle3D(ByRef a As MOD_HelicalPileResults.StressPoint, b As Integer, ByRef c As MOD_Helical.HelicPlateResults, ByRef d As MOD_Helical.HelicPlateResults(), ByRef e As Boolean)
             Dim index1, index2, index3, index4 As Integer
             ParseMeshPilegroup(index1, index2, index3, index4, a, b, c, d, e)
         End Sub

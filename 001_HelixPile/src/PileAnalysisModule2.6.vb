@@ -47,7 +47,7 @@ Partial Module PileAnalysisModule2
             Dim NodeTo As Single = SecondaryItems.Count + Elements.Count + 1
             AnalysisFileIO.recordPushoverANalysis3D(1, patternId + 1, NodeFrom, NodeTo, PrimaryResults.DX.GetUpperBound(0) + 1, patternId, PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
         End Sub
-        Sub GetResultspushover3DfemSingle(prefix$, ByRef curves() As PileResultCopier.LateralPoint, ByRef pointCount As Integer)
+        Sub GetResultspushover3DfemSingle(prefix$, ByRef curves() As MOD_HelicalPileResults.LateralPilePushOverResult, ByRef pointCount As Integer)
             FileUtilities.DefaultLog.WriteMSG("Reading Pushover Curve For Pile Group" & prefix & "...")
             UnitConversions.WaitFileToOpen(prefix & "`DX", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             UnitConversions.WaitIfFileExists(prefix & "`DX", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
@@ -60,7 +60,7 @@ Partial Module PileAnalysisModule2
             Next
             My.Computer.FileSystem.DeleteFile(prefix & "`DX")
         End Sub
-        Function ModelTclPilegroupFEM(ByRef op As CodeTables.PileModel, ByRef ntag%, ByRef ntagSec%, ByRef etag%, ByRef zFirstSection#)
+        Function ModelTclPilegroupFEM(ByRef op As MOD_Helical.Helical_Pile, ByRef ntag%, ByRef ntagSec%, ByRef etag%, ByRef zFirstSection#)
             If PrimaryResults.NonLinearPile Then
                 For q = 1 To _materials.Count
                     _materials(q - 1).printmaterial(ntag + _materials(q - 1).id)

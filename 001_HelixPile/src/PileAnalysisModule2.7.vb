@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule2
 
     Partial Public Class PileModel
 
-        Public Sub ModelTcl(ByVal mainDir As String, ByVal DataFileName As String, ByRef Pj As CodeTables.PileModel, ByRef Truncated_depth As Double)
+        Public Sub ModelTcl(ByVal mainDir As String, ByVal DataFileName As String, ByRef Pj As MOD_Helical.Helical_Pile, ByRef Truncated_depth As Double)
             Dim txtFILE As String = mainDir + DataFileName + ".tcl"
 
             Try
@@ -28,9 +28,9 @@ Partial Module PileAnalysisModule2
                     If Nodes(i - 1).z <= GroundLevel Then
                         If PrimaryResults.UsePYmultipliers = True Then
 
-                            Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.CoordZ) ^ 2 + (-Nodes(i - 1).x + Pj.CoordX) ^ 2))
-                            NodeLayers(i - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).PushForce,
-                                                           PrimaryResults.ReturnPYmultsAtDepth(pypids).PushDisplacement)
+                            Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.Z) ^ 2 + (-Nodes(i - 1).x + Pj.X) ^ 2))
+                            NodeLayers(i - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).P,
+                                                           PrimaryResults.ReturnPYmultsAtDepth(pypids).y)
 
                         Else
                             If DambisToFoosInverse = 9.5 Then
@@ -50,9 +50,9 @@ Partial Module PileAnalysisModule2
                     For i As Integer = 1 To Nodes.Count
                         For j As Integer = 1 To _layers.Count
                             If ((_layers(j - 1).StartDepth >= Nodes(i - 1).z) = True) And (Nodes(i - 1).z > _layers(j - 1).EndDepth) Then
-                                Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.CoordZ) ^ 2 + (-Nodes(i - 1).x + Pj.CoordX) ^ 2))
-                                _layers(j - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).PushForce,
-                                                               PrimaryResults.ReturnPYmultsAtDepth(pypids).PushDisplacement)
+                                Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.Z) ^ 2 + (-Nodes(i - 1).x + Pj.X) ^ 2))
+                                _layers(j - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).P,
+                                                               PrimaryResults.ReturnPYmultsAtDepth(pypids).y)
                                 Exit For
 
                             End If

@@ -1,6 +1,6 @@
 Partial Module PileAnalysisModule2
     Partial Public Class PileModel
-        Public Sub ModelTclsingle3D(ByVal a As String, ByVal b As String, ByRef c As CodeTables.PileModel, ByRef d As Double, Optional ByVal e As Integer = 0)
+        Public Sub ModelTclsingle3D(ByVal a As String, ByVal b As String, ByRef c As MOD_Helical.Helical_Pile, ByRef d As Double, Optional ByVal e As Integer = 0)
             Dim ebi As Integer
             Dim abo As Integer
             Dim iaa As Integer
@@ -20,10 +20,10 @@ Partial Module PileAnalysisModule2
                         If Nodes(pbi - 1).z <= GroundLevel Then
                             If PrimaryResults.UsePYmultipliers Then
                                 '-means at the right side of the pile and +means at the left side of the pile
-                                Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
+                                Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.Z) ^ 2 + (-Nodes(pbi - 1).x + c.X) ^ 2)
 
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
                             Else
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -35,10 +35,10 @@ Partial Module PileAnalysisModule2
                         For pbi = 1 To Nodes.Count()
                             For iter = 1 To _layers.Count()
                                 If (Not (_layers(iter - 1).StartDepth >= Nodes(pbi - 1).z)) = False And Nodes(pbi - 1).z > _layers(iter - 1).EndDepth Then
-                                    Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
+                                    Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.Z) ^ 2 + (-Nodes(pbi - 1).x + c.X) ^ 2)
 
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
                                     Exit For
                                 End If
                             Next
@@ -61,10 +61,10 @@ Partial Module PileAnalysisModule2
                     For pbi = 1 To Nodes.Count()
                         If Nodes(pbi - 1).z <= GroundLevel Then
                             If PrimaryResults.UsePYmultipliers Then
-                                Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
+                                Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.Z) ^ 2 + (-Nodes(pbi - 1).x + c.X) ^ 2)
 
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
                             Else
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -76,10 +76,10 @@ Partial Module PileAnalysisModule2
                         For pbi = 1 To Nodes.Count()
                             For iter = 1 To _layers.Count()
                                 If (Not (_layers(iter - 1).StartDepth >= Nodes(pbi - 1).z)) = False And Nodes(pbi - 1).z > _layers(iter - 1).EndDepth Then
-                                    Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
+                                    Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.Z) ^ 2 + (-Nodes(pbi - 1).x + c.X) ^ 2)
 
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
                                     Exit For
                                 End If
                             Next

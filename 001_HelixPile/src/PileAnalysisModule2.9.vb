@@ -7,9 +7,9 @@ Partial Module PileAnalysisModule2
         ''' piles take each node's own entry in NodeLayers; others search _layers for the node's
         ''' layer.
         ''' </summary>
-        Public Function getLateralPYsprings(ByRef pile As CodeTables.PileModel, ByRef factor As Double) As PileResultCopier.PYCurve()
-            Dim curves As New List(Of PileResultCopier.PYCurve)
-            Dim result() As PileResultCopier.PYCurve
+        Public Function getLateralPYsprings(ByRef pile As MOD_Helical.Helical_Pile, ByRef factor As Double) As MOD_HelicalPileResults.PYresponse()
+            Dim curves As New List(Of MOD_HelicalPileResults.PYresponse)
+            Dim result() As MOD_HelicalPileResults.PYresponse
             ' dummy1 and dummy3 are declared once for the whole call, so a node with no matching
             ' layer keeps whatever the last recorded node left in them.
             Dim dummy1(), dummy3() As Object
@@ -25,8 +25,8 @@ Partial Module PileAnalysisModule2
                             If SecondaryResults.UsePYmultipliers = True Then
                                 ' Combines the node's z and x offsets from the pile's coordinates
                                 ' into one value, which is the key for the multiplier lookup.
-                                Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
+                                Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.Z) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.X) ^ BinaryResources.GetDouble(11))
+                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
                             Else
                                 NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, BinaryResources.GetInt(0), BinaryResources.GetInt(0))
                             End If
@@ -42,8 +42,8 @@ Partial Module PileAnalysisModule2
                                 ' Exit For below means the first layer that passes this test is
                                 ' the one used for the node.
                                 If _layers(p2 - BinaryResources.GetInt(0)).StartDepth < Nodes(p1 - BinaryResources.GetInt(0)).z = BinaryResources.GetInt(1) And Nodes(p1 - BinaryResources.GetInt(0)).z > _layers(p2 - BinaryResources.GetInt(0)).EndDepth Then
-                                    Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
+                                    Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.Z) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.X) ^ BinaryResources.GetDouble(11))
+                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
                                     Exit For
                                 End If
                             Next
@@ -75,10 +75,10 @@ Partial Module PileAnalysisModule2
                     For p1 As Integer = BinaryResources.GetInt(0) To Nodes.Count
                         If Nodes(p1 - BinaryResources.GetInt(0)).z <= GroundLevel Then
                             If SecondaryResults.UsePYmultipliers = True Then
-                                Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
+                                Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.Z) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.X) ^ BinaryResources.GetDouble(11))
                                 ' The scale applies to the P multiplier only; the y multiplier
                                 ' passes unchanged.
-                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
+                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
                             Else
                                 NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, BinaryResources.GetInt(0), BinaryResources.GetInt(0))
                             End If
@@ -92,8 +92,8 @@ Partial Module PileAnalysisModule2
                         For p1 As Integer = BinaryResources.GetInt(0) To Nodes.Count
                             For p2 As Integer = BinaryResources.GetInt(0) To _layers.Count
                                 If _layers(p2 - BinaryResources.GetInt(0)).StartDepth < Nodes(p1 - BinaryResources.GetInt(0)).z = BinaryResources.GetInt(1) And Nodes(p1 - BinaryResources.GetInt(0)).z > _layers(p2 - BinaryResources.GetInt(0)).EndDepth Then
-                                    Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
+                                    Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.Z) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.X) ^ BinaryResources.GetDouble(11))
+                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
                                     Exit For
                                 End If
                             Next
@@ -131,16 +131,16 @@ Partial Module PileAnalysisModule2
         ''' Copies the recorded arrays into a new curve at the given depth. A Nothing array throws
         ''' at GetUpperBound.
         ''' </summary>
-        Public Function createPYres(ByRef depth As Object, ByRef pValues() As Object, ByRef yValues() As Object) As PileResultCopier.PYCurve
+        Public Function createPYres(ByRef depth As Object, ByRef pValues() As Object, ByRef yValues() As Object) As MOD_HelicalPileResults.PYresponse
             createPYres = Nothing
             createPYres.POS = depth
-            ReDim createPYres.Pressure(pValues.GetUpperBound(BinaryResources.GetInt(1)))
-            ReDim createPYres.Displacement(yValues.GetUpperBound(BinaryResources.GetInt(1)))
+            ReDim createPYres.P(pValues.GetUpperBound(BinaryResources.GetInt(1)))
+            ReDim createPYres.y(yValues.GetUpperBound(BinaryResources.GetInt(1)))
             ' Both arrays are read up to the bound of pValues, so yValues must be at least as long
             ' as pValues.
             For p1 As Integer = BinaryResources.GetInt(1) To pValues.GetUpperBound(BinaryResources.GetInt(1))
-                createPYres.Pressure(p1) = pValues(p1)
-                createPYres.Displacement(p1) = yValues(p1)
+                createPYres.P(p1) = pValues(p1)
+                createPYres.y(p1) = yValues(p1)
             Next
         End Function
 

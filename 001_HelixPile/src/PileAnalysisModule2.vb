@@ -24,7 +24,7 @@ Partial Module PileAnalysisModule2
         Private _materials As New List(Of material)
         Private NodeLayers As New List(Of Layer)
         Private _topDepth As Double, IsActive As Boolean
-        Public SecondaryResults As New PileAnalysisModule3.DepthMultiplierTable
+        Public SecondaryResults As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
 
         Private theta As Single
         Private SpacingSetting As Single
@@ -62,18 +62,18 @@ Partial Module PileAnalysisModule2
             _finLengths = New List(Of Double)
 
         End Sub
-        Public Sub inputGeneral(ByVal settings As PileAnalysisModule3.DepthMultiplierTable, ByVal analysisType As Integer)
+        Public Sub inputGeneral(ByVal settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByVal analysisType As Integer)
             PrimaryResults = settings
             settings.Copy(SecondaryResults)
             PrimaryResults.AnalysisType = analysisType
-            IsShallow = settings.ConsiderGroupEffect
+            IsShallow = settings.EstimatePropertiesFromSPTOrCPT
         End Sub
 
-        Public Sub inputGeneral(ByVal primary As PileAnalysisModule3.DepthMultiplierTable, ByVal secondary As PileAnalysisModule3.DepthMultiplierTable, ByVal analysisType As Integer)
+        Public Sub inputGeneral(ByVal primary As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByVal secondary As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByVal analysisType As Integer)
             PrimaryResults = primary
             SecondaryResults = secondary
             PrimaryResults.AnalysisType = analysisType
-            IsShallow = primary.ConsiderGroupEffect
+            IsShallow = primary.EstimatePropertiesFromSPTOrCPT
         End Sub
 
         Public Sub georgiadisCoeff(ByVal value)
@@ -160,7 +160,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub addPileProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel, ByVal analysis As PileResultCopier.PileAnalysis)
+        Public Sub addPileProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile, ByVal analysis As MOD_HelicalPileResults.HelicalPileResults)
 
 
             IsActive = pile.IsHelical
@@ -209,7 +209,7 @@ Partial Module PileAnalysisModule2
                     End If
             End Select
         End Sub
-        Public Sub helicalProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub helicalProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             If PrimaryResults.NonLinearPile Then
                 nonlinearpiles(anchor, pile)
             Else
@@ -218,10 +218,10 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Sub StoneColumnProperties(ByRef pile As CodeTables.PileModel)
-            _topDepth = pile.CoordZ
+        Public Sub StoneColumnProperties(ByRef pile As MOD_Helical.Helical_Pile)
+            _topDepth = pile.Z
 
-            _layerSections = pile.Sections
+            _layerSections = pile.Li
             For i = BinaryResources.GetInt(0) To _layerSections.Count Step BinaryResources.GetInt(0)
                 Dim Len2unit As Double = Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(15))
                 Dim Len3unit As Double = Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11))
@@ -242,21 +242,21 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Sub StoneColumnPropertiesNonLinear(ByRef pileGeoPar As CodeTables.PileModel, ByRef analysis As PileResultCopier.PileAnalysis)
-            _topDepth = pileGeoPar.CoordZ
+        Public Sub StoneColumnPropertiesNonLinear(ByRef pileGeoPar As MOD_Helical.Helical_Pile, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
+            _topDepth = pileGeoPar.Z
 
-            _layerSections = pileGeoPar.Sections
+            _layerSections = pileGeoPar.Li
             For i = BinaryResources.GetInt(0) To _layerSections.Count Step BinaryResources.GetInt(0)
                 Dim a1 As New GeotextileStoneCol(i & TextDecoder.Decode("", 60238))
                 a1.SectionId = _layerSections(i - BinaryResources.GetInt(0)).NonHelicalIndex
                 a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).Diameter * CountryLookup.Project3D.GeneralInfo.z
-                Dim X As PileResultCopier.PYCurve = analysis.StressPoints(BinaryResources.GetInt(1)).PYResponsesS(i)
-                Dim myAddition As New PileResultCopier.PYCurve
+                Dim X As MOD_HelicalPileResults.PYresponse = analysis.StressPoints(BinaryResources.GetInt(1)).PYpileSTR(i)
+                Dim myAddition As New MOD_HelicalPileResults.PYresponse
                 With myAddition
-                    .Pressure = {BinaryResources.GetDouble(85), BinaryResources.GetDouble(127)}
-                    .Displacement = {BinaryResources.GetDouble(9), BinaryResources.GetDouble(88)}
+                    .P = {BinaryResources.GetDouble(85), BinaryResources.GetDouble(127)}
+                    .y = {BinaryResources.GetDouble(9), BinaryResources.GetDouble(88)}
                 End With
-                StoneCirSectionNH(pileGeoPar, pileGeoPar.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex,
+                StoneCirSectionNH(pileGeoPar, pileGeoPar.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex,
                                   CountryLookup.Project3D.StoneColumnSections(a1.SectionId).Diameter * CountryLookup.Project3D.GeneralInfo.z,
                                   myAddition, X)
 
@@ -268,7 +268,7 @@ Partial Module PileAnalysisModule2
             _sections.Clear()
         End Sub
 
-        Public Sub linearPiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub linearPiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             Dim UnitE As Double
             If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) _
                                                           Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) _
@@ -368,7 +368,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub nonlinearpiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel)
+        Public Sub nonlinearpiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
             Select Case anchor.SectionType
                 Case zerZeroPile.Circular
                     'cpulsone steel sections (circular hollow steel pipes)
@@ -382,21 +382,21 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
-        Public Sub nonlinearpilesNH(ByRef pile As CodeTables.PileModel)
+        Public Sub nonlinearpilesNH(ByRef pile As MOD_Helical.Helical_Pile)
 
-            For i = BinaryResources.GetInt(0) To pile.Sections.Count Step BinaryResources.GetInt(0)
-                Dim myType = CallByName(CountryLookup.NonHelicalSections(pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 60023), CallType.Get)
+            For i = BinaryResources.GetInt(0) To pile.Li.Count Step BinaryResources.GetInt(0)
+                Dim myType = CallByName(CountryLookup.NonHelicalSections(pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 60023), CallType.Get)
                 If myType = BinaryResources.GetInt(2) Then
-                    steelSectionNh(pile, pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
+                    steelSectionNh(pile, pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
                 ElseIf myType = BinaryResources.GetInt(1) Then
 
-                    ConcreteCirSectionNH(pile, pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
+                    ConcreteCirSectionNH(pile, pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
                 ElseIf myType = BinaryResources.GetInt(19) Then
-                    ConcreteCirHollowSectionNH(pile, pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
+                    ConcreteCirHollowSectionNH(pile, pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
                 ElseIf myType = BinaryResources.GetInt(0) Then
-                    ConcreteRectSectionNH(pile, pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
+                    ConcreteRectSectionNH(pile, pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
                 ElseIf myType = BinaryResources.GetInt(3) Then
-                    ConcreteOctaSectionNH(pile, pile.Sections.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
+                    ConcreteOctaSectionNH(pile, pile.Li.Item(i - BinaryResources.GetInt(0)).NonHelicalIndex)
                 Else
                     addLsec(i)
                 End If

@@ -1,40 +1,40 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef Stage As Integer, ByRef WaveDynamicResults As PileResultCopier.PileAnalysis, ByRef Taz As DeformationPlotHelpers.PileRecord, ByRef tw0 As Double, ByVal AutoFindTawo As Boolean, ByRef tawo As Double)
+        Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef Stage As Integer, ByRef WaveDynamicResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Taz As DeformationPlotHelpers.PileRecord, ByRef tw0 As Double, ByVal AutoFindTawo As Boolean, ByRef tawo As Double)
 
             Dim coun As Integer
 
-            For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
-                WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
-                WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
+            For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
+                WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
+                WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
             Next
 
 
             If AutoFindTawo = False Then
 
-                For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
+                For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
 
 
                     If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
-                        WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
                         Exit For
                     End If
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+                    If WaveDynamicResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                        WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
-                    ElseIf WaveDynamicResults.StressPoints(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Height = True Then
+                    ElseIf WaveDynamicResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                        WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
                     Else
 
@@ -45,30 +45,30 @@ Partial Module PileAnalysisModule4
 
             Else
 
-                For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
+                For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
 
                     If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
-                        WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
                         Exit For
                     End If
 
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= tawo Then
+                    If WaveDynamicResults.StressPoints(Stage).Z(coun) <= tawo Then
 
-                        If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+                        If WaveDynamicResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                            WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                            WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
-                        ElseIf WaveDynamicResults.StressPoints(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Height = True Then
+                        ElseIf WaveDynamicResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                            WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                            WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
                         Else
 
@@ -81,7 +81,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef WaveGlobal As PileResultCopier.StressPoint, ByRef Piles As CodeTables.PileModel, ByRef lg As SummaryTableBuilder.DesignSection, ByRef Stage As Integer) As SummaryTableBuilder.LoadCalculator
+        Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef WaveGlobal As MOD_HelicalPileResults.StressPoint, ByRef Piles As MOD_Helical.Helical_Pile, ByRef lg As SummaryTableBuilder.DesignSection, ByRef Stage As Integer) As SummaryTableBuilder.LoadCalculator
 
             Dim WaveLoads As New SummaryTableBuilder.LoadCalculator
 
@@ -93,23 +93,23 @@ Partial Module PileAnalysisModule4
             End If
 
 
-            For i As Integer = 1 To WaveGlobal.ap.GetUpperBound(0)
+            For i As Integer = 1 To WaveGlobal.uWaveX.GetUpperBound(0)
 
 
                 Dim NewTrapLoad As New Loads.StagedLoad
                 NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
                 NewTrapLoad.ResetStages(lg.GetNumberOfStages)
 
-                If WaveGlobal.ap(i) = 0 = False Or WaveGlobal.aq(i) = 0 = False Or WaveGlobal.ar(i) = 0 = False Or WaveGlobal.[as](i) = 0 = False Then
+                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.[as](i) = 0 = False Then
 
                     NewTrapLoad.IsActive(Stage) = True
                     NewTrapLoad.name = "Stress Load on Node " & i
                     NewTrapLoad.IsSameAllStages = False
 
-                    NewTrapLoad.Qxs(Stage) = WaveGlobal.ap(i - 1) + WaveGlobal.ar(i - 1)
-                    NewTrapLoad.Qxf(Stage) = WaveGlobal.ap(i) + WaveGlobal.ar(i)
-                    NewTrapLoad.Qys(Stage) = WaveGlobal.aq(i - 1) + WaveGlobal.[as](i - 1)
-                    NewTrapLoad.Qyf(Stage) = WaveGlobal.aq(i) + WaveGlobal.[as](i)
+                    NewTrapLoad.Qxs(Stage) = WaveGlobal.uWaveX(i - 1) + WaveGlobal.uFlowX(i - 1)
+                    NewTrapLoad.Qxf(Stage) = WaveGlobal.uWaveX(i) + WaveGlobal.uFlowX(i)
+                    NewTrapLoad.Qys(Stage) = WaveGlobal.uWaveY(i - 1) + WaveGlobal.[as](i - 1)
+                    NewTrapLoad.Qyf(Stage) = WaveGlobal.uWaveY(i) + WaveGlobal.[as](i)
 
                     Dim Lsi, Lfi As Double
 
@@ -134,13 +134,13 @@ Partial Module PileAnalysisModule4
             Return WaveLoads
 
         End Function
-        Public Shared Function DistanceBetweenStressNodes(ByRef NodeStart As Integer, ByRef NodeEnd As Integer, ByRef WaveGlobal As PileResultCopier.StressPoint) As Double
+        Public Shared Function DistanceBetweenStressNodes(ByRef NodeStart As Integer, ByRef NodeEnd As Integer, ByRef WaveGlobal As MOD_HelicalPileResults.StressPoint) As Double
 
-            Return Math.Sqrt((WaveGlobal.XCoord(NodeEnd) - WaveGlobal.XCoord(NodeStart)) ^ 2 + (WaveGlobal.YCoord(NodeEnd) - WaveGlobal.YCoord(NodeStart)) ^ 2 + (WaveGlobal.ZCoord(NodeEnd) - WaveGlobal.ZCoord(NodeStart)) ^ 2)
+            Return Math.Sqrt((WaveGlobal.X(NodeEnd) - WaveGlobal.X(NodeStart)) ^ 2 + (WaveGlobal.Y(NodeEnd) - WaveGlobal.Y(NodeStart)) ^ 2 + (WaveGlobal.Z(NodeEnd) - WaveGlobal.Z(NodeStart)) ^ 2)
 
         End Function
 
-        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef Piles As CodeTables.PileModel, ByRef PileIndex As Integer, ByRef FootingPiles As List(Of FootingModule.FootingPile), ByRef _project As ProjectInfoHelper.ProjectInfo2, ByRef z0 As Double, ByRef ds As CountryLookup.ProjectModel) As Double
+        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef Piles As MOD_Helical.Helical_Pile, ByRef PileIndex As Integer, ByRef FootingPiles As List(Of FootingModule.FootingPile), ByRef _project As ProjectInfoHelper.ProjectInfo2, ByRef z0 As Double, ByRef ds As CountryLookup.ProjectModel) As Double
 
             Dim ClearDistance, ClearDistanceDefault, PerpendicularDistance As Double
             Dim CalcAttackingFlow As Boolean
@@ -154,11 +154,11 @@ Partial Module PileAnalysisModule4
                     Dim OnLine As Boolean
                     Dim x0, y0 As Double
 
-                    OnLine = GeometryHelpers.FindProjectionPointToLine(Piles.CoordY, Piles.CoordX, z0, FootingPiles(i).Element.XCoordinate, FootingPiles(i).Element.YCoordinate, x0, y0)
+                    OnLine = GeometryHelpers.FindProjectionPointToLine(Piles.Y, Piles.X, z0, FootingPiles(i).Element.XCoordinate, FootingPiles(i).Element.YCoordinate, x0, y0)
 
                     If OnLine = True Then
 
-                        PerpendicularDistance = Math.Sqrt((Piles.CoordX - x0) ^ 2 + (Piles.CoordY - y0) ^ 2)
+                        PerpendicularDistance = Math.Sqrt((Piles.X - x0) ^ 2 + (Piles.Y - y0) ^ 2)
 
                         If PerpendicularDistance <= ClearDistanceDefault Then
 
@@ -190,7 +190,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Function
-        Public Sub CalculateSupportCapacityDepthAnalysis(ByRef lel As List(Of EarthPressure.SoilLayer2), ByRef Piles As CodeTables.PileModel, ByRef EmbSTART As Double, ByRef EmbOffset As Double, ByRef Analize As PileResultCopier.PileAnalysis, ByRef MC As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef lg As SummaryTableBuilder.DesignSection, ByRef LC As Loads.LoadGroup, ByRef FrictionArt As Boolean, ByRef ds As CountryLookup.ProjectModel, ByRef WaveTrapLoadsForLateralAnalysis As SummaryTableBuilder.LoadCalculator, ByVal justcapacity As Boolean)
+        Public Sub CalculateSupportCapacityDepthAnalysis(ByRef lel As List(Of EarthPressure.SoilLayer2), ByRef Piles As MOD_Helical.Helical_Pile, ByRef EmbSTART As Double, ByRef EmbOffset As Double, ByRef Analize As MOD_HelicalPileResults.HelicalPileResults, ByRef MC As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef lg As SummaryTableBuilder.DesignSection, ByRef LC As Loads.LoadGroup, ByRef FrictionArt As Boolean, ByRef ds As CountryLookup.ProjectModel, ByRef WaveTrapLoadsForLateralAnalysis As SummaryTableBuilder.LoadCalculator, ByVal justcapacity As Boolean)
 
             Dim LF As Double = Piles.Lfree
             Dim Lstart As Double = 0
@@ -199,10 +199,10 @@ Partial Module PileAnalysisModule4
 
             Dim H As Double = Math.Max((EmbSTART - LF), 0)
 
-            Analize.DepthCapacity1 = Nothing
-            Analize.DepthCapacity3 = Nothing
-            Analize.DepthCapacity2 = Nothing
-            Analize.Depths = Nothing
+            Analize.FdepthCOMP = Nothing
+            Analize.FdepthCOMP_ULT = Nothing
+            Analize.FdepthTEN = Nothing
+            Analize.Zdepth = Nothing
 
             Dim RRPELIK(Piles.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
 
@@ -238,17 +238,17 @@ Partial Module PileAnalysisModule4
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.DepthCapacity1(coun2)
-                    ReDim Preserve Analize.DepthCapacity3(coun2)
-                    ReDim Preserve Analize.DepthCapacity2(coun2)
-                    ReDim Preserve Analize.DepthCapacity4(coun2)
-                    ReDim Preserve Analize.Depths(coun2)
+                    ReDim Preserve Analize.FdepthCOMP(coun2)
+                    ReDim Preserve Analize.FdepthCOMP_ULT(coun2)
+                    ReDim Preserve Analize.FdepthTEN(coun2)
+                    ReDim Preserve Analize.FdepthTEN_ULT(coun2)
+                    ReDim Preserve Analize.Zdepth(coun2)
 
-                    Analize.Depths(coun2) = LF + i
-                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
-                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
+                    Analize.Zdepth(coun2) = LF + i
+                    Analize.FdepthCOMP(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.FdepthCOMP_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
+                    Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
                     Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
 
@@ -258,33 +258,33 @@ Partial Module PileAnalysisModule4
                     Dim MyTemp As Double = 0
 
                     If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
-                        Analize.DepthCapacity1(coun2) = Math.Min(Analize.DepthCapacity1(coun2), MyTemp)
+                        Analize.FdepthCOMP(coun2) = Math.Min(Analize.FdepthCOMP(coun2), MyTemp)
                     Else
 
                     End If
 
                 Next
 
-                EndDepth = Analize.Depths.GetUpperBound(0)
+                EndDepth = Analize.Zdepth.GetUpperBound(0)
 
-                If Analize.Depths(EndDepth) < H Then
+                If Analize.Zdepth(EndDepth) < H Then
 
                     Piles.Lfix = Otp
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.DepthCapacity1(coun2)
-                    ReDim Preserve Analize.DepthCapacity3(coun2)
-                    ReDim Preserve Analize.DepthCapacity2(coun2)
-                    ReDim Preserve Analize.DepthCapacity4(coun2)
-                    ReDim Preserve Analize.Depths(coun2)
+                    ReDim Preserve Analize.FdepthCOMP(coun2)
+                    ReDim Preserve Analize.FdepthCOMP_ULT(coun2)
+                    ReDim Preserve Analize.FdepthTEN(coun2)
+                    ReDim Preserve Analize.FdepthTEN_ULT(coun2)
+                    ReDim Preserve Analize.Zdepth(coun2)
 
-                    Analize.Depths(coun2) = Otp
-                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
-                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
+                    Analize.Zdepth(coun2) = Otp
+                    Analize.FdepthCOMP(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.FdepthCOMP_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
+                    Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
                     Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
 
@@ -294,7 +294,7 @@ Partial Module PileAnalysisModule4
                     Dim MyTemp As Double = 0
 
                     If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
-                        Analize.DepthCapacity1(coun2) = Math.Min(Analize.DepthCapacity1(coun2), MyTemp)
+                        Analize.FdepthCOMP(coun2) = Math.Min(Analize.FdepthCOMP(coun2), MyTemp)
                     Else
 
                     End If
@@ -310,40 +310,40 @@ Partial Module PileAnalysisModule4
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.DepthCapacity1(coun2)
-                    ReDim Preserve Analize.DepthCapacity3(coun2)
-                    ReDim Preserve Analize.DepthCapacity2(coun2)
-                    ReDim Preserve Analize.DepthCapacity4(coun2)
-                    ReDim Preserve Analize.Depths(coun2)
+                    ReDim Preserve Analize.FdepthCOMP(coun2)
+                    ReDim Preserve Analize.FdepthCOMP_ULT(coun2)
+                    ReDim Preserve Analize.FdepthTEN(coun2)
+                    ReDim Preserve Analize.FdepthTEN_ULT(coun2)
+                    ReDim Preserve Analize.Zdepth(coun2)
 
-                    Analize.Depths(coun2) = LF + i
-                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
-                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
+                    Analize.Zdepth(coun2) = LF + i
+                    Analize.FdepthCOMP(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.FdepthCOMP_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
+                    Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
                 Next
 
-                EndDepth = Analize.Depths.GetUpperBound(0)
+                EndDepth = Analize.Zdepth.GetUpperBound(0)
 
-                If Analize.Depths(EndDepth) < H Then
+                If Analize.Zdepth(EndDepth) < H Then
 
                     Piles.Lfix = Otp
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.DepthCapacity1(coun2)
-                    ReDim Preserve Analize.DepthCapacity3(coun2)
-                    ReDim Preserve Analize.DepthCapacity2(coun2)
-                    ReDim Preserve Analize.DepthCapacity4(coun2)
-                    ReDim Preserve Analize.Depths(coun2)
+                    ReDim Preserve Analize.FdepthCOMP(coun2)
+                    ReDim Preserve Analize.FdepthCOMP_ULT(coun2)
+                    ReDim Preserve Analize.FdepthTEN(coun2)
+                    ReDim Preserve Analize.FdepthTEN_ULT(coun2)
+                    ReDim Preserve Analize.Zdepth(coun2)
 
-                    Analize.Depths(coun2) = Otp
-                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
-                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
+                    Analize.Zdepth(coun2) = Otp
+                    Analize.FdepthCOMP(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.FdepthCOMP_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
+                    Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
                 End If
 
@@ -376,13 +376,13 @@ Partial Module PileAnalysisModule4
 
             For i As Integer = 0 To BoringPass
 
-                If Analize.DepthCapacity1(i) >= NeedAxial = True And Analize.DepthCapacity2(i) >= NeedShear = True Then
+                If Analize.FdepthCOMP(i) >= NeedAxial = True And Analize.FdepthTEN(i) >= NeedShear = True Then
 
-                    Piles.Lfix = Analize.Depths(i) - LF
+                    Piles.Lfix = Analize.Zdepth(i) - LF
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, Analize.MyXML, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
-                    If GeometryHelpers.Array_FindMin(Analize.u) > 0 Then
+                    If GeometryHelpers.Array_FindMin(Analize.PallGEOtension) > 0 Then
                         Exit For
 
                     End If

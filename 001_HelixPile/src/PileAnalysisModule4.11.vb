@@ -5,17 +5,17 @@ Partial Module PileAnalysisModule4
         ''' Sweeps the embedded length of a helical pile from the span its helices occupy up to
         ''' LfreeMax. The results handed back are GW.TorqueLengths and GW.InstallationTorque.
         ''' </summary>
-        Public Sub CalculateInstallationTorqueDepthAnalysis(ByRef F As SummaryTableBuilder.DesignSection, ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As CodeTables.PileModel, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef UW As PileAnalysisModule3.PileAnalysisSettings, ByRef GW As PileResultCopier.PileAnalysis, ByRef UseNkIgnoreShaftResistance As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef FactorSet As SummaryTableBuilder.LoadCalculator)
+        Public Sub CalculateInstallationTorqueDepthAnalysis(ByRef F As SummaryTableBuilder.DesignSection, ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef UW As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GW As MOD_HelicalPileResults.HelicalPileResults, ByRef UseNkIgnoreShaftResistance As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef FactorSet As SummaryTableBuilder.LoadCalculator)
 
             ' All length changes are made on oPile; Pile is not given a new Lfix here.
-            Dim oPile As New CodeTables.PileModel
+            Dim oPile As New MOD_Helical.Helical_Pile
             Pile.CopySupport(Pile, oPile, False, True)
             oPile.Redim_InputDataNstages(0, False)
 
             ' Upper index, one less than the plate count.
             Dim N_Plates As Integer = CountryLookup.HelicalAnchors(oPile.Index).GetNumberOfPlates - 1
 
-            Dim H As New PileResultCopier.PileAnalysis
+            Dim H As New MOD_HelicalPileResults.HelicalPileResults
             H.Redim_ResultsNstages(0, False, N_Plates)
             H.IsActive(0) = True
             oPile.GeneralType = 1
@@ -26,10 +26,10 @@ Partial Module PileAnalysisModule4
             Dim LfreeMaxHere As Double = Math.Max(LfreeMax - LfreeInitial, 0)
             Dim PileLength() As Double
 
-            H.DepthCapacity1 = Nothing
-            H.DepthCapacity2 = Nothing
-            H.Depths = Nothing
-            GW.TorqueDepths = Nothing
+            H.FdepthCOMP = Nothing
+            H.FdepthTEN = Nothing
+            H.Zdepth = Nothing
+            GW.Ztorque = Nothing
             Dim i As Integer
             ' With different plates, the spacings of every helix after the first are summed.
             If CountryLookup.HelicalAnchors(oPile.Index).UseDifferentPlates Then
@@ -64,18 +64,18 @@ Partial Module PileAnalysisModule4
                 End Try
                 i += 1
 
-                ReDim Preserve H.DepthCapacity1(i)
-                ReDim Preserve H.DepthCapacity2(i)
+                ReDim Preserve H.FdepthCOMP(i)
+                ReDim Preserve H.FdepthTEN(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.TorqueValues(i)
+                ReDim Preserve GW.TtorqueCalc(i)
 
                 ' Stored as total length, free plus embedded.
                 PileLength(i) = LfreeInitial + Lsystem
                 ' The smallest value in PallGEO is the governing allowable for this length.
-                H.DepthCapacity1(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
-                H.DepthCapacity2(i) = GeometryHelpers.Array_FindMin(H.u)
+                H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
+                H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
                 Try
-                    GW.TorqueValues(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
+                    GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.PYcriteria(0), oPile, UW, H)
                 Catch EX As Exception
                 End Try
 
@@ -94,22 +94,22 @@ Partial Module PileAnalysisModule4
 
                 CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oPile, UW, H, UseNkIgnoreShaftResistance)
                 i += 1
-                ReDim Preserve H.DepthCapacity1(i)
-                ReDim Preserve H.DepthCapacity2(i)
+                ReDim Preserve H.FdepthCOMP(i)
+                ReDim Preserve H.FdepthTEN(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.TorqueValues(i)
+                ReDim Preserve GW.TtorqueCalc(i)
 
                 PileLength(i) = LfixInitial
-                H.DepthCapacity1(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
-                H.DepthCapacity2(i) = GeometryHelpers.Array_FindMin(H.u)
-                GW.TorqueValues(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
+                H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
+                H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
+                GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.PYcriteria(0), oPile, UW, H)
             End If
 
-            ReDim GW.TorqueDepths(N)
+            ReDim GW.Ztorque(N)
 
             For i = 0 To N
-                GW.TorqueDepths(i) = PileLength(i)
-                GW.TorqueValues(i) = GW.TorqueValues(i)
+                GW.Ztorque(i) = PileLength(i)
+                GW.TtorqueCalc(i) = GW.TtorqueCalc(i)
             Next
 
         End Sub
@@ -120,7 +120,7 @@ Partial Module PileAnalysisModule4
         ''' and stores governing capacities per total length in CriticalValues. It then re-analyses
         ''' the first length meeting the required axial loads. DeltaL must be greater than zero.
         ''' </summary>
-        Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As CodeTables.PileModel, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef CriticalValues As PileResultCopier.PileAnalysis, ByRef FactorSet As List(Of PileAnalysisModule3.PileAnalysisSettings),
+        Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef CriticalValues As MOD_HelicalPileResults.HelicalPileResults, ByRef FactorSet As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
             ByRef F As SummaryTableBuilder.DesignSection, ByRef LoadsAtElevation As Loads.LoadGroup, ByRef FEMdisp As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef Flags As SummaryTableBuilder.LoadCalculator)
 
             Dim Pshear() As Double
@@ -129,8 +129,8 @@ Partial Module PileAnalysisModule4
             Dim Li As New List(Of HelixPile.Lsection)
 
             Dim N_Plates_Bearing_Capacity As Integer = CriticalValues.IsActive.GetUpperBound(0)
-            For i = 1 To Pile.Sections.Count
-                Li.Add(Pile.Sections(i - 1).clone)
+            For i = 1 To Pile.Li.Count
+                Li.Add(Pile.Li(i - 1).clone)
             Next
 
             Dim Lfree_Helical0 As Double = Pile.Lfree
@@ -140,10 +140,10 @@ Partial Module PileAnalysisModule4
             Dim oSoilSpecimens(Pile.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
 
             ' Cleared so each of these arrays grows from index 0 by ReDim Preserve.
-            CriticalValues.DepthCapacity1 = Nothing
-            CriticalValues.DepthCapacity3 = Nothing
-            CriticalValues.DepthCapacity2 = Nothing
-            CriticalValues.Depths = Nothing
+            CriticalValues.FdepthCOMP = Nothing
+            CriticalValues.FdepthCOMP_ULT = Nothing
+            CriticalValues.FdepthTEN = Nothing
+            CriticalValues.Zdepth = Nothing
 
             Dim j As Integer = -1
             Dim m As Integer
@@ -165,20 +165,20 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
                     j += 1
 
-                    ReDim Preserve CriticalValues.DepthCapacity1(j)
-                    ReDim Preserve CriticalValues.DepthCapacity3(j)
-                    ReDim Preserve CriticalValues.DepthCapacity2(j)
-                    ReDim Preserve CriticalValues.DepthCapacity4(j)
-                    ReDim Preserve CriticalValues.Depths(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP_ULT(j)
+                    ReDim Preserve CriticalValues.FdepthTEN(j)
+                    ReDim Preserve CriticalValues.FdepthTEN_ULT(j)
+                    ReDim Preserve CriticalValues.Zdepth(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.Depths(j) = Lfree_Helical0 + Lsystem
-                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Zdepth(j) = Lfree_Helical0 + Lsystem
+                    CriticalValues.FdepthCOMP(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.FdepthCOMP_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
 
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
+                    CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
 
                     PerformSettlementAnalysis(PYdata, Pile, F, FactorSet, CriticalValues, False, D)
 
@@ -188,7 +188,7 @@ Partial Module PileAnalysisModule4
                     Dim DesignResult_P_cr As Double = 0
                     ' The allowable is capped by the critical P-y design load whenever one is
                     ' found.
-                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.DepthCapacity1(j) = Math.Min(CriticalValues.DepthCapacity1(j), DesignResult_P_cr)
+                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.FdepthCOMP(j) = Math.Min(CriticalValues.FdepthCOMP(j), DesignResult_P_cr)
                     ' Pile.u at this length is kept per length as the pile-weight allowance used
                     ' in selection.
                     Pshear(j) = Pile.u
@@ -196,10 +196,10 @@ Partial Module PileAnalysisModule4
 
                 ' Floating-point stepping can stop short of LfreeHere; for example, LfreeHere 10
                 ' with DeltaL 3 stops at 9. The pass below then analyses the full length.
-                m = CriticalValues.Depths.GetUpperBound(0)
+                m = CriticalValues.Zdepth.GetUpperBound(0)
 
                 'WARNING
-                If CriticalValues.Depths(m) < Lfree_Helical0 + LfreeHere Then
+                If CriticalValues.Zdepth(m) < Lfree_Helical0 + LfreeHere Then
 
 
                     If Pile.PileInstallMethod = 3 Then
@@ -218,22 +218,22 @@ Partial Module PileAnalysisModule4
                     SetStressRatios_PYresponseList(F, CriticalValues, LoadsAtElevation)
 
                     j += 1
-                    ReDim Preserve CriticalValues.DepthCapacity1(j)
-                    ReDim Preserve CriticalValues.DepthCapacity3(j)
-                    ReDim Preserve CriticalValues.DepthCapacity2(j)
-                    ReDim Preserve CriticalValues.DepthCapacity4(j)
-                    ReDim Preserve CriticalValues.Depths(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP_ULT(j)
+                    ReDim Preserve CriticalValues.FdepthTEN(j)
+                    ReDim Preserve CriticalValues.FdepthTEN_ULT(j)
+                    ReDim Preserve CriticalValues.Zdepth(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.Depths(j) = LfreeHere + Lfree_Helical0
-                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Zdepth(j) = LfreeHere + Lfree_Helical0
+                    CriticalValues.FdepthCOMP(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.FdepthCOMP_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
+                    CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
 
                     Dim DesignResult_P_cr As Double = 0
-                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.DepthCapacity1(j) = Math.Min(CriticalValues.DepthCapacity1(j), DesignResult_P_cr)
+                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.FdepthCOMP(j) = Math.Min(CriticalValues.FdepthCOMP(j), DesignResult_P_cr)
                     Pshear(j) = Pile.u
                 End If
 
@@ -253,29 +253,29 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
-                    ReDim Preserve CriticalValues.DepthCapacity1(j)
-                    ReDim Preserve CriticalValues.DepthCapacity3(j)
-                    ReDim Preserve CriticalValues.DepthCapacity2(j)
-                    ReDim Preserve CriticalValues.DepthCapacity4(j)
-                    ReDim Preserve CriticalValues.Depths(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP_ULT(j)
+                    ReDim Preserve CriticalValues.FdepthTEN(j)
+                    ReDim Preserve CriticalValues.FdepthTEN_ULT(j)
+                    ReDim Preserve CriticalValues.Zdepth(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.Depths(j) = Lfree_Helical0 + Lsystem
-                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Zdepth(j) = Lfree_Helical0 + Lsystem
+                    CriticalValues.FdepthCOMP(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.FdepthCOMP_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
+                    CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
                     Pshear(j) = Pile.u
                 Next
 
                 ' Same closing pass as in the settlement branch, without settlement analysis.
-                m = CriticalValues.Depths.GetUpperBound(0)
+                m = CriticalValues.Zdepth.GetUpperBound(0)
 
                 'WARNING
                 'Criterion for warning analysis
 
-                If CriticalValues.Depths(m) < Lfree_Helical0 + LfreeHere Then
+                If CriticalValues.Zdepth(m) < Lfree_Helical0 + LfreeHere Then
 
 
                     If Pile.PileInstallMethod = 3 Then
@@ -289,19 +289,19 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
-                    ReDim Preserve CriticalValues.DepthCapacity1(j)
-                    ReDim Preserve CriticalValues.DepthCapacity3(j)
-                    ReDim Preserve CriticalValues.DepthCapacity2(j)
-                    ReDim Preserve CriticalValues.DepthCapacity4(j)
-                    ReDim Preserve CriticalValues.Depths(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP(j)
+                    ReDim Preserve CriticalValues.FdepthCOMP_ULT(j)
+                    ReDim Preserve CriticalValues.FdepthTEN(j)
+                    ReDim Preserve CriticalValues.FdepthTEN_ULT(j)
+                    ReDim Preserve CriticalValues.Zdepth(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.Depths(j) = LfreeHere + Lfree_Helical0
-                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Zdepth(j) = LfreeHere + Lfree_Helical0
+                    CriticalValues.FdepthCOMP(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.FdepthCOMP_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
+                    CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
                     Pshear(j) = Pile.u
                 End If
 
@@ -339,40 +339,40 @@ Partial Module PileAnalysisModule4
                 ' keeps the last length analysed.
                 For j = 0 To m
 
-                    If (CriticalValues.DepthCapacity1(j) >= maxGEO + Pshear(j)) And
-                        (CriticalValues.DepthCapacity2(j) >= minGEO - Pshear(j)) Then
+                    If (CriticalValues.FdepthCOMP(j) >= maxGEO + Pshear(j)) And
+                        (CriticalValues.FdepthTEN(j) >= minGEO - Pshear(j)) Then
 
                         ' Set before trimming, so for install method 3 the Lfix written by
                         ' TrimPileTolInverse is the one that stands.
-                        Pile.Lfix = CriticalValues.Depths(j) - Lfree_Helical0
+                        Pile.Lfix = CriticalValues.Zdepth(j) - Lfree_Helical0
 
 
                         If Pile.PileInstallMethod = 3 Then
-                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
+                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         Else
-                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
+                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         End If
 
                         CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
-                        If GeometryHelpers.Array_FindMin(CriticalValues.u) > 0 Then Exit For
+                        If GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension) > 0 Then Exit For
                     End If
                 Next
             Else
 
                 For j = 0 To m
 
-                    If (CriticalValues.DepthCapacity1(j) >= maxGEO) And
-                        (CriticalValues.DepthCapacity2(j) >= minGEO) Then
+                    If (CriticalValues.FdepthCOMP(j) >= maxGEO) And
+                        (CriticalValues.FdepthTEN(j) >= minGEO) Then
 
-                        Pile.Lfix = CriticalValues.Depths(j) - Lfree_Helical0
+                        Pile.Lfix = CriticalValues.Zdepth(j) - Lfree_Helical0
                         If Pile.PileInstallMethod = 3 Then
-                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
+                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         Else
-                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
+                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         End If
 
                         CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
-                        If GeometryHelpers.Array_FindMin(CriticalValues.u) > 0 Then Exit For
+                        If GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension) > 0 Then Exit For
                     End If
                 Next
             End If
@@ -384,10 +384,10 @@ Partial Module PileAnalysisModule4
         ''' cut. For example, sections 0–4, 4–9, 9–15 cut at 7 give 0–4, 4–7. Lengths arrive as
         ''' Single, so Double inputs are narrowed.
         ''' </summary>
-        Public Sub TrimPileToL2(ByRef L As List(Of HelixPile.Lsection), ByRef PileActual As CodeTables.PileModel, ByVal Lfree As Single, ByVal Lfix As Single)
+        Public Sub TrimPileToL2(ByRef L As List(Of HelixPile.Lsection), ByRef PileActual As MOD_Helical.Helical_Pile, ByVal Lfree As Single, ByVal Lfix As Single)
 
 
-            PileActual.Sections.Clear()
+            PileActual.Li.Clear()
 
 
             For i = 1 To L.Count
@@ -406,14 +406,14 @@ Partial Module PileAnalysisModule4
                     L0.IsTampered = L(i - 1).IsTampered
                     L0.PreviousSection = L(i - 1).PreviousSection
 
-                    PileActual.Sections.Add(L0)
+                    PileActual.Li.Add(L0)
 
                     Exit For
 
                 ElseIf L(i - 1).UpperBound <= Lfree + Lfix Then
 
                     'Add the next layer always.
-                    PileActual.Sections.Add(L(i - 1))
+                    PileActual.Li.Add(L(i - 1))
 
                 Else
 
@@ -427,7 +427,7 @@ Partial Module PileAnalysisModule4
                     L0.IsTampered = L(i - 1).IsTampered
                     L0.PreviousSection = L(i - 1).PreviousSection
 
-                    PileActual.Sections.Add(L0)
+                    PileActual.Li.Add(L0)
 
                     Exit For
 
@@ -442,9 +442,9 @@ Partial Module PileAnalysisModule4
         ''' lands on Lfree + Lfix, and whatever rises above zero is clipped. L must hold at least
         ''' one section, because L0(0) is read unconditionally.
         ''' </summary>
-        Public Sub TrimPileTolInverse(ByRef L As List(Of HelixPile.Lsection), ByRef PileActual As CodeTables.PileModel, ByVal Lfree As Single, ByVal Lfix As Single)
+        Public Sub TrimPileTolInverse(ByRef L As List(Of HelixPile.Lsection), ByRef PileActual As MOD_Helical.Helical_Pile, ByVal Lfree As Single, ByVal Lfix As Single)
 
-            PileActual.Sections.Clear()
+            PileActual.Li.Clear()
 
             Dim N As Integer = L.Count
 
@@ -506,7 +506,7 @@ Partial Module PileAnalysisModule4
             ' Lfix is recomputed from the final bottom bound, so it can differ from the Lfix
             ' passed in.
             PileActual.Lfix = L0(N0).UpperBound - Lfree
-            PileActual.Sections.AddRange(L0)
+            PileActual.Li.AddRange(L0)
         End Sub
     End Class
 End Module

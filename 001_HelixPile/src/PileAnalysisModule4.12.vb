@@ -41,7 +41,7 @@ Partial Module PileAnalysisModule4
         ''' Runs the surface intersection once per stage, up to and including lastStage. If
         ''' lastStage is below the start index, nothing runs.
         ''' </summary>
-        Public Sub CalculateUnbracedLengths(ByRef section As SummaryTableBuilder.DesignSection, ByRef lastStage As Integer, ByRef pile As CodeTables.PileModel, ByRef analysis As PileResultCopier.PileAnalysis)
+        Public Sub CalculateUnbracedLengths(ByRef section As SummaryTableBuilder.DesignSection, ByRef lastStage As Integer, ByRef pile As MOD_Helical.Helical_Pile, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
             For stage = BinaryResources.GetInt(1) To lastStage Step BinaryResources.GetInt(0)
                 DetermineIntersectionpointOfPileWithSurface(section, stage, pile, analysis)
             Next
@@ -53,7 +53,7 @@ Partial Module PileAnalysisModule4
         ''' directly. Any other method, or an unmatched capacity mode, returns 0. A zero factor
         ''' gives Infinity or NaN, because Double division does not throw.
         ''' </summary>
-        Public Function CalculateTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint, ByRef pile As CodeTables.PileModel, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef analysis As PileResultCopier.PileAnalysis) As Double
+        Public Function CalculateTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim torque As Double
             Select Case settings.TorqueMethod
                 Case 0
@@ -65,7 +65,7 @@ Partial Module PileAnalysisModule4
                             Case 0
                                 capacity = analysis.PultGEO(stageIndex)
                             Case BinaryResources.GetInt(0)
-                                capacity = Math.Max(analysis.ay(stageIndex), analysis.ba(stageIndex))
+                                capacity = Math.Max(analysis.FXcylinderGEO_ULT(stageIndex), analysis.FXindividualPlate_ULT(stageIndex))
                         End Select
                     End If
                     Dim torqueFactor As Double
@@ -82,7 +82,7 @@ Partial Module PileAnalysisModule4
                             Case 0
                                 capacity = analysis.PultGEO(stageIndex)
                             Case BinaryResources.GetInt(0)
-                                capacity = Math.Max(analysis.ay(stageIndex), analysis.ba(stageIndex))
+                                capacity = Math.Max(analysis.FXcylinderGEO_ULT(stageIndex), analysis.FXindividualPlate_ULT(stageIndex))
                         End Select
                     End If
                     Dim torqueFactor As Double
@@ -96,26 +96,26 @@ Partial Module PileAnalysisModule4
         ''' Resets bt, bu and bq on the shared analysis object before computing. With no As clause,
         ''' the result comes back as Object and callers convert it to Double.
         ''' </summary>
-        Public Function CapacityForTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint, ByRef analysis As PileResultCopier.PileAnalysis, ByRef pile As CodeTables.PileModel, ByVal capacityMode As Integer)
-            analysis.bt = CBool(BinaryResources.GetInt(1))
-            analysis.TorqueDepths = Nothing
-            analysis.Depths = Nothing
+        Public Function CapacityForTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef pile As MOD_Helical.Helical_Pile, ByVal capacityMode As Integer)
+            analysis.TorqueIsCalculated = CBool(BinaryResources.GetInt(1))
+            analysis.Ztorque = Nothing
+            analysis.Zdepth = Nothing
             Dim capacityToDepth As Double
             Dim fullCapacity, shaftToDepth As Double
             Dim shaftCapacity As Double = Return_ShaftForTorqueGEO(anchor, section, points)
             Dim helixSum As Double
             ' Full capacity counts every helix at this stage. The capacity to depth below counts
             ' only the first helix.
-            For helix = BinaryResources.GetInt(1) To analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                helixSum = helixSum + analysis.ar(helix).StageCapacities(stageIndex)
+            For helix = BinaryResources.GetInt(1) To analysis.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                helixSum = helixSum + analysis.MyPlates(helix).CAPGEOULT(stageIndex)
             Next
-            fullCapacity = helixSum + shaftCapacity + analysis.bh.StageCapacities(stageIndex)
+            fullCapacity = helixSum + shaftCapacity + analysis.MyTipPlate.CAPGEOULT(stageIndex)
             ' The depth-limited shaft is measured from the reference node down to the last helix
             ' in ar. ar must hold at least one helix, since it is indexed here and on the next
             ' lines without a check.
-            Dim depthToPlate As Double = StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), analysis.ar(analysis.ar.GetUpperBound(BinaryResources.GetInt(1))), points)
+            Dim depthToPlate As Double = StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), analysis.MyPlates(analysis.MyPlates.GetUpperBound(BinaryResources.GetInt(1))), points)
             shaftToDepth = Return_ShaftForTorqueGEO(anchor, section, points, depthToPlate, pile)
-            capacityToDepth = analysis.ay(stageIndex) + analysis.ar(BinaryResources.GetInt(1)).StageCapacities(stageIndex) + shaftToDepth + analysis.bh.StageCapacities(stageIndex)
+            capacityToDepth = analysis.FXcylinderGEO_ULT(stageIndex) + analysis.MyPlates(BinaryResources.GetInt(1)).CAPGEOULT(stageIndex) + shaftToDepth + analysis.MyTipPlate.CAPGEOULT(stageIndex)
 
             ' The lower of the two capacities is used unless capacityMode selects the higher.
             Dim capacity As Double = Math.Min(capacityToDepth, fullCapacity)
@@ -142,14 +142,14 @@ Partial Module PileAnalysisModule4
             TorqueFactorPerko2024 = factor
         End Function
 
-        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint) As Double 'THIS WILL INCLUDE ONLY THE SHAFT SECTION LENGTHS (NOT INCLUDING THE END PLATES)
+        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint) As Double 'THIS WILL INCLUDE ONLY THE SHAFT SECTION LENGTHS (NOT INCLUDING THE END PLATES)
             Dim diameter As Double = anchor.PipeDiameter * section.ProjectInfo.Span 'IMPERIAL OR SI UNITS
 
             Dim segment, total As Double
-            For node = BinaryResources.GetInt(0) To points.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For node = BinaryResources.GetInt(0) To points.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 ' Each node is paired with the node one loop step earlier, forming a trapezoid of
                 ' the h stresses over their spacing. The result is scaled by the shaft diameter.
-                segment = StressPointDistanceFromNodes(node - BinaryResources.GetInt(0), node, points) * (points.h(node) + points.h(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * BinaryResources.GetDouble(10) * diameter
+                segment = StressPointDistanceFromNodes(node - BinaryResources.GetInt(0), node, points) * (points.tf_shaftForTorque(node) + points.tf_shaftForTorque(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * BinaryResources.GetDouble(10) * diameter
                 total += segment
             Next
             Return total
@@ -158,7 +158,7 @@ Partial Module PileAnalysisModule4
         ''' <summary>
         ''' Stops at the first node farther than depth from the reference node.
         ''' </summary>
-        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint, ByRef depth As Double, ByRef pile As CodeTables.PileModel) As Double
+        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef depth As Double, ByRef pile As MOD_Helical.Helical_Pile) As Double
             Dim result As Double
             Dim diameter As Double = anchor.PipeDiameter * section.ProjectInfo.Span
             ' The width is applied once to the total only when the shaft is grouted and its grout
@@ -171,21 +171,21 @@ Partial Module PileAnalysisModule4
             End If
             Dim segment, total As Double, node, lastNode, previousNode As Integer
             If groutLimited Then
-                lastNode = points.XCoord.GetUpperBound(BinaryResources.GetInt(1))
+                lastNode = points.X.GetUpperBound(BinaryResources.GetInt(1))
                 For node = BinaryResources.GetInt(0) To lastNode Step BinaryResources.GetInt(0)
                     If StressPointDistanceFromNodes(BinaryResources.GetInt(1), node, points) > depth Then Exit For
-                    segment = StressPointDistanceFromNodes(node - BinaryResources.GetInt(0), node, points) * (points.h(node) + points.h(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) 'AREA OF TRAPEZOID ASSUMING UNIT WIDTH USE STRESS ON BOTH SIDES
+                    segment = StressPointDistanceFromNodes(node - BinaryResources.GetInt(0), node, points) * (points.tf_shaftForTorque(node) + points.tf_shaftForTorque(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) 'AREA OF TRAPEZOID ASSUMING UNIT WIDTH USE STRESS ON BOTH SIDES
                     total += segment
                 Next
                 result = total * diameter * BinaryResources.GetDouble(10)
             Else
                 Dim currentWidth As Double = diameter
                 Dim previousWidth As Double = diameter
-                lastNode = points.XCoord.GetUpperBound(BinaryResources.GetInt(1))
+                lastNode = points.X.GetUpperBound(BinaryResources.GetInt(1))
                 For node = BinaryResources.GetInt(0) To lastNode Step BinaryResources.GetInt(0)
                     If StressPointDistanceFromNodes(BinaryResources.GetInt(1), node, points) > depth Then Exit For
                     previousNode = node - BinaryResources.GetInt(0)
-                    segment = StressPointDistanceFromNodes(previousNode, node, points) * (points.h(node) + points.h(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (currentWidth + previousWidth) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(11) 'AREA 2 TRIANGLES = TRAPEZOID ASSUMING UNIT WIDTH
+                    segment = StressPointDistanceFromNodes(previousNode, node, points) * (points.tf_shaftForTorque(node) + points.tf_shaftForTorque(node - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (currentWidth + previousWidth) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(11) 'AREA 2 TRIANGLES = TRAPEZOID ASSUMING UNIT WIDTH
                     previousWidth = currentWidth
                     total += segment
                 Next
@@ -198,29 +198,29 @@ Partial Module PileAnalysisModule4
         ''' Total torque is built from the shaft shear, the shaft tip, the cohesion and friction of
         ''' every helix, and the bearing of the first helix plate.
         ''' </summary>
-        Public Function InstallationTorqueWithFrictionMethod(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint, ByRef anchor As CodeTables.HelicalAnchor, ByRef analysis As PileResultCopier.PileAnalysis) As Double
+        Public Function InstallationTorqueWithFrictionMethod(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef anchor As CodeTables.HelicalAnchor, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim shaftTorque As Double
             Dim integration, multiplier As Double
             Dim scale As Double = section.ProjectInfo.Span
             'CALCULATE THE TORQUE TO OVERCOME SHEAR STRESS ALONG THE SHAFT (ASSUMED to go to TOE of Shaft)
-            For node = BinaryResources.GetInt(0) To points.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For node = BinaryResources.GetInt(0) To points.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 Dim distance As Double = StressPointDistanceFromNodes(node - BinaryResources.GetInt(0), node, points)
                 ' Both integration and multiplier depend on the i values of the same node pair, so
                 ' each segment grows with the square of that sum.
-                integration = BinaryResources.GetDouble(17) * (points.i(node) + points.i(node - BinaryResources.GetInt(0))) * scale / BinaryResources.GetDouble(11) 'THE INTEGRATION ALONG THE SHAFT LENGTH
-                multiplier = BinaryResources.GetDouble(10) * (points.i(node) + points.i(node - BinaryResources.GetInt(0))) * scale
-                Dim segment = distance * (points.h(node) + points.h(node - BinaryResources.GetInt(0))) * integration * multiplier
+                integration = BinaryResources.GetDouble(17) * (points.D_Shaft(node) + points.D_Shaft(node - BinaryResources.GetInt(0))) * scale / BinaryResources.GetDouble(11) 'THE INTEGRATION ALONG THE SHAFT LENGTH
+                multiplier = BinaryResources.GetDouble(10) * (points.D_Shaft(node) + points.D_Shaft(node - BinaryResources.GetInt(0))) * scale
+                Dim segment = distance * (points.tf_shaftForTorque(node) + points.tf_shaftForTorque(node - BinaryResources.GetInt(0))) * integration * multiplier
                 shaftTorque += segment
             Next
             ' FR is held in degrees and must be converted before Math.Tan.
-            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.bh.StageSoilLayers(stageIndex).FrictionAngle)
+            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.MyTipPlate.MySL(stageIndex).FrictionAngle)
             ' Every cohesion term in this method is scaled by Offset, so a new cohesion term needs
             ' the same scaling to stay in consistent units.
-            Dim cohesion As Double = analysis.bh.StageSoilLayers(stageIndex).Cohesion * section.ProjectInfo.Offset
+            Dim cohesion As Double = analysis.MyTipPlate.MySL(stageIndex).Cohesion * section.ProjectInfo.Offset
             Dim shaftDiameter As Double = anchor.PipeDiameter * scale
 
             Dim endArea As Double = BinaryResources.GetDouble(12) * shaftDiameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
-            Dim tipFriction As Double = analysis.bh.StageCapacities(stageIndex) * (shaftDiameter / BinaryResources.GetDouble(92)) * Math.Tan(frictionAngle)
+            Dim tipFriction As Double = analysis.MyTipPlate.CAPGEOULT(stageIndex) * (shaftDiameter / BinaryResources.GetDouble(92)) * Math.Tan(frictionAngle)
 
             Dim adhesionFactor As Double = BinaryResources.GetDouble(690)
             Dim tipCohesion As Double = adhesionFactor * cohesion * endArea * (shaftDiameter / BinaryResources.GetDouble(92))
@@ -228,7 +228,7 @@ Partial Module PileAnalysisModule4
             Dim helixFactor As Double = BinaryResources.GetDouble(101)
             ' The helix count (upper bound plus the loop step) selects the helix factor. Counts
             ' not listed fall to Case Else.
-            Select Case analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
+            Select Case analysis.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
                 Case BinaryResources.GetInt(0)
                     helixFactor = BinaryResources.GetDouble(101)
                 Case BinaryResources.GetInt(3)
@@ -238,11 +238,11 @@ Partial Module PileAnalysisModule4
             End Select
             Dim cohesionSum, helixCohesion As Double
             Dim frictionSum, helixFriction As Double
-            For helix = BinaryResources.GetInt(1) To analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For helix = BinaryResources.GetInt(1) To analysis.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 ' The annulus uses the helix diameter scaled by Span, the same scaling as
                 ' shaftDiameter, so the shaft area is subtracted in matching units.
-                helixCohesion = section.ProjectInfo.Offset * analysis.ar(helix).StageSoilLayers(stageIndex).Cohesion * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
-                helixFriction = analysis.ar(helix).StageAreas(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.ar(helix).StageSoilLayers(stageIndex).FrictionAngle) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
+                helixCohesion = section.ProjectInfo.Offset * analysis.MyPlates(helix).MySL(stageIndex).Cohesion * ((analysis.MyPlates(helix).D * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
+                helixFriction = analysis.MyPlates(helix).V_SVE(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.MyPlates(helix).MySL(stageIndex).FrictionAngle) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.MyPlates(helix).D * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
                 cohesionSum += helixCohesion
                 frictionSum += helixFriction
             Next
@@ -256,22 +256,22 @@ Partial Module PileAnalysisModule4
             End If
 
             ' The plate bearing terms below use the first helix only.
-            Dim helixDiameter As Double = analysis.ar(BinaryResources.GetInt(1)).Depth * scale
+            Dim helixDiameter As Double = analysis.MyPlates(BinaryResources.GetInt(1)).D * scale
             Dim plateCohesion As Double
             ' Plate cohesion stays 0 unless cohesion exceeds the threshold. Plate friction has its
             ' own test, so soil with both cohesion and friction contributes both terms.
-            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion > BinaryResources.GetDouble(8) Then
-                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion * section.ProjectInfo.Offset / referenceStress
+            If analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).Cohesion > BinaryResources.GetDouble(8) Then
+                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).Cohesion * section.ProjectInfo.Offset / referenceStress
 
-                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
+                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).Cohesion * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.MyPlates(BinaryResources.GetInt(1)).T * scale
             End If
 
             'USE NEXT IF SOIL TYPE SAND OR SILT
             Dim plateFriction As Double
-            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle > BinaryResources.GetDouble(8) Then
-                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle
+            If analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).FrictionAngle > BinaryResources.GetDouble(8) Then
+                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).FrictionAngle
 
-                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle)) * analysis.ar(BinaryResources.GetInt(1)).StageAreas(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
+                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.MyPlates(BinaryResources.GetInt(1)).MySL(stageIndex).FrictionAngle)) * analysis.MyPlates(BinaryResources.GetInt(1)).V_SVE(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.MyPlates(BinaryResources.GetInt(1)).T * scale
             End If
 
             ' All parts are already scaled by Span or Offset here, so they are summed without

@@ -4,7 +4,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal converganceMethod As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef pStressAnalysis As List(Of EarthPressure.SoilLayer2), ByRef pileLayers As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As PileResultCopier.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef ExcavateStr As FormulaFormatting.FractionBuilder, ByRef pile As CodeTables.PileModel, ByRef Qs_codes As PileAnalysisModule3.PileAnalysisSettings, ByRef pileAllow As PileResultCopier.PileAnalysis, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
+        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal converganceMethod As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef pStressAnalysis As List(Of EarthPressure.SoilLayer2), ByRef pileLayers As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As MOD_HelicalPileResults.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef ExcavateStr As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef Qs_codes As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileAllow As MOD_HelicalPileResults.HelicalPileResults, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
             Dim detailedOutput As Integer = BinaryResources.GetInt(1)
             If project.ModelType = BinaryResources.GetInt(0) Then
                 SetStressPointBasicProperties(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
@@ -36,91 +36,91 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             Dim ShaftGEO As Double = Return_ShaftGEoNH(project, stressPt, pile)
-            pileAllow.av(pile_step_number) = ShaftGEO
+            pileAllow.FXshaftGEO_ULT(pile_step_number) = ShaftGEO
             '1)___________ultimate____________________
             If pile.GeneralType = BinaryResources.GetInt(3) Then
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61540))
-                pileAllow.av(pile_step_number) = BinaryResources.GetDouble(8)
+                pileAllow.FXshaftGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
             Dim StressPointPileLayerID As Integer = BinaryResources.GetInt(1)
             Dim qpStressFraction As Double = BinaryResources.GetDouble(8)
             If pile.IsHelical() Then
-                qpStressFraction = PileAnalysisModule4.StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), pile.HelixPlates(StressPointPileLayerID), stressPt)
+                qpStressFraction = PileAnalysisModule4.StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), pile.MyPlates(StressPointPileLayerID), stressPt)
             End If
 
-            pileAllow.bj(pile_step_number) = BinaryResources.GetDouble(8)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
+            pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
 
             If pile.GeneralType = BinaryResources.GetInt(3) Then
-                pileAllow.bj(pile_step_number) = BinaryResources.GetDouble(8)
+                pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
             If detailedOutput <> 0 Then
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 59562), TextDecoder.Decode("", 57410), CStr(Math.Round(qpStressFraction, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().LengthUnit, TextDecoder.Decode("", 59641))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.bj(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
             End If
 
-            pileAllow.ay(pile_step_number) = BinaryResources.GetDouble(8)
+            pileAllow.FXcylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.ay(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
             End If
 
             '2)___________WithFS___________________________
-            pileAllow.aw(pile_step_number) = BinaryResources.GetDouble(8)
+            pileAllow.FXcylinderGEO(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.aw(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.ay(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXcylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
-            pileAllow.ax(pile_step_number) = pileAllow.aw(pile_step_number)
+            pileAllow.FXcylinderGEO_Tension(pile_step_number) = pileAllow.FXcylinderGEO(pile_step_number)
 
             ' _______Allowable_Pile_Head_Loads______________
-            pileAllow.at(pile_step_number) = pileAllow.av(pile_step_number) / QsF
-            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+            pileAllow.FXshaftGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) / QsF
+            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
 
-            pileAllow.bi(pile_step_number) = pileAllow.bj(pile_step_number) / QsF
+            pileAllow.FXshaftCylinderGEO(pile_step_number) = pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) / QsF
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.bi(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.bj(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftCylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
-            pileAllow.au(pile_step_number) = pileAllow.at(pile_step_number)
-            pileAllow.bk(pile_step_number) = pileAllow.bi(pile_step_number)
+            pileAllow.FXshaftTensionGEO(pile_step_number) = pileAllow.FXshaftGEO(pile_step_number)
+            pileAllow.FXshaftCylinderGEOtension(pile_step_number) = pileAllow.FXshaftCylinderGEO(pile_step_number)
 
             '4)Allowable Bearing Forces on stressPoint along the shaft
-            pileAllow.bd(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bi(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
-            pileAllow.be(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number) + pileAllow.bh.StageCapacities(pile_step_number)
-            pileAllow.bf(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bk(pile_step_number)
-            pileAllow.bg(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number)
+            pileAllow.FXcylinderMethod(pile_step_number) = pileAllow.FXcylinderGEO(pile_step_number) + pileAllow.FXshaftCylinderGEO(pile_step_number) + pileAllow.MyTipPlate.CAPGEO(pile_step_number)
+            pileAllow.FXcylinderMethod_ULT(pile_step_number) = pileAllow.FXcylinderGEO_ULT(pile_step_number) + pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) + pileAllow.MyTipPlate.CAPGEOULT(pile_step_number)
+            pileAllow.FXcylinderMethod_Tension(pile_step_number) = pileAllow.FXcylinderGEO(pile_step_number) + pileAllow.FXshaftCylinderGEOtension(pile_step_number)
+            pileAllow.FXcylinderMethod_Tension_ULT(pile_step_number) = pileAllow.FXcylinderGEO_ULT(pile_step_number) + pileAllow.FXshaftCylinderGEO_ULT(pile_step_number)
 
             '5)Uplift
             Dim Pall, Pult, PultShaft, PultPoint As Double
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60251))
-            pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
+            pileAllow.FXindividualPlate(pile_step_number) = Pall + pileAllow.FXshaftGEO(pile_step_number) + pileAllow.MyTipPlate.CAPGEO(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58202))
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.az(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.StageLoads(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.FXindividualPlate(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEO(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62230))
 
-            pileAllow.ba(pile_step_number) = Pult + pileAllow.av(pile_step_number) + pileAllow.bh.StageCapacities(pile_step_number)
+            pileAllow.FXindividualPlate_ULT(pile_step_number) = Pult + pileAllow.FXshaftGEO_ULT(pile_step_number) + pileAllow.MyTipPlate.CAPGEOULT(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60604))
 
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.ba(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.StageCapacities(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.FXindividualPlate_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEOULT(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58572))
 
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59274))
-            pileAllow.bb(pile_step_number) = PultShaft + pileAllow.au(pile_step_number)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.bb(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            pileAllow.FXindividualPlateTension(pile_step_number) = PultShaft + pileAllow.FXshaftTensionGEO(pile_step_number)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.FXindividualPlateTension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59160))
-            pileAllow.bc(pile_step_number) = PultPoint + pileAllow.av(pile_step_number)
+            pileAllow.FXindividualPlateTension_ULT(pile_step_number) = PultPoint + pileAllow.FXshaftGEO_ULT(pile_step_number)
 
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.bc(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.FXindividualPlateTension_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63334))
-            pileAllow.bd(pile_step_number) = pileAllow.az(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.be(pile_step_number) = pileAllow.ba(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.bf(pile_step_number) = pileAllow.bb(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.bg(pile_step_number) = pileAllow.bc(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.bi(pile_step_number) = pileAllow.bi(pile_step_number)
-            pileAllow.bj(pile_step_number) = pileAllow.bj(pile_step_number)
+            pileAllow.FXcylinderMethod(pile_step_number) = pileAllow.FXindividualPlate(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.FXcylinderMethod_ULT(pile_step_number) = pileAllow.FXindividualPlate_ULT(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.FXcylinderMethod_Tension(pile_step_number) = pileAllow.FXindividualPlateTension(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.FXcylinderMethod_Tension_ULT(pile_step_number) = pileAllow.FXindividualPlateTension_ULT(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.FXshaftCylinderGEO(pile_step_number) = pileAllow.FXshaftCylinderGEO(pile_step_number)
+            pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) = pileAllow.FXshaftCylinderGEO_ULT(pile_step_number)
 
             Dim FS_qsf As Double = BinaryResources.GetDouble(9)
             Dim FSqpf As Double = BinaryResources.GetDouble(9)
@@ -133,26 +133,26 @@ Partial Friend Module PileAnalysisModule4
                 ReturnEquivalentPhi_AASHTOtype(FS_qsf2, FSqpf2, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
                 ReturnEquivalentPhi_AASHTOtype(FS_qsf3, FSqpf3, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
 
-                pileAllow.at(pile_step_number) = pileAllow.av(pile_step_number) * FS_qsf
-                pileAllow.au(pile_step_number) = pileAllow.av(pile_step_number) * FSqpf
+                pileAllow.FXshaftGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) * FS_qsf
+                pileAllow.FXshaftTensionGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) * FSqpf
 
-                pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
-                pileAllow.bb(pile_step_number) = Pall + pileAllow.au(pile_step_number)
-
-
-                pileAllow.bf(pile_step_number) = pileAllow.bb(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.FXindividualPlate(pile_step_number) = Pall + pileAllow.FXshaftGEO(pile_step_number) + pileAllow.MyTipPlate.CAPGEO(pile_step_number)
+                pileAllow.FXindividualPlateTension(pile_step_number) = Pall + pileAllow.FXshaftTensionGEO(pile_step_number)
 
 
-                pileAllow.bg(pile_step_number) = pileAllow.bc(pile_step_number) + BinaryResources.GetDouble(240)
-                pileAllow.bd(pile_step_number) = pileAllow.az(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.FXcylinderMethod_Tension(pile_step_number) = pileAllow.FXindividualPlateTension(pile_step_number) + BinaryResources.GetDouble(240)
+
+
+                pileAllow.FXcylinderMethod_Tension_ULT(pile_step_number) = pileAllow.FXindividualPlateTension_ULT(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.FXcylinderMethod(pile_step_number) = pileAllow.FXindividualPlate(pile_step_number) + BinaryResources.GetDouble(240)
 
             End If
 
             '6)
-            pileAllow.PallGEO(pile_step_number) = Math.Min(pileAllow.az(pile_step_number), pileAllow.bd(pile_step_number))
-            pileAllow.u(pile_step_number) = Math.Min(pileAllow.bb(pile_step_number), pileAllow.bf(pile_step_number))
-            pileAllow.PultGEO(pile_step_number) = Math.Min(pileAllow.ba(pile_step_number), pileAllow.be(pile_step_number))
-            pileAllow.v(pile_step_number) = Math.Min(pileAllow.bc(pile_step_number), pileAllow.bg(pile_step_number))
+            pileAllow.PallGEO(pile_step_number) = Math.Min(pileAllow.FXindividualPlate(pile_step_number), pileAllow.FXcylinderMethod(pile_step_number))
+            pileAllow.PallGEOtension(pile_step_number) = Math.Min(pileAllow.FXindividualPlateTension(pile_step_number), pileAllow.FXcylinderMethod_Tension(pile_step_number))
+            pileAllow.PultGEO(pile_step_number) = Math.Min(pileAllow.FXindividualPlate_ULT(pile_step_number), pileAllow.FXcylinderMethod_ULT(pile_step_number))
+            pileAllow.PultGEOtension(pile_step_number) = Math.Min(pileAllow.FXindividualPlateTension_ULT(pile_step_number), pileAllow.FXcylinderMethod_Tension_ULT(pile_step_number))
 
             If detailedOutput <> 0 Then
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
@@ -160,18 +160,18 @@ Partial Friend Module PileAnalysisModule4
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 57389))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58899))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60472))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             Else
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61689))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63435))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62179))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             End If
 
             If pileAllow.PallGEO(pile_step_number) > BinaryResources.GetDouble(8) Then
@@ -180,7 +180,7 @@ Partial Friend Module PileAnalysisModule4
                 pileAllow.FS_GEO(pile_step_number) = Qcpf
             End If
             ''Pile Weight
-            pile.BasePileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), project.ProjectInfo, pile, pileAllow, pns)
+            pile.PileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), project.ProjectInfo, pile, pileAllow, pns)
             If Qs_codes.IncludePileWeight > BinaryResources.GetInt(1) Then
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59371))
                 Dim Lp_favor As Double = QsF
@@ -196,12 +196,12 @@ Partial Friend Module PileAnalysisModule4
                 End If
 
 
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.BasePileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
-                pileAllow.v(pile_step_number) += pile.BasePileWeight
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                pileAllow.u(pile_step_number) += pile.BasePileWeight / Lp_favor
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.PileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
+                pileAllow.PultGEOtension(pile_step_number) += pile.PileWeight
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                pileAllow.PallGEOtension(pile_step_number) += pile.PileWeight / Lp_favor
 
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
 
             End If

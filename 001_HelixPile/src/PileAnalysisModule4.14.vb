@@ -13,11 +13,11 @@ Partial Friend Module PileAnalysisModule4
                                                                          ByRef IsComb_episodic_Event As Boolean,
                                                                          ByRef IsFatigue As Boolean,
                                                                          ByRef errString As String,
-                                                                         ByRef HPILE As PileResultCopier.StressPoint,
+                                                                         ByRef HPILE As MOD_HelicalPileResults.StressPoint,
                                                                          ByRef results As FormulaFormatting.FractionBuilder,
-                                                                         ByRef material As CodeTables.PileModel,
-                                                                         ByRef AnalysisOptions As PileAnalysisModule3.PileAnalysisSettings,
-                                                                         ByRef switches As PileResultCopier.PileAnalysis,
+                                                                         ByRef material As MOD_Helical.Helical_Pile,
+                                                                         ByRef AnalysisOptions As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                                         ByRef switches As MOD_HelicalPileResults.HelicalPileResults,
                                                                          ByVal PlasticSettings As Boolean,
                                                                          ByRef havePYerror As Boolean,
                                                                          Optional ByRef messageDoNotShowAgain As Boolean = False)
@@ -33,7 +33,7 @@ Partial Friend Module PileAnalysisModule4
 
                 End If
                 If Stage.SPTindex <= profile.SptRecords.Count - BinaryResources.GetInt(0) Then
-                    If AnalysisOptions.Multipliers.UserIsAppliedLateralAnalysisInputOptions Then
+                    If AnalysisOptions.LateralAssume.UserIsAppliedLateralAnalysisInputOptions Then
                         AdjustStressPointsLateralAnalysisParameters(profileIndex, Stage, profile.SptRecords(Stage.SPTindex), HPILE, AnalysisOptions)
 
                     End If
@@ -44,7 +44,7 @@ Partial Friend Module PileAnalysisModule4
                 If Stage.DCP_Index <= profile.DCP_Records.Count - BinaryResources.GetInt(0) Then
                     AdjustStressPointsFromDCPrecord(profileIndex, Stage, profile.DCP_Records(Stage.DCP_Index), WEDGEeffect, HPILE, AnalysisOptions.SoilFrictionFromSPT, AnalysisOptions, material, switches)
                     DCPIndex = Stage.DCP_Index
-                    If AnalysisOptions.Multipliers.UserIsAppliedLateralAnalysisInputOptions Then
+                    If AnalysisOptions.LateralAssume.UserIsAppliedLateralAnalysisInputOptions Then
 
                         AdjustStressPointsLateralAnalysisParametersDCP(profileIndex, Stage, profile.DCP_Records(Stage.DCP_Index), HPILE, AnalysisOptions)
 
@@ -125,7 +125,7 @@ Partial Friend Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassSectionTypeToStressPoints(ByRef HPILE As PileResultCopier.StressPoint, ByRef profileIndex As Integer, ByRef SLE As CodeTables.HelicalAnchor, ByRef material As CodeTables.PileModel)
+        Public Sub PassSectionTypeToStressPoints(ByRef HPILE As MOD_HelicalPileResults.StressPoint, ByRef profileIndex As Integer, ByRef SLE As CodeTables.HelicalAnchor, ByRef material As MOD_Helical.Helical_Pile)
 
             Dim lastIndex As Integer = HPILE.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
 
@@ -203,7 +203,7 @@ Partial Friend Module PileAnalysisModule4
 
         End Sub
 
-        Public Function Return_DesignPileWeight(ByRef stageIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByRef loadDirection As Integer, ByRef results As FormulaFormatting.FractionBuilder, ByRef defaultFactor As Double, ByRef material As CodeTables.PileModel) As Double
+        Public Function Return_DesignPileWeight(ByRef stageIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByRef loadDirection As Integer, ByRef results As FormulaFormatting.FractionBuilder, ByRef defaultFactor As Double, ByRef material As MOD_Helical.Helical_Pile) As Double
 
             Dim codeSet As New SoilCodeDefaults.SoilCodeSet
             codeSet.ResetCases(BinaryResources.GetInt(1))
@@ -213,9 +213,9 @@ Partial Friend Module PileAnalysisModule4
 
         End Function
 
-        Public Function Return_DesignPileWeightBase(ByRef stageIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByRef loadDirection As Integer, ByRef results As FormulaFormatting.FractionBuilder, ByRef defaultFactor As Double, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef material As CodeTables.PileModel) As Double
+        Public Function Return_DesignPileWeightBase(ByRef stageIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByRef loadDirection As Integer, ByRef results As FormulaFormatting.FractionBuilder, ByRef defaultFactor As Double, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef material As MOD_Helical.Helical_Pile) As Double
 
-            Dim weight As Double = material.BasePileWeight
+            Dim weight As Double = material.PileWeight
             Dim factorUnfavourable As Double = defaultFactor
             Dim factorFavourable As Double = defaultFactor
 
@@ -228,7 +228,7 @@ Partial Friend Module PileAnalysisModule4
                 End If
             End If
 
-            results.Add_SimpleEqual(TextDecoder.Decode("", 61548), TextDecoder.Decode("", 57949), CStr(Math.Round(material.BasePileWeight, design.ProjectInfo.RoundingDigits)), design.ProjectInfo.BaseIndex)
+            results.Add_SimpleEqual(TextDecoder.Decode("", 61548), TextDecoder.Decode("", 57949), CStr(Math.Round(material.PileWeight, design.ProjectInfo.RoundingDigits)), design.ProjectInfo.BaseIndex)
 
             If loadDirection >= BinaryResources.GetInt(1) Then
                 weight *= factorUnfavourable

@@ -16,9 +16,9 @@ Partial Module PileAnalysisModule4
         ''' <remarks></remarks>
         Public Sub SetAllStressPoints(ByRef AxialSets As CountryLookup.ProjectModel, ByVal index_StressPoint As Integer, ByVal BoringLog As BoringHelpers.Boring, ByVal layIndStart As Integer,
                                       ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef HelModule As SummaryTableBuilder.DesignSection, ByRef IsNewLayer As Boolean,
-                                      ByRef IsLayerWithSPTPoints As Boolean, ByRef IsLayerWithCPTPoints As Boolean, ByRef QzErrMsg As String, ByRef StressPointRec As PileResultCopier.StressPoint,
-                                      ByVal DiameterPlate As Double, ByVal MaxSafetyFactor As Double, ByRef IO_Module As FormulaFormatting.FractionBuilder, ByRef PileProperties As CodeTables.PileModel, ByRef PAram As PileAnalysisModule3.PileAnalysisSettings,
-                                      ByRef PileResults As PileResultCopier.PileAnalysis, ByVal IsThisIsCapDownTest As Boolean, Optional ByVal IsCapDown As Boolean = False)
+                                      ByRef IsLayerWithSPTPoints As Boolean, ByRef IsLayerWithCPTPoints As Boolean, ByRef QzErrMsg As String, ByRef StressPointRec As MOD_HelicalPileResults.StressPoint,
+                                      ByVal DiameterPlate As Double, ByVal MaxSafetyFactor As Double, ByRef IO_Module As FormulaFormatting.FractionBuilder, ByRef PileProperties As MOD_Helical.Helical_Pile, ByRef PAram As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                      ByRef PileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal IsThisIsCapDownTest As Boolean, Optional ByVal IsCapDown As Boolean = False)
 
             Dim SumAllowable As Double
             Dim SumUltimate As Double
@@ -55,7 +55,7 @@ Partial Module PileAnalysisModule4
                     If HelModule.DCP_Index <= AxialSets.DCP_Records.Count - 1 Then
                         ky = HelModule.DCP_Index
                         AdjustStressPointsFromDCPrecord(index_StressPoint, HelModule, AxialSets.DCP_Records(HelModule.DCP_Index), CodeSet, StressPointRec, PAram.SoilFrictionFromSPT, PAram, PileProperties, PileResults)
-                        If PAram.Multipliers.i Then
+                        If PAram.LateralAssume.i Then
                             AdjustStressPointsLateralAnalysisParametersDCP(index_StressPoint, HelModule, AxialSets.DCP_Records(HelModule.DCP_Index), StressPointRec, PAram)
                         End If
                     End If
@@ -118,149 +118,149 @@ Partial Module PileAnalysisModule4
             AdjustDesignShearForNonRedundantPiles(index_StressPoint, StressPointRec, PileProperties, CodeSet, IO_Module)
 
             'Assign Geotechnical Uplift
-            If PileProperties.HelixPlates.GetUpperBound(0) = 0 Then IsReporting = False
+            If PileProperties.MyPlates.GetUpperBound(0) = 0 Then IsReporting = False
 
             'Return_ShaftGEO all lengths together
-            PileResults.av(index_StressPoint) = Return_ShaftGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties)
+            PileResults.FXshaftGEO_ULT(index_StressPoint) = Return_ShaftGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties)
 
-            psp1 = PileProperties.HelixPlates.GetUpperBound(0)
-            If PileProperties.HelixPlates(psp1).IsEnabled Then
-                If Math.Sqrt((PileResults.ar(psp1).PositionX - PileResults.ar(psp1 - 1).PositionX) ^ 2 + (PileResults.ar(psp1).TopElevation - PileResults.ar(psp1 - 1).TopElevation) ^ 2 + (PileResults.ar(psp1).PositionY - PileResults.ar(psp1 - 1).PositionY) ^ 2) > PileProperties.HelixPlates(psp1).Depth * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
+            psp1 = PileProperties.MyPlates.GetUpperBound(0)
+            If PileProperties.MyPlates(psp1).IsVirtualPlate Then
+                If Math.Sqrt((PileResults.MyPlates(psp1).X - PileResults.MyPlates(psp1 - 1).X) ^ 2 + (PileResults.MyPlates(psp1).Z - PileResults.MyPlates(psp1 - 1).Z) ^ 2 + (PileResults.MyPlates(psp1).Y - PileResults.MyPlates(psp1 - 1).Y) ^ 2) > PileProperties.MyPlates(psp1).D * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
             End If
-            Dim StressPoint_DistanceToPlate As Double = StressPointDistanceToHelicalPlate(0, PileProperties.HelixPlates(psp1), StressPointRec)
+            Dim StressPoint_DistanceToPlate As Double = StressPointDistanceToHelicalPlate(0, PileProperties.MyPlates(psp1), StressPointRec)
 
             UpliftResistance_RIL_Code_Helicals(PileProperties, PileResults, PAram, index_StressPoint, AxialSets.ExtraSettings(PileProperties.Index), HelModule.ProjectInfo, True, IO_Module)
 
-            PileResults.bj(index_StressPoint) = Return_ShaftGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties, StressPoint_DistanceToPlate, IsShowingLayer)
-            If Not PAram.IncludeShaftFriction Then PileResults.av(index_StressPoint) = 0.1 : PileResults.bj(index_StressPoint) = 0.1 : IO_Module.Add_SimpleText(TextDecoder.Decode("", 57790))
-            IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59534), CStr(Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 58814))
+            PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) = Return_ShaftGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties, StressPoint_DistanceToPlate, IsShowingLayer)
+            If Not PAram.IncludeShaftFriction Then PileResults.FXshaftGEO_ULT(index_StressPoint) = 0.1 : PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) = 0.1 : IO_Module.Add_SimpleText(TextDecoder.Decode("", 57790))
+            IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59534), CStr(Math.Round(PileResults.FXshaftGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 58814))
             If IsReporting Then
                 IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 60172), TextDecoder.Decode("", 63254), CStr(Math.Round(StressPoint_DistanceToPlate, 2)) & CountryLookup.GeneralInfo().pan, TextDecoder.Decode("", 59952))
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), CStr(Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 58153))
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), CStr(Math.Round(PileResults.FXshaftCylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 58153))
             End If
 
-            PileResults.ay(index_StressPoint) = Return_CylinderGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties)
+            PileResults.FXcylinderGEO_ULT(index_StressPoint) = Return_CylinderGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties)
 
-            If IsReporting Then IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), CStr(Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61934))
+            If IsReporting Then IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), CStr(Math.Round(PileResults.FXcylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61934))
 
-            PileResults.aw(index_StressPoint) = PileResults.ay(index_StressPoint) / DiameterPlate
+            PileResults.FXcylinderGEO(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) / DiameterPlate
             If IsReporting Then
-                IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
+                IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.FXcylinderGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.FXcylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
             End If
 
-            PileResults.ax(index_StressPoint) = PileResults.aw(index_StressPoint)
-            PileResults.at(index_StressPoint) = PileResults.av(index_StressPoint) / DiameterPlate
-            IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.at(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
+            PileResults.FXcylinderGEO_Tension(index_StressPoint) = PileResults.FXcylinderGEO(index_StressPoint)
+            PileResults.FXshaftGEO(index_StressPoint) = PileResults.FXshaftGEO_ULT(index_StressPoint) / DiameterPlate
+            IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.FXshaftGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.FXshaftGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
 
-            PileResults.bi(index_StressPoint) = PileResults.bj(index_StressPoint) / DiameterPlate
+            PileResults.FXshaftCylinderGEO(index_StressPoint) = PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) / DiameterPlate
             If IsReporting Then
-                IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.bi(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
+                IO_Module.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60773), TextDecoder.Decode("", 61798), "", CStr(Math.Round(PileResults.FXshaftCylinderGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(PileResults.FXshaftCylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Double.NaN, Double.NaN, Math.Round(DiameterPlate, 2))
             End If
 
-            PileResults.au(index_StressPoint) = PileResults.at(index_StressPoint)
-            PileResults.bk(index_StressPoint) = PileResults.bi(index_StressPoint)
-            psp = PileProperties.HelixPlates.GetUpperBound(0)
+            PileResults.FXshaftTensionGEO(index_StressPoint) = PileResults.FXshaftGEO(index_StressPoint)
+            PileResults.FXshaftCylinderGEOtension(index_StressPoint) = PileResults.FXshaftCylinderGEO(index_StressPoint)
+            psp = PileProperties.MyPlates.GetUpperBound(0)
 
-            PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(0).StageLoads(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
+            PileResults.FXcylinderMethod(index_StressPoint) = PileResults.FXcylinderGEO(index_StressPoint) + PileResults.MyPlates(0).CAPGEO(index_StressPoint) + PileResults.FXshaftCylinderGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 57780))
-                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62136), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61172), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63050), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bi(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bd(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62136), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61172), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63050), "", Math.Round(PileResults.FXcylinderGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyPlates(0).CAPGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftCylinderGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyTipPlate.CAPGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXcylinderMethod(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.be(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(0).StageCapacities(index_StressPoint) + PileResults.bj(index_StressPoint) + PileResults.bh.StageCapacities(index_StressPoint)
+            PileResults.FXcylinderMethod_ULT(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) + PileResults.MyPlates(0).CAPGEOULT(index_StressPoint) + PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) + PileResults.MyTipPlate.CAPGEOULT(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 60733))
-                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59145), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58561), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59480), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.be(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59145), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58561), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59480), "", Math.Round(PileResults.FXcylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyPlates(0).CAPGEOULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftCylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyTipPlate.CAPGEOULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXcylinderMethod_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.bf(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(psp).StageAngles(index_StressPoint) + PileResults.bk(index_StressPoint)
+            PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXcylinderGEO(index_StressPoint) + PileResults.MyPlates(psp).CAPGEO_TENS(index_StressPoint) + PileResults.FXshaftCylinderGEOtension(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59865))
-                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 60031), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).StageAngles(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bk(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bf(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 60031), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", Math.Round(PileResults.FXcylinderGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyPlates(psp).CAPGEO_TENS(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftCylinderGEOtension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXcylinderMethod_Tension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.bg(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(psp).StageLengths(index_StressPoint) + PileResults.bj(index_StressPoint)
+            PileResults.FXcylinderMethod_Tension_ULT(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) + PileResults.MyPlates(psp).CAPGEOULT_TENS(index_StressPoint) + PileResults.FXshaftCylinderGEO_ULT(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59613))
-                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 58868), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).StageLengths(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bg(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 58868), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", Math.Round(PileResults.FXcylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyPlates(psp).CAPGEOULT_TENS(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftCylinderGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXcylinderMethod_Tension_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 57567))
-            For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                SumAllowable += PileResults.ar(h).StageLoads(index_StressPoint)
-                SumUltimate += PileResults.ar(h).StageCapacities(index_StressPoint)
-                SumAllowable2 += PileResults.ar(h).StageAngles(index_StressPoint)
-                SumUltimate2 += PileResults.ar(h).StageLengths(index_StressPoint)
+            For h = 0 To PileProperties.MyPlates.GetUpperBound(0)
+                SumAllowable += PileResults.MyPlates(h).CAPGEO(index_StressPoint)
+                SumUltimate += PileResults.MyPlates(h).CAPGEOULT(index_StressPoint)
+                SumAllowable2 += PileResults.MyPlates(h).CAPGEO_TENS(index_StressPoint)
+                SumUltimate2 += PileResults.MyPlates(h).CAPGEOULT_TENS(index_StressPoint)
             Next
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 63083))
-            For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 62994), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 59606), CStr(Math.Round(PileResults.ar(h).StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            For h = 0 To PileProperties.MyPlates.GetUpperBound(0)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 62994), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 59606), CStr(Math.Round(PileResults.MyPlates(h).CAPGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
             IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61307), TextDecoder.Decode("", 63407), CStr(Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
-            PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
+            PileResults.FXindividualPlate(index_StressPoint) = SumAllowable + PileResults.FXshaftGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 60879))
-            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57623), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63407), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59448), "", Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.at(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.az(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57623), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63407), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59448), "", Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyTipPlate.CAPGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXindividualPlate(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 58103))
-            For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 57792), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 61084), CStr(Math.Round(PileResults.ar(h).StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            For h = 0 To PileProperties.MyPlates.GetUpperBound(0)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 57792), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 61084), CStr(Math.Round(PileResults.MyPlates(h).CAPGEOULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
-            PileResults.ba(index_StressPoint) = SumUltimate + PileResults.av(index_StressPoint) + PileResults.bh.StageCapacities(index_StressPoint)
+            PileResults.FXindividualPlate_ULT(index_StressPoint) = SumUltimate + PileResults.FXshaftGEO_ULT(index_StressPoint) + PileResults.MyTipPlate.CAPGEOULT(index_StressPoint)
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 60359))
-            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58795), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58039), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60087), "", Math.Round(SumUltimate, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.ba(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58795), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58039), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60087), "", Math.Round(SumUltimate, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.MyTipPlate.CAPGEOULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.FXindividualPlate_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 57433))
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 62709))
-            For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 60748), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 60031), CStr(Math.Round(PileResults.ar(h).StageAngles(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            For h = 0 To PileProperties.MyPlates.GetUpperBound(0)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 60748), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 60031), CStr(Math.Round(PileResults.MyPlates(h).CAPGEO_TENS(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
-            PileResults.bb(index_StressPoint) = SumAllowable2 + PileResults.au(index_StressPoint)
-            IO_Module.Add_TwoParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60015), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60453), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62578), CStr(Math.Round(PileResults.bb(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(SumAllowable2, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.au(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+            PileResults.FXindividualPlateTension(index_StressPoint) = SumAllowable2 + PileResults.FXshaftTensionGEO(index_StressPoint)
+            IO_Module.Add_TwoParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60015), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60453), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62578), CStr(Math.Round(PileResults.FXindividualPlateTension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(SumAllowable2, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftTensionGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 61102))
-            For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 58634), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 58868), CStr(Math.Round(PileResults.ar(h).StageLengths(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            For h = 0 To PileProperties.MyPlates.GetUpperBound(0)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 58634), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 58868), CStr(Math.Round(PileResults.MyPlates(h).CAPGEOULT_TENS(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
-            PileResults.bc(index_StressPoint) = SumUltimate2 + PileResults.av(index_StressPoint)
-            IO_Module.Add_TwoParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62753), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60193), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60731), CStr(Math.Round(PileResults.bc(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(SumUltimate2, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+            PileResults.FXindividualPlateTension_ULT(index_StressPoint) = SumUltimate2 + PileResults.FXshaftGEO_ULT(index_StressPoint)
+            IO_Module.Add_TwoParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62753), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60193), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60731), CStr(Math.Round(PileResults.FXindividualPlateTension_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b, Math.Round(SumUltimate2, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.FXshaftGEO_ULT(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
 
-            If PileProperties.HelixPlates.GetUpperBound(0) = 0 Then
+            If PileProperties.MyPlates.GetUpperBound(0) = 0 Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 62391))
-                PileResults.bd(index_StressPoint) = PileResults.az(index_StressPoint) + BinaryResources.GetDouble(240)
-                PileResults.be(index_StressPoint) = PileResults.ba(index_StressPoint) + BinaryResources.GetDouble(240)
-                PileResults.bf(index_StressPoint) = PileResults.bb(index_StressPoint) + BinaryResources.GetDouble(240)
-                PileResults.bg(index_StressPoint) = PileResults.bc(index_StressPoint) + BinaryResources.GetDouble(240)
+                PileResults.FXcylinderMethod(index_StressPoint) = PileResults.FXindividualPlate(index_StressPoint) + BinaryResources.GetDouble(240)
+                PileResults.FXcylinderMethod_ULT(index_StressPoint) = PileResults.FXindividualPlate_ULT(index_StressPoint) + BinaryResources.GetDouble(240)
+                PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXindividualPlateTension(index_StressPoint) + BinaryResources.GetDouble(240)
+                PileResults.FXcylinderMethod_Tension_ULT(index_StressPoint) = PileResults.FXindividualPlateTension_ULT(index_StressPoint) + BinaryResources.GetDouble(240)
             End If
 
             Dim PhiFactorA As Double = Double.NaN
             Dim PhiFactorB As Double = Double.NaN
             If CodeSet.IsActive6 Then
                 Dim CodeIndex As Integer = 1
-                psp = PileProperties.HelixPlates.GetUpperBound(0)
+                psp = PileProperties.MyPlates.GetUpperBound(0)
                 ReturnEquivalentPhi_AASHTOtype(PhiFactorA, PhiFactorB, StressPointRec, CodeSet.Reinforcements(CodeIndex), CodeIndex, 0)
                 ReturnEquivalentPhi_AASHTOtype(PhiFactorC, PhiFactorD, StressPointRec, CodeSet.Reinforcements(CodeIndex), CodeIndex, 0, StressPoint_DistanceToPlate)
                 ReturnEquivalentPhi_AASHTOtype(PhiFactorE, PhiFactorF, StressPointRec, CodeSet.Reinforcements(CodeIndex), CodeIndex, 0, StressPoint_DistanceToPlate)
-                PileResults.bi(index_StressPoint) = PileResults.bj(index_StressPoint) * PhiFactorE
-                PileResults.bk(index_StressPoint) = PileResults.bj(index_StressPoint) * PhiFactorF
-                PileResults.aw(index_StressPoint) = PileResults.ay(index_StressPoint) * PhiFactorA
-                PileResults.ax(index_StressPoint) = PileResults.ay(index_StressPoint) * PhiFactorB
-                PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.ar(0).StageLoads(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
-                PileResults.bf(index_StressPoint) = PileResults.ax(index_StressPoint) + PileResults.bk(index_StressPoint) + PileResults.ar(psp).StageLoads(index_StressPoint)
-                PileResults.at(index_StressPoint) = PileResults.av(index_StressPoint) * PhiFactorA
-                PileResults.au(index_StressPoint) = PileResults.av(index_StressPoint) * PhiFactorB
-                PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
-                PileResults.bb(index_StressPoint) = SumAllowable + PileResults.au(index_StressPoint)
+                PileResults.FXshaftCylinderGEO(index_StressPoint) = PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) * PhiFactorE
+                PileResults.FXshaftCylinderGEOtension(index_StressPoint) = PileResults.FXshaftCylinderGEO_ULT(index_StressPoint) * PhiFactorF
+                PileResults.FXcylinderGEO(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) * PhiFactorA
+                PileResults.FXcylinderGEO_Tension(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) * PhiFactorB
+                PileResults.FXcylinderMethod(index_StressPoint) = PileResults.FXcylinderGEO(index_StressPoint) + PileResults.FXshaftCylinderGEO(index_StressPoint) + PileResults.MyPlates(0).CAPGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
+                PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXcylinderGEO_Tension(index_StressPoint) + PileResults.FXshaftCylinderGEOtension(index_StressPoint) + PileResults.MyPlates(psp).CAPGEO(index_StressPoint)
+                PileResults.FXshaftGEO(index_StressPoint) = PileResults.FXshaftGEO_ULT(index_StressPoint) * PhiFactorA
+                PileResults.FXshaftTensionGEO(index_StressPoint) = PileResults.FXshaftGEO_ULT(index_StressPoint) * PhiFactorB
+                PileResults.FXindividualPlate(index_StressPoint) = SumAllowable + PileResults.FXshaftGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
+                PileResults.FXindividualPlateTension(index_StressPoint) = SumAllowable + PileResults.FXshaftTensionGEO(index_StressPoint)
             End If
 
-            PileResults.PallGEO(index_StressPoint) = Math.Min(PileResults.az(index_StressPoint), PileResults.bd(index_StressPoint))
-            PileResults.u(index_StressPoint) = Math.Min(PileResults.bb(index_StressPoint), PileResults.bf(index_StressPoint))
-            PileResults.PultGEO(index_StressPoint) = Math.Min(PileResults.ba(index_StressPoint), PileResults.be(index_StressPoint))
-            PileResults.v(index_StressPoint) = Math.Min(PileResults.bc(index_StressPoint), PileResults.bg(index_StressPoint))
+            PileResults.PallGEO(index_StressPoint) = Math.Min(PileResults.FXindividualPlate(index_StressPoint), PileResults.FXcylinderMethod(index_StressPoint))
+            PileResults.PallGEOtension(index_StressPoint) = Math.Min(PileResults.FXindividualPlateTension(index_StressPoint), PileResults.FXcylinderMethod_Tension(index_StressPoint))
+            PileResults.PultGEO(index_StressPoint) = Math.Min(PileResults.FXindividualPlate_ULT(index_StressPoint), PileResults.FXcylinderMethod_ULT(index_StressPoint))
+            PileResults.PultGEOtension(index_StressPoint) = Math.Min(PileResults.FXindividualPlateTension_ULT(index_StressPoint), PileResults.FXcylinderMethod_Tension_ULT(index_StressPoint))
 
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59913))
@@ -268,9 +268,9 @@ Partial Module PileAnalysisModule4
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 57427))
                 IO_Module.Add_TwoParameterMinComma(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59688), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58795), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59145), CStr(Math.Round(PileResults.PultGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 61581))
-                IO_Module.Add_TwoParameterMinComma(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58780), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60455), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), CStr(Math.Round(PileResults.u(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_TwoParameterMinComma(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58780), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60455), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), CStr(Math.Round(PileResults.PallGEOtension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 58370))
-                IO_Module.Add_TwoParameterMinComma(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57432), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62753), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), CStr(Math.Round(PileResults.v(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_TwoParameterMinComma(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57432), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62753), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), CStr(Math.Round(PileResults.PultGEOtension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Else
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 63338))
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 57677))
@@ -278,22 +278,22 @@ Partial Module PileAnalysisModule4
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 62433))
                 IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59688), CStr(Math.Round(PileResults.PultGEO(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 61892))
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58780), CStr(Math.Round(PileResults.u(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58780), CStr(Math.Round(PileResults.PallGEOtension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59652))
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57432), CStr(Math.Round(PileResults.v(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57432), CStr(Math.Round(PileResults.PultGEOtension(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            If PAram.IncludeSidewallFriction Then
+            If PAram.IgnoreCylinderFailure Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 58399))
-                PileResults.PallGEO(index_StressPoint) = PileResults.az(index_StressPoint)
-                PileResults.u(index_StressPoint) = PileResults.bb(index_StressPoint)
-                PileResults.PultGEO(index_StressPoint) = PileResults.ba(index_StressPoint)
-                PileResults.v(index_StressPoint) = PileResults.bc(index_StressPoint)
+                PileResults.PallGEO(index_StressPoint) = PileResults.FXindividualPlate(index_StressPoint)
+                PileResults.PallGEOtension(index_StressPoint) = PileResults.FXindividualPlateTension(index_StressPoint)
+                PileResults.PultGEO(index_StressPoint) = PileResults.FXindividualPlate_ULT(index_StressPoint)
+                PileResults.PultGEOtension(index_StressPoint) = PileResults.FXindividualPlateTension_ULT(index_StressPoint)
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 57508))
-                PileResults.be(index_StressPoint) = PileResults.ba(index_StressPoint) + BinaryResources.GetDouble(241)
-                PileResults.bd(index_StressPoint) = PileResults.az(index_StressPoint) + BinaryResources.GetDouble(241)
-                PileResults.bg(index_StressPoint) = PileResults.bc(index_StressPoint) + BinaryResources.GetDouble(241)
-                PileResults.bf(index_StressPoint) = PileResults.bb(index_StressPoint) + BinaryResources.GetDouble(241)
+                PileResults.FXcylinderMethod_ULT(index_StressPoint) = PileResults.FXindividualPlate_ULT(index_StressPoint) + BinaryResources.GetDouble(241)
+                PileResults.FXcylinderMethod(index_StressPoint) = PileResults.FXindividualPlate(index_StressPoint) + BinaryResources.GetDouble(241)
+                PileResults.FXcylinderMethod_Tension_ULT(index_StressPoint) = PileResults.FXindividualPlateTension_ULT(index_StressPoint) + BinaryResources.GetDouble(241)
+                PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXindividualPlateTension(index_StressPoint) + BinaryResources.GetDouble(241)
             End If
 
             If PileResults.PallGEO(index_StressPoint) > 0.1 Then

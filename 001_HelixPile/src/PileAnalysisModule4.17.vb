@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetStressPointSurfaceAngles(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ShowDirectScreeningReport As Boolean, ByRef ThisPile As CodeTables.PileModel)
+        Public Sub SetStressPointSurfaceAngles(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ShowDirectScreeningReport As Boolean, ByRef ThisPile As MOD_Helical.Helical_Pile)
             Dim startPoint As Point
             Dim xRight As Double
             Dim xLeft As Double
@@ -21,40 +21,40 @@ Partial Module PileAnalysisModule4
 
             startPoint = PileSurfaceIntersect(ij, WaterTable, ThisPile)
 
-            For jk = 0 To Stratigraphy.LateralValue1.GetUpperBound(0)
+            For jk = 0 To Stratigraphy.MySurfaceAng.GetUpperBound(0)
                 xRight = startPoint.X + SideSign * BinaryResources.GetDouble(16)
                 xLeft = startPoint.X - SideSign * BinaryResources.GetDouble(16)
                 If Stratigraphy.SVeff(jk) > BinaryResources.GetDouble(8) Or Stratigraphy.c(jk) > BinaryResources.GetDouble(8) Then
-                    xRight = startPoint.X + SideSign * (startPoint.Y - Stratigraphy.ZCoord(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.FrictionResistance(ij) / BinaryResources.GetDouble(11))
-                    xLeft = startPoint.X - SideSign * (startPoint.Y - Stratigraphy.ZCoord(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.FrictionResistance(ij) / BinaryResources.GetDouble(11))
+                    xRight = startPoint.X + SideSign * (startPoint.Y - Stratigraphy.Z(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.fr(ij) / BinaryResources.GetDouble(11))
+                    xLeft = startPoint.X - SideSign * (startPoint.Y - Stratigraphy.Z(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.fr(ij) / BinaryResources.GetDouble(11))
                 End If
-                Stratigraphy.LateralValue1(jk) = SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xRight)
+                Stratigraphy.MySurfaceAng(jk) = SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xRight)
                 Dim LeftSlope As Double = -SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xLeft)
 
-                Stratigraphy.LateralValue2(jk) = EarthPressure.Coulomb_Ka(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), BetaTheta, LeftSlope, BinaryResources.GetDouble(8), True, False)
-                Stratigraphy.LateralValue3(jk) = EarthPressure.Coulomb_Kp(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Stratigraphy.LateralValue1(jk), KoefTheta, BinaryResources.GetDouble(8), True, False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                Stratigraphy.KaLat(jk) = EarthPressure.Coulomb_Ka(Stratigraphy.fr(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), BetaTheta, LeftSlope, BinaryResources.GetDouble(8), True, False)
+                Stratigraphy.KpLat(jk) = EarthPressure.Coulomb_Kp(Stratigraphy.fr(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Stratigraphy.MySurfaceAng(jk), KoefTheta, BinaryResources.GetDouble(8), True, False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Next
         End Sub
-        Public Function PileSurfaceIntersect(ByRef ij As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisPile As CodeTables.PileModel) As Point
+        Public Function PileSurfaceIntersect(ByRef ij As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisPile As MOD_Helical.Helical_Pile) As Point
             Dim m1 As Double
             Dim startPoint As New Point
             If Math.Round(Math.Cos(ThisPile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)), BinaryResources.GetInt(2)) = BinaryResources.GetDouble(8) Then
-                startPoint.X = ThisPile.CoordX
+                startPoint.X = ThisPile.X
                 startPoint.Y = SurfaceCalculations.Y_SurfaceGeneral(ij, startPoint.X, WaterTable)
             Else
                 m1 = Math.Tan(ThisPile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), ThisPile.CoordX, ThisPile.CoordZ, m1, WaterTable.Stages(ij), startPoint.X, startPoint.Y)
+                StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), ThisPile.X, ThisPile.Z, m1, WaterTable.Stages(ij), startPoint.X, startPoint.Y)
             End If
             Return startPoint
         End Function
-        Public Sub AdjustStressPointsFromSPTrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As SptAnalysis.BoringRecord, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef ThisPile As CodeTables.PileModel, ByRef TestLayer As PileResultCopier.PileAnalysis)
+        Public Sub AdjustStressPointsFromSPTrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As SptAnalysis.BoringRecord, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef ThisPile As MOD_Helical.Helical_Pile, ByRef TestLayer As MOD_HelicalPileResults.HelicalPileResults)
 
             If ProjectSettings.SoilFrictionFromSPT < BinaryResources.GetInt(0) And ProjectSettings.Soil_EstimateE_FromSPT = False And ProjectSettings.Soil_EstimateSu_FromSPT = False Then
                 Exit Sub
             End If
             Dim kl As Integer
 
-            Dim LastPoint As Integer = Stratigraphy.FrictionResistance.GetUpperBound(0)
+            Dim LastPoint As Integer = Stratigraphy.fr.GetUpperBound(0)
             Dim StageID As Integer = OriginalLayerID
 
             For im = 0 To ThisPile.IsActive.GetUpperBound(0)
@@ -64,7 +64,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
 
-            Dim TopElevation As Double = SurfaceCalculations.Y_SurfaceNoWalls(StageID, ThisPile.CoordX, WaterTable.Stages(StageID))
+            Dim TopElevation As Double = SurfaceCalculations.Y_SurfaceNoWalls(StageID, ThisPile.X, WaterTable.Stages(StageID))
             Dim Frictions(LastPoint) As Double
             ' this is that (top of pile minus a ZL coordinate)
             Dim Top_Z_minus_ZL As Double
@@ -77,27 +77,27 @@ Partial Module PileAnalysisModule4
 
             For kl = 0 To LastPoint
                 ' this is that (top of pile Z coordinate) minus (ZL coordinate)
-                Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(kl)
+                Top_Z_minus_ZL = TopElevation - Stratigraphy.Z(kl)
 
                 ' if the layer has standard penetration test data
                 ' and SPT information has been used to estimate peak friction
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.PointValue14(kl), Stratigraphy.w(kl), ProjectSettings.Shaft_Friction_Method)
-                    Stratigraphy.FrictionResistance(kl) = Frictions(kl)
-                    Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
-                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SoilLayers(kl), Stratigraphy.w(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.c(kl))
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.N60(kl), Stratigraphy.Nspt(kl), Stratigraphy.N60_NotDepthCorrected(kl), ProjectSettings.Shaft_Friction_Method)
+                    Stratigraphy.fr(kl) = Frictions(kl)
+                    Stratigraphy.SL(kl).FrictionAngle = Frictions(kl)
+                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SL(kl), Stratigraphy.N60_NotDepthCorrected(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.c(kl))
                 End If
 
 
                 ' if undrained shear strength is estimated from the Standard Penetration Test
                 ' you can estimate undrained shear strength of clay layers
-                If Stratigraphy.SoilLayers(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SoilLayers(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
-                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), WaterTable.ProjectInfo)
-                    Stratigraphy.c(kl) = Stratigraphy.SoilLayers(kl).Cohesion
+                If Stratigraphy.SL(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SL(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
+                    Stratigraphy.SL(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), WaterTable.ProjectInfo)
+                    Stratigraphy.c(kl) = Stratigraphy.SL(kl).Cohesion
                 End If
 
                 ' if you select it to let you estimate soil's elasticity of STandard Penetration resistance
-                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
+                If Stratigraphy.SL(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SL(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
 
 
             Next
@@ -110,11 +110,11 @@ Partial Module PileAnalysisModule4
                 RQDLength = BinaryResources.GetDouble(11)
                 If WaterTable.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then RQDLength = BinaryResources.GetDouble(111)
                 For i = 0 To LastPoint
-                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(16) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(15) Then
+                    If Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(16) Or Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(15) Then
 
                         RQDValue = BinaryResources.GetDouble(8)
                         ' this is that (top of pile Z coordinate) minus (ZL coordinate)
-                        Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(i)
+                        Top_Z_minus_ZL = TopElevation - Stratigraphy.Z(i)
 
                         Select Case ProjectSettings.Soil_EstimateRQD_FromRecord
                             Case BinaryResources.GetInt(0)
@@ -122,7 +122,7 @@ Partial Module PileAnalysisModule4
                             Case BinaryResources.GetInt(3)
                                 RQDValue = ThisExcavation.GetRQDatDepth(Top_Z_minus_ZL)
                         End Select
-                        If RQDValue > BinaryResources.GetDouble(8) Then Stratigraphy.SoilLayers(i).RQD = RQDValue
+                        If RQDValue > BinaryResources.GetDouble(8) Then Stratigraphy.SL(i).RQD = RQDValue
                     End If
                 Next
 
@@ -132,15 +132,15 @@ Partial Module PileAnalysisModule4
             If ProjectSettings.Soil_EstimateOCR_FromSPT Then
                 For i = 0 To LastPoint
                     ' this is that (top of pile Z coordinate) minus (ZL coordinate)
-                    Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(i)
-                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i), WaterTable.ProjectInfo)
+                    Top_Z_minus_ZL = TopElevation - Stratigraphy.Z(i)
+                    If Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OCR(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SL(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.N60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i), WaterTable.ProjectInfo)
 
                 Next
             End If
 
 
         End Sub
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef OriginalLayerID As Integer, MaxLen As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef CptLog As CptAnalysis.CptSounding, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef strokesMax As Double, ByRef ThisPile As CodeTables.PileModel, ByRef ProjectSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef GermanFlag As Boolean, Optional ShowF As Boolean = False, Optional MaximumQs As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef OriginalLayerID As Integer, MaxLen As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef CptLog As CptAnalysis.CptSounding, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef strokesMax As Double, ByRef ThisPile As MOD_Helical.Helical_Pile, ByRef ProjectSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GermanFlag As Boolean, Optional ShowF As Boolean = False, Optional MaximumQs As Boolean = False)
             Dim Counter As Integer = OriginalLayerID
             Select Case Counter
                 Case 1
@@ -162,14 +162,14 @@ Partial Module PileAnalysisModule4
             End Select
 
         End Sub
-        Public Sub AdjustStressPointsFromDCPrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As SoilPileModels.BoreholeData, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef ThisPile As CodeTables.PileModel, ByRef TestLayer As PileResultCopier.PileAnalysis)
+        Public Sub AdjustStressPointsFromDCPrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As SoilPileModels.BoreholeData, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef ThisPile As MOD_Helical.Helical_Pile, ByRef TestLayer As MOD_HelicalPileResults.HelicalPileResults)
 
             If ProjectSettings.SoilFrictionFromSPT < BinaryResources.GetInt(0) And ProjectSettings.Soil_EstimateE_FromSPT = False And ProjectSettings.Soil_EstimateSu_FromSPT = False Then
                 Exit Sub
             End If
             Dim kl As Integer
 
-            Dim LastPoint As Integer = Stratigraphy.FrictionResistance.GetUpperBound(0)
+            Dim LastPoint As Integer = Stratigraphy.fr.GetUpperBound(0)
             Dim StageID As Integer = OriginalLayerID
             Dim TopElevation As Double
             Dim Top_Z_minus_ZL As Double
@@ -181,30 +181,30 @@ Partial Module PileAnalysisModule4
                 End If
             Next
 
-            TopElevation = SurfaceCalculations.Y_SurfaceNoWalls(StageID, ThisPile.CoordX, WaterTable.Stages(StageID))
+            TopElevation = SurfaceCalculations.Y_SurfaceNoWalls(StageID, ThisPile.X, WaterTable.Stages(StageID))
             Dim Frictions(LastPoint) As Double
 
             For kl = 0 To LastPoint
                 ' this is that (top of pile Z coordinate) minus (ZL coordinate)
-                Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(kl)
+                Top_Z_minus_ZL = TopElevation - Stratigraphy.Z(kl)
                 ' if the layer has standard penetration test data
                 ' and SPT information has been used to estimate peak friction
 
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.PointValue14(kl), Stratigraphy.w(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.PointValue15(kl))
-                    Stratigraphy.FrictionResistance(kl) = Frictions(kl)
-                    Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.N60(kl), Stratigraphy.Nspt(kl), Stratigraphy.N60_NotDepthCorrected(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.N10(kl))
+                    Stratigraphy.fr(kl) = Frictions(kl)
+                    Stratigraphy.SL(kl).FrictionAngle = Frictions(kl)
                 End If
 
                 ' if undrained shear strength is estimated from the Standard Penetration Test
                 ' you can estimate undrained shear strength of clay layers
-                If Stratigraphy.SoilLayers(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SoilLayers(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
-                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.PointValue15(kl))
-                    Stratigraphy.c(kl) = Stratigraphy.SoilLayers(kl).Cohesion
+                If Stratigraphy.SL(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SL(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
+                    Stratigraphy.SL(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.N10(kl))
+                    Stratigraphy.c(kl) = Stratigraphy.SL(kl).Cohesion
                 End If
 
                 ' if you select it to let you estimate soil's elasticity of STandard Penetration resistance
-                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
+                If Stratigraphy.SL(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SL(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SL(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
 
 
             Next
@@ -212,46 +212,46 @@ Partial Module PileAnalysisModule4
             If ProjectSettings.Soil_EstimateOCR_FromSPT Then
                 For i = 0 To LastPoint
                     ' this is that (top of pile Z coordinate) minus (ZL coordinate)
-                    Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(i)
-                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i))
+                    Top_Z_minus_ZL = TopElevation - Stratigraphy.Z(i)
+                    If Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SL(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OCR(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SL(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.N60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i))
 
                 Next
             End If
 
         End Sub
 
-        Public Function setNHsectionIDS(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
+        Public Function setNHsectionIDS(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
             '  determine location of stress point
             Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
             Dim sectionIndex As Integer
-            For i = 1 To ThisPile.Sections.Count
-                If ThisPile.Sections(i - 1).isWithIn(distance) Then
-                    sectionIndex = ThisPile.Sections(i - 1).NonHelicalIndex
+            For i = 1 To ThisPile.Li.Count
+                If ThisPile.Li(i - 1).isWithIn(distance) Then
+                    sectionIndex = ThisPile.Li(i - 1).NonHelicalIndex
                     Exit For
                 End If
             Next
             Return sectionIndex
         End Function
 
-        Function setPercentagesL(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
+        Function setPercentagesL(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
             '  determine location of stress point
             Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
             Dim sectionID As Integer
-            For i = 1 To ThisPile.Sections.Count
-                If ThisPile.Sections(i - 1).isWithIn(distance) Then
+            For i = 1 To ThisPile.Li.Count
+                If ThisPile.Li(i - 1).isWithIn(distance) Then
                     sectionID = i - 1
                     Exit For
                 End If
             Next
-            Return (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
+            Return (distance - ThisPile.Li(sectionID).LowerBound) / ThisPile.Li(sectionID).Increment
         End Function
 
-        Function setLid(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, z As Boolean, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
+        Function setLid(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, z As Boolean, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
             '  determine location of stress point
             Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
             Dim sectionID As Integer
-            For i = 1 To ThisPile.Sections.Count
-                If ThisPile.Sections(i - 1).isWithIn(distance) Then
+            For i = 1 To ThisPile.Li.Count
+                If ThisPile.Li(i - 1).isWithIn(distance) Then
                     sectionID = i - 1
                     Exit For
                 End If
@@ -259,25 +259,25 @@ Partial Module PileAnalysisModule4
             Return sectionID
         End Function
 
-        Public Function setPerimeterNH(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
+        Public Function setPerimeterNH(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
             '  determine location of stress point
             Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
             Dim sectionID As Integer
-            For i = 1 To ThisPile.Sections.Count
-                If ThisPile.Sections(i - 1).isWithIn(distance) Then
+            For i = 1 To ThisPile.Li.Count
+                If ThisPile.Li(i - 1).isWithIn(distance) Then
                     sectionID = i - 1
                     Exit For
                 End If
             Next
             Dim ratio As Single
-            ratio = (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
+            ratio = (distance - ThisPile.Li(sectionID).LowerBound) / ThisPile.Li(sectionID).Increment
 
-            If ThisPile.Sections(sectionID).IsTampered Then
-                Dim nhSection As Object = CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex))
-                Return nhSection.PerimeterAt(ratio, ThisPile.Sections(sectionID).PreviousSection, True) * nhSectionIDS.Span
+            If ThisPile.Li(sectionID).IsTampered Then
+                Dim nhSection As Object = CountryLookup.NonHelicalSections((ThisPile.Li(sectionID).NonHelicalIndex))
+                Return nhSection.PerimeterAt(ratio, ThisPile.Li(sectionID).PreviousSection, True) * nhSectionIDS.Span
             Else
 
-                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt() * nhSectionIDS.Span
+                Return CountryLookup.NonHelicalSections((ThisPile.Li(sectionID).NonHelicalIndex)).PerimeterAt() * nhSectionIDS.Span
             End If
 
 
@@ -288,26 +288,26 @@ Partial Module PileAnalysisModule4
 
             Return Nothing
         End Function
-        Public Function setOmegaNH(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
+        Public Function setOmegaNH(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
 
             '  determine location of stress point
             Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
 
 
             Dim sectionID As Integer
-            For i = 1 To ThisPile.Sections.Count
-                If ThisPile.Sections(i - 1).isWithIn(distance) Then
+            For i = 1 To ThisPile.Li.Count
+                If ThisPile.Li(i - 1).isWithIn(distance) Then
                     sectionID = i - 1
                     Exit For
                 End If
             Next
             Dim ratio As Single
-            ratio = (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
-            If ThisPile.Sections(sectionID).IsTampered Then
-                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Sections(sectionID).PreviousSection, ThisPile.Sections(sectionID).Increment)
+            ratio = (distance - ThisPile.Li(sectionID).LowerBound) / ThisPile.Li(sectionID).Increment
+            If ThisPile.Li(sectionID).IsTampered Then
+                Return CountryLookup.NonHelicalSections((ThisPile.Li(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Li(sectionID).PreviousSection, ThisPile.Li(sectionID).Increment)
             Else
 
-                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt()
+                Return CountryLookup.NonHelicalSections((ThisPile.Li(sectionID).NonHelicalIndex)).PerimeterAt()
             End If
 
         End Function

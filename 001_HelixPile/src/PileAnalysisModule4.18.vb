@@ -6,7 +6,7 @@ Partial Module PileAnalysisModule4
         ''' Returns the lateral earth-pressure coefficient K for one stress point, using the
         ''' selected shaft friction method. Angles arrive in degrees.
         ''' </summary>
-        Public Function Set_StressPointLateralStress_K(ByVal methodsSetting As PileAnalysisModule3.PileAnalysisSettings,
+        Public Function Set_StressPointLateralStress_K(ByVal methodsSetting As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                        ByRef Eo As BoringHelpers.Boring,
                                                        ByRef LayerIndex As Integer,
                                                        ByRef Sample As EarthPressure.SoilLayer2,
@@ -19,7 +19,7 @@ Partial Module PileAnalysisModule4
                                                        ByRef PassiveCone As Double,
                                                        ByRef ActiveCone As Double,
                                                        ByRef RoughCoeff As Double,
-                                                       ByRef Position As CodeTables.PileModel,
+                                                       ByRef Position As MOD_Helical.Helical_Pile,
                                                        ByRef CalculatedBeta As Boolean,
                                                        ByRef AskBetaCSV As Integer) As Double
 
@@ -185,11 +185,11 @@ Partial Module PileAnalysisModule4
                                             ' Delta is capped for the listed pile types before the
                                             ' Cd lookup, so Cd uses the capped ratio. Other pile
                                             ' types keep Delta unchanged.
-                                            Delta = Math.Min(Delta, methodsSetting.DfrPrimary / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRP / geo.FACTDR)
                                         Case geo.PileType.Steel_mat_sheet_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrCurrent / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRC / geo.FACTDR)
                                         Case geo.PileType.concrete_precast_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrPrimary / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRP / geo.FACTDR)
 
                                     End Select
                                     Cd = Nordlund.getCdValues(Sample.FrictionAngle, Delta, CountryLookup.Project3D.GeneralInfo)
@@ -252,19 +252,19 @@ Partial Module PileAnalysisModule4
                                     Select Case NDFR
 
                                         Case geo.PileType.Wood_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrPrimary / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRP / geo.FACTDR)
                                             ' For these pile types, Kd is capped at C times the
                                             ' Rankine Kp. Other pile types keep the Kd from the
                                             ' lookup.
                                             Kd = Math.Min(Kd, C * EarthPressure.Rankine_Kp(Sample.FrictionAngle, False))
                                         Case geo.PileType.Steel_mat_sheet_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrCurrent / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRC / geo.FACTDR)
                                             Kd = Math.Min(Kd, C * EarthPressure.Rankine_Kp(Sample.FrictionAngle, False))
                                         Case geo.PileType.concrete_precast_grooveBottom_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrPrimary / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRP / geo.FACTDR)
                                             Kd = Math.Min(Kd, C * EarthPressure.Rankine_Kp(Sample.FrictionAngle, False))
                                         Case geo.PileType.Timber_d
-                                            Delta = Math.Min(Delta, methodsSetting.DfrPrimary / geo.FACTDR)
+                                            Delta = Math.Min(Delta, methodsSetting.DFRP / geo.FACTDR)
                                             Kd = Math.Min(Kd, C * EarthPressure.Rankine_Kp(Sample.FrictionAngle, False))
                                     End Select
                                     Cd = Nordlund.getCdValues(Sample.FrictionAngle, Delta, CountryLookup.Project3D.GeneralInfo)

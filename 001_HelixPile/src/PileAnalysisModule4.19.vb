@@ -1,6 +1,6 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
-        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef InitBoreholes As PileResultCopier.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As PileAnalysisModule3.PileAnalysisSettings, ByRef StepKeeper As String, ByRef Anchor As CodeTables.HelicalAnchor, ByRef ResultsDS As FormulaFormatting.FractionBuilder, ByRef Dpile As CodeTables.PileModel)
+        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef InitBoreholes As MOD_HelicalPileResults.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StepKeeper As String, ByRef Anchor As CodeTables.HelicalAnchor, ByRef ResultsDS As FormulaFormatting.FractionBuilder, ByRef Dpile As MOD_Helical.Helical_Pile)
             Dim DFRMultiplier, FrictionFactor, InitialZets As Double
             Dim CovA, CovB, TanDFr, TanDFrTanWFr, OneDimStressPtDistancefromStart, SurfaceY As Double
             Dim IsSteel As Boolean
@@ -17,7 +17,7 @@ Partial Module PileAnalysisModule4
             If FrictionFactor <> BinaryResources.GetDouble(9) Then
                 StepKeeper = StepKeeper & TextDecoder.Decode("", 58976) & Math.Round(FrictionFactor, 2) & TextDecoder.Decode("", 62967)
             End If
-            Dim loa As Integer = InitBoreholes.ZCoord.GetUpperBound(0)
+            Dim loa As Integer = InitBoreholes.Z.GetUpperBound(0)
             Dim AlphaArr(loa) As Double
             Dim VerticalWallFr = Dpile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             Dim CohFA = BinaryResources.GetDouble(9)
@@ -33,7 +33,7 @@ Partial Module PileAnalysisModule4
                 IsSteel = True
             End If
             If OE.UseShaftDisturbanceFactor Then
-                CohFA = Math.Max(OE.ReferenceLoad, BinaryResources.GetDouble(8))
+                CohFA = Math.Max(OE.ShaftDistrurbanceFactor, BinaryResources.GetDouble(8))
                 ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62848))
                 ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60639), Math.Round(CohFA, 2), TextDecoder.Decode("", 58968))
             End If
@@ -48,14 +48,14 @@ Partial Module PileAnalysisModule4
                     ResultsDS.Add_TwoParameterLastParenthesesPower(TextDecoder.Decode("", 60961), TextDecoder.Decode("", 58085), TextDecoder.Decode("", 60839) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62760), "", TextDecoder.Decode("", 63673), "", TextDecoder.Decode("", 57897) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 63120), TextDecoder.Decode("", 62109))
             End Select
             ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62158))
-            Select Case OE.Adhesion.Adhesion_Mode
+            Select Case OE.MyTB.Adhesion_Mode
                 Case 0
                     ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62918))
-                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60334), Math.Round(OE.Adhesion.AdhesionAtLimit1, 2), TextDecoder.Decode("", 57379) & Math.Round(OE.Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
-                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59406), Math.Round(OE.Adhesion.AdhesionAtLimit2, 2), TextDecoder.Decode("", 63708) & Math.Round(OE.Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60334), Math.Round(OE.MyTB.AdhesionAtLimit1, 2), TextDecoder.Decode("", 57379) & Math.Round(OE.MyTB.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59406), Math.Round(OE.MyTB.AdhesionAtLimit2, 2), TextDecoder.Decode("", 63708) & Math.Round(OE.MyTB.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
                     ResultsDS.Add_SimpleText(TextDecoder.Decode("", 58324))
                 Case 1
-                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59941), Math.Round(OE.Adhesion.Cmult, 2), TextDecoder.Decode("", 57863))
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59941), Math.Round(OE.MyTB.Cmult, 2), TextDecoder.Decode("", 57863))
                 Case 2
                     Dim CmultM As Double = BinaryResources.GetDouble(974)
                     If CountryLookup.GeneralInfo().UnitSystem = 3 Then CmultM = BinaryResources.GetDouble(2733)
@@ -107,15 +107,15 @@ Partial Module PileAnalysisModule4
                 ResultsDS.Add_TwoParameterAdd(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 63565), GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 57793) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 62966), TextDecoder.Decode("", 59898), TextDecoder.Decode("", 62109))
             End If
             For i1 = 0 To loa
-                SurfaceY = SurfaceCalculations.Y_SurfaceGeneral(Index, InitBoreholes.XCoord(i1), Project)
-                If InitBoreholes.ZCoord(i1) <= SurfaceY Then
+                SurfaceY = SurfaceCalculations.Y_SurfaceGeneral(Index, InitBoreholes.X(i1), Project)
+                If InitBoreholes.Z(i1) <= SurfaceY Then
                     OneDimStressPtDistancefromStart = PileAnalysisModule4.StressPointDistanceFromStart(i1, InitBoreholes)
                     Exit For
                 End If
             Next
             OneDimStressPtDistancefromStart = Dpile.GetLength - OneDimStressPtDistancefromStart
             For i = 0 To loa
-                AlphaArr(i) = (Math.Abs(InitBoreholes.SVeff(i) * Math.Cos(VerticalWallFr)) + Math.Abs(InitBoreholes.a(i) * Math.Sin(VerticalWallFr))) / BinaryResources.GetDouble(11) + Math.Abs(InitBoreholes.a(i)) / BinaryResources.GetDouble(11)
+                AlphaArr(i) = (Math.Abs(InitBoreholes.SVeff(i) * Math.Cos(VerticalWallFr)) + Math.Abs(InitBoreholes.SHeff(i) * Math.Sin(VerticalWallFr))) / BinaryResources.GetDouble(11) + Math.Abs(InitBoreholes.SHeff(i)) / BinaryResources.GetDouble(11)
                 CovA = BinaryResources.GetDouble(9)
                 CovB = BinaryResources.GetDouble(9)
                 Dim NewI As Integer
@@ -123,49 +123,49 @@ Partial Module PileAnalysisModule4
                 Dim StressIDist, LayerIDist As Double
                 Dim CoreMod As Boolean
                 StressIDist = PileAnalysisModule4.StressPointDistanceFromStart(i, InitBoreholes)
-                For Nl = 1 To Dpile.Sections.Count
-                    If Dpile.Sections.Item(Nl - 1).isWithIn(StressIDist) Then
+                For Nl = 1 To Dpile.Li.Count
+                    If Dpile.Li.Item(Nl - 1).isWithIn(StressIDist) Then
                         NewI = Nl - 1
                         Exit For
                     End If
                 Next
-                LayerIDist = OneDimStressPtDistancefromStart / (InitBoreholes.i(i) * Project.ProjectInfo.Span)
-                If CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
+                LayerIDist = OneDimStressPtDistancefromStart / (InitBoreholes.D_Shaft(i) * Project.ProjectInfo.Span)
+                If CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
                     Layer1 = 3
-                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
                     Layer1 = 0
-                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
                     Layer1 = BinaryResources.GetInt(20)
                 End If
                 Dim ExpOut As Boolean = False
-                If InitBoreholes.c(i) > BinaryResources.GetDouble(8) Or InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15) Then
-                    CovA = Calculations.Tieback.TB_AdhesionTB(OE.Adhesion, InitBoreholes.c(i), Layer1, LayerIDist, InitBoreholes.SoilLayers(i), StressIDist, InitBoreholes.SVeff(i), Dpile.PileInstallMethod, ExpOut)
+                If InitBoreholes.c(i) > BinaryResources.GetDouble(8) Or InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(15) Then
+                    CovA = Calculations.Tieback.TB_AdhesionTB(OE.MyTB, InitBoreholes.c(i), Layer1, LayerIDist, InitBoreholes.SL(i), StressIDist, InitBoreholes.SVeff(i), Dpile.PileInstallMethod, ExpOut)
                     If ExpOut Then
-                        InitBoreholes.c(i) = InitBoreholes.SoilLayers(i).RockQu
-                        InitBoreholes.FrictionResistance(i) = BinaryResources.GetDouble(8)
+                        InitBoreholes.c(i) = InitBoreholes.SL(i).RockQu
+                        InitBoreholes.fr(i) = BinaryResources.GetDouble(8)
                     End If
                 End If
-                If (Dpile.PileInstallMethod = 2 Or Dpile.PileInstallMethod = 1 Or Dpile.PileInstallMethod = BinaryResources.GetInt(16)) AndAlso InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16) Then
+                If (Dpile.PileInstallMethod = 2 Or Dpile.PileInstallMethod = 1 Or Dpile.PileInstallMethod = BinaryResources.GetInt(16)) AndAlso InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(16) Then
                     Select Case OE.DrilledPile_MethodSideRock
                         Case 1, 2
                             CoreMod = True
                         Case 5
-                            If InitBoreholes.SoilLayers(i).RockExactType = 1 AndAlso (InitBoreholes.SoilLayers(i).RockQt > BinaryResources.GetDouble(8) And InitBoreholes.SoilLayers(i).RockQu > BinaryResources.GetDouble(8) And InitBoreholes.SoilLayers(i).REC > BinaryResources.GetDouble(8)) Then
+                            If InitBoreholes.SL(i).RockExactType = 1 AndAlso (InitBoreholes.SL(i).RockQt > BinaryResources.GetDouble(8) And InitBoreholes.SL(i).RockQu > BinaryResources.GetDouble(8) And InitBoreholes.SL(i).REC > BinaryResources.GetDouble(8)) Then
                                 CoreMod = True
                             End If
                     End Select
                 End If
-                If CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
-                    DFRMultiplier = OE.DfrPrimary / BinaryResources.GetDouble(88)
-                    If OE.Adhesion.Adhesion_Mode = BinaryResources.GetInt(15) Or OE.Adhesion.Adhesion_Mode = BinaryResources.GetInt(23) Then
+                If CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
+                    DFRMultiplier = OE.DFRP / BinaryResources.GetDouble(88)
+                    If OE.MyTB.Adhesion_Mode = BinaryResources.GetInt(15) Or OE.MyTB.Adhesion_Mode = BinaryResources.GetInt(23) Then
                         CovA = CovA * OE.DrilledPile_SteelADH
                     End If
                     If CoreMod Then
                         CovB = BinaryResources.GetDouble(8)
                         CovA = BinaryResources.GetDouble(8)
                     End If
-                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
-                    DFRMultiplier = OE.DfrCurrent / BinaryResources.GetDouble(88)
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
+                    DFRMultiplier = OE.DFRC / BinaryResources.GetDouble(88)
                     If CoreMod Then
                         CovB = BinaryResources.GetDouble(8)
                         CovA = BinaryResources.GetDouble(9)
@@ -173,49 +173,49 @@ Partial Module PileAnalysisModule4
                     If OE.UseSoilBonds Then
                         CovB = BinaryResources.GetDouble(8)
                         CovA = BinaryResources.GetDouble(9)
-                        InitBoreholes.c(i) = Math.Max(InitBoreholes.SoilLayers(i).Bond * InitialZets, BinaryResources.GetDouble(8))
+                        InitBoreholes.c(i) = Math.Max(InitBoreholes.SL(i).Bond * InitialZets, BinaryResources.GetDouble(8))
                     End If
-                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
-                    DFRMultiplier = OE.DfrCurrent / BinaryResources.GetDouble(88)
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
+                    DFRMultiplier = OE.DFRC / BinaryResources.GetDouble(88)
                 End If
-                TanDFr = Math.Tan(InitBoreholes.FrictionResistance(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                TanDFrTanWFr = Math.Tan(InitBoreholes.FrictionResistance(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * DFRMultiplier)
+                TanDFr = Math.Tan(InitBoreholes.fr(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                TanDFrTanWFr = Math.Tan(InitBoreholes.fr(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * DFRMultiplier)
                 Select Case OE.Shaft_Friction_Method
                     Case BinaryResources.GetInt(15)
-                        If InitBoreholes.SoilLayers(i).FrictionAngle > BinaryResources.GetDouble(8) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) Then
+                        If InitBoreholes.SL(i).FrictionAngle > BinaryResources.GetDouble(8) And Not (InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(16)) And Not (InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(15)) And Not (InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(16)) Then
                             TanDFr = BinaryResources.GetDouble(9)
                             TanDFrTanWFr = BinaryResources.GetDouble(9)
                         End If
                     Case BinaryResources.GetInt(18)
                         If Project.SPTindex >= 0 Then
-                            If InitBoreholes.SoilLayers(i).FrictionAngle > BinaryResources.GetDouble(8) Then
-                                If InitBoreholes.SoilLayers(i).SoilType = 0 Or InitBoreholes.SoilLayers(i).SoilType = 3 Or InitBoreholes.SoilLayers(i).SoilType = 2 Then
+                            If InitBoreholes.SL(i).FrictionAngle > BinaryResources.GetDouble(8) Then
+                                If InitBoreholes.SL(i).SoilType = 0 Or InitBoreholes.SL(i).SoilType = 3 Or InitBoreholes.SL(i).SoilType = 2 Then
                                     TanDFr = BinaryResources.GetDouble(9)
                                     TanDFrTanWFr = BinaryResources.GetDouble(9)
                                 End If
                             End If
                         End If
                 End Select
-                InitBoreholes.k(i) = AlphaArr(i) * TanDFr + InitBoreholes.c(i) * CovA
-                InitBoreholes.d(i) = CovB * FrFA * AlphaArr(i) * TanDFrTanWFr + InitBoreholes.c(i) * CovA * CohFA * CohMult
-                InitBoreholes.h(i) = InitBoreholes.d(i)
+                InitBoreholes.tf_cylinder(i) = AlphaArr(i) * TanDFr + InitBoreholes.c(i) * CovA
+                InitBoreholes.tf_shaft(i) = CovB * FrFA * AlphaArr(i) * TanDFrTanWFr + InitBoreholes.c(i) * CovA * CohFA * CohMult
+                InitBoreholes.tf_shaftForTorque(i) = InitBoreholes.tf_shaft(i)
             Next
             For iii = 0 To loa
                 If PileAnalysisModule4.StressPointDistanceFromPileStart(Dpile, InitBoreholes, iii) < Dpile.Lfree Then
                     InitBoreholes.q(iii) = BinaryResources.GetDouble(8)
-                    InitBoreholes.d(iii) = BinaryResources.GetDouble(8)
-                    InitBoreholes.h(iii) = BinaryResources.GetDouble(8)
-                    InitBoreholes.k(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.tf_shaft(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.tf_shaftForTorque(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.tf_cylinder(iii) = BinaryResources.GetDouble(8)
                     InitBoreholes.q(iii) = BinaryResources.GetDouble(8)
                 End If
             Next
             Select Case OE.LimitShaftResistanceMode
                 Case 1
                     Dim Qs_max As Double = PileCapacityMethods.PileCapacity.FHWA_1999_qsMaxSands(CountryLookup.GeneralInfo())
-                    For i = 0 To InitBoreholes.d.GetUpperBound(0)
-                        If Not InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16) Then
-                            InitBoreholes.d(i) = Math.Min(InitBoreholes.d(i), Qs_max)
-                            InitBoreholes.k(i) = Math.Min(InitBoreholes.k(i), Qs_max)
+                    For i = 0 To InitBoreholes.tf_shaft.GetUpperBound(0)
+                        If Not InitBoreholes.SL(i).SoilType = BinaryResources.GetInt(16) Then
+                            InitBoreholes.tf_shaft(i) = Math.Min(InitBoreholes.tf_shaft(i), Qs_max)
+                            InitBoreholes.tf_cylinder(i) = Math.Min(InitBoreholes.tf_cylinder(i), Qs_max)
                         End If
                     Next
             End Select

@@ -18,8 +18,8 @@ Partial Friend Module PileAnalysisModule4
         Public Const ModeLinear As Integer = 1
         Public Const ModeNonlinear As Integer = 2
 
-        Public Sub Analyze(ByRef settings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection, ByRef PYelements As Integer, ByRef api_layers As CodeTables.PileModel,
-                    ByRef pileInfo As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef CalculationResults As PileResultCopier.PileAnalysis, ByRef pyMultipliers As BoringHelpers.Boring,
+        Public Sub Analyze(ByRef settings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection, ByRef PYelements As Integer, ByRef api_layers As MOD_Helical.Helical_Pile,
+                    ByRef pileInfo As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef CalculationResults As MOD_HelicalPileResults.HelicalPileResults, ByRef pyMultipliers As BoringHelpers.Boring,
                     ByRef LoadGroup As Loads.LoadGroup, ByRef fmCurrentPile As SummaryTableBuilder.LoadCalculator,
                     ByVal lateralOnly As Boolean, Optional ByVal py_compression As List(Of Double) = Nothing, Optional ByVal py_tension As List(Of Double) = Nothing,
                     Optional ByVal N_envelope As List(Of Double) = Nothing, Optional ByVal V_envelope As List(Of Double) = Nothing, Optional ByVal M_envelope As List(Of Double) = Nothing)
@@ -78,7 +78,7 @@ Partial Friend Module PileAnalysisModule4
 
             CalculationResults.HasFEM = True
 
-            If api_layers.IsHelical AndAlso (pileInfo(0).TorqueFactorProfile >= 0 And pileInfo(0).ApplyPileWeightCorrection) Then
+            If api_layers.IsHelical AndAlso (pileInfo(0).TorqueFactorProfile >= 0 And pileInfo(0).PerformTorqueAnalysis) Then
                 'EXPECTED INSTALLATION TORQUE
                 FileUtilities.DefaultLog.WriteMSG("Calculating Average Expected Installation Torque and integrating FINAL capacity values-------------------------------------------------")
                 CalculateInstallationTorqueDepthAnalysis(soilParams, old_soilProf, api_layers, pileInfo(0), CalculationResults, lateralOnly, settings, fmCurrentPile)
@@ -90,13 +90,13 @@ Partial Friend Module PileAnalysisModule4
                 Dim layer_temp_user_code As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(layer_temp_user_code)
                 soilParams.Return_TempUserCode(j, soilParams.Return_UserCodeIndex(), layer_temp_user_code)
-                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(j), pileInfo(j))
-                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsY(j), pileInfo(j))
+                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralPY(j), pileInfo(j))
+                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralPY_YY(j), pileInfo(j))
 
                 Dim DD_load As SummaryTableBuilder.LoadCalculator
                 Dim waveTrapLoad As SummaryTableBuilder.LoadCalculator
 
-                If CalculationResults.IsActive(j) AndAlso Not pileInfo(j).Multipliers.LateralDisabled Then
+                If CalculationResults.IsActive(j) AndAlso Not pileInfo(j).LateralAssume.LateralDisabled Then
                     Dim firstAltFloodStageRan As Integer = -1
                     If pileInfo(j).DownDragSettings.ANALYSIS_TYPE > 0 Then
 
@@ -126,13 +126,13 @@ Partial Friend Module PileAnalysisModule4
 
                     If LateralAnalysisEnabled Then
                         FileUtilities.DefaultLog.WriteMSG("Run Lateral Analysis Stage------------------------------------------------------------------------------------------------------------------" & j)
-                        Dim enm_MethodType As Integer = pileInfo(j).Multipliers.AnalysisType
+                        Dim enm_MethodType As Integer = pileInfo(j).LateralAssume.AnalysisType
                         FileUtilities.DefaultLog.WriteMSG("For FEM analysis, running stages with setting: PYdefinitionType = ")
                         If soilParams.DeepFNDanalysisMode = 1 Then
                             AdjustPYfactorsForLatAnalysis(py_compression, pileInfo(j), j, api_layers.GetLength)
                         End If
 
-                        If pileInfo(j).Multipliers.AnalysisType = 1 Then
+                        If pileInfo(j).LateralAssume.AnalysisType = 1 Then
                             FileUtilities.DefaultLog.WriteMSG("Code not set up completely yet-- running original pier/pile methodolgies")
                             PerformLateralAnalysisOneStage(j, 1, False, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, settings, FEMpileActive, 0)
 
@@ -141,9 +141,9 @@ Partial Friend Module PileAnalysisModule4
                             PerformLateralAnalysisOneStage(j, 0, True, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, True, waveTrapLoad, settings, FEMpileActive, 0)
                         Else
                             FileUtilities.DefaultLog.WriteMSG("FEM PILE RUN - running as pure pile with optimized P-Y elements")
-                            PerformLateralAnalysisOneStage(j, pileInfo(j).Multipliers.AnalysisType, True, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, True, waveTrapLoad, settings, FEMpileActive, 0)
+                            PerformLateralAnalysisOneStage(j, pileInfo(j).LateralAssume.AnalysisType, True, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, True, waveTrapLoad, settings, FEMpileActive, 0)
                         End If
-                        pileInfo(j).Multipliers.AnalysisType = enm_MethodType
+                        pileInfo(j).LateralAssume.AnalysisType = enm_MethodType
                     End If
                 End If
             Next
@@ -167,7 +167,7 @@ Partial Friend Module PileAnalysisModule4
         End Sub
 
         Public Function AnalyzeDeepEX(ByRef DeepEXsettings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection,
-                 ByRef api_layers As CodeTables.PileModel, ByRef pileInfo As PileAnalysisModule3.PileAnalysisSettings, ByRef CalculationResults As PileResultCopier.PileAnalysis,
+                 ByRef api_layers As MOD_Helical.Helical_Pile, ByRef pileInfo As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CalculationResults As MOD_HelicalPileResults.HelicalPileResults,
                  ByRef pyMultipliers As BoringHelpers.Boring, ByRef LoadGroup As Loads.LoadGroup, ByRef FM As SummaryTableBuilder.LoadCalculator, ByVal LateralOnly As Boolean, ByVal makeHelicalResultsResponsive_UltSettOnly As Boolean,
                     Optional ByVal py_compression As List(Of Double) = Nothing) As Integer
 
@@ -179,7 +179,7 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
         Public Function Analyze_BASE_DeepEX(ByRef deepex_settings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection,
-             ByRef api_layers As CodeTables.PileModel, ByRef pileInfo As PileAnalysisModule3.PileAnalysisSettings, ByRef CalculationResults As PileResultCopier.PileAnalysis,
+             ByRef api_layers As MOD_Helical.Helical_Pile, ByRef pileInfo As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CalculationResults As MOD_HelicalPileResults.HelicalPileResults,
              ByRef pyMultipliers As BoringHelpers.Boring, ByRef LoadGroup As Loads.LoadGroup, ByRef FM As SummaryTableBuilder.LoadCalculator, ByVal LateralOnly As Boolean, ByVal resultsResponsive_UltSettOnly As Boolean,
                     Optional ByVal py_compression As List(Of Double) = Nothing) As Integer
 
@@ -204,8 +204,8 @@ Partial Friend Module PileAnalysisModule4
             Dim N_envelope As Double()
             Dim M_envelope As Double()
 
-            Dim pileInfoList As List(Of PileAnalysisModule3.PileAnalysisSettings)
-            pileInfoList = New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim pileInfoList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+            pileInfoList = New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             pileInfoList.Add(pileInfo)
 
             If resultsResponsive_UltSettOnly Or IsGrouted Or AllowableLoads Then CalculateNHsectionMNenvelopes(soilParams, N_envelope, M_envelope, deepex_settings, True)
@@ -235,7 +235,7 @@ Partial Friend Module PileAnalysisModule4
 
             CalculationResults.HasFEM = True
 
-            If api_layers.IsHelical AndAlso (pileInfo.TorqueFactorProfile >= 0 And pileInfo.ApplyPileWeightCorrection) Then
+            If api_layers.IsHelical AndAlso (pileInfo.TorqueFactorProfile >= 0 And pileInfo.PerformTorqueAnalysis) Then
                 'EXPECTED INSTALLATION TORQUE
                 CalculateInstallationTorqueDepthAnalysis(soilParams, old_soilProf, api_layers, pileInfo, CalculationResults, LateralOnly, deepex_settings, FM)
             End If
@@ -244,7 +244,7 @@ Partial Friend Module PileAnalysisModule4
                 'PATCH
                 'result as pileFEM results, not entirely accurate and used for FEMPile run for groups. I realize that this approach is a bit wrong, the plan later should be to set these results directly inside pileFEMResults during the lateral analysis...
                 For i = 0 To CalculationResults.IsActive.GetUpperBound(0)
-                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(i), pileInfo)
+                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralPY(i), pileInfo)
 
                     If CalculationResults.IsActive(i) = True Then
                         FemtoPileresults(i, CalculationResults.StressPoints(i))
@@ -255,7 +255,7 @@ Partial Friend Module PileAnalysisModule4
             Else
 
                 For i = 0 To CalculationResults.IsActive.GetUpperBound(0)
-                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(i), pileInfo)
+                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralPY(i), pileInfo)
 
                     If CalculationResults.IsActive(i) = True Then
                         Dim layer_temp_user_code As New SoilCodeDefaults.SoilCodeSet
@@ -295,15 +295,15 @@ Partial Friend Module PileAnalysisModule4
                                 waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.StressPoints(i), api_layers, soilParams, i)
                             End If
 
-                            Dim tempMethod As Integer = pileInfo.Multipliers.AnalysisType
+                            Dim tempMethod As Integer = pileInfo.LateralAssume.AnalysisType
                             AdjustPYfactorsForLatAnalysis(py_compression, pileInfo, i, api_layers.GetLength())
-                            Select Case pileInfo.Multipliers.AnalysisType
+                            Select Case pileInfo.LateralAssume.AnalysisType
                                 Case 1, 15
-                                    PerformLateralAnalysisOneStage(i, pileInfo.Multipliers.AnalysisType, False, soilParams, api_layers, pileInfo, CalculationResults, LoadGroup, FM, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, deepex_settings, True, 0)
+                                    PerformLateralAnalysisOneStage(i, pileInfo.LateralAssume.AnalysisType, False, soilParams, api_layers, pileInfo, CalculationResults, LoadGroup, FM, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, deepex_settings, True, 0)
                             End Select
 
                             FEM_analysisResult = PerformLateralAnalysisOneStage(i, 0, True, soilParams, api_layers, pileInfoList(pileInfoListREF), CalculationResults, LoadGroup, FM, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, deepex_settings, True, 0)
-                            pileInfo.Multipliers.AnalysisType = tempMethod
+                            pileInfo.LateralAssume.AnalysisType = tempMethod
 
                             If FEM_analysisResult = 175 Then
                                 Exit For

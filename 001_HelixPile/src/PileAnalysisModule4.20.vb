@@ -2,7 +2,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetStressPointDesignShear(ByRef pileIndex As Integer, ByRef stressPoint As PileResultCopier.StressPoint, ByRef applyGroutBond As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pileSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef sReport As String, ByRef PLib_Pile As CodeTables.HelicalAnchor, ByRef Report_1 As FormulaFormatting.FractionBuilder, ByRef ShaftInfo As CodeTables.PileModel)
+        Public Sub SetStressPointDesignShear(ByRef pileIndex As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef applyGroutBond As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef sReport As String, ByRef PLib_Pile As CodeTables.HelicalAnchor, ByRef Report_1 As FormulaFormatting.FractionBuilder, ByRef ShaftInfo As MOD_Helical.Helical_Pile)
             Dim PilePerim As Double
             Dim StartDistance As Double
             Dim DepthRatio As Double
@@ -28,7 +28,7 @@ Partial Friend Module PileAnalysisModule4
             ShaftFriction = pileSettings.Return_Friction_Factor()
             ShaftFriction = Math.Min(ShaftFriction, BinaryResources.GetDouble(9))
             If ShaftFriction <> BinaryResources.GetDouble(9) Then sReport = sReport & TextDecoder.Decode("", 58986) & Math.Round(ShaftFriction, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 63605)
-            UpperIndex = stressPoint.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            UpperIndex = stressPoint.Z.GetUpperBound(BinaryResources.GetInt(1))
             Dim StressPointShearDisturbanceCoefficient As Double
             Dim NormalStress(UpperIndex) As Double
             AngleRad = ShaftInfo.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -55,13 +55,13 @@ Partial Friend Module PileAnalysisModule4
                 muShaftMultiply = CBool(BinaryResources.GetInt(0))
             End If
             If pileSettings.UseShaftDisturbanceFactor Then
-                ShaftDisturbanceFactor = Math.Max(pileSettings.ReferenceLoad, BinaryResources.GetDouble(8))
+                ShaftDisturbanceFactor = Math.Max(pileSettings.ShaftDistrurbanceFactor, BinaryResources.GetDouble(8))
 
                 Report_1.Add_SimpleText(TextDecoder.Decode("", 61127))
                 Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61798), Math.Round(ShaftDisturbanceFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62275))
             End If
-            If UseExternalPipe Then Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextTen, TextDecoder.Decode("", 62493), Math.Round(pileSettings.DfrCurrent, BinaryResources.GetInt(3)), TextDecoder.Decode("", 59510))
-            Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextTen, TextDecoder.Decode("", 63306), Math.Round(pileSettings.DfrPrimary, BinaryResources.GetInt(3)), TextDecoder.Decode("", 59141))
+            If UseExternalPipe Then Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextTen, TextDecoder.Decode("", 62493), Math.Round(pileSettings.DFRC, BinaryResources.GetInt(3)), TextDecoder.Decode("", 59510))
+            Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextTen, TextDecoder.Decode("", 63306), Math.Round(pileSettings.DFRP, BinaryResources.GetInt(3)), TextDecoder.Decode("", 59141))
             If pileSettings.UseSoilBonds And UseExternalPipe Then
 
                 Report_1.Add_SimpleText(TextDecoder.Decode("", 61942))
@@ -82,16 +82,16 @@ Partial Friend Module PileAnalysisModule4
             End Select
             Report_1.Add_SimpleText(TextDecoder.Decode("", 63055))
 
-            Select Case pileSettings.Adhesion.Adhesion_Mode
+            Select Case pileSettings.MyTB.Adhesion_Mode
 
                 Case 0
                     Report_1.Add_SimpleText(TextDecoder.Decode("", 57464))
-                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62747), Math.Round(pileSettings.Adhesion.AdhesionAtLimit1, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62341) & Math.Round(pileSettings.Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
-                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60953), Math.Round(pileSettings.Adhesion.AdhesionAtLimit2, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61086) & Math.Round(pileSettings.Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62747), Math.Round(pileSettings.MyTB.AdhesionAtLimit1, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62341) & Math.Round(pileSettings.MyTB.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60953), Math.Round(pileSettings.MyTB.AdhesionAtLimit2, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61086) & Math.Round(pileSettings.MyTB.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
                     Report_1.Add_SimpleText(TextDecoder.Decode("", 60662))
 
                 Case 1
-                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60327), Math.Round(pileSettings.Adhesion.Cmult, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62662))
+                    Report_1.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60327), Math.Round(pileSettings.MyTB.Cmult, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62662))
 
                 Case 2
                     Dim KsatmMPa As Double = BinaryResources.GetDouble(974)
@@ -150,38 +150,38 @@ Partial Friend Module PileAnalysisModule4
             Report_1.Add_TwoParameterAdd(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 58093), GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60932) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 63077), TextDecoder.Decode("", 62983), TextDecoder.Decode("", 62571))
 
             For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
-                StressPointDistanceFromTop = SurfaceCalculations.Y_SurfaceGeneral(pileIndex, stressPoint.XCoord(LayerIndex), designSection)
-                If stressPoint.ZCoord(LayerIndex) <= StressPointDistanceFromTop Then
+                StressPointDistanceFromTop = SurfaceCalculations.Y_SurfaceGeneral(pileIndex, stressPoint.X(LayerIndex), designSection)
+                If stressPoint.Z(LayerIndex) <= StressPointDistanceFromTop Then
                     StartDistance = StressPointDistanceFromStart(LayerIndex, stressPoint)
                     Exit For
                 End If
             Next LayerIndex
             For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
-                NormalStress(LayerIndex) = (Math.Abs(stressPoint.SVeff(LayerIndex) * Math.Cos(AngleRad)) + Math.Abs(stressPoint.a(LayerIndex) * Math.Sin(AngleRad))) / BinaryResources.GetDouble(11) + Math.Abs(stressPoint.a(LayerIndex)) / BinaryResources.GetDouble(11)
+                NormalStress(LayerIndex) = (Math.Abs(stressPoint.SVeff(LayerIndex) * Math.Cos(AngleRad)) + Math.Abs(stressPoint.SHeff(LayerIndex) * Math.Sin(AngleRad))) / BinaryResources.GetDouble(11) + Math.Abs(stressPoint.SHeff(LayerIndex)) / BinaryResources.GetDouble(11)
                 StressPointShearDisturbanceCoefficient = BinaryResources.GetDouble(9)
-                DepthRatio = StartDistance / stressPoint.i(LayerIndex)
-                If stressPoint.c(LayerIndex) > BinaryResources.GetDouble(8) Then StressPointShearDisturbanceCoefficient = Calculations.Tieback.TB_AdhesionTB(pileSettings.Adhesion, stressPoint.c(LayerIndex), stressPoint.SVeff(LayerIndex), DepthRatio, ShaftInfo.PileInstallMethod)
-                stressPoint.k(LayerIndex) = NormalStress(LayerIndex) * Math.Tan(stressPoint.FrictionResistance(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient
+                DepthRatio = StartDistance / stressPoint.D_Shaft(LayerIndex)
+                If stressPoint.c(LayerIndex) > BinaryResources.GetDouble(8) Then StressPointShearDisturbanceCoefficient = Calculations.Tieback.TB_AdhesionTB(pileSettings.MyTB, stressPoint.c(LayerIndex), stressPoint.SVeff(LayerIndex), DepthRatio, ShaftInfo.PileInstallMethod)
+                stressPoint.tf_cylinder(LayerIndex) = NormalStress(LayerIndex) * Math.Tan(stressPoint.fr(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient
                 If ShaftInfo.ShaftIsGrouted = False Then 'if pile shaft is not grouted use pipe DFRcoefficient
-                    FrictionMultiply = pileSettings.DfrPrimary / BinaryResources.GetDouble(88)
+                    FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                 Else
                     If ShaftInfo.ShaftGroutDiameter > PLib_Pile.PipeDiameter Then
-                        FrictionMultiply = pileSettings.DfrCurrent / BinaryResources.GetDouble(88)
+                        FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
                     Else
-                        FrictionMultiply = pileSettings.DfrPrimary / BinaryResources.GetDouble(88)
+                        FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                     End If
                     If ShaftInfo.ShaftGroutLimitLength Then
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
-                        If DistanceFromPileStart > ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then FrictionMultiply = pileSettings.DfrPrimary / BinaryResources.GetDouble(88)
+                        If DistanceFromPileStart > ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                     End If
                     If PLib_Pile.HasExternalPipe Then
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If (DistanceFromPileStart > ShaftInfo.Lexternal) = False Then
                             If DistanceFromPileStart < ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then
                                 If ShaftInfo.ShaftGroutDiameter < PLib_Pile.ExternalPipe.OuterDiameter Then
-                                    FrictionMultiply = pileSettings.DfrPrimary / BinaryResources.GetDouble(88)
+                                    FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                                 Else
-                                    FrictionMultiply = pileSettings.DfrCurrent / BinaryResources.GetDouble(88)
+                                    FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
                                 End If
                             End If
                         End If
@@ -189,12 +189,12 @@ Partial Friend Module PileAnalysisModule4
                     If PLib_Pile.HasExternalRC Then
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If (DistanceFromPileStart > ShaftInfo.Lexternal) = False Then
-                            If DistanceFromPileStart < ShaftInfo.Lexternal Then FrictionMultiply = pileSettings.DfrCurrent / BinaryResources.GetDouble(88)
+                            If DistanceFromPileStart < ShaftInfo.Lexternal Then FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
                         End If
                     End If
                 End If
-                stressPoint.d(LayerIndex) = Shaft_FrictionMultipy * NormalStress(LayerIndex) * Math.Tan(stressPoint.FrictionResistance(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * FrictionMultiply) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient * ShaftDisturbanceFactor * Shaft_Cohesion_Multiply
-                stressPoint.h(LayerIndex) = stressPoint.d(LayerIndex)
+                stressPoint.tf_shaft(LayerIndex) = Shaft_FrictionMultipy * NormalStress(LayerIndex) * Math.Tan(stressPoint.fr(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * FrictionMultiply) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient * ShaftDisturbanceFactor * Shaft_Cohesion_Multiply
+                stressPoint.tf_shaftForTorque(LayerIndex) = stressPoint.tf_shaft(LayerIndex)
             Next LayerIndex
             'accounts for grouted piles
             Dim HeightOfGrout As Double
@@ -206,13 +206,13 @@ Partial Friend Module PileAnalysisModule4
                         Else
                             If applyGroutBond Then
                                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
-                                    stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
+                                    stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                 Next LayerIndex
                             End If
-                            If pileSettings.Adhesion.IsPressured Then
+                            If pileSettings.MyTB.IsPressured Then
                                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
-                                    stressPoint.q(LayerIndex) = pileSettings.Adhesion.Pressure
-                                    stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
+                                    stressPoint.q(LayerIndex) = pileSettings.MyTB.Pressure
+                                    stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                 Next LayerIndex
                             End If
                         End If
@@ -223,15 +223,15 @@ Partial Friend Module PileAnalysisModule4
                             If applyGroutBond Then
                                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                                     DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
-                                    If DistanceFromPileStart <= ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
+                                    If DistanceFromPileStart <= ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                 Next LayerIndex
                             End If
-                            If pileSettings.Adhesion.IsPressured Then
+                            If pileSettings.MyTB.IsPressured Then
                                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                                     DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                                     If DistanceFromPileStart <= ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then
-                                        stressPoint.q(LayerIndex) = pileSettings.Adhesion.Pressure
-                                        stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
+                                        stressPoint.q(LayerIndex) = pileSettings.MyTB.Pressure
+                                        stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                     End If
                                 Next LayerIndex
                             End If
@@ -248,29 +248,29 @@ Partial Friend Module PileAnalysisModule4
                                 If DistanceFromPileStart <= HeightOfGrout Then
                                     If DistanceFromPileStart > ShaftInfo.Lexternal Then
                                         'means isnide the grouted pile
-                                        stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
+                                        stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
                                         If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.OuterDiameter Then
-                                            stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
+                                            stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                         End If
                                     End If
                                 End If
                             Next LayerIndex
                         End If
-                        If pileSettings.Adhesion.IsPressured Then
+                        If pileSettings.MyTB.IsPressured Then
                             For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                                 DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                                 If DistanceFromPileStart <= HeightOfGrout Then
                                     If DistanceFromPileStart > ShaftInfo.Lexternal Then
                                         'means isnide the grouted pile
-                                        stressPoint.q(LayerIndex) = pileSettings.Adhesion.Pressure
-                                        stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
+                                        stressPoint.q(LayerIndex) = pileSettings.MyTB.Pressure
+                                        stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
                                         If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.OuterDiameter Then
-                                            stressPoint.q(LayerIndex) = pileSettings.Adhesion.Pressure
-                                            stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
+                                            stressPoint.q(LayerIndex) = pileSettings.MyTB.Pressure
+                                            stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                         End If
                                     End If
                                 End If
@@ -285,7 +285,7 @@ Partial Friend Module PileAnalysisModule4
                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                     DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                     If DistanceFromPileStart < ShaftInfo.Lexternal Then
-                        stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
+                        stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                     Else
 
                         Exit For 'since no more here for stress point
@@ -295,9 +295,9 @@ Partial Friend Module PileAnalysisModule4
             For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                 If StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex) < ShaftInfo.Lfree Then
                     stressPoint.q(LayerIndex) = BinaryResources.GetDouble(8)
-                    stressPoint.d(LayerIndex) = BinaryResources.GetDouble(8)
-                    stressPoint.h(LayerIndex) = BinaryResources.GetDouble(8)
-                    stressPoint.k(LayerIndex) = BinaryResources.GetDouble(8)
+                    stressPoint.tf_shaft(LayerIndex) = BinaryResources.GetDouble(8)
+                    stressPoint.tf_shaftForTorque(LayerIndex) = BinaryResources.GetDouble(8)
+                    stressPoint.tf_cylinder(LayerIndex) = BinaryResources.GetDouble(8)
                     stressPoint.q(LayerIndex) = BinaryResources.GetDouble(8)
                 End If
             Next LayerIndex
@@ -305,10 +305,10 @@ Partial Friend Module PileAnalysisModule4
             Select Case pileSettings.LimitShaftResistanceMode
                 Case BinaryResources.GetInt(0) 'uses FHWA to find limit qsShaft max
                     Dim qsmaxFHWA As Double = PileCapacityMethods.PileCapacity.FHWA_1999_qsMaxSands(CountryLookup.GeneralInfo())
-                    For LayerIndex = BinaryResources.GetInt(1) To stressPoint.d.GetUpperBound(BinaryResources.GetInt(1))
-                        If stressPoint.SoilLayers(LayerIndex).SoilType <> BinaryResources.GetInt(16) Then
-                            stressPoint.d(LayerIndex) = Math.Min(stressPoint.d(LayerIndex), qsmaxFHWA)
-                            stressPoint.k(LayerIndex) = Math.Min(stressPoint.k(LayerIndex), qsmaxFHWA)
+                    For LayerIndex = BinaryResources.GetInt(1) To stressPoint.tf_shaft.GetUpperBound(BinaryResources.GetInt(1))
+                        If stressPoint.SL(LayerIndex).SoilType <> BinaryResources.GetInt(16) Then
+                            stressPoint.tf_shaft(LayerIndex) = Math.Min(stressPoint.tf_shaft(LayerIndex), qsmaxFHWA)
+                            stressPoint.tf_cylinder(LayerIndex) = Math.Min(stressPoint.tf_cylinder(LayerIndex), qsmaxFHWA)
                         End If
                     Next LayerIndex
             End Select

@@ -16,7 +16,7 @@ Partial Module PileAnalysisModule4
         ''' <param name="stressIndex"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetPerimeterForDfinsNH(ByRef PileDiameter As Double, ByRef Lseries As List(Of Double), ByRef FinConfigs As List(Of PileFinModule.PileFinConfiguration), ByRef Zalluv As ProjectInfoHelper.ProjectInfo2, ByRef Pile As PileResultCopier.StressPoint, ByRef stressIndex As Integer)
+        Public Function GetPerimeterForDfinsNH(ByRef PileDiameter As Double, ByRef Lseries As List(Of Double), ByRef FinConfigs As List(Of PileFinModule.PileFinConfiguration), ByRef Zalluv As ProjectInfoHelper.ProjectInfo2, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef stressIndex As Integer)
             Dim i As Integer
             Dim select_L As Double = PileAnalysisModule4.StressPointDistanceFromStart(stressIndex, Pile)
             i = PileFinModule.PileFinConfiguration.ReturnFinConfigIndexAtLength(Lseries, FinConfigs, select_L, Zalluv)
@@ -29,7 +29,7 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel) As Double
+        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
 
 
             '-----------------------------------------------------------
@@ -74,8 +74,8 @@ Partial Module PileAnalysisModule4
                 End If
 
                 'do for stress points after fix length
-                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
+                For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
                     Stotal += surfAreaPerLength
                 Next
                 Ai = Stotal * Af_bot
@@ -86,9 +86,9 @@ Partial Module PileAnalysisModule4
                 If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
                 Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
                 'do for stress points after fix length
-                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
-                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                     Qbot = PtopCurrent
                     Stotal += surfAreaPerLength
                 Next
@@ -112,7 +112,7 @@ Partial Module PileAnalysisModule4
         ''' <param name="FinningCalculationsOn"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
+        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
             Dim Stotal As Double = 0
 
             '-----------------------------------------------------------
@@ -153,9 +153,9 @@ Partial Module PileAnalysisModule4
                 End If
 
                 'do for stress points after fix length
-                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
-                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
                     Stotal += surfAreaPerLength
                 Next
                 Ai = Stotal * Af_bot
@@ -166,20 +166,20 @@ Partial Module PileAnalysisModule4
                 If finconfig Is Nothing Then
                     Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, Nothing)
                     'do for stress points after fix length
-                    For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
                         PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, Nothing)
-                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
                     Next
                 Else
                     Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
                     'do for stress points after fix length
-                    For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
                         PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
-                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
                     Next
@@ -205,7 +205,7 @@ Partial Module PileAnalysisModule4
         ''' <returns></returns>
         ''' <remarks>
         ''' </remarks>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As PileResultCopier.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
@@ -299,7 +299,7 @@ Partial Module PileAnalysisModule4
             Return dif
 
         End Function
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As PileResultCopier.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
@@ -389,24 +389,24 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPointsNH(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel)
-            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+        Public Sub Set_Dshaft_AtStressPointsNH(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile)
+            Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
                 Dim sozi As Single
                 Dim j As Integer, k As Integer
-                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
-                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                For j = BinaryResources.GetInt(0) To uSHAFT.Li.Count
+                    If uSHAFT.Li(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
                         k = j - BinaryResources.GetInt(0)
                         Exit For
                     End If
                 Next
-                Pz.i(i) = CountryLookup.NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).Dp
-                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
+                Pz.D_Shaft(i) = CountryLookup.NonHelicalSections(uSHAFT.Li(k).NonHelicalIndex).Dp
+                sozi = CType((soz - uSHAFT.Li(k).LowerBound) / uSHAFT.Li(k).Increment, Single)
 
-                If uSHAFT.Sections(k).IsTampered Then
-                    Pz.i(i) = CountryLookup.NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                If uSHAFT.Li(k).IsTampered Then
+                    Pz.D_Shaft(i) = CountryLookup.NonHelicalSections(uSHAFT.Li(k).NonHelicalIndex).getDside(sozi, uSHAFT.Li(k).PreviousSection, True)
                 End If
 
 
@@ -418,8 +418,8 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_XYwidthsStressPointsNH(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
-            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+        Public Sub Set_XYwidthsStressPointsNH(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+            Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim DopennCalc As New List(Of Double)
             Dim HopenCalc As New List(Of Double)
@@ -468,28 +468,28 @@ Partial Module PileAnalysisModule4
                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
                 Dim sozi As Single
                 Dim j As Integer, k As Integer
-                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
-                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                For j = BinaryResources.GetInt(0) To uSHAFT.Li.Count
+                    If uSHAFT.Li(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
                         k = j - BinaryResources.GetInt(0)
                         Exit For
                     End If
                 Next
 
-                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
+                sozi = CType((soz - uSHAFT.Li(k).LowerBound) / uSHAFT.Li(k).Increment, Single)
 
-                If uSHAFT.Sections(k).IsTampered Then
-                    Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
-                    Dim H2 As Double = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                If uSHAFT.Li(k).IsTampered Then
+                    Dim DW2 As Double = DopennCalc(uSHAFT.Li(k).NonHelicalIndex)
+                    Dim H2 As Double = HopenCalc(uSHAFT.Li(k).NonHelicalIndex)
 
-                    Dim DW1 As Double = DopennCalc(uSHAFT.Sections(k).PreviousSection)
-                    Dim H1 As Double = HopenCalc(uSHAFT.Sections(k).PreviousSection)
+                    Dim DW1 As Double = DopennCalc(uSHAFT.Li(k).PreviousSection)
+                    Dim H1 As Double = HopenCalc(uSHAFT.Li(k).PreviousSection)
 
-                    Pz.m(i) = DW1 + (DW2 - DW1) * sozi
-                    Pz.n(i) = H1 + (H2 - H1) * sozi
+                    Pz.xWidth(i) = DW1 + (DW2 - DW1) * sozi
+                    Pz.yWidth(i) = H1 + (H2 - H1) * sozi
 
                 Else
-                    Pz.m(i) = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
-                    Pz.n(i) = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Pz.xWidth(i) = DopennCalc(uSHAFT.Li(k).NonHelicalIndex)
+                    Pz.yWidth(i) = HopenCalc(uSHAFT.Li(k).NonHelicalIndex)
 
                 End If
 
@@ -510,22 +510,22 @@ Partial Module PileAnalysisModule4
 
                             For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
-                                Pz.j(i) = BinaryResources.GetInt(8)
+                                Pz.D_FINS(i) = BinaryResources.GetInt(8)
                                 If soz >= pinStart And Not soz >= pinEN Then
                                     Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(FinConfig, soz, fin, CountryLookup.Project3D.GeneralInfo, BinaryResources.GetInt(8), ShaftLength)
                                     Deffinitner *= CountryLookup.Project3D.GeneralInfo.Span
-                                    Dim MX_y = Pz.n(i)
-                                    Dim MY_W = Pz.m(i)
+                                    Dim MX_y = Pz.yWidth(i)
+                                    Dim MY_W = Pz.xWidth(i)
                                     Dim Feffective As Double = (BinaryResources.GetDouble(11)) * Deffinitner + MX_y
                                     Dim FeffectiveY As Double = (BinaryResources.GetDouble(11)) * Deffinitner + MY_W
 
-                                    Pz.j(i) = Feffective
+                                    Pz.D_FINS(i) = Feffective
 
                                     If FinConfig.NPLATES = BinaryResources.GetInt(3) Then
                                         Dim fy_x As Double = Math.Abs(Feffective * Math.Cos(ToRadians(fin.THETA_DEG)))
                                         Dim fx_y As Double = Math.Abs(FeffectiveY * Math.Sin(ToRadians(fin.THETA_DEG)))
-                                        Pz.m(i) = Math.Max(Pz.m(i), fy_x)
-                                        Pz.n(i) = Math.Max(Pz.n(i), fx_y)
+                                        Pz.xWidth(i) = Math.Max(Pz.xWidth(i), fy_x)
+                                        Pz.yWidth(i) = Math.Max(Pz.yWidth(i), fx_y)
                                     Else
                                         Dim Ostart As Double = ToRadians(fin.THETA_DEG)
                                         Dim angleStep As Double = BinaryResources.GetDouble(397) / FinConfig.NPLATES
@@ -552,8 +552,8 @@ Partial Module PileAnalysisModule4
                                             Fx_yMax = Math.Max(Fx_y, Fx_yMax)
                                             Ostart += angleStep
                                         Next
-                                        Pz.m(i) = Math.Max(Pz.m(i), Math.Abs(Fy_xMax - Fy_xMin))
-                                        Pz.n(i) = Math.Max(Pz.n(i), Math.Abs(Fx_yMax - Fx_yMin))
+                                        Pz.xWidth(i) = Math.Max(Pz.xWidth(i), Math.Abs(Fy_xMax - Fy_xMin))
+                                        Pz.yWidth(i) = Math.Max(Pz.yWidth(i), Math.Abs(Fx_yMax - Fx_yMin))
 
                                     End If
 
@@ -577,24 +577,24 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPointsStoneColumns(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel)
-            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+        Public Sub Set_Dshaft_AtStressPointsStoneColumns(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile)
+            Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
                 Dim sozi As Single
                 Dim j As Integer, k As Integer
-                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
-                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                For j = BinaryResources.GetInt(0) To uSHAFT.Li.Count
+                    If uSHAFT.Li(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
                         k = j - BinaryResources.GetInt(0)
                         Exit For
                     End If
                 Next
-                Pz.i(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).Diameter
-                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
+                Pz.D_Shaft(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Li(k).NonHelicalIndex).Diameter
+                sozi = CType((soz - uSHAFT.Li(k).LowerBound) / uSHAFT.Li(k).Increment, Single)
 
-                If uSHAFT.Sections(k).IsTampered Then
-                    Pz.i(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                If uSHAFT.Li(k).IsTampered Then
+                    Pz.D_Shaft(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Li(k).NonHelicalIndex).getDside(sozi, uSHAFT.Li(k).PreviousSection, True)
                 End If
 
 
@@ -607,8 +607,8 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
-            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+            Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim DopennCalc As New List(Of Double)
             Dim HopenCalc As New List(Of Double)
@@ -626,28 +626,28 @@ Partial Module PileAnalysisModule4
                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
                 Dim sozi As Single
                 Dim j As Integer, k As Integer
-                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
-                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                For j = BinaryResources.GetInt(0) To uSHAFT.Li.Count
+                    If uSHAFT.Li(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
                         k = j - BinaryResources.GetInt(0)
                         Exit For
                     End If
                 Next
 
-                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
+                sozi = CType((soz - uSHAFT.Li(k).LowerBound) / uSHAFT.Li(k).Increment, Single)
 
-                If uSHAFT.Sections(k).IsTampered Then
-                    Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
-                    Dim H2 As Double = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                If uSHAFT.Li(k).IsTampered Then
+                    Dim DW2 As Double = DopennCalc(uSHAFT.Li(k).NonHelicalIndex)
+                    Dim H2 As Double = HopenCalc(uSHAFT.Li(k).NonHelicalIndex)
 
-                    Dim DW1 As Double = DopennCalc(uSHAFT.Sections(k).PreviousSection)
-                    Dim H1 As Double = HopenCalc(uSHAFT.Sections(k).PreviousSection)
+                    Dim DW1 As Double = DopennCalc(uSHAFT.Li(k).PreviousSection)
+                    Dim H1 As Double = HopenCalc(uSHAFT.Li(k).PreviousSection)
 
-                    Pz.m(i) = DW1 + (DW2 - DW1) * sozi
-                    Pz.n(i) = H1 + (H2 - H1) * sozi
+                    Pz.xWidth(i) = DW1 + (DW2 - DW1) * sozi
+                    Pz.yWidth(i) = H1 + (H2 - H1) * sozi
 
                 Else
-                    Pz.m(i) = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
-                    Pz.n(i) = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Pz.xWidth(i) = DopennCalc(uSHAFT.Li(k).NonHelicalIndex)
+                    Pz.yWidth(i) = HopenCalc(uSHAFT.Li(k).NonHelicalIndex)
 
                 End If
 
@@ -664,8 +664,8 @@ Partial Module PileAnalysisModule4
         ''' <param name="uSHAFT"></param>
         ''' <param name="uPROJECT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As PileResultCopier.StressPoint, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, ExtRC As Boolean, FinningCalculationsOn As Boolean)
-            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
+            Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
             If lunit.HasFins And FinningCalculationsOn Then
@@ -675,10 +675,10 @@ Partial Module PileAnalysisModule4
 
             If Finconfig Is Nothing Then
                 For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
-                    Pz.i(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
-                    Pz.j(i) = BinaryResources.GetDouble(8)
-                    Pz.m(i) = Pz.i(i)
-                    Pz.n(i) = Pz.i(i)
+                    Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                    Pz.D_FINS(i) = BinaryResources.GetDouble(8)
+                    Pz.xWidth(i) = Pz.D_Shaft(i)
+                    Pz.yWidth(i) = Pz.D_Shaft(i)
                 Next
             Else
                 Dim ShaftLength = uSHAFT.GetLength
@@ -689,25 +689,25 @@ Partial Module PileAnalysisModule4
 
                     For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                         Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
-                        Pz.i(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
-                        Pz.j(i) = BinaryResources.GetDouble(8)
+                        Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                        Pz.D_FINS(i) = BinaryResources.GetDouble(8)
                         If soz < pinStart Or Not soz < pinEN Then
-                            Pz.m(i) = Pz.i(i)
-                            Pz.n(i) = Pz.i(i)
+                            Pz.xWidth(i) = Pz.D_Shaft(i)
+                            Pz.yWidth(i) = Pz.D_Shaft(i)
                         Else
                             'Do into the parts
 
-                            Pz.m(i) = Pz.i(i)
-                            Pz.n(i) = Pz.i(i)
-                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, lunit, uPROJECT.ProjectInfo, Pz.i(i), ShaftLength)
+                            Pz.xWidth(i) = Pz.D_Shaft(i)
+                            Pz.yWidth(i) = Pz.D_Shaft(i)
+                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, lunit, uPROJECT.ProjectInfo, Pz.D_Shaft(i), ShaftLength)
                             Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Finconfig)
-                            Pz.j(i) = I_V * uPROJECT.ProjectInfo.Scale
+                            Pz.D_FINS(i) = I_V * uPROJECT.ProjectInfo.Scale
                             If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
-                                Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.i(i)
+                                Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.D_Shaft(i)
                                 Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(lunit.CoatingModel.THETA_DEG)))
                                 Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(lunit.CoatingModel.THETA_DEG)))
-                                Pz.m(i) = Math.Max(Pz.m(i), fy_x)
-                                Pz.n(i) = Math.Max(Pz.n(i), fx_y)
+                                Pz.xWidth(i) = Math.Max(Pz.xWidth(i), fy_x)
+                                Pz.yWidth(i) = Math.Max(Pz.yWidth(i), fx_y)
                             Else
                                 Dim Ostart As Double = ToRadians(lunit.CoatingModel.THETA_DEG)
                                 Dim angleStep As Double = BinaryResources.GetDouble(397) / Finconfig.NPLATES
@@ -726,8 +726,8 @@ Partial Module PileAnalysisModule4
                                     M_YMax = Math.Max(M_Y, M_YMax)
                                     Ostart += angleStep
                                 Next
-                                Pz.m(i) = Math.Max(Pz.m(i), Math.Abs(M_XMax - M_XMin))
-                                Pz.n(i) = Math.Max(Pz.n(i), Math.Abs(M_YMax - M_YMin))
+                                Pz.xWidth(i) = Math.Max(Pz.xWidth(i), Math.Abs(M_XMax - M_XMin))
+                                Pz.yWidth(i) = Math.Max(Pz.yWidth(i), Math.Abs(M_YMax - M_YMin))
 
                             End If
                         End If

@@ -24,8 +24,8 @@ Partial Module PileAnalysisModule4
         ''' I am forced to use it because calculation time over float is too long</remarks>
         Public Function Return_CylinderGEO(ByRef ModelPileInfo As CodeTables.HelicalAnchor,
                                                ByRef ProjectGeneralInfo As SummaryTableBuilder.DesignSection,
-                                               ByRef PileResults As PileResultCopier.StressPoint,
-                                               ByRef pileModel As CodeTables.PileModel) As Double
+                                               ByRef PileResults As MOD_HelicalPileResults.StressPoint,
+                                               ByRef pileModel As MOD_Helical.Helical_Pile) As Double
 
             Dim k As Integer
             Dim n As Integer
@@ -44,15 +44,15 @@ Partial Module PileAnalysisModule4
 
             Return_CylinderGEO = 0
 
-            n = pileModel.HelixPlates.GetUpperBound(0)
+            n = pileModel.MyPlates.GetUpperBound(0)
             If n <> 0 Then
-                If pileModel.HelixPlates(n).IsEnabled = True Then
-                    If Sqrt((pileModel.HelixPlates(n).PositionX - pileModel.HelixPlates(n - 1).PositionX) ^ 2 + (pileModel.HelixPlates(n).TopElevation - pileModel.HelixPlates(n - 1).TopElevation) ^ 2 + (pileModel.HelixPlates(n).PositionY - pileModel.HelixPlates(n - 1).PositionY) ^ 2) > pileModel.HelixPlates(n).Depth * 5 * ProjectGeneralInfo.ProjectInfo.x Then
+                If pileModel.MyPlates(n).IsVirtualPlate = True Then
+                    If Sqrt((pileModel.MyPlates(n).X - pileModel.MyPlates(n - 1).X) ^ 2 + (pileModel.MyPlates(n).Z - pileModel.MyPlates(n - 1).Z) ^ 2 + (pileModel.MyPlates(n).Y - pileModel.MyPlates(n - 1).Y) ^ 2) > pileModel.MyPlates(n).D * 5 * ProjectGeneralInfo.ProjectInfo.x Then
                         n = n - 1
                     End If
                 End If
 
-                k = PileResults.ZCoord.GetUpperBound(0)
+                k = PileResults.Z.GetUpperBound(0)
 
                 ReDim Pex(k)
                 ReDim PexExt(k)
@@ -74,19 +74,19 @@ Partial Module PileAnalysisModule4
 
                 For kkk = n To 0 Step -1
                     i = n - kkk
-                    L(i) = Sqrt((PileResults.XCoord(0) - pileModel.HelixPlates(kkk).PositionX) ^ 2 + (PileResults.ZCoord(0) - pileModel.HelixPlates(kkk).TopElevation) ^ 2 + (PileResults.YCoord(0) - pileModel.HelixPlates(kkk).PositionY) ^ 2)
-                    De(i) = pileModel.HelixPlates(kkk).Depth * ProjectGeneralInfo.ProjectInfo.x
+                    L(i) = Sqrt((PileResults.X(0) - pileModel.MyPlates(kkk).X) ^ 2 + (PileResults.Z(0) - pileModel.MyPlates(kkk).Z) ^ 2 + (PileResults.Y(0) - pileModel.MyPlates(kkk).Y) ^ 2)
+                    De(i) = pileModel.MyPlates(kkk).D * ProjectGeneralInfo.ProjectInfo.x
 
                     ' **************************************************************************************************
-                    Select Case pileModel.HelixPlates(kkk).Shape
+                    Select Case pileModel.MyPlates(kkk).Shape
                         Case 1 'squared
                             De(i) = 4 * De(i) / PI
 
                         Case 2 'Rectangular
-                            De(i) = (2 * De(i) + 2 * pileModel.HelixPlates(kkk).Width * ProjectGeneralInfo.ProjectInfo.x) / PI
+                            De(i) = (2 * De(i) + 2 * pileModel.MyPlates(kkk).B * ProjectGeneralInfo.ProjectInfo.x) / PI
 
                         Case 3
-                            De(i) = 2 * (pileModel.HelixPlates(kkk).Bext + 0.917 * (pileModel.HelixPlates(kkk).Width + pileModel.HelixPlates(kkk).Bext) * ProjectGeneralInfo.ProjectInfo.x) / PI
+                            De(i) = 2 * (pileModel.MyPlates(kkk).Bext + 0.917 * (pileModel.MyPlates(kkk).B + pileModel.MyPlates(kkk).Bext) * ProjectGeneralInfo.ProjectInfo.x) / PI
 
                     End Select
                 Next
@@ -132,13 +132,13 @@ Partial Module PileAnalysisModule4
 
                     End If
 
-                    PileResults.l(i) = PexExt(i) * ProjectGeneralInfo.ProjectInfo.z
+                    PileResults.D_Cylinder(i) = PexExt(i) * ProjectGeneralInfo.ProjectInfo.z
                 Next i
 
                 Pex(0) = 0.0
                 Pex(k) = pileModel.Lfix + pileModel.Lfree
                 PexExt(k) = Max(De(n), DBase)
-                PileResults.l(k) = PexExt(k) * ProjectGeneralInfo.ProjectInfo.z
+                PileResults.D_Cylinder(k) = PexExt(k) * ProjectGeneralInfo.ProjectInfo.z
 
                 Dim Stic() As Double = New Double(k) {}
                 Dim pex2() As Double = New Double(k) {}
@@ -150,7 +150,7 @@ Partial Module PileAnalysisModule4
                 Next
 
                 For i = 0 To k
-                    Stic(i) = PexExt(i) * PileResults.k(i) * PI * Abs(Cos(pex2(i)))
+                    Stic(i) = PexExt(i) * PileResults.tf_cylinder(i) * PI * Abs(Cos(pex2(i)))
                 Next
 
                 Return_CylinderGEO = GeometryHelpers.Integral_Array(Pex, Stic, L(0), L(n))
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
                 ByVal i3 As Integer,
                 ByRef SoilData As StageListHelpers.StageSettings,
                 ByRef SoilParameters As Calculations.Tieback,
-                ByRef ModelPileInfo As CodeTables.PileModel,
+                ByRef ModelPileInfo As MOD_Helical.Helical_Pile,
                 ByRef PileType As BoringHelpers.Boring,
                 ByRef ZoneData As FlowBoundaryHelpers.AnalysisOptions,
                 ByVal ZoneCounter As Integer,
@@ -175,8 +175,8 @@ Partial Module PileAnalysisModule4
                 ByRef RembSoil As Double,
                 ByRef NominalLoadRotated As Boolean,
                 ByRef IsRemoldedParameters As Boolean,
-                ByRef ULTFEMAnalysis As PileAnalysisModule3.PileAnalysisSettings,
-                ByRef PileFEMResults As PileResultCopier.PileAnalysis,
+                ByRef ULTFEMAnalysis As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                ByRef PileFEMResults As MOD_HelicalPileResults.HelicalPileResults,
                 Optional ByVal ULU_Reduction_Factor As Double = 1.0) As Double
 
             Dim Ntipb As Double
@@ -198,54 +198,54 @@ Partial Module PileAnalysisModule4
             Dim absAngle As Double = Tan(ModelPileInfo.Angle * PI * 2 / 360)
             PileAnglePlan = ModelPileInfo.AnglePlan * PI * 2 / 360
 
-            pileBase_X = ModelPileInfo.CoordX - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Cos(PileAnglePlan)
-            pileBase_Z = ModelPileInfo.CoordZ - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Sin(PileAngle)
-            pileBase_Y = ModelPileInfo.CoordY - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Sin(PileAnglePlan)
-            PileFEMResults.bh.PositionX = pileBase_X
-            PileFEMResults.bh.TopElevation = pileBase_Z
-            PileFEMResults.bh.PositionY = pileBase_Y
+            pileBase_X = ModelPileInfo.X - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Cos(PileAnglePlan)
+            pileBase_Z = ModelPileInfo.Z - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Sin(PileAngle)
+            pileBase_Y = ModelPileInfo.Y - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Sin(PileAnglePlan)
+            PileFEMResults.MyTipPlate.X = pileBase_X
+            PileFEMResults.MyTipPlate.Z = pileBase_Z
+            PileFEMResults.MyTipPlate.Y = pileBase_Y
 
             If ModelPileInfo.UseBelledCaisson Then
-                PileFEMResults.bh.CorrectionFactor = Max(PI * ModelPileInfo.BelledDiam ^ 2 / 4, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2))
-                PileFEMResults.bh.Depth = Max(ModelPileInfo.BelledDiam * CountryLookup.GeneralInfo.z, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).BaseDiam))
+                PileFEMResults.MyTipPlate.Ah = Max(PI * ModelPileInfo.BelledDiam ^ 2 / 4, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Li(ModelPileInfo.Li.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2))
+                PileFEMResults.MyTipPlate.D = Max(ModelPileInfo.BelledDiam * CountryLookup.GeneralInfo.z, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Li(ModelPileInfo.Li.Count - 1).NonHelicalIndex).BaseDiam))
 
             Else
                 If ModelPileInfo.PileInstallMethod = 3 And ModelPileInfo.PileTipIsPlugged = True Then
-                    PileFEMResults.bh.CorrectionFactor = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
+                    PileFEMResults.MyTipPlate.Ah = CountryLookup.NonHelicalSections(ModelPileInfo.Li(ModelPileInfo.Li.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
                 Else
-                    PileFEMResults.bh.CorrectionFactor = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
+                    PileFEMResults.MyTipPlate.Ah = CountryLookup.NonHelicalSections(ModelPileInfo.Li(ModelPileInfo.Li.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
                 End If
-                PileFEMResults.bh.Depth = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).BaseDiam
+                PileFEMResults.MyTipPlate.D = CountryLookup.NonHelicalSections(ModelPileInfo.Li(ModelPileInfo.Li.Count - 1).NonHelicalIndex).BaseDiam
 
             End If
 
-            If ModelPileInfo.Section Is Nothing Then ModelPileInfo.Section = New CodeTables.HelixPlate2
-            ModelPileInfo.Section.Depth = PileFEMResults.bh.Depth
-            ModelPileInfo.Section.Allowance = PileFEMResults.bh.CorrectionFactor
-            ModelPileInfo.Section.PositionX = PileFEMResults.bh.PositionX
-            ModelPileInfo.Section.TopElevation = PileFEMResults.bh.TopElevation
-            ModelPileInfo.Section.PositionY = PileFEMResults.bh.PositionY
+            If ModelPileInfo.MyTipPlate Is Nothing Then ModelPileInfo.MyTipPlate = New MOD_Helical.HelicPlatePositioned
+            ModelPileInfo.MyTipPlate.D = PileFEMResults.MyTipPlate.D
+            ModelPileInfo.MyTipPlate.Ah = PileFEMResults.MyTipPlate.Ah
+            ModelPileInfo.MyTipPlate.X = PileFEMResults.MyTipPlate.X
+            ModelPileInfo.MyTipPlate.Z = PileFEMResults.MyTipPlate.Z
+            ModelPileInfo.MyTipPlate.Y = PileFEMResults.MyTipPlate.Y
 
-            PileFEMResults.bh.Pitch = 0
+            PileFEMResults.MyTipPlate.Pitch = 0
 
             Dim TipPressure As Double
 
             If ULTFEMAnalysis.IncludeTipResistance = True Then
 
-                PileFEMResults.bh.StageCapacities(i3) = CalculatePlateCapGEO_ULT(PileFEMResults.bh, i3, SoilData, ZoneData, PileType, ZoneFailureWedgeSoilAtLayerInfo, ObliqueLoadFactors, ro, NominalLoadRotated, ModelPileInfo, TipPressure, PileFEMResults.bh.MyXML(i3), "", ULTFEMAnalysis, ModelPileInfo, False, 1, pile)
+                PileFEMResults.MyTipPlate.CAPGEOULT(i3) = CalculatePlateCapGEO_ULT(PileFEMResults.MyTipPlate, i3, SoilData, ZoneData, PileType, ZoneFailureWedgeSoilAtLayerInfo, ObliqueLoadFactors, ro, NominalLoadRotated, ModelPileInfo, TipPressure, PileFEMResults.MyTipPlate.MyXML(i3), "", ULTFEMAnalysis, ModelPileInfo, False, 1, pile)
 
                 If ObliqueLoadFactors.IsActive6 And ObliqueLoadFactors.Cases(0).RiskBasedMethodForPileCapacity = 0 Then
                     Dim itempSoilCodePileType As Integer = ro.Return_SoilCodePileType(i3, ro, ModelPileInfo.PileInstallMethod)
 
-                    CurrentTipLoad = 1.0 / ObliqueLoadFactors.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.bh.StageSoilLayers(i3).SoilType, itempSoilCodePileType)
+                    CurrentTipLoad = 1.0 / ObliqueLoadFactors.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.MyTipPlate.MySL(i3).SoilType, itempSoilCodePileType)
 
-                    PileFEMResults.bh.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(AtoCritical, 2)), PileFEMResults.bh.StageSoilLayers(i3).Name)
+                    PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(AtoCritical, 2)), PileFEMResults.MyTipPlate.MySL(i3).Name)
 
                 End If
 
-                PileFEMResults.bh.StageLoads(i3) = PileFEMResults.bh.StageCapacities(i3) / CurrentTipLoad
+                PileFEMResults.MyTipPlate.CAPGEO(i3) = PileFEMResults.MyTipPlate.CAPGEOULT(i3) / CurrentTipLoad
 
-                PileFEMResults.bh.MyXML(i3).Add_TwoParameterFractionExtended("#",
+                PileFEMResults.MyTipPlate.MyXML(i3).Add_TwoParameterFractionExtended("#",
                                                                             "\eta_{min}",
                                                                             ", ",
                                                                             "Q_{tip}",
@@ -253,15 +253,15 @@ Partial Module PileAnalysisModule4
                                                                             GeometryHelpers.ConfigTextNine,
                                                                             "/",
                                                                             "",
-                                                                            CStr(Math.Round(PileFEMResults.bh.StageLoads(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)),
+                                                                            CStr(Math.Round(PileFEMResults.MyTipPlate.CAPGEO(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)),
                                                                             CountryLookup.GeneralInfo.b,
-                                                                            Math.Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits),
+                                                                            Math.Round(PileFEMResults.MyTipPlate.CAPGEOULT(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits),
                                                                             0.0,
                                                                             0.0,
                                                                             Math.Round(CurrentTipLoad, 2))
             Else
-                PileFEMResults.bh.StageLoads(i3) = 0.0
-                PileFEMResults.bh.StageCapacities(i3) = 0.0
+                PileFEMResults.MyTipPlate.CAPGEO(i3) = 0.0
+                PileFEMResults.MyTipPlate.CAPGEOULT(i3) = 0.0
             End If
 
             If ULTFEMAnalysis.ConsiderCustomTipResponse Then
@@ -273,13 +273,13 @@ Partial Module PileAnalysisModule4
                 MultiplyExt = ULTFEMAnalysis.mTipBaseResistance
 
                 If Multiply <> 1.0 Then
-                    PileFEMResults.bh.MyXML(i3).Add_SimpleText("User Defined Factor of tip load")
-                    PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
+                    PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleText("User Defined Factor of tip load")
+                    PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
 
-                    Dim PreviousStrength As Double = PileFEMResults.bh.StageCapacities(i3)
-                    PileFEMResults.bh.StageCapacities(i3) *= Multiply
-                    PileFEMResults.bh.StageLengths(i3) *= MultiplyExt
-                    PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                    Dim PreviousStrength As Double = PileFEMResults.MyTipPlate.CAPGEOULT(i3)
+                    PileFEMResults.MyTipPlate.CAPGEOULT(i3) *= Multiply
+                    PileFEMResults.MyTipPlate.CAPGEOULT_TENS(i3) *= MultiplyExt
+                    PileFEMResults.MyTipPlate.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.MyTipPlate.CAPGEOULT(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 End If
 
             ElseIf ULTFEMAnalysis.ConsiderDisturbanceEffects Then
@@ -291,31 +291,31 @@ Partial Module PileAnalysisModule4
                     MultiplyExt = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
 
                     If Multiply <> 1.0 Then
-                        PileFEMResults.bh.MyXML(i3).Add_SimpleText("Installation Disturbance")
-                        PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
+                        PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleText("Installation Disturbance")
+                        PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
 
                         ' we have less bearing capacity due to disturbance
-                        PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f_{INST}", CStr(Round(Multiply, 2)), "")
+                        PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual("Factor - initial", "f_{INST}", CStr(Round(Multiply, 2)), "")
 
-                        Dim PreviousStrength As Double = PileFEMResults.bh.StageCapacities(i3)
-                        PileFEMResults.bh.StageCapacities(i3) *= Multiply
-                        PileFEMResults.bh.StageLengths(i3) *= MultiplyExt
-                        PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                        Dim PreviousStrength As Double = PileFEMResults.MyTipPlate.CAPGEOULT(i3)
+                        PileFEMResults.MyTipPlate.CAPGEOULT(i3) *= Multiply
+                        PileFEMResults.MyTipPlate.CAPGEOULT_TENS(i3) *= MultiplyExt
+                        PileFEMResults.MyTipPlate.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.MyTipPlate.CAPGEOULT(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                     End If
                 End If
             End If
 
 
             If ULU_Reduction_Factor <> 1.0 Then
-                PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("f_{ULU}" & GeometryHelpers.ConfigTextTwo, "q min =", CStr(Round(ULU_Reduction_Factor, 2)), "")
+                PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual("f_{ULU}" & GeometryHelpers.ConfigTextTwo, "q min =", CStr(Round(ULU_Reduction_Factor, 2)), "")
 
-                PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", " \eta", GeometryHelpers.ConfigTextTwo, "q min =", "#", " \eta", CStr(Round(PileFEMResults.bh.StageCapacities(i3) * ULU_Reduction_Factor, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                PileFEMResults.MyTipPlate.MyXML(i3).Add_TwoParameterMultiply("#", " \eta", GeometryHelpers.ConfigTextTwo, "q min =", "#", " \eta", CStr(Round(PileFEMResults.MyTipPlate.CAPGEOULT(i3) * ULU_Reduction_Factor, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
-                PileFEMResults.bh.StageCapacities(i3) *= ULU_Reduction_Factor
-                PileFEMResults.bh.StageLengths(i3) *= ULU_Reduction_Factor
+                PileFEMResults.MyTipPlate.CAPGEOULT(i3) *= ULU_Reduction_Factor
+                PileFEMResults.MyTipPlate.CAPGEOULT_TENS(i3) *= ULU_Reduction_Factor
             End If
 
-            RembSoil = PileFEMResults.bh.StageLoads(i3)
+            RembSoil = PileFEMResults.MyTipPlate.CAPGEO(i3)
             SetTipPlate_StrengthsNH = RembSoil
 
         End Function

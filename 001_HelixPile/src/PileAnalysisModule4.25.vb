@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         'SOIL STUFF
         '----------------------------------------------------------------------
 
-        Public Function SetTipPlate_StrengthsStoneC(ByRef project As CountryLookup.ProjectModel, ByVal s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef tiebackData As Calculations.Tieback, ByRef HELcriticalPile As CodeTables.PileModel, ByRef boringData As BoringHelpers.Boring, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByVal stepIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef cd As SoilCodeDefaults.SoilCodeSet, ByRef _ProjectInfo As SummaryTableBuilder.DesignSection, ByRef qTip As Double, ByRef shaftValue As Double, ByRef theta As Double, ByRef checkLayers As Boolean, ByRef checkTension As Boolean, ByRef ff As PileAnalysisModule3.PileAnalysisSettings, ByRef cc As PileResultCopier.PileAnalysis, Optional ByVal NcFactor As Double = 1) As Double
+        Public Function SetTipPlate_StrengthsStoneC(ByRef project As CountryLookup.ProjectModel, ByVal s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef tiebackData As Calculations.Tieback, ByRef HELcriticalPile As MOD_Helical.Helical_Pile, ByRef boringData As BoringHelpers.Boring, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByVal stepIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef cd As SoilCodeDefaults.SoilCodeSet, ByRef _ProjectInfo As SummaryTableBuilder.DesignSection, ByRef qTip As Double, ByRef shaftValue As Double, ByRef theta As Double, ByRef checkLayers As Boolean, ByRef checkTension As Boolean, ByRef ff As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef cc As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal NcFactor As Double = 1) As Double
             Dim TanPhi As Double
             Dim alph As Double
             Dim tip As Double
@@ -24,42 +24,42 @@ Partial Module PileAnalysisModule4
             tip = HELcriticalPile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             alph = HELcriticalPile.AnglePlan * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
-            x = HELcriticalPile.CoordX - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Cos(tip) * Math.Cos(alph)
-            z = HELcriticalPile.CoordZ - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Sin(tip)
-            y = HELcriticalPile.CoordY - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Cos(tip) * Math.Sin(alph)
+            x = HELcriticalPile.X - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Cos(tip) * Math.Cos(alph)
+            z = HELcriticalPile.Z - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Sin(tip)
+            y = HELcriticalPile.Y - (HELcriticalPile.Lfix + HELcriticalPile.Lfree) * Math.Cos(tip) * Math.Sin(alph)
 
             '=========================STONE COLUMN CALCULATION=================
 
-            cc.bh.PositionX = x
-            cc.bh.TopElevation = z
-            cc.bh.PositionY = y
+            cc.MyTipPlate.X = x
+            cc.MyTipPlate.Z = z
+            cc.MyTipPlate.Y = y
 
-            cc.bh.Depth = CountryLookup.Project3D.StoneColumnSections(HELcriticalPile.Sections(HELcriticalPile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
-            cc.bh.CorrectionFactor = BinaryResources.GetDouble(10) * Math.Pow(cc.bh.Depth, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
-            cc.bh.Depth *= _ProjectInfo.ProjectInfo.z
+            cc.MyTipPlate.D = CountryLookup.Project3D.StoneColumnSections(HELcriticalPile.Li(HELcriticalPile.Li.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
+            cc.MyTipPlate.Ah = BinaryResources.GetDouble(10) * Math.Pow(cc.MyTipPlate.D, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
+            cc.MyTipPlate.D *= _ProjectInfo.ProjectInfo.z
 
-            If HELcriticalPile.Section Is Nothing Then HELcriticalPile.Section = New CodeTables.HelixPlate2
-            HELcriticalPile.Section.Depth = cc.bh.Depth
-            HELcriticalPile.Section.Allowance = cc.bh.CorrectionFactor
-            HELcriticalPile.Section.PositionX = cc.bh.PositionX
-            HELcriticalPile.Section.TopElevation = cc.bh.TopElevation
-            HELcriticalPile.Section.PositionY = cc.bh.PositionY
-            cc.bh.Pitch = BinaryResources.GetDouble(8)
+            If HELcriticalPile.MyTipPlate Is Nothing Then HELcriticalPile.MyTipPlate = New MOD_Helical.HelicPlatePositioned
+            HELcriticalPile.MyTipPlate.D = cc.MyTipPlate.D
+            HELcriticalPile.MyTipPlate.Ah = cc.MyTipPlate.Ah
+            HELcriticalPile.MyTipPlate.X = cc.MyTipPlate.X
+            HELcriticalPile.MyTipPlate.Z = cc.MyTipPlate.Z
+            HELcriticalPile.MyTipPlate.Y = cc.MyTipPlate.Y
+            cc.MyTipPlate.Pitch = BinaryResources.GetDouble(8)
             HELcriticalPile.PileInstallMethod = BinaryResources.GetInt(0)
             If ff.IncludeTipResistance = True Then
 
-                cc.bh.StageCapacities(s) = CalculatePlateCapGEO_ULT(cc.bh, s, stageInfo, analysisOpts, boringData, soilLayers, cd, _ProjectInfo, checkLayers, HELcriticalPile, Nothing, cc.bh.MyXML(s), TextDecoder.Decode("", 60048), ff, HELcriticalPile, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0), project)
+                cc.MyTipPlate.CAPGEOULT(s) = CalculatePlateCapGEO_ULT(cc.MyTipPlate, s, stageInfo, analysisOpts, boringData, soilLayers, cd, _ProjectInfo, checkLayers, HELcriticalPile, Nothing, cc.MyTipPlate.MyXML(s), TextDecoder.Decode("", 60048), ff, HELcriticalPile, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0), project)
                 If cd.IsActive6 = True Then
                     Dim NrIndex As Integer = _ProjectInfo.Return_SoilCodePileType(s, _ProjectInfo, HELcriticalPile.PileInstallMethod)
-                    q1 = BinaryResources.GetDouble(9) / cd.Reinforcements(NrIndex).Return_TipResist(cc.bh.StageSoilLayers(s).SoilType, NrIndex)
-                    cc.bh.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58940) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60942), Math.Round(qTip, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62393) & cc.bh.StageSoilLayers(s).Name)
+                    q1 = BinaryResources.GetDouble(9) / cd.Reinforcements(NrIndex).Return_TipResist(cc.MyTipPlate.MySL(s).SoilType, NrIndex)
+                    cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58940) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60942), Math.Round(qTip, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62393) & cc.MyTipPlate.MySL(s).Name)
                 End If
 
-                cc.bh.StageLoads(s) = cc.bh.StageCapacities(s) / q1
-                cc.bh.MyXML(s).Add_TwoParameterFractionExtended(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 63093), TextDecoder.Decode("", 62977), TextDecoder.Decode("", 57635), "", GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63209), "", Math.Round(cc.bh.StageLoads(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().b, Math.Round(cc.bh.StageCapacities(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Math.Round(q1, BinaryResources.GetInt(2)))
+                cc.MyTipPlate.CAPGEO(s) = cc.MyTipPlate.CAPGEOULT(s) / q1
+                cc.MyTipPlate.MyXML(s).Add_TwoParameterFractionExtended(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 63093), TextDecoder.Decode("", 62977), TextDecoder.Decode("", 57635), "", GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63209), "", Math.Round(cc.MyTipPlate.CAPGEO(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().b, Math.Round(cc.MyTipPlate.CAPGEOULT(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Math.Round(q1, BinaryResources.GetInt(2)))
             Else
-                cc.bh.StageLoads(s) = BinaryResources.GetDouble(8)
-                cc.bh.StageCapacities(s) = BinaryResources.GetDouble(8)
+                cc.MyTipPlate.CAPGEO(s) = BinaryResources.GetDouble(8)
+                cc.MyTipPlate.CAPGEOULT(s) = BinaryResources.GetDouble(8)
             End If
             If ff.ConsiderDisturbanceEffects = True Then
 
@@ -70,17 +70,17 @@ Partial Module PileAnalysisModule4
                     Pcoeff = CodeTables.PileHandler.Return_Installation_Distrurbance(BinaryResources.GetInt(1))
                     Pcoeff_T = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(BinaryResources.GetInt(1))
                     If Pcoeff <> BinaryResources.GetDouble(9) Then
-                        cc.bh.MyXML(s).Add_SimpleText(TextDecoder.Decode("", 62899))
+                        cc.MyTipPlate.MyXML(s).Add_SimpleText(TextDecoder.Decode("", 62899))
 
-                        cc.bh.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 63721), TextDecoder.Decode("", 60469), Math.Round(Pcoeff, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62127))
+                        cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 63721), TextDecoder.Decode("", 60469), Math.Round(Pcoeff, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62127))
 
-                        cc.bh.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 63721), TextDecoder.Decode("", 63283), Math.Round(Pcoeff, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60424))
+                        cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 63721), TextDecoder.Decode("", 63283), Math.Round(Pcoeff, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60424))
 
-                        Dim compressionOld As Double = cc.bh.StageCapacities(s)
-                        Dim tensionOld As Double = cc.bh.StageLengths(s)
-                        cc.bh.StageCapacities(s) *= Pcoeff
-                        cc.bh.StageLengths(s) *= Pcoeff_T
-                        cc.bh.MyXML(s).Add_TwoParameterMultiply(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 57635), Math.Round(compressionOld, CountryLookup.Project3D.GeneralInfo.RoundingDigits), "", TextDecoder.Decode("", 63721), TextDecoder.Decode("", 60469), Math.Round(cc.bh.StageCapacities(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                        Dim compressionOld As Double = cc.MyTipPlate.CAPGEOULT(s)
+                        Dim tensionOld As Double = cc.MyTipPlate.CAPGEOULT_TENS(s)
+                        cc.MyTipPlate.CAPGEOULT(s) *= Pcoeff
+                        cc.MyTipPlate.CAPGEOULT_TENS(s) *= Pcoeff_T
+                        cc.MyTipPlate.MyXML(s).Add_TwoParameterMultiply(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 57635), Math.Round(compressionOld, CountryLookup.Project3D.GeneralInfo.RoundingDigits), "", TextDecoder.Decode("", 63721), TextDecoder.Decode("", 60469), Math.Round(cc.MyTipPlate.CAPGEOULT(s), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
                     End If
 
                 End If
@@ -88,27 +88,27 @@ Partial Module PileAnalysisModule4
             End If
 
             If NcFactor <> BinaryResources.GetDouble(9) Then
-                cc.bh.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58339) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60942), Math.Round(NcFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61224))
-                cc.bh.MyXML(s).Add_TwoParameterMultiply(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 60505), GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60942), TextDecoder.Decode("", 63363), TextDecoder.Decode("", 60505), Math.Round(cc.bh.StageCapacities(s) * NcFactor, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
-                cc.bh.StageCapacities(s) *= NcFactor
-                cc.bh.StageLengths(s) *= NcFactor
+                cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58339) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60942), Math.Round(NcFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61224))
+                cc.MyTipPlate.MyXML(s).Add_TwoParameterMultiply(TextDecoder.Decode("", 63363), TextDecoder.Decode("", 60505), GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60942), TextDecoder.Decode("", 63363), TextDecoder.Decode("", 60505), Math.Round(cc.MyTipPlate.CAPGEOULT(s) * NcFactor, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                cc.MyTipPlate.CAPGEOULT(s) *= NcFactor
+                cc.MyTipPlate.CAPGEOULT_TENS(s) *= NcFactor
             End If
 
-            theta = cc.bh.StageLoads(s)
+            theta = cc.MyTipPlate.CAPGEO(s)
 
             Return theta
         End Function
 
 
-        Public Function CalculatePlateCapGEO_ULT(ByRef _HelixPile As CodeTables.PileStages, ByRef s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef checkLayers As Boolean, ByRef criticalPile As CodeTables.PileModel, ByRef tipValue As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef noteText As String, ByRef pileSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef tipPile As CodeTables.PileModel, ByRef useEquations As Boolean, ByVal ClayLayerIndex As Integer, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT(ByRef _HelixPile As MOD_Helical.HelicPlateResults, ByRef s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef checkLayers As Boolean, ByRef criticalPile As MOD_Helical.Helical_Pile, ByRef tipValue As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef noteText As String, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tipPile As MOD_Helical.Helical_Pile, ByRef useEquations As Boolean, ByVal ClayLayerIndex As Integer, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim MyXML As FormulaFormatting.FractionBuilder = report
             Dim STR As String() = New String(BinaryResources.GetInt(19) - 1) {}
             STR(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59313)
-            STR(BinaryResources.GetInt(0)) = Math.Round(_HelixPile.TopElevation, BinaryResources.GetInt(2))
+            STR(BinaryResources.GetInt(0)) = Math.Round(_HelixPile.Z, BinaryResources.GetInt(2))
             STR(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             STR(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 61199)
-            STR(BinaryResources.GetInt(15)) = Math.Round(_HelixPile.PositionX, BinaryResources.GetInt(2))
+            STR(BinaryResources.GetInt(15)) = Math.Round(_HelixPile.X, BinaryResources.GetInt(2))
             STR(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             STR(BinaryResources.GetInt(17)) = TextDecoder.Decode("", 62730)
             STR(BinaryResources.GetInt(18)) = stageInfo.Name
@@ -134,7 +134,7 @@ Partial Module PileAnalysisModule4
                 End If
             End If
             If pileSettings.BearingCapEquation = BinaryResources.GetInt(2) Then
-                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_CPT(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.CptRecords(designSection.CPTindex), tipValue, report, noteText, CalculatePlateCapGEO_ULT, tipValue, _HelixPile.StageRatios(s), tipPile, pileSettings, project)       'from CPT section
+                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_CPT(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.CptRecords(designSection.CPTindex), tipValue, report, noteText, CalculatePlateCapGEO_ULT, tipValue, _HelixPile.Esoil(s), tipPile, pileSettings, project)       'from CPT section
             End If
 
             If pileSettings.UseMaximumUpliftQultAsPercentageOfSVE = True Then

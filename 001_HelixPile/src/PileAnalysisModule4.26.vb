@@ -4,8 +4,8 @@ Partial Module PileAnalysisModule4
 
 #Region "Bearing Equations"
 
-        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef Point As CodeTables.PileStages, ByRef iStage As Integer, ByRef iFnd As StageListHelpers.StageSettings, ByRef iTSearch As FlowBoundaryHelpers.AnalysisOptions, ByRef sFndGeom As BoringHelpers.Boring, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SS As SoilCodeDefaults.SoilCodeSet, ByRef iFndProperties As SummaryTableBuilder.DesignSection, ByRef bSPTNCOUNT_USE As Boolean,
-                                                                  ByRef iMass As CodeTables.PileModel, ByRef zDf As Double, ByRef Messages As FormulaFormatting.FractionBuilder, ByRef LatCapacConst As PileAnalysisModule3.PileAnalysisSettings, ByRef LoadMsgs As Boolean, iWant As Integer, ByRef PathFinder As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef Point As MOD_Helical.HelicPlateResults, ByRef iStage As Integer, ByRef iFnd As StageListHelpers.StageSettings, ByRef iTSearch As FlowBoundaryHelpers.AnalysisOptions, ByRef sFndGeom As BoringHelpers.Boring, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SS As SoilCodeDefaults.SoilCodeSet, ByRef iFndProperties As SummaryTableBuilder.DesignSection, ByRef bSPTNCOUNT_USE As Boolean,
+                                                                  ByRef iMass As MOD_Helical.Helical_Pile, ByRef zDf As Double, ByRef Messages As FormulaFormatting.FractionBuilder, ByRef LatCapacConst As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef LoadMsgs As Boolean, iWant As Integer, ByRef PathFinder As CountryLookup.ProjectModel) As Double
 
             Dim Fb, BetaInteriorNc As Double
             Dim eEL_GWT_override As Integer
@@ -33,21 +33,21 @@ Partial Module PileAnalysisModule4
             End If
             Dim UseUndrained As Boolean = BinaryResources.GetInt(1) <> 0
 
-            sLayerAtZbase = UnitConversions.SoilAt_XYZ(iStage, Point.PositionX, Point.TopElevation, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
+            sLayerAtZbase = UnitConversions.SoilAt_XYZ(iStage, Point.X, Point.Z, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
 
-            If UnitConversions.LayerAt_XYZ(iStage, Point.PositionX, Point.TopElevation, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE) > BinaryResources.GetInt(1) Then
-                sLayerAtZbase.OCR = UnitConversions.LayerOCR_At_XYZ(iStage, Point.PositionX, Point.TopElevation, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE)
+            If UnitConversions.LayerAt_XYZ(iStage, Point.X, Point.Z, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE) > BinaryResources.GetInt(1) Then
+                sLayerAtZbase.OCR = UnitConversions.LayerOCR_At_XYZ(iStage, Point.X, Point.Z, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE)
             End If
 
             'smooth the undrained strength below the tip
             If iFndProperties.SuProfileTags.Count > BinaryResources.GetInt(1) AndAlso sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
-                Dim gCa As Double = Point.Depth * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
+                Dim gCa As Double = Point.D * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
                 Dim smoothDataU As New List(Of Double)
                 smoothDataU.Add(sLayerAtZbase.Cohesion)
                 Dim iSu As Integer = BinaryResources.GetInt(0)
                 Do
-                    Dim dz As Double = Point.TopElevation - gCa
-                    Dim sLayerAtZbase2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iStage, Point.PositionX, dz, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
+                    Dim dz As Double = Point.Z - gCa
+                    Dim sLayerAtZbase2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iStage, Point.X, dz, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
                     If sLayerAtZbase2.SoilType = BinaryResources.GetInt(0) Then smoothDataU.Add(sLayerAtZbase2.Cohesion)
                     iSu += BinaryResources.GetInt(0)
                 Loop While iSu <= BinaryResources.GetInt(3)
@@ -58,10 +58,10 @@ Partial Module PileAnalysisModule4
                 sLayerAtZbase.Cohesion = Math.Min(avgU, sLayerAtZbase.Cohesion)
             End If
 
-            Dim Pw_Construct As Double = FlowBoundaryHelpers.Water_UatXYZ(iStage, iFndProperties, Point.PositionX, Point.TopElevation, BinaryResources.GetDouble(8), iFndProperties.ProjectInfo)
-            Dim El_GWT_Construct As Double = FlowBoundaryHelpers.Water_EL(iStage, Point.PositionX, iFndProperties, eEL_GWT_override)
+            Dim Pw_Construct As Double = FlowBoundaryHelpers.Water_UatXYZ(iStage, iFndProperties, Point.X, Point.Z, BinaryResources.GetDouble(8), iFndProperties.ProjectInfo)
+            Dim El_GWT_Construct As Double = FlowBoundaryHelpers.Water_EL(iStage, Point.X, iFndProperties, eEL_GWT_override)
 
-            Dim SvE As Double = SurfaceCalculations.SVE(iStage, Point.PositionX, Point.TopElevation, El_GWT_Construct, Pw_Construct, sFndGeom, CBool(BinaryResources.GetInt(0)), iFndProperties.ProjectInfo.UnitSystem, Layers, iFndProperties, BinaryResources.GetInt(0) <> 0, bSPTNCOUNT_USE, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, PathFinder)
+            Dim SvE As Double = SurfaceCalculations.SVE(iStage, Point.X, Point.Z, El_GWT_Construct, Pw_Construct, sFndGeom, CBool(BinaryResources.GetInt(0)), iFndProperties.ProjectInfo.UnitSystem, Layers, iFndProperties, BinaryResources.GetInt(0) <> 0, bSPTNCOUNT_USE, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, PathFinder)
 
             Messages.Add_SimpleEqual(TextDecoder.Decode("", 59316), TextDecoder.Decode("", 59824), CStr(Math.Round(El_GWT_Construct, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.pan)
             Messages.Add_SimpleEqual(TextDecoder.Decode("", 63715), "", CStr(Math.Round(Pw_Construct, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
@@ -75,10 +75,10 @@ Partial Module PileAnalysisModule4
             'SPT average at the tip
             Dim Fr_Avg As Double = BinaryResources.GetDouble(8)
             If iFndProperties.SPTindex >= BinaryResources.GetInt(1) Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                ZtipSPT -= Point.TopElevation
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                ZtipSPT -= Point.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
-                Dim WidthSPT As Double = Point.Depth * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
+                Dim WidthSPT As Double = Point.D * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
                 Dim SPT_avg As Double = PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT) + PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT + WidthSPT)
                 Fr_Avg = SPT_avg + PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT + BinaryResources.GetDouble(11) * WidthSPT)
                 Fr_Avg *= BinaryResources.GetDouble(430)
@@ -86,8 +86,8 @@ Partial Module PileAnalysisModule4
 
             'OCR Est from SPT
             If LatCapacConst.Soil_EstimateOCR_FromSPT And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) AndAlso (sLayerAtZbase.SoilType = BinaryResources.GetInt(1) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(3) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(2)) AndAlso PathFinder.SptRecords(iFndProperties.SPTindex).Points IsNot Nothing Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                ZtipSPT -= Point.TopElevation
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                ZtipSPT -= Point.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
                 sLayerAtZbase.OCR = PathFinder.SptRecords(iFndProperties.SPTindex).SetOCRatElevation(ZtipSPT, sLayerAtZbase, SvE, Fr_Avg, SvE, iFndProperties.ProjectInfo)
             End If
@@ -104,8 +104,8 @@ Partial Module PileAnalysisModule4
                 End Select
 
                 If UseUndrained Then
-                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                    ZtipSPT -= Point.TopElevation
+                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                    ZtipSPT -= Point.Z
                     ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
                     sLayerAtZbase.Cohesion = PathFinder.SptRecords(iFndProperties.SPTindex).SetUndrainedStrengthAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, Messages, iFndProperties.ProjectInfo)
                     sLayerAtZbase.Cohesion *= scalerA
@@ -116,8 +116,8 @@ Partial Module PileAnalysisModule4
 
             'effective frictional resistance from SPT
             If LatCapacConst.SoilFrictionFromSPT > BinaryResources.GetInt(1) And If(sLayerAtZbase.SoilType = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                ZtipSPT -= Point.TopElevation
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                ZtipSPT -= Point.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
 
                 sLayerAtZbase.FrictionAngle = PathFinder.SptRecords(iFndProperties.SPTindex).SetFrictionAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, LatCapacConst.SoilFrictionFromSPT, BinaryResources.GetInt(1) <> 0, iFndProperties.ProjectInfo, Messages, MaxNFactor, a_Factor_SVE, Submerged2, LatCapacConst.Shaft_Friction_Method)
@@ -131,10 +131,10 @@ Partial Module PileAnalysisModule4
 
             'tip properties from CPT
             If PathFinder.CptRecords.Count > BinaryResources.GetInt(1) And If(iFndProperties.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And LatCapacConst.CPT_EstTipProperties Then
-                Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                ZtipCPT -= Point.TopElevation
+                Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                ZtipCPT -= Point.Z
                 ZtipCPT = Math.Max(ZtipCPT, BinaryResources.GetDouble(8))
-                Dim ZbaseCPT As Double = ZtipCPT + Point.Depth * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
+                Dim ZbaseCPT As Double = ZtipCPT + Point.D * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
                 If LatCapacConst.SoilFrictionFromSPT > BinaryResources.GetInt(1) Then
                     If PathFinder.CptRecords(iFndProperties.CPTindex).FindAveragePHI(ZtipCPT, ZbaseCPT, PHI_Use, BinaryResources.GetInt(1) <> 0, SS, iFnd.UndrainedAnalysis) Then
                         sLayerAtZbase.FrictionAngle = PHI_Use
@@ -147,13 +147,13 @@ Partial Module PileAnalysisModule4
             End If
 
             Dim AdhesionFactor As Double = BinaryResources.GetDouble(9)
-            Dim PlugLnght As Double = Math.Sqrt((iMass.CoordX - Point.PositionX) ^ BinaryResources.GetDouble(11) + (iMass.CoordY - Point.PositionY) ^ BinaryResources.GetDouble(11) + (iMass.CoordZ - Point.TopElevation) ^ BinaryResources.GetDouble(11))
-            Dim Zsurfacehigher As Double = SurfaceCalculations.Y_SurfaceGeneral(iStage, iMass.CoordX, iFndProperties)
-            Dim LayerTrued_DigDepth As Double = Math.Max(iMass.CoordZ - Zsurfacehigher, BinaryResources.GetDouble(8))
+            Dim PlugLnght As Double = Math.Sqrt((iMass.X - Point.X) ^ BinaryResources.GetDouble(11) + (iMass.Y - Point.Y) ^ BinaryResources.GetDouble(11) + (iMass.Z - Point.Z) ^ BinaryResources.GetDouble(11))
+            Dim Zsurfacehigher As Double = SurfaceCalculations.Y_SurfaceGeneral(iStage, iMass.X, iFndProperties)
+            Dim LayerTrued_DigDepth As Double = Math.Max(iMass.Z - Zsurfacehigher, BinaryResources.GetDouble(8))
             PlugLnght = Math.Max(PlugLnght - LayerTrued_DigDepth, BinaryResources.GetDouble(9))
             Dim EmbedRatio As Double
-            If Point.Depth > BinaryResources.GetDouble(8) Then
-                EmbedRatio = PlugLnght / (Point.Depth * CountryLookup.Project3D.GeneralInfo.x)
+            If Point.D > BinaryResources.GetDouble(8) Then
+                EmbedRatio = PlugLnght / (Point.D * CountryLookup.Project3D.GeneralInfo.x)
             Else
                 EmbedRatio = BinaryResources.GetDouble(85)
             End If
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
             If LoadMsgs And sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
                 Messages.Add_SimpleText(TextDecoder.Decode("", 60227))
                 Messages.Add_SimpleText(TextDecoder.Decode("", 63632))
-                AdhesionFactor = Calculations.Tieback.TB_AdhesionTB(LatCapacConst.Adhesion, Cu_BaseGeol, BinaryResources.GetInt(3), EmbedRatio, sLayerAtZbase, PlugLnght, SvE, -1, bAdhesionLimited)
+                AdhesionFactor = Calculations.Tieback.TB_AdhesionTB(LatCapacConst.MyTB, Cu_BaseGeol, BinaryResources.GetInt(3), EmbedRatio, sLayerAtZbase, PlugLnght, SvE, -1, bAdhesionLimited)
                 AdhesionFactor = Math.Min(AdhesionFactor, BinaryResources.GetDouble(9))
                 Messages.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59479), CStr(Math.Round(AdhesionFactor, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59819))
                 Messages.Add_SimpleEqual(TextDecoder.Decode("", 59479), TextDecoder.Decode("", 62288), CStr(Math.Round(Cu_BaseGeol, iFndProperties.ProjectInfo.Style + BinaryResources.GetInt(0))), iFndProperties.ProjectInfo.Grade & TextDecoder.Decode("", 57891))
@@ -189,12 +189,12 @@ Partial Module PileAnalysisModule4
             End If
 
             Try
-                Point.StageSoilLayers(iStage) = sLayerAtZbase
+                Point.MySL(iStage) = sLayerAtZbase
             Catch ex As Exception
             End Try
 
-            Point.StageRatios(iStage) = EarthPressure.SoilModel_ReturnE(sLayerAtZbase, SvE, BinaryResources.GetInt(1) <> 0)
-            Point.StageOffsets(iStage) = Point.StageRatios(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
+            Point.Esoil(iStage) = EarthPressure.SoilModel_ReturnE(sLayerAtZbase, SvE, BinaryResources.GetInt(1) <> 0)
+            Point.Gsoil(iStage) = Point.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
 
             If LatCapacConst.BearingCapacityFormulation = BinaryResources.GetInt(17) Then
                 Fb = sLayerAtZbase.qBearingULT
@@ -220,27 +220,27 @@ Partial Module PileAnalysisModule4
 
                 'elasticity from SPT
                 If LatCapacConst.Soil_EstimateE_FromSPT And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
-                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                    ZtipSPT -= Point.TopElevation
+                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                    ZtipSPT -= Point.Z
                     ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
                     If sLayerAtZbase.SoilType <> BinaryResources.GetInt(16) Then
-                        Point.StageRatios(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).SetElasticityAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS)
+                        Point.Esoil(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).SetElasticityAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS)
                     End If
                 End If
 
                 'elasticity from CPT
                 If PathFinder.CptRecords.Count > BinaryResources.GetInt(1) And If(iFndProperties.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And LatCapacConst.CPT_EstTipProperties AndAlso LatCapacConst.Soil_EstimateE_FromSPT Then
-                    Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                    ZtipCPT -= Point.TopElevation
+                    Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                    ZtipCPT -= Point.Z
                     ZtipCPT = Math.Max(ZtipCPT, BinaryResources.GetDouble(8))
-                    Dim ZbaseCPT As Double = ZtipCPT + Point.Depth * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
+                    Dim ZbaseCPT As Double = ZtipCPT + Point.D * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
                     If PathFinder.CptRecords(iFndProperties.CPTindex).FindAverageE(ZtipCPT, ZbaseCPT, E_CPT) Then
-                        Point.StageRatios(iStage) = E_CPT
+                        Point.Esoil(iStage) = E_CPT
                     End If
                 End If
 
                 Dim Nc_Interior As Double = BinaryResources.GetDouble(690)
-                Point.StageOffsets(iStage) = Point.StageRatios(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
+                Point.Gsoil(iStage) = Point.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
 
                 If LatCapacConst.UseLimitingEffectiveStress Then
                     SvE = Math.Min(SvE, LatCapacConst.LimitSVE)
@@ -250,7 +250,7 @@ Partial Module PileAnalysisModule4
 
                 'N gamma
                 Dim Ngamma As Double = (BetaInteriorNc - BinaryResources.GetDouble(9)) * Math.Tan(BinaryResources.GetDouble(52) * Fr)
-                If LatCapacConst.IncludeShaftGrout Then
+                If LatCapacConst.UseBearingEQ_Ngamma Then
                     Select Case LatCapacConst.BearingCapEquation
                         Case 0, 8
                             Ngamma = BinaryResources.GetDouble(11) * (BetaInteriorNc + BinaryResources.GetDouble(9)) * Math.Tan(Fr)
@@ -279,7 +279,7 @@ Partial Module PileAnalysisModule4
 
                 'unit weight, buoyant below the water table
                 Dim AdjustedMass As Double = sLayerAtZbase.UnitWeightDry
-                If Point.TopElevation <= El_GWT_Construct Then
+                If Point.Z <= El_GWT_Construct Then
                     AdjustedMass = sLayerAtZbase.UnitWeightTotal - iFndProperties.Water().Height
                     Messages.Add_TwoParameterSubtract(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 61552), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 62509), CStr(Math.Round(AdjustedMass, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.e)
                 Else
@@ -298,7 +298,7 @@ Partial Module PileAnalysisModule4
 
                         AdjustedMass *= iFndProperties.ProjectInfo.Gap
 
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.Depth * Ngamma * iFndProperties.ProjectInfo.Span
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 0"
@@ -366,7 +366,7 @@ Partial Module PileAnalysisModule4
                         AdjustedMass *= iFndProperties.ProjectInfo.Gap
 
                         If Fr > BinaryResources.GetDouble(8) Then
-                            Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.Depth * Ngamma * iFndProperties.ProjectInfo.Span
+                            Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
                             Fb += Term3
 
 #Region "report 10"
@@ -395,10 +395,10 @@ Partial Module PileAnalysisModule4
 
                     Case 11
                         Dim Nc_Deep As Double = BinaryResources.GetDouble(690)
-                        Dim SvE_Use_MID As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                        SvE_Use_MID -= Point.TopElevation
+                        Dim SvE_Use_MID As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                        SvE_Use_MID -= Point.Z
                         SvE_Use_MID = Math.Max(SvE_Use_MID, BinaryResources.GetDouble(8))
-                        Dim C1D As Double = Point.Depth * iFndProperties.ProjectInfo.Span
+                        Dim C1D As Double = Point.D * iFndProperties.ProjectInfo.Span
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(SvE_Use_MID, BinaryResources.GetInt(2))), iFndProperties.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
 
                         Dim Nc_Shallow As Double = Nc_Deep
@@ -449,8 +449,8 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Fhwa As New FhwaPileCapacity.FhwaCalculator()
-                        Dim zRatio As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
-                        Nc_FHWA = Fhwa.NcFactorByUnits(Point.StageRatios(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                        Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                        Nc_FHWA = Fhwa.NcFactorByUnits(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                         Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
 #Region "report 3"
@@ -475,12 +475,12 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.StageSoilLayers(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.StageSoilLayers(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
-                            Dim zRatio As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
-                            Nc_FHWA = Rqn.BearingFactorNc(Point.StageRatios(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                            Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                            Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                             Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
 #Region "report 4"
@@ -506,19 +506,19 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.StageSoilLayers(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.StageSoilLayers(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
                             Dim bTipFound As Boolean = BinaryResources.GetInt(0) <> 0
-                            If iFndProperties.SPTindex >= BinaryResources.GetInt(1) AndAlso Point.StageSoilLayers(iStage).FrictionAngle > BinaryResources.GetDouble(8) Then
-                                Dim ElBottom As Double = Point.TopElevation - Point.Depth * BinaryResources.GetDouble(11) * CountryLookup.GeneralInfo().x
-                                Point.StageSafetyFactors(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).GetAverageSPTfrom_EL1_To_EL2(sFndGeom, Point.TopElevation, ElBottom)
-                                Dim iSoilType As Integer = Point.StageSoilLayers(iStage).SoilType
+                            If iFndProperties.SPTindex >= BinaryResources.GetInt(1) AndAlso Point.MySL(iStage).FrictionAngle > BinaryResources.GetDouble(8) Then
+                                Dim ElBottom As Double = Point.Z - Point.D * BinaryResources.GetDouble(11) * CountryLookup.GeneralInfo().x
+                                Point.MyNSPT(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).GetAverageSPTfrom_EL1_To_EL2(sFndGeom, Point.Z, ElBottom)
+                                Dim iSoilType As Integer = Point.MySL(iStage).SoilType
                                 If iSoilType = 0 OrElse (iSoilType - BinaryResources.GetInt(3) >= 0 AndAlso iSoilType - BinaryResources.GetInt(3) <= BinaryResources.GetInt(3)) Then
-                                    If Point.StageSafetyFactors(iStage) > BinaryResources.GetDouble(8) Then
-                                        Dim N60 As Double = Point.StageSafetyFactors(iStage) * PathFinder.SptRecords(iFndProperties.SPTindex).nEfficiency / BinaryResources.GetDouble(98)
-                                        Dim QpSPT As Double = Rqn.FHWA_1999_TipResistanceSPT(N60, SvE, Point.StageSoilLayers(iStage), CountryLookup.Project3D.GeneralInfo)
+                                    If Point.MyNSPT(iStage) > BinaryResources.GetDouble(8) Then
+                                        Dim N60 As Double = Point.MyNSPT(iStage) * PathFinder.SptRecords(iFndProperties.SPTindex).nEfficiency / BinaryResources.GetDouble(98)
+                                        Dim QpSPT As Double = Rqn.FHWA_1999_TipResistanceSPT(N60, SvE, Point.MySL(iStage), CountryLookup.Project3D.GeneralInfo)
                                         If QpSPT > BinaryResources.GetDouble(8) Then
                                             Fb = QpSPT
                                             bTipFound = BinaryResources.GetInt(1) <> 0
@@ -527,9 +527,9 @@ Partial Module PileAnalysisModule4
                                 End If
                             End If
 
-                            If (Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(0) Or Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(3)) AndAlso Point.StageSoilLayers(iStage).FrictionAngle = BinaryResources.GetDouble(8) Then
-                                Dim zRatioClay As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
-                                Dim QpClay As Double = Rqn.FHWA_1999_qtipClays(zRatioClay, Point.StageSoilLayers(iStage).Cohesion, CountryLookup.Project3D.GeneralInfo)
+                            If (Point.MySL(iStage).SoilType = BinaryResources.GetInt(0) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(3)) AndAlso Point.MySL(iStage).FrictionAngle = BinaryResources.GetDouble(8) Then
+                                Dim zRatioClay As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                                Dim QpClay As Double = Rqn.FHWA_1999_qtipClays(zRatioClay, Point.MySL(iStage).Cohesion, CountryLookup.Project3D.GeneralInfo)
                                 If QpClay > BinaryResources.GetDouble(8) Then
                                     Fb = QpClay
                                     bTipFound = BinaryResources.GetInt(1) <> 0
@@ -537,8 +537,8 @@ Partial Module PileAnalysisModule4
                             End If
 
                             If bTipFound Then
-                                Dim zRatio As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
-                                Nc_FHWA = Rqn.BearingFactorNc(Point.StageRatios(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                                Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                                Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                                 Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
                                 Dim unitsub1 As String() = New String(BinaryResources.GetInt(3) - 1) {}
@@ -558,14 +558,14 @@ Partial Module PileAnalysisModule4
                     Case 5
                         Fb = BinaryResources.GetDouble(690) * Cu_BaseGeol + SoilEffects_Multiplier * (BetaInteriorNc - BinaryResources.GetDouble(9)) * SvE
 
-                        If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(1) Or Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(2) Or Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(3) Then
+                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(1) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(2) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(3) Then
                             Dim Acoef As Double = BinaryResources.GetDouble(9)
                             Messages.Add_SimpleText(TextDecoder.Decode("", 61322))
                             Dim PhiLimit As Double = BinaryResources.GetDouble(97)
-                            If Point.StageSoilLayers(iStage).FrictionAngle < PhiLimit Then
+                            If Point.MySL(iStage).FrictionAngle < PhiLimit Then
                                 Messages.Add_SimpleText(TextDecoder.Decode("", 58373))
                             Else
-                                Dim zRatio As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
+                                Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
                                 Messages.Add_TwoParameterFraction(TextDecoder.Decode("", 62955), "", TextDecoder.Decode("", 60674), "", TextDecoder.Decode("", 62912), "", CStr(Math.Round(zRatio, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61811))
                                 Dim AdhesionCalc As New PileAdhesionModule.PileCalculator()
                                 Dim NcApi As Double = CDbl(AdhesionCalc.getNc(sLayerAtZbase.FrictionAngle))
@@ -576,10 +576,10 @@ Partial Module PileAnalysisModule4
                         End If
 
                     Case 8
-                        Dim DepthBelowSurface As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                        DepthBelowSurface -= Point.TopElevation
+                        Dim DepthBelowSurface As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                        DepthBelowSurface -= Point.Z
                         DepthBelowSurface = Math.Max(DepthBelowSurface, BinaryResources.GetDouble(8))
-                        Dim Bwidth As Double = Point.Depth * iFndProperties.ProjectInfo.Span
+                        Dim Bwidth As Double = Point.D * iFndProperties.ProjectInfo.Span
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(DepthBelowSurface, BinaryResources.GetInt(2))), iFndProperties.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
 
                         Dim NqVesic As Double = BinaryResources.GetDouble(446)
@@ -604,7 +604,7 @@ Partial Module PileAnalysisModule4
 
                         Fb = dc * sc * NqVesic * Cu_BaseGeol + dq * sq * (BetaInteriorNc - BinaryResources.GetDouble(9)) * SvE
                         AdjustedMass *= iFndProperties.ProjectInfo.Gap
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.Depth * Ngamma * iFndProperties.ProjectInfo.Span
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 8"
@@ -635,25 +635,25 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(0) And Fr = BinaryResources.GetDouble(8) Then
+                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(0) And Fr = BinaryResources.GetDouble(8) Then
                             Messages.Add_SimpleText(TextDecoder.Decode("", 60368))
                             Dim Fk As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS()
 
-                            Dim LayerDB As Integer = SurfaceLineModule.LayerIndexAtEL(sFndGeom, Point.TopElevation)
+                            Dim LayerDB As Integer = SurfaceLineModule.LayerIndexAtEL(sFndGeom, Point.Z)
                             LayerDB = Math.Max(LayerDB, BinaryResources.GetInt(0))
 
-                            Dim ZsurfaceLayer As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.PositionX, iFndProperties)
-                            Dim cTipave As Double = Math.Min(sFndGeom.EL(LayerDB), ZsurfaceLayer) - Point.TopElevation
+                            Dim ZsurfaceLayer As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
+                            Dim cTipave As Double = Math.Min(sFndGeom.EL(LayerDB), ZsurfaceLayer) - Point.Z
                             cTipave = Math.Max(cTipave, BinaryResources.GetDouble(8))
                             Messages.Add_SimpleEqual(TextDecoder.Decode("", 57805), TextDecoder.Decode("", 61060), CStr(Math.Round(cTipave, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.pan & TextDecoder.Decode("", 57359))
 
-                            Fb = Fk.CALTRANS8_Qu_Clays(Cu_BaseGeol, cTipave, Point.Depth, CountryLookup.Project3D.GeneralInfo, Messages)
-                        ElseIf Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.StageSoilLayers(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61785), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.StageSoilLayers(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                            Fb = Fk.CALTRANS8_Qu_Clays(Cu_BaseGeol, cTipave, Point.D, CountryLookup.Project3D.GeneralInfo, Messages)
+                        ElseIf Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61785), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
-                            Dim zRatio As Double = Math.Max((iMass.CoordZ - Point.TopElevation) * CountryLookup.GeneralInfo().z / Point.Depth, BinaryResources.GetDouble(8))
-                            Nc_FHWA = Rqn.BearingFactorNc(Point.StageRatios(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                            Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                            Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                             Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
                             Dim unitsub1 As String() = New String(BinaryResources.GetInt(3) - 1) {}
@@ -683,17 +683,17 @@ Partial Module PileAnalysisModule4
                         End If
                         Messages.Add_SimpleText(TextDecoder.Decode("", 61054))
 
-                        sc_Shape = BinaryResources.GetDouble(9) + BetaInteriorNc / Nc_Interior * (Point.Depth * iFndProperties.ProjectInfo.Span / PlugLnght)
+                        sc_Shape = BinaryResources.GetDouble(9) + BetaInteriorNc / Nc_Interior * (Point.D * iFndProperties.ProjectInfo.Span / PlugLnght)
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 63728), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 60874), TextDecoder.Decode("", 57513), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 61341), TextDecoder.Decode("", 63728), CStr(Math.Round(sc_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        sq_Shape = BinaryResources.GetDouble(9) + Point.Depth * iFndProperties.ProjectInfo.Span / PlugLnght * Math.Tan(Fr)
+                        sq_Shape = BinaryResources.GetDouble(9) + Point.D * iFndProperties.ProjectInfo.Span / PlugLnght * Math.Tan(Fr)
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 60874), TextDecoder.Decode("", 62162), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 61219), "", CStr(Math.Round(sq_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        sg_Shape = BinaryResources.GetDouble(9) - BinaryResources.GetDouble(22) * (Point.Depth * iFndProperties.ProjectInfo.Span / PlugLnght)
+                        sg_Shape = BinaryResources.GetDouble(9) - BinaryResources.GetDouble(22) * (Point.D * iFndProperties.ProjectInfo.Span / PlugLnght)
                         sq_Shape = Math.Max(sq_Shape, BinaryResources.GetDouble(8))
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 60909), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 61087), TextDecoder.Decode("", 63679), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 61219), "", CStr(Math.Round(sg_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        Dim kDepth As Double = Math.Atan(PlugLnght / (Point.Depth * iFndProperties.ProjectInfo.Span))
+                        Dim kDepth As Double = Math.Atan(PlugLnght / (Point.D * iFndProperties.ProjectInfo.Span))
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 57862), "", TextDecoder.Decode("", 58672) & CStr(Math.Round(kDepth, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58589))
 
                         dc_Depth = BinaryResources.GetDouble(9) + BinaryResources.GetDouble(22) * kDepth
@@ -714,7 +714,7 @@ Partial Module PileAnalysisModule4
 
                         Fb = NcTerm * Cu_BaseGeol + (NqTerm - BinaryResources.GetDouble(9)) * SvE
                         AdjustedMass *= iFndProperties.ProjectInfo.Gap
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.Depth * NgTerm * iFndProperties.ProjectInfo.Span
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * NgTerm * iFndProperties.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 12"
@@ -740,7 +740,7 @@ Partial Module PileAnalysisModule4
 
                 'limit on the D gamma term
                 If LatCapacConst.OptionLimitBearingDgamma AndAlso sLayerAtZbase.SoilType <> BinaryResources.GetInt(0) Then
-                    Dim FbLimit As Double = AdjustedMass * LatCapacConst.LimitFactorBearingDgamma * (BetaInteriorNc - BinaryResources.GetDouble(9)) * Point.Depth / scalerI
+                    Dim FbLimit As Double = AdjustedMass * LatCapacConst.LimitFactorBearingDgamma * (BetaInteriorNc - BinaryResources.GetDouble(9)) * Point.D / scalerI
                     Messages.Add_SimpleText(TextDecoder.Decode("", 60513))
                     Messages.Add_ThreeParameterMerge(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60042), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), "", "", "", CStr(LatCapacConst.LimitFactorBearingDgamma) & TextDecoder.Decode("", 61580), TextDecoder.Decode("", 63005), "", "", TextDecoder.Decode("", 58648), TextDecoder.Decode("", 57545), "", "", CStr(Math.Round(FbLimit, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
                     Fb = Math.Min(Fb, FbLimit)
@@ -749,23 +749,23 @@ Partial Module PileAnalysisModule4
             End If
 
             Dim FbUnit As Double = Fb
-            Fb *= Point.CorrectionFactor
-            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.CorrectionFactor, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
+            Fb *= Point.Ah
+            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
 
-            Point.StageFrictionAngle(iStage) = Math.Round(Fr * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            Point.StageEffort(iStage) = Cu_BaseGeol
-            Point.StageStresses(iStage) = BetaInteriorNc
-            Point.StageAreas(iStage) = SvE
+            Point.PHI(iStage) = Math.Round(Fr * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            Point.c(iStage) = Cu_BaseGeol
+            Point.nQ(iStage) = BetaInteriorNc
+            Point.V_SVE(iStage) = SvE
 
             'rock tip from unconfined strength
             If LatCapacConst.BearingCapEquation = BinaryResources.GetInt(19) Then
-                If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(16) Then
-                    Dim QgrossQult As Double = SoilFormulas.BearingFormulas.Fb_RockSalman2024FromQu(Point.StageSoilLayers(iStage), Point.StageSoilLayers(iStage).RQD, Point.StageSoilLayers(iStage).REC, CountryLookup.Project3D.GeneralInfo, Messages, LatCapacConst.SalmanDontLimitTCPto2INCH)
+                If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) Then
+                    Dim QgrossQult As Double = SoilFormulas.BearingFormulas.Fb_RockSalman2024FromQu(Point.MySL(iStage), Point.MySL(iStage).RQD, Point.MySL(iStage).REC, CountryLookup.Project3D.GeneralInfo, Messages, LatCapacConst.SalmanDontLimitTCPto2INCH)
 
                     If QgrossQult >= BinaryResources.GetDouble(8) Then
                         Messages.Add_SimpleText(TextDecoder.Decode("", 63212))
-                        Fb = QgrossQult * Point.CorrectionFactor
-                        Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60579), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.CorrectionFactor, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
+                        Fb = QgrossQult * Point.Ah
+                        Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60579), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
                     Else
                         Messages.Add_SimpleText(TextDecoder.Decode("", 61231))
                     End If
@@ -774,8 +774,8 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            If iWant = BinaryResources.GetInt(1) Or iWant = BinaryResources.GetInt(0) Then Point.StageCapacities(iStage) = Fb
-            If iWant = BinaryResources.GetInt(1) Or iWant = -1 Then Point.StageLengths(iStage) = Fb
+            If iWant = BinaryResources.GetInt(1) Or iWant = BinaryResources.GetInt(0) Then Point.CAPGEOULT(iStage) = Fb
+            If iWant = BinaryResources.GetInt(1) Or iWant = -1 Then Point.CAPGEOULT_TENS(iStage) = Fb
 
             zDf = Fb
 

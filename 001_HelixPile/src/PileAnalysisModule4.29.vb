@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef stage As CodeTables.PileStages, ByRef stageIndex As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef boring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef useCustomLineMode As Boolean, ByRef pile As CodeTables.PileModel, ByRef borehole As SoilPileModels.BoreholeData, ByRef sptBearing As SptAnalysis.SPT_Bearing_Analysis, ByRef upliftPressure As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef label As String, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef stage As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef boring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef useCustomLineMode As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef borehole As SoilPileModels.BoreholeData, ByRef sptBearing As SptAnalysis.SPT_Bearing_Analysis, ByRef upliftPressure As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef label As String, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
             upliftPressure = BinaryResources.GetDouble(8)
             Dim bearingPressure As Double
             Dim layer As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
@@ -20,33 +20,33 @@ Partial Module PileAnalysisModule4
             Dim offsetBelow As Double
             Dim eurRatio As Double
 
-            layer = UnitConversions.SoilAt_XYZ(stageIndex, stage.PositionX, stage.TopElevation, section, boring, soilLayers, designCode, CBool(BinaryResources.GetInt(1)), useCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project) 'get corresponding soil layer at X,Y,Z
+            layer = UnitConversions.SoilAt_XYZ(stageIndex, stage.X, stage.Z, section, boring, soilLayers, designCode, CBool(BinaryResources.GetInt(1)), useCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project) 'get corresponding soil layer at X,Y,Z
             cohesionRatio = layer.Cohesion / unitFactor
             frictionRadians = layer.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             Try
-                stage.StageSoilLayers(stageIndex) = layer
+                stage.MySL(stageIndex) = layer
             Catch ex As Exception
             End Try
             'get pore pressure
-            Dim porePressure As Double = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, section, stage.PositionX, stage.TopElevation, BinaryResources.GetDouble(8), section.ProjectInfo)
+            Dim porePressure As Double = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, section, stage.X, stage.Z, BinaryResources.GetDouble(8), section.ProjectInfo)
             Dim waterIndex As Integer
-            Dim waterElevation As Double = FlowBoundaryHelpers.Water_EL(stageIndex, stage.PositionX, section, waterIndex) 'get water surface elevation
+            Dim waterElevation As Double = FlowBoundaryHelpers.Water_EL(stageIndex, stage.X, section, waterIndex) 'get water surface elevation
             Dim offsetFactor As Double = BinaryResources.GetDouble(11)
             If pile.IsHelical() Then
                 offsetFactor = BinaryResources.GetDouble(83)
             End If
 
-            Dim flangeOffset As Double = stage.Depth * section.ProjectInfo.Span * offsetFactor
-            Dim verticalStress As Double = SurfaceCalculations.SVE(stageIndex, stage.PositionX, stage.TopElevation, waterElevation, porePressure, boring, BinaryResources.GetInt(0), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(0)), useCustomLineMode, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project)
-            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.TopElevation, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.TopElevation - flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
+            Dim flangeOffset As Double = stage.D * section.ProjectInfo.Span * offsetFactor
+            Dim verticalStress As Double = SurfaceCalculations.SVE(stageIndex, stage.X, stage.Z, waterElevation, porePressure, boring, BinaryResources.GetInt(0), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(0)), useCustomLineMode, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project)
+            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.Z - flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
 
-            bearingPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.TopElevation, stage.PositionX, BinaryResources.GetDouble(11), flangeOffset,
-                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioAbove, offsetAbove, stage.StageSafetyFactors(stageIndex),
+            bearingPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.Z, stage.X, BinaryResources.GetDouble(11), flangeOffset,
+                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioAbove, offsetAbove, stage.MyNSPT(stageIndex),
                                                report, pile.PileInstallMethod, eurRatio, project)
 
-            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.TopElevation, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.TopElevation + flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
-            upliftPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.TopElevation, stage.PositionX, BinaryResources.GetDouble(11), -flangeOffset,
-                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioBelow, offsetBelow, stage.StageLimits(stageIndex),
+            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.Z + flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
+            upliftPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.Z, stage.X, BinaryResources.GetDouble(11), -flangeOffset,
+                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioBelow, offsetBelow, stage.MyNSPT_TENS(stageIndex),
                                                report, pile.PileInstallMethod, eurRatio, project)
             If verticalStress > BinaryResources.GetDouble(8) Then
                 stressRatio = bearingPressure / verticalStress + BinaryResources.GetDouble(9)
@@ -55,39 +55,39 @@ Partial Module PileAnalysisModule4
                 bearingPressure = BinaryResources.GetDouble(8)
                 upliftPressure = BinaryResources.GetDouble(8)
             End If
-            bearingPressure = bearingPressure * stage.CorrectionFactor
-            upliftPressure = upliftPressure * stage.CorrectionFactor
+            bearingPressure = bearingPressure * stage.Ah
+            upliftPressure = upliftPressure * stage.Ah
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 60691), label & "Soil Friction Angle (Deg) = ", TextDecoder.Decode("", 57681), TextDecoder.Decode("", 59997), TextDecoder.Decode("", 63299), TextDecoder.Decode("", 61404), Math.Round(bearingPressure, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.UnitName)
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 60691), label & "Soil Friction Angle (Deg) = ", TextDecoder.Decode("", 57681), TextDecoder.Decode("", 59850), TextDecoder.Decode("", 63299), TextDecoder.Decode("", 61404), Math.Round(upliftPressure, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.UnitName)
 
-            stage.StageRatios(stageIndex) = ratioAbove
-            stage.StageOffsets(stageIndex) = offsetAbove
-            stage.StageSoilLayers(stageIndex).EurRatio = eurRatio
-            stage.StageFrictionAngle(stageIndex) = Math.Round(frictionRadians * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            stage.StageEffort(stageIndex) = cohesionRatio
-            stage.StageStresses(stageIndex) = stressRatio
-            stage.StageAreas(stageIndex) = verticalStress
-            stage.StageCapacities(stageIndex) = bearingPressure
-            stage.StageLengths(stageIndex) = upliftPressure
+            stage.Esoil(stageIndex) = ratioAbove
+            stage.Gsoil(stageIndex) = offsetAbove
+            stage.MySL(stageIndex).EurRatio = eurRatio
+            stage.PHI(stageIndex) = Math.Round(frictionRadians * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            stage.c(stageIndex) = cohesionRatio
+            stage.nQ(stageIndex) = stressRatio
+            stage.V_SVE(stageIndex) = verticalStress
+            stage.CAPGEOULT(stageIndex) = bearingPressure
+            stage.CAPGEOULT_TENS(stageIndex) = upliftPressure
             Return bearingPressure
         End Function
 
-        Public Sub LimitTensionToPercentOfVerticalEffectiveStress(ByRef stage As CodeTables.PileStages, ByRef stageIndex As Integer, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef report As FormulaFormatting.FractionBuilder)
+        Public Sub LimitTensionToPercentOfVerticalEffectiveStress(ByRef stage As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef report As FormulaFormatting.FractionBuilder)
 
             Dim stressLimit As Double, tensionLimit As Double
-            stressLimit = stage.StageAreas(stageIndex) * settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88) 'apply the max ratio factor
+            stressLimit = stage.V_SVE(stageIndex) * settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88) 'apply the max ratio factor
             report.Add_SimpleText(TextDecoder.Decode("", 59805))
-            report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(stage.StageAreas(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
+            report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(stage.V_SVE(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59893), TextDecoder.Decode("", 61141), Math.Round(settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88), BinaryResources.GetInt(2)), "", GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(stressLimit, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
-            tensionLimit = stage.CorrectionFactor * stressLimit
+            tensionLimit = stage.Ah * stressLimit
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 61141), TextDecoder.Decode("", 58042), TextDecoder.Decode("", 58596), TextDecoder.Decode("", 59893), TextDecoder.Decode("", 61141), Math.Round(tensionLimit, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
-            stage.StageLengths(stageIndex) = Math.Min(stage.StageLengths(stageIndex), tensionLimit)
-            report.Add_SimpleEqual(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 57436), Math.Round(stage.StageLengths(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+            stage.CAPGEOULT_TENS(stageIndex) = Math.Min(stage.CAPGEOULT_TENS(stageIndex), tensionLimit)
+            report.Add_SimpleEqual(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 57436), Math.Round(stage.CAPGEOULT_TENS(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
 
         End Sub
 
-        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef sounding As CptAnalysis.CptSounding, ByRef stage As CodeTables.PileStages, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef tipDepth As Double, ByRef upperDepth As Double, ByRef lowerDepth As Double, ByRef pile As CodeTables.PileModel)
-            Dim diameter As Double = stage.Depth * projectInfo.Span
+        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef sounding As CptAnalysis.CptSounding, ByRef stage As MOD_Helical.HelicPlateResults, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef tipDepth As Double, ByRef upperDepth As Double, ByRef lowerDepth As Double, ByRef pile As MOD_Helical.Helical_Pile)
+            Dim diameter As Double = stage.D * projectInfo.Span
             Dim distanceFactor As Double = BinaryResources.GetDouble(93)
             upperDepth = Math.Max(BinaryResources.GetDouble(8), tipDepth - distanceFactor * diameter * Math.Abs(Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))))
             lowerDepth = Math.Max(BinaryResources.GetDouble(8), tipDepth + BinaryResources.GetDouble(15) * diameter * Math.Abs(Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))))
@@ -108,16 +108,16 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef sideResistance As Double, ByRef upliftResistance As Double, ByRef point As PileResultCopier.StressPoint, ByRef resistanceFactor As SoilCodeDefaults.PileResistanceFactor, ByRef codeIndex As Integer, ByRef caseIndex As Integer)
+        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef sideResistance As Double, ByRef upliftResistance As Double, ByRef point As MOD_HelicalPileResults.StressPoint, ByRef resistanceFactor As SoilCodeDefaults.PileResistanceFactor, ByRef codeIndex As Integer, ByRef caseIndex As Integer)
             Dim layerIndex As Integer
             Dim sideSum As Double = Nothing
             Dim weightSum As Double = Nothing
             Dim upliftSum As Double = Nothing
 
-            For layerIndex = BinaryResources.GetInt(1) To point.SoilLayers.GetUpperBound(BinaryResources.GetInt(1))
-                sideSum += point.k(layerIndex) * resistanceFactor.Return_SideResist(point.SoilLayers(layerIndex).SoilType, codeIndex, caseIndex)
-                upliftSum += point.k(layerIndex) * resistanceFactor.Return_SideResistUplift(point.SoilLayers(layerIndex).SoilType, codeIndex, caseIndex)
-                weightSum += point.k(layerIndex)
+            For layerIndex = BinaryResources.GetInt(1) To point.SL.GetUpperBound(BinaryResources.GetInt(1))
+                sideSum += point.tf_cylinder(layerIndex) * resistanceFactor.Return_SideResist(point.SL(layerIndex).SoilType, codeIndex, caseIndex)
+                upliftSum += point.tf_cylinder(layerIndex) * resistanceFactor.Return_SideResistUplift(point.SL(layerIndex).SoilType, codeIndex, caseIndex)
+                weightSum += point.tf_cylinder(layerIndex)
             Next layerIndex
             If weightSum > BinaryResources.GetDouble(8) Then
                 sideResistance = sideSum / weightSum
@@ -126,17 +126,17 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef sideResistance As Double, ByRef upliftResistance As Double, ByRef point As PileResultCopier.StressPoint, ByRef resistanceFactor As SoilCodeDefaults.PileResistanceFactor, ByRef codeIndex As Integer, ByRef caseIndex As Integer, ByRef maxDistance As Double)
+        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef sideResistance As Double, ByRef upliftResistance As Double, ByRef point As MOD_HelicalPileResults.StressPoint, ByRef resistanceFactor As SoilCodeDefaults.PileResistanceFactor, ByRef codeIndex As Integer, ByRef caseIndex As Integer, ByRef maxDistance As Double)
             Dim layerIndex As Integer
             Dim sideSum As Double = Nothing
             Dim weightSum As Double = Nothing
             Dim upliftSum As Double = Nothing
 
-            For layerIndex = BinaryResources.GetInt(1) To point.SoilLayers.GetUpperBound(BinaryResources.GetInt(1))
+            For layerIndex = BinaryResources.GetInt(1) To point.SL.GetUpperBound(BinaryResources.GetInt(1))
                 If StressPointDistanceFromStart(layerIndex, point) > maxDistance Then Exit For
-                sideSum += point.k(layerIndex) * resistanceFactor.Return_SideResist(point.SoilLayers(layerIndex).SoilType, codeIndex, caseIndex)
-                upliftSum += point.k(layerIndex) * resistanceFactor.Return_SideResistUplift(point.SoilLayers(layerIndex).SoilType, codeIndex, caseIndex)
-                weightSum += point.k(layerIndex)
+                sideSum += point.tf_cylinder(layerIndex) * resistanceFactor.Return_SideResist(point.SL(layerIndex).SoilType, codeIndex, caseIndex)
+                upliftSum += point.tf_cylinder(layerIndex) * resistanceFactor.Return_SideResistUplift(point.SL(layerIndex).SoilType, codeIndex, caseIndex)
+                weightSum += point.tf_cylinder(layerIndex)
             Next layerIndex
             If weightSum > BinaryResources.GetDouble(8) Then
                 sideResistance = sideSum / weightSum
@@ -145,7 +145,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub SetCylinderStrenghtToZero(ByRef point As PileResultCopier.StressPoint, ByRef pile As CodeTables.PileModel)
+        Public Sub SetCylinderStrenghtToZero(ByRef point As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile)
             Dim pointIndex As Integer
             Dim lastPlate As Integer
             Dim firstIndex As Integer
@@ -154,25 +154,25 @@ Partial Module PileAnalysisModule4
             Dim startZ As Double
             Dim lastPlateDistance As Double
             Dim firstPlateDistance As Double
-            If pile.HelixPlates.GetUpperBound(BinaryResources.GetInt(1)) = 0 Then
-                For pointIndex = BinaryResources.GetInt(1) To point.XCoord.GetUpperBound(BinaryResources.GetInt(1))
-                    point.k(pointIndex) = BinaryResources.GetDouble(8)
+            If pile.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) = 0 Then
+                For pointIndex = BinaryResources.GetInt(1) To point.X.GetUpperBound(BinaryResources.GetInt(1))
+                    point.tf_cylinder(pointIndex) = BinaryResources.GetDouble(8)
                 Next pointIndex
                 Exit Sub
             End If
-            lastPlate = pile.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
-            startX = point.XCoord(BinaryResources.GetInt(1))
-            startZ = point.ZCoord(BinaryResources.GetInt(1))
-            lastPlateDistance = Math.Sqrt((pile.HelixPlates(lastPlate).PositionX - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).TopElevation - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).PositionY - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
-            firstPlateDistance = Math.Sqrt((pile.HelixPlates(BinaryResources.GetInt(1)).PositionX - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).TopElevation - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).PositionY - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
-            For pointIndex = BinaryResources.GetInt(1) To point.XCoord.GetUpperBound(BinaryResources.GetInt(1))
+            lastPlate = pile.MyPlates.GetUpperBound(BinaryResources.GetInt(1))
+            startX = point.X(BinaryResources.GetInt(1))
+            startZ = point.Z(BinaryResources.GetInt(1))
+            lastPlateDistance = Math.Sqrt((pile.MyPlates(lastPlate).X - startX) ^ BinaryResources.GetDouble(11) + (pile.MyPlates(lastPlate).Z - startZ) ^ BinaryResources.GetDouble(11) + (pile.MyPlates(lastPlate).Y - point.Y(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+            firstPlateDistance = Math.Sqrt((pile.MyPlates(BinaryResources.GetInt(1)).X - startX) ^ BinaryResources.GetDouble(11) + (pile.MyPlates(BinaryResources.GetInt(1)).Z - startZ) ^ BinaryResources.GetDouble(11) + (pile.MyPlates(BinaryResources.GetInt(1)).Y - point.Y(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+            For pointIndex = BinaryResources.GetInt(1) To point.X.GetUpperBound(BinaryResources.GetInt(1))
                 If StressPointDistanceFromStart(pointIndex, point) > lastPlateDistance Then
                     firstIndex = pointIndex - BinaryResources.GetInt(0)
                     Exit For
                 End If
             Next pointIndex
-            lastIndex = point.XCoord.GetUpperBound(BinaryResources.GetInt(1))
-            For pointIndex = point.XCoord.GetUpperBound(BinaryResources.GetInt(1)) To firstIndex Step -1
+            lastIndex = point.X.GetUpperBound(BinaryResources.GetInt(1))
+            For pointIndex = point.X.GetUpperBound(BinaryResources.GetInt(1)) To firstIndex Step -1
                 If StressPointDistanceFromStart(pointIndex, point) < firstPlateDistance Then
                     lastIndex = pointIndex + BinaryResources.GetInt(0)
                     Exit For
@@ -180,22 +180,22 @@ Partial Module PileAnalysisModule4
             Next pointIndex
             If firstIndex > BinaryResources.GetInt(1) Then
                 For pointIndex = BinaryResources.GetInt(1) To firstIndex
-                    point.k(pointIndex) = BinaryResources.GetDouble(8)
+                    point.tf_cylinder(pointIndex) = BinaryResources.GetDouble(8)
                 Next pointIndex
             End If
-            If lastIndex < point.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Then
-                For pointIndex = lastIndex To point.XCoord.GetUpperBound(BinaryResources.GetInt(1))
-                    point.k(pointIndex) = BinaryResources.GetDouble(8)
+            If lastIndex < point.X.GetUpperBound(BinaryResources.GetInt(1)) Then
+                For pointIndex = lastIndex To point.X.GetUpperBound(BinaryResources.GetInt(1))
+                    point.tf_cylinder(pointIndex) = BinaryResources.GetDouble(8)
                 Next pointIndex
             End If
         End Sub
 
-        Public Function Return_InstallationTorque(ByRef helix As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef point As PileResultCopier.StressPoint, ByRef pile As CodeTables.PileModel) As Double
+        Public Function Return_InstallationTorque(ByRef helix As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef point As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile) As Double
 
             'Installation Torque
-            Dim lastPlate As Integer = pile.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lastPlate As Integer = pile.MyPlates.GetUpperBound(BinaryResources.GetInt(1))
             If lastPlate <> 0 Then
-                Dim lastPoint As Integer = point.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                Dim lastPoint As Integer = point.Z.GetUpperBound(BinaryResources.GetInt(1))
                 Dim stationDistance(lastPoint) As Double, stationDiameter(lastPoint) As Double
                 Dim index As Integer
                 Dim plateDistance(lastPlate) As Double, plateDiameter(lastPlate) As Double
@@ -203,8 +203,8 @@ Partial Module PileAnalysisModule4
                 Dim minDiameter As Double = helix.PipeDiameter * section.ProjectInfo.Span
                 For index = lastPlate To BinaryResources.GetInt(1) Step -1
                     plateIndex = lastPlate - index
-                    plateDistance(plateIndex) = Math.Sqrt((point.XCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).PositionX) ^ BinaryResources.GetDouble(11) + (point.ZCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).TopElevation) ^ BinaryResources.GetDouble(11) + (point.YCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).PositionY) ^ BinaryResources.GetDouble(11))
-                    plateDiameter(plateIndex) = (pile.HelixPlates(index).Depth * section.ProjectInfo.Span)
+                    plateDistance(plateIndex) = Math.Sqrt((point.X(BinaryResources.GetInt(1)) - pile.MyPlates(index).X) ^ BinaryResources.GetDouble(11) + (point.Z(BinaryResources.GetInt(1)) - pile.MyPlates(index).Z) ^ BinaryResources.GetDouble(11) + (point.Y(BinaryResources.GetInt(1)) - pile.MyPlates(index).Y) ^ BinaryResources.GetDouble(11))
+                    plateDiameter(plateIndex) = (pile.MyPlates(index).D * section.ProjectInfo.Span)
                 Next index
                 For index = BinaryResources.GetInt(1) To lastPoint Step BinaryResources.GetInt(0)
                     stationDistance(index) = StressPointDistanceFromStart(index, point)
@@ -228,10 +228,10 @@ Partial Module PileAnalysisModule4
                     slopeAngle(index) = GeometryHelpers.FindAnglefromX(stationDistance(index - BinaryResources.GetInt(0)), stationDiameter(index - BinaryResources.GetInt(0)) / BinaryResources.GetDouble(11), stationDistance(index), stationDiameter(index) / BinaryResources.GetDouble(11))
                 Next index
                 For index = BinaryResources.GetInt(1) To lastPoint
-                    If point.k(index) > BinaryResources.GetDouble(8) Then
-                        torqueRate(index) = stationDiameter(index) * point.k(index) * BinaryResources.GetDouble(10) * Math.Abs(Math.Cos(slopeAngle(index))) * stationDiameter(index) / BinaryResources.GetDouble(11)
+                    If point.tf_cylinder(index) > BinaryResources.GetDouble(8) Then
+                        torqueRate(index) = stationDiameter(index) * point.tf_cylinder(index) * BinaryResources.GetDouble(10) * Math.Abs(Math.Cos(slopeAngle(index))) * stationDiameter(index) / BinaryResources.GetDouble(11)
                     Else
-                        torqueRate(index) = stationDiameter(index) * point.d(index) * BinaryResources.GetDouble(10) * Math.Abs(Math.Cos(slopeAngle(index))) * stationDiameter(index) / BinaryResources.GetDouble(11)
+                        torqueRate(index) = stationDiameter(index) * point.tf_shaft(index) * BinaryResources.GetDouble(10) * Math.Abs(Math.Cos(slopeAngle(index))) * stationDiameter(index) / BinaryResources.GetDouble(11)
                     End If
                 Next index
                 Return_InstallationTorque = GeometryHelpers.Integral_Array(stationDistance, torqueRate, plateDistance(BinaryResources.GetInt(1)), plateDistance(lastPlate))
@@ -239,13 +239,13 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function ConeWedgeWeightResistance(ByRef stage As CodeTables.PileStages, ByRef pile As CodeTables.PileModel, ByRef section As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function ConeWedgeWeightResistance(ByRef stage As MOD_Helical.HelicPlateResults, ByRef pile As MOD_Helical.Helical_Pile, ByRef section As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim result As Double
             Dim intersectX As Double
             Dim intersectZ As Double
             Dim totalWeight As Double
-            Dim waterLevel As Double = FlowBoundaryHelpers.Y_water(stageIndex, section.Stages(stageIndex).WaterData, stage.PositionX, stage.PositionX)
+            Dim waterLevel As Double = FlowBoundaryHelpers.Y_water(stageIndex, section.Stages(stageIndex).WaterData, stage.X, stage.X)
             Dim porePressure As Double = BinaryResources.GetDouble(8)
             Dim tangent As Double
             Dim diameter As Double
@@ -258,29 +258,29 @@ Partial Module PileAnalysisModule4
             Dim walkZ As Double
             Dim sliceWeight As Double
             Dim verticalStress As Double
-            verticalStress = SurfaceCalculations.SVE(stageIndex, stage.PositionX, stage.TopElevation, waterLevel, porePressure, project.Borings(section.BoringIndex), BinaryResources.GetInt(1), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(1)),
+            verticalStress = SurfaceCalculations.SVE(stageIndex, stage.X, stage.Z, waterLevel, porePressure, project.Borings(section.BoringIndex), BinaryResources.GetInt(1), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(1)),
                         section.UseCustomLineMode, designCode, CBool(BinaryResources.GetInt(1)), project)
             If verticalStress <= BinaryResources.GetDouble(8) Then result = BinaryResources.GetDouble(8) : GoTo Done
 
             If Math.Round(Math.Sin(GeometryHelpers.ToRadians(pile.Angle)), BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9) Then
-                intersectX = stage.PositionX
-                intersectZ = SurfaceCalculations.Y_SurfaceGeneral(stageIndex, stage.PositionX, section)
+                intersectX = stage.X
+                intersectZ = SurfaceCalculations.Y_SurfaceGeneral(stageIndex, stage.X, section)
             Else
                 tangent = Math.Tan(GeometryHelpers.ToRadians(pile.Angle))
-                If StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), stage.PositionX, stage.TopElevation, tangent, section.Stages(stageIndex), intersectX, intersectZ) = False Then result = BinaryResources.GetDouble(8) : GoTo Done
+                If StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), stage.X, stage.Z, tangent, section.Stages(stageIndex), intersectX, intersectZ) = False Then result = BinaryResources.GetDouble(8) : GoTo Done
             End If
-            If intersectZ <= stage.TopElevation Then result = BinaryResources.GetDouble(8) : GoTo Done
+            If intersectZ <= stage.Z Then result = BinaryResources.GetDouble(8) : GoTo Done
 
-            diameter = stage.Depth * section.ProjectInfo.Span
+            diameter = stage.D * section.ProjectInfo.Span
             maxWidth = BinaryResources.GetDouble(86) * diameter
             If settings.UpliftDiameterMethod = BinaryResources.GetInt(0) Then maxWidth = settings.UpliftDiameterLimit * diameter
             stepLength = BinaryResources.GetDouble(17)
             If section.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then stepLength = BinaryResources.GetDouble(1)
             widthIncrement = stepLength
-            walkX = stage.PositionX
-            walkZ = stage.TopElevation
+            walkX = stage.X
+            walkZ = stage.Z
             coneWidth = diameter
-            unitWeight = verticalStress / Math.Abs(intersectZ - stage.TopElevation)
+            unitWeight = verticalStress / Math.Abs(intersectZ - stage.Z)
             Do While unitWeight > BinaryResources.GetDouble(8)
                 Dim layer As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
 

@@ -3,7 +3,7 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         ' Analyze all stages of a zalreRel
-        Public Function Analyze_FEM3D_DEEPEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing) As Integer
+        Public Function Analyze_FEM3D_DEEPEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing) As Integer
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
             For q = 0 To UserStages.Count - 1
                 myUserStageS.Add(New EarthPressure.SoilLayer2(False))
@@ -18,16 +18,16 @@ Partial Module PileAnalysisModule4
             EachLoad.Type = 1
             For q = 0 To Nstages
                 EachLoad.VAL(q).IsActive = Results.IsActive(q)
-                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).ShearTop
-                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearYYTop
-                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialLoad
+                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).VTOP_XX
+                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).VTOP_YY
+                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).PaxialBot
                 EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).MTOP_XX
-                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentYYTop
+                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MTOP_YY
             Next
-            Dim Ls As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim Ls As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Ls.Add(UserInput)
             Dim Ftbl As New SummaryTableBuilder.LoadCalculator
-            Results.CriticalStructural = BinaryResources.GetDouble(8)
+            Results.StressCheckMaxSTR = BinaryResources.GetDouble(8)
             AllLoads.MyLoads = New List(Of Loads.BasicLoad)
             AllLoads.MyLoads.Add(New Loads.BasicLoad)
             EachLoad.CopyTo(AllLoads.MyLoads(0))
@@ -44,11 +44,11 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            Results.DepthCapacity1 = Nothing
-            Results.DepthCapacity3 = Nothing
-            Results.DepthCapacity2 = Nothing
-            Results.DepthCapacity4 = Nothing
-            Results.Depths = Nothing
+            Results.FdepthCOMP = Nothing
+            Results.FdepthCOMP_ULT = Nothing
+            Results.FdepthTEN = Nothing
+            Results.FdepthTEN_ULT = Nothing
+            Results.Zdepth = Nothing
             If CurMultiSupport.IsHelical() Then
                 CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, AllLoads, Ls)
             End If
@@ -57,9 +57,9 @@ Partial Module PileAnalysisModule4
             Results.DetermineCriticalLoadsAndStages()
 
             Me.IsCalculated = True
-            Results.bt = False
+            Results.TorqueIsCalculated = False
             For ia = 0 To Results.IsActive.GetUpperBound(0)
-                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralPY(ia), UserInput)
                 If Results.IsActive(ia) Then
                     CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
                 End If
@@ -77,7 +77,7 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Function AnalyzeOneStageDeepEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef IDstage As Integer, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal ix As Integer = 0) As Integer
+        Public Function AnalyzeOneStageDeepEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef IDstage As Integer, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal ix As Integer = 0) As Integer
 
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
             For q = 0 To UserStages.Count - 1
@@ -87,7 +87,7 @@ Partial Module PileAnalysisModule4
             Dim Ls As Integer = MyStages.GetNumberOfStages()
             Me.IsCalculated = False
             EachLoad.CalculateAllLoadsAllStages(MyStages, -1)
-            Dim Cvkd As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim Cvkd As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Cvkd.Add(UserInput)
             Dim IsFREEHEAD As Boolean = True
             Dim T32 As Double()
@@ -114,20 +114,20 @@ Partial Module PileAnalysisModule4
 
             End If
 
-            Results.bt = False
+            Results.TorqueIsCalculated = False
             If CurMultiSupport.IsHelical() Then
-                If Not (UserInput.TorqueFactorProfile < 0) And UserInput.ApplyPileWeightCorrection Then
+                If Not (UserInput.TorqueFactorProfile < 0) And UserInput.PerformTorqueAnalysis Then
                     CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, UserInput, Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Nothing)
                 End If
             End If
 
             Dim i4 As Integer = IDstage
             If Me.IsGrouted Then
-                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralPY(i4), UserInput)
                 If Results.IsActive(i4) Then
                     FemtoPileresults(i4, Results.StressPoints(i4))
 
-                    Dim SaveOrigInput As New PileAnalysisModule3.PileAnalysisSettings(MyStages.ProjectInfo)
+                    Dim SaveOrigInput As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(MyStages.ProjectInfo)
                     UserInput.CopyTo(UserInput, MyStages.ProjectInfo)
 
                     SaveOrigInput.UseMobAxialForSTRcheckAxial = True
@@ -135,20 +135,20 @@ Partial Module PileAnalysisModule4
                     CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
                 End If
             Else
-                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralPY(i4), UserInput)
                 If Results.IsActive(i4) Then
                     Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(SoilC1)
                     MyStages.Return_TempUserCode(i4, MyStages.Return_UserCodeIndex(), SoilC1)
                     If LateralAnalysisEnabled Then
                         Dim LatCalcs1 As Integer
-                        LatCalcs1 = UserInput.Multipliers.AnalysisType
+                        LatCalcs1 = UserInput.LateralAssume.AnalysisType
                         AdjustPYfactorsForLatAnalysis(mm, UserInput, i4, CurMultiSupport.GetLength())
-                        If UserInput.Multipliers.AnalysisType = 1 OrElse UserInput.Multipliers.AnalysisType = BinaryResources.GetInt(15) Then
-                            AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, UserInput.Multipliers.AnalysisType, MyStages, SoilC1.Cases(0).F_RES, 0, False, STR2DFEM, True)
+                        If UserInput.LateralAssume.AnalysisType = 1 OrElse UserInput.LateralAssume.AnalysisType = BinaryResources.GetInt(15) Then
+                            AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, UserInput.LateralAssume.AnalysisType, MyStages, SoilC1.Cases(0).F_RES, 0, False, STR2DFEM, True)
                         End If
                         AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, 0, MyStages, SoilC1.Cases(0).F_RES, 0, True, STR2DFEM, True)
-                        UserInput.Multipliers.AnalysisType = LatCalcs1
+                        UserInput.LateralAssume.AnalysisType = LatCalcs1
                     End If
                 End If
             End If
@@ -165,7 +165,7 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Sub InitializeResultsetc(ByRef AnchorElement As CodeTables.PileModel, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilStagecollection As SummaryTableBuilder.DesignSection)
+        Public Sub InitializeResultsetc(ByRef AnchorElement As MOD_Helical.Helical_Pile, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilStagecollection As SummaryTableBuilder.DesignSection)
             Dim JJr20 As Integer = -1
 
             Dim NoOfStages As Integer
@@ -180,12 +180,12 @@ Partial Module PileAnalysisModule4
             End If
 
             Results.Redim_ResultsNstages(NoOfStages, False, JJr20)
-            Results.GraphicsData.Clear()
+            Results.soilMeshResults.Clear()
 
             For ia = 0 To NoOfStages
                 Results.IsActive(ia) = AnchorElement.IsActive(ia)
                 If SoilStagecollection.ModelType = 1 Then
-                    Results.GraphicsData.Add(New DeformationPlotHelpers.PileGraphicsData)
+                    Results.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
 
@@ -200,7 +200,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub FEMprerequisitesSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As CodeTables.PileModel, ByRef StageDividers As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+        Public Sub FEMprerequisitesSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
             Dim PerformFREEheadAnalysis As Boolean = True
             For q = 0 To UserStages.Count - 1
@@ -221,12 +221,12 @@ Partial Module PileAnalysisModule4
             End If
             Results.Redim_ResultsNstages(Nstages, False, T20)
 
-            Results.GraphicsData.Clear()
+            Results.soilMeshResults.Clear()
 
             For ia = 0 To Nstages
                 Results.IsActive(ia) = CurMultiSupport.IsActive(ia)
                 If MyStages.ModelType = 1 Then
-                    Results.GraphicsData.Add(New DeformationPlotHelpers.PileGraphicsData)
+                    Results.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
 
@@ -257,9 +257,9 @@ Partial Module PileAnalysisModule4
             PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, StageDividers, Results, PerformFREEheadAnalysis, STR2DFEM)
             SettlementAnalysis_PassCriticalValuesToDS(Results, StageDividers)
             SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
-            Results.bt = False
+            Results.TorqueIsCalculated = False
             If CurMultiSupport.IsHelical() Then
-                If Not (StageDividers(0).TorqueFactorProfile < 0) And StageDividers(0).ApplyPileWeightCorrection Then
+                If Not (StageDividers(0).TorqueFactorProfile < 0) And StageDividers(0).PerformTorqueAnalysis Then
                     FileUtilities.DefaultLog.WriteMSG("Net Installation Torque Analysis")
                     CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, StageDividers(0), Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
                 End If
@@ -269,10 +269,10 @@ Partial Module PileAnalysisModule4
                 Dim FaultCheck As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(FaultCheck)
                 MyStages.Return_TempUserCode(ia, MyStages.Return_UserCodeIndex(), FaultCheck)
-                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), StageDividers(ia))
-                Results.Redim_LateralStageResults(Results.LateralResultsY(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralPY(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralPY_YY(ia), StageDividers(ia))
                 If Results.IsActive(ia) Then
-                    If StageDividers(ia).Multipliers.MultipliersLoaded Then Continue For
+                    If StageDividers(ia).LateralAssume.IgnoreLateralAnalysisSinglepiles Then Continue For
                     Dim DWN As Integer = -1
                     If StageDividers(ia).DownDragSettings.ANALYSIS_TYPE > 0 Then
 
@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub FEMpostanalysisDesignSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As CodeTables.PileModel, ByRef StageDividers As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+        Public Sub FEMpostanalysisDesignSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
 
             Dim Nstages As Integer = MyStages.GetNumberOfStages()
 
@@ -309,14 +309,14 @@ Partial Module PileAnalysisModule4
         End Sub
 
         ' Global used Subs to Adjust the py spring reaction factors and multipliers
-        Private Sub AdjustPYfactorsForLatAnalysis(ByRef PYfactors As List(Of Double), ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef IDstage As Integer, ByVal PYlength As Double)
-            UserInput.Multipliers.UsePYmultipliers = False
+        Private Sub AdjustPYfactorsForLatAnalysis(ByRef PYfactors As List(Of Double), ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IDstage As Integer, ByVal PYlength As Double)
+            UserInput.LateralAssume.UsePYmultipliers = False
             If PYfactors IsNot Nothing Then
                 If PYfactors.Count Then
                     Dim UpperB As Integer = PYfactors.Count - 1
                     If IDstage <= UpperB Then UpperB = IDstage
                     If PYfactors.Item(UpperB) <> BinaryResources.GetDouble(9) Then
-                        UserInput.Multipliers.UsePYmultipliers = True
+                        UserInput.LateralAssume.UsePYmultipliers = True
                         UserInput.SetPYMult(PYfactors.Item(UpperB), BinaryResources.GetDouble(9), PYlength)
                     End If
                 End If
@@ -324,7 +324,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
         ' Global used Subs to Adjust the py spring reaction factors and multipliers
-        Private Sub AdjustPYfactorsForLatAnalysisXY(ByRef PYfactors As List(Of Double), ByRef UserInput As PileAnalysisModule3.DepthMultiplierTable, ByRef IDstage As Integer, ByVal PYlength As Double)
+        Private Sub AdjustPYfactorsForLatAnalysisXY(ByRef PYfactors As List(Of Double), ByRef UserInput As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef IDstage As Integer, ByVal PYlength As Double)
             UserInput.UsePYmultipliers = False
             If PYfactors IsNot Nothing Then
                 If PYfactors.Count Then
@@ -338,64 +338,64 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub FemtoPileresults(ByVal IDstage As Integer, ByRef Resul As PileResultCopier.StressPoint)
+        Public Sub FemtoPileresults(ByVal IDstage As Integer, ByRef Resul As MOD_HelicalPileResults.StressPoint)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).PaxialBot, Resul.X(d), Resul.Z(d))
+                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.X(d), Resul.Z(d))
+                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).VTOP_XX, Resul.X(d), Resul.Z(d))
 
-                Me.SupportElements(IDstage).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getDx(Resul.PYpileRES(d).DX, Resul.X(d), Resul.Z(d))
+                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).HReaction_XX, Resul.X(d), Resul.Z(d))
             Next
         End Sub
 
-        Public Shared Sub FemResultsToPileResults(ByRef DimI As Integer, ByRef Resul As PileResultCopier.StressPoint, ByRef MultiANsupportElements() As HelixPile.supportElement_FEMresults)
+        Public Shared Sub FemResultsToPileResults(ByRef DimI As Integer, ByRef Resul As MOD_HelicalPileResults.StressPoint, ByRef MultiANsupportElements() As HelixPile.supportElement_FEMresults)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).PaxialBot, Resul.X(d), Resul.Z(d))
+                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.X(d), Resul.Z(d))
+                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).VTOP_XX, Resul.X(d), Resul.Z(d))
+                MultiANsupportElements(DimI).getDx(Resul.PYpileRES(d).DX, Resul.X(d), Resul.Z(d))
+                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).HReaction_XX, Resul.X(d), Resul.Z(d))
 
             Next
         End Sub
 
 
-        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
-            Results.DepthCapacity1 = Nothing
-            Results.DepthCapacity3 = Nothing
-            Results.DepthCapacity2 = Nothing
-            Results.DepthCapacity4 = Nothing
-            Results.Depths = Nothing
+            Results.FdepthCOMP = Nothing
+            Results.FdepthCOMP_ULT = Nothing
+            Results.FdepthTEN = Nothing
+            Results.FdepthTEN_ULT = Nothing
+            Results.Zdepth = Nothing
 
 
             CalculateCapacitiesBase(STR2DFEM, MyStages, CountryLookup.HelicalAnchors(), SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, UserInput, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, LateralLoadsX, LateralLoadsY, InitialValue)
 
         End Sub
 
-        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
-            Results.DepthCapacity1 = Nothing
-            Results.DepthCapacity3 = Nothing
-            Results.DepthCapacity2 = Nothing
-            Results.DepthCapacity4 = Nothing
-            Results.Depths = Nothing
+            Results.FdepthCOMP = Nothing
+            Results.FdepthCOMP_ULT = Nothing
+            Results.FdepthTEN = Nothing
+            Results.FdepthTEN_ULT = Nothing
+            Results.Zdepth = Nothing
 
 
-            CalculateCapacitiesBase(STR2DFEM, MyStages, STR2DFEM.ExtraSettings, SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, New List(Of PileAnalysisModule3.PileAnalysisSettings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
+            CalculateCapacitiesBase(STR2DFEM, MyStages, STR2DFEM.ExtraSettings, SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
 
         End Sub
 
-        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
+        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
 
-            Results.DepthCapacity1 = Nothing
-            Results.DepthCapacity3 = Nothing
-            Results.DepthCapacity2 = Nothing
-            Results.DepthCapacity4 = Nothing
-            Results.Depths = Nothing
+            Results.FdepthCOMP = Nothing
+            Results.FdepthCOMP_ULT = Nothing
+            Results.FdepthTEN = Nothing
+            Results.FdepthTEN_ULT = Nothing
+            Results.Zdepth = Nothing
             Select Case CurMultiSupport.GeneralType
                 Case 1
                     CalculateSupportCapacityDepthAnalysis(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)

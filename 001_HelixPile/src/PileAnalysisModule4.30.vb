@@ -7,8 +7,8 @@ Partial Module PileAnalysisModule4
         ''' from the section's Fx and deflection and then runs the routine for the pile's
         ''' GeneralType. A GeneralType with no matching case is skipped.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis(ByRef A As List(Of EarthPressure.SoilLayer2), ByRef L As CodeTables.PileModel, ByRef AL As SummaryTableBuilder.DesignSection,
-                                ByRef Mypiles As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef bh As PileResultCopier.PileAnalysis, ByVal Tension As Boolean, ByRef AF As CountryLookup.ProjectModel)
+        Public Sub PerformSettlementAnalysis(ByRef A As List(Of EarthPressure.SoilLayer2), ByRef L As MOD_Helical.Helical_Pile, ByRef AL As SummaryTableBuilder.DesignSection,
+                                ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByVal Tension As Boolean, ByRef AF As CountryLookup.ProjectModel)
 
             Dim ui = New SoilCodeDefaults.SoilCodeSet : SoilCodeDefaults.Reset_SoilCode(ui)
             Dim Cylinder_Detailed_Mode As Boolean
@@ -26,7 +26,7 @@ Partial Module PileAnalysisModule4
                         If bh.Fx(c) >= BinaryResources.GetDouble(8) Then
                             Cylinder_Detailed_Mode = BinaryResources.GetInt(1) <> 0
                             If bh.Fx(c) = BinaryResources.GetDouble(8) Then
-                                If bh.Deflection(c) < BinaryResources.GetDouble(8) Then
+                                If bh.FxTension(c) < BinaryResources.GetDouble(8) Then
                                     Cylinder_Detailed_Mode = BinaryResources.GetInt(0) <> 0
                                 End If
                             End If
@@ -59,25 +59,25 @@ Partial Module PileAnalysisModule4
         ''' criterion. Its c, Pall and d are copied with it so the four values always come from one
         ''' entry. If nothing qualifies, ck, cl, cm and cn keep the reset values.
         ''' </summary>
-        Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef bh As PileResultCopier.PileAnalysis, ByRef Mypiles As List(Of PileAnalysisModule3.PileAnalysisSettings))
-            bh.ck = BinaryResources.GetDouble(3) : bh.cm = BinaryResources.GetDouble(3) : bh.cn = BinaryResources.GetDouble(8) : bh.cl = BinaryResources.GetDouble(8)
-            If bh.StageResults IsNot Nothing Then
+        Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
+            bh.RmaxComp_PY = BinaryResources.GetDouble(3) : bh.RallComp_PY = BinaryResources.GetDouble(3) : bh.YallComp_PY = BinaryResources.GetDouble(8) : bh.YmaxComp_PY = BinaryResources.GetDouble(8)
+            If bh.PYcriteria IsNot Nothing Then
                 Dim FirstRun As Boolean
                 For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If Mypiles(c).PerformSettlementAnalysis = True Then
-                        If bh.StageResults(c).IsActiveFlags IsNot Nothing Then
-                            For A As Integer = BinaryResources.GetInt(1) To bh.StageResults(c).IsActiveFlags.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If bh.PYcriteria(c).HasPult IsNot Nothing Then
+                            For A As Integer = BinaryResources.GetInt(1) To bh.PYcriteria(c).HasPult.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                 ' Both the section flag in b and the global criterion flag must be
                                 ' set.
-                                If bh.StageResults(c).IsActiveFlags(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
+                                If bh.PYcriteria(c).HasPult(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
                                     If FirstRun = False Then
-                                        bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).ShearArray(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).ResultArray(A)
+                                        bh.RmaxComp_PY = bh.PYcriteria(c).Pult(A) : bh.YmaxComp_PY = bh.PYcriteria(c).yUlt(A) : bh.RallComp_PY = bh.PYcriteria(c).Pall(A) : bh.YallComp_PY = bh.PYcriteria(c).yAll(A)
                                         FirstRun = CBool(BinaryResources.GetInt(0))
                                     Else
                                         ' With strict less-than, a tie keeps the entry found
                                         ' first.
-                                        If bh.StageResults(c).Pult(A) < bh.ck Then
-                                            bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).ShearArray(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).ResultArray(A)
+                                        If bh.PYcriteria(c).Pult(A) < bh.RmaxComp_PY Then
+                                            bh.RmaxComp_PY = bh.PYcriteria(c).Pult(A) : bh.YmaxComp_PY = bh.PYcriteria(c).yUlt(A) : bh.RallComp_PY = bh.PYcriteria(c).Pall(A) : bh.YallComp_PY = bh.PYcriteria(c).yAll(A)
                                         End If
                                     End If
                                 End If
@@ -93,30 +93,30 @@ Partial Module PileAnalysisModule4
         ''' is smaller also picks the analysis path.
         ''' </summary>
         Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByVal Cylinder_Detailed_Mode As Boolean,
-                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByRef L As CodeTables.PileModel, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
+                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
             Dim MyL As Double
             If Cylinder_Detailed_Mode Then
-                If bh.bg(i) <= bh.bc(i) Then
-                    MyL = bh.bg(i)
+                If bh.FXcylinderMethod_Tension_ULT(i) <= bh.FXindividualPlateTension_ULT(i) Then
+                    MyL = bh.FXcylinderMethod_Tension_ULT(i)
                     PerformSettlementAnalysis_CylinderDetailedModeTension(i, AL, ui, Bor, NL, Au, L, AD, bh, Tens)
                 Else
-                    MyL = bh.bc(i)
+                    MyL = bh.FXindividualPlateTension_ULT(i)
                     PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
                 End If
             Else 'Plate Mode
-                If bh.be(i) <= bh.ba(i) Then
-                    MyL = bh.be(i)
+                If bh.FXcylinderMethod_ULT(i) <= bh.FXindividualPlate_ULT(i) Then
+                    MyL = bh.FXcylinderMethod_ULT(i)
                     PerformSettlementAnalysis_CylinderDetailedMode(i, AL, ui, Bor, NL, Au, L, bh, AD, Tens)
                 Else
-                    MyL = bh.ba(i)
+                    MyL = bh.FXindividualPlate_ULT(i)
                     PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
                 End If
             End If
             ' In the tension branch, trimming uses the negated settlement limit.
             If Cylinder_Detailed_Mode = False Then
-                SettlementPYtrim(bh.br(i), AL.ProjectInfo, AD.Settlement_Ymax)
+                SettlementPYtrim(bh.PYresponse(i), AL.ProjectInfo, AD.Settlement_Ymax)
             Else
-                SettlementPYtrimTension(bh.br(i), AL.ProjectInfo, -AD.Settlement_Ymax)
+                SettlementPYtrimTension(bh.PYresponse(i), AL.ProjectInfo, -AD.Settlement_Ymax)
             End If
             ' The acceptance tests run after the trim, so they see the trimmed curve in bh.br.
             If L.IsHelical Then
@@ -131,24 +131,24 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
         Public Sub PerformSettlementAnalysisNH(ByRef ii As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByVal Cylinder_Detailed_Mode As Boolean,
-                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByRef L As CodeTables.PileModel, ByRef AF As CountryLookup.ProjectModel)
+                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByRef AF As CountryLookup.ProjectModel)
             Dim MyL As Double
             If Cylinder_Detailed_Mode Then
-                MyL = bh.bc(ii)
+                MyL = bh.FXindividualPlateTension_ULT(ii)
                 ' Both branches call the same routine. Only the MyL source differs.
                 PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
             Else
-                MyL = bh.ba(ii)
+                MyL = bh.FXindividualPlate_ULT(ii)
                 PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
             End If
             If Cylinder_Detailed_Mode = False Then
-                SettlementPYtrim(bh.br(ii), AL.ProjectInfo, AD.Settlement_Ymax)
+                SettlementPYtrim(bh.PYresponse(ii), AL.ProjectInfo, AD.Settlement_Ymax)
             Else
-                SettlementPYtrimTension(bh.br(ii), AL.ProjectInfo, -AD.Settlement_Ymax)
+                SettlementPYtrimTension(bh.PYresponse(ii), AL.ProjectInfo, -AD.Settlement_Ymax)
             End If
             ' This reads the last pressure of the trimmed curve, so it must stay after the trim.
             ' The Pressure array must not be empty.
-            MyL = Math.Min(MyL, BinaryResources.GetDouble(50) * bh.br(ii).Pressure(bh.br(ii).Pressure.GetUpperBound(BinaryResources.GetInt(1))))
+            MyL = Math.Min(MyL, BinaryResources.GetDouble(50) * bh.PYresponse(ii).P(bh.PYresponse(ii).P.GetUpperBound(BinaryResources.GetInt(1))))
             PerformAcceptanceTestsNH(ii, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, Cylinder_Detailed_Mode)
             If AD.DefineCapFromSettlement Then
                 SetDesignLoads_PYresponseList(ii, CodeTables.PileSettlementCriteria, bh)
@@ -158,32 +158,32 @@ Partial Module PileAnalysisModule4
         ''' Builds p-y curves for the plates and for each shaft segment, then iterates them into one
         ''' settlement curve in bh.br(i).
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByRef L As CodeTables.PileModel,
-                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByVal Tens As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByRef L As MOD_Helical.Helical_Pile,
+                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Tens As Boolean)
             ' XXt, YXt and ZXt form a reference point offset from the pile coordinates by
             ' Lfree+Lfix along the axis given by Angle and AnglePlan. Every POS below is a
             ' straight-line distance from this point.
-            Dim ZXt As Double = L.CoordZ - (L.Lfree + L.Lfix) * Math.Sin(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim XXt As Double = L.CoordX - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(L.AnglePlan))
-            Dim YXt As Double = L.CoordY - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(L.AnglePlan))
+            Dim ZXt As Double = L.Z - (L.Lfree + L.Lfix) * Math.Sin(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim XXt As Double = L.X - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(L.AnglePlan))
+            Dim YXt As Double = L.Y - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(L.AnglePlan))
             Dim NP As Integer = BinaryResources.GetInt(21)
-            Dim LastPlate As Integer = L.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
+            Dim LastPlate As Integer = L.MyPlates.GetUpperBound(BinaryResources.GetInt(1))
             ' The first plate's curve carries the combined stage capacity and correction factor of
             ' ar and bh.
-            Dim PlateLoad As Double = bh.ar(BinaryResources.GetInt(1)).StageCapacities(i) + bh.bh.StageCapacities(i)
-            Dim PlateA As Double = bh.bh.CorrectionFactor + bh.ar(BinaryResources.GetInt(1)).CorrectionFactor
+            Dim PlateLoad As Double = bh.MyPlates(BinaryResources.GetInt(1)).CAPGEOULT(i) + bh.MyTipPlate.CAPGEOULT(i)
+            Dim PlateA As Double = bh.MyTipPlate.Ah + bh.MyPlates(BinaryResources.GetInt(1)).Ah
             Dim Rem_dn As Double = AD.Settlement_Shaft_EXP
             Dim Rem_c As Double = AD.Settlement_Shaft_RM
             Dim PYMode As Integer = BinaryResources.GetInt(2)
-            Dim PlatePY(LastPlate + BinaryResources.GetInt(0) - 1) As PileResultCopier.PYCurve
-            Dim NetP As Double = bh.ar(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
+            Dim PlatePY(LastPlate + BinaryResources.GetInt(0) - 1) As MOD_HelicalPileResults.PYresponse
+            Dim NetP As Double = bh.MyPlates(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
             PassPtoPYresponse(PlatePY(BinaryResources.GetInt(1)), PlateLoad, NP, BinaryResources.GetDouble(478), BinaryResources.GetInt(0) <> 0, NetP, BinaryResources.GetDouble(9))
-            SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), bh.ar(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
-            PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.HelixPlates(0).PositionX - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).TopElevation - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).PositionY - YXt) ^ BinaryResources.GetDouble(11))
+            SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), bh.MyPlates(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
+            PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.MyPlates(0).X - XXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(0).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(0).Y - YXt) ^ BinaryResources.GetDouble(11))
             ' The remaining plates get a POS only. Their curves are not built here.
             If LastPlate > BinaryResources.GetInt(1) Then
                 For n = BinaryResources.GetInt(0) To LastPlate Step BinaryResources.GetInt(0)
-                    PlatePY(n).POS = Math.Sqrt((L.HelixPlates(n).PositionX - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).TopElevation - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).PositionY - YXt) ^ BinaryResources.GetDouble(11))
+                    PlatePY(n).POS = Math.Sqrt((L.MyPlates(n).X - XXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(n).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(n).Y - YXt) ^ BinaryResources.GetDouble(11))
                 Next
             End If
             'Develve Side Shear distribution
@@ -194,9 +194,9 @@ Partial Module PileAnalysisModule4
             ' instead of the diameter-based one.
             If If(L.ShaftIsGrouted, 1, 0) = BinaryResources.GetInt(1) And Au.SectionType > BinaryResources.GetInt(1) Then Perimeter = Au.PerimeterUser * AL.ProjectInfo.Span
 
-            Dim ShaftPY(bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As PileResultCopier.PYCurve
+            Dim ShaftPY(bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As MOD_HelicalPileResults.PYresponse
             Dim LI As Integer = -1
-            Dim KAi(bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
+            Dim KAi(bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
             Dim AXIAL As Double = BinaryResources.GetDouble(8)        'Axial Force
             Dim CVAXIAL As Double = BinaryResources.GetDouble(8)          'Axial Force
             Dim ShaftAXIAL, CylAXIAL As Double
@@ -211,12 +211,12 @@ Partial Module PileAnalysisModule4
             If L.GeneralType = 0 Then If L.MyFins IsNot Nothing Then If L.MyFins.Count > BinaryResources.GetInt(1) Then GroutVer = CBool(BinaryResources.GetInt(0))
             ' The loop walks stress points from last to first while LI counts up. This means
             ' ShaftPY and KAi run in reverse order to ZCoord.
-            For m = bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
+            For m = bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
                 LI += BinaryResources.GetInt(0)
                 Dim SL As Double = BinaryResources.GetDouble(8)
                 Dim Sc As Double = BinaryResources.GetDouble(8)        'Local shear at a point 
 
-                ShaftPY(LI).POS = Math.Sqrt((bh.StressPoints(i).XCoord(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).ZCoord(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).YCoord(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
+                ShaftPY(LI).POS = Math.Sqrt((bh.StressPoints(i).X(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).Z(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).Y(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
 
 
                 Dim OUTOFGROUTARE As Boolean = CBool(BinaryResources.GetInt(1))
@@ -244,23 +244,23 @@ Partial Module PileAnalysisModule4
                 If SL > BinaryResources.GetDouble(8) Then
                     ' Model is derived from the layer's E at the effective vertical stress and its
                     ' Poisson ratio v.
-                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SoilLayers(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SoilLayers(m).PoissonRatio)
+                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SL(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SL(m).PoissonRatio)
                     'Create PY response for the pile
                     If OUTOFGROUTARE = 0 Then
                         If GroutVer Then
                             Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(bh.StressPoints(i), m, Au, AL, L, Tens)
                             ' The grout diameter is never taken below the value in j at this
                             ' point.
-                            Dia1 = Math.Max(Dia1, bh.StressPoints(i).j(m))
+                            Dia1 = Math.Max(Dia1, bh.StressPoints(i).D_FINS(m))
                             Dim Perimeter1 = Dia1 / AL.ProjectInfo.Span
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), Perimeter1, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), Perimeter1, AD, L)
                         Else
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), Dia, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), Dia, AD, L)
                         End If
                     Else
-                        Dim myP As Double = bh.StressPoints(i).l(LI)
+                        Dim myP As Double = bh.StressPoints(i).D_Cylinder(LI)
                         Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * AL.ProjectInfo.Span
-                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), myP, AD, L)
+                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), myP, AD, L)
                     End If
                 End If
 
@@ -276,7 +276,7 @@ Partial Module PileAnalysisModule4
             SetYinputForPYresponse(PlatePY, ShaftPY, P, Yi)
             ' Writes the combined load-settlement curve into bh.br(i), which the caller then
             ' trims.
-            IterateSettlementsDetailedMethod(bh.br(i), PlatePY, ShaftPY, KAi, KA, Yi, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(bh.PYresponse(i), PlatePY, ShaftPY, KAi, KA, Yi, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(71))
 
         End Sub
     End Class

@@ -2,19 +2,19 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis, ByVal OveralName As Boolean)
-            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim POS() As PileResultCopier.PYCurve
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pyGrouting As MOD_HelicalPileResults.HelicalPileResults, ByVal OveralName As Boolean)
+            Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim POS() As MOD_HelicalPileResults.PYresponse
             Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
-            Dim lastElementFEM As Integer = pile.HelixPlates.GetUpperBound(0)
-            Dim oUnitResponse As Double = pyGrouting.ar(lastElementFEM).StageLengths(UID)
-            Dim pEy As Double = pile.HelixPlates(lastElementFEM).peu
+            Dim lastElementFEM As Integer = pile.MyPlates.GetUpperBound(0)
+            Dim oUnitResponse As Double = pyGrouting.MyPlates(lastElementFEM).CAPGEOULT_TENS(UID)
+            Dim pEy As Double = pile.MyPlates(lastElementFEM).peu
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
             Dim NumBEctorDiameters As Integer = 3
-            Dim PileResponses(lastElementFEM) As PileResultCopier.PYCurve
+            Dim PileResponses(lastElementFEM) As MOD_HelicalPileResults.PYresponse
 
             Dim i, k, CountNowDebugger As Integer
             Dim PitemY As Double
@@ -35,9 +35,9 @@ Partial Module PileAnalysisModule4
                 TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL_Tension(lastElementFEM)
             End If
 
-            Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.ar(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
+            Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.MyPlates(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
             For i = 0 To lastElementFEM
-                PileResponses(i).POS = Math.Sqrt((pile.HelixPlates(i).PositionX - PP_Point) ^ 2 + (pile.HelixPlates(i).TopElevation - QQ_BASE) ^ 2 + (pile.HelixPlates(i).PositionY - RR_BASE) ^ 2)
+                PileResponses(i).POS = Math.Sqrt((pile.MyPlates(i).X - PP_Point) ^ 2 + (pile.MyPlates(i).Z - QQ_BASE) ^ 2 + (pile.MyPlates(i).Y - RR_BASE) ^ 2)
             Next i
             CalcDiameter = myProPile.PipeDiameter
             If pile.ShaftIsGrouted = True Then CalcDiameter = pile.ShaftGroutDiameter
@@ -48,7 +48,7 @@ Partial Module PileAnalysisModule4
             If pile.ShaftIsGrouted = False And myProPile.SectionType > 0 Then
                 PER = myProPile.PerimeterUser * MyProject.ProjectInfo.Span
             End If
-            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).Z.GetUpperBound(0)
 
             ReDim POS(TotalStressPointAlongPile - 1)
             CountNowDebugger = -1
@@ -73,7 +73,7 @@ Partial Module PileAnalysisModule4
                 CountNowDebugger += 1
                 PP = 0.0#
                 PatY = 0.0#
-                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).X(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).Z(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).Y(k - 1) - RR_BASE) ^ 2)
                 LastTIP = False
                 If POS(CountNowDebugger).POS > PileResponses(lastElementFEM).POS Then
                     PP = 0.0#
@@ -100,25 +100,25 @@ Partial Module PileAnalysisModule4
                 , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
 
                 If PP > 0.0# Then
-                    PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), False) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+                    PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SL(k), pyGrouting.StressPoints(UID).SVeff(k - 1), False) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SL(k).PoissonRatio)
 
                     If LastTIP = False Then
                         If pile.ShaftIsGrouted = True And pile.ShaftGroutLimitLength = True Then
                             Dim CalculatedPER2 As Double = Return_ShaftGroutDiameterAtPoint(pyGrouting.StressPoints(UID), k, myProPile, MyProject, pile, OveralName, Nothing)
                             Dim grPerRatio As Double = CalculatedPER2 / MyProject.ProjectInfo.Span
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
-                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                             pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                         Else
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP,
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
-                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), CalcDiameter, Settlement, pile)
+                             pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), CalcDiameter, Settlement, pile)
                         End If
                     Else
-                        Dim L As Double = pyGrouting.StressPoints(UID).l(CountNowDebugger)
+                        Dim L As Double = pyGrouting.StressPoints(UID).D_Cylinder(CountNowDebugger)
                         Dim perr As Double = BinaryResources.GetDouble(10) * L * MyProject.ProjectInfo.Span
-                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP,
+                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
-                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), L, Settlement, pile)
+                             pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), L, Settlement, pile)
                     End If
                 End If
                 If PatY > 0.0# Then
@@ -132,10 +132,10 @@ Partial Module PileAnalysisModule4
             Dim tExtractFriction As Double = Kaxial_Shaft(UID, myProPile, pile.Lfree, Settlement, MyProject.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, pile.Lfree - 1.0#, pile, pyGrouting)
 
             If lastElementFEM > 0 Then
-                NumBEctorDiameters = PileResponses(lastElementFEM).Displacement.GetUpperBound(0)
+                NumBEctorDiameters = PileResponses(lastElementFEM).y.GetUpperBound(0)
                 For i = 0 To lastElementFEM - 1
-                    ReDim PileResponses(i).Pressure(NumBEctorDiameters)
-                    Call GeometryHelpers.Array_Copy(PileResponses(lastElementFEM).Displacement, PileResponses(i).Displacement, 0.0#)
+                    ReDim PileResponses(i).P(NumBEctorDiameters)
+                    Call GeometryHelpers.Array_Copy(PileResponses(lastElementFEM).y, PileResponses(i).y, 0.0#)
                 Next i
             End If
             'GET X-Y INPUT STRESS-STRAIN
@@ -143,29 +143,29 @@ Partial Module PileAnalysisModule4
             Call SetYinputForPYresponse(PileResponses, POS, mode, Hs)
 
 
-            Call IterateSettlementsDetailedMethod_TENSION(pyGrouting.br(UID), PileResponses, POS, InelasticFFs, tExtractFriction, Hs)
+            Call IterateSettlementsDetailedMethod_TENSION(pyGrouting.PYresponse(UID), PileResponses, POS, InelasticFFs, tExtractFriction, Hs)
 
             'GET THE SETTLEMENT RESPONSE AS IT HAS BEEN CALCMULATED
             Dim maxsettlement As Double = Settlement.Settlement_Ymax
-            For i = 0 To pyGrouting.br(UID).Displacement.GetUpperBound(0)
-                If pyGrouting.br(UID).Displacement(i) > maxsettlement Then
-                    ReDim Preserve pyGrouting.br(UID).Displacement(i)
-                    ReDim Preserve pyGrouting.br(UID).Pressure(i)
+            For i = 0 To pyGrouting.PYresponse(UID).y.GetUpperBound(0)
+                If pyGrouting.PYresponse(UID).y(i) > maxsettlement Then
+                    ReDim Preserve pyGrouting.PYresponse(UID).y(i)
+                    ReDim Preserve pyGrouting.PYresponse(UID).P(i)
                     Exit For
                 End If
             Next i
 
             'CONVERT TO MM
-            GeometryHelpers.Array_Multiply(pyGrouting.br(UID).Displacement, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Multiply(pyGrouting.PYresponse(UID).y, BinaryResources.GetDouble(3))
         End Sub
 
-        Public Sub IterateSettlements_SimpleCylinderMode(ByRef pResult As PileResultCopier.PYCurve, ByRef OckelWholeResponse_P_y As PileResultCopier.PYCurve, ByRef OckelAlteredResponse As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement As Double, ByRef Depth_FullPileDisplacement_FORWALL As Double, ByRef RogerLinearEq As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement_FORWALLBack As Double)
+        Public Sub IterateSettlements_SimpleCylinderMode(ByRef pResult As MOD_HelicalPileResults.PYresponse, ByRef OckelWholeResponse_P_y As MOD_HelicalPileResults.PYresponse, ByRef OckelAlteredResponse As MOD_HelicalPileResults.PYresponse, ByRef Depth_FullPileDisplacement As Double, ByRef Depth_FullPileDisplacement_FORWALL As Double, ByRef RogerLinearEq As MOD_HelicalPileResults.PYresponse, ByRef Depth_FullPileDisplacement_FORWALLBack As Double)
             Dim TotalStressPointAlongPile As Integer
             Dim k As Integer
-            TotalStressPointAlongPile = OckelWholeResponse_P_y.Displacement.GetUpperBound(0)
+            TotalStressPointAlongPile = OckelWholeResponse_P_y.y.GetUpperBound(0)
             Call ResizePYresponse(pResult, TotalStressPointAlongPile)
-            pResult.Displacement(0) = 0.0#
-            pResult.Pressure(0) = 0.0#
+            pResult.y(0) = 0.0#
+            pResult.P(0) = 0.0#
 
             Dim Pelement As Double
             Dim Yelement As Double
@@ -173,8 +173,8 @@ Partial Module PileAnalysisModule4
             Dim SpringCapacity As Double
 
             For k = 1 To TotalStressPointAlongPile
-                Pelement = OckelWholeResponse_P_y.Pressure(k)
-                Yelement = OckelWholeResponse_P_y.Displacement(k)
+                Pelement = OckelWholeResponse_P_y.P(k)
+                Yelement = OckelWholeResponse_P_y.y(k)
                 If Depth_FullPileDisplacement > 0.0# Then
                     SpringCapacity = DX_Spring(Pelement, Depth_FullPileDisplacement)
                     Yelement = Yelement + SpringCapacity
@@ -182,7 +182,7 @@ Partial Module PileAnalysisModule4
                 PatY = ReturnPatY(OckelAlteredResponse, Yelement)
                 Pelement = Pelement + PatY
                 'get the backfilling line
-                If RogerLinearEq.Pressure(1) > 0.0# Then
+                If RogerLinearEq.P(1) > 0.0# Then
                     PatY = ReturnPatY(RogerLinearEq, Yelement)
                     Pelement = Pelement + PatY
                     If Depth_FullPileDisplacement_FORWALLBack > 0.0# Then
@@ -195,30 +195,30 @@ Partial Module PileAnalysisModule4
                     SpringCapacity = DX_Spring(Pelement, Depth_FullPileDisplacement_FORWALL)
                     Yelement = Yelement + SpringCapacity
                 End If
-                pResult.Pressure(k) = Pelement
-                pResult.Displacement(k) = Yelement
+                pResult.P(k) = Pelement
+                pResult.y(k) = Yelement
             Next k
         End Sub
 
-        Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis, ByRef NonHelical As CountryLookup.ProjectModel)
-            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim P() As PileResultCopier.PYCurve
+        Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pyGrouting As MOD_HelicalPileResults.HelicalPileResults, ByRef NonHelical As CountryLookup.ProjectModel)
+            Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim P() As MOD_HelicalPileResults.PYresponse
             Dim k, CountNowDebugger As Integer
             Dim PitemY As Double
             Dim TotalStressPointAlongPile As Integer
             Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
             Dim PP, PatY As Double
             Dim PER As Double
-            Dim POS() As PileResultCopier.PYCurve
+            Dim POS() As MOD_HelicalPileResults.PYresponse
             Dim InelasticPys() As Double
-            Dim oUnitResponse As Double = pyGrouting.bh.StageCapacities(UID)
-            Dim uPEy As Double = pyGrouting.bh.CorrectionFactor
+            Dim oUnitResponse As Double = pyGrouting.MyTipPlate.CAPGEOULT(UID)
+            Dim uPEy As Double = pyGrouting.MyTipPlate.Ah
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
             Dim NumBEctorDiameters As Integer = 3
-            Dim pEy As Double = pyGrouting.bh.Depth
+            Dim pEy As Double = pyGrouting.MyTipPlate.D
             Dim NonHelicalFlag As Integer = 1
             Dim PBeDisp As Double = 0.0#
             Dim TipBearing As Boolean = False
@@ -229,12 +229,12 @@ Partial Module PileAnalysisModule4
             Dim Hs() As Double
 
             If IsTension = True Then
-                oUnitResponse = pyGrouting.bh.StageLengths(UID)
-                uPEy = pyGrouting.bh.CorrectionFactor
+                oUnitResponse = pyGrouting.MyTipPlate.CAPGEOULT_TENS(UID)
+                uPEy = pyGrouting.MyTipPlate.Ah
                 NonHelicalFlag = -1
             Else
                 TipBearing = True
-                PBeDisp = pyGrouting.bh.ReturnNetPastPressure(UID)
+                PBeDisp = pyGrouting.MyTipPlate.ReturnNetPastPressure(UID)
                 If Settlement.ConsiderDisturbanceEffects = True Then
                     If CodeTables.PileHandler IsNot Nothing Then
                         TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
@@ -247,8 +247,8 @@ Partial Module PileAnalysisModule4
 
             STT2 = 1.0#
             If IsTension = True Then
-                If pyGrouting.bh.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then STT2 = BinaryResources.GetDouble(320)
-            ElseIf pyGrouting.bh.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then
+                If pyGrouting.MyTipPlate.MySL(UID).SoilType = BinaryResources.GetInt(16) Then STT2 = BinaryResources.GetDouble(320)
+            ElseIf pyGrouting.MyTipPlate.MySL(UID).SoilType = BinaryResources.GetInt(16) Then
                 STT2 = BinaryResources.GetDouble(308)
             Else
                 If pyGrouting.PultGEO(UID) > BinaryResources.GetDouble(2742) * UnitConversions.DetermineUnitConvertorForce(2, MyProject.ProjectInfo.UnitSystem) Then
@@ -259,13 +259,13 @@ Partial Module PileAnalysisModule4
             ReDim P(0)
 
             Call PassPtoPYresponse(P(0), oUnitResponse, FirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, STT2)
-            Call SetPYresponse_Plate(UID, P(0), pyGrouting.bh, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
-            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.bh.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
-            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.bh.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.MyTipPlate, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).P, pyGrouting.MyTipPlate.MyPY(UID).P, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).y, pyGrouting.MyTipPlate.MyPY(UID).y, BinaryResources.GetDouble(3))
 
 
             'SET ALSO THE SHAFT FRICTION MOBILIZATION
-            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).Z.GetUpperBound(0)
             ReDim POS(TotalStressPointAlongPile - 1)
             CountNowDebugger = -1
             ReDim InelasticPys(TotalStressPointAlongPile - 1)
@@ -275,7 +275,7 @@ Partial Module PileAnalysisModule4
                 CountNowDebugger += 1
                 PP = 0.0#
                 PatY = 0.0#
-                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PileEccentricityRatio(k - 1) + pyGrouting.StressPoints(UID).PileEccentricityRatio(k))
+                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PER(k - 1) + pyGrouting.StressPoints(UID).PER(k))
 
 
                 PP = IntegrateStressPointsShaftFriction(pyGrouting.StressPoints(UID), k - 1, k, PER, PatY)
@@ -283,52 +283,52 @@ Partial Module PileAnalysisModule4
                 Call PassPtoPYresponse(POS(CountNowDebugger) _
                 , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
 
-                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SL(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SL(k).PoissonRatio)
 
                 If PP > 0.0# Then
                     Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
                     qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
                     Dim grPerRatio As Double = qz
                     Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
-                        pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                        pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                 End If
-                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).X(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).Z(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).Y(k - 1) - RR_BASE) ^ 2)
 
                 If PatY > 0.0# Then
                     'FIND IF IT IS NON HELICAL SECTION TO MODIFY P-Y CURVE
                     Call StressPointDistanceFromPileStart(pile, pyGrouting.StressPoints(UID), k - 1)
-                    If pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).IsTampered = True Then
-                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count(pyGrouting.StressPoints(UID).ThicknessOfEquivalentLayer(k - 1), pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
+                    If pile.Li(pyGrouting.StressPoints(UID).NHsectionID(k - 1)).IsTampered = True Then
+                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NHsectionID(k - 1)).Count(pyGrouting.StressPoints(UID).percentageL(k - 1), pile.Li(pyGrouting.StressPoints(UID).NHsectionID(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NHsectionID(k - 1)).Count
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NHsectionID(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
                     Else
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NHsectionID(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
                     End If
                 End If
             Next k
             'GET X-Y INPUT STRESS-STRAIN
             SetYinputForPYresponse(P, POS, Math.Max(FirstMObilizationFlag, BinaryResources.GetInt(21)), Hs)
 
-            IterateSettlementsDetailedMethod(pyGrouting.br(UID), P, POS, InelasticPys, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(pyGrouting.PYresponse(UID), P, POS, InelasticPys, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
 
             If IsTension = True Then
                 'CONVERT TO MM
-                GeometryHelpers.Array_Multiply(pyGrouting.br(UID).Displacement, BinaryResources.GetDouble(3))
+                GeometryHelpers.Array_Multiply(pyGrouting.PYresponse(UID).y, BinaryResources.GetDouble(3))
 
-                Dim res As Integer = pyGrouting.br(UID).Displacement.GetUpperBound(0)
-                If pyGrouting.br(UID).Displacement(res) = 0.0# Then
-                    ReDim Preserve pyGrouting.br(UID).Displacement(res - 1)
-                    ReDim Preserve pyGrouting.br(UID).Pressure(res - 1)
+                Dim res As Integer = pyGrouting.PYresponse(UID).y.GetUpperBound(0)
+                If pyGrouting.PYresponse(UID).y(res) = 0.0# Then
+                    ReDim Preserve pyGrouting.PYresponse(UID).y(res - 1)
+                    ReDim Preserve pyGrouting.PYresponse(UID).P(res - 1)
                 End If
             End If
 
 
         End Sub
 
-        Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis)
-            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
-            Dim P() As PileResultCopier.PYCurve
+        Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pyGrouting As MOD_HelicalPileResults.HelicalPileResults)
+            Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim P() As MOD_HelicalPileResults.PYresponse
             Dim k, CountNowDebugger As Integer
             Dim PitemY As Double
             Dim TotalStressPointAlongPile As Integer
@@ -337,11 +337,11 @@ Partial Module PileAnalysisModule4
             If pile.GeneralType = 2 Then punchFirstMObilizationFlag = BinaryResources.GetInt(41)
             Dim PP, PatY As Double
             Dim PER As Double
-            Dim POS() As PileResultCopier.PYCurve
+            Dim POS() As MOD_HelicalPileResults.PYresponse
             Dim lastElementFEM As Integer = 0
-            Dim oUnitResponse As Double = pyGrouting.bh.StageCapacities(UID)
-            Dim uPEy As Double = pyGrouting.bh.CorrectionFactor
-            Dim pEy As Double = pyGrouting.bh.Depth
+            Dim oUnitResponse As Double = pyGrouting.MyTipPlate.CAPGEOULT(UID)
+            Dim uPEy As Double = pyGrouting.MyTipPlate.Ah
+            Dim pEy As Double = pyGrouting.MyTipPlate.D
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
             Dim NumBEctorDiameters As Integer = 3
@@ -353,11 +353,11 @@ Partial Module PileAnalysisModule4
             Dim pExiounFunction As Double
             Dim Hs() As Double
             If IsTension = True Then
-                oUnitResponse = pyGrouting.ar(0).StageLengths(UID)
-                uPEy = pile.HelixPlates(0).peu
+                oUnitResponse = pyGrouting.MyPlates(0).CAPGEOULT_TENS(UID)
+                uPEy = pile.MyPlates(0).peu
             Else
                 TipBearing = True
-                PBeDisp = pyGrouting.bh.ReturnNetPastPressure(UID)
+                PBeDisp = pyGrouting.MyTipPlate.ReturnNetPastPressure(UID)
                 If Settlement.ConsiderDisturbanceEffects = True Then
                     If CodeTables.PileHandler IsNot Nothing Then
                         TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
@@ -372,12 +372,12 @@ Partial Module PileAnalysisModule4
 
 
             Call PassPtoPYresponse(P(0), oUnitResponse, punchFirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, 1.0#)
-            Call SetPYresponse_Plate(UID, P(0), pyGrouting.bh, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
-            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.bh.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
-            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.bh.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.MyTipPlate, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).P, pyGrouting.MyTipPlate.MyPY(UID).P, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).y, pyGrouting.MyTipPlate.MyPY(UID).y, BinaryResources.GetDouble(3))
 
             'SET ALSO THE SHAFT FRICTION MOBILIZATION
-            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).Z.GetUpperBound(0)
             ReDim POS(TotalStressPointAlongPile - 1)
             CountNowDebugger = -1
 
@@ -386,22 +386,22 @@ Partial Module PileAnalysisModule4
                 CountNowDebugger += 1
                 PP = 0.0#
                 PatY = 0.0#
-                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PileEccentricityRatio(k - 1) + pyGrouting.StressPoints(UID).PileEccentricityRatio(k))
+                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PER(k - 1) + pyGrouting.StressPoints(UID).PER(k))
                 PP = IntegrateStressPointsShaftFriction(pyGrouting.StressPoints(UID), k - 1, k, PER, PatY)
                 FF = FF + PP
                 Call PassPtoPYresponse(POS(CountNowDebugger) _
                 , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
 
-                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SL(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SL(k).PoissonRatio)
 
                 If PP > 0.0# Then
                     Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
                     qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
                     Dim grPerRatio As Double = qz
                     Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
-                        pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                        pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                 End If
-                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).X(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).Z(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).Y(k - 1) - RR_BASE) ^ 2)
             Next k
 
             Dim tofRef As Boolean = True
@@ -409,9 +409,9 @@ Partial Module PileAnalysisModule4
 
             SetYinputForPYresponse(P, POS, punchFirstMObilizationFlag, Hs)
             If Not pile.GeneralType = 2 Then
-                IterateSettlementsDetailedMethod_NLstrSECTION(tofRef, pyGrouting.br(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+                IterateSettlementsDetailedMethod_NLstrSECTION(tofRef, pyGrouting.PYresponse(UID), P, POS, pyGrouting.StressPoints(UID).PYpileSTR, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
             Else
-                IterateSettlementsPlateBaseNoShaft_NLstrSECTION(pyGrouting.br(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+                IterateSettlementsPlateBaseNoShaft_NLstrSECTION(pyGrouting.PYresponse(UID), P, POS, pyGrouting.StressPoints(UID).PYpileSTR, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
             End If
         End Sub
 

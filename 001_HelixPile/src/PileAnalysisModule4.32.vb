@@ -51,17 +51,17 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef anl As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As CodeTables.HelicalAnchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As CodeTables.PileModel, ByRef Settings As PileAnalysisModule3.PileAnalysisSettings, ByRef R As PileResultCopier.PileAnalysis, UseFriction As Boolean)
+        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef anl As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As CodeTables.HelicalAnchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
 
-            Dim Zpoint_Shaft = pier.CoordZ - (pier.Lfree + pier.Lfix) * System.Math.Sin(pier.Angle * Math.PI / 180)
-            Dim Xpoint_Shaft = pier.CoordX - (pier.Lfree + pier.Lfix) * System.Math.Cos(pier.Angle * Math.PI / 180)
+            Dim Zpoint_Shaft = pier.Z - (pier.Lfree + pier.Lfix) * System.Math.Sin(pier.Angle * Math.PI / 180)
+            Dim Xpoint_Shaft = pier.X - (pier.Lfree + pier.Lfix) * System.Math.Cos(pier.Angle * Math.PI / 180)
 
             Dim nStep As Integer = BinaryResources.GetInt(21)
 
-            Dim k = R.ar.GetUpperBound(0)
+            Dim k = R.MyPlates.GetUpperBound(0)
 
-            Dim Tip_U_Spring As Double = R.ar(0).StageCapacities(i) + R.BHRel.u0(i)
-            Dim Tip_Disp As Double = R.BHRel.InitialDisplacement + pier.HelixPlates(0).peu
+            Dim Tip_U_Spring As Double = R.MyPlates(0).CAPGEOULT(i) + R.BHRel.u0(i)
+            Dim Tip_Disp As Double = R.BHRel.InitialDisplacement + pier.MyPlates(0).peu
             Dim posUP As Double = Settings.Settlement_Shaft_EXP
             Dim GmaxFACTOR As Double = Settings.Settlement_Shaft_RM
 
@@ -82,14 +82,14 @@ Partial Friend Module PileAnalysisModule4
             End If
 
 
-            Dim Fed(k) As PileResultCopier.PYCurve
+            Dim Fed(k) As MOD_HelicalPileResults.PYresponse
 
             'Get initial tip spring
             Dim Checkvalue As Double
             Dim VoLow As Boolean
             If PassLoad_Vs_Disp_Vs_Length Then
-                Tip_U_Spring = R.ar(0).StageLengths(i)
-                Tip_Disp = pier.HelixPlates(0).peu
+                Tip_U_Spring = R.MyPlates(0).CAPGEOULT_TENS(i)
+                Tip_Disp = pier.MyPlates(0).peu
             Else
                 VoLow = True
                 Checkvalue = System.Math.Max(R.BHRel.TipSoil(i).OCR - BinaryResources.GetDouble(9), 0) * R.BHRel.Gamma(i) * Tip_Disp
@@ -98,10 +98,10 @@ Partial Friend Module PileAnalysisModule4
 
 
             'Set tip parameters and limit kl value  of springs, etc:
-            SetPYresponse_Plate(i, Fed(0), R.ar(0), Tip_U_Spring, Tip_Disp, INITIAL_q_ur(0), Settings, kS, True, VoLow, Checkvalue, pier)
+            SetPYresponse_Plate(i, Fed(0), R.MyPlates(0), Tip_U_Spring, Tip_Disp, INITIAL_q_ur(0), Settings, kS, True, VoLow, Checkvalue, pier)
 
 
-            Fed(0).POS = Math.Sqrt(((pier.HelixPlates(0).PositionX - Xpoint_Shaft) ^ 2) + ((pier.HelixPlates(0).TopElevation - Zpoint_Shaft) ^ 2))
+            Fed(0).POS = Math.Sqrt(((pier.MyPlates(0).X - Xpoint_Shaft) ^ 2) + ((pier.MyPlates(0).Z - Zpoint_Shaft) ^ 2))
 
 
             If k > 0 Then
@@ -109,19 +109,19 @@ Partial Friend Module PileAnalysisModule4
 
 
                     If PassLoad_Vs_Disp_Vs_Length Then
-                        Tip_U_Spring = R.ar(ii).StageLengths(i)
+                        Tip_U_Spring = R.MyPlates(ii).CAPGEOULT_TENS(i)
                     Else
-                        Tip_U_Spring = R.ar(ii).StageCapacities(i)
+                        Tip_U_Spring = R.MyPlates(ii).CAPGEOULT(i)
                     End If
 
                     If Tip_U_Spring <> 0 Then
                         PassPtoPYresponse(Fed(ii), Tip_U_Spring, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
-                        Fed(ii).POS = Math.Sqrt((pier.HelixPlates(ii).PositionX - Xpoint_Shaft) ^ 2 + (pier.HelixPlates(ii).TopElevation - Zpoint_Shaft) ^ 2)
-                        SetPYresponse_Plate(i, Fed(ii), R.ar(ii), Tip_U_Spring, pier.HelixPlates(ii).peu, INITIAL_q_ur(ii), Settings, kS, True, False, 0, pier)
+                        Fed(ii).POS = Math.Sqrt((pier.MyPlates(ii).X - Xpoint_Shaft) ^ 2 + (pier.MyPlates(ii).Z - Zpoint_Shaft) ^ 2)
+                        SetPYresponse_Plate(i, Fed(ii), R.MyPlates(ii), Tip_U_Spring, pier.MyPlates(ii).peu, INITIAL_q_ur(ii), Settings, kS, True, False, 0, pier)
                     Else
-                        Fed(ii).Pressure = New Double(1) {}
-                        Fed(ii).Displacement = New Double(1) {}
-                        Fed(ii).Displacement(1) = Fed(0).Displacement(Fed(0).Displacement.GetUpperBound(0))
+                        Fed(ii).P = New Double(1) {}
+                        Fed(ii).y = New Double(1) {}
+                        Fed(ii).y(1) = Fed(0).y(Fed(0).y.GetUpperBound(0))
                     End If
 
                 Next ii
@@ -137,8 +137,8 @@ Partial Friend Module PileAnalysisModule4
 
 
             'Loop through shaft friction graps , assign Y values
-            Dim kk = R.StressPoints(i).ZCoord.GetUpperBound(0)
-            Dim FricD(kk - 1) As PileResultCopier.PYCurve
+            Dim kk = R.StressPoints(i).Z.GetUpperBound(0)
+            Dim FricD(kk - 1) As MOD_HelicalPileResults.PYresponse
             Dim STR_Dens(kk - 1) As Double
             Dim AXIAL_Strain As Double = 0
             Dim cnt As Integer = -1
@@ -173,30 +173,30 @@ Partial Friend Module PileAnalysisModule4
                 IntegratedStress_i = IntegrateStressPointsShaftFriction(R.StressPoints(i), ii - 1, ii, CircumferenceAppliedToShaftFriction, IntegratedStress_iMINUS1)
                 AXIAL_Strain += IntegratedStress_i
                 PassPtoPYresponse(FricD(cnt), IntegratedStress_i, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
-                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.StressPoints(i).SoilLayers(ii), R.StressPoints(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.StressPoints(i).SoilLayers(ii).PoissonRatio)
+                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.StressPoints(i).SL(ii), R.StressPoints(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.StressPoints(i).SL(ii).PoissonRatio)
 
                 If IntegratedStress_i > 0 Then
 
                     If GroutL Then
                         Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.StressPoints(i), ii, pile, project, pier, UseFriction, Nothing)
-                        Dia_i = Math.Max(Dia_i, R.StressPoints(i).i(ii))
+                        Dia_i = Math.Max(Dia_i, R.StressPoints(i).D_Shaft(ii))
 
                         Dim DIA_Factor As Double = Dia_i / project.ProjectInfo.Span
 
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, DIA_Factor, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.HelixPlates(0).Depth, posUP, GmaxFACTOR,
-                                                    R.StressPoints(i).SoilLayers(ii).Model, R.StressPoints(i).SoilLayers(ii).UseStrainSoftening, R.StressPoints(i).SoilLayers(ii), DIA_Factor, Settings, pier)
+                                                    project.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
+                                                    R.StressPoints(i).SL(ii).Model, R.StressPoints(i).SL(ii).UseStrainSoftening, R.StressPoints(i).SL(ii), DIA_Factor, Settings, pier)
                     Else
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, Dp, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.HelixPlates(0).Depth, posUP, GmaxFACTOR,
-                                                    R.StressPoints(i).SoilLayers(ii).Model, R.StressPoints(i).SoilLayers(ii).UseStrainSoftening, R.StressPoints(i).SoilLayers(ii), Dp, Settings, pier)
+                                                    project.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
+                                                    R.StressPoints(i).SL(ii).Model, R.StressPoints(i).SL(ii).UseStrainSoftening, R.StressPoints(i).SL(ii), Dp, Settings, pier)
                     End If
                 End If
-                FricD(cnt).POS = Math.Sqrt(((R.StressPoints(i).XCoord(ii - 1) - Xpoint_Shaft) ^ 2) + ((R.StressPoints(i).ZCoord(ii - 1) - Zpoint_Shaft) ^ 2))
+                FricD(cnt).POS = Math.Sqrt(((R.StressPoints(i).X(ii - 1) - Xpoint_Shaft) ^ 2) + ((R.StressPoints(i).Z(ii - 1) - Zpoint_Shaft) ^ 2))
 
                 If IntegratedStress_iMINUS1 > 0 Then
                     'axial shaft end bearing load (Tension + Compression)
-                    Dim DistPile2RuF = Math.Sqrt(((pier.CoordX - R.StressPoints(i).XCoord(ii - 1)) ^ 2) + ((pier.CoordZ - R.StressPoints(i).ZCoord(ii - 1)) ^ 2))   'Settlement in plate mode is computed based on this
+                    Dim DistPile2RuF = Math.Sqrt(((pier.X - R.StressPoints(i).X(ii - 1)) ^ 2) + ((pier.Z - R.StressPoints(i).Z(ii - 1)) ^ 2))   'Settlement in plate mode is computed based on this
 
                     STR_Dens(cnt) = Kaxial_Shaft(i, pile, IntegratedStress_iMINUS1, Settings, project.ProjectInfo,
                                                   Settings.Settlement_IncludeCorrosion, True,
@@ -212,26 +212,26 @@ Partial Friend Module PileAnalysisModule4
             Dim arr_Y() As Double
             SetYinputForPYresponse(Fed, FricD, BinaryResources.GetInt(21), arr_Y)
 
-            IterateSettlementsDetailedMethod(R.br(i), Fed, FricD, STR_Dens, S_Cap, arr_Y, False, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(R.PYresponse(i), Fed, FricD, STR_Dens, S_Cap, arr_Y, False, BinaryResources.GetInt(71))
 
 
             If PassLoad_Vs_Disp_Vs_Length Then
                 Dim MaxTipAllowableDisp = Settings.Settlement_Ymax 'Meter
-                For tIndex = 1 To R.br(i).Displacement.GetUpperBound(0) ' find allowable Load step and apply Load step
-                    If R.br(i).Displacement(tIndex) > MaxTipAllowableDisp Then
-                        ReDim Preserve R.br(i).Displacement(tIndex), R.br(i).Pressure(tIndex)
+                For tIndex = 1 To R.PYresponse(i).y.GetUpperBound(0) ' find allowable Load step and apply Load step
+                    If R.PYresponse(i).y(tIndex) > MaxTipAllowableDisp Then
+                        ReDim Preserve R.PYresponse(i).y(tIndex), R.PYresponse(i).P(tIndex)
                         Exit For
                     End If
                 Next
-                GeometryHelpers.Array_Multiply(R.br(i).Displacement, BinaryResources.GetDouble(3))
+                GeometryHelpers.Array_Multiply(R.PYresponse(i).y, BinaryResources.GetDouble(3))
             End If
         End Sub
 
-        Private Sub SetYinputForPYresponse(ByRef Fed() As PileResultCopier.PYCurve, ByRef FricD() As PileResultCopier.PYCurve, ByRef nStep As Integer, ByRef arr_Y() As Double)
+        Private Sub SetYinputForPYresponse(ByRef Fed() As MOD_HelicalPileResults.PYresponse, ByRef FricD() As MOD_HelicalPileResults.PYresponse, ByRef nStep As Integer, ByRef arr_Y() As Double)
 
-            Dim _Y As Integer = Fed(0).Displacement.GetUpperBound(0)
+            Dim _Y As Integer = Fed(0).y.GetUpperBound(0)
             ReDim arr_Y(_Y) 'Number of Displacement increments for solution for results
-            arr_Y = Fed(0).Displacement
+            arr_Y = Fed(0).y
 
             Dim ii As Integer, jj As Integer
 
@@ -243,7 +243,7 @@ Partial Friend Module PileAnalysisModule4
 
                 For ii = 1 To z
                     Block = BinaryResources.GetInt(15) 'Block of Y's from tip response
-                    kj = Fed(ii).Displacement.GetUpperBound(0)
+                    kj = Fed(ii).y.GetUpperBound(0)
                     Block = System.Math.Min(Block, kj)
                     _Y = arr_Y.GetUpperBound(0)
                     jj = _Y + Block + 1
@@ -252,7 +252,7 @@ Partial Friend Module PileAnalysisModule4
 
                     For iik = kj - Block To kj
                         kl += 1
-                        arr_Y(_Y + kl) = Fed(ii).Displacement(iik)
+                        arr_Y(_Y + kl) = Fed(ii).y(iik)
                     Next
                 Next
 
@@ -264,7 +264,7 @@ Partial Friend Module PileAnalysisModule4
 
                 For ii = 0 To z Step nStep
                     Block = BinaryResources.GetInt(15)
-                    kj = FricD(ii).Displacement.GetUpperBound(0)
+                    kj = FricD(ii).y.GetUpperBound(0)
                     Block = System.Math.Min(Block, kj)
                     _Y = arr_Y.GetUpperBound(0)
                     jj = _Y + Block + 1
@@ -273,7 +273,7 @@ Partial Friend Module PileAnalysisModule4
 
                     For iik = kj - Block To kj
                         kl += 1
-                        arr_Y(_Y + kl) = FricD(ii).Displacement(iik)
+                        arr_Y(_Y + kl) = FricD(ii).y(iik)
                     Next
                 Next
             End If
@@ -294,15 +294,15 @@ Partial Friend Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub IterateSettlementsDetailedMethod_TOP_DOWN(ByRef R As PileResultCopier.PYCurve, ByRef FicticiousDepthResponse() As PileResultCopier.PYCurve,
-                                                             ByRef R_ShaftFriction() As PileResultCopier.PYCurve, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double)
+        Public Sub IterateSettlementsDetailedMethod_TOP_DOWN(ByRef R As MOD_HelicalPileResults.PYresponse, ByRef FicticiousDepthResponse() As MOD_HelicalPileResults.PYresponse,
+                                                             ByRef R_ShaftFriction() As MOD_HelicalPileResults.PYresponse, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double)
 
             Dim csPo As Double
             ResizePYresponse(R, AllPoints_Y.GetUpperBound(0))
             Dim kf = R_ShaftFriction.GetUpperBound(0)
             Dim kj = FicticiousDepthResponse.GetUpperBound(0)
-            R.Displacement(0) = 0
-            R.Pressure(0) = 0
+            R.y(0) = 0
+            R.P(0) = 0
 
             For lI = 0 To AllPoints_Y.GetUpperBound(0)
                 Dim jStart As Integer = 0
@@ -341,21 +341,21 @@ Partial Friend Module PileAnalysisModule4
                     Dim dV = DX_Spring(dP, P_Cap)
                     TIP_Y += dV
                 End If
-                R.Displacement(lI) = TIP_Y
-                R.Pressure(lI) = dP
+                R.y(lI) = TIP_Y
+                R.P(lI) = dP
             Next
 
 
         End Sub
 
-        Public Sub IterateSettlementsDetailedMethod(ByRef R As PileResultCopier.PYCurve, ByRef FicticiousDepthResponse() As PileResultCopier.PYCurve, ByRef R_ShaftFriction() As PileResultCopier.PYCurve, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double, Optional ByVal IsBetaTwo As Boolean = False, Optional ByVal NumberOfNonLinearPatDepths As Integer = 25)
+        Public Sub IterateSettlementsDetailedMethod(ByRef R As MOD_HelicalPileResults.PYresponse, ByRef FicticiousDepthResponse() As MOD_HelicalPileResults.PYresponse, ByRef R_ShaftFriction() As MOD_HelicalPileResults.PYresponse, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double, Optional ByVal IsBetaTwo As Boolean = False, Optional ByVal NumberOfNonLinearPatDepths As Integer = 25)
 
             Dim csPo As Double
             ResizePYresponse(R, AllPoints_Y.GetUpperBound(0))
             Dim kf = R_ShaftFriction.GetUpperBound(0)
             Dim kj = FicticiousDepthResponse.GetUpperBound(0)
-            R.Displacement(0) = 0
-            R.Pressure(0) = 0
+            R.y(0) = 0
+            R.P(0) = 0
 
             For lI = 0 To AllPoints_Y.GetUpperBound(0)
                 Dim jStart As Integer = 0
@@ -396,8 +396,8 @@ Partial Friend Module PileAnalysisModule4
                     TIP_Y += dV
                 End If
 
-                R.Displacement(lI) = TIP_Y
-                R.Pressure(lI) = dP
+                R.y(lI) = TIP_Y
+                R.P(lI) = dP
 
             Next
 
@@ -412,9 +412,9 @@ Partial Friend Module PileAnalysisModule4
                 If kf - iStartNonLinRange > NumberOfNonLinearPatDepths * BinaryResources.GetInt(2) Then
                     Dim dZpoi = kf - iStartNonLinRange
                     dZpoi = CInt(dZpoi / NumberOfNonLinearPatDepths)
-                    Dim nonLinear_patD As PileResultCopier.PYCurve
+                    Dim nonLinear_patD As MOD_HelicalPileResults.PYresponse
 
-                    ReDim nonLinear_patD.Pressure(NumberOfNonLinearPatDepths), nonLinear_patD.Displacement(NumberOfNonLinearPatDepths)
+                    ReDim nonLinear_patD.P(NumberOfNonLinearPatDepths), nonLinear_patD.y(NumberOfNonLinearPatDepths)
                     Dim DeflectionJ As Double
                     Dim DOF_AR_2s, DOF_AR_2e As Integer
                     For ij = 1 To NumberOfNonLinearPatDepths
@@ -422,36 +422,36 @@ Partial Friend Module PileAnalysisModule4
                         DOF_AR_2e = kf - (ij - 1) * dZpoi
                         DOF_AR_2s = DOF_AR_2e - dZpoi
                         If DOF_AR_2s < iStartNonLinRange Then
-                            ReDim Preserve nonLinear_patD.Pressure(ij - 1), nonLinear_patD.Displacement(ij - 1)
+                            ReDim Preserve nonLinear_patD.P(ij - 1), nonLinear_patD.y(ij - 1)
                             Exit For
                         Else
                             Dim dS As Double = 0
                             Dim Y_First As Double = AllPoints_Y(1)
-                            nonLinear_patD.Pressure(ij) = IterateShaftSprings_P(dS, Y_First, R_ShaftFriction, STRataDens, DOF_AR_2s, kf, DeflectionJ)
+                            nonLinear_patD.P(ij) = IterateShaftSprings_P(dS, Y_First, R_ShaftFriction, STRataDens, DOF_AR_2s, kf, DeflectionJ)
 
-                            nonLinear_patD.Displacement(ij) = DeflectionJ
+                            nonLinear_patD.y(ij) = DeflectionJ
                         End If
                     Next
 
                     Dim kInterstitial = -1
-                    For ik = nonLinear_patD.Pressure.GetUpperBound(0) To 1 Step -1
-                        If nonLinear_patD.Pressure(ik) < R.Pressure(1) And nonLinear_patD.Displacement(ik) < R.Displacement(1) Then kInterstitial = ik : Exit For
+                    For ik = nonLinear_patD.P.GetUpperBound(0) To 1 Step -1
+                        If nonLinear_patD.P(ik) < R.P(1) And nonLinear_patD.y(ik) < R.y(1) Then kInterstitial = ik : Exit For
                     Next
 
                     If kInterstitial < 0 Then Exit Sub
 
-                    ReDim Preserve nonLinear_patD.Displacement(kInterstitial), nonLinear_patD.Pressure(kInterstitial)
+                    ReDim Preserve nonLinear_patD.y(kInterstitial), nonLinear_patD.P(kInterstitial)
 
 
-                    For kj = 0 To R.Pressure.GetUpperBound(0)
+                    For kj = 0 To R.P.GetUpperBound(0)
                         kInterstitial += 1
-                        ReDim Preserve nonLinear_patD.Displacement(kInterstitial), nonLinear_patD.Pressure(kInterstitial)
-                        nonLinear_patD.Displacement(kInterstitial) = R.Displacement(kj)
-                        nonLinear_patD.Pressure(kInterstitial) = R.Pressure(kj)
+                        ReDim Preserve nonLinear_patD.y(kInterstitial), nonLinear_patD.P(kInterstitial)
+                        nonLinear_patD.y(kInterstitial) = R.y(kj)
+                        nonLinear_patD.P(kInterstitial) = R.P(kj)
                     Next
 
-                    GeometryHelpers.Array_Copy(nonLinear_patD.Pressure, R.Pressure, BinaryResources.GetDouble(3))
-                    GeometryHelpers.Array_Copy(nonLinear_patD.Displacement, R.Displacement, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Copy(nonLinear_patD.P, R.P, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Copy(nonLinear_patD.y, R.y, BinaryResources.GetDouble(3))
 
                 End If
             End If
@@ -460,14 +460,14 @@ Partial Friend Module PileAnalysisModule4
         End Sub
 
 
-        Public Sub IterateSettlementsDetailedMethod_TENSION(ByRef R As PileResultCopier.PYCurve, ByRef FicticiousDepthResponse() As PileResultCopier.PYCurve, ByRef R_ShaftFriction() As PileResultCopier.PYCurve, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double)
+        Public Sub IterateSettlementsDetailedMethod_TENSION(ByRef R As MOD_HelicalPileResults.PYresponse, ByRef FicticiousDepthResponse() As MOD_HelicalPileResults.PYresponse, ByRef R_ShaftFriction() As MOD_HelicalPileResults.PYresponse, ByRef STRataDens() As Double, ByRef P_Cap As Double, ByRef AllPoints_Y() As Double)
 
             Dim csPo As Double
             ResizePYresponse(R, AllPoints_Y.GetUpperBound(0))
             Dim kf = R_ShaftFriction.GetUpperBound(0)
             Dim kj = FicticiousDepthResponse.GetUpperBound(0)
-            R.Displacement(0) = 0
-            R.Pressure(0) = 0
+            R.y(0) = 0
+            R.P(0) = 0
 
             For lI = 0 To AllPoints_Y.GetUpperBound(0)
                 Dim jStart As Integer = 0
@@ -506,8 +506,8 @@ Partial Friend Module PileAnalysisModule4
                     Dim dV = DX_Spring(dP, P_Cap)
                     TIP_Y += dV
                 End If
-                R.Displacement(lI) = TIP_Y
-                R.Pressure(lI) = dP
+                R.y(lI) = TIP_Y
+                R.P(lI) = dP
             Next
 
         End Sub

@@ -3,21 +3,21 @@ Imports System.Math
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
+        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             ' Spring j spans nodes j - 1 and j, so entry 0 is not filled here. The scaling loop
             ' below still runs from 0 and skips a curve with no Displacement array.
-            For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpring(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
             Dim isFirstZone As Boolean
-            If rebarMeshes.be(i) < rebarMeshes.ba(i) Then
+            If rebarMeshes.FXcylinderMethod_ULT(i) < rebarMeshes.FXindividualPlate_ULT(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
@@ -34,18 +34,18 @@ Partial Module PileAnalysisModule4
             Dim Li As Double
             If isFirstZone Then
                 With ActivePile
-                    Dim imax As Integer = .HelixPlates.GetUpperBound(0)
+                    Dim imax As Integer = .MyPlates.GetUpperBound(0)
                     ' Angle and AnglePlan are in degrees. The point lies Lfree + Lfix back along
                     ' the pile axis. Example: Angle 90 gives sin 1 and cos 0, so Zi = CoordZ -
                     ' (Lfree + Lfix), Yi = CoordX and Xi = CoordY.
-                    Dim Zi As Double = .CoordZ - (.Lfree + .Lfix) * Sin(.Angle * PI / 180)
-                    Dim Yi As Double = .CoordX - (.Lfree + .Lfix) * Cos(.Angle * PI / 180) * Cos(ToRadians(.AnglePlan))
-                    Dim Xi As Double = .CoordY - (.Lfree + .Lfix) * Cos(.Angle * PI / 180) * Sin(ToRadians(.AnglePlan))
+                    Dim Zi As Double = .Z - (.Lfree + .Lfix) * Sin(.Angle * PI / 180)
+                    Dim Yi As Double = .X - (.Lfree + .Lfix) * Cos(.Angle * PI / 180) * Cos(ToRadians(.AnglePlan))
+                    Dim Xi As Double = .Y - (.Lfree + .Lfix) * Cos(.Angle * PI / 180) * Sin(ToRadians(.AnglePlan))
                     ' Li is measured in the X–Z plane only, from that point to the last helix
                     ' plate, while Ln below also includes the Y offset.
-                    Li = Sqrt((.HelixPlates(imax).PositionX - Yi) ^ 2 + (.HelixPlates(imax).TopElevation - Zi) ^ 2)
-                    For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).XCoord(j - 1) - Yi) ^ 2 + (rebarMeshes.StressPoints(i).ZCoord(j - 1) - Zi) ^ 2 + (rebarMeshes.StressPoints(i).YCoord(j - 1) - Xi) ^ 2)
+                    Li = Sqrt((.MyPlates(imax).X - Yi) ^ 2 + (.MyPlates(imax).Z - Zi) ^ 2)
+                    For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).X(j - 1) - Yi) ^ 2 + (rebarMeshes.StressPoints(i).Z(j - 1) - Zi) ^ 2 + (rebarMeshes.StressPoints(i).Y(j - 1) - Xi) ^ 2)
 
                         Dim igbetweenA1 As Boolean = True
                         ' A node at exactly Li still counts as inside.
@@ -54,29 +54,29 @@ Partial Module PileAnalysisModule4
                         End If
 
 
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, igbetweenA1, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, igbetweenA1, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpring(j), supportFemInfo.ProjectInfo)
                 Next
             End If
 
         End Sub
-        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
 
             ' The tension path always passes -1 in the slot where the compression path passes
             ' countSection.
             Dim Tshaft As Double = -1
             Dim isFirstZone As Boolean
-            If rebarMeshes.bg(i) < rebarMeshes.bc(i) Then
+            If rebarMeshes.FXcylinderMethod_Tension_ULT(i) < rebarMeshes.FXindividualPlateTension_ULT(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
@@ -92,44 +92,44 @@ Partial Module PileAnalysisModule4
             Dim Li As Double
             If isFirstZone Then
                 With ActivePile
-                    Dim imax As Integer = .HelixPlates.GetUpperBound(0)
-                    Dim Zi As Double = .CoordZ - (.Lfree + .Lfix) * Sin(.Angle * PI / 180)
+                    Dim imax As Integer = .MyPlates.GetUpperBound(0)
+                    Dim Zi As Double = .Z - (.Lfree + .Lfix) * Sin(.Angle * PI / 180)
                     ' Unlike the compression path, this one ignores the plan angle, and both Li
                     ' and Ln are X–Z distances.
-                    Dim Xi As Double = .CoordX - (.Lfree + .Lfix) * Cos(.Angle * PI / 180)
-                    Li = Sqrt((.HelixPlates(imax).PositionX - Xi) ^ 2 + (.HelixPlates(imax).TopElevation - Zi) ^ 2)
+                    Dim Xi As Double = .X - (.Lfree + .Lfix) * Cos(.Angle * PI / 180)
+                    Li = Sqrt((.MyPlates(imax).X - Xi) ^ 2 + (.MyPlates(imax).Z - Zi) ^ 2)
 
 
-                    For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).XCoord(j - 1) - Xi) ^ 2 + (rebarMeshes.StressPoints(i).ZCoord(j - 1) - Zi) ^ 2)
+                    For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).X(j - 1) - Xi) ^ 2 + (rebarMeshes.StressPoints(i).Z(j - 1) - Zi) ^ 2)
 
                         Dim IsLastPoint As Boolean = True
                         If Ln > Li Then
                             IsLastPoint = False
                         End If
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, IsLastPoint, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, IsLastPoint, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpringTension(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
+        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             Dim Tshaft As Double = -1
-            For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpringTension(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
@@ -137,28 +137,28 @@ Partial Module PileAnalysisModule4
         ''' Scales in place and is not idempotent: running it twice on one curve multiplies the
         ''' displacements by Span twice. A curve with no Displacement array is left unchanged.
         ''' </summary>
-        Public Sub PYresponseModifyYunit(ByRef p As PileResultCopier.PYCurve, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2)
-            If p.Displacement IsNot Nothing Then
-                For iY As Integer = 0 To p.Displacement.GetUpperBound(0)
-                    p.Displacement(iY) *= ProjectInfo.Span
+        Public Sub PYresponseModifyYunit(ByRef p As MOD_HelicalPileResults.PYresponse, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2)
+            If p.y IsNot Nothing Then
+                For iY As Integer = 0 To p.y.GetUpperBound(0)
+                    p.y(iY) *= ProjectInfo.Span
                 Next
             End If
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As PileResultCopier.PYCurve, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer)
+        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer)
 
             ' Needs at least two pressure points and a Displacement array as long as Pressure.
             ' With fewer points, index i1 - 1 falls outside the array.
-            Dim i1 As Integer = (StressPoint.Pressure.GetUpperBound(0))
+            Dim i1 As Integer = (StressPoint.P.GetUpperBound(0))
             For i2 As Integer = 0 To i1 - 1
-                StressPoint.Displacement(i2) = VerticalSoilSpringSettlement(Mstress, StressPoint.Pressure(i2), z, dSum, Vstress, Pmax, oneil, Ufactor, wtd, PressureReturn)
+                StressPoint.y(i2) = VerticalSoilSpringSettlement(Mstress, StressPoint.P(i2), z, dSum, Vstress, Pmax, oneil, Ufactor, wtd, PressureReturn)
             Next
             ' The closing point sits at whichever is larger: the previous displacement times fmax,
             ' or 10 % of midpointDepth. Example: previous 2.0, fmax 1.5 and midpointDepth 40 give
             ' Max(3.0, 4.0) = 4.0. Pressure there is forced to dSum.
-            StressPoint.Displacement(i1) = Max(StressPoint.Displacement(i1 - 1) * fmax, midpointDepth * 0.1)
-            StressPoint.Pressure(i1) = dSum
+            StressPoint.y(i1) = Max(StressPoint.y(i1 - 1) * fmax, midpointDepth * 0.1)
+            StressPoint.P(i1) = dSum
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As PileResultCopier.PYCurve, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer, ByRef IsAutomate As Boolean, ByRef SoilSoft As EarthPressure.SoilLayer2, ByRef pResidual As Double, ByRef analysisSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef helixInstallation As CodeTables.PileModel)
+        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer, ByRef IsAutomate As Boolean, ByRef SoilSoft As EarthPressure.SoilLayer2, ByRef pResidual As Double, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef helixInstallation As MOD_Helical.Helical_Pile)
             Dim NST As Integer = 0
             Dim Nr As Integer = analysisSettings.SettlementAnalysisCurves
             If Nr = 1 Then
@@ -191,13 +191,13 @@ Partial Module PileAnalysisModule4
         ''' A new Double array is zero-filled, so the first and last points stay at the origin and
         ''' only the middle point is set.
         ''' </summary>
-        Public Sub SetPYresponzeZeroSpring(ByRef p As PileResultCopier.PYCurve, ByRef wtd As Double)
-            p.Pressure = New Double(2) {}
-            p.Displacement = New Double(2) {}
-            p.Displacement(1) = wtd / 2
-            p.Pressure(1) = 806
+        Public Sub SetPYresponzeZeroSpring(ByRef p As MOD_HelicalPileResults.PYresponse, ByRef wtd As Double)
+            p.P = New Double(2) {}
+            p.y = New Double(2) {}
+            p.y(1) = wtd / 2
+            p.P(1) = 806
         End Sub
-        Public Sub SetPileAxialPYspringsForOpenSees(ByRef i As Integer, ByRef LG As Loads.LoadGroup, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef ActivePile As CodeTables.PileModel, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByVal addFins As Boolean)
+        Public Sub SetPileAxialPYspringsForOpenSees(ByRef i As Integer, ByRef LG As Loads.LoadGroup, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
             Dim MaxRmva As Double = 43
             Dim Iuplift As Boolean
             Dim is1stSlice As Integer = 1
@@ -243,17 +243,17 @@ Partial Module PileAnalysisModule4
 
 
         End Sub
-        Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByRef ActivePile As CodeTables.PileModel)
-            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesTop(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+        Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
+            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPY(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
-        Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
+        Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             ' The tip passes 0 as its tension factor, so any tension branch built for the tip has
             ' zero pressure. Its compression branch keeps factor 1.
-            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesTop(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
-            For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
+            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPY(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+            For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
                 Dim Dempfactor As Double = 1
@@ -277,28 +277,28 @@ Partial Module PileAnalysisModule4
                 Else
                     Iuplift2 = True
                 End If
-                SetPlatePYresponse(i, rebarMeshes.ar(j).PyResponsesTop(i), rebarMeshes.ar(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
+                SetPlatePYresponse(i, rebarMeshes.MyPlates(j).MyPY(i), rebarMeshes.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
-                For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.ar(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPlatePYresponsesTensionNH(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByRef ActivePile As CodeTables.PileModel)
+        Public Sub SetPlatePYresponsesTensionNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
             Dim ColumnIndex As Integer = -1
-            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesBottom(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPYtension(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
-        Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
+        Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             Dim ColumnIndex As Integer = -1
             ' Called with ColumnIndex -1, so the tip builds only a tension curve, and the factor 0
             ' leaves every pressure in it at zero.
-            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesBottom(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
-            For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
+            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPYtension(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
                 Dim Dempfactor As Double = 1
@@ -308,18 +308,18 @@ Partial Module PileAnalysisModule4
                     PlasticFactor = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(j)
                 End If
                 SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, rebarMeshes)
-                SetPlatePYresponse(i, rebarMeshes.ar(j).PyResponsesBottom(i), rebarMeshes.ar(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+                SetPlatePYresponse(i, rebarMeshes.MyPlates(j).MyPYtension(i), rebarMeshes.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
-                For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.ar(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPlatePYresponse(ByRef i As Integer, ByRef P As PileResultCopier.PYCurve, ByRef rebarMesh As CodeTables.PileStages, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef TensileFactor As Double, ByRef PlasticFactor As Double, ByRef DemFactor As Double, ByRef Temp2factor As Double, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef ColumnIndex As Integer, ByRef Iuplift As Boolean, ByRef ActivePile As CodeTables.PileModel)
+        Public Sub SetPlatePYresponse(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef rebarMesh As MOD_Helical.HelicPlateResults, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef TensileFactor As Double, ByRef PlasticFactor As Double, ByRef DemFactor As Double, ByRef Temp2factor As Double, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef ColumnIndex As Integer, ByRef Iuplift As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile)
             Dim PassCount As Integer = 21
-            Dim P1, P2 As PileResultCopier.PYCurve
+            Dim P1, P2 As MOD_HelicalPileResults.PYresponse
             Dim Ocr As Double
 
             ' ColumnIndex above 0 builds only the compression curve, below 0 only the tension
@@ -330,15 +330,15 @@ Partial Module PileAnalysisModule4
                     Ocr = rebarMesh.ReturnNetPastPressure(i)
                 End If
 
-                PassPtoPYresponse(P1, rebarMesh.StageCapacities(i), PassCount, BinaryResources.GetDouble(478), Iuplift, Ocr, 1)
-                SetPYresponse_Plate(i, P1, rebarMesh, rebarMesh.StageCapacities(i), 0, TensileFactor, SpringSets, MaxRmva, isCompressionZone, Iuplift, Ocr, ActivePile)
+                PassPtoPYresponse(P1, rebarMesh.CAPGEOULT(i), PassCount, BinaryResources.GetDouble(478), Iuplift, Ocr, 1)
+                SetPYresponse_Plate(i, P1, rebarMesh, rebarMesh.CAPGEOULT(i), 0, TensileFactor, SpringSets, MaxRmva, isCompressionZone, Iuplift, Ocr, ActivePile)
                 MultiplyPY(P1, DemFactor)
             End If
             If ColumnIndex <= 0 Then
                 ' The tension curve always gets False and 0 for the past-pressure inputs, so OCR
                 ' never alters it.
-                PassPtoPYresponse(P2, rebarMesh.StageLengths(i), PassCount, BinaryResources.GetDouble(478), False, 0, 1)
-                SetPYresponse_Plate(i, P2, rebarMesh, rebarMesh.StageLengths(i), 0, PlasticFactor, SpringSets, MaxRmva, isCompressionZone, False, 0, ActivePile)
+                PassPtoPYresponse(P2, rebarMesh.CAPGEOULT_TENS(i), PassCount, BinaryResources.GetDouble(478), False, 0, 1)
+                SetPYresponse_Plate(i, P2, rebarMesh, rebarMesh.CAPGEOULT_TENS(i), 0, PlasticFactor, SpringSets, MaxRmva, isCompressionZone, False, 0, ActivePile)
                 MultiplyPY(P2, Temp2factor)
             End If
 
@@ -352,60 +352,60 @@ Partial Module PileAnalysisModule4
         ''' to 4 in slots 3 to 7, which is 8 points, or K1 + K2 + 1. A curve whose Pressure is
         ''' Nothing counts as K = 0.
         ''' </summary>
-        Public Sub CombineTensionCompressionSprings(ByRef Pcompression As PileResultCopier.PYCurve, ByRef Ptension As PileResultCopier.PYCurve, ByRef P As PileResultCopier.PYCurve, ByRef ColumnIndex As Integer)
+        Public Sub CombineTensionCompressionSprings(ByRef Pcompression As MOD_HelicalPileResults.PYresponse, ByRef Ptension As MOD_HelicalPileResults.PYresponse, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef ColumnIndex As Integer)
             Dim K1 As Integer
-            If Pcompression.Pressure IsNot Nothing Then
-                K1 = Pcompression.Pressure.GetUpperBound(0)
+            If Pcompression.P IsNot Nothing Then
+                K1 = Pcompression.P.GetUpperBound(0)
 
             End If
             Dim K2 As Integer
-            If Ptension.Pressure IsNot Nothing Then
-                K2 = Ptension.Pressure.GetUpperBound(0)
+            If Ptension.P IsNot Nothing Then
+                K2 = Ptension.P.GetUpperBound(0)
             End If
             Dim IT As Integer = K1 + K2
             Dim IA As Integer = -1
             If ColumnIndex = 0 Then
-                P.Pressure = New Double(IT + 0) {}
-                P.Displacement = New Double(IT + 0) {}
+                P.P = New Double(IT + 0) {}
+                P.y = New Double(IT + 0) {}
                 ' Walking backwards keeps displacement increasing along the combined array once
                 ' the tension values are negated.
                 For IR As Integer = K2 To 1 Step -1
                     IA += 1
-                    P.Pressure(IA) = -Ptension.Pressure(IR)
-                    P.Displacement(IA) = -Ptension.Displacement(IR)
+                    P.P(IA) = -Ptension.P(IR)
+                    P.y(IA) = -Ptension.y(IR)
                 Next
 
 
                 For j As Integer = 0 To K1
                     IA += 1
-                    P.Pressure(IA) = Pcompression.Pressure(j)
-                    P.Displacement(IA) = Pcompression.Displacement(j)
+                    P.P(IA) = Pcompression.P(j)
+                    P.y(IA) = Pcompression.y(j)
                 Next
             End If
 
             ' Negating puts the tension-only curve on the negative side, matching the combined
             ' case.
             If ColumnIndex < 0 Then
-                Array_Copy(Ptension.Displacement, P.Displacement, -1)
-                Array_Copy(Ptension.Pressure, P.Pressure, -1)
+                Array_Copy(Ptension.y, P.y, -1)
+                Array_Copy(Ptension.P, P.P, -1)
                 For j As Integer = 0 To K2
-                    P.Displacement(j) *= -1
-                    P.Pressure(j) *= -1
+                    P.y(j) *= -1
+                    P.P(j) *= -1
                 Next
             End If
 
             If ColumnIndex > 0 Then
-                Array_Copy(Pcompression.Displacement, P.Displacement, -1)
-                Array_Copy(Pcompression.Pressure, P.Pressure, -1)
+                Array_Copy(Pcompression.y, P.y, -1)
+                Array_Copy(Pcompression.P, P.P, -1)
             End If
         End Sub
         ''' <summary>
         ''' Scales pressures only and does nothing when Pressure is Nothing.
         ''' </summary>
-        Public Sub MultiplyPY(ByRef p1 As PileResultCopier.PYCurve, ByRef F As Double)
-            If p1.Pressure IsNot Nothing Then
-                For k As Integer = 0 To p1.Pressure.GetUpperBound(0)
-                    p1.Pressure(k) *= F
+        Public Sub MultiplyPY(ByRef p1 As MOD_HelicalPileResults.PYresponse, ByRef F As Double)
+            If p1.P IsNot Nothing Then
+                For k As Integer = 0 To p1.P.GetUpperBound(0)
+                    p1.P(k) *= F
                 Next
             End If
 
@@ -414,11 +414,11 @@ Partial Module PileAnalysisModule4
         ''' Displacement must be at least as long as Pressure, because both are indexed by the same
         ''' k.
         ''' </summary>
-        Public Sub MultiplyPY(ByRef p1 As PileResultCopier.PYCurve, ByRef F As Double, ByRef F2 As Double)
-            If p1.Pressure IsNot Nothing Then
-                For k As Integer = 0 To p1.Pressure.GetUpperBound(0)
-                    p1.Pressure(k) *= F
-                    p1.Displacement(k) *= F2
+        Public Sub MultiplyPY(ByRef p1 As MOD_HelicalPileResults.PYresponse, ByRef F As Double, ByRef F2 As Double)
+            If p1.P IsNot Nothing Then
+                For k As Integer = 0 To p1.P.GetUpperBound(0)
+                    p1.P(k) *= F
+                    p1.y(k) *= F2
                 Next
             End If
 
@@ -427,47 +427,47 @@ Partial Module PileAnalysisModule4
         ''' Both factors are ByRef outputs and are set to 1 before any early exit, so a caller
         ''' always receives a defined value.
         ''' </summary>
-        Public Sub SetActiveFactorsForPYplateResponse(ByRef i As Integer, ByRef j As Integer, ByRef Temp1factor As Double, ByRef Temp2factor As Double, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
+        Public Sub SetActiveFactorsForPYplateResponse(ByRef i As Integer, ByRef j As Integer, ByRef Temp1factor As Double, ByRef Temp2factor As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             Temp1factor = 1
             Temp2factor = 1
             ' A pile with a single plate keeps both factors at 1, so that plate carries
             ' compression and tension.
-            If ActivePile.HelixPlates.GetUpperBound(0) = 0 Then Exit Sub
+            If ActivePile.MyPlates.GetUpperBound(0) = 0 Then Exit Sub
 
-            Dim ZmaxIndex As Integer = ActivePile.HelixPlates.GetUpperBound(0)
-            If rebarMeshes.be(i) < rebarMeshes.ba(i) Then
+            Dim ZmaxIndex As Integer = ActivePile.MyPlates.GetUpperBound(0)
+            If rebarMeshes.FXcylinderMethod_ULT(i) < rebarMeshes.FXindividualPlate_ULT(i) Then
                 If j > 0 Then
                     Temp1factor = 0
                 End If
             End If
-            If rebarMeshes.bg(i) < rebarMeshes.bc(i) Then
+            If rebarMeshes.FXcylinderMethod_Tension_ULT(i) < rebarMeshes.FXindividualPlateTension_ULT(i) Then
                 If j < ZmaxIndex Then
                     Temp2factor = 0
                 End If
             End If
         End Sub
-        Private Sub SetPYresponse_Plate(ByRef i As Integer, ByRef P As PileResultCopier.PYCurve, ByRef rebarMesh As CodeTables.PileStages, ByRef sigmaStress As Double, ByRef dSum As Double, ByRef TensileFactor As Double, ByRef SoilSprings As PileAnalysisModule3.PileAnalysisSettings, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef Iuplift As Boolean, ByRef Ocr As Double, ByRef ActivePile As CodeTables.PileModel)
-            Dim Kr As Double = rebarMesh.StageRatios(i)
+        Private Sub SetPYresponse_Plate(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef rebarMesh As MOD_Helical.HelicPlateResults, ByRef sigmaStress As Double, ByRef dSum As Double, ByRef TensileFactor As Double, ByRef SoilSprings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef Iuplift As Boolean, ByRef Ocr As Double, ByRef ActivePile As MOD_Helical.Helical_Pile)
+            Dim Kr As Double = rebarMesh.Esoil(i)
             ' Disturbance scales Kr before rEur is derived from it, so both values carry the
             ' factor.
             Kr *= TensileFactor
-            Dim rEur As Double = Kr * rebarMesh.StageSoilLayers(i).EurRatio
-            Dim v As Double = rebarMesh.StageSoilLayers(i).PoissonRatio
+            Dim rEur As Double = Kr * rebarMesh.MySL(i).EurRatio
+            Dim v As Double = rebarMesh.MySL(i).PoissonRatio
             ' Callers pass 0 for dSum, so in practice sigmav equals CorrectionFactor.
-            Dim sigmav As Double = rebarMesh.CorrectionFactor + dSum
-            Dim Depth As Double = rebarMesh.Depth
-            Dim Pref As Double = rebarMesh.StageSoilLayers(i).Pref
-            Dim fmax As Double = rebarMesh.StageAreas(i)
+            Dim sigmav As Double = rebarMesh.Ah + dSum
+            Dim Depth As Double = rebarMesh.D
+            Dim Pref As Double = rebarMesh.MySL(i).Pref
+            Dim fmax As Double = rebarMesh.V_SVE(i)
 
-            Dim SofteningModel As Integer = rebarMesh.StageSoilLayers(i).Model
+            Dim SofteningModel As Integer = rebarMesh.MySL(i).Model
             Dim Exponent As Double = SoilSprings.Settlement_EXP_Rf
-            Dim eRF As Double = rebarMesh.StageSoilLayers(i).eRF
-            Dim rF As Double = rebarMesh.StageSoilLayers(i).rF
+            Dim eRF As Double = rebarMesh.MySL(i).eRF
+            Dim rF As Double = rebarMesh.MySL(i).rF
             Dim TransferProfile As Integer = 0
             Dim Nr As Integer = SoilSprings.SettlementAnalysisCurves
             If Nr = 1 Then
                 If ActivePile.PileInstallMethod = 2 Or ActivePile.PileInstallMethod = 1 Or ActivePile.PileInstallMethod = 16 Then
-                    If rebarMesh.StageSoilLayers(i).SoilType <> 16 Then
+                    If rebarMesh.MySL(i).SoilType <> 16 Then
                         TransferProfile = 1
                     End If
                 End If
@@ -476,10 +476,10 @@ Partial Module PileAnalysisModule4
             If TransferProfile = 0 Then
                 SetPYresponse_PlateBase(i, P, SofteningModel, sigmaStress, Kr, MaxRmva, fmax, Pref, sigmav, Depth, v, Exponent, eRF, rF, isCompressionZone, Iuplift, Ocr, rEur)
             ElseIf TransferProfile = 1 Then
-                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, rebarMesh.StageSoilLayers(i), CountryLookup.Project3D.GeneralInfo)
+                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, rebarMesh.MySL(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
-        Private Sub SetPYresponse_PlateBase(ByRef i As Integer, ByRef P As PileResultCopier.PYCurve, ByRef SofteningModel As Integer, ByRef sigmaStress As Double, ByRef Kr As Double, ByRef fmax As Double, ByRef dsum As Double, ByRef Pref As Double, ByRef sigmav As Double, ByRef Depth As Double, ByRef v As Double, ByRef Exponent As Double, ByRef eRF As Double, ByRef rF As Double, ByRef IsCompressed As Boolean, ByRef ISpast As Boolean, ByRef Ocr As Double, ByVal Seta As Double)
+        Private Sub SetPYresponse_PlateBase(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef SofteningModel As Integer, ByRef sigmaStress As Double, ByRef Kr As Double, ByRef fmax As Double, ByRef dsum As Double, ByRef Pref As Double, ByRef sigmav As Double, ByRef Depth As Double, ByRef v As Double, ByRef Exponent As Double, ByRef eRF As Double, ByRef rF As Double, ByRef IsCompressed As Boolean, ByRef ISpast As Boolean, ByRef Ocr As Double, ByVal Seta As Double)
             If sigmaStress = 0 Then
 
                 ' With zero stress the curve keeps all pressures at zero after ReDim, and
@@ -487,11 +487,11 @@ Partial Module PileAnalysisModule4
                 ' give N = 5 and displacements 0, 0.894, 2.53, 4.65, 7.16, 10. N is never below 3,
                 ' and a fractional ratio is rounded when it is stored in the Integer.
                 Dim Npoints As Integer = Max(Depth / MOD_Concrete.Rebars(0).Diameter, 3)
-                ReDim P.Pressure(Npoints + 0)
-                ReDim P.Displacement(Npoints + 0)
-                P.Displacement(Npoints) = Depth
+                ReDim P.P(Npoints + 0)
+                ReDim P.y(Npoints + 0)
+                P.y(Npoints) = Depth
                 For j As Integer = 0 To Npoints - 1
-                    P.Displacement(j) = P.Displacement(Npoints) * (j / Npoints) ^ 1.5
+                    P.y(j) = P.y(Npoints) * (j / Npoints) ^ 1.5
                 Next
             ElseIf SofteningModel = 0 Then
                 SetPYresponse_Linear_Plate(P, sigmaStress, fmax, Kr, sigmav, Depth, v, IsCompressed)
@@ -509,7 +509,7 @@ Partial Module PileAnalysisModule4
                 AdjustPYresponseForOCR(P, Ocr, Seta, sigmav, Depth, v)
             End If
         End Sub
-        Private Sub SetPYresponse_Exponential_Plate(ByRef P As PileResultCopier.PYCurve, ByRef SigmaStress As Double, ByRef Pref As Double, ByRef Exponent As Double, ByRef rF As Double, ByRef fmax As Double, ByRef Kr As Double, ByRef pileDiameter As Double, ByRef V As Double, ByRef eRF As Double, ByRef IsCompressed As Boolean)
+        Private Sub SetPYresponse_Exponential_Plate(ByRef P As MOD_HelicalPileResults.PYresponse, ByRef SigmaStress As Double, ByRef Pref As Double, ByRef Exponent As Double, ByRef rF As Double, ByRef fmax As Double, ByRef Kr As Double, ByRef pileDiameter As Double, ByRef V As Double, ByRef eRF As Double, ByRef IsCompressed As Boolean)
 
             Dim Du As Double
             ' Clamped to the range 0.1 to 1. Example: an input of 1.4 becomes 1, and 0.05 becomes
@@ -521,29 +521,29 @@ Partial Module PileAnalysisModule4
             Dim Sref As Double = 1
             Dim Er As Double
             Dim Ef As Double
-            Dim iZMAX As Integer = P.Pressure.GetUpperBound(0)
-            P.Pressure(0) = 0
-            P.Displacement(0) = 0
+            Dim iZMAX As Integer = P.P.GetUpperBound(0)
+            P.P(0) = 0
+            P.y(0) = 0
             ' Reads pressures already stored in the curve, so Pressure must be sized and filled
             ' before this call. Every point divides by Kr, so Kr must not be zero.
             For j As Integer = 1 To iZMAX - 1
-                sigma = P.Pressure(j) / Kr
+                sigma = P.P(j) / Kr
                 Ef = sigma + rF
 
                 Du = ExponentialModel_Strain(Pref, sud, Ef, rF, Eini, Sref)
 
                 Er = ExponentialModel_EquivalentE(Ef, rF, 0, Du)
 
-                P.Displacement(j) = CircularFooting_Settlement(sigma, Er, pileDiameter, V)
+                P.y(j) = CircularFooting_Settlement(sigma, Er, pileDiameter, V)
 
             Next
             ' The last point extends the previous displacement by a factor. In compression it is
             ' also raised to at least 1.5 times the diameter value, and its pressure is set to the
             ' full stress.
-            P.Displacement(iZMAX) = P.Displacement(iZMAX - 1) * Exponent
+            P.y(iZMAX) = P.y(iZMAX - 1) * Exponent
 
-            If IsCompressed Then P.Displacement(iZMAX) = Max(P.Displacement(iZMAX), pileDiameter * 1.5)
-            P.Pressure(iZMAX) = SigmaStress
+            If IsCompressed Then P.y(iZMAX) = Max(P.y(iZMAX), pileDiameter * 1.5)
+            P.P(iZMAX) = SigmaStress
 
         End Sub
 

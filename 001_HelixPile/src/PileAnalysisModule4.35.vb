@@ -1,16 +1,16 @@
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Private Sub SetPYresponse_ExponentialCreep_Plate(ByRef PY As PileResultCopier.PYCurve, ByRef dc As Double, ByRef Ec As Double, ByRef CreepEcMultiplier As Double, ByRef Ep As Double, ByRef Rp As Double, ByRef AEp As Double, ByRef Bearingdiameter As Double, ByRef BearingArea As Double, ByRef Ymax_Plates As Double, ByRef AreaEffect As Double, ByVal LivePlus50psf As Double, ByRef IncludeMaxBearingForYatUlt As Boolean)
+        Private Sub SetPYresponse_ExponentialCreep_Plate(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef dc As Double, ByRef Ec As Double, ByRef CreepEcMultiplier As Double, ByRef Ep As Double, ByRef Rp As Double, ByRef AEp As Double, ByRef Bearingdiameter As Double, ByRef BearingArea As Double, ByRef Ymax_Plates As Double, ByRef AreaEffect As Double, ByVal LivePlus50psf As Double, ByRef IncludeMaxBearingForYatUlt As Boolean)
             Dim Strain As Double
             Dim ConstLimit As Double = Math.Max(Math.Min(BinaryResources.GetDouble(478), Ymax_Plates), BinaryResources.GetDouble(16))
             Dim UltLoad_LL As Double = dc / AEp + Ep
             Dim LoadStress As Double
             Dim E_creep_Fraction As Double = BinaryResources.GetDouble(9)
             Dim E_equiv As Double
-            Dim p As Integer = PY.Pressure.GetUpperBound(0)
-            PY.Pressure(0) = BinaryResources.GetDouble(8)
-            PY.Displacement(0) = BinaryResources.GetDouble(8)
+            Dim p As Integer = PY.P.GetUpperBound(0)
+            PY.P(0) = BinaryResources.GetDouble(8)
+            PY.y(0) = BinaryResources.GetDouble(8)
             Dim Uly_i, StrainLL, UlPBearingPlate_From50PSF, UlPBearingPlate_FullLoad As Double
             Dim Uly_LL As Double = Ep + dc / AEp * LivePlus50psf
             Uly_i = Uly_LL
@@ -21,105 +21,105 @@ Partial Friend Module PileAnalysisModule4
             UlPBearingPlate_FullLoad = UlPBearingPlate_From50PSF * AreaEffect
             '----- Complete PY response to ULtimate Load
             For i As Integer = 1 To p
-                LoadStress = PY.Pressure(i) / AEp
+                LoadStress = PY.P(i) / AEp
                 Uly_i = LoadStress + Ep
                 If Uly_i <= Uly_LL Then
                     '-------Locate Strain for current creep segment
                     Strain = ExponentialModel_Strain(Ec, ConstLimit, Uly_i, Ep, Uly_LL, E_creep_Fraction)
                     E_equiv = ExponentialModel_EquivalentE(Uly_i, Ep, BinaryResources.GetDouble(8), Strain)
-                    PY.Displacement(i) = CDbl(CircularFooting_Settlement(LoadStress, E_equiv, Bearingdiameter, BearingArea))
+                    PY.y(i) = CDbl(CircularFooting_Settlement(LoadStress, E_equiv, Bearingdiameter, BearingArea))
                 Else
-                    PY.Displacement(i) = UlPBearingPlate_From50PSF + (UlPBearingPlate_FullLoad - UlPBearingPlate_From50PSF) * (Uly_i - Uly_LL) / (UltLoad_LL - Uly_LL)
+                    PY.y(i) = UlPBearingPlate_From50PSF + (UlPBearingPlate_FullLoad - UlPBearingPlate_From50PSF) * (Uly_i - Uly_LL) / (UltLoad_LL - Uly_LL)
                 End If
             Next
             p += 1
-            ReDim Preserve PY.Displacement(p), PY.Pressure(p)
-            PY.Displacement(p) = PY.Displacement(p - 1) * CreepEcMultiplier
+            ReDim Preserve PY.y(p), PY.P(p)
+            PY.y(p) = PY.y(p - 1) * CreepEcMultiplier
             If IncludeMaxBearingForYatUlt Then
-                PY.Displacement(p) = Math.Max(PY.Displacement(p), Bearingdiameter * BinaryResources.GetDouble(15))
+                PY.y(p) = Math.Max(PY.y(p), Bearingdiameter * BinaryResources.GetDouble(15))
             End If
-            PY.Pressure(p) = dc
+            PY.P(p) = dc
         End Sub
 
-        Private Sub SetPYresponse_Linear_Plate(ByRef PY As PileResultCopier.PYCurve, ByRef dc As Double, ByRef AreaEffect As Double, ByRef Ep As Double, ByRef AEp As Double, ByRef Bearingdiameter As Double, ByRef Rp As Double, ByRef IncludeMaxBearingForYatUlt As Boolean)
+        Private Sub SetPYresponse_Linear_Plate(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef dc As Double, ByRef AreaEffect As Double, ByRef Ep As Double, ByRef AEp As Double, ByRef Bearingdiameter As Double, ByRef Rp As Double, ByRef IncludeMaxBearingForYatUlt As Boolean)
             Dim i As Integer
-            Dim p As Integer = PY.Pressure.GetUpperBound(0)
-            PY.Pressure(p - 1) = dc
+            Dim p As Integer = PY.P.GetUpperBound(0)
+            PY.P(p - 1) = dc
             Dim Uly_LL As Double
             If Rp = BinaryResources.GetDouble(8) Then
                 Rp = BinaryResources.GetDouble(103)
             End If
             '----- Complete PY response to ULtimate Load
             For i = 0 To p - 1
-                Uly_LL = PY.Pressure(i) / AEp
-                PY.Displacement(i) = CDbl(CircularFooting_Settlement(Uly_LL, Ep, Bearingdiameter, Rp))
+                Uly_LL = PY.P(i) / AEp
+                PY.y(i) = CDbl(CircularFooting_Settlement(Uly_LL, Ep, Bearingdiameter, Rp))
             Next
-            PY.Displacement(p) = PY.Displacement(p - 1) * AreaEffect
+            PY.y(p) = PY.y(p - 1) * AreaEffect
             If IncludeMaxBearingForYatUlt Then
-                PY.Displacement(p) = Math.Max(PY.Displacement(p), Bearingdiameter * BinaryResources.GetDouble(15))
+                PY.y(p) = Math.Max(PY.y(p), Bearingdiameter * BinaryResources.GetDouble(15))
             End If
-            PY.Pressure(p) = dc
+            PY.P(p) = dc
         End Sub
 
-        Public Sub AdjustPYresponseForOCR(ByRef PY As PileResultCopier.PYCurve, ByRef AdjustedP As Double, ByRef AdjustedE As Double, ByRef BearingArea As Double, ByRef Bearingdiameter As Double, ByRef r As Double)
+        Public Sub AdjustPYresponseForOCR(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef AdjustedP As Double, ByRef AdjustedE As Double, ByRef BearingArea As Double, ByRef Bearingdiameter As Double, ByRef r As Double)
             If AdjustedP <= BinaryResources.GetDouble(8) Then Return
             Dim Uly_LL As Double = AdjustedP / BearingArea
             Dim yBearingPlate_at_Load As Double = CDbl(CircularFooting_Settlement(Uly_LL, AdjustedE, Bearingdiameter, r))
             Dim i, p, a1 As Integer
-            p = PY.Pressure.GetUpperBound(0)
-            a1 = GeometryHelpers.Find_StartPointInX(PY.Pressure, AdjustedP)
+            p = PY.P.GetUpperBound(0)
+            a1 = GeometryHelpers.Find_StartPointInX(PY.P, AdjustedP)
             If a1 >= 0 Then
                 If a1 < p Then
-                    If PY.Pressure(a1 + 1) = AdjustedP Then
+                    If PY.P(a1 + 1) = AdjustedP Then
                         a1 += 1
                     End If
                 End If
                 Dim yStart, yDelta As Double
-                yStart = PY.Displacement(a1)
-                yDelta = PY.Displacement(a1) - yBearingPlate_at_Load
+                yStart = PY.y(a1)
+                yDelta = PY.y(a1) - yBearingPlate_at_Load
                 For i = 0 To a1 - 1
-                    PY.Displacement(i) = yBearingPlate_at_Load * PY.Pressure(i) / AdjustedP
+                    PY.y(i) = yBearingPlate_at_Load * PY.P(i) / AdjustedP
                 Next
-                PY.Displacement(a1) = yBearingPlate_at_Load
+                PY.y(a1) = yBearingPlate_at_Load
                 For i = a1 + 1 To p
-                    PY.Displacement(i) -= yDelta
+                    PY.y(i) -= yDelta
                 Next
             End If
         End Sub
 
-        Public Sub AdjustStressPointAxialPY(ByRef SP As PileResultCopier.StressPoint, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double, ByVal AdjustSet As Integer)
+        Public Sub AdjustStressPointAxialPY(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double, ByVal AdjustSet As Integer)
             Dim j As Integer
-            If SP.PYResponsesP IsNot Nothing Then
-                For j = 0 To SP.PYResponsesP.GetUpperBound(0)
-                    AdjustPYresponseByFactors(SP.PYResponsesP(j), AdjustFactor_SI, AdjustFactor_DF, AdjustSet)
+            If SP.AxialSpring IsNot Nothing Then
+                For j = 0 To SP.AxialSpring.GetUpperBound(0)
+                    AdjustPYresponseByFactors(SP.AxialSpring(j), AdjustFactor_SI, AdjustFactor_DF, AdjustSet)
                 Next
             End If
-            If SP.PYResponsesR IsNot Nothing Then
-                For j = 0 To SP.PYResponsesR.GetUpperBound(0)
-                    AdjustPYresponseByFactors(SP.PYResponsesR(j), AdjustFactor_SI, AdjustFactor_DF, AdjustSet)
+            If SP.AxialSpringTension IsNot Nothing Then
+                For j = 0 To SP.AxialSpringTension.GetUpperBound(0)
+                    AdjustPYresponseByFactors(SP.AxialSpringTension(j), AdjustFactor_SI, AdjustFactor_DF, AdjustSet)
                 Next
             End If
         End Sub
 
-        Public Sub AdjustPYresponseByFactors(ByRef PY As PileResultCopier.PYCurve, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double, Optional ByRef AdjustSet As Integer = 0)
+        Public Sub AdjustPYresponseByFactors(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double, Optional ByRef AdjustSet As Integer = 0)
             Select Case AdjustSet
                 Case 0 'Adjust the PY values linearly
                     AdjustPYresponseForLinearFactor(PY, AdjustFactor_SI, AdjustFactor_DF)
             End Select
         End Sub
 
-        Public Sub AdjustPYresponseForLinearFactor(ByRef PY As PileResultCopier.PYCurve, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double)
-            If PY.Pressure Is Nothing Then Return
+        Public Sub AdjustPYresponseForLinearFactor(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef AdjustFactor_SI As Double, ByRef AdjustFactor_DF As Double)
+            If PY.P Is Nothing Then Return
             If AdjustFactor_SI = BinaryResources.GetDouble(9) And AdjustFactor_DF = BinaryResources.GetDouble(9) Then Return
             Dim i, p As Integer
-            p = PY.Pressure.GetUpperBound(0)
+            p = PY.P.GetUpperBound(0)
             For i = 0 To p
-                PY.Pressure(i) *= AdjustFactor_SI
-                PY.Displacement(i) *= AdjustFactor_DF
+                PY.P(i) *= AdjustFactor_SI
+                PY.y(i) *= AdjustFactor_DF
             Next
         End Sub
 
-        Public Shared Function Kaxial_Shaft(ByRef PileAxialIndex As Integer, ByRef SectionProp As CodeTables.HelicalAnchor, ByRef HelixDiameter As Double, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef GeneralProperty As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double, ByRef HSGeometry As CodeTables.PileModel, ByRef LoadLifeResults As PileResultCopier.PileAnalysis) As Double
+        Public Shared Function Kaxial_Shaft(ByRef PileAxialIndex As Integer, ByRef SectionProp As CodeTables.HelicalAnchor, ByRef HelixDiameter As Double, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GeneralProperty As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double, ByRef HSGeometry As MOD_Helical.Helical_Pile, ByRef LoadLifeResults As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim s As Double = SectionProp.CrossSectionArea
             Dim TDi, TT As Double
             Dim Aeffect As Double = SectionProp.CrossSectionArea
@@ -148,8 +148,8 @@ Partial Friend Module PileAnalysisModule4
                 ElseIf SectionProp.SectionType = 0 Then
                     TDi = SectionProp.PipeDiameter : TT = SectionProp.PipeThickness
                     If ProjectDesignCases.ExamineDesignLife And DL Then
-                        TDi -= LoadLifeResults.aq(PileAxialIndex) * BinaryResources.GetDouble(17)
-                        TT -= LoadLifeResults.aq(PileAxialIndex)
+                        TDi -= LoadLifeResults.TlossSteel(PileAxialIndex) * BinaryResources.GetDouble(17)
+                        TT -= LoadLifeResults.TlossSteel(PileAxialIndex)
                         If TT <= BinaryResources.GetDouble(8) Then
                             Aeffect = BinaryResources.GetDouble(8)
                         Else
@@ -171,7 +171,7 @@ Partial Friend Module PileAnalysisModule4
                     If ProjectDesignCases.ExamineDesignLife And DL Then
                         'For open Ended pipes: A = pi/4 * (D^2 - (DI)^2) = pi/4 * (2*D*T - T^2)
                         'where: D = outside diameter; T = wall thickness; DI = inside diameter  = (D-2*T) = D - 2*K*KCsteel
-                        TDi = SectionProp.PipeDiameter - BinaryResources.GetDouble(11) * LoadLifeResults.aq(PileAxialIndex)
+                        TDi = SectionProp.PipeDiameter - BinaryResources.GetDouble(11) * LoadLifeResults.TlossSteel(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
                         Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11)
                         Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11)
@@ -182,9 +182,9 @@ Partial Friend Module PileAnalysisModule4
                     End If
                 ElseIf SectionProp.SectionType = BinaryResources.GetInt(3) Then
                     If ProjectDesignCases.ExamineDesignLife And DL Then
-                        TDi = SectionProp.PipeDiameter - LoadLifeResults.aq(PileAxialIndex)
+                        TDi = SectionProp.PipeDiameter - LoadLifeResults.TlossSteel(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
-                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness + LoadLifeResults.aq(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
+                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness + LoadLifeResults.TlossSteel(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
                         Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness) ^ BinaryResources.GetDouble(11)
                         Aeffect = SectionProp.CrossSectionArea * Math.Max(Ahelix / AEffectOriginal, BinaryResources.GetDouble(8))
                     End If
@@ -197,7 +197,7 @@ Partial Friend Module PileAnalysisModule4
             Kaxial_Shaft = Aeffect
         End Function
 
-        Public Function Kaxial_ShaftNH(ByRef PileAxialIndex As Integer, ByRef HelixDiameter As Double, ByVal SectionKey As Integer, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef GeneralProps As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double) As Double
+        Public Function Kaxial_ShaftNH(ByRef PileAxialIndex As Integer, ByRef HelixDiameter As Double, ByVal SectionKey As Integer, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GeneralProps As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double) As Double
             Dim AEffect As Double = CountryLookup.NonHelicalSections(SectionKey).A_Effect(False)
             If HelixDiameter <= BinaryResources.GetDouble(8) Then
                 AEffect = BinaryResources.GetDouble(8)
@@ -215,68 +215,68 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Function
 
-        Public Shared Sub SettlementPYtrim(ByRef PY As PileResultCopier.PYCurve, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef ymax As Double)
+        Public Shared Sub SettlementPYtrim(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef ymax As Double)
             Dim yNew As Double
             Dim p As Integer
-            If GeometryHelpers.Find_VALatX(PY.Displacement, PY.Pressure, ymax, yNew, p) Then
-                If p < (PY.Displacement.GetUpperBound(0)) Then
-                    ReDim Preserve PY.Displacement(p + 1), PY.Pressure(p + 1)
-                    PY.Displacement(p + 1) = ymax
-                    PY.Pressure(p + 1) = yNew
+            If GeometryHelpers.Find_VALatX(PY.y, PY.P, ymax, yNew, p) Then
+                If p < (PY.y.GetUpperBound(0)) Then
+                    ReDim Preserve PY.y(p + 1), PY.P(p + 1)
+                    PY.y(p + 1) = ymax
+                    PY.P(p + 1) = yNew
                 End If
             End If
         End Sub
 
-        Public Shared Sub SettlementPYtrimTension(ByRef PY As PileResultCopier.PYCurve, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef ymax As Double)
+        Public Shared Sub SettlementPYtrimTension(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef ymax As Double)
             Dim yNew As Double
             Dim p As Integer
-            If GeometryHelpers.Find_VALatX(PY.Displacement, PY.Pressure, ymax, yNew, p) Then
-                If p < (PY.Displacement.GetUpperBound(0)) Then
-                    ReDim Preserve PY.Displacement(p + 1), PY.Pressure(p + 1)
-                    PY.Displacement(p + 1) = ymax
-                    PY.Pressure(p + 1) = yNew
+            If GeometryHelpers.Find_VALatX(PY.y, PY.P, ymax, yNew, p) Then
+                If p < (PY.y.GetUpperBound(0)) Then
+                    ReDim Preserve PY.y(p + 1), PY.P(p + 1)
+                    PY.y(p + 1) = ymax
+                    PY.P(p + 1) = yNew
                 End If
             End If
         End Sub
 
-        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As CodeTables.HelicalAnchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef HelixGeo As CodeTables.PileModel, ByVal MultiplePYmethods As Boolean)
+        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As CodeTables.HelicalAnchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByVal MultiplePYmethods As Boolean)
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.StageResults(StagesIndex).PYResponses = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.PYcriteria(StagesIndex).PY = New MOD_HelicalPileResults.PYresponse(CriteriaCount) {}
             Dim FSj As Double
             If Not MultiplePYmethods Then
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.PYcriteria(StagesIndex).PY(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                        If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
+                        LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
+                        If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
-                            LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                            LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                            LoadResults.PYcriteria(StagesIndex).Pall(j) = LoadResults.PYcriteria(StagesIndex).Pult(j) / FSj
+                            LoadResults.PYcriteria(StagesIndex).yAll(j) = ReturnYatP(LoadResults.PYresponse(StagesIndex), LoadResults.PYcriteria(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
             Else
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
-                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYResponses(j).Displacement, BinaryResources.GetDouble(3))
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.PYcriteria(StagesIndex).PY(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    GeometryHelpers.Array_Multiply(LoadResults.PYcriteria(StagesIndex).PY(j).y, BinaryResources.GetDouble(3))
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                        If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
+                        LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
+                        If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
-                            LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                            LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                            LoadResults.PYcriteria(StagesIndex).Pall(j) = LoadResults.PYcriteria(StagesIndex).Pult(j) / FSj
+                            LoadResults.PYcriteria(StagesIndex).yAll(j) = ReturnYatP(LoadResults.PYresponse(StagesIndex), LoadResults.PYcriteria(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
             End If
         End Sub
 
-        Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef HelixGeo As CodeTables.PileModel, ByRef LoadResults As PileResultCopier.PileAnalysis, Optional ByVal MultiplePYmethods As Boolean = False)
+        Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal MultiplePYmethods As Boolean = False)
             If Criteria Is Nothing Then Return
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.StageResults(StagesIndex).PYResponses = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.PYcriteria(StagesIndex).PY = New MOD_HelicalPileResults.PYresponse(CriteriaCount) {}
             Dim FSj As Double
             For j As Integer = 0 To CriteriaCount
                 Dim Reverse As Integer = 1
@@ -285,13 +285,13 @@ Partial Friend Module PileAnalysisModule4
                 '           Must have: Ymax_Helical as y_totalCorroded  (y_original' - y TotalAxialWear)
                 '           I.e. this input NEEDS to be the corroded ymax!!!
                 '------------------------------------------------------------------------------------
-                Criteria(j).SetPYgraphPYresponseNH(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
+                Criteria(j).SetPYgraphPYresponseNH(LoadResults.PYcriteria(StagesIndex).PY(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
                 If MultiplePYmethods Then
-                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYResponses(j).Displacement, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Multiply(LoadResults.PYcriteria(StagesIndex).PY(j).y, BinaryResources.GetDouble(3))
                 End If
                 If Criteria(j).IsUltimateCriterion Then
-                    LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                    If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
+                    LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
+                    If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
                         fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                         FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
                         If fsData.Stages(StagesIndex).SoilCode_Use Or fsData.Stages(StagesIndex).UseMultipleCodes Then
@@ -301,25 +301,25 @@ Partial Friend Module PileAnalysisModule4
                                 End If
                             Else
                                 'Reversed Loads
-                                If Math.Abs(LoadResults.u(StagesIndex)) > BinaryResources.GetDouble(8) Then
-                                    FSj = Math.Abs(LoadResults.v(StagesIndex) / LoadResults.u(StagesIndex))
+                                If Math.Abs(LoadResults.PallGEOtension(StagesIndex)) > BinaryResources.GetDouble(8) Then
+                                    FSj = Math.Abs(LoadResults.PultGEOtension(StagesIndex) / LoadResults.PallGEOtension(StagesIndex))
                                 End If
                             End If
                         End If
-                        LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                        LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                        LoadResults.PYcriteria(StagesIndex).Pall(j) = LoadResults.PYcriteria(StagesIndex).Pult(j) / FSj
+                        LoadResults.PYcriteria(StagesIndex).yAll(j) = ReturnYatP(LoadResults.PYresponse(StagesIndex), LoadResults.PYcriteria(StagesIndex).Pall(j))
                     End If
                 End If
             Next
         End Sub
 
-        Private Function UltimateLoadFromAcceptanceCriteria(ByRef PY As PileResultCopier.PYCurve, ByRef CriteriaGraph As FailureCriteria.CriterionSettings, ByRef CriteriaPY As PileResultCopier.PYCurve, ByRef ReportYult As Double, ByRef ReportPult As Double) As Boolean
-            Dim KF As Double = (CriteriaPY.Pressure(1) - CriteriaPY.Pressure(0)) / (CriteriaPY.Displacement(1) - CriteriaPY.Displacement(0))
+        Private Function UltimateLoadFromAcceptanceCriteria(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef CriteriaGraph As FailureCriteria.CriterionSettings, ByRef CriteriaPY As MOD_HelicalPileResults.PYresponse, ByRef ReportYult As Double, ByRef ReportPult As Double) As Boolean
+            Dim KF As Double = (CriteriaPY.P(1) - CriteriaPY.P(0)) / (CriteriaPY.y(1) - CriteriaPY.y(0))
             Dim yi, Pi As Double
             Dim PointFound As Boolean
             Dim SlopeLatY, SlopeLatP As Double
             If CriteriaGraph.DefineFromSlope = False Then
-                PointFound = StageArrayUtils.Find_Line_SurfaceIntersection(CriteriaPY.Displacement(0), CriteriaPY.Pressure(0), KF, yi, Pi, PY.Displacement, PY.Pressure, True)
+                PointFound = StageArrayUtils.Find_Line_SurfaceIntersection(CriteriaPY.y(0), CriteriaPY.P(0), KF, yi, Pi, PY.y, PY.P, True)
                 If PointFound Then
                     UltimateLoadFromAcceptanceCriteria = True
                     ReportPult = Pi
@@ -332,66 +332,66 @@ Partial Friend Module PileAnalysisModule4
                     '------------ inputs are for Lower AC Bound Response ---------------------
                     GeometryHelpers.LinesInfiniteIntersect(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9) / KF, False, SlopeLatP, SlopeLatY, CriteriaGraph.mSlope, yi, Pi)
                     If yi >= SlopeLatP Then
-                        KF = (PY.Pressure(1) - PY.Pressure(0)) / (PY.Displacement(1) - PY.Displacement(0))
+                        KF = (PY.P(1) - PY.P(0)) / (PY.y(1) - PY.y(0))
                         GeometryHelpers.LinesInfiniteIntersect(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9) / KF, False, SlopeLatP, SlopeLatY, CriteriaGraph.mSlope, yi, Pi)
-                        CriteriaPY.Pressure(1) = yi
-                        CriteriaPY.Displacement(1) = Pi
+                        CriteriaPY.P(1) = yi
+                        CriteriaPY.y(1) = Pi
                     End If
                     ReportPult = yi
                     ReportYult = Pi
-                    ReDim Preserve CriteriaPY.Pressure(BinaryResources.GetInt(15) - 1), CriteriaPY.Displacement(BinaryResources.GetInt(15) - 1)
-                    CriteriaPY.Pressure(BinaryResources.GetInt(3)) = ReportPult
-                    CriteriaPY.Displacement(BinaryResources.GetInt(3)) = ReportYult
-                    CriteriaPY.Pressure(BinaryResources.GetInt(2)) = SlopeLatP
-                    CriteriaPY.Displacement(BinaryResources.GetInt(2)) = SlopeLatY
+                    ReDim Preserve CriteriaPY.P(BinaryResources.GetInt(15) - 1), CriteriaPY.y(BinaryResources.GetInt(15) - 1)
+                    CriteriaPY.P(BinaryResources.GetInt(3)) = ReportPult
+                    CriteriaPY.y(BinaryResources.GetInt(3)) = ReportYult
+                    CriteriaPY.P(BinaryResources.GetInt(2)) = SlopeLatP
+                    CriteriaPY.y(BinaryResources.GetInt(2)) = SlopeLatY
                     UltimateLoadFromAcceptanceCriteria = True
                 Else
                     'find point on CPI graph assuming anticipated PY response occurs, and that the unfactored P = PYresponse latP
                     KF *= BinaryResources.GetDouble(3)
-                    Dim PY_2xE As New PileResultCopier.PYCurve
+                    Dim PY_2xE As New MOD_HelicalPileResults.PYresponse
                     PileResultCopier.CopyPYresponse(PY, PY_2xE)
-                    GeometryHelpers.Array_Multiply(PY_2xE.Displacement, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Multiply(PY_2xE.y, BinaryResources.GetDouble(3))
                     CriteriaGraph.FindPYatSlope(PY_2xE, CriteriaGraph.mSlope * KF_Ymax, SlopeLatY, SlopeLatP)
                     '------------ inputs are for Upper AC Bound Response ---------------------
                     GeometryHelpers.LinesInfiniteIntersect(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9) / KF, False, SlopeLatP, SlopeLatY, CriteriaGraph.mSlope, yi, Pi)
                     If yi >= SlopeLatP Then
-                        KF = (PY_2xE.Pressure(1) - PY.Pressure(0)) / (PY_2xE.Displacement(1) - PY_2xE.Displacement(0))
+                        KF = (PY_2xE.P(1) - PY.P(0)) / (PY_2xE.y(1) - PY_2xE.y(0))
                         GeometryHelpers.LinesInfiniteIntersect(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9) / KF, False, SlopeLatP, SlopeLatY, CriteriaGraph.mSlope, yi, Pi)
-                        CriteriaPY.Pressure(1) = yi
-                        CriteriaPY.Displacement(1) = Pi
+                        CriteriaPY.P(1) = yi
+                        CriteriaPY.y(1) = Pi
                     End If
                     ReportPult = yi
                     ReportYult = -Pi
-                    ReDim Preserve CriteriaPY.Pressure(BinaryResources.GetInt(15) - 1), CriteriaPY.Displacement(BinaryResources.GetInt(15) - 1)
-                    CriteriaPY.Pressure(BinaryResources.GetInt(3)) = ReportPult
-                    CriteriaPY.Displacement(BinaryResources.GetInt(3)) = ReportYult
-                    CriteriaPY.Pressure(BinaryResources.GetInt(2)) = SlopeLatP
-                    CriteriaPY.Displacement(BinaryResources.GetInt(2)) = SlopeLatY
+                    ReDim Preserve CriteriaPY.P(BinaryResources.GetInt(15) - 1), CriteriaPY.y(BinaryResources.GetInt(15) - 1)
+                    CriteriaPY.P(BinaryResources.GetInt(3)) = ReportPult
+                    CriteriaPY.y(BinaryResources.GetInt(3)) = ReportYult
+                    CriteriaPY.P(BinaryResources.GetInt(2)) = SlopeLatP
+                    CriteriaPY.y(BinaryResources.GetInt(2)) = SlopeLatY
                 End If
             End If
         End Function
 
-        Private Sub SetDesignLoads_PYresponseList(ByRef StagesIndex As Integer, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef LoadResults As PileResultCopier.PileAnalysis)
-            LoadResults.StageResults(StagesIndex).PallGEO = BinaryResources.GetDouble(3)
-            LoadResults.StageResults(StagesIndex).PultGEO = BinaryResources.GetDouble(3)
-            LoadResults.StageResults(StagesIndex).ForceArray = BinaryResources.GetDouble(8)
-            LoadResults.StageResults(StagesIndex).OelValue = BinaryResources.GetDouble(8)
+        Private Sub SetDesignLoads_PYresponseList(ByRef StagesIndex As Integer, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults)
+            LoadResults.PYcriteria(StagesIndex).PallGEO = BinaryResources.GetDouble(3)
+            LoadResults.PYcriteria(StagesIndex).PultGEO = BinaryResources.GetDouble(3)
+            LoadResults.PYcriteria(StagesIndex).yALLGEO = BinaryResources.GetDouble(8)
+            LoadResults.PYcriteria(StagesIndex).yUltGEO = BinaryResources.GetDouble(8)
             Dim FoundCriterion As Boolean
             For j As Integer = 0 To Criteria.GetUpperBound(0)
                 If Criteria(j).IsUltimateCriterion Then
-                    If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
+                    If LoadResults.PYcriteria(StagesIndex).HasPult(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
                         If Not FoundCriterion Then
-                            LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
-                            LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
-                            LoadResults.StageResults(StagesIndex).ForceArray = LoadResults.StageResults(StagesIndex).ResultArray(j)
-                            LoadResults.StageResults(StagesIndex).OelValue = LoadResults.StageResults(StagesIndex).ShearArray(j)
+                            LoadResults.PYcriteria(StagesIndex).PallGEO = LoadResults.PYcriteria(StagesIndex).Pall(j)
+                            LoadResults.PYcriteria(StagesIndex).PultGEO = LoadResults.PYcriteria(StagesIndex).Pult(j)
+                            LoadResults.PYcriteria(StagesIndex).yALLGEO = LoadResults.PYcriteria(StagesIndex).yAll(j)
+                            LoadResults.PYcriteria(StagesIndex).yUltGEO = LoadResults.PYcriteria(StagesIndex).yUlt(j)
                             FoundCriterion = True
                         Else
-                            If LoadResults.StageResults(StagesIndex).Pall(j) < LoadResults.StageResults(StagesIndex).PallGEO Then
-                                LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
-                                LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
-                                LoadResults.StageResults(StagesIndex).ForceArray = LoadResults.StageResults(StagesIndex).ResultArray(j)
-                                LoadResults.StageResults(StagesIndex).OelValue = LoadResults.StageResults(StagesIndex).ShearArray(j)
+                            If LoadResults.PYcriteria(StagesIndex).Pall(j) < LoadResults.PYcriteria(StagesIndex).PallGEO Then
+                                LoadResults.PYcriteria(StagesIndex).PallGEO = LoadResults.PYcriteria(StagesIndex).Pall(j)
+                                LoadResults.PYcriteria(StagesIndex).PultGEO = LoadResults.PYcriteria(StagesIndex).Pult(j)
+                                LoadResults.PYcriteria(StagesIndex).yALLGEO = LoadResults.PYcriteria(StagesIndex).yAll(j)
+                                LoadResults.PYcriteria(StagesIndex).yUltGEO = LoadResults.PYcriteria(StagesIndex).yUlt(j)
                             End If
                         End If
                     End If
@@ -399,32 +399,32 @@ Partial Friend Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressRatios_PYresponseList(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef LoadCase As Loads.LoadGroup)
-            If LoadResults.StageResults IsNot Nothing Then
+        Public Sub SetStressRatios_PYresponseList(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup)
+            If LoadResults.PYcriteria IsNot Nothing Then
                 Dim StressRatio As Double
-                Dim StagesCount As Integer = LoadResults.StageResults.GetUpperBound(0)
+                Dim StagesCount As Integer = LoadResults.PYcriteria.GetUpperBound(0)
                 For k As Integer = 0 To StagesCount
-                    If LoadResults.StageResults(k).PallGEO > BinaryResources.GetDouble(8) Then
-                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.StageResults(k).PallGEO
-                        LoadResults.l(k) = Math.Max(LoadResults.l(k), StressRatio)
-                        LoadResults.CompressionCheck(k) = Math.Max(LoadResults.CompressionCheck(k), StressRatio)
+                    If LoadResults.PYcriteria(k).PallGEO > BinaryResources.GetDouble(8) Then
+                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.PYcriteria(k).PallGEO
+                        LoadResults.StressCheckGEOcomp(k) = Math.Max(LoadResults.StressCheckGEOcomp(k), StressRatio)
+                        LoadResults.StressCheckGEO(k) = Math.Max(LoadResults.StressCheckGEO(k), StressRatio)
                         LoadResults.StressCheck(k) = Math.Max(LoadResults.StressCheck(k), StressRatio)
                     End If
                 Next
             End If
         End Sub
 
-        Public Function PYresponseList_CriticalPallGEO(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef MinPultGEO As Double, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef LoadCase As Loads.LoadGroup) As Boolean
+        Public Function PYresponseList_CriticalPallGEO(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef MinPultGEO As Double, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup) As Boolean
             Dim SettlementRatioCritical As Double
-            If LoadResults.StageResults IsNot Nothing Then
+            If LoadResults.PYcriteria IsNot Nothing Then
                 Dim StressRatio As Double
                 MinPultGEO = BinaryResources.GetDouble(252)
-                Dim StagesCount As Integer = LoadResults.StageResults.GetUpperBound(0)
+                Dim StagesCount As Integer = LoadResults.PYcriteria.GetUpperBound(0)
                 For k As Integer = 0 To StagesCount
-                    If LoadResults.StageResults(k).PallGEO > BinaryResources.GetDouble(8) Then
-                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.StageResults(k).PallGEO
+                    If LoadResults.PYcriteria(k).PallGEO > BinaryResources.GetDouble(8) Then
+                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.PYcriteria(k).PallGEO
                         If StressRatio > SettlementRatioCritical Then
-                            MinPultGEO = Math.Min(MinPultGEO, LoadResults.StageResults(k).PallGEO)
+                            MinPultGEO = Math.Min(MinPultGEO, LoadResults.PYcriteria(k).PallGEO)
                             PYresponseList_CriticalPallGEO = True
                         End If
                     End If
@@ -433,8 +433,8 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
         Public Sub PerformSettlementAnalysisStoneColumn(ByRef StagesIndex As Integer, ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef cCase As SoilCodeDefaults.SoilCodeSet,
-                                                  ByRef BoringData As BoringHelpers.Boring, ByRef UseFilSoil As List(Of EarthPressure.SoilLayer2), ByVal ShaftIsGrouted As Boolean, ByRef LoadResults As PileResultCopier.PileAnalysis,
-                                                  ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef HelixGeo As CodeTables.PileModel, ByRef PileProject As CountryLookup.ProjectModel)
+                                                  ByRef BoringData As BoringHelpers.Boring, ByRef UseFilSoil As List(Of EarthPressure.SoilLayer2), ByVal ShaftIsGrouted As Boolean, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults,
+                                                  ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef PileProject As CountryLookup.ProjectModel)
             Dim Fy_Used As Double
             If ShaftIsGrouted Then
                 Fy_Used = LoadResults.Fy_Grouted(StagesIndex)
@@ -442,16 +442,16 @@ Partial Friend Module PileAnalysisModule4
                 Fy_Used = LoadResults.Fy(StagesIndex)
             End If
             PerformSettlementAnalysis_NonLinearPileSection(StagesIndex, ProjectFile, cCase, BoringData, UseFilSoil, ShaftIsGrouted, HelixGeo, ProjectDesignCases, LoadResults)
-            SettlementPYtrim(LoadResults.br(StagesIndex), ProjectFile.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
-            Fy_Used = Math.Min(Fy_Used, BinaryResources.GetDouble(50) * LoadResults.br(StagesIndex).Pressure(LoadResults.br(StagesIndex).Pressure.GetUpperBound(0)))
+            SettlementPYtrim(LoadResults.PYresponse(StagesIndex), ProjectFile.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
+            Fy_Used = Math.Min(Fy_Used, BinaryResources.GetDouble(50) * LoadResults.PYresponse(StagesIndex).P(LoadResults.PYresponse(StagesIndex).P.GetUpperBound(0)))
             PerformAcceptanceTestsNH(StagesIndex, PileProject, Fy_Used, ProjectFile.ProjectInfo, CodeTables.PileSettlementCriteria, ProjectDesignCases, ProjectFile, HelixGeo, LoadResults)
             If ProjectDesignCases.DefineCapFromSettlement Then SetDesignLoads_PYresponseList(StagesIndex, CodeTables.PileSettlementCriteria, LoadResults)
         End Sub
 
-        Public Shared Function PileWeight_NH(ByRef StagesIndex As Integer, ByRef UI_Opt As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HelixGeo As CodeTables.PileModel, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef Materials As CountryLookup.ProjectModel) As Double
+        Public Shared Function PileWeight_NH(ByRef StagesIndex As Integer, ByRef UI_Opt As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Materials As CountryLookup.ProjectModel) As Double
             Dim NHSectionWeights As New List(Of Double)
-            For i As Integer = 1 To HelixGeo.Sections.Count
-                Dim NHSection As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(HelixGeo.Sections(i - 1).NonHelicalIndex), TextDecoder.Decode("", 59228), CallType.Get), SectionModule.ConcreteSection)
+            For i As Integer = 1 To HelixGeo.Li.Count
+                Dim NHSection As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(HelixGeo.Li(i - 1).NonHelicalIndex), TextDecoder.Decode("", 59228), CallType.Get), SectionModule.ConcreteSection)
                 NHSection.ConcMatIndex = Math.Max(NHSection.ConcMatIndex, 0)
                 NHSection.RebarMatIndex = Math.Max(NHSection.RebarMatIndex, 0)
                 NHSectionWeights.Add(NHSection.GetWeight(ProjectInfo, Materials.Concrete, Materials.StructuralMaterials, Materials.Steel, Materials.RebarSteel))

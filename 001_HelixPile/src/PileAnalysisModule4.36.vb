@@ -1,20 +1,20 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Shared Function CalculatePileWeightOnStressPoints(ByRef MyPile As PileResultCopier.StressPoint, ByVal PileLengths As List(Of Double), ByRef PileAxialLengths_Number As Integer, ByRef bw As ProjectInfoHelper.ProjectInfo2, ByRef Ubase_Soil As FormulaFormatting.FractionBuilder, ByRef VerticalRebars As MaterialRoutines.Material(), ByRef HorizontalRebars As MaterialRoutines.Material(), ByRef ConfiningRebars As MaterialRoutines.Material(), ByRef SectionGeometry As CodeTables.PileModel, ByRef ProExtraInfo As CountryLookup.ProjectModel) As Double
-            Dim StressPointStructurePile_Weight(MyPile.XCoord.GetUpperBound(0)) As Double
+        Public Shared Function CalculatePileWeightOnStressPoints(ByRef MyPile As MOD_HelicalPileResults.StressPoint, ByVal PileLengths As List(Of Double), ByRef PileAxialLengths_Number As Integer, ByRef bw As ProjectInfoHelper.ProjectInfo2, ByRef Ubase_Soil As FormulaFormatting.FractionBuilder, ByRef VerticalRebars As MaterialRoutines.Material(), ByRef HorizontalRebars As MaterialRoutines.Material(), ByRef ConfiningRebars As MaterialRoutines.Material(), ByRef SectionGeometry As MOD_Helical.Helical_Pile, ByRef ProExtraInfo As CountryLookup.ProjectModel) As Double
+            Dim StressPointStructurePile_Weight(MyPile.X.GetUpperBound(0)) As Double
             Dim myCurrentPile_Weight As Double
-            For i = 1 To MyPile.XCoord.GetUpperBound(0) + 1
-                For j = 1 To SectionGeometry.Sections.Count
-                    If SectionGeometry.Sections(j - 1).NonHelicalIndex = MyPile.ab(i - 1) Then
-                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - SectionGeometry.Sections(j - 1).ArcLength) / -SectionGeometry.Sections(j - 1).Increment
-                        If SectionGeometry.Sections(j - 1).IsTampered Then
-                            If CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav() = 4 Then
-                                Dim MyAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, 0, True, SectionGeometry.Sections(j - 1).PreviousSection)
-                                Dim MyCurrentAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, dL, True, SectionGeometry.Sections(j - 1).PreviousSection)
+            For i = 1 To MyPile.X.GetUpperBound(0) + 1
+                For j = 1 To SectionGeometry.Li.Count
+                    If SectionGeometry.Li(j - 1).NonHelicalIndex = MyPile.NHsectionID(i - 1) Then
+                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - SectionGeometry.Li(j - 1).ArcLength) / -SectionGeometry.Li(j - 1).Increment
+                        If SectionGeometry.Li(j - 1).IsTampered Then
+                            If CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav() = 4 Then
+                                Dim MyAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, 0, True, SectionGeometry.Li(j - 1).PreviousSection)
+                                Dim MyCurrentAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, dL, True, SectionGeometry.Li(j - 1).PreviousSection)
                                 StressPointStructurePile_Weight(i - 1) = PileLengths(j - 1) * MyCurrentAxialArea / MyAxialArea
-                            ElseIf CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav() = 2 Then
-                                Dim RoundShawft As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).RoundTube_Concrete
+                            ElseIf CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav() = 2 Then
+                                Dim RoundShawft As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).RoundTube_Concrete
                                 StressPointStructurePile_Weight(i - 1) = RoundShawft.GetWeight(bw, VerticalRebars, ConfiningRebars, HorizontalRebars, ProExtraInfo.RebarSteel)
                             End If
                         Else
@@ -24,14 +24,14 @@ Partial Module PileAnalysisModule4
                     End If
                 Next
             Next
-            For i = 0 To MyPile.XCoord.GetUpperBound(0) - 1
+            For i = 0 To MyPile.X.GetUpperBound(0) - 1
                 Dim dXStressPoints As Double = StressPointDistanceFromNodes(i, i + 1, MyPile)
                 myCurrentPile_Weight += (StressPointStructurePile_Weight(i) + StressPointStructurePile_Weight(i + 1)) * dXStressPoints / 2
             Next
             Return myCurrentPile_Weight
         End Function
 
-        Public Sub CalculateStructuralCapAllStages(ByRef MyPile As CodeTables.PileModel, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Analysis As PileResultCopier.PileAnalysis, ByRef LoadGroups As Loads.LoadGroup, ByRef SettingsList As List(Of PileAnalysisModule3.PileAnalysisSettings))
+        Public Sub CalculateStructuralCapAllStages(ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadGroups As Loads.LoadGroup, ByRef SettingsList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
             For Stage = 0 To MyPile.IsActive.GetUpperBound(0)
                 If MyPile.IsHelical() AndAlso MyPile.IsActive(Stage) Then
                     Dim SettingsIndex As Integer = Math.Min(Stage, SettingsList.Count - 1)
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub CalculateStructuralCapacityWithCodes(ByRef Stage As Integer, ByRef MyPile As CodeTables.PileModel, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Report As FormulaFormatting.FractionBuilder, ByRef LoadGroups As Loads.LoadGroup, ByRef Analysis As PileResultCopier.PileAnalysis, ByRef Settings As PileAnalysisModule3.PileAnalysisSettings)
+        Public Sub CalculateStructuralCapacityWithCodes(ByRef Stage As Integer, ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Report As FormulaFormatting.FractionBuilder, ByRef LoadGroups As Loads.LoadGroup, ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyBeamLoad As BeamLoadFunctions.BeamLoad
             Dim BeamCheck As SteelBeamXml.BeamCheckData
             Dim BeamSection As SteelBeamXml.SteelBeamSection
@@ -56,13 +56,13 @@ Partial Module PileAnalysisModule4
                 PassLoadToBeamLoad(LoadGroups, MyBeamLoad, Stage, True)
             End If
             If Analysis.PallSTR(Stage) > 0 Then
-                Analysis.o(Stage) = Math.Abs(MyBeamLoad.AxialForce) / Analysis.PallSTR(Stage)
-                Report.Add_TwoParameterFractionExtended("", "", "", "", "", "", "", "", CStr(Math.Round(Analysis.o(Stage), 2)), "", Math.Round(Math.Abs(MyBeamLoad.AxialForce), CountryLookup.Project3D.GeneralInfo.RoundingDigits), 1, 1, Math.Round(Analysis.PallSTR(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
-                If Analysis.o(Stage) > 1 Then
+                Analysis.StressCheckSTRcomp(Stage) = Math.Abs(MyBeamLoad.AxialForce) / Analysis.PallSTR(Stage)
+                Report.Add_TwoParameterFractionExtended("", "", "", "", "", "", "", "", CStr(Math.Round(Analysis.StressCheckSTRcomp(Stage), 2)), "", Math.Round(Math.Abs(MyBeamLoad.AxialForce), CountryLookup.Project3D.GeneralInfo.RoundingDigits), 1, 1, Math.Round(Analysis.PallSTR(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                If Analysis.StressCheckSTRcomp(Stage) > 1 Then
                     Report.Add_SimpleText("")
                 End If
             Else
-                Analysis.o(Stage) = 999
+                Analysis.StressCheckSTRcomp(Stage) = 999
                 Report.Add_SimpleText("")
             End If
             Dim FS As Double = 1
@@ -75,16 +75,16 @@ Partial Module PileAnalysisModule4
             Dim EmptyReport As New FormulaFormatting.FractionBuilder()
             Dim Checker As New SteelDesignChecks.BeamChecker()
             Checker.Analyze_SteelBeamComb(BeamSection, MyBeamLoad, BeamCheck, ErrorMessage, SteelCodes.CodeRecords(MySection.SteelCodeIndex), MySection.ProjectInfo.UnitSystem, 0, False, Report, MySection.ProjectInfo, Nothing)
-            If LoadGroups.AxialPrimary(Stage) > 0 AndAlso Analysis.o(Stage) < BeamCheck.StressCheck Then
+            If LoadGroups.AxialPrimary(Stage) > 0 AndAlso Analysis.StressCheckSTRcomp(Stage) < BeamCheck.StressCheck Then
                 If Analysis.PallSTR(Stage) > 0 Then
-                    Analysis.PallSTR(Stage) *= Analysis.o(Stage) / BeamCheck.StressCheck
+                    Analysis.PallSTR(Stage) *= Analysis.StressCheckSTRcomp(Stage) / BeamCheck.StressCheck
                     Report.Add_TwoParameterFraction("", "", "", "", CStr(Math.Round(BeamCheck.StressCheck, 2)), "", CStr(Math.Round(Analysis.PallSTR(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 Else
                     Analysis.PallSTR(Stage) = Math.Min(Analysis.PallSTR(Stage), BeamCheck.Pa)
                 End If
             End If
-            Analysis.o(Stage) = Math.Max(Analysis.o(Stage), BeamCheck.StressCheck)
-            Report.Add_SimpleEqual("", "", CStr(Math.Round(Analysis.o(Stage), 2)), "")
+            Analysis.StressCheckSTRcomp(Stage) = Math.Max(Analysis.StressCheckSTRcomp(Stage), BeamCheck.StressCheck)
+            Report.Add_SimpleEqual("", "", CStr(Math.Round(Analysis.StressCheckSTRcomp(Stage), 2)), "")
             Report.Add_SimpleText("")
             Dim CodeIndex As Integer = 3
             If Not SteelCodes.CodeRecords(MySection.SteelCodeIndex).IsService Then

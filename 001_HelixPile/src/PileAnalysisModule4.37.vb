@@ -3,12 +3,12 @@ Partial Module PileAnalysisModule4
 
         '###################################################### PILES AND PILE GROUPS ########################################
         Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef loadIndex As Integer,
-                                                                    ByRef pile As CodeTables.PileModel,
+                                                                    ByRef pile As MOD_Helical.Helical_Pile,
                                                                     ByRef project As SummaryTableBuilder.DesignSection,
                                                                     ByRef anchors() As CodeTables.HelicalAnchor,
-                                                                    ByRef pileResults As PileResultCopier.StressPoint,
-                                                                    ByRef settings As PileAnalysisModule3.PileAnalysisSettings,
-                                                                    ByRef analysis As PileResultCopier.PileAnalysis,
+                                                                    ByRef pileResults As MOD_HelicalPileResults.StressPoint,
+                                                                    ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                                    ByRef analysis As MOD_HelicalPileResults.HelicalPileResults,
                                                                     ByRef loadGroup As Loads.LoadGroup,
                                                                     ByVal recalculate As Boolean,
                                                                     ByVal findCritical As Boolean,
@@ -62,9 +62,9 @@ Partial Module PileAnalysisModule4
                         analysis.PallSTR(loadIndex) = PallSTR_mob
 
                         If analysis.Fx(loadIndex) >= BinaryResources.GetDouble(8) Then
-                            analysis.o(loadIndex) = PASS
+                            analysis.StressCheckSTRcomp(loadIndex) = PASS
                         Else
-                            analysis.StrUpliftRatio(loadIndex) = PASS
+                            analysis.StressCheckSTRtension(loadIndex) = PASS
                         End If
 
                     End If
@@ -103,25 +103,25 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            analysis.CriticalStructural = Math.Max(analysis.CriticalStructural, analysis.n(loadIndex))
-            analysis.StressCheckMax = Math.Max(analysis.StressCheckMax, analysis.CriticalStructural)
+            analysis.StressCheckMaxSTR = Math.Max(analysis.StressCheckMaxSTR, analysis.StressCheckSTR(loadIndex))
+            analysis.StressCheckMax = Math.Max(analysis.StressCheckMax, analysis.StressCheckMaxSTR)
 
         End Sub
         Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef loadIndex As Integer,
-                                                                   ByRef pile As CodeTables.PileModel,
+                                                                   ByRef pile As MOD_Helical.Helical_Pile,
                                                                    ByRef project As SummaryTableBuilder.DesignSection,
                                                                    ByRef anchors() As CodeTables.HelicalAnchor,
                                                                    ByRef report As FormulaFormatting.FractionBuilder,
-                                                                   ByRef pileResults As PileResultCopier.StressPoint,
+                                                                   ByRef pileResults As MOD_HelicalPileResults.StressPoint,
                                                                    ByRef pointIndex As Integer,
                                                                    ByRef loadGroup As Loads.LoadGroup,
-                                                                   ByRef analysis As PileResultCopier.PileAnalysis)
+                                                                   ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim beamLoad As BeamLoadFunctions.BeamLoad = Nothing
             Dim checkData As SteelBeamXml.BeamCheckData = Nothing
             Dim beamSection As SteelBeamXml.SteelBeamSection = Nothing
 
-            report.Add_SimpleText("Stress Check Elevation (beta loading condition) Z = " & Math.Round(pileResults.ZCoord(pointIndex), 2) & " Counter:" & pointIndex)
+            report.Add_SimpleText("Stress Check Elevation (beta loading condition) Z = " & Math.Round(pileResults.Z(pointIndex), 2) & " Counter:" & pointIndex)
 
             'steel
             PassToSteelBeam(beamSection, anchors(pile.Index), loadIndex, pileResults.PYpileRES(pointIndex).SECTION_TYPE, analysis)
@@ -131,10 +131,10 @@ Partial Module PileAnalysisModule4
                 report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
                 PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, False)
 
-                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MomentBottom)))
-                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYBottom))
-                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearBottom))
-                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYBottom))
+                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_XX)))
+                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_YY))
+                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_XX), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_XX))
+                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_YY))
 
             Else
 
@@ -142,10 +142,10 @@ Partial Module PileAnalysisModule4
                 report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(-loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
                 PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, True)
 
-                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MomentBottom)))
-                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYBottom))
-                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearBottom))
-                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYBottom))
+                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_XX)))
+                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_YY))
+                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_XX), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_XX))
+                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_YY))
 
             End If
 
@@ -208,8 +208,8 @@ Partial Module PileAnalysisModule4
                 pileResults.PYpileRES(pointIndex).Pcap = checkData.Pa
                 pileResults.PYpileRES(pointIndex).VcapBOT = checkData.Utilization
                 pileResults.PYpileRES(pointIndex).VcapTOP = checkData.Utilization
-                pileResults.PYpileRES(pointIndex).Result14 = checkData.Deflection
-                pileResults.PYpileRES(pointIndex).Result13 = checkData.Deflection
+                pileResults.PYpileRES(pointIndex).VcapBOTYY = checkData.Deflection
+                pileResults.PYpileRES(pointIndex).VcapTOPYY = checkData.Deflection
 
                 If safetyFactor <> BinaryResources.GetDouble(9) Then
                     pileResults.PYpileRES(pointIndex).McapXX *= (BinaryResources.GetDouble(9) / safetyFactor)
@@ -217,13 +217,13 @@ Partial Module PileAnalysisModule4
                     pileResults.PYpileRES(pointIndex).Pcap *= (BinaryResources.GetDouble(9) / safetyFactor)
                     pileResults.PYpileRES(pointIndex).VcapBOT *= (BinaryResources.GetDouble(9) / safetyFactor)
                     pileResults.PYpileRES(pointIndex).VcapTOP = pileResults.PYpileRES(pointIndex).VcapBOT
-                    pileResults.PYpileRES(pointIndex).Result14 *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).Result13 = pileResults.PYpileRES(pointIndex).Result14
+                    pileResults.PYpileRES(pointIndex).VcapBOTYY *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).VcapTOPYY = pileResults.PYpileRES(pointIndex).VcapBOTYY
                 End If
 
 
                 pileResults.PYpileRES(pointIndex).StressCheck = Math.Max(checkData.StressCheck, NA)
-                analysis.n(loadIndex) = Math.Max(Math.Max(analysis.n(loadIndex), checkData.StressCheck), NA)
+                analysis.StressCheckSTR(loadIndex) = Math.Max(Math.Max(analysis.StressCheckSTR(loadIndex), checkData.StressCheck), NA)
 
                 Exit Sub
             End If
@@ -235,17 +235,17 @@ Partial Module PileAnalysisModule4
         End Sub
 
         Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef loadIndex As Integer,
-                                                                            ByRef pile As CodeTables.PileModel,
+                                                                            ByRef pile As MOD_Helical.Helical_Pile,
                                                                             ByRef project As SummaryTableBuilder.DesignSection,
                                                                             ByRef anchors() As CodeTables.HelicalAnchor,
                                                                             ByRef reports() As FormulaFormatting.FractionBuilder,
-                                                                            ByRef pileResults As PileResultCopier.StressPoint,
+                                                                            ByRef pileResults As MOD_HelicalPileResults.StressPoint,
                                                                             ByVal useMobilized As Boolean,
-                                                                            ByRef analysis As PileResultCopier.PileAnalysis,
+                                                                            ByRef analysis As MOD_HelicalPileResults.HelicalPileResults,
                                                                             ByRef loadGroup As Loads.LoadGroup,
-                                                                            ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef model As CountryLookup.ProjectModel)
+                                                                            ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef model As CountryLookup.ProjectModel)
 
-            For i1 As Integer = 0 To pileResults.XCoord.GetUpperBound(0)
+            For i1 As Integer = 0 To pileResults.X.GetUpperBound(0)
                 reports(i1) = New FormulaFormatting.FractionBuilder
 
                 CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, project, anchors, reports(i1), pileResults, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)

@@ -32,7 +32,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
         ''' <summary> We have first to check for Bending moments and then using the Beton Kalender function for Shear force. Finally we combine the Moment-Shear check results to find stress appplied</summary>
-        Public Sub CheckStressPointForConcreteSection(ByRef gwp As Integer, ByRef ResultPileBeamLoads As BeamLoadFunctions.BeamLoad, ByRef cpts As PileResultCopier.StressPoint, ByRef cp As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef Comments As FormulaFormatting.FractionBuilder, ByRef StagingLoads As SectionModule.ConcreteSection, ByRef UltimateLimitCases As SectionAnalysis.SectionState, ByRef ServiceabilityLimitCases As SectionAnalysis.SectionState, ByRef Localv As Double, ByRef LocalMz As Double, ByRef Fint As PileResultCopier.PileAnalysis)
+        Public Sub CheckStressPointForConcreteSection(ByRef gwp As Integer, ByRef ResultPileBeamLoads As BeamLoadFunctions.BeamLoad, ByRef cpts As MOD_HelicalPileResults.StressPoint, ByRef cp As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef Comments As FormulaFormatting.FractionBuilder, ByRef StagingLoads As SectionModule.ConcreteSection, ByRef UltimateLimitCases As SectionAnalysis.SectionState, ByRef ServiceabilityLimitCases As SectionAnalysis.SectionState, ByRef Localv As Double, ByRef LocalMz As Double, ByRef Fint As MOD_HelicalPileResults.HelicalPileResults)
             Dim PileFSstr As Double = 1
             If ConcreteCapacity.Stages(gwp).UseWallFS Then
                 PileFSstr = ConcreteCapacity.Stages(gwp).FS_STR_Wall
@@ -43,8 +43,8 @@ Partial Module PileAnalysisModule4
             Dim Points(0) As BeamLoadFunctions.BeamLoad
             Dim PointsInverse(0) As BeamLoadFunctions.BeamLoad
             Points(0) = ResultPileBeamLoads
-            Points(0).ShearX = Max(Abs(cpts.PYpileRES(cp).ShearTop), Abs(cpts.PYpileRES(cp).ShearBottom))
-            Points(0).ShearY = Max(Abs(cpts.PYpileRES(cp).ShearYYTop), Abs(cpts.PYpileRES(cp).ShearYYBottom))
+            Points(0).ShearX = Max(Abs(cpts.PYpileRES(cp).VTOP_XX), Abs(cpts.PYpileRES(cp).VBOT_XX))
+            Points(0).ShearY = Max(Abs(cpts.PYpileRES(cp).VTOP_YY), Abs(cpts.PYpileRES(cp).VBOT_YY))
             Points(0).MomentX = Round(Points(0).MomentX, CountryLookup.Project3D.GeneralInfo.GetRoundings)
             'ΕΔΩ ΕΧΟΥΜΕ ΤΟΝ ΕΛΕΓΧΟ ΓΙΑ ΓΩΝΙΑ ΜΟΝΟ 
             Checks = UltimateLimitCases.GetChecks(Points, PileFSstr)
@@ -87,23 +87,23 @@ Partial Module PileAnalysisModule4
             'the procedure below can be normally used in concrete sections
             Dim TestSigma As New FormulaFormatting.FractionBuilder
             Dim ShearFlag As Boolean
-            cpts.PYpileRES(cp).Vcap = CalcShearCapConcreteSection(StagingLoads, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), Points(0), TestSigma, True, ConcreteCapacity.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
+            cpts.PYpileRES(cp).VcapXX = CalcShearCapConcreteSection(StagingLoads, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), Points(0), TestSigma, True, ConcreteCapacity.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
 
-            cpts.PYpileRES(cp).Vcap *= 1 / PileFSstr
-            cpts.PYpileRES(cp).VcapBOT = cpts.PYpileRES(cp).Vcap
-            cpts.PYpileRES(cp).Result14 = cpts.PYpileRES(cp).Vcap
-            cpts.PYpileRES(cp).Result13 = cpts.PYpileRES(cp).Result14
+            cpts.PYpileRES(cp).VcapXX *= 1 / PileFSstr
+            cpts.PYpileRES(cp).VcapBOT = cpts.PYpileRES(cp).VcapXX
+            cpts.PYpileRES(cp).VcapBOTYY = cpts.PYpileRES(cp).VcapXX
+            cpts.PYpileRES(cp).VcapTOPYY = cpts.PYpileRES(cp).VcapBOTYY
 
             cpts.PYpileRES(cp).VcapTOP = cpts.PYpileRES(cp).VcapBOT
-            cpts.PYpileRES(cp).VcapTOP_XX = cpts.PYpileRES(cp).Result13
-            If cpts.PYpileRES(cp).Vcap <> 0 Then
-                cpts.PYpileRES(cp).StressCheckV = Abs(Points(0).ShearX) / cpts.PYpileRES(cp).Vcap
+            cpts.PYpileRES(cp).VcapTOP_XX = cpts.PYpileRES(cp).VcapTOPYY
+            If cpts.PYpileRES(cp).VcapXX <> 0 Then
+                cpts.PYpileRES(cp).StressCheckV = Abs(Points(0).ShearX) / cpts.PYpileRES(cp).VcapXX
             Else
                 cpts.PYpileRES(cp).StressCheckV = 0.01
             End If
 
-            If cpts.PYpileRES(cp).Result14 <> 0 Then
-                cpts.PYpileRES(cp).StressCheckV = Max(cpts.PYpileRES(cp).StressCheckV, Abs(Points(0).ShearY) / cpts.PYpileRES(cp).Result14)
+            If cpts.PYpileRES(cp).VcapBOTYY <> 0 Then
+                cpts.PYpileRES(cp).StressCheckV = Max(cpts.PYpileRES(cp).StressCheckV, Abs(Points(0).ShearY) / cpts.PYpileRES(cp).VcapBOTYY)
             Else
                 cpts.PYpileRES(cp).StressCheckV = 0.01
             End If
@@ -118,30 +118,30 @@ Partial Module PileAnalysisModule4
 
             End If
 
-            Fint.n(gwp) = Max(Fint.n(gwp), Checks(0).StressCheck)
-            Fint.n(gwp) = Max(Fint.n(gwp), Checks(0).StressCheckV)
-            Fint.n(gwp) = Max(Fint.n(gwp), ChecksInverse(0).StressCheck)
-            Fint.n(gwp) = Max(Fint.n(gwp), ChecksInverse(0).StressCheckV)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), Checks(0).StressCheck)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), Checks(0).StressCheckV)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), ChecksInverse(0).StressCheck)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), ChecksInverse(0).StressCheckV)
 
-            Fint.n(gwp) = Max(Fint.n(gwp), cpts.PYpileRES(cp).StressCheck)
-            Fint.n(gwp) = Max(Fint.n(gwp), cpts.PYpileRES(cp).StressCheckV)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheck)
+            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheckV)
 
         End Sub
 
 
-        Public Sub ResetLatStressPointResults(ByRef cpts As PileResultCopier.StressPoint)
+        Public Sub ResetLatStressPointResults(ByRef cpts As MOD_HelicalPileResults.StressPoint)
             Try
                 Dim last As Integer = cpts.PYpileRES.GetUpperBound(0)
                 For i As Integer = 0 To last
 
-                    cpts.PYpileRES(i).ShearTop = 0
-                    cpts.PYpileRES(i).ShearYYTop = 0
+                    cpts.PYpileRES(i).VTOP_XX = 0
+                    cpts.PYpileRES(i).VTOP_YY = 0
                     cpts.PYpileRES(i).MTOP_XX = 0
-                    cpts.PYpileRES(i).MomentYYTop = 0
-                    cpts.PYpileRES(i).ShearBottom = 0
-                    cpts.PYpileRES(i).ShearYYBottom = 0
-                    cpts.PYpileRES(i).MomentBottom = 0
-                    cpts.PYpileRES(i).MomentYYBottom = 0
+                    cpts.PYpileRES(i).MTOP_YY = 0
+                    cpts.PYpileRES(i).VBOT_XX = 0
+                    cpts.PYpileRES(i).VBOT_YY = 0
+                    cpts.PYpileRES(i).MBOT_XX = 0
+                    cpts.PYpileRES(i).MBOT_YY = 0
                 Next
 
             Catch ex As Exception
@@ -150,7 +150,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef AxialForces As PileResultCopier.PileAnalysis, ByRef CorrosionCheckResults As CodeTables.PileModel)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults, ByRef CorrosionCheckResults As MOD_Helical.Helical_Pile)
 
 
             Beam.Type = 1
@@ -180,9 +180,9 @@ Partial Module PileAnalysisModule4
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.aq(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.aq(sectionIndex) / 2
-                Beam.tP -= AxialForces.aq(sectionIndex)
+            If AxialForces.TlossSteel(sectionIndex) > 0 Then
+                Beam.D -= AxialForces.TlossSteel(sectionIndex) / 2
+                Beam.tP -= AxialForces.TlossSteel(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
@@ -202,10 +202,10 @@ Partial Module PileAnalysisModule4
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
-                If AxialForces.aq(sectionIndex) > 0 Then
-                    tPext -= AxialForces.aq(sectionIndex) / 2
+                If AxialForces.TlossSteel(sectionIndex) > 0 Then
+                    tPext -= AxialForces.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.aq(sectionIndex)
+                    DpExt -= AxialForces.TlossSteel(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
@@ -226,7 +226,7 @@ Partial Module PileAnalysisModule4
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
 
-            ElseIf AxialForces.aq(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+            ElseIf AxialForces.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
                 If SteelPipeProperties.SectionType <> 0 Then Exit Sub
                 Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                 Beam.Iyy = Beam.Ixx
@@ -238,7 +238,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef AxialForces As PileResultCopier.PileAnalysis)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
             Dim UseExternalPipe, IncreaseRadius As Boolean
             Select Case FoundationType
                 Case 2
@@ -257,7 +257,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef AxialForces As PileResultCopier.PileAnalysis)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
 
 
             Beam.Type = 1
@@ -287,9 +287,9 @@ Partial Module PileAnalysisModule4
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.aq(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.aq(sectionIndex) / 2
-                Beam.tP -= AxialForces.aq(sectionIndex)
+            If AxialForces.TlossSteel(sectionIndex) > 0 Then
+                Beam.D -= AxialForces.TlossSteel(sectionIndex) / 2
+                Beam.tP -= AxialForces.TlossSteel(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
@@ -309,10 +309,10 @@ Partial Module PileAnalysisModule4
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
-                If AxialForces.aq(sectionIndex) > 0 Then
-                    tPext -= AxialForces.aq(sectionIndex) / 2
+                If AxialForces.TlossSteel(sectionIndex) > 0 Then
+                    tPext -= AxialForces.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.aq(sectionIndex)
+                    DpExt -= AxialForces.TlossSteel(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
@@ -337,7 +337,7 @@ Partial Module PileAnalysisModule4
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
                 Exit Sub
-            ElseIf AxialForces.aq(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+            ElseIf AxialForces.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
                 If SteelPipeProperties.SectionType = 0 Then
                     Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                     Beam.Iyy = Beam.Ixx
@@ -407,9 +407,9 @@ Partial Module PileAnalysisModule4
             X.ShearY = X.ShearY * Factor
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef SteelDesign As SteelBeamXml.BeamCheckData, ByRef i As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef ResultsFromCPTs As PileResultCopier.PileAnalysis)
+        Public Sub PassBeamCheckOptions(ByRef SteelDesign As SteelBeamXml.BeamCheckData, ByRef i As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef ResultsFromCPTs As MOD_HelicalPileResults.HelicalPileResults)
 
-            SteelDesign.Ltotal = ResultsFromCPTs.StageValue33(i)
+            SteelDesign.Ltotal = ResultsFromCPTs.Lunbraced(i)
             SteelDesign.Ltotal = Max(SteelDesign.Ltotal, 279.5)
             SteelDesign.Ly = SteelDesign.Ltotal
             SteelDesign.Lx = SteelDesign.Ltotal

@@ -9,8 +9,8 @@ Partial Module PileAnalysisModule4
                                   ByRef geotech As SummaryTableBuilder.DesignSection, ByRef corrosion() As CodeTables.HelicalAnchor,
                                   ByRef stratigraphy As BoringHelpers.Boring, ByRef soilParams As List(Of EarthPressure.SoilLayer2),
                                   ByRef correlations() As FormulaFormatting.FractionBuilder,
-                                  ByRef pile As CodeTables.PileModel, ByRef anchor As PileResultCopier.PileAnalysis, ByRef nHor As Integer,
-                                  ByRef NSPTs As List(Of PileAnalysisModule3.PileAnalysisSettings),
+                                  ByRef pile As MOD_Helical.Helical_Pile, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByRef nHor As Integer,
+                                  ByRef NSPTs As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                   ByVal applyStepLoad As Boolean, ByVal calculateQc As Boolean,
                                   Optional ByRef overridingUpperTipElevation As List(Of Double) = Nothing,
                                   Optional ByRef overridingLowerTipElevation As List(Of Double) = Nothing, Optional ByVal calculate_Psh As Boolean = True)
@@ -30,7 +30,7 @@ Partial Module PileAnalysisModule4
                 ' Plate positions must exist before the upper bound is read and before the result
                 ' arrays are sized.
                 pile.GeneratePlatePositions(calculateQc, seismicity.ExtraSettings)
-                nPipes_Checked = pile.HelixPlates.GetUpperBound(0)
+                nPipes_Checked = pile.MyPlates.GetUpperBound(0)
             End If
             ' When this is False, the anchor result arrays keep their current size and contents.
             If calculate_Psh Then
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
             ' Unbraced lengths are set before any per-stage corrosion or capacity work.
             CalculateUnbracedLengths(geotech, nHor, pile, anchor)
 
-            pile.BasePileWeight = BinaryResources.GetDouble(8)
+            pile.PileWeight = BinaryResources.GetDouble(8)
 
             Select Case pile.GeneralType
                 Case enums.GeneralPileType.BasePipe
@@ -102,7 +102,7 @@ Partial Module PileAnalysisModule4
                                                 ByRef corrosion() As CodeTables.HelicalAnchor,
                                                 ByRef stratigraphy As BoringHelpers.Boring,
                                                 ByRef soilParameters As List(Of EarthPressure.SoilLayer2),
-                                                ByRef pile As CodeTables.PileModel, ByRef nspt As PileAnalysisModule3.PileAnalysisSettings, ByRef anchor As PileResultCopier.PileAnalysis, ByVal applyStepLoad As Boolean)
+                                                ByRef pile As MOD_Helical.Helical_Pile, ByRef nspt As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByVal applyStepLoad As Boolean)
             Dim nPipes_Checked As Integer = -1
             If pile.IsHelical Then
                 pile.GeneratePlatePositions(False, seismicity.ExtraSettings)

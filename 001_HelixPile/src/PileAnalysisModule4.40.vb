@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.CompilerServices
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CheckMechanicalStrength(ByRef pile As CodeTables.PileModel, ByRef sup As CodeTables.HelicalAnchor, ByRef i As Integer, ByRef geotechparam As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As PileResultCopier.PileAnalysis, ByRef Loads As PileAnalysisModule3.PileAnalysisSettings)
+        Public Sub CheckMechanicalStrength(ByRef pile As MOD_Helical.Helical_Pile, ByRef sup As CodeTables.HelicalAnchor, ByRef i As Integer, ByRef geotechparam As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As MOD_HelicalPileResults.HelicalPileResults, ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Shear load due  to the mechanical connection of central pile
             Dim PeakForceX As Double, QmechSTR As Double, PmechSTR As Double
             If Not (G.Fx(i) >= BinaryResources.GetDouble(8)) AndAlso sup.HasMechanicalConnection Then
@@ -14,7 +14,7 @@ Partial Friend Module PileAnalysisModule4
                                           CStr(System.Math.Round(PeakForceX, CountryLookup.Project3D.GeneralInfo.RoundingDigits)),
                                           CountryLookup.Project3D.GeneralInfo.SepChar)
                 PmechSTR = pResults.Yield
-                PmechSTR = Loads.Adhesion.AllSTR
+                PmechSTR = Loads.MyTB.AllSTR
                 TextBlock.Add_SimpleEqual("P = " & "α(z;Lfix"" + dz)" & " = " & GeometryHelpers.ConfigTextSeven, "Tn", CStr(System.Math.Round(PmechSTR, 3)), " or ")
                 PmechSTR = System.Math.Min(PmechSTR, BinaryResources.GetDouble(9))
                 QmechSTR = PmechSTR * sup.QyMechanical
@@ -33,7 +33,7 @@ Partial Friend Module PileAnalysisModule4
                 G.PultSTR(i) = System.Math.Min(G.PultSTR(i), PeakForceX)
             End If
         End Sub
-        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef pile As CodeTables.PileModel,
+        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef pile As MOD_Helical.Helical_Pile,
                                                             ByRef NodeIndex As Integer,
                                                             ByRef GeoCode As ConcreteCodeDefaults.ConcreteCode,
                                                             ByRef geotechparam As SteelCodes.SteelCode,
@@ -112,25 +112,25 @@ Partial Friend Module PileAnalysisModule4
             End If
             Return Qtot
         End Function
-        Public Function AxialCapacityWithPileSTRcode_NH(ByRef pile As CodeTables.PileModel,
+        Public Function AxialCapacityWithPileSTRcode_NH(ByRef pile As MOD_Helical.Helical_Pile,
                                                         ByRef iSoilLayer As Integer,
                                                         ByRef i As Integer,
                                                         ByRef geoCode As BuildingCodeTables.CodeSet,
                                                         ByRef constCode As ProjectInfoHelper.ProjectInfo2,
                                                         ByRef TextBlock As FormulaFormatting.FractionBuilder,
                                                         ByRef DoApplyConcreteStress As Boolean,
-                                                        ByRef G As PileResultCopier.PileAnalysis,
-                                                        ByRef Loads As PileAnalysisModule3.PileAnalysisSettings,
+                                                        ByRef G As MOD_HelicalPileResults.HelicalPileResults,
+                                                        ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                         ByRef GeneralInfo As CountryLookup.ProjectModel) As Double
             Dim MinAxBearing As Double
             Dim AxBearing As New List(Of Double)
-            For j As Integer = 1 To pile.Sections.Count
+            For j As Integer = 1 To pile.Li.Count
                 TextBlock.Add_SimpleText("Subsegment " & j)
-                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Sections(j - 1).LowerBound, 3)) & constCode.Panel & ", Lf = " & CStr(System.Math.Round(pile.Sections(j - 1).UpperBound, 3)) & constCode.Panel)
-                Dim Li As Double = pile.Sections(j - 1).LowerBound + BinaryResources.GetDouble(240)
-                Dim Lf As Double = pile.Sections(j - 1).UpperBound - BinaryResources.GetDouble(240)
-                If CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).soilid = 3 Then
-                    Dim soilData As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).ConcreteData
+                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Li(j - 1).LowerBound, 3)) & constCode.Panel & ", Lf = " & CStr(System.Math.Round(pile.Li(j - 1).UpperBound, 3)) & constCode.Panel)
+                Dim Li As Double = pile.Li(j - 1).LowerBound + BinaryResources.GetDouble(240)
+                Dim Lf As Double = pile.Li(j - 1).UpperBound - BinaryResources.GetDouble(240)
+                If CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).soilid = 3 Then
+                    Dim soilData As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).ConcreteData
                     If soilData.SteelSecHasConc Then
                         Dim Check As Boolean = False
                         Dim NodeA As Integer
@@ -139,9 +139,9 @@ Partial Friend Module PileAnalysisModule4
                         Dim ConcreteExtArea As Double = soilData.SteelSection_ExternalConcreteArea
                         Dim ConcreteIntArea As Double = soilData.SteelSection_InternalConcreteArea
                         Check = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
-                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).IsFilled, TextBlock, ConcreteIntArea, ConcreteExtArea, soilData.ConcreteStrength, Check))
+                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock, ConcreteIntArea, ConcreteExtArea, soilData.ConcreteStrength, Check))
                     Else
-                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).IsFilled, TextBlock))
+                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock))
                     End If
                 Else
                     Dim IsConfined As Boolean = False
@@ -149,7 +149,7 @@ Partial Friend Module PileAnalysisModule4
                     Dim NodeB As Integer
                     GetNodeIndexes(NodeA, NodeB, G.StressPoints(iSoilLayer), Li, Lf)
                     IsConfined = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
-                    AxBearing.Add(AxialCapacityWithPileSTRcodeConcTimb(GeneralInfo, Loads, pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).ConcreteData, TextBlock, IsConfined, BinaryResources.GetFloat(20)))
+                    AxBearing.Add(AxialCapacityWithPileSTRcodeConcTimb(GeneralInfo, Loads, pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).ConcreteData, TextBlock, IsConfined, BinaryResources.GetFloat(20)))
                 End If
             Next
             If DoApplyConcreteStress Then CalculatePcapOnStressPoints(G.StressPoints(iSoilLayer), AxBearing, i, geoCode, constCode, TextBlock, pile, Loads, GeneralInfo)

@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         ''' Calculates the structural axial design capacity of a pile section (timber, or concrete with steel members, reinforcement and prestress) and records each step in the calculation history.
         ''' </summary>
         ''' <returns>The design axial capacity of the pile.</returns>
-        Public Function AxialCapacityWithPileSTRcodeConcTimb(ByRef Sapi As CountryLookup.ProjectModel, ByRef setting As PileAnalysisModule3.PileAnalysisSettings, ByRef localB As CodeTables.PileModel, ByRef Gu_Init As Integer,
+        Public Function AxialCapacityWithPileSTRcodeConcTimb(ByRef Sapi As CountryLookup.ProjectModel, ByRef setting As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef localB As MOD_Helical.Helical_Pile, ByRef Gu_Init As Integer,
                                        ByRef Pile As BuildingCodeTables.CodeSet, ByRef LF As ProjectInfoHelper.ProjectInfo2, ByRef Pile_Pipifint As SectionModule.ConcreteSection, ByRef AddToHistory_Init As FormulaFormatting.FractionBuilder, ByRef Designed_Ref As Boolean,
                                        Optional Fallback_Deriv As Single = 0) As Double
 

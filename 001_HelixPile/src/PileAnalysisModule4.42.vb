@@ -5,7 +5,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef pile As CodeTables.PileModel, ByRef i As Integer, ByRef codeParams As BuildingCodeTables.CodeSet, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef PileSect As SteelBeamXml.SteelBeamSection, ByRef OnlyTimber As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Double
+        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef pile As MOD_Helical.Helical_Pile, ByRef i As Integer, ByRef codeParams As BuildingCodeTables.CodeSet, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef PileSect As SteelBeamXml.SteelBeamSection, ByRef OnlyTimber As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Double
 
             Dim capacity As Double
             Dim FxPile As Double
@@ -31,7 +31,7 @@ Partial Friend Module PileAnalysisModule4
             Return capacity
         End Function
 
-        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef pile As CodeTables.PileModel, ByRef i As Integer, ByRef codeParams As BuildingCodeTables.CodeSet, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef PileSect As SteelBeamXml.SteelBeamSection, ByRef OnlyTimber As Boolean, ByRef report As FormulaFormatting.FractionBuilder, shaftUC As Double, defaultUC As Double, optimizedUC As Double, ByRef isJacked As Boolean) As Double
+        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef pile As MOD_Helical.Helical_Pile, ByRef i As Integer, ByRef codeParams As BuildingCodeTables.CodeSet, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef PileSect As SteelBeamXml.SteelBeamSection, ByRef OnlyTimber As Boolean, ByRef report As FormulaFormatting.FractionBuilder, shaftUC As Double, defaultUC As Double, optimizedUC As Double, ByRef isJacked As Boolean) As Double
 
             Dim capacity As Double
             Dim FxPile As Double
@@ -96,12 +96,12 @@ Partial Friend Module PileAnalysisModule4
             Return capacity
         End Function
 
-        Public Function AxialCapacityWithPileSTRcode_NH_ULT(ByRef pile As CodeTables.PileModel, ByRef i As Integer, ByRef concreteCode As ConcreteCodeDefaults.ConcreteCode, ByRef steelCode As SteelCodes.SteelCode, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef codeParams As TimberDesignModule.TimberDesignCode, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function AxialCapacityWithPileSTRcode_NH_ULT(ByRef pile As MOD_Helical.Helical_Pile, ByRef i As Integer, ByRef concreteCode As ConcreteCodeDefaults.ConcreteCode, ByRef steelCode As SteelCodes.SteelCode, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef codeParams As TimberDesignModule.TimberDesignCode, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim NH_piles As New List(Of Double)
 
-            For y As Integer = BinaryResources.GetInt(0) To pile.Sections.Count
-                NH_piles.Add(AxialCapacityUltStructuralCodes(pile, project.NonHelicalSections(pile.Sections(y - BinaryResources.GetInt(0)).NonHelicalIndex), i, project, concreteCode, steelCode, s, codeParams, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9), BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), BinaryResources.GetFloat(20)))
+            For y As Integer = BinaryResources.GetInt(0) To pile.Li.Count
+                NH_piles.Add(AxialCapacityUltStructuralCodes(pile, project.NonHelicalSections(pile.Li(y - BinaryResources.GetInt(0)).NonHelicalIndex), i, project, concreteCode, steelCode, s, codeParams, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9), BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), BinaryResources.GetFloat(20)))
             Next
 
 
@@ -116,11 +116,11 @@ Partial Friend Module PileAnalysisModule4
 
         End Function
 
-        Public Function AxialCapacityWithPileSTRcode_NH_DES(ByRef pile As CodeTables.PileModel, ByRef i As Integer, ByRef concreteCode As ConcreteCodeDefaults.ConcreteCode, ByRef steelCode As SteelCodes.SteelCode, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef codeParams As TimberDesignModule.TimberDesignCode, ByRef flightingOption As Boolean, ByRef Ultimate_compressive_Capacity As Double, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function AxialCapacityWithPileSTRcode_NH_DES(ByRef pile As MOD_Helical.Helical_Pile, ByRef i As Integer, ByRef concreteCode As ConcreteCodeDefaults.ConcreteCode, ByRef steelCode As SteelCodes.SteelCode, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef codeParams As TimberDesignModule.TimberDesignCode, ByRef flightingOption As Boolean, ByRef Ultimate_compressive_Capacity As Double, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim NH_piles As New List(Of Double)
-            For y As Integer = BinaryResources.GetInt(0) To pile.Sections.Count
-                NH_piles.Add(AxialCapacityUltStructuralCodes(pile, project.NonHelicalSections(pile.Sections(y - BinaryResources.GetInt(0)).NonHelicalIndex), i, project, concreteCode, steelCode, s, codeParams, flightingOption, Ultimate_compressive_Capacity, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), BinaryResources.GetFloat(20)))
+            For y As Integer = BinaryResources.GetInt(0) To pile.Li.Count
+                NH_piles.Add(AxialCapacityUltStructuralCodes(pile, project.NonHelicalSections(pile.Li(y - BinaryResources.GetInt(0)).NonHelicalIndex), i, project, concreteCode, steelCode, s, codeParams, flightingOption, Ultimate_compressive_Capacity, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), BinaryResources.GetFloat(20)))
             Next
 
 
@@ -159,7 +159,7 @@ Partial Friend Module PileAnalysisModule4
 
         End Function
 
-        Public Function ReturnPileConcreteType(ByRef IsPrecast As Boolean, ByRef PileSect As SectionModule.ConcreteSection, ByRef pile As CodeTables.PileModel) As Integer
+        Public Function ReturnPileConcreteType(ByRef IsPrecast As Boolean, ByRef PileSect As SectionModule.ConcreteSection, ByRef pile As MOD_Helical.Helical_Pile) As Integer
             Dim bt As Integer = BinaryResources.GetInt(1)
 
             Dim pilemethod As Integer = pile.PileInstallMethod
@@ -212,11 +212,11 @@ Partial Friend Module PileAnalysisModule4
             Return bt
         End Function
 
-        Public Sub GetNodeIndexes(ByRef UppNode_Ind As Integer, ByRef LowNode_Ind As Integer, ByRef SilLayDataEx As PileResultCopier.StressPoint, ByVal upper_range As Single, ByVal lower_range As Single)
-            UppNode_Ind = SilLayDataEx.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+        Public Sub GetNodeIndexes(ByRef UppNode_Ind As Integer, ByRef LowNode_Ind As Integer, ByRef SilLayDataEx As MOD_HelicalPileResults.StressPoint, ByVal upper_range As Single, ByVal lower_range As Single)
+            UppNode_Ind = SilLayDataEx.Z.GetUpperBound(BinaryResources.GetInt(1))
             LowNode_Ind = BinaryResources.GetInt(1)
 
-            For j As Integer = BinaryResources.GetInt(1) To SilLayDataEx.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            For j As Integer = BinaryResources.GetInt(1) To SilLayDataEx.Z.GetUpperBound(BinaryResources.GetInt(1))
                 Dim zplus As Single = StressPointDistanceFromStart(j, SilLayDataEx)
                 If zplus > upper_range And zplus < lower_range Then
                     UppNode_Ind = System.Math.Min(UppNode_Ind, j)

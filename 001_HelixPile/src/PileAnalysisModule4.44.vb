@@ -2,10 +2,10 @@ Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
 #Region "Adjust Stress Design Shear"
-        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef CLateralSettings As PileAnalysisModule3.PileAnalysisSettings)
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityFormula As New CapacityFormulas.ShaftCapacity()
-            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(0)), TextDecoder.Decode("", 57438), CallType.Get))
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(0)), TextDecoder.Decode("", 57438), CallType.Get))
             Dim pp As Double
 
             For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
@@ -17,20 +17,20 @@ Partial Friend Module PileAnalysisModule4
 
             WorkingBoundary *= CProject.ProjectInfo.x
 
-            For s As Integer = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
-                If CLateralFoundation.SoilLayers(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(s), CProject) - CLateralFoundation.ZCoord(s)
+            For s As Integer = 0 To CLateralFoundation.SL.GetUpperBound(0)
+                If CLateralFoundation.SL(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(s), CProject) - CLateralFoundation.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        CLateralFoundation.d(s) = capacityFormula.Returnfs(CLateralFoundation.SoilLayers(s).qS, CLateralFoundation.SoilLayers(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
+                        CLateralFoundation.tf_shaft(s) = capacityFormula.Returnfs(CLateralFoundation.SL(s).qS, CLateralFoundation.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
                     End If
                 End If
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef CLateralSettings As PileAnalysisModule3.PileAnalysisSettings)
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityCalculator As New PileCapacityStatic.PileCapacityCalculator()
-            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(0)), TextDecoder.Decode("", 58906), CallType.Get))
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(0)), TextDecoder.Decode("", 58906), CallType.Get))
             Dim pp As Double
 
             For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
@@ -42,11 +42,11 @@ Partial Friend Module PileAnalysisModule4
 
             WorkingBoundary *= CProject.ProjectInfo.x
 
-            For s As Integer = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
-                If CLateralFoundation.SoilLayers(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(s), CProject) - CLateralFoundation.ZCoord(s)
+            For s As Integer = 0 To CLateralFoundation.SL.GetUpperBound(0)
+                If CLateralFoundation.SL(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(s), CProject) - CLateralFoundation.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        CLateralFoundation.d(s) = capacityCalculator.Returnfs(CLateralFoundation.SoilLayers(s).SoilType, CLateralFoundation.SoilLayers(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, CLateralFoundation.SoilLayers(s).SVeff)
+                        CLateralFoundation.tf_shaft(s) = capacityCalculator.Returnfs(CLateralFoundation.SL(s).SoilType, CLateralFoundation.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, CLateralFoundation.SL(s).SVeff)
                     End If
                 End If
             Next
@@ -55,15 +55,15 @@ Partial Friend Module PileAnalysisModule4
         ''' <summary>
         ''' Adjust supported soil shear stress for each soil layer of the pile element
         ''' </summary>
-        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
 
             Dim i As Integer
 
-            For i = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
-                If CLateralFoundation.SoilLayers(i).qC >= BinaryResources.GetDouble(8) Then
-                    Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
-                    Dim su As Double = CLateralFoundation.SoilLayers(i).UndrainedShearStrength
-                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(i), CProject) - CLateralFoundation.ZCoord(i)
+            For i = 0 To CLateralFoundation.SL.GetUpperBound(0)
+                If CLateralFoundation.SL(i).qC >= BinaryResources.GetDouble(8) Then
+                    Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
+                    Dim su As Double = CLateralFoundation.SL(i).UndrainedShearStrength
+                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(i), CProject) - CLateralFoundation.Z(i)
                     Dim sampleIndex As Integer = CSoilModel.FindIndexAtDepth(pp)
                     Dim isCohesive As Boolean = False
                     If sampleIndex >= 0 Then
@@ -71,17 +71,17 @@ Partial Friend Module PileAnalysisModule4
                         If su > BinaryResources.GetDouble(8) Then
                             isCohesive = True
                         End If
-                    ElseIf CLateralFoundation.SoilLayers(i).SoilType = 1 Then
+                    ElseIf CLateralFoundation.SL(i).SoilType = 1 Then
                         isCohesive = True
                     End If
-                    CLateralFoundation.d(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SoilLayers(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
+                    CLateralFoundation.tf_shaft(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SL(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
                 End If
             Next
 
         End Sub
 #End Region
 
-        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As CodeTables.HelicalAnchor, ByRef CLateralDesignStandard As PileAnalysisModule3.PileAnalysisSettings, ByRef CAnchor As CodeTables.PileModel, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis)
+        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As CodeTables.HelicalAnchor, ByRef CLateralDesignStandard As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CAnchor As MOD_Helical.Helical_Pile, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim TGalvonized As Double = CAnchor.Tgalvanize
 
@@ -145,23 +145,23 @@ Partial Friend Module PileAnalysisModule4
                 ThLoss *= BinaryResources.GetDouble(85) * UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Dx / UnitConversions.MaterialTable(0).Dx
             End If
 
-            LaterCalcAnchor.aq(CalculatedPhase) = CorrosionLoss
-            LaterCalcAnchor.StageValue14(CalculatedPhase) = ThLoss
+            LaterCalcAnchor.TlossSteel(CalculatedPhase) = CorrosionLoss
+            LaterCalcAnchor.TlossProtect(CalculatedPhase) = ThLoss
         End Sub
 
-        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As CodeTables.HelicalAnchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis)
+        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As CodeTables.HelicalAnchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim DsbL As Double = CAnchor.PipeThickness 'Not corroded section
             Dim DL As Double = CAnchor.PipeDiameter 'Not corroded section
             a_CSectionProcess.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
-            DL -= LaterCalcAnchor.aq(CalculatedPhase) * BinaryResources.GetDouble(17)
+            DL -= LaterCalcAnchor.TlossSteel(CalculatedPhase) * BinaryResources.GetDouble(17)
             a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeDiameter, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
             a_CSectionProcess.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
 
             If CAnchor.SectionType = 1 Then
                 DsbL = DL / BinaryResources.GetDouble(11)
             Else
-                DsbL -= LaterCalcAnchor.aq(CalculatedPhase)
+                DsbL -= LaterCalcAnchor.TlossSteel(CalculatedPhase)
                 a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeThickness, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
                 a_CSectionProcess.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
             End If
@@ -308,10 +308,10 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis, ByRef CAnchor As CodeTables.HelixPlate) As Double
+        Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults, ByRef CAnchor As CodeTables.HelixPlate) As Double
             Dim AnchorPlateSTR_reducedFactor As Double = BinaryResources.GetDouble(9)
-            If LaterCalcAnchor.aq(idcount) > BinaryResources.GetDouble(8) Then
-                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.aq(idcount)) / CAnchor.HelixThickness
+            If LaterCalcAnchor.TlossSteel(idcount) > BinaryResources.GetDouble(8) Then
+                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.TlossSteel(idcount)) / CAnchor.HelixThickness
             End If
             AnchorPlateSTR_reducedFactor = Math.Max(AnchorPlateSTR_reducedFactor, BinaryResources.GetDouble(8))
             Return AnchorPlateSTR_reducedFactor

@@ -6,9 +6,9 @@ Partial Module PileAnalysisModule4
                                   ByRef analysisType As Integer,
                               ByVal MakeMesh As Boolean,
                        ByRef Sect As SummaryTableBuilder.DesignSection,
-                           ByRef Pile As CodeTables.PileModel,
-                           ByRef w As PileAnalysisModule3.PileAnalysisSettings,
-                           ByRef Pres As PileResultCopier.PileAnalysis,
+                           ByRef Pile As MOD_Helical.Helical_Pile,
+                           ByRef w As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                           ByRef Pres As MOD_HelicalPileResults.HelicalPileResults,
                          ByRef PileLoads As Loads.LoadGroup,
                            ByRef Ponded As SummaryTableBuilder.LoadCalculator,
                           ByRef SurcargeLoadOnWaterTable As Double,
@@ -25,7 +25,7 @@ Partial Module PileAnalysisModule4
             existcode = BinaryResources.GetInt(1)
             Dim bor1 As BoringHelpers.Boring
 
-            Dim z As Double = Pile.CoordX
+            Dim z As Double = Pile.X
             Dim grad = Pile.PileSurfaceIntersect(istage, Sect)
             z = grad.X
             bor1 = Sect.BoringAtX(z, istage, Prj.Sleeves)
@@ -44,7 +44,7 @@ Partial Module PileAnalysisModule4
 
             FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 62023))
 
-            eq.inputGeneral(w.Multipliers, analysisType)
+            eq.inputGeneral(w.LateralAssume, analysisType)
 
             Dim watelv As Double
             Dim iwat As Integer
@@ -66,7 +66,7 @@ Partial Module PileAnalysisModule4
                 Next
             End With
 
-            If Not w.Multipliers.IgnoreGeorgiadisCorrect Then
+            If Not w.LateralAssume.IgnoreGeorgiadisCorrect Then
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63532))
                 eq.ImplementGeorgiadisCorrection(bor1.Layers(BinaryResources.GetInt(0)).EL)
             End If
@@ -94,7 +94,7 @@ Partial Module PileAnalysisModule4
 
             Dim MidSlabMovement As Boolean = BinaryResources.GetInt(1) <> 0
             If Pile.IsHelical() Then
-                If Pres.be(istage) < Pres.bc(istage) Then MidSlabMovement = BinaryResources.GetInt(0) <> 0
+                If Pres.FXcylinderMethod_ULT(istage) < Pres.FXindividualPlateTension_ULT(istage) Then MidSlabMovement = BinaryResources.GetInt(0) <> 0
             End If
 
 
@@ -102,17 +102,17 @@ Partial Module PileAnalysisModule4
             axi = UnitConversions.LineSeparator
             If Sect.ModelType = BinaryResources.GetInt(1) Or Sect.DeepFNDanalysisMode > BinaryResources.GetInt(1) Then
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60080))
-                eq.ParseMeshsingle3D(Pres.StressPoints(istage), istage, Pres.bh, Pres.ar, MidSlabMovement)
+                eq.ParseMeshsingle3D(Pres.StressPoints(istage), istage, Pres.MyTipPlate, Pres.MyPlates, MidSlabMovement)
 
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
-                existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResultsX(istage).LateralPoints, BinaryResources.GetInt(1))
+                existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralPY(istage).PY, BinaryResources.GetInt(1))
                 If eq.PrimaryResults.AnalysisType = BinaryResources.GetInt(0) Then
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
-                    existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResultsY(istage).LateralPoints, BinaryResources.GetInt(0))
+                    existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralPY_YY(istage).PY, BinaryResources.GetInt(0))
                 End If
                 Pres.PYCurves2 = eq.getLateralPYsprings(Pile, SurcargeLoadOnWaterTable)
             End If
@@ -128,7 +128,7 @@ Partial Module PileAnalysisModule4
 
         End Function
         Public Sub AnalyzePileCapComplete(ByRef Capi As FootingModule.Footing, ByRef P As SummaryTableBuilder.DesignSection,
-                ByRef istage As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Optimize As Boolean, ByRef stagesLoad As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef LoadFactors As CountryLookup.ProjectModel)
+                ByRef istage As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Optimize As Boolean, ByRef stagesLoad As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadFactors As CountryLookup.ProjectModel)
             Dim nstages = P.GetNumberOfStages
             Dim current_stage = P.GetNumberOfStages
             Dim nPiles = Capi.Piles.Count - BinaryResources.GetInt(0)
@@ -148,7 +148,7 @@ Partial Module PileAnalysisModule4
                         Pa, FrictionAngle, TanDelta, TaperAngle, P)
             Dim p_x(nPiles + BinaryResources.GetInt(0) - 1), p_y(nPiles + BinaryResources.GetInt(0) - 1) As LoadAnalysis.LoadSeries
             Call CalculatePZaxialInteractiorFactors(Capi, p_x, p_y, nstages, P, Soils, LoadFactors)
-            Dim bvres As PileResultCopier.PYCurve
+            Dim bvres As MOD_HelicalPileResults.PYresponse
             Dim P_Q As SoilStressUpdater.SettlementCalculator
             Dim Qult As Double
 
@@ -164,14 +164,14 @@ Partial Module PileAnalysisModule4
                     P, intMax, Nstrips, Flag2D3D, BinaryResources.GetInt(42))
                     Dim zeroCapacity As Boolean = BinaryResources.GetInt(1) <> 0
                     With bvres
-                        For i = BinaryResources.GetInt(1) To .Pressure.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                            If .Pressure(i) <> BinaryResources.GetDouble(8) Then zeroCapacity = BinaryResources.GetInt(0) <> 0
+                        For i = BinaryResources.GetInt(1) To .P.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                            If .P(i) <> BinaryResources.GetDouble(8) Then zeroCapacity = BinaryResources.GetInt(0) <> 0
                         Next
                         If Not zeroCapacity Then
-                            ReDim .Pressure(BinaryResources.GetInt(2) - 1)
-                            ReDim .Displacement(BinaryResources.GetInt(2) - 1)
-                            .Pressure(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
-                            .Displacement(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
+                            ReDim .P(BinaryResources.GetInt(2) - 1)
+                            ReDim .y(BinaryResources.GetInt(2) - 1)
+                            .P(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
+                            .y(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
                         End If
                     End With
                 Catch ex As Exception
@@ -179,34 +179,34 @@ Partial Module PileAnalysisModule4
             End If
 
 
-            Dim stlists As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim stlists As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim Piloadlist As New List(Of Loads.LoadGroup)
             Dim BeamElementloadlist As New List(Of SummaryTableBuilder.LoadCalculator)
-            Dim sp = New List(Of CodeTables.PileModel)
+            Dim sp = New List(Of MOD_Helical.Helical_Pile)
             Dim stResults As PileProfileModule.AnalysisProfile
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Capi.Piles(i).Element.Results.bh.RedimStages(current_stage)
+                Capi.Piles(i).Element.Results.MyTipPlate.RedimStages(current_stage)
                 If Optimize Then
                     stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
                 End If
                 If (If(Optimize, 1, 0) = BinaryResources.GetInt(1)) Or (stResults Is Nothing) Then
                     stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
-                    stResults.Options = New PileAnalysisModule3.PileAnalysisSettings(P.ProjectInfo)
+                    stResults.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(P.ProjectInfo)
                     stResults.MethodCodes.Add(Capi.Piles(i).Element.Pile.PileInstallMethod)
                     P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options, P.ProjectInfo)
                 End If
-                stResults.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                stResults.Options.Multipliers.HeadIsFixedForRotation = Capi.PilesAreFixed
-                stResults.Options.Multipliers.SetDefaultDX(P.ProjectInfo)
+                stResults.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                stResults.Options.LateralAssume.HeadIsFixedForRotation = Capi.PilesAreFixed
+                stResults.Options.LateralAssume.SetDefaultDX(P.ProjectInfo)
                 stResults.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                 Piloadlist.Add(New Loads.LoadGroup)
                 Piloadlist(i).AddLoad(nstages)
                 Piloadlist(i).CalculateAllLoadsAllStages(P, -1)
                 BeamElementloadlist.Add(New SummaryTableBuilder.LoadCalculator)
-                Dim Fy As New CodeTables.PileModel
+                Dim Fy As New MOD_Helical.Helical_Pile
                 Capi.Piles(i).Element.Pile.CopySupport(Capi.Piles(i).Element.Pile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
-                For j = BinaryResources.GetInt(1) To Fy.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Fy.CoordZ = Capi.BaseElevation
+                For j = BinaryResources.GetInt(1) To Fy.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    Fy.Z = Capi.BaseElevation
                 Next
                 sp.Add(Fy)
                 stlists.Add(stResults.Options)
@@ -233,15 +233,15 @@ Partial Module PileAnalysisModule4
                 Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Results, BH, Piloadlist(i), BeamElementloadlist(i),
                                  BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
 
-                Capi.Piles(i).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
 
 
-                ReDim Preserve Capi.Piles(i).Element.Results.LateralResultsX(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Preserve Capi.Piles(i).Element.Results.LateralPY(nstages + BinaryResources.GetInt(0) - 1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResultsX(j), st(j))
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResultsY(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralPY(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralPY_YY(j), st(j))
 
                 Next
 
@@ -274,13 +274,13 @@ Partial Module PileAnalysisModule4
                     SetTrapLoadsForPileWavesGroupAnalysis(Capi, P, i, BeamElementloadlist)
                     Select Case P.ModelType
                         Case 0
-                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).GeneralInfo.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
+                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
                                     BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D, LoadFactors)
                     End Select
                 End If
             Next i
             If P.ModelType = BinaryResources.GetInt(0) Then
-                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).GeneralInfo.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
+                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
             End If
             Call SetPileCombinedDXallStages(Capi.Piles)
 

@@ -7,7 +7,7 @@ Partial Friend Module PileAnalysisModule4
         ''' analysis. If lastPile fails the check below, nothing on the footing or its piles is
         ''' changed.
         ''' </summary>
-        Public Sub RunPrerequisitesForFEM(ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef analysisMode As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef useProfiles As Boolean, ByRef assumptions As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef project As CountryLookup.ProjectModel)
+        Public Sub RunPrerequisitesForFEM(ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef analysisMode As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef useProfiles As Boolean, ByRef assumptions As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef project As CountryLookup.ProjectModel)
             Dim nStages As Integer = section.GetNumberOfStages
             Dim nStagesRedim As Integer = section.GetNumberOfStages
             Dim lastPile As Integer = footingData.Piles.Count - BinaryResources.GetInt(0)
@@ -43,23 +43,23 @@ Partial Friend Module PileAnalysisModule4
                 ' this Try, so the curve does not outlive the block.
                 If footingData.TreatAsPileRaft Then
                     Try
-                        Dim pqCurve As PileResultCopier.PYCurve = settlement.SetPQresponse(footingData, BinaryResources.GetInt(1), footingData.CenterX, footingData.CenterY, soilLayers, pqOffset, pqFactor, section, pqFlag, pqOption, pqMode, BinaryResources.GetInt(42))
+                        Dim pqCurve As MOD_HelicalPileResults.PYresponse = settlement.SetPQresponse(footingData, BinaryResources.GetInt(1), footingData.CenterX, footingData.CenterY, soilLayers, pqOffset, pqFactor, section, pqFlag, pqOption, pqMode, BinaryResources.GetInt(42))
                         Dim pressureFlag As Boolean = BinaryResources.GetInt(1) <> 0
                         ' pressureFlag starts from one constant and flips to the other once any
                         ' pressure differs from the reference value. If nothing differs, the curve
                         ' is rebuilt below.
-                        For i As Integer = BinaryResources.GetInt(1) To pqCurve.Pressure.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                            If pqCurve.Pressure(i) <> BinaryResources.GetDouble(8) Then
+                        For i As Integer = BinaryResources.GetInt(1) To pqCurve.P.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                            If pqCurve.P(i) <> BinaryResources.GetDouble(8) Then
                                 pressureFlag = BinaryResources.GetInt(0) <> 0
                             End If
                         Next
                         If Not pressureFlag Then
                             ' ReDim without Preserve resets every entry to 0, so the rebuilt curve
                             ' holds zeros except the single point set next.
-                            ReDim pqCurve.Pressure(BinaryResources.GetInt(2) - 1)
-                            ReDim pqCurve.Displacement(BinaryResources.GetInt(2) - 1)
-                            pqCurve.Pressure(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
-                            pqCurve.Displacement(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
+                            ReDim pqCurve.P(BinaryResources.GetInt(2) - 1)
+                            ReDim pqCurve.y(BinaryResources.GetInt(2) - 1)
+                            pqCurve.P(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
+                            pqCurve.y(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
                         End If
                     Catch ex As Exception
                         lastPile = lastPile
@@ -68,12 +68,12 @@ Partial Friend Module PileAnalysisModule4
                 ' These four lists are parallel and filled in pile order, one entry per pile per
                 ' iteration. loadGroups(pileIndex) right after Add, and the later indexed reads,
                 ' depend on that one-to-one order.
-                Dim analysisSettings As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+                Dim analysisSettings As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 Dim loadCombinations As New List(Of SummaryTableBuilder.LoadCalculator)
                 Dim loadGroups As New List(Of Loads.LoadGroup)
-                Dim supports As New List(Of CodeTables.PileModel)
+                Dim supports As New List(Of MOD_Helical.Helical_Pile)
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    footingData.Piles(pileIndex).Element.Results.bh.RedimStages(nStagesRedim)
+                    footingData.Piles(pileIndex).Element.Results.MyTipPlate.RedimStages(nStagesRedim)
                     Dim profile As PileProfileModule.AnalysisProfile = Nothing
                     If useProfiles Then
                         profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, project.GeneralInfo)
@@ -82,24 +82,24 @@ Partial Friend Module PileAnalysisModule4
                     ' applicable profile was found.
                     If If(useProfiles, 1, 0) = BinaryResources.GetInt(1) Or profile Is Nothing Then
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
-                        profile.Options = New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                        profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
                         section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
                     End If
                     ' These overrides apply to whichever profile was chosen, looked up or freshly
                     ' built.
-                    profile.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    profile.Options.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
-                    profile.Options.Multipliers.SetDefaultDX(section.ProjectInfo)
+                    profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
                     profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     loadGroups.Add(New Loads.LoadGroup)
                     loadGroups(pileIndex).AddLoad(nStages)
                     loadGroups(pileIndex).CalculateAllLoadsAllStages(section, -1)
                     loadCombinations.Add(New SummaryTableBuilder.LoadCalculator)
-                    Dim support As New CodeTables.PileModel
+                    Dim support As New MOD_Helical.Helical_Pile
                     footingData.Piles(pileIndex).Element.Pile.CopySupport(footingData.Piles(pileIndex).Element.Pile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
-                    For k As Integer = BinaryResources.GetInt(1) To support.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        support.CoordZ = footingData.BaseElevation
+                    For k As Integer = BinaryResources.GetInt(1) To support.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                        support.Z = footingData.BaseElevation
                     Next
                     supports.Add(support)
                     analysisSettings.Add(profile.Options)
@@ -131,19 +131,19 @@ Partial Friend Module PileAnalysisModule4
                     Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
                     ' Holds one settings entry per stage, in stage order. It is indexed by
                     ' stageIndex below with the same bounds.
-                    Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
+                    Dim stageAssumptions As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
                     ' Overwritten after Analyze, so whatever Analyze left in cb for DX, M and Fx
                     ' is not kept.
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
                     ' Preserve keeps existing per-stage entries of bx. by is not resized here, so
                     ' it must already hold an entry for every stageIndex used below.
-                    ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsX(stageIndex), stageAssumptions(stageIndex))
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsY(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
                     Next
                 Next
                 PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
@@ -182,35 +182,35 @@ Partial Friend Module PileAnalysisModule4
                 Dim pqOption As Integer = BinaryResources.GetInt(1)
                 ' Stays Nothing for footings not treated as a pile raft, and also when
                 ' SetPQresponse throws. The model call below receives it either way.
-                Dim pqCurve As PileResultCopier.PYCurve = Nothing
+                Dim pqCurve As MOD_HelicalPileResults.PYresponse = Nothing
                 If footingData.TreatAsPileRaft Then
                     Try
                         pqCurve = settlement.SetPQresponse(footingData, BinaryResources.GetInt(1), footingData.CenterX, footingData.CenterY, soilLayers, pqOffset, pqFactor, section, pqFlag, pqOption, pqMode, BinaryResources.GetInt(42))
                         Dim pressureFlag As Boolean = BinaryResources.GetInt(1) <> 0
-                        For i As Integer = BinaryResources.GetInt(1) To pqCurve.Pressure.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                            If pqCurve.Pressure(i) <> BinaryResources.GetDouble(8) Then
+                        For i As Integer = BinaryResources.GetInt(1) To pqCurve.P.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                            If pqCurve.P(i) <> BinaryResources.GetDouble(8) Then
                                 pressureFlag = BinaryResources.GetInt(0) <> 0
                             End If
                         Next
                         If Not pressureFlag Then
-                            ReDim pqCurve.Pressure(BinaryResources.GetInt(2) - 1)
-                            ReDim pqCurve.Displacement(BinaryResources.GetInt(2) - 1)
-                            pqCurve.Pressure(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
-                            pqCurve.Displacement(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
+                            ReDim pqCurve.P(BinaryResources.GetInt(2) - 1)
+                            ReDim pqCurve.y(BinaryResources.GetInt(2) - 1)
+                            pqCurve.P(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
+                            pqCurve.y(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
                         End If
                     Catch ex As Exception
                         lastPile = lastPile
                     End Try
                 End If
-                Dim analysisSettings As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+                Dim analysisSettings As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 Dim loadCombinations As New List(Of SummaryTableBuilder.LoadCalculator)
                 Dim loadGroups As New List(Of Loads.LoadGroup)
-                Dim supports As New List(Of CodeTables.PileModel)
+                Dim supports As New List(Of MOD_Helical.Helical_Pile)
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' Resizing only at stage 0 keeps results written by earlier stages when later
                     ' stages are built.
                     If stage = 0 Then
-                        footingData.Piles(pileIndex).Element.Results.bh.RedimStages(nStagesRedim)
+                        footingData.Piles(pileIndex).Element.Results.MyTipPlate.RedimStages(nStagesRedim)
                     End If
                     Dim profile As PileProfileModule.AnalysisProfile = Nothing
                     If useProfiles Then
@@ -218,22 +218,22 @@ Partial Friend Module PileAnalysisModule4
                     End If
                     If If(useProfiles, 1, 0) = BinaryResources.GetInt(1) Or profile Is Nothing Then
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
-                        profile.Options = New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                        profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
                         section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
                     End If
-                    profile.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    profile.Options.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
-                    profile.Options.Multipliers.SetDefaultDX(section.ProjectInfo)
+                    profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
                     profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     loadGroups.Add(New Loads.LoadGroup)
                     loadGroups(pileIndex).AddLoad(nStages)
                     loadGroups(pileIndex).CalculateAllLoadsAllStages(section, -1)
                     loadCombinations.Add(New SummaryTableBuilder.LoadCalculator)
-                    Dim support As New CodeTables.PileModel
+                    Dim support As New MOD_Helical.Helical_Pile
                     footingData.Piles(pileIndex).Element.Pile.CopySupport(footingData.Piles(pileIndex).Element.Pile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
-                    For k As Integer = BinaryResources.GetInt(1) To support.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        support.CoordZ = footingData.BaseElevation
+                    For k As Integer = BinaryResources.GetInt(1) To support.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                        support.Z = footingData.BaseElevation
                     Next
                     supports.Add(support)
                     analysisSettings.Add(profile.Options)
@@ -252,20 +252,20 @@ Partial Friend Module PileAnalysisModule4
                         footingData.Piles(pileIndex).Element.Results.IsActive(stageIndex) = footingData.IsActive(stageIndex)
                     Next
                     Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
-                    Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
+                    Dim stageAssumptions As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
                     If stage = 0 Then
-                        ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
+                        ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
                     End If
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsX(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY(stageIndex), stageAssumptions(stageIndex))
                         End If
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsY(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
                         End If
                     Next
                 Next
@@ -281,7 +281,7 @@ Partial Friend Module PileAnalysisModule4
                 ' For an inactive stage no model is built, but the per-pile setup and analyses
                 ' above have still run.
                 If footingData.IsActive(stage) Then
-                    Dim stageSettings As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+                    Dim stageSettings As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                     ' One settings entry per pile for this stage, in the same order as
                     ' footingData.Piles and the parallel load lists passed alongside.
                     stageSettings = SetPileGroupHelicalAssumptionsListForFTstage(stage, footingData, section, useProfiles)
@@ -326,8 +326,8 @@ Partial Friend Module PileAnalysisModule4
         ''' Returns one settings entry per stage of the section, in stage order. With profiles, each
         ''' stage's own settings are kept except the fields taken from the profile below.
         ''' </summary>
-        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef pile As FootingModule.FootingPile, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of PileAnalysisModule3.PileAnalysisSettings)
-            Dim result As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef pile As FootingModule.FootingPile, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+            Dim result As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             If useProfiles Then
                 ' When useProfiles is set, a profile matching the pile's install method is
                 ' required, because the result is used without a Nothing check.
@@ -335,35 +335,35 @@ Partial Friend Module PileAnalysisModule4
                 ' These overrides change profile.Options only. The per-stage settings receive just
                 ' the bearing capacity, shaft friction, adhesion and DfrCurrent values copied
                 ' below.
-                profile.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                profile.Options.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
-                profile.Options.Multipliers.SetDefaultDX(section.ProjectInfo)
+                profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
+                profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
                 profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
-                    Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                    Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                     section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
-                    stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     stageSettings.BearingCapacityFormulation = profile.Options.BearingCapacityFormulation
                     stageSettings.Shaft_Friction_Method = profile.Options.Shaft_Friction_Method
-                    stageSettings.Adhesion.Adhesion_Mode = profile.Options.Adhesion.Adhesion_Mode
+                    stageSettings.MyTB.Adhesion_Mode = profile.Options.MyTB.Adhesion_Mode
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
-                    stageSettings.Multipliers.g = BinaryResources.GetInt(0) <> 0
+                    stageSettings.LateralAssume.g = BinaryResources.GetInt(0) <> 0
                     ' DfrCurrent from the profile replaces the stage value only when it exceeds
                     ' the reference value. Otherwise the stage's own value stays.
-                    If profile.Options.DfrCurrent > BinaryResources.GetDouble(8) Then
-                        stageSettings.DfrCurrent = profile.Options.DfrCurrent
+                    If profile.Options.DFRC > BinaryResources.GetDouble(8) Then
+                        stageSettings.DFRC = profile.Options.DFRC
                     End If
                     result.Add(stageSettings)
                 Next
             Else
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
-                    Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                    Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                     section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
-                    stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
-                    stageSettings.Multipliers.g = BinaryResources.GetInt(0) <> 0
+                    stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    stageSettings.LateralAssume.g = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
                     result.Add(stageSettings)
@@ -376,39 +376,39 @@ Partial Friend Module PileAnalysisModule4
         ''' Returns one settings entry per pile for the given stage, in pile order, to match the
         ''' per-pile lists used by the group model.
         ''' </summary>
-        Public Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef stage As Integer, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of PileAnalysisModule3.PileAnalysisSettings)
-            Dim result As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+        Public Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef stage As Integer, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+            Dim result As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             If useProfiles Then
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' When useProfiles is set, every pile's install method must have an applicable
                     ' profile, because it is dereferenced directly.
                     Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
-                    profile.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    profile.Options.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
-                    profile.Options.Multipliers.SetDefaultDX(section.ProjectInfo)
+                    profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
                     profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
-                    Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                    Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                     section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
-                    stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
                     stageSettings.BearingCapacityFormulation = profile.Options.BearingCapacityFormulation
                     stageSettings.Shaft_Friction_Method = profile.Options.Shaft_Friction_Method
-                    stageSettings.Adhesion.Adhesion_Mode = profile.Options.Adhesion.Adhesion_Mode
+                    stageSettings.MyTB.Adhesion_Mode = profile.Options.MyTB.Adhesion_Mode
                     ' As in the per-pile version, the profile's DfrCurrent is used only when it
                     ' exceeds the reference value.
-                    If profile.Options.DfrCurrent > BinaryResources.GetDouble(8) Then
-                        stageSettings.DfrCurrent = profile.Options.DfrCurrent
+                    If profile.Options.DFRC > BinaryResources.GetDouble(8) Then
+                        stageSettings.DFRC = profile.Options.DFRC
                     End If
                     result.Add(stageSettings)
                 Next
             Else
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                    Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                     section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
-                    stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
-                    stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
+                    stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
+                    stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
                     result.Add(stageSettings)

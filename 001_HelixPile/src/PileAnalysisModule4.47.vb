@@ -7,7 +7,7 @@ Partial Module PileAnalysisModule4
         ''' indexed by pile, so each must have an entry for every pile in footing.Piles, in the same
         ''' order.
         ''' </summary>
-        Public Sub PerformPYAnalysisPilegroup(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef caseNumber As Integer, ByVal flag As Boolean, ByRef section As SummaryTableBuilder.DesignSection, ByRef piles As List(Of FootingModule.FootingPile), ByRef pySettings As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef loadGroups As List(Of Loads.LoadGroup), ByRef trapezoidLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef lateralFactors As LoadAnalysis.LoadSeries(), ByRef axialFactors As LoadAnalysis.LoadSeries(), ByRef pyFactors As LoadAnalysis.LoadSeries(), ByRef factorsX As LoadAnalysis.LoadSeries(), ByRef factorsY As LoadAnalysis.LoadSeries(), ByRef raftCurve As PileResultCopier.PYCurve, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef settlementCalc As SoilStressUpdater.SettlementCalculator, ByRef raftValue As Double, ByRef raftFlag As Boolean, ByRef raftOption As Integer, ByRef raftMode As Integer, ByRef project As CountryLookup.ProjectModel)
+        Public Sub PerformPYAnalysisPilegroup(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef caseNumber As Integer, ByVal flag As Boolean, ByRef section As SummaryTableBuilder.DesignSection, ByRef piles As List(Of FootingModule.FootingPile), ByRef pySettings As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef loadGroups As List(Of Loads.LoadGroup), ByRef trapezoidLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef lateralFactors As LoadAnalysis.LoadSeries(), ByRef axialFactors As LoadAnalysis.LoadSeries(), ByRef pyFactors As LoadAnalysis.LoadSeries(), ByRef factorsX As LoadAnalysis.LoadSeries(), ByRef factorsY As LoadAnalysis.LoadSeries(), ByRef raftCurve As MOD_HelicalPileResults.PYresponse, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef settlementCalc As SoilStressUpdater.SettlementCalculator, ByRef raftValue As Double, ByRef raftFlag As Boolean, ByRef raftOption As Integer, ByRef raftMode As Integer, ByRef project As CountryLookup.ProjectModel)
             Dim pathX As Double()
             Dim pathY As Double()
             Dim waterIndex As Integer
@@ -45,7 +45,7 @@ Partial Module PileAnalysisModule4
             End If
             For pileIndex As Integer = 0 To footing.Piles.Count - 1
                 Call AdjustPYfactorsForLatAnalysis(lateralFactors(pileIndex).Values, pySettings(pileIndex), stage, piles(pileIndex).Element.Pile.GetLength())
-                pileX = piles(pileIndex).Element.Pile.CoordX
+                pileX = piles(pileIndex).Element.Pile.X
                 ' The boring is chosen at the X where the pile meets the surface in this stage,
                 ' not at the pile's plan X.
                 Dim surfacePoint As System.Drawing.Point = piles(pileIndex).Element.Pile.PileSurfaceIntersect(stage, section)
@@ -70,29 +70,29 @@ Partial Module PileAnalysisModule4
                 End If
                 ' Helix responses are optional. Forward and reverse curves of each helix get the
                 ' same factor.
-                If piles(pileIndex).Element.Results.ar IsNot Nothing Then
-                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.ar.GetUpperBound(0)
+                If piles(pileIndex).Element.Results.MyPlates IsNot Nothing Then
+                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.MyPlates.GetUpperBound(0)
                         If pyFactors(pileIndex).IsValid = True Then
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesTop(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesBottom(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPYtension(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                         Else
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesTop(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesBottom(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPYtension(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                         End If
                     Next
                 End If
                 If pyFactors(pileIndex).IsValid = True Then
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.bh.PyResponsesTop(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyTipPlate.MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.bh.PyResponsesTop(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyTipPlate.MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 Dim pileSoilModel As New PileAnalysisModule2.PileModel
-                Dim multipliersX As New PileAnalysisModule3.DepthMultiplierTable
-                Dim multipliersY As New PileAnalysisModule3.DepthMultiplierTable
+                Dim multipliersX As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
+                Dim multipliersY As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
                 ' Each direction gets its own table filled from the pile's multipliers, so both
                 ' adjustments below start from the same values.
-                pySettings(pileIndex).Multipliers.Copy(multipliersX)
-                pySettings(pileIndex).Multipliers.Copy(multipliersY)
+                pySettings(pileIndex).LateralAssume.Copy(multipliersX)
+                pySettings(pileIndex).LateralAssume.Copy(multipliersY)
                 If piles(pileIndex).Element.AnglePlan <> BinaryResources.GetDouble(8) Then
                     Dim factorsAlongX As New List(Of Double)
                     Dim factorsAlongY As New List(Of Double)
@@ -152,7 +152,7 @@ Partial Module PileAnalysisModule4
                     Call pileSoilModel.addSoilLayer(soilLayers(boring.Layers(layerIndex).SoilTypeIndex), layerTop, layerBottom)
                 Next
                 ' The correction is referenced to the top of the first layer of the boring.
-                If pySettings(pileIndex).Multipliers.IgnoreGeorgiadisCorrect = False Then Call pileSoilModel.ImplementGeorgiadisCorrection(boring.EL(1))
+                If pySettings(pileIndex).LateralAssume.IgnoreGeorgiadisCorrect = False Then Call pileSoilModel.ImplementGeorgiadisCorrection(boring.EL(1))
                 Call pileSoilModel.addPileProperties(CountryLookup.HelicalAnchors(anchorIndex), piles(pileIndex).Element.Pile, piles(pileIndex).Element.Results)
                 Call pileSoilModel.addPointDynamicLoads(loadGroups(pileIndex), stage)
                 Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.Pile.IsPrestressed(stage), footing.Piles(pileIndex).Element.Pile.Prestress(stage), footing.Piles(pileIndex).Element.Pile.Lfree)
@@ -167,10 +167,10 @@ Partial Module PileAnalysisModule4
                 Dim footingPile As FootingModule.FootingPile = footing.Piles(pileIndex)
                 ' Each call appends one entry per pile and nothing is cleared here, so running the
                 ' same stage again adds another entry.
-                footingPile.Element.Results.LoadSeries1.Values.Add(factorsX(pileIndex).Values(stage))
-                footingPile.Element.Results.LoadSeries2.Values.Add(factorsY(pileIndex).Values(stage))
-                footingPile.Element.Results.LoadSeries3.Values.Add(axialFactors(pileIndex).Values(stage))
-                footingPile.Element.Results.LoadSeries4.Values.Add(pyFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.Px_Group.Values.Add(factorsX(pileIndex).Values(stage))
+                footingPile.Element.Results.Py_Group.Values.Add(factorsY(pileIndex).Values(stage))
+                footingPile.Element.Results.Pz_Group.Values.Add(axialFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.Pz_Bearing_Group.Values.Add(pyFactors(pileIndex).Values(stage))
             Next
             slabModel = New PileSlabAnalysis.SlabPileModel
             pileXs = New List(Of Single)

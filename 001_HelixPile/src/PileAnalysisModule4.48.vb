@@ -6,7 +6,7 @@ Partial Module PileAnalysisModule4
         ''' SoilProperties, MyLoads, MyAppliedLoads and N11 through T22 are all indexed by the same
         ''' pile position, so each must hold at least as many entries as Struc.Piles.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroupold(ByRef Struc As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef SoilProperties As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As PileResultCopier.PYCurve, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
+        Public Sub PerformFEMAnalysisPilegroupold(ByRef Struc As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef SoilProperties As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As MOD_HelicalPileResults.PYresponse, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
 
             Dim MyProgram As New List(Of PileAnalysisModule2.PileModel)
 
@@ -35,7 +35,7 @@ Partial Module PileAnalysisModule4
                 AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.Pile.GetLength)
 
                 Dim MyLayer As Integer
-                Dim hrn As Double = MyPiles(mpi).Element.Pile.CoordX
+                Dim hrn As Double = MyPiles(mpi).Element.Pile.X
                 Dim op As Point = MyPiles(mpi).Element.Pile.PileSurfaceIntersect(g, Boring)
                 ' The boring is sampled where the pile crosses the ground surface, not at the
                 ' pile's head X.
@@ -57,39 +57,39 @@ Partial Module PileAnalysisModule4
                     AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.StressPoints(g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
-                If MyPiles(mpi).Element.Results.ar IsNot Nothing Then
+                If MyPiles(mpi).Element.Results.MyPlates IsNot Nothing Then
 
                     Dim l As Integer
                     ' Both the p and q curves of every ar set get the same T11 factor, so the two
                     ' stay consistent with each other.
-                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                         If T11(mpi).IsValid = True Then
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesTop(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesBottom(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPYtension(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesTop(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesBottom(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPYtension(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 ' The bh curve is scaled with the same T11 rule as the ar curves above.
                 If T11(mpi).IsValid = True Then
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.PyResponsesTop(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyTipPlate.MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.PyResponsesTop(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyTipPlate.MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim TimorProgram As New PileAnalysisModule2.PileModel
-                Dim Timor_lProgram As New PileAnalysisModule3.DepthMultiplierTable
-                Dim Timor_LLL As New PileAnalysisModule3.DepthMultiplierTable
+                Dim Timor_lProgram As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
+                Dim Timor_LLL As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
 
                 ' Each lateral direction gets its own copy of the multipliers. This lets the two
                 ' adjustments below differ without touching each other or the shared
                 ' SoilProperties table.
-                SoilProperties(mpi).Multipliers.Copy(Timor_lProgram)
-                SoilProperties(mpi).Multipliers.Copy(Timor_LLL)
+                SoilProperties(mpi).LateralAssume.Copy(Timor_lProgram)
+                SoilProperties(mpi).LateralAssume.Copy(Timor_LLL)
 
                 If MyPiles(mpi).Element.AnglePlan <> BinaryResources.GetDouble(8) Then
 
@@ -178,7 +178,7 @@ Partial Module PileAnalysisModule4
                     TimorProgram.addSoilLayer(CinaticLayers(s.Layers(MyLayer).SoilTypeIndex), tL, tU)
                 Next
 
-                If SoilProperties(mpi).Multipliers.IgnoreGeorgiadisCorrect = False Then
+                If SoilProperties(mpi).LateralAssume.IgnoreGeorgiadisCorrect = False Then
                     ' The correction is referenced to the elevation of the boring's first listed
                     ' layer.
                     TimorProgram.ImplementGeorgiadisCorrection(s.EL(BinaryResources.GetInt(0)))
@@ -191,13 +191,13 @@ Partial Module PileAnalysisModule4
                 ' so both lists must describe the same pile at each index.
                 TimorProgram.addPrestress(Struc.Piles(mpi).Element.Pile.IsPrestressed(g), Struc.Piles(mpi).Element.Pile.Prestress(g), Struc.Piles(mpi).Element.Pile.Lfree)
                 TimorProgram.addTrapezoidLoads(MyAppliedLoads(mpi), g)
-                TimorProgram.CenterX = MyPiles(mpi).Element.Pile.CoordX
-                TimorProgram.BaselineValue = MyPiles(mpi).Element.Pile.CoordY
-                TimorProgram.DepthY = MyPiles(mpi).Element.Pile.CoordZ
-                TimorProgram.DeckHeight = MyPiles(mpi).Element.Pile.CoordX
-                TimorProgram.Thickness = MyPiles(mpi).Element.Pile.CoordY
+                TimorProgram.CenterX = MyPiles(mpi).Element.Pile.X
+                TimorProgram.BaselineValue = MyPiles(mpi).Element.Pile.Y
+                TimorProgram.DepthY = MyPiles(mpi).Element.Pile.Z
+                TimorProgram.DeckHeight = MyPiles(mpi).Element.Pile.X
+                TimorProgram.Thickness = MyPiles(mpi).Element.Pile.Y
                 ' The final depth is the head Z less the Lf of the last section.
-                TimorProgram.FinalDepth = MyPiles(mpi).Element.Pile.CoordZ - MyPiles(mpi).Element.Pile.Sections(MyPiles(mpi).Element.Pile.Sections.Count - BinaryResources.GetInt(0)).Lf
+                TimorProgram.FinalDepth = MyPiles(mpi).Element.Pile.Z - MyPiles(mpi).Element.Pile.Li(MyPiles(mpi).Element.Pile.Li.Count - BinaryResources.GetInt(0)).Lf
                 MyProgram.Add(TimorProgram)
             Next
 
@@ -205,10 +205,10 @@ Partial Module PileAnalysisModule4
 
                 ' Each call appends one entry per pile, so these lists grow with every call and
                 ' stage.
-                Struc.Piles(id).Element.Results.LoadSeries1.Values.Add(T22(id).Values(g))
-                Struc.Piles(id).Element.Results.LoadSeries2.Values.Add(T12(id).Values(g))
-                Struc.Piles(id).Element.Results.LoadSeries3.Values.Add(N22(id).Values(g))
-                Struc.Piles(id).Element.Results.LoadSeries4.Values.Add(T11(id).Values(g))
+                Struc.Piles(id).Element.Results.Px_Group.Values.Add(T22(id).Values(g))
+                Struc.Piles(id).Element.Results.Py_Group.Values.Add(T12(id).Values(g))
+                Struc.Piles(id).Element.Results.Pz_Group.Values.Add(N22(id).Values(g))
+                Struc.Piles(id).Element.Results.Pz_Bearing_Group.Values.Add(T11(id).Values(g))
 
             Next
 
@@ -233,7 +233,7 @@ Partial Module PileAnalysisModule4
         ''' Creates a new FE model for design section g with h stages. Any model already on Boring
         ''' is replaced.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroup(ByRef HeliPile As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByRef z_stage As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As PileResultCopier.PYCurve, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
+        Public Sub PerformFEMAnalysisPilegroup(ByRef HeliPile As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByRef z_stage As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As MOD_HelicalPileResults.PYresponse, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
 
             ' mini_be is the first wall's c.g of the first design section multiplied by
             ' GeneralInfo.v.

@@ -3,9 +3,9 @@ Partial Module PileAnalysisModule4
 
         Public Sub PerformPYAnalysisPilegroupLORNETIA(ByRef theFooting As FootingModule.Footing, ByRef OpenSeesModelName As String, ByRef SerialKey As Integer, ByRef BRAISmesh As HelixPile.NodeLORNETIA,
                                        ByRef nli As Integer, ByVal PerformLateralAnalysis As Boolean, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef Piles As List(Of FootingModule.FootingPile),
-                                   ByRef xlsSoils As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef LoadingGroups As List(Of Loads.LoadGroup), ByRef TrapeziodalLoadingGroups As List(Of SummaryTableBuilder.LoadCalculator),
+                                   ByRef xlsSoils As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadingGroups As List(Of Loads.LoadGroup), ByRef TrapeziodalLoadingGroups As List(Of SummaryTableBuilder.LoadCalculator),
                                             ByRef UserCodePX() As LoadAnalysis.LoadSeries, ByRef UserCodePY() As LoadAnalysis.LoadSeries, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef UserCodeMX_Plan() As LoadAnalysis.LoadSeries,
-                                            ByRef UserCodeMY_Plan() As LoadAnalysis.LoadSeries, ByRef M11_Interaction As PileResultCopier.PYCurve, ByRef VR As List(Of EarthPressure.SoilLayer2),
+                                            ByRef UserCodeMY_Plan() As LoadAnalysis.LoadSeries, ByRef M11_Interaction As MOD_HelicalPileResults.PYresponse, ByRef VR As List(Of EarthPressure.SoilLayer2),
                                         ByRef ProfileSummary As SoilStressUpdater.SettlementCalculator, ByRef LateralKpileCap As Double, ByRef TreatAsPileRaft As Boolean, ByRef NpileX As Integer, ByRef NpileY As Integer, ByRef Nslab_X As Integer, ByRef Nslab_Y As Integer, ByRef iStageLateral As Integer, ByRef RakIndex As Integer, ByRef iDirection As Integer, ByRef MyPileEffCode As CountryLookup.ProjectModel)
 
 
@@ -48,7 +48,7 @@ Partial Module PileAnalysisModule4
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
                 AdjustPYfactorsForLatAnalysis(UserCodePX(lc1).Values, xlsSoils(lc1), SerialKey, Piles(lc1).Element.Pile.GetLength)
-                Dim X As Double = Piles(lc1).Element.Pile.CoordX
+                Dim X As Double = Piles(lc1).Element.Pile.X
                 'determine pilecap interaction
                 Dim pntInt As Point = Piles(lc1).Element.Pile.PileSurfaceIntersect(SerialKey, GeotechProject)
                 X = pntInt.X
@@ -74,31 +74,31 @@ Partial Module PileAnalysisModule4
 
                 ' Helix up and down curves get the same PZ scaling as the tip, so a helical pile's
                 ' shaft, helices and tip stay consistent.
-                If Piles(lc1).Element.Results.ar IsNot Nothing Then
-                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If Piles(lc1).Element.Results.MyPlates IsNot Nothing Then
+                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If UserCodePZ(lc1).IsValid Then
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesTop(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesBottom(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPYtension(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesTop(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesBottom(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPYtension(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 If UserCodePZ(lc1).IsValid Then
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.bh.PyResponsesTop(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyTipPlate.MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.bh.PyResponsesTop(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyTipPlate.MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim clsa As New PileAnalysisModule2.PileModel
-                Dim elastpart As New PileAnalysisModule3.DepthMultiplierTable
-                Dim techpart As New PileAnalysisModule3.DepthMultiplierTable
+                Dim elastpart As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
+                Dim techpart As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
                 ' Two separate copies let the X-side and Y-side factors be applied on their own
                 ' tables without overwriting each other.
-                xlsSoils(lc1).Multipliers.Copy(elastpart)
-                xlsSoils(lc1).Multipliers.Copy(techpart)
+                xlsSoils(lc1).LateralAssume.Copy(elastpart)
+                xlsSoils(lc1).LateralAssume.Copy(techpart)
 
 
                 ' A pile rotated in plan gets factors blended linearly between its MX and MY
@@ -167,7 +167,7 @@ Partial Module PileAnalysisModule4
                 Next
 
                 ' The correction is referenced to the top elevation of the boring.
-                If xlsSoils(lc1).Multipliers.IgnoreGeorgiadisCorrect = False Then clsa.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
+                If xlsSoils(lc1).LateralAssume.IgnoreGeorgiadisCorrect = False Then clsa.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
                 clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.Pile, Piles(lc1).Element.Results)
 
                 clsa.addPointLoads(LoadingGroups(lc1), SerialKey)
@@ -182,11 +182,11 @@ Partial Module PileAnalysisModule4
             ' These lists are appended on every call, not replaced. Each run adds one entry per
             ' pile, holding the factor for stage SerialKey.
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                theFooting.Piles(lc1).Element.Results.LoadSeries1.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.LoadSeries2.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.Px_Group.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.Py_Group.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
 
-                theFooting.Piles(lc1).Element.Results.LoadSeries3.Values.Add(UserCodePY(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.LoadSeries4.Values.Add(UserCodePZ(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.Pz_Group.Values.Add(UserCodePY(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.Pz_Bearing_Group.Values.Add(UserCodePZ(lc1).Values(SerialKey))
             Next
 
             ' A fresh slab model replaces the previous stage's model. It must exist before the

@@ -1,7 +1,7 @@
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CalculateCapacities_Helical(ByRef proj As ProjectModel, ByRef pro As SummaryTableBuilder.DesignSection, ByRef Sim As CodeTables.PileModel, ByRef calcOptions As PileAnalysisSettings, ByRef Stage As Integer, ByRef Nodes() As HelicalAnchor, ByRef bore As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef lg As FractionBuilder, ByRef SoilCalcs As PileAnalysis, ByVal CalcCritSurf As Boolean, Optional ByVal PrintFactors As Boolean = False, Optional ByRef zmin As Double = 1, Optional ByRef zmax As Double = 1)
+        Public Sub CalculateCapacities_Helical(ByRef proj As ProjectModel, ByRef pro As SummaryTableBuilder.DesignSection, ByRef Sim As MOD_Helical.Helical_Pile, ByRef calcOptions As Helical_Analysis_Settings, ByRef Stage As Integer, ByRef Nodes() As HelicalAnchor, ByRef bore As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef lg As FractionBuilder, ByRef SoilCalcs As HelicalPileResults, ByVal CalcCritSurf As Boolean, Optional ByVal PrintFactors As Boolean = False, Optional ByRef zmin As Double = 1, Optional ByRef zmax As Double = 1)
             Dim tiebackItem As Calculations.Tieback
             Dim LoadsList1 As New SoilCodeSet
             With LoadsList1
@@ -70,7 +70,7 @@ Partial Friend Module PileAnalysisModule4
                     lg.Add_SimpleText(TextDecoder.Decode("", 60489) & BuildingCodeTables.Standards(calcOptions.PileSTRcode).CodeName)
                     EffectiveFS_A = BuildingCodeTables.Standards(calcOptions.PileSTRcode).ReturnDesignAlpha(BinaryResources.GetInt(0), pro.ProjectInfo, Nodes(Sim.Index).YieldStrength, Sim, Nodes(Sim.Index).PipeDiameter, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 60689), TextDecoder.Decode("", 63410), lg)
                 Else
-                    EffectiveFS_A = calcOptions.Adhesion.AllSTR
+                    EffectiveFS_A = calcOptions.MyTB.AllSTR
                     If pro.Stages(Stage).Use_UserTiebackSTRFS Then EffectiveFS_A = pro.Stages(Stage).FS_TiebackSTR
                 End If
                 lg.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(EffectiveFS_A, BinaryResources.GetInt(2))), "for structural capacity")
@@ -88,10 +88,10 @@ Partial Friend Module PileAnalysisModule4
                 End If
                 SoilCalcs.Pall(Stage) = Math.Min(SoilCalcs.PallSTR(Stage), SoilCalcs.PallGEO(Stage))
                 SoilCalcs.Pult(Stage) = Math.Min(SoilCalcs.PultSTR(Stage), SoilCalcs.PultGEO(Stage))
-                SoilCalcs.x(Stage) = SoilCalcs.PultSTR(Stage)
-                SoilCalcs.w(Stage) = SoilCalcs.PallSTR(Stage)
-                SoilCalcs.y(Stage) = Math.Min(SoilCalcs.w(Stage), SoilCalcs.u(Stage))
-                SoilCalcs.z(Stage) = Math.Min(SoilCalcs.x(Stage), SoilCalcs.v(Stage))
+                SoilCalcs.PultSTRtension(Stage) = SoilCalcs.PultSTR(Stage)
+                SoilCalcs.PallSTRtension(Stage) = SoilCalcs.PallSTR(Stage)
+                SoilCalcs.PallTension(Stage) = Math.Min(SoilCalcs.PallSTRtension(Stage), SoilCalcs.PallGEOtension(Stage))
+                SoilCalcs.PultTension(Stage) = Math.Min(SoilCalcs.PultSTRtension(Stage), SoilCalcs.PultGEOtension(Stage))
                 SoilCalcs.ResultsExist(Stage) = BinaryResources.GetInt(0) <> 0
             Else
                 SoilCalcs.ResultsExist(Stage) = BinaryResources.GetInt(1) <> 0

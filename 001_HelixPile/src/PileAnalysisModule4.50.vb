@@ -116,18 +116,18 @@ Partial Friend Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myPile As PileResultCopier.PileAnalysis)
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myPile As MOD_HelicalPileResults.HelicalPileResults)
             Dim iEndStage As Integer = myPile.IsActive.GetUpperBound(0)
 
             ReDim Preserve myPile.Fx(iEndStage)
-            ReDim Preserve myPile.Deflection(iEndStage)
+            ReDim Preserve myPile.FxTension(iEndStage)
             For i As Integer = 0 To iEndStage
                 If myPile.StressPoints(i).PYpileRES(0).Paxial >= 0 Then
                     myPile.Fx(i) = myPile.StressPoints(i).PYpileRES(0).Paxial
-                    myPile.Deflection(i) = 0.0
+                    myPile.FxTension(i) = 0.0
                 Else
                     myPile.Fx(i) = 0.0
-                    myPile.Deflection(i) = myPile.StressPoints(i).PYpileRES(0).Paxial
+                    myPile.FxTension(i) = myPile.StressPoints(i).PYpileRES(0).Paxial
                 End If
             Next
 
@@ -225,7 +225,7 @@ Partial Friend Module PileAnalysisModule4
 
             For i As Integer = 0 To myFooting.Piles.Count - 1
                 Dim MemberNodeLoads As New Loads.LoadGroup
-                Dim myPileHelicalAssumptionsList As List(Of PileAnalysisModule3.PileAnalysisSettings)
+                Dim myPileHelicalAssumptionsList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
                 myPileHelicalAssumptionsList = SetPileGroupHelicalAssumptionsListForFTpile(myFooting.Piles(i), myFooting, modelMessaging, probabilisticAnalysis)
 
@@ -238,7 +238,7 @@ Partial Friend Module PileAnalysisModule4
                         MemberNodeLoads.AxialPrimary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     Else
                         myFooting.Piles(i).Element.Results.Fx(jstage) = 0.0
-                        myFooting.Piles(i).Element.Results.Deflection(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        myFooting.Piles(i).Element.Results.FxTension(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                         MemberNodeLoads.AxialSecondary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     End If
                 Next
@@ -326,17 +326,17 @@ Partial Friend Module PileAnalysisModule4
                 SetPileCombinedDXallStages(pile.Element.Results)
             Next
         End Sub
-        Public Sub SetPileCombinedDXallStages(ByRef myPile As PileResultCopier.PileAnalysis)
+        Public Sub SetPileCombinedDXallStages(ByRef myPile As MOD_HelicalPileResults.HelicalPileResults)
             If Not myPile.StressPoints Is Nothing Then
                 For iStage As Integer = 0 To myPile.StressPoints.GetUpperBound(0)
                     SetCombinedDX(myPile.StressPoints(iStage))
                 Next
             End If
         End Sub
-        Public Sub SetCombinedDX(ByRef mystageResults As PileResultCopier.StressPoint)
+        Public Sub SetCombinedDX(ByRef mystageResults As MOD_HelicalPileResults.StressPoint)
             If Not mystageResults.PYpileRES Is Nothing Then
                 For iSoilResistanceNode As Integer = 0 To mystageResults.PYpileRES.GetUpperBound(0)
-                    mystageResults.PYpileRES(iSoilResistanceNode).ResultantS = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
+                    mystageResults.PYpileRES(iSoilResistanceNode).DxMax = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
                 Next
             End If
         End Sub

@@ -67,7 +67,7 @@ Partial Module PileAnalysisModule4
             Return R
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As MOD_Helical.Helical_Pile, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
                                                                               ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                               ByRef oP As CountryLookup.ProjectModel) As Double
             Dim R As Double = 1.0
@@ -88,7 +88,7 @@ Partial Module PileAnalysisModule4
 
         Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(
             ByRef Stage As Integer,
-            ByRef RefPile As CodeTables.PileModel,
+            ByRef RefPile As MOD_Helical.Helical_Pile,
             ByRef Piles As List(Of FootingModule.FootingPile),
             ByRef TargetPileIndex As Integer,
             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
@@ -108,11 +108,11 @@ Partial Module PileAnalysisModule4
                     If k <> TargetPileIndex Then
                         L_i = Piles(k).Element.Pile.Lfree + Piles(k).Element.Pile.Lfix
                         s = L_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
-                        Dim r_i = Math.Sqrt((RefPile.CoordX - Piles(k).Element.Pile.CoordX) ^ 2 + (RefPile.CoordY - Piles(k).Element.Pile.CoordY) ^ 2)
+                        Dim r_i = Math.Sqrt((RefPile.X - Piles(k).Element.Pile.X) ^ 2 + (RefPile.Y - Piles(k).Element.Pile.Y) ^ 2)
                         sfig = r_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
-                        Lj = Math.Max(RefPile.CoordZ - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
+                        Lj = Math.Max(RefPile.Z - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
 
-                        dj = RefPile.CoordX
+                        dj = RefPile.X
                         SurfacePoint = RefPile.PileSurfaceIntersect(Stage, Boring)
                         dj = SurfacePoint.X
 
@@ -129,16 +129,16 @@ Partial Module PileAnalysisModule4
                                 xleft = myboring.EL(i + 1)
                             End If
 
-                            If xright <= RefPile.CoordZ And xleft >= RefPile.CoordZ - lenT Then
+                            If xright <= RefPile.Z And xleft >= RefPile.Z - lenT Then
                                 Kv = (xright - xleft) / lenT
-                            ElseIf xright <= RefPile.CoordZ And xleft < RefPile.CoordZ - lenT Then
-                                Kv = (xright - (RefPile.CoordZ - lenT)) / lenT
-                            ElseIf xright > RefPile.CoordZ And xleft >= RefPile.CoordZ - lenT Then
-                                Kv = (RefPile.CoordZ - xleft) / lenT
+                            ElseIf xright <= RefPile.Z And xleft < RefPile.Z - lenT Then
+                                Kv = (xright - (RefPile.Z - lenT)) / lenT
+                            ElseIf xright > RefPile.Z And xleft >= RefPile.Z - lenT Then
+                                Kv = (RefPile.Z - xleft) / lenT
                             End If
                             sk += Kv * Layers(myboring.Layers(i).SoilTypeIndex).PoissonRatio
                             Esoil += Kv * Layers(myboring.Layers(i).SoilTypeIndex).ElasticModulus
-                            If xright >= RefPile.CoordZ - lenT And xleft < RefPile.CoordZ - lenT Then
+                            If xright >= RefPile.Z - lenT And xleft < RefPile.Z - lenT Then
                                 SPower = Layers(myboring.Layers(i).SoilTypeIndex).ElasticModulus
                             End If
                         Next
@@ -152,7 +152,7 @@ Partial Module PileAnalysisModule4
                         If RefPile.IsHelical Then
                             E_piles = i_CUR * CountryLookup.Steel(0).E / Esoil
                         Else
-                            Select Case oP.NonHelicalSections(RefPile.Sections(0).NonHelicalIndex).policyUniteSectionInterpretedAs
+                            Select Case oP.NonHelicalSections(RefPile.Li(0).NonHelicalIndex).policyUniteSectionInterpretedAs
                                 Case enumSectionInterpreter.Steel
                                     E_piles = i_CUR * oP.Steel(0).E / Esoil
                                 Case enumSectionInterpreter.Concrete
@@ -173,12 +173,12 @@ Partial Module PileAnalysisModule4
             End If
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As CodeTables.PileModel, ByRef PileThat As CodeTables.PileModel, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                        ByRef oP As CountryLookup.ProjectModel) As Double
             Dim Ai, An, x, du, dn As Double
             Ai = PileThis.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             An = PileThat.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
-            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.CoordX, PileThis.CoordY, PileThat.CoordX, PileThat.CoordY)
+            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.X, PileThis.Y, PileThat.X, PileThat.Y)
 
             If x = 0.0 Then
                 Return 1.0
@@ -193,22 +193,22 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
-            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.Pile.Sections.Count - 1
+            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.Pile.Li.Count - 1
             Dim Ai = PileThis.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThis.Element.IsHelical Then
                 If PileThis.Element.Pile.UseBelledCaisson Then
                     Ai = PileThis.Element.Pile.BelledDiam
                 End If
             End If
-            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.Pile.Sections.Count - 1
+            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.Pile.Li.Count - 1
             Dim An = PileThat.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThat.Element.IsHelical Then
                 If PileThat.Element.Pile.UseBelledCaisson Then
                     An = PileThat.Element.Pile.BelledDiam
                 End If
             End If
-            Dim xa = PileThis.Element.Pile.CoordX
-            Dim ya = PileThis.Element.Pile.CoordY
+            Dim xa = PileThis.Element.Pile.X
+            Dim ya = PileThis.Element.Pile.Y
             If PileThis.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
                 Dim ll = -(PileThis.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.Angle))
                 xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.AnglePlan))
@@ -216,8 +216,8 @@ Partial Module PileAnalysisModule4
             End If
 
             Dim yb As Double
-            Dim xb = PileThat.Element.Pile.CoordX
-            yb = PileThat.Element.Pile.CoordY
+            Dim xb = PileThat.Element.Pile.X
+            yb = PileThat.Element.Pile.Y
             If PileThat.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
                 Dim ll = -(PileThat.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.Angle))
                 xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.AnglePlan))
@@ -278,7 +278,7 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As MOD_Helical.Helical_Pile, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
                                                                                 ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
             Dim R1 As Double = 1.0
             If Piles.Count <= 1 Then
@@ -296,11 +296,11 @@ Partial Module PileAnalysisModule4
             End If
         End Function
 
-        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef PileThis As CodeTables.PileModel, ByRef PileThat As CodeTables.PileModel, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Ai, An, x, du, dn As Double
             Ai = PileThis.GetBearingDiameterBasic(0, SoilDef) * 4.0
             An = PileThat.GetBearingDiameterBasic(0, SoilDef) * 4.0
-            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.CoordX, PileThis.CoordY, PileThat.CoordX, PileThat.CoordY)
+            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.X, PileThis.Y, PileThat.X, PileThat.Y)
 
             If x = 0.0 Then
                 Return 1.0

@@ -30,9 +30,9 @@ Partial Module PileAnalysisModule4
         End Function
 
         'calculates the stiffness of the spring only
-        Public Function SetStructuralKsprings(ByRef S As PileResultCopier.PileAnalysis, ByRef PileIndex As Integer, ByRef h As CodeTables.PileModel, ByRef Soils As ProjectInfoHelper.ProjectInfo2, ByRef cm As CountryLookup.ProjectModel) As Double()
+        Public Function SetStructuralKsprings(ByRef S As MOD_HelicalPileResults.HelicalPileResults, ByRef PileIndex As Integer, ByRef h As MOD_Helical.Helical_Pile, ByRef Soils As ProjectInfoHelper.ProjectInfo2, ByRef cm As CountryLookup.ProjectModel) As Double()
             'set the stiffness of the spring linked to each pile element
-            Dim UB As Integer = S.StressPoints(PileIndex).ZCoord.GetUpperBound(0)
+            Dim UB As Integer = S.StressPoints(PileIndex).Z.GetUpperBound(0)
             Dim G As Integer = -1
             Dim zAvg As Double
             Dim JJ As Integer = 1
@@ -40,15 +40,15 @@ Partial Module PileAnalysisModule4
             For j = 1 To UB
                 G = G + 1
 
-                zAvg = Math.Sqrt((S.StressPoints(PileIndex).XCoord(j) - S.StressPoints(PileIndex).XCoord(j - 1)) ^ 2 + (S.StressPoints(PileIndex).YCoord(j) - S.StressPoints(PileIndex).YCoord(j - 1)) ^ 2 + (S.StressPoints(PileIndex).ZCoord(j) - S.StressPoints(PileIndex).ZCoord(j - 1)) ^ 2)
+                zAvg = Math.Sqrt((S.StressPoints(PileIndex).X(j) - S.StressPoints(PileIndex).X(j - 1)) ^ 2 + (S.StressPoints(PileIndex).Y(j) - S.StressPoints(PileIndex).Y(j - 1)) ^ 2 + (S.StressPoints(PileIndex).Z(j) - S.StressPoints(PileIndex).Z(j - 1)) ^ 2)
 
                 If zAvg > 0 Then
                     Call StressPointDistanceFromPileStart(h, S.StressPoints(PileIndex), j - 1)
-                    If h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).IsTampered Then
-                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).ThicknessOfEquivalentLayer(j - 1), h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
+                    If h.Li.Item(S.StressPoints(PileIndex).NHsectionID(j - 1)).IsTampered Then
+                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).NHsectionID(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).percentageL(j - 1), h.Li.Item(S.StressPoints(PileIndex).NHsectionID(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).NHsectionID(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
                     Else
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, False)
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, Soils, JJ, False)
                     End If
                 End If
             Next j
@@ -112,7 +112,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStoneColumnChecks(ByRef LeadPile As PileResultCopier.StressPoint, ByRef cm As CountryLookup.ProjectModel, ByRef g As StageListHelpers.StageSettings, ByRef iStage As Integer, ByRef PR As PileResultCopier.PileAnalysis)
+        Public Sub SetStoneColumnChecks(ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef cm As CountryLookup.ProjectModel, ByRef g As StageListHelpers.StageSettings, ByRef iStage As Integer, ByRef PR As MOD_HelicalPileResults.HelicalPileResults)
             Dim Unity As Integer = 1
             Dim MinPcap As Double = noValue
             Dim MinPult As Double = noValue
@@ -120,12 +120,12 @@ Partial Module PileAnalysisModule4
             Dim StressCheckMax As Double = 0
 
             'calculate pcap and compare with max simulation external force
-            For kk As Integer = 0 To LeadPile.ZCoord.GetUpperBound(0)
+            For kk As Integer = 0 To LeadPile.Z.GetUpperBound(0)
                 'check axial
                 If LeadPile.PYResponsesAt(kk).Pressure Is Nothing = False Then
                     LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.PYResponsesAt(kk), LeadPile.PYpileRES(kk).Paxial)
 
-                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.ab(kk))
+                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.NHsectionID(kk))
                     Unity = CType(SC.GeosyntheticStrengthMode, Integer)
                     Dim GCSTRobbject As ReinforcementLists.GeoTextile = ReinforcementLists.GeoTextile.ReturnFromTag(SC.GeosyntheticTag, cm.GeoTextiles)
                     If GCSTRobbject Is Nothing = False Then
@@ -150,15 +150,15 @@ Partial Module PileAnalysisModule4
                 PR.InstallationStressCheckPlastic(iStage) = MinUnityPlastic
                 PR.StressCheck(iStage) = StressCheckMax
                 PR.StressCheckMax = Math.Max(PR.StressCheckMax, StressCheckMax)
-                If Double.IsNaN(PR.CriticalStructural) = False Then
-                    PR.CriticalStructural = Math.Max(PR.CriticalStructural, StressCheckMax)
+                If Double.IsNaN(PR.StressCheckMaxSTR) = False Then
+                    PR.StressCheckMaxSTR = Math.Max(PR.StressCheckMaxSTR, StressCheckMax)
                 Else
-                    PR.CriticalStructural = StressCheckMax
+                    PR.StressCheckMaxSTR = StressCheckMax
                 End If
             End If
         End Sub
 
-        Public Sub CalculateStoneColumnStressChecks(ByRef h As CodeTables.PileModel, ByRef p As SummaryTableBuilder.DesignSection, ByRef PR As PileResultCopier.PileAnalysis)
+        Public Sub CalculateStoneColumnStressChecks(ByRef h As MOD_Helical.Helical_Pile, ByRef p As SummaryTableBuilder.DesignSection, ByRef PR As MOD_HelicalPileResults.HelicalPileResults)
             'calculate stresschecks at each stage
             For Stage = 0 To p.GetNumberOfStages()
                 If h.IsActive(Stage) Then
@@ -167,11 +167,11 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As PileResultCopier.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As PileAnalysisModule3.PileAnalysisSettings, ByRef StrType As String, ByRef critsoil As CodeTables.HelicalAnchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As CodeTables.PileModel, ByRef nlbNcor As SoilPileModels.BoreholeData)
+        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StrType As String, ByRef critsoil As CodeTables.HelicalAnchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As MOD_Helical.Helical_Pile, ByRef nlbNcor As SoilPileModels.BoreholeData)
 
             'grab the assumed depth of the bottom of the DIP
             'For further scour, the group contribution is probably the worst case because it is possible that the last few piles are at the elevation of the cap with no DIP... the scour increases the likelihood
-            Dim TRMYsurface As Double = SurfaceCalculations.Y_SurfaceNoWalls(N, h.CoordX, p.Stages(N))
+            Dim TRMYsurface As Double = SurfaceCalculations.Y_SurfaceNoWalls(N, h.X, p.Stages(N))
 
             Call TableResults.Add_SimpleText("Install_DIP_Minimum_Manual: Assumption that 5XD developed group shaft-helix reduction due to installation")
             Call TableResults.Add_SimpleText("Calculate fs Rainey97 within DIP based on assumed CPT values equals to previous CPT value at elevation of the base of RAP/DIP within the soil types of adjacent layers ")
@@ -179,17 +179,17 @@ Partial Module PileAnalysisModule4
             Dim UnitX As Integer = 1
             UnitConversions.DetermineUnitConvertor(UnitX, p.ProjectInfo.UnitSystem)
             'if there is N10 data, then calculate the fs values within the DIP
-            Dim UB As Integer = LeadPile.d.GetUpperBound(0)
+            Dim UB As Integer = LeadPile.tf_shaft.GetUpperBound(0)
             Dim fObject As New CalculationModule2.StressCalculator
             For II As Integer = 0 To UB
                 If LeadPile.SVeff(II) > 0 Then
-                    Dim DistanceFromPileTop As Double = TRMYsurface - LeadPile.ZCoord(II)
+                    Dim DistanceFromPileTop As Double = TRMYsurface - LeadPile.Z(II)
                     If DistanceFromPileTop > 0 Then
                         Dim Nc As Double = nlbNcor.GetN10atDepth(DistanceFromPileTop)
                         If Nc > 0 Then
-                            LeadPile.d(II) = fObject.Returnfs(LeadPile.SoilLayers(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
-                            LeadPile.h(II) = LeadPile.d(II)
-                            LeadPile.k(II) = LeadPile.d(II)
+                            LeadPile.tf_shaft(II) = fObject.Returnfs(LeadPile.SL(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
+                            LeadPile.tf_shaftForTorque(II) = LeadPile.tf_shaft(II)
+                            LeadPile.tf_cylinder(II) = LeadPile.tf_shaft(II)
 
                         End If
                     End If
@@ -201,9 +201,9 @@ Partial Module PileAnalysisModule4
                 Dim DeltaD As Double = StressPointDistanceFromPileStart(h, LeadPile, II)
                 If DeltaD < h.Lfree Then
                     LeadPile.q(II) = 0
-                    LeadPile.d(II) = 0
-                    LeadPile.h(II) = 0
-                    LeadPile.k(II) = 0
+                    LeadPile.tf_shaft(II) = 0
+                    LeadPile.tf_shaftForTorque(II) = 0
+                    LeadPile.tf_cylinder(II) = 0
                     LeadPile.q(II) = 0
                 End If
 
@@ -211,7 +211,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Shared Function Nq_IS_2911_2010_FULL(ByRef h As CodeTables.PileModel, ByRef phi As Double, ByRef Auto As Boolean, ByRef TableResults As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function Nq_IS_2911_2010_FULL(ByRef h As MOD_Helical.Helical_Pile, ByRef phi As Double, ByRef Auto As Boolean, ByRef TableResults As FormulaFormatting.FractionBuilder) As Double
 
             Select Case h.GeneralType
                 Case 1
@@ -306,8 +306,8 @@ Partial Module PileAnalysisModule4
         ''' FUNCTION THAT CHECKS IF ANY LAYERS OTHER THAN THE LAST LAYER,  should be a non-helical element with area greater than 0 and a plug multiplier >1 (this indicates a blocked section)... should have a soil plug multiplier greater than 1 and be the first thing below the last (i.e., the last layer must be a soil plug layer)... 
         ''' </summary>
         ''' <returns></returns>
-        Public Function PileCanBePlugged(ByRef HP As CodeTables.PileModel) As Boolean
-            Dim RoughIndex As Integer = HP.Sections.Item(HP.Sections.Count - 1).NonHelicalIndex
+        Public Function PileCanBePlugged(ByRef HP As MOD_Helical.Helical_Pile) As Boolean
+            Dim RoughIndex As Integer = HP.Li.Item(HP.Li.Count - 1).NonHelicalIndex
             Dim PlugMultiplier As Double = CDbl(CountryLookup.NonHelicalSections(RoughIndex).GetPilePlugMultiplier(HP.PileTipIsPlugged()) * (CountryLookup.GeneralInfo.Span ^ 2))
             'make sure that if there is a second layer it is a plug layer
             If CountryLookup.NonHelicalSections(RoughIndex).CrossSectionalArea(True) * (CountryLookup.GeneralInfo.Span ^ 2) <= 0 Then

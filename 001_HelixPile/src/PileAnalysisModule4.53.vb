@@ -4,8 +4,8 @@ Partial Module PileAnalysisModule4
         Private Const INC_2_CM As Double = 2.54 ' inch to centimetre
         Private Const INC_2_MM As Double = 25.4 ' inch to millimetre
 
-        Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As PileResultCopier.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As CodeTables.PileModel, ByRef settingsFDN0 As PileAnalysisModule3.PileAnalysisSettings, ByRef pileRes As PileResultCopier.PileAnalysis, vvf As Boolean)
-            Dim fsni = PILE_DSGN.Sections(PILE_DSGN.Sections.Count - 1).NonHelicalIndex
+        Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean)
+            Dim fsni = PILE_DSGN.Li(PILE_DSGN.Li.Count - 1).NonHelicalIndex
             Dim a1 As Double = CDbl(CountryLookup.NonHelicalSections(fsni).PileTipNetAreaRatio(PILE_DSGN.PileTipIsPlugged()) * (CountryLookup.GeneralInfo().Span ^ 2))
             Dim dn As Double = CDbl(CountryLookup.NonHelicalSections(fsni).R(True) * (CountryLookup.GeneralInfo().Span ^ 2))
 
@@ -62,7 +62,7 @@ Partial Module PileAnalysisModule4
 
                 Dim BearingFractionByTheMethod = 0.0
 
-                Dim pa = pileRes.bh.StageCapacities(i)
+                Dim pa = pileRes.MyTipPlate.CAPGEOULT(i)
 
                 Select Case settingsFDN0.PlugAnalysisMethod
                     Case 0
@@ -71,7 +71,7 @@ Partial Module PileAnalysisModule4
 
                             Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                            Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
+                            Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
                             Dim Qxm = 138.0 * Math.Exp(0.3042 * Hr)
                             Dim Qx = Math.Exp(0.3042 * Hr)
@@ -92,7 +92,7 @@ Partial Module PileAnalysisModule4
 
                             Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                            Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
+                            Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
                             df = Math.Max(df, 0.5)
                             df = Math.Min(df, 0.9)
@@ -112,7 +112,7 @@ Partial Module PileAnalysisModule4
 
                         Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                        Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
+                        Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
                         Dim Qzc = GssDr * dn
                         Dim Rz = GssDr * H
@@ -125,7 +125,7 @@ Partial Module PileAnalysisModule4
 
                         Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                        Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
+                        Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
                         Dim Qzc = LuekingPlug_Nb(Hr)
                         Dim Qzp = LuekingPlug_Ns(Hr)
@@ -142,10 +142,10 @@ Partial Module PileAnalysisModule4
 
                 If BearingFractionByTheMethod >= 0 Then
 
-                    pileRes.bh.StageCapacities(i) = BearingFractionByTheMethod
+                    pileRes.MyTipPlate.CAPGEOULT(i) = BearingFractionByTheMethod
                     Dim resvdef = BearingFractionByTheMethod / pa
 
-                    pileRes.bh.StageLoads(i) = Math.Min(BearingFractionByTheMethod, pa)
+                    pileRes.MyTipPlate.CAPGEO(i) = Math.Min(BearingFractionByTheMethod, pa)
 
                 End If
 
@@ -154,12 +154,12 @@ Partial Module PileAnalysisModule4
         End Sub
 
 
-        Function CalculatePlugInnerResistance(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As PileResultCopier.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As CodeTables.PileModel, ByRef settingsFDN0 As PileAnalysisModule3.PileAnalysisSettings, ByRef pileRes As PileResultCopier.PileAnalysis, vvf As Boolean) As Object
+        Function CalculatePlugInnerResistance(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean) As Object
 
             Dim A1 = 0
-            Dim t1 As PileResultCopier.StressPoint = SetInnerPlugStressPoints(i, Pp.Stages(i), stpnt, PILE_DSGN, A1, Pp.ProjectInfo)
+            Dim t1 As MOD_HelicalPileResults.StressPoint = SetInnerPlugStressPoints(i, Pp.Stages(i), stpnt, PILE_DSGN, A1, Pp.ProjectInfo)
 
-            If t1.ZCoord Is Nothing Then
+            If t1.Z Is Nothing Then
                 Return -1
             End If
 
@@ -175,14 +175,14 @@ Partial Module PileAnalysisModule4
             End Select
 
             For j = 0 To A1
-                t1.d(j) = 0
-                t1.OverburdenIntensity(j) = 0
+                t1.tf_shaft(j) = 0
+                t1.KhLat(j) = 0
                 t1.c(j) = 0
-                t1.FrictionResistance(j) = 0
+                t1.fr(j) = 0
             Next
 
-            For j = A1 To t1.ZCoord.GetUpperBound(0)
-                t1.OverburdenIntensity(j) *= Kq
+            For j = A1 To t1.Z.GetUpperBound(0)
+                t1.KhLat(j) *= Kq
             Next
 
             Dim result As Double = Return_ShaftGEoNH(Pp, t1, PILE_DSGN)
@@ -191,19 +191,19 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Function SetInnerPlugStressPoints(ByRef I As Integer, ByRef B As StageListHelpers.StageSettings, ByRef c As PileResultCopier.StressPoint, ByRef d As CodeTables.PileModel, ByRef e As Integer, ByRef f As ProjectInfoHelper.ProjectInfo2) As PileResultCopier.StressPoint
+        Function SetInnerPlugStressPoints(ByRef I As Integer, ByRef B As StageListHelpers.StageSettings, ByRef c As MOD_HelicalPileResults.StressPoint, ByRef d As MOD_Helical.Helical_Pile, ByRef e As Integer, ByRef f As ProjectInfoHelper.ProjectInfo2) As MOD_HelicalPileResults.StressPoint
 
-            Dim L = c.i(0) * INC_2_MM * f.Span
+            Dim L = c.D_Shaft(0) * INC_2_MM * f.Span
 
             If B.GeneralInfo.PlugDepthMode = CountryLookup.ProjectModel.PlugDepthModes.UserSpecified Then
                 L = B.GeneralInfo.PlugDepthUser
             End If
 
-            Dim stpnt As PileResultCopier.StressPoint
+            Dim stpnt As MOD_HelicalPileResults.StressPoint
 
             stpnt = Nothing
 
-            Dim y1 = c.ZCoord.GetUpperBound(0)
+            Dim y1 = c.Z.GetUpperBound(0)
 
             Dim FROM = 0
             Dim TO1 = FROM
@@ -233,9 +233,9 @@ Partial Module PileAnalysisModule4
             For iy = 0 To TO1
 
                 stpnt.SVeff(iy) = 0
-                stpnt.SVtot(iy) = stpnt.PorePressure(iy)
-                stpnt.SoilLayers(iy).Cohesion = 0
-                stpnt.SoilLayers(iy).FrictionAngle = 0
+                stpnt.SVtot(iy) = stpnt.U(iy)
+                stpnt.SL(iy).Cohesion = 0
+                stpnt.SL(iy).FrictionAngle = 0
 
             Next
 
@@ -244,7 +244,7 @@ Partial Module PileAnalysisModule4
                 stpnt.SVtot(iy) -= dL
                 stpnt.SVtot(iy) = Math.Max(stpnt.SVtot(iy), 0)
 
-                stpnt.SVeff(iy) = stpnt.SVtot(iy) - stpnt.PorePressure(iy)
+                stpnt.SVeff(iy) = stpnt.SVtot(iy) - stpnt.U(iy)
                 stpnt.SVeff(iy) = Math.Max(stpnt.SVeff(iy), 0)
             Next
 
@@ -327,21 +327,21 @@ Partial Module PileAnalysisModule4
             Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsKu)
         End Function
 
-        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As CodeTables.PileModel, ByRef stp As PileResultCopier.PileAnalysis, ByRef settingsFDN0 As PileAnalysisModule3.PileAnalysisSettings, ByRef np As Integer, ByRef j As CodeTables.HelicalAnchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
+        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As MOD_Helical.Helical_Pile, ByRef stp As MOD_HelicalPileResults.HelicalPileResults, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef np As Integer, ByRef j As CodeTables.HelicalAnchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
 
             If ((p0.IsHelical() AndAlso settingsFDN0.BearingCapEquation = SOIL_SPRINGS_METHODS.COYLE_CASTELLO2.AZARI_GADDESHAH_1994_COMBINED) AndAlso Not (b And j.HasExternalRC)) Then
 
-                Dim a0 = p0.HelixPlates.GetUpperBound(0)
+                Dim a0 = p0.MyPlates.GetUpperBound(0)
                 Dim ib = j.Helices.GetUpperBound(0)
 
                 Dim hpnx = j.Helices(ib)
 
                 'Length from Tip to Down-most Helical
-                Dim L As Double = Math.Sqrt(((p0.CoordX - p0.HelixPlates(a0).PositionX) ^ 2) + ((p0.HelixPlates(a0).PositionY - p0.CoordY) ^ 2) + ((p0.HelixPlates(a0).TopElevation - p0.CoordZ) ^ 2))
+                Dim L As Double = Math.Sqrt(((p0.X - p0.MyPlates(a0).X) ^ 2) + ((p0.MyPlates(a0).Y - p0.Y) ^ 2) + ((p0.MyPlates(a0).Z - p0.Z) ^ 2))
 
                 Dim b6 As Integer = 0
 
-                For iy = 1 To stp.StressPoints(np).ZCoord.GetUpperBound(0)
+                For iy = 1 To stp.StressPoints(np).Z.GetUpperBound(0)
                     Dim dd = StressPointDistanceFromPileStart(p0, stp.StressPoints(np), iy)
 
                     If Math.Round(dd, 3) >= Math.Round(L, 3) Then
@@ -351,15 +351,15 @@ Partial Module PileAnalysisModule4
 
                 Next
 
-                Dim Q0 = stp.ar(a0).StageLengths(np)
-                Dim qr = (stp.ar(a0).StageLengths(np) / stp.ar(a0).StageAngles(np))
+                Dim Q0 = stp.MyPlates(a0).CAPGEOULT_TENS(np)
+                Dim qr = (stp.MyPlates(a0).CAPGEOULT_TENS(np) / stp.MyPlates(a0).CAPGEO_TENS(np))
 
                 Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.StressPoints(np), b6, np, hpnx, prjInfo, piledsgn0)
 
                 If x < Q0 Then
 
-                    stp.ar(a0).StageLengths(np) = x
-                    stp.ar(a0).StageAngles(np) = (x / qr)
+                    stp.MyPlates(a0).CAPGEOULT_TENS(np) = x
+                    stp.MyPlates(a0).CAPGEO_TENS(np) = (x / qr)
 
                 End If
 

@@ -5,15 +5,15 @@ Partial Module PileAnalysisModule4
         Public Sub CalculateCapacities_NH(ByRef U As CountryLookup.ProjectModel, ByRef d As SummaryTableBuilder.DesignSection,
                               ByRef StageIndex As Integer, ByRef verts() As CodeTables.HelicalAnchor,
                               ByRef SoilBoring As BoringHelpers.Boring, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2),
-                              ByRef Report As FormulaFormatting.FractionBuilder, ByRef AnalysisSettings As PileAnalysisModule3.PileAnalysisSettings,
-                              ByRef Pile As CodeTables.PileModel, ByRef Results As PileResultCopier.PileAnalysis,
+                              ByRef Report As FormulaFormatting.FractionBuilder, ByRef AnalysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                              ByRef Pile As MOD_Helical.Helical_Pile, ByRef Results As MOD_HelicalPileResults.HelicalPileResults,
                               ByRef ByOverStress0 As Boolean,
                               Optional ByRef KDfactor As Double = 1, Optional ByRef TotalMultiplier As Double = 1)
 
             Dim SoilCodes As New SoilCodeDefaults.SoilCodeSet()
             SoilCodes.ResetCases(BinaryResources.GetInt(1))
 
-            Pile.HelixPlates = Nothing
+            Pile.MyPlates = Nothing
 
             Dim FS_PB As Double = BinaryResources.GetDouble(9)
             Dim nQSFact_Sup As Double = BinaryResources.GetDouble(9)
@@ -26,8 +26,8 @@ Partial Module PileAnalysisModule4
 
 
             Dim TipSoil As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
-            Dim x1 As Double = Pile.CoordX - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim z1 As Double = Pile.CoordZ - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim x1 As Double = Pile.X - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim z1 As Double = Pile.Z - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             TipSoil = UnitConversions.SoilAt_XYZ(StageIndex, x1, z1, d, SoilBoring, SoilLayers, SoilCodes, CBool(BinaryResources.GetInt(0)), d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), U)
 
             Dim AllowOverStress As Boolean
@@ -37,7 +37,7 @@ Partial Module PileAnalysisModule4
             FS_GEO = d.Return_FS_Shaft(StageIndex, d, CBool(BinaryResources.GetInt(1)), Pile.PileInstallMethod, AllowOverStress, AnalysisSettings)
             FS_PB = d.Return_FS_Bearing(StageIndex, d, Pile.PileInstallMethod, TipSoil, AnalysisSettings)
 
-            If AnalysisSettings.PileRiskRating.RiskMethod > BinaryResources.GetInt(1) Then Report.Add_SimpleText(TextDecoder.Decode("", 62439))
+            If AnalysisSettings.RiskSettings.RiskMethod > BinaryResources.GetInt(1) Then Report.Add_SimpleText(TextDecoder.Decode("", 62439))
 
             Report.Add_SimpleText(TextDecoder.Decode("", 60830) + d.Stages(StageIndex).Name)
             Report.Add_SimpleEqual(TextDecoder.Decode("", 60408), TextDecoder.Decode("", 60101), Math.Round(FS_GEO, BinaryResources.GetInt(2)), TextDecoder.Decode("", 59904))
@@ -81,8 +81,8 @@ Partial Module PileAnalysisModule4
 
                 Dim TipAnchor As Calculations.Tieback
                 SetTipPlate_StrengthsNH(U, StageIndex, d.Stages(StageIndex), TipAnchor, Pile, SoilBoring, d.Stages(StageIndex).WaterData, d.ProjectInfo.UnitSystem, SoilLayers, SoilCodes, d, FS_PB, FS_GEO, Results.PallGEO(StageIndex), d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), AnalysisSettings, Results, KDfactor)
-                Results.bh.StageLengths(StageIndex) = BinaryResources.GetDouble(8)
-                Results.bh.StageAngles(StageIndex) = BinaryResources.GetDouble(8)
+                Results.MyTipPlate.CAPGEOULT_TENS(StageIndex) = BinaryResources.GetDouble(8)
+                Results.MyTipPlate.CAPGEO_TENS(StageIndex) = BinaryResources.GetDouble(8)
                 Dim PointLabel As String
                 SetAllStressPointsNH(U, StageIndex, SoilBoring, D_PY, SoilLayers, SoilCodes, d, AnalysisSettings.UseSoilBonds, d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), PointLabel, Results.StressPoints(StageIndex), FS_GEO, FS_PB, Report, Pile, AnalysisSettings, Results, ByOverStress0, TotalMultiplier, CBool(BinaryResources.GetInt(1)))
 
@@ -91,7 +91,7 @@ Partial Module PileAnalysisModule4
 
                 Results.PultSTR(StageIndex) = AxialCapacityWithPileSTRcode_NH_ULT(Pile, NegativePull, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.MySupportSteelCodeULT), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), U)
 
-                Results.x(StageIndex) = AxialCapacityWithPileSTRcode_NH_ULT(Pile, -1, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.MySupportSteelCodeULT), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), U)
+                Results.PultSTRtension(StageIndex) = AxialCapacityWithPileSTRcode_NH_ULT(Pile, -1, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.MySupportSteelCodeULT), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), U)
 
                 If AnalysisSettings.UseMobAxialForSTRcheckAxial = True Then
                     Report.Add_SimpleText(TextDecoder.Decode("", 63011))
@@ -102,12 +102,12 @@ Partial Module PileAnalysisModule4
                     Report.Add_SimpleText(TextDecoder.Decode("", 58092) + BuildingCodeTables.Standards(AnalysisSettings.PileSTRcode).CodeName)
                     Results.PallSTR(StageIndex) = AxialCapacityWithPileSTRcode_NH(Pile, StageIndex, NegativePull, BuildingCodeTables.Standards(AnalysisSettings.PileSTRcode), d.ProjectInfo, Report, CBool(BinaryResources.GetInt(1)), Results, AnalysisSettings, U)
                     Report.Add_SimpleEqual(TextDecoder.Decode("", 60189), TextDecoder.Decode("", 57637), Math.Round(Results.PallSTR(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), d.ProjectInfo.Material)
-                    Results.w(StageIndex) = AxialCapacityWithPileSTRcode_NH(Pile, StageIndex, -1, BuildingCodeTables.Standards(AnalysisSettings.PileSTRcode), d.ProjectInfo, Report, CBool(BinaryResources.GetInt(1)), Results, AnalysisSettings, U)
+                    Results.PallSTRtension(StageIndex) = AxialCapacityWithPileSTRcode_NH(Pile, StageIndex, -1, BuildingCodeTables.Standards(AnalysisSettings.PileSTRcode), d.ProjectInfo, Report, CBool(BinaryResources.GetInt(1)), Results, AnalysisSettings, U)
 
                 Else
 
                     Dim FS_ALL_STR As Double = BinaryResources.GetDouble(9)
-                    FS_ALL_STR = BinaryResources.GetDouble(9) / AnalysisSettings.Adhesion.AllSTR
+                    FS_ALL_STR = BinaryResources.GetDouble(9) / AnalysisSettings.MyTB.AllSTR
                     If d.Stages(StageIndex).Use_UserTiebackSTRFS And If(d.Stages(StageIndex).UseWallFS, 1, 0) = BinaryResources.GetInt(1) Then
                         FS_ALL_STR = BinaryResources.GetDouble(9) / d.Stages(StageIndex).FS_TiebackSTR
                         Report.Add_SimpleEqual(TextDecoder.Decode("", 57636), TextDecoder.Decode("", 57744), Math.Round(FS_ALL_STR, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62469) & GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 60618) & Math.Round(d.Stages(StageIndex).FS_TiebackSTR, BinaryResources.GetInt(2)))
@@ -121,14 +121,14 @@ Partial Module PileAnalysisModule4
 
                     Dim qua_ult_Tip As Double
                     Report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59955), Math.Round(qua_ult_Tip, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58645))
-                    Results.w(StageIndex) = AxialCapacityWithPileSTRcode_NH_DES(Pile, -1, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.SteelCodeIndex), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(d.ConcCodeUlt), CBool(BinaryResources.GetInt(0)), FS_ALL_STR, U)
+                    Results.PallSTRtension(StageIndex) = AxialCapacityWithPileSTRcode_NH_DES(Pile, -1, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.SteelCodeIndex), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(d.ConcCodeUlt), CBool(BinaryResources.GetInt(0)), FS_ALL_STR, U)
 
                 End If
                 If AnalysisSettings.UseMobAxialForSTRcheckAxial = True Then Report.Add_SimpleText(TextDecoder.Decode("", 58600))
                 Results.Pall(StageIndex) = Math.Min(Results.PallSTR(StageIndex), Results.PallGEO(StageIndex))
                 Results.Pult(StageIndex) = Math.Min(Results.PultSTR(StageIndex), Results.PultGEO(StageIndex))
-                Results.y(StageIndex) = Math.Min(Results.w(StageIndex), Results.u(StageIndex))
-                Results.z(StageIndex) = Math.Min(Results.x(StageIndex), Results.v(StageIndex))
+                Results.PallTension(StageIndex) = Math.Min(Results.PallSTRtension(StageIndex), Results.PallGEOtension(StageIndex))
+                Results.PultTension(StageIndex) = Math.Min(Results.PultSTRtension(StageIndex), Results.PultGEOtension(StageIndex))
                 Results.ResultsExist(StageIndex) = CBool(BinaryResources.GetInt(0))
             Else
                 Results.ResultsExist(StageIndex) = CBool(BinaryResources.GetInt(1))

@@ -2,8 +2,8 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         Public Sub CalculateCapacities_StoneColumn(ByRef p_Project As CountryLookup.ProjectModel, ByRef projSt As SummaryTableBuilder.DesignSection, ByRef i As Integer, ByRef XAremv() As CodeTables.HelicalAnchor, ByRef p_Boring As BoringHelpers.Boring,
-                                                   ByRef ListOfSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Output As FormulaFormatting.FractionBuilder, ByRef LREFDpileInfo As PileAnalysisModule3.PileAnalysisSettings,
-                                                   ByRef p_Pile As CodeTables.PileModel, ByRef LREFDPileResults As PileResultCopier.PileAnalysis, ByRef Reduction As Boolean,
+                                                   ByRef ListOfSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Output As FormulaFormatting.FractionBuilder, ByRef LREFDpileInfo As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                   ByRef p_Pile As MOD_Helical.Helical_Pile, ByRef LREFDPileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Reduction As Boolean,
                                                    Optional ByRef FSreduce As Double = 1, Optional ByRef Multi_VieAdwin As Double = 1)
             Dim tipTieback As Calculations.Tieback
             Dim ZposFictitious As Boolean
@@ -12,7 +12,7 @@ Partial Module PileAnalysisModule4
             Dim Qf_UpperClay As Double
 
             codeSet.ResetCases(BinaryResources.GetInt(1))
-            p_Pile.HelixPlates = Nothing
+            p_Pile.MyPlates = Nothing
 
             Dim Qfront As Double = BinaryResources.GetDouble(9)
             Dim bearingLimit As Double = BinaryResources.GetDouble(9)
@@ -25,8 +25,8 @@ Partial Module PileAnalysisModule4
 
             Dim DLine As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
 
-            Dim zIntersect As Double = p_Pile.CoordX - (p_Pile.Lfree + p_Pile.Lfix) * Math.Cos(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim xIntersect As Double = p_Pile.CoordZ - (p_Pile.Lfree + p_Pile.Lfix) * Math.Sin(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim zIntersect As Double = p_Pile.X - (p_Pile.Lfree + p_Pile.Lfix) * Math.Cos(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim xIntersect As Double = p_Pile.Z - (p_Pile.Lfree + p_Pile.Lfix) * Math.Sin(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             DLine = UnitConversions.SoilAt_XYZ(i, zIntersect, xIntersect, projSt,
              p_Boring, ListOfSoilLayers, codeSet, BinaryResources.GetInt(0) <> 0, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, p_Project)
 
@@ -75,8 +75,8 @@ LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(18) Then
 
                 SetTipPlate_StrengthsStoneC(p_Project, i, projSt.Stages(i), tipTieback, p_Pile, p_Boring, projSt.Stages(i).WaterData, projSt.ProjectInfo.UnitSystem, ListOfSoilLayers, codeSet, projSt, Qfront, Qf_UpperClay,
 LREFDPileResults.PallGEO(i), projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, LREFDpileInfo, LREFDPileResults, FSreduce)
-                LREFDPileResults.bh.StageLengths(i) = BinaryResources.GetDouble(8)
-                LREFDPileResults.bh.StageAngles(i) = BinaryResources.GetDouble(8)
+                LREFDPileResults.MyTipPlate.CAPGEOULT_TENS(i) = BinaryResources.GetDouble(8)
+                LREFDPileResults.MyTipPlate.CAPGEO_TENS(i) = BinaryResources.GetDouble(8)
                 SetAllStressPointsNH(p_Project, i, p_Boring, NplotPointY, ListOfSoilLayers, codeSet, projSt, LREFDpileInfo.UseSoilBonds, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PulloutV,
 LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpileInfo, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
                 Dim Settlement_ConfiningPressure As Double = BinaryResources.GetDouble(92)
@@ -97,7 +97,7 @@ LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpil
                 LREFDPileResults.PultSTR(i) = AxialCapacityWithPileSTRcode_NH_ULT(p_Pile, TimberIndex, SlabDesign.MaterialCodes(projSt.ConcCodeIndex),
 SteelCodes.CodeRecords(projSt.MySupportSteelCodeULT), projSt.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), p_Project)
 
-                LREFDPileResults.x(i) = AxialCapacityWithPileSTRcode_NH_ULT(p_Pile, -1, SlabDesign.MaterialCodes(projSt.ConcCodeIndex),
+                LREFDPileResults.PultSTRtension(i) = AxialCapacityWithPileSTRcode_NH_ULT(p_Pile, -1, SlabDesign.MaterialCodes(projSt.ConcCodeIndex),
 SteelCodes.CodeRecords(projSt.MySupportSteelCodeULT), projSt.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), p_Project)
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' might lose precision.
 
@@ -106,8 +106,8 @@ SteelCodes.CodeRecords(projSt.MySupportSteelCodeULT), projSt.ProjectInfo, Timber
                 LREFDPileResults.Pult(i) = LREFDPileResults.PultGEO(i)
                 LREFDPileResults.PallSTR(i) = LREFDPileResults.PallGEO(i)
                 LREFDPileResults.PultSTR(i) = LREFDPileResults.PultGEO(i)
-                LREFDPileResults.y(i) = BinaryResources.GetDouble(16)
-                LREFDPileResults.z(i) = BinaryResources.GetDouble(16)
+                LREFDPileResults.PallTension(i) = BinaryResources.GetDouble(16)
+                LREFDPileResults.PultTension(i) = BinaryResources.GetDouble(16)
                 LREFDPileResults.ResultsExist(i) = BinaryResources.GetInt(0) <> 0
             Else
                 LREFDPileResults.ResultsExist(i) = BinaryResources.GetInt(1) <> 0

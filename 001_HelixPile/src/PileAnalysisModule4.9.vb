@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetAxialStructuralCapacity(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As PileResultCopier.PileAnalysis, ByRef project As CountryLookup.ProjectModel)
+        Public Sub SetAxialStructuralCapacity(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
             If pile.IsHelical() Then
                 SetAxialStructuralCapacity_Helical(section, pile, settings, stage, anchors, report, results)
                 Return
@@ -10,13 +10,13 @@ Partial Module PileAnalysisModule4
             SetAxialStructuralCapacity_NH(section, stage, report, settings, pile, results, project)
         End Sub
 
-        Public Sub SetAxialStructuralCapacity_NH(ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As Integer, ByRef report As FormulaFormatting.FractionBuilder, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef pile As CodeTables.PileModel, ByRef results As PileResultCopier.PileAnalysis, ByRef project As CountryLookup.ProjectModel)
+        Public Sub SetAxialStructuralCapacity_NH(ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As Integer, ByRef report As FormulaFormatting.FractionBuilder, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pile As MOD_Helical.Helical_Pile, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
             Dim direction As Integer = BinaryResources.GetInt(0)
             If results.Fx(stage) < BinaryResources.GetDouble(8) Then
                 direction = -1
             End If
             results.PultSTR(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, direction, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
-            results.x(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
+            results.PultSTRtension(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
 
             If settings.UseMobAxialForSTRcheckAxial Then
                 report.Add_SimpleText(TextDecoder.Decode("", 62833))
@@ -27,12 +27,12 @@ Partial Module PileAnalysisModule4
                 report.Add_SimpleText(TextDecoder.Decode("", 62957) & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
                 results.PallSTR(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, direction, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
                 report.Add_SimpleEqual(TextDecoder.Decode("", 62633), TextDecoder.Decode("", 60333), CStr(Math.Round(results.PallSTR(stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), section.ProjectInfo.Material)
-                results.w(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, -1, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
+                results.PallSTRtension(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, -1, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
                 Return
             End If
 
             Dim factor As Double = BinaryResources.GetDouble(9)
-            factor = BinaryResources.GetDouble(9) / settings.Adhesion.AllSTR
+            factor = BinaryResources.GetDouble(9) / settings.MyTB.AllSTR
             If section.Stages(stage).Use_UserTiebackSTRFS And If(section.Stages(stage).UseWallFS, 1, 0) = BinaryResources.GetInt(1) Then
                 factor = BinaryResources.GetDouble(9) / section.Stages(stage).FS_TiebackSTR
                 report.Add_SimpleEqual(TextDecoder.Decode("", 60046), TextDecoder.Decode("", 62030), CStr(Math.Round(factor, BinaryResources.GetInt(2))), TextDecoder.Decode("", 60852) & GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 62348) & CStr(Math.Round(section.Stages(stage).FS_TiebackSTR, BinaryResources.GetInt(2))))
@@ -41,20 +41,20 @@ Partial Module PileAnalysisModule4
                 factor = section.Stages(stage).FS_STR_Wall
                 report.Add_SimpleEqual(TextDecoder.Decode("", 60046), TextDecoder.Decode("", 62030), CStr(Math.Round(factor, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62828))
             End If
-            Dim allowable As Double = settings.Adhesion.AllSTR
+            Dim allowable As Double = settings.MyTB.AllSTR
             results.PallSTR(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, direction, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
             report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59981), CStr(Math.Round(allowable, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58557))
-            results.w(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
+            results.PallSTRtension(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
         End Sub
 
-        Public Sub SetAxialStructuralCapacity_Helical(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As PileResultCopier.PileAnalysis)
+        Public Sub SetAxialStructuralCapacity_Helical(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults)
             Dim strFactor As Double
             If settings.PileSTRcode >= BinaryResources.GetInt(1) Then
                 report.Add_SimpleText(TextDecoder.Decode("", 59509) & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
                 Dim codeSet As BuildingCodeTables.CodeSet = BuildingCodeTables.Standards(settings.PileSTRcode)
                 strFactor = codeSet.ReturnDesignAlpha(BinaryResources.GetInt(0), section.ProjectInfo, anchors(pile.Index).YieldStrength, pile, anchors(pile.Index).PipeDiameter, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63079), TextDecoder.Decode("", 62953), report)
             Else
-                strFactor = settings.Adhesion.AllSTR
+                strFactor = settings.MyTB.AllSTR
                 If section.Stages(stage).Use_UserTiebackSTRFS Then
                     strFactor = section.Stages(stage).FS_TiebackSTR
                 End If
@@ -75,11 +75,11 @@ Partial Module PileAnalysisModule4
                 CalculateCapacityDueToCorrosion(stage, anchors(pile.Index), report, results)
             End If
 
-            results.x(stage) = results.PultSTR(stage)
-            results.w(stage) = results.PallSTR(stage)
+            results.PultSTRtension(stage) = results.PultSTR(stage)
+            results.PallSTRtension(stage) = results.PallSTR(stage)
         End Sub
 
-        Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef results As PileResultCopier.PileAnalysis)
+        Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef results As MOD_HelicalPileResults.HelicalPileResults)
             For st As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
                 If pile.IsActive(st) Then
                     If section.Stages(st).WaveSettings.DesignMethod > BinaryResources.GetInt(1) AndAlso Not section.Stages(st).WaterData.WaveData.IgnoreWaves Then
@@ -101,7 +101,7 @@ Partial Module PileAnalysisModule4
                         Dim capAngle As Double = BinaryResources.GetDouble(8)
                         Dim offset As Double = BinaryResources.GetDouble(8)
                         Dim clearDistance As Double = BinaryResources.GetDouble(8)
-                        DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(section, st, pile, pile.CoordX, pile.CoordY, GeometryHelpers.ToRadians(pile.AnglePlan), results, floodCode.Cases(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, floodFactor, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, results.MyXML(st), offset, capAngle, clearDistance, BinaryResources.GetDouble(8))
+                        DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(section, st, pile, pile.X, pile.Y, GeometryHelpers.ToRadians(pile.AnglePlan), results, floodCode.Cases(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, floodFactor, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, results.MyXML(st), offset, capAngle, clearDistance, BinaryResources.GetDouble(8))
                     End If
                 End If
             Next
@@ -124,7 +124,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub CalculateFlowPressuresPileCapSinglePile(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef results As PileResultCopier.PileAnalysis, ByRef footing As FootingModule.Footing, ByRef angle As Double, ByRef pileIndex As Integer, ByRef project As CountryLookup.ProjectModel)
+        Public Sub CalculateFlowPressuresPileCapSinglePile(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef footing As FootingModule.Footing, ByRef angle As Double, ByRef pileIndex As Integer, ByRef project As CountryLookup.ProjectModel)
             If section.Stages(stage).FloodSettings.CalculationMode > BinaryResources.GetInt(1) Then
                 Dim tempCode As New SoilCodeDefaults.SoilCodeSet()
                 section.Return_TempUserCode(stage, tempCode)
@@ -135,16 +135,16 @@ Partial Module PileAnalysisModule4
                 If Not PileIsInFlowZoneOfAnotherPile(project, pile, pileIndex, footing.Piles, angle, section.ProjectInfo, BinaryResources.GetDouble(195)) Then
                     clearDistance = ClearDistanceBetweenPilesForWaterFlow(pile, pileIndex, footing.Piles, section.ProjectInfo, angle, project)
                 End If
-                DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(section, stage, pile, pile.CoordX, pile.CoordY, GeometryHelpers.ToRadians(pile.AnglePlan), results, tempCode.Cases(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, loadFactor, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, results.MyXML(stage), offset, capAngle, clearDistance, BinaryResources.GetDouble(8))
+                DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(section, stage, pile, pile.X, pile.Y, GeometryHelpers.ToRadians(pile.AnglePlan), results, tempCode.Cases(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, loadFactor, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, results.MyXML(stage), offset, capAngle, clearDistance, BinaryResources.GetDouble(8))
             End If
         End Sub
 
-        Public Function PileIsInFlowZoneOfAnotherPile(ByRef project As CountryLookup.ProjectModel, ByRef pile As CodeTables.PileModel, ByRef pileIndex As Integer, ByRef piles As List(Of FootingModule.FootingPile), ByRef angle As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByRef spreadAngle As Double = 30) As Boolean
+        Public Function PileIsInFlowZoneOfAnotherPile(ByRef project As CountryLookup.ProjectModel, ByRef pile As MOD_Helical.Helical_Pile, ByRef pileIndex As Integer, ByRef piles As List(Of FootingModule.FootingPile), ByRef angle As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByRef spreadAngle As Double = 30) As Boolean
             For i As Integer = BinaryResources.GetInt(1) To piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 If i <> pileIndex Then
                     Dim xs(BinaryResources.GetInt(15) - 1) As Double
                     Dim ys(BinaryResources.GetInt(15) - 1) As Double
-                    Dim other As CodeTables.PileModel = piles(i).Element.Pile
+                    Dim other As MOD_Helical.Helical_Pile = piles(i).Element.Pile
                     Dim diameter, zoneLength As Double
                     diameter = other.GetDiameterBasic(BinaryResources.GetInt(1), info, project.ExtraSettings, project.NonHelicalSections)
                     zoneLength = BinaryResources.GetDouble(195)
@@ -165,7 +165,7 @@ Partial Module PileAnalysisModule4
                     moveX = piles(i).Element.XCoordinate()
                     moveY = CDbl(piles(i).Element.YCoordinate())
                     GeometryHelpers.Move_Coordinates(xs, ys, moveX, moveY)
-                    If GeometryHelpers.PointInPolygon(xs, ys, pile.CoordX, pile.CoordY) Then
+                    If GeometryHelpers.PointInPolygon(xs, ys, pile.X, pile.Y) Then
                         Return BinaryResources.GetInt(0) <> 0
                     End If
                 End If
@@ -173,17 +173,17 @@ Partial Module PileAnalysisModule4
             Return BinaryResources.GetInt(1) <> 0
         End Function
 
-        Public Sub PassWaveResultsToHelicalPileResults(ByRef stage As Integer, ByRef results As PileResultCopier.PileAnalysis, ByRef wave As DeformationPlotHelpers.PileRecord, ByRef angle As Double)
-            For i As Integer = BinaryResources.GetInt(1) To results.StressPoints(stage).ap.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+        Public Sub PassWaveResultsToHelicalPileResults(ByRef stage As Integer, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef wave As DeformationPlotHelpers.PileRecord, ByRef angle As Double)
+            For i As Integer = BinaryResources.GetInt(1) To results.StressPoints(stage).uWaveX.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 If If(Not (results.StressPoints(stage).Z(i) <= wave.Depth), 1, 0) = BinaryResources.GetInt(1) And If(Not (results.StressPoints(stage).Z(i) >= wave.Spacing), 1, 0) = BinaryResources.GetInt(1) Then
                     Dim pressure As Double
                     pressure = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Spacing, wave.Radius, wave.Depth, BinaryResources.GetDouble(8))
-                    results.StressPoints(stage).ap(i) += results.StressPoints(stage).m(i) * pressure * Math.Cos(angle)
-                    results.StressPoints(stage).aq(i) += results.StressPoints(stage).n(i) * pressure * Math.Sin(angle)
+                    results.StressPoints(stage).uWaveX(i) += results.StressPoints(stage).xWidth(i) * pressure * Math.Cos(angle)
+                    results.StressPoints(stage).uWaveY(i) += results.StressPoints(stage).yWidth(i) * pressure * Math.Sin(angle)
                 ElseIf results.StressPoints(stage).Z(i) < wave.Spacing And If(Not (results.StressPoints(stage).Z(i) >= wave.Height), 1, 0) = BinaryResources.GetInt(1) Then
                     Dim lowerPressure As Double = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Height, wave.Thickness, wave.Spacing, wave.Radius)
-                    results.StressPoints(stage).ap(i) += results.StressPoints(stage).m(i) * lowerPressure * Math.Cos(angle)
-                    results.StressPoints(stage).aq(i) += results.StressPoints(stage).n(i) * lowerPressure * Math.Sin(angle)
+                    results.StressPoints(stage).uWaveX(i) += results.StressPoints(stage).xWidth(i) * lowerPressure * Math.Cos(angle)
+                    results.StressPoints(stage).uWaveY(i) += results.StressPoints(stage).yWidth(i) * lowerPressure * Math.Sin(angle)
                 End If
             Next
         End Sub

@@ -1,29 +1,29 @@
 Partial Friend Module PileAnalysisModule4
     Public LateralAnalysisEnabled As Boolean = True
 
-    Function StressPointDistanceFromStart(ByRef idx As Int32, ByRef PYpts As PileResultCopier.StressPoint) As Double
-        Return Math.Sqrt(Math.Pow(PYpts.XCoord(0) - PYpts.XCoord(idx), 2) + Math.Pow(PYpts.ZCoord(0) - PYpts.ZCoord(idx), 2) + Math.Pow(PYpts.YCoord(0) - PYpts.YCoord(idx), 2))
+    Function StressPointDistanceFromStart(ByRef idx As Int32, ByRef PYpts As MOD_HelicalPileResults.StressPoint) As Double
+        Return Math.Sqrt(Math.Pow(PYpts.X(0) - PYpts.X(idx), 2) + Math.Pow(PYpts.Z(0) - PYpts.Z(idx), 2) + Math.Pow(PYpts.Y(0) - PYpts.Y(idx), 2))
     End Function
 
-    Function StressPointDistanceFromPileStart(ByRef Pt As CodeTables.PileModel, ByRef PYpts As PileResultCopier.StressPoint, ByRef StartIDX As Int32) As Double
+    Function StressPointDistanceFromPileStart(ByRef Pt As MOD_Helical.Helical_Pile, ByRef PYpts As MOD_HelicalPileResults.StressPoint, ByRef StartIDX As Int32) As Double
         Dim L As Double
-        L = Math.Pow(Pt.CoordX - PYpts.XCoord(StartIDX), 2) + Math.Pow(Pt.CoordZ - PYpts.ZCoord(StartIDX), 2) + Math.Pow(Pt.CoordY - PYpts.YCoord(StartIDX), 2)
+        L = Math.Pow(Pt.X - PYpts.X(StartIDX), 2) + Math.Pow(Pt.Z - PYpts.Z(StartIDX), 2) + Math.Pow(Pt.Y - PYpts.Y(StartIDX), 2)
         Return Math.Sqrt(L)
     End Function
 
-    Function StressPointDistanceFromNodes(ByRef node1 As Int32, ByRef node2 As Int32, ByRef PYpts As PileResultCopier.StressPoint) As Double
+    Function StressPointDistanceFromNodes(ByRef node1 As Int32, ByRef node2 As Int32, ByRef PYpts As MOD_HelicalPileResults.StressPoint) As Double
         Dim L As Double
-        L = Math.Pow(PYpts.XCoord(node1) - PYpts.XCoord(node2), 2) + Math.Pow(PYpts.ZCoord(node1) - PYpts.ZCoord(node2), 2) + Math.Pow(PYpts.YCoord(node1) - PYpts.YCoord(node2), 2)
+        L = Math.Pow(PYpts.X(node1) - PYpts.X(node2), 2) + Math.Pow(PYpts.Z(node1) - PYpts.Z(node2), 2) + Math.Pow(PYpts.Y(node1) - PYpts.Y(node2), 2)
         Return Math.Sqrt(L)
     End Function
 
-    Function StressPointDistanceToHelicalPlate(ByRef node As Int32, ByRef plate As CodeTables.HelixPlate2, ByRef PYpts As PileResultCopier.StressPoint) As Double
+    Function StressPointDistanceToHelicalPlate(ByRef node As Int32, ByRef plate As MOD_Helical.HelicPlatePositioned, ByRef PYpts As MOD_HelicalPileResults.StressPoint) As Double
 
-        Return Math.Sqrt(Math.Pow(PYpts.XCoord(node) - plate.PositionX, 2) + Math.Pow(PYpts.ZCoord(node) - plate.TopElevation, 2) + Math.Pow(PYpts.YCoord(node) - plate.PositionY, 2))
+        Return Math.Sqrt(Math.Pow(PYpts.X(node) - plate.X, 2) + Math.Pow(PYpts.Z(node) - plate.Z, 2) + Math.Pow(PYpts.Y(node) - plate.Y, 2))
     End Function
 
-    Function StressPointDistanceToHelicalPlate(ByRef node As Int32, ByRef plate As CodeTables.PileStages, ByRef PYpts As PileResultCopier.StressPoint) As Double
+    Function StressPointDistanceToHelicalPlate(ByRef node As Int32, ByRef plate As MOD_Helical.HelicPlateResults, ByRef PYpts As MOD_HelicalPileResults.StressPoint) As Double
 
-        Return Math.Sqrt(Math.Pow(PYpts.XCoord(node) - plate.PositionX, 2) + Math.Pow(PYpts.ZCoord(node) - plate.TopElevation, 2) + Math.Pow(PYpts.YCoord(node) - plate.PositionY, 2))
+        Return Math.Sqrt(Math.Pow(PYpts.X(node) - plate.X, 2) + Math.Pow(PYpts.Z(node) - plate.Z, 2) + Math.Pow(PYpts.Y(node) - plate.Y, 2))
     End Function
 End Module

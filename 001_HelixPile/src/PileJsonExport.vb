@@ -12,7 +12,7 @@ Partial Module PileJsonExport
                 Dim options As New System.Text.Json.JsonSerializerOptions()
                 options.WriteIndented = True
 
-                Dim pile As CodeTables.PileModel = designSection.Anchors3(pileIndex).Pile
+                Dim pile As MOD_Helical.Helical_Pile = designSection.Anchors3(pileIndex).Pile
                 If pile Is Nothing Then Return ""
 
                 '==per-pile data
@@ -63,19 +63,19 @@ Partial Module PileJsonExport
                     stageData.Add("StageAssumptions", assumptions)
 
                     Dim pileRenderer As CylinderDrawings.PileRenderer = designSection.Anchors3(pileIndex)
-                    If designSection.Stages(stageIndex).GeneralInfo.Multipliers.HeadIsFixedForRotation = True Then
+                    If designSection.Stages(stageIndex).GeneralInfo.LateralAssume.HeadIsFixedForRotation = True Then
                         stageData.Add("HeadFixity", "For forces and moments")
                     Else : stageData.Add("HeadFixity", "For forces only")
                     End If
                     If pileRenderer.IsActive(stageIndex) Then
                         If designSection.Stages(stageIndex).IsCalculated = True AndAlso pileRenderer.Results IsNot Nothing Then
                             If designSection.Stages(stageIndex).GeneralInfo.PerformSettlementAnalysis Then
-                                Dim settlementData = GeneratePYResponseJSON(pileRenderer.Results.br(stageIndex), "Initial settlement (no liq.)")
+                                Dim settlementData = GeneratePYResponseJSON(pileRenderer.Results.PYresponse(stageIndex), "Initial settlement (no liq.)")
                                 stageData.Add("SettlementResponse", settlementData)
                             End If
 
-                            If designSection.Stages(stageIndex).GeneralInfo.Multipliers.AnalysisType = 1 Then
-                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.Results.LateralResultsX(stageIndex), "Settlement response (no liq.)")
+                            If designSection.Stages(stageIndex).GeneralInfo.LateralAssume.AnalysisType = 1 Then
+                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.Results.LateralPY(stageIndex), "Settlement response (no liq.)")
                                 stageData.Add("LateralResponse", lateralData)
                             End If
                         End If
@@ -88,7 +88,7 @@ Partial Module PileJsonExport
 
                                 '==in the stage is calculated also save the load-ratio of the pile (if 0 then no suitable load test was found)
                                 If designSection.Stages(stageIndex).IsCalculated Then
-                                    Dim loadCurve As PileResultCopier.PYCurve = New PileResultCopier.PYCurve 'pile response to be evaluated and added to JSON:
+                                    Dim loadCurve As MOD_HelicalPileResults.PYresponse = New MOD_HelicalPileResults.PYresponse 'pile response to be evaluated and added to JSON:
                                     Dim loadTestID = designSection.Stages(stageIndex).LoadTestIndex
 
                                     Select Case 0
@@ -126,7 +126,7 @@ Partial Module PileJsonExport
                                     stageData.Add("StageInSituFit", "Custom converged profile")
                                     stageData.Add("RutqRatio", fitResult.Tolerance)
                                     stageData.Add("CustomFitProfile", GenerateSoilProfileJSON(designSection, project, fittedLayers))
-                                    stageData.Add("IsAlphaUsed", designSection.Stages(stageIndex).GeneralInfo.TimberPileFactor)
+                                    stageData.Add("IsAlphaUsed", designSection.Stages(stageIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT)
                                     If designSection.Stages(stageIndex).GeneralInfo.CPT_fsSideMethod > 0 And designSection.CPTindex >= 0 Then
                                         stageData.Add("CPT_TipSideRatio", designSection.Stages(stageIndex).GeneralInfo.CPT_fs_PercentToUpper)
                                     End If
@@ -160,18 +160,18 @@ Partial Module PileJsonExport
         End Function
 
 
-        Private Shared Function GenerateLateralPYResponseJSON(lateralResult As PileResultCopier.LateralStageResult, name As String) As Dictionary(Of String, Object)
+        Private Shared Function GenerateLateralPYResponseJSON(lateralResult As MOD_HelicalPileResults.LateralPileStagePYresults, name As String) As Dictionary(Of String, Object)
             Dim response As New Dictionary(Of String, Object)
             Try
                 response.Add("Name", name)
-                If lateralResult.LateralPoints IsNot Nothing AndAlso lateralResult.LateralPoints.Length > 0 Then
+                If lateralResult.PY IsNot Nothing AndAlso lateralResult.PY.Length > 0 Then
                     Dim points As New List(Of Dictionary(Of String, Double))
 
-                    For i As Integer = 0 To lateralResult.LateralPoints.GetUpperBound(0)
+                    For i As Integer = 0 To lateralResult.PY.GetUpperBound(0)
                         Dim point As New Dictionary(Of String, Double)
-                        point.Add("P", lateralResult.LateralPoints(i).ForceValue) 'yes the interchanged n-p axis
-                        point.Add("Y", lateralResult.LateralPoints(i).Displacement)
-                        point.Add("Y-displacement (m)", lateralResult.LateralPoints(i).Displacement)
+                        point.Add("P", lateralResult.PY(i).Fx) 'yes the interchanged n-p axis
+                        point.Add("Y", lateralResult.PY(i).DX)
+                        point.Add("Y-displacement (m)", lateralResult.PY(i).DX)
 
                         points.Add(point)
                     Next
@@ -186,22 +186,22 @@ Partial Module PileJsonExport
             Return response
         End Function
 
-        Private Shared Function GetLoadAtDisplacement(curve As PileResultCopier.PYCurve, displacement As Double) As Double
+        Private Shared Function GetLoadAtDisplacement(curve As MOD_HelicalPileResults.PYresponse, displacement As Double) As Double
             Try
                 '------------------------------------------------------------------
                 '-----extract values from table (again, not optimized for speed:
                 '------------------------------------------------------------------
-                If curve.Pressure Is Nothing OrElse curve.Pressure.Length = 0 Then Return BinaryResources.GetDouble(3)
-                If displacement > curve.Displacement.Max Then Return BinaryResources.GetDouble(3) 'extrapolation is not valid
+                If curve.P Is Nothing OrElse curve.P.Length = 0 Then Return BinaryResources.GetDouble(3)
+                If displacement > curve.y.Max Then Return BinaryResources.GetDouble(3) 'extrapolation is not valid
 
                 '------------------------------------------------------------------
                 '----find closest y-values: (not optimized for speed:
                 '------------------------------------------------------------------
                 Dim lowerIndex = -1, upperIndex = -1
-                For i As Integer = 0 To curve.Displacement.GetUpperBound(0)
-                    If curve.Displacement(i) <= displacement Then
-                        If i = curve.Displacement.GetUpperBound(0) OrElse curve.Displacement(i + 1) > displacement Then
-                            lowerIndex = i : upperIndex = Math.Min(i + 1, curve.Displacement.GetUpperBound(0))
+                For i As Integer = 0 To curve.y.GetUpperBound(0)
+                    If curve.y(i) <= displacement Then
+                        If i = curve.y.GetUpperBound(0) OrElse curve.y(i + 1) > displacement Then
+                            lowerIndex = i : upperIndex = Math.Min(i + 1, curve.y.GetUpperBound(0))
                             Exit For
                         End If
                     End If
@@ -211,11 +211,11 @@ Partial Module PileJsonExport
                 '------------------------------------------------------------------
                 '--------Return applied load with linear interpolat:
                 '------------------------------------------------------------------
-                If curve.Displacement(lowerIndex) = curve.Displacement(upperIndex) Then Return curve.Pressure(lowerIndex)
-                Dim X1 As Double = curve.Displacement(lowerIndex)
-                Dim Y1 As Double = curve.Pressure(lowerIndex)
-                Dim X2 As Double = curve.Displacement(upperIndex)
-                Dim Y2 As Double = curve.Pressure(upperIndex)
+                If curve.y(lowerIndex) = curve.y(upperIndex) Then Return curve.P(lowerIndex)
+                Dim X1 As Double = curve.y(lowerIndex)
+                Dim Y1 As Double = curve.P(lowerIndex)
+                Dim X2 As Double = curve.y(upperIndex)
+                Dim Y2 As Double = curve.P(upperIndex)
                 Return Y1 + (displacement - X1) * (Y2 - Y1) / (X2 - X1)
             Catch ex As Exception
                 Return BinaryResources.GetDouble(3)
@@ -286,7 +286,7 @@ Partial Module PileJsonExport
             Return groups
         End Function
 
-        Private Shared Function GeneratePileConfigJSON(pile As CodeTables.PileModel, designSection As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel) As Dictionary(Of String, Object)
+        Private Shared Function GeneratePileConfigJSON(pile As MOD_Helical.Helical_Pile, designSection As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel) As Dictionary(Of String, Object)
             Dim pileConfig As New Dictionary(Of String, Object)
 
             pileConfig.Add("Name", pile.Name.Replace("[meta]", "").Replace("?", "_").Replace("[pile]", "").Replace("[pile]", "").Replace(TextDecoder.Decode("", 60922), TextDecoder.Decode("", 62695)))
@@ -297,9 +297,9 @@ Partial Module PileJsonExport
             pileConfig.Add("EmbeddedLength", pile.Lfree)
 
             Dim location As New Dictionary(Of String, Double)
-            location.Add("X", pile.CoordX)
-            location.Add("Y", pile.CoordY)
-            location.Add("Z", pile.CoordZ)
+            location.Add("X", pile.X)
+            location.Add("Y", pile.Y)
+            location.Add("Z", pile.Z)
             pileConfig.Add("Location", location)
 
             Dim direction As New Dictionary(Of String, Double)
@@ -376,8 +376,8 @@ Partial Module PileJsonExport
 
             Select Case pile.GeneralType
                 Case 0 'standard deep foundation (pile, or shafts)
-                    For i As Integer = 0 To pile.Sections.Count - 1
-                        Dim segment As HelixPile.Lsection = pile.Sections(i)
+                    For i As Integer = 0 To pile.Li.Count - 1
+                        Dim segment As HelixPile.Lsection = pile.Li(i)
                         Dim segmentData As New Dictionary(Of String, Object)
                         segmentData.Add("SegmentIndex", i + 1)
                         segmentData.Add("Length", segment.LowerBound)
@@ -390,7 +390,7 @@ Partial Module PileJsonExport
                         '==Per-segment additional data
                         Dim crossSection As New Dictionary(Of String, Object)
                         Try
-                            Dim sectionSource As Object = project.NonHelicalSections(pile.Sections(i).NonHelicalIndex)
+                            Dim sectionSource As Object = project.NonHelicalSections(pile.Li(i).NonHelicalIndex)
                             Dim concreteSection As New SectionModule.ConcreteSection(1)
                             Dim EA As Double = PileAnalysisModule4.PileAnalyzer.Get_EA(sectionSource, project, project.GeneralInfo, 0, True, BinaryResources.GetFloat(0), concreteSection)
 
@@ -452,7 +452,7 @@ Partial Module PileJsonExport
             Return pileConfig
         End Function
 
-        Private Shared Function GenerateHelicalAnchorJSON(pile As CodeTables.PileModel, anchors As CodeTables.HelicalAnchor()) As Dictionary(Of String, Object)
+        Private Shared Function GenerateHelicalAnchorJSON(pile As MOD_Helical.Helical_Pile, anchors As CodeTables.HelicalAnchor()) As Dictionary(Of String, Object)
             Dim helicalData As New Dictionary(Of String, Object) 'for helical pile:
             Try
                 Dim anchor = anchors(pile.Index)
@@ -660,7 +660,7 @@ Partial Module PileJsonExport
         End Function
 
         '==For each stage:
-        Private Function GenerateLoadingConditionsJSON(designSection As SummaryTableBuilder.DesignSection, pile As CodeTables.PileModel) As List(Of Dictionary(Of String, Object))
+        Private Function GenerateLoadingConditionsJSON(designSection As SummaryTableBuilder.DesignSection, pile As MOD_Helical.Helical_Pile) As List(Of Dictionary(Of String, Object))
             Dim conditions As New List(Of Dictionary(Of String, Object))
             For stageIndex As Integer = 0 To designSection.GetNumberOfStages()
                 Dim stage = designSection.Stages(stageIndex)
@@ -679,7 +679,7 @@ Partial Module PileJsonExport
         End Function
 
 
-        Private Shared Function GenerateAnalysisResultsJSON(designSection As SummaryTableBuilder.DesignSection, pile As CodeTables.PileModel) As Dictionary(Of String, Object)
+        Private Shared Function GenerateAnalysisResultsJSON(designSection As SummaryTableBuilder.DesignSection, pile As MOD_Helical.Helical_Pile) As Dictionary(Of String, Object)
             Dim results As New Dictionary(Of String, Object)
 
             Dim pileAnalytics As New Dictionary(Of String, Double)

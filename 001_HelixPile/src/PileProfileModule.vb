@@ -4,9 +4,9 @@ Module PileProfileModule
     Public Class AnalysisProfile
         Public Name As String
         Public MethodCodes As New List(Of Integer)
-        Public Options As PileAnalysisModule3.PileAnalysisSettings
+        Public Options As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
         Public Sub New(ByRef MyProject As ProjectInfoHelper.ProjectInfo2)
-            Options = New PileAnalysisModule3.PileAnalysisSettings(MyProject)
+            Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(MyProject)
         End Sub
 
         Public Sub Copy(ByRef P As AnalysisProfile,

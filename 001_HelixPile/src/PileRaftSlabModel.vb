@@ -14,7 +14,7 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
     Public AreaLoads As New List(Of PolygonArea)
     Public IgnorePileCapWeight As Boolean = True
     Public RigidPerimeterConnection As Boolean
-    Public PYResponseTemplate As PileResultCopier.PYCurve
+    Public PYResponseTemplate As MOD_HelicalPileResults.PYresponse
     Public RaftEnabled, RaftLateralResponse As Boolean
     Public RaftAnalysisEnabled As Boolean = False
     Public RaftNodes As New List(Of meshNodePY)
@@ -85,7 +85,7 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
         AreaLoads.Add(New PolygonArea(thickness, writeAllNodes, points))
     End Sub
 
-    Public Sub addraftproperties(ByVal response As PileResultCopier.PYCurve, ByVal footing As FootingModule.Footing, ByRef stiffness As Double)
+    Public Sub addraftproperties(ByVal response As MOD_HelicalPileResults.PYresponse, ByVal footing As FootingModule.Footing, ByRef stiffness As Double)
         RaftEnabled = True
         RaftLateralResponse = CBool(footing.PileRaftLateralResMethod)
         RaftNodes.Clear()
@@ -107,19 +107,19 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
                 RaftElements(x).LocalY = x + 1
                 RaftElements(x).LocalZ = x + Nodes.Count + 1
                 RaftElements(x).matId = x + 1
-                Dim c1, c2 As New PileResultCopier.PYCurve
-                c1.Pressure = New Double(response.Pressure.GetUpperBound(0)) {}
-                c1.Displacement = New Double(response.Displacement.GetUpperBound(0)) {}
-                c2.Pressure = New Double(response.Pressure.GetUpperBound(0)) {}
-                c2.Displacement = New Double(response.Displacement.GetUpperBound(0)) {}
+                Dim c1, c2 As New MOD_HelicalPileResults.PYresponse
+                c1.P = New Double(response.P.GetUpperBound(0)) {}
+                c1.y = New Double(response.y.GetUpperBound(0)) {}
+                c2.P = New Double(response.P.GetUpperBound(0)) {}
+                c2.y = New Double(response.y.GetUpperBound(0)) {}
 
-                For SampleCursor = 0 To response.Pressure.GetUpperBound(0)
-                    c1.Pressure(SampleCursor) = response.Pressure(SampleCursor) * areas(x)
-                    c1.Displacement(SampleCursor) = response.Displacement(SampleCursor)
+                For SampleCursor = 0 To response.P.GetUpperBound(0)
+                    c1.P(SampleCursor) = response.P(SampleCursor) * areas(x)
+                    c1.y(SampleCursor) = response.y(SampleCursor)
                 Next
-                For SampleCursor = 0 To response.Pressure.GetUpperBound(0)
-                    c2.Pressure(SampleCursor) = 0.7 * response.Pressure(SampleCursor) * areas(x)
-                    c2.Displacement(SampleCursor) = 0.7 * response.Displacement(SampleCursor)
+                For SampleCursor = 0 To response.P.GetUpperBound(0)
+                    c2.P(SampleCursor) = 0.7 * response.P(SampleCursor) * areas(x)
+                    c2.y(SampleCursor) = 0.7 * response.y(SampleCursor)
                 Next
                 PileResultCopier.CopyPYresponseAndMultY(c1, RaftElements(x).Profile, CountryLookup.Project3D.GeneralInfo.x)
                 PileResultCopier.CopyPYresponseAndMultY(c2, RaftElements(x).Counterpart, CountryLookup.Project3D.GeneralInfo.x)
@@ -134,20 +134,20 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
                 RaftElements(x).matId = 3 * x + 1
                 RaftElements(x).LeftNode = 3 * x + 2
                 RaftElements(x).RightNode = 3 * x + 3
-                Dim c1 As New PileResultCopier.PYCurve
-                Dim c2 As New PileResultCopier.PYCurve
-                c1.Pressure = New Double(response.Pressure.GetUpperBound(0)) {}
-                c1.Displacement = New Double(response.Displacement.GetUpperBound(0)) {}
-                c2.Pressure = New Double(response.Pressure.GetUpperBound(0)) {}
-                c2.Displacement = New Double(response.Displacement.GetUpperBound(0)) {}
+                Dim c1 As New MOD_HelicalPileResults.PYresponse
+                Dim c2 As New MOD_HelicalPileResults.PYresponse
+                c1.P = New Double(response.P.GetUpperBound(0)) {}
+                c1.y = New Double(response.y.GetUpperBound(0)) {}
+                c2.P = New Double(response.P.GetUpperBound(0)) {}
+                c2.y = New Double(response.y.GetUpperBound(0)) {}
 
-                For SampleCursor = 0 To response.Pressure.GetUpperBound(0)
-                    c1.Pressure(SampleCursor) = response.Pressure(SampleCursor) * areas(x)
-                    c1.Displacement(SampleCursor) = response.Displacement(SampleCursor)
+                For SampleCursor = 0 To response.P.GetUpperBound(0)
+                    c1.P(SampleCursor) = response.P(SampleCursor) * areas(x)
+                    c1.y(SampleCursor) = response.y(SampleCursor)
                 Next
-                For SampleCursor = 0 To response.Pressure.GetUpperBound(0)
-                    c2.Pressure(SampleCursor) = 0.7 * response.Pressure(SampleCursor) * areas(x)
-                    c2.Displacement(SampleCursor) = 0.7 * response.Displacement(SampleCursor)
+                For SampleCursor = 0 To response.P.GetUpperBound(0)
+                    c2.P(SampleCursor) = 0.7 * response.P(SampleCursor) * areas(x)
+                    c2.y(SampleCursor) = 0.7 * response.y(SampleCursor)
                 Next
                 PileResultCopier.CopyPYresponseAndMultY(c1, RaftElements(x).Profile, CountryLookup.Project3D.GeneralInfo.x)
                 PileResultCopier.CopyPYresponseAndMultY(c2, RaftElements(x).Counterpart, CountryLookup.Project3D.GeneralInfo.x)
@@ -169,26 +169,26 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
         Dim labelingMode As Integer = 5
         Dim settlement As Double
         For x = 0 To Nodes.Count - 1
-            Dim ee As New PileResultCopier.PYCurve
+            Dim ee As New MOD_HelicalPileResults.PYresponse
             ee = calculator.SetPQresponse(footing, pileIndex, Nodes(x).x, Nodes(x).y, soils, settlement, 12.1, section, False, stepIndex, caseIndex, labelingMode)
             RaftElements.Add(New ElementRecord)
             RaftElements(x).id = ShellElements.Count + 1 + x
             RaftElements(x).LocalY = x + 1
             RaftElements(x).LocalZ = x + Nodes.Count + 1
             RaftElements(x).matId = x + 1
-            Dim c1, c2 As New PileResultCopier.PYCurve
-            c1.Pressure = New Double(ee.Pressure.GetUpperBound(0)) {}
-            c1.Displacement = New Double(ee.Displacement.GetUpperBound(0)) {}
-            c2.Pressure = New Double(ee.Pressure.GetUpperBound(0)) {}
-            c2.Displacement = New Double(ee.Displacement.GetUpperBound(0)) {}
+            Dim c1, c2 As New MOD_HelicalPileResults.PYresponse
+            c1.P = New Double(ee.P.GetUpperBound(0)) {}
+            c1.y = New Double(ee.y.GetUpperBound(0)) {}
+            c2.P = New Double(ee.P.GetUpperBound(0)) {}
+            c2.y = New Double(ee.y.GetUpperBound(0)) {}
 
-            For SampleCursor = 0 To ee.Pressure.GetUpperBound(0)
-                c1.Pressure(SampleCursor) = ee.Pressure(SampleCursor) * areas(x)
-                c1.Displacement(SampleCursor) = ee.Displacement(SampleCursor)
+            For SampleCursor = 0 To ee.P.GetUpperBound(0)
+                c1.P(SampleCursor) = ee.P(SampleCursor) * areas(x)
+                c1.y(SampleCursor) = ee.y(SampleCursor)
             Next
-            For SampleCursor = 0 To ee.Pressure.GetUpperBound(0)
-                c2.Pressure(SampleCursor) = 0.7 * ee.Pressure(SampleCursor) * areas(x)
-                c2.Displacement(SampleCursor) = 0.7 * ee.Displacement(SampleCursor)
+            For SampleCursor = 0 To ee.P.GetUpperBound(0)
+                c2.P(SampleCursor) = 0.7 * ee.P(SampleCursor) * areas(x)
+                c2.y(SampleCursor) = 0.7 * ee.y(SampleCursor)
             Next
             PileResultCopier.CopyPYresponseAndMultY(c1, RaftElements(x).Profile, CountryLookup.Project3D.GeneralInfo.x)
             PileResultCopier.CopyPYresponseAndMultY(c2, RaftElements(x).Counterpart, CountryLookup.Project3D.GeneralInfo.x)

@@ -37,75 +37,75 @@ Partial Friend Module CylinderDrawings
 
                     If IsFirstPlanAnalysis = False Then
                         If LoadGroupByLoadGroup = False Then
-                            CAPACitYFX = TextDecoder.Decode("", 57423) & Math.Round(Results.u(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 57423) & Math.Round(Results.PallGEOtension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             CAPACitYGEOFX = TextDecoder.Decode("", 62742) & Math.Round(Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 59756) & Math.Round(Results.v(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 59756) & Math.Round(Results.PultGEOtension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             CAPACitYGEOFY = TextDecoder.Decode("", 61781) & Math.Round(Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         Else
                             'With Section Capacity
-                            CAPACitYFX = TextDecoder.Decode("", 58880) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 62351) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFY = TextDecoder.Decode("", 60294) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFYTens = TextDecoder.Decode("", 61241) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTensDown = TextDecoder.Decode("", 57760) & Math.Round(Results.az(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFYTensDown = TextDecoder.Decode("", 62179) & Math.Round(Results.ba(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 58880) & Math.Round(Results.FXcylinderMethod_Tension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 62351) & Math.Round(Results.FXcylinderMethod_Tension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFY = TextDecoder.Decode("", 60294) & Math.Round(Results.FXindividualPlateTension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFYTens = TextDecoder.Decode("", 61241) & Math.Round(Results.FXindividualPlateTension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTensDown = TextDecoder.Decode("", 57760) & Math.Round(Results.FXindividualPlate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFYTensDown = TextDecoder.Decode("", 62179) & Math.Round(Results.FXindividualPlate_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
 
                             'With Soil Capacity
-                            CAPACitYGEOFX = TextDecoder.Decode("", 61174) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYGEOFY = TextDecoder.Decode("", 62864) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFX = TextDecoder.Decode("", 61174) & Math.Round(Results.FXcylinderMethod(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFY = TextDecoder.Decode("", 62864) & Math.Round(Results.FXcylinderMethod_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
 
                             If Not IsHelical() Then
-                                CAPACitYFX = TextDecoder.Decode("", 62938) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 58643) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFX = TextDecoder.Decode("", 63695) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 59526) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 62938) & Math.Round(Results.FXcylinderMethod_Tension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 58643) & Math.Round(Results.FXcylinderMethod_Tension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 63695) & Math.Round(Results.FXcylinderMethod(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 59526) & Math.Round(Results.FXcylinderMethod_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
                         End If
 
-                        If Results.StageResults IsNot Nothing AndAlso (Results.StageResults(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).GeneralInfo.DefineCapFromSettlement And Project3D.Stages(i).GeneralInfo.PerformSettlementAnalysis) Then
-                            settlemntCap = "Pall_s=" & Math.Round(Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        If Results.PYcriteria IsNot Nothing AndAlso (Results.PYcriteria(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).GeneralInfo.DefineCapFromSettlement And Project3D.Stages(i).GeneralInfo.PerformSettlementAnalysis) Then
+                            settlemntCap = "Pall_s=" & Math.Round(Results.PYcriteria(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                     ElseIf AxialLoadIsSet Then
                         If IsHelical() Then
                             If LateralLoadIsSet = True Then
-                                CAPACitYFX = TextDecoder.Decode("", 61291) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 59105) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 61291) & Math.Round(Results.FXcylinderMethod_Tension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 59105) & Math.Round(Results.FXcylinderMethod_Tension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                             If MomentLoadIsSet Then
-                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.FXindividualPlateTension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.FXindividualPlateTension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                         Else
 
                             If LateralLoadIsSet Then
-                                CAPACitYFX = TextDecoder.Decode("", 57475) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 62811) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 57475) & Math.Round(Results.FXcylinderMethod_Tension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 62811) & Math.Round(Results.FXcylinderMethod_Tension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                             If MomentLoadIsSet Then
-                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.FXindividualPlateTension(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.FXindividualPlateTension_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                         End If
 
                     ElseIf IsHelical() Then
                         If LateralLoadIsSet Then
-                            CAPACitYFX = TextDecoder.Decode("", 60319) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 59335) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 60319) & Math.Round(Results.FXcylinderMethod(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 59335) & Math.Round(Results.FXcylinderMethod_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                         If MomentLoadIsSet Then
-                            CAPACitYGEOFX = TextDecoder.Decode("", 58107) & Math.Round(Results.az(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYGEOFY = TextDecoder.Decode("", 59745) & Math.Round(Results.ba(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFX = TextDecoder.Decode("", 58107) & Math.Round(Results.FXindividualPlate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFY = TextDecoder.Decode("", 59745) & Math.Round(Results.FXindividualPlate_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                     ElseIf LateralLoadIsSet Then
-                        CAPACitYFX = TextDecoder.Decode("", 59089) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                        CAPACitYFXTens = TextDecoder.Decode("", 61827) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        CAPACitYFX = TextDecoder.Decode("", 59089) & Math.Round(Results.FXcylinderMethod(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        CAPACitYFXTens = TextDecoder.Decode("", 61827) & Math.Round(Results.FXcylinderMethod_ULT(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                     End If
 
                     If CAPACitYFX = "" Then CAPACitYFX = TextDecoder.Decode("", 62483)
@@ -139,8 +139,8 @@ Partial Friend Module CylinderDrawings
                     Dim PileX As Integer
                     Dim PileCoord As Integer
 
-                    PileX = LeftCorner + (Pile.CoordX - Xsee) * Initialmultiplyer * V.XScale
-                    PileCoord = UpCorner + (Pile.CoordZ - Zsee) * Ini * V.YScale - BinaryResources.GetDouble(97)
+                    PileX = LeftCorner + (Pile.X - Xsee) * Initialmultiplyer * V.XScale
+                    PileCoord = UpCorner + (Pile.Z - Zsee) * Ini * V.YScale - BinaryResources.GetDouble(97)
 
                     Dim FontHeight As Integer = CInt(BinaryResources.GetFloat(4) * G.MeasureString(vbCr, FontType).Height)
                     Dim temporaryheight As Integer = G.MeasureString(vbCr, FontType).Height
@@ -189,7 +189,7 @@ Partial Friend Module CylinderDrawings
         End Sub
 
         Sub SetGraphPositionsFromRight(ByRef Project3D As SummaryTableBuilder.DesignSection, ByRef V As GraphDrawing2.GraphSettings, ByRef GraphX As Integer, ByRef GraphY As Integer, ByRef ViewOptions() As Boolean)
-            Dim RightDistance As Integer = (Project3D.ProjectInfo.Right - Project3D.Anchors3(0).Pile.CoordX) * V.XScale
+            Dim RightDistance As Integer = (Project3D.ProjectInfo.Right - Project3D.Anchors3(0).Pile.X) * V.XScale
             RightDistance = RightDistance - BinaryResources.GetInt(38)
             GraphX = RightDistance - BinaryResources.GetInt(37)
             GraphX = Math.Max(GraphX, BinaryResources.GetInt(295))
@@ -205,16 +205,16 @@ Partial Friend Module CylinderDrawings
 
             Dim YminPY As Double = Project3D.Stages(Ccomb).GeneralInfo.Settlement_Ymax
 
-            If Results.StageResults IsNot Nothing Then
-                For j As Integer = 0 To Results.StageResults(Ccomb).PYResponses.GetUpperBound(0)
-                    If Results.StageResults(Ccomb).PYResponses IsNot Nothing Then YminPY = Math.Max(YminPY, Results.StageResults(Ccomb).PYResponses(j).y(1))
+            If Results.PYcriteria IsNot Nothing Then
+                For j As Integer = 0 To Results.PYcriteria(Ccomb).PY.GetUpperBound(0)
+                    If Results.PYcriteria(Ccomb).PY IsNot Nothing Then YminPY = Math.Max(YminPY, Results.PYcriteria(Ccomb).PY(j).y(1))
 
                 Next
             End If
             Return YminPY
         End Function
 
-        Sub ReturnMaxMinHreact(ByRef Ccomb As Integer, ByRef MaxH As Double, ByRef MinH As Double, ByRef s As PileResultCopier.StressPoint)
+        Sub ReturnMaxMinHreact(ByRef Ccomb As Integer, ByRef MaxH As Double, ByRef MinH As Double, ByRef s As MOD_HelicalPileResults.StressPoint)
 
             MaxH = BinaryResources.GetDouble(8)
             MinH = BinaryResources.GetDouble(8)
@@ -222,8 +222,8 @@ Partial Friend Module CylinderDrawings
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
 
-                MinH = Math.Max(MinH, s.PYpileRES(i).SoilReactionX)
-                MaxH = Math.Min(MaxH, s.PYpileRES(i).SoilReactionX)
+                MinH = Math.Max(MinH, s.PYpileRES(i).HReaction_XX)
+                MaxH = Math.Min(MaxH, s.PYpileRES(i).HReaction_XX)
 
             Next
         End Sub
@@ -232,14 +232,14 @@ Partial Friend Module CylinderDrawings
         Function ReturnMaxMomentXX() As Double
             Return ReturnMaxMomentXX(Results.StressPoints)
         End Function
-        Function ReturnMaxMomentXX(ByRef cds() As PileResultCopier.StressPoint) As Double
+        Function ReturnMaxMomentXX(ByRef cds() As MOD_HelicalPileResults.StressPoint) As Double
             Dim MaximcomboMin As Double
             Dim MaximcomboMax As Double
             ReturnMaxMinMomentXX(MaximcomboMin, MaximcomboMax, cds)
             Return Math.Max(Math.Abs(MaximcomboMin), Math.Abs(MaximcomboMax))
         End Function
 
-        Sub ReturnMaxMinMomentXX(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As PileResultCopier.StressPoint)
+        Sub ReturnMaxMinMomentXX(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As MOD_HelicalPileResults.StressPoint)
             Maximcombo = BinaryResources.GetDouble(8)
             MaximcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To cds.GetUpperBound(0)
@@ -251,13 +251,13 @@ Partial Friend Module CylinderDrawings
             Next
         End Sub
 
-        Sub ReturnMaxMinMomentXXbase(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As PileResultCopier.StressPoint, Optional Cap As Boolean = False)
+        Sub ReturnMaxMinMomentXXbase(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As MOD_HelicalPileResults.StressPoint, Optional Cap As Boolean = False)
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MBOT_XX)
                 MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MTOP_XX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MBOT_XX)
                 MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MTOP_XX)
             Next
             If Cap Then
@@ -268,12 +268,12 @@ Partial Friend Module CylinderDrawings
             End If
         End Sub
 
-        Sub ReturnMaxMomentXXComb(ByRef Ccomb As Integer, ByRef Maxmoment As Double, ByRef s As PileResultCopier.StressPoint)
+        Sub ReturnMaxMomentXXComb(ByRef Ccomb As Integer, ByRef Maxmoment As Double, ByRef s As MOD_HelicalPileResults.StressPoint)
             Maxmoment = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombBottom)
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombTop)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MBOT_COMB)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MTOP_COMB)
             Next
 
         End Sub
@@ -281,14 +281,14 @@ Partial Friend Module CylinderDrawings
         Function ReturnMaxMomentYY() As Double
             Return ReturnMaxMomentYY(Results.StressPoints)
         End Function
-        Function ReturnMaxMomentYY(ByRef cds() As PileResultCopier.StressPoint) As Double
+        Function ReturnMaxMomentYY(ByRef cds() As MOD_HelicalPileResults.StressPoint) As Double
             Dim MaximcomboMin As Double
             Dim MaximcomboMax As Double
             ReturnMaxMinMomentYY(MaximcomboMin, MaximcomboMax, cds)
             Return Math.Max(Math.Abs(MaximcomboMin), Math.Abs(MaximcomboMax))
         End Function
 
-        Sub ReturnMaxMinMomentYY(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As PileResultCopier.StressPoint)
+        Sub ReturnMaxMinMomentYY(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As MOD_HelicalPileResults.StressPoint)
             Maximcombo = BinaryResources.GetDouble(8)
             MaximcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To cds.GetUpperBound(0)
@@ -300,14 +300,14 @@ Partial Friend Module CylinderDrawings
             Next
         End Sub
 
-        Sub ReturnMaxMinMomentYY(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As PileResultCopier.StressPoint, Optional Cap As Boolean = False)
+        Sub ReturnMaxMinMomentYY(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As MOD_HelicalPileResults.StressPoint, Optional Cap As Boolean = False)
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYBottom)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYTop)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYBottom)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYTop)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MBOT_YY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MTOP_YY)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MBOT_YY)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MTOP_YY)
             Next
 
             If Cap Then
@@ -324,13 +324,13 @@ Partial Friend Module CylinderDrawings
         Function ReturnMaxShearXX(ByVal Cap As Boolean) As Double
             Return ReturnMaxShearXX(Results.StressPoints, Cap)
         End Function
-        Function ReturnMaxShearXX(ByRef cds() As PileResultCopier.StressPoint, ByVal Cap As Boolean) As Double
+        Function ReturnMaxShearXX(ByRef cds() As MOD_HelicalPileResults.StressPoint, ByVal Cap As Boolean) As Double
             Dim MaximcomboMin As Double
             Dim MaximcomboMax As Double
             ReturnMaxMinShearXX(MaximcomboMin, MaximcomboMax, cds, Cap)
             Return Math.Max(Math.Abs(MaximcomboMin), Math.Abs(MaximcomboMax))
         End Function
-        Sub ReturnMaxMinShearXX(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As PileResultCopier.StressPoint, ByVal Cap As Boolean)
+        Sub ReturnMaxMinShearXX(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As MOD_HelicalPileResults.StressPoint, ByVal Cap As Boolean)
             Maximcombo = BinaryResources.GetDouble(8)
             MaximcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To cds.GetUpperBound(0)
@@ -342,23 +342,23 @@ Partial Friend Module CylinderDrawings
             Next
         End Sub
 
-        Sub ReturnMaxMinShear(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As PileResultCopier.StressPoint, ByVal Cap As Boolean)
+        Sub ReturnMaxMinShear(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As MOD_HelicalPileResults.StressPoint, ByVal Cap As Boolean)
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearBottom)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearTop)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearBottom)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearTop)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VBOT_XX)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VTOP_XX)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VBOT_XX)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VTOP_XX)
             Next
 
 
             If Cap Then
                 For i = 0 To s.PYpileRES.GetUpperBound(0)
                     MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VcapBOT)
-                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).Result14)
+                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VcapBOTYY)
                     MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VcapTOP)
-                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).Result13)
+                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VcapTOPYY)
                 Next
                 MaxcomboMin = Math.Min(MaxcomboMax, -Math.Abs(MaxcomboMin))
             End If
@@ -369,14 +369,14 @@ Partial Friend Module CylinderDrawings
             Return ReturnMaxShearYY(Results.StressPoints)
 
         End Function
-        Function ReturnMaxShearYY(ByRef cds() As PileResultCopier.StressPoint) As Double
+        Function ReturnMaxShearYY(ByRef cds() As MOD_HelicalPileResults.StressPoint) As Double
             Dim MaximcomboMin As Double
             Dim MaximcomboMax As Double
             ReturnMaxMinShearYY(MaximcomboMin, MaximcomboMax, cds)
             Return Math.Max(Math.Abs(MaximcomboMin), Math.Abs(MaximcomboMax))
         End Function
 
-        Sub ReturnMaxMinShearYY(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As PileResultCopier.StressPoint)
+        Sub ReturnMaxMinShearYY(ByRef Maximcombo As Double, ByRef MaximcomboMax As Double, ByRef cds() As MOD_HelicalPileResults.StressPoint)
             Maximcombo = BinaryResources.GetDouble(8)
             MaximcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To cds.GetUpperBound(0)
@@ -388,14 +388,14 @@ Partial Friend Module CylinderDrawings
             Next
         End Sub
 
-        Sub ReturnMaxMinShearYY(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As PileResultCopier.StressPoint)
+        Sub ReturnMaxMinShearYY(ByRef Ccomb As Integer, ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double, ByRef s As MOD_HelicalPileResults.StressPoint)
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYBottom)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYTop)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYBottom)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYTop)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VBOT_YY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VTOP_YY)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VBOT_YY)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VTOP_YY)
             Next
         End Sub
 

@@ -47,17 +47,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).SoilReactionX
+                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).HReaction_XX
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
@@ -67,18 +67,18 @@ Module PileResultDrawing
             If Me.Moment.Geometry Is Nothing Then Me.Moment.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim MTOP_XX(nLayers), MBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
                 MTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MTOP_XX
-                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MomentBottom
+                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MBOT_XX
 
 
             Next
 
-            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
+            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
 
         End Sub
 
@@ -87,18 +87,18 @@ Module PileResultDrawing
             If Me.Shear.Geometry Is Nothing Then Me.Shear.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim VTOP_XX(nLayers), VBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).ShearTop
-                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).ShearBottom
+                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VTOP_XX
+                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VBOT_XX
 
 
             Next
 
-            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
+            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
 
         End Sub
 
@@ -106,7 +106,7 @@ Module PileResultDrawing
             If DeflectionX Is Nothing Then DeflectionX = New GraphSeries("Displacement in X direction")
             If Me.DeflectionX.Geometry Is Nothing Then Me.DeflectionX.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
@@ -116,7 +116,7 @@ Module PileResultDrawing
             Next
 
 
-            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
@@ -125,22 +125,22 @@ Module PileResultDrawing
             If Me.Geo Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.Geo.Geometry Is Nothing Then Me.Geo.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.Depths.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.Zdepth.GetUpperBound(0)
             Dim GEOALL(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
 
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.DepthCapacity2(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
+                    GEOALL(i) = PileResult.Results.FdepthTEN(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.DepthCapacity1(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
+                    GEOALL(i) = PileResult.Results.FdepthCOMP(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
 
                 Next
             End If
@@ -153,22 +153,22 @@ Module PileResultDrawing
             If Me.GeoUlt Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.GeoUlt.Geometry Is Nothing Then Me.GeoUlt.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.Depths.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.Zdepth.GetUpperBound(0)
             Dim GEOULT(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
 
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.DepthCapacity4(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
+                    GEOULT(i) = PileResult.Results.FdepthTEN_ULT(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.DepthCapacity3(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
+                    GEOULT(i) = PileResult.Results.FdepthCOMP_ULT(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
 
                 Next
             End If
@@ -182,13 +182,13 @@ Module PileResultDrawing
             If Me.Torque.Geometry Is Nothing Then Me.Torque.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.TorqueDepths.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.Ztorque.GetUpperBound(0)
 
             Dim TorqueVals(nLayers), Z(nLayers) As Double
             For i = 0 To nLayers
 
-                TorqueVals(i) = PileResult.Results.TorqueValues(i)
-                Z(i) = PileResult.ZCoordinate - PileResult.Results.TorqueDepths(i)
+                TorqueVals(i) = PileResult.Results.TtorqueCalc(i)
+                Z(i) = PileResult.ZCoordinate - PileResult.Results.Ztorque(i)
 
 
             Next
@@ -203,13 +203,13 @@ Module PileResultDrawing
             If Me.DeflectionY.Geometry Is Nothing Then Me.DeflectionY.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.br(stage_i).Pressure.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.PYresponse(stage_i).P.GetUpperBound(0)
 
             Dim P(nLayers), y(nLayers) As Double
             For i = 0 To nLayers
 
-                P(i) = PileResult.Results.br(stage_i).Pressure(i)
-                y(i) = -PileResult.Results.br(stage_i).Displacement(i)
+                P(i) = PileResult.Results.PYresponse(stage_i).P(i)
+                y(i) = -PileResult.Results.PYresponse(stage_i).y(i)
 
 
             Next
@@ -223,18 +223,18 @@ Module PileResultDrawing
             If Me.SideShear Is Nothing Then Me.SideShear = New GraphSeries("Side Shear")
             If Me.SideShear.Geometry Is Nothing Then Me.SideShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Qs(nLayers), Qs2(nLayers) As Double
             For i = 0 To nLayers
 
-                Qs(i) = PileResult.Results.StressPoints(stage_i).d(i)
-                Qs2(i) = PileResult.Results.StressPoints(stage_i).d(i)
+                Qs(i) = PileResult.Results.StressPoints(stage_i).tf_shaft(i)
+                Qs2(i) = PileResult.Results.StressPoints(stage_i).tf_shaft(i)
 
             Next
 
 
-            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
+            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
 
         End Sub
 
@@ -242,17 +242,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Uwave(nLayers) As Double
             For i = 0 To nLayers
 
-                Uwave(i) = PileResult.Results.StressPoints(stage_i).ap(i)
+                Uwave(i) = PileResult.Results.StressPoints(stage_i).uWaveX(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
 
         End Sub
 
@@ -260,17 +260,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Uflow(nLayers) As Double
             For i = 0 To nLayers
 
-                Uflow(i) = PileResult.Results.StressPoints(stage_i).ar(i)
+                Uflow(i) = PileResult.Results.StressPoints(stage_i).uFlowX(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
 
 
         End Sub

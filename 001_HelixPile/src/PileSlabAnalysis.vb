@@ -39,7 +39,7 @@ Module PileSlabAnalysis
                 PileGroups.Add(piles(i1))
             Next
         End Sub
-        Public Sub CreateTclModel(ByVal path As String, ByVal modelName As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef dynamicPlots As List(Of DeformationPlotHelpers.DeformationPlot), ByRef springs As List(Of HelixPile.slabSpring), ByRef readReactions As Boolean, ByRef headOffset As Double, ByRef settings As PileAnalysisModule3.DepthMultiplierTable)
+        Public Sub CreateTclModel(ByVal path As String, ByVal modelName As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef dynamicPlots As List(Of DeformationPlotHelpers.DeformationPlot), ByRef springs As List(Of HelixPile.slabSpring), ByRef readReactions As Boolean, ByRef headOffset As Double, ByRef settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions)
             Dim doa As String
             doa = path & modelName & ".tcl"
             Try
@@ -55,10 +55,10 @@ Module PileSlabAnalysis
             For i1 As Integer = 0 To PileGroups.Count - 1
                 Dim sectionIndex As Integer = i1 + 1
                 Dim helicalToe As Boolean = True
-                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.be(loadCase) < piles(i1).Element.Results.bc(loadCase) Then
+                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
+                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.MyTipPlate, piles(i1).Element.Results.MyPlates, helicalToe)
                 If slab.RigidPerimeterConnection = True Then
                     Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, NodeID, EndSection, sectionIndex, headOffset)
                     For i2 As Integer = 0 To slab.Nodes.Count - 1
@@ -87,20 +87,20 @@ Module PileSlabAnalysis
             Next
             PrintLine(1, "puts" & " " & Chr(34) & "setUpAnalysis" & Chr(34))
 
-            Dim analysisSettings As PileAnalysisModule3.DepthMultiplierTable = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.Multipliers
-            If settings.UseOriginalPY = True Then
-                plot.allocateEigenResults(settings.ExtraLoadCount)
+            Dim analysisSettings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.LateralAssume
+            If settings.RunEigenAnalysis = True Then
+                plot.allocateEigenResults(settings.NumModes)
 
                 For n1 = 0 To PileGroups.Count - 1
                     'strength degradation stress points
                     For i1 As Integer = 0 To piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileT(settings.ExtraLoadCount - 1)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileU(settings.ExtraLoadCount - 1)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileV(settings.ExtraLoadCount - 1)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DxEigen(settings.NumModes - 1)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DyEigen(settings.NumModes - 1)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DzEigen(settings.NumModes - 1)
                     Next
                 Next
 
-                recordEigenAnalysis(settings.ExtraLoadCount)
+                recordEigenAnalysis(settings.NumModes)
 
             End If
 
@@ -120,8 +120,8 @@ Module PileSlabAnalysis
                     PrintLine(2, analysisSettings.DX(i1 - 1) * CountryLookup.GeneralInfo.x)
                 Next
                 FileClose(2)
-                AnalysisFileIO.recordPushoverANalysisPilegroup(meshnode2.id, settings.ConvergenceMode + 1, analysisSettings.DX.GetUpperBound(0) + 1, settings.ConvergenceMode, analysisSettings.UseCustomTolerance, analysisSettings.CustomTolerancePercent)
-                plot.CurrentIndex = settings.ConvergenceMode
+                AnalysisFileIO.recordPushoverANalysisPilegroup(meshnode2.id, settings.PushoverDOF + 1, analysisSettings.DX.GetUpperBound(0) + 1, settings.PushoverDOF, analysisSettings.UseCustomTolerance, analysisSettings.CustomTolerancePercent)
+                plot.CurrentIndex = settings.PushoverDOF
             ElseIf settings.AnalysisType = eum_AnalysisType.TimeHistoryAnalysis Then
                 For i2 As Integer = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
                     TimeHistoryMultiplierStore.TimeHistoryMultipliers(i2).record(i2 + 1, path)
@@ -139,17 +139,17 @@ Module PileSlabAnalysis
 
             analysisResultsPilegroupSLab(plot, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
+                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
             Next
             Me.analysisResultsSprings(path, loadCase, springs)
 
-            If settings.UseOriginalPY = True Then
+            If settings.RunEigenAnalysis = True Then
                 ImportPeriods(settings, path)
 
-                For n1 = 1 To settings.ExtraLoadCount
+                For n1 = 1 To settings.NumModes
                     analysisResultsPilegroupSLabEigen(plot, n1, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
                     For n2 = 0 To PileGroups.Count - 1
-                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralResultsX(loadCase).LateralPoints)
+                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralPY(loadCase).PY)
                     Next
                 Next
 
@@ -164,18 +164,18 @@ Module PileSlabAnalysis
                     dynamicPlots(n1).DynamicMaxValues(dynamicPlots)
                 Next
                 For n1 = 0 To PileGroups.Count - 1
-                    piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists = New List(Of PileResultCopier.PileResult())
+                    piles(n1).Element.Results.StressPoints(loadCase).PYpileRESDyn = New List(Of MOD_HelicalPileResults.PYpileResult())
                     For n2 = 0 To settings.DYN_N - 1
-                        piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists.Add(New PileResultCopier.PileResult(piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
-                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
+                        piles(n1).Element.Results.StressPoints(loadCase).PYpileRESDyn.Add(New MOD_HelicalPileResults.PYpileResult(piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
+                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
                     Next
                 Next
             End If
 
         End Sub
 
-        Public Sub ImportPeriods(ByRef settings As PileAnalysisModule3.DepthMultiplierTable, ByRef path As String)
-            settings.ExtraLoadValues.Clear()
+        Public Sub ImportPeriods(ByRef settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef path As String)
+            settings.Periods.Clear()
             Dim fileName As String = path & "modePeriods.txt"
             Dim reader As New StreamReader(fileName)
             Dim words() As String
@@ -183,7 +183,7 @@ Module PileSlabAnalysis
             Do Until reader.EndOfStream
                 Dim line = reader.ReadLine
                 words = line.Split(New String() {" ", ":"}, StringSplitOptions.RemoveEmptyEntries)
-                settings.ExtraLoadValues.Add(1 / (Math.Sqrt(words(0)) / 2 / Math.PI))
+                settings.Periods.Add(1 / (Math.Sqrt(words(0)) / 2 / Math.PI))
                 i3 = i3 + 1
             Loop
             reader.Dispose()
@@ -203,10 +203,10 @@ Module PileSlabAnalysis
             For i1 As Integer = 0 To PileGroups.Count - 1
                 Dim sectionIndex As Integer = endElem + 1
                 Dim helicalToe As Boolean = True
-                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.be(loadCase) < piles(i1).Element.Results.bc(loadCase) Then
+                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
+                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.MyTipPlate, piles(i1).Element.Results.MyPlates, helicalToe)
                 Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, nodeID, endSection, sectionIndex, headOffset)
                 If PileGroups(i1).PrimaryResults.HeadIsFixedForRotation Then
                     PrintLine(1, "equalDOF" & " " & slab.getNode(Me.PileX(i1), PileY(i1)) & " " & m1 & " " & 1 & " " & 2 & " " & 3 & " " & 4 & " " & 5 & " " & 6)
@@ -235,7 +235,7 @@ Module PileSlabAnalysis
         Public Sub getresultsLORNETIA(ByRef footing As FootingModule.Footing, ByVal path As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef readReactions As Boolean)
             analysisResultsPilegroupSLab(plot, path, readReactions, False, footing.id)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
+                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
             Next
         End Sub
         Public Sub analysisResultsPilegroupSLab(ByRef plot As DeformationPlotHelpers.DeformationPlot, ByVal path As String, ByRef readReactions As Boolean, ByRef readCalibration As Boolean, Optional ByRef suffix As String = "")
@@ -549,7 +549,7 @@ Module PileSlabAnalysis
                 Next
             Next
         End Sub
-        Public Sub addraftproperties(ByVal curve As PileResultCopier.PYCurve, ByVal footing As FootingModule.Footing, ByRef value As Double)
+        Public Sub addraftproperties(ByVal curve As MOD_HelicalPileResults.PYresponse, ByVal footing As FootingModule.Footing, ByRef value As Double)
             slab.addraftproperties(curve, footing, value)
         End Sub
         Public Sub addraftpropertiesAtEachPT(ByRef calculator As SoilStressUpdater.SettlementCalculator, ByRef footing As FootingModule.Footing, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef firstValue As Double, ByRef secondValue As Double, ByRef section As SummaryTableBuilder.DesignSection, ByRef flag As Boolean, ByRef stageIndex As Integer, ByVal pointIndex As Integer, ByRef loadCase As Integer)
@@ -626,15 +626,15 @@ Module PileSlabAnalysis
             Next
         End Sub
 
-        Public Function RunPilegroupPY_DeepFEM(ByRef footing As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef piles As List(Of FootingModule.FootingPile), ByRef springs As List(Of HelixPile.slabSpring), ByRef readReactions As Boolean, ByRef loadCase As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef headOffset As Double, ByRef settings As PileAnalysisModule3.DepthMultiplierTable)
+        Public Function RunPilegroupPY_DeepFEM(ByRef footing As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef piles As List(Of FootingModule.FootingPile), ByRef springs As List(Of HelixPile.slabSpring), ByRef readReactions As Boolean, ByRef loadCase As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef headOffset As Double, ByRef settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions)
             Dim NodeID As Integer, EndElem As Integer
             Dim EndMaterial As Integer, EndSection As Integer
             For n As Integer = 0 To piles.Count - 1
                 Dim helicalToe As Boolean = True
-                If piles(n).Element.IsHelical AndAlso piles(n).Element.Results.be(loadCase) < piles(n).Element.Results.bc(loadCase) Then
+                If piles(n).Element.IsHelical AndAlso piles(n).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(n).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.Results.StressPoints(loadCase), loadCase, piles(n).Element.Results.bh, piles(n).Element.Results.ar, helicalToe)
+                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.Results.StressPoints(loadCase), loadCase, piles(n).Element.Results.MyTipPlate, piles(n).Element.Results.MyPlates, helicalToe)
             Next
 
             Dim Gausspoints As Integer = 2
@@ -670,9 +670,9 @@ Module PileSlabAnalysis
                     beamROtations = pilegroupFEM.ListOfPileElementsHelical(CountryLookup.HelicalAnchors(piles(n).Element.Pile.Index), GraphicSections, piles(n).Element.Pile, Lsections)
                 Else
                     beamROtations = pilegroupFEM.ListOfPileElements(piles(n).Element.Pile)
-                    Lsections = piles(n).Element.Pile.Sections
+                    Lsections = piles(n).Element.Pile.Li
                     For i As Integer = 0 To beamROtations.Count - 1
-                        GraphicSections.Add(pilegroupFEM.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(piles(n).Element.Pile.Sections(i).NonHelicalIndex), Drawing.Color.IndianRed))
+                        GraphicSections.Add(pilegroupFEM.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(piles(n).Element.Pile.Li(i).NonHelicalIndex), Drawing.Color.IndianRed))
                     Next
                 End If
 
@@ -680,8 +680,8 @@ Module PileSlabAnalysis
                     Dim node1 As HelixPile.FEnode3D = piles(n).Element.Pile.getNodeAtL(Lsections(i1).LowerBound)
                     Dim node2 As HelixPile.FEnode3D = piles(n).Element.Pile.getNodeAtL(Lsections(i1).UpperBound)
 
-                    node1.z = node1.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.CoordZ)
-                    node2.z = node2.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.CoordZ)
+                    node1.z = node1.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.Z)
+                    node2.z = node2.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.Z)
 
                     Dim grapSection As HelixPile.Graphics3DbeamSection = GraphicSections(i1)
                     text = "piloyroup" & n & "pile" & i1

@@ -24,12 +24,12 @@ Partial Friend Module ReportModule
                     r.addLine(BinaryResources.GetInt(27), TextDecoder.Decode("", 60889) & j, SectionFont)
                 End If
 
-                If Not p.Results.ar Is Nothing Then
+                If Not p.Results.MyPlates Is Nothing Then
                     xmls.Add_SimpleText("General Design Equations")
-                    xmls.Formulas.AddRange(p.Results.bh.MyXML(j).Formulas)
+                    xmls.Formulas.AddRange(p.Results.MyTipPlate.MyXML(j).Formulas)
                     xmls.Add_SimpleText("Insert Pile Design Equations " & j)
-                    For i = BinaryResources.GetInt(1) To p.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                        xmls.Formulas.AddRange(p.Results.ar(i).MyXML(j).Formulas)
+                    For i = BinaryResources.GetInt(1) To p.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        xmls.Formulas.AddRange(p.Results.MyPlates(i).MyXML(j).Formulas)
                     Next
                 End If
 

@@ -198,7 +198,7 @@ Partial Module ReportModule
 
         End Function
 
-        Public Shared Function PileSectionData(ByRef aSection As CodeTables.PileModel, ByRef bSpiral As Boolean) _
+        Public Shared Function PileSectionData(ByRef aSection As MOD_Helical.Helical_Pile, ByRef bSpiral As Boolean) _
             As DevExpress.XtraReports.UI.XtraReport
 
 
@@ -210,20 +210,20 @@ Partial Module ReportModule
             Dim aReporter As New Reports.XtraReportBuilder
 
 
-            For aI As Integer = BinaryResources.GetInt(1) To aSection.Sections.Count - BinaryResources.GetInt(0)
+            For aI As Integer = BinaryResources.GetInt(1) To aSection.Li.Count - BinaryResources.GetInt(0)
 
                 Dim pPointer As Integer = BinaryResources.GetInt(0)
                 Dim x As New ConcreteSection(pPointer)
-                Dim aIndex As Integer = aSection.Sections(aI).NonHelicalIndex
+                Dim aIndex As Integer = aSection.Li(aI).NonHelicalIndex
                 x = CType(CallByName(CountryLookup.NonHelicalSections(aIndex), TextDecoder.Decode("", 58277), CallType.Get), ConcreteSection)
                 Dim aT As New System.Collections.Generic.List(Of String)
 
                 Dim newrep As New DevExpress.XtraReports.UI.XtraReport
 
-                aT.Add(TextDecoder.Decode("", 58946) & aI + BinaryResources.GetInt(0) & TextDecoder.Decode("", 60080) & Math.Round((aSection.Sections(aI).Increment), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
+                aT.Add(TextDecoder.Decode("", 58946) & aI + BinaryResources.GetInt(0) & TextDecoder.Decode("", 60080) & Math.Round((aSection.Li(aI).Increment), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
 
-                If aSection.Sections.Count > BinaryResources.GetInt(0) Then aT.Add(TextDecoder.Decode("", 57613) & Math.Round((aSection.Sections(aI).LowerBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 62796) _
-                    & Math.Round((aSection.Sections(aI).UpperBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
+                If aSection.Li.Count > BinaryResources.GetInt(0) Then aT.Add(TextDecoder.Decode("", 57613) & Math.Round((aSection.Li(aI).LowerBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 62796) _
+                    & Math.Round((aSection.Li(aI).UpperBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
                 newrep = ConcSectionRep(x, bSpiral, aT)
                 aReporter.addSubreport(BinaryResources.GetInt(1), newrep)
                 If Not (CallByName(CountryLookup.NonHelicalSections(aIndex), TextDecoder.Decode("", 58765), CallType.Get) = BinaryResources.GetInt(2) Or

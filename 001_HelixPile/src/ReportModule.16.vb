@@ -118,7 +118,7 @@ Partial Module ReportModule
                     r.addLines(0, TextBlocks.getBlock(TextDecoder.Decode("", 60548), TextDecoder.Decode("", 58182)), BodyFont)
                     For i As Integer = 0 To lst.Count - 1
                         r.addLine(0, SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & i & TextDecoder.Decode("", 63041) & SelectConfigTextByIndex(BinaryResources.GetInt(842)) & SelectConfigTextByIndex(BinaryResources.GetInt(2272) + lst(i).Pile.Type), BodyFont)
-                        r.addLine(0, TextDecoder.Decode("", 58283) & lst(i).Pile.CoordX & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62075) & lst(i).Pile.CoordZ & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62775) & lst(i).Pile.Spacing & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
+                        r.addLine(0, TextDecoder.Decode("", 58283) & lst(i).Pile.X & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62075) & lst(i).Pile.Z & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62775) & lst(i).Pile.S & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
 
                         If lst(i).Pile.Type = 0 Then
                             Dim bbb As String = TextDecoder.Decode("", 62323) & Math.Round(lst(i).Pile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 61594) & Math.Round(lst(i).Pile.Lfix, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan

@@ -55,8 +55,8 @@ Partial Module ReportModule
                     table(BinaryResources.GetInt(1), stage + BinaryResources.GetInt(0)) = stage.ToString
                     If pileData.IsActive(stage) Then
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheck(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.n(stage), BinaryResources.GetInt(2))).ToString
-                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.CompressionCheck(stage), BinaryResources.GetInt(2))).ToString
+                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheckSTR(stage), BinaryResources.GetInt(2))).ToString
+                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheckGEO(stage), BinaryResources.GetInt(2))).ToString
                     Else
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)
@@ -129,7 +129,7 @@ Partial Module ReportModule
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.Pall(stage), BinaryResources.GetInt(2)).ToString)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallSTR(stage), BinaryResources.GetInt(2)).ToString)
                         table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallGEO(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(15), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.u(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(15), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallGEOtension(stage), BinaryResources.GetInt(2)).ToString)
                     Else
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 57739)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 57739)
@@ -237,7 +237,7 @@ Partial Module ReportModule
 
                 Dim table(,) As String
 
-                pileData.Results.GenerateSummaryPYdata(table, pileData.Results.br(intStageIndex))
+                pileData.Results.GenerateSummaryPYdata(table, pileData.Results.PYresponse(intStageIndex))
                 Dim columnWidths As Integer() = {}
                 ReDim columnWidths(table.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1)
                 For col = BinaryResources.GetInt(1) To table.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -288,7 +288,7 @@ Partial Module ReportModule
         Public Shared Function InstallationTorqueTable(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim report As New Reports.XtraReportBuilder
-                If pileData.Results.bt = False Then Throw New Exception
+                If pileData.Results.TorqueIsCalculated = False Then Throw New Exception
                 report.addLine(BinaryResources.GetInt(27), SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & pileNumber, SectionFont)
                 Dim table(,) As String
                 pileData.Results.GenerateTorqueInstallationTable(table)

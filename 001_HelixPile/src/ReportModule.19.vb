@@ -281,8 +281,8 @@ Partial Module ReportModule
                     rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("AnchorCategory", 58762) & CountryLookup.HelicalAnchors(renderer.Pile.Index).Name, BodyFont)
                 Else
                     rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("", 63659), BodyFont)
-                    For j As Integer = BinaryResources.GetInt(1) To renderer.Pile.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.Pile.Sections(j).LowerBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.Pile.Sections(j).UpperBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.Pile.Sections(j).NonHelicalIndex).Name, BodyFont)
+                    For j As Integer = BinaryResources.GetInt(1) To renderer.Pile.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.Pile.Li(j).LowerBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.Pile.Li(j).UpperBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.Pile.Li(j).NonHelicalIndex).Name, BodyFont)
                     Next
                 End If
 

@@ -90,7 +90,7 @@ Partial Module ReportModule
 
                         myGraphic.Clear(Color.White)
                         CodeTables.IsPileVisible = BinaryResources.GetInt(0) <> 0
-                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).Results.StressCheckMaxIndex
+                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).Results.iSTmaxCHK
                         UnitConversions.ShowSplashOnStart = BinaryResources.GetInt(0) <> 0
 
                         Dim crst = designSection.Stages(cstage)

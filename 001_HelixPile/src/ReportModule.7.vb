@@ -274,7 +274,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         outTable_z = Nothing
 
-                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).Results.CriticalStructuralIndex
+                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).Results.iSTmaxSTR
 
                         sect.Anchors3(1).Pile.GenerateSummaryTable_IndividualPlates(outTable_z, sect,
                                                             EncGofSelectedStage, sect.Anchors3(1).Results)
@@ -303,11 +303,11 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         End If
 
-                        If sect.Anchors3.Item(1).Results.CriticalTotalIndex <> EncGofSelectedStage Then
+                        If sect.Anchors3.Item(1).Results.iSTmaxGEOtension <> EncGofSelectedStage Then
 
                             outTable_z = Nothing
 
-                            EncGofSelectedStage = sect.Anchors3(1).Results.CriticalTotalIndex
+                            EncGofSelectedStage = sect.Anchors3(1).Results.iSTmaxGEOtension
 
                             If sect.Anchors3.Item(1).IsHelical Then
 
@@ -371,7 +371,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                             If Not pl.Element.IsHelical Then
 
-                                For Each pile_layer In pl.Element.Pile.Sections
+                                For Each pile_layer In pl.Element.Pile.Li
 
                                     numOfSC_Cases.Add(pile_layer.NonHelicalIndex)
 

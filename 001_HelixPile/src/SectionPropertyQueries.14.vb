@@ -32,30 +32,30 @@ Partial Module SectionPropertyQueries
         If b.WallThickness.HasValue Then
             Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , CountryLookup.GeneralInfo().LengthUnit)
             If z.HasValue Then
-                a.Pile.CoordZ = z.Value
+                a.Pile.Z = z.Value
                 Console.WriteLine($"Z position {b.WallThickness}ft {z.Value}m converted")
             End If
         ElseIf c.ProjectInfo.SiteElevation.HasValue Then
             Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , CountryLookup.GeneralInfo().LengthUnit)
             If value.HasValue Then
-                a.Pile.CoordZ = value.Value
+                a.Pile.Z = value.Value
             End If
         Else
-            a.Pile.CoordZ = t
+            a.Pile.Z = t
         End If
 
         If b.Latitude.HasValue And b.Longitude.HasValue Then
             Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
             Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
             If x.HasValue Then
-                a.Pile.CoordX = x.Value
+                a.Pile.X = x.Value
             End If
             If y.HasValue Then
-                a.Pile.CoordY = y.Value
+                a.Pile.Y = y.Value
             End If
         Else
-            a.Pile.CoordX = b.PileNumber * 21
-            a.Pile.CoordY = t
+            a.Pile.X = b.PileNumber * 21
+            a.Pile.Y = t
         End If
 
     End Sub
@@ -166,18 +166,18 @@ Partial Module SectionPropertyQueries
 
                 If points.Count > 0 Then
                     lx.Curve = Nothing
-                    ReDim lx.Curve.Pressure(points.Count - 1)
-                    ReDim lx.Curve.Displacement(points.Count - 1)
+                    ReDim lx.Curve.P(points.Count - 1)
+                    ReDim lx.Curve.y(points.Count - 1)
                     For i = 0 To points.Count - 1
-                        lx.Curve.Pressure(i) = Math.Abs(points(i).Load)
-                        lx.Curve.Displacement(i) = Math.Abs(points(i).Displacement)
-                        Console.WriteLine($"{i} {lx.Curve.Pressure(i)} kN {lx.Curve.Displacement(i)} mm")
+                        lx.Curve.P(i) = Math.Abs(points(i).Load)
+                        lx.Curve.y(i) = Math.Abs(points(i).y)
+                        Console.WriteLine($"{i} {lx.Curve.P(i)} kN {lx.Curve.y(i)} mm")
                     Next
-                    If (lx.Curve.Pressure(0) <> t Or lx.Curve.Displacement(0) <> t) Then
-                        GeometryHelpers.Array_InsertPoint(lx.Curve.Pressure, t, 0)
-                        GeometryHelpers.Array_InsertPoint(lx.Curve.Displacement, t, 0)
+                    If (lx.Curve.P(0) <> t Or lx.Curve.y(0) <> t) Then
+                        GeometryHelpers.Array_InsertPoint(lx.Curve.P, t, 0)
+                        GeometryHelpers.Array_InsertPoint(lx.Curve.y, t, 0)
                     End If
-                    Console.WriteLine($"{lx.Name} load test with {lx.Curve.Pressure.Length} points imported")
+                    Console.WriteLine($"{lx.Name} load test with {lx.Curve.P.Length} points imported")
                 Else
                     Console.WriteLine($"{lx.Name} has no data points")
                 End If

@@ -142,8 +142,8 @@ Partial Module SectionPropertyQueries
                     ' 清理已合并的加载测试
                     For k As Integer = 1 To loadTestIndices.Count - 1
                         If CountryLookup.LoadTestRecords(loadTestIndices(k)) IsNot Nothing Then
-                            CountryLookup.LoadTestRecords(loadTestIndices(k)).Curve.Pressure = Nothing
-                            CountryLookup.LoadTestRecords(loadTestIndices(k)).Curve.Displacement = Nothing
+                            CountryLookup.LoadTestRecords(loadTestIndices(k)).Curve.P = Nothing
+                            CountryLookup.LoadTestRecords(loadTestIndices(k)).Curve.y = Nothing
                             CountryLookup.LoadTestRecords(loadTestIndices(k)).Name = "Delete LoadTest Record for Merge"
                         End If
                     Next
@@ -177,7 +177,7 @@ Partial Module SectionPropertyQueries
             Dim mainLoadTest As LoadTestModule.LoadTestData = CountryLookup.LoadTestRecords(loadTestIndices(0))
 
             ' 检查主加载测试是否有效
-            If mainLoadTest Is Nothing OrElse mainLoadTest.Curve.Pressure Is Nothing OrElse mainLoadTest.Curve.Pressure.Length = 0 Then
+            If mainLoadTest Is Nothing OrElse mainLoadTest.Curve.P Is Nothing OrElse mainLoadTest.Curve.P.Length = 0 Then
                 Return False
             End If
 
@@ -189,7 +189,7 @@ Partial Module SectionPropertyQueries
                 Dim testIndex As Integer = loadTestIndices(i)
                 Dim continuationTest As LoadTestModule.LoadTestData = CountryLookup.LoadTestRecords(testIndex)
 
-                If continuationTest Is Nothing OrElse continuationTest.Curve.Pressure Is Nothing OrElse continuationTest.Curve.Pressure.Length = 0 Then
+                If continuationTest Is Nothing OrElse continuationTest.Curve.P Is Nothing OrElse continuationTest.Curve.P.Length = 0 Then
                     Continue For
                 End If
 
@@ -205,8 +205,8 @@ Partial Module SectionPropertyQueries
                 End If
 
                 ' 检查连续加载测试的起始y0是否应该等于最终累计的y末点
-                Dim mainLastY As Double = mainLoadTest.Curve.Displacement(mainLoadTest.Curve.Displacement.Length - 1)
-                Dim continuationStartY As Double = continuationTest.Curve.Displacement(continuationStartIndex)
+                Dim mainLastY As Double = mainLoadTest.Curve.y(mainLoadTest.Curve.y.Length - 1)
+                Dim continuationStartY As Double = continuationTest.Curve.y(continuationStartIndex)
                 If Math.Abs(continuationStartY - mainLastY) > 0.00001 Then
                     Continue For ' Y坐标连续性检查失败
                 End If
@@ -256,11 +256,11 @@ Partial Module SectionPropertyQueries
             Dim hasSignificantZero As Boolean = False
 
             ' 遍历连续加载测试，统计P=0的点数量
-            For i As Integer = 0 To loadTest.Curve.Pressure.Length - 1
-                If Math.Abs(loadTest.Curve.Pressure(i)) <= 1.0E-11 Then
+            For i As Integer = 0 To loadTest.Curve.P.Length - 1
+                If Math.Abs(loadTest.Curve.P(i)) <= 1.0E-11 Then
                     zeroPointsCount += 1
                     ' 检查是否有段落的y值变化
-                    If loadTest.Curve.Displacement(i) > 0.00001 Then
+                    If loadTest.Curve.y(i) > 0.00001 Then
                         hasSignificantZero = True
                     End If
                 Else
@@ -274,8 +274,8 @@ Partial Module SectionPropertyQueries
             End If
 
             ' 查找第一个P != 0 的点，这标志着原测试的起始位置
-            For i As Integer = 0 To loadTest.Curve.Pressure.Length - 1
-                If Math.Abs(loadTest.Curve.Pressure(i)) > 1.0E-11 Then
+            For i As Integer = 0 To loadTest.Curve.P.Length - 1
+                If Math.Abs(loadTest.Curve.P(i)) > 1.0E-11 Then
                     ' 将零值段的最后一个点作为原测试的起始点
                     Return Math.Max(0, i - 1)
                 End If
@@ -301,7 +301,7 @@ Partial Module SectionPropertyQueries
         ' continuationStartIndex位置是原测试的长度，从该位置开始是连续加载的数据
 
         Try
-            Dim totalAppendCount As Integer = continuationTest.Curve.Pressure.Length - continuationStartIndex
+            Dim totalAppendCount As Integer = continuationTest.Curve.P.Length - continuationStartIndex
 
             ' 如果没有数据要追加，直接返回
             If totalAppendCount <= 0 Then
@@ -309,19 +309,19 @@ Partial Module SectionPropertyQueries
             End If
 
             ' 在主加载测试的末端扩展数组
-            Dim originalLength As Integer = mainLoadTest.Curve.Pressure.Length
+            Dim originalLength As Integer = mainLoadTest.Curve.P.Length
             Dim newLength As Integer = originalLength + totalAppendCount
 
-            ReDim Preserve mainLoadTest.Curve.Pressure(newLength - 1)
-            ReDim Preserve mainLoadTest.Curve.Displacement(newLength - 1)
+            ReDim Preserve mainLoadTest.Curve.P(newLength - 1)
+            ReDim Preserve mainLoadTest.Curve.y(newLength - 1)
 
             ' 从continuationStartIndex开始追加continuation test的所有数据（包括第一个点）
             For i As Integer = 0 To totalAppendCount - 1
                 Dim sourceIndex As Integer = continuationStartIndex + i
                 Dim destIndex As Integer = originalLength + i
 
-                mainLoadTest.Curve.Pressure(destIndex) = continuationTest.Curve.Pressure(sourceIndex)
-                mainLoadTest.Curve.Displacement(destIndex) = continuationTest.Curve.Displacement(sourceIndex)
+                mainLoadTest.Curve.P(destIndex) = continuationTest.Curve.P(sourceIndex)
+                mainLoadTest.Curve.y(destIndex) = continuationTest.Curve.y(sourceIndex)
             Next
 
             Console.WriteLine($"    成功追加 {totalAppendCount} 个数据点(起始索引: {continuationStartIndex})")

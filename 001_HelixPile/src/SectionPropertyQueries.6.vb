@@ -70,7 +70,7 @@ Partial Module SectionPropertyQueries
                         Dim iNH As Integer = CountryLookup.NonHelicalSections().Count - 1
 
 
-                        newPile.Pile.CoordX = 0
+                        newPile.Pile.X = 0
                         Dim acts As Double = 0
                         If (endNH - startNH = 1) Then
                             Dim Section1 As New HelixPile.Lsection(1, 0)
@@ -79,10 +79,10 @@ Partial Module SectionPropertyQueries
                             Section1.Increment = newPile.Pile.Lfix
                             Section1.NonHelicalIndex = iNH
 
-                            newPile.Pile.Sections.Add(Section1)
+                            newPile.Pile.Li.Add(Section1)
                         Else
                             Dim ACT_L As Double = 0
-                            Dim dLi As Double = newPile.Pile.CoordY
+                            Dim dLi As Double = newPile.Pile.Y
                             Dim isTampered As Boolean = False
 
                             If iPile.PileType?.ToUpper = "STEEL" AndAlso (endNH - startNH = 3) Then
@@ -100,7 +100,7 @@ Partial Module SectionPropertyQueries
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Sections.Add(secBC)
+                                newPile.Pile.Li.Add(secBC)
 
                                 ACT_L += newPile.Pile.Lfix - dLi
 
@@ -110,7 +110,7 @@ Partial Module SectionPropertyQueries
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Sections.Add(secMidTip)
+                                newPile.Pile.Li.Add(secMidTip)
 
                             ElseIf iPile.PileType?.ToUpper = "CASED" AndAlso endNH - startNH = 3 Then ' Different for benchmark
 
@@ -128,7 +128,7 @@ Partial Module SectionPropertyQueries
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Sections.Add(secBC)
+                                newPile.Pile.Li.Add(secBC)
 
                                 ACT_L += newPile.Pile.Lfix - dLi
 
@@ -138,7 +138,7 @@ Partial Module SectionPropertyQueries
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Sections.Add(secMidTip)
+                                newPile.Pile.Li.Add(secMidTip)
 
                             ElseIf iPile.PileType?.ToUpper = "DRILLED" AndAlso endNH - startNH = 3 Then 'Different for benchmark
 
@@ -155,7 +155,7 @@ Partial Module SectionPropertyQueries
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Sections.Add(secBC)
+                                newPile.Pile.Li.Add(secBC)
 
                                 ACT_L += newPile.Pile.Lfix - dLi
 
@@ -167,7 +167,7 @@ Partial Module SectionPropertyQueries
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Sections.Add(secMidTip)
+                                newPile.Pile.Li.Add(secMidTip)
 
 
                             Else
@@ -182,7 +182,7 @@ Partial Module SectionPropertyQueries
                                     iSection.Increment = iSection.UpperBound - iSection.LowerBound
 
                                     iSection.NonHelicalIndex = [iN]
-                                    newPile.Pile.Sections.Add(iSection)
+                                    newPile.Pile.Li.Add(iSection)
 
                                     ACT_L += dLi
                                 Next
@@ -190,9 +190,9 @@ Partial Module SectionPropertyQueries
 
                             End If
 
-                            If newPile.Pile.Sections.Count > 1 Then
+                            If newPile.Pile.Li.Count > 1 Then
 
-                                newPile.Pile.Sections.Item(newPile.Pile.Sections.Count - 1).IsTampered = isTampered
+                                newPile.Pile.Li.Item(newPile.Pile.Li.Count - 1).IsTampered = isTampered
                             End If
 
                             If ACT_L >= newPile.Pile.Lfix Then acts = ACT_L - newPile.Pile.Lfix
@@ -269,7 +269,7 @@ Partial Module SectionPropertyQueries
                         'STEP 5H: Set bottom elevation
                         Dim bot_Absolute As Double = Model.Borings(pile.BoringIndex).ReturnBottomElevation(pile.ProjectInfo.Bottom)
 
-                        bot_Absolute = Math.Min(bot_Absolute, pile.Anchors3(0).Pile.CoordZ - pile.Anchors3(0).Pile.Lfix)
+                        bot_Absolute = Math.Min(bot_Absolute, pile.Anchors3(0).Pile.Z - pile.Anchors3(0).Pile.Lfix)
 
                         bot_Absolute = bot_Absolute - 0.5
 
@@ -363,9 +363,9 @@ Partial Module SectionPropertyQueries
             'Pile type configuration with error handling
             Try
                 final_pile.Pile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(sourcePile.PileType)
-                final_pile.Pile.PileTipTreatment = CodeTables.PileModel.GetPileTipTreatmentFromCode(sourcePile.Tip)
+                final_pile.Pile.PileTipTreatment = MOD_Helical.Helical_Pile.GetPileTipTreatmentFromCode(sourcePile.Tip)
                 final_pile.Pile.BottomCleanOutMethod = CodeTables.WorkHandler.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
-                final_pile.Pile.ConcretePlacementMethod = CodeTables.PileModel.GetConstructionMethodConstant(sourcePile.Hammer)
+                final_pile.Pile.ConcretePlacementMethod = MOD_Helical.Helical_Pile.GetConstructionMethodConstant(sourcePile.Hammer)
 
             Catch propEx As Exception
                 ' Continue with pile creation even if some settings fail

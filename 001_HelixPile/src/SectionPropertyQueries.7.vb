@@ -126,13 +126,13 @@ Partial Module SectionPropertyQueries
             Next index
 
             ' Set the soil type plus soil length
-            designSoil.Pile.CoordZ = Math.Round(designSoil.Pile.CoordZ) ' Force roundign of field test above grade length
-            Dim GEOPierTopElevation As Double = Math.Round(designSoil.Pile.CoordZ, BinaryResources.GetInt(3))
-            designSoil.Pile.CoordZ += designSoilLength  ' Set the soil layer down
+            designSoil.Pile.Z = Math.Round(designSoil.Pile.Z) ' Force roundign of field test above grade length
+            Dim GEOPierTopElevation As Double = Math.Round(designSoil.Pile.Z, BinaryResources.GetInt(3))
+            designSoil.Pile.Z += designSoilLength  ' Set the soil layer down
 
             ' update surface
-            deepFNDFoundation.ProjectInfo.Top = designSoil.Pile.CoordZ + BinaryResources.GetDouble(85)
-            deepFNDFoundation.ProjectInfo.Bottom = designSoil.Pile.CoordZ - designSoil.Pile.Lfix - designSoil.Pile.Lfree - BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Top = designSoil.Pile.Z + BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Bottom = designSoil.Pile.Z - designSoil.Pile.Lfix - designSoil.Pile.Lfree - BinaryResources.GetDouble(85)
             deepFNDFoundation.ProjectInfo.Right = BinaryResources.GetDouble(96)
             deepFNDFoundation.ProjectInfo.Left = BinaryResources.GetDouble(381)
             deepFNDFoundation.ProjectInfo.UnitSystem = BinaryResources.GetInt(3)
@@ -153,7 +153,7 @@ Partial Module SectionPropertyQueries
 
             If transitionDepth > BinaryResources.GetDouble(8) AndAlso Math.Round(designSoil.ZCoordinate(), BinaryResources.GetInt(2)) = Math.Round(GEOPierTopElevation, BinaryResources.GetInt(2)) Then
                 Dim embeddedLe = Math.Max(designSoil.Pile.GetLength() - transitionDepth, BinaryResources.GetDouble(8))
-                designSoil.Pile.CoordZ += Math.Round(embeddedLe, BinaryResources.GetInt(2))
+                designSoil.Pile.Z += Math.Round(embeddedLe, BinaryResources.GetInt(2))
             End If
 
             ' Set pier bottoms and tops - 
@@ -173,7 +173,7 @@ Partial Module SectionPropertyQueries
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.MaxDepth = BinaryResources.GetDouble(195)
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(1)
-            deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DfrCurrent = (If(designSoil.Pile.PileInstallMethod = BinaryResources.GetInt(3), BinaryResources.GetInt(54), BinaryResources.GetInt(45)))
+            deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DFRC = (If(designSoil.Pile.PileInstallMethod = BinaryResources.GetInt(3), BinaryResources.GetInt(54), BinaryResources.GetInt(45)))
 
             deepFNDFoundation.ConcCodeIndex = BinaryResources.GetInt(71)
             deepFNDFoundation.SteelCodeIndex = BinaryResources.GetInt(82)

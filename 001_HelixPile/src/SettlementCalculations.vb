@@ -105,22 +105,22 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Rebuilds ColLoc.PYResponsesS as one curve for sectionIndex followed by one per iz. The
         ''' callee also writes each point's data into ColLoc.PYResponsesAt.
         ''' </summary>
-        Public Sub ColumnSettlementForStressPoints(ByRef ik As Integer, ByRef ColLoc As PileResultCopier.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
+        Public Sub ColumnSettlementForStressPoints(ByRef ik As Integer, ByRef ColLoc As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
 
-            ColLoc.PYResponsesS = New List(Of PileResultCopier.PYCurve)
+            ColLoc.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim sectionIndex As Integer = BinaryResources.GetInt(0)
             Dim ColSec As New StoneColumnCalculator.StoneColumn
-            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.ab(sectionIndex))
-            ColLoc.PYResponsesS.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
+            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(sectionIndex))
+            ColLoc.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
 
-            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.ZCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                 Dim ColSec2 As New StoneColumnCalculator.StoneColumn
-                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.ab(iz))
+                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(iz))
                 ' The section's diameter is replaced with the point's value from ColLoc.i before
                 ' the curve is computed.
-                ColSec2.Diameter = ColLoc.i(iz)
-                ColLoc.PYResponsesS.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
+                ColSec2.Diameter = ColLoc.D_Shaft(iz)
+                ColLoc.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
             Next
 
         End Sub
@@ -128,28 +128,28 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Same layout as ColumnSettlementForStressPoints, but each curve comes from
         ''' ColumnSettlementForStressPointRadialIncrease.
         ''' </summary>
-        Public Sub ColumnSettlementForStressPoints_DK(ByRef ik As Integer, ByRef ColLoc As PileResultCopier.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
+        Public Sub ColumnSettlementForStressPoints_DK(ByRef ik As Integer, ByRef ColLoc As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
 
-            ColLoc.PYResponsesS = New List(Of PileResultCopier.PYCurve)
+            ColLoc.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim sectionIndex As Integer = BinaryResources.GetInt(0)
             Dim ColSec As New StoneColumnCalculator.StoneColumn
-            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.ab(sectionIndex))
-            ColLoc.PYResponsesS.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
+            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(sectionIndex))
+            ColLoc.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
 
-            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.ZCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                 Dim ColSec2 As New StoneColumnCalculator.StoneColumn
-                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.ab(iz))
-                ColSec2.Diameter = ColLoc.i(iz)
-                ColLoc.PYResponsesS.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
+                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(iz))
+                ColSec2.Diameter = ColLoc.D_Shaft(iz)
+                ColLoc.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
             Next
 
         End Sub
-        Public Function ColumnSettlementForStressPoint(ByRef ik As Integer, ByRef cl As PileResultCopier.StressPoint, ByRef Col As StoneColumnCalculator.StoneColumn, ByRef cli As Integer, ByRef Qw As Double, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2)) As PileResultCopier.PYCurve
-            ColumnSettlementForStressPoint = New PileResultCopier.PYCurve
+        Public Function ColumnSettlementForStressPoint(ByRef ik As Integer, ByRef cl As MOD_HelicalPileResults.StressPoint, ByRef Col As StoneColumnCalculator.StoneColumn, ByRef cli As Integer, ByRef Qw As Double, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2)) As MOD_HelicalPileResults.PYresponse
+            ColumnSettlementForStressPoint = New MOD_HelicalPileResults.PYresponse
 
             Dim nFinit As Double = BinaryResources.GetDouble(97)
-            Dim Cloutm As EarthPressure.SoilLayer2 = cl.SoilLayers(cli)
+            Dim Cloutm As EarthPressure.SoilLayer2 = cl.SL(cli)
             Dim lw As Double = Col.Diameter / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(240) * Col.Diameter
             Dim R2 As Double = Col.Diameter / BinaryResources.GetDouble(11)
 
@@ -164,22 +164,22 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
 
             Dim Sh As Double = BinaryResources.GetDouble(8)
 
-            ReDim ColumnSettlementForStressPoint.Pressure(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
-            ReDim ColumnSettlementForStressPoint.Displacement(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
+            ReDim ColumnSettlementForStressPoint.P(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
+            ReDim ColumnSettlementForStressPoint.y(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
 
             Dim deltaSigma_VC As Double = BinaryResources.GetDouble(8)
 
             Dim greek_nu As Double = BinaryResources.GetDouble(8)
-            Dim lasted As Integer = cl.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lasted As Integer = cl.Z.GetUpperBound(BinaryResources.GetInt(1))
 
             ' greek_nu is a tributary thickness taken from the spacing of neighbouring ZCoord
             ' entries. The first and last points have only one neighbour.
             If cli = 0 Then
-                greek_nu = (cl.ZCoord(BinaryResources.GetInt(1)) - cl.ZCoord(BinaryResources.GetInt(0))) / BinaryResources.GetDouble(11)
+                greek_nu = (cl.Z(BinaryResources.GetInt(1)) - cl.Z(BinaryResources.GetInt(0))) / BinaryResources.GetDouble(11)
             ElseIf cli = lasted Then
-                greek_nu = (cl.ZCoord(lasted - BinaryResources.GetInt(0)) - cl.ZCoord(lasted)) / BinaryResources.GetDouble(11)
+                greek_nu = (cl.Z(lasted - BinaryResources.GetInt(0)) - cl.Z(lasted)) / BinaryResources.GetDouble(11)
             Else
-                greek_nu = (cl.ZCoord(cli - BinaryResources.GetInt(0)) - cl.ZCoord(cli) + BinaryResources.GetDouble(9)) / BinaryResources.GetDouble(11)
+                greek_nu = (cl.Z(cli - BinaryResources.GetInt(0)) - cl.Z(cli) + BinaryResources.GetDouble(9)) / BinaryResources.GetDouble(11)
             End If
 
             If cli = BinaryResources.GetInt(28) Then
@@ -211,7 +211,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim Delta_rc As Double
             ' The per-point curve arrays are re-created with the returned curve's length, which
             ' discards earlier values for this index.
-            Dim K0column As Integer = ColumnSettlementForStressPoint.Pressure.GetUpperBound(BinaryResources.GetInt(1))
+            Dim K0column As Integer = ColumnSettlementForStressPoint.P.GetUpperBound(BinaryResources.GetInt(1))
             cl.PYResponsesAt(cli).Pressure = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
             cl.PYResponsesAt(cli).Displacement = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
             Dim FgeoHc As Double
@@ -341,25 +341,25 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
 
                 qi_inc += Sy
 
-                ColumnSettlementForStressPoint.Pressure(m) = sigmaVC * K0c
-                ColumnSettlementForStressPoint.Displacement(m) = -Sxe * ld.Scale
+                ColumnSettlementForStressPoint.P(m) = sigmaVC * K0c
+                ColumnSettlementForStressPoint.y(m) = -Sxe * ld.Scale
 
-                ColumnSettlementForStressPoint.Displacement(m) = qi_inc * ld.Scale
-                cl.PYResponsesAt(cli).Pressure(m) = ColumnSettlementForStressPoint.Pressure(m)
+                ColumnSettlementForStressPoint.y(m) = qi_inc * ld.Scale
+                cl.PYResponsesAt(cli).P(m) = ColumnSettlementForStressPoint.P(m)
                 ' The per-point curve stores FgeoHc as its displacement, while the returned curve
                 ' stores qi_inc.
                 cl.PYResponsesAt(cli).Displacement(m) = FgeoHc
 
             Next
 
-            Dim pieI As Integer = ColumnSettlementForStressPoint.Pressure.GetUpperBound(BinaryResources.GetInt(1))
+            Dim pieI As Integer = ColumnSettlementForStressPoint.P.GetUpperBound(BinaryResources.GetInt(1))
 
             'Pile side displacement is zero at point of fixity (assumed at bottom of foundation) and Radial displacement growth from soil surface to cl load level
             'Note that if a socketed pile is considered the KoColumnLocfinit>0, as a result, at depth Kofinit*Delta_sigma_vc=Koinc*(sigmavc=0), so that Koinc=infinite.
             For k As Integer = pieI To BinaryResources.GetInt(0) Step -1
-                If ColumnSettlementForStressPoint.Displacement(k) < BinaryResources.GetDouble(8) Then
-                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.Displacement, k)
-                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.Pressure, k)
+                If ColumnSettlementForStressPoint.y(k) < BinaryResources.GetDouble(8) Then
+                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.y, k)
+                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.P, k)
                     GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Displacement, k)
                     GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Pressure, k)
 
@@ -370,7 +370,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Besides returning the residual, this writes eStarHi, Eoeds and Delta_rc back through
         ''' ByRef, and callers read all three.
         ''' </summary>
-        Public Function ReturnShDIFF(ByRef cl As PileResultCopier.StressPoint, ByRef cli As Integer, ByRef ColumnSoil As EarthPressure.SoilLayer2, ByRef deltaSigma_VC As Double, ByRef Ka As Double,
+        Public Function ReturnShDIFF(ByRef cl As MOD_HelicalPileResults.StressPoint, ByRef cli As Integer, ByRef ColumnSoil As EarthPressure.SoilLayer2, ByRef deltaSigma_VC As Double, ByRef Ka As Double,
              ByRef Ko As Double, ByRef Kos As Double, ByRef DeltaEcrefi2 As Double, ByRef Qw As Double, ByRef Sh As Double, ByRef Deltash As Double,
              ByRef SigmaVSoilDelta As Double, ByRef J As Double, ByRef lw As Double, ByRef R2 As Double,
                                              ByRef eStarHi As Double, ByRef Eoeds As Double, ByRef Delta_rc As Double, ByRef licensed As ProjectInfoHelper.ProjectInfo2) As Double
@@ -450,13 +450,13 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Steps through a series of radial expansions instead of load steps, and recomputes nFinit
         ''' from that series.
         ''' </summary>
-        Public Function ColumnSettlementForStressPointRadialIncrease(ByRef ik As Integer, ByRef cl As PileResultCopier.StressPoint, ByRef Col As StoneColumnCalculator.StoneColumn,
+        Public Function ColumnSettlementForStressPointRadialIncrease(ByRef ik As Integer, ByRef cl As MOD_HelicalPileResults.StressPoint, ByRef Col As StoneColumnCalculator.StoneColumn,
          ByRef cli As Integer, ByRef Qw As Double, ByRef ld As ProjectInfoHelper.ProjectInfo2,
-                                           ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2)) As PileResultCopier.PYCurve
-            ColumnSettlementForStressPointRadialIncrease = New PileResultCopier.PYCurve
+                                           ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2)) As MOD_HelicalPileResults.PYresponse
+            ColumnSettlementForStressPointRadialIncrease = New MOD_HelicalPileResults.PYresponse
 
             Dim nFinit As Double = BinaryResources.GetDouble(97)
-            Dim Cloutm As EarthPressure.SoilLayer2 = cl.SoilLayers(cli)
+            Dim Cloutm As EarthPressure.SoilLayer2 = cl.SL(cli)
             Dim lw As Double = Col.Diameter / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(240) * Col.Diameter
             Dim R2 As Double = Col.Diameter / BinaryResources.GetDouble(11)
             Dim ColSoil = lSoils(Col.Zone.GetSoilIndexAtStage(ik, BinaryResources.GetDouble(9)))
@@ -465,19 +465,19 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim K0 As Double = EarthPressure.Ko_nOCR(Cloutm, BinaryResources.GetDouble(9))
             Dim OCR As Double = BinaryResources.GetDouble(8)
 
-            Dim lasted As Integer = cl.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lasted As Integer = cl.Z.GetUpperBound(BinaryResources.GetInt(1))
 
             'Upper support inside limited zone.
             If cli = 0 Then
                 ' OCR holds a tributary thickness here, computed the same way as greek_nu in
                 ' ColumnSettlementForStressPoint.
-                OCR = (cl.ZCoord(BinaryResources.GetInt(1)) - cl.ZCoord(BinaryResources.GetInt(0))) / BinaryResources.GetDouble(11)
+                OCR = (cl.Z(BinaryResources.GetInt(1)) - cl.Z(BinaryResources.GetInt(0))) / BinaryResources.GetDouble(11)
                 'Bottom support
             ElseIf cli = lasted Then
-                OCR = (cl.ZCoord(lasted - BinaryResources.GetInt(0)) - cl.ZCoord(lasted)) / BinaryResources.GetDouble(11)
+                OCR = (cl.Z(lasted - BinaryResources.GetInt(0)) - cl.Z(lasted)) / BinaryResources.GetDouble(11)
             Else
                 'Inside.
-                OCR = (cl.ZCoord(cli - BinaryResources.GetInt(0)) - cl.ZCoord(cli) + BinaryResources.GetDouble(9)) / BinaryResources.GetDouble(11)
+                OCR = (cl.Z(cli - BinaryResources.GetInt(0)) - cl.Z(cli) + BinaryResources.GetDouble(9)) / BinaryResources.GetDouble(11)
             End If
 
             If cli = BinaryResources.GetInt(28) Then
@@ -492,18 +492,18 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim K0c As Double = BinaryResources.GetDouble(10) * (R2 ^ BinaryResources.GetDouble(11))
             Dim lwGrowth As Double = BinaryResources.GetDouble(11)
             Dim lwLimit As Double = lw * BinaryResources.GetDouble(286)
-            Dim yLimit As Double = Math.Min(BinaryResources.GetDouble(9) / Qw * R2, BinaryResources.GetDouble(43) * (cl.ZCoord(BinaryResources.GetInt(1)) - cl.ZCoord(cli)))
+            Dim yLimit As Double = Math.Min(BinaryResources.GetDouble(9) / Qw * R2, BinaryResources.GetDouble(43) * (cl.Z(BinaryResources.GetInt(1)) - cl.Z(cli)))
             Dim rmax_radial As Double = BinaryResources.GetDouble(93) * lw * BinaryResources.GetDouble(11)
 
             Dim isigmaVCU As Double = cl.SVeff(cli)
             Dim DeLdepth As Double = BinaryResources.GetDouble(8)
 
-            lasted = cl.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+            lasted = cl.Z.GetUpperBound(BinaryResources.GetInt(1))
             ' Finds the first ZCoord entry at least rmax_radial below the first entry and caps
             ' isigmaVCU at its effective stress. If no entry is that deep, isigmaVCU stays
             ' SVeff(cli).
             For m As Integer = BinaryResources.GetInt(1) To lasted Step BinaryResources.GetInt(0)
-                DeLdepth = cl.ZCoord(BinaryResources.GetInt(1)) - cl.ZCoord(m)
+                DeLdepth = cl.Z(BinaryResources.GetInt(1)) - cl.Z(m)
 
                 If DeLdepth >= rmax_radial Then
                     isigmaVCU = Math.Min(cl.SVeff(m), cl.SVeff(cli))
@@ -538,9 +538,9 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             ' here.
             nFinit = lw_list.Count - BinaryResources.GetInt(0)
 
-            ReDim ColumnSettlementForStressPointRadialIncrease.Pressure(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
-            ReDim ColumnSettlementForStressPointRadialIncrease.Displacement(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
-            Dim PassiveResponse As New PileResultCopier.PYCurve
+            ReDim ColumnSettlementForStressPointRadialIncrease.P(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
+            ReDim ColumnSettlementForStressPointRadialIncrease.y(CInt(nFinit) + BinaryResources.GetInt(0) - 1)
+            Dim PassiveResponse As New MOD_HelicalPileResults.PYresponse
             SetPYresponse_PassiveSoilSpring(PassiveResponse, DeltaSigmaCU, K0 * isigmaVCU, eps50, BinaryResources.GetDouble(15), isigmaVCU, BinaryResources.GetDouble(247), yLimit, BinaryResources.GetDouble(3))
             Dim aDepth As Double
             Dim p1 As Double
@@ -556,7 +556,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim DeltaEcRefi2 As Double
 
             Dim pit As Integer = BinaryResources.GetInt(0)
-            Dim lastF As Integer = ColumnSettlementForStressPointRadialIncrease.Pressure.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lastF As Integer = ColumnSettlementForStressPointRadialIncrease.P.GetUpperBound(BinaryResources.GetInt(1))
             cl.PYResponsesAt(cli).Pressure = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
             cl.PYResponsesAt(cli).Displacement = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
             Dim FGeoHc_Delta_rc As Double
@@ -611,10 +611,10 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
                 ' K0c cancels R2 raised to GetDouble(11), so this equals Delta_shc × GetDouble(10)
                 ' × (R2 + aDepth) raised to GetDouble(11). Pressure therefore grows with the
                 ' expanded section.
-                ColumnSettlementForStressPointRadialIncrease.Pressure(m) = Delta_shc * K0c * ((R2 + aDepth) ^ BinaryResources.GetDouble(11) / (R2 ^ BinaryResources.GetDouble(11)))
-                ColumnSettlementForStressPointRadialIncrease.Displacement(m) = sigmaHi1 * ld.Scale
+                ColumnSettlementForStressPointRadialIncrease.P(m) = Delta_shc * K0c * ((R2 + aDepth) ^ BinaryResources.GetDouble(11) / (R2 ^ BinaryResources.GetDouble(11)))
+                ColumnSettlementForStressPointRadialIncrease.y(m) = sigmaHi1 * ld.Scale
 
-                cl.PYResponsesAt(cli).Pressure(m) = ColumnSettlementForStressPointRadialIncrease.Pressure(m)
+                cl.PYResponsesAt(cli).P(m) = ColumnSettlementForStressPointRadialIncrease.P(m)
                 ' The per-point curve stores the geotextile term as its displacement, while the
                 ' returned curve stores the settlement sigmaHi1.
                 cl.PYResponsesAt(cli).Displacement(m) = FGeoHc_Delta_rc
@@ -622,14 +622,14 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
 
             Next
 
-            Dim pieI As Integer = ColumnSettlementForStressPointRadialIncrease.Pressure.GetUpperBound(BinaryResources.GetInt(1))
+            Dim pieI As Integer = ColumnSettlementForStressPointRadialIncrease.P.GetUpperBound(BinaryResources.GetInt(1))
 
             'Pile side displacement is zero at point of fixity (assumed at bottom of foundation) and Radial displacement growth from soil surface to cl load level
             'Note that if a socketed pile is considered the KoColumnLocfinit>0, as a result, at depth Kofinit*Delta_sigma_vc=Koinc*(sigmavc=0), so that Koinc=infinite.
             For k As Integer = pieI To BinaryResources.GetInt(0) Step -1
-                If ColumnSettlementForStressPointRadialIncrease.Displacement(k) < BinaryResources.GetDouble(8) Then
-                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.Displacement, k)
-                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.Pressure, k)
+                If ColumnSettlementForStressPointRadialIncrease.y(k) < BinaryResources.GetDouble(8) Then
+                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.y, k)
+                    GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.P, k)
                     GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Displacement, k)
                     GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Pressure, k)
 
@@ -655,7 +655,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Builds a passive spring curve with PassPtoPYresponse, then rewrites its displacements
         ''' using ExponentialModel_Strain.
         ''' </summary>
-        Private Sub SetPYresponse_PassiveSoilSpring(ByRef Response As PileResultCopier.PYCurve, ByRef ultimate_pult As Double, ByRef overburderK0Sigv As Double,
+        Private Sub SetPYresponse_PassiveSoilSpring(ByRef Response As MOD_HelicalPileResults.PYresponse, ByRef ultimate_pult As Double, ByRef overburderK0Sigv As Double,
 ByRef eps50 As Double, ByRef Stwo As Double, ByRef SigmaV As Double, ByRef MaterialPhiRad As Double, ByRef ultimate_y50 As Double, ByVal at_rest_ko As Double)
             'Using rankine.  Assuming pile is narrowed down to kosig'v(z) near the surface.
 
@@ -675,30 +675,30 @@ ByRef eps50 As Double, ByRef Stwo As Double, ByRef SigmaV As Double, ByRef Mater
 
             PileAnalysisModule4.PileAnalyzer.PassPtoPYresponse(Response, ultimate_pult, BinaryResources.GetInt(42), BinaryResources.GetDouble(478), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9))
 
-            Dim soil_lastF As Integer = Response.Pressure.GetUpperBound(BinaryResources.GetInt(1))
-            Response.Pressure(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
-            Response.Displacement(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
+            Dim soil_lastF As Integer = Response.P.GetUpperBound(BinaryResources.GetInt(1))
+            Response.P(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
+            Response.y(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
 
             For i3 As Integer = BinaryResources.GetInt(0) To soil_lastF - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                p = Response.Pressure(i3)
+                p = Response.P(i3)
                 ' Adding and subtracting overburderK0Sigv leaves p unchanged apart from rounding.
                 RadialDisplacement = PileAnalysisModule4.PileAnalyzer.ExponentialModel_Strain(eps50, MaxRadialDisplacement, p + overburderK0Sigv - overburderK0Sigv, BinaryResources.GetDouble(8), Deltasigma, maxsigma)
 
-                Response.Displacement(i3) = RadialDisplacement * ultimate_y50
+                Response.y(i3) = RadialDisplacement * ultimate_y50
 
             Next
 
             ' The last point extends the previous displacement by Stwo and takes pult as its
             ' pressure, so the curve ends at the ultimate value.
-            Response.Displacement(soil_lastF) = Response.Displacement(soil_lastF - BinaryResources.GetInt(0)) * Stwo
+            Response.y(soil_lastF) = Response.y(soil_lastF - BinaryResources.GetInt(0)) * Stwo
 
             ' Depending on whether at_rest_ko equals GetDouble(8), the last displacement gets a
             ' floor of ultimate_y50 × GetDouble(15).
             If If(at_rest_ko = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
-                Response.Displacement(soil_lastF) = Math.Max(Response.Displacement(soil_lastF), ultimate_y50 * BinaryResources.GetDouble(15))
+                Response.y(soil_lastF) = Math.Max(Response.y(soil_lastF), ultimate_y50 * BinaryResources.GetDouble(15))
             End If
 
-            Response.Pressure(soil_lastF) = pult
+            Response.P(soil_lastF) = pult
 
         End Sub
         Public Sub SetGeotextileTypicalPolyTypical(ByRef Polym As Double, ByRef p1 As Double, ByRef p2 As Double, ByRef p3 As Double)

@@ -123,21 +123,21 @@ Partial Module SettlementFitting
         ''' <param name="customMaxLoad">Custom maximum load value (kN)</param>
         ''' <param name="sampleCount">Number of sample points in the failure zone</param>
         ''' <returns>R² coefficient of determination, larger value indicates better fit</returns>
-        Public Shared Function CalculateR2ForFailureZone(ByVal modelCurve As PileResultCopier.PYCurve, ByVal testCurve As PileResultCopier.PYCurve,
+        Public Shared Function CalculateR2ForFailureZone(ByVal modelCurve As MOD_HelicalPileResults.PYresponse, ByVal testCurve As MOD_HelicalPileResults.PYresponse,
                                                   ByVal useCustomMaxLoad As Boolean,
                                                   Optional ByVal customMaxLoad As Double = 0, Optional ByVal sampleCount As Integer = 20) As Double
             Try
                 ' Check validity of input data
-                If modelCurve.Pressure Is Nothing OrElse testCurve.Pressure Is Nothing Then
+                If modelCurve.P Is Nothing OrElse testCurve.P Is Nothing Then
                     Return BinaryResources.GetDouble(3)
                 End If
 
-                If modelCurve.Pressure.Length < BinaryResources.GetInt(2) OrElse testCurve.Pressure.Length < BinaryResources.GetInt(2) Then
+                If modelCurve.P.Length < BinaryResources.GetInt(2) OrElse testCurve.P.Length < BinaryResources.GetInt(2) Then
                     Return BinaryResources.GetDouble(3)
                 End If
 
                 ' Determine actual maximum load from the test curve
-                Dim actualMaxLoad As Double = Math.Abs(testCurve.Pressure(testCurve.Pressure.Length - BinaryResources.GetInt(0)))
+                Dim actualMaxLoad As Double = Math.Abs(testCurve.P(testCurve.P.Length - BinaryResources.GetInt(0)))
 
                 ' Start of failure zone
                 Dim failureZoneStartLoad As Double = actualMaxLoad * BinaryResources.GetDouble(17)
@@ -163,13 +163,13 @@ Partial Module SettlementFitting
                 Dim modelPoints As New List(Of GraphDrawing2.DataPoint)
 
                 ' Construct test load-settlement points (X=load, Y=settlement)
-                For i As Integer = BinaryResources.GetInt(1) To testCurve.Pressure.Length - BinaryResources.GetInt(0)
-                    testPoints.Add(New GraphDrawing2.DataPoint With {.X = testCurve.Pressure(i), .Y = testCurve.Displacement(i)})
+                For i As Integer = BinaryResources.GetInt(1) To testCurve.P.Length - BinaryResources.GetInt(0)
+                    testPoints.Add(New GraphDrawing2.DataPoint With {.X = testCurve.P(i), .Y = testCurve.y(i)})
                 Next
 
                 ' Construct model load-settlement points
-                For i As Integer = BinaryResources.GetInt(1) To modelCurve.Pressure.Length - BinaryResources.GetInt(0)
-                    modelPoints.Add(New GraphDrawing2.DataPoint With {.X = modelCurve.Pressure(i), .Y = modelCurve.Displacement(i)})
+                For i As Integer = BinaryResources.GetInt(1) To modelCurve.P.Length - BinaryResources.GetInt(0)
+                    modelPoints.Add(New GraphDrawing2.DataPoint With {.X = modelCurve.P(i), .Y = modelCurve.y(i)})
                 Next
 
                 ' Sample at equal load steps in the failure zone

@@ -1,24 +1,24 @@
 Partial Module SettlementFitting
     Partial Public Class SettlementFitness
-        Public Shared Function EvaluateInitialSolution(ByRef InitialSolutionNew As PileResultCopier.PYCurve, ByRef InitialSolutionBasic As PileResultCopier.PYCurve, ByRef all_Positive As Boolean, ByRef x4 As Double, ByVal vchcng As Double, Optional ByVal data_points As List(Of GraphDrawing2.DataPoint) = Nothing, Optional ByVal weight_X As List(Of Double) = Nothing) As LayerFlags
+        Public Shared Function EvaluateInitialSolution(ByRef InitialSolutionNew As MOD_HelicalPileResults.PYresponse, ByRef InitialSolutionBasic As MOD_HelicalPileResults.PYresponse, ByRef all_Positive As Boolean, ByRef x4 As Double, ByVal vchcng As Double, Optional ByVal data_points As List(Of GraphDrawing2.DataPoint) = Nothing, Optional ByVal weight_X As List(Of Double) = Nothing) As LayerFlags
             Dim res = New LayerFlags()
 
-            Dim u As Integer = InitialSolutionBasic.Pressure.GetUpperBound(0)
-            If InitialSolutionBasic.Displacement(u) = 0 AndAlso u > 0 Then
+            Dim u As Integer = InitialSolutionBasic.P.GetUpperBound(0)
+            If InitialSolutionBasic.y(u) = 0 AndAlso u > 0 Then
                 u -= 1
-                ReDim Preserve InitialSolutionBasic.Pressure(u)
-                ReDim Preserve InitialSolutionBasic.Displacement(u)
+                ReDim Preserve InitialSolutionBasic.P(u)
+                ReDim Preserve InitialSolutionBasic.y(u)
             End If
 
             Dim is7000primarilyCurve As Boolean = False
-            If InitialSolutionBasic.Displacement(u) < 0 Then
+            If InitialSolutionBasic.y(u) < 0 Then
                 is7000primarilyCurve = True
             End If
 
             res.Ratio = ReturnInitialRatio(InitialSolutionNew, InitialSolutionBasic)
             If all_Positive Then
-                Dim PorX4 As Double = InitialSolutionBasic.Pressure.GetUpperBound(0)
-                res.Ratio = Math.Abs(x4) / Math.Abs(InitialSolutionBasic.Pressure(CInt(PorX4)))
+                Dim PorX4 As Double = InitialSolutionBasic.P.GetUpperBound(0)
+                res.Ratio = Math.Abs(x4) / Math.Abs(InitialSolutionBasic.P(CInt(PorX4)))
             End If
 
             Dim Res_VAL_SET As Double = CalculateSettlementFitness(InitialSolutionNew, InitialSolutionBasic, 0, (res.Ratio), all_Positive,
@@ -33,17 +33,17 @@ Partial Module SettlementFitting
                 Dim MNG_ACT As List(Of GraphDrawing2.DataPoint)
 
                 'tải lớn nhất ở đường gốc
-                Dim Dmax_Abs_Basic As Double = Math.Abs(InitialSolutionBasic.Pressure(InitialSolutionBasic.Pressure.GetUpperBound(0)))
+                Dim Dmax_Abs_Basic As Double = Math.Abs(InitialSolutionBasic.P(InitialSolutionBasic.P.GetUpperBound(0)))
 
                 'Đưa về MnG
                 MNG_ACT = New List(Of GraphDrawing2.DataPoint) 'khởi tạo sau mỗi lần chạy
-                For i = 0 To InitialSolutionBasic.Pressure.GetUpperBound(0)
-                    MNG_ACT.Add(New GraphDrawing2.DataPoint With {.X = InitialSolutionBasic.Pressure(i), .Y = InitialSolutionBasic.Displacement(i)})
+                For i = 0 To InitialSolutionBasic.P.GetUpperBound(0)
+                    MNG_ACT.Add(New GraphDrawing2.DataPoint With {.X = InitialSolutionBasic.P(i), .Y = InitialSolutionBasic.y(i)})
                 Next
 
                 MNG_WARN = New List(Of GraphDrawing2.DataPoint) 'khởi tạo sau mỗi lần chạy
-                For i = 0 To InitialSolutionNew.Pressure.GetUpperBound(0)
-                    MNG_WARN.Add(New GraphDrawing2.DataPoint With {.X = InitialSolutionNew.Pressure(i), .Y = InitialSolutionNew.Displacement(i)})
+                For i = 0 To InitialSolutionNew.P.GetUpperBound(0)
+                    MNG_WARN.Add(New GraphDrawing2.DataPoint With {.X = InitialSolutionNew.P(i), .Y = InitialSolutionNew.y(i)})
                 Next
 
                 Dim Get_K85_with_T_ACT As Double = CalculateStiffnessAt85PercentWithTension(

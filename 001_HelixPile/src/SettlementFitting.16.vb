@@ -40,7 +40,7 @@ Partial Friend Module SettlementFitting
         ''' <param name="targetPile">Pile geometry</param>
         ''' <param name="targetBore">Bore profile with layer data</param>
         ''' <returns>CalibrationResult with complete analysis and recommendations</returns>
-        Public Function CalibrateLoadTest(ByVal actualData As List(Of DisplacementPoint), ByVal predictedData As List(Of DisplacementPoint), ByVal targetPile As CodeTables.PileModel, ByVal targetBore As BoringHelpers.Boring) As CalibrationResult
+        Public Function CalibrateLoadTest(ByVal actualData As List(Of DisplacementPoint), ByVal predictedData As List(Of DisplacementPoint), ByVal targetPile As MOD_Helical.Helical_Pile, ByVal targetBore As BoringHelpers.Boring) As CalibrationResult
             Dim result As New CalibrationResult()
             result.Recommendations = New List(Of SoilAdjustment)()
 
@@ -279,7 +279,7 @@ Partial Friend Module SettlementFitting
         ''' <param name="targetPile">Pile geometry to analyze</param>
         ''' <param name="targetBore">Bore profile with layer data</param>
         ''' <returns>Dictionary mapping soil type indices to intersection lengths</returns>
-        Private Function GetShaftSoilDistribution(ByVal targetPile As CodeTables.PileModel, ByVal targetBore As BoringHelpers.Boring) As Dictionary(Of Integer, Double)
+        Private Function GetShaftSoilDistribution(ByVal targetPile As MOD_Helical.Helical_Pile, ByVal targetBore As BoringHelpers.Boring) As Dictionary(Of Integer, Double)
             Dim result As New Dictionary(Of Integer, Double)()
 
             ' Calculate pile shaft divisions
@@ -288,7 +288,7 @@ Partial Friend Module SettlementFitting
 
             ' Check each shaft division against bore layers using full geometry
             For i As Integer = 0 To numDivisions - 1
-                Dim segmentElevation As Double = targetPile.CoordZ - i * segmentLength * Math.Sin(GeometryHelpers.ToRadians(targetPile.Angle))
+                Dim segmentElevation As Double = targetPile.Z - i * segmentLength * Math.Sin(GeometryHelpers.ToRadians(targetPile.Angle))
 
                 ' Get layer index directly using LayerIndexAtEL
                 Dim layerIndex As Integer = targetBore.LayerIndexAtEL(segmentElevation)
@@ -313,9 +313,9 @@ Partial Friend Module SettlementFitting
         ''' <param name="targetPile">Pile geometry to analyze</param>
         ''' <param name="targetBore">Bore profile with layer data</param>
         ''' <returns>Soil type index at pile tip</returns>
-        Private Function GetTipSoilIndex(ByVal targetPile As CodeTables.PileModel, ByVal targetBore As BoringHelpers.Boring) As Integer
+        Private Function GetTipSoilIndex(ByVal targetPile As MOD_Helical.Helical_Pile, ByVal targetBore As BoringHelpers.Boring) As Integer
             ' Calculate tip elevation using pile angle
-            Dim tipElevation As Double = targetPile.CoordZ - targetPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(targetPile.Angle))
+            Dim tipElevation As Double = targetPile.Z - targetPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(targetPile.Angle))
 
             ' Use LayerIndexAtEL to get layer index at tip elevation
             Dim layerIndex As Integer = targetBore.LayerIndexAtEL(tipElevation)
@@ -335,7 +335,7 @@ Partial Friend Module SettlementFitting
         ''' <param name="targetPile">Pile geometry</param>
         ''' <param name="targetBore">Bore profile with layer data</param>
         ''' <returns>List of adjustment recommendations for each soil layer encountered</returns>
-        Private Function GenerateAdjustmentRecommendations(ByVal result As CalibrationResult, ByVal targetPile As CodeTables.PileModel, ByVal targetBore As BoringHelpers.Boring) As List(Of SoilAdjustment)
+        Private Function GenerateAdjustmentRecommendations(ByVal result As CalibrationResult, ByVal targetPile As MOD_Helical.Helical_Pile, ByVal targetBore As BoringHelpers.Boring) As List(Of SoilAdjustment)
             Dim recommendations As New List(Of SoilAdjustment)()
 
             ' Calculate adjustment factors and directions

@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Private Function FitSPTParametersCascaded(ByVal GroundwaterTable As Double, ByVal RefGroundModel As PileResultCopier.PYCurve, ByRef RefBoreholes As PileAnalysisModule4.PileAnalyzer, ByRef RefSPT As CountryLookup.ProjectModel, ByVal RefSoilTests As BoringHelpers.Boring, ByVal RefStageModels As SummaryTableBuilder.DesignSection, ByVal RefCalculationObjects As CodeTables.PileModel, ByVal RefProject As PileAnalysisModule3.PileAnalysisSettings, ByVal SPTCorrelations As List(Of EarthPressure.SoilLayer2), ByVal RefCPT As PileResultCopier.PileAnalysis, ByVal LayerIndex As Integer, ByVal SPTVaraibles As CurveOptions) As List(Of EarthPressure.SoilLayer2)
+        Private Function FitSPTParametersCascaded(ByVal GroundwaterTable As Double, ByVal RefGroundModel As MOD_HelicalPileResults.PYresponse, ByRef RefBoreholes As PileAnalysisModule4.PileAnalyzer, ByRef RefSPT As CountryLookup.ProjectModel, ByVal RefSoilTests As BoringHelpers.Boring, ByVal RefStageModels As SummaryTableBuilder.DesignSection, ByVal RefCalculationObjects As MOD_Helical.Helical_Pile, ByVal RefProject As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal SPTCorrelations As List(Of EarthPressure.SoilLayer2), ByVal RefCPT As MOD_HelicalPileResults.HelicalPileResults, ByVal LayerIndex As Integer, ByVal SPTVaraibles As CurveOptions) As List(Of EarthPressure.SoilLayer2)
             'Find the required SPT number assuming an elastic response. That is, such SPT number value that will give a Cu value that matches the target one. 
             'Then estimate the tip base resistance and, if still needed, the tip elastic response so that the target is matched.
 
@@ -32,8 +32,8 @@ Partial Module SettlementFitting
             Dim SortedDepthForDisp As New FitState
             Dim SortedDisplacement As New List(Of DisplacementPoint)
             'Store the values from GroundModel
-            For n As Integer = 0 To RefGroundModel.Pressure.GetUpperBound(0)
-                SortedDisplacement.Add(New DisplacementPoint With {.Load = RefGroundModel.Pressure(n), .Displacement = RefGroundModel.Displacement(n)})
+            For n As Integer = 0 To RefGroundModel.P.GetUpperBound(0)
+                SortedDisplacement.Add(New DisplacementPoint With {.Load = RefGroundModel.P(n), .y = RefGroundModel.y(n)})
             Next
 
             'Find if elastic and plastic part of the curve.

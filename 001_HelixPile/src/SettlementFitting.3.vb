@@ -8,8 +8,8 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function OptimizeSPTPHISide(ByRef input As OptimizationInput, _
                                           targetSettlement As Double, tolerance As Double, maxEvaluations As Integer, _
-                                          ByRef project As CountryLookup.ProjectModel, curve As PileResultCopier.PYCurve, pile As CodeTables.PileModel, _
-                                          ByRef section As SummaryTableBuilder.DesignSection, settings As PileAnalysisModule3.PileAnalysisSettings, analysis As PileResultCopier.PileAnalysis, _
+                                          ByRef project As CountryLookup.ProjectModel, curve As MOD_HelicalPileResults.PYresponse, pile As MOD_Helical.Helical_Pile, _
+                                          ByRef section As SummaryTableBuilder.DesignSection, settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, analysis As MOD_HelicalPileResults.HelicalPileResults, _
                                           stratum As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, _
                                           soilLayers As List(Of EarthPressure.SoilLayer2), ByRef evaluations As Integer, _
                                           ByRef analysisFlag As Boolean _
@@ -99,8 +99,8 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function OptimizeSPTTipBase(ByRef input As OptimizationInput, _
                                           targetSettlement As Double, tolerance As Double, maxEvaluations As Integer, _
-                                          ByRef project As CountryLookup.ProjectModel, curve As PileResultCopier.PYCurve, pile As CodeTables.PileModel, _
-                                          ByRef section As SummaryTableBuilder.DesignSection, settings As PileAnalysisModule3.PileAnalysisSettings, analysis As PileResultCopier.PileAnalysis, _
+                                          ByRef project As CountryLookup.ProjectModel, curve As MOD_HelicalPileResults.PYresponse, pile As MOD_Helical.Helical_Pile, _
+                                          ByRef section As SummaryTableBuilder.DesignSection, settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, analysis As MOD_HelicalPileResults.HelicalPileResults, _
                                           stratum As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, _
                                           soilLayers As List(Of EarthPressure.SoilLayer2), ByRef evaluations As Integer, _
                                           ByRef analysisFlag As Boolean _
@@ -190,8 +190,8 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function OptimizeSPTTipElastic(ByRef input As OptimizationInput, _
                                                targetSettlement As Double, tolerance As Double, maxEvaluations As Integer, _
-                                               ByRef project As CountryLookup.ProjectModel, curve As PileResultCopier.PYCurve, pile As CodeTables.PileModel, _
-                                               ByRef section As SummaryTableBuilder.DesignSection, settings As PileAnalysisModule3.PileAnalysisSettings, analysis As PileResultCopier.PileAnalysis, _
+                                               ByRef project As CountryLookup.ProjectModel, curve As MOD_HelicalPileResults.PYresponse, pile As MOD_Helical.Helical_Pile, _
+                                               ByRef section As SummaryTableBuilder.DesignSection, settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, analysis As MOD_HelicalPileResults.HelicalPileResults, _
                                                stratum As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, _
                                                soilLayers As List(Of EarthPressure.SoilLayer2), ByRef evaluations As Integer, _
                                                ByRef analysisFlag As Boolean _
@@ -281,8 +281,8 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function EvaluateSPTFitness(ByRef project As CountryLookup.ProjectModel, _
                                             input As OptimizationInput, _
-                                            curve As PileResultCopier.PYCurve, pile As CodeTables.PileModel, _
-                                            ByRef section As SummaryTableBuilder.DesignSection, settings As PileAnalysisModule3.PileAnalysisSettings, analysis As PileResultCopier.PileAnalysis, _
+                                            curve As MOD_HelicalPileResults.PYresponse, pile As MOD_Helical.Helical_Pile, _
+                                            ByRef section As SummaryTableBuilder.DesignSection, settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, analysis As MOD_HelicalPileResults.HelicalPileResults, _
                                             stratum As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, _
                                             soilLayers As List(Of EarthPressure.SoilLayer2), _
                                             ByRef settlement As Double, ByRef analysisFlag As Boolean) As Double
@@ -292,7 +292,7 @@ Partial Module SettlementFitting
                 '=============================
 
                 'Asignar resistencia de punta
-                section.Stages(stratum).GeneralInfo.TimberPileFactor = input.Values(stratum)
+                section.Stages(stratum).GeneralInfo.PHI_SIDE_LOADTESTFIT = input.Values(stratum)
 
                 'Copiar capas de suelo
                 '=============================
@@ -305,12 +305,12 @@ Partial Module SettlementFitting
                 'Crear copia temporal del proyecto
                 '=============================
                 Dim stageCount As Integer = section.GetNumberOfStages
-                Dim stageSettings As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+                Dim stageSettings As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 For stageIndex As Integer = 1 To stageCount
                     'Pilas
-                    Dim stageSetting As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
+                    Dim stageSetting As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                     section.Stages(stageIndex).GeneralInfo.CopyTo(stageSetting, section.ProjectInfo)
-                    stageSetting.ApplyPileWeightCorrection = True
+                    stageSetting.PerformTorqueAnalysis = True
                     stageSetting.TorqueFactorProfile = 1
                     stageSetting.PerformDepthAnalysis = True
                     stageSetting.mTipBaseResistance = input.mTipBaseResistance
@@ -339,7 +339,7 @@ Partial Module SettlementFitting
                 Dim ultimateCapacity As Double = analysis.PultGEO(stratum)
                 Dim scaleValue As Double = 10
                 If section.ProjectInfo.UnitSystem > 0 Then scaleValue = (25 / 60) * section.ProjectInfo.z
-                Return CalculateSettlementFitness(analysis.br(stratum), curve, stratum, settlement, analysisFlag, ultimateCapacity, scaleValue)
+                Return CalculateSettlementFitness(analysis.PYresponse(stratum), curve, stratum, settlement, analysisFlag, ultimateCapacity, scaleValue)
             Catch ex As Exception
                 Console.WriteLine("Failed to perform analysis: " & ex.Message)
                 settlement = 3

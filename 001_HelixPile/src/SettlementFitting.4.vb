@@ -8,9 +8,9 @@ Partial Friend Module SettlementFitting
         ''' and returns a copy of the soil layers.
         ''' </summary>
         Private Function ApplySPTParameters(ByVal mSoilParams As OptimizationInput,
-                               ByVal pSoilLayers As List(Of EarthPressure.SoilLayer2), ByVal mPile As SummaryTableBuilder.DesignSection, ByVal iStage As Integer, ByVal mResults As CodeTables.PileModel, ByVal pSettlementInfoBACKUP As PileAnalysisModule3.PileAnalysisSettings) As List(Of EarthPressure.SoilLayer2)
+                               ByVal pSoilLayers As List(Of EarthPressure.SoilLayer2), ByVal mPile As SummaryTableBuilder.DesignSection, ByVal iStage As Integer, ByVal mResults As MOD_Helical.Helical_Pile, ByVal pSettlementInfoBACKUP As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As List(Of EarthPressure.SoilLayer2)
 
-            mPile.Stages(iStage).GeneralInfo.TimberPileFactor = mSoilParams.Values(iStage)
+            mPile.Stages(iStage).GeneralInfo.PHI_SIDE_LOADTESTFIT = mSoilParams.Values(iStage)
 
             'create a new soil params object with the sptResults.
             pSettlementInfoBACKUP.mTipBaseResistance = mSoilParams.mTipBaseResistance
@@ -46,7 +46,7 @@ Partial Friend Module SettlementFitting
 
             Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
-            Dim sptSPTMM As PileResultCopier.PYCurve = Nothing
+            Dim sptSPTMM As MOD_HelicalPileResults.PYresponse = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex
             pFittingInformation.Tolerance = BinaryResources.GetDouble(3)
             Select Case pFittingInformation.Mode
@@ -60,13 +60,13 @@ Partial Friend Module SettlementFitting
             End Select
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
-            Dim StageBACKUP As New PileAnalysisModule3.PileAnalysisSettings
+            Dim StageBACKUP As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
             pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
-            StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.Displacement)
+            StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.y)
 
-            Dim mResults As New PileResultCopier.PileAnalysis
+            Dim mResults As New MOD_HelicalPileResults.HelicalPileResults
 
             Dim pSoilLayers = New List(Of EarthPressure.SoilLayer2)
             EarthPressure.SoilLayer2.CopyArray(pBoring.Sleeves, pSoilLayers, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
@@ -97,7 +97,7 @@ Partial Friend Module SettlementFitting
             End If
             Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
-            Dim sptSPTMM As PileResultCopier.PYCurve = Nothing
+            Dim sptSPTMM As MOD_HelicalPileResults.PYresponse = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex
             pFittingInformation.Tolerance = BinaryResources.GetDouble(3)
             Select Case pFittingInformation.Mode
@@ -110,13 +110,13 @@ Partial Friend Module SettlementFitting
             End Select
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
-            Dim StageBACKUP As New PileAnalysisModule3.PileAnalysisSettings
+            Dim StageBACKUP As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
             pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
-            StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.Displacement)
+            StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.y)
 
-            Dim mResults As New PileResultCopier.PileAnalysis
+            Dim mResults As New MOD_HelicalPileResults.HelicalPileResults
 
             Dim pSoilLayers = New List(Of EarthPressure.SoilLayer2)
             EarthPressure.SoilLayer2.CopyArray(pBoring.Sleeves, pSoilLayers, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)

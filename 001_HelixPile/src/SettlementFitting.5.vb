@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal GeosResult As PileResultCopier.PYCurve, ByRef GeoStudioMaterials As PileAnalysisModule4.PileAnalyzer, ByRef GeoStudioMeshes As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal Importer As CodeTables.PileModel, ByVal GSTempFiles As PileAnalysisModule3.PileAnalysisSettings, ByVal BestGeosAssignmentList As List(Of EarthPressure.SoilLayer2), ByVal SoilProfile As PileResultCopier.PileAnalysis, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
+        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal GeosResult As MOD_HelicalPileResults.PYresponse, ByRef GeoStudioMaterials As PileAnalysisModule4.PileAnalyzer, ByRef GeoStudioMeshes As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal Importer As MOD_Helical.Helical_Pile, ByVal GSTempFiles As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal BestGeosAssignmentList As List(Of EarthPressure.SoilLayer2), ByVal SoilProfile As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
 
             ' Define GA parameters with default values
             Dim populationSize As Integer = BinaryResources.GetInt(76)
@@ -28,8 +28,8 @@ Partial Module SettlementFitting
             ' Pre-process: Convert ESI curve to format expected by fitness evaluation
             Dim designCurve As New FitState()
             Dim esiCurvePoints As New List(Of DisplacementPoint)
-            For i As Integer = 0 To GeosResult.Pressure.GetUpperBound(0)
-                esiCurvePoints.Add(New DisplacementPoint() With {.Load = GeosResult.Pressure(i), .Displacement = GeosResult.Displacement(i)})
+            For i As Integer = 0 To GeosResult.P.GetUpperBound(0)
+                esiCurvePoints.Add(New DisplacementPoint() With {.Load = GeosResult.P(i), .y = GeosResult.y(i)})
             Next
             designCurve.Multiplier = BinaryResources.GetDouble(17)
             If ProjectInfo.ProjectInfo.UnitSystem > 0 Then designCurve.Multiplier = BinaryResources.GetDouble(626) * ProjectInfo.ProjectInfo.UnitFactor

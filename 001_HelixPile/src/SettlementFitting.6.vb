@@ -242,8 +242,8 @@ Partial Module SettlementFitting
 
 
         Private Function EvaluateFitness(ByRef PileGroup As CountryLookup.ProjectModel, ByVal TestSoil As List(Of EarthPressure.SoilLayer2),
-                ByVal FFEM As PileResultCopier.PYCurve, ByVal MyLoadCase As CodeTables.PileModel, ByVal Project As SummaryTableBuilder.DesignSection,
-                 ByVal oPile As PileAnalysisModule3.PileAnalysisSettings, ByVal FF As PileResultCopier.PileAnalysis,
+                ByVal FFEM As MOD_HelicalPileResults.PYresponse, ByVal MyLoadCase As MOD_Helical.Helical_Pile, ByVal Project As SummaryTableBuilder.DesignSection,
+                 ByVal oPile As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal FF As MOD_HelicalPileResults.HelicalPileResults,
                       ByVal PileIndex As Integer, ByVal stage_LatExp As Boolean, ByRef tYY As PileAnalysisModule4.PileAnalyzer,
                                                    ByRef PultStrength As Double, ByRef PassedPile As Boolean,
                                                    Optional ByVal AllWorstResids As List(Of GraphDrawing2.DataPoint) = Nothing,
@@ -257,7 +257,7 @@ Partial Module SettlementFitting
 
             Dim Bor As New BoringHelpers.Boring(False, False)
             Dim nStages As Integer = Project.GetNumberOfStages
-            Dim OuterStagesList As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim OuterStagesList As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             If Project.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then Project.Options.SptCount = Project.Stages(0).GeneralInfo.SoilFrictionFromSPT
             If Project.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT Then Project.Options.IsActive = True
@@ -269,9 +269,9 @@ Partial Module SettlementFitting
 
             ' For each Stage
             For j As Integer = 0 To nStages
-                Dim ohu As New PileAnalysisModule3.PileAnalysisSettings(Project.ProjectInfo)
+                Dim ohu As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(Project.ProjectInfo)
                 Project.Stages(j).GeneralInfo.CopyTo(ohu, Project.ProjectInfo)
-                ohu.ApplyPileWeightCorrection = False
+                ohu.PerformTorqueAnalysis = False
                 ohu.TorqueFactorProfile = 0
                 ohu.PerformDepthAnalysis = False
                 If PassedPile Then ohu.Settlement_Ymax = System.Math.Max(ohu.Settlement_Ymax, SettlementImposedYmax)
@@ -280,12 +280,12 @@ Partial Module SettlementFitting
 
             oPile.CopyTo(OuterStagesList(PileIndex), Project.ProjectInfo)
 
-            Dim LastLoadIndex As Integer = FFEM.Displacement.Count - 1
+            Dim LastLoadIndex As Integer = FFEM.y.Count - 1
 
             Dim CalibratedYMAX As Double = 0.0
             If LastLoadIndex >= 1 Then
-                OuterStagesList(PileIndex).Settlement_Ymax = Math.Abs(FFEM.Displacement(LastLoadIndex))
-                CalibratedYMAX = FFEM.Displacement(LastLoadIndex)
+                OuterStagesList(PileIndex).Settlement_Ymax = Math.Abs(FFEM.y(LastLoadIndex))
+                CalibratedYMAX = FFEM.y(LastLoadIndex)
                 If PassedPile Then OuterStagesList(PileIndex).Settlement_Ymax = System.Math.Max(OuterStagesList(PileIndex).Settlement_Ymax, SettlementImposedYmax)
             End If
             Dim Borings As BoringHelpers.Boring = PileGroup.Borings(Project.BoringIndex)
@@ -310,10 +310,10 @@ Partial Module SettlementFitting
 
                 If Math.Abs(Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)) >= Math.Abs(Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)) Then
                     FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
-                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    FF.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 Else
                     FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
-                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    FF.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 End If
 
                 tYY.CalculateSupportCapacities(Project, MyLoadCase, TestSoil1,
@@ -329,9 +329,9 @@ Partial Module SettlementFitting
                 Return BinaryResources.GetDouble(202)
             End Try
 
-            Dim LastLayerNum As Integer = FF.br(PileIndex).Pressure.GetUpperBound(0)
+            Dim LastLayerNum As Integer = FF.PYresponse(PileIndex).P.GetUpperBound(0)
 
-            Dim PultGeoStrength As Double = FF.br(PileIndex).Pressure(LastLayerNum)
+            Dim PultGeoStrength As Double = FF.PYresponse(PileIndex).P(LastLayerNum)
             Dim SettlementImposedYF As Double = BinaryResources.GetDouble(286)
 
             FF.PultGEO(PileIndex) = Math.Abs(PultGeoStrength)
@@ -343,19 +343,19 @@ Partial Module SettlementFitting
 
                 If Not ForceNormalTrimming Then
                     ' Apply the normal (downward) trimming.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(FF.br(PileIndex), Project.ProjectInfo, CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(FF.PYresponse(PileIndex), Project.ProjectInfo, CalibratedYMAX)
                 Else
                     ' Apply the upward trimming required for uplift/negative settlement.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(FF.br(PileIndex), Project.ProjectInfo, -CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(FF.PYresponse(PileIndex), Project.ProjectInfo, -CalibratedYMAX)
                 End If
             End If
 
             If Project.ProjectInfo.UnitSystem > 1 Then SettlementImposedYF = BinaryResources.GetDouble(1688) * Project.ProjectInfo.Scale
-            Return CalculateSettlementFitness(FF.br(PileIndex), FFEM, PileIndex, PultStrength, PassedPile, PultGeoStrength, SettlementImposedYF, AllWorstResids, AllWorst_p_multipliers, BinaryResources.GetDouble(134))
+            Return CalculateSettlementFitness(FF.PYresponse(PileIndex), FFEM, PileIndex, PultStrength, PassedPile, PultGeoStrength, SettlementImposedYF, AllWorstResids, AllWorst_p_multipliers, BinaryResources.GetDouble(134))
         End Function
 
 
-        Public Shared Function CalculateSettlementFitnessRatio(FirstPY As PileResultCopier.PYCurve, SecondPY As PileResultCopier.PYCurve,
+        Public Shared Function CalculateSettlementFitnessRatio(FirstPY As MOD_HelicalPileResults.PYresponse, SecondPY As MOD_HelicalPileResults.PYresponse,
                                                                oPile As Integer, ByRef RatioUltSimple As Double,
                                             Optional ResidualWeight As Double = 0.95,
                                             Optional ByVal corrw As Boolean = True) As Double
@@ -363,10 +363,10 @@ Partial Module SettlementFitting
             Try
 
                 ' Local input variables for modification
-                Dim FirstPY_P() As Double = FirstPY.Pressure
-                Dim FirstPY_Y() As Double = FirstPY.Displacement
-                Dim SecondPY_P() As Double = SecondPY.Pressure
-                Dim SecondPY_Y() As Double = SecondPY.Displacement
+                Dim FirstPY_P() As Double = FirstPY.P
+                Dim FirstPY_Y() As Double = FirstPY.y
+                Dim SecondPY_P() As Double = SecondPY.P
+                Dim SecondPY_Y() As Double = SecondPY.y
 
                 Dim Common_L As Integer = Math.Min(SecondPY_P.Length, FirstPY_P.Length)
 
@@ -439,13 +439,13 @@ Partial Module SettlementFitting
             Return fitnessRatio
         End Function
 
-        Public Shared Function CalculateSettlementFitnessRatioSimple(FirstPY As PileResultCopier.PYCurve, SecondPY As PileResultCopier.PYCurve,
+        Public Shared Function CalculateSettlementFitnessRatioSimple(FirstPY As MOD_HelicalPileResults.PYresponse, SecondPY As MOD_HelicalPileResults.PYresponse,
                                                                oPile As Integer,
                                                                   ByRef RatioUltSimple As Double) As Double
             Try
                 ' Local input variables for modification
-                Dim FirstPY_P() As Double = FirstPY.Pressure
-                Dim SecondPY_P() As Double = SecondPY.Pressure
+                Dim FirstPY_P() As Double = FirstPY.P
+                Dim SecondPY_P() As Double = SecondPY.P
                 If FirstPY_P.Length = 0 OrElse SecondPY_P.Length = 0 Then
                     RatioUltSimple = BinaryResources.GetDouble(3)
                     Return 0.0

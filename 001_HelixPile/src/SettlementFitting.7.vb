@@ -287,21 +287,21 @@ Partial Module SettlementFitting
             ' Interpolate the load based on the nearest displacements
             Return InterpolateValue(x, y, targetDisplacement, index)
         End Function
-        Private Shared Function ReturnInitialRatio(ByRef WorkCurve As PileResultCopier.PYCurve, ObservedCurve As PileResultCopier.PYCurve) As Double
+        Private Shared Function ReturnInitialRatio(ByRef WorkCurve As MOD_HelicalPileResults.PYresponse, ObservedCurve As MOD_HelicalPileResults.PYresponse) As Double
             Dim OutP = GetDouble(3)
-            Dim ObsFinalLoad = ObservedCurve.Pressure(ObservedCurve.Pressure.GetUpperBound(GetInt(1)))
-            Dim ObsFinalDisp = ObservedCurve.Displacement(ObservedCurve.Pressure.GetUpperBound(GetInt(1)))
-            Dim ObsMax = Array_FindMax(WorkCurve.Displacement)
-            Dim ObsMaxLoad = Array_FindMax(WorkCurve.Pressure)
-            If ObservedCurve.Displacement(ObservedCurve.Pressure.GetUpperBound(GetInt(1))) < GetDouble(8) Then
-                ObsMax = Array_FindMin(WorkCurve.Displacement)
+            Dim ObsFinalLoad = ObservedCurve.P(ObservedCurve.P.GetUpperBound(GetInt(1)))
+            Dim ObsFinalDisp = ObservedCurve.y(ObservedCurve.P.GetUpperBound(GetInt(1)))
+            Dim ObsMax = Array_FindMax(WorkCurve.y)
+            Dim ObsMaxLoad = Array_FindMax(WorkCurve.P)
+            If ObservedCurve.y(ObservedCurve.P.GetUpperBound(GetInt(1))) < GetDouble(8) Then
+                ObsMax = Array_FindMin(WorkCurve.y)
             End If
             If Math.Abs(ObsMax) <= Math.Abs(ObsFinalDisp) Then
                 'Find Observed Load at Instance
-                Dim LoadIndex = FindNearestIndex(ObservedCurve.Displacement, ObsMax)
-                Dim GeneObsLoad = InterpolateValue(ObservedCurve.Displacement, ObservedCurve.Pressure, ObsMax, LoadIndex)
+                Dim LoadIndex = FindNearestIndex(ObservedCurve.y, ObsMax)
+                Dim GeneObsLoad = InterpolateValue(ObservedCurve.y, ObservedCurve.P, ObsMax, LoadIndex)
 
-                Dim GeneObsMaxLoad = FindLoadAtDisplacement(WorkCurve.Displacement, WorkCurve.Pressure, ObsMax)
+                Dim GeneObsMaxLoad = FindLoadAtDisplacement(WorkCurve.y, WorkCurve.P, ObsMax)
 
                 If GeneObsMaxLoad > GetDouble(8) And GeneObsLoad > GetDouble(8) Then
                     OutP = GeneObsMaxLoad / GeneObsLoad
@@ -309,11 +309,11 @@ Partial Module SettlementFitting
                     OutP = GetDouble(3)
                 End If
             Else
-                Dim GeneObsMaxLoadIndex = FindNearestIndex(WorkCurve.Displacement, ObsFinalDisp)
-                Dim GeneObsMaxLoad = InterpolateValue(WorkCurve.Displacement, WorkCurve.Pressure, ObsFinalDisp, GeneObsMaxLoadIndex)
+                Dim GeneObsMaxLoadIndex = FindNearestIndex(WorkCurve.y, ObsFinalDisp)
+                Dim GeneObsMaxLoad = InterpolateValue(WorkCurve.y, WorkCurve.P, ObsFinalDisp, GeneObsMaxLoadIndex)
 
-                Dim ObsMaxLoadIndex = FindNearestIndex(ObservedCurve.Displacement, ObsFinalDisp)
-                Dim ObsLoad = InterpolateValue(ObservedCurve.Displacement, ObservedCurve.Pressure, ObsFinalDisp, ObsMaxLoadIndex)
+                Dim ObsMaxLoadIndex = FindNearestIndex(ObservedCurve.y, ObsFinalDisp)
+                Dim ObsLoad = InterpolateValue(ObservedCurve.y, ObservedCurve.P, ObsFinalDisp, ObsMaxLoadIndex)
 
                 If GeneObsMaxLoad > GetDouble(8) And ObsLoad > GetDouble(8) Then
                     OutP = GeneObsMaxLoad / ObsLoad
@@ -325,12 +325,12 @@ Partial Module SettlementFitting
             Return OutP
         End Function
 
-        Public Shared Function ReturnInitialRatio(ByRef WorkResult As SummaryTableBuilder.DesignSection, ByRef ObservedCurve As PileResultCopier.PYCurve, ByRef pointID As Integer) As Double
+        Public Shared Function ReturnInitialRatio(ByRef WorkResult As SummaryTableBuilder.DesignSection, ByRef ObservedCurve As MOD_HelicalPileResults.PYresponse, ByRef pointID As Integer) As Double
             Dim retVal As Double
             If Not WorkResult.IsCalculated Then
                 retVal = GetDouble(3)
             Else
-                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).Results.br(pointID), ObservedCurve)
+                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).Results.PYresponse(pointID), ObservedCurve)
             End If
             Return retVal
         End Function

@@ -5,7 +5,7 @@ Partial Module SettlementFitting
         ''' <summary>
         ''' محاسبه فیتنس با الگوریتم دقیق بر اساس دست‌نوشته
         ''' </summary>
-        Public Shared Function CalculateSettlementFitness(loadStg As PileResultCopier.PYCurve, settStg As PileResultCopier.PYCurve, targetStageIndex As Integer,
+        Public Shared Function CalculateSettlementFitness(loadStg As MOD_HelicalPileResults.PYresponse, settStg As MOD_HelicalPileResults.PYresponse, targetStageIndex As Integer,
                                 ByRef penalty As Double, ByRef isPlunging As Boolean, ByRef factor As Double,
                                 loadingRate As Double,
                                 Optional failureZonePoints As List(Of GraphDrawing2.DataPoint) = Nothing,
@@ -31,7 +31,7 @@ Partial Module SettlementFitting
                 Dim P_failure As Double
                 Dim P_at_failure As Double
                 Dim S_failure As Double
-                Dim IsCompactionPile As Boolean = settStg.Displacement(settStg.Displacement.GetUpperBound(0)) < CDbl(0)
+                Dim IsCompactionPile As Boolean = settStg.y(settStg.y.GetUpperBound(0)) < CDbl(0)
                 If isPlunging Then
 
                     P_failure = plateauResult.Resistance
@@ -56,8 +56,8 @@ Partial Module SettlementFitting
                     Console.WriteLine((String.Format("   Interpolated Load at Failure Settlement: {0:F2} kPa", P_at_failure)))
                 Else
                     ' ========== حالت غیر Plunging ==========
-                    P_failure = settStg.Pressure(settStg.Pressure.Length - 1)
-                    P_at_failure = loadStg.Pressure(loadStg.Pressure.Length - 1)
+                    P_failure = settStg.P(settStg.P.Length - 1)
+                    P_at_failure = loadStg.P(loadStg.P.Length - 1)
                     S_failure = plateauResult.Thickness
 
                     Console.WriteLine("")
@@ -90,17 +90,17 @@ Partial Module SettlementFitting
                 Dim est As New List(Of GraphDrawing2.DataPoint)
                 Dim emp As New List(Of GraphDrawing2.DataPoint)
 
-                For i As Integer = 0 To settStg.Pressure.Length - 1
+                For i As Integer = 0 To settStg.P.Length - 1
                     est.Add(New GraphDrawing2.DataPoint With {
-                        .X = settStg.Pressure(i),
-                        .Y = settStg.Displacement(i)
+                        .X = settStg.P(i),
+                        .Y = settStg.y(i)
                     })
                 Next
 
-                For i As Integer = 0 To loadStg.Pressure.Length - 1
+                For i As Integer = 0 To loadStg.P.Length - 1
                     emp.Add(New GraphDrawing2.DataPoint With {
-                        .X = loadStg.Pressure(i),
-                        .Y = loadStg.Displacement(i)
+                        .X = loadStg.P(i),
+                        .Y = loadStg.y(i)
                     })
                 Next
 

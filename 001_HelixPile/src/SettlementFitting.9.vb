@@ -18,7 +18,7 @@ Partial Friend Module SettlementFitting
         ''' <returns>
         ''' The plateau result: start index, start depth, layer bottom depth, Pi at the bottom and the zone count.
         ''' </returns>
-        Public Shared Function FindUltimatePlateauStart(ByVal Points As PileResultCopier.PYCurve,
+        Public Shared Function FindUltimatePlateauStart(ByVal Points As MOD_HelicalPileResults.PYresponse,
                                            Optional ByVal plateau_threshold As Double = 0.03) As PlateauResult
 
             Dim result As New PlateauResult With {
@@ -31,18 +31,18 @@ Partial Friend Module SettlementFitting
                 .Rank = BinaryResources.GetInt(1)
             }
 
-            If Points.Pressure Is Nothing OrElse Points.Displacement Is Nothing Then
+            If Points.P Is Nothing OrElse Points.y Is Nothing Then
                 Console.WriteLine($"    [ClayPlateau] Error: integration points Pi or Yi array is empty.")
                 Return result
             End If
 
-            Dim endI As Integer = Points.Pressure.Length - BinaryResources.GetInt(0)
+            Dim endI As Integer = Points.P.Length - BinaryResources.GetInt(0)
 
             If endI < BinaryResources.GetInt(2) Then
                 Console.WriteLine($"    [ClayPlateau] Error: integration point numbers are too small (< {endI + BinaryResources.GetInt(0)}), cannot calculate baseline value.")
                 Return result
             End If
-            Dim baseSfp As Double = Points.Pressure(endI)
+            Dim baseSfp As Double = Points.P(endI)
 
             If baseSfp <= BinaryResources.GetDouble(8) Then
                 Console.WriteLine($"    [ClayPlateau] Detail: SFP is 0")
@@ -61,10 +61,10 @@ Partial Friend Module SettlementFitting
             Console.WriteLine($"    [ClayPlateau]  The sum of the Pi values of the source points from the Start Index to the tip:")
 
             For endj As Integer = endI - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
-                Dim currentSfp As Double = Points.Pressure(endj)
+                Dim currentSfp As Double = Points.P(endj)
                 Dim deviationRatio As Double = Abs(currentSfp - baseSfp) / baseSfp
 
-                Console.WriteLine($"      Index {endj:D3}: Pi = {currentSfp:F4}, Yi(Depth) = {Points.Displacement(endj):F4}, Deviation = {deviationRatio * BinaryResources.GetDouble(88):F1}%")
+                Console.WriteLine($"      Index {endj:D3}: Pi = {currentSfp:F4}, Yi(Depth) = {Points.y(endj):F4}, Deviation = {deviationRatio * BinaryResources.GetDouble(88):F1}%")
 
                 If deviationRatio <= plateau_threshold Then
                     plateauStart = endj
@@ -77,8 +77,8 @@ Partial Friend Module SettlementFitting
             Next
 
             result.LayerId = plateauStart
-            result.Depth = Points.Displacement(plateauStart)
-            result.Thickness = Points.Displacement(endI)
+            result.Depth = Points.y(plateauStart)
+            result.Thickness = Points.y(endI)
             result.Resistance = baseSfp
             result.Modulus = result.Thickness - result.Depth
             result.Rank = criticalCount

@@ -173,13 +173,13 @@ Partial Module SettlementFitting
             Return result
         End Function
 
-        Private Shared Function InterpolateLoadAtSettlement(ByVal curve As PileResultCopier.PYCurve, ByVal settlement As Double) As Double
-            If curve.Pressure Is Nothing OrElse curve.Displacement Is Nothing Then Return BinaryResources.GetDouble(8)
+        Private Shared Function InterpolateLoadAtSettlement(ByVal curve As MOD_HelicalPileResults.PYresponse, ByVal settlement As Double) As Double
+            If curve.P Is Nothing OrElse curve.y Is Nothing Then Return BinaryResources.GetDouble(8)
             Dim points As List(Of GraphDrawing2.DataPoint) = New List(Of GraphDrawing2.DataPoint)()
-            For i As Integer = BinaryResources.GetInt(1) To curve.Pressure.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+            For i As Integer = BinaryResources.GetInt(1) To curve.P.Length - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 points.Add(New GraphDrawing2.DataPoint() With {
-                .X = curve.Pressure(i),
-                .Y = curve.Displacement(i)
+                .X = curve.P(i),
+                .Y = curve.y(i)
             })
             Next
             Return InterpolateLoadAtSettlement(points, settlement)

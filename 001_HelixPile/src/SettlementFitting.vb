@@ -8,10 +8,10 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function OptimizeCPTPercentage(ByRef PopulationMember As CptCandidate, StressBar As Double,
                                                FilterCoefficient As Double, tmax As Integer,
-                                               ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As PileResultCopier.PYCurve, ByVal myXML As CodeTables.PileModel,
+                                               ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal myXML As MOD_Helical.Helical_Pile,
                                                ByRef SupportStructure As SummaryTableBuilder.DesignSection,
-                                               ByVal stressBarTable3 As PileAnalysisModule3.PileAnalysisSettings,
-                                               ByVal PredictiveModel As PileResultCopier.PileAnalysis,
+                                               ByVal stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                               ByVal PredictiveModel As MOD_HelicalPileResults.HelicalPileResults,
                                                ByVal BoringIndex As Integer, ByRef ram As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
                                                ByRef Terminate As Boolean) As OptimizationResult2
 
@@ -114,10 +114,10 @@ Partial Module SettlementFitting
 
         Private Function OptimizePHISide(ByRef PopulationMember As CptCandidate, StressBar As Double,
                                          FilterCoefficient As Double, tmax As Integer,
-                                         ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As PileResultCopier.PYCurve, ByVal myXML As CodeTables.PileModel,
+                                         ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal myXML As MOD_Helical.Helical_Pile,
                                          ByRef SupportStructure As SummaryTableBuilder.DesignSection,
-                                         ByVal stressBarTable3 As PileAnalysisModule3.PileAnalysisSettings,
-                                         ByVal PredictiveModel As PileResultCopier.PileAnalysis,
+                                         ByVal stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                         ByVal PredictiveModel As MOD_HelicalPileResults.HelicalPileResults,
                                          ByVal BoringIndex As Integer, ByRef ram As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
                                          ByRef Terminate As Boolean) As OptimizationResult2
 
@@ -216,10 +216,10 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function RefineWithNewtonRaphson(result As OptimizationResult2, ByRef PopulationMember As CptCandidate, targetValue As Double,
                                                  FilterCoefficient As Double, ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel,
-                                                 SupportSystemModel As PileResultCopier.PYCurve, myXML As CodeTables.PileModel,
+                                                 SupportSystemModel As MOD_HelicalPileResults.PYresponse, myXML As MOD_Helical.Helical_Pile,
                                                  ByRef SupportStructure As SummaryTableBuilder.DesignSection,
-                                                 stressBarTable3 As PileAnalysisModule3.PileAnalysisSettings,
-                                                 PredictiveModel As PileResultCopier.PileAnalysis, BoringIndex As Integer,
+                                                 stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                 PredictiveModel As MOD_HelicalPileResults.HelicalPileResults, BoringIndex As Integer,
                                                  ByRef ram As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2),
                                                  ByRef ProgressStep As Integer, tmax As Integer, ByRef Terminate As Boolean) As OptimizationResult2
 
@@ -326,7 +326,7 @@ Partial Module SettlementFitting
             Dim newlist As New List(Of EarthPressure.SoilLayer2)
             ' Apply CPT settings to the model structure
             [structure].Stages(StageIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
-            [structure].Stages(StageIndex).GeneralInfo.TimberPileFactor = PopulationMember.Values(StageIndex)
+            [structure].Stages(StageIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT = PopulationMember.Values(StageIndex)
 
             ' Copy the soil layers for the settlement calculation
             EarthPressure.SoilLayer2.CopyArray(CptPredictiveModel, newlist, True, True)
@@ -335,10 +335,10 @@ Partial Module SettlementFitting
 
         End Function
 
-        Private Function EvaluateCPTFitness(ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, PopulationMember As CptCandidate, _SupportSystemModel As PileResultCopier.PYCurve, XMLResults As CodeTables.PileModel, ByRef _StructureModel As SummaryTableBuilder.DesignSection, stressBarTable1 As PileAnalysisModule3.PileAnalysisSettings, _PredictiveModel As PileResultCopier.PileAnalysis, BoringIndex As Integer, ByRef resul As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2), ByRef PredictionValue As Double, ByVal Terminate As Boolean) As Double
+        Private Function EvaluateCPTFitness(ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, PopulationMember As CptCandidate, _SupportSystemModel As MOD_HelicalPileResults.PYresponse, XMLResults As MOD_Helical.Helical_Pile, ByRef _StructureModel As SummaryTableBuilder.DesignSection, stressBarTable1 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, _PredictiveModel As MOD_HelicalPileResults.HelicalPileResults, BoringIndex As Integer, ByRef resul As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2), ByRef PredictionValue As Double, ByVal Terminate As Boolean) As Double
             Try
                 _StructureModel.Stages(BoringIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
-                _StructureModel.Stages(BoringIndex).GeneralInfo.TimberPileFactor = PopulationMember.Values(BoringIndex)
+                _StructureModel.Stages(BoringIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT = PopulationMember.Values(BoringIndex)
                 Dim idn As New List(Of Double)
                 For i = 0 To _StructureModel.Stages.Count - 1
                     idn.Add(PopulationMember.Values(i))
@@ -349,11 +349,11 @@ Partial Module SettlementFitting
 
                 Dim NumberOfNodes = _StructureModel.GetNumberOfStages
 
-                Dim __StressBarTable As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+                Dim __StressBarTable As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 For _nodeID = 0 To NumberOfNodes
-                    Dim _StressBarTable As New PileAnalysisModule3.PileAnalysisSettings(_StructureModel.ProjectInfo)
+                    Dim _StressBarTable As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(_StructureModel.ProjectInfo)
                     _StructureModel.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable, _StructureModel.ProjectInfo)
-                    _StressBarTable.ApplyPileWeightCorrection = False
+                    _StressBarTable.PerformTorqueAnalysis = False
                     _StressBarTable.TorqueFactorProfile = 0
                     _StressBarTable.PerformDepthAnalysis = False
                     __StressBarTable.Add(_StressBarTable)
@@ -373,7 +373,7 @@ Partial Module SettlementFitting
                 Dim CmaxValue As Double = BinaryResources.GetDouble(286)
                 If _StructureModel.ProjectInfo.UnitSystem > 1 Then CmaxValue = BinaryResources.GetDouble(1688) * _StructureModel.ProjectInfo.z
 
-                Return CalculateSettlementFitness(_PredictiveModel.br(BoringIndex), _SupportSystemModel, BoringIndex, PredictionValue, Terminate, PultGEO, CmaxValue, Nothing, Nothing, BinaryResources.GetDouble(134))
+                Return CalculateSettlementFitness(_PredictiveModel.PYresponse(BoringIndex), _SupportSystemModel, BoringIndex, PredictionValue, Terminate, PultGEO, CmaxValue, Nothing, Nothing, BinaryResources.GetDouble(134))
             Catch ex As Exception
                 Console.WriteLine("Transformation error: " & ex.Message)
                 PredictionValue = BinaryResources.GetDouble(3)

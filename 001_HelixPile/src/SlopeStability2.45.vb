@@ -678,7 +678,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
             Dim SlidingLine As SlopeAnalysis = Analysis
             Dim ShearCapacity As Double, pxLeft As Double, YIncrement As Double
             If SlidingLine.IntersectsLine(pxLeft, YIncrement, myPi.StartX(), myPi.StartZ(), myPi.EndX(), myPi.EndZ(), MyMaterialID) Then
-                Dim LIfunc As New PileResultCopier.PileAnalysis 'LateralForces structure
+                Dim LIfunc As New MOD_HelicalPileResults.HelicalPileResults 'LateralForces structure
                 Dim masInternalForces As New PileAnalysisModule.PileAnalyzer
                 LIfunc = masInternalForces.PerformePilePushOverAllStagesAtLengthFromTop(Wall, myPi, SoilLayers, YIncrement, StageID, Project, ReductionFlag)
                 ' This is the distance from the pile top to the crossing point; capacities are
@@ -688,12 +688,12 @@ CheckPointIntersections:        'Modified around 20.7.2018
                 Dim Vcap_MAX As Double = LIfunc.GetVcapAtDepth(pile_length, StageID)
                 Dim Mcap_MAX As Double = LIfunc.GetMcapAtDepth(pile_length, StageID, ReductionFlag)
 
-                For i As Integer = BinaryResources.GetInt(1) To LIfunc.LateralResultsX(StageID).LateralPoints.GetUpperBound(BinaryResources.GetInt(1))
+                For i As Integer = BinaryResources.GetInt(1) To LIfunc.LateralPY(StageID).PY.GetUpperBound(BinaryResources.GetInt(1))
                     ' Moments are made positive in the stored results themselves, so that the
                     ' lookup at Mcap_MAX below finds the match whatever the sign.
-                    LIfunc.LateralResultsX(StageID).LateralPoints(i).MomentValue = Math.Abs(LIfunc.LateralResultsX(StageID).LateralPoints(i).MomentValue)
+                    LIfunc.LateralPY(StageID).PY(i).M = Math.Abs(LIfunc.LateralPY(StageID).PY(i).M)
                 Next
-                Dim MLimit As Double = LIfunc.ReturnLateralFxAtMoment(LIfunc.LateralResultsX(StageID), Mcap_MAX)
+                Dim MLimit As Double = LIfunc.ReturnLateralFxAtMoment(LIfunc.LateralPY(StageID), Mcap_MAX)
                 ' The governing value is the smaller of the shear capacity and the lateral force
                 ' that reaches the moment capacity, spread over the pile spacing. A zero spacing
                 ' gives an infinite or NaN result, not an exception.

@@ -108,7 +108,7 @@ Partial Module SlopeStability2
             SoilPile.CopyAxLoads(newPile)
 
             For i = 0 To nump
-                Dim dummyPushOver As New PileResultCopier.PileAnalysis
+                Dim dummyPushOver As New MOD_HelicalPileResults.HelicalPileResults
 
                 Dim oPilesoil1 As New PileAnalysisModule.PileAnalyzer
                 singleSliceSectionsShearProfile.Xs(i) = s
@@ -123,18 +123,18 @@ Partial Module SlopeStability2
                 Dim VcapAtDepth As Double = dummyPushOver.GetVcapAtDepth(s, eITProjectLoading)
                 Dim McapAtDepth As Double = dummyPushOver.GetMcapAtDepth(s, eITProjectLoading, DistributedLoadIndex)
 
-                Dim nmaxPushIndto = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints.GetUpperBound(0)
-                ReDim singleSliceSectionsShearProfile.Nodes(i).LateralPoints(nmaxPushIndto)
+                Dim nmaxPushIndto = dummyPushOver.LateralPY(eITProjectLoading).PY.GetUpperBound(0)
+                ReDim singleSliceSectionsShearProfile.Nodes(i).PY(nmaxPushIndto)
                 For j = 0 To nmaxPushIndto
 
                     ' Moments are made absolute in the pushover result itself, before
                     ' ReturnLateralFxAtMoment reads it below. Keep this order.
-                    dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue = System.Math.Abs(dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue)
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).MomentValue = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).Displacement = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).Displacement
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).ForceValue = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).ForceValue
+                    dummyPushOver.LateralPY(eITProjectLoading).PY(j).M = System.Math.Abs(dummyPushOver.LateralPY(eITProjectLoading).PY(j).M)
+                    singleSliceSectionsShearProfile.Nodes(i).PY(j).M = dummyPushOver.LateralPY(eITProjectLoading).PY(j).M
+                    singleSliceSectionsShearProfile.Nodes(i).PY(j).DX = dummyPushOver.LateralPY(eITProjectLoading).PY(j).DX
+                    singleSliceSectionsShearProfile.Nodes(i).PY(j).Fx = dummyPushOver.LateralPY(eITProjectLoading).PY(j).Fx
                 Next
-                Dim FxatM As Double = dummyPushOver.ReturnLateralFxAtMoment(dummyPushOver.LateralResultsX(eITProjectLoading), McapAtDepth)
+                Dim FxatM As Double = dummyPushOver.ReturnLateralFxAtMoment(dummyPushOver.LateralPY(eITProjectLoading), McapAtDepth)
                 ' The governing value is the smaller of the shear capacity and the lateral force
                 ' that reaches the moment capacity. It is divided by Spacing to give a value per
                 ' unit width.

@@ -373,7 +373,7 @@ Partial Module SlopeStability2
 
     Public Class InterslicePoint
         Public Xs() As Double
-        Public Nodes() As PileResultCopier.LateralStageResult
+        Public Nodes() As MOD_HelicalPileResults.LateralPileStagePYresults
         Public Fx() As Double
     End Class
 

@@ -33,7 +33,7 @@ Module PileData
         Public ShearY As Double
         Public Group As Loads.LoadGroup
 
-        Public Piles() As CodeTables.PileModel
+        Public Piles() As MOD_Helical.Helical_Pile
     End Class
 
 End Module

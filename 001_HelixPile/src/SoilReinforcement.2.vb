@@ -409,7 +409,7 @@ Partial Module SoilReinforcement
             target.Footing.Element.Pile.Lfree = target.Lfree
             target.Footing.Element.Pile.Lfix = target.Lfix
             target.Footing.Element.Pile.Angle = target.Angle
-            target.Footing.Element.Pile.Sections.Add(section)
+            target.Footing.Element.Pile.Li.Add(section)
 
             target.Footing.ResetDetailedSection(CountryLookup.Project3D)
 

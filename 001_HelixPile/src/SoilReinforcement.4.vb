@@ -209,20 +209,20 @@ Partial Module SoilReinforcement
                     Case Is = 7
                         Dim pileSide As Integer = 0 - section.Walls(supports.Item(iSup).WallIndex).Stages(stage).DR_Side
                         Dim useFe As Boolean = section.UseFE()
-                        Dim pileResult As PileResultCopier.PileAnalysis = PileAnalysisModule.PileAnalyzer.PerformSupportPileAnalysisOneStage(section, supports(iSup), soilLayers, stage, useFe, project, pileSide)
+                        Dim pileResult As MOD_HelicalPileResults.HelicalPileResults = PileAnalysisModule.PileAnalyzer.PerformSupportPileAnalysisOneStage(section, supports(iSup), soilLayers, stage, useFe, project, pileSide)
                         If supports.Item(iSup).AxialForces(stage) >= 0 Then
                             supports.Item(iSup).PallGEO(stage) = pileResult.PallGEO(stage)
                             supports.Item(iSup).PultGEO(stage) = pileResult.PultGEO(stage)
                         Else
-                            supports.Item(iSup).PallGEO(stage) = pileResult.u(stage)
-                            supports.Item(iSup).PultGEO(stage) = pileResult.v(stage)
+                            supports.Item(iSup).PallGEO(stage) = pileResult.PallGEOtension(stage)
+                            supports.Item(iSup).PultGEO(stage) = pileResult.PultGEOtension(stage)
                         End If
 
                         supports.Item(iSup).PultSTR(stage) = pileResult.PultSTR(stage)
                         supports.Item(iSup).PallSTR(stage) = pileResult.PallSTR(stage)
                         supports.Item(iSup).StressCheck(stage) = pileResult.StressCheck(stage)
-                        supports.Item(iSup).SubgradeReactions(stage) = pileResult.CompressionCheck(stage)
-                        supports.Item(iSup).UtilizationStr(stage) = pileResult.n(stage)
+                        supports.Item(iSup).SubgradeReactions(stage) = pileResult.StressCheckGEO(stage)
+                        supports.Item(iSup).UtilizationStr(stage) = pileResult.StressCheckSTR(stage)
                         supports.Item(iSup).ResultsExist(stage) = pileResult.ResultsExist(stage)
                         supports.Item(iSup).LayerForces(stage) = pileResult.StressPoints(stage).PYpileRES(0).McapXX
                         supports.Item(iSup).OverloadValues(stage) = pileResult.OverloadValues(stage)

@@ -148,8 +148,8 @@ Partial Module SoilReinforcement
                     sup.PultSTR(j) = LAP.PultSTR(j)
                     sup.PallSTR(j) = LAP.PallSTR(j)
                     sup.StressCheck(j) = LAP.StressCheck(j)
-                    sup.SubgradeReactions(j) = LAP.CompressionCheck(j)
-                    sup.UtilizationStr(j) = LAP.n(j)
+                    sup.SubgradeReactions(j) = LAP.StressCheckGEO(j)
+                    sup.UtilizationStr(j) = LAP.StressCheckSTR(j)
                     sup.ResultsExist(j) = LAP.ResultsExist(j)
 
                     'Copy results so that graphs are built accordingly

@@ -211,7 +211,7 @@ Partial Module SoilReinforcement
         Public BaseSubgradeReaction As Double = PROGRAM_NONAME
         Public FemResults() As HelixPile.supportElement_FEMresults
         Public Footing As New FootingModule.FootingPile
-        Public AnchorData As New PileResultCopier.PileAnalysis
+        Public AnchorData As New MOD_HelicalPileResults.HelicalPileResults
 
         Public ReleaseSlabVerticalEnds As Boolean
         Public ReleaseEndReaction As Boolean

@@ -117,9 +117,9 @@ Partial Module SoilSpringSetup
                             PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(PileAnalysisProfileIndex,
                                                                                               PileProfileModule.PileAnalysisProfiles,
                                                                                               Project.GeneralInfo)
-                    PileAnalysisProfile.Options.Multipliers.AnalysisType = GROUNDWATER_ANALYSIS_TYPE.AT_REST
-                    PileAnalysisProfile.Options.Multipliers.HeadIsFixedForRotation = Item.Footing.PileIsFixed
-                    PileAnalysisProfile.Options.Multipliers.SetDefaultDX(Project.GeneralInfo)
+                    PileAnalysisProfile.Options.LateralAssume.AnalysisType = GROUNDWATER_ANALYSIS_TYPE.AT_REST
+                    PileAnalysisProfile.Options.LateralAssume.HeadIsFixedForRotation = Item.Footing.PileIsFixed
+                    PileAnalysisProfile.Options.LateralAssume.SetDefaultDX(Project.GeneralInfo)
                     PileAnalysisProfile.Options.PerformSettlementAnalysis = True
                     Dim B As BoringHelpers.Boring = Project.GetBoringAtFEM3D(Item.Footing.Element.XCoordinate(), Item.Footing.Element.XCoordinate(), 0)
                     FEM3D.AnalyzeDeepEX(Project, PilesMohr, Project.DesignSections(0),
@@ -150,9 +150,9 @@ Partial Module SoilSpringSetup
                                 PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(PileAnalysisProfileIndex,
                                                                                                   PileProfileModule.PileAnalysisProfiles,
                                                                                                   CountryLookup.Project3D.GeneralInfo)
-                        PileAnalysisProfile.Options.Multipliers.AnalysisType = GROUNDWATER_ANALYSIS_TYPE.AT_REST
-                        PileAnalysisProfile.Options.Multipliers.HeadIsFixedForRotation = Item.Footing.PileIsFixed
-                        PileAnalysisProfile.Options.Multipliers.SetDefaultDX(CountryLookup.Project3D.GeneralInfo)
+                        PileAnalysisProfile.Options.LateralAssume.AnalysisType = GROUNDWATER_ANALYSIS_TYPE.AT_REST
+                        PileAnalysisProfile.Options.LateralAssume.HeadIsFixedForRotation = Item.Footing.PileIsFixed
+                        PileAnalysisProfile.Options.LateralAssume.SetDefaultDX(CountryLookup.Project3D.GeneralInfo)
                         PileAnalysisProfile.Options.PerformSettlementAnalysis = True
                         Dim B As BoringHelpers.Boring = CountryLookup.Project3D.GetBoringAtFEM3D(Item.Footing.Element.XCoordinate(), Item.Footing.Element.XCoordinate(), 0)
                         FEM3D.AnalyzeDeepEX(CountryLookup.Project3D, PilesMohr, CountryLookup.Project3D.DesignSections(0),

@@ -124,14 +124,14 @@ Friend Module SoilStressUpdater
         ''' bearing capacity, and the footing settlement is recomputed at each step. Return_Qult and
         ''' GammaW are written back to the caller.
         ''' </summary>
-        Public Function SetPQresponse(ByRef base As FootingModule.Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef Return_Qult As Double, ByRef GammaW As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal UL As Integer, Optional ByRef Dx As Integer = 20) As PYCurve
+        Public Function SetPQresponse(ByRef base As FootingModule.Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef Return_Qult As Double, ByRef GammaW As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal UL As Integer, Optional ByRef Dx As Integer = 20) As MOD_HelicalPileResults.PYresponse
             Dim UserCodeSoil As New SoilCodeSet
             Dim soilIndex As Integer = expr.Return_UserCodeIndex
             SoilCodeDefaults.Reset_SoilCode(UserCodeSoil)
             expr.Return_TempUserCode(UserCode, soilIndex, UserCodeSoil)
             Dim SoilCol As New BoringHelpers.Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
             SoilCol = expr.BoringAtX(x, UserCode, ELs)
-            Dim tempSet As New PYCurve
+            Dim tempSet As New MOD_HelicalPileResults.PYresponse
             Dim foundPointLoads_base As List(Of PointLoad) = New List(Of PointLoad)
             Dim tempsetloads As Double = BinaryResources.GetDouble(11)
             If expr.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then tempsetloads = BinaryResources.GetDouble(9)
@@ -148,8 +148,8 @@ Friend Module SoilStressUpdater
             ' resource minimum is larger. If Qult and GammaW are both zero, 0/0 gives NaN, and
             ' CInt throws OverflowException.
             Dim NELs3 As Integer = CInt(Math.Max(Return_Qult / GammaW, BinaryResources.GetDouble(60)))
-            ReDim tempSet.Pressure(NELs3)
-            ReDim tempSet.Displacement(NELs3)
+            ReDim tempSet.P(NELs3)
+            ReDim tempSet.y(NELs3)
             foundPointLoads_base = GenerateListOfFootingPointLoads(base, BinaryResources.GetDouble(9), tempsetloads, tempsetloads, BinaryResources.GetInt(16))
             ' A footing with zero plan area yields no loads. The curve is then returned with sized
             ' but unfilled arrays.
@@ -178,19 +178,19 @@ Friend Module SoilStressUpdater
             For iDx = BinaryResources.GetInt(0) To NELs3 - BinaryResources.GetInt(0)
                 ' The pressure ramp is nonlinear in the step index, so point spacing varies along
                 ' the curve.
-                tempSet.Pressure(iDx) = Return_Qult * (iDx / NELs3) ^ phicorrAngle
+                tempSet.P(iDx) = Return_Qult * (iDx / NELs3) ^ phicorrAngle
                 ' phic, the same load fraction, reaches ElementSettlement as its qult argument and
                 ' ExpSoilModelCorrectionFE as Uf.
                 Dim phic As Double = (iDx / NELs3) ^ phicorrAngle
                 ' Rescales the working loads in place for this pressure step. AdjustPointLoads
                 ' relies on VB writing the changed structures back into the list.
-                AdjustPointLoads(foundPointLoads_base, tempPointLoadArray, tempSet.Pressure(iDx))
-                tempSet.Displacement(iDx) = SettlementFromLoadList(UserCode, x, y, SoilCol, ELs, foundPointLoads_base, expr.ProjectInfo.Bottom, expr, UserCodeSoil, PointLoadList, ConsiderConsolidation, PorePressureSetting_Return, phicorr, base.BaseElevation, baseMinDim, tempQult, UL, phic)
+                AdjustPointLoads(foundPointLoads_base, tempPointLoadArray, tempSet.P(iDx))
+                tempSet.y(iDx) = SettlementFromLoadList(UserCode, x, y, SoilCol, ELs, foundPointLoads_base, expr.ProjectInfo.Bottom, expr, UserCodeSoil, PointLoadList, ConsiderConsolidation, PorePressureSetting_Return, phicorr, base.BaseElevation, baseMinDim, tempQult, UL, phic)
             Next
             ' The final point is not computed. Its displacement is extrapolated from the previous
             ' point by a fixed factor, and its pressure is pinned to Return_Qult.
-            tempSet.Displacement(NELs3) = tempSet.Displacement(NELs3 - BinaryResources.GetInt(0)) * BinaryResources.GetDouble(88)
-            tempSet.Pressure(NELs3) = Return_Qult
+            tempSet.y(NELs3) = tempSet.y(NELs3 - BinaryResources.GetInt(0)) * BinaryResources.GetDouble(88)
+            tempSet.P(NELs3) = Return_Qult
             SetPQresponse = tempSet
         End Function
 

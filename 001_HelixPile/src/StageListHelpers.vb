@@ -75,7 +75,7 @@ Module StageListHelpers
         Public RightSurface() As GraphDrawing2.DataPoint
         Public WaterData As New FlowBoundaryHelpers.AnalysisOptions
         Public DR_Side As Integer
-        Public GeneralInfo As New PileAnalysisModule3.PileAnalysisSettings
+        Public GeneralInfo As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
         Public UseConventional As Boolean
         Public UseSprings As Boolean
         Public UseFE As Boolean
@@ -1475,7 +1475,7 @@ Module StageListHelpers
 
         Sub Copy_Methods(ByRef target As StageSettings, ByRef copySoilCodes As Boolean, ByRef copyUpperPressure As Boolean, ByRef option3 As Boolean, _
                          Optional ByRef option4 As Boolean = False, Optional ByRef option5 As Boolean = False)
-            If target.GeneralInfo Is Nothing Then target.GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo())
+            If target.GeneralInfo Is Nothing Then target.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo())
             Me.GeneralInfo.CopyTo(target.GeneralInfo, CountryLookup.GeneralInfo())
             If target.WaveSettings Is Nothing Then target.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If Me.WaveSettings Is Nothing Then Me.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings

@@ -33,7 +33,7 @@ Module StagePlanning
             ReDim f.Results(X)
 
             For I = BinaryResources.GetInt(1) To X
-                f.Results(I) = New PileResultCopier.PileAnalysis
+                f.Results(I) = New MOD_HelicalPileResults.HelicalPileResults
 
             Next
             Footings.Add(f)
@@ -58,7 +58,7 @@ Module StagePlanning
 
     Public Class Footing2
         Public StageNumber As Integer
-        Public Results() As PileResultCopier.PileAnalysis
+        Public Results() As MOD_HelicalPileResults.HelicalPileResults
 
     End Class
 

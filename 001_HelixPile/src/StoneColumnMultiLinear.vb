@@ -1,6 +1,6 @@
 Public Class StoneColumnMultiLinear
     Inherits material
-    Dim TensionStrain, CompressionStrain As PileResultCopier.PYCurve
+    Dim TensionStrain, CompressionStrain As MOD_HelicalPileResults.PYresponse
 
 
     Public Overrides Sub inputStoneColumn(TensionValues, CompressionValues)
@@ -11,13 +11,13 @@ Public Class StoneColumnMultiLinear
         Dim compstring, tensionstring As String
         compstring = ""
         tensionstring = ""
-        For i = 1 To CompressionStrain.Pressure.Length
-            compstring = compstring & vbTab & (-CompressionStrain.Displacement(CompressionStrain.Pressure.Length - i))
-            tensionstring = tensionstring & vbTab & (-CompressionStrain.Pressure(CompressionStrain.Pressure.Length - i))
+        For i = 1 To CompressionStrain.P.Length
+            compstring = compstring & vbTab & (-CompressionStrain.y(CompressionStrain.P.Length - i))
+            tensionstring = tensionstring & vbTab & (-CompressionStrain.P(CompressionStrain.P.Length - i))
         Next
-        For i = 1 To TensionStrain.Pressure.Length
-            compstring = compstring & vbTab & (TensionStrain.Displacement(i - 1))
-            tensionstring = tensionstring & vbTab & (TensionStrain.Pressure(i - 1))
+        For i = 1 To TensionStrain.P.Length
+            compstring = compstring & vbTab & (TensionStrain.y(i - 1))
+            tensionstring = tensionstring & vbTab & (TensionStrain.P(i - 1))
         Next
 
         PrintLine(1, "Material" & vbTab & id & compstring & tensionstring)

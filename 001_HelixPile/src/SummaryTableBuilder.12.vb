@@ -233,7 +233,7 @@ Partial Module SummaryTableBuilder
                         Table(10, j) = CountryLookup.HelicalAnchors(iFND.Pile.Index).Return_HelixStringSummary
                     Else
                         Table(9, j) = Math.Round(iFND.Results.GetNHpileDmax, DS(i).ProjectInfo.LengthDigits)
-                        Table(10, j) = "PIPE, Dia: " & Math.Round(iFND.Pile.Section.Depth, DS(i).ProjectInfo.DiameterDigits) & " mm , t: " & DS(i).ProjectInfo.LengthUnit
+                        Table(10, j) = "PIPE, Dia: " & Math.Round(iFND.Pile.MyTipPlate.D, DS(i).ProjectInfo.DiameterDigits) & " mm , t: " & DS(i).ProjectInfo.LengthUnit
                     End If
                 Else
                     Table(9, j) = " mm , t: "

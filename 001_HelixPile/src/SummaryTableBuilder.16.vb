@@ -54,15 +54,15 @@ Partial Friend Module SummaryTableBuilder
             For i = 0 To HPs.Count - 1
                 HPs(i).Pile.Type = xcSupportType.HELICALPILES_Type
                 HPs(i).Pile.Index = 1
-                HPs(i).Pile.CoordX = 0.2
-                HPs(i).Pile.CoordZ = 266 - 21 * i
-                HPs(i).Pile.Spacing = 8.95
+                HPs(i).Pile.X = 0.2
+                HPs(i).Pile.Z = 266 - 21 * i
+                HPs(i).Pile.S = 8.95
                 HPs(i).Pile.Angle = 10.95
                 ReDim HPs(i).Pile.IsActive(stage)
                 ReDim HPs(i).Pile.IsPrestressed(stage)
                 ReDim HPs(i).Pile.Prestress(stage)
-                HPs(i).Pile.FlexuralRigidity = 30000.0#
-                HPs(i).Pile.AxialRigidity = 30000.0#
+                HPs(i).Pile.EI = 30000.0#
+                HPs(i).Pile.EA = 30000.0#
                 Lfree = 1.68
                 Lfix = 9.6
                 If (sp.ProjectInfo.UnitSystem > 0) Then
@@ -80,7 +80,7 @@ Partial Friend Module SummaryTableBuilder
                     Section1.Increment = 0
                 End If
                 Section1.NonHelicalIndex = 1
-                HPs(i).Pile.Sections.Add(Section1)
+                HPs(i).Pile.Li.Add(Section1)
             Next i
 
             HPs(0).Pile.ActivateSupportForStages(True, True, 3, stage, stage)
@@ -94,15 +94,15 @@ Partial Friend Module SummaryTableBuilder
             sp.Anchors3.Add(New CylinderDrawings.PileRenderer)
             sp.Anchors3(i).Pile.Type = 0
             sp.Anchors3(i).Pile.Index = 0
-            sp.Anchors3(i).Pile.CoordX = 0.2
-            sp.Anchors3(i).Pile.CoordZ = 262 + 21 * 3 - 21 * i
-            sp.Anchors3(i).Pile.Spacing = 8.95
+            sp.Anchors3(i).Pile.X = 0.2
+            sp.Anchors3(i).Pile.Z = 262 + 21 * 3 - 21 * i
+            sp.Anchors3(i).Pile.S = 8.95
             sp.Anchors3(i).Pile.Angle = 10.95
             ReDim sp.Anchors3(i).Pile.IsActive(sp.Stages.Count - 1)
             ReDim sp.Anchors3(i).Pile.IsPrestressed(sp.Stages.Count - 1)
             ReDim sp.Anchors3(i).Pile.Prestress(sp.Stages.Count - 1)
-            sp.Anchors3(i).Pile.FlexuralRigidity = 30000.0#
-            sp.Anchors3(i).Pile.AxialRigidity = 30000.0#
+            sp.Anchors3(i).Pile.EI = 30000.0#
+            sp.Anchors3(i).Pile.EA = 30000.0#
             sp.Anchors3(i).Pile.Lfree = 1.56 - i * 0.34
             sp.Anchors3(i).Pile.Lfix = 10.95
         Next i

@@ -225,7 +225,7 @@ Partial Module SummaryTableBuilder
             'defaults wall properties
 
             stages(i).UseStandardRect = False
-            stages(i).GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo)
+            stages(i).GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo)
         Next
 
         If UnitConversions.DataFileFound = True Then
@@ -256,7 +256,7 @@ Partial Module SummaryTableBuilder
             stages(i).MultCode.Add(New StageListHelpers.SoilCodeEntry() With {.CodeIndex = 0, .Enabled = False})
             stages(i).SurfaceLineList.Clear()
 
-            If stages(i).GeneralInfo Is Nothing Then stages(i).GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo)
+            If stages(i).GeneralInfo Is Nothing Then stages(i).GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo)
 
             stages(i).GeneralInfo.FS_HelicalBearing = 1.1
             stages(i).GeneralInfo.FS_HelicalShaft = 1.1

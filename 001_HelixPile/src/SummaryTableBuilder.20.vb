@@ -292,7 +292,7 @@ Partial Module SummaryTableBuilder
         Select Case ResultToBePloted
             Case 0 ' displacement
                 Dim j As Integer
-                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.Results.StageResults(LastPrintedStageNumber))
+                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -300,22 +300,22 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
 
             Case 1
                 Dim j As Integer
 
-                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.Results.StageResults(LastPrintedStageNumber), UnitConversions.ForceRecalc)
+                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber), UnitConversions.ForceRecalc)
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
                     myScale = 1.5
                 End If
-                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
 
             Case 2 ' shear soil pressure
 
-                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.Results.StageResults(LastPrintedStageNumber), ShearConsidersUniformLoad)
+                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber), ShearConsidersUniformLoad)
 
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
@@ -325,11 +325,11 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
 
             Case 3 ' SOIL PRESSURE - FEA
 
-                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.Results.StageResults(LastPrintedStageNumber))
+                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -338,7 +338,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
 
         End Select
 

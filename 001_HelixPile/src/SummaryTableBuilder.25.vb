@@ -147,13 +147,13 @@ Partial Module SummaryTableBuilder
         Try
             If stgI = 0 Then
                 If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) = True Then
-                    myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.CoordZ, 3))
+                    myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.Z, 3))
                 End If
             Else
                 myText = ""
                 If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) <> mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI - 1) Then
                     If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) = True Then
-                        myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.CoordZ, 3))
+                        myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.Z, 3))
                     Else
                         myText = "run " & CStr(boundaryI) & " DISABLED..."
                     End If

@@ -32,7 +32,7 @@ Partial Module SummaryTableBuilder
         'Copies the stage methods of source into target
         Public Sub CopyStage_Methods(ByRef source As StageListHelpers.StageSettings, ByRef target As StageListHelpers.StageSettings, ByRef copySoilCodes As Boolean, ByRef copyPressures As Boolean, ByRef reserved As Boolean)
 
-            If target.GeneralInfo Is Nothing Then target.GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo())
+            If target.GeneralInfo Is Nothing Then target.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo())
             source.GeneralInfo.CopyTo(target.GeneralInfo, ProjectInfo)
             If target.WaveSettings Is Nothing Then target.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If source.WaveSettings Is Nothing Then source.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
@@ -290,16 +290,16 @@ Partial Module SummaryTableBuilder
                     If renderer.Results.m(i) >= Me.CriticalMoment Then
                         Me.CriticalMomentIndex = i
                         Me.CriticalMoment = renderer.Results.m(i)
-                        Me.CriticalUplift = renderer.Results.u(i)
-                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.Deflection(i), BinaryResources.GetDouble(8)))
+                        Me.CriticalUplift = renderer.Results.PallGEOtension(i)
+                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.FxTension(i), BinaryResources.GetDouble(8)))
                     End If
-                    If renderer.Results.l(i) >= Me.BendingStress Then
+                    If renderer.Results.StressCheckGEOcomp(i) >= Me.BendingStress Then
                         Me.CriticalShearIndex = i
-                        Me.BendingStress = renderer.Results.CompressionCheck(i)
+                        Me.BendingStress = renderer.Results.StressCheckGEO(i)
                         Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                         Me.BaseLevel = renderer.Results.Fx(i)
                     End If
-                    maxRatio = Math.Max(maxRatio, renderer.Results.CriticalStructural)
+                    maxRatio = Math.Max(maxRatio, renderer.Results.StressCheckMaxSTR)
                 Next
             Next
             Me.MaxDemand = Math.Max(Me.BendingStress, Me.CriticalMoment)
@@ -343,16 +343,16 @@ Partial Module SummaryTableBuilder
                         If renderer.Results.m(i) >= Me.CriticalMoment Then
                             Me.CriticalMomentIndex = i
                             Me.CriticalMoment = renderer.Results.m(i)
-                            Me.CriticalUplift = renderer.Results.u(i)
-                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.Deflection(i), BinaryResources.GetDouble(8)))
+                            Me.CriticalUplift = renderer.Results.PallGEOtension(i)
+                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.FxTension(i), BinaryResources.GetDouble(8)))
                         End If
-                        If renderer.Results.l(i) >= Me.BendingStress Then
+                        If renderer.Results.StressCheckGEOcomp(i) >= Me.BendingStress Then
                             Me.CriticalShearIndex = i
-                            Me.BendingStress = renderer.Results.CompressionCheck(i)
+                            Me.BendingStress = renderer.Results.StressCheckGEO(i)
                             Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                             Me.BaseLevel = renderer.Results.Fx(i)
                         End If
-                        maxRatio = Math.Max(maxRatio, renderer.Results.CriticalStructural)
+                        maxRatio = Math.Max(maxRatio, renderer.Results.StressCheckMaxSTR)
                         If Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio) > maxValue Then
                             maxValue = Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio)
                             Me.ActiveStage = footingIndex
@@ -374,7 +374,7 @@ Partial Module SummaryTableBuilder
         Public Sub DetermineCriticalStructuralCheck(ByRef index As Int32)
             For i As Integer = 0 To Me.Anchors3.Count - 1
                 If Me.Anchors3(i).Pile.IsActive(index) Then
-                    Me.Anchors3(i).Results.CriticalStructural = Math.Max(Me.Anchors3(i).Results.CriticalStructural, Me.Anchors3(i).Results.n(index))
+                    Me.Anchors3(i).Results.StressCheckMaxSTR = Math.Max(Me.Anchors3(i).Results.StressCheckMaxSTR, Me.Anchors3(i).Results.StressCheckSTR(index))
                 End If
             Next
         End Sub
@@ -473,8 +473,8 @@ Partial Module SummaryTableBuilder
 
                 Try
                     For k = 0 To Stages.Count - 1
-                        Stages(k).GeneralInfo.Adhesion.GeoSafetyFactor = FS_GEO
-                        Stages(k).GeneralInfo.Adhesion.AllSTR = FS_STR_ANC
+                        Stages(k).GeneralInfo.MyTB.GeoSafetyFactor = FS_GEO
+                        Stages(k).GeneralInfo.MyTB.AllSTR = FS_STR_ANC
                     Next
                 Catch ex As Exception
                 End Try

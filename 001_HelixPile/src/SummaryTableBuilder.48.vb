@@ -487,7 +487,7 @@ Partial Friend Module SummaryTableBuilder
 
         End Sub
 
-        Public Function Return_FS_BearingHelical(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef SheetPiling_gammaB As PileAnalysisModule3.PileAnalysisSettings) As Double
+        Public Function Return_FS_BearingHelical(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef SheetPiling_gammaB As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As Double
 
             Dim Part2 As Double = Math.Max(1 / ConvFsToGammaF, SheetPiling_gammaB.FS_HelicalBearing)
             '
@@ -495,8 +495,8 @@ Partial Friend Module SummaryTableBuilder
                 Part2 = [Lib].Stages(Stage).UserBearingFactor
             End If
 
-            If SheetPiling_gammaB.PileRiskRating.RiskMethod > 0 Then
-                Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.PileRiskRating, -1)
+            If SheetPiling_gammaB.RiskSettings.RiskMethod > 0 Then
+                Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.RiskSettings, -1)
             End If
             '
             Try
@@ -520,7 +520,7 @@ Partial Friend Module SummaryTableBuilder
             Return Part2
         End Function
 
-        Public Function Return_FS_ShaftHelical(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef IsLRFD As Boolean, ByRef SheetPiling_gammaS As PileAnalysisModule3.PileAnalysisSettings) As Double 'IsLRFD = True for LRFD
+        Public Function Return_FS_ShaftHelical(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef IsLRFD As Boolean, ByRef SheetPiling_gammaS As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As Double 'IsLRFD = True for LRFD
 
             Dim Part2_1 As Double = Math.Max(1 / ConvFsToGammaF, SheetPiling_gammaS.FS_HelicalShaft)
             '
@@ -528,8 +528,8 @@ Partial Friend Module SummaryTableBuilder
                 Part2_1 = [Lib].Stages(Stage).UserShaftFactor
             End If
 
-            If SheetPiling_gammaS.PileRiskRating.RiskMethod > 1 Then
-                Return 1 / ConvFsToGammaF / SheetPiling_gammaS.Return_PHI_g_ULT(SheetPiling_gammaS.PileRiskRating, -1)
+            If SheetPiling_gammaS.RiskSettings.RiskMethod > 1 Then
+                Return 1 / ConvFsToGammaF / SheetPiling_gammaS.Return_PHI_g_ULT(SheetPiling_gammaS.RiskSettings, -1)
             End If
 
             Dim Part2_2 As Double = Part2_1
@@ -565,7 +565,7 @@ Partial Friend Module SummaryTableBuilder
             End If
         End Function
 
-        Public Function Return_FS_Bearing(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef pilingType As Integer, ByRef EachPile As EarthPressure.SoilLayer2, ByRef SheetPiling_gammaB As PileAnalysisModule3.PileAnalysisSettings) As Double
+        Public Function Return_FS_Bearing(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef pilingType As Integer, ByRef EachPile As EarthPressure.SoilLayer2, ByRef SheetPiling_gammaB As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As Double
 
             Dim Part2 As Double = Math.Max(1 / ConvFsToGammaF, SheetPiling_gammaB.FS_HelicalBearing)
             '
@@ -577,14 +577,14 @@ Partial Friend Module SummaryTableBuilder
 
             Try
 
-                If SheetPiling_gammaB.PileRiskRating.RiskMethod > 0 Then
-                    Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.PileRiskRating, -1)
+                If SheetPiling_gammaB.RiskSettings.RiskMethod > 0 Then
+                    Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.RiskSettings, -1)
                 End If
                 '
                 If [Lib].Stages(Stage).SoilCode_Use = True Then
 
                     If SoilCodeDefaults.Columns([Lib].Stages(Stage).SoilCode_Index).Cases([Lib].Stages(Stage).SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then
-                        Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.PileRiskRating, SoilCodeDefaults.Columns([Lib].Stages(Stage).SoilCode_Index).Cases([Lib].Stages(Stage).SoilCode_Case).RiskBasedMethodForPileCapacity)
+                        Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.RiskSettings, SoilCodeDefaults.Columns([Lib].Stages(Stage).SoilCode_Index).Cases([Lib].Stages(Stage).SoilCode_Case).RiskBasedMethodForPileCapacity)
                     End If
 
                     If SoilCodeDefaults.Columns([Lib].Stages(Stage).SoilCode_Index).IsActive6 = False Then
@@ -631,7 +631,7 @@ Partial Friend Module SummaryTableBuilder
                     Call [Lib].Return_TempUserCode(Stage, iTemp, MyTempUserCode)
 
                     If MyTempUserCode.Cases(0).RiskBasedMethodForPileCapacity > 0 Then
-                        Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.PileRiskRating, MyTempUserCode.Cases(0).RiskBasedMethodForPileCapacity)
+                        Return 1 / ConvFsToGammaF / SheetPiling_gammaB.Return_PHI_g_ULT(SheetPiling_gammaB.RiskSettings, MyTempUserCode.Cases(0).RiskBasedMethodForPileCapacity)
                     End If
 
 
@@ -676,7 +676,7 @@ Partial Friend Module SummaryTableBuilder
 
         End Function
 
-        Public Function Return_FS_Shaft(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef IsLRFD As Boolean, ByRef pilingType As Integer, ByVal IsModif As Boolean, ByRef SheetPiling_gammaS As PileAnalysisModule3.PileAnalysisSettings) As Double 'IsLRFD = True for LRFD
+        Public Function Return_FS_Shaft(ByRef Stage As Integer, ByRef [Lib] As DesignSection, ByRef IsLRFD As Boolean, ByRef pilingType As Integer, ByVal IsModif As Boolean, ByRef SheetPiling_gammaS As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As Double 'IsLRFD = True for LRFD
 
             Dim Part2_1 As Double = Math.Max(1 / ConvFsToGammaF, SheetPiling_gammaS.FS_HelicalShaft)
 
@@ -690,8 +690,8 @@ Partial Friend Module SummaryTableBuilder
 
 
             Try
-                If SheetPiling_gammaS.PileRiskRating.RiskMethod > 0 Then
-                    Return 1 / ConvFsToGammaF / SheetPiling_gammaS.Return_PHI_g_ULT(SheetPiling_gammaS.PileRiskRating, -1)
+                If SheetPiling_gammaS.RiskSettings.RiskMethod > 0 Then
+                    Return 1 / ConvFsToGammaF / SheetPiling_gammaS.Return_PHI_g_ULT(SheetPiling_gammaS.RiskSettings, -1)
                 End If
 
 

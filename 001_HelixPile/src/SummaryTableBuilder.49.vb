@@ -242,23 +242,23 @@ Partial Friend Module SummaryTableBuilder
                 Dim stn As Integer = st + 3
                 TextTable(0, stn) = Stages(st).Name
                 If Stages(st).GeneralInfo.IncludeShaftFriction And Stages(st).GeneralInfo.UseSoilBonds = False Then
-                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.DfrPrimary, 3)
-                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.DfrCurrent, 3)
-                    If Stages(st).GeneralInfo.Adhesion.Adhesion_Mode = 1 Then
-                        TextTable(2, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Cmult, 2)
+                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.DFRP, 3)
+                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.DFRC, 3)
+                    If Stages(st).GeneralInfo.MyTB.Adhesion_Mode = 1 Then
+                        TextTable(2, stn) = Math.Round(Stages(st).GeneralInfo.MyTB.Cmult, 2)
                     Else
                         TextTable(2, stn) = "N/A"
                     End If
-                    If Stages(st).GeneralInfo.Adhesion.Adhesion_Mode <> 0 Then
+                    If Stages(st).GeneralInfo.MyTB.Adhesion_Mode <> 0 Then
                         TextTable(15, stn) = "N/A"
                         TextTable(16, stn) = "N/A"
                         TextTable(17, stn) = "N/A"
                         TextTable(18, stn) = "N/A"
                     Else
-                        TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim1, 2)
-                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.AdhesionAtLimit1, 2)
-                        TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim2, 2)
-                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.AdhesionAtLimit2, 2)
+                        TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.MyTB.Clim1, 2)
+                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.MyTB.AdhesionAtLimit1, 2)
+                        TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.MyTB.Clim2, 2)
+                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.MyTB.AdhesionAtLimit2, 2)
                     End If
                 Else
                     TextTable(1, stn) = "N/A"
@@ -298,7 +298,7 @@ Partial Friend Module SummaryTableBuilder
             If ptnShow(263) Then MaxHydroPlots += 1
             If ptnShow(306) Then MaxHydroPlots += 1
             If MaxHydroPlots < 0 Then Exit Sub
-            Dim hpl As Double = (og.Pile.CoordX - ProjectInfo.Left) * goj.XScale
+            Dim hpl As Double = (og.Pile.X - ProjectInfo.Left) * goj.XScale
             hpl -= 90
             hpl = Math.Max(hpl, 85)
             hpl /= MaxHydroPlots + 1

@@ -5,7 +5,7 @@ Partial Module SummaryTableBuilder
 #Region "Analysis results functions"
         Public Sub DrawLateralAnalysisResults(ByRef G As Graphics, ByRef i As Integer, ByRef o As CylinderDrawings.PileRenderer, ByRef TLayerToBeDrawn() As Boolean,
                                               ByRef pr2 As GraphDrawing2.GraphSettings, ByRef ix As Integer, ByRef iy As Integer, ByRef DrawR As Double,
-                                              ByRef DrawT0 As Double, ByRef Sw2 As PileResultCopier.PileAnalysis, ByRef DirInd As Integer)
+                                              ByRef DrawT0 As Double, ByRef Sw2 As MOD_HelicalPileResults.HelicalPileResults, ByRef DirInd As Integer)
             Dim Fp0 As Double, DrawT As Double
             Dim pp0 As Double = BinaryResources.GetDouble(97) / pr2.XScale
             Dim i0 As Double, i1 As Double
@@ -65,7 +65,7 @@ Partial Module SummaryTableBuilder
 
             'Variable Water Level p(z) Check if water exists, if so draw it
             If TLayerToBeDrawn(BinaryResources.GetInt(17)) Then
-                Dim maxU As Double = Array_FindMax(Sw2.StressPoints(i).PorePressure)
+                Dim maxU As Double = Array_FindMax(Sw2.StressPoints(i).U)
                 If maxU > BinaryResources.GetDouble(8) Then
                     Fwave = DrawR / maxU
                     o.Draw_Pile_WatePressures(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(17)).FillBrush, DrawT, 0)
@@ -297,7 +297,7 @@ Partial Module SummaryTableBuilder
                 Next
             Next
             For Each MyST As StageListHelpers.StageSettings In Stages()
-                If MyST.GeneralInfo.Multipliers.AnalysisType = 1 Then Return True
+                If MyST.GeneralInfo.LateralAssume.AnalysisType = 1 Then Return True
             Next
 L1:
             Return False
@@ -485,25 +485,25 @@ SVEnoLT:
                     Case 0
                         CapPile.Pile.GeneralType = 0
                         CapPile.Pile.Index = GType
-                        If CapPile.Pile.Sections.Count > 0 Then
-                            For s As Integer = CapPile.Pile.Sections.Count - 1 To 1 Step -1
-                                CapPile.Pile.Sections.RemoveAt(s)
+                        If CapPile.Pile.Li.Count > 0 Then
+                            For s As Integer = CapPile.Pile.Li.Count - 1 To 1 Step -1
+                                CapPile.Pile.Li.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Sections(0).UpperBound = frp
-                        CapPile.Pile.Sections(0).NonHelicalIndex = GType
+                        CapPile.Pile.Li(0).UpperBound = frp
+                        CapPile.Pile.Li(0).NonHelicalIndex = GType
                         CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
                         CapPile.Pile.Lfree = BinaryResources.GetDouble(9)
                     Case 2
                         CapPile.Pile.GeneralType = 2
                         CapPile.Pile.Index = GType
-                        If CapPile.Pile.Sections.Count > 0 Then
-                            For s As Integer = CapPile.Pile.Sections.Count - 1 To 1 Step -1
-                                CapPile.Pile.Sections.RemoveAt(s)
+                        If CapPile.Pile.Li.Count > 0 Then
+                            For s As Integer = CapPile.Pile.Li.Count - 1 To 1 Step -1
+                                CapPile.Pile.Li.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Sections(0).UpperBound = frp
-                        CapPile.Pile.Sections(0).NonHelicalIndex = GType
+                        CapPile.Pile.Li(0).UpperBound = frp
+                        CapPile.Pile.Li(0).NonHelicalIndex = GType
                         CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
                         CapPile.Pile.Lfree = BinaryResources.GetDouble(9)
 
@@ -547,7 +547,7 @@ SVEnoLT:
                 Footings.Add(pc)
             End If
         End Sub
-        Public Function GenRectPileCapIfNotExists(ByRef RowNo As Integer, ByRef ColNo As Integer, ByVal spacing As Double, ByRef oPile As CodeTables.PileModel) As FootingModule.Footing
+        Public Function GenRectPileCapIfNotExists(ByRef RowNo As Integer, ByRef ColNo As Integer, ByVal spacing As Double, ByRef oPile As MOD_Helical.Helical_Pile) As FootingModule.Footing
             Dim p1 = New FootingModule.Footing(False)
             Dim Db As Double
             Dim hst As Double, hs As Double, Bg As Double, h1 As Double
@@ -556,7 +556,7 @@ SVEnoLT:
             If oPile.IsHelical Then
                 Db = ModMain.HelicalAnchors(oPile.Index).Dp * ProjectInfo.Span
             Else
-                Dim tmp = CountryLookup.NonHelicalSections(oPile.Sections(0).NonHelicalIndex).Dp(0, oPile.Sections(0).PreviousSection, False)
+                Dim tmp = CountryLookup.NonHelicalSections(oPile.Li(0).NonHelicalIndex).Dp(0, oPile.Li(0).PreviousSection, False)
                 Db = tmp * ProjectInfo.Span
             End If
             hst = Db

@@ -8,7 +8,7 @@ Partial Module SummaryTableBuilder
 
         Public DaldaDexanalysisMode As Integer
 
-        Public Function GenRectPileCapFixedDimensions(ByRef pilesX As Integer, ByRef pilesY As Integer, ByRef sizeX As Double, ByRef sizeY As Double, ByRef pile As CodeTables.PileModel) As FootingModule.Footing
+        Public Function GenRectPileCapFixedDimensions(ByRef pilesX As Integer, ByRef pilesY As Integer, ByRef sizeX As Double, ByRef sizeY As Double, ByRef pile As MOD_Helical.Helical_Pile) As FootingModule.Footing
             Dim footing As New FootingModule.Footing(False)
             Dim diameter As Double
             Dim maxDiameter As Double
@@ -23,18 +23,18 @@ Partial Module SummaryTableBuilder
 
             Select Case pile.GeneralType
                 Case 0
-                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Sections(0).NonHelicalIndex)
-                    Dim sectionArgs As Object() = New Object() {0, pile.Sections(0).PreviousSection, False}
+                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Li(0).NonHelicalIndex)
+                    Dim sectionArgs As Object() = New Object() {0, pile.Li(0).PreviousSection, False}
                     Dim sectionCopyBack As Boolean() = New Boolean() {False, True, False}
                     Dim sectionValue As Object = NewLateBinding.LateGet(section, Nothing, TextDecoder.Decode("", 61001), sectionArgs, Nothing, Nothing, sectionCopyBack)
                     If sectionCopyBack(1) Then
-                        pile.Sections(0).PreviousSection = CInt(sectionArgs(1))
+                        pile.Li(0).PreviousSection = CInt(sectionArgs(1))
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter
@@ -88,7 +88,7 @@ Partial Module SummaryTableBuilder
             Return footing
         End Function
 
-        Public Function GenPileCapTriangular(ByRef sizeX As Double, ByRef sizeY As Double, ByRef offset As Double, ByRef pile As CodeTables.PileModel, ByRef posX As Double, ByRef posY As Double) As FootingModule.Footing
+        Public Function GenPileCapTriangular(ByRef sizeX As Double, ByRef sizeY As Double, ByRef offset As Double, ByRef pile As MOD_Helical.Helical_Pile, ByRef posX As Double, ByRef posY As Double) As FootingModule.Footing
             Dim footing As New FootingModule.Footing(False)
             Dim diameter As Double
             Dim pileLength As Double
@@ -102,18 +102,18 @@ Partial Module SummaryTableBuilder
 
             Select Case pile.GeneralType
                 Case 0
-                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Sections(0).NonHelicalIndex)
-                    Dim sectionArgs As Object() = New Object() {0, pile.Sections(0).PreviousSection, True}
+                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Li(0).NonHelicalIndex)
+                    Dim sectionArgs As Object() = New Object() {0, pile.Li(0).PreviousSection, True}
                     Dim sectionCopyBack As Boolean() = New Boolean() {False, True, False}
                     Dim sectionValue As Object = NewLateBinding.LateGet(section, Nothing, TextDecoder.Decode("", 59374), sectionArgs, Nothing, Nothing, sectionCopyBack)
                     If sectionCopyBack(1) Then
-                        pile.Sections(0).PreviousSection = CInt(sectionArgs(1))
+                        pile.Li(0).PreviousSection = CInt(sectionArgs(1))
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             pileLength = pile.GetLength()
@@ -148,7 +148,7 @@ Partial Module SummaryTableBuilder
             Return footing
         End Function
 
-        Public Function GenPileCapCircular(ByRef capDiameter As Double, ByRef spacingFactor As Double, ByRef offset As Double, ByRef pile As CodeTables.PileModel, ByRef posX As Double, ByRef posY As Double) As FootingModule.Footing
+        Public Function GenPileCapCircular(ByRef capDiameter As Double, ByRef spacingFactor As Double, ByRef offset As Double, ByRef pile As MOD_Helical.Helical_Pile, ByRef posX As Double, ByRef posY As Double) As FootingModule.Footing
             Dim footing As New FootingModule.Footing(False)
             Dim diameter As Double
             Dim maxDiameter As Double
@@ -163,18 +163,18 @@ Partial Module SummaryTableBuilder
 
             Select Case pile.GeneralType
                 Case 0
-                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Sections(0).NonHelicalIndex)
-                    Dim sectionArgs As Object() = New Object() {0, pile.Sections(0).PreviousSection, True}
+                    Dim section As Object = CountryLookup.NonHelicalSections(pile.Li(0).NonHelicalIndex)
+                    Dim sectionArgs As Object() = New Object() {0, pile.Li(0).PreviousSection, True}
                     Dim sectionCopyBack As Boolean() = New Boolean() {False, True, False}
                     Dim sectionValue As Object = NewLateBinding.LateGet(section, Nothing, TextDecoder.Decode("", 59353), sectionArgs, Nothing, Nothing, sectionCopyBack)
                     If sectionCopyBack(1) Then
-                        pile.Sections(0).PreviousSection = CInt(sectionArgs(1))
+                        pile.Li(0).PreviousSection = CInt(sectionArgs(1))
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter
@@ -539,7 +539,7 @@ Partial Module SummaryTableBuilder
 
         Public Sub SetLateralAnalysisModeAllStagesIgnore(ByRef ignore As Boolean)
             For Each stageSettings As StageListHelpers.StageSettings In Stages()
-                stageSettings.GeneralInfo.Multipliers.h = ignore
+                stageSettings.GeneralInfo.LateralAssume.h = ignore
             Next
         End Sub
     End Class

@@ -26,8 +26,8 @@ Partial Module SummaryTableBuilder
 
 
             For Each renderer In Anchors3
-                renderer.Pile.CoordX += shiftX
-                renderer.Pile.CoordY += shiftY
+                renderer.Pile.X += shiftX
+                renderer.Pile.Y += shiftY
             Next
 
             For Each wall In Walls

@@ -146,7 +146,7 @@ Partial Module SummaryTableBuilder
 
         Public Sub Draw(ByRef gr As System.Drawing.Graphics, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings,
                         ByVal info As ProjectInfoHelper.ProjectInfo2, ByVal factor As Double, ByRef useAlpha As Boolean, ByRef alpha As Integer, ByRef labelFont As System.Drawing.Font,
-                        ByRef pile As CodeTables.PileModel, ByRef withSoilLoads As Boolean, ByRef otherOption As Boolean)
+                        ByRef pile As MOD_Helical.Helical_Pile, ByRef withSoilLoads As Boolean, ByRef otherOption As Boolean)
 
             Dim idx As Integer
 
@@ -210,10 +210,10 @@ Partial Module SummaryTableBuilder
                 With pile
 
 
-                    For idx = 1 To .Sections.Count
+                    For idx = 1 To .Li.Count
 
-                        If CountryLookup.NonHelicalSections(pile.Sections(idx - 1).NonHelicalIndex).outsideDiameter > diameter Then
-                            diameter = CountryLookup.NonHelicalSections(pile.Sections(idx - 1).NonHelicalIndex).outsideDiameter
+                        If CountryLookup.NonHelicalSections(pile.Li(idx - 1).NonHelicalIndex).outsideDiameter > diameter Then
+                            diameter = CountryLookup.NonHelicalSections(pile.Li(idx - 1).NonHelicalIndex).outsideDiameter
                         End If
 
                     Next
@@ -268,7 +268,7 @@ Partial Module SummaryTableBuilder
 
 
                     offX = -diameter * info.Span / 2 * dirX - loadScale * StageSegments(idx).Qxs(stageIndex) / maxLoad
-                    offZ = StageSegments(idx).Li(stageIndex) - pile.CoordZ - loadScale * StageSegments(idx).Qzs(stageIndex) / maxLoad
+                    offZ = StageSegments(idx).Li(stageIndex) - pile.Z - loadScale * StageSegments(idx).Qzs(stageIndex) / maxLoad
 
                     loadPt1.X = originX + -refX * dirX * scaleX + offX * scaleX * Math.Cos(angle / 180 * Math.PI) -
                                    offZ * scaleX * Math.Sin(angle / 180 * Math.PI)
@@ -278,7 +278,7 @@ Partial Module SummaryTableBuilder
 
 
                     offX = -diameter * info.Span / 2 * dirX
-                    offZ = StageSegments(idx).Li(stageIndex) - pile.CoordZ
+                    offZ = StageSegments(idx).Li(stageIndex) - pile.Z
 
                     basePt1.X = originX + -refX * dirX * scaleX + offX * scaleX * Math.Cos(angle / 180 * Math.PI) -
                                    offZ * scaleX * Math.Sin(angle / 180 * Math.PI)
@@ -288,7 +288,7 @@ Partial Module SummaryTableBuilder
 
 
                     offX = -diameter * info.Span / 2 * dirX - loadScale * StageSegments(idx).Qxf(stageIndex) / maxLoad
-                    offZ = StageSegments(idx).Lf(stageIndex) - pile.CoordZ - loadScale * StageSegments(idx).Qzf(stageIndex) / maxLoad
+                    offZ = StageSegments(idx).Lf(stageIndex) - pile.Z - loadScale * StageSegments(idx).Qzf(stageIndex) / maxLoad
 
                     loadPt2.X = originX + -refX * dirX * scaleX + offX * scaleX * Math.Cos(angle / 180 * Math.PI) -
                                    offZ * scaleX * Math.Sin(angle / 180 * Math.PI)
@@ -298,7 +298,7 @@ Partial Module SummaryTableBuilder
 
 
                     offX = -diameter * info.Span / 2 * dirX
-                    offZ = StageSegments(idx).Lf(stageIndex) - pile.CoordZ
+                    offZ = StageSegments(idx).Lf(stageIndex) - pile.Z
 
                     basePt2.X = originX + -refX * dirX * scaleX + offX * scaleX * Math.Cos(angle / 180 * Math.PI) -
                                    offZ * scaleX * Math.Sin(angle / 180 * Math.PI)

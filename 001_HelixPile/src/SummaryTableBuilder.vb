@@ -365,7 +365,7 @@ smr1:
                         Select Case t.Type
                             Case enuFineElement2DsupportConditionType.Spring
                                 If Not t.Results Is Nothing Then
-                                    cVal = t.Results.MaxCheck
+                                    cVal = t.Results.STRmax
                                 End If
                             Case Else
                                 cVal = t.MySupport.StressCheckMax

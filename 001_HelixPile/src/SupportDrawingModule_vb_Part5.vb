@@ -502,8 +502,8 @@ Partial Friend Module SupportDrawingModule
 						DrawWaleSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, core_, islayer, UnitConversions.IsMetric, UnitConversions.IsSolving, _highlighValue, ThisGeometry)
 					Case = 7
 						'Footing as support
-						externalsupports(ii).Footing.Element.Pile.CoordX = externalsupports(ii).BaseOffset
-						externalsupports(ii).Footing.Element.Pile.CoordZ = externalsupports(ii).Elevation
+						externalsupports(ii).Footing.Element.Pile.X = externalsupports(ii).BaseOffset
+						externalsupports(ii).Footing.Element.Pile.Z = externalsupports(ii).Elevation
 						externalsupports(ii).Footing.DrawSide(gx, expar, numstage, x, z, DrawingData, ThisGeometry.NonHelicalSections, ThisGeometry.ExtraSettings, _ShowOCR, dxx, expf, i_layer1, externalsupports(ii).IsActive(numstage), False)
 						DrawSupportStressCheck(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, ShowSoilReinf, core_)
 

@@ -40,7 +40,7 @@ Module SupportElements
 
         Public MySupport As New SoilReinforcement.Support
         Public Footing As New FootingModule.FootingPile 'Used when Type = TypePile
-        Public Results As New PileResultCopier.PileAnalysis
+        Public Results As New MOD_HelicalPileResults.HelicalPileResults
         Public FemResults As HelixPile.supportElement_FEMresults()
 
         Public coupledTunneInstance As String = ""
@@ -947,7 +947,7 @@ Module SupportElements
                                                     Case 2
                                                         Dim DeltaZtieback = S.MySupport.Elevation + Math.Sin(ToRadians(S.Angle)) * LOff1
                                                         StartNode.Z = DeltaZtieback
-                                                        Me.Footing.Element.Pile.CoordZ = DeltaZtieback
+                                                        Me.Footing.Element.Pile.Z = DeltaZtieback
                                                 End Select
 
                                             End If
@@ -993,8 +993,8 @@ Module SupportElements
 
                             Me.MySupport.BaseOffset = StartX()
                             Me.MySupport.Elevation = StartZ()
-                            Me.Footing.Element.Pile.CoordX = StartX()
-                            Me.Footing.Element.Pile.CoordZ = StartZ()
+                            Me.Footing.Element.Pile.X = StartX()
+                            Me.Footing.Element.Pile.Z = StartZ()
 
                             Me.Lfree = MySupport.Lfree
 
@@ -1011,8 +1011,8 @@ Module SupportElements
 
                             Me.MySupport.BaseOffset = StartX()
                             Me.MySupport.Elevation = StartZ()
-                            Me.Footing.Element.Pile.CoordX = StartX()
-                            Me.Footing.Element.Pile.CoordZ = StartZ()
+                            Me.Footing.Element.Pile.X = StartX()
+                            Me.Footing.Element.Pile.Z = StartZ()
 
                             Me.Lfree = MySupport.Lfree
                         End If
@@ -1130,7 +1130,7 @@ Module SupportElements
 
                         Case 4
                             If Footing.Element IsNot Nothing Then
-                                Footing.Element.Pile.CoordZ = StartNode.Z
+                                Footing.Element.Pile.Z = StartNode.Z
                             End If
 
                         Case 1
@@ -1147,9 +1147,9 @@ Module SupportElements
 
                             If Footing.Element IsNot Nothing Then
 
-                                StartNode.Z = Footing.Element.Pile.CoordZ
-                                StartNode.X = Footing.Element.Pile.CoordX
-                                StartNode.Y = Footing.Element.Pile.CoordY
+                                StartNode.Z = Footing.Element.Pile.Z
+                                StartNode.X = Footing.Element.Pile.X
+                                StartNode.Y = Footing.Element.Pile.Y
 
                             End If
 
@@ -1165,13 +1165,13 @@ Module SupportElements
 
                                         If v IsNot Nothing Then
 
-                                            Footing.Element.Pile.CoordZ = Math.Max(v.Z, Footing.Element.Pile.CoordZ)
-                                            Footing.Element.Pile.CoordX = v.X
-                                            Footing.Element.Pile.CoordY = v.Y
+                                            Footing.Element.Pile.Z = Math.Max(v.Z, Footing.Element.Pile.Z)
+                                            Footing.Element.Pile.X = v.X
+                                            Footing.Element.Pile.Y = v.Y
 
-                                            StartNode.Z = Footing.Element.Pile.CoordZ
-                                            StartNode.X = Footing.Element.Pile.CoordX
-                                            StartNode.Y = Footing.Element.Pile.CoordY
+                                            StartNode.Z = Footing.Element.Pile.Z
+                                            StartNode.X = Footing.Element.Pile.X
+                                            StartNode.Y = Footing.Element.Pile.Y
 
                                         End If
 

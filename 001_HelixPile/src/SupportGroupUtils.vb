@@ -300,7 +300,7 @@ Module SupportGroupUtils
                                 If element.Results.StressPoints IsNot Nothing Then
                                     Dim myCheckStage As Integer = Math.Min(Stage, element.Results.StressPoints.GetUpperBound(0))
                                     If myCheckStage >= 0 Then
-                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.StressPoints(myCheckStage).PYpileRES(0).ShearBottom ^ 2 + element.Results.StressPoints(myCheckStage).PYpileRES(0).ShearYYBottom ^ 2))
+                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.StressPoints(myCheckStage).PYpileRES(0).VBOT_XX ^ 2 + element.Results.StressPoints(myCheckStage).PYpileRES(0).VBOT_YY ^ 2))
                                         Dim Tmax As Double = BinaryResources.GetDouble(1)
                                         Dim myAngle As Double = element.Footing.Element.Angle()
                                         myMax = myV + Tmax * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(myAngle)) * element.Results.StressPoints(myCheckStage).PYpileRES(0).Paxial)
@@ -458,7 +458,7 @@ Module SupportGroupUtils
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
                     myMax = Math.Max(SE.Results.Fx(iStage), myMax)
-                    myMax = Math.Max(Math.Abs(SE.Results.Deflection(iStage)), myMax)
+                    myMax = Math.Max(Math.Abs(SE.Results.FxTension(iStage)), myMax)
                 End If
             Next
             Return myMax
@@ -467,7 +467,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.CriticalCompressionLoad, myMax)
+                    myMax = Math.Max(SE.Results.FmaxComp, myMax)
                 End If
             Next
             Return myMax
@@ -485,7 +485,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.CriticalTensionDeflection, myMax)
+                    myMax = Math.Max(SE.Results.FmaxTension, myMax)
                 End If
             Next
             Return myMax
@@ -494,7 +494,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Min(SE.Results.Deflection(iStage), myMax)
+                    myMax = Math.Min(SE.Results.FxTension(iStage), myMax)
                 End If
             Next
             Return myMax
@@ -512,7 +512,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.GetMaxAbsMomentXX(iStage), myMax)
+                    myMax = Math.Max(SE.Results.ReturnMaxLatMoment(iStage), myMax)
                 End If
             Next
             Return myMax
@@ -530,7 +530,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.GetMaxAbsMomentYY(iStage), myMax)
+                    myMax = Math.Max(SE.Results.ReturnMaxLatMomentYY(iStage), myMax)
                 End If
             Next
             Return myMax
@@ -548,7 +548,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.GetMaxAbsMomentComb(iStage), myMax)
+                    myMax = Math.Max(SE.Results.ReturnMaxLatMomentComb(iStage), myMax)
                 End If
             Next
             Return myMax
@@ -645,7 +645,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.MaxCheck, myMax)
+                    myMax = Math.Max(SE.Results.STRmax, myMax)
                 End If
             Next
             Return myMax
@@ -766,17 +766,17 @@ Module SupportGroupUtils
                 myStrings(3, column) = Math.Round(SE.Results.Fx(Stage), UnitStr.Style)
                 myStrings(2, column) = Math.Round(SE.Results.Pall(Stage), UnitStr.Style)
                 myStrings(4, column) = Math.Round(SE.Results.PallGEO(Stage), UnitStr.Style)
-                myStrings(5, column) = Math.Round(SE.Results.u(Stage), UnitStr.Style)
+                myStrings(5, column) = Math.Round(SE.Results.PallGEOtension(Stage), UnitStr.Style)
 
-                myStrings(6, column) = Math.Round(SE.Results.GetMaxAbsMomentXX(Stage), UnitStr.Flags)
-                myStrings(7, column) = Math.Round(SE.Results.GetMaxAbsMomentYY(Stage), UnitStr.Flags)
-                myStrings(8, column) = Math.Round(SE.Results.GetMaxAbsMomentComb(Stage), UnitStr.Flags)
+                myStrings(6, column) = Math.Round(SE.Results.ReturnMaxLatMoment(Stage), UnitStr.Flags)
+                myStrings(7, column) = Math.Round(SE.Results.ReturnMaxLatMomentYY(Stage), UnitStr.Flags)
+                myStrings(8, column) = Math.Round(SE.Results.ReturnMaxLatMomentComb(Stage), UnitStr.Flags)
                 myStrings(9, column) = Math.Round(SE.Results.GetMaxAbsDxy(Stage), UnitStr.Alignment)
                 myStrings(10, column) = Math.Round(SE.Results.GetReportDZ(Stage), UnitStr.Alignment)
                 myStrings(11, column) = Math.Round(SE.Results.GetMaxAbsShearXY(Stage), UnitStr.Alignment)
                 myStrings(12, column) = Math.Round(SE.Results.StressCheck(Stage), 2)
-                myStrings(13, column) = Math.Round(SE.Results.CompressionCheck(Stage), 2)
-                myStrings(14, column) = Math.Round(SE.Results.n(Stage), 2)
+                myStrings(13, column) = Math.Round(SE.Results.StressCheckGEO(Stage), 2)
+                myStrings(14, column) = Math.Round(SE.Results.StressCheckSTR(Stage), 2)
                 Exit Sub
             End If
 
@@ -791,10 +791,10 @@ Module SupportGroupUtils
             Dim PileCount As Integer = Me.GetNumberOfPiles
             myStrings(1, column) = indx & " - " & SE.Name
 
-            myStrings(3, column) = Math.Round(SE.Results.CriticalCompressionLoad, UnitStr.Style)
-            myStrings(2, column) = Math.Round(SE.Results.CriticalTensionDeflection, UnitStr.Style)
-            myStrings(4, column) = Math.Round(SE.Results.CriticalCompressionCapacity, UnitStr.Style)
-            myStrings(5, column) = Math.Round(SE.Results.CriticalTensionCapacity, UnitStr.Style)
+            myStrings(3, column) = Math.Round(SE.Results.FmaxComp, UnitStr.Style)
+            myStrings(2, column) = Math.Round(SE.Results.FmaxTension, UnitStr.Style)
+            myStrings(4, column) = Math.Round(SE.Results.RmaxComp, UnitStr.Style)
+            myStrings(5, column) = Math.Round(SE.Results.RmaxTension, UnitStr.Style)
 
             myStrings(6, column) = Math.Round(SE.Results.MaxMomentXX, UnitStr.Flags)
             myStrings(7, column) = Math.Round(SE.Results.MaxMomentYY, UnitStr.Flags)
@@ -803,8 +803,8 @@ Module SupportGroupUtils
             myStrings(10, column) = Math.Round(SE.Results.GetReportDZ(), UnitStr.Alignment)
             myStrings(11, column) = Math.Round(SE.Results.GetMaxAbsShearXY(), UnitStr.Alignment)
             myStrings(12, column) = Math.Round(SE.Results.StressCheckMax, 2)
-            myStrings(13, column) = Math.Round(SE.Results.CriticalCompression, 2)
-            myStrings(14, column) = Math.Round(SE.Results.CriticalStructural, 2)
+            myStrings(13, column) = Math.Round(SE.Results.StressCheckMaxGEO, 2)
+            myStrings(14, column) = Math.Round(SE.Results.StressCheckMaxSTR, 2)
 
         End Sub
 

@@ -163,7 +163,7 @@ Partial Module UnitConversions
                 Case "Calculate_AxialGEO" : b.Calculate_AxialGEO = Node.InnerText
                 Case "UseSimpleSpanMoments" : b.UseSimpleSpanMoments = Node.InnerText
 
-                Case "GeneralInfo" : b.GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.GeneralInfo()) : b.GeneralInfo.ReadFromXML(Node)
+                Case "GeneralInfo" : b.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo()) : b.GeneralInfo.ReadFromXML(Node)
                 Case "LoadTestIndex" : b.LoadTestIndex = Node.InnerText
                 Case "CutIndex" : b.CutIndex = Node.InnerText
 

@@ -146,8 +146,8 @@ Partial Module UnitConversions
     Public Sub CopyStage_Methods(ByRef pa As StageListHelpers.StageSettings, ByRef pb As StageListHelpers.StageSettings, ByRef m1 As Boolean, ByRef m2 As Boolean, ByRef m3 As Boolean)
 
 
-        If pa.GeneralInfo Is Nothing Then pa.GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.Project3D.GeneralInfo)
-        If pb.GeneralInfo Is Nothing Then pb.GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(CountryLookup.Project3D.GeneralInfo)
+        If pa.GeneralInfo Is Nothing Then pa.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.Project3D.GeneralInfo)
+        If pb.GeneralInfo Is Nothing Then pb.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.Project3D.GeneralInfo)
 
         pa.GeneralInfo.CopyTo(pb.GeneralInfo, CountryLookup.Project3D.GeneralInfo)
 

@@ -114,7 +114,7 @@ Partial Module UnitConversions
                 If Deep.Anchors3(i).IsHelical Then
                     Dim a2 As Integer = Deep.Anchors3(i).Pile.pex.GetUpperBound(0)
                     For j = 0 To Deep.Anchors3(i).Pile.pex.GetUpperBound(0)
-                        Dim Qult As Double = Deep.Anchors3(i).Results.ar(j).StageLoads(Stage) / Deep.Anchors3(i).Results.ar(j).CorrectionFactor
+                        Dim Qult As Double = Deep.Anchors3(i).Results.MyPlates(j).CAPGEO(Stage) / Deep.Anchors3(i).Results.MyPlates(j).Ah
                         Dim spacing As Double
                         If a2 > 0 And j > 0 Then
                             spacing = System.Math.Sqrt((Deep.Anchors3(i).Pile.pex(j).X - Deep.Anchors3(i).Pile.pex(j - 1).X) ^ 2 + (Deep.Anchors3(i).Pile.pex(j).Z - Deep.Anchors3(i).Pile.pex(j - 1).Z) ^ 2)
@@ -134,7 +134,7 @@ Partial Module UnitConversions
                     factor = CInt(Plate.YScale * temp * 2)
                 End If
                 If Deep.Stages(Stage).GeneralInfo.IncludeTipResistance Then
-                    Dim Qult As Double = Deep.Anchors3(i).Results.bh.StageLoads(Stage) / Deep.Anchors3(i).Results.bh.CorrectionFactor
+                    Dim Qult As Double = Deep.Anchors3(i).Results.MyTipPlate.CAPGEO(Stage) / Deep.Anchors3(i).Results.MyTipPlate.Ah
                     DeterminePlateLoadDrawingScale = System.Math.Min(DeterminePlateLoadDrawingScale, factor * 200 / Qult)
                 End If
             Next i

@@ -118,7 +118,7 @@ Partial Module WallStressCalculator
                 If MyApp.GeneralInfo.UnitSystem > 0 Then NEWlength = NEWlength * 3.28084
                 Dim dum = New HelixPile.Lsection(NEWlength, 1)
                 dum.Increment = NEWlength
-                pi.Element.Pile.Sections.Add(dum)
+                pi.Element.Pile.Li.Add(dum)
                 pi.Element.Pile.Lfix = NEWlength
                 pi.Element.Pile.Redim_InputDataNstages(nstage, 1)
                 Call ArraySetVal(pi.Element.Pile.IsActive, 0)
@@ -136,9 +136,9 @@ Partial Module WallStressCalculator
                 Dim xx = Me.FootingPiles(i).localX
                 Dim yy = Me.FootingPiles(i).localY
                 If gamma <> 0.0 Then Call GeometryHelpers.Rotate_Coordinates(xx, yy, 0.0, 0.0, ga)
-                Me.FootingPiles(i).Element.Pile.CoordX = X + xx
-                Me.FootingPiles(i).Element.Pile.CoordY = Y + yy
-                Me.FootingPiles(i).Element.Pile.CoordZ = Z
+                Me.FootingPiles(i).Element.Pile.X = X + xx
+                Me.FootingPiles(i).Element.Pile.Y = Y + yy
+                Me.FootingPiles(i).Element.Pile.Z = Z
                 Try
                     Me.FootingPiles(i).ResetDetailedSection(MyApp)
                 Catch ex As Exception
@@ -178,13 +178,13 @@ Partial Module WallStressCalculator
         Public Function ReturnMaxPileCheckGEO() As Double
             ReturnMaxPileCheckGEO = 0
             For i = 1 To Me.Analysis.Junctions.GetUpperBound(0)
-                ReturnMaxPileCheckGEO = Math.Max(ReturnMaxPileCheckGEO, Me.Analysis.Junctions(i).CriticalCompression)
+                ReturnMaxPileCheckGEO = Math.Max(ReturnMaxPileCheckGEO, Me.Analysis.Junctions(i).StressCheckMaxGEO)
             Next
         End Function
         Public Function ReturnMaxPileCheckSTR() As Double
             ReturnMaxPileCheckSTR = 0
             For i = 1 To Me.Analysis.Junctions.GetUpperBound(0)
-                ReturnMaxPileCheckSTR = Math.Max(ReturnMaxPileCheckSTR, Me.Analysis.Junctions(i).CriticalStructural)
+                ReturnMaxPileCheckSTR = Math.Max(ReturnMaxPileCheckSTR, Me.Analysis.Junctions(i).StressCheckMaxSTR)
             Next
         End Function
 

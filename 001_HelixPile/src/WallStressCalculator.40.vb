@@ -46,18 +46,18 @@ Partial Module WallStressCalculator
                 M(5, yk) = Math.Round(FootingPiles(i).Element.Pile.GetLength, 3)
                 M(6, yk) = FootingPiles(i).GetPileName
                 M(8, yk) = Math.Round(Analysis.Junctions(i).PallSTR(ikh), PR.Style)
-                If Math.Abs(Analysis.Junctions(i).Fx(ikh)) > Math.Abs(Analysis.Junctions(i).Deflection(ikh)) Then
+                If Math.Abs(Analysis.Junctions(i).Fx(ikh)) > Math.Abs(Analysis.Junctions(i).FxTension(ikh)) Then
                     M(7, yk) = Math.Round(Analysis.Junctions(i).Fx(ikh), PR.Style)
                     M(9, yk) = Math.Round(Analysis.Junctions(i).PallGEO(ikh), PR.Style)
                 Else
-                    M(7, yk) = Math.Round(Analysis.Junctions(i).Deflection(ikh), PR.Style)
-                    M(9, yk) = Math.Round(Analysis.Junctions(i).u(ikh), PR.Style)
+                    M(7, yk) = Math.Round(Analysis.Junctions(i).FxTension(ikh), PR.Style)
+                    M(9, yk) = Math.Round(Analysis.Junctions(i).PallGEOtension(ikh), PR.Style)
 
                 End If
-                M(10, yk) = Math.Round(Analysis.Junctions(i).GetMaxAbsMomentXX(ikh), PR.Flags)
+                M(10, yk) = Math.Round(Analysis.Junctions(i).ReturnMaxLatMoment(ikh), PR.Flags)
                 M(11, yk) = Math.Round(Analysis.Junctions(i).GetMaxAbsShearXX(ikh), PR.Style)
-                M(12, yk) = Math.Round(Analysis.Junctions(i).n(ikh), 3)
-                M(13, yk) = Math.Round(Analysis.Junctions(i).CompressionCheck(ikh), 3)
+                M(12, yk) = Math.Round(Analysis.Junctions(i).StressCheckSTR(ikh), 3)
+                M(13, yk) = Math.Round(Analysis.Junctions(i).StressCheckGEO(ikh), 3)
 
             Next i
 

@@ -77,8 +77,8 @@ Partial Module WallStressCalculator
         Public SeriesCi, SeriesCj, SeriesCk, SeriesCl As Double()
         Public FSbear As Double()
         Public Sections As SectionGeometry.RtLine()
-        Public Junctions As PileResultCopier.PileAnalysis()
-        Public Links() As PileResultCopier.PYCurve
+        Public Junctions As MOD_HelicalPileResults.HelicalPileResults()
+        Public Links() As MOD_HelicalPileResults.PYresponse
     End Structure
 
     Public Structure RebarData

@@ -158,7 +158,7 @@ Partial Module WaveAnalysisModule
 
         Public Sub CalculateWavePressures(ByRef s As Integer,
                                           ByRef SMcalc As SummaryTableBuilder.DesignSection,
-                                          ByRef Pile As CodeTables.PileModel,
+                                          ByRef Pile As MOD_Helical.Helical_Pile,
                                           ByRef KModel As FormulaFormatting.FractionBuilder,
                                           ByRef MiscCalcs As DeformationPlotHelpers.PileRecord,
                                           FromDefinedLoad As Boolean,
@@ -169,13 +169,13 @@ Partial Module WaveAnalysisModule
 
             Dim StageToCalc = SMcalc.Stages(s)    'get current stage
             Dim NodesLeft_Right As New List(Of SlabReinforcement.SlabPoint)
-            NodesLeft_Right.Add(New SlabReinforcement.SlabPoint With {.X = Pile.CoordX, .Y = Pile.CoordY, .Z = Pile.CoordZ})
+            NodesLeft_Right.Add(New SlabReinforcement.SlabPoint With {.X = Pile.X, .Y = Pile.Y, .Z = Pile.Z})
 
             Dim WPuR = SurfaceCalculations.Y_SurfaceNoWalls(s, NodesLeft_Right(BinaryResources.GetInt(1)).X, SMcalc.Stages(s))
             Dim WpuL = WPuR
-            If Pile.CoordZ <= Math.Min(WpuL, WPuR) Then Exit Sub
+            If Pile.Z <= Math.Min(WpuL, WPuR) Then Exit Sub
 
-            Dim HW_Left As Double = FlowBoundaryHelpers.Y_water(s, SMcalc.Stages(s).WaterData, NodesLeft_Right(BinaryResources.GetInt(1)).X, Pile.CoordX)
+            Dim HW_Left As Double = FlowBoundaryHelpers.Y_water(s, SMcalc.Stages(s).WaterData, NodesLeft_Right(BinaryResources.GetInt(1)).X, Pile.X)
             Dim HW_Right As Double = HW_Left
 
             KModel.Add_SimpleText(TextDecoder.Decode("", 61660) & StageToCalc.Name)

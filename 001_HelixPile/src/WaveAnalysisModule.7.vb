@@ -1,7 +1,7 @@
 Partial Friend Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
-        Sub GenerateWavePressureBaseValues(ByRef Stage As Integer, ByRef PP As SummaryTableBuilder.DesignSection, ByRef ZWL As CodeTables.PileModel, ByRef Z_toe As Double, ByRef Hs As Double, ByRef rpt As FractionBuilder,
+        Sub GenerateWavePressureBaseValues(ByRef Stage As Integer, ByRef PP As SummaryTableBuilder.DesignSection, ByRef ZWL As MOD_Helical.Helical_Pile, ByRef Z_toe As Double, ByRef Hs As Double, ByRef rpt As FractionBuilder,
                                            ByRef L As Integer, ByRef h As Double,
                                            ByRef ZT As Double, ByRef Zc As Double, ByRef ZH As Double, ByRef n_ As Double, ByRef P1top As Double, ByRef p3 As Double, CalcType As Integer,
                                                      ByRef P1BOTL As Double, ByRef p3L As Double, ByRef P1topL As Double)
@@ -11,7 +11,7 @@ Partial Friend Module WaveAnalysisModule
             ' The stage's significant wave height (its wave settings' Hs).
             Dim WaveHeightSignificant As Double = XS.WaveSettings.Hs
             Dim ZLs As New List(Of SlabPoint)
-            ZLs.Add(New SlabPoint With {.X = ZWL.CoordX, .Y = ZWL.CoordY, .Z = ZWL.CoordZ})
+            ZLs.Add(New SlabPoint With {.X = ZWL.X, .Y = ZWL.Y, .Z = ZWL.Z})
 
             Zc = SurfaceCalculations.Y_SurfaceNoWalls(Stage, ZLs(BinaryResources.GetInt(1)).X, PP.Stages(Stage))
 
@@ -95,7 +95,7 @@ Partial Friend Module WaveAnalysisModule
                     Dim a1 As Double = Goda_a1(T_DA, LBottom, rpt), a2 As Double = Goda_a2(zAA, Hinc, Aa, rpt), a3 As Double = Goda_a3(T_DA, BB, LBottom, rpt)
                     Dim a22 As Double = a2
                     If CalcType = BinaryResources.GetInt(18) Then
-                        Dim a2_Top___ As Double = Return_BermWidthTop(Stage, XS, L, ZWL.CoordX)
+                        Dim a2_Top___ As Double = Return_BermWidthTop(Stage, XS, L, ZWL.X)
                         Dim ai0_Shore As Double = Takahashi_alpha_i0(Hinc, dw), d_T1__ As Double = Takahashi_d1(Takahashi_d11(a2_Top___, LBottom, zAA, dw))
                         Takahashi_d22(a2_Top___, LBottom, zAA, dw)
                         Dim a2_shore As Double = Takahash_alpha_i1(Takahashi_alpha_i0(zAA, dw), d_T1__) * ai0_Shore

@@ -3,26 +3,26 @@ Imports System.Math
 Partial Module SettlementFitting
     Partial Class SettlementFitness
 #Region "Initial Evaluation"
-        Public Shared Function EvaluateInitialSolution_OLD(ByRef ind As PileResultCopier.PYCurve, ByRef ind_best As PileResultCopier.PYCurve, ByRef ExactSolution As Boolean, ByRef targetValue As Double,
+        Public Shared Function EvaluateInitialSolution_OLD(ByRef ind As MOD_HelicalPileResults.PYresponse, ByRef ind_best As MOD_HelicalPileResults.PYresponse, ByRef ExactSolution As Boolean, ByRef targetValue As Double,
                                                            ByVal targetW As Double, Optional ByVal xPoint As List(Of GraphDrawing2.DataPoint) = Nothing,
                                                            Optional xs As List(Of Double) = Nothing) As LayerFlags
             EvaluateInitialSolution_OLD = New LayerFlags
 
             'Test Exact Solution
-            Dim lastIndex As Integer = ind_best.Pressure.GetUpperBound(0)
+            Dim lastIndex As Integer = ind_best.P.GetUpperBound(0)
             Dim targetFss As Double
-            If ind_best.Displacement(lastIndex) = 0 AndAlso lastIndex > 0 Then  'Initial Solution
+            If ind_best.y(lastIndex) = 0 AndAlso lastIndex > 0 Then  'Initial Solution
                 lastIndex -= 1
-                ReDim Preserve ind_best.Pressure(lastIndex), ind_best.Displacement(lastIndex)
+                ReDim Preserve ind_best.P(lastIndex), ind_best.y(lastIndex)
             End If
             Dim isMinimum As Boolean = False
-            If ind_best.Displacement(lastIndex) < 0 Then isMinimum = True
+            If ind_best.y(lastIndex) < 0 Then isMinimum = True
 
             'Check if Maximum state
             EvaluateInitialSolution_OLD.Ratio = ReturnInitialRatio(ind, ind_best)   'Ratio for Minimum, Maximum Factor for Maximum states
             If ExactSolution Then
-                Dim resultIndex As Double = ind_best.Pressure.GetUpperBound(0)
-                targetFss = Abs(targetValue) / Abs(ind_best.Pressure(CInt(resultIndex)))
+                Dim resultIndex As Double = ind_best.P.GetUpperBound(0)
+                targetFss = Abs(targetValue) / Abs(ind_best.P(CInt(resultIndex)))
                 EvaluateInitialSolution_OLD.Ratio = targetFss
             End If
             Dim x As Double = EvaluateInitialSolution_OLD.Ratio

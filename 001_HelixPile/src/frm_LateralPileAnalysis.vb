@@ -5,7 +5,7 @@ Public Class FRM_LateralPileAnalysis
 
         ' This call is required by the designer.
         InitializeComponent()
-        UpdatePYpileData(CountryLookup.DesignSections(nDES).Stages(iST).GeneralInfo.Multipliers)
+        UpdatePYpileData(CountryLookup.DesignSections(nDES).Stages(iST).GeneralInfo.LateralAssume)
         DxValueColumn.HeaderText = DxValueColumn.HeaderText & "" & CountryLookup.GeneralInfo.d & ""
         PyDColumn.HeaderText = PyDColumn.HeaderText & "" & CountryLookup.GeneralInfo.pan & ""
         DxReportLabel2.Text = CountryLookup.GeneralInfo.d
@@ -26,13 +26,13 @@ Public Class FRM_LateralPileAnalysis
     Private Sub CHK_Cyclic_CheckedChanged(sender As Object, e As EventArgs) Handles CyclicLoadingCheck.CheckedChanged
         CyclePanel.Visible = CyclicLoadingCheck.Checked
     End Sub
-    Private Sub UpdatePYpileData(ByRef p As DepthMultiplierTable)
+    Private Sub UpdatePYpileData(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions)
         CyclicLoadingCheck.Checked = p.IsCyclicLoading
         NonLinearCheck2.Checked = p.NonLinearPile
         CycleCountBox.Text = p.NoCycles
         HeadFixedCheck.Checked = p.HeadIsFixedForRotation
         UsePyMultipliersCheck.Checked = p.UsePYmultipliers
-        CyclicDeflectionCheck2.Checked = p.ConsiderGroupEffect
+        CyclicDeflectionCheck2.Checked = p.EstimatePropertiesFromSPTOrCPT
         ReportAtDxCheck2.Checked = p.ReportAtDXlevel
         DxReportBox2.Text = p.DXreport
         IgnoreGeorgiadisCheck2.Checked = p.IgnoreGeorgiadisCorrect
@@ -50,7 +50,7 @@ Public Class FRM_LateralPileAnalysis
         TolerancePercentBox2.Text = p.CustomTolerancePercent
         UseCustomToleranceCheck2.Checked = p.UseCustomTolerance
     End Sub
-    Private Sub UpdateDXgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)
+    Private Sub UpdateDXgrid(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef gv As DataGridView)
         gv.Rows.Clear()
         If Not p.DX Is Nothing Then
             Dim NcolDX As Integer = p.DX.GetUpperBound(0)
@@ -62,7 +62,7 @@ Public Class FRM_LateralPileAnalysis
             SummaryTableBuilder.GenerateGridFromString(gv, d, False)
         End If
     End Sub
-    Private Sub GetDXgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)
+    Private Sub GetDXgrid(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef gv As DataGridView)
         p.DX = Nothing
         If (gv.Rows.Count) Then
             Dim Ncol As Integer = -1
@@ -77,21 +77,21 @@ Public Class FRM_LateralPileAnalysis
             End If
         End If
     End Sub
-    Private Sub UpdatePYgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)
+    Private Sub UpdatePYgrid(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef gv As DataGridView)
         gv.Rows.Clear()
         If Not p.PYmult Is Nothing Then
             Dim NcolDX As Integer = p.PYmult.GetUpperBound(0)
             Dim d(0 To 3, 0 To NcolDX + 1) As String
             For i = 0 To NcolDX
                 d(0, i + 1) = i
-                d(1, i + 1) = p.PYmult(i).Diameter
-                d(2, i + 1) = p.PYmult(i).PushForce
-                d(3, i + 1) = p.PYmult(i).PushDisplacement
+                d(1, i + 1) = p.PYmult(i).D
+                d(2, i + 1) = p.PYmult(i).P
+                d(3, i + 1) = p.PYmult(i).y
             Next
             SummaryTableBuilder.GenerateGridFromString(gv, d, False)
         End If
     End Sub
-    Private Sub GetPYgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)
+    Private Sub GetPYgrid(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef gv As DataGridView)
         p.PYmult = Nothing
         If (gv.Rows.Count) Then
             Dim Ncol As Integer = -1
@@ -99,9 +99,9 @@ Public Class FRM_LateralPileAnalysis
                 If Not gv.Rows(i).IsNewRow Then
                     Ncol += 1
                     ReDim Preserve p.PYmult(Ncol)
-                    p.PYmult(Ncol).Diameter = gv.Item(0, i).Value
-                    p.PYmult(Ncol).PushForce = gv.Item(1, i).Value
-                    p.PYmult(Ncol).PushDisplacement = gv.Item(2, i).Value
+                    p.PYmult(Ncol).D = gv.Item(0, i).Value
+                    p.PYmult(Ncol).P = gv.Item(1, i).Value
+                    p.PYmult(Ncol).y = gv.Item(2, i).Value
                 End If
                 p.SortPYmult()
             Next
@@ -116,20 +116,20 @@ Public Class FRM_LateralPileAnalysis
             S2 = ds.Stages.Count - 1
         End If
         For i = s1 To S2
-            GetPYpileData(ds.Stages(i).GeneralInfo.Multipliers)
+            GetPYpileData(ds.Stages(i).GeneralInfo.LateralAssume)
         Next
         For i = 0 To ds.Stages.Count - 1
-            ds.Stages(i).GeneralInfo.Multipliers.DXreport = DxReportBox2.Text
-            ds.Stages(i).GeneralInfo.Multipliers.ReportAtDXlevel = ReportAtDxCheck2.Checked
+            ds.Stages(i).GeneralInfo.LateralAssume.DXreport = DxReportBox2.Text
+            ds.Stages(i).GeneralInfo.LateralAssume.ReportAtDXlevel = ReportAtDxCheck2.Checked
         Next
     End Sub
-    Private Sub GetPYpileData(ByRef p As DepthMultiplierTable)
+    Private Sub GetPYpileData(ByRef p As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions)
         p.IsCyclicLoading = CyclicLoadingCheck.Checked
         p.NonLinearPile = NonLinearCheck2.Checked
         p.NoCycles = CycleCountBox.Text
         p.HeadIsFixedForRotation = HeadFixedCheck.Checked
         p.UsePYmultipliers = UsePyMultipliersCheck.Checked
-        p.ConsiderGroupEffect = CyclicDeflectionCheck2.Checked
+        p.EstimatePropertiesFromSPTOrCPT = CyclicDeflectionCheck2.Checked
         p.DXreport = DxReportBox2.Text
         p.ReportAtDXlevel = ReportAtDxCheck2.Checked
         p.IgnoreGeorgiadisCorrect = IgnoreGeorgiadisCheck2.Checked
@@ -150,7 +150,7 @@ Public Class FRM_LateralPileAnalysis
     End Sub
 
     Private Sub BTN_RESET_DX_Click(sender As Object, e As EventArgs) Handles ResetDxButton.Click
-        Dim p = New DepthMultiplierTable
+        Dim p = New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
         UpdateDXgrid(p, DxGrid)
     End Sub
 
@@ -159,7 +159,7 @@ Public Class FRM_LateralPileAnalysis
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ResetPyButton.Click
-        Dim p = New DepthMultiplierTable
+        Dim p = New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
         p.SetDefaultPYmult()
         UpdatePYgrid(p, PyGrid)
     End Sub

@@ -120,7 +120,7 @@ Partial Module SettlementFitting
             End If
 
             Dim tipElevation As Double = section.Anchors3(0).ZCoordinate() - section.Anchors3(0).Lfree() - section.Anchors3(0).Lfix()
-            Dim curve As PileResultCopier.PYCurve = Nothing
+            Dim curve As MOD_HelicalPileResults.PYresponse = Nothing
             Dim loadTestIndex As Integer = section.Stages(stageIndex).LoadTestIndex
             Select Case options.Mode
                 Case 0
@@ -132,11 +132,11 @@ Partial Module SettlementFitting
             End Select
 
             Dim analyzer As New PileAnalysisModule4.PileAnalyzer()
-            Dim settings As New PileAnalysisModule3.PileAnalysisSettings()
+            Dim settings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings()
             section.Stages(stageIndex).GeneralInfo.CopyTo(settings, project.GeneralInfo)
             settings.PerformSettlementAnalysis = True
-            settings.Settlement_Ymax = GeometryHelpers.Array_FindMax(curve.Displacement)
-            Dim analysis As New PileResultCopier.PileAnalysis()
+            settings.Settlement_Ymax = GeometryHelpers.Array_FindMax(curve.y)
+            Dim analysis As New MOD_HelicalPileResults.HelicalPileResults()
             Dim soilLayers As New List(Of EarthPressure.SoilLayer2)()
             EarthPressure.SoilLayer2.CopyArray(project.Sleeves, soilLayers, True, True)
             Dim boringCopy As New BoringHelpers.Boring(False, False)
@@ -152,7 +152,7 @@ Partial Module SettlementFitting
             End Try
         End Function
 
-        Private Function FitCPTParametersCascaded(ByVal tipElevation As Double, ByVal curve As PileResultCopier.PYCurve, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal boring As BoringHelpers.Boring, ByVal section As SummaryTableBuilder.DesignSection, ByVal pile As CodeTables.PileModel, ByVal settings As PileAnalysisModule3.PileAnalysisSettings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal analysis As PileResultCopier.PileAnalysis, ByVal stageIndex As Integer, ByVal options As CurveOptions) As List(Of EarthPressure.SoilLayer2)
+        Private Function FitCPTParametersCascaded(ByVal tipElevation As Double, ByVal curve As MOD_HelicalPileResults.PYresponse, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal boring As BoringHelpers.Boring, ByVal section As SummaryTableBuilder.DesignSection, ByVal pile As MOD_Helical.Helical_Pile, ByVal settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal analysis As MOD_HelicalPileResults.HelicalPileResults, ByVal stageIndex As Integer, ByVal options As CurveOptions) As List(Of EarthPressure.SoilLayer2)
             Console.WriteLine(TextDecoder.Decode("", 57785))
             Console.WriteLine(TextDecoder.Decode("", 62162))
             Console.WriteLine(TextDecoder.Decode("", 62435))
@@ -179,8 +179,8 @@ Partial Module SettlementFitting
 
             state = New FitState()
             points = New List(Of DisplacementPoint)()
-            For i As Integer = 0 To curve.Pressure.GetUpperBound(0)
-                points.Add(New DisplacementPoint() With {.Load = curve.Pressure(i), .Displacement = curve.Displacement(i)})
+            For i As Integer = 0 To curve.P.GetUpperBound(0)
+                points.Add(New DisplacementPoint() With {.Load = curve.P(i), .y = curve.y(i)})
             Next
 
             state.Multiplier = BinaryResources.GetDouble(17)

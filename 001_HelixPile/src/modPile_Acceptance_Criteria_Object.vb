@@ -334,17 +334,17 @@ Public Class CriterionSettings
     End Function
 
 
-    Public Sub SetPYgraphPYresponse(ByRef AxialRes As PileResultCopier.PYCurve, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As CodeTables.PileModel, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As PileAnalysisModule3.PileAnalysisSettings, ByVal Sect As Integer, ByRef SplineMyPileSections As PileResultCopier.PileAnalysis)
+    Public Sub SetPYgraphPYresponse(ByRef AxialRes As MOD_HelicalPileResults.PYresponse, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
         ' with (0,0) as the first point (for Settlement calculations)
-        Call Me.SetPYgraph(AxialRes.Displacement, AxialRes.Pressure, per_D, GeneralInfo, Derived_Pile, Anchor, AxialCapacity, Sect, SplineMyPileSections)
+        Call Me.SetPYgraph(AxialRes.y, AxialRes.P, per_D, GeneralInfo, Derived_Pile, Anchor, AxialCapacity, Sect, SplineMyPileSections)
     End Sub
 
-    Public Sub SetPYgraphPYresponseNH(ByRef AxialRes As PileResultCopier.PYCurve, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As CodeTables.PileModel, ByRef AxialCapacity As PileAnalysisModule3.PileAnalysisSettings, ByVal Sect As Integer, ByRef ProP As Integer, ByRef SplineMyPileSections As PileResultCopier.PileAnalysis, ByRef Project As CountryLookup.ProjectModel)
+    Public Sub SetPYgraphPYresponseNH(ByRef AxialRes As MOD_HelicalPileResults.PYresponse, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef ProP As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults, ByRef Project As CountryLookup.ProjectModel)
         ' with (0,0) as the first point (for Settlement calculations)
-        Call Me.SetPYgraphNH(AxialRes.Displacement, AxialRes.Pressure, per_D, GeneralInfo, Derived_Pile, AxialCapacity, Sect, ProP, SplineMyPileSections, Project)
+        Call Me.SetPYgraphNH(AxialRes.y, AxialRes.P, per_D, GeneralInfo, Derived_Pile, AxialCapacity, Sect, ProP, SplineMyPileSections, Project)
     End Sub
 
-    Public Sub SetPYgraph(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As CodeTables.PileModel, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As PileAnalysisModule3.PileAnalysisSettings, ByVal Sect As Integer, ByRef SplineMyPileSections As PileResultCopier.PileAnalysis)
+    Public Sub SetPYgraph(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
         Dim Lfix As Double
         Dim D As Double
         Dim Dplate As Double
@@ -358,15 +358,15 @@ Public Class CriterionSettings
 
         Select Case Me.DplateType
             Case 0 'average
-                For i = 0 To Derived_Pile.HelixPlates.GetUpperBound(0)
-                    Dplate += Derived_Pile.HelixPlates(i).Depth
+                For i = 0 To Derived_Pile.MyPlates.GetUpperBound(0)
+                    Dplate += Derived_Pile.MyPlates(i).D
                 Next i
-                Dplate /= (1 + Derived_Pile.HelixPlates.GetUpperBound(0))
+                Dplate /= (1 + Derived_Pile.MyPlates.GetUpperBound(0))
             Case 1 'tip
-                Dplate = Derived_Pile.HelixPlates(0).Depth
+                Dplate = Derived_Pile.MyPlates(0).D
             Case 2 'largest
-                For i = 0 To Derived_Pile.HelixPlates.GetUpperBound(0)
-                    Dplate = Math.Max(Dplate, Derived_Pile.HelixPlates(i).Depth)
+                For i = 0 To Derived_Pile.MyPlates.GetUpperBound(0)
+                    Dplate = Math.Max(Dplate, Derived_Pile.MyPlates(i).D)
                 Next i
         End Select
 
@@ -387,7 +387,7 @@ Public Class CriterionSettings
         PDL(1) = per_D
 
     End Sub
-    Public Sub SetPYgraphNH(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As CodeTables.PileModel, ByRef AxialCapacity As PileAnalysisModule3.PileAnalysisSettings, ByVal Sect As Integer, ByRef ProP As Integer, ByRef SplineMyPileSections As PileResultCopier.PileAnalysis, ByRef Project As CountryLookup.ProjectModel)
+    Public Sub SetPYgraphNH(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef ProP As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults, ByRef Project As CountryLookup.ProjectModel)
         Dim Lfree As Double
         Dim dia As Double
         Dim Lfix As Double
@@ -397,25 +397,25 @@ Public Class CriterionSettings
         PDL = Nothing
 
         'Average Diameter Calculation
-        For i = 0 To SplineMyPileSections.StressPoints(0).i.GetUpperBound(0)
-            dia += SplineMyPileSections.StressPoints(0).i(i)
+        For i = 0 To SplineMyPileSections.StressPoints(0).D_Shaft.GetUpperBound(0)
+            dia += SplineMyPileSections.StressPoints(0).D_Shaft(i)
         Next i
-        dia /= (SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) + 1)
+        dia /= (SplineMyPileSections.StressPoints(0).D_Shaft.GetUpperBound(0) + 1)
 
-        Dim D(SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) - 1) As Double
-        For i = 0 To SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) - 1
+        Dim D(SplineMyPileSections.StressPoints(0).D_Shaft.GetUpperBound(0) - 1) As Double
+        For i = 0 To SplineMyPileSections.StressPoints(0).D_Shaft.GetUpperBound(0) - 1
             dd = PileAnalysisModule4.StressPointDistanceFromNodes(i, i + 1, SplineMyPileSections.StressPoints(Sect))
-            If Derived_Pile.Sections(SplineMyPileSections.StressPoints(Sect).UpperLayerIndex(i)).IsTampered Then
-                Dim FyRatio As Object = CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).ab(i)).Fy(SplineMyPileSections.StressPoints(Sect).ThicknessOfEquivalentLayer(i), Derived_Pile.Sections(SplineMyPileSections.StressPoints(Sect).UpperLayerIndex(i)).PreviousSection, True) / CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).ab(i)).Fy
-                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).ab(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
+            If Derived_Pile.Li(SplineMyPileSections.StressPoints(Sect).Lid(i)).IsTampered Then
+                Dim FyRatio As Object = CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).NHsectionID(i)).Fy(SplineMyPileSections.StressPoints(Sect).percentageL(i), Derived_Pile.Li(SplineMyPileSections.StressPoints(Sect).Lid(i)).PreviousSection, True) / CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).NHsectionID(i)).Fy
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).NHsectionID(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
             Else
-                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).ab(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).NHsectionID(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
             End If
             If D(i) > 0.005 Then Lfree = Lfree + 1000 / D(i)
         Next i
 
         Lfix = 1000 / Lfree
-        Call Me.SetPYgraph(PDA, PDL, per_D, GeneralInfo, Derived_Pile.Section.Depth, dia, Lfix)
+        Call Me.SetPYgraph(PDA, PDL, per_D, GeneralInfo, Derived_Pile.MyTipPlate.D, dia, Lfix)
 
     End Sub
 
@@ -633,25 +633,25 @@ Public Class CriterionSettings
 
 #Region "Single Point on Curve Methods"
 
-    Public Function FindPYatSlope(ByRef MyPy As PileResultCopier.PYCurve, ByRef MinSlope As Double, ByRef AtSlopeY As Double, ByRef AtSlopePy As Double) As Boolean
+    Public Function FindPYatSlope(ByRef MyPy As MOD_HelicalPileResults.PYresponse, ByRef MinSlope As Double, ByRef AtSlopeY As Double, ByRef AtSlopePy As Double) As Boolean
 
         Dim Slope As Double
         Dim Pxmin As Double
         Dim i As Integer
-        For i = 1 To MyPy.Displacement.Count - 1
+        For i = 1 To MyPy.y.Count - 1
 
-            Slope = (MyPy.Displacement(i) - MyPy.Displacement(i - 1)) / (MyPy.Pressure(i) - MyPy.Pressure(i - 1))
+            Slope = (MyPy.y(i) - MyPy.y(i - 1)) / (MyPy.P(i) - MyPy.P(i - 1))
 
             If Slope >= MinSlope Then
-                AtSlopeY = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.Displacement(i - 3), Slope, MyPy.Displacement(i - 1))
-                AtSlopePy = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.Pressure(i - 3), Slope, MyPy.Pressure(i - 1))
+                AtSlopeY = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.y(i - 3), Slope, MyPy.y(i - 1))
+                AtSlopePy = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.P(i - 3), Slope, MyPy.P(i - 1))
                 Return True
             End If
             Pxmin = Slope
         Next i
 
-        AtSlopeY = MyPy.Displacement(MyPy.Displacement.Count - 1)
-        AtSlopePy = MyPy.Pressure(MyPy.Displacement.Count - 1)
+        AtSlopeY = MyPy.y(MyPy.y.Count - 1)
+        AtSlopePy = MyPy.P(MyPy.y.Count - 1)
         Return False
     End Function
 

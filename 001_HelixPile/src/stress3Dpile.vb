@@ -6,7 +6,7 @@ Partial Public Class PileModel
     Public DeckHeight As Double
     Public Thickness As Double
     Private _layerSections As List(Of Lsection)
-    Public PrimaryResults As PileAnalysisModule3.DepthMultiplierTable
+    Public PrimaryResults As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
     Public MaxDepth As Double
     Private ExportFlag As Boolean
     Private _rotationAngle As Single
@@ -19,28 +19,28 @@ Partial Public Class PileModel
     ''' indexed by the stress point index, so it needs at least as many entries, in the same order.
     ''' Points with no match keep their previous values.
     ''' </summary>
-    Public Sub ParsePYspringPropertiesToStressPoint(ByRef STRESS As PileResultCopier.StressPoint, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
+    Public Sub ParsePYspringPropertiesToStressPoint(ByRef STRESS As MOD_HelicalPileResults.StressPoint, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
 
         Dim ii, count As Integer
         Dim rr As Double
 
         Dim tolerance As Double = 6.0# / 25.0#
 
-        count = STRESS.XCoord.Count - 1
+        count = STRESS.X.Count - 1
 
         For ii = 0 To count
 
             For Each segment As FEgenericBeam3D In pile.pileSegments
-                rr = Math.Sqrt((STRESS.XCoord(ii) - segment.xs) ^ 2.0# + (STRESS.YCoord(ii) - segment.ys) ^ 2.0# + (STRESS.ZCoord(ii) - segment.zs) ^ 2.0#)
+                rr = Math.Sqrt((STRESS.X(ii) - segment.xs) ^ 2.0# + (STRESS.Y(ii) - segment.ys) ^ 2.0# + (STRESS.Z(ii) - segment.zs) ^ 2.0#)
 
                 Dim lineaSegment As FEline3D = segment.Line
-                If lineaSegment.isInLineSegment(Math.Round(STRESS.XCoord(ii), 2), Math.Round(STRESS.YCoord(ii), 2), Math.Round(STRESS.ZCoord(ii), 2)) Then
+                If lineaSegment.isInLineSegment(Math.Round(STRESS.X(ii), 2), Math.Round(STRESS.Y(ii), 2), Math.Round(STRESS.Z(ii), 2)) Then
                     For Each Confina As ConnectionBeamToFixedSpring In segment.beamToSpringConnections
-                        If Math.Sqrt((Math.Round(STRESS.XCoord(ii), 2) - Confina.xc) ^ 2.0# + (Math.Round(STRESS.YCoord(ii), 2) - Confina.yc) ^ 2.0# + (Math.Round(STRESS.ZCoord(ii), 2) - Confina.zc) ^ 2.0#) <= tolerance Then
+                        If Math.Sqrt((Math.Round(STRESS.X(ii), 2) - Confina.xc) ^ 2.0# + (Math.Round(STRESS.Y(ii), 2) - Confina.yc) ^ 2.0# + (Math.Round(STRESS.Z(ii), 2) - Confina.zc) ^ 2.0#) <= tolerance Then
                             ' A zero ProjectionLength yields an infinite or NaN Q_Y, not an
                             ' exception.
-                            STRESS.PYpileRES(ii).SoilReactionX = -Confina.spring.Fres(0) / Me.Nodes(ii).ProjectionLength
-                            STRESS.PYpileRES(ii).SoilForce = -Confina.spring.Fres(0)
+                            STRESS.PYpileRES(ii).HReaction_XX = -Confina.spring.Fres(0) / Me.Nodes(ii).ProjectionLength
+                            STRESS.PYpileRES(ii).FReaction_XX = -Confina.spring.Fres(0)
 
                             Exit For
                         End If
@@ -60,7 +60,7 @@ Partial Public Class PileModel
     ''' Maps each stress point onto the analysis pile by length fraction. It then reads forces,
     ''' moments, displacements and rotations from the first segment containing the mapped point.
     ''' </summary>
-    Public Sub ParsePilePropertiesToStressPoint(ByRef STRESS As PileResultCopier.StressPoint, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
+    Public Sub ParsePilePropertiesToStressPoint(ByRef STRESS As MOD_HelicalPileResults.StressPoint, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
 
         Dim ii As Integer
         Dim xx, aaa, bbb As Double
@@ -69,7 +69,7 @@ Partial Public Class PileModel
 
         Dim correctionLength As Double = 6.0# / 25.0#
 
-        For ii = 0 To STRESS.XCoord.Count - 1
+        For ii = 0 To STRESS.X.Count - 1
 
             Call TranslatorDKgeometryToAnalysisGeometryStress(STRESS, xx, aaa, bbb, ii, pile)
 
@@ -80,7 +80,7 @@ Partial Public Class PileModel
                 iters = iters + 1
                 ' rr is measured from the segment start to the stress point's own coordinates,
                 ' while the segment is chosen with the mapped point xx, aaa, bbb.
-                rr = Math.Sqrt((STRESS.XCoord(ii) - segment.xs) ^ 2.0# + (STRESS.YCoord(ii) - segment.ys) ^ 2.0# + (STRESS.ZCoord(ii) - segment.zs) ^ 2.0#)
+                rr = Math.Sqrt((STRESS.X(ii) - segment.xs) ^ 2.0# + (STRESS.Y(ii) - segment.ys) ^ 2.0# + (STRESS.Z(ii) - segment.zs) ^ 2.0#)
 
                 Dim lineaSegment As FEline3D = segment.Line
 
@@ -105,17 +105,17 @@ Partial Public Class PileModel
 
                     ' Axial force is stored with the opposite sign of the segment's N.
                     STRESS.PYpileRES(ii).Paxial = -segment.GetN(rr)
-                    STRESS.PYpileRES(ii).AxialLoad = -segment.GetN(rr)
-                    STRESS.PYpileRES(ii).MomentBottom = segment.GetM1(rr + correctionLength - correctionOnLs)
+                    STRESS.PYpileRES(ii).PaxialBot = -segment.GetN(rr)
+                    STRESS.PYpileRES(ii).MBOT_XX = segment.GetM1(rr + correctionLength - correctionOnLs)
                     STRESS.PYpileRES(ii).MTOP_XX = segment.GetM1(rr - correctionLength + correctionOf)
 
-                    STRESS.PYpileRES(ii).ShearBottom = segment.GetQ2(rr + correctionLength - correctionOnLs)
-                    STRESS.PYpileRES(ii).ShearTop = segment.GetQ2(rr - correctionLength + correctionOf)
-                    STRESS.PYpileRES(ii).MomentYYBottom = segment.GetM2(rr + correctionLength - correctionOnLs)
-                    STRESS.PYpileRES(ii).MomentYYTop = segment.GetM2(rr - correctionLength + correctionOf)
+                    STRESS.PYpileRES(ii).VBOT_XX = segment.GetQ2(rr + correctionLength - correctionOnLs)
+                    STRESS.PYpileRES(ii).VTOP_XX = segment.GetQ2(rr - correctionLength + correctionOf)
+                    STRESS.PYpileRES(ii).MBOT_YY = segment.GetM2(rr + correctionLength - correctionOnLs)
+                    STRESS.PYpileRES(ii).MTOP_YY = segment.GetM2(rr - correctionLength + correctionOf)
 
-                    STRESS.PYpileRES(ii).ShearYYBottom = segment.GetQ1(rr + correctionLength - correctionOnLs)
-                    STRESS.PYpileRES(ii).ShearYYTop = segment.GetQ1(rr - correctionLength + correctionOf)
+                    STRESS.PYpileRES(ii).VBOT_YY = segment.GetQ1(rr + correctionLength - correctionOnLs)
+                    STRESS.PYpileRES(ii).VTOP_YY = segment.GetQ1(rr - correctionLength + correctionOf)
 
                     ' _rotationAngle is in degrees. At 90 degrees cos is 0 and sin is 1, so
                     ' MYYCMPR becomes -MomentYYBottom and MYYTMPR becomes MomentBottom.
@@ -123,33 +123,33 @@ Partial Public Class PileModel
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).Result2 = STRESS.PYpileRES(ii).MomentBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYBottom
-                    STRESS.PYpileRES(ii).Result1 = STRESS.PYpileRES(ii).MTOP_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYTop
+                    STRESS.PYpileRES(ii).MBOT_XX_global = STRESS.PYpileRES(ii).MBOT_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).MBOT_YY
+                    STRESS.PYpileRES(ii).MTOP_XX_global = STRESS.PYpileRES(ii).MTOP_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).MTOP_YY
 
-                    STRESS.PYpileRES(ii).Result6 = STRESS.PYpileRES(ii).MomentBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYBottom
-                    STRESS.PYpileRES(ii).Result5 = STRESS.PYpileRES(ii).MTOP_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYTop
+                    STRESS.PYpileRES(ii).MBOT_YY_global = STRESS.PYpileRES(ii).MBOT_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).MBOT_YY
+                    STRESS.PYpileRES(ii).MTOP_YY_global = STRESS.PYpileRES(ii).MTOP_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).MTOP_YY
 
                     ' Shears rotate by the negative angle, the opposite sense to the moments.
                     cosTheta = Math.Cos(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).Result4 = STRESS.PYpileRES(ii).ShearBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYBottom
-                    STRESS.PYpileRES(ii).Result3 = STRESS.PYpileRES(ii).ShearTop * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYTop
+                    STRESS.PYpileRES(ii).VBOT_XX_global = STRESS.PYpileRES(ii).VBOT_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).VBOT_YY
+                    STRESS.PYpileRES(ii).VTOP_XX_global = STRESS.PYpileRES(ii).VTOP_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).VTOP_YY
 
                     ' Cosine is even, so this pair has the same values as the pair above, and the
                     ' T shears also rotate by the negative angle.
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).Result8 = STRESS.PYpileRES(ii).ShearBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYBottom
-                    STRESS.PYpileRES(ii).Result7 = STRESS.PYpileRES(ii).ShearTop * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYTop
+                    STRESS.PYpileRES(ii).VBOT_YY_global = STRESS.PYpileRES(ii).VBOT_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).VBOT_YY
+                    STRESS.PYpileRES(ii).VTOP_YY_global = STRESS.PYpileRES(ii).VTOP_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).VTOP_YY
                     STRESS.PYpileRES(ii).DX = segment.GetDX(rr)
                     STRESS.PYpileRES(ii).DY = segment.GetDY(rr)
                     STRESS.PYpileRES(ii).DZ = segment.GetDZ(rr)
 
-                    STRESS.PYpileRES(ii).Deflection = segment.GetRX(rr)
-                    STRESS.PYpileRES(ii).DeflectionY = segment.GetRY(rr)
-                    STRESS.PYpileRES(ii).Result9 = segment.GetRZ(rr)
+                    STRESS.PYpileRES(ii).RX = segment.GetRX(rr)
+                    STRESS.PYpileRES(ii).RY = segment.GetRY(rr)
+                    STRESS.PYpileRES(ii).RZ = segment.GetRZ(rr)
 
                     Exit For
                 End If
@@ -165,19 +165,19 @@ Partial Public Class PileModel
     ''' Same transfer as the non-Dyna method, but results go to stressRESpy, which needs at least as
     ''' many entries as there are stress points.
     ''' </summary>
-    Public Sub ParsePilePropertiesToStressPointDyna(ByRef STRESS As PileResultCopier.StressPoint, ByRef stressRESpy() As PileResultCopier.PileResult, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
+    Public Sub ParsePilePropertiesToStressPointDyna(ByRef STRESS As MOD_HelicalPileResults.StressPoint, ByRef stressRESpy() As MOD_HelicalPileResults.PYpileResult, ByRef pile As FEpile3D, ByRef LoadCombination As ProjectInfoHelper.ProjectInfo2)
 
         Dim ii As Integer
         Dim xx, aaa, bbb As Double
         Dim rr As Double
         Dim correctionOnLs As Double = 6.0# / 25.0#
 
-        For ii = 0 To STRESS.XCoord.Count - 1
+        For ii = 0 To STRESS.X.Count - 1
 
             ' rr is first the point's fraction of the chord from the first to the last stress
             ' point. It is reused below as the distance from the segment start. A zero-length
             ' chord gives NaN.
-            rr = Math.Sqrt((STRESS.XCoord(ii) - STRESS.XCoord(0)) ^ 2.0# + (STRESS.YCoord(ii) - STRESS.YCoord(0)) ^ 2.0# + (STRESS.ZCoord(ii) - STRESS.ZCoord(0)) ^ 2.0#) / Math.Sqrt((STRESS.XCoord.Last - STRESS.XCoord(0)) ^ 2.0# + (STRESS.YCoord.Last - STRESS.YCoord(0)) ^ 2.0# + (STRESS.ZCoord.Last - STRESS.ZCoord(0)) ^ 2.0#)
+            rr = Math.Sqrt((STRESS.X(ii) - STRESS.X(0)) ^ 2.0# + (STRESS.Y(ii) - STRESS.Y(0)) ^ 2.0# + (STRESS.Z(ii) - STRESS.Z(0)) ^ 2.0#) / Math.Sqrt((STRESS.X.Last - STRESS.X(0)) ^ 2.0# + (STRESS.Y.Last - STRESS.Y(0)) ^ 2.0# + (STRESS.Z.Last - STRESS.Z(0)) ^ 2.0#)
 
             ' This maps along the straight line from the first segment's start to the last
             ' segment's end and ignores individual segment lengths. A point that lies on no
@@ -190,54 +190,54 @@ Partial Public Class PileModel
 
 
                 Dim lineaSegment As FEline3D = segment.Line
-                rr = Math.Sqrt((STRESS.XCoord(ii) - segment.xs) ^ 2.0# + (STRESS.YCoord(ii) - segment.ys) ^ 2.0# + (STRESS.ZCoord(ii) - segment.zs) ^ 2.0#)
+                rr = Math.Sqrt((STRESS.X(ii) - segment.xs) ^ 2.0# + (STRESS.Y(ii) - segment.ys) ^ 2.0# + (STRESS.Z(ii) - segment.zs) ^ 2.0#)
 
                 If lineaSegment.isInLineSegment(xx, aaa, bbb) Then
 
                     stressRESpy(ii).Paxial = -segment.GetN(rr)
 
 
-                    stressRESpy(ii).AxialLoad = -segment.GetN(rr)
+                    stressRESpy(ii).PaxialBot = -segment.GetN(rr)
                     ' Unlike the non-Dyna method, the 0.24 offset is applied on every segment.
-                    stressRESpy(ii).MomentBottom = segment.GetM1(rr + correctionOnLs)
+                    stressRESpy(ii).MBOT_XX = segment.GetM1(rr + correctionOnLs)
                     stressRESpy(ii).MTOP_XX = segment.GetM1(rr - correctionOnLs)
 
-                    stressRESpy(ii).ShearBottom = segment.GetQ2(rr + correctionOnLs)
-                    stressRESpy(ii).ShearTop = segment.GetQ2(rr - correctionOnLs)
-                    stressRESpy(ii).MomentYYBottom = segment.GetM2(rr + correctionOnLs)
-                    stressRESpy(ii).MomentYYTop = segment.GetM2(rr - correctionOnLs)
+                    stressRESpy(ii).VBOT_XX = segment.GetQ2(rr + correctionOnLs)
+                    stressRESpy(ii).VTOP_XX = segment.GetQ2(rr - correctionOnLs)
+                    stressRESpy(ii).MBOT_YY = segment.GetM2(rr + correctionOnLs)
+                    stressRESpy(ii).MTOP_YY = segment.GetM2(rr - correctionOnLs)
 
-                    stressRESpy(ii).ShearYYBottom = segment.GetQ1(rr + correctionOnLs)
-                    stressRESpy(ii).ShearYYTop = segment.GetQ1(rr - correctionOnLs)
+                    stressRESpy(ii).VBOT_YY = segment.GetQ1(rr + correctionOnLs)
+                    stressRESpy(ii).VTOP_YY = segment.GetQ1(rr - correctionOnLs)
 
                     Dim cosTheta, sinTheta As Double
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).Result2 = stressRESpy(ii).MomentBottom * cosTheta - sinTheta * stressRESpy(ii).MomentYYBottom
-                    stressRESpy(ii).Result1 = stressRESpy(ii).MTOP_XX * cosTheta - sinTheta * stressRESpy(ii).MomentYYTop
+                    stressRESpy(ii).MBOT_XX_global = stressRESpy(ii).MBOT_XX * cosTheta - sinTheta * stressRESpy(ii).MBOT_YY
+                    stressRESpy(ii).MTOP_XX_global = stressRESpy(ii).MTOP_XX * cosTheta - sinTheta * stressRESpy(ii).MTOP_YY
 
-                    stressRESpy(ii).Result6 = stressRESpy(ii).MomentBottom * sinTheta + cosTheta * stressRESpy(ii).MomentYYBottom
-                    stressRESpy(ii).Result5 = stressRESpy(ii).MTOP_XX * sinTheta + cosTheta * stressRESpy(ii).MomentYYTop
+                    stressRESpy(ii).MBOT_YY_global = stressRESpy(ii).MBOT_XX * sinTheta + cosTheta * stressRESpy(ii).MBOT_YY
+                    stressRESpy(ii).MTOP_YY_global = stressRESpy(ii).MTOP_XX * sinTheta + cosTheta * stressRESpy(ii).MTOP_YY
 
                     cosTheta = Math.Cos(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).Result4 = stressRESpy(ii).ShearBottom * cosTheta - sinTheta * stressRESpy(ii).ShearYYBottom
-                    stressRESpy(ii).Result3 = stressRESpy(ii).ShearTop * cosTheta - sinTheta * stressRESpy(ii).ShearYYTop
+                    stressRESpy(ii).VBOT_XX_global = stressRESpy(ii).VBOT_XX * cosTheta - sinTheta * stressRESpy(ii).VBOT_YY
+                    stressRESpy(ii).VTOP_XX_global = stressRESpy(ii).VTOP_XX * cosTheta - sinTheta * stressRESpy(ii).VTOP_YY
 
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).Result8 = stressRESpy(ii).ShearBottom * sinTheta + cosTheta * stressRESpy(ii).ShearYYBottom
-                    stressRESpy(ii).Result7 = stressRESpy(ii).ShearTop * sinTheta + cosTheta * stressRESpy(ii).ShearYYTop
+                    stressRESpy(ii).VBOT_YY_global = stressRESpy(ii).VBOT_XX * sinTheta + cosTheta * stressRESpy(ii).VBOT_YY
+                    stressRESpy(ii).VTOP_YY_global = stressRESpy(ii).VTOP_XX * sinTheta + cosTheta * stressRESpy(ii).VTOP_YY
                     stressRESpy(ii).DX = segment.GetDX(rr)
                     stressRESpy(ii).DY = segment.GetDY(rr)
                     stressRESpy(ii).DZ = segment.GetDZ(rr)
 
-                    stressRESpy(ii).Deflection = segment.GetRX(rr)
-                    stressRESpy(ii).DeflectionY = segment.GetRY(rr)
-                    stressRESpy(ii).Result9 = segment.GetRZ(rr)
+                    stressRESpy(ii).RX = segment.GetRX(rr)
+                    stressRESpy(ii).RY = segment.GetRY(rr)
+                    stressRESpy(ii).RZ = segment.GetRZ(rr)
 
                     Exit For
 
@@ -250,15 +250,15 @@ Partial Public Class PileModel
     End Sub
 
 
-    Public Sub TranslatorDKgeometryToAnalysisGeometryStress(ByRef STRESS As PileResultCopier.StressPoint, ByRef xx As Double, ByRef yy As Double, ByRef zz As Double, ByRef il As Integer, ByRef pile As FEpile3D)
+    Public Sub TranslatorDKgeometryToAnalysisGeometryStress(ByRef STRESS As MOD_HelicalPileResults.StressPoint, ByRef xx As Double, ByRef yy As Double, ByRef zz As Double, ByRef il As Integer, ByRef pile As FEpile3D)
 
         ' empirical normalization
 
         Dim beta As Double
         ' beta is the point's straight-line distance from the first stress point, as a fraction of
         ' the first-to-last distance.
-        beta = Math.Sqrt((STRESS.XCoord(il) - STRESS.XCoord(0)) ^ 2.0# + (STRESS.YCoord(il) - STRESS.YCoord(0)) ^ 2.0# + (STRESS.ZCoord(il) - STRESS.ZCoord(0)) ^ 2.0#)
-        beta = beta / Math.Sqrt((STRESS.XCoord.Last - STRESS.XCoord(0)) ^ 2.0# + (STRESS.YCoord.Last - STRESS.YCoord(0)) ^ 2.0# + (STRESS.ZCoord.Last - STRESS.ZCoord(0)) ^ 2.0#)
+        beta = Math.Sqrt((STRESS.X(il) - STRESS.X(0)) ^ 2.0# + (STRESS.Y(il) - STRESS.Y(0)) ^ 2.0# + (STRESS.Z(il) - STRESS.Z(0)) ^ 2.0#)
+        beta = beta / Math.Sqrt((STRESS.X.Last - STRESS.X(0)) ^ 2.0# + (STRESS.Y.Last - STRESS.Y(0)) ^ 2.0# + (STRESS.Z.Last - STRESS.Z(0)) ^ 2.0#)
 
         Dim auxiliarloop(pile.pileSegments.Count - 1) As Double
         Dim SumEntireLength As Double = 0.0#
@@ -342,11 +342,11 @@ Partial Public Class PileModel
     ''' Builds one beam element per section of this, in list order. Every element gets index -1 and
     ''' two new nodes.
     ''' </summary>
-    Public Function ListOfPileElements(ByRef this As CodeTables.PileModel) As List(Of FEbeamEuler3D)
+    Public Function ListOfPileElements(ByRef this As MOD_Helical.Helical_Pile) As List(Of FEbeamEuler3D)
 
         Dim tmpList As New List(Of FEbeamEuler3D)
         Dim indexW As Integer = -1
-        For Each LayerW As Lsection In this.Sections
+        For Each LayerW As Lsection In this.Li
 
             Dim theParent As ParentSection = CountryLookup.Project3D.NonHelicalSections(LayerW.NonHelicalIndex)
             Dim kUnitScalingArea As Double = ((MOD_3D_Project.Project3D.GeneralInfo.x) ^ 4.0#)
@@ -383,7 +383,7 @@ Partial Public Class PileModel
     ''' Builds one fiber section per entry of this model's own _sections, in list order, passing
     ''' sectionsOrderDict to each.
     ''' </summary>
-    Public Function ListOfPileNonLinearSections(ByRef this As CodeTables.PileModel, ByRef sectionsOrderDict As Dictionary(Of Integer, Integer)) As List(Of FEfibersection)
+    Public Function ListOfPileNonLinearSections(ByRef this As MOD_Helical.Helical_Pile, ByRef sectionsOrderDict As Dictionary(Of Integer, Integer)) As List(Of FEfibersection)
 
         Dim tmpList As New List(Of FEfibersection)
         For SectionIndex = 0 To _sections.Count - 1

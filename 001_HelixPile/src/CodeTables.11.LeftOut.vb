@@ -1,6 +1,5 @@
 Partial Module CodeTables
     Partial Public Class PileModel
-        Public BottomEnd As PathDetection.PathShape
         Public HelixPlates() As HelixPlate2
         Public Section As HelixPlate2
         Public Const CasingNone As Integer = 0

@@ -1,6 +1,104 @@
-Friend Partial Module CodeTables
-    Partial Public Class PileModel
+Partial Module MOD_Helical
+    Partial Public Class Helical_Pile
+        Public Function getNodeAtL(ByRef L As Double) As HelixPile.FEnode3D
+            Dim returnValue As New HelixPile.FEnode3D(0, 0.0R, 0.0R, 0.0R, 0)
 
+
+            If Angle = BinaryResources.GetDouble(198) Then
+                returnValue.x = X
+                returnValue.y = Y
+                returnValue.z = Z - L
+
+
+            Else 'NOT VERTICAL
+
+
+                returnValue.x = X - L * Math.Cos(GeometryHelpers.ToRadians(Angle)) * Math.Cos(GeometryHelpers.ToRadians(AnglePlan))
+                returnValue.y = Y - L * Math.Cos(GeometryHelpers.ToRadians(Angle)) * Math.Sin(GeometryHelpers.ToRadians(AnglePlan))
+                returnValue.z = Z - L * Math.Sin(GeometryHelpers.ToRadians(Angle))
+
+
+            End If
+
+
+            Return returnValue
+        End Function
+        Public BottomEnd As PathDetection.PathShape
+        Public Count As Integer
+        Public Sub GenerateSummaryCorrosionLosses(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStageCorrosion As MOD_HelicalPileResults.HelicalPileResults) 'helical 
+            'Columns labels
+            Dim i As Integer
+            Dim cl As Integer
+            Dim j As Integer
+            Dim k As Integer
+
+            cl = IsActive.GetUpperBound(0)
+
+            ReDim CompiledData(5, cl + 2)
+
+            j = 0
+            CompiledData(j, 0) = "Stage name"
+            CompiledData(j, 1) = "Actions"
+
+
+            CompiledData(1, 0) = "Design life reached"
+            CompiledData(1, 1) = "t [max]"
+
+            j = 2
+
+            CompiledData(j, 0) = "Design life reached"
+            CompiledData(j, 1) = "cum.Corr."
+            If CountryLookup.GeneralInfo().UnitSystem = 1 Then
+                CompiledData(j, 1) = CompiledData(j, 1) & " [in]"
+            Else
+                CompiledData(j, 1) = CompiledData(j, 1) & " [mm]"
+            End If
+
+            j = 3
+
+            CompiledData(j, 0) = "Design life reached"
+            CompiledData(j, 1) = $"cum.Corr.[*t{CountryLookup.GeneralInfo().DesignExponent + 1})]"
+
+            j = 4
+
+            CompiledData(j, 0) = "Estimated capacity loss"
+            CompiledData(j, 1) = "Pstr/Pstr,cor."
+
+            j = 5
+
+            CompiledData(j, 0) = "Estimated capacity loss"
+            CompiledData(j, 1) = "Necking?"
+
+            'load values
+            For i = 0 To cl
+                k = i + 2
+                CompiledData(0, k) = ProjectID.Stages(i).Name
+
+                If ProjectID.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
+                    'write design life
+                    CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
+                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.aq(i), 2) 'Cum head of steel loss
+                    CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
+                    CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
+
+                    'check if necking can be doable
+                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Sqrt(Pi ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
+                        'define one string to significy the necking of the rod
+                        CompiledData(5, k) = "X"
+                    Else
+                        CompiledData(5, k) = "NO"
+                    End If
+
+                Else
+                    CompiledData(1, k) = "NO"
+                    CompiledData(2, k) = "NO"
+                    CompiledData(3, k) = "NO"
+                    CompiledData(4, k) = "NO"
+                    CompiledData(5, k) = "NO"
+
+                End If
+            Next i
+        End Sub
         Public Sub GenerateSummaryTableAllStagesReportPile(
                                                                     ByRef Table(,) As String,
                                                                     ByRef Design As SummaryTableBuilder.DesignSection,
@@ -10,9 +108,9 @@ Friend Partial Module CodeTables
             Dim MaxNumberOfStages As Integer = Me.IsActive.GetUpperBound(0)
             Dim ExtraRows As Integer, ContainsGEO As Boolean
 
-            If Renderer.Results.StageResults IsNot Nothing Then
+            If Renderer.Results.PYcriteria IsNot Nothing Then
                 For i = 0 To Renderer.Results.IsActive.GetUpperBound(0)
-                    If Renderer.Results.StageResults(i).PallGEO > 0 Then
+                    If Renderer.Results.PYcriteria(i).PallGEO > 0 Then
                         ContainsGEO = True
                         ExtraRows = 4
                         Exit For
@@ -136,13 +234,13 @@ Friend Partial Module CodeTables
                     Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PallGEO(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     If ContainsGEO Then
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).ShearArray, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUlt, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).ResultArray, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yAll, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows
@@ -172,11 +270,11 @@ Friend Partial Module CodeTables
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CorrosionRate(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.aq(n1), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.TlossSteel(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.aq(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.TlossSteel(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
                         j1 += 1
-                        If Renderer.Results.aq(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
+                        If Renderer.Results.TlossSteel(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
                             Table(j1, iStageCounter) = GeometryHelpers.bhk
                         Else
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
@@ -204,95 +302,21 @@ Friend Partial Module CodeTables
                 End If
             Next
         End Sub
-
-        Public Sub GenerateSummaryTable_IndividualPlates(ByRef Table(,) As String, ByRef Design As SummaryTableBuilder.DesignSection,
-                                                         ByRef StageIndex As Integer,
-                                                         ByRef Analysis As PileResultCopier.PileAnalysis)
-
-            Dim LastPlate As Integer = -1
-
-            If Me.HelixPlates IsNot Nothing Then LastPlate = Me.HelixPlates.GetUpperBound(0)
-            Dim LastColumn As Integer = LastPlate + 2
-            If Design.Stages(StageIndex).GeneralInfo.IncludeTipResistance Then
-                LastColumn += 1
-            End If
-            ReDim Table(10, LastColumn)
-            Table(0, 0) = GeometryHelpers.ahvs
-
-            Table(0, 1) = GeometryHelpers.PlateNumberCol
-            If Not Design.Anchors3(0).IsHelical() Then
-                Table(0, 0) = GeometryHelpers.kiuye
-                Table(0, 1) = GeometryHelpers.tac
-            End If
-
-            Table(1, 0) = GeometryHelpers.kpoi
-            Table(1, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
-
-            Table(2, 0) = GeometryHelpers.kiaf
-            Table(2, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
-
-            Table(3, 0) = GeometryHelpers.kubh
-            Table(3, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
-
-            Table(4, 0) = GeometryHelpers.kuaa
-            Table(4, 1) = GeometryHelpers.sbii
-
-            Table(5, 0) = GeometryHelpers.ConfigTextTwo
-            Table(5, 1) = GeometryHelpers.enrks
-
-            Table(6, 0) = GeometryHelpers.kobj
-            Table(6, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitStress & GeometryHelpers.DumText.y
-
-            Table(7, 0) = GeometryHelpers.kubhi
-            Table(7, 1) = ""
-
-            Table(8, 0) = GeometryHelpers.ConfigTextFour & GeometryHelpers.unit_tujs
-            Table(8, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Solvent & GeometryHelpers.DumText.y
-
-            Table(9, 0) = GeometryHelpers.sbem
-            Table(9, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
-
-            Table(10, 0) = GeometryHelpers.kuaaT
-            Table(10, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
-
-            Dim n1 As Integer
-            For i = LastPlate To 0 Step -1
-                n1 = 2 + LastPlate - i
-                Table(0, n1) = i + 1
-                Table(1, n1) = System.Math.Round(HelixPlates(i).Allowance, 3)
-                Table(2, n1) = System.Math.Round(HelixPlates(i).PositionX, 3)
-                Table(3, n1) = System.Math.Round(HelixPlates(i).TopElevation, 3)
-                If Analysis.ar(i).StageSafetyFactors(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.ar(i).StageSafetyFactors(StageIndex), 2)
-                Else
-                    Table(4, n1) = GeometryHelpers.awux
-                End If
-                Table(5, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).FrictionAngle, 2)
-                Table(6, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.ar(i).StageStresses(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.ar(i).StageAreas(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.ar(i).StageCapacities(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.ar(i).StageLoads(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-            Next
-
-            If Design.Stages(StageIndex).GeneralInfo.IncludeTipResistance Then
-                n1 = LastColumn
-                Table(0, n1) = GeometryHelpers.awyu
-                Table(1, n1) = System.Math.Round(Me.Section.Allowance, 3)
-                Table(2, n1) = System.Math.Round(Me.Section.PositionX, 3)
-                Table(3, n1) = System.Math.Round(Me.Section.TopElevation, 3)
-                If Analysis.bh.StageSafetyFactors(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.bh.StageSafetyFactors(StageIndex), 2)
-                Else
-                    Table(4, n1) = GeometryHelpers.awux
-                End If
-                Table(5, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).FrictionAngle, 2)
-                Table(6, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.bh.StageStresses(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.bh.StageAreas(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.bh.StageCapacities(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.bh.StageLoads(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-            End If
-        End Sub
+        Public Shared Function GetDrilledInDescription(ByRef drilledIn As Integer) As String
+            Select Case drilledIn
+                Case 0 : Return TextDecoder.Decode("", 60809)
+                Case 1 : Return TextDecoder.Decode("", 60892)
+                Case 2 : Return TextDecoder.Decode("", 63708)
+                Case 3 : Return TextDecoder.Decode("", 60796)
+                Case 4 : Return TextDecoder.Decode("", 62690)
+                Case 5 : Return TextDecoder.Decode("", 60913)
+                Case 6 : Return TextDecoder.Decode("", 58724)
+                Case 7 : Return TextDecoder.Decode("", 60521)
+                Case 8 : Return TextDecoder.Decode("", 58329)
+                Case Else : Return TextDecoder.Decode("", 60809)
+            End Select
+        End Function
+        Public PileTypeDD As Integer
+        Public Details As PathDetection.PathShape
     End Class
 End Module

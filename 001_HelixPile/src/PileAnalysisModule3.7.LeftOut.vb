@@ -1,5 +1,4 @@
 Partial Module PileAnalysisModule3
-
     Partial Public Class DepthMultiplierTable
         'Pile group properties
 
@@ -248,5 +247,4 @@ Partial Module PileAnalysisModule3
 #End Region
 
     End Class
-
 End Module

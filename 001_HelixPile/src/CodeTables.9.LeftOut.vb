@@ -5,7 +5,6 @@ Partial Module CodeTables
         Public Const DefaultIndex As Integer = 0
         Public Const GeneralTypeBelled As Integer = 2
 
-        Public Details As PathDetection.PathShape
         Public Capacities() As Double
         Public Const BoredInstall As Integer = 1
         Public Const FlexuralDigitsBase As Integer = 0

@@ -2,7 +2,6 @@ Partial Module CodeTables
     Partial Public Class PileModel
 
         Public Const EighthInstallCode As Integer = 8
-        Public Count As Integer
         Public Const RoundingDigits As Integer = 0
         Public Const ColumnOne2 As Integer = 1
         Public Const ColumnFourteen As Integer = 14

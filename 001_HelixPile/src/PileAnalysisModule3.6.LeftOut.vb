@@ -324,7 +324,6 @@ DN:
 
         End Function
     End Class
-
     Partial Public Class DepthMultiplierTable
         Public Const ModeUndefined As Integer = -1
         Public Const ModeZero As Integer = 0
@@ -396,5 +395,4 @@ DN:
         Public MomentDirectionXX As Integer = 1
         Public MomentDirectionYY As Integer = 1
     End Class
-
 End Module

@@ -48,7 +48,6 @@ Partial Module CodeTables
         Public PrecastTypeDriven As Integer
         Public PileDriveConditions As Integer
         Public PileTipPlugCondition As Integer
-        Public PileTypeDD As Integer
         Public UseBelledCaisson As Boolean
         Public BelledDiam As Double
         Public BelledTbase As Double
