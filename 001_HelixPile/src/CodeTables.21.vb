@@ -125,7 +125,7 @@ Partial Module CodeTables
                 If DoRound Then
                     For i = BinaryResources.GetInt(1) To x1
                         Diameters(i) = Math.Round(Diameters(i), U.i)
-                        Factors(i) = Math.Round(Factors(i), U.FactorRoundDigits)
+                        Factors(i) = Math.Round(Factors(i), U.h)
                     Next
                 End If
             End If

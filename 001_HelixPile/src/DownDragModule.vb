@@ -89,9 +89,9 @@ Partial Module DownDragModule
             NeutralZoneElevation *= u.L
             InitialDepth *= u.L
             If DoRound Then
-                Depth = Math.Round(Depth, u.DecPnt_ULstrain_Degree)
-                InitialDepth = Math.Round(InitialDepth, u.DecPnt_ULstrain_Degree)
-                NeutralZoneElevation = Math.Round(NeutralZoneElevation, u.DecPnt_ULstrain_Degree)
+                Depth = Math.Round(Depth, u.h)
+                InitialDepth = Math.Round(InitialDepth, u.h)
+                NeutralZoneElevation = Math.Round(NeutralZoneElevation, u.h)
             End If
             For Each p In SettlementPoints
                 p.X *= u.L
@@ -99,8 +99,8 @@ Partial Module DownDragModule
             Next
             If DoRound Then
                 For Each p In SettlementPoints
-                    p.X = Math.Round(p.X, u.DecPnt_ULstrain_Degree)
-                    p.Y = Math.Round(p.Y, u.DecPnt_Settlement + 1)
+                    p.X = Math.Round(p.X, u.h)
+                    p.Y = Math.Round(p.Y, u.i + 1)
                 Next
             End If
         End Sub

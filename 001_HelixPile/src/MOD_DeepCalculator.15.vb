@@ -58,7 +58,7 @@ Partial Module MOD_DeepCalculator
                                 s_z = SZ_StripLoad(S(i), MyN, P, v, S(i).IsSurface, ST, MyW, P3)
                                 SumS = SumS + s_z * s_LoadMultiplier
                                 'capture permanent surcharges here
-                                If MOD_LoadTypes.LoadType.IsPermanent(S(i).Type) Then
+                                If LoadTypeHelpers.LoadTypeCatalog.IsPermanent(S(i).Type) Then
                                     ' qPermCalculated is only ever added to, so the caller must
                                     ' reset it between points or cases.
                                     qPermCalculated = qPermCalculated + s_z * s_LoadMultiplier
@@ -75,7 +75,7 @@ Partial Module MOD_DeepCalculator
                                 End If
                                 SumS = SumS + s_z * s_LoadMultiplier
                                 'capture permanent surcharges here
-                                If MOD_LoadTypes.LoadType.IsPermanent(S(i).Type) Then
+                                If LoadTypeHelpers.LoadTypeCatalog.IsPermanent(S(i).Type) Then
                                     qPermCalculated = qPermCalculated + s_z * s_LoadMultiplier
                                 End If
                             End If

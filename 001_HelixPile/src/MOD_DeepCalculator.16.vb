@@ -396,7 +396,7 @@ EndSub:
                         ' Both branches apply the same LoadFactor. Only loads whose type is not
                         ' permanent also go into qPermCalc, which is added to and never reset
                         ' here.
-                        If LoadType.IsPermanent(L(f).Type) Then
+                        If LoadTypeHelpers.LoadTypeCatalog.IsPermanent(L(f).Type) Then
                             Calculate_SZ_LineLoads_AtPoint += (S1 * LoadFactor)
                         Else
                             Calculate_SZ_LineLoads_AtPoint += (S1 * LoadFactor)

@@ -33,7 +33,7 @@ Partial Module MOD_DeepCalculator
             ' Stages past the last one defined in DS are clamped to the last stage, so z, Qx and
             ' Qz are read from a stage that exists.
             CalcStageN = System.Math.Min(MyN1, DS.GetNumberOfStages())
-            StringS = MOD_LoadTypes.LoadType.LoadType_Describe(MyL.Type)
+            StringS = LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(MyL.Type)
 
             'Determine load factor ********************************************************************
             If OptionIgnoreParatieCommentsB = False Then
@@ -78,7 +78,7 @@ Partial Module MOD_DeepCalculator
                     ' SurchargeFactors.
                     KeusSurchargex = FootingLoadFactors.LoadCombinations(LoadComb).SurchargeFactors(MyIndex).Factor
                     Select Case KeusSurchargex
-                        Case LoadFactorEnum.Favorable
+                        Case BehaveType.BT_Favorable
                             LoadFactor = TempFavourLoadFactor 'overrule automatic selection
                             If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & "* Load is treated as favorable " & StringS & _
                                                 " in load combination " & CStr(LoadComb) & ". LF= " & _
@@ -89,14 +89,14 @@ Partial Module MOD_DeepCalculator
                             ' Factors chosen explicitly by the combination jump past the automatic
                             ' selection but are still standardized below.
                             GoTo CONTINUE2
-                        Case LoadFactorEnum.UnFavorable
+                        Case BehaveType.BT_Unfavorable
                             LoadFactor = TempUnFavourLoadFactor 'overrule automatic selection
                             If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & "* Load is treated as unfavorable" & StringS & " in load combination " & CStr(LoadComb) & ". LF= " & CStr(LoadFactor) & vbCrLf
                             If OptRecordXML = True Then
                                 MyXML.Add_SimpleEqual("Load is treated as unfavorable in load combination " & CStr(LoadComb) & ", LF", MyIndex, CStr(Math.Round(LoadFactor, 3)), " (" & StringS & ")")
                             End If
                             GoTo CONTINUE2
-                        Case LoadFactorEnum.LoadIgnore
+                        Case BehaveType.BT__Ignore
                             ' Zero removes the load from this combination.
                             LoadFactor = 0.0#
                             If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & "*Load is ignored in load combination " & CStr(LoadComb) & ". LF= 0" & vbCrLf
@@ -106,7 +106,7 @@ Partial Module MOD_DeepCalculator
                             GoTo CONTINUE2
                         ' Automatic, and any Behave value not matched above, drops out of the
                         ' Select into the position-based selection.
-                        Case LoadFactorEnum.Automatic
+                        Case BehaveType.BT_Auto
                             If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & _
                              "* Load is treated automatically in load combination " & CStr(LoadComb) & "." & vbCrLf
                     End Select

@@ -27,7 +27,7 @@ Partial Module MOD_DeepCalculator
             ' Stages past the last entry of Q reuse the last one. For example, MyN1 = 5 with
             ' Q.Count = 3 reads column 2.
             Dim MaxN1 As Integer = Math.Min(MyN1, MyL.Q.Count - 1)
-            Dim LoadTypeText As String = LoadType.LoadType_Describe(MyL.Type)
+            Dim LoadTypeText As String = LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(MyL.Type)
 
             If OptionIgnoreParatieCommentsB = False Then
                 EchoPart = EchoPart & MySpaceS & "* Stage: " & MyN1 & ", examine surcharge load " & MyIndex & " 1st point at Elev. " & Math.Round(MyL.z(0, MaxN1), 3) & ", x= " & Math.Round(MyL.x(0), 3) & ", qx = " & Math.Round(MyL.Qx(0, MaxN1), 3) & ", qz= " & Math.Round(MyL.Qz(0, MaxN1), 3) & vbCrLf

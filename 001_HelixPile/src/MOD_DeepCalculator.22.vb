@@ -57,20 +57,20 @@ Partial Module MOD_DeepCalculator
                 Dim XXX As Double = F.GetProjectedXCoordinateToDSlocalXaxis(MyW)
                 If F.TreatAsPointLoad(tempMyN) Then
                     Select Case F.ElasticityEquation
-                        Case Elasticity_Equation.Mindlin
+                        Case MOD_Surcharges.ElasticityEquation_Default
                             ' Only the Mindlin and Boussinesq choices scale the load factor by
                             ' mElasticLoads. The PLAXIS and AREMA branches keep MyLF as
                             ' passed.
                             MyLF = MyLF * ST.mElasticLoads
 
-                        Case Elasticity_Equation.Boussinesq
+                        Case MOD_Surcharges.ElasticityEquation_Boussinesq
                             MyLF = MyLF * ST.mElasticLoads
                             ' This jumps into the Else block at 92, so Boussinesq is used even
                             ' for a footing that is not at the surface, and no surface
                             ' elevation is read.
                             GoTo SKKIPPPM3
 
-                        Case Elasticity_Equation.PLAXIS_3D_Tunnel
+                        Case MOD_Surcharges.ElasticityEquation_DB33T1008_2014
                             ' The wall top is lowered to the ground surface where that is
                             ' lower. The active wall bottom for the stage is then subtracted.
                             Dim WALLBOTnew As Double = MyW.Top
@@ -84,7 +84,7 @@ Partial Module MOD_DeepCalculator
                             End If
                             GoTo ffffffffff
 
-                        Case Elasticity_Equation.AREMA_3D_AnalyticalSolution
+                        Case MOD_Surcharges.ElasticityEquation_AREMA
                             Dim WALLBOTnew As Double = MyW.Top
                             WALLBOTnew = Min(ModMain.Y_Surface(MyW.x, ST), WALLBOTnew)
                             WALLBOTnew = WALLBOTnew - ST.WallBottomActive

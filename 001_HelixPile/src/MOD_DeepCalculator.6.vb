@@ -74,8 +74,8 @@ Partial Module MOD_DeepCalculator
                             ' choice. Every other type has its cohesion divided by n1 and keeps
                             ' its drained friction angle.
                             If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                                MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
-                                MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                                MyW.SpRI(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.SpRJ(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                                 Select Case MyST(MyN).UndrainedAnalysis
                                     Case Is = 0 ' strength of soil or rock
                                         strLength /= n1
@@ -208,7 +208,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                            MyW.SpRJ(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
@@ -292,7 +292,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                            MyW.SpRI(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1

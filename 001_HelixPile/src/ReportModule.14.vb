@@ -167,10 +167,10 @@ Partial Module ReportModule
 
                 Dim totalStages As Integer = desSection.Stages.Count - BinaryResources.GetInt(0)
 
-                Dim sectionDesc = SummaryTableBuilder.PageNames
+                Dim sectionDesc = MOD_DesignSection.MyProjectFilename
 
                 If sectionDesc.Length > BinaryResources.GetInt(290) Then 'Make it smaller
-                    sectionDesc = SummaryTableBuilder.PageNames.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(16)) & " ... " & SummaryTableBuilder.PageNames.Substring(sectionDesc.Length - BinaryResources.GetInt(290))
+                    sectionDesc = MOD_DesignSection.MyProjectFilename.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(16)) & " ... " & MOD_DesignSection.MyProjectFilename.Substring(sectionDesc.Length - BinaryResources.GetInt(290))
                 End If
 
                 Dim lb = rep.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("esystem", "estage"), TitleFont)
@@ -274,7 +274,7 @@ Partial Module ReportModule
 
                         If FirstStartupFlag Then
 
-                            rep.addImage(BinaryResources.GetInt(1), InfoRectangles.insertInfoRectangle(teamplate, "Design Section No. " & itemNo & ", Stage - " & CountryLookup.DesignSections(itemNo).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), sectionDesc, DateTime.Now.ToShortDateString, TextBlocks.getImage("esystem", "eimg5")))
+                            rep.addImage(BinaryResources.GetInt(1), Reports.Utils.insertInfoRectangle(teamplate, "Design Section No. " & itemNo & ", Stage - " & CountryLookup.DesignSections(itemNo).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), sectionDesc, DateTime.Now.ToShortDateString, TextBlocks.getImage("esystem", "eimg5")))
                         Else
                             rep.addImage(BinaryResources.GetInt(1), teamplate)
 
@@ -311,10 +311,10 @@ Partial Module ReportModule
 
                 Dim totalStages As Integer = desSection.Stages.Count - BinaryResources.GetInt(0)
 
-                Dim sectionDesc = SummaryTableBuilder.PageNames
+                Dim sectionDesc = MOD_DesignSection.MyProjectFilename
 
                 If sectionDesc.Length > BinaryResources.GetInt(290) Then 'Make it smaller
-                    sectionDesc = SummaryTableBuilder.PageNames.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(16)) & " ... " & SummaryTableBuilder.PageNames.Substring(sectionDesc.Length - BinaryResources.GetInt(290))
+                    sectionDesc = MOD_DesignSection.MyProjectFilename.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(16)) & " ... " & MOD_DesignSection.MyProjectFilename.Substring(sectionDesc.Length - BinaryResources.GetInt(290))
                 End If
 
                 Dim lb = rep.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("eproceduresdesignreports", "emaxDepthAnalysis"), TitleFont)
@@ -445,7 +445,7 @@ Partial Module ReportModule
                         UnitConversions.HasWater = tempHasWater
 
                         If FirstStartupFlag Then
-                            rep.addImage(BinaryResources.GetInt(1), InfoRectangles.insertInfoRectangle(teamplate, "Design Section No. " & itemNo & ", Stage - " & CountryLookup.DesignSections(itemNo).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), sectionDesc, DateTime.Now.ToShortDateString, TextBlocks.getImage("eproceduresdesignreports", "emaxDepthReport")))
+                            rep.addImage(BinaryResources.GetInt(1), Reports.Utils.insertInfoRectangle(teamplate, "Design Section No. " & itemNo & ", Stage - " & CountryLookup.DesignSections(itemNo).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), sectionDesc, DateTime.Now.ToShortDateString, TextBlocks.getImage("eproceduresdesignreports", "emaxDepthReport")))
                         Else
                             rep.addImage(BinaryResources.GetInt(1), teamplate)
 

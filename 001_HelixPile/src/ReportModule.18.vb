@@ -196,7 +196,7 @@ Partial Module ReportModule
                     tabledata(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = CStr(p.PxLoads(i))
                     tabledata(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = CStr(p.PzLoads(i))
                 Next
-                Dim PointLoadTable = InfoRectangles.createTable(p.IsActive.Length + BinaryResources.GetInt(3), BinaryResources.GetInt(19), widths, tabledata, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(3), AccentColor)
+                Dim PointLoadTable = Reports.Utils.createTable(p.IsActive.Length + BinaryResources.GetInt(3), BinaryResources.GetInt(19), widths, tabledata, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(3), AccentColor)
 
                 PointLoadTable.Top = BinaryResources.GetInt(1) + startPore
                 PointLoadTable.Left = BinaryResources.GetInt(1)

@@ -108,7 +108,7 @@ Partial Module ReportModule
                     s(BinaryResources.GetInt(20), j + BinaryResources.GetInt(3)) = item.Stages(j).qZ1
                 Next
 
-                Dim xrt As DevExpress.XtraReports.UI.XRTable = InfoRectangles.createTable(item.Stages.Count + BinaryResources.GetInt(0), BinaryResources.GetInt(19), l, s, BinaryResources.GetInt(26), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(3), AccentColor)
+                Dim xrt As DevExpress.XtraReports.UI.XRTable = Reports.Utils.createTable(item.Stages.Count + BinaryResources.GetInt(0), BinaryResources.GetInt(19), l, s, BinaryResources.GetInt(26), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(3), AccentColor)
 
                 xrt.Top = BinaryResources.GetInt(1) + th
                 xrt.Left = BinaryResources.GetInt(1)

@@ -146,11 +146,11 @@ Partial Module ReportModule
                             Data2(BinaryResources.GetInt(16), i + lowerBound) = materials(i).ElasticModulus
                         Next
                 End Select
-                Table = ReportModule.InfoRectangles.createTable(BinaryResources.GetInt(3), BinaryResources.GetInt(19), widths, Data1, BinaryResources.GetInt(26), TableFont, Color.Black, AccentColor, AccentColor, BinaryResources.GetInt(3), AccentColor)
+                Table = Reports.Utils.createTable(BinaryResources.GetInt(3), BinaryResources.GetInt(19), widths, Data1, BinaryResources.GetInt(26), TableFont, Color.Black, AccentColor, AccentColor, BinaryResources.GetInt(3), AccentColor)
                 Table.Top = BinaryResources.GetInt(27)
                 Table.Left = BinaryResources.GetInt(1)
                 Table.KeepTogether = BinaryResources.GetInt(0)
-                Table2 = ReportModule.InfoRectangles.createTable(materials.Length, BinaryResources.GetInt(19), widths, Data2, BinaryResources.GetInt(24), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(1), AccentColor)
+                Table2 = Reports.Utils.createTable(materials.Length, BinaryResources.GetInt(19), widths, Data2, BinaryResources.GetInt(24), TableFont, Color.Black, BorderColor, GridColor, BinaryResources.GetInt(1), AccentColor)
                 Table2.Top = BinaryResources.GetInt(1)
                 Table2.Left = BinaryResources.GetInt(1)
                 Table2.KeepTogether = BinaryResources.GetInt(0)

@@ -239,7 +239,7 @@ Partial Module ReportModule
                 ' Insert info rectangle if asked, else add the image to report
 
                 If ReportModule.FirstStartupFlag Then
-                    infoBit = ReportModule.InfoRectangles.insertInfoRectangle(newImage,
+                    infoBit = Reports.Utils.insertInfoRectangle(newImage,
                                                        CountryLookup.DesignSections(sect).Stages(stg).Name,
                                                        CountryLookup.Project3D.GeneralInfo.Engineer,
                                                        CountryLookup.Project3D.GeneralInfo.Company,

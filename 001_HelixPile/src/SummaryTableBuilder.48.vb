@@ -1,5 +1,7 @@
 Partial Friend Module SummaryTableBuilder
     Partial Public Class DesignSection
+        ' The pile FS floor and the 1/phi returns below are taken as they stand in the helical twin (MOD_DesignSection.24): an FS of 1 is a factor of 1.
+        Private Const ConvFsToGammaF As Double = 1
 
         Public Function ReturnCriticalDS_FStipWedge(ByRef Stage As Integer, ByRef UserWall As Integer) As Double
 
