@@ -8,6 +8,7 @@ Partial Module SummaryTableBuilder
                               , ByRef cI As DesignSection, ByRef FirstTimeDrawn As Boolean, ByVal plotPiles As Boolean _
                               , ByRef isExcavationStageActive() As Boolean, ByRef LastStageIndex As Integer, ByVal GridOnlyFromSoilLayers As Boolean)
 
+        Dim fam As FontFamily = FontFamily.GenericSansSerif
         Dim stageNumberTextFontBig As New Font(fam, 14, FontStyle.Bold)
         Dim myPen As New Pen(Drawing.Color.Black)
         Dim SBrush As New SolidBrush(Color.Black)

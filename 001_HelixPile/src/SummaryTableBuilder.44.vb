@@ -1,6 +1,8 @@
 Partial Module SummaryTableBuilder
 
     Partial Public Class DesignSection
+        ' The "not read" ground water height, the value PileAnalysisModule4.2 tests for before it sets the default.
+        Private Shared ReadOnly NULL_VALUE As Double = BinaryResources.GetDouble(8)
 
         Sub ReadFromXML(ByRef XL As Xml.XmlNode)
             StageCount = 0

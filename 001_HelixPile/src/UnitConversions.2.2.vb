@@ -493,7 +493,7 @@ tstart:
     Public Sub DrawGeneralDemoModeNote(ByRef G As System.Drawing.Graphics, ByRef dr As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, ByRef ps As ProjectInfoHelper.ProjectInfo2)
 
 
-        If AppFlags.IsDemoMode = True Then
+        If MOD_ecense.GeneralDemoMode = True Then
             Dim brr As System.Drawing.Brush
             Dim ef As System.Drawing.Color
             ef = System.Drawing.Color.LightSlateGray

@@ -243,6 +243,18 @@ Partial Friend Class ValueChart
     End Sub
 
     ''' <summary>
+    ''' Sets the horizontal scale axis around MinValue..MaxValue in whole numbers: at most ten steps,
+    ''' the end a whole number of steps after the start (the axis loop steps from start to end).
+    ''' </summary>
+    Friend Sub calcScaleMinMax()
+        ScaleStart = CInt(Math.Floor(MinValue))
+        ScaleEnd = CInt(Math.Ceiling(MaxValue))
+        If ScaleEnd <= ScaleStart Then ScaleEnd = ScaleStart + 1
+        ScaleStep = Math.Max(1, CInt(Math.Ceiling((ScaleEnd - ScaleStart) / 10.0)))
+        ScaleEnd = ScaleStart + ScaleStep * CInt(Math.Ceiling((ScaleEnd - ScaleStart) / ScaleStep))
+    End Sub
+
+    ''' <summary>
     ''' Overrides current lower and higher diagram value; use in case some common min, max exists between different diagrams
     ''' </summary>
     ''' <param name="xValMin"></param>
