@@ -7,6 +7,14 @@ Partial Module CodeTables
         Public Const ShaftSegmentCount As Integer = 3
         Public Const MaxPileLevels As Integer = 5
         Public Const InitialCount As Integer = 0
+        ' The settlement effective-area divisor and floor, and the check value of a pile result without a
+        ' capacity, as the twins Kaxial_Shaft (PileAnalysisModule4.35) and PerformSTRcheckMOBILIZED
+        ' (PileAnalysisModule4.43) read them by id.
+        Private Shared ReadOnly Pile_Aeffect_ZFR As Double = BinaryResources.GetDouble(88)
+        Private Shared ReadOnly Aeffect_Minim_FactorOfSafety As Double = BinaryResources.GetDouble(240)
+        Private Shared ReadOnly NEGATIVE_TWELVE_PERCENT_DFRC As Double = BinaryResources.GetDouble(88)
+        ' The DFR the cast-in-place installs recommend, as the twin RecommendedNHmethods (PileAnalysisModule3.4) reads it.
+        Private Shared ReadOnly NORMAL_WEAK_ROCK_DFRC As Double = BinaryResources.GetDouble(88)
 
         Public Sub GenerateLateralAnalysisPointResultsTable(ByRef sp As PileResultCopier.StressPoint, ByRef aa(,) As String, ByRef EXTRA_ROW As Boolean, ByRef FORMATING As ProjectInfoHelper.ProjectInfo2, ByRef INJECT_COL As Integer)
             aa = Nothing

@@ -493,10 +493,10 @@ L0:
                 temp.Type = 1
                 temp.D = PipeDiameter
             ElseIf SectionType = SectionSquare Then
-                temp.Type = SteelBeamXml.RectangularTube
+                temp.Type = SteelBeamXml.SteelBeamSection.Profile.box
                 temp.D = PipeDiameter
             ElseIf SectionType = 3 Then
-                temp.Type = SteelBeamXml.RectangularTube
+                temp.Type = SteelBeamXml.SteelBeamSection.Profile.box
                 temp.D = PipeDiameter
             End If
             Return temp

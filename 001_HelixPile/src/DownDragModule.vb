@@ -6,6 +6,14 @@ Imports System.Xml
 ''' <remarks></remarks>
 Partial Module DownDragModule
 
+    ' The down drag steps, as the twin MOD_DownDrag takes them: the shaft springs above the neutral
+    ' zone keep 1e-11 of their response (1 - kINCREMENT_FORCE), the default tolerance over 20 is its
+    ' 5 %, and the trial depth starts 1 below the free length and steps 3 ft, or 1 m in the metric
+    ' systems.
+    Private Const kINCREMENT_FORCE As Double = 1 - 0.00000000001
+    Private Const kINCREMENT_Depth_Imperial As Double = 1
+    Private Const RS_Settlement_Increment As Double = 3
+
 #Region "Classes"
 
 #Region "down drag"

@@ -28,15 +28,15 @@ Partial Module MOD_ImportDingo
             cs.Name = p.Id
 
             If p.InstallationMethod.ToLower.StartsWith("bored") Or p.InstallationMethod.ToLower.StartsWith("drill") Then
-                o.MyPile.PileInstallMethod = PileModule.PileInstallation.Drilled
+                o.MyPile.PileInstallMethod = MOD_PileSettlementAnalysis.PileInstallMethodType.Drilled
             End If
             Dim ilayering As Integer = 0
             Dim hasInternalConcrete As Boolean = False
 
 
             If p.InstallationMethod.ToLower.StartsWith("driven") Then
-                o.MyPile.PileInstallMethod = PileModule.PileInstallation.Driven
-                o.MyPile.PileTipPlugCondition = PileTipPlug.Plugged
+                o.MyPile.PileInstallMethod = MOD_PileSettlementAnalysis.PileInstallMethodType.DrivenOpen
+                o.MyPile.PileTipPlugCondition = MOD_PileSettlementAnalysis.PileTipPlugConditionType.Plugged
                 If p.InstallationMethod.ToLower.Contains("precast") Then
                     o.MyPile.IsPermanent = True
                     ' Later checks override earlier ones. A circular shape resets to 4, steel
@@ -72,7 +72,7 @@ Partial Module MOD_ImportDingo
             End If
 
             If p.InstallationMethod.ToLower.StartsWith("cfa") Then
-                o.MyPile.PileInstallMethod = PileModule.PileInstallation.CFA
+                o.MyPile.PileInstallMethod = MOD_PileSettlementAnalysis.PileInstallMethodType.Cast_in_place_pile_using_hollow_stem_auger
             End If
 
 

@@ -487,16 +487,16 @@ Partial Module MOD_ImportDingo
 
                 ' Create a new SuProfilePoint object for each sample
                 For i = 0 To orderedResults.Count - 1
-                    Dim point As New SuProfilePoint()
+                    Dim point As New ProfileStore.ProfilePoint()
 
                     ' Samples without an undrained strength are skipped; a location whose samples
                     ' all lack it still gets an empty profile.
                     If orderedResults(i).UndrainedShearStrength.HasValue Then
                         ' Elevation is the project reference minus depth; example reference 100
                         ' and depth 4.5 give 95.5.
-                        point.EL = LocationsReference - orderedResults(i).Depth
-                        point.Su = orderedResults(i).UndrainedShearStrength
-                        SuProfile.PT.Add(point)
+                        point.Elevation = LocationsReference - orderedResults(i).Depth
+                        point.SuValue = orderedResults(i).UndrainedShearStrength
+                        SuProfile.Points.Add(point)
                     End If
                 Next
                 SuProfiles.Add(SuProfile)

@@ -114,7 +114,7 @@ Partial Module MOD_ImportDingo
             If DingoF IsNot Nothing Then
 
                 If P3.GeneralInfo.UnitSystem <> eUnitSystem.English Then
-                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
+                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, 1, UnitConvert, True, P3.DesignSections, False)
                 End If
 
                 ' These are cleared here because ImportDingoLoadTests returns early when there are
@@ -153,7 +153,7 @@ Partial Module MOD_ImportDingo
             If DingoF IsNot Nothing Then
 
                 If P3.GeneralInfo.UnitSystem <> eUnitSystem.English Then
-                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
+                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, 1, UnitConvert, True, P3.DesignSections, False)
                 End If
 
                 MOD_LoadTest.LoadTestRecords = Nothing

@@ -361,7 +361,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Fy and E start from Steel(0). Database or FHWA values overwrite them below.
             myBeam.Fy = ModMain.Steel(0).Fb
             myBeam.E = ModMain.Steel(0).E
-            myBeam.Type = stType.normHPiles
+            myBeam.Type = BinaryResources.GetInt(1)
 
             ' Try to find existing H-pile in database first
             Dim hPileCode As String

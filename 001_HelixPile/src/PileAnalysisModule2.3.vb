@@ -4,6 +4,13 @@ Imports DeepEx2.Bib
 
 Partial Module PileAnalysisModule2
     Partial Public Class PileModel
+        ' GeneralInfo.UnitSystem numbers whose rebar takes the 7850 density, as the twin section routines
+        ' of MOD_PyPile.3 test them (1, 5 and 3, in the callers' order b, g, s).
+        Private Enum eUnitSystemTypes
+            b = 1
+            s = 3
+            g = 5
+        End Enum
 
         Public Sub ConcreteCirSectionNH(owner As Object, sectionIndex As Object)
             Dim k As Double = CountryLookup.GeneralInfo().x ^ 3

@@ -2,6 +2,20 @@ Partial Module PileAnalysisModule2
 
     Partial Public Class PileModel
 
+        ' HelicalAnchor.SectionType as the twin nonlinearpiles (MOD_PyPile) reads it: 0 steel pipe,
+        ' 2 square hollow, 1 square solid.
+        Private Enum zerZeroPile
+            Circular = 0
+            Square_Solid = 1
+            Square_Hollow = 2
+        End Enum
+        ' The lateral analysis types the model writer branches on, as the twin ModelTcl (MOD_PyPile.4)
+        ' numbers them: 0 static loads, 1 pushover.
+        Private Enum AnalysisType
+            [Static] = 0
+            Pushover = 1
+        End Enum
+
         Public CenterX As Double
         Public FinalDepth As Double
 

@@ -7,7 +7,7 @@ Partial Module ReportModule
                 _doc.addText(0, "개발 제원:" & FinFig.NAME, BodyFont)
                 _doc.addText(0, "깊이:" & Math.Round(FinFig.WebThickness, LP.Alignment) & LP.Finish, BodyFont)
                 _doc.addText(0, "개발 블록수:" & FinFig.NPLATES, BodyFont)
-                If FinFig.PROFILE_TYPE = PROFILE_TYPES.ROUND Then
+                If FinFig.PROFILE_TYPE = PileFinModule.PileFinConfiguration.ProfileTypeLinear Then
                     _doc.addText(0, "단면형태 : 원형," & " 사이즈: D=" & Math.Round(FinFig.Diameter, LP.Alignment) & LP.Finish & ",L=" & Math.Round(FinFig.Length, LP.Alignment) & LP.Finish, BodyFont)
                 Else
                     Dim mtable As String(,) = FinFig.GenerateUserPTtable(LP)

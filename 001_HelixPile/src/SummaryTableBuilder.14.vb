@@ -237,7 +237,7 @@ Partial Module SummaryTableBuilder
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 If MySoil.Supports2(Jsa).Type <= 2 Or MySoil.Supports2(Jsa).Type = 17 Then
-                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).r(i))
+                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).UtilizationStr(i))
                                 End If
                             End If
                         Next
@@ -272,7 +272,7 @@ Partial Module SummaryTableBuilder
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 If MySoil.Supports2(Jsa).Type = 0 Then
-                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).q(i))
+                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).StressCheck(i))
                                 End If
                             End If
                         Next

@@ -421,6 +421,26 @@ NextSection:
         Return result
     End Function
 
+    ' The retaining wall type (WallData.GeneralType) that stands on footing piles, the 3 that
+    ' SummaryTableBuilder.14 tests with the footing piles.
+    Private Enum enmWallTypeNVL
+        Pile = 3
+    End Enum
+
+    ' The basal stability method of a stage result (nvh), as Calculate_BasalFSIndex (BasalFootingCalculator)
+    ' branches on it: 0 the basic check (the plain FS_Basal), 1 the Chinese code Prandtl, 2 circular, 3 Prandtl.
+    Private Enum enu_BasalFSMethod
+        Bishop = 0
+        PrandtlCN = 1
+        Circular = 2
+        Prandtl = 3
+    End Enum
+
+    ' The code selection that applies to all stages, as the twin AnalisysCodeSelection (MOD_DesignSection) tests it.
+    Private Enum enuAnalysisCode
+        All = 6
+    End Enum
+
     Public Sub AnalisysCodeSelection(ByVal Index As Integer, ByVal iCase As Integer, ByVal iSelectCode As Integer, ByVal doEntireIndex As Boolean, ByVal dEntireSection As Boolean, ByRef iDS As Integer)
         Dim i As Integer
         Dim iStart As Integer = CountryLookup.DesignSections(iDS).CurrentStage
