@@ -2,6 +2,9 @@ Imports System.Drawing.Drawing2D
 Imports System.Xml
 
 Partial Module FlowBoundaryHelpers
+    ' The font of the grid values and shade scales, as the twins in MODwater draw them (Arial, 8 for the grid points).
+    Private Const HillsRegular As String = "Arial"
+    Private Const GridfontSize As Single = 8
 #Region "NEW NO CHANGE COLOR PEN"
     Public Sub DrawGroundWaterGrid_Point(ByRef g As Drawing.Graphics, ByRef cc As FlowNode, ByRef scale As GraphDrawing2.GraphSettings, hmode As ProjectInfoHelper.ProjectInfo2, ByVal ci As Integer, ByVal cj As Integer, ByVal V As Double, ByVal decimalpoint As Integer)
         Dim xx, yy As Single, _PenColor As Color

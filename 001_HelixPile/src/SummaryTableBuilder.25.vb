@@ -276,7 +276,7 @@ Partial Module SummaryTableBuilder
         CodeTables.PileHandler.WriteToXML(toXML, "PileDrivabilityOfSection")
 
         PileProfileModule.AnalysisProfile.WriteProfilesToXML(toXML, "PileAnalysisProfile", PileProfileModule.PileAnalysisProfiles)
-        CountryLookup.Project3D.WriteToXML(toXML, "Family", DeepExStructLibFamilyName)
+        CountryLookup.Project3D.WriteToXML(toXML, "Family", SS.Port_Facility)
         toXML.WriteEndElement() 'close project
 
     End Sub

@@ -2,6 +2,18 @@ Imports System.Xml
 
 Partial Module SummaryTableBuilder
 
+    ' The element names the SPT, CPT and DCP records are written under (DesignSection.WriteAll...recordsToXML),
+    ' so that GetFromXML reads back the names written on save.
+    Private ReadOnly SetTagSectionBoringProps As String = TextDecoder.Decode("", 61365)
+    Private ReadOnly SetTagSectionBoringCPTProps As String = TextDecoder.Decode("", 57538)
+    Private ReadOnly SetTagSectionBoringDCPTProps As String = TextDecoder.Decode("", 59597)
+
+    ' The ultimate strain (eru) of a steel read without one, and the one it gets, as the twin
+    ' GetFromXML (MOD_DesignSection.17) mends it (0 becomes 0.0675).
+    Private NotInheritable Class MaterialUnitsSystem
+        Public Const Imperial As Double = 0
+        Public Const JuniorMetric As Double = 0.0675
+    End Class
 
     Public Sub GetFromXML(ByRef aStr As String)
         UnitConversions.IsCalculated = False
