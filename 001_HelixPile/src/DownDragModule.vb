@@ -6,6 +6,14 @@ Imports System.Xml
 ''' <remarks></remarks>
 Partial Module DownDragModule
 
+    ' The down drag steps, as the twin MOD_DownDrag takes them: the shaft springs above the neutral
+    ' zone keep 1e-11 of their response (1 - kINCREMENT_FORCE), the default tolerance over 20 is its
+    ' 5 %, and the trial depth starts 1 below the free length and steps 3 ft, or 1 m in the metric
+    ' systems.
+    Private Const kINCREMENT_FORCE As Double = 1 - 0.00000000001
+    Private Const kINCREMENT_Depth_Imperial As Double = 1
+    Private Const RS_Settlement_Increment As Double = 3
+
 #Region "Classes"
 
 #Region "down drag"
@@ -89,9 +97,9 @@ Partial Module DownDragModule
             NeutralZoneElevation *= u.L
             InitialDepth *= u.L
             If DoRound Then
-                Depth = Math.Round(Depth, u.DecPnt_ULstrain_Degree)
-                InitialDepth = Math.Round(InitialDepth, u.DecPnt_ULstrain_Degree)
-                NeutralZoneElevation = Math.Round(NeutralZoneElevation, u.DecPnt_ULstrain_Degree)
+                Depth = Math.Round(Depth, u.h)
+                InitialDepth = Math.Round(InitialDepth, u.h)
+                NeutralZoneElevation = Math.Round(NeutralZoneElevation, u.h)
             End If
             For Each p In SettlementPoints
                 p.X *= u.L
@@ -99,8 +107,8 @@ Partial Module DownDragModule
             Next
             If DoRound Then
                 For Each p In SettlementPoints
-                    p.X = Math.Round(p.X, u.DecPnt_ULstrain_Degree)
-                    p.Y = Math.Round(p.Y, u.DecPnt_Settlement + 1)
+                    p.X = Math.Round(p.X, u.h)
+                    p.Y = Math.Round(p.Y, u.i + 1)
                 Next
             End If
         End Sub
