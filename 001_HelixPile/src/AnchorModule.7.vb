@@ -116,6 +116,16 @@ Partial Module AnchorModule
       Public Exponent As Double = BinaryResources.GetDouble(8)
       Public Buffer() As Double
       Public Ratio As Double = BinaryResources.GetDouble(8)
+      Public f() As Double         'force along the reinforcement, by slice point
+      Public MAPE() As Double      'mobilized pull-out force, by slice point
+      Public m As Double           'layer tension (Tmax x spacing)
+      Public n As Double           'layer capacity
+      Public o As Double           'utilization m / n
+      Public l As Double           'active length
+      Public p As Double           'support reaction
+      Public Rup As Double         'reaction at the max mobilized point
+      Public MaxForce As Double    'max force over the stage
+      Public Depths As Double      'axial stiffness of the support
       Public Sub Resize(ByRef count As Integer)
          ReDim Me.Depth(count)
          ReDim Forces(count)

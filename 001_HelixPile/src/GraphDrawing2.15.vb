@@ -1,5 +1,6 @@
 Partial Module GraphDrawing2
-
+    ' length unit of the printed graphs below (legend width, margins, column pitch and font size are multiples of it), as in FRM_SteelBeam
+    Private Const cm As Double = 10.0
 
     Public Sub DrawDataSeries_ChangeValsP(ByRef aaa As Printing.PrintPageEventArgs, ByVal bXco As Double, ByVal bYco As Double, ByRef bsMARK As SeriesStyle, ByRef bsX As GraphSettings,
                                 ByRef YdataOriginal() As Double, ByRef XdataOriginal() As Double, ByVal lenData As Integer, ByVal NoDec As Integer, ByVal noteMaxMin As Boolean,

@@ -85,7 +85,7 @@ Module MOD_CPT_Elsami_Fellenius
             ' Working copies keep the caller's ByRef qe unchanged.
             Dim TempFs As Double = fs
             Dim Tempqe As Double = qe
-            If MyI.UnitSystem <> enumUnitSystem.SI Then
+            If MyI.UnitSystem <> UnitConversions.UnitConversion.enumUnitSystem.SI Then
                 TempFs = TempFs * (ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(1).SectionModulus)
                 ' qe gets an extra 0.001 factor that fs does not.
                 Tempqe = Tempqe * 0.001 * (ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(1).SectionModulus)

@@ -715,7 +715,7 @@ Partial Module PileCapacityMethods
             ' Rock_Alfa is capped at a fixed maximum before the other factors apply.
             Rock_Alfa = System.Math.Min(c1 * Math.Pow(ratio, c2), BinaryResources.GetDouble(17))
 
-            i = FHWA_Rock_ae(beta, bearsAny)
+            i = New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS().FHWA_Rock_ae(beta, bearsAny)
             ' Below the beta threshold, the factor from FHWA_Rock_ae is replaced by a fixed value.
             If beta < BinaryResources.GetDouble(97) Then i = BinaryResources.GetDouble(8)
 
