@@ -134,9 +134,9 @@ Public Class FEfoundationslab3D
             ' One size field per perimeter edge over that edge's bounding box, using the raft
             ' and soil mesh sizes and twice each. The closing edge is added after the loop.
             For i = 0 To xp.GetUpperBound(0) - 1
-                mesh3d.meshEdgeFields.Add(New MeshFieldedge(mesh3d.meshEdgeFields.Count + 1, Math.Min(xp(i), xp(i + 1)), Math.Min(yp(i), yp(i + 1)), Math.Min(zp(i), zp(i + 1)), Math.Max(xp(i), xp(i + 1)), Math.Max(yp(i), yp(i + 1)), Math.Max(zp(i), zp(i + 1)), DS.meshraftFEM, DS.meshSoilFEM, 2 * DS.meshraftFEM, 2 * DS.meshSoilFEM))
+                mesh3d.meshEdgeFields.Add(New MeshFieldedge3D(mesh3d.meshEdgeFields.Count + 1, Math.Min(xp(i), xp(i + 1)), Math.Min(yp(i), yp(i + 1)), Math.Min(zp(i), zp(i + 1)), Math.Max(xp(i), xp(i + 1)), Math.Max(yp(i), yp(i + 1)), Math.Max(zp(i), zp(i + 1)), DS.meshraftFEM, DS.meshSoilFEM, 2 * DS.meshraftFEM, 2 * DS.meshSoilFEM))
             Next
-            mesh3d.meshEdgeFields.Add(New MeshFieldedge(mesh3d.meshEdgeFields.Count + 1, Math.Min(xp.Last, xp(0)), Math.Min(yp.Last, yp(0)), Math.Min(zp.Last, zp(0)), Math.Max(xp.Last, xp(0)), Math.Max(yp.Last, yp(0)), Math.Max(zp.Last, zp(0)), DS.meshraftFEM, DS.meshSoilFEM, 2 * DS.meshraftFEM, 2 * DS.meshSoilFEM))
+            mesh3d.meshEdgeFields.Add(New MeshFieldedge3D(mesh3d.meshEdgeFields.Count + 1, Math.Min(xp.Last, xp(0)), Math.Min(yp.Last, yp(0)), Math.Min(zp.Last, zp(0)), Math.Max(xp.Last, xp(0)), Math.Max(yp.Last, yp(0)), Math.Max(zp.Last, zp(0)), DS.meshraftFEM, DS.meshSoilFEM, 2 * DS.meshraftFEM, 2 * DS.meshSoilFEM))
         End If
     End Sub
     Public Sub ConstructModel(ByRef mesh3D As Gmsh3D, ByRef soilnodes As List(Of FEnode3D), ByRef NodeId As Integer, ByRef EleId As Integer, ByRef geotol As Double)
@@ -539,7 +539,7 @@ Public Class FEfoundationslab3D
         PileCapResults.SmoothingStresses(slabnodes, slabElements)
         PileCapResults.getStressMinMax()
         ' Import output from push over pile groups
-        If MOD_3D_Project.DesignSections(nDesignSection).Stages(stg).HelicalSettings.LateralAssume.AnalysisType = eLateralAnalysisType.PUSHOVER Then
+        If MOD_3D_Project.DesignSections(nDesignSection).Stages(stg).HelicalSettings.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_PushOver Then
             ' Import output from push over pile groups (as a result of the piles constructed and initiated reactions) 'list of list    first list (pile groups) second point of few lists containing the unbalanced forces for each pile and for each pushover step
             ModMain.WaitFileToOpen(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
             ModMain.WaitIfFileExists(tclsaveDir & "PushOverOut.out", 0.1, 1.5)

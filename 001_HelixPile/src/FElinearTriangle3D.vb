@@ -80,6 +80,11 @@ Public Class FElinearTriangle3D
         outputfile.WriteLine("" & ElementId & "" & E & "" & v & "" & h & "2) ;")
         outputfile.WriteLine("" & ElementId & "" & Node1.id & "" & Node2.id & "" & Node3.id & "" & ElementId)
     End Sub
+    ' the same two lines with PrintLine to file number 1, which the slab's recordElementsOpensees caller has opened
+    Public Sub recordOpensees(ByRef E As Double, ByRef v As Double, ByRef h As Double)
+        PrintLine(1, "" & ElementId & "" & E & "" & v & "" & h & "2) ;")
+        PrintLine(1, "" & ElementId & "" & Node1.id & "" & Node2.id & "" & Node3.id & "" & ElementId)
+    End Sub
     Public Sub record(ByRef outputfile As System.IO.StreamWriter, ByRef E As Double, ByRef h As Double, ByRef v As Double, ByRef dir1() As Double, ByRef dir2() As Double)
         outputfile.WriteLine("" & Node1.id & ":" & Node2.id & ":" & Node3.id & ":" & E & ":" & v & ":" & h & ";" & dir1(0) & ":" & dir1(1) & ":" & dir1(2) & "|" & dir2(0) & ":" & dir2(1) & ":" & dir2(2) & ":" & mass)
     End Sub
@@ -100,6 +105,14 @@ Public Class FElinearTriangle3D
     End Sub
     Public Function PointInTriangle(ByRef vx As Double, ByRef vy As Double, ByRef vz As Double, ByRef w1 As Double, ByRef w2 As Double, ByRef w3 As Double)
         Return GeometryTriangle.withinTriangle(vx, vy, vz, w1, w2, w3)
+    End Function
+    ' in plan (x, y): w1 to w3 receive the point's weights on Node1 to Node3, as FEquadTriangle3D does it
+    Public Function PointInTriangle(ByRef vx As Double, ByRef vy As Double, ByRef w1 As Double, ByRef w2 As Double, ByRef w3 As Double)
+        Dim epslon As Double = 0.000001
+        w1 = ((Node2.y - Node3.y) * (vx - Node3.x) + (Node3.x - Node2.x) * (vy - Node3.y)) / ((Node2.y - Node3.y) * (Node1.x - Node3.x) + (Node3.x - Node2.x) * (Node1.y - Node3.y))
+        w2 = ((Node3.y - Node1.y) * (vx - Node3.x) + (Node1.x - Node3.x) * (vy - Node3.y)) / ((Node2.y - Node3.y) * (Node1.x - Node3.x) + (Node3.x - Node2.x) * (Node1.y - Node3.y))
+        w3 = 1 - w1 - w2
+        Return w1 >= -epslon And w2 >= -epslon And w3 >= -epslon
     End Function
     Public Sub normal(ByRef nx, ByRef ny, ByRef nz)
         nx = (Node2.y - Node1.y) * (Node3.z - Node1.z) - (Node3.y - Node1.y) * (Node2.z - Node1.z)

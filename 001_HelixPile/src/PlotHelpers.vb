@@ -735,6 +735,10 @@ Finished:
                 ColorIsBlackRange = False
             End If
         End Function
+        ' near-black: each channel at or under chk, the channels need not be equal as ColorIsBlackRange asks
+        Public Function ColorIsBlackRangeAlmost(ByRef c As Color, ByRef chk As Integer) As Boolean
+            Return c.R <= chk And c.G <= chk And c.B <= chk
+        End Function
         Public Function ValisWithinRange(ByVal value As Double, ByRef error1 As Double, ByRef error2 As Double) As Boolean
             If (value >= error1 - error2) And (value <= error1 + error2) Then ValisWithinRange = True
         End Function

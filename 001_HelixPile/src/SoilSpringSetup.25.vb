@@ -282,8 +282,8 @@ Partial Module SoilSpringSetup
     ''' <param name="sinДw">Receives Sin(Teta w - wall friction angle).</param>
     ''' <param name="IsActive">Indicates whether the calculation is for the active side.</param>
     ''' <param name="Uselivkin">Indicates whether to use the active wall friction function.</param>
-    Public Function Return_WallFriction(ByRef uo As Double, ByRef s As WallAnalysis.RetainingWall, ByRef Ѳw As Double, ByRef sinДw As Double,
-                                        ByRef IsActive As Boolean, ByRef Uselivkin As Boolean) As Double
+    Public Function Return_WallFriction(ByRef uo As Double, ByRef s As WallAnalysis.RetainingWall, ByRef Ѳw As Double, Optional ByRef sinДw As Double = 0,
+                                        Optional ByRef IsActive As Boolean = True, Optional ByRef Uselivkin As Boolean = False) As Double
 
         Dim Dw As Double
 
