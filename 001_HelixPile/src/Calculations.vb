@@ -165,6 +165,45 @@ Partial Friend Module Calculations
         Public Sub New()
         End Sub
 
+        ' A default bar in the project's unit system and materials, as the older MOD_Tiebacks.Tieback sets its own up
+        Public Sub New(ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef project As CountryLookup.ProjectModel)
+            On Error Resume Next
+            StrandColor = Color.Black
+            Name = "Tieback"
+            FixColor = Color.LightGray
+            Dfix = 4.0#
+            If info.UnitSystem > 1 Then Dfix = Math.Round(15.0# / ModMain.UnitConvert(info.UnitSystem - 1).Dx, 3)
+            Afix = Math.Round(Math.PI * Dfix ^ 2 / 4.0#, 3)
+            Dstrand = 0.6
+            If info.UnitSystem > 1 Then Dstrand = Math.Round(1.37 / ModMain.UnitConvert(info.UnitSystem - 1).Dx, 3)
+            Astrand = Math.Round(Math.PI * Dstrand ^ 2 / 4.0#, 3)
+            Nstrands = 4.0#
+            Afree = Math.Round(Astrand * Nstrands, 2)
+            Efree = project.RebarSteel(project.RebarSteel.GetUpperBound(0)).E
+            GeoSafetyFactor = 1.5
+            FmaxGEO = 0.0#
+            FallGEO = 0.0#
+            Efix = project.Concrete(project.Concrete.GetUpperBound(0)).E
+            YieldStrength = project.RebarSteel(project.RebarSteel.GetUpperBound(0)).Ft(0)
+            ConcreteStrength = project.Concrete(project.Concrete.GetUpperBound(0)).Fc
+            AllSTR = SteelCodes.CodeRecords(CountryLookup.DesignSections(0).MySupportSteelCodeALL).Yield
+            Fmax = Math.Round(TiebackFmax(info, SteelCodes.CodeRecords(CountryLookup.DesignSections(0).MySupportSteelCodeULT).Yield), 2)
+            Fall = Math.Round(TiebackFmax(info, AllSTR), 2)
+            Pressure = 10.0#
+            IsPressured = False
+            Adhesion_Mode = 0
+            UseDFR_mult = False
+            Cmult = 1.0#
+            DFRmult = 1.0#
+            Clim1 = 1.0#
+            Clim2 = 2.0#
+            AdhesionAtLimit1 = 0.8
+            AdhesionAtLimit2 = 0.5
+            ConcMatIndex = project.Concrete.GetUpperBound(0)
+            RebarMatIndex = project.RebarSteel.GetUpperBound(0)
+            UseWire = True
+        End Sub
+
         Public Shared Function TB_AdhesionTB(ByRef anchor As Tieback, ByVal Domained As Double, ByRef N As Double, ByRef L As Double, ByRef index As Integer) As Double
             Dim bk_adhesion As Double = BinaryResources.GetDouble(9)
 

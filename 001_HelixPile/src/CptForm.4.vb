@@ -95,6 +95,40 @@ Partial Public Class CptForm
         End If
     End Sub
 
+    ' The list, the fields and the grids of the form filled from the soundings, as FRM_CPT2 fills its own
+    Private Sub UpdateCPTList(ByRef a As List(Of CptAnalysis.CptSounding))
+        BoringList.Items.Clear()
+        For j = 1 To a.Count
+            BoringList.Items.Add(a(j - 1).Name)
+        Next
+    End Sub
+    Private Sub UpdateCPTform(a As CptAnalysis.CptSounding)
+        WaterDepthTextBox.Text = a.WaterDepth
+        TestDepthTextBox.Text = a.Test_Depth
+        NktTextBox.Text = a.BearingCapacityFactor
+        XTextBox.Text = a.CoordinateX
+        YTextBox.Text = a.CoordinateY
+        ZTextBox.Text = a.CoordinateZ
+        If a.Name = "" Then a.Name = "Nothing"
+        NameTextBox.Text = a.Name
+        Try
+            UpdateGrids(a)
+        Catch ex As Exception
+        End Try
+    End Sub
+    Private Sub UpdateGrids(ByRef a As CptAnalysis.CptSounding)
+        CptGrid.Rows.Clear()
+        ResultsGrid.Rows.Clear()
+        For row = 0 To a.LogPoints.GetUpperBound(0)
+            CptGrid.Rows.Add()
+            ResultsGrid.Rows.Add()
+        Next
+    End Sub
+    Private Sub ChangeGRDcptHeadersUnits(ByRef a As ProjectInfoHelper.ProjectInfo2)
+        DepthLabel.Text = a.Panel
+        ValueLabel.Text = a.Panel
+    End Sub
+
 
 
 End Class

@@ -541,3 +541,12 @@ Partial Friend Class FeModelImporter
     ' a character that element names do not use.
     Private Const NotationSplit As String = "|"
 End Class
+''' <summary>
+''' Defaults of the 3D FE model import: the scale that the nominal connection and interface spring stiffnesses
+''' (20, 30, 5 ...) are divided by (1: the nominal values as they stand), and the start of the running maximum
+''' of the load arrows, a small positive value so that a model without loads keeps a finite arrow scale.
+''' </summary>
+Friend Module Pr3D
+    Public Const DEFAULT_FEM_SPRING_SCALE_FACTOR As Double = 1.0
+    Public Const doesntexist As Double = 0.000001
+End Module

@@ -155,7 +155,7 @@ Partial Module Reports
                     myRep.addSpace(5)
                     myRep.addLine(16, lstr(378), TABLE_TITLE_FONT)
                     For il = 0 To DS.Supports(iH).MyLoads.MyLoads.Count - 1
-                        myRep.addLine(0, "Load: " & DS.Supports(iH).MyLoads.MyLoads(il).Name & ", type: " & LoadType.LoadType_Describe(DS.Supports(iH).MyLoads.MyLoads(il).Type), SECTION_TEXT_FONT)
+                        myRep.addLine(0, "Load: " & DS.Supports(iH).MyLoads.MyLoads(il).Name & ", type: " & LoadTypeHelpers.LoadTypeCatalog.QuickDescription(DS.Supports(iH).MyLoads.MyLoads(il).Type), SECTION_TEXT_FONT)
                         Dim arrString(,) As String
                         ' Head loads take the project info to build their table, while trapezoidal
                         ' loads at 174 are built without it.
@@ -181,7 +181,7 @@ Partial Module Reports
                         End With
 
                         For il = 0 To DS.Supports(iH).myLoadsTrap.myLoads.Count - 1
-                            myRep.addLine(0, "Load: " & DS.Supports(iH).myLoadsTrap.myLoads(il).name & ", type: " & LoadType.LoadType_Describe(DS.Supports(iH).myLoadsTrap.myLoads(il).Type), SECTION_TEXT_FONT)
+                            myRep.addLine(0, "Load: " & DS.Supports(iH).myLoadsTrap.myLoads(il).name & ", type: " & LoadTypeHelpers.LoadTypeCatalog.QuickDescription(DS.Supports(iH).myLoadsTrap.myLoads(il).Type), SECTION_TEXT_FONT)
                             Dim arrString(,) As String
                             DS.Supports(iH).myLoadsTrap.myLoads(il).GenerateTable(arrString)
                             Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}

@@ -218,7 +218,7 @@ Partial Module Reports
                 line = New XRLabel()
                 ' IIf evaluates both arguments, so both string lookups run whatever the load type
                 ' is.
-                line.Text = IIf(LoadType.IsPermanent(load.Type), strings.SelectSingleNode("Str260").InnerText, strings.SelectSingleNode("Str261").InnerText)
+                line.Text = IIf(LoadTypeHelpers.LoadTypeCatalog.IsPermanent(load.Type), strings.SelectSingleNode("Str260").InnerText, strings.SelectSingleNode("Str261").InnerText)
                 line.Top = top
                 line.Left = 0
                 line.Height = SECTION_TEXT_HEIGHT

@@ -197,7 +197,7 @@ Partial Module Reports
                 Call REP1.addText(0, "Plates= " & o.NPLATES, SECTION_TEXT_FONT)
                 ' Rectangular profiles print only depth and length. Any other profile prints its
                 ' point table, or nothing when that table is Nothing.
-                If o.PROFILE_TYPE = PileFinProfileType.Rectangular Then
+                If o.PROFILE_TYPE = MOD_PileFins.PileFinConfiguration.PROF_RECT Then
                     Call REP1.addText(0, "Shape: Rectangular - Depth= " & Math.Round(o.D, MyI.RoundDX) & MyI.UnitD & ", Length= " & Math.Round(o.L, MyI.RoundDX) & MyI.UnitD, SECTION_TEXT_FONT)
                 Else
                     Dim tableFin(,) As String = o.GenerateUserPTtable(MyI)
