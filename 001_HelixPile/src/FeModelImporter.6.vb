@@ -540,6 +540,12 @@ Partial Friend Class FeModelImporter
     ' Joins the names of two connected elements into the key of the pair (both orders are listed, so each pair is joined once);
     ' a character that element names do not use.
     Private Const NotationSplit As String = "|"
+
+    ' A segment is imported as one plate when all its items take one section, or when the model keeps every wall
+    ' segment as a single item: the same test that WallSegment.Get_Perimeter_FEM makes for the plate's outline.
+    Private Function UseContinuousWallModelForWallSegment(ByRef segment As WallModel.WallSegment, ByRef perimeter As WallModel.WallPerimeter) As Boolean
+        Return segment.Items.useSingleSection OrElse Project.ModelProperties.ModelWallSegmentsAsSingleItems
+    End Function
 End Class
 ''' <summary>
 ''' Defaults of the 3D FE model import: the scale that the nominal connection and interface spring stiffnesses
@@ -549,4 +555,15 @@ End Class
 Friend Module Pr3D
     Public Const DEFAULT_FEM_SPRING_SCALE_FACTOR As Double = 1.0
     Public Const doesntexist As Double = 0.000001
+End Module
+
+''' <summary>
+''' The code put before a perimeter's tag to name the soil-interface region that ties the perimeter's wall plates
+''' to its InterfaceGroupFE3D: one fixed code, so that the plates and the group name the same region, and the region
+''' never takes the perimeter's own tag.
+''' </summary>
+Friend Module UID_Toolkit
+    Public Function Getcode() As String
+        Return "RI_"
+    End Function
 End Module

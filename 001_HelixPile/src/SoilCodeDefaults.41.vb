@@ -263,7 +263,7 @@ Partial Module SoilCodeDefaults
             If UseCustomGravityWallFactors Then res = F_gWall_Bearing
             Return res
         End Function
-        Public Sub Set_AS_1170_DistributedAndConcentratedFactors(ByRef LoadReductionCode As Integer)
+        Public Sub Set_AS_1170_DistributedAndConcentratedFactors(Optional ByRef LoadReductionCode As Integer = -1)
             HasAS1170Factors = BinaryResources.GetInt(0)
             Select Case LoadReductionCode
                 Case 0

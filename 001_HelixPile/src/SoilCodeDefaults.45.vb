@@ -48,6 +48,13 @@ Partial Module SoilCodeDefaults
             Next
         End Sub
 
+        ' The resistance that SetDefaultServiceCSA_S16_19 sets up; no file numbers them, so they take the order of its cases
+        Public Enum ServiceCSA_S6_19
+            AxialDownward = 0
+            AxialUplift = 1
+            AxialCompressive = 2
+            AxialTensile = 3
+        End Enum
         Public Sub SetDefaultServiceCSA_S16_19(ByRef aList As List(Of PileResistanceFactors), ByRef Service As Integer)
             aList.Clear()
             For i = 0 To 3
