@@ -14,6 +14,20 @@ Partial Friend Module SlopeStability2
 
     End Sub
 
+    ' Each nail's elements for all stages, from its division count and element length, as SoilrEINF_SetElementsAll
+    ' sets up the soil reinforcements
+    Public Sub SoilNails_SetElementsAll(ByRef aSPS As SummaryTableBuilder.DesignSection)
+        If aSPS.SoilNails.Count = 0 Then Exit Sub
+        Try
+            Dim nStageCount As Integer = aSPS.GetNumberOfStages
+            For i = 0 To aSPS.SoilNails.Count - 1
+                aSPS.SoilNails(i).SetNailElements(nStageCount, aSPS.SoilNails(i).nDIV, aSPS.SoilNails(i).DesignLoad)
+            Next
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Public Sub CopyBplate(ByVal source As BearingPlate, ByRef target As BearingPlate, ByVal copyTags As Boolean)
         target.Name = source.Name
 
