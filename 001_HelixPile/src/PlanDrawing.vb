@@ -17,7 +17,7 @@ Partial Module PlanDrawing
         Public Shared Sub Draw_ProjectPlan(ByRef gra As Graphics, ByVal drvalue As Integer, ByRef walls As List(Of WallModel.WallPerimeter), ByRef sections() As SummaryTableBuilder.DesignSection, ByRef footings As List(Of FootingModule.Footing), ByRef tanks As List(Of BuildingModel.Building), ByRef uniL As ProjectInfoHelper.ProjectInfo2, ByRef PL As GraphDrawing2.GraphSettings, ByRef bevre1 As Integer, ByRef Bevre2 As Integer, ByRef bevre3 As Integer, ByRef Bevre4 As Integer, ByRef Xmax As Double, ByRef Ymax As Double, ByRef zoom As Double, ByVal IncludeImages As Boolean, ByVal IncludeStructs As Boolean, ByRef SelCount As Integer, ByRef ScaleZoomEandE As Boolean, ByRef SelectedWallsforStructView As Boolean(), ByRef AllTrianglesNotNeeded As Boolean, ByRef DrawSupportZones As Boolean, ByRef DrawSoilLayers3D As Boolean, ByRef DtmConts As ContourState.ContourModel, ByRef prj As CountryLookup.ProjectModel, ByRef DDoffX As Integer, ByRef DDoffY As Integer, ByVal DrawObjectsFlagNow As Boolean, ByVal MyDrawingFlag As Boolean)
 
 
-            If prj.MapRef.MapSourceType = ColorCodings.InternetImage Then
+            If prj.MapRef.MapSourceType = MapDataHelpers.MapData.SourceRemote Then
                 prj.MapRef.DrawImageWithGeoref(gra, bevre3, Bevre4, PL, DDoffX, DDoffY, prj.GeneralInfo)
             End If
             PlanImages.PlanImage.DrawImages(PlanImages.PlanImageList, gra, PL, 150, bevre3, Bevre4)

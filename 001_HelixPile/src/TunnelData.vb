@@ -1,4 +1,10 @@
 Partial Friend Module TunnelData
+    ' Generic FE material type that names the lining items (ElementRecord2.name) of a tunnel section; no file numbers
+    ' the types, so the lining takes the first
+    Public Enum FEMMAterialTypeGeneric
+        LiningID = 0
+    End Enum
+
     Friend Sub updategenericsection(ByRef section As TunnelSection)
         If section.SHAPE_TYPE = 2 Then
             UpdateHorseSHoeAnalysisSection(section)

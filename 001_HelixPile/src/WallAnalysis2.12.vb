@@ -23,6 +23,10 @@ Partial Module WallAnalysis2
             Reset3D(aProjectInfo)
         End Sub
 
+        ' Without a project: the fields keep their declared defaults, for callers that set the few they need
+        Public Sub New()
+        End Sub
+
         'Special constructor that doesn't set width parmeters
         Public Sub New(ByRef aProjectInfo As ProjectInfoHelper.ProjectInfo2, ByVal [nothing] As Boolean)
             nDIV = BinaryResources.GetInt(3)    'use a good fine number for analysis
