@@ -235,6 +235,76 @@ Partial Module PlanDrawing
         End Sub
 
 
+        ' The result rows that DrawPlan_Results stacks beside the walers: each active waler's results of the phase drawn
+        ' along it, shiftY off its line, scaled to one row of the stack, as the walers' horizontal stack report draws them.
+        Public Shared Sub DrawPlan_Results_Moments(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultMoments, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        End Sub
+        Public Shared Sub DrawPlan_Results_LineLoad(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultLineLoad, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        End Sub
+        Public Shared Sub DrawPlan_Results_Axial(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultAxial, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        End Sub
+        Public Shared Sub DrawPlan_Results_Shears(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultShears, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        End Sub
+        Public Shared Sub DrawPlan_Results_Displacements(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultDisplacements, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        End Sub
+
+        Private Const WalerResultMoments As Integer = 0, WalerResultLineLoad As Integer = 1, WalerResultAxial As Integer = 2, WalerResultShears As Integer = 3, WalerResultDisplacements As Integer = 4
+
+        Private Shared Sub DrawPlan_WalerResultRow(ByVal kind As Integer, ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByVal KeepDecimals As Boolean)
+            If MyWale Is Nothing OrElse MyWale.Count = 0 Then Exit Sub
+            ' one row of the stack, the spacing DrawPlan_Results gives its rows
+            Dim rowHeight As Double = BinaryResources.GetDouble(381)
+            If MyCds.UnitSystem > 1 Then rowHeight = BinaryResources.GetDouble(382)
+            rowHeight = Math.Abs(rowHeight)
+            Dim decimals As Integer = 0
+            If KeepDecimals Then decimals = MyCds.Style
+            Dim valueScale As Double
+            Dim brush As SolidBrush
+            Select Case kind
+                Case WalerResultMoments
+                    valueScale = MyWale(0).DrawScale_Moment(MyWale, MyCds, MyScreen, rowHeight)
+                    brush = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush
+                Case WalerResultLineLoad
+                    valueScale = MyWale(0).DrawScale_LineLoad(MyWale, MyCds, MyScreen, rowHeight)
+                    brush = UnitConversions.GroundLayers(BinaryResources.GetInt(2)).FillBrush
+                Case WalerResultAxial
+                    valueScale = MyWale(0).DrawScale_axial(MyWale, MyCds, MyScreen, rowHeight)
+                    brush = UnitConversions.GroundLayers(BinaryResources.GetInt(74)).FillBrush
+                Case WalerResultShears
+                    valueScale = MyWale(0).DrawScale_Shears(MyWale, MyCds, MyScreen, rowHeight)
+                    brush = UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush
+                Case Else
+                    valueScale = MyWale(0).DrawScale_Displacement(MyWale, MyCds, MyScreen, rowHeight)
+                    brush = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush
+            End Select
+            For Each waler As WalerAnalysis.Waler In MyWale
+                Try
+                    If waler.IsActive Is Nothing OrElse waler.Results.RES Is Nothing Then Continue For
+                    If waler.IsActive(Math.Min(PhaseIndex, waler.IsActive.GetUpperBound(0))) = False Then Continue For
+                    If PhaseIndex > waler.Results.RES.GetUpperBound(0) Then Continue For
+                    Dim stageResults As WalerAnalysis.Waler.WalerBeamStageResults = waler.Results.RES(PhaseIndex)
+                    Select Case kind
+                        Case WalerResultMoments
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.MI, stageResults.MJ, decimals, "", True, True)
+                        Case WalerResultLineLoad
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.WeightI, stageResults.WeightJ, decimals, MyCds.Pigment, True, True)
+                        Case WalerResultAxial
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.PI, stageResults.PJ, decimals, MyCds.Material, True, True)
+                        Case WalerResultShears
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.VI, stageResults.VJ, decimals, MyCds.Material, True, True)
+                        Case Else
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.DYI, stageResults.DYJ, decimals, "", True, True)
+                    End Select
+                Catch ex As Exception
+                End Try
+            Next
+        End Sub
+
         Public Shared Sub DrawPlan_3Dsurfaces(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef DesignSections As List(Of NodeTools.Node), ByRef SlSections As List(Of GeometryHelpers.NodeWithLayers), ByRef TunnSections As List(Of Perimeters2.Perimeter), ByRef MySurfaces As List(Of SurfaceModel.Surface3D), ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef Text_Scale As Double)
             Try
                 Dim i, WorkingIndex As Integer
