@@ -147,6 +147,15 @@ Public Class FEpile3D
 
 End Class
 Public Class FEpilegroup3D
+    ' Element sizes (m) along a pile for the refinement options; a segment is refined only where
+    ' its size is below the soil mesh size, so none never refines.
+    Private NotInheritable Class EMeshRefinement
+        Public Const none As Double = Double.MaxValue
+        Public Const coarser As Double = 1.0
+        Public Const course As Double = 0.5
+        Public Const fine As Double = 0.25
+        Public Const finer As Double = 0.1
+    End Class
     Friend Segments As New List(Of FEgenericBeam3D)
     Public slab As FEfoundationslab3D
     Public pilesarefixed As Boolean

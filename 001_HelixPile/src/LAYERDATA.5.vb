@@ -1,6 +1,11 @@
 Partial Public Class LayerData
     Inherits Form
 
+    ' Below this an OCR or Ko typed in is taken as not given; a row added to the grid starts one
+    ' elevation step below the last one.
+    Private Const SMALLNUM As Double = 0.0000001
+    Private Const ElStep As Double = 1
+
     Private Sub Update_DGV2(L As BoringHelpers.Boring)
         Dim k As Integer
         Dim LastTVIDX As Integer = L.Layers.Count - 1

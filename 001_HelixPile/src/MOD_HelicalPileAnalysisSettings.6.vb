@@ -252,7 +252,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If DS.Stages(MyN).HelicalSettings.PileSTRcode >= 0 Then
                 L += 1
                 S(0, L) = "Pile STR code"
-                S(1, L) = PileSTRCodes(DS.Stages(MyN).HelicalSettings.PileSTRcode).Decribe
+                S(1, L) = BuildingCodeTables.Standards(DS.Stages(MyN).HelicalSettings.PileSTRcode).CodeName
 
             End If
 

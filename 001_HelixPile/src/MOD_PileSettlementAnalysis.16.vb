@@ -786,9 +786,10 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Function
 
-        ''' ConcreteSection.Type codes as the section descriptions read them: 4 round, 7 round with a
+        ''' ConcreteSection.Type codes as the section descriptions read them: 0 rectangle, 4 round, 7 round with a
         ''' void, 8 square, 9 the section of steel beams.
         Private Enum CONCRETESECTIONTYPE As Integer
+            SIMPLE_CONCRETE = 0
             CIRCULAR = 4
             CIRCULARVOID = 7
             SQUARE = 8

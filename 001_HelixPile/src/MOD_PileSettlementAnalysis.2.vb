@@ -262,8 +262,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A negative code index means no building code. The tieback allowable factor is
                 ' used instead, and the stage can override it.
                 If HA.PileSTRcode >= 0 Then
-                    MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
-                    ZW = PileSTRCodes(HA.PileSTRcode).ReturnDesignAlpha(1, DS.ProjectInfo,
+                    MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).CodeName)
+                    ZW = BuildingCodeTables.Standards(HA.PileSTRcode).ReturnDesignAlpha(1, DS.ProjectInfo,
                                                                                 HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2, False, "f", "y", MyXL)
                 Else
                     ZW = HA.MyTB.AllSTR

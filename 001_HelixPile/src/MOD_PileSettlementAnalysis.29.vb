@@ -206,8 +206,8 @@ Partial Module MOD_PileSettlementAnalysis
                         Else
                             sign = 1
                         End If
-                        RES.MyXML(MyN).Add_SimpleText("Axial capacity along all stress poins with calculated according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
-                        AxialCapacityWithPileSTRcode_NH(SP, MyN, sign, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, New FormulaFormatting.FractionBuilder, False, RES, HA)
+                        RES.MyXML(MyN).Add_SimpleText("Axial capacity along all stress poins with calculated according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).CodeName)
+                        AxialCapacityWithPileSTRcode_NH(SP, MyN, sign, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, New FormulaFormatting.FractionBuilder, False, RES, HA)
                     End If
 
                     If HA.UseMobAxialForSTRcheckAxial Then

@@ -154,10 +154,10 @@ Partial Module MOD_PileSettlementAnalysis
                     MyXL.Add_SimpleText("Final structural capacities and stress checks to be determined from mobilized axial forces along pile at end.")
                 End If
                 If HA.PileSTRcode >= 0 Then
-                    MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode).Decribe)
-                    RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, p, MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
+                    MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).CodeName)
+                    RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, p, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
                     MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), DS.ProjectInfo.UnitF)
-                    RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
+                    RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
                 Else
                     Dim FS_STR As Double = 1.0
                     ' The structural FS is the inverse of the allowable ratio. For example, AllSTR

@@ -9,6 +9,13 @@ Partial Module MOD_PileSettlementAnalysis
 #Region "DrivenOpenPile nodeFlag==1   automatic|user input"
 
     Partial Public Class PileAnalysisCalculator
+        ' SteelBeamSection.Type of a driven open profile: 0 the H (I) section, 1 the pipe, 5 the
+        ' rectangular hollow box (bf by D), as the section readers and sType set them.
+        Private Enum BeamType
+            H = 0
+            UB = 1
+            BIS = 5
+        End Enum
         Public Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
             ' The last Li entry gives the tip section.
             Dim [iN] As Integer = HP.Li(HP.Li.Count - 1).NonHelicalIndex

@@ -147,7 +147,7 @@ Module PileResistanceTables
             End If
             ' The vertical effective stress is passed on unconverted, whatever the project's unit
             ' system.
-            Return GetPlugPressure_Table1_Kpa(qut_val, α, Vertical_Effective_Stress_kN_m2) / qut_value
+            Return CPT_GermanCode.GetPlugPressure_Table1_Kpa(qut_val, α, Vertical_Effective_Stress_kN_m2) / qut_value
         End Function
 
         Public Shared Function GetOuterSkinFriction_Table2(ByRef N_value As Double,
@@ -163,7 +163,7 @@ Module PileResistanceTables
             End If
             ' Dividing by fs_value reverses the scaling applied to fs_val, so the result comes
             ' back in the caller's units.
-            Return GetOuterSkinFriction_Table2_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
+            Return CPT_GermanCode.GetOuterSkinFriction_Table2_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
 
         End Function
 
@@ -178,7 +178,7 @@ Module PileResistanceTables
                 qut_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qut_val *= qut_value
             End If
-            Return GetBearingCapacity_Table3_KPa(qut_val, α, Vertical_Effective_Stress_kN_m2) / qut_value
+            Return CPT_GermanCode.GetBearingCapacity_Table3_KPa(qut_val, α, Vertical_Effective_Stress_kN_m2) / qut_value
 
         End Function
 
@@ -193,7 +193,7 @@ Module PileResistanceTables
                 fs_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 fs_val *= fs_value
             End If
-            Return GetOuterSkinFriction_Table4_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
+            Return CPT_GermanCode.GetOuterSkinFriction_Table4_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
         End Function
 
         Public Shared Function GetInnerSkinFriction_Table5(ByRef N_value As Double,
@@ -209,7 +209,7 @@ Module PileResistanceTables
             End If
             ' Inner friction uses the same round trip. Only the _Kpa routine differs from the
             ' outer-friction wrappers.
-            Return GetInnerSkinFriction_Table5_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
+            Return CPT_GermanCode.GetInnerSkinFriction_Table5_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
         End Function
 
         ''' <summary>
@@ -228,7 +228,7 @@ Module PileResistanceTables
                 qu_val *= unit_stress_convert
             End If
 
-            Dim qu_kn_m2 As Double = GetBoredPileBaseResistance_NonCohesive_Kpa(qu_val, q_Ult_Default, Vertical_Effective_Stress_kN_m2)
+            Dim qu_kn_m2 As Double = CPT_GermanCode.GetBoredPileBaseResistance_NonCohesive_Kpa(qu_val, q_Ult_Default, Vertical_Effective_Stress_kN_m2)
             ' The GetDouble(1) factor is applied while the value is still in GetInt(3) units.
             ' Because it is a pure multiplier, doing it before or after the division gives the
             ' same result.
@@ -248,7 +248,7 @@ Module PileResistanceTables
                 unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qs_val *= unit_stress_convert
             End If
-            Dim Return_val As Double = GetBoredPileSkinFriction_NonCohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)
+            Dim Return_val As Double = CPT_GermanCode.GetBoredPileSkinFriction_NonCohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)
             Return Return_val / unit_stress_convert
         End Function
 
@@ -269,7 +269,7 @@ Module PileResistanceTables
                 qu_val *= unit_stress_convert
             End If
 
-            Dim Return_val As Double = GetBoredPileBaseResistance_Cohesive_Kpa(qu_val, q_Ult_Default, Vertical_Effective_Stress_kN_m2)
+            Dim Return_val As Double = CPT_GermanCode.GetBoredPileBaseResistance_Cohesive_Kpa(qu_val, q_Ult_Default, Vertical_Effective_Stress_kN_m2)
             If substructure Then
                 Return_val *= BinaryResources.GetDouble(1)
             End If
@@ -291,7 +291,7 @@ Module PileResistanceTables
                 unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qs_val *= unit_stress_convert
             End If
-            Dim Return_val As Double = GetBoredPileSkinFriction_Cohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)
+            Dim Return_val As Double = CPT_GermanCode.GetBoredPileSkinFriction_Cohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)
             Return Return_val / unit_stress_convert
         End Function
 

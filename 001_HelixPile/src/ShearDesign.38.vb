@@ -2,6 +2,27 @@ Imports System.Math
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
+        ' ConcreteCode.GeneralType as these AS 3600 routines branch on it: the earlier edition's
+        ' beam formulas, else the 2018 ones.
+        Private Enum enumBridgeComponentsType
+            Beam = ConcreteCodeDefaults.ConcreteCode.TypeAs3600
+        End Enum
+        ' ConcreteSection.Type: 0 rectangle, 1 T, 2 C/U, 3 I, 4 circle (ReturnDescribeShape and the
+        ' reinforcement layouts); the shapes no file gives a code for are numbered from 10 in the
+        ' order the shear routines list them.
+        Private Enum eShape
+            RC_Rectangular = 0
+            FT_Deck_Section = 1
+            Chanel_Deck_Section = 2
+            Interior_Precast_Stap_Girder_Section_I = 3
+            RC_Round = 4
+            Box_Beam_Ribs = 10
+            Voided_Beam = 11
+            InverseT_Precast_Section = 12
+            Interior_Precast_Stap_Girder_Section_T = 13
+            Interior_Precast_Stap_Girder_Section_T_Partial = 14
+            INV_Precast_Stap_Girder_Section_T_Partial = 15
+        End Enum
 
         Public Function AS_ReturnConcreteShearArea(ByRef W As SectionModule.ConcreteSection, ByRef Below As Boolean, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Worksheet As ProjectInfoHelper.ProjectInfo2) As Double
             If W.Type = BinaryResources.GetInt(IndexFifteen) Then

@@ -31,6 +31,20 @@ Module MOD_SlabStripGenerator
         None = StripModel.StripSegment.PlacementNone
         Leader = StripModel.StripSegment.PlacementOffset
     End Enum
+    ' Footing.Shape: the rectangle (one plain polygon, Shape_Rect) first; the outlines after it
+    ' (circle, triangle, hexagon, octagon, user) are not their bounding box.
+    Private Enum eShape
+        MonoPolygon = MOD_Footings.Footing.Shape_Rect
+    End Enum
+    ' Helical_Anchor.SectionType codes.
+    Private Enum eHel_Pile_Section_type
+        Pipe = MOD_Helical.Helical_Anchor.SectionType_PIPE
+    End Enum
+    ' SteelBeamSection.Type: 1 the pipe (RescaleSteelPipe), 3 the round bar (ROUND/CIRCLE on load).
+    Private Enum eSteelShape
+        Pipe = 1
+        CircularBar = 3
+    End Enum
     Public Class SlabStripGenerator
 
         Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)

@@ -1,5 +1,14 @@
 Partial Module SteelBeamXml
 
+    ' SteelBeamSection.Type as files older than the Type field give it by flags: no flag is the
+    ' plain (I) section, 0 as SteelBeamXml.8 draws it; the two flagged kinds are numbered after it
+    ' in the order the reader lists them.
+    Private Enum EnumSteelSectionType
+        INDEX = 0
+        BUILD = 1
+        SECTION = 2
+    End Enum
+
     Public Sub SteelBeamToString(ByRef oData As String,
                                  ByRef beam As SteelBeamSection,
                                  ByRef cDel As String,

@@ -1,6 +1,9 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
+        ' The side fixities of a strut end sit this share of its (angle-stretched) plan width either
+        ' side of its axis: half the width, at its two webs.
+        Private Const space_Intermediate_Strut_Web_Dist As Double = 0.5
 
 
 

@@ -103,6 +103,10 @@ Partial Friend Module WallStressCalculator
         Dim Pd_Effective_Tension_Direction As Double, PD_effective_compression_direction As Double
         Dim Yo As Double, c_d As Double
         Dim SumOfMoments As Double
+        ' The layer's force balance in r = Sqr(nv): the mean of the two face pressures
+        ' (nv*PDf - 2*c*r on each face) over the layer height equals the wedge's force, so
+        ' pdf_total*r^2 - 4*c*r - 2*wedgeArea/H = 0; a triangle's centroid is a third of its height up.
+        Const u1 As Double = -4, u2 As Double = -2, u3 As Double = 3
 
         Dim j As Integer = 0
         For n = 1 To nlayers - 1

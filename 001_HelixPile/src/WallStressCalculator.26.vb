@@ -2,6 +2,12 @@ Imports System.Drawing.Drawing2D
 
 Partial Module WallStressCalculator
 
+    ' The value a surcharge line segment holds where nothing was set (its arrays start at 0): such
+    ' values are drawn without a label.
+    Private NotInheritable Class Symbol
+        Public Const EmptyPlacegolder As Double = 0
+    End Class
+
     Sub Draw_LateralSurcharge_RT_Wall(ByRef graph As Graphics, ByVal ind As Integer, ByRef RES As WallAnalysis.WallSolver, ByRef soil_out As WallData, ByVal SFP As GraphDrawing2.GraphSettings, ByVal qx_Length As Double, ByVal startX As Double, ByVal startY As Double)
 
         Dim Side As Integer
@@ -9,7 +15,7 @@ Partial Module WallStressCalculator
         P = New Pen(Color.Red)
         P.Width = 0
         Dim x1, x2, y1, y2 As Integer
-        Dim drawFont As New Font(1, 5, FontStyle.Regular)
+        Dim drawFont As New Font(CStr(1), 5, FontStyle.Regular)
         Dim drawBrush As New SolidBrush(Color.Black)
         Dim drawBrush_Arrow As New SolidBrush(Color.Black)
         Dim drawString As String
@@ -135,7 +141,7 @@ Partial Module WallStressCalculator
         P = New Pen(Color.Black)
         P.Width = 0
         Dim x1, x2, y_Bot, y1, x3, y2, y_Top As Integer
-        Dim drawFont As New Font(1, 5, FontStyle.Regular)
+        Dim drawFont As New Font(CStr(1), 5, FontStyle.Regular)
         Dim drawBrush As New SolidBrush(Color.Black)
         Dim drawBrush_Arrow As New SolidBrush(Color.Black)
         Dim drawString As String
