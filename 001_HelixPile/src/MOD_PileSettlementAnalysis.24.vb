@@ -1,6 +1,11 @@
 Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
+        ' Helical_Pile.GeneralType of the plate base without a shaft: 0 is the non-helical pile,
+        ' and 1, 2, 3 and 5 are the types that take shaft friction; the plate is the one left.
+        Private Enum HP_Type
+            Plate_NLP = 4
+        End Enum
 #Region "Settlement Analysis"
 
         ''' <summary>

@@ -5,6 +5,15 @@ Partial Module StrutHelpers
 
     Partial Class Strut
 
+        ' Decimals the direction cosines of an end offset keep, so that an axis-parallel strut
+        ' gets exact 0 and 1 rather than round-off.
+        Private Const eiApproxDecimalNumber As Integer = 10
+        ' Wall.WallTypeClassIndex of the concrete diaphragm wall, the code WallDesign's rebar
+        ' routine selects it by.
+        Private NotInheritable Class WallClassType
+            Public Shared ReadOnly Diaphragm As Integer = BinaryResources.GetInt(75)
+        End Class
+
         ''' <summary>
         ''' This method places both ends of the strut for its GENERALTYPE, then moves the ends for
         ''' steel connections when asked. StartNodeIndex must be a valid index into Nodes. When

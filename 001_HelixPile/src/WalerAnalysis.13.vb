@@ -4,6 +4,12 @@ Partial Module WalerAnalysis
     Partial Public Class Waler
 
         Public Const ConnectionOffset As Integer = -4
+        ' The index that stands for "none" (as the extended support arrays hold -1 where no anchor
+        ' is), and the decimals positions along the waler are compared to.
+        Private NotInheritable Class clsGeneral
+            Public Const _DefaultIntegerValue As Integer = -1
+            Public Const _DefaultDecimalPlaces As Integer = 6
+        End Class
 
         Private Sub FEM_SolutionFreeEnds(ByVal z As Integer, ByRef ReportResults As Boolean, ByRef RTB As FormulaFormatting.FractionBuilder, ByRef iR As Integer, ByRef iAstrut As Integer, ByRef IAnchor As Integer, ByRef WalerResults As WalerBeamStageResults, ByRef StageSettings As CountryLookup.ProjectModel, ByVal WalerIsConnected As Boolean, ByRef iStartSpan As Integer, ByRef iEndSpan As Integer, ByRef QL As Double, ByVal DoExitVariable As Integer, ByVal DoExitAnchor As Integer, Optional ByVal IsFinalStage As Boolean = False)
             'at this stage, if excavation exists, then add a support point at level of excavation... 

@@ -1,5 +1,8 @@
 Partial Module SlopeStability2
 Partial Public Class SlopeAnalysis
+    ' The wall water levels go into a slip path as vertices at their own elevation (no shift), so
+    ' the slices split there.
+    Private Const PF_ShiftedSliced As Double = 0
     Public BottomElevation As Double
     Public CenterY As Double
     Public StatusText As String
