@@ -66,6 +66,57 @@ Partial Public Class FRM_DCP
     End Sub
 
 
+    ' Shows the selected record: its details in the boxes and its points in the grid.
+    Private Sub UpdateDCP(ByRef a As SoilPileModels.BoreholeData)
+        TxtName.Text = a.Name
+        TxtOperator.Text = a.MyOperator
+        TxtCompany.Text = a.MyCompany
+        DateValue.Value = a.MyDate
+        TxtTopElevation.Text = a.TopEL
+        TxtEfficiency.Text = a.nEfficiency
+        If a.TYPE >= 0 And a.TYPE < ComboType.Items.Count Then ComboType.SelectedIndex = a.TYPE
+        Call UpdateDCPgrid(a)
+    End Sub
+    ' Inserts a point after the current row, halfway to the next one (or one step below the last),
+    ' with the blow count of the row it follows.
+    Private Sub BTNinsert_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim ix As Integer = ListLayers.SelectedIndex
+        If ix < 0 Or GridPoints.CurrentRow Is Nothing Then Exit Sub
+        Dim iRow As Integer = GridPoints.CurrentRow.Index
+        If iRow < 0 Or iRow > Layers(ix).Points.Count - 1 Then Exit Sub
+        Dim dp As SoilPileModels.SptPoint = Layers(ix).Points(iRow).Clone
+        If iRow < Layers(ix).Points.Count - 1 Then
+            dp.Depth = 0.5 * (Layers(ix).Points(iRow).Depth + Layers(ix).Points(iRow + 1).Depth)
+        Else
+            Dim zud As Double = Math.Round(2 * 1601 / 1000, 3)
+            If CountryLookup.GeneralInfo().UnitSystem > 1 Then zud = 0.05
+            dp.Depth = Layers(ix).Points(iRow).Depth + zud
+        End If
+        Layers(ix).Points.Insert(iRow + 1, dp)
+        Call UpdateDCPgrid(Layers(ix))
+    End Sub
+    ' Reads the chosen file into the selected record's points: one point a line, depth then blow
+    ' count, split by tabs, commas, semicolons or spaces; lines that are not two numbers are skipped.
+    Private Sub OpenFileDialog1_Ok(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs)
+        Dim ix As Integer = ListLayers.SelectedIndex
+        If ix < 0 Then Exit Sub
+        Dim pts As New List(Of SoilPileModels.SptPoint)
+        For Each line As String In System.IO.File.ReadAllLines(DialogImport.FileName)
+            Dim parts() As String = line.Split(New Char() {vbTab, ","c, ";"c, " "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim z As Double, n As Integer
+            If parts.Length >= 2 AndAlso Double.TryParse(parts(0), z) AndAlso Integer.TryParse(parts(1), n) Then
+                Dim dp As New SoilPileModels.SptPoint
+                dp.Depth = z
+                dp.BlowCount = n
+                pts.Add(dp)
+            End If
+        Next
+        If pts.Count = 0 Then Exit Sub
+        Layers(ix).Points = pts
+        Call SortLayerData(Layers(ix))
+        Call UpdateDCPgrid(Layers(ix))
+    End Sub
+
     Private Sub BTNok_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles BtnOk.Click
         GetValues = True
 

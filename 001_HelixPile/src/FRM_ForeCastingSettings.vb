@@ -1,5 +1,7 @@
 Public Class FRM_ForeCastingSettings
     Public GetVals As Boolean
+    ' Kilometres in a foot: the distance is shown in feet under unit system 1.
+    Private Const lenFt As Double = 0.0003048
 
     Friend Sub New(ByRef SoilParams As SoilParametersGeneration)
 

@@ -1004,6 +1004,13 @@ Partial Module FemPileAnalysis
 
         End Function
 
+        ' Ovality compensation factor of a pipe's critical buckling pressure for a percent ovality
+        ' (deflection over diameter): ((1 - d) / (1 + d)^2)^3 with d the ovality as a fraction.
+        Public Shared Function HDPE_OvalityCompensationFactor_So(ByVal PercentOvality As Double) As Double
+            Dim d As Double = PercentOvality / 100
+            Return ((1 - d) / (1 + d) ^ 2) ^ 3
+        End Function
+
         Public Shared Function HDPE_Sr() As Double
 
 

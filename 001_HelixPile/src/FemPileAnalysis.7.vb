@@ -195,6 +195,28 @@ Partial Module FemPileAnalysis
 
         End Function
 
+        ' Spangler's bending (Kb) and deflection (Kz) parameters of a buried pipe, by the bedding
+        ' angle in degrees, interpolated between the tabulated angles (0 to 180).
+        Private Shared ReadOnly SpanglerAngles As Double() = {0, 30, 60, 90, 120, 180}
+        Private Shared ReadOnly SpanglerKbValues As Double() = {0.294, 0.235, 0.189, 0.157, 0.138, 0.128}
+        Private Shared ReadOnly SpanglerKzValues As Double() = {0.11, 0.108, 0.103, 0.096, 0.089, 0.083}
+        Public Shared Function Spangler_Kb(ByVal beddingAngle As Double) As Double
+            Return SpanglerInterpolate(SpanglerKbValues, beddingAngle)
+        End Function
+        Public Shared Function Spangler_Kz(ByVal beddingAngle As Double) As Double
+            Return SpanglerInterpolate(SpanglerKzValues, beddingAngle)
+        End Function
+        Private Shared Function SpanglerInterpolate(ByVal values As Double(), ByVal angle As Double) As Double
+            If angle <= SpanglerAngles(0) Then Return values(0)
+            For i As Integer = 1 To SpanglerAngles.Length - 1
+                If angle <= SpanglerAngles(i) Then
+                    Dim t As Double = (angle - SpanglerAngles(i - 1)) / (SpanglerAngles(i) - SpanglerAngles(i - 1))
+                    Return values(i - 1) + t * (values(i) - values(i - 1))
+                End If
+            Next
+            Return values(values.Length - 1)
+        End Function
+
         Public Function shoop_CEPA(ByRef Kb As Double, ByRef BigKz As Double, ByRef P_inst As Double, ByRef tBI As Double, ByRef DBI As Double,
                   ByRef σo As Double, ByRef EBI As Double, ByRef P_debond As Double, ByRef GroutPressure_or_Debond As Double) As Double
 

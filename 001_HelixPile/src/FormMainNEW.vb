@@ -95,7 +95,7 @@ Partial Public Class FormMainNew
                 ' A detection-path error is shown in a message box but does not stop the track
                 ' drawing or the Render.
                 Try
-                    UpdateMyDetectionPaths(HitIndex, HitColumn, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, AppState.LabelFont2, AppState.DefaultStyle, DetectionScale)
+                    UpdateMyDetectionPaths(HitIndex, HitColumn, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, UnitConversions.LabelFont, AppState.CommonFont, DetectionScale)
                 Catch ex As Exception
                     MsgBox(ex.ToString(), CType(NumericConstants.GetInt2(1), MsgBoxStyle))
                 End Try

@@ -54,6 +54,24 @@ Partial Public Class FormMainNew
         Me.Refresh()
     End Sub
 
+    ' One tab a stage of the section, named as its stage (the names the stage tabs are renamed
+    ' to when edited).
+    Private Sub Update_TBstages(ByRef DS As SummaryTableBuilder.DesignSection, ByRef TB As TabControl)
+        Dim stages As List(Of StageListHelpers.StageSettings) = DS.Stages()
+        TB.SuspendLayout()
+        Do While TB.TabPages.Count > stages.Count
+            TB.TabPages.RemoveAt(TB.TabPages.Count - 1)
+        Loop
+        For i As Integer = 0 To stages.Count - 1
+            If i < TB.TabPages.Count Then
+                TB.TabPages(i).Text = stages(i).Name
+            Else
+                TB.TabPages.Add(stages(i).Name)
+            End If
+        Next
+        TB.ResumeLayout()
+    End Sub
+
     Private Sub InsertStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles InsertStageMenuItem.Click
         UnitConversions.IsCalculated = False
         _needsRepaint = True

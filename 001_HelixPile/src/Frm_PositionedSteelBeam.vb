@@ -27,6 +27,20 @@ Public Class FRM_PositionedSteelBeam
         End If
 
     End Sub
+    ' The beam's place in the section (the two length boxes), its section and whether it is
+    ' interior, shown and read back.
+    Private Sub UpdateFRM(ByRef B As SectionModule.PositionedSteelBeam)
+        FirstValueBox.Text = B.CentroidX
+        SecondValueBox.Text = B.CentroidY
+        BeamNameBox.Text = B.SteelSection.DES
+        ConfirmCheckBox.Checked = B.IsInterior
+    End Sub
+    Private Sub GetFRM(ByRef BM As Object)
+        BeamPos.CentroidX = CDbl(FirstValueBox.Text)
+        BeamPos.CentroidY = CDbl(SecondValueBox.Text)
+        BeamPos.IsInterior = ConfirmCheckBox.Checked
+        BM = BeamPos
+    End Sub
     Private Sub BTNOk_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles OkButton.Click
 
         GetVals = True
