@@ -310,5 +310,58 @@ Partial Module SlopeStability2
 
             Return indices
         End Function
+
+        ''' <summary>
+        ''' A trial slip surface from the entry node to the exit node (taken in X order) with
+        ''' numPoints segments, sagging below the chord between them as the older generator does.
+        ''' With checkBelowGround the interior points must lie below the stage's ground; the
+        ''' surface is then checked against the ground profile (groundX, groundY) the caller holds.
+        ''' </summary>
+        Public Function GenerateReasonableCustomSurfaceFromNodes(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef startNode As NodeTools.Node, ByRef endNode As NodeTools.Node, ByRef surface As SurfaceLineModule.SurfaceLine, ByVal numPoints As Integer, ByRef side As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef settings As SlopeSearchSettings, ByRef project As CountryLookup.ProjectModel, ByRef groundX() As Double, ByRef groundY() As Double, ByVal checkBelowGround As Boolean) As Boolean
+            Dim a As NodeTools.Node = startNode, b As NodeTools.Node = endNode
+            If b.X < a.X Then a = endNode : b = startNode
+            If Not SagSurfaceBetween(stage, section, project, a.X, a.Y, b.X, b.Y, numPoints, surface, checkBelowGround) Then Return False
+            If groundX Is Nothing OrElse groundY Is Nothing Then Return True
+            Return CheckSurfaceIsReasonable(surface, groundX, groundY)
+        End Function
     End Class
+
+    ''' <summary>
+    ''' The older trial surface generator: from the ground at xStart to the ground at xEnd with
+    ''' numPoints segments, sagging below the chord by a random share of its length (a parabola
+    ''' through both ends), valid when its interior lies below the stage's ground and it passes
+    ''' the ground crossing check.
+    ''' </summary>
+    Public Function GenerateReasonableCustomSurface(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByVal xStart As Double, ByVal xEnd As Double, ByRef surface As SurfaceLineModule.SurfaceLine, ByVal numPoints As Integer, ByRef side As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef settings As SlopeSearchSettings, ByRef project As CountryLookup.ProjectModel) As Boolean
+        If xEnd < xStart Then
+            Dim t As Double = xStart : xStart = xEnd : xEnd = t
+        End If
+        Dim yStart As Double = SurfaceCalculations.Y_SurfaceGeneral(stage, xStart, section, project)
+        Dim yEnd As Double = SurfaceCalculations.Y_SurfaceGeneral(stage, xEnd, section, project)
+        If Not SagSurfaceBetween(stage, section, project, xStart, yStart, xEnd, yEnd, numPoints, surface, True) Then Return False
+        Dim groundX() As Double = Nothing
+        Dim groundY() As Double = Nothing
+        SlopeAnalysis.SetGroundSurfaceArray(stage, section, groundX, groundY, True)
+        Return New SlopeAnalysis().CheckSurfaceIsReasonable(surface, groundX, groundY)
+    End Function
+
+    ' Lays numPoints segments from (x0, y0) to (x1, y1), sagging below the chord by 10 to 50 % of
+    ' its length at mid-span; False when the ends do not rise in X or, with checkBelowGround, an
+    ' interior point is not below the ground.
+    Private Function SagSurfaceBetween(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double, ByVal numPoints As Integer, ByRef surface As SurfaceLineModule.SurfaceLine, ByVal checkBelowGround As Boolean) As Boolean
+        If numPoints < 2 OrElse x1 <= x0 Then Return False
+        Dim chord As Double = Math.Sqrt((x1 - x0) ^ 2 + (y1 - y0) ^ 2)
+        Dim sag As Double = chord * (0.1 + 0.4 * Rnd())
+        Dim pts(numPoints) As GraphDrawing2.DataPoint
+        For i As Integer = 0 To numPoints
+            Dim t As Double = i / numPoints
+            pts(i).X = x0 + (x1 - x0) * t
+            pts(i).Y = y0 + (y1 - y0) * t - 4 * sag * t * (1 - t)
+            If checkBelowGround AndAlso i > 0 AndAlso i < numPoints Then
+                If pts(i).Y >= SurfaceCalculations.Y_SurfaceGeneral(stage, pts(i).X, section, project) Then Return False
+            End If
+        Next
+        surface.Points = pts
+        Return True
+    End Function
 End Module

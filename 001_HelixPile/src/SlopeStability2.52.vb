@@ -483,6 +483,131 @@ Partial Module SlopeStability2
         ''' Evaluates a single candidate surface during PSO search
         ''' </summary>
 
+        ''' <summary>
+        ''' After an evaluation: a particle whose factor (MaxX) is below its own best (MinX) takes
+        ''' it as its best, with its surface (NextSurface) and solver (SourceSolver), and its
+        ''' stagnation count (EndIndex) restarts; otherwise the count grows. The lowest best of the
+        ''' swarm becomes the global one (LastFactorOfSafety, _activeSurface, ParentAnalysis).
+        ''' </summary>
+        Private Sub UpdateBestSolutions()
+            For i As Integer = 0 To CurrentForces.Index2 - 1
+                If Not _particles(i).IsValid Then Continue For
+                If _particles(i).MaxX < _particles(i).MinX Then
+                    _particles(i).MinX = _particles(i).MaxX
+                    _particles(i).NextSurface = New SurfaceLineModule.SurfaceLine()
+                    _particles(i).Surface.Copy(_particles(i).Surface, _particles(i).NextSurface)
+                    If _particles(i).OwnerSolver IsNot Nothing Then _particles(i).SourceSolver = CType(_particles(i).OwnerSolver.MemberwiseClone(), SlopeAnalysis)
+                    _particles(i).EndIndex = 0
+                Else
+                    _particles(i).EndIndex += 1
+                End If
+                If _particles(i).MinX < LastFactorOfSafety Then
+                    LastFactorOfSafety = _particles(i).MinX
+                    _activeSurface = New SurfaceLineModule.SurfaceLine()
+                    _particles(i).NextSurface.Copy(_particles(i).NextSurface, _activeSurface)
+                    If _particles(i).SourceSolver IsNot Nothing AndAlso _particles(i).SourceSolver.HasResult Then ParentAnalysis = CType(_particles(i).SourceSolver.MemberwiseClone(), SlopeAnalysis)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Swarm statistics of the last evaluation: valid particles (Misses), the best factor
+        ''' (Elapsed), the mean factor of the valid ones (Average), the diversity (Minimum) and the
+        ''' particles within the convergence tolerance of the best (Hits).
+        ''' </summary>
+        Private Sub CalculatePSOStatistics()
+            Dim valid As Integer = 0, hits As Integer = 0
+            Dim sum As Double = 0
+            For i As Integer = 0 To CurrentForces.Index2 - 1
+                If Not _particles(i).IsValid Then Continue For
+                valid += 1
+                sum += _particles(i).MaxX
+                If Math.Abs(_particles(i).MaxX - LastFactorOfSafety) < CurrentForces.Value Then hits += 1
+            Next
+            CurrentLoads.Misses = valid
+            CurrentLoads.Hits = hits
+            CurrentLoads.Elapsed = LastFactorOfSafety
+            CurrentLoads.Average = If(valid > 0, sum / valid, 0)
+            CurrentLoads.Minimum = CalculateSwarmDiversity()
+        End Sub
+
+        ''' <summary>
+        ''' Pattern search around the global best surface: each node in turn is moved up and down
+        ''' (the end nodes along X) by a step, a move kept when the surface still meets the angle
+        ''' limits and gives a lower factor; the step starts at 2 % of the surface's width and is
+        ''' halved after a pass without improvement, four times. Returns the best factor found.
+        ''' </summary>
+        Private Function LocalRefinementSearch(ByRef method As Integer, ByRef lem As SummaryTableBuilder.DesignSection, ByRef sm As SoilCodeDefaults.SoilCodeSet, ByRef sd As Integer,
+                                               ByRef gen As BoringHelpers.Boring, ByRef ng As List(Of EarthPressure.SoilLayer2), ByRef ui As SlopeSearchSettings, ByRef errMsg As Integer,
+                                               ByRef nSides As Integer, ByRef check1Pass As Boolean, ByRef Xi() As Double, ByRef Yi() As Double, ByRef hasWaterTable As Boolean,
+                                               ByRef ZW_U As Double, ByRef ZW_d As Double, ByRef slmthd As FileUtilities.LogFile, ByRef SoilProfileGenerator As Boolean,
+                                               ByRef siteconds As CountryLookup.ProjectModel) As Double
+            If _activeSurface Is Nothing OrElse _activeSurface.Points Is Nothing Then Return LastFactorOfSafety
+            Dim best As New SurfaceLineModule.SurfaceLine()
+            _activeSurface.Copy(_activeSurface, best)
+            Dim n As Integer = best.Points.GetUpperBound(0)
+            Dim stepSize As Double = 0.02 * Math.Abs(best.Points(n).X - best.Points(0).X)
+            For pass As Integer = 1 To 4
+                Dim improved As Boolean = True
+                Do While improved
+                    improved = False
+                    For j As Integer = 0 To n
+                        For Each dirSign As Integer In New Integer() {1, -1}
+                            Dim trial As New SurfaceLineModule.SurfaceLine()
+                            best.Copy(best, trial)
+                            If j = 0 Or j = n Then
+                                trial.Points(j).X += dirSign * stepSize
+                            Else
+                                trial.Points(j).Y += dirSign * stepSize
+                            End If
+                            If Not SlopeSurfaceMeetsAngleLimitCriteria(trial, Xi, Yi, ui) Then Continue For
+                            Dim fos As Double = EvaluateSingleSurface(trial, method, lem, sm, sd, gen, ng, ui, errMsg, nSides, check1Pass, Xi, Yi, hasWaterTable, ZW_U, ZW_d, slmthd, SoilProfileGenerator, siteconds)
+                            If fos < LastFactorOfSafety Then
+                                LastFactorOfSafety = fos
+                                best = trial
+                                improved = True
+                                Exit For
+                            End If
+                        Next
+                    Next
+                Loop
+                stepSize /= 2
+            Next
+            _activeSurface = best
+            Return LastFactorOfSafety
+        End Function
+
+        ''' <summary>
+        ''' Holds the search inputs for Parallel.For, which hands the delegate only the particle
+        ''' index: each index evaluates that particle of the solver's swarm.
+        ''' </summary>
+        Private Class ParallelSwarmWorker
+            Public Solver As SlopeAnalysis
+            Public ParticleIndex As Integer
+            Public Geometry As SummaryTableBuilder.DesignSection
+            Public Material As SoilCodeDefaults.SoilCodeSet
+            Public [Step] As Integer
+            Public Boundary As BoringHelpers.Boring
+            Public Contacts As List(Of EarthPressure.SoilLayer2)
+            Public Config As SlopeSearchSettings
+            Public RowIndex As Integer
+            Public ColumnIndex As Integer
+            Public IsConverged As Boolean
+            Public Residuals As Double()
+            Public Corrections As Double()
+            Public IsBroken As Boolean
+            Public Tolerance As Double
+            Public Damping As Double
+            Public Soil As FileUtilities.LogFile
+            Public IsDrained As Boolean
+            Public Support As CountryLookup.ProjectModel
+
+            Public Sub EvaluateParticleAt(ByVal i As Integer)
+                Solver.EvaluateParticle(Solver._particles(i), ParticleIndex, Geometry, Material, [Step], Boundary, Contacts, Config, RowIndex, ColumnIndex, IsConverged,
+                                        Residuals, Corrections, IsBroken, Tolerance, Damping, Soil, IsDrained, Support)
+            End Sub
+        End Class
+
         Private Function EvaluateSingleSurface(ByRef surf As SurfaceLineModule.SurfaceLine,
                                                ByRef method As Integer,
                                                ByRef lem As SummaryTableBuilder.DesignSection,

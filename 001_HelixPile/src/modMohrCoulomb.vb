@@ -160,6 +160,32 @@ Partial Public Class SlopeAnalysis
         Return Math.Max(SoilNailsMobilizedFactor, Sim.SoilsNails_MinMobilizationFactor / CDbl(100))
     End Function
 
+    ''' <summary>
+    ''' Runs the case on the trial surface with the soil nails fully mobilised. With soil nails it
+    ''' then finds the mobilisation factor at which the surface stands at a factor of safety of 1
+    ''' (DetermineSoilNailMobilizationFactor, which starts from this run's FactorOfSafety) and runs
+    ''' the case again with that factor, so FactorOfSafety is the one of the mobilised nails.
+    ''' </summary>
+    Public Sub CallSoilNailMobilization(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef side As Integer,
+                                        ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef searchSettings As SlopeSearchSettings, ByRef slip As SlipPoint, ByRef slipRadius As Double,
+                                        ByRef sliceCount As Integer, ByRef caseIndex As Integer, ByRef groundX() As Double, ByRef groundY() As Double,
+                                        ByRef useSupports As Boolean, ByRef leftPoint As GraphDrawing2.DataPoint, ByRef rightPoint As GraphDrawing2.DataPoint,
+                                        ByRef leftSideForce As Double, ByRef biasValue As Double,
+                                        ByRef surface As SurfaceLineModule.SurfaceLine,
+                                        ByRef detailed As Boolean, ByRef loadX As Double, ByRef loadZ As Double,
+                                        ByRef hasSoilNails As Boolean,
+                                        ByRef extraPoint As GraphDrawing2.DataPoint, ByRef writeOutput As Boolean, ByRef log As FileUtilities.LogFile, ByRef writeLog As Boolean, ByRef project As CountryLookup.ProjectModel)
+        Dim factor As Double = CDbl(1.0#)
+        AnalyzeSlopeStabilityCase(stageIndex, section, codeSet, side, boringData, soilLayers, searchSettings, slip, slipRadius, sliceCount, caseIndex, groundX, groundY, useSupports, leftPoint, rightPoint,
+                                  leftSideForce, biasValue, surface, detailed, loadX, loadZ, factor, hasSoilNails, extraPoint, writeOutput, False, log, writeLog, project.Walls, project)
+        If hasSoilNails Then
+            factor = DetermineSoilNailMobilizationFactor(stageIndex, section, codeSet, side, boringData, soilLayers, searchSettings, slip, slipRadius, sliceCount, caseIndex, groundX, groundY, useSupports, leftPoint, rightPoint,
+                                                         leftSideForce, biasValue, surface, detailed, loadX, loadZ, hasSoilNails, extraPoint, writeOutput, log, writeLog, project)
+            AnalyzeSlopeStabilityCase(stageIndex, section, codeSet, side, boringData, soilLayers, searchSettings, slip, slipRadius, sliceCount, caseIndex, groundX, groundY, useSupports, leftPoint, rightPoint,
+                                      leftSideForce, biasValue, surface, detailed, loadX, loadZ, factor, True, extraPoint, writeOutput, False, log, writeLog, project.Walls, project)
+        End If
+    End Sub
+
     Public Function CustomSurface_HorizontalForce(ByRef DoNotWriteReportOrSlices As Boolean, ByRef ActiveSide As Boolean, ByVal FSslice As Double, ByVal CurrentSlice As Integer,
                                              ByRef sSliceProperties As SummaryTableBuilder.DesignSection, ByRef sGeometry As SoilCodeDefaults.SoilCodeSet, ByRef sSoils As BoringHelpers.Boring, ByRef sWPLs As List(Of EarthPressure.SoilLayer2),
                                              ByRef Sim As SlopeSearchSettings, ByRef CompDef As SlipPoint, ByRef FstartMob As Double, ByRef nSlices As Integer, ByRef Mvalue As Integer,
