@@ -1239,7 +1239,7 @@ Module ItemLineModel
 
                 For iStep As Integer = 1 To iSEG - 1
                     Dim iNodeX As New SlabReinforcement.SlabPoint
-                    If Find_NodeBetweenNodes3D_FULL(Items(ic).N1, Items(ic + 1).N1, iStep * ActualDL, iNodeX, True) Then
+                    If Find_NodeBetweenNodes3DFull(Items(ic).N1, Items(ic + 1).N1, iStep * ActualDL, iNodeX, True) Then
                         Dim iPt As New ItemLinePoint(False)
                         iPt = iptI.Clone(False)
                         iPt.TAG = TagCounters.GetNextItemLinePointTag

@@ -406,6 +406,38 @@ Partial Module MOD_PyPile
         ''' sign with a separate maximum and minimum. Only the MTOP and VTOP values enter the moment
         ''' and shear extremes.
         ''' </summary>
+        ' The pile element forces of dynamic step t, as OpenSees writes them for a single pile
+        ' (stressPile{t}.txt) or for pile index of a group (stressPile{index}dyn{t}.txt), read
+        ' into the step's results the way the static stressPile file is read.
+        Private Sub getPileStress3dsingledyna(ByVal url As String, ByVal t As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint)
+            ReadPileStressDyna(url & "/stressPile" & t & ".txt", stress.PYpileRESDyn(t))
+        End Sub
+        Private Sub getPileStressGroupdyna(ByVal url As String, ByVal index As String, ByVal t As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint)
+            ReadPileStressDyna(url & "/stressPile" & index & "dyn" & t & ".txt", stress.PYpileRESDyn(t))
+        End Sub
+        ' Columns 0 to 5 are end i and 6 to 11 end j of element i, so each row also writes entry
+        ' i + 1.
+        Private Sub ReadPileStressDyna(ByVal filename As String, ByRef res() As MOD_HelicalPileResults.PYpileResult)
+            If Not My.Computer.FileSystem.FileExists(filename) Then Exit Sub
+            Using sr As New IO.StreamReader(filename)
+                Dim i As Integer = 0
+                Do While sr.EndOfStream = False
+                    Dim stringa As String() = sr.ReadLine.Split({" ", "   "}, StringSplitOptions.RemoveEmptyEntries)
+                    res(i).Paxial = stringa(0)
+                    res(i).PaxialBot = -stringa(6)
+                    res(i).MBOT_XX = Math.Round(CDbl(stringa(5)), 8)
+                    res(i + 1).MTOP_XX = Math.Round(-CDbl(stringa(11)), 8)
+                    res(i).MBOT_YY = Math.Round(CDbl(stringa(4)), 8)
+                    res(i + 1).MTOP_YY = Math.Round(-CDbl(stringa(10)), 8)
+                    res(i).VBOT_XX = Math.Round(CDbl(stringa(1)), 8)
+                    res(i + 1).VTOP_XX = Math.Round(-CDbl(stringa(7)), 8)
+                    res(i).VBOT_YY = Math.Round(CDbl(stringa(2)), 8)
+                    res(i + 1).VTOP_YY = Math.Round(-CDbl(stringa(8)), 8)
+                    i += 1
+                Loop
+            End Using
+        End Sub
+
         Public Sub SetMaxMinStressPointVals(ByRef stress As MOD_HelicalPileResults.StressPoint)
             For ii = 0 To stress.PYpileRES.GetUpperBound(0)
 
