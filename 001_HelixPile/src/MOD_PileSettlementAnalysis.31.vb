@@ -1,5 +1,22 @@
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
+        ' The codes these routines name by their old modules: SteelBeamSection.Type 1 the pipe
+        ' (RescaleSteelPipe) and 4 the square hollow box (sType.SHS) a concrete fill stands in;
+        ' unit system 1 the English one (feet, ksi); ConcreteSection.Type 0 the rectangle.
+        Private NotInheritable Class MOD_SteelBeams
+            Public Enum SteelBeamType
+                PIPE_SECTION = 1
+                CONCRETE_BOX_SECTION = 4
+            End Enum
+        End Class
+        Private NotInheritable Class MOD_Materials
+            Public Enum UnitSystem
+                English = 1
+            End Enum
+        End Class
+        Private Enum ConcreteTypes
+            CONCRETE_SECTION_RECTANGULAR = 0
+        End Enum
 
 
         Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As SectionAnalysis.SectionState, ByRef DSECYY As SectionAnalysis.SectionState, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
@@ -527,7 +544,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' through the concrete code path.
             If NH.SectionType = 3 Then 'STEEL
                 ST = NH.getSteelSection()
-                Pst = ST.A * ST.Fy * S.Ra * MyI.ConvFY
+                Pst = ST.A * ST.Fy * S.Thickness * MyI.ConvFY
                 ' Concrete fill adds to steel capacity only for a concrete box section, and only
                 ' when LoadType is not negative.
                 If ST.Type = MOD_SteelBeams.SteelBeamType.CONCRETE_BOX_SECTION And LoadType >= 0 Then

@@ -33,14 +33,14 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             If (CSEC.HasSteelBeams = True) AndAlso (CSEC.SteelBeams.Count > 0) Then
                 For i As Integer = 0 To CSEC.SteelBeams.Count - 1 '<---- i is the index of the SteelBeam
-                    ' Both branches add BM.Fy * S.Ra * BM.A, so internal and external sections
+                    ' Both branches add BM.Fy * S.Thickness * BM.A, so internal and external sections
                     ' contribute alike.
                     If CSEC.SteelBeams(i).IsInterior = False Then 'EXTERNAL Steel beam
-                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Ra
+                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Thickness
                         Dim AgrossSt As Double = CSEC.SteelBeams(i).SteelSection.A
                         Vt = Vt + (fgSteelHE * AgrossSt) * MyI.ConvFY
                     Else 'INTERNAL Steel beam
-                        Dim fySteelbars As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Ra
+                        Dim fySteelbars As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Thickness
                         Dim AgrossSt As Double = CSEC.SteelBeams(i).SteelSection.A
                         Vt = Vt + (fySteelbars * AgrossSt) * MyI.ConvFY
                     End If

@@ -1,6 +1,14 @@
 Partial Module StageArrayUtils
     Public Const LastIndex As Integer = 3
 
+    ' The supports of a design section copy their stage MyN1 input onto stage MyN2 each (as the
+    ' program's support elements do), the list counterpart of ModMain's array routine.
+    Private Sub CopyStage_Supports(ByRef SP As List(Of SoilReinforcement.Support), ByVal MyN1 As Integer, ByVal MyN2 As Integer)
+        For Each s As SoilReinforcement.Support In SP
+            s.CopyStage(MyN1, MyN2)
+        Next
+    End Sub
+
 
 #Region "Include other stage when insert or deleting a stage"
 

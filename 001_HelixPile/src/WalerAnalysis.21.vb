@@ -417,6 +417,30 @@ StartAnchors:
             Next
         End Function
 
+        ' The governing stress checks of stage smi (the largest of its points, with the points
+        ' where the moment and the shear checks govern), and of the waler over its active stages.
+        Private Sub SetMaximumStressChecks(ByVal smi As Integer)
+            With Results.RES(smi)
+                .StressCheckMax = 0 : .StressCheckMaxM = 0 : .StressCheckMaxV = 0
+                If .StressCheck Is Nothing Then Exit Sub
+                For k As Integer = 0 To .StressCheck.GetUpperBound(0)
+                    .StressCheckMax = Math.Max(.StressCheckMax, .StressCheck(k))
+                    If .StressCheckM IsNot Nothing AndAlso .StressCheckM(k) > .StressCheckMaxM Then .StressCheckMaxM = .StressCheckM(k) : .iSTRmaxM = k
+                    If .StressCheckV IsNot Nothing AndAlso .StressCheckV(k) > .StressCheckMaxV Then .StressCheckMaxV = .StressCheckV(k) : .iSTRmaxV = k
+                Next
+            End With
+        End Sub
+        Private Sub SetMaximumStressChecks()
+            Results.StressCheckMax = 0 : Results.StressCheckMaxM = 0 : Results.StressCheckMaxV = 0
+            If Results.RES Is Nothing Then Exit Sub
+            For smi As Integer = 0 To Math.Min(IsActive.GetUpperBound(0), Results.RES.GetUpperBound(0))
+                If Not IsActive(smi) Then Continue For
+                If Results.RES(smi).StressCheckMax > Results.StressCheckMax Then Results.StressCheckMax = Results.RES(smi).StressCheckMax : Results.iSTRmax = smi
+                Results.StressCheckMaxM = Math.Max(Results.StressCheckMaxM, Results.RES(smi).StressCheckMaxM)
+                Results.StressCheckMaxV = Math.Max(Results.StressCheckMaxV, Results.RES(smi).StressCheckMaxV)
+            Next
+        End Sub
+
         Public Overloads Sub PerformCapacityChecks(ByRef waleind As Integer,
                                                 ByRef GeneralInfo As SummaryTableBuilder.DesignSection,
                                                 ByRef Project As CountryLookup.ProjectModel, ByVal DoWaleDesign As Boolean,
