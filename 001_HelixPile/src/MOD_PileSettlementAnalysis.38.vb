@@ -6,6 +6,14 @@ Imports OpenSees
 
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
+        ' Footing.LoadingMode 1: the loads of each group at their own points, recalculated for
+        ' all stages (systematicFEMmodel3D.enumLoading), under the names these routines use.
+        Private Enum LoadMode
+            ASPEC_Loads = systematicFEMmodel3D.enumLoading.FullLoading
+        End Enum
+        Private Enum LoadingModeType
+            DetermineFromLoads = systematicFEMmodel3D.enumLoading.FullLoading
+        End Enum
 
 
         ''' <summary>

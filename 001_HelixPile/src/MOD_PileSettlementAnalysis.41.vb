@@ -206,6 +206,76 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' P is late bound, so a missing slab member fails only at run time.
         ''' </summary>
+        ''' <summary>
+        ''' The footing's area loads of stage iST onto the cap slab of P (a p-y pile group or a
+        ''' slab-pile model), as the FE pile group takes them: a full-area load as a pressure on
+        ''' the whole cap, another on its perimeter turned by THETA and moved to the footing; then
+        ''' the cap weight's excess over a factor of 1 when downward loading is positive.
+        ''' </summary>
+        Public Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByVal POZ_DIRZ As Double)
+            For j = 0 To F.MyAreaLoads.Count - 1
+                Dim iload As Integer = Math.Min(iST, F.MyAreaLoads(j).Load.Count - 1)
+                If F.MyAreaLoads(j).Load(iload).IsActive Then
+                    Dim Load As Double = F.MyAreaLoads(j).ReturnDesignPressure(iload, tempUserCode, POZ_DIRZ)
+                    If F.MyAreaLoads(j).IsFullAreaLoad Then
+                        P.slab.addSAreaLoad(Load, True)
+                    Else
+                        Dim AreaPerim As New SurfaceLineModule.SurfaceLine
+                        F.MyAreaLoads(j).Perim.Copy(AreaPerim)
+                        If F.THETA <> 0 Then GeometryHelpers.Rotate_CoordinatesMult(AreaPerim.Points, 0, 0, GeometryHelpers.ToRadians(F.THETA))
+                        GeometryHelpers.Move_Coordinates(AreaPerim.Points, F.x + F.xg, F.y + F.yg)
+                        P.slab.addSAreaLoad(Load, False, AreaPerim)
+                    End If
+                End If
+            Next
+            If tempUserCode.Cases(0).F_LP > 1.0 AndAlso POZ_DIRZ = 1 Then
+                P.slab.addSAreaLoad(F.returnWeightPressure * (tempUserCode.Cases(0).F_LP - 1.0), True)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The footing's line loads of stage iST onto the cap slab of P, their ends taken to global
+        ''' coordinates and each force type signed by its direction (the moments by the axis paired
+        ''' with them), as the FE pile group takes them.
+        ''' </summary>
+        Public Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Double, ByVal POS_DIRY As Double, ByVal POS_DIRZ As Double)
+            For ii = 0 To F.MyLinearLoads.Count - 1
+                Dim iload As Integer = Math.Min(iST, F.MyLinearLoads(ii).Stages.Count - 1)
+                If iload < 0 OrElse Not F.MyLinearLoads(ii).Stages(iload).IsActive Then Continue For
+                Dim lx1 As Double = F.MyLinearLoads(ii).StartX
+                Dim lx2 As Double = F.MyLinearLoads(ii).EndX
+                Dim ly1 As Double = F.MyLinearLoads(ii).StartY
+                Dim ly2 As Double = F.MyLinearLoads(ii).EndY
+                F.SetCoordinatesX1Y1toGlobal(lx1, ly1)
+                F.SetCoordinatesX1Y1toGlobal(lx2, ly2)
+                Dim POS_DIR_FORCE As Double = 1.0
+                Select Case F.MyLinearLoads(ii).ForceType
+                    Case systematicFEMmodel3D.enumForceType.Vertical, systematicFEMmodel3D.enumForceType.MomentY
+                        POS_DIR_FORCE = POS_DIRZ
+                    Case systematicFEMmodel3D.enumForceType.LateralY, systematicFEMmodel3D.enumForceType.MomentX
+                        POS_DIR_FORCE = POS_DIRY
+                    Case systematicFEMmodel3D.enumForceType.LateralX, systematicFEMmodel3D.enumForceType.MomentTorsion
+                        POS_DIR_FORCE = POS_DIRX
+                End Select
+                Dim S_Q1 As Double = F.MyLinearLoads(ii).ReturnDesignLoadQ1(iload, tempUserCode, POS_DIR_FORCE)
+                Dim S_Q2 As Double = F.MyLinearLoads(ii).ReturnDesignLoadQ2(iload, tempUserCode, POS_DIR_FORCE)
+                P.slab.addSlabLoad(F.MyLinearLoads(ii).ForceType, S_Q1, S_Q2, lx1, ly1, lx2, ly2, F.MyLinearLoads(ii).isDynamicExcitation, F.MyLinearLoads(ii).excitationMultiplierId)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The line loads the footing's perimeter walls give (with the wave uplift when asked) onto
+        ''' the cap slab of P, stage iST.
+        ''' </summary>
+        Public Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal P As Object, ByVal OptAddUpliftWave As Boolean)
+            Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
+            For ii = 0 To LL.Count - 1
+                Dim iload As Integer = Math.Min(iST, LL(ii).Stages.Count - 1)
+                If iload < 0 OrElse Not LL(ii).Stages(iload).IsActive Then Continue For
+                P.slab.addSlabLoad(LL(ii).ForceType, LL(ii).Stages(iload).StartValue, LL(ii).Stages(iload).EndValue, LL(ii).StartX, LL(ii).StartY, LL(ii).EndX, LL(ii).EndY, LL(ii).isDynamicExcitation, LL(ii).excitationMultiplierId)
+            Next
+        End Sub
+
         Public Sub PassearthquakeLoadsToPileCapGroup(F As MOD_Footings.Footing, ByRef P As Object, ax As Double, ay As Double, az As Double)
 
             P.slab.includeEarthquakeExcitation = True

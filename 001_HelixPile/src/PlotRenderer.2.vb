@@ -1,5 +1,11 @@
 Partial Module PlotRenderer
 
+    ' The fill style of these plot strips: their cells are laid as quads (four indices each), so
+    ' the mesh is drawn with GraphicsObjectInt's quad rendering.
+    Private Enum MeshRenderingStyle
+        MeshTraingle = GraphicsObjectInt.Quadrendering
+    End Enum
+
     Friend Sub RenderPlotMx(ByVal plotX As Object, ByVal plotY As Object, ByVal plotZ As Object, ByVal drawFill As Object, ByVal drawWire As Object, ByVal offest As Object, ByVal drawcolor As Object)
 
         Dim subresol As Integer = plotX.Count(0) + 1

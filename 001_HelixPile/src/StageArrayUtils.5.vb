@@ -506,7 +506,7 @@ Partial Module StageArrayUtils
             If MyFND.Anchors2.Count = 0 Then Exit Try
             For i = 0 To MyFND.Anchors2.Count - 1
                 Dim ns As Integer = MyFND.Anchors2(i).WallIndex
-                MyFND.Anchors2(i).X = MyFND.Walls(ns).MyWall.X + MyFND.Walls(ns).MyWall.WallWidth() / 11
+                MyFND.Anchors2(i).XPos = MyFND.Walls(ns).MyWall.X + MyFND.Walls(ns).MyWall.WallWidth() / 11
             Next
         Catch ex As Exception
             'skip

@@ -5,6 +5,12 @@ Imports DeepEx
 Imports DeepEngine
 
 Partial Friend Module StageArrayUtils
+    ' Support.Type as the support routines set it and the support form lists the modes: 0 the
+    ' tieback, 1 the strut, 2 the raker.
+    Private Enum supportType
+        Sp = 1
+        Raker = 2
+    End Enum
 
 
     Public Sub Recheck_SupportLengths(ByRef Supports As List(Of SoilReinforcement.Support), ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef MyLog As ProjectInfoHelper.ProjectInfo2, ByRef mProject As SummaryTableBuilder.DesignSection, ByRef ProjectParameters As CountryLookup.ProjectModel)

@@ -9,8 +9,8 @@ Partial Module WalerAnalysis
                 Results.RES(waleind).PI(i) += addaxialperbay
             Next
             For i = StartSpace To EndSpace
-                Results.RES(waleind).PJ(i) = Math.Max(Results.RES(waleind).PJ(i), ep.XW)
-                Results.RES(waleind).PI(i) = Math.Max(Results.RES(waleind).PI(i), ep.XW)
+                Results.RES(waleind).PJ(i) = Math.Max(Results.RES(waleind).PJ(i), XW)
+                Results.RES(waleind).PI(i) = Math.Max(Results.RES(waleind).PI(i), XW)
             Next
         End Sub
 
@@ -103,10 +103,10 @@ Partial Module WalerAnalysis
 
                 For v = Anchors.Count - 1 To 0 Step -1
 
-                    If Not Anchors(v).ConnectToBracingLineStart() AndAlso (Anchors(v).UseWale1() And Anchors(v).StartWalerTag = WaleTag) Then
+                    If Not Anchors(v).ConnectToBracingLineStart AndAlso (Anchors(v).UseWale1() And Anchors(v).StartWalerTag = WaleTag) Then
                         AnchorModule2.Delete_Anchor3D(Anchors, v, False)
 
-                    ElseIf Not Anchors(v).ConnectToBracingLineEND() AndAlso (Anchors(v).UseWale2() And Anchors(v).EndWalerTag = WaleTag) Then
+                    ElseIf Not Anchors(v).ConnectToBracingLineEND AndAlso (Anchors(v).UseWale2() And Anchors(v).EndWalerTag = WaleTag) Then
                         AnchorModule2.Delete_Anchor3D(Anchors, v, False)
 
                     End If
@@ -582,7 +582,7 @@ StartAnchors:
                 If MCont.Utilization > XW Then
                     MCont.StressCheckV = Math.Max(Math.Abs(Results.RES(MywalerIndex).VI(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop))) / Results.RES(MywalerIndex).VcapL(jtop)
                 Else
-                    MCont.StressCheckV = XQ
+                    MCont.StressCheckV = XW
                 End If
 
 

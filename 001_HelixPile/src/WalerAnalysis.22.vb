@@ -108,9 +108,9 @@ Partial Module WalerAnalysis
 
                     Case 2
                         PierCheck.IsSwayFrame = False
-                        PierCheck.Ly = Toler_Yield
-                        PierCheck.Lx = Toler_Yield
-                        PierCheck.Lb = Toler_Yield
+                        PierCheck.Ly = XW
+                        PierCheck.Lx = XW
+                        PierCheck.Lb = XW
                         FinalCheck = myCapacity.Mall_SteelBeam(MyModule.JackBeamA, SteelCodes.CodeRecords(MyPierData.MySteelCode), PierCheck,
                                                    REinforcementY * Results.RES(SectionIndex).PJ(k),
                                                    MyPierData.ProjectInfo.UnitSystem, REinforcementY * Results.RES(SectionIndex).MI(k), Minor(k), False, -1, Results.RES(SectionIndex).MyXML(k), highestbend, MyPierData.ProjectInfo, CapacityOut, Nothing)
@@ -227,7 +227,7 @@ System.Math.Round(Math.Abs(Me.Results.RES(SectionIndex).PJ(k) / REinforcementX),
                 If PierCheck.Utilization > 0 Then
                     PierCheck.StressCheckV = Math.Max(Math.Abs(Results.RES(SectionIndex).VI(k)), Math.Abs(Results.RES(SectionIndex).VJ(k))) / Results.RES(SectionIndex).VcapL(k)
                 Else
-                    PierCheck.StressCheckV = Toler_Yield
+                    PierCheck.StressCheckV = XW
                 End If
                 Results.RES(SectionIndex).StressCheckV(k) = PierCheck.StressCheckV
             Next
