@@ -243,6 +243,37 @@ Module DamageModule
 
 
         ''' <summary>
+        ''' The boundary of damage category LimNo (0 to 3: limiting tensile strains of 0.05, 0.075,
+        ''' 0.15 and 0.3 %) in the plane of horizontal strain (damagevalue) and deflection ratio
+        ''' (crackvalue) for a hogging masonry wall of L/H = 1 with E/G = 2.6 and the neutral axis at
+        ''' its lower edge: the smaller of the deflection ratios at which the bending strain or the
+        ''' diagonal strain, each added to the horizontal strain (Poisson's ratio 0.3), reaches the
+        ''' limit. Strains as fractions when AsFraction, else in percent; horizontal strain rises
+        ''' from 0 to the limit.
+        ''' </summary>
+        Public Sub Set_BurlandHogging(ByVal LimNo As Integer, ByRef damagevalue() As Double, ByRef crackvalue() As Double, ByVal AsFraction As Boolean)
+            Dim limits() As Double = {0.0005, 0.00075, 0.0015, 0.003}
+            Dim eLim As Double = limits(Math.Max(0, Math.Min(LimNo, limits.GetUpperBound(0))))
+            Const LoverH As Double = 1.0, EoverG As Double = 2.6, nu As Double = 0.3
+            ' Deep beam with the neutral axis at the lower edge (t = H, I = H^3 / 3).
+            Dim bendingFactor As Double = LoverH / 12 + EoverG / (2 * LoverH)
+            Dim shearFactor As Double = 1 + LoverH ^ 2 / (6 * EoverG)
+            Const n As Integer = 20
+            ReDim damagevalue(n)
+            ReDim crackvalue(n)
+            Dim scale As Double = If(AsFraction, 1.0, 100.0)
+            For i As Integer = 0 To n
+                Dim eh As Double = eLim * i / n
+                Dim bending As Double = bendingFactor * Math.Max(eLim - eh, 0)
+                Dim a As Double = eLim - eh * (1 - nu) / 2
+                Dim ed As Double = Math.Sqrt(Math.Max(a * a - (eh * (1 + nu) / 2) ^ 2, 0))
+                Dim diagonal As Double = shearFactor * ed
+                damagevalue(i) = eh * scale
+                crackvalue(i) = Math.Min(bending, diagonal) * scale
+            Next
+        End Sub
+
+        ''' <summary>
         ''' Hogging damage caused by cracking in plaster, rendered masonry and block walling due to settlement at the scale of angular distortions.
         ''' A categorisation of building response to settlement in the form of cracking is proposed which is used to develop relationships between
         ''' building response to anticipated settlement profiles on masonry buildings [Burland 1997]

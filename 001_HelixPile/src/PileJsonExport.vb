@@ -160,6 +160,30 @@ Partial Module PileJsonExport
         End Function
 
 
+        ' The settlement (load-displacement) curve of a stage, point by point, as the lateral
+        ' response is written.
+        Private Shared Function GeneratePYResponseJSON(curve As PileResultCopier.PYCurve, name As String) As Dictionary(Of String, Object)
+            Dim response As New Dictionary(Of String, Object)
+            Try
+                response.Add("Name", name)
+                If curve.Pressure IsNot Nothing AndAlso curve.Displacement IsNot Nothing AndAlso curve.Pressure.Length > 0 Then
+                    Dim points As New List(Of Dictionary(Of String, Double))
+                    For i As Integer = 0 To Math.Min(curve.Pressure.GetUpperBound(0), curve.Displacement.GetUpperBound(0))
+                        Dim point As New Dictionary(Of String, Double)
+                        point.Add("P", curve.Pressure(i))
+                        point.Add("Y", curve.Displacement(i))
+                        points.Add(point)
+                    Next
+                    response.Add("PYresponse", points)
+                Else
+                    response.Add("PYresponse", "Not calculated")
+                End If
+            Catch ex As Exception
+                response.Add("PYresponse", "Error: " & ex.Message)
+            End Try
+            Return response
+        End Function
+
         Private Shared Function GenerateLateralPYResponseJSON(lateralResult As PileResultCopier.LateralStageResult, name As String) As Dictionary(Of String, Object)
             Dim response As New Dictionary(Of String, Object)
             Try

@@ -878,6 +878,14 @@ Partial Public Class meshGMSH
         Next
     End Sub
 
+    ' The segment test of the perimeter's ray cast: SegmentsIntersecting's codes, with {0} where
+    ' the two segments do not meet (the test itself returns nothing then).
+    Private Function SegmentsIntersectingForPerimeter(ByVal seg1 As MeshSegment, ByVal seg2 As MeshSegment) As Object
+        Dim r As Object = MeshSegmentGeometry.SegmentsIntersecting(seg1, seg2)
+        If r Is Nothing Then Return New Integer() {0}
+        Return r
+    End Function
+
     Function isinperimeter(ByVal x, ByVal y)
         Dim nsegx(perimeter.Count()), nsegy(perimeter.Count()) As Double
 
