@@ -644,6 +644,13 @@ Module ItemLineModel
 
 #Region "Item Line"
     Public Class ItemLineSegment
+        ' The point dist along the 3D line between two item nodes (GeometryHelpers'
+        ' Find_NodeBetweenNodes3DFull on their coordinates); with limited, False beyond the nodes.
+        Private Shared Function Find_NodeBetweenNodes3D_FULL(ByRef n1 As sNodeCl, ByRef n2 As sNodeCl, ByVal dist As Double, ByRef result As SlabReinforcement.SlabPoint, ByVal limited As Boolean) As Boolean
+            Dim p1 As New SlabReinforcement.SlabPoint With {.X = n1.x, .Y = n1.y, .Z = n1.z}
+            Dim p2 As New SlabReinforcement.SlabPoint With {.X = n2.x, .Y = n2.y, .Z = n2.z}
+            Return GeometryHelpers.Find_NodeBetweenNodes3DFull(p1, p2, dist, result, limited)
+        End Function
         Public NAME As String
         Public Items As New List(Of ItemLinePoint)
         Public CalcItemPoints As New List(Of ItemLinePoint)
@@ -1239,7 +1246,7 @@ Module ItemLineModel
 
                 For iStep As Integer = 1 To iSEG - 1
                     Dim iNodeX As New SlabReinforcement.SlabPoint
-                    If Find_NodeBetweenNodes3DFull(Items(ic).N1, Items(ic + 1).N1, iStep * ActualDL, iNodeX, True) Then
+                    If Find_NodeBetweenNodes3D_FULL(Items(ic).N1, Items(ic + 1).N1, iStep * ActualDL, iNodeX, True) Then
                         Dim iPt As New ItemLinePoint(False)
                         iPt = iptI.Clone(False)
                         iPt.TAG = TagCounters.GetNextItemLinePointTag
