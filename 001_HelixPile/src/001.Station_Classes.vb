@@ -265,7 +265,7 @@ Partial Module StationPlanning
             For Each mNode As XmlNode In nodes
                 Select Case mNode.LocalName
                     Case "ALIGNMENT"
-                        XmlStore.ReadNode3DListFromXML(mNode, Nodes)
+                        XmlStore.ReadNode3DListFromXML(mNode, Me.Nodes)
                     Case "PointInAreas"
                         XmlStore.ReadNode3DListFromXML(mNode, Obstacles)
                     Case "StationPositionCandidateList"

@@ -24,14 +24,14 @@ Partial Class FRM_EDIT_3
             Select Case N
                 Case NumericConstants.GetInt(2)
                     Try
-                        Call New FRM_EditLineLoad(MyN11, CountryLookup.DesignSections(nSectionCur).lb, nSectionCur)
+                        Dim lineLoadForm As New FRM_EditLineLoad(MyN11, CountryLookup.DesignSections(nSectionCur).CurrentStage, nSectionCur)
                     Catch ex As Exception
 
 
                     End Try
                 Case NumericConstants.GetInt(3)
                     Try
-                        Call New FRM_EditSurfaceLoad(MyN22, MyNST, nSectionCur)
+                        Dim surfaceLoadForm As New FRM_EditSurfaceLoad(MyN22, MyNST, nSectionCur)
                     Catch ex As Exception
 
 
