@@ -264,7 +264,7 @@ Partial Public Class FRM_Reports
         DetailsGroupBox.Top = StageGroup.Top
         DetailsGroupBox.Left = StageGroup.Left
 
-        If Not IS_DEMO Then
+        If Not ModMain.VersionDemo Then
             Dim dir As String = System.Windows.Forms.Application.StartupPath
 
             Try

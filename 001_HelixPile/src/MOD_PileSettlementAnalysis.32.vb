@@ -1,6 +1,11 @@
 Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
+        ' NonHelicalSection.SectionType 3, the steel section (as the structural capacity routine
+        ' branches on it).
+        Private Enum NonHelicalSectionType
+            PileSteelElement = 3
+        End Enum
 
         ''' <summary>
         ''' Sums concrete, steel section, bar and prestress terms. A negative LoadType drops the

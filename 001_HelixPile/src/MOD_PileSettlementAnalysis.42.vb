@@ -1,5 +1,19 @@
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
+        ' LateralAssume.AnalysisType 1, the pushover (p-multiplier p-y) analysis, as the design
+        ' section's own PushOverLateralAnalysisToBePerformed reads it.
+        Private Enum Lateral_Analysis_Types
+            P_Multiplier_Py = 1
+        End Enum
+        ' The outer material of a section (getExternalMaterial): 0 a steel beam outside, 1
+        ' concrete, 2 the timber section.
+        Private NotInheritable Class GenericSectionElement
+            Public Enum Materials
+                Steel = 0
+                Concrete = 1
+                Timber = 2
+            End Enum
+        End Class
         Public Sub Set3DgraphCapResults(ByRef F As MOD_Footings.Footing)
             For Each P In F.Piles
                 For j As Integer = 0 To P.MyPile.MyRes.StressPoints.GetUpperBound(0)

@@ -14,7 +14,7 @@ Partial Module WallStressCalculator
                     Dim Qyz As Double
                     If ob.Surcharges(k).IsActive(i) Then
                         gg = cBl.LineSegments.GetUpperBound(0)
-                        Qyz = FootingLoadFactors.LoadFactor_StripSurcharge(i, ob.Surcharges(k), k, ob, bb, stc, 0, "", bb.DR_Side, False, 1, , False, Nothing)
+                        Qyz = FootingLoadFactors.LoadFactor_StripSurcharge(i, ob.Surcharges(k), k, ob, bb, stc, 0, "", bb.DR_Side, False, 1, "", False, Nothing)
                         Factor = 1
                         If NoTConsider Then
                             Factor = Qyz
@@ -80,7 +80,7 @@ Partial Module WallStressCalculator
                         If LineLengthTotal <= LineLengthWall And LineLengthTotal > 0.0 Then
 
                             Dim Qyz As Double
-                            Qyz = FootingLoadFactors.LoadFactor_StripSurchargeVerticalDirection(i, ff1, cs, ob, bb, stc, j, ff, NewSur, AsNocalc_IgnoreAll, VerticalSurT, , False, Nothing)
+                            Qyz = FootingLoadFactors.LoadFactor_StripSurchargeVerticalDirection(i, ff1, cs, ob, bb, stc, j, ff, NewSur, AsNocalc_IgnoreAll, VerticalSurT, "", False, Nothing)
 
                             For m = 0 To gg - 1
                                 Dim LoadL As Double = 0
