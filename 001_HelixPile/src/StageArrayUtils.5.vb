@@ -1,6 +1,14 @@
 Partial Module StageArrayUtils
     Public Const LastIndex As Integer = 3
 
+    ' The supports of a design section copy their stage MyN1 input onto stage MyN2 each (as the
+    ' program's support elements do), the list counterpart of ModMain's array routine.
+    Private Sub CopyStage_Supports(ByRef SP As List(Of SoilReinforcement.Support), ByVal MyN1 As Integer, ByVal MyN2 As Integer)
+        For Each s As SoilReinforcement.Support In SP
+            s.CopyStage(MyN1, MyN2)
+        Next
+    End Sub
+
 
 #Region "Include other stage when insert or deleting a stage"
 
@@ -498,7 +506,7 @@ Partial Module StageArrayUtils
             If MyFND.Anchors2.Count = 0 Then Exit Try
             For i = 0 To MyFND.Anchors2.Count - 1
                 Dim ns As Integer = MyFND.Anchors2(i).WallIndex
-                MyFND.Anchors2(i).X = MyFND.Walls(ns).MyWall.X + MyFND.Walls(ns).MyWall.WallWidth() / 11
+                MyFND.Anchors2(i).XPos = MyFND.Walls(ns).MyWall.X + MyFND.Walls(ns).MyWall.WallWidth() / 11
             Next
         Catch ex As Exception
             'skip
