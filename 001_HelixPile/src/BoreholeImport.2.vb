@@ -7,7 +7,7 @@ Partial Module BoreholeImport
         ''' <param name="dd"></param>
         ''' <param name="ee"></param>
         ''' <param name="index"></param>
-        Public Sub ImportPilesToDeepFND(ByRef dd As ProjectData2, ByRef ee As CountryLookup.ProjectModel, ByRef index As Integer)
+        Public Sub ImportPilesToDeepFND(ByRef dd As ProjectData2, ByRef ee As CountryLookup.ProjectModel, Optional ByRef index As Integer = -1)
 
             Dim iter As Integer = -1
             Dim IDNNON As Double = 3400

@@ -472,6 +472,10 @@ out:
         Catch ex As Exception
         End Try
     End Sub
+    ' The cost options file starts with the version on a line of its own: written with this line end,
+    ' read back up to its carriage return (Open_DeepCostOptions), which GetTextToCharNew passes with its line feed.
+    Private Const PrintLineUsedObjects As String = vbCrLf
+    Private Const charA As Char = ChrW(13)
     Public Sub Save_DeepCostOptions(ByRef C_RM As CostInputs, FileName As String, ByRef C_RMC As Currency, ByRef APO As String, ByRef Data As CountryLookup.ProjectModel)
         Dim fi As Integer = 1199
         Dim lin As String

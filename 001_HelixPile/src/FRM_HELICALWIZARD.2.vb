@@ -155,6 +155,20 @@ Partial Public Class FRM_HelicalWizard
         Next
     End Sub
 
+    ''' <summary>Plots the selected helical section of the wizard's pile into the preview box, as the helical support form plots its section.</summary>
+    Private Sub UpdatePileSecDrawing()
+        Dim nSEC As Integer = PileSectionComboBox.SelectedIndex
+        If _previewImage Is Nothing OrElse _items Is Nothing OrElse nSEC < 0 OrElse nSEC > _items.GetUpperBound(0) Then Exit Sub
+        Dim plotter As New SectionPlotter()
+        plotter.addL(CSng(_settingsSource.Pile.Lfree), CSng(_settingsSource.Pile.Lfix), 1)
+        Using g As Graphics = Graphics.FromImage(_previewImage)
+            g.Clear(FirstPictureBox.BackColor)
+            plotter.DrawSectionPlot(_items(nSEC), FirstPictureBox, g, _settingsSource.Pile.ShaftIsGrouted, _settingsSource.Pile.ShaftGroutLimitLength,
+                                    CSng(_settingsSource.Pile.ShaftGroutDiameter), CSng(_settingsSource.Pile.ShaftGrout_Offset), CSng(_settingsSource.Pile.Lfree), 0)
+        End Using
+        FirstPictureBox.Image = _previewImage
+    End Sub
+
     Private Sub UpdateHelicalSectionData(ByRef a As CodeTables.HelicalAnchor)
         InputTextBox.Text = Math.Round(a.ShaftCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
     End Sub

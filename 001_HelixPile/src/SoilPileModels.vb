@@ -76,6 +76,20 @@ Module SoilPileModels
         Public TYPE As Integer
         Public Const KindDcp As Integer = 0
         Public Const KindSpt As Integer = 1
+        ' Friction angle methods for sands, numbered as the DCP sampler (MOD_DCP SetFrictionAtElevation)
+        ' takes them; 7 is the construction project case, where a cohesionless soil (type 4) keeps its own angle.
+        Private Const BoringPile_FS_on_Sand_Coef_and_Ks_LiaoWhitman As Integer = 1
+        Private Const BoringPile_FS_on_Sand_Ftc As Integer = 2
+        Private Const BoringPile_FS_on_Sand_Ks_Kullhawy As Integer = 3
+        Private Const BoringPile_FS_on_Sand_Mayne As Integer = 4
+        Private Const BoringPile_FS_on_Sand_Min_Kullhawy_Mayne As Integer = 5
+        Private Const BoringPile_FS_on_Sand_IGM_Friction As Integer = 6
+        Private Const BoringPile_Bearing_Always As Integer = 7
+        ' Soil types that the same routine tests: 4 granular without cohesion, 5 organic clay
+        Private Const es_Granular_Cohesionless As Integer = 4
+        Private Const es_Cohesive_Clay_organic As Integer = 5
+        ' Minimum depth of the stress floor in the OCR estimate (MOD_DCP SetOCRatElevation)
+        Private Const Q27PrecastStandards As Double = 7.5
 
         Public Sub New()
             Points.Clear()

@@ -192,5 +192,10 @@ Partial Friend Module SteelDesignChecks
     Private NotInheritable Class EN_1993_1_5
         Public Const z As String = "Z"
         Public Const u As String = "U"
+        ' EN 1993-1-1 cross-section classes, as the classification steps name them
+        Public Const Class1 As String = "Class 1"
+        Public Const Class2 As String = "Class 2"
+        Public Const Class3 As String = "Class 3"
+        Public Const Class4 As String = "Class 4"
     End Class
 End Module
