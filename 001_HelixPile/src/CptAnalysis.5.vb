@@ -344,12 +344,6 @@ Partial Module CptAnalysis
             Return -1
         End Function
 
-        Public Sub New()
-        End Sub
-        ''' <summary>A sounding in the project's unit system: 1 is the English set (the inch and kip entry of MaterialTable).</summary>
-        Public Sub New(ByVal unitSystem As Integer)
-            If unitSystem = 1 Then Units = "English"
-        End Sub
     End Class
 
     Partial Public Class SoilLayer2

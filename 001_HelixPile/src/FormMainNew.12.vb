@@ -182,7 +182,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ResetCalculated(Dstg, iItem, True)
 
 
-            SummaryTableBuilder.CheckLinkedDS_Limitations(CountryLookup.Project3D.DesignSections, nSection, iItem, iStage, False, txtCallerFunct, True, False)
+            MOD_DesignSection.CheckLinkedDS_Limitations(CountryLookup.Project3D.DesignSections, nSection, iItem, iStage, False, txtCallerFunct, True, False)
 
             UnitConversions.ShowNews = True
             StageArrayUtils.Recheck_Stages(CountryLookup.Project3D.DesignSections(nSection).ProjectInfo, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D)

@@ -606,7 +606,7 @@ AfterBackfill:
                                 NewSurfaceLine.GeneralType = 1
                                 If CountryLookup.Project3D.DesignSections(DS_Parent).SurfaceLines Is Nothing Then
                                     SurfaceSpacing = BinaryResources.GetDouble(8)
-                                    SummaryTableBuilder.GenerateSurfaceLines(CountryLookup.Project3D.DesignSections(DS_Parent), SurfaceSpacing)
+                                    MOD_DesignSection.GenerateSurfaceLines(CountryLookup.Project3D.DesignSections(DS_Parent), SurfaceSpacing)
                                     CountryLookup.Project3D.DesignSections(DS_Parent).UseCustomLineMode = True
                                 End If
                                 StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)

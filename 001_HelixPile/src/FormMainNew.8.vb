@@ -253,12 +253,12 @@ Partial Public Class FormMainNew
                                 DragPt = CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface.DetectPointPixel(AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                                 If HelicalPending And DragPt >= 0 Then
                                     CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface.EditPoint(DragPt, DSmodel, CountryLookup.Project3D.DesignSections(DSmodel))
-                                    FlowBoundaryHelpers.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
+                                    MODwater.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
                                     Me.ParentForm.Invalidate()
                                     GoTo UpdateStatus
                                 ElseIf HelicalPending Then
                                     Dim PWLine As New FRM_EditSurfaceLine(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface, CountryLookup.Project3D.DesignSections(DSmodel), DSmodel, nSection)
-                                    FlowBoundaryHelpers.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
+                                    MODwater.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
                                     Me.ParentForm.Invalidate()
                                     GoTo UpdateStatus
                                 End If

@@ -30,6 +30,12 @@ Partial Module HeelBlockModule
             section.FootingList(i).DeleteStage(stage)
         Next
     End Function
+    Public Sub HeelBlocks_SetActivations(ByRef section As SummaryTableBuilder.DesignSection)
+        If section.FootingList.Count = 0 Then Exit Sub
+        For i As Integer = 0 To section.FootingList.Count - 1
+            section.FootingList(i).SetStageActivations(section, i)
+        Next
+    End Sub
     Public Sub WriteHeelBlockResults(ByRef blocks As List(Of HeelBlock), ByRef text As String, ByRef version As Double, ByRef separator As String, ByRef section As SummaryTableBuilder.DesignSection)
         Dim Count As Integer
         Try

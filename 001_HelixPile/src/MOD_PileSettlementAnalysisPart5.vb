@@ -186,7 +186,7 @@ Partial Module MOD_PileSettlementAnalysis
                 DS.Return_TempUserCode(MyN, TempUserCode)
                 Dim myCLQload As Double = 1.0#
                 Dim isFLOWcheckingThrust As Boolean = False
-                DeepCalculatorSimple.FlowCalculationsFooringSideWalls(MyN, F, DS, TempUserCode, isFLOWcheckingThrust, myCLQload)
+                SoilSpringSetup.MseCalculator.FlowCalculationsFooringSideWalls(MyN, F, DS, TempUserCode, isFLOWcheckingThrust, myCLQload)
             End If
 
         End Sub

@@ -264,6 +264,13 @@ Friend Module PileAdhesionModule
 		Public Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef proj As ProjectInfoHelper.ProjectInfo2) As Double
 			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getCdValues(frictionAngle, DtoF, proj))
 		End Function
+
+		''' <summary>
+		''' The bearing capacity coefficient alpha comes from the same fitted curves (by the pile's length over its diameter).
+		''' </summary>
+		Public Function getAcoefficient(ByVal frictionAngle As Double, ByRef pile As CodeTables.PileModel) As Double
+			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getAcoefficient(frictionAngle, pile))
+		End Function
 	End Class
 
 End Module

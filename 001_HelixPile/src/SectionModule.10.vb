@@ -24,7 +24,7 @@ Partial Friend Module SectionModule
                 For i As Integer = BinaryResources.GetInt(1) To rebarmax Step BinaryResources.GetInt(0)
                     Dim r1 = New SectionModule.ReinforcementLayer()
                     Element.UserRebars.Add(r1)
-                    SectionModule.ReinforcementLayerFullFromString(bufferstring, pos, Element.UserRebars(i), FileName)
+                    ReinforcementLayerFullFromString(bufferstring, pos, Element.UserRebars(i), FileName)
                 Next
             End If
         End Sub

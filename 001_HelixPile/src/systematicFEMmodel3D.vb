@@ -362,7 +362,7 @@ Public Class systematicFEMmodel3D
     End Sub
     Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
-        Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
+        Dim LL As List(Of LinearLoadModule.LinearLoad) = SoilSpringSetup.MseCalculator.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
         If LL.Count = 0 Then Exit Sub
         For ii = 0 To LL.Count - 1
