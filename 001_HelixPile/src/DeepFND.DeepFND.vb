@@ -839,6 +839,13 @@ Module PathDetection
 
     End Function
 
+    ' Stage.UndrainedAnalysis as the soil routine (SoilAt_XYZ_BASE) reads it: 0 drained, 1 every cohesive
+    ' layer undrained, 2 effective analysis where only the layers flagged undrained take their undrained strength
+    Private Enum AnalysisModeEnum
+        Effective = 0
+        Undrained = 1
+        EffectiveWithUndrainedParams = 2
+    End Enum
     Public Class PathShape
         Public LabelPoint As Point
         Public ReferenceX As Double

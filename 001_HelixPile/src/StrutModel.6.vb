@@ -2,7 +2,8 @@ Option Compare Text
 
 Partial Module StrutModel
     Partial Public Class Strut
-
+        ' Element name of each strut in a list, as WriteXMLlist writes it
+        Private Const c2dTypeName As String = "strutSection"
 
         Public Shared Sub ReadXMLlist(ByRef N As System.Xml.XmlNodeList, ByRef ResultList As List(Of Strut))
             ResultList.Clear()

@@ -8,6 +8,11 @@ Imports MathNet.Numerics.LinearAlgebra.Double
 
 Partial Module WallModel
     Partial Class WallPerimeter
+        ' WallSegment.ToeType (0 toe in, 1 toe out); a segment built from a perimeter takes 1, as the
+        ' project's perimeter-to-segments routine (CountryLookup) sets it
+        Private Enum cToeType
+            normal = 1
+        End Enum
 
         Public DS_Index As Integer
         Public W_Index As Integer

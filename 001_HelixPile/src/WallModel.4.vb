@@ -1,6 +1,8 @@
 Partial Friend Module WallModel
 
     Partial Public Class WallSegment
+        ' Closing tag of the segment's DX item list, as ToString writes it after GetSegmentDxAsXMLstring
+        Private Const End_String As String = "</ItemList>"
 
         '_Internal_Only_
 
