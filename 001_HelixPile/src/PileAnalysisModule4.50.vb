@@ -65,6 +65,79 @@ Partial Friend Module PileAnalysisModule4
         End Sub
 
 
+        ''' <summary>
+        ''' The footing's area loads of the stage on the slab, as the 3D pile group model passes them: a full-area
+        ''' pressure, or one on the load's outline turned and moved to the footing's place; then the
+        ''' cap weight's excess over a factor of 1 when the load acts downwards.
+        ''' </summary>
+        Public Sub PassAreaLoadsToPileCapGroup(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef MySlabs As PileSlabAnalysis.SlabPileModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef POZ_DIRZ As Double)
+            For j As Integer = 0 To myFooting.MyAreaLoads.Count - 1
+                If myFooting.MyAreaLoads(j).IsActive(iStage) Then
+                    Dim Load As Double = myFooting.MyAreaLoads(j).ReturnDesignPressure(iStage, tempUserCode, POZ_DIRZ)
+                    If myFooting.MyAreaLoads(j).IsFullAreaLoad Then
+                        MySlabs.slab.addSAreaLoad(Load, True)
+                    Else
+                        Dim AreaPerim As New SurfaceLineModule.SurfaceLine
+                        myFooting.MyAreaLoads(j).Surface.Copy(AreaPerim)
+                        If myFooting.THETA <> 0 Then GeometryHelpers.Rotate_CoordinatesMult(AreaPerim.Points, 0, 0, GeometryHelpers.ToRadians(myFooting.THETA))
+                        GeometryHelpers.Move_Coordinates(AreaPerim.Points, myFooting.CenterX + myFooting.Width, myFooting.CenterY + myFooting.Depth)
+                        MySlabs.slab.addSAreaLoad(Load, False, AreaPerim.Points)
+                    End If
+                End If
+            Next
+            If tempUserCode.Cases(0).F_LP > 1.0 AndAlso POZ_DIRZ = 1 Then
+                Dim Load As Double = myFooting.returnWeightPressure * (tempUserCode.Cases(0).F_LP - 1.0)
+                MySlabs.slab.addSAreaLoad(Load, True)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The footing's line loads of the stage on the slab, their ends turned to global coordinates; each
+        ''' force type takes the sign of its direction.
+        ''' </summary>
+        Public Sub PassLineLoadsToPileCapGroup(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef MySlabs As PileSlabAnalysis.SlabPileModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
+            For ii As Integer = 0 To myFooting.MyLinearLoads.Count - 1
+                If myFooting.MyLinearLoads(ii).Stages.Count = 0 Then Continue For
+                Dim iload As Integer = Math.Min(iStage, myFooting.MyLinearLoads(ii).Stages.Count - 1)
+                If myFooting.MyLinearLoads(ii).Stages(iload).IsActive Then
+                    Dim lx1 As Double = myFooting.MyLinearLoads(ii).StartX
+                    Dim lx2 As Double = myFooting.MyLinearLoads(ii).EndX
+                    Dim ly1 As Double = myFooting.MyLinearLoads(ii).StartY
+                    Dim ly2 As Double = myFooting.MyLinearLoads(ii).EndY
+                    myFooting.SetCoordinatesX1Y1toGlobal(lx1, ly1)
+                    myFooting.SetCoordinatesX1Y1toGlobal(lx2, ly2)
+                    Dim POS_DIR_FORCE As Integer = 1
+                    Select Case myFooting.MyLinearLoads(ii).ForceType
+                        Case systematicFEMmodel3D.enumForceType.Vertical, systematicFEMmodel3D.enumForceType.MomentY
+                            POS_DIR_FORCE = POS_DIRZ
+                        Case systematicFEMmodel3D.enumForceType.LateralY, systematicFEMmodel3D.enumForceType.MomentX
+                            POS_DIR_FORCE = POS_DIRY
+                        Case systematicFEMmodel3D.enumForceType.LateralX, systematicFEMmodel3D.enumForceType.MomentTorsion
+                            POS_DIR_FORCE = POS_DIRX
+                    End Select
+                    Dim S_Q1 As Double = myFooting.MyLinearLoads(ii).ReturnDesignLoadQ1(iload, tempUserCode, POS_DIR_FORCE)
+                    Dim S_Q2 As Double = myFooting.MyLinearLoads(ii).ReturnDesignLoadQ2(iload, tempUserCode, POS_DIR_FORCE)
+                    MySlabs.slab.addSlabLoad(myFooting.MyLinearLoads(ii).ForceType, S_Q1, S_Q2, lx1, ly1, lx2, ly2, myFooting.MyLinearLoads(ii).isDynamicExcitation, myFooting.MyLinearLoads(ii).excitationMultiplierId)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The loads of the footing's side walls (soil, wave and flood, and the wave uplift when asked) as line
+        ''' loads on the slab.
+        ''' </summary>
+        Public Sub PassSideWallLoadsToPileCapGroup(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySlabs As PileSlabAnalysis.SlabPileModel, ByRef OptAddUpliftWave As Boolean)
+            Dim LL As List(Of LinearLoadModule.LinearLoad) = SoilSpringSetup.MseCalculator.GeneratePerimeterWallLineLoadsFootings(myFooting, DS, True, OptAddUpliftWave)
+            If LL Is Nothing OrElse LL.Count = 0 Then Exit Sub
+            For ii As Integer = 0 To LL.Count - 1
+                If LL(ii).Stages.Count = 0 Then Continue For
+                Dim iload As Integer = Math.Min(iStage, LL(ii).Stages.Count - 1)
+                If LL(ii).Stages(iload).IsActive Then
+                    MySlabs.slab.addSlabLoad(LL(ii).ForceType, LL(ii).Stages(iload).StartValue, LL(ii).Stages(iload).EndValue, LL(ii).StartX, LL(ii).StartY, LL(ii).EndX, LL(ii).EndY, LL(ii).isDynamicExcitation, LL(ii).excitationMultiplierId)
+                End If
+            Next
+        End Sub
+
         Public Sub PassearthquakeLoadsToPileCapGroup(myFooting As FootingModule.Footing, ByRef Myslabs As Object, AdditionalSeismicMoment As Double, AdditionalSeismicHorizontalx As Double, AdditionalSeismichorizontaly As Double)
 
             Myslabs.Slab.Load_slab_earthquake = True
