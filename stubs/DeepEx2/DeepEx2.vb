@@ -1,7 +1,7 @@
 ' Stand-in for the program family's companion library DeepEx2 (not the real library: no folder here
 ' holds it). Written from HelixPile's callers with only the members they name: the project's time
 ' line (held by the project model, no members called) and the test whether the tolerance cones of
-' two tiebacks meet.
+' two tiebacks meet, and the kind of member a steel connection's STRUT_TAG names (DE20._Types).
 
 Namespace Global.DeepEx2.TimeEvents
 
@@ -53,5 +53,15 @@ Namespace Global.DeepEx2
             Return Math.Min(Math.Min(fc, fd), Math.Min(f(0), f(1)))
         End Function
     End Class
+
+End Namespace
+
+Namespace Global.DeepEx2.DE20._Types
+
+    ''' <summary>SteelConnection.STRUT_TAG_TYPE: 0 the tag is a strut's, 1 a waler's (as the program's waler-to-waler connections set it).</summary>
+    Public Enum enMemberType
+        STRUT = 0
+        WALER = 1
+    End Enum
 
 End Namespace
