@@ -68,9 +68,9 @@ Partial Public Class FRM_Main
         DeepCommandManager.AddCommand(New DeepCommand(TextDecoder.Decode("", 57862), BinaryResources.GetInt(1) <> 0, PileCapDrawToggle, Nothing))
         DeepCommandManager.AddCommand(New DeepCommand(TextDecoder.Decode("", 57428), BinaryResources.GetInt(1) <> 0, SurchargeToggle, Nothing))
 
-        tabFormHash = New Dictionary(Of TabPage, FormMainNew)
-        tabFormHashPlan = New Dictionary(Of TabPage, FRM_DrawPlanNew)
-        tabFormHash3D = New Dictionary(Of TabPage, FRM_3DVIEW)
+        tabFormHash = New Dictionary(Of System.Windows.Forms.TabPage, FormMainNew)
+        tabFormHashPlan = New Dictionary(Of System.Windows.Forms.TabPage, FRM_DrawPlanNew)
+        tabFormHash3D = New Dictionary(Of System.Windows.Forms.TabPage, FRM_3DVIEW)
 
 
         InitMyCulture()
