@@ -1,5 +1,11 @@
 Module SoilModule
 
+    ' Stage.UndrainedAnalysis codes of a clay layer: 1 the undrained analysis with the layer's Su (the alpha, total
+    ' stress method), as the FE soil setup reads code 1; 3 is the beta method on FRM_Main's buttons
+    Public Enum UndrainedCluFlag As Integer
+        Alpha_Method = 1
+    End Enum
+
     Public Class SoilSample
         Public SptCount As Integer
         Public Const Code0 As Integer = 0

@@ -11,7 +11,7 @@ Partial Module SoilSpringSetup
             soil.Sv(layerIndex) = sigmaV
             Exit Sub
         End If
-        If soil.SoilType(layerIndex) = SoilModule.SoilType.Clay_Undrained_Behavior Then
+        If soil.SoilType(layerIndex) = MODsoils.SoilType.CLAY Then
             Select Case stage.UndrainedAnalysis
                 Case 0
                     'do nothing..
@@ -37,7 +37,7 @@ Partial Module SoilSpringSetup
             _D_EqualTags(1) = TextDecoder.Decode("", 59928) : _D_RowTags(1) = TextDecoder.Decode("", 59801) : _D_EqualTags(0) = GeometryHelpers.ConfigTextFour : _D_RowTags(0) = TextDecoder.Decode("", 63537)
             _D_EqualTags(3) = TextDecoder.Decode("", 58517) : _D_RowTags(3) = TextDecoder.Decode("", 59801) : _D_EqualTags(2) = TextDecoder.Decode("", 59199) & GeometryHelpers.ConfigTextSeven : _D_RowTags(2) = TextDecoder.Decode("", 59633)
             _D_EqualTags(15) = TextDecoder.Decode("", 63066) : _D_MergedTags(15) = TextDecoder.Decode("", 62213)
-            If soil.SoilType(layerIndex) = SoilModule.SoilType.Clay_Undrained_Behavior And stage.UndrainedAnalysis = SoilModule.UndrainedCluFlag.Alpha_Method Then _D_RowTags(0) = TextDecoder.Decode("", 60489) : _D_EqualTags(3) = TextDecoder.Decode("", 59919)
+            If soil.SoilType(layerIndex) = MODsoils.SoilType.CLAY And stage.UndrainedAnalysis = SoilModule.UndrainedCluFlag.Alpha_Method Then _D_RowTags(0) = TextDecoder.Decode("", 60489) : _D_EqualTags(3) = TextDecoder.Decode("", 59919)
             report.Add_MergeGeneric(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61207), _D_MappingTags, _D_EqualTags, _D_RowTags, _D_MergedTags, Math.Round(soil.Flow(layerIndex), 2), layerInfo.Grade & TextDecoder.Decode("", 58673))
             report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59633), Math.Round(Contribution_of_Adhesion_to_Kp, 2), TextDecoder.Decode("", 57680))
         End If
@@ -53,7 +53,7 @@ Partial Module SoilSpringSetup
             soil.Sv(layerIndex) = sigmaV
             Exit Sub
         End If
-        If soil.SoilType(layerIndex) = SoilModule.SoilType.Clay_Undrained_Behavior Then
+        If soil.SoilType(layerIndex) = MODsoils.SoilType.CLAY Then
             Select Case stage.UndrainedAnalysis
                 Case 0
                     'do nothing..
@@ -78,7 +78,7 @@ Partial Module SoilSpringSetup
             _D_EqualTags(1) = TextDecoder.Decode("", 63659) : _D_RowTags(1) = TextDecoder.Decode("", 58140) : _D_EqualTags(0) = GeometryHelpers.ConfigTextFour : _D_RowTags(0) = TextDecoder.Decode("", 58723)
             _D_EqualTags(3) = TextDecoder.Decode("", 61288) : _D_RowTags(3) = TextDecoder.Decode("", 58140) : _D_EqualTags(2) = TextDecoder.Decode("", 59335) & GeometryHelpers.ConfigTextSeven : _D_RowTags(2) = TextDecoder.Decode("", 57613)
             _D_EqualTags(15) = TextDecoder.Decode("", 59578) : _D_MergedTags(15) = TextDecoder.Decode("", 62412)
-            If soil.SoilType(layerIndex) = SoilModule.SoilType.Clay_Undrained_Behavior And stage.UndrainedAnalysis = SoilModule.UndrainedCluFlag.Alpha_Method Then _D_RowTags(0) = TextDecoder.Decode("", 57933) : _D_EqualTags(3) = TextDecoder.Decode("", 61395)
+            If soil.SoilType(layerIndex) = MODsoils.SoilType.CLAY And stage.UndrainedAnalysis = SoilModule.UndrainedCluFlag.Alpha_Method Then _D_RowTags(0) = TextDecoder.Decode("", 57933) : _D_EqualTags(3) = TextDecoder.Decode("", 61395)
             report.Add_MergeGeneric(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 58223), _D_MappingTags, _D_EqualTags, _D_RowTags, _D_MergedTags, Math.Round(soil.Porosity(layerIndex), 2), layerInfo.Grade & TextDecoder.Decode("", 59611))
             report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 63076), Math.Round(Contribution_of_Adhesion_to_Ka, 2), TextDecoder.Decode("", 62053))
         End If

@@ -1,4 +1,9 @@
 Partial Module SoilSpringSetup
+    ' Stage.UndrainedAnalysis code of the combined analysis (phi and c, Su zero), as FRM_Main's drained/undrained
+    ' buttons set it (its UndrainedAnalysisMethod.Combined_φc_Su_zero)
+    Public Enum UndrainedEnum As Integer
+        Combined = 1
+    End Enum
     Public Sub FEM_Solution_Fixed_RT_wall(ByVal Wn As Integer, ByRef Solver As WallAnalysis.WallSolver, ByRef Stage As StageListHelpers.StageSettings, ByRef Supports As List(Of SoilReinforcement.Support), ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef BoringData As BoringHelpers.Boring, ByVal StageNum As Integer, ByVal LastStageNum As Integer, ByVal La As Integer, ByRef WallFixedTop As Integer, ByVal WallIdx As Integer, ByRef Section As SummaryTableBuilder.DesignSection, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef CaseIndex As Integer, ByRef CheckFlag As Boolean, ByRef LoadValue As Double, ByRef MessageA As String, ByRef MessageB As String, ByRef SupportFlag As Boolean, ByRef Fractions As FormulaFormatting.FractionBuilder, ByVal MaxWWDepth As Double, ByRef RtWall As WallAnalysis.RetainingWall, ByRef m_w As CountryLookup.ProjectModel)
 
         Dim UseNetWater As Boolean = StageArrayUtils.UseNetWaterMethod(Stage, Codes.Cases(CaseIndex))
