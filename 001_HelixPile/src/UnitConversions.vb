@@ -243,6 +243,13 @@ Partial Module UnitConversions
     Public ShowCopyright As Boolean = BinaryResources.GetInt(1) <> 0
     Public ShowRevision As Boolean = BinaryResources.GetInt(0) <> 0
     Public FileNameZ As String = TextDecoder.Decode("", 63064)
+    ' The local folder of the project repository whose data base files the drawing project reads and lists (under
+    ' the program's documents folder, as its other working folders)
+    Public ReadOnly Property DEFAULT_DEEPEX2_CLOUDREPO As String
+        Get
+            Return FileUtilities.GetDeepEXDocumentsFolder() & "\Repository\"
+        End Get
+    End Property
     Public MaterialName As String
     Public StatusMessage As String = TextDecoder.Decode("", 62449)
     Public IsDesignMode As Boolean = BinaryResources.GetInt(1) <> 0
