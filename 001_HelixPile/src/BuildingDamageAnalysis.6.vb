@@ -428,10 +428,10 @@ Here112122:
             If DoRound Then
                 Me.BaseEL = Math.Round(Me.BaseEL, u.h)
                 Me.BasementH = Math.Round(Me.BasementH, u.h)
-                Me.qSLAB = Math.Round(Me.qSLAB, u.InclinationLength)
-                Me.qFOOT = Math.Round(Me.qFOOT, u.InclinationLength)
-                Me.LiveLoad = Math.Round(Me.LiveLoad, u.InclinationLength)
-                Me.DeadLoad = Math.Round(Me.DeadLoad, u.InclinationLength)
+                Me.qSLAB = Math.Round(Me.qSLAB, u.o)
+                Me.qFOOT = Math.Round(Me.qFOOT, u.o)
+                Me.LiveLoad = Math.Round(Me.LiveLoad, u.o)
+                Me.DeadLoad = Math.Round(Me.DeadLoad, u.o)
                 Me.gWall = Math.Round(Me.gWall, u.k)
 
                 Me.TopEL = Math.Round(Me.TopEL, u.h)

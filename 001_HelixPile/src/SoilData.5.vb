@@ -11,13 +11,13 @@ Partial Public Class SoilData
             If SoilTypeComboBox.SelectedIndex <> 16 Then
                 If MOD_3D_Project.GeneralInfo.UnitSystem >= 3 Then
                     tempgd = 113
-                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).Factor)
+                    tempgd = Math.Round(tempgd * MaterialTable(0).E / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).E)
                 End If
             Else
                 tempgd = 1604
                 If MOD_3D_Project.GeneralInfo.UnitSystem >= 3 Then
                     tempgd = 1048
-                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).Factor)
+                    tempgd = Math.Round(tempgd * MaterialTable(0).E / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).E)
                 End If
             End If
 
