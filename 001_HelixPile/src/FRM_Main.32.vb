@@ -10,6 +10,10 @@ Imports GeometryLib.SolidsListsModule
 Imports GeometryLib.xID
 
 Partial Public Class FRM_Main
+    ' GeneralInfo.UnitSystem of a project in SI (metres), as the borehole import numbers it
+    Private Enum enumDisplayUnitType As Integer
+        Metric = 2
+    End Enum
     Inherits System.Windows.Forms.Form
 
     Public WithEvents autosaveTimer As System.Windows.Forms.Timer

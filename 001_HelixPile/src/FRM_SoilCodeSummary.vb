@@ -25,7 +25,7 @@ Partial Public Class FRM_SoilCodeSummary
         Next
         UpdateDSgrid(CountryLookup.DesignSections)
         Try
-            For Each sc In Profiles
+            For Each sc In SoilCodeDefaults.ColumnList
                 _rows.Add(sc.Clone)
             Next
         Catch ex As Exception

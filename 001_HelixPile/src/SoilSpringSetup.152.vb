@@ -216,7 +216,7 @@ Partial Module SoilSpringSetup
                                                      pr.Walls(0).Stages(i).WaterData,
                                                      pr.Walls(1).Stages(i).WaterData, B, 0,
                                                      Info, SoilLayers,
-                                                     SoilCodeDefaults.Profiles(0), pr,
+                                                     SoilCodeDefaults.ColumnList(0), pr,
                                                      UseCustomLineMode, False, Logger, Xml)
                                 pr.Walls(1).Stages(i).CalculateSoilLoadsFromThisWall = pr.Walls(0).Stages(i).CalculateSoilLoadsFromThisWall
 
@@ -226,7 +226,7 @@ Partial Module SoilSpringSetup
                                                              pr.Walls(0).Stages(i),
                                                              pr.Walls(0).Stages(i).WaterData,
                                                              B, Info, SoilLayers,
-                                                             SoilCodeDefaults.Profiles(0), pr, UseCustomLineMode,
+                                                             SoilCodeDefaults.ColumnList(0), pr, UseCustomLineMode,
                                                              pr.Walls(0).MyWall, False, Logger, Xml)
 
                             End If
