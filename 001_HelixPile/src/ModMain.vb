@@ -4,6 +4,13 @@ Imports OpenTK
 
 Partial Module ModMain
 
+    ' NonHelicalSections(i).SectionType of the concrete piles: 3 and 4 are the concrete sections whose axial capacity
+    ' the settlement analysis re-derives; no file tells which of the two is drilled, the drilled pile takes the first
+    Public Enum NonHelicalAnchorSectionType As Integer
+        ConcreteDrilledPile = 3
+        ConcreteDrivenPile = 4
+    End Enum
+
     Public EnablePiles As Boolean = False
     Public EnablePileGroups As Boolean = False
     Public EnablePileRafts As Boolean = False
