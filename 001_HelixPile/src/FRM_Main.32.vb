@@ -10,11 +10,11 @@ Imports GeometryLib.SolidsListsModule
 Imports GeometryLib.xID
 
 Partial Public Class FRM_Main
+    Inherits System.Windows.Forms.Form
     ' GeneralInfo.UnitSystem of a project in SI (metres), as the borehole import numbers it
     Private Enum enumDisplayUnitType As Integer
         Metric = 2
     End Enum
-    Inherits System.Windows.Forms.Form
 
     Public WithEvents autosaveTimer As System.Windows.Forms.Timer
 
