@@ -27,10 +27,10 @@ Partial Module SoilSpringSetup
             SlipSurfaceInputParameters.FS_toe_Circular = SoilCodeCase.FSrecommend.FS_toe_Circular
             SlipSurfaceInputParameters.FS_HYD = SoilCodeCase.FSrecommend.FS_HYD
             SlipSurfaceInputParameters.FS_toe_Passive = SoilCodeCase.FSrecommend.FS_toe_Passive
-            ' Cantilever elements take the toe length from Acantilever and the rotation from
+            ' Cantilever elements take the toe length from FS_toe_Cantilever_Copy and the rotation from
             ' FS_toe_Cantilever instead of the general length and rotation factors.
             If IsACantiElement = True Then
-                SlipSurfaceInputParameters.FS_toe_Length = SoilCodeCase.FSrecommend.Acantilever
+                SlipSurfaceInputParameters.FS_toe_Length = SoilCodeCase.FSrecommend.FS_toe_Cantilever_Copy
                 SlipSurfaceInputParameters.FS_toe_Rotation = SoilCodeCase.FSrecommend.FS_toe_Cantilever
             Else
                 SlipSurfaceInputParameters.FS_toe_Length = SoilCodeCase.FSrecommend.FS_toe_Length
