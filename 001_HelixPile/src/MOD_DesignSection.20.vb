@@ -80,9 +80,9 @@ Module MOD_DesignSection
                 If tempUserCode.Factors Is Nothing = False Then
                     If Me.ConsequenceIndex <= tempUserCode.Factors.Count - 1 Then
                         Dim c As Double
-                        c = tempUserCode.Factors(Me.ConsequenceIndex).PhiFactor
+                        c = tempUserCode.Factors(Me.ConsequenceIndex).Value
                         ' S(0) and the AASHTO factors are adjusted by c, while PileR is multiplied
-                        ' by 1 / c. A PhiFactor of zero makes 1 / c infinite. An index outside the
+                        ' by 1 / c. A factor value of zero makes 1 / c infinite. An index outside the
                         ' list, or no list, leaves all factors unadjusted.
                         SoilCodeDefaults.SoilCodeCaseAdjustPHIresistances(tempUserCode.Cases(0), c)
                         SoilCodeDefaults.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileResistanceCases, 1 / c)
