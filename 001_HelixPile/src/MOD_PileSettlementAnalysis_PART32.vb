@@ -218,7 +218,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         myCalc.CompositeSectionSetMplMpls(ConcrSec, ConcCode, myxmlsec, NOLFS, False, False, 0, False, DS.ProjectInfo, False,
                                                           MPLwithConc(i), MPLwithoutConcrete(i), mySteelFR1,
-                                                          ModMain.RebarSteel, ModMain.Concrete)
+                                                          ModMain.RebarSteel, ModMain.Concrete, CountryLookup.Project3D)
 
                     End If
                 End If

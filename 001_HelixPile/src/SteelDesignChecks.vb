@@ -4,7 +4,7 @@ Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
         Public Const None As Integer = 0
 
-        Public Function Mall_SteelBeam(ByRef steelsec As SteelBeamXml.SteelBeamSection, ByRef Code As SteelCodes.SteelCode, ByRef CheckSec As SteelBeamXml.BeamCheckData, Pu As Double, DesignType As Integer, ByVal Mu As Double, ByVal Mv As Double, ByRef TryAgain As Boolean, ByRef NoOfSlenderElements As Integer, ByRef fy As FormulaFormatting.FractionBuilder, ByRef AuxVar_Kny As Double, ByRef inputs As ProjectInfoHelper.ProjectInfo2, ByRef AuxVar_Kvy As Double, Optional PileSection As SheetPileTools.SheetPileSection = Nothing) As Double
+        Public Function Mall_SteelBeam(ByRef steelsec As SteelBeamXml.SteelBeamSection, ByRef Code As SteelCodes.SteelCode, ByRef CheckSec As SteelBeamXml.BeamCheckData, Pu As Double, DesignType As Integer, ByVal Mu As Double, ByVal Mv As Double, ByRef TryAgain As Boolean, ByRef NoOfSlenderElements As Integer, ByRef fy As FormulaFormatting.FractionBuilder, ByRef AuxVar_Kny As Double, ByRef inputs As ProjectInfoHelper.ProjectInfo2, Optional ByRef AuxVar_Kvy As Double = 0, Optional PileSection As SheetPileTools.SheetPileSection = Nothing) As Double
             Dim BeamLoad As BeamLoadFunctions.BeamLoad = New BeamLoadFunctions.BeamLoad
             BeamLoad.MomentX = Mu
             BeamLoad.AxialForce = Pu
