@@ -210,7 +210,7 @@ Partial Friend Class FeModelImporter
 		Dim bwW_items As New List(Of BasementWallModule.BasementWall)
 		For Each mybasementWall In Project.BasementWalls
 			'is FREE NODE
-			If mybasementWall.ConnectionTypeGeneral = enumSupportCondition.NONE Then
+			If mybasementWall.ConnectionTypeGeneral = BasementWallModule.BasementWall.ModeExplicit Then
 				Dim ext1fr As New List(Of FEnode3D)
 				ext1fr.Add(New FEnode3D(0, mybasementWall.StartNode.X, mybasementWall.StartNode.Y, mybasementWall.ZBASE, 0))
 				ext1fr.Add(New FEnode3D(0, mybasementWall.StartNode.X, mybasementWall.StartNode.Y, mybasementWall.TopElevation, 0))

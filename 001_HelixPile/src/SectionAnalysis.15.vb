@@ -187,7 +187,7 @@ CONT01:
 
             fx = f
 
-            If (conSett.UnitSystem <> enumStructureUnitType.Si_Meter) Then
+            If (conSett.UnitSystem <> UnitConversions.UnitConversion.enumUnitSystem.SI) Then
                 fx = fx * UnitConversions.MaterialTable(conSett.UnitSystem - 1).d / UnitConversions.MaterialTable(1).d
             End If
 
@@ -203,7 +203,7 @@ CONT01:
 
             fx = f
 
-            If (conSett.UnitSystem <> enumStructureUnitType.Si_Meter) Then
+            If (conSett.UnitSystem <> UnitConversions.UnitConversion.enumUnitSystem.SI) Then
                 fx = fx * UnitConversions.MaterialTable(conSett.UnitSystem - 1).d / UnitConversions.MaterialTable(1).d
             End If
 
