@@ -11,6 +11,10 @@ Imports GeometryLib.xID
 
 Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
+    ' GeneralInfo.UnitSystem of a project in SI (metres), as the borehole import numbers it
+    Private Enum enumDisplayUnitType As Integer
+        Metric = 2
+    End Enum
 
     Public WithEvents autosaveTimer As System.Windows.Forms.Timer
 
