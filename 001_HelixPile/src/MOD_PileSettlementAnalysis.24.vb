@@ -426,7 +426,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Shared Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
             '*----------------------------------------------------*
-            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection
+            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection(0)
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point
             If nonprismatic = True Then
                 ' NH is late-bound, so getConcreteSection is resolved at run time and must exist
@@ -448,7 +448,7 @@ Partial Module MOD_PileSettlementAnalysis
                 currSection.TimberMatIndex = ModMain.Timber.GetUpperBound(0)
             End If
 
-            Kaxial_NH = currSection.GetEA(MyI, LoadType) / (tempL * MyI.ConvLD)
+            Kaxial_NH = currSection.GetEA(MyI, LoadType, CountryLookup.Project3D) / (tempL * MyI.ConvLD)
         End Function 'Kaxial NonHelical Pile
 
         ''' <summary>
@@ -456,7 +456,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Shared Function Get_EA(ByRef NH As Object, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1, Optional ByVal SEC As SectionModule.ConcreteSection = Nothing) As Double
             '*----------------------------------------------------*
-            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection
+            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection(0)
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point
             If nonprismatic = True Then
                 currSection = NH.getConcreteSection(True, rescalefactor)
@@ -475,7 +475,7 @@ Partial Module MOD_PileSettlementAnalysis
                 currSection.TimberMatIndex = ModMain.Timber.GetUpperBound(0)
             End If
 
-            Dim KF As Double = currSection.GetEA(MyI, LoadType)
+            Dim KF As Double = currSection.GetEA(MyI, LoadType, CountryLookup.Project3D)
             Dim tmpSec As Integer = 0
             SEC = New ConcreteSection(tmpSec)
             currSection.Copy(SEC)

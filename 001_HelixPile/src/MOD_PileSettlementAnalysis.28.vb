@@ -610,7 +610,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' range.
                 C.ConcMatIndex = Math.Max(C.ConcMatIndex, 0)
                 C.RebarMatIndex = Math.Max(C.RebarMatIndex, 0)
-                Lx.Add(C.GetWeight(MyI, ModMain.Concrete, ModMain.Timber, ModMain.Steel))
+                Lx.Add(C.GetWeight(MyI, ModMain.Concrete, ModMain.Timber, ModMain.Steel, ModMain.RebarSteel))
             Next
             Return CalculatePileWeightOnStressPoints(HRES.StressPoints(MyN), Lx, LoadType, MyI, Nothing, ModMain.Concrete, ModMain.Steel, ModMain.Timber, HP)
         End Function

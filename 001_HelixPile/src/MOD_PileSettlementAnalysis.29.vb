@@ -36,7 +36,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Exit For
                             ElseIf ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).SectionType = 3 Then
                                 Dim mySec As ConcreteSection = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
-                                capValSp(b - 1) = mySec.GetWeight(MyI, MCONC, MTIMB, MSTL)
+                                capValSp(b - 1) = mySec.GetWeight(MyI, MCONC, MTIMB, MSTL, ModMain.RebarSteel)
                                 Exit For
                             End If
                         Else

@@ -104,7 +104,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Analyze_SteelBeamComb fills BeamCheck, which the capacity lines below read, so
                 ' it has to run first.
                 SteelBeamCalculator.Analyze_SteelBeamComb(BeamSteel, BeamLoad, BeamCheck, CommentR, SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
-                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes.CodeRecords(DS.SteelCodeIndex), BeamCheck, BeamLoad.AxialForce, DS.ProjectInfo.UnitSystem, BeamLoad.MomentX, BeamLoad.MomentY, False, 0, MyXL, BeamLoad.ShearX, DS.ProjectInfo)
+                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes.CodeRecords(DS.SteelCodeIndex), BeamCheck, BeamLoad.AxialForce, DS.ProjectInfo.UnitSystem, BeamLoad.MomentX, BeamLoad.MomentY, False, 0, MyXL, BeamLoad.ShearX, DS.ProjectInfo, BeamLoad.ShearY)
                 STRP.PYpileRES(iSTRP).McapYY = BeamCheck.MaY
                 STRP.PYpileRES(iSTRP).VcapXX = BeamCheck.VcapXX
                 STRP.PYpileRES(iSTRP).VcapYY = BeamCheck.VcapYY

@@ -20,7 +20,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim AreaBars As Double
             Dim IsAS3600_2018 As Boolean = False
             AreaBars = CSEC.ReturnTotalLongBarArea
-            AgrossConc = CSEC.ReturnNetConcreteArea(AreaBars)
+            AgrossConc = CSEC.ReturnNetConcreteArea(AreaBars, CountryLookup.Project3D)
             ' The AS3600-2018 flag reaches ReturnDesignFyFc only for non-negative LoadType,
             ' but alpha1 below is applied for any LoadType.
             If C.IsAS3600_2018 = True AndAlso LoadType >= 0 Then IsAS3600_2018 = True

@@ -98,7 +98,7 @@ Partial Module MOD_PileSettlementAnalysis
             '.........................end of timber
 
             Dim RcAreaWL As Double = CSEC.ReturnTotalLongBarArea()
-            Dim Ac As Double = CSEC.ReturnNetConcreteArea(RcAreaWL)
+            Dim Ac As Double = CSEC.ReturnNetConcreteArea(RcAreaWL, CountryLookup.Project3D)
 
             ' Negative LoadType means uplift, so concrete is left out of tension capacity. A zero
             ' net area, such as a hollow section, also skips this step and the later

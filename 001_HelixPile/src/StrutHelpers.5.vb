@@ -101,6 +101,10 @@ Partial Module StrutHelpers
                 Next
             End If
         End Sub
+        ' The largest axial force this strut carries over the stages.
+        Public Function Return_MaxFX() As Double
+            Return GeometryHelpers.Array_FindMax(MySupport.AxialForces)
+        End Function
         Public Shared Function Return_MaxFX(ByRef SupportLines As List(Of Strut)) As Double
             If SupportLines IsNot Nothing = False Then Exit Function
             Dim tempult, maxresult As Double
