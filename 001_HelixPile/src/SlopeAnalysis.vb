@@ -164,6 +164,35 @@ Partial Friend Module SlopeStability2
         End Function
 
         ''' <summary>
+        ''' Whether (x, y) lies in the soil-nail mass, where the nail mass parameters apply: inside
+        ''' the outline of the nail mass line (Surface2, from the wall point at its foot along the
+        ''' nail ends up to the top end) closed by the wall's vertical, or above the top end between
+        ''' it and the wall. False when the stage has no nail mass line.
+        ''' </summary>
+        Public Function UseSoilMassParameters(ByVal x As Double, ByVal y As Double) As Boolean
+            If Surface2 Is Nothing OrElse Surface2.Points Is Nothing OrElse Surface2.Points.Length < 2 Then Return False
+            Dim pts() As GraphDrawing2.DataPoint = Surface2.Points
+            Dim n As Integer = pts.GetUpperBound(0)
+            Dim wall As GraphDrawing2.DataPoint = pts(0), top As GraphDrawing2.DataPoint = pts(n)
+            If top.Y < wall.Y Then wall = pts(n) : top = pts(0)
+            If y >= top.Y Then Return (x - top.X) * (x - wall.X) <= 0
+            ' Ray cast over the closed outline: the line's segments and the wall's vertical from
+            ' the top end's level down to the wall point.
+            Dim poly As New List(Of GraphDrawing2.DataPoint)(pts)
+            Dim corner As GraphDrawing2.DataPoint
+            corner.X = wall.X : corner.Y = top.Y
+            poly.Add(corner)
+            Dim inside As Boolean = False
+            For k As Integer = 0 To poly.Count - 1
+                Dim a As GraphDrawing2.DataPoint = poly(k), b As GraphDrawing2.DataPoint = poly((k + 1) Mod poly.Count)
+                If (a.Y > y) <> (b.Y > y) Then
+                    If x < a.X + (y - a.Y) * (b.X - a.X) / (b.Y - a.Y) Then inside = Not inside
+                End If
+            Next
+            Return inside
+        End Function
+
+        ''' <summary>
         ''' Builds Line from the end points of the nails active in stage Sti. Any exception is
         ''' swallowed, so Line can be left with points already written.
         ''' </summary>
