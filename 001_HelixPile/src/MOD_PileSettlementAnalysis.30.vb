@@ -77,9 +77,9 @@ Partial Module MOD_PileSettlementAnalysis
                     ' distance 3 gives 0.25. dL must be nonzero here.
                     Dbase = (DistanceFromPileStart - SP.Li(iNH).Li) / (SP.Li(iNH).dL)
 
-                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(Dbase, SP.Li(iNH).PreviousSection, True), SteelBeam)
+                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(Dbase, SP.Li(iNH).PreviousSection, True), SteelBeamXml.SteelBeamSection)
                 Else
-                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(), SteelBeam)
+                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(), SteelBeamXml.SteelBeamSection)
                 End If
                 Dim FS As Double = 1
                 ' The load factor applies only under an LRFD steel code when the stage enables the
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' set. In that case the YY direction is checked with GetChecks on the swapped load
                 ' instead of GetChecksYY.
                 If CBool(DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getConcreteSection, ConcreteSection).Type = ConcreteSectionType.DetailedSection) Then
-                    DetailedRebar = CType(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getDetailedSection, ConcreteDetailedSection)
+                    DetailedRebar = CType(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getDetailedSection, SectionAnalysis.SectionState)
                     ' Comparing Count with Nothing tests for an empty collection.
                     If DetailedRebar.Slices.Count = Nothing And DetailedRebar.Rebars Is Nothing Then 'default value are created properties are not symmetric
                         rebarIsSymmetric = True

@@ -45,7 +45,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PCS As Point
             For I2 = 0 To F.Piles.Count - 1
                 Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).MyPile.MyPile.GetLength)
-                Dim BB As BoringClass.Boring
+                Dim BB As BoringHelpers.Boring
                 PCX = SP(I2).MyPile.MyPile.X
                 PCS = SP(I2).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
                 ' The boring is chosen at the X where the pile crosses the ground surface for this

@@ -203,7 +203,7 @@ Module MOD_3D_Project
 
                 ' The new column gets exactly one stage entry, for stage 0, with OCR 1 and
                 ' SoilIndex 1.
-                Dim BlankStage As New MOD_SoilZone.SoilZoneStageProperties
+                Dim BlankStage As New SoilModel.StageProperty
 
                 BlankStage.MyStage = 0
                 BlankStage.OCR = 1
