@@ -149,6 +149,17 @@ Public Class FRM_SoilComparison
     End Sub
 
 
+    ' Whether a parameter is compared for this layer's soil type: the undrained strength only for
+    ' the cohesive types (1 and 3) and the rock strength only for rock (4), as
+    ' GetSoilTypeDescription names the types; the others for every layer.
+    Private Function ShouldIncludeParam(a As EarthPressure.SoilLayer2, param As String) As Boolean
+        Select Case param.ToLower
+            Case "su" : Return a.SoilType = 1 OrElse a.SoilType = 3
+            Case "rockqu" : Return a.SoilType = 4
+        End Select
+        Return True
+    End Function
+
     Private Function GetSoilParam(a As EarthPressure.SoilLayer2, param As String) As Double
         Select Case param.ToLower
             Case "e" : Return a.ElasticModulus

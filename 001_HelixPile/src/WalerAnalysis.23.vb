@@ -19,6 +19,18 @@ Partial Module WalerAnalysis
             Draw_Along_Points(gr, Me.Results, graph, valueScale, originX, originY, fillBrush, CursorPen, offset, Me.Results.RES(stage).VI, Me.Results.RES(stage).VJ, units.Style, units.Material, True, plotValues)
         End Sub
 
+        ' The moment and displacement diagrams along the waler, drawn as the shear one is: the
+        ' values at both ends of each element (MI/MJ, DYI/DYJ), labelled in the moment and length
+        ' units.
+        Public Sub Draw_Waler_Moments(ByRef gr As System.Drawing.Graphics, ByVal stage As Integer, ByRef walerRes As AnalysisData, ByVal graph As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef fillBrush As System.Drawing.SolidBrush, ByRef offset As Double, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef plotValues As Boolean)
+            Dim CursorPen As Pen = System.Drawing.Pens.Black
+            Draw_Along_Points(gr, Me.Results, graph, valueScale, originX, originY, fillBrush, CursorPen, offset, Me.Results.RES(stage).MI, Me.Results.RES(stage).MJ, units.Style, units.Packaging, True, plotValues)
+        End Sub
+        Public Sub Draw_Waler_Displacements(ByRef gr As System.Drawing.Graphics, ByVal stage As Integer, ByRef walerRes As AnalysisData, ByVal graph As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef fillBrush As System.Drawing.SolidBrush, ByRef offset As Double, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef plotValues As Boolean)
+            Dim CursorPen As Pen = System.Drawing.Pens.Black
+            Draw_Along_Points(gr, Me.Results, graph, valueScale, originX, originY, fillBrush, CursorPen, offset, Me.Results.RES(stage).DYI, Me.Results.RES(stage).DYJ, units.Style, units.Panel, True, plotValues)
+        End Sub
+
         Public Sub Draw_Waler_Axial(ByRef gr As System.Drawing.Graphics, ByVal stage As Integer, ByRef walerRes As AnalysisData, ByVal graph As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef fillBrush As System.Drawing.SolidBrush, ByRef offset As Double, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef plotValues As Boolean)
             Dim CursorPen As Pen = System.Drawing.Pens.Black
             Draw_Along_Points(gr, Me.Results, graph, valueScale, originX, originY, fillBrush, CursorPen, offset, Me.Results.RES(stage).PI, Me.Results.RES(stage).PJ, units.Style, units.Material, True, plotValues)
