@@ -153,7 +153,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Else
                         LLBot = BB.EL(I4 + 1)
                     End If
-                    Pycv.addSoilLayer(MySoils(BB.MyLayers(I4).LayerIndx), LLTop, LLBot)
+                    Pycv.addSoilLayer(MySoils(BB.Layers(I4).SoilTypeIndex), LLTop, LLBot)
                 Next I4
                 If HA(I2).LateralAssume.IgnoreGeorgiadisCorrect = False Then
                     Pycv.ImplementGeorgiadisCorrection(BB.EL(1))
