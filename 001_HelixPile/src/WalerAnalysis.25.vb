@@ -342,6 +342,21 @@ Partial Module WalerAnalysis
             Return axialVar3
         End Function
 
+        ' The wale's section as the plan labels it: the steel beam's designation (with the count
+        ' when several beams are used) or the concrete section's shape, and with detailed the
+        ' section's name before it.
+        Public Function ReturnWaleDescription(ByRef section As WaleSectionModule.WaleSection, ByVal detailed As Boolean, ByRef project As CountryLookup.ProjectModel) As String
+            Dim d As String = ""
+            If section.Type = 0 Then
+                d = section.BM.DES
+                If section.UseMultipleBeams AndAlso section.nBeams > 1 Then d = section.nBeams & "x" & d
+            ElseIf section.SL IsNot Nothing Then
+                d = section.SL.ReturnDescribeShape()
+            End If
+            If detailed AndAlso Not String.IsNullOrEmpty(section.Name) Then d = section.Name & " (" & d & ")"
+            Return d
+        End Function
+
         Public Function ReturnWaleDescription(ByVal detailed As Boolean, ByRef wales As List(Of WaleSectionModule.WaleSection), ByRef project As CountryLookup.ProjectModel) As String
             Return Me.ReturnWaleDescription(wales(WL_Index), detailed, project)
         End Function
