@@ -2,6 +2,11 @@ Imports System.Math
 
 Partial Module CylinderDrawings
     Partial Public Class PileRenderer
+        ' BasicLoad.Type of a load applied at a node, 1 as the program's point load routines set
+        ' a new point load.
+        Private Enum DistriType
+            Nodal = 1
+        End Enum
 
         Public Function FunDrawRecDeformed(ByVal pileIndex, ByVal scale, ByVal sectionWidth, ByVal sectionHeight, ByVal extra, ByVal centerX, ByVal centerY, ByVal centerZ, ByVal minDistance, ByVal maxDistance, ByVal drawMode)
             Dim IncludeNode As New List(Of Integer)

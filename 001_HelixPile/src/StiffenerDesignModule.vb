@@ -2,6 +2,14 @@ Imports System.Math
 
 Partial Module StiffenerDesignModule
     Partial Public Class StiffenerDesigner
+        ' ConnectionInput.WeldDesignation: 0 the E70 electrode, 1 the E6013 one (the two codes the
+        ' weld routines select).
+        Private Enum eWeldType
+            E6013 = 1
+        End Enum
+        ' The resistance factor of yielding under the combined (von Mises) stress of an end plate
+        ' weld, 0.9 as for yielding in LRFD; stud anchors take the 0.75 of fracture instead.
+        Private Const phi_vonmises As Double = 0.9
 
         Public CheckMode As Integer = 2
         Public IsChecked As Boolean = False
