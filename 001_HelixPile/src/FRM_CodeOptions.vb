@@ -26,7 +26,7 @@ Public Class FRM_CodeOptions
             Me.SupportCodeCombo.Items.Add(TimberDesignModule.TimberDesignCodes(j).Name)
         Next
         Me.ConcCodeCombo.SelectedIndex = CountryLookup.DesignSections(nDES).ConcCodeIndex
-        Me.SupportCodeCombo.SelectedIndex = CountryLookup.DesignSections(nDES).ae
+        Me.SupportCodeCombo.SelectedIndex = CountryLookup.DesignSections(nDES).ConcCodeUlt
 
         Dim nCode As Integer
         For i = 0 To nus.GetUpperBound(0)
@@ -47,7 +47,7 @@ Public Class FRM_CodeOptions
                 CountryLookup.DesignSections(i).SteelCodeIndex = mCode
                 CountryLookup.DesignSections(i).MySupportSteelCodeALL = mCode
                 CountryLookup.DesignSections(i).MySupportSteelCodeULT = nCode2
-                CountryLookup.DesignSections(i).ae = Me.SupportCodeCombo.SelectedIndex
+                CountryLookup.DesignSections(i).ConcCodeUlt = Me.SupportCodeCombo.SelectedIndex
             Next
         End If
 

@@ -24,7 +24,7 @@ Partial Class FRM_EDIT_3
             Select Case N
                 Case NumericConstants.GetInt(2)
                     Try
-                        Call New FRM_EditLineLoad(MyN11, CountryLookup.DesignSections(nSectionCur).lb, nSectionCur)
+                        Call New FRM_EditLineLoad(MyN11, CountryLookup.DesignSections(nSectionCur).CurrentStage, nSectionCur)
                     Catch ex As Exception
 
 

@@ -98,7 +98,7 @@ Partial Public Class FRM_LoadAlongPile
         Me.ColMx.HeaderText = Me.ColMx.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
         Me.ColMy.HeaderText = Me.ColMy.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
 
-        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).b).GeneralInfo.IncludePileWeight
+        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).GeneralInfo.IncludePileWeight
     End Sub
     Private Sub GetBasicFRM(ByRef a As Object, ByRef b As Integer)
         If L_edit.MyLoads Is Nothing = False Then

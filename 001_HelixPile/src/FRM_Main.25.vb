@@ -40,7 +40,7 @@ Partial Public Class FRM_Main
             Else
                 If CountryLookup.Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.External_FEM Then
                     If DynamicTimestepComboBox.SelectedIndex > -1 Then
-                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).eq = DynamicTimestepComboBox.SelectedIndex
+                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).ModelIndexAlt = DynamicTimestepComboBox.SelectedIndex
                         CountryLookup.Project3D.DesignSections(SelectedLoadCase).ImportOutputFEM(SelectedLoadCase)
                         Call refreshViews()
                     End If

@@ -68,7 +68,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_PilePlugging_Click(sender As Object, e As EventArgs) Handles PilePluggingButton.Click
         Try
             Dim curitem = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
-            Dim curx = CountryLookup.Project3D.DesignSections(SelectedLoadCase).PileBoringPointIndex
+            Dim curx = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Dim frm As New FRM_PilePlugging(curitem, curx)
             If frm.GetVals = False Then Exit Sub

@@ -74,13 +74,13 @@ Partial Public Class FRM_Reports
     End Sub
     Private Sub brep132_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).graphics)
+        Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
     Private Sub brep133_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EleventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).graphics)
+        Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub

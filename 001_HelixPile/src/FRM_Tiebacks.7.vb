@@ -42,7 +42,7 @@ Partial Public Class FRM_Tiebacks
             If result = MsgBoxResult.Ok Then
                 GetValues = True
                 CountryLookup.DesignSections(_sectionIndex).IsCalculated = False
-                CountryLookup.DesignSections(_sectionIndex).Stages(CountryLookup.DesignSections(_sectionIndex).b).IsCalculated = False
+                CountryLookup.DesignSections(_sectionIndex).Stages(CountryLookup.DesignSections(_sectionIndex).CurrentStage).IsCalculated = False
             End If
         Else
             GetValues = True

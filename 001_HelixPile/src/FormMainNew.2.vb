@@ -39,9 +39,9 @@ Partial Public Class FormMainNew
                 UnitConversions.SelectedLoadCase = nSectionCur
                 Me.ParentForm.Invalidate()
             End If
-            If CountryLookup.Project3D.DesignSections(nSectionCur).Level_Selected <> SectionTabs.SelectedIndex Then
-                CountryLookup.Project3D.DesignSections(nSectionCur).Level_Selected = Math.Min(SectionTabs.SelectedIndex, CountryLookup.Project3D.DesignSections(nSectionCur).Stages.Count - BinaryResources.GetInt(0))
-                CountryLookup.Project3D.DesignSections(nSectionCur).Level_Selected = Math.Max(CountryLookup.Project3D.DesignSections(nSectionCur).Level_Selected, BinaryResources.GetInt(1))
+            If CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage <> SectionTabs.SelectedIndex Then
+                CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Min(SectionTabs.SelectedIndex, CountryLookup.Project3D.DesignSections(nSectionCur).Stages.Count - BinaryResources.GetInt(0))
+                CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Max(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, BinaryResources.GetInt(1))
                 Me.ParentForm.Invalidate()
             End If
 

@@ -39,7 +39,7 @@ Class PierEditorForm
     End Sub
 
     Private Sub BTN_editCommonFoundation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditCommonFoundationButton.Click
-        Dim iop As New FootingDesignForm(1, piers(SectionList.SelectedIndex).PileCap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).b, False, -1, -1, -1, UnitConversions.SelectedLoadCase)
+        Dim iop As New FootingDesignForm(1, piers(SectionList.SelectedIndex).PileCap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, False, -1, -1, -1, UnitConversions.SelectedLoadCase)
     End Sub
 
     Private Sub CHBX_AlignWithDeck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AlignWithDeckCheck.CheckedChanged
@@ -89,7 +89,7 @@ Class PierEditorForm
                 Dim pierDialog As New HelixPile.Form_pierEdit(piers(SectionList.SelectedIndex).Bents(e.RowIndex))
                 pierDialog.ShowDialog()
             ElseIf e.ColumnIndex = 2 Then
-                Dim footingDialog As New FootingDesignForm(1, piers(SectionList.SelectedIndex).PileCaps(e.RowIndex), CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).b, False, -1, -1, -1, UnitConversions.SelectedLoadCase)
+                Dim footingDialog As New FootingDesignForm(1, piers(SectionList.SelectedIndex).PileCaps(e.RowIndex), CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, False, -1, -1, -1, UnitConversions.SelectedLoadCase)
             End If
         End If
     End Sub

@@ -49,7 +49,7 @@ Partial Friend Module SoilSpringSetup
 
             UnitConversions.ShowSearchBar = GetInt(1) <> 0
 
-            section.RoundDesignSectionElevations(GetInt(2), project)
+            section.RoundCoordinates(GetInt(2), project)
             WallDesign.Wall.PerformGFRPconsistencyChecks(project.Walls)
 
             Try

@@ -145,7 +145,7 @@ Partial Module StrutHelpers
                             Try
                                 Dim WALESPINDEX As Integer = WL(Me.WL1_Index).SP_Index
                                 If WALESPINDEX >= 0 Then
-                                    CURRENTL = PRS.DesignSections(WP(WPIndex).DS_Index).v(WALESPINDEX).Lfree
+                                    CURRENTL = PRS.DesignSections(WP(WPIndex).DS_Index).Supports2(WALESPINDEX).Lfree
                                 Else
                                     CURRENTL = Luser
                                 End If

@@ -113,7 +113,7 @@ Partial Module StrutHelpers
                                 ' UseCustomL below overrides both.
                                 Dim STRUtINDEX As Integer = Wales(WL1_Index).SP_Index
                                 If STRUtINDEX >= BinaryResources.GetInt(1) Then
-                                    Lstrut = STRUTs.DesignSections(wps(pers_index1).DS_Index).v(STRUtINDEX).Lfree
+                                    Lstrut = STRUTs.DesignSections(wps(pers_index1).DS_Index).Supports2(STRUtINDEX).Lfree
                                 Else
                                     Lstrut = Luser
                                 End If

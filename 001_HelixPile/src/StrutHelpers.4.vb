@@ -164,7 +164,7 @@ Partial Module StrutHelpers
                                     ' SP_Index on the waler falls back to Luser.
                                     Dim ji As Integer = Walers(WL1_Index).SP_Index
                                     If ji >= 0 Then
-                                        Temp_Distance = EE.DesignSections(WallPerimeters(OCenterOffset).DS_Index).v(ji).Lfree
+                                        Temp_Distance = EE.DesignSections(WallPerimeters(OCenterOffset).DS_Index).Supports2(ji).Lfree
                                     Else
                                         Temp_Distance = Me.Luser
                                     End If

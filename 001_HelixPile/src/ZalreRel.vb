@@ -15,6 +15,11 @@ Partial Public Class DesignSection
     Public Const [Default] As Integer = 1
     Public Const MaxStageCount As Integer = 7
 
+    ' CPT tip search window that a stage's GeneralInfo.CPT_TipSearchMethod holds; the member's number is the one its name carries.
+    Public Enum SPT_Tip_SearchMethods
+        _01_GEO_Selected_Min_2Dias = 1
+    End Enum
+
     Public Function GenerateMSEtableSummary(ByRef iWall As Integer) As String(,)
 
         Dim NumOfExcavationStages As Integer = GetNumberOfStages()
