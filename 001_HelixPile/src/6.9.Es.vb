@@ -123,7 +123,7 @@ Friend Class CircularSection
     End Function
     Public Function getMass()
 
-        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * CountryLookup.Project3D.StructuralMaterials(TimberId).g / (MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).Water.g * MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
+        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * CountryLookup.Project3D.StructuralMaterials(TimberId).g / (MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).Water.Height * MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
 
     End Function
 

@@ -654,7 +654,7 @@ Friend Class ConcreteOctaSec
                 mc += CountryLookup.Steel(0).g * Me.PositionedBeams(jj - 1).SteelSection.A
             Next
         End If
-        Return mc / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return mc / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
 
     End Function
 #Region "OpenSeesCodeGeneration"

@@ -119,7 +119,7 @@ Friend Class CircularConcreteSection
                 M += CountryLookup.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        Return M / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
+        Return M / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
 
     End Function
     Public Overrides Function getAbearing(Optional flag1 As Boolean = False, Optional factor As Single = 1, Optional index As Integer = 0, Optional flag2 As Boolean = False)

@@ -743,7 +743,7 @@ Friend Class ConcreteCirHoSec
                 Answer = Answer + CountryLookup.Steel(0).g * PositionedBeams(iBeam - 1).SteelSection.A
             Next
         End If
-        Return Answer / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return Answer / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
     End Function
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
         Dim conv4 = CountryLookup.GeneralInfo.ConvDX ^ 4.0

@@ -168,7 +168,7 @@ Friend Class ConcreteCirSec
         End If
         ' Project3D.DesignSections(0) must exist. If water unit weight times ConvG is zero, the
         ' Double division yields Infinity or NaN rather than an error.
-        getMass = A / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
+        getMass = A / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
 
     End Function
     Public Overrides Function getAbearing(Optional ByVal Isplugged As Boolean = False, Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0,

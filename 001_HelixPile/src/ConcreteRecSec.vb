@@ -976,7 +976,7 @@ Friend Class ConcreteRecSec
         ' Concrete weight uses the gross W*H, and every beam adds Steel(0).g times its area,
         ' internal beams included. The sum is divided by the water unit weight of design section 0
         ' times ConvG.
-        Return m / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return m / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
     End Function
 
     Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)

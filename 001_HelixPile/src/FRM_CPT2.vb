@@ -1001,7 +1001,7 @@ Public Class FRM_CPT2
             If ind >= 0 Then
                 Dim Z = FormCPTs.Item(ind)
 
-                Z.ProcessProperties(CountryLookup.GeneralInfo, MOD_3D_Project.DesignSections(0).Water.g)
+                Z.ProcessProperties(CountryLookup.GeneralInfo, MOD_3D_Project.DesignSections(0).Water.Height)
                 UpdateCPTform(FormCPTs(ind))
             End If
         Catch ex As Exception

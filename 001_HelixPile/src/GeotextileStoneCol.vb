@@ -83,7 +83,7 @@ Public Class GeotextileStoneCol
     End Function
     Function getMass()
         Dim v = NumericConstants.GetDouble(10) * ((Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)) * MOD_3D_Project.Project3D.Soils(MOD_3D_Project.Project3D.StoneColumnSections(SectionId).Zone.StageProperties(NumericConstants.GetInt(1)).SoilIndex).gt
-        Return v / MOD_3D_Project.DesignSections(NumericConstants.GetInt(1)).Water.g
+        Return v / MOD_3D_Project.DesignSections(NumericConstants.GetInt(1)).Water.Height
     End Function
     Public Overrides Function getExternalMaterial()
         Return NumericConstants.GetInt(3)

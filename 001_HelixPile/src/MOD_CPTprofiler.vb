@@ -45,7 +45,7 @@ Module MOD_CPTprofiler
             Dim C1(u) As CPTprofilerList
             ' DS must already hold at least one section, because its water unit weight is used for
             ' every log.
-            Dim MyWgamma As Double = DS(0).Water.g
+            Dim MyWgamma As Double = DS(0).Water.Height
             '
             For i As Integer = 0 To u
                 Try

@@ -131,13 +131,13 @@ Partial Module MOD_DeepCalculator
                     ' Dividing by convert turns unit weight times head into the output pressure
                     ' unit. For example, g = 62.4 and 10 of head give 624 / 1000 = 0.624. For
                     ' UnitSystem >= 2, convert is 1/ConvG, so the division multiplies by ConvG.
-                    MyW.WpresL(i, n) = (DS.Water.g * MyW.HTL(i, n)) / convert
+                    MyW.WpresL(i, n) = (DS.Water.Height * MyW.HTL(i, n)) / convert
                     If InEx = True And SignCentrifuge = -1 Then
                         If MyW.RES.EL(i) > Ysl Then
                             MyW.WpresL(i, n) = 0.0
                         End If
                     End If
-                    MyW.WpresR(i, n) = (DS.Water.g * MyW.HTR(i, n)) / convert
+                    MyW.WpresR(i, n) = (DS.Water.Height * MyW.HTR(i, n)) / convert
                     If InEx = True And SignCentrifuge = 1 Then
                         If MyW.RES.EL(i) > Ysr Then
                             MyW.WpresR(i, n) = 0.0

@@ -96,7 +96,7 @@ Partial Module MOD_DeepCalculator
             Dim iX As Integer
             Dim DistanceAbove As Double
             Dim DistanceBelow As Double
-            For myStage = 0 To DS.Stages.GetUpperBound(0)
+            For myStage = 0 To DS.Stages.Count - 1
                 iWall = DS.Stages(myStage).SurfaceL.GetUpperBound(0)
                 ' Each stage uses the Y of its last SurfaceL point as its surface elevation.
                 ELsurface = DS.Stages(myStage).SurfaceL(iWall).Y

@@ -351,7 +351,7 @@ Partial Module MOD_DesignSection
         ' A failure partway stops the loop, leaving later stages and later fields of that stage
         ' unconverted while earlier ones stay converted.
         Try
-            For i = 0 To DS.Stages.GetUpperBound(0)
+            For i = 0 To DS.Stages.Count - 1
                 S.Prestress(i) *= U.PoissonRatio
                 S.Pall(i) *= U.PoissonRatio
                 S.PallGEO(i) *= U.PoissonRatio
@@ -386,7 +386,7 @@ Partial Module MOD_DesignSection
             S.FSP_MAX = Math.Round(S.FSP_MAX, U.rF)
             S.FSP_MIN = Math.Round(S.FSP_MIN, U.rF)
             Try
-                For i = 0 To DS.Stages.GetUpperBound(0)
+                For i = 0 To DS.Stages.Count - 1
                     S.Prestress(i) = Math.Round(S.Prestress(i), U.rF)
                     S.Pall(i) = Math.Round(S.Pall(i), U.rF)
                     S.PallSTR(i) = Math.Round(S.PallSTR(i), U.rF)

@@ -481,7 +481,7 @@ Partial Module MOD_DesignSection
         ' move SubStages
         If MoveStagesB Then
             Try
-                Dim N As Integer = DS.Stages.GetUpperBound(0)
+                Dim N As Integer = DS.Stages.Count - 1
                 Dim J As Integer
 
                 For J = 0 To N
@@ -491,7 +491,7 @@ Partial Module MOD_DesignSection
             End Try
 
             Try
-                Dim N As Integer = DS.Stages.GetUpperBound(0)
+                Dim N As Integer = DS.Stages.Count - 1
                 Dim J As Integer
 
                 For J = 0 To N

@@ -46,13 +46,13 @@ Partial Module MOD_DesignSection
                     TR.Nodes.Item(o).Nodes.Item(i2).ImageIndex = DesignSectionStageBlockICO
                     TR.Nodes.Item(o).Nodes.Item(i2).SelectedImageIndex = DesignSectionStageBlockICO
 
-                    ax = DS(i2).Stages.GetUpperBound(0)
+                    ax = DS(i2).Stages.Count - 1
                     If LangNumber = 1 Then
                         ' The number shown is the upper bound of Stages, not the element count.
                         ' Stages(0..3) displays as "3 stages".
-                        a = CStr(DS(i2).Stages.GetUpperBound(0)) + " fasi"
+                        a = CStr(DS(i2).Stages.Count - 1) + " fasi"
                     Else
-                        a = CStr(DS(i2).Stages.GetUpperBound(0)) + " stages"
+                        a = CStr(DS(i2).Stages.Count - 1) + " stages"
                     End If
 
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Add(a)

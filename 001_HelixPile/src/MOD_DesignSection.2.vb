@@ -88,14 +88,14 @@ Partial Module MOD_DesignSection
             DS2.Water = DS1.Water
 
             ' delete existing stages
-            NStages = DS1.Stages.GetUpperBound(0)
+            NStages = DS1.Stages.Count - 1
             ' When soil code options are not copied, the target keeps its own per-stage soil code
             ' settings. They are saved here, the stage array is resized to the source count, and
             ' the saved values are written back by index.
             If CopySoilCodeOptionsB = False Then
                 Dim n2b As Integer
                 Try
-                    n2b = DS2.Stages.GetUpperBound(0)
+                    n2b = DS2.Stages.Count - 1
                 Catch ex As Exception
                     ' A target with no stage array has nothing to keep, so no saved values are
                     ' written back.
@@ -257,7 +257,7 @@ Partial Module MOD_DesignSection
             End Try
             ' Nstages holds the highest stage index, not the count. This also rewrites the
             ' source's value.
-            DS1.Nstages = DS1.Stages.GetUpperBound(0)
+            DS1.Nstages = DS1.Stages.Count - 1
             DS2.Nstages = DS1.Nstages
         Catch EX As Exception
             ' Any error reaching here leaves the target partly copied.

@@ -38,7 +38,7 @@ Partial Module MOD_DesignSection
             Dim TempCode As SoilCodeDefaults.SoilCodeSet = Nothing
             Reset_SoilCode(TempCode)
             With DS
-                For i = 0 To .Stages.GetUpperBound(0)
+                For i = 0 To .Stages.Count - 1
                     'looping in stages
                     .Return_TempUserCode(i, nCase, TempCode)
                     ' Only the first soil code case, S(0), of each stage's code is used.

@@ -402,7 +402,7 @@ Partial Module MOD_DesignSection
                     BDiff = False
                     ' Stage 0 is compared with itself, so a single-stage section always yields one
                     ' all-stages row.
-                    For iStage = 0 To DS(i).Stages.GetUpperBound(0)
+                    For iStage = 0 To DS(i).Stages.Count - 1
                         CodeIndex_cur = -1
                         CaseIndex_curr = -1
                         If (DS(i).Stages(iStage).SoilCode_Use) Then
@@ -442,7 +442,7 @@ Partial Module MOD_DesignSection
                         End If
                     Else
                         'Different soil codes
-                        For iStage = 0 To DS(i).Stages.GetUpperBound(0)
+                        For iStage = 0 To DS(i).Stages.Count - 1
                             iStage_cur = iStage_cur + 1
                             ReDim Preserve S(3, iStage_cur), RowCodeIndex(iStage_cur), RowCaseIndex(iStage_cur), RowDSindex(iStage_cur), RowStageIndex(iStage_cur)
                             RowDSindex(iStage_cur) = i
@@ -513,7 +513,7 @@ Partial Module MOD_DesignSection
                 FS_STR_index = DS(i).Stages(iStage).FS_STR_Wall
 
                 BDiff = False
-                For iStage = 0 To DS(i).Stages.GetUpperBound(0)
+                For iStage = 0 To DS(i).Stages.Count - 1
                     Steel_Ignore_prev = DS(i).Stages(iStage).UseWallFS
                     FS_STR_index_prev = DS(i).Stages(iStage).FS_STR_Wall
                     If (Steel_Ignore <> Steel_Ignore_prev) Then
@@ -547,7 +547,7 @@ Partial Module MOD_DesignSection
                         S(3, iStage_cur) = "Service"
                     End If
                 Else
-                    For iStage = 0 To DS(i).Stages.GetUpperBound(0)
+                    For iStage = 0 To DS(i).Stages.Count - 1
                         iStage_cur = iStage_cur + 1
                         ReDim Preserve S(3, iStage_cur), RowCodeIndex(iStage_cur), RowCaseIndex(iStage_cur), RowDSindex(iStage_cur), RowStageIndex(iStage_cur)
                         RowDSindex(iStage_cur) = i

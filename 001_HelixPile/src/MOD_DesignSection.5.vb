@@ -336,7 +336,7 @@ Partial Module MOD_DesignSection
         ' Example: a 180 px wide classic block plus the gap puts the water text at Xloc + 190.
         ComputeXo = ComputeXo + s3.Width
 
-        s = "Water g= " & Math.Round(DS.Water.g, 3) & " " & MyI.UnitDS & vbCrLf
+        s = "Water g= " & Math.Round(DS.Water.Height, 3) & " " & MyI.UnitDS & vbCrLf
         s = s + "Mode: "
 
 
@@ -526,7 +526,7 @@ Partial Module MOD_DesignSection
 
         Dim WATERtext As String = "Water"
         If LangNumber = 1 Then WATERtext = "Acqua"
-        WATERtext = WATERtext & " g= " & Math.Round(DS.Water.g, 3) & " " & MyI.UnitDS & vbCrLf
+        WATERtext = WATERtext & " g= " & Math.Round(DS.Water.Height, 3) & " " & MyI.UnitDS & vbCrLf
         Dim WaterMODE As String = ""
         ' Outside modes 1 to 4 the water value stays empty. With a lining, each mode gets its own
         ' wording in both languages.
@@ -937,7 +937,7 @@ Partial Module MOD_DesignSection
 
         s1 = "Water"
         If LangNumber = 1 Then s1 = "Acqua"
-        s1 = s1 & " g= " & Math.Round(DS.Water.g, 3) & " " & MyI.UnitDS & vbCrLf
+        s1 = s1 & " g= " & Math.Round(DS.Water.Height, 3) & " " & MyI.UnitDS & vbCrLf
         If LangNumber = 1 Then
             s1 = s1 + "Tipo: "
 

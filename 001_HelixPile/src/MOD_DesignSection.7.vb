@@ -116,7 +116,7 @@ Partial Module MOD_DesignSection
         Public Sub AddNewSurfaceLineLoad(ByRef MyL As List(Of LineLoads.LineLoad), ByVal FirstLoad As Boolean, ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
             ' Nstages is refreshed from the Stages array so every per-stage array below matches
             ' the current stage count.
-            MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages.GetUpperBound(0)
+            MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages.Count - 1
             Dim idot, inew As Integer
             Dim nStages1, StageCur As Integer
             nStages1 = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages
@@ -159,7 +159,7 @@ Partial Module MOD_DesignSection
 #Region "surcharge"
 
     Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
-            MOD_3D_Project.DesignSections(nSectionCur).Nstages = MOD_3D_Project.DesignSections(nSectionCur).Stages.GetUpperBound(0)
+            MOD_3D_Project.DesignSections(nSectionCur).Nstages = MOD_3D_Project.DesignSections(nSectionCur).Stages.Count - 1
             Dim idot As Integer
             Dim nStages1, StageCur As Integer
 
@@ -219,7 +219,7 @@ Partial Module MOD_DesignSection
     Public Sub RedimMySurcharges(ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef DS As SummaryTableBuilder.DesignSection)
         SUR.Clear()
         Dim nStages1 As Integer
-        nStages1 = DS.Stages.GetUpperBound(0)
+        nStages1 = DS.Stages.Count - 1
         SUR.Add(New MOD_Surcharges.Surcharge)
         SUR(0).CreateStages(nStages1)
     End Sub
@@ -480,7 +480,7 @@ Partial Module MOD_DesignSection
 
         DS.Supports.Clear()
         Dim nStages1 As Integer
-        nStages1 = DS.Stages.GetUpperBound(0)
+        nStages1 = DS.Stages.Count - 1
         Dim ik As Integer
         For ik = 0 To 0
             DS.Anchors3.Add(New MOD_PileClass.Pile)
@@ -505,7 +505,7 @@ Partial Module MOD_DesignSection
         ' ReDim without Preserve discards all existing supports and leaves exactly one.
         ReDim SP(0)
         Dim nStages1 As Integer
-        nStages1 = DS.Stages.GetUpperBound(0)
+        nStages1 = DS.Stages.Count - 1
         Dim ik As Integer
         For ik = 0 To 0
             SP(ik).Type = 0

@@ -380,9 +380,9 @@ Partial Module MOD_DesignSection
         ResetCalculatedDesignSection(DS, False)
         ' Nstages is the upper bound of Stages (count - 1), not the count. It is read again first
         ' because it may be stale. With 3 stages, Nstages is 2 and the new stage goes at index 3.
-        DS.Nstages = DS.Stages.GetUpperBound(0)
+        DS.Nstages = DS.Stages.Count - 1
         DS.AddStage(DS.Stages, DS.Nstages + 1)
-        DS.Nstages = DS.Stages.GetUpperBound(0)
+        DS.Nstages = DS.Stages.Count - 1
         ' The new last stage becomes the current stage.
         DS.CurrentStage = DS.Nstages
     End Sub
@@ -402,7 +402,7 @@ Partial Module MOD_DesignSection
                     If ResetStageCur = True Then
                         ' This clamps the current stage so it stays a valid index. For example,
                         ' StageCur 4 with an upper bound of 3 after the delete becomes 3.
-                        DS(Icur).CurrentStage = Math.Min(DS(Icur).CurrentStage, DS(Icur).Stages.GetUpperBound(0))
+                        DS(Icur).CurrentStage = Math.Min(DS(Icur).CurrentStage, DS(Icur).Stages.Count - 1)
                     End If
                 Catch ex As Exception
                 End Try
@@ -411,7 +411,7 @@ Partial Module MOD_DesignSection
         '3. delete the stage from the main selected design section
         DeleteStageDS(DS(A), MyN)
         If ResetStageCur = True Then
-            DS(A).CurrentStage = Math.Min(DS(A).CurrentStage, DS(A).Stages.GetUpperBound(0))
+            DS(A).CurrentStage = Math.Min(DS(A).CurrentStage, DS(A).Stages.Count - 1)
         End If
     End Sub
     Public Sub DeleteStageDS(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer)
@@ -420,7 +420,7 @@ Partial Module MOD_DesignSection
         ' delete fails.
         IsCalculated = False
         Try
-            DS.Nstages = DS.Stages.GetUpperBound(0)
+            DS.Nstages = DS.Stages.Count - 1
             i = DS.Nstages
             DS.DeleteStage(DS.Stages, MyN)
 
@@ -431,7 +431,7 @@ Partial Module MOD_DesignSection
             MsgBox(ex.ToString, MsgBoxStyle.OkOnly, "DEEP: ERROR DELETING STAGE")
         End Try
         ResetCalculatedDesignSection(DS, False)
-        DS.Nstages = DS.Stages.GetUpperBound(0)
+        DS.Nstages = DS.Stages.Count - 1
 
     End Sub
     ''' <summary>

@@ -25,7 +25,7 @@ Partial Module MOD_DesignSection
                         If DS(i).Stages(0).UseMultipleCodes = False Then
 
                             Dim SameCodeB As Boolean = True
-                            For j = 0 To DS(i).Stages.GetUpperBound(0)
+                            For j = 0 To DS(i).Stages.Count - 1
                                 ' A single stage with the soil code off, or with another index or
                                 ' case, disqualifies the section.
                                 If DS(i).Stages(j).SoilCode_Use = False OrElse
@@ -57,7 +57,7 @@ Partial Module MOD_DesignSection
         StageEnd = StageStart
         If n1 = 6 Then
             StageStart = 0
-            StageEnd = MOD_3D_Project.DesignSections(nDES).Stages.GetUpperBound(0)
+            StageEnd = MOD_3D_Project.DesignSections(nDES).Stages.Count - 1
         End If
 
         ' Errors are swallowed, for example when StageCur is outside the stage array. Stages
@@ -66,7 +66,7 @@ Partial Module MOD_DesignSection
             ' UseMultipleCodes is set on every stage, not only on the target range. Turning
             ' multiple codes on clears SoilCode_Use everywhere first, so the next loop can switch
             ' it back on only for the chosen stages.
-            For ns = 0 To MOD_3D_Project.DesignSections(nDES).Stages.GetUpperBound(0)
+            For ns = 0 To MOD_3D_Project.DesignSections(nDES).Stages.Count - 1
                 MOD_3D_Project.DesignSections(nDES).Stages(ns).UseMultipleCodes = useCodeMultB
                 If useCodeMultB = True Then MOD_3D_Project.DesignSections(nDES).Stages(ns).SoilCode_Use = False
             Next
@@ -95,11 +95,11 @@ Partial Module MOD_DesignSection
         StageEnd = StageStart
         If n1 = 6 Then
             StageStart = 0
-            StageEnd = DS.Stages.GetUpperBound(0)
+            StageEnd = DS.Stages.Count - 1
         End If
 
         Try
-            For ns = 0 To DS.Stages.GetUpperBound(0)
+            For ns = 0 To DS.Stages.Count - 1
                 DS.Stages(ns).UseMultipleCodes = useCodeMultB
                 If useCodeMultB = True Then DS.Stages(ns).SoilCode_Use = False
             Next
@@ -135,7 +135,7 @@ Partial Module MOD_DesignSection
             If DS(DS_Current).LinkToDesignSection = True Then
 
                 Child_DS_index = DS(DS_Current).LinkIndex
-                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.GetUpperBound(0)
+                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.Count - 1
                 ' A stage the base does not have aborts the whole call through the Catch. Nothing
                 ' is reset, the return value stays DS_Current and tempB stays False.
                 If iST > iMax_Child Then
@@ -233,7 +233,7 @@ Partial Module MOD_DesignSection
             If DS(DS_Current).LinkToDesignSection = True Then
 
                 Child_DS_index = DS(DS_Current).LinkIndex
-                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.GetUpperBound(0)
+                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.Count - 1
                 If iST > iMax_Child Then
                     MsgBox("This design section: " & DS(DS_Current).Name & vbCrLf &
                            "is linked to design section: " & DS(Child_DS_index).Name & vbCrLf &
@@ -280,7 +280,7 @@ Partial Module MOD_DesignSection
             If DS(DS_Current).LinkToDesignSection = True Then
 
                 Child_DS_index = DS(DS_Current).LinkIndex
-                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.GetUpperBound(0)
+                Dim iMax_Child As Integer = DS(Child_DS_index).Stages.Count - 1
                 If iST > iMax_Child Then
                     MsgBox("This design section: " & DS(DS_Current).Name & vbCrLf &
                            "is linked to design section: " & DS(Child_DS_index).Name & vbCrLf &
@@ -394,7 +394,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Sub ResetCalculatedDesignSection(ByRef DS As SummaryTableBuilder.DesignSection, ByRef ResetOnlySlopeB As Boolean)
 
-        Dim nst As Integer = DS.Stages.GetUpperBound(0)
+        Dim nst As Integer = DS.Stages.Count - 1
         DS.Nstages = nst
         Try
             DS.IsCalculated = False

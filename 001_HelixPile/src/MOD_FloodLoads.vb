@@ -93,7 +93,7 @@ Module MOD_FloodLoads
                 MyXML.Add_SimpleEqual("v", "base", Math.Round(V_base, 3), " base velocity adjusted")
             End If
 
-            Dim WaterWeight As Double = DS.Water.g
+            Dim WaterWeight As Double = DS.Water.Height
             Dim Cdepth As Double = 2.0
             Dim CDwidth As Double = 2.0
 
@@ -333,7 +333,7 @@ Module MOD_FloodLoads
 
             '3. No angle adjustment, pressures based on flow obstruction (multiplied by the element width)
 
-            Dim WaterWeight As Double = DS.Water.g
+            Dim WaterWeight As Double = DS.Water.Height
             Dim Cdepth As Double = 2.0
             Dim CDwidth As Double = 2.0
 

@@ -55,9 +55,9 @@ Partial Module MOD_Footings
             If (uY <= z) Then Return 0
 
             If (TreatAsPileRaft) Then
-                Return (uY - z) * DS.Water.g * DS.ProjectInfo.ConvG
+                Return (uY - z) * DS.Water.Height * DS.ProjectInfo.ConvG
             Else
-                Return Math.Min(uY - z, T) * DS.Water.g * DS.ProjectInfo.ConvG
+                Return Math.Min(uY - z, T) * DS.Water.Height * DS.ProjectInfo.ConvG
             End If
         End Function
         ''' <summary>

@@ -70,7 +70,7 @@ Partial Module MOD_Helical
         S.Li.Add(New Lsection(S.Lfree + S.Lfix, 0))
         ' Per-stage arrays are sized to the design section's stages, and every stage starts
         ' active.
-        S.Redim_Support_Nstages((DS.Stages.GetUpperBound(0)))
+        S.Redim_Support_Nstages((DS.Stages.Count - 1))
         For i = 0 To S.IsActive.GetUpperBound(0)
             S.IsActive(i) = True
         Next

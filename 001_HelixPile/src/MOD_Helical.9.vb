@@ -62,7 +62,7 @@ Partial Module MOD_Helical
                 ' The stage count, not the length of Prestress, sets how many entries are scaled.
                 ' Any exception here is caught, so PileWeight and the remaining Prestress entries
                 ' may stay unscaled.
-                Dim last As Integer = DS.Stages.GetUpperBound(0)
+                Dim last As Integer = DS.Stages.Count - 1
                 PileWeight *= U.PoissonRatio
                 For i As Integer = 0 To last
                     Prestress(i) *= U.PoissonRatio
@@ -99,7 +99,7 @@ Partial Module MOD_Helical
 
                 Try
                     PileWeight = Math.Round(PileWeight, U.rF)
-                    For i As Integer = 0 To DS.Stages.GetUpperBound(0)
+                    For i As Integer = 0 To DS.Stages.Count - 1
                         Prestress(i) = Math.Round(Prestress(i), U.rF)
                     Next
                 Catch ex As Exception

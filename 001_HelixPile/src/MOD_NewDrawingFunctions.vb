@@ -122,11 +122,11 @@ Module MOD_NewDrawingFunctions
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
                 If .Stages(iST).Water.UseCustomSurface = False Then
-                    If .Water.DetectPathL.IsSelected = True Then
-                        .Water.DetectPathL.Draw(g, MyColor)
+                    If .Water.Upper.IsSelected = True Then
+                        .Water.Upper.Draw(g, MyColor)
                     End If
-                    If .Water.DetectPathR.IsSelected = True Then
-                        .Water.DetectPathR.Draw(g, MyColor)
+                    If .Water.Lower.IsSelected = True Then
+                        .Water.Lower.Draw(g, MyColor)
                     End If
                 Else
                     If .Stages(iST).Water.CustomSurface.DetectPath.IsSelected = True Then
@@ -257,13 +257,13 @@ Module MOD_NewDrawingFunctions
         Try
             If DS.Stages(MyN).Water.UseCustomSurface = False Then
                 Try
-                    If DS.Water.DetectPathL Is Nothing Then DS.Water.DetectPathL = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    If DS.Water.Upper Is Nothing Then DS.Water.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
                     ' band spans the full graph width.
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 Catch ex As Exception
-                    DS.Water.DetectPathL = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Water.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 End Try
             Else
                 ' The custom water surface path records MyN as its stage.
@@ -645,19 +645,19 @@ Module MOD_NewDrawingFunctions
         Dim iCount As Integer = 0
         Dim CurentState(iCount + 1) As Boolean
         Try
-            CurentState(0) = DS.Water.DetectPathL.IsSelected
-            DS.Water.DetectPathL.IsSelected = False
-            CurentState(1) = DS.Water.DetectPathR.IsSelected
-            DS.Water.DetectPathR.IsSelected = False
+            CurentState(0) = DS.Water.Upper.IsSelected
+            DS.Water.Upper.IsSelected = False
+            CurentState(1) = DS.Water.Lower.IsSelected
+            DS.Water.Lower.IsSelected = False
             If DS.Stages(MyN).Water.UseCustomSurface = False Then
                 Try
-                    If DS.Water.DetectPathL.IsDetected(MyX, MyY) = True Then
+                    If DS.Water.Upper.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
-                        DS.Water.DetectPathL.IsSelected = True
+                        DS.Water.Upper.IsSelected = True
                     End If
-                    If DS.Water.DetectPathR.IsDetected(MyX, MyY) = True Then
+                    If DS.Water.Lower.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
-                        DS.Water.DetectPathR.IsSelected = True
+                        DS.Water.Lower.IsSelected = True
                     End If
                 Catch ex As Exception
                 End Try
@@ -672,13 +672,13 @@ Module MOD_NewDrawingFunctions
                     DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected = True
                 End If
             End If
-            If CurentState(0) <> DS.Water.DetectPathL.IsSelected Then
+            If CurentState(0) <> DS.Water.Upper.IsSelected Then
                 ChangeHasOccured = True
-            ElseIf CurentState(1) <> DS.Water.DetectPathR.IsSelected Then
+            ElseIf CurentState(1) <> DS.Water.Lower.IsSelected Then
                 ChangeHasOccured = True
             ElseIf iCount > 0 Then
                 For i = 1 To iCount
-                    If CurentState(i + 1) <> DS.Water.DetectPathR.IsSelected Then
+                    If CurentState(i + 1) <> DS.Water.Lower.IsSelected Then
                         ChangeHasOccured = True
                         Exit For
                     End If
@@ -687,8 +687,8 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
             ' New paths have empty outlines, so they cannot be hit until UpdateDetectionPaths
             ' rebuilds them.
-            DS.Water.DetectPathL = New DetectionPath(0, 0, 0, 0)
-            DS.Water.DetectPathR = New DetectionPath(0, 0, 0, 0)
+            DS.Water.Upper = New DetectionPath(0, 0, 0, 0)
+            DS.Water.Lower = New DetectionPath(0, 0, 0, 0)
         End Try
         Return SelPileIndex
     End Function

@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
                 dZ0 = 2 * dZ * Math.Tan(RAD_UNIT)
                 ' Below the water level the buoyant weight is used, floored at 0. Above it, gd
                 ' replaces it.
-                sa = Math.Max(MySoil.gt - DS.Water.g, 0)
+                sa = Math.Max(MySoil.gt - DS.Water.Height, 0)
 
                 W = W + dZ0
                 W = Math.Min(W, MaxWidth)

@@ -45,7 +45,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ELwater = MODwater.Water_EL(iST, X, DS, iWater)
             DefaultLog.WriteMSG("c. Add water table")
-            PY.addWaterTable(ELwater, DS.Water.g)
+            PY.addWaterTable(ELwater, DS.Water.Height)
 
             DefaultLog.WriteMSG("d. Add soil layers")
             Dim nS As Integer = B.Nlayers

@@ -228,7 +228,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim INDWAt As Integer
                 wt = MODwater.Water_EL(iST, x, DS, INDWAt)
 
-                MyP.addWaterTable(wt, DS.Water.g)
+                MyP.addWaterTable(wt, DS.Water.Height)
 
                 ' Layers are numbered from 1. Each layer spans from its top elevation to the
                 ' next layer's top. The last layer extends down to elevation -100000.

@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 End If
                 Dim WT As Double = MODwater.Water_EL(iST, PCX, DS, 0)
-                Pycv.addWaterTable(WT, DS.Water.g)
+                Pycv.addWaterTable(WT, DS.Water.Height)
                 Dim I4 As Integer
                 ' Boring layers are 1-based. The last layer is given a bottom of -100000 so soil
                 ' continues below any pile tip.

@@ -201,7 +201,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim WT As Double
                 Dim sw As Integer
                 WT = MODwater.Water_EL(iST, XL, DS, sw)
-                myPyPile.addWaterTable(WT, DS.Water.g)
+                myPyPile.addWaterTable(WT, DS.Water.Height)
                 For n As Integer = 1 To MyBoring.Nlayers
 
                     Dim myELz As Single = MyBoring.EL(n)

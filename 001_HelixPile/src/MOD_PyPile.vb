@@ -371,7 +371,7 @@ Partial Module MOD_PyPile
             PileSections.Add(str)
             ' The weight term is steel area times steel unit weight, divided by water unit
             ' weight times ConvG. The result is expressed relative to water.
-            PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, section.A * Igeo, section.E * A, section.I * A4, section.I * A4, (section.A * Igeo * ModMain.Steel(0).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), section.Dp * Bgeo, section.Dp * Bgeo)
+            PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, section.A * Igeo, section.E * A, section.I * A4, section.I * A4, (section.A * Igeo * ModMain.Steel(0).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), section.Dp * Bgeo, section.Dp * Bgeo)
 
 
             '''''''Then the grouted shaft of the pile if "ANY" Notes: Helical pipe has to be grouted
@@ -392,7 +392,7 @@ Partial Module MOD_PyPile
                 strg.GENERAL_TYPE = 2
                 PileSections.Add(strg)
                 ' The section width is the larger of the pipe and grout diameters.
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (section.A + grA) * Igeo, section.E * A, (section.I + grI) * A4, (section.I + grI) * A4, ((section.A * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(0).g)) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), Math.Max(section.Dp, pile.ShaftGroutDiameter) * Bgeo, Math.Max(section.Dp, pile.ShaftGroutDiameter) * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (section.A + grA) * Igeo, section.E * A, (section.I + grI) * A4, (section.I + grI) * A4, ((section.A * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(0).g)) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), Math.Max(section.Dp, pile.ShaftGroutDiameter) * Bgeo, Math.Max(section.Dp, pile.ShaftGroutDiameter) * Bgeo)
             End If
             'First create the external pipe of the pile
             If (section.HasExternalPipe) Then
@@ -404,7 +404,7 @@ Partial Module MOD_PyPile
                 strtP.GENERAL_TYPE = 3
                 PileSections.Add(strtP)
 
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (section.A + section.ExternalPipe.A) * Igeo, section.E * A, (section.I + section.ExternalPipe.I) * A4, (section.I + section.ExternalPipe.I) * A4, ((section.A + section.ExternalPipe.A) * Igeo * ModMain.Steel(0).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), section.ExternalPipe.Dp * Bgeo, section.ExternalPipe.Dp * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (section.A + section.ExternalPipe.A) * Igeo, section.E * A, (section.I + section.ExternalPipe.I) * A4, (section.I + section.ExternalPipe.I) * A4, ((section.A + section.ExternalPipe.A) * Igeo * ModMain.Steel(0).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), section.ExternalPipe.Dp * Bgeo, section.ExternalPipe.Dp * Bgeo)
             ElseIf (section.HasExternalRC) Then
                 externalS = 0 ' for now always start from the bottom this MIGHT change
                 externalF = pile.Lexternal
@@ -417,7 +417,7 @@ Partial Module MOD_PyPile
                 strRC.GENERAL_TYPE = 5
                 PileSections.Add(strRC)
 
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (AEQCON + section.A + RC.Area) * Igeo, section.E * A, (IEQCON + section.I + section.ExternalPipe.I) * A4, IEQCON + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + AEQCON * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (AEQCON + section.A + RC.Area) * Igeo, section.E * A, (IEQCON + section.I + section.ExternalPipe.I) * A4, IEQCON + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + AEQCON * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
                 ' A positive LrcONLY adds a concrete-only section. That section uses the
                 ' concrete modulus directly instead of a transformed area.
                 If pile.LrcONLY > 0 Then
@@ -428,7 +428,7 @@ Partial Module MOD_PyPile
                     strtP2.GENERAL_TYPE = 6
                     Dim Temp = RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4
                     PileSections.Add(strtP2)
-                    PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (RC.Area) * Igeo, ModMain.Concrete(RC.ConcMatIndex).E * A, Temp, Temp, (RC.Area * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
+                    PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (RC.Area) * Igeo, ModMain.Concrete(RC.ConcMatIndex).E * A, Temp, Temp, (RC.Area * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
                 End If
 
             End If
@@ -441,7 +441,7 @@ Partial Module MOD_PyPile
                 Dim strtC As New ElasticSection
                 PileSections.Add(strtC)
                 strtC.GENERAL_TYPE = 4
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + section.ExternalPipe.A) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, (grI + section.I + section.ExternalPipe.I) * A4, ((section.A + section.ExternalPipe.A) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(0).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * Bgeo, Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + section.ExternalPipe.A) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, (grI + section.I + section.ExternalPipe.I) * A4, ((section.A + section.ExternalPipe.A) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(0).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * Bgeo, Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * Bgeo)
             ElseIf (section.HasExternalRC And pile.ShaftIsGrouted) Then
 
                 Dim RC = section.RC
@@ -449,7 +449,7 @@ Partial Module MOD_PyPile
                 Dim grI As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * PI * RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)
                 Dim strtC As New ElasticSection
                 PileSections.Add(strtC)
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + RC.Area) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, grI + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + RC.Area) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, grI + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
             End If
 
         End Sub

@@ -42,7 +42,7 @@ Partial Module MOD_WavePressures
 
             ' This product is the water weight term that multiplies depths and wave heights to
             ' give pressures in every branch.
-            Dim WATER_DENSITY As Double = DS.Water.g * DS.ProjectInfo.ConvG
+            Dim WATER_DENSITY As Double = DS.Water.Height * DS.ProjectInfo.ConvG
             Dim beta_R As Double = ToRadians(BETA)
             Dim L As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             Dim PYSEA As Integer = 0

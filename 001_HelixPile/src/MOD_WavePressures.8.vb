@@ -52,7 +52,7 @@ Partial Module MOD_WavePressures
             'water depth at wall
             Dim DEPTH As Double = ELW - ELBOT
             ' Pressures below are this unit weight times a height, in the project's force units.
-            Dim G_WATER As Double = DS.Water.g * DS.ProjectInfo.ConvG
+            Dim G_WATER As Double = DS.Water.Height * DS.ProjectInfo.ConvG
             Dim BETA_WALL As Double = BETA_WALLrad
             ' Holds what ReturnWaveLength returns and is used below as a length (farXLimit *
             ' Twave).

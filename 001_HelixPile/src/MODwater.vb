@@ -1004,7 +1004,7 @@ Module MODwater
 
         End Try
         'max function prevents negative water pressures due to fluid flow up past pile etc
-        U = (Math.Max(U - Z, 0.0#)) * DS.Water.g / ConvF
+        U = (Math.Max(U - Z, 0.0#)) * DS.Water.Height / ConvF
         ' The user-mode test reads the stage's settings in DS, not GWT, so GWT should be that
         ' stage's water data.
         If DS.Stages(MyN).Water.Mode = GroundWaterStageData.Mode_User Then
@@ -1109,11 +1109,11 @@ Module MODwater
             Case Is >= 2 : ConvF = 1 / MyI.ConvG ' lb/ft3
         End Select
         'First Value is for when Z represents Depth
-        U = (Math.Max(GWT.Z - Y, 0.0#)) * DS.Water.g / ConvF
+        U = (Math.Max(GWT.Z - Y, 0.0#)) * DS.Water.Height / ConvF
         Try
             If GWT.UseCustomSurface Then
                 U = GWT.CustomSurface.Y_Surface(X)
-                U = (Math.Max(U - Y, 0.0#)) * DS.Water.g / ConvF
+                U = (Math.Max(U - Y, 0.0#)) * DS.Water.Height / ConvF
                 'max function prevents negative water pressures due to fluid flow up past pile etc
             End If
         Catch ex As Exception
@@ -1146,11 +1146,11 @@ Module MODwater
             Case Is >= 2 : ConvF = 1 / MyI.ConvG ' lb/ft3
         End Select
         'First Value is for when Z represents Depth
-        U = (Math.Max(DS.Stages(MyN).Water.Z - Z, 0.0#)) * DS.Water.g / ConvF
+        U = (Math.Max(DS.Stages(MyN).Water.Z - Z, 0.0#)) * DS.Water.Height / ConvF
         Try
             If DS.Stages(MyN).Water.UseCustomSurface Then
                 U = DS.Stages(MyN).Water.CustomSurface.Y_Surface(X)
-                U = (Math.Max(U - Z, 0.0#)) * DS.Water.g / ConvF
+                U = (Math.Max(U - Z, 0.0#)) * DS.Water.Height / ConvF
                 'max function prevents negative water pressures due to fluid flow up past pile etc
             End If
         Catch ex As Exception
@@ -1182,7 +1182,7 @@ Module MODwater
         ElevWS = Water_EL(MyN, xs, DS, GWI)
         ' Unit weight for the closed-form cases; the numerical branches use the per-point
         ' conversion in Water_UatXYZ instead.
-        MyGamma = DS.Water.g * DS.ProjectInfo.ConvG
+        MyGamma = DS.Water.Height * DS.ProjectInfo.ConvG
         If yt < yb Then
             Dim temp As Double = yt
             yt = yb
@@ -1336,7 +1336,7 @@ Module MODwater
     ''' digits. Stage levels are not touched.
     ''' </summary>
     Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
-        Dim N As Integer = DS.Stages.GetUpperBound(0)
+        Dim N As Integer = DS.Stages.Count - 1
 
 
         With GW

@@ -180,7 +180,7 @@ Partial Module ModMain
 
             ' This must run before the IsCalculated flags are cleared below, because it only
             ' converts pore pressures for stages that are both flow-net-calculated and calculated.
-            For II = 0 To DS(I).Stages.GetUpperBound(0)
+            For II = 0 To DS(I).Stages.Count - 1
                 If DS(I).Stages(II).FlowNetIsCalculated And DS(I).Stages(II).IsCalculated Then
                     Try
                         ModifyUnits_FlowNet(DS(I).Stages(II).Pwp, U, DoRound)
@@ -192,7 +192,7 @@ Partial Module ModMain
 
             DS(I).IsCalculated = False
 
-            For II = 0 To DS(I).Stages.GetUpperBound(0)
+            For II = 0 To DS(I).Stages.Count - 1
                 DS(I).Stages(II).IsCalculated = False
 
             Next
@@ -325,7 +325,7 @@ Partial Module ModMain
             End If
             If BB = True Then
                 For III = 0 To DS.GetUpperBound(0)
-                    DS(III).Water.g = 62.4
+                    DS(III).Water.Height = 62.4
                 Next
             End If
         ElseIf MyU1 = 0 And MyU2 >= 1 Then
@@ -343,7 +343,7 @@ Partial Module ModMain
                     ' The factor 10 is taken to be in unit system 1 and rescaled by the g ratio of
                     ' the target. The global UnitConvert is used here, not UC. With equal g
                     ' factors the result stays 10.
-                    DS(III).Water.g = 10 * UnitConvert(1).Gravity / UnitConvert(MyU2).Gravity
+                    DS(III).Water.Height = 10 * UnitConvert(1).Gravity / UnitConvert(MyU2).Gravity
                 Next
             End If
         End If
@@ -486,7 +486,7 @@ Partial Module ModMain
     ''' </summary>
     Public Sub ModifyUnits_LineLoads(ByRef L As LineLoads.LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim J As Integer
-        Dim UB As Integer = DS.Stages.GetUpperBound(0)
+        Dim UB As Integer = DS.Stages.Count - 1
         For J = 0 To UB
             ' Line loads are force per length. For example, 5 with U.F = 4 and U.L = 2 becomes 10.
             L.PxLoads(J) *= U.PoissonRatio / U.L
@@ -507,7 +507,7 @@ Partial Module ModMain
         End If
     End Sub
     Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
-        Dim UB As Integer = DS.Stages.GetUpperBound(0)
+        Dim UB As Integer = DS.Stages.Count - 1
         ' Only the unit weight is converted here. Stage water levels are scaled in
         ' ModifyUnits_Stage.
         GW.g *= U.Gravity

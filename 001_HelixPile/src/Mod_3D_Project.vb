@@ -1487,7 +1487,7 @@ Module MOD_3D_Project
 
             ' The Water.g of the first design section is used for every log, whatever nDES is, so
             ' DesignSections(0) must exist.
-            Dim myWater As Double = DesignSections(0).Water.g
+            Dim myWater As Double = DesignSections(0).Water.Height
 
             For Each cpt In CPTlogs
 
@@ -1542,7 +1542,7 @@ Module MOD_3D_Project
             'MEGA MERGE: ALL CPT QUALITY VALUES WILL BE MERGED INTO ONE 
             'THIS DOESN'T WORK WELL FOR EMBANKMENT PROBLEMS
 
-            Dim myWater As Double = DesignSections(0).Water.g
+            Dim myWater As Double = DesignSections(0).Water.Height
 
             ' RangePercent only takes effect in this branch; the merged branch below does not pass
             ' it on.
@@ -1637,7 +1637,7 @@ Module MOD_3D_Project
                 Chr(13) + Chr(10) + "Do you want to continue?")
 
 
-                Dim myWater As Double = DesignSections(0).Water.g
+                Dim myWater As Double = DesignSections(0).Water.Height
                 Dim AnswerYes As Boolean = False
 
 

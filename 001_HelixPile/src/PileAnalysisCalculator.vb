@@ -320,7 +320,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A plate exactly at water-table elevation counts as submerged and uses buoyant
                 ' weight (total minus water).
                 If P.Z <= ERplateWTEL Then 'plate below water table
-                    gamma_cap = (s.gt - DS1.Water.g)
+                    gamma_cap = (s.gt - DS1.Water.Height)
                     MyXL.Add_TwoParameterSubtract(GREEK_GAMMA, "soil", GREEK_GAMMA, "total", GREEK_GAMMA, "water", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS)
                 Else
                     MyXL.Add_SimpleEqual(GREEK_GAMMA, "soil", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS & " (moist above water table)")

@@ -479,7 +479,7 @@ Friend Class ReinforcedConcreteSection2
                 Res += CountryLookup.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        Return Res / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
+        Return Res / (MOD_3D_Project.Project3D.DesignSections(0).Water.Height * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
     End Function
 
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)

@@ -392,7 +392,7 @@ Partial Module Reports
                 'CALCULATION STAGES
                 Dim mydesignSection As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 ' Nstages is the upper bound, not the count, so 0 To Nstages covers every stage.
-                Dim Nstages As Integer = mydesignSection.Stages.GetUpperBound(0)
+                Dim Nstages As Integer = mydesignSection.Stages.Count - 1
                 Dim fname As String = MyProjectFilename
                 ' Long project paths are cut to the first 5 characters, "..", then the last 60
                 ' characters. A 100-character path becomes 5 + 2 + 60 = 67 characters.

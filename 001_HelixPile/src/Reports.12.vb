@@ -21,7 +21,7 @@ Partial Module Reports
 
             Try
                 Dim thisDs As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
-                Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
+                Dim maxStage As Integer = thisDs.Stages.Count - 1
                 Dim myFilename As String = MyProjectFilename
                 ' Long project paths are shortened to the first 5 characters, "..", and the last
                 ' 60 characters. A 100-character path therefore becomes 67 characters.
@@ -281,7 +281,7 @@ Partial Module Reports
 
             Try
                 Dim thisDs As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
-                Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
+                Dim maxStage As Integer = thisDs.Stages.Count - 1
                 Dim myFilename As String = MyProjectFilename
                 If myFilename.Length > 60 Then
                     myFilename = MyProjectFilename.Substring(0, 5) & ".." & MyProjectFilename.Substring(myFilename.Length - 60)

@@ -32,7 +32,7 @@ Partial Module Reports
                 If myds.DeepFNDanalysisMode = 0 Then
                     Dim sName = "Helical plate results"
 
-                    For stageIndex = 0 To myds.Stages.GetUpperBound(0)
+                    For stageIndex = 0 To myds.Stages.Count - 1
                         If myds.Anchors3(0).IsActive(stageIndex) Then
                             If Not myds.Anchors3(0).IsHelical Then
                                 sName = "Pile end bearing results"
@@ -58,7 +58,7 @@ Partial Module Reports
 
                     Next
                 Else
-                    For stageIndex = 0 To myds.Stages.GetUpperBound(0)
+                    For stageIndex = 0 To myds.Stages.Count - 1
                         ' In pile cap mode, only stages flagged IncludeInReport are listed.
                         If (myds.Stages(stageIndex).IncludeInReport) Then
                             For Each pc In myds.Footings

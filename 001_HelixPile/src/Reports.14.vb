@@ -125,7 +125,7 @@ Partial Module Reports
                     Dim rb = New XtraReportBuilder
                     rb.addPageBreak()
                     rb.addSubreport(0, InsertPYcriteriaSummary(DS.Anchors3(0), DS))
-                    For nn = 0 To DS.Stages.GetUpperBound(0)
+                    For nn = 0 To DS.Stages.Count - 1
                         rb.addSubreport(0, InsertPYresponse(DS.Anchors3(0), 0, DS, nn))
                     Next
 
@@ -143,7 +143,7 @@ Partial Module Reports
             Try
                 Dim flag As Boolean
 
-                For i = 0 To DS.Stages.GetUpperBound(0)
+                For i = 0 To DS.Stages.Count - 1
                     If DS.Stages(i).HelicalSettings.PerformSettlementAnalysis = True Then flag = True
 
                 Next
@@ -439,7 +439,7 @@ Partial Module Reports
 
                 ' One sketch is drawn per stage that has a calculated flow net and is marked for
                 ' the report. The same bitmap is cleared and redrawn for each stage.
-                For ii = 0 To Ds.Stages.GetUpperBound(0)
+                For ii = 0 To Ds.Stages.Count - 1
                     If Ds.Stages(ii).FlowNetIsCalculated And Ds.Stages(ii).IncludeInReport Then
 
                         g.Clear(Drawing.Color.White)

@@ -116,7 +116,7 @@ Partial Module Reports
                         ' Columns 0 to 6 match the seven widths in cWidth. Rows are two header
                         ' rows plus one per stage, so three stages (upper bound 2) give rows 0 to
                         ' 4.
-                        Dim txt(6, stg.GetUpperBound(0) + 2) As String
+                        Dim txt(6, stg.Count - 1 + 2) As String
                         txt(0, 0) = "Stage"
                         txt(1, 0) = "Seismic g"
                         txt(2, 0) = "Method"
@@ -132,7 +132,7 @@ Partial Module Reports
                         txt(5, 1) = ""
                         txt(6, 1) = "(Name)"
 
-                        For i = 0 To stg.GetUpperBound(0)
+                        For i = 0 To stg.Count - 1
                             txt(0, i + 2) = i.ToString
                             If stg(i).EQ_Use Then
                                 txt(1, i + 2) = "Yes"

@@ -75,7 +75,7 @@ Partial Module Reports
 
                 ' Defaults to the last stage. The sketch replaces this with the first support's
                 ' critical check stage.
-                Dim stIndex = DS.Stages.GetUpperBound(0)
+                Dim stIndex = DS.Stages.Count - 1
                 Dim ProjFile As String
 
                 ProjFile = MyProjectFilename

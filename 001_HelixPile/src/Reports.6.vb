@@ -22,7 +22,7 @@ Partial Module Reports
 
 
                 Dim MyDesignSection As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
-                Dim NumStages = (MyDesignSection.Stages.GetUpperBound(0))
+                Dim NumStages = (MyDesignSection.Stages.Count - 1)
                 Dim DATA(,) As String
 
 

@@ -33,7 +33,7 @@ Partial Module Reports
                 If DS.Stages(0).UseMultipleCodes Then
                     uppIndex = SoilCodeDefaults.ColumnList.Count - 1
                 Else
-                    uppIndex = DS.Stages.GetUpperBound(0)
+                    uppIndex = DS.Stages.Count - 1
                 End If
 
                 Dim ColW() As Integer = {40, 80, 90, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50, 50}

@@ -1288,7 +1288,7 @@ Class SteelVarSec
         ' area times the steel unit weight. The sum is divided by the water unit weight times
         ' ConvG.
         Dim Vol As Double = Math.PI * D ^ 2 / 4 * ModMain.Concrete(ConcreteId).g + ModMain.Steel(0).g * steelbeam.A
-        Return Vol / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
+        Return Vol / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
     End Function
     Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
         Dim convx4 As Double = MOD_3D_Project.GeneralInfo().ConvDX ^ 4

@@ -122,7 +122,7 @@ Friend Class TimberCirSec
     Public Function getMass()
         ' This is the full-D area times the timber-to-water unit-weight ratio. It ignores taper,
         ' and its scale is set by ConvG.
-        Return (Math.PI * D ^ 2 / 4) * ModMain.Timber(TimberId).g / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
+        Return (Math.PI * D ^ 2 / 4) * ModMain.Timber(TimberId).g / (MOD_3D_Project.DesignSections(0).Water.Height * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
     End Function
 
     Public Overrides Function getExternalMaterial()

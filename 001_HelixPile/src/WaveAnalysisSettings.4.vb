@@ -38,7 +38,7 @@ Partial Module MOD_WavePressures
             ' d goes negative when the ground at the pile is above ELW. The ASCE and Allsop
             ' formulas below take it as is.
             Dim d As Double = ELW - ELBOT 'DEPTH OF WATER
-            Dim p As Double = DS.Water.g * DS.ProjectInfo.ConvG  'water unit weight
+            Dim p As Double = DS.Water.Height * DS.ProjectInfo.ConvG  'water unit weight
             Dim OMEGA As Double = ToRadians(BETA)  'returns wall angle in radian
             Dim WaveLen As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             'in the event proverbs is used -reset design method

@@ -980,7 +980,7 @@ ERROR_eval:
         Public Function PushOverLateralAnalysisToBePerformed() As Boolean
             On Error GoTo L0
             Dim result As Boolean
-            For i = 0 To Stages.GetUpperBound(0)
+            For i = 0 To Stages.Count - 1
                 If Stages(i).HelicalSettings.LateralAssume.AnalysisType = 1 Then result = True : Exit For
             Next i
 L0:

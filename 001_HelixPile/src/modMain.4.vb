@@ -401,7 +401,7 @@ Partial Module ModMain
         'add weight of ELW column above Y if ELW is above Y
         If AddWaterAboveY And ELW > Column_B And Y <= Column_B Then
             ' Example: ELW 2 above the surface, water g 9.81 and ConvG 1 add 19.62.
-            TotalWeight = TotalWeight + ((ELW - Column_B) * DS.Water.g * F)
+            TotalWeight = TotalWeight + ((ELW - Column_B) * DS.Water.Height * F)
         End If
 
         If IncludeFieldSurchargesB Then

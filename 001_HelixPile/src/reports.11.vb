@@ -15,7 +15,7 @@ Partial Module Reports
 
                 ' loop stages of current ds and add sketches and text
                 Dim ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
-                Dim ub As Integer = ds.Stages.GetUpperBound(0)
+                Dim ub As Integer = ds.Stages.Count - 1
                 Dim controllingFilename As String = MyProjectFilename
                 ' Keeps the first 5 characters, "..", and the last 60. A 70-character name becomes
                 ' 67 characters. The tail is cut from the untouched original, since
@@ -185,7 +185,7 @@ Partial Module Reports
 
                 ' loop stages of current ds and add sketches and text
                 ds = MOD_3D_Project.DesignSections(dsIndex)
-                ub = ds.Stages.GetUpperBound(0)
+                ub = ds.Stages.Count - 1
                 For i2 As Integer = 0 To ub
                     If MOD_3D_Project.DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then haveSettlementAnalysis = True
                 Next
