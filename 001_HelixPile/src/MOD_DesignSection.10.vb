@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
             If DS.CPTindex >= 0 Then
                 Dim CPTcnt = 0
                 Dim Xmax_LeftSide As Double
-                If DS.Supports.Count > 0 Then
+                If DS.Anchors3.Count > 0 Then
                     ' This is the pixel room left of the first pile, or left of the section
                     ' midline when there are no piles. Less than 140 px shifts the CPT graphs 60
                     ' px.
@@ -337,7 +337,7 @@ Partial Module MOD_DesignSection
 
                         Dim PlanGraph_Xcnt = 0
 
-                        If DS.Supports.Count > 0 Then
+                        If DS.Anchors3.Count > 0 Then
                             ' The graphs move 40 px right when the first pile is drawn fewer than
                             ' 550 px (350 + 200) past Xo.
                             If (DS.Anchors3(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
@@ -387,7 +387,7 @@ Partial Module MOD_DesignSection
 
                         Dim PlanGraph_Xcnt = 0
 
-                        If DS.Supports.Count > 0 Then
+                        If DS.Anchors3.Count > 0 Then
                             If (DS.Anchors3(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
                                 PlanGraph_Xcnt = 40
                             End If

@@ -99,7 +99,7 @@ Partial Module MOD_DesignSection
                     ' Each group header is added before its own Try, so a failure while filling
                     ' one group never shifts the positions of the later groups.
                     Try
-                        For s = 0 To DS(i2).Supports.Count - 1
+                        For s = 0 To DS(i2).Anchors3.Count - 1
                             b = ""
                             DesignSectionStageBlockICO = TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(1).ImageIndex
                             a = CStr(s) + ": Z= " + CStr(Math.Round(DS(i2).Anchors3(s).MyPile.Z, 2)) + b
@@ -123,7 +123,7 @@ Partial Module MOD_DesignSection
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).ImageIndex = DesignSectionStageBlockICO
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).SelectedImageIndex = DesignSectionStageBlockICO
                     Try
-                        For s = 0 To DS(i2).Supports.Count - 1
+                        For s = 0 To DS(i2).Anchors3.Count - 1
                             ' Only load case 0 is shown. Compression is clamped to zero or more,
                             ' and tension is shown as the magnitude of its negative part. A
                             ' TotalLoadZtension(0) of -12.5 shows 12.5, and a positive value shows
@@ -350,7 +350,7 @@ Partial Module MOD_DesignSection
 
         'Support Nodes (Piles)
         Try
-            For i6 = 0 To DS(i).Supports.Count - 1
+            For i6 = 0 To DS(i).Anchors3.Count - 1
                 a = ""
                 a = Get_SupportStageTreeText(i, i1, i6, DS)
                 ' The text functions return no text when nothing changes in this stage. VB treats

@@ -181,15 +181,15 @@ Partial Module MOD_DesignSection
             Catch ex As Exception
             End Try
             Try
-                DS2.Supports.Clear()
-                NStages = DS1.Supports.Count - 1
+                DS2.Anchors3.Clear()
+                NStages = DS1.Anchors3.Count - 1
                 For i = 0 To NStages
                     DS2.Anchors3.Add(New MOD_PileClass.Pile)
                     DS1.Anchors3(i).Copy(DS2.Anchors3(i), False, True)
                 Next
             Catch ex As Exception
                 ' On failure the list is cleared rather than left half filled.
-                DS2.Supports.Clear()
+                DS2.Anchors3.Clear()
             End Try
             ' This block has no local handler. A failure jumps to the outer message box, so line
             ' loads and footings are not copied and Nstages is not updated.

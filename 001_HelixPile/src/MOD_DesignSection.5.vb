@@ -58,7 +58,7 @@ Partial Module MOD_DesignSection
         ' because the assignment is only reached after DrawTableGR returns.
         Try
 
-            DS.Stages(MyN).HelicalSettings.Generate_AssumptionsQuickTable(S, MyN, DS, MyFontCells, DS.Supports(0))
+            DS.Stages(MyN).HelicalSettings.Generate_AssumptionsQuickTable(S, MyN, DS, MyFontCells, DS.Anchors3(0))
 
             ' Rows 0 to GetUpperBound(1) are passed, so every row slot the generator allocated is
             ' drawn, filled or not.

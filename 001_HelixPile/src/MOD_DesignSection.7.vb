@@ -478,7 +478,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Public Sub RedimMySupports(ByRef DS As SummaryTableBuilder.DesignSection)
 
-        DS.Supports.Clear()
+        DS.Anchors3.Clear()
         Dim nStages1 As Integer
         nStages1 = DS.Stages.Count - 1
         Dim ik As Integer

@@ -405,8 +405,8 @@ Partial Module MOD_DesignSection
         ' results. ReDim without Preserve leaves one default entry per stage; nst = 3 gives four
         ' entries.
         Try
-            If DS.Supports IsNot Nothing Then
-                For j1 As Integer = 0 To DS.Supports.Count - 1
+            If DS.Anchors3 IsNot Nothing Then
+                For j1 As Integer = 0 To DS.Anchors3.Count - 1
                     ReDim DS.Anchors3(j1).MyRes.ResultsExist(nst)
                 Next
             End If

@@ -14,7 +14,7 @@ Module MOD_DetectItems
     End Function
     Public Function DetectSupport(ByRef DS As SummaryTableBuilder.DesignSection, ByRef GLXY As GraphDrawing2.GraphSettings, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim retval As Integer = -1
-        Dim nMax As Integer = DS.Supports.Count - 1
+        Dim nMax As Integer = DS.Anchors3.Count - 1
         ' With no supports, -1 is returned before any scale is read.
         If nMax < 0 Then Return retval
         Dim i As Integer
@@ -43,12 +43,12 @@ Module MOD_DetectItems
                     ' ScaleY = 15, 7.5 / sy = 0.5.
                     tol = 4 / sy
                 Case PileShapeEnum.BoredCFA
-                    Xo = DS.Supports(i).X - 7.5 / sX
-                    Xe = DS.Supports(i).X + 7.5 / sX
+                    Xo = DS.Anchors3(i).X - 7.5 / sX
+                    Xe = DS.Anchors3(i).X + 7.5 / sX
                     tol = 7.5 / sy
                 Case PileShapeEnum.BoredPermanentCasing
-                    Xo = DS.Supports(i).X - 4 / sX
-                    Xe = DS.Supports(i).X + 7.5 / sX
+                    Xo = DS.Anchors3(i).X - 4 / sX
+                    Xe = DS.Anchors3(i).X + 7.5 / sX
                     tol = 7.5 / sy
             End Select
             ' Supports pointing left give Xe < Xo (for Angle 180, Xo = Xe + Lp), so the ends are

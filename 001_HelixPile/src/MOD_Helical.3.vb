@@ -459,7 +459,7 @@ Partial Module MOD_Helical
 
 
         For i = 0 To myUB
-            For j = 0 To DS(i).Supports.Count - 1
+            For j = 0 To DS(i).Anchors3.Count - 1
                 ' Min runs first and Max second, so when HelicalAnchors has upper bound -1 the
                 ' index still ends at 0. Example: with upper bound 4, an index of 7 becomes 4 and
                 ' -3 becomes 0.

@@ -549,7 +549,7 @@ L0:
             Else
                 C1 = Iused.GetUpperBound(0)
             End If
-            For k As Integer = 0 To DS.Supports.Count - 1
+            For k As Integer = 0 To DS.Anchors3.Count - 1
                 If DS.Anchors3(k).MyPile.Type = 0 And DS.Anchors3(k).IsHelical() = True Then
                     C1 += 1
                     ReDim Preserve Iused(C1)

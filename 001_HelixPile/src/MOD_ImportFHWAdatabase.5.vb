@@ -315,7 +315,7 @@ Partial Module MOD_ImportFHWAdatabase
                     Next
                 End If
 
-                If ds.Supports.Count > 0 Then
+                If ds.Anchors3.Count > 0 Then
                     ' This is cleared so each stage keeps its own FZ.
                     ds.Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
 

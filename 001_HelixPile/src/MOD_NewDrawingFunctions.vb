@@ -56,7 +56,7 @@ Module MOD_NewDrawingFunctions
             ' draws pile caps and the piles inside them.
             If .DeepFNDanalysisMode = 0 Then
                 Try
-                    For n = 0 To .Supports.Count - 1
+                    For n = 0 To .Anchors3.Count - 1
                         If .Anchors3(n).MyPile.DetectPath.IsSelected = True Then
                             g.DrawPath(myP, .Anchors3(n).MyPile.DetectPath.GRP)
                         End If
@@ -64,7 +64,7 @@ Module MOD_NewDrawingFunctions
                 Catch ex As Exception
                 End Try
                 Try
-                    For n = 0 To .Supports.Count - 1
+                    For n = 0 To .Anchors3.Count - 1
                         If .Anchors3(n).MyLoads.DetectPath.IsSelected = True Then
                             g.DrawPath(myP, .Anchors3(n).MyLoads.DetectPath.GRP)
                         End If
@@ -167,7 +167,7 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
         End Try
         Try
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
                 Try
                     DS.Anchors3(i).MyPile.DetectPath.GenerateFromSupport(DS.Anchors3(i).MyPile, MyN, MyG, MyViewInfo, DS.Anchors3(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
                 Catch ex As Exception
@@ -232,7 +232,7 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
         End Try
         Try
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
                 Try
                     DS.Anchors3(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Anchors3(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(i).MyLoads.DetectPath, DS.Anchors3(0).MyPile)
                 Catch ex As Exception

@@ -63,9 +63,9 @@ Module MOD_Tiebacks
 
         '**************************************************************************************
         If Iused Is Nothing Then j = -1 Else j = Iused.GetUpperBound(0)
-        If DS.Supports IsNot Nothing Then
+        If DS.Anchors3 IsNot Nothing Then
 
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
 
                 If DS.Anchors3(i).MyPile.Type = 0 Then
 

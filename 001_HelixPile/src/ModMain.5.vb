@@ -873,7 +873,7 @@ Partial Module ModMain
         ' that group but keeps the extremes found so far.
         If IncludeLineLoadsB Then
             Try
-                For i = 0 To DS.Supports.Count - 1
+                For i = 0 To DS.Anchors3.Count - 1
                     Pmax = Math.Max(Pmax, DS.Anchors3.Item(i).MyLoads.HorizontalXPrimary(MyN))
                     Qmax = Math.Max(Qmax, DS.Anchors3.Item(i).MyLoads.AxialPrimary(MyN))
                     Pmin = Math.Min(Pmin, DS.Anchors3.Item(i).MyLoads.HorizontalXSecondary(MyN))

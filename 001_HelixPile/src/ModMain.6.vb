@@ -26,7 +26,7 @@ Partial Module ModMain
         End If
         If IncludeLineLoadsB Then
             Try
-                For k = 0 To DS.Supports.Count - 1
+                For k = 0 To DS.Anchors3.Count - 1
                     MaxPx = Max(MaxPx, DS.Anchors3(k).MyLoads.HorizontalXPrimary(MyN))
                     MaxPz = Max(MaxPz, DS.Anchors3(k).MyLoads.AxialPrimary(MyN))
                     MinPx = Min(MinPx, DS.Anchors3(k).MyLoads.HorizontalXSecondary(MyN))
@@ -105,7 +105,7 @@ Partial Module ModMain
         End If
         ' An exception stops the scan and returns the smallest scale found so far.
         Try
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
                 If DS.Anchors3(i).IsHelical Then
                     MyL = DS.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)
                     For j As Integer = 0 To DS.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)

@@ -106,7 +106,7 @@ Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As SummaryTa
         ' D(i) is Nothing here. A file without a Number element leaves D as Nothing and fails on
         ' GetUpperBound.
         For i = 0 To D.GetUpperBound(0)
-            For j = 0 To D(i).Supports.Count - 1
+            For j = 0 To D(i).Anchors3.Count - 1
                 ' Otherwise every helical support is converted to a drilled pile, and non-helical
                 ' supports are left untouched.
                 If D(i).Anchors3(j).IsHelical Then
@@ -121,7 +121,7 @@ Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As SummaryTa
     ' Every non-helical support becomes a reinforced concrete pile with index 0, and its plate
     ' positions are regenerated after the type change.
     For i = 0 To D.GetUpperBound(0)
-        For j = 0 To D(i).Supports.Count - 1
+        For j = 0 To D(i).Anchors3.Count - 1
             If Not D(i).Anchors3(j).IsHelical Then
                 D(i).Anchors3(j).MyPile.GeneralType = Pile_Types.Reinforced_Concrete
                 D(i).Anchors3(j).MyPile.Index = 0

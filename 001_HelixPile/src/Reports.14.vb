@@ -121,7 +121,7 @@ Partial Module Reports
         Public Shared Function InsertPYresponse(ByRef DS As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                If DS.Supports IsNot Nothing Then
+                If DS.Anchors3 IsNot Nothing Then
                     Dim rb = New XtraReportBuilder
                     rb.addPageBreak()
                     rb.addSubreport(0, InsertPYcriteriaSummary(DS.Anchors3(0), DS))

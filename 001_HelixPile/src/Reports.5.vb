@@ -246,12 +246,12 @@ Partial Module Reports
 
                 If DS.DeepFNDanalysisMode = 0 Then
                     ' Piles
-                    If DS.Supports IsNot Nothing Then
-                        Dim np As Integer = DS.Supports.Count - 1
+                    If DS.Anchors3 IsNot Nothing Then
+                        Dim np As Integer = DS.Anchors3.Count - 1
 
                         ' Each support gets its own table set. The table titles still depend on
                         ' support 0.
-                        For iPile = 0 To DS.Supports.Count - 1
+                        For iPile = 0 To DS.Anchors3.Count - 1
 
                             Dim HS(,) As String
                             ' HS is passed unset and read straight after, so this call must fill

@@ -39,7 +39,7 @@ Partial Module Reports
 
                 If withSketch Then
 
-                    Dim sHeight = 600 - (MyDesignSection.Supports.Count - 1) * 200
+                    Dim sHeight = 600 - (MyDesignSection.Anchors3.Count - 1) * 200
                     Dim scale = 2.5
                     Dim dpiX As Integer = 225
                     Dim myHeight As Integer = 750
@@ -129,7 +129,7 @@ Partial Module Reports
                     ' If DATA is still Nothing after this call, GetUpperBound throws and the outer
                     ' Catch returns Nothing for the whole report. The same holds for every table
                     ' below that has no Nothing check.
-                    MyDesignSection.Stages(NumStages).HelicalSettings.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Supports(0))
+                    MyDesignSection.Stages(NumStages).HelicalSettings.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Anchors3(0))
 
                     ' There is one width, 250, per index of DATA's first dimension.
                     Dim clm1width(DATA.GetUpperBound(0)) As Integer
@@ -140,10 +140,10 @@ Partial Module Reports
 
                 If MyDesignSection.DeepFNDanalysisMode = SummaryTableBuilder.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
 
-                    If MyDesignSection.Supports.Count > 0 Then
+                    If MyDesignSection.Anchors3.Count > 0 Then
                         'create table with critical stages
 
-                        For i = 0 To MyDesignSection.Supports.Count - 1
+                        For i = 0 To MyDesignSection.Anchors3.Count - 1
                             MyDesignSection.Anchors3(i).MyPile.GenerateSummaryCriticalStage(DATA, MyDesignSection, i)
                             Dim clm2width(DATA.GetUpperBound(0)) As Integer
                             For j = 0 To clm2width.GetUpperBound(0) : clm2width(j) = 80 : Next

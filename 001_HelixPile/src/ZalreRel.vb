@@ -533,7 +533,7 @@ Partial Public Class DesignSection
             For i As Integer = 0 To Me.GetNumberOfStages
                 Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
                 Me.Stages(i).HelicalSettings.CopyTo(ana_HS)
-                ana_HS.UseCpt = Me.UseCpt
+                ana_HS.PerformTorqueAnalysis = Me.UseCpt
                 ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
 
                 TempHA_Settings.Add(ana_HS)
