@@ -85,7 +85,7 @@ Partial Module MOD_DesignSection
                 End If
             Catch ex As Exception
             End Try
-            DS2.Water = DS1.Water
+            DS2.Walls(0).GroundWater = DS1.Water
 
             ' delete existing stages
             NStages = DS1.Stages.Count - 1

@@ -195,7 +195,7 @@ Partial Friend Module MOD_ImportDingo
 
                         .ResetStages(0)
                         .Anchors3 = New List(Of MOD_PileClass.Pile)
-                        .Water.Height = 10.0 'in all cases, since kN/m3 it is always 10.0
+                        .Walls(0).GroundWater.Height = 10.0 'in all cases, since kN/m3 it is always 10.0
                         .Anchors3.Add(newPile)
 
                         ' Set project bounds

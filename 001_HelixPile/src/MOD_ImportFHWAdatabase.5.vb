@@ -142,7 +142,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Initialize supports list and add foundation
             ds.Anchors3 = New List(Of MOD_PileClass.Pile)
             ds.Anchors3.Add(pile)
-            ds.Water.Height = 10.0
+            ds.Walls(0).GroundWater.Height = 10.0
 
             ' Set elevation properties
             pile.MyPile.Z = Math.Round(pile.MyPile.Z) ' remove any decimals assume that pile top is located at Z

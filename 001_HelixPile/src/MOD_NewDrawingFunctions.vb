@@ -257,12 +257,12 @@ Module MOD_NewDrawingFunctions
         Try
             If DS.Stages(MyN).Water.UseCustomSurface = False Then
                 Try
-                    If DS.Water.Upper Is Nothing Then DS.Water.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    If DS.Water.Upper Is Nothing Then DS.Walls(0).GroundWater.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
                     ' band spans the full graph width.
                     DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 Catch ex As Exception
-                    DS.Water.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    DS.Walls(0).GroundWater.Upper = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 End Try
             Else
@@ -687,8 +687,8 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
             ' New paths have empty outlines, so they cannot be hit until UpdateDetectionPaths
             ' rebuilds them.
-            DS.Water.Upper = New DetectionPath(0, 0, 0, 0)
-            DS.Water.Lower = New DetectionPath(0, 0, 0, 0)
+            DS.Walls(0).GroundWater.Upper = New DetectionPath(0, 0, 0, 0)
+            DS.Walls(0).GroundWater.Lower = New DetectionPath(0, 0, 0, 0)
         End Try
         Return SelPileIndex
     End Function

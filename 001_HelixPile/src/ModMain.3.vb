@@ -325,7 +325,7 @@ Partial Module ModMain
             End If
             If BB = True Then
                 For III = 0 To DS.GetUpperBound(0)
-                    DS(III).Water.Height = 62.4
+                    DS(III).Walls(0).GroundWater.Height = 62.4
                 Next
             End If
         ElseIf MyU1 = 0 And MyU2 >= 1 Then
@@ -343,7 +343,7 @@ Partial Module ModMain
                     ' The factor 10 is taken to be in unit system 1 and rescaled by the g ratio of
                     ' the target. The global UnitConvert is used here, not UC. With equal g
                     ' factors the result stays 10.
-                    DS(III).Water.Height = 10 * UnitConvert(1).Gravity / UnitConvert(MyU2).Gravity
+                    DS(III).Walls(0).GroundWater.Height = 10 * UnitConvert(1).Gravity / UnitConvert(MyU2).Gravity
                 Next
             End If
         End If
