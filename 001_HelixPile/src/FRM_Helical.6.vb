@@ -114,8 +114,8 @@ Partial Public Class FRM_Helical
             For J = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                 Try
 
-                    For k = 0 To CountryLookup.DesignSections(J).Tiebacks.Count - 1
-                        If CountryLookup.DesignSections(J).Tiebacks(k).AnchorRef.Type = 0 Then CountryLookup.DesignSections(J).Tiebacks(k).AnchorRef.Index = Math.Min(CountryLookup.DesignSections(J).Tiebacks(k).AnchorRef.Index, N)
+                    For k = 0 To CountryLookup.DesignSections(J).Anchors3.Count - 1
+                        If CountryLookup.DesignSections(J).Anchors3(k).Pile.Type = 0 Then CountryLookup.DesignSections(J).Anchors3(k).Pile.Index = Math.Min(CountryLookup.DesignSections(J).Anchors3(k).Pile.Index, N)
                         CountryLookup.DesignSections(J).UpdateAllPlatePositions(True)
 
                     Next k

@@ -71,10 +71,10 @@ Partial Public Class FRM_Tiebacks
             Dim c As Integer = CountryLookup.DesignSections().GetUpperBound(0)
             For sect As Integer = 0 To c
                 Try
-                    Dim FC As Integer = CountryLookup.DesignSections(sect).u.Count - 1
+                    Dim FC As Integer = CountryLookup.DesignSections(sect).Anchors3.Count - 1
                     For i As Integer = 0 To FC
-                        If CountryLookup.DesignSections(sect).u(i).oen.Type = eObjType.TBPull Then
-                            CountryLookup.DesignSections(sect).u(i).oen.Index = Math.Min(CountryLookup.DesignSections(sect).u(i).oen.Index, n)
+                        If CountryLookup.DesignSections(sect).Anchors3(i).Pile.Type = eObjType.TBPull Then
+                            CountryLookup.DesignSections(sect).Anchors3(i).Pile.Index = Math.Min(CountryLookup.DesignSections(sect).Anchors3(i).Pile.Index, n)
 
                         End If
                     Next

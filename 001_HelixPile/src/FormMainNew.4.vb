@@ -42,7 +42,7 @@ Partial Public Class FormMainNew
         Dim iq, ir As Integer
         Dim nt As Integer
 
-        Dim nOldSecCur As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent
+        Dim nOldSecCur As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
 
         For pm = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
             nt = Math.Max(nt, CountryLookup.Project3D.DesignSections(pm).Stages.Count - 1)
@@ -210,7 +210,7 @@ Partial Public Class FormMainNew
             Dim sForce$ = "Force (Tz):"
             If AppState.ForceAxis = 1 Then sForce = "Force (Ty ):"
 
-            InfoStatusBar.Panels.Item(0).Text = sForce & (CountryLookup.Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent) & " Stage :" &
+            InfoStatusBar.Panels.Item(0).Text = sForce & (CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage) & " Stage :" &
                         (CountryLookup.Project3D.DesignSections(nSectionCur).Stages.Count - 1)
 
             InfoStatusBar.Panels.Item(1).Text = "   X: " & Me.MouseX

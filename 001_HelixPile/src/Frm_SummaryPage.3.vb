@@ -95,17 +95,17 @@ Partial Public Class FRM_SummaryPage
         Try
             Me.WallSelector.Items.Clear()
             If section.DeepFNDanalysisMode = 0 Then
-                For i As Integer = 0 To section.WallElementLoads.Count - 1 Step 1
+                For i As Integer = 0 To section.Anchors3.Count - 1 Step 1
                     Me.WallSelector.Items.Add("Element " + (i + 1).ToString)
                 Next
-                If section.WallElementLoads.Count > 0 Then
+                If section.Anchors3.Count > 0 Then
                     Me.ReportPanel.Visible = True
                 Else
                     Me.ReportPanel.Visible = False
                 End If
                 Me.CapsPanel.Visible = False
                 Me._pageCount = Math.Max(Me._pageCount, 0)
-                Me._pageCount = Math.Min(Me._pageCount, section.WallElementLoads.Count - 1)
+                Me._pageCount = Math.Min(Me._pageCount, section.Anchors3.Count - 1)
             Else
                 Me.ReportPanel.Visible = True
                 Me.CapsPanel.Visible = True
