@@ -85,17 +85,17 @@ Partial Module MOD_DesignSection
                 End If
             Catch ex As Exception
             End Try
-            DS2.Water = DS1.Water
+            DS2.Walls(0).GroundWater = DS1.Water
 
             ' delete existing stages
-            NStages = DS1.Stages.GetUpperBound(0)
+            NStages = DS1.Stages.Count - 1
             ' When soil code options are not copied, the target keeps its own per-stage soil code
             ' settings. They are saved here, the stage array is resized to the source count, and
             ' the saved values are written back by index.
             If CopySoilCodeOptionsB = False Then
                 Dim n2b As Integer
                 Try
-                    n2b = DS2.Stages.GetUpperBound(0)
+                    n2b = DS2.Stages.Count - 1
                 Catch ex As Exception
                     ' A target with no stage array has nothing to keep, so no saved values are
                     ' written back.
@@ -181,15 +181,15 @@ Partial Module MOD_DesignSection
             Catch ex As Exception
             End Try
             Try
-                DS2.Supports.Clear()
-                NStages = DS1.Supports.Count - 1
+                DS2.Anchors3.Clear()
+                NStages = DS1.Anchors3.Count - 1
                 For i = 0 To NStages
                     DS2.Anchors3.Add(New MOD_PileClass.Pile)
                     DS1.Anchors3(i).Copy(DS2.Anchors3(i), False, True)
                 Next
             Catch ex As Exception
                 ' On failure the list is cleared rather than left half filled.
-                DS2.Supports.Clear()
+                DS2.Anchors3.Clear()
             End Try
             ' This block has no local handler. A failure jumps to the outer message box, so line
             ' loads and footings are not copied and Nstages is not updated.
@@ -257,7 +257,7 @@ Partial Module MOD_DesignSection
             End Try
             ' Nstages holds the highest stage index, not the count. This also rewrites the
             ' source's value.
-            DS1.Nstages = DS1.Stages.GetUpperBound(0)
+            DS1.Nstages = DS1.Stages.Count - 1
             DS2.Nstages = DS1.Nstages
         Catch EX As Exception
             ' Any error reaching here leaves the target partly copied.

@@ -142,7 +142,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Initialize supports list and add foundation
             ds.Anchors3 = New List(Of MOD_PileClass.Pile)
             ds.Anchors3.Add(pile)
-            ds.Water.g = 10.0
+            ds.Walls(0).GroundWater.Height = 10.0
 
             ' Set elevation properties
             pile.MyPile.Z = Math.Round(pile.MyPile.Z) ' remove any decimals assume that pile top is located at Z
@@ -315,7 +315,7 @@ Partial Module MOD_ImportFHWAdatabase
                     Next
                 End If
 
-                If ds.Supports.Count > 0 Then
+                If ds.Anchors3.Count > 0 Then
                     ' This is cleared so each stage keeps its own FZ.
                     ds.Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
 

@@ -56,7 +56,7 @@ Module MOD_NewDrawingFunctions
             ' draws pile caps and the piles inside them.
             If .DeepFNDanalysisMode = 0 Then
                 Try
-                    For n = 0 To .Supports.Count - 1
+                    For n = 0 To .Anchors3.Count - 1
                         If .Anchors3(n).MyPile.DetectPath.IsEnabled = True Then
                             g.DrawPath(myP, .Anchors3(n).MyPile.DetectPath.Path)
                         End If
@@ -64,7 +64,7 @@ Module MOD_NewDrawingFunctions
                 Catch ex As Exception
                 End Try
                 Try
-                    For n = 0 To .Supports.Count - 1
+                    For n = 0 To .Anchors3.Count - 1
                         If .Anchors3(n).MyLoads.DetectPath.IsEnabled = True Then
                             g.DrawPath(myP, .Anchors3(n).MyLoads.DetectPath.Path)
                         End If
@@ -122,11 +122,11 @@ Module MOD_NewDrawingFunctions
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
                 If .Stages(iST).Water.UseCustomSurface = False Then
-                    If .Water.DetectPathL.IsEnabled = True Then
-                        .Water.DetectPathL.Draw(g, MyColor)
+                    If .Water.Upper.IsEnabled = True Then
+                        .Water.Upper.Draw(g, MyColor)
                     End If
-                    If .Water.DetectPathR.IsEnabled = True Then
-                        .Water.DetectPathR.Draw(g, MyColor)
+                    If .Water.Lower.IsEnabled = True Then
+                        .Water.Lower.Draw(g, MyColor)
                     End If
                 Else
                     If .Stages(iST).Water.CustomSurface.DetectPath.IsEnabled = True Then
@@ -167,7 +167,7 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
         End Try
         Try
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
                 Try
                     DS.Anchors3(i).MyPile.DetectPath.GenerateFromSupport(DS.Anchors3(i).MyPile, MyN, MyG, MyViewInfo, DS.Anchors3(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
                 Catch ex As Exception
@@ -232,7 +232,7 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
         End Try
         Try
-            For i = 0 To DS.Supports.Count - 1
+            For i = 0 To DS.Anchors3.Count - 1
                 Try
                     DS.Anchors3(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Anchors3(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(i).MyLoads.DetectPath, DS.Anchors3(0).MyPile)
                 Catch ex As Exception
@@ -257,13 +257,13 @@ Module MOD_NewDrawingFunctions
         Try
             If DS.Stages(MyN).Water.UseCustomSurface = False Then
                 Try
-                    If DS.Water.DetectPathL Is Nothing Then DS.Water.DetectPathL = New PathDetection.PathShape(nDES, 0, 0, 0)
+                    If DS.Water.Upper Is Nothing Then DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
                     ' band spans the full graph width.
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 Catch ex As Exception
-                    DS.Water.DetectPathL = New PathDetection.PathShape(nDES, 0, 0, 0)
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(nDES, 0, 0, 0)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
                 End Try
             Else
                 ' The custom water surface path records MyN as its stage.
@@ -645,19 +645,19 @@ Module MOD_NewDrawingFunctions
         Dim iCount As Integer = 0
         Dim CurentState(iCount + 1) As Boolean
         Try
-            CurentState(0) = DS.Water.DetectPathL.IsEnabled
-            DS.Water.DetectPathL.IsEnabled = False
-            CurentState(1) = DS.Water.DetectPathR.IsEnabled
-            DS.Water.DetectPathR.IsEnabled = False
+            CurentState(0) = DS.Water.Upper.IsEnabled
+            DS.Water.Upper.IsEnabled = False
+            CurentState(1) = DS.Water.Lower.IsEnabled
+            DS.Water.Lower.IsEnabled = False
             If DS.Stages(MyN).Water.UseCustomSurface = False Then
                 Try
-                    If DS.Water.DetectPathL.IsDetected(MyX, MyY) = True Then
+                    If DS.Water.Upper.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
-                        DS.Water.DetectPathL.IsEnabled = True
+                        DS.Water.Upper.IsEnabled = True
                     End If
-                    If DS.Water.DetectPathR.IsDetected(MyX, MyY) = True Then
+                    If DS.Water.Lower.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
-                        DS.Water.DetectPathR.IsEnabled = True
+                        DS.Water.Lower.IsEnabled = True
                     End If
                 Catch ex As Exception
                 End Try
@@ -672,13 +672,13 @@ Module MOD_NewDrawingFunctions
                     DS.Stages(MyN).Water.CustomSurface.DetectPath.IsEnabled = True
                 End If
             End If
-            If CurentState(0) <> DS.Water.DetectPathL.IsEnabled Then
+            If CurentState(0) <> DS.Water.Upper.IsEnabled Then
                 ChangeHasOccured = True
-            ElseIf CurentState(1) <> DS.Water.DetectPathR.IsEnabled Then
+            ElseIf CurentState(1) <> DS.Water.Lower.IsEnabled Then
                 ChangeHasOccured = True
             ElseIf iCount > 0 Then
                 For i = 1 To iCount
-                    If CurentState(i + 1) <> DS.Water.DetectPathR.IsEnabled Then
+                    If CurentState(i + 1) <> DS.Water.Lower.IsEnabled Then
                         ChangeHasOccured = True
                         Exit For
                     End If
@@ -687,8 +687,8 @@ Module MOD_NewDrawingFunctions
         Catch ex As Exception
             ' New paths have empty outlines, so they cannot be hit until UpdateDetectionPaths
             ' rebuilds them.
-            DS.Water.DetectPathL = New PathDetection.PathShape(0, 0, 0, 0)
-            DS.Water.DetectPathR = New PathDetection.PathShape(0, 0, 0, 0)
+            DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(0, 0, 0, 0)
+            DS.Walls(0).GroundWater.Lower = New PathDetection.PathShape(0, 0, 0, 0)
         End Try
         Return SelPileIndex
     End Function

@@ -15,6 +15,11 @@ Partial Public Class DesignSection
     Public Const [Default] As Integer = 1
     Public Const MaxStageCount As Integer = 7
 
+    ' CPT tip search window that a stage's GeneralInfo.CPT_TipSearchMethod holds; the member's number is the one its name carries.
+    Public Enum SPT_Tip_SearchMethods
+        _01_GEO_Selected_Min_2Dias = 1
+    End Enum
+
     Public Function GenerateMSEtableSummary(ByRef iWall As Integer) As String(,)
 
         Dim NumOfExcavationStages As Integer = GetNumberOfStages()
@@ -528,7 +533,7 @@ Partial Public Class DesignSection
             For i As Integer = 0 To Me.GetNumberOfStages
                 Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
                 Me.Stages(i).HelicalSettings.CopyTo(ana_HS)
-                ana_HS.UseCpt = Me.UseCpt
+                ana_HS.PerformTorqueAnalysis = Me.UseCpt
                 ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
 
                 TempHA_Settings.Add(ana_HS)
@@ -975,7 +980,7 @@ ERROR_eval:
         Public Function PushOverLateralAnalysisToBePerformed() As Boolean
             On Error GoTo L0
             Dim result As Boolean
-            For i = 0 To Stages.GetUpperBound(0)
+            For i = 0 To Stages.Count - 1
                 If Stages(i).HelicalSettings.LateralAssume.AnalysisType = 1 Then result = True : Exit For
             Next i
 L0:
