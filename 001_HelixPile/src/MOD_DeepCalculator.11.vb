@@ -153,12 +153,12 @@ Partial Module MOD_DeepCalculator
         ''' with nonzero total thrust, possibly an empty list.
         ''' </summary>
         Public Shared Function GenerateSoilSlabSpringAtRestPointLoadFooting(ByRef MyN As Integer,
-                                                                            ByRef F As MOD_Footings.Footing) As List(Of SlabPointLoad)
+                                                                            ByRef F As FootingModule.Footing) As List(Of SlabPointLoad)
             If F.IsActive(MyN) = False Then Return Nothing
             Dim out As New List(Of SlabPointLoad)
             ' All side-wall moments are taken about this one elevation.
-            Dim myEl As Double = F.z + F.T / 2
-            For Each w As PerimeterWall In F.SideWalls
+            Dim myEl As Double = F.BaseElevation + F.Thickness / 2
+            For Each w As PerimeterWall In F.FootingLinks
                 For Each ww In w.RES
 
                     Dim HDR As SlabPointLoad = GenerateSoilSlabSpringAtRestPointLoad(MyN, ww, myEl)
@@ -196,7 +196,7 @@ Partial Module MOD_DeepCalculator
                                           0, 0, w.RES.x, w.RES.y, False, 0)
         End Function
 
-        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             If F.UseSideWalls = False Then Exit Sub
             ' Stages are indexed 0 through GetNumberOfStages inclusive.
             For s As Integer = 0 To DS.GetNumberOfStages()
@@ -204,14 +204,14 @@ Partial Module MOD_DeepCalculator
                 CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, s)
             Next
         End Sub
-        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer)
-            For Each s In F.RunTimeSidewallSprings
+        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(ByRef F As FootingModule.Footing, ByRef MyN As Integer)
+            For Each s In F.SlabSprings
                 ' Any exception raised for one spring is discarded and the loop continues with the
                 ' next spring.
                 Try
                     ' Springs with a negative SideIndex or WresIndex are skipped.
                     If s.SideIndex >= 0 And s.WresIndex >= 0 Then _
-                        PassWallResultPressuresFromSlabSpringReaction(MyN, F.SideWalls(s.SideIndex).RES(s.WresIndex), s)
+                        PassWallResultPressuresFromSlabSpringReaction(MyN, F.FootingLinks(s.SideIndex).RES(s.WresIndex), s)
                 Catch ex As Exception
 
                 End Try
@@ -243,11 +243,11 @@ Partial Module MOD_DeepCalculator
                 Resist_Kp(MyN, w, -1, 0, w.Nd())
             End If
         End Sub
-        Public Shared Function GetTotalSideWallLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
+        Public Shared Function GetTotalSideWallLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer) As NodeTools.NODE
             Dim tot As New NodeTools.NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
-            For Each w As PerimeterWall In F.SideWalls
+            For Each w As PerimeterWall In F.FootingLinks
                 For Each ww In w.RES
                     Dim t1 As New NodeTools.NODE
                     t1 = ww.CalculateTotalForceXY(MyN, 0)
@@ -261,7 +261,7 @@ Partial Module MOD_DeepCalculator
         ''' Gives -1 or +1 per axis, opposite in sign to the load component; a zero component gives
         ''' -1. A load along +X gives X = -1, Y = -1.
         ''' </summary>
-        Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
+        Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As FootingModule.Footing, ByRef MyN As Integer) As NodeTools.NODE
             Dim DirXY As New NodeTools.NODE
             Dim RotXY As Double = GetFootingLoadingDirection(F, MyN)
             DirXY.X = Math.Cos(RotXY)
@@ -270,7 +270,7 @@ Partial Module MOD_DeepCalculator
             If DirXY.Y = 0 Then DirXY.Y = -1.0 Else If DirXY.Y > 0 Then DirXY.Y = -1.0 Else DirXY.Y = 1.0
             Return DirXY
         End Function
-        Public Shared Function GetFootingLoadingDirection(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As Double
+        Public Shared Function GetFootingLoadingDirection(ByRef F As FootingModule.Footing, ByRef MyN As Integer) As Double
             Dim xx As Double = F.GetLoadX(MyN, True)
             Dim yy As Double = F.GetLoadY(MyN, True)
             ' A zero load returns 0, so FindAnglefromX never sees a zero vector.
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
         End Function
 
         Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As MOD_DesignSection.DesignSection,
-                                         ByRef F As MOD_Footings.Footing,
+                                         ByRef F As FootingModule.Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of EarthPressure.SoilLayer2),
                                          ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
@@ -295,7 +295,7 @@ Partial Module MOD_DeepCalculator
                 myList.Add(DS.Stages(i))
             Next
 
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each u In w.RES
                     SetUp_SoilSpringStrengths(LcBoring, u, myList, DS.Water, MySL, UserSoilCodeIndex1,
                                               DS, False, 0, DS.UseCustomLineMode, False, ScratchWriter, P3.Borings, MySL, P3.SPT_Records, P3.CPTlogs, P3)
@@ -336,14 +336,14 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of EarthPressure.SoilLayer2)
             For Each s As EarthPressure.SoilLayer2 In P3.Soils
                 MyTempSoils.Add(s.Clone(False))
             Next
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
 
                 For Each ww In w.RES
                     GenerateSeismicPressuresForWallResults(ww, MyN, DS, P3, tempUserCode, MyTempSoils)
@@ -364,7 +364,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets standard spring properties once with the code from Return_TempUserCode(0), then
         ''' recomputes pressures for each stage.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
             Dim tempStages As New List(Of MOD_StageClass.Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -380,7 +380,7 @@ Partial Module MOD_DeepCalculator
 
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(0, tempUserCode)
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each u In w.RES
                     SetUp_SoilSpringStandardProperties(tempBoring, u, tempStages, DS.Water, tempSoils, DS,
                                                            True, 0, DS.UseCustomLineMode, Nothing, Nothing, P3, tempUserCode) 'do depth
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
         ''' active, at-rest and passive stresses that read Sv, then seismic pressures. Soil-code
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
@@ -411,7 +411,7 @@ Partial Module MOD_DeepCalculator
             'Determine Surcharge over sidewall elements
             Dim SoilCodeIndex As Integer = DS.Return_CurrentUserSoilCode()
             CalculateStripSurchargesOnFootingSideWalls(MyN, F, DS, tempSoils, P3, SoilCodeIndex, tempUserCode, EarthQuakeActive, SoilCodeStrengthF)
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each ww In w.RES
                     CalculateLEM_WaterPressuresAndVerticalStresses(MyN, ww, DS, DS.Stages(MyN), DS.Water, tempBoring, tempSoils, tempUserCode, DS.UseCustomLineMode, 0, DS.ProjectInfo, Nothing, P3)
                     'calculate side wall at-rest pressures 
@@ -427,17 +427,17 @@ Partial Module MOD_DeepCalculator
         ''' Only the first soil-code entry is used. Passive stresses are divided by F_RES, so F_RES
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
-        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim LF_Kp As Double = tempUserCode.Cases(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
             Dim LF_Ka As Double = tempUserCode.Cases(0).F_DriveEarth
             If LF_Ka <> 1.0 Then AdjustActiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
             If LF_Ka <> 1.0 Then AdjustAtRestSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
         End Sub
-        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_RES As Double)
+        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef FS_RES As Double)
             If FS_RES = 1.0 Then Exit Sub 'no adjusting necessary
             Dim LF As Double = 1 / FS_RES
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each ww In w.RES
                     AdjustPassiveSoilPressuresDueToSoilCodeSoilSprings(ww, MyN, LF)
                 Next
@@ -455,9 +455,9 @@ Partial Module MOD_DeepCalculator
                 w.SpRJ(myy).Sp(MyN) *= LF
             Next
         End Sub
-        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_DR As Double)
+        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef FS_DR As Double)
             If FS_DR = 1.0 Then Exit Sub 'no adjusting necessary
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each ww In w.RES
                     AdjustActiveSoilPressuresDueToSoilCodeSoilSprings(ww, MyN, FS_DR)
                 Next
@@ -475,9 +475,9 @@ Partial Module MOD_DeepCalculator
                 w.SpRJ(myy).Sa(MyN) *= LF
             Next
         End Sub
-        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_DR As Double)
+        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef FS_DR As Double)
             If FS_DR = 1.0 Then Exit Sub 'no adjusting necessary
-            For Each w In F.SideWalls
+            For Each w In F.FootingLinks
                 For Each ww In w.RES
                     AdjustAtRestSoilPressuresDueToSoilCodeSoilSprings(ww, MyN, FS_DR)
                 Next

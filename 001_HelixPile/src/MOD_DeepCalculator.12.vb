@@ -191,7 +191,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing,
+        Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As FootingModule.Footing,
                                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                      ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                                                      ByRef UserSoilCase1 As Integer, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
             Dim DRX As Integer = GetFootingDrivingDirectionsXY(F, MyN).X
 
 
-            For Each PW As MOD_Footings.PerimeterWall In F.SideWalls ' - Side walls
+            For Each PW As MOD_Footings.PerimeterWall In F.FootingLinks ' - Side walls
                 Dim BFANG As Double
                 ' Uses the axis of the first wall result when there is one. Otherwise it takes the
                 ' angle from N1 to N2 less 90 degrees.

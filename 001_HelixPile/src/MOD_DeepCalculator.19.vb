@@ -217,7 +217,7 @@ Partial Module MOD_DeepCalculator
                 ' load.
                 Dim S1 As EarthPressure.SoilLayer2 = ModMain.SoilAt_XYZ(MyN, xSL, ySL - 0.01, ST, B, MySoils, tempUserCode, True, DS, DS.UseCustomLineMode, False, False, P3) '''the Soil on the Wall End
 
-                Dim F1 As New MOD_Footings.Footing(False)
+                Dim F1 As New FootingModule.Footing(False)
 
                 Dim D1 As Double = F1.CIRIA_METHOD_depthA(DxSR, S1.FrictionAngle)
 

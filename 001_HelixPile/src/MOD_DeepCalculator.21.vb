@@ -179,7 +179,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the vertical stress at the point from the footings active in stage MyN. It
         ''' returns 0 when FT is Nothing.
         ''' </summary>
-        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of MOD_Footings.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep) As Double
             Dim i As Integer
             Dim tempSZ As Double
             Calculate_SZ_Footings_AtPoint = 0
@@ -196,15 +196,15 @@ Partial Module MOD_DeepCalculator
                         ' tempX is the wall x shifted by the footing's y offset along the section
                         ' angle. tempX2 is the far face of the wall, at wall width w projected by
                         ' the same angle.
-                        tempX = MyW.x + (FT(i).y - MyW.y) * Math.Sin(DS.AngleFromY * Math.PI / 180)
+                        tempX = MyW.x + (FT(i).CenterY - MyW.y) * Math.Sin(DS.AngleFromY * Math.PI / 180)
                         tempX2 = MyW.x + MyW.w * Math.Cos(DS.AngleFromY * Math.PI / 180)
                         ' A footing is left out when it sits above the wall toe (z above Top - L)
                         ' and either lies within the wall span from tempX to tempX2, or lies on
                         ' the side of the wall opposite the point x. All other active footings add
                         ' their stress.
-                        If Not (FT(i).x >= tempX And FT(i).x <= tempX2 AndAlso FT(i).z > MyW.Top - MyW.L) _
-                           AndAlso Not (FT(i).x <= tempX And x >= MyW.x + MyW.w AndAlso FT(i).z > MyW.Top - MyW.L) _
-                           AndAlso Not (FT(i).x >= tempX2 And x <= MyW.x AndAlso FT(i).z > MyW.Top - MyW.L) Then
+                        If Not (FT(i).CenterX >= tempX And FT(i).CenterX <= tempX2 AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) _
+                           AndAlso Not (FT(i).CenterX <= tempX And x >= MyW.x + MyW.w AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) _
+                           AndAlso Not (FT(i).CenterX >= tempX2 And x <= MyW.x AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) Then
                             Footing_Sz(FT(i), MyN, ST, x, y, z, tempSZ, MyW, v, 0, P3)
                             Calculate_SZ_Footings_AtPoint += tempSZ
                         End If
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
         ''' strips. Each source has its own Try, so a failure in one counts as zero and the others
         ''' still add.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of MOD_Footings.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
+        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
             Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
             Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the horizontal stress from each load type. As with the vertical sum, a failing
         ''' source counts as zero.
         ''' </summary>
-        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of MOD_Footings.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
+        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
 
             Dim SXbuildings As Double
             Dim SXfooting As Double
@@ -359,7 +359,7 @@ Partial Module MOD_DeepCalculator
         ''' IgnoreSide -1 keeps only points with x &lt; FT.x, and 1 keeps only points with x &gt;
         ''' FT.x. A point exactly at FT.x is skipped for both. Any other value keeps both sides.
         ''' </summary>
-        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
 
             Dim SX As Double
             ' Footing_Sx always receives one plate per metre from this routine.
@@ -368,13 +368,13 @@ Partial Module MOD_DeepCalculator
             If FT.IsActive(MyN) Then
                 Select Case IgnoreSide
                     Case -1
-                        If x < FT.x Then
+                        If x < FT.CenterX Then
                         Else
                             GoTo Skipi
                         End If
 
                     Case 1
-                        If x > FT.x Then
+                        If x > FT.CenterX Then
                         Else
                             GoTo Skipi
                         End If

@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' The `Calc_SX3D_Footings_AtPoint` function is used to calculate the horizontal stress in a structure due to footing loads, considering the load factors and the footing properties. 
         ''' This function is essential for analyzing the influence of footing loads on the structure.
         ''' </summary>
-        Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double,
+        Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double,
                                                           ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
                                                           ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
@@ -43,7 +43,7 @@ Partial Module MOD_DeepCalculator
         ''' <summary>
         ''' returns footing stress at X Y Z
         ''' </summary>
-        Public Shared Sub Footing_Sx(ByRef F As MOD_Footings.Footing, ByVal MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
+        Public Shared Sub Footing_Sx(ByRef F As FootingModule.Footing, ByVal MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
                                      ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             Dim tempQ As Double = 0
             Dim L As Double
@@ -53,7 +53,7 @@ Partial Module MOD_DeepCalculator
             tempMyN = System.Math.Min(F.IsActive.GetUpperBound(0), MyN1)
 
             'если точка выше подошвы фундамента то 0
-            If Z <= F.z Then
+            If Z <= F.BaseElevation Then
                 Dim XXX As Double = F.GetProjectedXCoordinateToDSlocalXaxis(MyW)
                 If F.TreatAsPointLoad(tempMyN) Then
                     Select Case F.ElasticityEquation
@@ -78,9 +78,9 @@ Partial Module MOD_DeepCalculator
                             WALLBOTnew = WALLBOTnew - ST.WallBottomActive
                             Dim tempVerticex As Vertex = F.GetTransformedCoordinates(X, Y, THETArad * 180 / PI)
                             If THETArad <> 0 Then
-                                tempQ = Point_Load_Sx_3D_DB33(F.P(tempMyN), tempVerticex.X, tempVerticex.Y, F.z, X, Y, Z, WALLBOTnew, 0)
+                                tempQ = Point_Load_Sx_3D_DB33(F.Pressures(tempMyN), tempVerticex.X, tempVerticex.Y, F.BaseElevation, X, Y, Z, WALLBOTnew, 0)
                             Else
-                                tempQ = Point_Load_Sx_3D_DB33(F.P(tempMyN), tempVerticex.X, tempVerticex.Y, F.z, X, Y, Z, WALLBOTnew, THETArad)
+                                tempQ = Point_Load_Sx_3D_DB33(F.Pressures(tempMyN), tempVerticex.X, tempVerticex.Y, F.BaseElevation, X, Y, Z, WALLBOTnew, THETArad)
                             End If
                             GoTo ffffffffff
 
@@ -90,9 +90,9 @@ Partial Module MOD_DeepCalculator
                             WALLBOTnew = WALLBOTnew - ST.WallBottomActive
                             Dim tempVerticex As Vertex = F.GetTransformedCoordinates(X, Y, THETArad * 180 / PI)
                             If THETArad <> 0 Then
-                                tempQ = Point_Load_Sx_3D_AREMA(F.P(tempMyN), tempVerticex.X, tempVerticex.Y, F.z, X, Y, Z, WALLBOTnew, 0)
+                                tempQ = Point_Load_Sx_3D_AREMA(F.Pressures(tempMyN), tempVerticex.X, tempVerticex.Y, F.BaseElevation, X, Y, Z, WALLBOTnew, 0)
                             Else
-                                tempQ = Point_Load_Sx_3D_AREMA(F.P(tempMyN), tempVerticex.X, tempVerticex.Y, F.z, X, Y, Z, WALLBOTnew, THETArad)
+                                tempQ = Point_Load_Sx_3D_AREMA(F.Pressures(tempMyN), tempVerticex.X, tempVerticex.Y, F.BaseElevation, X, Y, Z, WALLBOTnew, THETArad)
                             End If
                             GoTo ffffffffff
                     End Select
@@ -100,7 +100,7 @@ Partial Module MOD_DeepCalculator
                     If Not F.IsSurface Then
                     Else
 SKKIPPPM3:
-                        tempQ = Point_Load_Boussinesq_Sx_3D(F.P(tempMyN), F.X, F.Y, F.z, X, Y, Z, v, THETArad)
+                        tempQ = Point_Load_Boussinesq_Sx_3D(F.Pressures(tempMyN), F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
                         GoTo ffffffffff
                     End If
                     ' The surface elevation is read at the footing's position projected onto
@@ -108,11 +108,11 @@ SKKIPPPM3:
                     L = ModMain.Y_Surface(MyN1, XXX, ST)
                     ' The comparison is exact on Doubles. A footing above the ground gives 0
                     ' because tempQ keeps its initial value.
-                    If F.z > L Then
-                    ElseIf F.z = L Then
-                        tempQ = Point_Load_Boussinesq_Sx_3D(F.P(tempMyN), F.X, F.Y, F.z, X, Y, Z, v, THETArad)
-                    ElseIf F.z < L Then
-                        tempQ = Point_Load_Mindlin_Sx_3D(F.P(tempMyN), L, F.X, F.Y, F.z, X, Y, Z, v, THETArad)
+                    If F.BaseElevation > L Then
+                    ElseIf F.BaseElevation = L Then
+                        tempQ = Point_Load_Boussinesq_Sx_3D(F.Pressures(tempMyN), F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
+                    ElseIf F.BaseElevation < L Then
+                        tempQ = Point_Load_Mindlin_Sx_3D(F.Pressures(tempMyN), L, F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
                     End If
                 End If
 
@@ -133,7 +133,7 @@ SKKIPPPM3:
                             End Try
                         Else
                             L = ModMain.Y_Surface(MyN1, XXX, ST)
-                            If F.z > L Then
+                            If F.BaseElevation > L Then
                                 tempQ = 0
                             Else
                                 Try
@@ -146,18 +146,18 @@ SKKIPPPM3:
                         End If
                     ElseIf Abs(Round(Cos(GeometryHelpers.ToRadians(F.THETA) - THETArad), 3)) = 0 Then
                         Dim ttT As Double = THETArad * 180 / PI
-                        Dim tempF As New MOD_Footings.Footing(False)
+                        Dim tempF As New FootingModule.Footing(False)
                         F.Copy(tempF, True, False)
                         Dim CoordinatesXPlural(0) As Double, CoordinatesYPlural(0) As Double
 
-                        CoordinatesXPlural(0) = F.X
-                        CoordinatesYPlural(0) = F.Y
+                        CoordinatesXPlural(0) = F.CenterX
+                        CoordinatesYPlural(0) = F.CenterY
                         ' The footing centre is moved into a frame with its origin at (X, Y),
                         ' turned by ttT. The rectangle solution at 140 and 154 is then
                         ' evaluated at the local point (0, 0, Z).
                         GeometryHelpers.TransformCoordinatesXref(CoordinatesXPlural, CoordinatesYPlural, X, Y, ttT, True)
-                        tempF.X = CoordinatesXPlural(0)
-                        tempF.Y = CoordinatesYPlural(0)
+                        tempF.CenterX = CoordinatesXPlural(0)
+                        tempF.CenterY = CoordinatesYPlural(0)
                         ' The footing's own rotation is increased by the same angle, so the
                         ' copy stays consistent in the turned frame. The original F is left
                         ' unchanged.
@@ -170,11 +170,11 @@ SKKIPPPM3:
                             End Try
                         Else
                             Dim XXX9(0) As Double, YYY9(0) As Double
-                            XXX9(0) = F.X
-                            YYY9(0) = F.Y
+                            XXX9(0) = F.CenterX
+                            YYY9(0) = F.CenterY
                             GeometryHelpers.TransformCoordinatesXref(XXX9, YYY9, X, Y, ttT, False)
                             L = ModMain.Y_Surface(MyN1, XXX9(0), ST)
-                            If F.z > L Then
+                            If F.BaseElevation > L Then
                                 tempQ = 0
                             Else
                                 Try
@@ -203,18 +203,18 @@ ffffffffff:
             ' after the label, so it also applies to points above the footing base, where
             ' tempQ stayed 0.
             If F.Piles.Count = 0 Then
-                If F.Vx(tempMyN) <> 0 Or F.Vy(tempMyN) <> 0 Then
+                If F.ShearX(tempMyN) <> 0 Or F.ShearY(tempMyN) <> 0 Then
                     'horizontal load X,Y
                     Dim Pplanx, Pplany As Double
                     Dim qqqAlfa As Double = GeometryHelpers.ToRadians(F.THETA)
-                    Pplanx = F.Vx(tempMyN) * MyLF * Cos(qqqAlfa)
-                    Pplany = F.Vy(tempMyN) * MyLF * Sin(qqqAlfa)
+                    Pplanx = F.ShearX(tempMyN) * MyLF * Cos(qqqAlfa)
+                    Pplany = F.ShearY(tempMyN) * MyLF * Sin(qqqAlfa)
                     Dim zSS As Double
                     zSS = ModMain.Y_SurfaceGeneral(MyN1, X, DS)
                     ' zSS is never below F.z, so the embedment zS - zL passed to the Mindlin
                     ' solution is never negative and the check at 461 does not return 0.
-                    zSS = Math.Max(zSS, F.z)
-                    Dim tempRR As Double = Point_Load_Mindlin_Sx_3D_HorLoadXY(Pplanx, Pplany, zSS, F.x, F.y, F.z, X, Y, Z, v, THETArad)
+                    zSS = Math.Max(zSS, F.BaseElevation)
+                    Dim tempRR As Double = Point_Load_Mindlin_Sx_3D_HorLoadXY(Pplanx, Pplany, zSS, F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
                     ' This part is added as an absolute value, so its sign does not follow
                     ' xDIR.
                     qX = qX + Abs(tempRR)
@@ -227,7 +227,7 @@ ffffffffff:
         ''' <summary>
         ''' Vertical stress at point X, Y, Z for footing
         ''' </summary>
-        Public Shared Sub Footing_Sz(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
+        Public Shared Sub Footing_Sz(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
                                      ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As Project3D_Deep)
             Dim tempQz As Double = 0
 
@@ -243,23 +243,23 @@ ffffffffff:
             End If
 
             'если точка выше подошвы фундамента то 0
-            If X <= F.x + F.Bx / 2 And X >= F.x - F.Bx / 2 Then
-                If Z > F.z Then
+            If X <= F.CenterX + F.BaseWidthX / 2 And X >= F.CenterX - F.BaseWidthX / 2 Then
+                If Z > F.BaseElevation Then
                     GoTo ffffffffff
                 End If
             End If
 
             ' A point within 0.01 of the base level, after rounding both to 2 decimals, gets
             ' the uniform contact pressure if it lies inside the rotated plan outline.
-            If Round(F.z, 2) = Round(Z, 2) Then
-                CoorX(0) = F.x - F.Bx / 2
-                CoorY(0) = F.y - F.By / 2
+            If Round(F.BaseElevation, 2) = Round(Z, 2) Then
+                CoorX(0) = F.CenterX - F.BaseWidthX / 2
+                CoorY(0) = F.CenterY - F.BaseWidthY / 2
 
-                CoorX(1) = CoorX(0) + F.Bx
+                CoorX(1) = CoorX(0) + F.BaseWidthX
                 CoorY(1) = CoorY(0)
 
                 CoorX(2) = CoorX(1)
-                CoorY(2) = F.y + F.By / 2
+                CoorY(2) = F.CenterY + F.BaseWidthY / 2
 
                 CoorX(3) = CoorX(0)
                 CoorY(3) = CoorY(2)
@@ -270,14 +270,14 @@ ffffffffff:
                 ' footing's plan rotation.
                 If F.THETA <> 0 Then
                     tempALFA = F.THETA * Math.PI / 180
-                    GeometryHelpers.Rotate_CoordinatesMult(CoorX, CoorY, F.x, F.y, tempALFA)
+                    GeometryHelpers.Rotate_CoordinatesMult(CoorX, CoorY, F.CenterX, F.CenterY, tempALFA)
                 End If
                 Dim XCR As Double()
                 If GeometryHelpers.Inter_ClosedPath_MultiYatX(CoorX, CoorY, XCR, X, Not (Y = 0)) Then
                     'and stress
 
                     If Y <= Math.Max(XCR(0), XCR(XCR.GetUpperBound(0))) And Y >= Math.Min(XCR(0), XCR(XCR.GetUpperBound(0))) Then
-                        tempQz = F.P(tempMyN) / (F.Bx * F.By)
+                        tempQz = F.Pressures(tempMyN) / (F.BaseWidthX * F.BaseWidthY)
                     Else
                         tempQz = 0
                     End If
@@ -287,7 +287,7 @@ ffffffffff:
                 GoTo ffffffffff
             Else
                 'если точка выше подошвы фундамента то 0
-                If Z <= F.z Then
+                If Z <= F.BaseElevation Then
                 Else
                     GoTo ffffffffff
                 End If
@@ -298,15 +298,15 @@ ffffffffff:
             If F.TreatAsPointLoad(tempMyN) Then
 
                 If F.IsSurface Then
-                    tempQz = Point_Load_Boussinesq_Sz_3D(F.P(tempMyN), F.X, F.Y, F.z, X, Y, Z, v, THETArad)
+                    tempQz = Point_Load_Boussinesq_Sz_3D(F.Pressures(tempMyN), F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
                 Else
-                    L = ModMain.Y_Surface(tempMyN, F.X, ST)
-                    If F.z > L Then
+                    L = ModMain.Y_Surface(tempMyN, F.CenterX, ST)
+                    If F.BaseElevation > L Then
                         tempQz = 0
-                    ElseIf F.z = L Then
-                        tempQz = Point_Load_Boussinesq_Sz_3D(F.P(tempMyN), F.X, F.Y, F.z, X, Y, Z, v, THETArad)
-                    ElseIf F.z < L Then
-                        tempQz = Point_Load_Mindlin_Sz_3D(F.P(tempMyN), L, F.X, F.Y, F.z, X, Y, Z, v, THETArad)
+                    ElseIf F.BaseElevation = L Then
+                        tempQz = Point_Load_Boussinesq_Sz_3D(F.Pressures(tempMyN), F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
+                    ElseIf F.BaseElevation < L Then
+                        tempQz = Point_Load_Mindlin_Sz_3D(F.Pressures(tempMyN), L, F.CenterX, F.CenterY, F.BaseElevation, X, Y, Z, v, THETArad)
                     End If
                 End If
 
@@ -318,19 +318,19 @@ ffffffffff:
 
 ffffffffff:
             'define contact stress acc. dimension of footing
-            tempQz = Min(tempQz, F.P(tempMyN) / (F.Bx * F.By))
+            tempQz = Min(tempQz, F.Pressures(tempMyN) / (F.BaseWidthX * F.BaseWidthY))
             ' The soil code factor is applied after the cap.
             qZ = tempQz * LF
 
         End Sub
 
         'vertical stress at footing center
-        Public Shared Function Footing_Sz_AtCenter(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef Z1 As Double, ByRef SJG_05_2011_DEF As Boolean) As Double
+        Public Shared Function Footing_Sz_AtCenter(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef Z1 As Double, ByRef SJG_05_2011_DEF As Boolean) As Double
             Dim tempReturn As Double
             Dim m As Integer = System.Math.Min(MyN1, F.IsActive.GetUpperBound(0))
             ' Z is the depth of the point below the footing base. Points above the base return
             ' 0.
-            Dim Z As Double = F.z - Z1
+            Dim Z As Double = F.BaseElevation - Z1
             Dim n As Integer
             Dim I As Double
             Dim m2 As Double
@@ -339,12 +339,12 @@ ffffffffff:
             Dim LL As Double
             If Z < 0 Then
             ElseIf Z = 0 Then
-                tempReturn = F.P(m) / (F.Bx * F.By)
+                tempReturn = F.Pressures(m) / (F.BaseWidthX * F.BaseWidthY)
             Else
                 n = 1
                 If SJG_05_2011_DEF Then
-                    m2 = F.By / F.Bx
-                    Pp = Z / F.Bx
+                    m2 = F.BaseWidthY / F.BaseWidthX
+                    Pp = Z / F.BaseWidthX
                     ' This is the influence factor under the centre of a rectangle, with m2 =
                     ' By/Bx and 2*Pp = depth over half-width. For example, Bx = By = 2 and Z =
                     ' 1 give I ≈ 0.70.
@@ -354,13 +354,13 @@ ffffffffff:
                     If LL >= S Then Shift = PI : n = 1
                     ' In this form the ratios are taken against the depth instead of the
                     ' width.
-                    m2 = F.By / Z
-                    Pp = F.Bx / Z
+                    m2 = F.BaseWidthY / Z
+                    Pp = F.BaseWidthX / Z
                     S = Pp ^ 2 + m2 ^ 2 + 1
                     LL = (Pp * m2) ^ 2
                     I = 1 / (4 * PI) * (2 * Pp * m2 * Sqrt(S) * (S + 1) / ((S + LL) * S) + Atan(2 * Pp * m2 * Sqrt(S) / (S - n * LL)) + Shift)
                 End If
-                tempReturn = I * F.P(m) / (F.Bx * F.By)
+                tempReturn = I * F.Pressures(m) / (F.BaseWidthX * F.BaseWidthY)
             End If
             Return tempReturn
         End Function
@@ -570,7 +570,7 @@ ffffffffff:
         ''' USED FOR CALCULATION OF 
         ''' OF FOOTING IT CALCULATES LOAD OF FOOTINGS AT POINT
         ''' </summary>
-        Public Shared Function IntegrateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function IntegrateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep) As Double
             Dim i, j, NX, NY As Integer
             Dim dZ, L As Double
             Dim zSurface As Double
@@ -579,44 +579,44 @@ ffffffffff:
             Dim Pfoot As Double
             ' Assigning a Double to an Integer rounds half to even. For example, Bx/Dx = 2.5
             ' gives 2 cells and 3.5 gives 4. At least one cell is always used.
-            NX = Max(F.Bx / F.Dx, F.nMin)
+            NX = Max(F.BaseWidthX / F.DepthX, F.Eccentricity2)
             NX = Max(NX, 1)
-            NY = Max(F.By / F.Dy, F.nMin)
+            NY = Max(F.BaseWidthY / F.DepthY, F.Eccentricity2)
             NY = Max(NY, 1)
 
-            dX = F.Bx / NX
-            dY = F.By / NY
+            dX = F.BaseWidthX / NX
+            dY = F.BaseWidthY / NY
             dA = dX * dY
             Dim tempMyN As Double = Min(F.IsActive.GetUpperBound(0), MyN)
             ' Each cell carries its share of the total load. For example, P = 100 on a 4 by 4
             ' grid gives Pfoot = 6.25.
-            Pfoot = F.P(tempMyN) * dA / (F.Bx * F.By)
+            Pfoot = F.Pressures(tempMyN) * dA / (F.BaseWidthX * F.BaseWidthY)
 
             Dim tQ_xy_kN_m2(NX - 1, NY - 1) As Double
             tPT = 0
             For i = 0 To NX - 1
                 For j = 0 To NY - 1
                     'find central point of element
-                    dZ = F.x - F.Bx / 2 + dX * i + 0.5 * dX
-                    L = F.y - F.By / 2 + dY * j + 0.5 * dY
+                    dZ = F.CenterX - F.BaseWidthX / 2 + dX * i + 0.5 * dX
+                    L = F.CenterY - F.BaseWidthY / 2 + dY * j + 0.5 * dY
                     If (F.THETA * Math.PI / 180 + THETArad) <> 0 Then
-                        Rotate_Coordinates(dZ, L, F.x, F.y, F.THETA * Math.PI / 180 + THETArad)
+                        Rotate_Coordinates(dZ, L, F.CenterX, F.CenterY, F.THETA * Math.PI / 180 + THETArad)
                     End If
 
                     If F.IsSurface Then
-                        tPT = tPT + Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.z, X, Y, Z, v, THETArad)
+                        tPT = tPT + Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.BaseElevation, X, Y, Z, v, THETArad)
                     Else
-                        zSurface = ModMain.Y_Surface(MyN, F.x, ST)
+                        zSurface = ModMain.Y_Surface(MyN, F.CenterX, ST)
                         ' zSurface is read at the footing centre, so it is the same for every
                         ' cell. A footing above the ground therefore sums to 0.
-                        If F.z > zSurface Then
+                        If F.BaseElevation > zSurface Then
                             tPT = 0
-                        ElseIf F.z = zSurface Then
-                            tPT = tPT + Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.z, X, Y, Z, v, THETArad)
-                        ElseIf F.z < zSurface Then
+                        ElseIf F.BaseElevation = zSurface Then
+                            tPT = tPT + Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.BaseElevation, X, Y, Z, v, THETArad)
+                        ElseIf F.BaseElevation < zSurface Then
                             ' Embedded footings also use the Boussinesq solution per cell.
                             ' Only these cells are stored in the grid array.
-                            tQ_xy_kN_m2(i, j) = Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.z, X, Y, Z, v, THETArad)
+                            tQ_xy_kN_m2(i, j) = Point_Load_Boussinesq_Sx_3D(Pfoot, dZ, L, F.BaseElevation, X, Y, Z, v, THETArad)
                             tPT = tPT + tQ_xy_kN_m2(i, j)
                         End If
                     End If

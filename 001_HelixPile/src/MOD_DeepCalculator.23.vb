@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         'for sx calclations.
 
         'purpose of the function: integrate point loads over buried footing:
-        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As MOD_Footings.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
+        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
                                                     ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double,
                                                     ByRef THETArad As Double,
                                                     ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
@@ -22,9 +22,9 @@ Partial Module MOD_DeepCalculator
             ' Cell counts per side are the footing width over the target spacing, but never fewer
             ' than nMin and never fewer than 1. CInt rounds half to even, so Bx = 2.5 with Dx = 1
             ' gives 2 cells, not 3.
-            Nx = CInt(Math.Max(F.Bx / F.Dx, F.nMin)) 'maximum length of spacing is Foundation Width, adjust accordingly.
+            Nx = CInt(Math.Max(F.BaseWidthX / F.DepthX, F.Eccentricity2)) 'maximum length of spacing is Foundation Width, adjust accordingly.
             Nx = Math.Max(Nx, 1)
-            Ny = CInt(Math.Max(F.By / F.Dy, F.nMin)) 'maximum length of spacing is Foundation Width, adjust accordingly.
+            Ny = CInt(Math.Max(F.BaseWidthY / F.DepthY, F.Eccentricity2)) 'maximum length of spacing is Foundation Width, adjust accordingly.
             Ny = Math.Max(Ny, 1)
             Dim ix As Integer
             Dim iy As Integer
@@ -40,17 +40,17 @@ Partial Module MOD_DeepCalculator
 
             ' Spacing is recomputed from the rounded counts, so the cells always tile the footing
             ' exactly.
-            DeltaX = F.Bx / Nx 'dx apart of identical loads.
-            DeltaY = F.By / Ny 'dy apart of identical loads.
+            DeltaX = F.BaseWidthX / Nx 'dx apart of identical loads.
+            DeltaY = F.BaseWidthY / Ny 'dy apart of identical loads.
             integrationImageBeyondEndOfFooting = DeltaX * DeltaY 'area of each integration cell.
-            ApppliedPressureArea = F.Bx * F.By 'total area of footing.
+            ApppliedPressureArea = F.BaseWidthX * F.BaseWidthY 'total area of footing.
             ' Each cell carries an equal share, P/(Nx*Ny), of the stage load. For example, P = 600
             ' on a 6 x 4 grid puts 25 at each cell centre. A zero Bx or By makes the share 0/0,
             ' and the NaN check at the end then returns 0.
-            MyP = F.P(CInt(MyN)) * integrationImageBeyondEndOfFooting / ApppliedPressureArea 'load share of each integration cell.
+            MyP = F.Pressures(CInt(MyN)) * integrationImageBeyondEndOfFooting / ApppliedPressureArea 'load share of each integration cell.
 
             'calculate for a surface load. check areas.
-            If Z = F.z Then
+            If Z = F.BaseElevation Then
                 'foundation is on surface.
                 Dim X1(3) As Double
                 Dim Y1(3) As Double
@@ -59,12 +59,12 @@ Partial Module MOD_DeepCalculator
                 ' Corners go in order around the rectangle (min X/min Y, max X/min Y, max X/max Y,
                 ' min X/max Y), so they close a path for the crossing search. This branch runs
                 ' only when Z equals F.z exactly; any other depth uses the cell grid.
-                X1(0) = F.X - F.Bx / 2
-                Y1(0) = F.Y - F.By / 2
-                X1(1) = X1(0) + F.Bx
+                X1(0) = F.CenterX - F.BaseWidthX / 2
+                Y1(0) = F.CenterY - F.BaseWidthY / 2
+                X1(1) = X1(0) + F.BaseWidthX
                 Y1(1) = Y1(0)
                 X1(2) = X1(1)
-                Y1(2) = F.Y + F.By / 2
+                Y1(2) = F.CenterY + F.BaseWidthY / 2
                 X1(3) = X1(0)
                 Y1(3) = Y1(2)
                 'rotate foundation to 2D view.
@@ -72,7 +72,7 @@ Partial Module MOD_DeepCalculator
                     ' Only the footing's own angle, converted from degrees, turns the outline
                     ' here; THETArad is not added in this branch.
                     AngleRAD = F.THETA * Math.PI / 180
-                    Rotate_CoordinatesMult(X1, Y1, F.X, F.Y, AngleRAD) 'rotates coordinates to account for rotation.
+                    Rotate_CoordinatesMult(X1, Y1, F.CenterX, F.CenterY, AngleRAD) 'rotates coordinates to account for rotation.
                 End If
                 'now find open points at current X.
                 If Inter_ClosedPath_MultiYatX(X1, Y1, XX, X, Y <> 0) = True Then
@@ -80,7 +80,7 @@ Partial Module MOD_DeepCalculator
                     ' X. Inside, the stress is the uniform contact pressure, so 600 over 3 x 2
                     ' gives 100. Outside, it is 0.
                     If Y <= Math.Max(XX(0), XX(XX.GetUpperBound(0))) And Y >= Math.Min(XX(0), XX(XX.GetUpperBound(0))) Then
-                        r = F.P(CInt(MyN)) / (F.Bx * F.By)
+                        r = F.Pressures(CInt(MyN)) / (F.BaseWidthX * F.BaseWidthY)
                     Else
                         r = 0
                     End If
@@ -92,30 +92,30 @@ Partial Module MOD_DeepCalculator
                     For iy = 0 To Ny - 1
                         ' Cell centres sit half a spacing in from the edge. For example, Bx = 3
                         ' with Nx = 6 gives X offsets of -1.25 to +1.25 about F.X.
-                        MyX = F.X - F.Bx / 2 + DeltaX * ix + 0.5 * DeltaX
-                        MyY = F.Y - F.By / 2 + DeltaY * iy + 0.5 * DeltaY
+                        MyX = F.CenterX - F.BaseWidthX / 2 + DeltaX * ix + 0.5 * DeltaX
+                        MyY = F.CenterY - F.BaseWidthY / 2 + DeltaY * iy + 0.5 * DeltaY
                         ' The footing angle in degrees and THETArad in radians are summed before
                         ' rotating about the footing centre. A zero total skips the call.
                         If F.THETA * Math.PI / 180 + THETArad <> 0 Then  ' rotation needs to be in radians 
-                            Rotate_Coordinates(MyX, MyY, F.X, F.Y, F.THETA * Math.PI / 180 + THETArad) 'rotates coordinates to account for rotation.
+                            Rotate_Coordinates(MyX, MyY, F.CenterX, F.CenterY, F.THETA * Math.PI / 180 + THETArad) 'rotates coordinates to account for rotation.
                         End If
                         If F.IsSurface = True Then
-                            r = r + Point_Load_Boussinesq_Sz_3D(MyP, MyX, MyY, F.z, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
+                            r = r + Point_Load_Boussinesq_Sz_3D(MyP, MyX, MyY, F.BaseElevation, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
                         Else
                             ' OrgY is read at F.X, not at the cell's X, so the tests below come
                             ' out the same for every cell. When F.z > OrgY the whole footing
                             ' therefore gives 0.
-                            OrgY = ModMain.Y_Surface(MyN, F.X, ST)
-                            If F.z > OrgY Then
+                            OrgY = ModMain.Y_Surface(MyN, F.CenterX, ST)
+                            If F.BaseElevation > OrgY Then
                                 r = 0
                             Else
                                 ' F.z equal to OrgY uses Boussinesq. F.z less than OrgY uses
                                 ' Mindlin, which also takes OrgY as input.
-                                If F.z = OrgY Then
-                                    r = r + Point_Load_Boussinesq_Sz_3D(MyP, MyX, MyY, F.z, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
+                                If F.BaseElevation = OrgY Then
+                                    r = r + Point_Load_Boussinesq_Sz_3D(MyP, MyX, MyY, F.BaseElevation, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
                                 End If
-                                If F.z < OrgY Then
-                                    r = r + Point_Load_Mindlin_Sz_3D(MyP, OrgY, MyX, MyY, F.z, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
+                                If F.BaseElevation < OrgY Then
+                                    r = r + Point_Load_Mindlin_Sz_3D(MyP, OrgY, MyX, MyY, F.BaseElevation, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
                                 End If
                             End If
                         End If
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
             Point_Load_Sx_3D_AREMA = r
 
         End Function
-        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As MOD_Footings.Footing, ByVal MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef IgnoreSigns As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As FootingModule.Footing, ByVal MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef IgnoreSigns As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim SxI(MyW.Nd) As Double
             Dim SxJ(MyW.Nd) As Double
             Dim sgn As Double 'find general sign and position of wall.
@@ -254,7 +254,7 @@ Partial Module MOD_DeepCalculator
                 'non-averaged load.
 
                 If MyW.RES.xAxisRAD = 0 Then
-                    If F.X <= MyW.RES.X Then
+                    If F.CenterX <= MyW.RES.X Then
                         sgn = 1
                         posH = MyW.RES.X
                     Else
@@ -294,7 +294,7 @@ Partial Module MOD_DeepCalculator
                         End If
                     End If
                     ' A negative load may only pull, so any positive result is dropped.
-                    If F.P(MyIndex) < 0 And Sxl1 > 0 Then
+                    If F.Pressures(MyIndex) < 0 And Sxl1 > 0 Then
                         Sxl1 = 0
                     End If
 
@@ -314,7 +314,7 @@ Partial Module MOD_DeepCalculator
                                 Sxl2 = Math.Min(Sxl2, 0)
                             End If
                         End If
-                        If F.P(MyIndex) < 0 And Sxl2 > 0 Then
+                        If F.Pressures(MyIndex) < 0 And Sxl2 > 0 Then
                             Sxl2 = 0
                         End If
                     Else
@@ -329,7 +329,7 @@ Partial Module MOD_DeepCalculator
             If F.AverageLoad(MyIndex) = True Then
                 'need to lay grid.
 
-                If F.X <= MyW.RES.X Then
+                If F.CenterX <= MyW.RES.X Then
                     sgn = 1
                     posH = MyW.RES.X
                 Else
@@ -345,8 +345,8 @@ Partial Module MOD_DeepCalculator
                 ' This is the number of intervals along the support spacing, and the conversion to
                 ' Integer rounds. For example, S = 3 with Dyw = 0.5 gives 7 intervals and 8
                 ' points, unless nMin is larger.
-                ny = MyS / F.Dyw + 1
-                ny = Math.Max(ny, F.nMin)
+                ny = MyS / F.Depth2 + 1
+                ny = Math.Max(ny, F.Eccentricity2)
                 ReDim YY(ny)
                 ReDim XX(ny)
                 ReDim ZZ(ny)

@@ -48,7 +48,7 @@ Partial Module MOD_DeepCalculator
     End Sub
     Partial Public Class DeepCalculatorSimple
         Public Shared OptionIgnoreParatieCommentsB As Boolean = True
-        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As FootingModule.Footing, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim myStages As Integer = DS.GetNumberOfStages()
             ' Side walls are generated and given elevations only when UseSideWalls is set.
             ' Otherwise F is left as is.
@@ -58,7 +58,7 @@ Partial Module MOD_DeepCalculator
 
                 ' Each wall result gets a new Boring filled from the section's boring, so the
                 ' elevation setup works on its own instance rather than the project's.
-                For Each mys As MOD_Footings.PerimeterWall In F.SideWalls
+                For Each mys As MOD_Footings.PerimeterWall In F.FootingLinks
                     For Each mys2 As MOD_WallResults.WallResults In mys.Res
                         Dim myb As New BoringHelpers.Boring(False)
                         P3.Borings(DS.BoringIndex).CopyTo(myb, False, False)

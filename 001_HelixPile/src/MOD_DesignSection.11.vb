@@ -235,7 +235,7 @@ Partial Module MOD_DesignSection
         Next i
 
     End Sub
-    Public Sub DrawPileCaps(ByRef g As Graphics, ByRef MyFT As List(Of MOD_Footings.Footing),
+    Public Sub DrawPileCaps(ByRef g As Graphics, ByRef MyFT As List(Of FootingModule.Footing),
                             ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,

@@ -144,7 +144,7 @@ Partial Module MOD_DesignSection
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).SelectedImageIndex = 10
                     Try
                         Dim s3 As Integer = -1
-                        For Each MyF As MOD_Footings.Footing In DS(i2).Footings
+                        For Each MyF As FootingModule.Footing In DS(i2).Footings
                             s3 = s3 + 1
                             b = ""
                             ' Cap nodes copy the icon of the Piles group, node 1, not the Pile
@@ -158,9 +158,9 @@ Partial Module MOD_DesignSection
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).SelectedImageIndex = DesignSectionStageBlockICO
 
                             Dim sp As Integer = -1
-                            For Each MyP As MOD_Footings.FootingPile In MyF.Piles
+                            For Each MyP As FootingModule.FootingPile In MyF.Piles
                                 sp = sp + 1
-                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.MyPile.X(), 3)) + ", y= " & Math.Round(MyP.MyPile.Y(), 3)
+                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.Element.XCoordinate(), 3)) + ", y= " & Math.Round(MyP.Element.YCoordinate(), 3)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Add(a)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).ImageIndex = 18
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).SelectedImageIndex = 18

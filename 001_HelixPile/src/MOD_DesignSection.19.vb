@@ -379,21 +379,21 @@ Partial Module MOD_DesignSection
                 Dim jpile As Integer = -1
                 For Each p In ft.Piles
                     jpile += 1
-                    With p.MyPile
-                        For k = 0 To .MyPile.IsActive.GetUpperBound(0)
-                            If .MyRes.StressCheckGEOtension(k) >= RATmaxTension Then
+                    With p.Element
+                        For k = 0 To .Pile.IsActive.GetUpperBound(0)
+                            If .Results.StressCheckGEOtension(k) >= RATmaxTension Then
                                 iCritTen = k
-                                RATmaxTension = .MyRes.StressCheckGEOtension(k)
-                                RmaxTension = .MyRes.PallGEOtension(k)
-                                FmaxTension = Math.Abs(Math.Min(.MyRes.FxTension(k), 0))
+                                RATmaxTension = .Results.StressCheckGEOtension(k)
+                                RmaxTension = .Results.PallGEOtension(k)
+                                FmaxTension = Math.Abs(Math.Min(.Results.FxTension(k), 0))
                             End If
-                            If .MyRes.StressCheckGEOcomp(k) >= RATmaxCompression Then
+                            If .Results.StressCheckGEOcomp(k) >= RATmaxCompression Then
                                 iCritComp = k
-                                RATmaxCompression = .MyRes.StressCheckGEO(k)
-                                RmaxComp = .MyRes.PallGEO(k)
-                                FmaxComp = .MyRes.Fx(k)
+                                RATmaxCompression = .Results.StressCheckGEO(k)
+                                RmaxComp = .Results.PallGEO(k)
+                                FmaxComp = .Results.Fx(k)
                             End If
-                            tempSTRmax = Math.Max(tempSTRmax, .MyRes.StressCheckMaxSTR)
+                            tempSTRmax = Math.Max(tempSTRmax, .Results.StressCheckMaxSTR)
                             ' This uses the running maxima. With OptInitVals False they include
                             ' earlier values, so the first pile examined is recorded whenever
                             ' those are above zero. Only a strict increase moves the footing and

@@ -249,7 +249,7 @@ Partial Module MOD_DesignSection
             Try
                 DS2.Footings.Clear()
                 For Each Fteam In DS1.Footings
-                    Dim F2 As New MOD_Footings.Footing(True)
+                    Dim F2 As New FootingModule.Footing(True)
                     Fteam.Copy(F2, False, False)
                     DS2.Footings.Add(F2)
                 Next

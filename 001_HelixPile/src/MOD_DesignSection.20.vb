@@ -351,7 +351,7 @@ Module MOD_DesignSection
 
                     'set piles to helicals
                     For i = 0 To Me.Footings(0).Piles.Count - 1
-                        Dim temp As Boolean = Me.Footings(0).Piles(i).MyPile.IsHelical
+                        Dim temp As Boolean = Me.Footings(0).Piles(i).Element.IsHelical
                     Next
 
 
@@ -366,12 +366,12 @@ Module MOD_DesignSection
 
                     'scan back into the model
                     For FN As Integer = 0 To P3.DesignSections(DSindex).Footings.Count - 1
-                        Dim PC As MOD_Footings.Footing = P3.DesignSections(DSindex).Footings(FN)
+                        Dim PC As FootingModule.Footing = P3.DesignSections(DSindex).Footings(FN)
 
                         ' The maxima are zeroed so the ratios reflect only this run.
-                        PC.RAT_MAX_STR = 0
-                        PC.RAT_MAX_STR_MOMENT = 0
-                        PC.RAT_MAX_STR_SHEAR = 0
+                        PC.ExtraDepth = 0
+                        PC.SecondaryMoment = 0
+                        PC.SlabOffsetZ = 0
 
                         analysisCalculator.SetPileCombinedDXallStages(PC.Piles)
                         analysisCalculator.SetCombinedMomentsAllStages(PC.Piles)
@@ -379,7 +379,7 @@ Module MOD_DesignSection
                         analysisCalculator.Set3DgraphCapResults(PC)
                         analysisCalculator.SummarizeCriticalLateralPileResultsFooting(PC)
 
-                        analysisCalculator.SetCriticalSummaryResults(PC.RES.Axial, PC.CapMeshResults)
+                        analysisCalculator.SetCriticalSummaryResults(PC.RES.Axial, PC.PileSprings)
 
 
                     Next
@@ -411,8 +411,8 @@ Module MOD_DesignSection
                         Me.SetFootingStripGlobal(DSindex, P3)
                         For Each PC In Me.Footings
                             ' These are cleared so repeated runs do not append stage results.
-                            PC.PunchingResults.TopResults.Clear()
-                            PC.PunchingResults.BottomResults.Clear()
+                            PC.PunchingShearData.TopResults.Clear()
+                            PC.PunchingShearData.BottomResults.Clear()
                             MOD_SlabStripGenerator.SlabStripGenerator.CalculatePunchingZones(PC, Me)
                         Next
                         ' Punching zones are computed for all footings before any capacities are

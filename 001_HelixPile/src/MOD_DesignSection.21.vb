@@ -42,8 +42,8 @@ Partial Module MOD_DesignSection
             systematicFEMmodel = New systematicFEMmodel3D
             ' The box's y extent is centred on the first footing and is as wide as the x extent,
             ' so the plan is square. For example, Left 0, Right 20 and y 5 give y from -5 to 15.
-            Dim y1 As Double = Footings(0).y - (ProjectInfo.Right - ProjectInfo.Left) / 2
-            Dim y2 As Double = Footings(0).y + (ProjectInfo.Right - ProjectInfo.Left) / 2
+            Dim y1 As Double = Footings(0).CenterY - (ProjectInfo.Right - ProjectInfo.Left) / 2
+            Dim y2 As Double = Footings(0).CenterY + (ProjectInfo.Right - ProjectInfo.Left) / 2
 
             systematicFEMmodel.addBoxDimensions(ProjectInfo.Left, y1, ProjectInfo.Bottom, ProjectInfo.Right, y2)
             systematicFEMmodel.DS = Me

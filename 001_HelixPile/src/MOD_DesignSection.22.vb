@@ -155,10 +155,10 @@ Partial Module MOD_DesignSection
             ' Zero is treated as unset and replaced with 6.
             If MySupportConcCodeULT = 0 Then MySupportConcCodeULT = 6 ''If zero toggle setting for 09xx code
             'GENERATE PILE CENTER XY VALUES FOR FOOTING PILES
-            For Each fng As MOD_Footings.Footing In Footings
+            For Each fng As FootingModule.Footing In Footings
                 fng.ResetPileXYZ()
-                For Each fp As MOD_Footings.FootingPile In fng.Piles
-                    If fp.MyPile.IsHelical() Then fp.MyPile.MyPile.GeneratePlatePositions(True)
+                For Each fp As FootingModule.FootingPile In fng.Piles
+                    If fp.Element.IsHelical() Then fp.Element.Pile.GeneratePlatePositions(True)
                 Next
             Next
             ' Footing loads are computed last, since they need the loads and the final pile and

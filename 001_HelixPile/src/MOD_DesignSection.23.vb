@@ -306,7 +306,7 @@ Partial Module MOD_DesignSection
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Footing", "GENNAME" 'a footing object
-                        Dim myFooting As New MOD_Footings.Footing(False)
+                        Dim myFooting As New FootingModule.Footing(False)
                         myFooting.ReadXML(XN)
                         Footings.Add(myFooting)
 

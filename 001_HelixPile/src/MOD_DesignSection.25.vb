@@ -40,7 +40,7 @@ Partial Module MOD_DesignSection
         Public iCritFoot As Integer = -1
         Public iCritFTpile As Integer = -1
         Public Soil_Equation As SoilModule.SoilSample = New SoilModule.SoilSample
-        Public Footings As New List(Of MOD_Footings.Footing)
+        Public Footings As New List(Of FootingModule.Footing)
         Public SoilZones As New List(Of SoilZone)
         Public Soil_Changes As New List(Of SOIL_CHANGE)
         Public StoneColumns As New List(Of StoneColumn)
@@ -618,8 +618,8 @@ L4:
         ''' </summary>
         Public Function PileCapWizard(ByRef MyShape As Integer, ByRef r1 As Double, ByRef Bx As Double, ByRef By As Double, ByRef z As Double, ByRef nx As Integer, ByRef ny As Integer,
                                       ByRef Champher As Double, ByRef SpaceFactor As Double, ByRef Xcap As Double, ByRef Ycap As Double, ByRef UseDSpile As Boolean, ByRef PileL As Double, ByRef GenPileType As Integer, ByRef HelIndx As Integer,
-                                      ByRef NonHelxInteger As Integer, UsePileSpacingB As Boolean) As MOD_Footings.Footing
-            Dim MyFooting As MOD_Footings.Footing
+                                      ByRef NonHelxInteger As Integer, UsePileSpacingB As Boolean) As FootingModule.Footing
+            Dim MyFooting As FootingModule.Footing
             Dim m As Double = 1.5
             ' Unit systems above 1 use 0.5 instead of 1.5.
             If ProjectInfo.UnitSystem > 1 Then m = 1.5 / 3
@@ -683,13 +683,13 @@ L4:
                     MyFooting.Shape = 2
 
             End Select
-            For Each MyPilecap As MOD_Footings.FootingPile In MyFooting.Piles
+            For Each MyPilecap As FootingModule.FootingPile In MyFooting.Piles
                 ' Plate positions are regenerated for the helical piles in the new cap.
-                If MyPilecap.MyPile.IsHelical Then MyPilecap.MyPile.MyPile.GeneratePlatePositions(True)
+                If MyPilecap.Element.IsHelical Then MyPilecap.Element.Pile.GeneratePlatePositions(True)
             Next MyPilecap
 
 
-            MyFooting.z = z
+            MyFooting.BaseElevation = z
             MyFooting.ResetPileXYZ()
             Return MyFooting
         End Function
@@ -697,7 +697,7 @@ L4:
         ''' Adds a 3 x 3 cap built from Supports(0), and only when the section has no footings yet.
         ''' </summary>
         Public Sub AddPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer)
-            Dim MyFooting As MOD_Footings.Footing
+            Dim MyFooting As FootingModule.Footing
             If Footings.Count <= 0 Then
                 MyFooting = GenRectPileCapIfNotExists(3, 3, 3, Supports(0).MyPile)
                 Footings.Add(MyFooting)

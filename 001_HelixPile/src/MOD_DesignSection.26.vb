@@ -13,8 +13,8 @@ Imports DeepFND
 Partial Module MOD_DesignSection
     Partial Public Class DesignSection
 
-        Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
-            Dim FF As New MOD_Footings.Footing
+        Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As FootingModule.Footing
+            Dim FF As New FootingModule.Footing
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim y_MyPile As Double
@@ -22,7 +22,7 @@ Partial Module MOD_DesignSection
             Dim OverHang As Double
             Dim i As Integer
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = MOD_Footings.Footing.FootingGeometry.Circular
+            FF.Shape = FootingModule.Footing.ShapeCircular
 
             '  Evaluating Dside of shaft
             If ProtoPile.IsHelical Then
@@ -64,12 +64,12 @@ Partial Module MOD_DesignSection
             OverHang = Math.Min(OverHang, Math.Round(2 * myDside, 1))
 
             OverHang = OverHang + myDside
-            FF.Shape = MOD_Footings.Footing.FootingGeometry.Rectangular
+            FF.Shape = FootingModule.Footing.ShapeRectangular
             ' The spacing is rounded to one decimal here, while the layout above used three. So Bx
             ' can differ slightly from the generated pile extent.
-            FF.Bx = Math.Round((nX - 1) * Math.Round(x_MyPile, 1) + OverHang, 2)
-            FF.By = Math.Round((ny - 1) * Math.Round(y_MyPile, 1) + OverHang, 2)
-            FF.T = 1.0
+            FF.BaseWidthX = Math.Round((nX - 1) * Math.Round(x_MyPile, 1) + OverHang, 2)
+            FF.BaseWidthY = Math.Round((ny - 1) * Math.Round(y_MyPile, 1) + OverHang, 2)
+            FF.Thickness = 1.0
             Dim Tmin As Double
             Tmin = 3
             If (ProjectInfo.UnitSystem > 1) Then
@@ -77,7 +77,7 @@ Partial Module MOD_DesignSection
             End If
             ' Rounding to zero decimals uses round-half-to-even. Example: Dside 0.3 gives
             ' round(0.45) = 0, so T falls to Tmin. Dside 1.0 gives round(1.5) = 2.
-            FF.T = Math.Max(Math.Round(myDside * 1.5, 0), Tmin)
+            FF.Thickness = Math.Max(Math.Round(myDside * 1.5, 0), Tmin)
 
             ' Stage arrays run 0 to GetNumberOfStages inclusive, sized by RedimStages above.
             For i = 0 To GetNumberOfStages()
@@ -89,8 +89,8 @@ Partial Module MOD_DesignSection
         End Function
 
 
-        Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
-            Dim FF As New MOD_Footings.Footing
+        Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As FootingModule.Footing
+            Dim FF As New FootingModule.Footing
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim Padding As Double
@@ -100,7 +100,7 @@ Partial Module MOD_DesignSection
 
             Dim y_MyPile As Double
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = MOD_Footings.Footing.FootingGeometry.Circular
+            FF.Shape = FootingModule.Footing.ShapeCircular
 
             '  Evaluating Dside of shaft
             Select Case ProtoPile.GeneralType
@@ -154,25 +154,25 @@ Partial Module MOD_DesignSection
             FF.GenerateRectPileCap(nX, ny, x_MyPile, y_MyPile, Padding, ProtoPile)  'Modified April 2019, moved to have Bx=Lx
             'Modified August 2023
             If nX = 1 Or ny = 1 Then
-                For Each F As MOD_Footings.FootingPile In FF.Piles
+                For Each F As FootingModule.FootingPile In FF.Piles
                     F.PileIsFixed = True
                 Next
                 FF.PilesAreFixed = True
             End If
   
             'Assigning initialvalues for cap
-            FF.Shape = MOD_Footings.Footing.FootingGeometry.Rectangular
+            FF.Shape = FootingModule.Footing.ShapeRectangular
             ' The given Bx and By are kept as they are, not recomputed from the spacing.
-            FF.Bx = Bx
-            FF.By = By
+            FF.BaseWidthX = Bx
+            FF.BaseWidthY = By
 
-            FF.T = 1.0
+            FF.Thickness = 1.0
             Dim Tmin As Double
             Tmin = 3
             If (ProjectInfo.UnitSystem > 1) Then
                 Tmin = 0.9
             End If
-            FF.T = Math.Max(Math.Round(myDside * 1.5, 0), Tmin)
+            FF.Thickness = Math.Max(Math.Round(myDside * 1.5, 0), Tmin)
 
             For i = 0 To GetNumberOfStages()
                 FF.IsActive(i) = True
@@ -180,15 +180,15 @@ Partial Module MOD_DesignSection
 
             GenRectPileCapFixedDimensions = FF
         End Function
-        Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
-            Dim FF As New MOD_Footings.Footing
+        Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As FootingModule.Footing
+            Dim FF As New FootingModule.Footing
             Dim myDside As Double
             Dim PileLength As Double
             Dim Xtri As Double
             Dim Ytri As Double
             Dim i As Integer
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = MOD_Footings.Footing.FootingGeometry.Triangle
+            FF.Shape = FootingModule.Footing.DesignCase2
 
             Select Case ProtoPile.GeneralType
                 Case Helical_Pile.GeneralType_PILE
@@ -212,12 +212,12 @@ Partial Module MOD_DesignSection
 
             ' The triangular cap keeps T = 1.0. It does not use the shaft-based minimum that
             ' rectangular caps use.
-            FF.Bx = Bx
-            FF.By = By
-            FF.chamfer = SideOffset
+            FF.BaseWidthX = Bx
+            FF.BaseWidthY = By
+            FF.Eccentricity = SideOffset
 
             ' Default for Pile cap thickness
-            FF.T = 1.0
+            FF.Thickness = 1.0
 
             ' Estimating Pile Locations
             Dim PileLocations As New List(Of SlabReinforcement.SlabPoint)
@@ -243,13 +243,13 @@ Partial Module MOD_DesignSection
             For i = 0 To GetNumberOfStages()
                 FF.IsActive(i) = True
             Next
-            FF.x = XpileCap
-            FF.y = YpileCap
+            FF.CenterX = XpileCap
+            FF.CenterY = YpileCap
             GenPileCapTriangular = FF
         End Function
 
-        Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
-            Dim FF As New MOD_Footings.Footing
+        Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As FootingModule.Footing
+            Dim FF As New FootingModule.Footing
             Dim PileSpacingCalculated As Double
             Dim myDside As Double
             Dim cSpace As Double, dSpace As Double
@@ -261,7 +261,7 @@ Partial Module MOD_DesignSection
             Dim temp As Integer
 
             FF.RedimStages(GetNumberOfStages)
-            FF.r = D1 / 2
+            FF.Radius = D1 / 2
 
             Select Case ProtoPile.GeneralType
                 Case Helical_Pile.GeneralType_PILE
@@ -331,8 +331,8 @@ Partial Module MOD_DesignSection
             For temp = 0 To GetNumberOfStages()
                 FF.IsActive(temp) = True
             Next
-            FF.x = XpileCap
-            FF.y = YpileCap
+            FF.CenterX = XpileCap
+            FF.CenterY = YpileCap
             GenPileCapCircular = FF
         End Function
 
@@ -395,15 +395,15 @@ Partial Module MOD_DesignSection
             Xo = MinX
             Xoo = MaxX
 
-            Dim ThisFooting As MOD_Footings.Footing
+            Dim ThisFooting As FootingModule.Footing
             For Each ThisFooting In Footings
                 Dim ThisOverhang As Double
                 ' The margin is three times the cap thickness, rounded. Piles reach six times that
                 ' below their tips. Example: T 1.0 gives 3 sideways and 18 below.
-                ThisOverhang = Math.Round(ThisFooting.T * 3, 0)
+                ThisOverhang = Math.Round(ThisFooting.Thickness * 3, 0)
                 MinX = Math.Min(MinX, ThisFooting.ReturnMinX() - ThisOverhang)
                 MaxX = Math.Max(MaxX, ThisFooting.ReturnMaxX() + ThisOverhang)
-                MinZ = Math.Min(MinZ, ThisFooting.z)
+                MinZ = Math.Min(MinZ, ThisFooting.BaseElevation)
                 For Each E In ThisFooting.Piles
                     MinZ = Math.Min(MinZ, E.GetPileTipElevation() - ThisOverhang * 6)
                 Next

@@ -145,9 +145,9 @@ Partial Module MOD_DesignSection
                 MyPile = DS(i).Supports(0)
             Else
                 If (DS(i).iCritFoot >= 0 And DS(i).iCritFTpile >= 0) Then
-                    MyPile = DS(i).Footings(DS(i).iCritFoot).Piles(DS(i).iCritFTpile).MyPile
+                    MyPile = DS(i).Footings(DS(i).iCritFoot).Piles(DS(i).iCritFTpile).Element
                 Else
-                    If DS(i).Footings.Count > 0 AndAlso DS(i).Footings(0).Piles.Count > 0 Then MyPile = DS(i).Footings(0).Piles(0).MyPile
+                    If DS(i).Footings.Count > 0 AndAlso DS(i).Footings(0).Piles.Count > 0 Then MyPile = DS(i).Footings(0).Piles(0).Element
                 End If
 
             End If

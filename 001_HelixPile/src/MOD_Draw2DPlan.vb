@@ -21,7 +21,7 @@ Module MOD_Draw2DPlan
     Public D3_ShowAllLevels As Boolean = False
     Public D3_ShowBlackWhite As Boolean = False
 
-    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of FootingModule.Footing), ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim myXP As Double, myYP As Double
         Dim myColor As Color = Color.Empty
         Call Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)
@@ -38,11 +38,11 @@ Module MOD_Draw2DPlan
         Try
             If F IsNot Nothing Then
                 For I = 0 To F.Count - 1
-                    myXP = F(I).X : myYP = F(I).Y
+                    myXP = F(I).CenterX : myYP = F(I).CenterY
                     ' Only project footings whose insertion point lies inside the window are
                     ' drawn. Design-section footings below are drawn unconditionally.
                     If myXP >= MyG.Xmin And myXP <= MyG.Xmax And myYP <= MyG.Ymax And myYP >= MyG.Ymin Then
-                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
+                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar, LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
                     End If
                 Next
             End If
@@ -53,8 +53,8 @@ Module MOD_Draw2DPlan
         Try
             If DS.Footings IsNot Nothing Then
                 For I = 0 To DS.Footings.Count - 1
-                    myXP = DS.Footings(I).X : myYP = DS.Footings(I).Y
-                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
+                    myXP = DS.Footings(I).CenterX : myYP = DS.Footings(I).CenterY
+                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar, LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
                 Next
             End If
         Catch ex As Exception
@@ -432,7 +432,7 @@ Module MOD_Draw2DPlan
         Try
             For I = 0 To DS.Footings.Count - 1
                 For J = 0 To DS.Footings(I).Piles.Count - 1
-                    If DS.Footings(I).Piles(J).MyPile.MyPile.DetectPathPlan.IsDetected(MouseCur.X, MouseCur.Y) Then
+                    If DS.Footings(I).Piles(J).Element.Pile.DetectPathPlan.IsDetected(MouseCur.X, MouseCur.Y) Then
                         SEL_T = 2
                         SEL_i = J
                         SEL_j = -1
@@ -446,7 +446,7 @@ Module MOD_Draw2DPlan
         End Try
         Try
             For I = 0 To DS.Footings.Count - 1
-                If DS.Footings(I).DetectPathPlan.IsDetected(MouseCur.X, MouseCur.Y) Then
+                If DS.Footings(I).BaseSoil.IsDetected(MouseCur.X, MouseCur.Y) Then
                     SEL_T = 1
                     SEL_i = -1 : SEL_j = -1 : SEL_N = I
                     Exit Sub
@@ -569,7 +569,7 @@ Module MOD_Draw2DPlan
     Public Function Lnodes3D(ByRef N1 As NodeTools.NODE, ByRef N2 As NodeTools.NODE) As Double
         Return Math.Sqrt((N2.X - N1.X) ^ 2 + (N2.Y - N1.Y) ^ 2 + (N2.Z - N1.Z) ^ 2)
     End Function
-    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef F As List(Of MOD_Footings.Footing), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef F As List(Of FootingModule.Footing), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim MyFontNodes As New Font("Verdana", 7)
         Dim MyFont As New Font("Verdana", 9)
         Dim MyFontL As New Font("Verdana", 11)
@@ -580,8 +580,8 @@ Module MOD_Draw2DPlan
         Try
             Dim I As Integer, myXP As Double, myYP As Double
             For I = 0 To F.Count - 1
-                myXP = F(I).X : myYP = F(I).Y
-                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
+                myXP = F(I).CenterX : myYP = F(I).CenterY
+                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar, LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
             Next
         Catch ex As Exception
 

@@ -546,7 +546,7 @@ Module MOD_ExternalLoadImporter
                             End If
 
                             If DoCreatePileCap = True Then
-                                Dim PileCap As New MOD_Footings.Footing(True)
+                                Dim PileCap As New FootingModule.Footing(True)
                                 PileCap.Name = "Pile cap"
 
                                 ' VAL holds one entry per load case, and Count - 1 is compared
@@ -573,14 +573,14 @@ Module MOD_ExternalLoadImporter
                                 ' Set only in single-mat mode, where the padded box was computed.
                                 ' Otherwise the size from SetDefault stays.
                                 If pcAreaX > 0.0 And pcAreaY > 0.0 Then
-                                    PileCap.Bx = pcAreaX
-                                    PileCap.By = pcAreaY
+                                    PileCap.BaseWidthX = pcAreaX
+                                    PileCap.BaseWidthY = pcAreaY
                                 End If
                                 ' Footing loads are carried as load groups in MyLoads.
                                 ' ImportExternalLoadConnectionToDesignSections sets the same mode
                                 ' before adding to them.
-                                PileCap.LoadingMode = 1
-                                DS.Footings = New List(Of MOD_Footings.Footing)
+                                PileCap.LoadType = 1
+                                DS.Footings = New List(Of FootingModule.Footing)
                                 DS.Footings.Add(PileCap)
                                 If o.ImportToSingleMat = True Then
                                     If MinXY IsNot Nothing Then
@@ -668,8 +668,8 @@ Module MOD_ExternalLoadImporter
                     DS.DeepFNDanalysisMode = Math.Max(DS.DeepFNDanalysisMode, 1)
                     ' ItemIndex must be a valid footing index here. In single-mat mode it is set
                     ' to 0, the pile cap created in ImportLoadsToDesignSections.
-                    Dim ft As MOD_Footings.Footing = DS.Footings(o.ItemIndex)
-                    ft.LoadingMode = 1
+                    Dim ft As FootingModule.Footing = DS.Footings(o.ItemIndex)
+                    ft.LoadType = 1
                     Dim bEstablished As Boolean = False
                     ' The load is overwritten in every load group of the footing that holds a load
                     ' with this tag. A new group is made only when no group does.

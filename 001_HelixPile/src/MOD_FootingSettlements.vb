@@ -67,7 +67,7 @@ Module MOD_FootingSettlements
         ''' Builds the load–settlement curve up to the ultimate bearing pressure. Qfinal and DQ are
         ''' written back to the caller.
         ''' </summary>
-        Public Function SetPQresponse(ByRef F As MOD_Footings.Footing,
+        Public Function SetPQresponse(ByRef F As FootingModule.Footing,
                                       ByRef MyN As Integer,
                                       ByRef x As Double,
                                       ByRef y As Double,
@@ -93,11 +93,11 @@ Module MOD_FootingSettlements
             ' TensDir also serves as the minimum point-load grid spacing in both directions.
             Dim TensDir As Double = 2
             If DS.ProjectInfo.UnitSystem > 1 Then TensDir = 1
-            Dim WaterEL As Double = MODwater.Water_EL(MyN, F.x, DS, -1)
-            Dim uF As Double = MODwater.Water_UatXYZ(MyN, DS, x, F.z, y, DS.ProjectInfo)
+            Dim WaterEL As Double = MODwater.Water_EL(MyN, F.CenterX, DS, -1)
+            Dim uF As Double = MODwater.Water_UatXYZ(MyN, DS, x, F.BaseElevation, y, DS.ProjectInfo)
 
-            Dim qult As Double = FootingCalculator.qULT(0, F, F.x, F.y, 0, B, tempUserCode, DS, TensDir, MySoils,
-                                                        ModMain.SVE_BASE(MyN, x, F.z, WaterEL, uF, DS.Stages(MyN), B, False, DS.ProjectInfo.UnitSystem, MySoils, DS, False),
+            Dim qult As Double = FootingCalculator.qULT(0, F, F.CenterX, F.CenterY, 0, B, tempUserCode, DS, TensDir, MySoils,
+                                                        ModMain.SVE_BASE(MyN, x, F.BaseElevation, WaterEL, uF, DS.Stages(MyN), B, False, DS.ProjectInfo.UnitSystem, MySoils, DS, False),
                                                         MOD_3D_Project.Project3D) 'use FS=1 to find Qult
             'now if the load method is point load, generate the list, adjust the loads
             'otherwise, use the plate load method
@@ -134,7 +134,7 @@ Module MOD_FootingSettlements
             ' The exponent spaces the steps densely at low load.
             Dim nb As Double = 3
             Dim DoTrans As Boolean = False
-            Dim Bwidth As Double = System.Math.Min(F.Bx, F.By)
+            Dim Bwidth As Double = System.Math.Min(F.BaseWidthX, F.BaseWidthY)
             For i As Integer = 1 To nQ - 1
                 ' Example with nQ 20: i = 10 gives 0.125 Qfinal, and i = 19 gives 0.857 Qfinal.
                 ' qRatio is the same fraction.
@@ -142,7 +142,7 @@ Module MOD_FootingSettlements
                 Dim qRatio As Double = (i / nQ) ^ nb
                 'adjust the point load to the incremental load vector
                 AdjustPointLoads(ListQultPointLoads, Pinit, MyQ.P(i))
-                MyQ.y(i) = SettlementFromLoadList(MyN, x, y, B, MySoils, ListQultPointLoads, DS.ProjectInfo.Bottom, DS, tempUserCode, ListColElementPointLoads, OptUseBearingLimit, LoadMethod, DoTrans, F.z, Bwidth, qult, qExpCorrectionMethod, qRatio)
+                MyQ.y(i) = SettlementFromLoadList(MyN, x, y, B, MySoils, ListQultPointLoads, DS.ProjectInfo.Bottom, DS, tempUserCode, ListColElementPointLoads, OptUseBearingLimit, LoadMethod, DoTrans, F.BaseElevation, Bwidth, qult, qExpCorrectionMethod, qRatio)
             Next
             ' The last point sits at Qfinal with 100 times the previous settlement, closing the
             ' curve with a near-vertical tail. nQ of at least 5 keeps nQ - 1 valid.
@@ -150,7 +150,7 @@ Module MOD_FootingSettlements
             MyQ.P(nQ) = Qfinal
             Return MyQ
         End Function
-        Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection) As Double
+        Public Function SetLateralK(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection) As Double
             'set soil transition condition
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
@@ -159,7 +159,7 @@ Module MOD_FootingSettlements
             Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
-            Dim MySL As EarthPressure.SoilLayer2 = ModMain.SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
+            Dim MySL As EarthPressure.SoilLayer2 = ModMain.SoilAt_XYZ(MyN, x, F.BaseElevation, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
             'now compute the modulus of sibgrade reaction from this layer
             Return 32 * (1 - MySL.PoissonRatio) * MySL.ElasticModulus / 2 / (1 + MySL.PoissonRatio) / (7 - 8 * MySL.PoissonRatio)
 
@@ -168,7 +168,7 @@ Module MOD_FootingSettlements
         ''' Covers the footing outline with rectangular cells, one point load per cell centre, each
         ''' carrying cell area times qArea.
         ''' </summary>
-        Public Function GenerateListOfFootingPointLoads(ByRef F As MOD_Footings.Footing, ByRef qArea As Double, ByRef DXmin As Double, ByRef DYmin As Double, ByRef nMin As Integer) As List(Of SimplePointLoad)
+        Public Function GenerateListOfFootingPointLoads(ByRef F As FootingModule.Footing, ByRef qArea As Double, ByRef DXmin As Double, ByRef DYmin As Double, ByRef nMin As Integer) As List(Of SimplePointLoad)
             Dim ListPointLoads As New List(Of SimplePointLoad)
             Dim PX() As Double, PY() As Double
             F.GeneratePathPTS(PX, PY, True, False)
@@ -226,7 +226,7 @@ Module MOD_FootingSettlements
                                 NewPL.P = PointLoad
                                 NewPL.x = xPt
                                 NewPL.y = yPt
-                                NewPL.z = F.z
+                                NewPL.z = F.BaseElevation
                                 NewPL.A = A
                                 NewPL.DX = DX
                                 NewPL.DY = DY

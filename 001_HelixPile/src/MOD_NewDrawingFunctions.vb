@@ -82,13 +82,13 @@ Module MOD_NewDrawingFunctions
             End If
             If .DeepFNDanalysisMode = 1 Then
                 Try
-                    For Each myF As MOD_Footings.Footing In .Footings
-                        If myF.DetectPath.IsSelected = True Then
-                            g.DrawPath(myP, myF.DetectPath.GRP)
+                    For Each myF As FootingModule.Footing In .Footings
+                        If myF.DetectionSideView.IsSelected = True Then
+                            g.DrawPath(myP, myF.DetectionSideView.GRP)
                         End If
-                        For Each myFP As MOD_Footings.FootingPile In myF.Piles
-                            If myFP.MyPile.MyPile.DetectPath.IsSelected = True Then
-                                g.DrawPath(myP, myFP.MyPile.MyPile.DetectPath.GRP)
+                        For Each myFP As FootingModule.FootingPile In myF.Piles
+                            If myFP.Element.Pile.DetectPath.IsSelected = True Then
+                                g.DrawPath(myP, myFP.Element.Pile.DetectPath.GRP)
                             End If
                         Next
                     Next
@@ -177,10 +177,10 @@ Module MOD_NewDrawingFunctions
             Next i
         Catch ex As Exception
         End Try
-        For Each myF As MOD_Footings.Footing In DS.Footings
+        For Each myF As FootingModule.Footing In DS.Footings
             ' Each footing has its own Try, so a failing footing does not stop the others.
             Try
-                If myF.DetectPath Is Nothing Then myF.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                If myF.DetectionSideView Is Nothing Then myF.DetectionSideView = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                 myF.GenerateDetectionPathSideView(nDES, DS.ViewY, MyG, MyN, Xo, Yo, MyViewInfo, DS, SCLload)
             Catch ex As Exception
 
@@ -391,28 +391,28 @@ Module MOD_NewDrawingFunctions
     ''' Applies the same exclusive selection to the pile caps' own outlines, not to the piles inside
     ''' them.
     ''' </summary>
-    Public Function DetectPileCapPixel(ByVal MySP As List(Of MOD_Footings.Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectPileCapPixel(ByVal MySP As List(Of FootingModule.Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).DetectPath.IsSelected
-                MySP(n).DetectPath.IsSelected = False
+                CurentState(n) = MySP(n).DetectionSideView.IsSelected
+                MySP(n).DetectionSideView.IsSelected = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).DetectionSideView.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).DetectPath.IsSelected = True
+                        MySP(n).DetectionSideView.IsSelected = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).DetectPath.IsSelected Then
+                If CurentState(n) <> MySP(n).DetectionSideView.IsSelected Then
                     ChangeHasOccured = True
                     Exit For
                 End If
@@ -428,7 +428,7 @@ Module MOD_NewDrawingFunctions
     ''' nothing is hit. Caps after the hit are not visited, so their piles keep their earlier
     ''' selection flags.
     ''' </summary>
-    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of MOD_Footings.Footing),
+    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of FootingModule.Footing),
                                                          ByRef MyX As Integer,
                                                          ByRef MyY As Integer,
                                                          ByRef ChangeHasOccured As Boolean,
@@ -453,7 +453,7 @@ Module MOD_NewDrawingFunctions
     ''' Applies exclusive selection among one cap's piles, whose outline sits two levels down at
     ''' MyPile.MyPile.
     ''' </summary>
-    Public Function DetectFootingPilePixel(ByVal MySP As List(Of MOD_Footings.FootingPile),
+    Public Function DetectFootingPilePixel(ByVal MySP As List(Of FootingModule.FootingPile),
                                               ByRef MyX As Integer,
                                               ByRef MyY As Integer,
                                               ByRef ChangeHasOccured As Boolean) As Integer
@@ -463,21 +463,21 @@ Module MOD_NewDrawingFunctions
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).MyPile.MyPile.DetectPath.IsSelected
-                MySP(n).MyPile.MyPile.DetectPath.IsSelected = False
+                CurentState(n) = MySP(n).Element.Pile.DetectPath.IsSelected
+                MySP(n).Element.Pile.DetectPath.IsSelected = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).MyPile.MyPile.DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).Element.Pile.DetectPath.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).MyPile.MyPile.DetectPath.IsSelected = True
+                        MySP(n).Element.Pile.DetectPath.IsSelected = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).MyPile.MyPile.DetectPath.IsSelected Then
+                If CurentState(n) <> MySP(n).Element.Pile.DetectPath.IsSelected Then
                     ChangeHasOccured = True
                     Exit For
                 End If

@@ -140,15 +140,15 @@ Partial Module MOD_PileSettlementAnalysis
                 P2.GenerateMeshSingle(ModDIR3)
                 P2.AddSoilPostProcessing(RES.soilMeshResults, iST)
 
-                Dim FP As New MOD_Footings.FootingPile
-                FP.MyPile.MyPile = SP
+                Dim FP As New FootingModule.FootingPile
+                FP.Element.Pile = SP
                 FP.localX = 0#
                 FP.localY = 0#
-                FP.MyPile.MyRes = RES
-                FP.MyPile.MyLoads = MyAxLoads
-                FP.MyPile.myLoadsTrap = MyLoadsTrap
+                FP.Element.Results = RES
+                FP.Element.MyLoads = MyAxLoads
+                FP.Element.Calculation = MyLoadsTrap
 
-                Dim TLL As New List(Of MOD_Footings.FootingPile)
+                Dim TLL As New List(Of FootingModule.FootingPile)
                 TLL.Add(FP)
                 P2.recordTclModelSingle(ModDIR7, "PilegroupAnalysis", TLL, iST, RES.soilMeshResults(iST), FS_RES, HA.LateralAssume, LatAnalysisType)
             End If
@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AnalyzePileCapComplete(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As Project3D_Deep)
+        Public Sub AnalyzePileCapComplete(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As Project3D_Deep)
 
             Dim nStages = DS.GetNumberOfStages
             Dim nStagesIn = DS.GetNumberOfStages
@@ -205,7 +205,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Try
                     ' If this call throws, the exception is swallowed and the group analysis
                     ' continues.
-                    P0con = DZsettle.SetPQresponse(F, 0, F.x, F.y, MySoils, P0cur, P0incr, DS, OptBoundSurchargeForBearingOnly, ReducStage, iMode, 20)
+                    P0con = DZsettle.SetPQresponse(F, 0, F.CenterX, F.CenterY, MySoils, P0cur, P0incr, DS, OptBoundSurchargeForBearingOnly, ReducStage, iMode, 20)
                     Dim NonZero As Boolean = False
                     ' An empty or all-zero raft response is replaced by a three-point curve. Its
                     ' only nonzero point is P = 0.0001 at y = 1, giving a slope of 0.0001 per unit
@@ -231,17 +231,17 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i = 0 To MaxI
 
-                F.Piles(i).MyPile.MyRes.MyTipPlate.RedimStages(nStagesIn)
+                F.Piles(i).Element.Results.MyTipPlate.RedimStages(nStagesIn)
                 Dim PA As PIleAnalysisProfile
                 ' When no profile applies or profiles are not used, a new profile is built with a
                 ' copy of stage 0 settings.
                 If OptUsePileProfileSettings Then
-                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
                 End If
                 If OptUsePileProfileSettings = False Or PA Is Nothing Then
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)
                     PA.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    PA.PileInstallMethods.Add(F.Piles(i).MyPile.MyPile.PileInstallMethod)
+                    PA.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
                     DS.Stages(0).HelicalSettings.CopyTo(PA.H)
                 End If
                 ' These overrides apply whichever way the profile was obtained.
@@ -258,14 +258,14 @@ Partial Module MOD_PileSettlementAnalysis
 
                 TTLgrp.Add(New TrapLoadGroup())
                 Dim SPcopy = New Helical_Pile
-                F.Piles(i).MyPile.MyPile.CopySupport(F.Piles(i).MyPile.MyPile, SPcopy, True, True)
+                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, SPcopy, True, True)
                 ' The copy gets the footing elevation only when it has at least one segment.
                 For j = 0 To SPcopy.Li.Count - 1
-                    SPcopy.z = F.z
+                    SPcopy.z = F.BaseElevation
                 Next
                 SPlist.Add(SPcopy)
                 HAgrp.Add(PA.H)
-                F.Piles(i).MyPile.MyPile.Redim_InputDataNstages(nStages, True)
+                F.Piles(i).Element.Pile.Redim_InputDataNstages(nStages, True)
             Next
 
             Dim PA1 As New PileAnalysisCalculator()
@@ -275,32 +275,32 @@ Partial Module MOD_PileSettlementAnalysis
             ' IsNotRedundant is set only when the footing has more than one pile.
             If F.Piles.Count > 1 Then
                 For i = 0 To F.Piles.Count - 1
-                    F.Piles(i).MyPile.MyPile.IsNotRedundant = True
+                    F.Piles(i).Element.Pile.IsNotRedundant = True
                 Next
             End If
             For i = 0 To F.Piles.Count - 1
-                Dim nPlateStations As Integer = F.Piles(i).MyPile.nPlates
-                F.Piles(i).MyPile.MyRes.Redim_ResultsNstages(nStages, False, nPlateStations)
+                Dim nPlateStations As Integer = F.Piles(i).Element.nPlates
+                F.Piles(i).Element.Results.Redim_ResultsNstages(nStages, False, nPlateStations)
 
                 ' Stage arrays run from 0 to nStages inclusive.
                 For j = 0 To nStages
-                    F.Piles(i).MyPile.MyRes.IsActive(j) = F.IsActive(j)
+                    F.Piles(i).Element.Results.IsActive(j) = F.IsActive(j)
                 Next
 
-                Dim B = DS.BoringAtX(F.Piles(i).MyPile.X, 0, MySoils)
+                Dim B = DS.BoringAtX(F.Piles(i).Element.XCoordinate, 0, MySoils)
                 Dim FA = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i), F, DS, OptUsePileProfileSettings)
-                PA1.Analyze(P3, MySoils, DS, DSindex, F.Piles(i).MyPile.MyPile, FA, F.Piles(i).MyPile.MyRes, B, MyLoadGroup(i), TTLgrp(i), True, PXLATres(i).Pred, PY_YYRes(i).Pred, PZaxialSX(i).Pred, PZaud(i).Pred, PZAub(i).Pred)
+                PA1.Analyze(P3, MySoils, DS, DSindex, F.Piles(i).Element.Pile, FA, F.Piles(i).Element.Results, B, MyLoadGroup(i), TTLgrp(i), True, PXLATres(i).Pred, PY_YYRes(i).Pred, PZaxialSX(i).Pred, PZaud(i).Pred, PZAub(i).Pred)
 
                 ' Single-pile lateral criticals are cleared here. Per-stage lateral arrays are
                 ' resized for both directions for the group analysis to fill.
-                F.Piles(i).MyPile.MyRes.LateralCritical_COMB.DX = 0.0
-                F.Piles(i).MyPile.MyRes.LateralCritical_COMB.M = 0.0
-                F.Piles(i).MyPile.MyRes.LateralCritical_COMB.Fx = 0.0
-                ReDim Preserve F.Piles(i).MyPile.MyRes.LateralPY(nStages)
+                F.Piles(i).Element.Results.LateralCritical_COMB.DX = 0.0
+                F.Piles(i).Element.Results.LateralCritical_COMB.M = 0.0
+                F.Piles(i).Element.Results.LateralCritical_COMB.Fx = 0.0
+                ReDim Preserve F.Piles(i).Element.Results.LateralPY(nStages)
 
                 For j = 0 To nStages
-                    F.Piles(i).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i).MyPile.MyRes.LateralPY(j), FA(j))
-                    F.Piles(i).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i).MyPile.MyRes.LateralPY_YY(j), FA(j))
+                    F.Piles(i).Element.Results.Redim_LateralStageResults(F.Piles(i).Element.Results.LateralPY(j), FA(j))
+                    F.Piles(i).Element.Results.Redim_LateralStageResults(F.Piles(i).Element.Results.LateralPY_YY(j), FA(j))
                 Next
             Next
 
@@ -308,9 +308,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' These lists are rebuilt below with one entry per stage, including inactive ones, so
             ' the list index equals the stage index.
-            F.CapMeshResults.Clear()
-            F.CapMeshResultsDyn.Clear()
-            F.soilMeshResults.Clear()
+            F.PileSprings.Clear()
+            F.PileSpringGroups.Clear()
+            F.DeformModels.Clear()
 
             For i = 0 To F.RestrainSlabSprings.Count - 1
                 ReDim F.RestrainSlabSprings(i).Rx(nStages)
@@ -335,9 +335,9 @@ Partial Module MOD_PileSettlementAnalysis
             End Select
 
             For s = 0 To nStages
-                F.CapMeshResults.Add(New DeformationPlotHelpers.DeformationPlot)
-                F.CapMeshResultsDyn.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
-                F.soilMeshResults.Add(New SoilmeshResults())
+                F.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
+                F.PileSpringGroups.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
+                F.DeformModels.Add(New SoilmeshResults())
                 ' Inactive stages keep empty result entries and are not analyzed.
                 If F.IsActive(s) Then
                     Dim FmyAssume = New List(Of Helical_Analysis_Settings)
@@ -363,7 +363,7 @@ Partial Module MOD_PileSettlementAnalysis
             CalculatePileCapsAndChecksAllStages(F, DS, OptUsePileProfileSettings, True)
             Set3DgraphCapResults(F)
             SummarizeCriticalLateralPileResultsFooting(F)
-            SetCriticalSummaryResults(F.RES.Axial, F.CapMeshResults)
+            SetCriticalSummaryResults(F.RES.Axial, F.PileSprings)
 
         End Sub
 

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' per-pile analyses for all stages of footing F. It exits early when the footing has no
         ''' piles.
         ''' </summary>
-        Public Sub RunPrerequisitesForFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Sub RunPrerequisitesForFEM(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             'basic dimensions
             Dim nstages As Integer = DS.GetNumberOfStages()
@@ -74,7 +74,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     ' The response is evaluated once, at the footing position F.x, F.y, and serves
                     ' the whole footing.
-                    Fpq = SettSensitivity.SetPQresponse(F, 0, F.x, F.y, MySoils, UQ, IncrementSize, DS, KH_KP, s1, H, 20)
+                    Fpq = SettSensitivity.SetPQresponse(F, 0, F.CenterX, F.CenterY, MySoils, UQ, IncrementSize, DS, KH_KP, s1, H, 20)
 
                     'make sure the response curve carries load
                     Dim AnyNonZero As Boolean = False
@@ -113,14 +113,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' up by pile index, so their order must stay in step with F.Piles.
             For i As Integer = 0 To F.Piles.Count - 1
 
-                F.Piles(i).MyPile.MyRes.MyTipPlate.RedimStages(NB)
+                F.Piles(i).Element.Results.MyTipPlate.RedimStages(NB)
 
                 Dim f2PRO As PileAnalysisProfile
 
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -130,7 +130,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     f2PRO = New PileAnalysisProfile(DS.ProjectInfo)
                     f2PRO.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    f2PRO.PileInstallMethods.Add(F.Piles(i).MyPile.MyPile.PileInstallMethod)
+                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
 
                     ' Only stage 0 settings seed the fallback profile. The per-stage settings
                     ' passed to Analyze come from SetPileGroupHelicalAssumptionsListForFTpile.
@@ -158,11 +158,11 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim p12 As New Helical_Pile
 
                 'copy INPUT DATA - use the graph as input with updated lateral supports
-                F.Piles(i).MyPile.MyPile.CopySupport(F.Piles(i).MyPile.MyPile, p12, True, True)
+                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, p12, True, True)
 
                 'ASSUME Z of each L[i] to be equal to F.z
                 For k1 As Integer = 0 To p12.Li.Count - 1
-                    p12.Z = F.z
+                    p12.Z = F.BaseElevation
                 Next
 
                 OP.Add(p12)
@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
                 H2.Add(f2PRO.H)
 
                 'ASSUME YES TO INIT  === prob not required - but can't initiate H False otherwise the model is not converging
-                F.Piles(i).MyPile.MyPile.Redim_InputDataNstages(nstages, True)
+                F.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, True)
 
             Next
 
@@ -184,42 +184,42 @@ Partial Module MOD_PileSettlementAnalysis
             'make sure we disable checks at the piles because the footing has checks instead
             If F.Piles.Count > 1 Then
                 For j2 As Integer = 0 To F.Piles.Count - 1
-                    F.Piles(j2).MyPile.MyPile.IsNotRedundant = True
+                    F.Piles(j2).Element.Pile.IsNotRedundant = True
                 Next
             End If
 
             For i2 As Integer = 0 To F.Piles.Count - 1
 
-                Dim nres = F.Piles(i2).MyPile.nPlates
+                Dim nres = F.Piles(i2).Element.nPlates
 
-                F.Piles(i2).MyPile.MyRes.Redim_ResultsNstages(nstages, False, nres)
+                F.Piles(i2).Element.Results.Redim_ResultsNstages(nstages, False, nres)
                 ' Stage indexes run from 0 to nstages inclusive, so every per-stage array needs
                 ' nstages + 1 slots. H22 from SetPileGroupHelicalAssumptionsListForFTpile is built
                 ' over the same range, so H22(i3) below is always in range.
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).MyPile.MyRes.IsActive(i3) = F.IsActive(i3)
+                    F.Piles(i2).Element.Results.IsActive(i3) = F.IsActive(i3)
                 Next
 
-                Dim xplace As Double = F.Piles(i2).MyPile.X
+                Dim xplace As Double = F.Piles(i2).Element.XCoordinate
                 ' The boring is taken at the pile's x position with y fixed at 0.
                 Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
-                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).MyPile.MyPile, H22, F.Piles(i2).MyPile.MyRes, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
+                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.Pile, H22, F.Piles(i2).Element.Results, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
 
                 'make sure we zero out the DX for the stresses - accumulated from piles that are treated as superstructure on springs
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.DX = 0.0
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.M = 0.0
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.Fx = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.DX = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.M = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.Fx = 0.0
 
                 ' Preserve keeps any stage results already held while extending the array to
                 ' nstages + 1 entries.
-                ReDim Preserve F.Piles(i2).MyPile.MyRes.LateralPY(nstages)
+                ReDim Preserve F.Piles(i2).Element.Results.LateralPY(nstages)
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i2).MyPile.MyRes.LateralPY(i3), H22(i3))
+                    F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY(i3), H22(i3))
 
-                    F.Piles(i2).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i2).MyPile.MyRes.LateralPY_YY(i3), H22(i3))
+                    F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY_YY(i3), H22(i3))
                 Next
 
             Next
@@ -234,7 +234,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' stage. The interaction factors and per-pile analyses are recomputed on every call, but
         ''' storage is allocated only when stg is 0.
         ''' </summary>
-        Public Sub CreateModelLORNETIA(ByRef filename As String, ByRef stg As Integer, ByRef bentid As NodeLORNETIA, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CreateModelLORNETIA(ByRef filename As String, ByRef stg As Integer, ByRef bentid As NodeLORNETIA, ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection,
                                  ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean,
                                  ByRef foundationid As Integer,
                                  ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep)
@@ -295,7 +295,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 Try
 
-                    Fpq = SettSensitivity.SetPQresponse(F, 0, F.x, F.y, MySoils, UQ, IncrementSize, DS, KH_KP, s1, H, 20)
+                    Fpq = SettSensitivity.SetPQresponse(F, 0, F.CenterX, F.CenterY, MySoils, UQ, IncrementSize, DS, KH_KP, s1, H, 20)
 
                     'make sure the response curve carries load
                     Dim AnyNonZero As Boolean = False
@@ -335,14 +335,14 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Stage storage is resized only on the first stage. Later calls for stg > 0 reuse
                 ' the arrays and keep the results already stored for earlier stages.
-                If stg = 0 Then F.Piles(i).MyPile.MyRes.MyTipPlate.RedimStages(NB)
+                If stg = 0 Then F.Piles(i).Element.Results.MyTipPlate.RedimStages(NB)
 
                 Dim f2PRO As PileAnalysisProfile
 
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -350,7 +350,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     f2PRO = New PileAnalysisProfile(DS.ProjectInfo)
                     f2PRO.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    f2PRO.PileInstallMethods.Add(F.Piles(i).MyPile.MyPile.PileInstallMethod)
+                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
 
                     DS.Stages(0).HelicalSettings.CopyTo(f2PRO.H)
 
@@ -376,11 +376,11 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim p12 As New Helical_Pile
 
                 'copy INPUT DATA - use the graph as input with updated lateral supports
-                F.Piles(i).MyPile.MyPile.CopySupport(F.Piles(i).MyPile.MyPile, p12, True, True)
+                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, p12, True, True)
 
                 'ASSUME Z of each L[i] to be equal to F.z
                 For k1 As Integer = 0 To p12.Li.Count - 1
-                    p12.Z = F.z
+                    p12.Z = F.BaseElevation
                 Next
 
                 OP.Add(p12)
@@ -388,7 +388,7 @@ Partial Module MOD_PileSettlementAnalysis
                 H2.Add(f2PRO.H)
 
                 'ASSUME YES TO INIT  === prob not required - but can't initiate H False otherwise the model is not converging
-                If stg = 0 Then F.Piles(i).MyPile.MyPile.Redim_InputDataNstages(nstages, True)
+                If stg = 0 Then F.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, True)
 
             Next
 
@@ -399,32 +399,32 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i2 As Integer = 0 To F.Piles.Count - 1
 
-                Dim nres = F.Piles(i2).MyPile.nPlates
+                Dim nres = F.Piles(i2).Element.nPlates
 
                 ' Results are resized only on stage 0. IsActive is still refreshed for every stage
                 ' on every call.
-                If stg = 0 Then F.Piles(i2).MyPile.MyRes.Redim_ResultsNstages(nstages, False, nres)
+                If stg = 0 Then F.Piles(i2).Element.Results.Redim_ResultsNstages(nstages, False, nres)
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).MyPile.MyRes.IsActive(i3) = F.IsActive(i3)
+                    F.Piles(i2).Element.Results.IsActive(i3) = F.IsActive(i3)
                 Next
 
-                Dim xplace As Double = F.Piles(i2).MyPile.X
+                Dim xplace As Double = F.Piles(i2).Element.XCoordinate
                 Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
-                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).MyPile.MyPile, H22, F.Piles(i2).MyPile.MyRes, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
+                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.Pile, H22, F.Piles(i2).Element.Results, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
 
                 'make sure we zero out the DX for the stresses - accumulated from piles that are treated as superstructure on springs
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.DX = 0.0
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.M = 0.0
-                F.Piles(i2).MyPile.MyRes.LateralCritical_COMB.Fx = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.DX = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.M = 0.0
+                F.Piles(i2).Element.Results.LateralCritical_COMB.Fx = 0.0
 
-                If stg = 0 Then ReDim Preserve F.Piles(i2).MyPile.MyRes.LateralPY(nstages)
+                If stg = 0 Then ReDim Preserve F.Piles(i2).Element.Results.LateralPY(nstages)
                 For i3 As Integer = 0 To nstages
-                    If stg = 0 Then F.Piles(i2).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i2).MyPile.MyRes.LateralPY(i3), H22(i3))
+                    If stg = 0 Then F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY(i3), H22(i3))
 
-                    If stg = 0 Then F.Piles(i2).MyPile.MyRes.Redim_LateralStageResults(F.Piles(i2).MyPile.MyRes.LateralPY_YY(i3), H22(i3))
+                    If stg = 0 Then F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY_YY(i3), H22(i3))
                 Next
 
             Next
@@ -438,8 +438,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             'all piles program place mark 1  - Lateral pile analysis - cycle all stages
 
-            If stg = 0 Then F.CapMeshResults.Clear()
-            If stg = 0 Then F.CapMeshResults.Add(New DeformationPlotHelpers.DeformationPlot)
+            If stg = 0 Then F.PileSprings.Clear()
+            If stg = 0 Then F.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
 
             ' An inactive stage still runs the per-pile analyses above, but it builds no group
             ' model.
@@ -464,14 +464,14 @@ Partial Module MOD_PileSettlementAnalysis
         ''' The combined DX and moments are set before the cap checks. The critical summary reads
         ''' F.CapMeshResults, so it runs after the cap checks.
         ''' </summary>
-        Public Sub designFootingLORNETIA(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUsePileProfileSettings As Boolean)
+        Public Sub designFootingLORNETIA(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUsePileProfileSettings As Boolean)
 
             SetPileCombinedDXallStages(F.Piles)
             SetCombinedMomentsAllStages(F.Piles)
             CalculatePileCapsAndChecksAllStages(F, DS, OptUsePileProfileSettings, True)
             Set3DgraphCapResults(F)
             SummarizeCriticalLateralPileResultsFooting(F)
-            SetCriticalSummaryResults(F.RES.Axial, F.CapMeshResults)
+            SetCriticalSummaryResults(F.RES.Axial, F.PileSprings)
 
         End Sub
         ''' <summary>
@@ -480,14 +480,14 @@ Partial Module MOD_PileSettlementAnalysis
         ''' in F.Piles order. Because the loads are appended, calling this twice for the same stage
         ''' adds them twice.
         ''' </summary>
-        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup))
+        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup))
 
             If DS.Stages(stg).WaveSettings.DesignMethod > 0 Or DS.Stages(stg).FloodSettings.CalculationMode > 0 Then
 
                 For i As Integer = 0 To F.Piles.Count - 1
 
                     Dim T1 As TrapLoadGroup
-                    T1 = GenerateWaveTrapLoadForLateralAnalysis(F.Piles(i).MyPile.MyRes.StressPoints(stg), F.Piles(i).MyPile.MyPile, DS, stg)
+                    T1 = GenerateWaveTrapLoadForLateralAnalysis(F.Piles(i).Element.Results.StressPoints(stg), F.Piles(i).Element.Pile, DS, stg)
 
                     LoadsTrap(i).myLoads.AddRange(T1.myLoads)
                     LoadsTrap(i).Combinations.AddRange(T1.Combinations)
@@ -503,7 +503,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Returns one settings object per stage, GetNumberOfStages() + 1 in all. Each object is a
         ''' fresh copy of that stage's settings, so changes to the list do not reach DS.Stages.
         ''' </summary>
-        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef F As MOD_Footings.FootingPile, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
+        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef F As FootingModule.FootingPile, ByRef FT As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
 
             Dim PA2 As New List(Of Helical_Analysis_Settings)
 
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' With profiles enabled, an applicable profile must exist for the pile's install
                 ' method, because f2 is used without a Nothing check.
-                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 'create FOUNTATION analysis Method - same for every pile???
                 f2.H.LateralAssume.AnalysisType = 0      'user defined group

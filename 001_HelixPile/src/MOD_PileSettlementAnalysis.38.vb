@@ -12,13 +12,13 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Builds one settings object per pile, in the order of F.Piles, for stage MyN. Callers
         ''' index the result by the same pile position.
         ''' </summary>
-        Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
+        Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
 
             Dim hp_list As New List(Of Helical_Analysis_Settings)
 
             If UseProfiles = True Then
                 For i = 0 To F.Piles.Count - 1 Step 1
-                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                     pile.H.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     pile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' SP, HA, MyAxLoads and the PYred arrays must hold at least F.Piles.Count entries in
         ''' the same pile order as F.Piles. The PYred Pred lists are indexed by stage.
         ''' </summary>
-        Sub PerformPYAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
+        Sub PerformPYAnalysisPilegroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of FootingModule.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
 
             Dim Pile As New List(Of PyPile)
 
@@ -92,27 +92,27 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i = 0 To F.Piles.Count - 1
 
-                Call AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).MyPile.MyPile.GetLength())
+                Call AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.Pile.GetLength())
 
 
-                Dim x As Double = SP(i).MyPile.MyPile.X
+                Dim x As Double = SP(i).Element.Pile.X
                 ' The boring and the water table are taken where the pile crosses the ground
                 ' surface. For a battered pile this differs from the head X.
-                Dim Locj As Point = SP(i).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
+                Dim Locj As Point = SP(i).Element.Pile.PileSurfaceIntersect(iST, DS)
                 x = Locj.X
 
 
                 Dim Bor As BoringHelpers.Boring = DS.BoringAtX(x, iST, MySoils)
 
 
-                Dim myind As Integer = SP(i).MyPile.MyPile.Index
+                Dim myind As Integer = SP(i).Element.Pile.Index
 
                 ' Non-helical piles use entry 0 of HelicalAnchors when pile properties are
                 ' added below.
-                If SP(i).MyPile.MyPile.IsHelical = False Then myind = 0
+                If SP(i).Element.Pile.IsHelical = False Then myind = 0
 
                 ' The axial springs must exist before the group factors below scale them.
-                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).MyPile.MyPile, HA(i), SP(i).MyPile.MyRes, True)
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.Pile, HA(i), SP(i).Element.Results, True)
 
                 ' In Y-reduction mode the factor enters inverted as the second multiplier. For
                 ' example, Pred 0.8 gives 1.25 and leaves the first multiplier at 1.0.
@@ -120,33 +120,33 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Y-reduction mode.
                 If PRedAxial(i).IsYreduction = True Then
 
-                    Call AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), 1.0, 1 / PRedAxial(i).Pred(iST), 0)
+                    Call AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), 1.0, 1 / PRedAxial(i).Pred(iST), 0)
 
                 Else
 
 
-                    Call AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), PRedAxial(i).Pred(iST), 1.0, 0)
+                    Call AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), PRedAxial(i).Pred(iST), 1.0, 0)
 
                 End If
                 ' Plates may be absent. The tip plate below is used without a check, so it
                 ' must exist.
-                If SP(i).MyPile.MyRes.MyPlates IsNot Nothing Then
+                If SP(i).Element.Results.MyPlates IsNot Nothing Then
 
 
-                    For j = 0 To SP(i).MyPile.MyRes.MyPlates.GetUpperBound(0) Step 1
+                    For j = 0 To SP(i).Element.Results.MyPlates.GetUpperBound(0) Step 1
                         If PRedAxialBearing(i).IsYreduction = True Then
 
                             ' Compression and tension plate responses get the same bearing
                             ' factor.
-                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
-                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPYtension(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPYtension(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
                         Else
 
-                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
-                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
                         End If
 
@@ -157,11 +157,11 @@ Partial Module MOD_PileSettlementAnalysis
 
                 If PRedAxialBearing(i).IsYreduction = True Then
 
-                    Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                    Call AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
                 Else
 
-                    Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                    Call AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
                 End If
 
@@ -177,10 +177,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' The X and Y group factors are blended linearly within each 90 degree
                 ' quadrant of the plan angle, and fully swap at 90 and 270. For example, at 30
                 ' degrees with X 0.6 and Y 0.9, ltemp is 1/3, giving X 0.7 and Y 0.8.
-                If SP(i).MyPile.AnglePlan <> 0.0 Then
+                If SP(i).Element.AnglePlan <> 0.0 Then
                     Dim Predxxp As New List(Of Double), Predyyp As New List(Of Double)
 
-                    Dim ANGXY As Double = Abs(SP(i).MyPile.AnglePlan)
+                    Dim ANGXY As Double = Abs(SP(i).Element.AnglePlan)
                     Dim ltemp As Double
                     If ANGXY <= 90.0 Then
                         ltemp = ANGXY / 90.0
@@ -188,7 +188,7 @@ Partial Module MOD_PileSettlementAnalysis
                             Predxxp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
                             Predyyp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
                         Next
-                    ElseIf SP(i).MyPile.AnglePlan <= 180.0 Then
+                    ElseIf SP(i).Element.AnglePlan <= 180.0 Then
                         ltemp = (ANGXY - 90.0) / 90.0
                         For j = 0 To Predxx(i).Pred.Count - 1
                             Predxxp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
@@ -209,15 +209,15 @@ Partial Module MOD_PileSettlementAnalysis
                         Next
                     End If
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxxp, LAN1, iST, SP(i).MyPile.MyPile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyyp, LAN2, iST, SP(i).MyPile.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxxp, LAN1, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyyp, LAN2, iST, SP(i).Element.Pile.GetLength)
 
                     MyP.inputGeneral(LAN1, LAN2, 0)
 
                 Else
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, LAN1, iST, SP(i).MyPile.MyPile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, LAN2, iST, SP(i).MyPile.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, LAN1, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, LAN2, iST, SP(i).Element.Pile.GetLength)
 
                     MyP.inputGeneral(LAN1, LAN2, 0)
 
@@ -248,12 +248,12 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The correction is referenced to the top of the first layer.
                     MyP.ImplementGeorgiadisCorrection(Bor.EL(1))
                 End If
-                MyP.addPileProperties(ModMain.HelicalAnchors(myind), SP(i).MyPile.MyPile, SP(i).MyPile.MyRes)
+                MyP.addPileProperties(ModMain.HelicalAnchors(myind), SP(i).Element.Pile, SP(i).Element.Results)
                 MyP.addPointDynamicLoads(MyAxLoads(i), iST)
 
                 ' Prestress is read from F.Piles(i) while the other data come from SP(i), so
                 ' both lists must share pile order.
-                MyP.addPrestress(F.Piles.Item(i).MyPile.MyPile.IsPrestressed(iST), F.Piles.Item(i).MyPile.MyPile.Prestress(iST), F.Piles.Item(i).MyPile.MyPile.Lfree)
+                MyP.addPrestress(F.Piles.Item(i).Element.Pile.IsPrestressed(iST), F.Piles.Item(i).Element.Pile.Prestress(iST), F.Piles.Item(i).Element.Pile.Lfree)
 
                 If MyLoadsTrap IsNot Nothing Then
 
@@ -276,11 +276,11 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To F.Piles.Count - 1
 
                 'response lists to hold pile results for subsequent raft analysis
-                F.Piles(i).MyPile.MyRes.Px_Group.Pred.Add(Predxx(i).Pred(iST))
-                F.Piles(i).MyPile.MyRes.Py_Group.Pred.Add(Predyy(i).Pred(iST))
+                F.Piles(i).Element.Results.Px_Group.Pred.Add(Predxx(i).Pred(iST))
+                F.Piles(i).Element.Results.Py_Group.Pred.Add(Predyy(i).Pred(iST))
 
-                F.Piles(i).MyPile.MyRes.Pz_Group.Pred.Add(PRedAxial(i).Pred(iST))
-                F.Piles(i).MyPile.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i).Pred(iST))
+                F.Piles(i).Element.Results.Pz_Group.Pred.Add(PRedAxial(i).Pred(iST))
+                F.Piles(i).Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i).Pred(iST))
 
             Next
 
@@ -291,8 +291,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Cap pile coordinates are the pile head plan positions, not the surface
             ' intersections used above.
             For ii = 0 To F.Piles.Count - 1
-                xv.Add(F.Piles(ii).MyPile.X)
-                xy.Add(F.Piles(ii).MyPile.Y)
+                xv.Add(F.Piles(ii).Element.XCoordinate)
+                xy.Add(F.Piles(ii).Element.YCoordinate)
             Next
 
 
@@ -306,7 +306,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             ' Loads are recalculated for all stages before their values are passed to the cap.
-            If F.LoadingMode = LoadMode.ASPEC_Loads Then
+            If F.LoadType = LoadMode.ASPEC_Loads Then
                 For Each GROUP In F.MyLoads
                     Call GROUP.CalculateAllLoadsAllStages(DS)
 
@@ -338,7 +338,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' Cleared so that ALLSPRINGS at the end holds only the sidewall springs added in
             ' this call, not those from an earlier stage.
-            F.RunTimeSidewallSprings.Clear()
+            F.SlabSprings.Clear()
             Dim SKIP_UPLIFT_FOR_SIDEWALL As Boolean = DS.Stages(iST).WaveSettings.FootingIncludeUplift
             If F.UseSideWalls = True Then Call PassSideWallLoadsToPileCapGroup(F, iST, DS, pg, SKIP_UPLIFT_FOR_SIDEWALL)
             If F.UseSideWalls = True Then Call PassSideWallSoilPointLoadsPileCapGroup(F, iST, pg)
@@ -381,7 +381,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             ' Only the modulus is converted by EX. Poisson's ratio and unit weight are passed
             ' unchanged.
-            pg.DefineSlabandPiles(gmsh1, MND, F.T, F.x, F.y, F.z, EX * Esteel, Usteel, gsteel, Pile, xv, xy, F.IgnorePileCapWeight, F.RigidPerimeterConnection, F.THETA)
+            pg.DefineSlabandPiles(gmsh1, MND, F.Thickness, F.CenterX, F.CenterY, F.BaseElevation, EX * Esteel, Usteel, gsteel, Pile, xv, xy, F.IgnorePileCapWeight, F.RigidPerimeterConnection, F.THETA)
             Call pg.AddSlabPostProcessing(F, MND, iST)
             If DS.Stages(iST).HelicalSettings.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).HelicalSettings.LateralAssume.DYN_N)
 
@@ -391,7 +391,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case F.PileRaftSoilSpringMethod
 
                     Case 0
-                        Dim KK As Double = tempFTC.SetLateralK(F, iST, F.x, F.y, MySoils, DS)
+                        Dim KK As Double = tempFTC.SetLateralK(F, iST, F.CenterX, F.CenterY, MySoils, DS)
                         Call pg.addraftproperties(PYraftC, F, KK)
                     Case 1
                         Try
@@ -409,12 +409,12 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim BASEDIRT As String = OpenSeesDIR
             Dim ALLSPRINGS As New List(Of slabSpring)
-            ALLSPRINGS.AddRange(F.RunTimeSidewallSprings)
+            ALLSPRINGS.AddRange(F.SlabSprings)
             ALLSPRINGS.AddRange(F.RestrainSlabSprings)
 
             ' The model is written under the OpenSees directory with the fixed name, so each
             ' call replaces the previous group model.
-            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.CapMeshResultsDyn(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.PileSpringGroups(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
             ' Runs after the model is created, because it reads the slab springs for this
             ' stage.
             Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)

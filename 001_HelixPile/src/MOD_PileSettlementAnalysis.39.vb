@@ -8,8 +8,8 @@ Partial Module MOD_PileSettlementAnalysis
         ''' PileGroupFEM. Pile lists SP, HA, Pred, PRedAxial, PRedAxialBearing, Predxx, Predyy,
         ''' MyAxLoads and MyLoadsTrap are indexed in the same order as F.Piles.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
-                                               ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
+        Public Sub PerformFEMAnalysisPilegroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
+                                               ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of FootingModule.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
                                                ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, _
                                                ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer)
@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' more are set.
             If F.Piles.Count > 1 Then
                 For i = 0 To F.Piles.Count - 1
-                    F.Piles(i).MyPile.MyPile.IsNotRedundant = True
+                    F.Piles(i).Element.Pile.IsNotRedundant = True
                 Next
             End If
 
@@ -44,49 +44,49 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PCX As Double
             Dim PCS As Point
             For I2 = 0 To F.Piles.Count - 1
-                Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).MyPile.MyPile.GetLength)
+                Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).Element.Pile.GetLength)
                 Dim BB As BoringClass.Boring
-                PCX = SP(I2).MyPile.MyPile.X
-                PCS = SP(I2).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
+                PCX = SP(I2).Element.Pile.X
+                PCS = SP(I2).Element.Pile.PileSurfaceIntersect(iST, DS)
                 ' The boring is chosen at the X where the pile crosses the ground surface for this
                 ' stage, not at the pile head.
                 PCX = PCS.X
                 BB = DS.BoringAtX(PCX, iST, MySoils)
-                Dim PID As Integer = SP(I2).MyPile.MyPile.Index
+                Dim PID As Integer = SP(I2).Element.Pile.Index
                 ' Non-helical piles all take HelicalAnchors(0) when pile properties are added
                 ' below.
-                If SP(I2).MyPile.MyPile.IsHelical = False Then PID = 0
+                If SP(I2).Element.Pile.IsHelical = False Then PID = 0
 
                 'set axial springs
-                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(I2), DS, SP(I2).MyPile.MyPile, HA(I2), SP(I2).MyPile.MyRes, True)
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(I2), DS, SP(I2).Element.Pile, HA(I2), SP(I2).Element.Results, True)
 
                 ' With a Y reduction the factor is inverted and passed in the second slot, leaving
                 ' the first at 1. For example, Pred 0.8 passes 1.25. Otherwise Pred itself goes in
                 ' the first slot.
                 If PRedAxial(I2).IsYreduction = True Then
-                    Call AdjustStressPointAxialPY(SP(I2).MyPile.MyRes.StressPoints(iST), 1, 1 / PRedAxial(I2).Pred(iST), 0)
+                    Call AdjustStressPointAxialPY(SP(I2).Element.Results.StressPoints(iST), 1, 1 / PRedAxial(I2).Pred(iST), 0)
                 Else
-                    Call AdjustStressPointAxialPY(SP(I2).MyPile.MyRes.StressPoints(iST), PRedAxial(I2).Pred(iST), 1, 0)
+                    Call AdjustStressPointAxialPY(SP(I2).Element.Results.StressPoints(iST), PRedAxial(I2).Pred(iST), 1, 0)
                 End If
 
                 'then recalculate axial capacity of the shaft at each platediplacement
                 Dim I3 As Integer
                 ' Piles without plates skip this loop, but the tip plate below is always adjusted.
-                If SP(I2).MyPile.MyRes.MyPlates Is Nothing = False Then
-                    For I3 = 0 To SP(I2).MyPile.MyRes.MyPlates.GetUpperBound(0)
+                If SP(I2).Element.Results.MyPlates Is Nothing = False Then
+                    For I3 = 0 To SP(I2).Element.Results.MyPlates.GetUpperBound(0)
                         If PRedAxialBearing(I2).IsYreduction = True Then
-                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
-                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPYtension(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPYtension(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
                         Else
-                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
-                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPYtension(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPYtension(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
                         End If
                     Next
                 End If
                 If PRedAxialBearing(I2).IsYreduction = True Then
-                    Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                    Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
                 Else
-                    Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                    Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
                 End If
 
                 Dim Pycv As New PyPile
@@ -98,10 +98,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' degrees of plan angle. At 45 degrees Prx is 0.5, so both get the mean of xx and
                 ' yy. At 90 they are fully swapped, and at 180 they are back to the originals. The
                 ' sign of the angle is dropped.
-                If SP(I2).MyPile.AnglePlan <> 0 Then
+                If SP(I2).Element.AnglePlan <> 0 Then
                     Dim XX As New List(Of Double)
                     Dim YY As New List(Of Double)
-                    Dim ANG As Double = Math.Abs(SP(I2).MyPile.AnglePlan)
+                    Dim ANG As Double = Math.Abs(SP(I2).Element.AnglePlan)
                     If ANG <= 90 Then
                         Dim Prx As Double = ANG / 90
                         Dim II As Integer
@@ -132,12 +132,12 @@ Partial Module MOD_PileSettlementAnalysis
                             YY.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
                         Next
                     End If
-                    Call AdjustPYfactorsForLatAnalysisXY(XX, AnlgX, iST, SP(I2).MyPile.MyPile.GetLength)
-                    Call AdjustPYfactorsForLatAnalysisXY(YY, AnlgY, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(XX, AnlgX, iST, SP(I2).Element.Pile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(YY, AnlgY, iST, SP(I2).Element.Pile.GetLength)
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 Else
-                    Call AdjustPYfactorsForLatAnalysisXY(Predxx(I2).Pred, AnlgX, iST, SP(I2).MyPile.MyPile.GetLength)
-                    Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(Predxx(I2).Pred, AnlgX, iST, SP(I2).Element.Pile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).Element.Pile.GetLength)
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 End If
                 Dim WT As Double = MODwater.Water_EL(iST, PCX, DS, 0)
@@ -158,20 +158,20 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA(I2).LateralAssume.IgnoreGeorgiadisCorrect = False Then
                     Pycv.ImplementGeorgiadisCorrection(BB.EL(1))
                 End If
-                Pycv.addPileProperties(ModMain.HelicalAnchors(PID), SP(I2).MyPile.MyPile, SP(I2).MyPile.MyRes)
+                Pycv.addPileProperties(ModMain.HelicalAnchors(PID), SP(I2).Element.Pile, SP(I2).Element.Results)
                 Pycv.addPointLoads(MyAxLoads(I2), iST)
                 Pycv.addPointDynamicLoads(MyAxLoads(I2), iST)
-                Pycv.addPrestress(F.Piles(I2).MyPile.MyPile.IsPrestressed(iST), F.Piles(I2).MyPile.MyPile.Prestress(iST), F.Piles(I2).MyPile.MyPile.Lfree)
+                Pycv.addPrestress(F.Piles(I2).Element.Pile.IsPrestressed(iST), F.Piles(I2).Element.Pile.Prestress(iST), F.Piles(I2).Element.Pile.Lfree)
                 Pycv.addTrapezoidLoads(MyLoadsTrap(I2), iST)
 
-                Pycv.Xinit = SP(I2).MyPile.MyPile.X
-                Pycv.Yinit = SP(I2).MyPile.MyPile.Y
-                Pycv.Zinit = SP(I2).MyPile.MyPile.Z
-                Pycv.Xf = SP(I2).MyPile.MyPile.X
-                Pycv.Yf = SP(I2).MyPile.MyPile.Y
+                Pycv.Xinit = SP(I2).Element.Pile.X
+                Pycv.Yinit = SP(I2).Element.Pile.Y
+                Pycv.Zinit = SP(I2).Element.Pile.Z
+                Pycv.Xf = SP(I2).Element.Pile.X
+                Pycv.Yf = SP(I2).Element.Pile.Y
                 ' X and Y are unchanged, so the pile is modelled vertical. The tip lies the last
                 ' Li entry's Lf below the head.
-                Pycv.Zf = SP(I2).MyPile.MyPile.Z - SP(I2).MyPile.MyPile.Li(SP(I2).MyPile.MyPile.Li.Count - 1).Lf
+                Pycv.Zf = SP(I2).Element.Pile.Z - SP(I2).Element.Pile.Li(SP(I2).Element.Pile.Li.Count - 1).Lf
                 siViewLateral.Add(Pycv)
             Next
 
@@ -180,10 +180,10 @@ Partial Module MOD_PileSettlementAnalysis
             ' which stages are analysed.
             Dim iGrp As Integer
             For iGrp = 0 To F.Piles.Count - 1
-                F.Piles(iGrp).MyPile.MyRes.Px_Group.Pred.Add(Predxx(iGrp).Pred(iST))
-                F.Piles(iGrp).MyPile.MyRes.Py_Group.Pred.Add(Predyy(iGrp).Pred(iST))
-                F.Piles(iGrp).MyPile.MyRes.Pz_Group.Pred.Add(PRedAxial(iGrp).Pred(iST))
-                F.Piles(iGrp).MyPile.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.Results.Px_Group.Pred.Add(Predxx(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.Results.Py_Group.Pred.Add(Predyy(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.Results.Pz_Group.Pred.Add(PRedAxial(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(iGrp).Pred(iST))
             Next
 
 
@@ -193,8 +193,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PDistY As New List(Of Single)
             Dim i5 As Integer
             For i5 = 0 To F.Piles.Count - 1
-                PDistX.Add(F.Piles(i5).MyPile.X)
-                PDistY.Add(F.Piles(i5).MyPile.Y)
+                PDistX.Add(F.Piles(i5).Element.XCoordinate)
+                PDistY.Add(F.Piles(i5).Element.YCoordinate)
             Next
             Dim ECF As Double
             If MOD_3D_Project.GeneralInfo.UnitSystem = eUnitSystem.English Then
@@ -209,7 +209,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Pfs = Math.Max(PCSs.Cases(0).FS_LiveLoad.ValMax, PCSs.Cases(0).FS_DeadLoad.ValMax)
             End If
             ' Loads are recomputed for every stage before the cap loads are read.
-            If F.LoadingMode = LoadingModeType.DetermineFromLoads Then
+            If F.LoadType = LoadingModeType.DetermineFromLoads Then
                 For Each LL In F.MyLoads
                     LL.CalculateAllLoadsAllStages(DS)
                 Next
@@ -250,22 +250,22 @@ Partial Module MOD_PileSettlementAnalysis
             P.slab.RaftAnalysisEnabled = True
             ' The concrete modulus is multiplied by ECF. In English units this is 1/ConvDX^2;
             ' otherwise it is ConvE.
-            P.DefineSlabandPiles(GMSHdir, popPathX, F.T, (ECF * ModMain.Concrete(F.ConcMatIndex).E), ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.x, F.y, F.z, F.THETA)
+            P.DefineSlabandPiles(GMSHdir, popPathX, F.Thickness, (ECF * ModMain.Concrete(F.ConcMatIndex).E), ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.CenterX, F.CenterY, F.BaseElevation, F.THETA)
             ' Soil for the mesh comes from the boring at the footing's X, not from each pile's
             ' boring.
-            P.defineSoilMedium(DS.BoringAtX(F.x, iST, MySoils), DS.ProjectInfo, MySoils, F)
+            P.defineSoilMedium(DS.BoringAtX(F.CenterX, iST, MySoils), DS.ProjectInfo, MySoils, F)
             'assign boring based on the middle section
             P.slab.RaftEnabled = F.TreatAsPileRaft
             'mesh
 
             Call P.GenerateMesh(GMSHdir)
             Call P.AddSlabPostProcessing(F, popPathX, iST)
-            Call P.AddSoilPostProcessing(F.soilMeshResults, iST)
+            Call P.AddSoilPostProcessing(F.DeformModels, iST)
 
             'record tcl model
             Dim OPENdirTemp As String = OpenSeesDIR
             ' The resistance factor comes from the first code set, S(0).
-            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.soilMeshResults(iST), F.TreatAsPileRaft, PCSs.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.DeformModels(iST), F.TreatAsPileRaft, PCSs.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
 
         End Sub
 

@@ -19,10 +19,10 @@ Partial Module MOD_PileSettlementAnalysis
         ''' loads to the group. It then meshes the cap, adds raft springs and writes the model. SP,
         ''' HA, MyAxLoads, MyLoadsTrap and every reduction array are indexed in step with F.Piles.
         ''' </summary>
-        Public Sub PerformPYAnalysisPilegroupLORNETIA(ByRef F As MOD_Footings.Footing,
+        Public Sub PerformPYAnalysisPilegroupLORNETIA(ByRef F As FootingModule.Footing,
                                                  ByRef filename As String, ByRef iST As Integer,
                                                  ByRef bentid As NodeLORNETIA, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean,
-                                                 ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile),
+                                                 ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of FootingModule.FootingPile),
                                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                                  ByRef MyAxLoads As List(Of Loads.LoadGroup),
                                                  ByRef MyLoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup),
@@ -44,7 +44,7 @@ Partial Module MOD_PileSettlementAnalysis
             If F.Piles.Count > 1 Then
 
                 For iP As Integer = 0 To F.Piles.Count - 1
-                    F.Piles(iP).MyPile.MyPile.IsNotRedundant = True
+                    F.Piles(iP).Element.Pile.IsNotRedundant = True
                 Next
 
             End If
@@ -68,54 +68,54 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'SET PY FOR HELICAL ANCHORS
 
-                AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).MyPile.MyPile.GetLength)
+                AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.Pile.GetLength)
 
-                Dim XL As Double = SP(i).MyPile.MyPile.X
-                Dim pIP As Point = SP(i).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
+                Dim XL As Double = SP(i).Element.Pile.X
+                Dim pIP As Point = SP(i).Element.Pile.PileSurfaceIntersect(iST, DS)
                 XL = pIP.X
                 Dim MyBoring As BoringHelpers.Boring
                 MyBoring = DS.BoringAtX(XL, iST, MySoils)
                 Dim anchorIndex As Integer
-                anchorIndex = SP(i).MyPile.MyPile.Index
+                anchorIndex = SP(i).Element.Pile.Index
                 ' Non-helical piles always use anchor entry 0 when HelicalAnchors is looked up.
-                If SP(i).MyPile.MyPile.IsHelical Then
+                If SP(i).Element.Pile.IsHelical Then
                 Else
                     anchorIndex = 0
                 End If
 
                 'helical anchor properties
-                SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).MyPile.MyPile, HA(i), SP(i).MyPile.MyRes, True)
+                SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.Pile, HA(i), SP(i).Element.Results, True)
 
 
                 ' With a y-reduction the stage factor goes in as its inverse in the second factor
                 ' slot. Otherwise it goes in directly in the first slot. A stage factor of 0 with
                 ' a y-reduction gives 1 / 0 = +Infinity in Double, not an exception.
                 If PRedAxial(i).IsYreduction Then
-                    AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), 1, 1 / PRedAxial(i).Pred(iST), 0)
+                    AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), 1, 1 / PRedAxial(i).Pred(iST), 0)
                 Else
-                    AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), PRedAxial(i).Pred(iST), 1, 0)
+                    AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), PRedAxial(i).Pred(iST), 1, 0)
                 End If
 
                 ' Helical plates are optional, but the tip plate below is always adjusted, so
                 ' MyTipPlate must exist.
-                If SP(i).MyPile.MyRes.MyPlates IsNot Nothing Then
-                    For ig As Integer = 0 To SP(i).MyPile.MyRes.MyPlates.GetUpperBound(0)
+                If SP(i).Element.Results.MyPlates IsNot Nothing Then
+                    For ig As Integer = 0 To SP(i).Element.Results.MyPlates.GetUpperBound(0)
 
                         If PRedAxialBearing(i).IsYreduction Then
-                            AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(ig).MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
-                            AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(ig).MyPYtension(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPYtension(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
                         Else
-                            AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(ig).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
-                            AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(ig).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
                         End If
 
                     Next
                 End If
 
                 If PRedAxialBearing(i).IsYreduction Then
-                    AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                    AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
                 Else
-                    AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                    AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
                 End If
 
                 Dim myPyPile As New MOD_PyPile.PyPile
@@ -128,10 +128,10 @@ Partial Module MOD_PileSettlementAnalysis
                 HA(i).LateralAssume.Copy(MyLatAnalysisOptionsPY)
 
                 ' With no plan rotation the X and Y factors are used as given.
-                If SP(i).MyPile.AnglePlan = 0 Then
+                If SP(i).Element.AnglePlan = 0 Then
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, MyLatAnalysisOptionsPX, iST, SP(i).MyPile.MyPile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, MyLatAnalysisOptionsPY, iST, SP(i).MyPile.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, MyLatAnalysisOptionsPX, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, MyLatAnalysisOptionsPY, iST, SP(i).Element.Pile.GetLength)
                     myPyPile.inputGeneral(MyLatAnalysisOptionsPX, MyLatAnalysisOptionsPY, LatAnalysisType)
 
                 Else
@@ -139,7 +139,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim MyPredxxList As New List(Of Double)
                     Dim MyPredyyList As New List(Of Double)
                     ' Abs makes a negative plan angle blend the same as its positive value.
-                    Dim AngRot As Double = Math.Abs(SP(i).MyPile.AnglePlan())
+                    Dim AngRot As Double = Math.Abs(SP(i).Element.AnglePlan())
 
                     ' The factors are blended linearly between the two axes by plan angle.
                     ' Example: AngRot = 30 gives fact = 1/3. With xx = 0.8 and yy = 0.6, the new
@@ -188,11 +188,11 @@ Partial Module MOD_PileSettlementAnalysis
                     AdjustPYfactorsForLatAnalysisXY(MyPredxxList,
                                                     MyLatAnalysisOptionsPX,
                                                     iST,
-                                                    SP(i).MyPile.MyPile.GetLength)
+                                                    SP(i).Element.Pile.GetLength)
                     AdjustPYfactorsForLatAnalysisXY(MyPredyyList,
                                                     MyLatAnalysisOptionsPY,
                                                     iST,
-                                                    SP(i).MyPile.MyPile.GetLength)
+                                                    SP(i).Element.Pile.GetLength)
                     myPyPile.inputGeneral(MyLatAnalysisOptionsPX,
                                           MyLatAnalysisOptionsPY,
                                           LatAnalysisType)
@@ -224,11 +224,11 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
 
                 myPyPile.addPileProperties(ModMain.HelicalAnchors(anchorIndex),
-                                           SP(i).MyPile.MyPile,
-                                           SP(i).MyPile.MyRes)
+                                           SP(i).Element.Pile,
+                                           SP(i).Element.Results)
                 myPyPile.addPointLoads(MyAxLoads(i), iST)
                 myPyPile.addPointDynamicLoads(MyAxLoads(i), iST)
-                myPyPile.addPrestress(F.Piles(i).MyPile.MyPile.IsPrestressed(iST), F.Piles(i).MyPile.MyPile.Prestress(iST), F.Piles(i).MyPile.MyPile.Lfree)
+                myPyPile.addPrestress(F.Piles(i).Element.Pile.IsPrestressed(iST), F.Piles(i).Element.Pile.Prestress(iST), F.Piles(i).Element.Pile.Lfree)
                 myPyPile.addTrapezoidLoads(MyLoadsTrap(i), iST)
 
                 Mypiles.Add(myPyPile)
@@ -241,17 +241,17 @@ Partial Module MOD_PileSettlementAnalysis
                 ' One entry is appended per call. The list position matches the stage only if each
                 ' stage is processed once, in order.
                 With F.Piles(i2)
-                    .MyPile.MyRes.Px_Group.Pred.Add(Predxx(i2).Pred(iST))
-                    .MyPile.MyRes.Py_Group.Pred.Add(Predyy(i2).Pred(iST))
-                    .MyPile.MyRes.Pz_Group.Pred.Add(PRedAxial(i2).Pred(iST))
-                    .MyPile.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i2).Pred(iST))
+                    .Element.Results.Px_Group.Pred.Add(Predxx(i2).Pred(iST))
+                    .Element.Results.Py_Group.Pred.Add(Predyy(i2).Pred(iST))
+                    .Element.Results.Pz_Group.Pred.Add(PRedAxial(i2).Pred(iST))
+                    .Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i2).Pred(iST))
                 End With
             Next
 
             'PASS INFO TO PILEGROUP
 
 
-            F.pilegroupAnalysis = New MOD_PyPileGroup.Pilegroup
+            F.SoilProfile = New MOD_PyPileGroup.Pilegroup
 
             Dim LocalX As New List(Of Single)
             Dim LocalY As New List(Of Single)
@@ -279,7 +279,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' In loading mode 1 the area loads are recalculated for every stage before they are
             ' passed to the cap.
-            If F.LoadingMode = 1 Then
+            If F.LoadType = 1 Then
                 For Each area As Loads.LoadGroup In F.MyLoads
                     area.CalculateAllLoadsAllStages(DS)
                 Next
@@ -295,19 +295,19 @@ Partial Module MOD_PileSettlementAnalysis
 
             PassPointLoadsToPileCapGroup(F,
                                          iST,
-                                         F.pilegroupAnalysis,
+                                         F.SoilProfile,
                                          MinLLstress)
 
             PassAreaLoadsToPileCapGroup(F,
                                         iST,
-                                        F.pilegroupAnalysis,
+                                        F.SoilProfile,
                                         EqCode,
                                         DS,
                                         RotLinitial)
 
             PassLineLoadsToPileCapGroup(F,
                                         iST,
-                                        F.pilegroupAnalysis,
+                                        F.SoilProfile,
                                         EqCode,
                                         RotLx,
                                         RotLY,
@@ -318,7 +318,7 @@ Partial Module MOD_PileSettlementAnalysis
                 PassSideWallLoadsToPileCapGroup(F,
                                                 iST,
                                                 DS,
-                                                F.pilegroupAnalysis,
+                                                F.SoilProfile,
                                         DS.Stages(iST).WaveSettings.FootingIncludeUplift)
 
             End If
@@ -326,7 +326,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Seismic loads are added only when at least one component is nonzero.
             If eqX <> 0.0 Or eqY <> 0.0 Or eqZ <> 0.0 Then
                 PassearthquakeLoadsToPileCapGroup(F,
-                                              F.pilegroupAnalysis,
+                                              F.SoilProfile,
                                                   eqX, eqY, eqZ)
             End If
             'get array of pts on cap that are Pts
@@ -371,12 +371,12 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-            F.pilegroupAnalysis.DefineSlabandPiles(Mydir,
+            F.SoilProfile.DefineSlabandPiles(Mydir,
                                                    gmshPTS,
-                                                   F.T,
-                                                   F.x,
-                                                   F.y,
-                                                   F.Z,
+                                                   F.Thickness,
+                                                   F.CenterX,
+                                                   F.CenterY,
+                                                   F.BaseElevation,
                                                    nEl * Ec,
                                                    Vc,
                                                    Gc,
@@ -389,7 +389,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-            F.pilegroupAnalysis.AddSlabPostProcessing(F,
+            F.SoilProfile.AddSlabPostProcessing(F,
                                                       gmshPTS,
                                                       iST)
 
@@ -398,8 +398,8 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Method 0 applies one lateral stiffness from SetLateralK to the whole raft.
                     Case 0
                         Dim solder As Double
-                        solder = tempFTC.SetLateralK(F, iST, F.x, F.y, MySoils, DS)
-                        F.pilegroupAnalysis.addraftproperties(PYraftC, F, solder)
+                        solder = tempFTC.SetLateralK(F, iST, F.CenterX, F.CenterY, MySoils, DS)
+                        F.SoilProfile.addraftproperties(PYraftC, F, solder)
 
                     Case 1
                         'SET LATERAL FOOTING PY for pile raft on model-----user raft on fixity on springs-
@@ -408,7 +408,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' without per-point raft properties. Any method other than 0 or 1 adds no
                         ' raft properties.
                         Try
-                            F.pilegroupAnalysis.addraftpropertiesAtEachPT(tempFTC, F, MySoils, QA, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
+                            F.SoilProfile.addraftpropertiesAtEachPT(tempFTC, F, MySoils, QA, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
 
                         Catch ex As Exception
                             MsgBox(ex.ToString)
@@ -422,7 +422,7 @@ Partial Module MOD_PileSettlementAnalysis
             For ir As Integer = 0 To F.RestrainSlabSprings.Count - 1
 
                 ' User-defined restraint springs are added after any raft springs.
-                F.pilegroupAnalysis.slab.Springs.Add(F.RestrainSlabSprings(ir))
+                F.SoilProfile.slab.Springs.Add(F.RestrainSlabSprings(ir))
 
             Next
 
@@ -431,14 +431,14 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The node, element, section and material counters are passed ByRef. This lets
             ' numbering continue across foundations written to the same file.
-            F.pilegroupAnalysis.CreateTclModelLORNETIA(F,
+            F.SoilProfile.CreateTclModelLORNETIA(F,
                                                     foundationid,
                                                     OpenSeesDir,
                                                     filename,
                                                     SP,
                                                     iST,
                                                     bentid,
-                                                    F.CapMeshResults(iST),
+                                                    F.PileSprings(iST),
                                                     F.TreatAsPileRaft,
                                                     EqCode.Cases(0).F_RES,
                                                     NodeIndex,
@@ -450,7 +450,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Returns nStages + 1 factors, one for each stage from 0 through nStages inclusive.
         ''' </summary>
-        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As FootingModule.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
 
             Dim Myout As New List(Of Double)
 
@@ -470,7 +470,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Myout
         End Function
 
-        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim iST As Integer
 
@@ -496,7 +496,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'get interaction factor from table
 
-            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile,
+            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile,
                                                                      F.Piles,
                                                                      iPile,
                                                                      Rot,

@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As LoadAnalysis.LoadSeries, ByRef PRED_YY() As LoadAnalysis.LoadSeries, ByRef PRED() As LoadAnalysis.LoadSeries, _
+        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As FootingModule.Footing, ByRef PRED_XX() As LoadAnalysis.LoadSeries, ByRef PRED_YY() As LoadAnalysis.LoadSeries, ByRef PRED() As LoadAnalysis.LoadSeries, _
                                                               ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As MOD_DesignSection.DesignSection)
             ' PRED is filled for every pile whatever the mode, since mode 0 needs it. The caller
             ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
@@ -50,13 +50,13 @@ Partial Module MOD_PileSettlementAnalysis
                     For i = 0 To F.Piles.Count - 1
                         PRED_XX(i) = New LoadAnalysis.LoadSeries
                         PRED_YY(i) = New LoadAnalysis.LoadSeries
-                        PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.FirstFactor)
-                        PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.SecondFactor)
+                        PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).PyGroup.FirstFactor)
+                        PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).PyGroup.SecondFactor)
                     Next
                 Case Else
             End Select
         End Sub
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As FootingModule.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
@@ -79,19 +79,19 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Mirrors the PileGroupFEM overload below, so edits to one need copying to the other.
         ''' </summary>
-        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As MOD_PyPileGroup.Pilegroup, ByRef FS_LL As Double)
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef P As MOD_PyPileGroup.Pilegroup, ByRef FS_LL As Double)
             ' Mode 0 applies the footing resultant at the origin, scaled by FS_LL. Mode 1 applies
             ' each load group at its own X and Y with zero torsion, plus its dynamic-excitation
             ' line loads. Mode 2 is unscaled: it applies the resultant plus every line load.
-            Select Case F.LoadingMode
+            Select Case F.LoadType
                 Case 0
-                    Dim FX = F.Vx(iST) * FS_LL
-                    Dim FY = F.Vy(iST) * FS_LL
+                    Dim FX = F.ShearX(iST) * FS_LL
+                    Dim FY = F.ShearY(iST) * FS_LL
                     ' The axial sign is flipped before the load reaches the slab, here and in
                     ' every other branch.
-                    Dim FZ = -F.P(iST) * FS_LL
-                    Dim MX = F.Mx(iST) * FS_LL
-                    Dim MY = F.Myy(iST) * FS_LL
+                    Dim FZ = -F.Pressures(iST) * FS_LL
+                    Dim MX = F.MomentX(iST) * FS_LL
+                    Dim MY = F.MomentY(iST) * FS_LL
                     Dim MZ = F.Torsion(iST) * FS_LL
                     P.slab.addSlabPointLoad(FX, FY, FZ, MY, MX, MZ, 0, 0)
                 Case 1
@@ -125,11 +125,11 @@ Partial Module MOD_PileSettlementAnalysis
                         Next
                     Next
                 Case 2
-                    Dim FX = F.Vx(iST)
-                    Dim FY = F.Vy(iST)
-                    Dim FZ = -F.P(iST)
-                    Dim MX = F.Mx(iST)
-                    Dim MY = F.Myy(iST)
+                    Dim FX = F.ShearX(iST)
+                    Dim FY = F.ShearY(iST)
+                    Dim FZ = -F.Pressures(iST)
+                    Dim MX = F.MomentX(iST)
+                    Dim MY = F.MomentY(iST)
                     Dim MZ = F.Torsion(iST)
                     P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, 0, 0)
                     For i = 0 To F.MyLoads.Count - 1
@@ -144,14 +144,14 @@ Partial Module MOD_PileSettlementAnalysis
                     Next
             End Select
         End Sub
-        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileSlabAnalysis.SlabPileModel, ByRef FS_LL As Double)
-            Select Case F.LoadingMode
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef P As PileSlabAnalysis.SlabPileModel, ByRef FS_LL As Double)
+            Select Case F.LoadType
                 Case 0
-                    Dim FX = F.Vx(iST) * FS_LL
-                    Dim FY = F.Vy(iST) * FS_LL
-                    Dim FZ = -F.P(iST) * FS_LL
-                    Dim MX = F.Mx(iST) * FS_LL
-                    Dim MY = F.Myy(iST) * FS_LL
+                    Dim FX = F.ShearX(iST) * FS_LL
+                    Dim FY = F.ShearY(iST) * FS_LL
+                    Dim FZ = -F.Pressures(iST) * FS_LL
+                    Dim MX = F.MomentX(iST) * FS_LL
+                    Dim MY = F.MomentY(iST) * FS_LL
                     Dim MZ = F.Torsion(iST) * FS_LL
                     P.slab.addSlabPointLoad(FX, FY, FZ, MY, MX, MZ, 0, 0)
                 Case 1
@@ -183,11 +183,11 @@ Partial Module MOD_PileSettlementAnalysis
                         Next
                     Next
                 Case 2
-                    Dim FX = F.Vx(iST)
-                    Dim FY = F.Vy(iST)
-                    Dim FZ = -F.P(iST)
-                    Dim MX = F.Mx(iST)
-                    Dim MY = F.Myy(iST)
+                    Dim FX = F.ShearX(iST)
+                    Dim FY = F.ShearY(iST)
+                    Dim FZ = -F.Pressures(iST)
+                    Dim MX = F.MomentX(iST)
+                    Dim MY = F.MomentY(iST)
                     Dim MZ = F.Torsion(iST)
                     P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, 0, 0)
                     For i = 0 To F.MyLoads.Count - 1
@@ -206,7 +206,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' P is late bound, so a missing slab member fails only at run time.
         ''' </summary>
-        Public Sub PassearthquakeLoadsToPileCapGroup(F As MOD_Footings.Footing, ByRef P As Object, ax As Double, ay As Double, az As Double)
+        Public Sub PassearthquakeLoadsToPileCapGroup(F As FootingModule.Footing, ByRef P As Object, ax As Double, ay As Double, az As Double)
 
             P.slab.includeEarthquakeExcitation = True
             P.slab.ax = ax
@@ -215,7 +215,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub PassSideWallSoilPointLoadsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef P As Object)
+        Public Sub PassSideWallSoilPointLoadsPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST1 As Integer, ByRef P As Object)
             Dim PLIST As New List(Of SlabPointLoad)
 
             ' The stage is clamped to the last IsActive entry, so a later stage uses the final
@@ -229,7 +229,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             P.slab.slabpointloadS.AddRange(PLIST)
         End Sub
-        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef IST1 As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef P As Object, ByRef nST As Integer)
+        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As FootingModule.Footing, ByRef IST1 As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef P As Object, ByRef nST As Integer)
 
             Dim IST = Math.Min(IST1, F.IsActive.GetUpperBound(0))
 
@@ -241,14 +241,14 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The same springs go to the footing and to the slab. RunTimeSidewallSprings is only
             ' appended to here, so each call adds to it.
-            F.RunTimeSidewallSprings.AddRange(SPLIST1)
+            F.SlabSprings.AddRange(SPLIST1)
             P.slab.Springs.AddRange(SPLIST1)
         End Sub
 
 
-        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef F As MOD_Footings.Footing)
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef F As FootingModule.Footing)
             For Each PI In F.Piles
-                PlaceAxialLoadFromMobilizedAxial(PI.MyPile.MyRes)
+                PlaceAxialLoadFromMobilizedAxial(PI.Element.Results)
             Next
         End Sub
         Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
@@ -279,7 +279,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return MyList
         End Function
 
-        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As FootingModule.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As List(Of Double)
             Dim MyList As New List(Of Double)
             ' The bound is inclusive, so the list has nStages + 1 entries, matching
             ' ReturnListOfValues.
@@ -289,7 +289,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyList
         End Function
-        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As Double
             Dim N1 = MyN1
             ' Stages past the end of IsActive reuse the last entry. An inactive stage gets 1.0,
             ' meaning no reduction.
@@ -300,7 +300,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage only decides whether the pile is active. Every active stage gets the same
             ' factor.
-            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
 
             Return PyRed
         End Function
@@ -309,7 +309,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' that stage's resultant horizontal load. Example: Pred 0.8 with the load at 30 degrees
         ''' gives XX = 0.8 × cos30 = 0.69 and YY = 0.8 × sin30 = 0.40.
         ''' </summary>
-        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As LoadAnalysis.LoadSeries, ByRef PRred_XX() As LoadAnalysis.LoadSeries, ByRef PRred_YY() As LoadAnalysis.LoadSeries)
+        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As FootingModule.Footing, ByRef PRred() As LoadAnalysis.LoadSeries, ByRef PRred_XX() As LoadAnalysis.LoadSeries, ByRef PRred_YY() As LoadAnalysis.LoadSeries)
             Dim N = F.IsActive.GetUpperBound(0)
             Dim Theta(N), Vtot(N) As Double
 
@@ -352,7 +352,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub CalculatePileCapsAndChecksAllStages(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean, OptPassCriticalToRES As Boolean)
+        Public Sub CalculatePileCapsAndChecksAllStages(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean, OptPassCriticalToRES As Boolean)
             Dim PAC As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
             Dim N1 = DS.GetNumberOfStages
             ' Counts from 1 over a zero-based list. Section types 3 and 4 get their concrete
@@ -373,13 +373,13 @@ Partial Module MOD_PileSettlementAnalysis
                 For ist = 0 To N1
                     ' The load is the axial force mobilized in the group analysis, taken from the
                     ' first result of each stress point.
-                    MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(0).Paxial
+                    MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).Element.Results.StressPoints(ist).PYpileRES(0).Paxial
                     If MyLoads.MyLoads(0).FZ(ist) >= 0 Then
-                        F.Piles(i).MyPile.MyRes.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        F.Piles(i).Element.Results.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
                         MyLoads.AxialPrimary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     Else
-                        F.Piles(i).MyPile.MyRes.Fx(ist) = 0
-                        F.Piles(i).MyPile.MyRes.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        F.Piles(i).Element.Results.Fx(ist) = 0
+                        F.Piles(i).Element.Results.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
                         MyLoads.AxialSecondary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     End If
                 Next
@@ -388,18 +388,18 @@ Partial Module MOD_PileSettlementAnalysis
 
                 For ist = 0 To N1
                     ' Reset so that a check result from a previous run cannot carry over.
-                    F.Piles(i).MyPile.MyRes.StressCheckSTR(ist) = 0
-                    PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).MyPile.MyPile, DS, ModMain.HelicalAnchors, F.Piles(i).MyPile.MyRes.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).MyPile.MyRes, MyLoads, False, OptPassCriticalToRES)
+                    F.Piles(i).Element.Results.StressCheckSTR(ist) = 0
+                    PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).Element.Pile, DS, ModMain.HelicalAnchors, F.Piles(i).Element.Results.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).Element.Results, MyLoads, False, OptPassCriticalToRES)
                     ' When the check returns a zero tension capacity, the separate axial capacity
                     ' calculation is used instead.
-                    If F.Piles(i).MyPile.MyRes.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).MyPile.MyPile, helicalAnalSettinglist(ist), ist, ModMain.HelicalAnchors, F.Piles(i).MyPile.MyRes.MyXML(ist), F.Piles(i).MyPile.MyRes)
-                    F.Piles(i).MyPile.MyRes.DetermineCriticalStructuralCheck(ist)
+                    If F.Piles(i).Element.Results.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).Element.Pile, helicalAnalSettinglist(ist), ist, ModMain.HelicalAnchors, F.Piles(i).Element.Results.MyXML(ist), F.Piles(i).Element.Results)
+                    F.Piles(i).Element.Results.DetermineCriticalStructuralCheck(ist)
                 Next
                 ' Runs only after every stage has been checked, because the ratios and critical
                 ' loads span all stages.
-                PAC.CalculateRatiosAndPassLoads(MyLoads, F.Piles(i).MyPile.MyRes.MyXML, DS, True, F.Piles(i).MyPile.MyPile, F.Piles(i).MyPile.MyRes, helicalAnalSettinglist, F.Piles(i).MyPile.myLoadsTrap)
-                PAC.SetStressRatios_PYresponseList(DS, F.Piles(i).MyPile.MyRes, MyLoads)
-                F.Piles(i).MyPile.MyRes.DetermineCriticalLoadsAndStages()
+                PAC.CalculateRatiosAndPassLoads(MyLoads, F.Piles(i).Element.Results.MyXML, DS, True, F.Piles(i).Element.Pile, F.Piles(i).Element.Results, helicalAnalSettinglist, F.Piles(i).Element.Calculation)
+                PAC.SetStressRatios_PYresponseList(DS, F.Piles(i).Element.Results, MyLoads)
+                F.Piles(i).Element.Results.DetermineCriticalLoadsAndStages()
 
             Next
 

@@ -1,9 +1,9 @@
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
-        Public Sub Set3DgraphCapResults(ByRef F As MOD_Footings.Footing)
+        Public Sub Set3DgraphCapResults(ByRef F As FootingModule.Footing)
             For Each P In F.Piles
-                For j As Integer = 0 To P.MyPile.MyRes.StressPoints.GetUpperBound(0)
-                    PyPile.InterpolateStresspointfor3Dcapacities(40, P.MyPile.MyRes.StressPoints(j))
+                For j As Integer = 0 To P.Element.Results.StressPoints.GetUpperBound(0)
+                    PyPile.InterpolateStresspointfor3Dcapacities(40, P.Element.Results.StressPoints(j))
                 Next
             Next
 
@@ -93,9 +93,9 @@ myerror:
             MyC.SetReinforcementLayerAreas()
             Return myRCsolver.ConcreteSection_ShearCapacity(MyC, CC, MyXML, MyL, OptIncludeAxial, NposAxial, Myphi, IsELU, MyI, False, PHI_GFRPI_fcd, MPLwithConcrete, MPLwithoutConcrete)
         End Function
-        Public Sub SetPileCombinedDXallStages(ByRef PL As List(Of MOD_Footings.FootingPile))
+        Public Sub SetPileCombinedDXallStages(ByRef PL As List(Of FootingModule.FootingPile))
             For Each P In PL
-                SetPileCombinedDXallStages(P.MyPile.MyRes)
+                SetPileCombinedDXallStages(P.Element.Results)
             Next
         End Sub
         Public Sub SetPileCombinedDXallStages(ByRef R As HelicalPileResults)
@@ -117,12 +117,12 @@ myerror:
                 Next
             End If
         End Sub
-        Public Sub SetCombinedMomentsAllStages(ByRef PL As List(Of MOD_Footings.FootingPile))
+        Public Sub SetCombinedMomentsAllStages(ByRef PL As List(Of FootingModule.FootingPile))
             For Each MyP In PL
-                MyP.MyPile.MyRes.SetCombinedStressPointResults()
+                MyP.Element.Results.SetCombinedStressPointResults()
             Next
         End Sub
-        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As FootingModule.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -134,7 +134,7 @@ myerror:
                     Case FootingGroupMode.Group_using_Z
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStage(F, jStages, iPile, MyI)
                     Case FootingGroupMode.User_defined_py_pz
-                        myInteraction = F.Piles(jStages).UserPY.ThirdFactor
+                        myInteraction = F.Piles(jStages).PyGroup.ThirdFactor
                     Case FootingGroupMode.Poulos_elastic_theory
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, jStages, iPile, MyI, DS, Soils)
                 End Select
@@ -142,13 +142,13 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'bearing interaction is not capped at the length of only concrete follw the bearing length
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListBearing(F.Piles(iPile), F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As MOD_Footings.FootingPile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As FootingModule.FootingPile, ByRef P1 As List(Of FootingModule.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -160,29 +160,29 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
+            Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI)
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI, DS, Soils)
+            Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI, DS, Soils)
         End Function
-        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of MOD_Footings.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
+        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingModule.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
             Dim Zinteraction As New List(Of Double)
             For i = 0 To P.Count - 1
-                Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).MyPile.MyPile, P, i, MyI))
+                Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).Element.Pile, P, i, MyI))
             Next
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingModule.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
                 If i <> iPignore Then
-                    Dim dx As Double = CalculateAxialInteractionEffectBetweenTwoPiles(P1(i).MyPile.MyPile, P2, MyI)
+                    Dim dx As Double = CalculateAxialInteractionEffectBetweenTwoPiles(P1(i).Element.Pile, P2, MyI)
                     ' Reductions add up, they do not multiply. Two neighbours with dx 0.92 each
                     ' give 1 - 0.08 - 0.08 = 0.84. The result is floored at 0.2. An empty or
                     ' single-pile list returns 1.
@@ -192,7 +192,7 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingModule.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             Dim PD As New poulosDavis
@@ -201,8 +201,8 @@ myerror:
                 If i <> iPignore Then
                     ' Length and spacing are made dimensionless by the neighbour's segment-0
                     ' diameter, not by this pile's.
-                    Dim L As Double = (P1(i).MyPile.MyPile.Lfree + P1(i).MyPile.MyPile.Lfix) / P1(i).MyPile.MyPile.GetDiameterBasic(0, MyI)
-                    Dim S As Double = Math.Sqrt(((P2.X - P1(i).MyPile.MyPile.X) ^ 2 + (P2.Y - P1(i).MyPile.MyPile.Y) ^ 2)) / P1(i).MyPile.MyPile.GetDiameterBasic(0, MyI)
+                    Dim L As Double = (P1(i).Element.Pile.Lfree + P1(i).Element.Pile.Lfix) / P1(i).Element.Pile.GetDiameterBasic(0, MyI)
+                    Dim S As Double = Math.Sqrt(((P2.X - P1(i).Element.Pile.X) ^ 2 + (P2.Y - P1(i).Element.Pile.Y) ^ 2)) / P1(i).Element.Pile.GetDiameterBasic(0, MyI)
                     Dim Z As Double = Math.Max(P2.Z - MyI.Bottom, P2.Lfix + P2.Lfree)
                     Dim EsAvegare As Double = 0
                     Dim VsAvegare As Double = 0
@@ -296,34 +296,34 @@ myerror:
             dx = 0.1162 * Math.Log(dx) + 1
             Return (dx)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As MOD_Footings.FootingPile, ByRef P2 As MOD_Footings.FootingPile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As FootingModule.FootingPile, ByRef P2 As FootingModule.FootingPile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'interaction between pile 1 and pile 2 based on bearing length 
             Dim i As Integer = 0
             ' Non-helical piles use the last segment's diameter for the bearing zone. A belled
             ' caisson uses the bell diameter instead.
-            If P1.MyPile.IsHelical = False Then i = P1.MyPile.MyPile.Li.Count - 1
-            Dim D1 As Double = P1.MyPile.MyPile.GetDiameterBasic(i, MyI) * 6
-            If P1.MyPile.IsHelical = False AndAlso P1.MyPile.MyPile.UseBelledCaisson Then D1 = P1.MyPile.MyPile.BelledDiam
-            If P2.MyPile.IsHelical = False Then i = P2.MyPile.MyPile.Li.Count - 1
-            Dim D2 As Double = P2.MyPile.MyPile.GetDiameterBasic(i, MyI) * 6
-            If P2.MyPile.IsHelical = False AndAlso P2.MyPile.MyPile.UseBelledCaisson Then D2 = P2.MyPile.MyPile.BelledDiam
+            If P1.Element.IsHelical = False Then i = P1.Element.Pile.Li.Count - 1
+            Dim D1 As Double = P1.Element.Pile.GetDiameterBasic(i, MyI) * 6
+            If P1.Element.IsHelical = False AndAlso P1.Element.Pile.UseBelledCaisson Then D1 = P1.Element.Pile.BelledDiam
+            If P2.Element.IsHelical = False Then i = P2.Element.Pile.Li.Count - 1
+            Dim D2 As Double = P2.Element.Pile.GetDiameterBasic(i, MyI) * 6
+            If P2.Element.IsHelical = False AndAlso P2.Element.Pile.UseBelledCaisson Then D2 = P2.Element.Pile.BelledDiam
             'get bearing location of pile 1
-            Dim X1 As Double = P1.MyPile.MyPile.X
-            Dim Y1 As Double = P1.MyPile.MyPile.Y
+            Dim X1 As Double = P1.Element.Pile.X
+            Dim Y1 As Double = P1.Element.Pile.Y
             ' A battered pile bears away from its head. The horizontal reach is length *
             ' cos(Angle), where 90 means vertical, and it is applied against the AnglePlan
             ' direction. A length of 10 at 60 degrees shifts the tip 5.
-            If P1.MyPile.MyPile.Angle <> 90 Then
-                Dim Lx As Double = -P1.MyPile.MyPile.GetLength() * Math.Cos(ToRadians(P1.MyPile.MyPile.Angle))
-                X1 += Lx * Math.Cos(ToRadians(P1.MyPile.MyPile.AnglePlan))
-                Y1 += Lx * Math.Sin(ToRadians(P1.MyPile.MyPile.AnglePlan))
+            If P1.Element.Pile.Angle <> 90 Then
+                Dim Lx As Double = -P1.Element.Pile.GetLength() * Math.Cos(ToRadians(P1.Element.Pile.Angle))
+                X1 += Lx * Math.Cos(ToRadians(P1.Element.Pile.AnglePlan))
+                Y1 += Lx * Math.Sin(ToRadians(P1.Element.Pile.AnglePlan))
             End If
-            Dim X2 As Double = P2.MyPile.MyPile.X
-            Dim Y2 As Double = P2.MyPile.MyPile.Y
-            If P2.MyPile.MyPile.Angle <> 90 Then
-                Dim Lx As Double = -P2.MyPile.MyPile.GetLength() * Math.Cos(ToRadians(P2.MyPile.MyPile.Angle))
-                X2 += Lx * Math.Cos(ToRadians(P2.MyPile.MyPile.AnglePlan))
-                Y2 += Lx * Math.Sin(ToRadians(P2.MyPile.MyPile.AnglePlan))
+            Dim X2 As Double = P2.Element.Pile.X
+            Dim Y2 As Double = P2.Element.Pile.Y
+            If P2.Element.Pile.Angle <> 90 Then
+                Dim Lx As Double = -P2.Element.Pile.GetLength() * Math.Cos(ToRadians(P2.Element.Pile.Angle))
+                X2 += Lx * Math.Cos(ToRadians(P2.Element.Pile.AnglePlan))
+                Y2 += Lx * Math.Sin(ToRadians(P2.Element.Pile.AnglePlan))
             End If
             Dim Ainter As Double = GeometryHelpers.Area_InteresectionCircles(D1, D2, X1, Y1, X2, Y2)
 
@@ -334,7 +334,7 @@ myerror:
             Return (dx)
         End Function
 
-        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
+        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As FootingModule.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -346,7 +346,7 @@ myerror:
                         ' of the heads used by the axial list.
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(F, jStages, iPile, MyI)
                     Case FootingGroupMode.User_defined_py_pz
-                        myInteraction = F.Piles(jStages).UserPY.ThirdFactor
+                        myInteraction = F.Piles(jStages).PyGroup.ThirdFactor
                     Case FootingGroupMode.Poulos_elastic_theory
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, jStages, iPile, MyI, DS, Soils)
                 End Select
@@ -354,17 +354,17 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
+            Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingModule.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
                 If i <> iPignore Then
-                    Dim dx As Double = CalculateBearingInteractionEffectBetweenTwoPiles(P1(i).MyPile.MyPile, P2, MyI)
+                    Dim dx As Double = CalculateBearingInteractionEffectBetweenTwoPiles(P1(i).Element.Pile, P2, MyI)
                     Zinteraction += (-(1.0R - dx))
                 End If
             Next
@@ -412,7 +412,7 @@ myerror:
             Next
 
         End Sub
-        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of MOD_Footings.Footing)) As DeformationPlotHelpers.AxialCapacityTotals
+        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of FootingModule.Footing)) As DeformationPlotHelpers.AxialCapacityTotals
             Dim Pret As New DeformationPlotHelpers.AxialCapacityTotals
             For Each ft1 In FT
                 ' The footings' cap summaries are folded into one set of extremes in the same way.
@@ -439,12 +439,12 @@ myerror:
             Next
             Return Pret
         End Function
-        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef FT As MOD_Footings.Footing)
+        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef FT As FootingModule.Footing)
             For Each P In FT.Piles
                 ' A failure on one pile is swallowed so that the remaining piles are still
                 ' summarized.
                 Try
-                    P.MyPile.MyRes.UpdateAlllateralReported(Nothing, False)
+                    P.Element.Results.UpdateAlllateralReported(Nothing, False)
                 Catch ex As Exception
                 End Try
             Next

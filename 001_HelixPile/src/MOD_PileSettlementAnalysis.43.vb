@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection,
                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
@@ -20,10 +20,10 @@ Partial Module MOD_PileSettlementAnalysis
             Dim k As Integer
 
             k = -1
-            For Each footingPile As MOD_Footings.FootingPile In FT.Piles
-                pileXsect = footingPile.MyPile.MyPile
+            For Each footingPile As FootingModule.FootingPile In FT.Piles
+                pileXsect = footingPile.Element.Pile
                 Dim dd As Double = pileXsect.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo) * 2.95
-                isOutside.Add(FT.PointIsWithinOffset(footingPile.MyPile.X, footingPile.MyPile.Y, dd))
+                isOutside.Add(FT.PointIsWithinOffset(footingPile.Element.XCoordinate, footingPile.Element.YCoordinate, dd))
                 ' k is incremented before ClosestPileDistance is called, so k is the index of this
                 ' pile in FT.Piles. It starts at -1 for that reason.
                 k += 1
@@ -35,33 +35,33 @@ Partial Module MOD_PileSettlementAnalysis
 
                 If isOutside(k) Then
                     Dim sp As New EarthPressure.SoilLayer2
-                    Dim ft1 As MOD_Footings.FootingPile = FT.Piles(k)
+                    Dim ft1 As FootingModule.FootingPile = FT.Piles(k)
                     Dim elev As Double = ft1.GetPileTipElevation
 
-                    sp = ModMain.SoilAt_XYZ(MyN, ft1.MyPile.X, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
+                    sp = ModMain.SoilAt_XYZ(MyN, ft1.Element.XCoordinate, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
                     ' The fixed length is half the spacing divided by Tan(45 degrees minus FR/2),
                     ' with FR in radians. For example, an offset of 2.0 and FR of 30 degrees give
                     ' 1.0 / Tan(30 degrees) = 1.73.
                     Dim Lfree1 As Double = pileOffset(k) * 0.5 / Tan(PI / 4 - sp.FrictionAngle / 2)
-                    If ft1.MyPile.MyPile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.MyPile.MyPile.Index).Return_MinFixedLength)
-                    Dim pileLength As Double = ft1.MyPile.MyPile.GetLength
+                    If ft1.Element.Pile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.Element.Pile.Index).Return_MinFixedLength)
+                    Dim pileLength As Double = ft1.Element.Pile.GetLength
                     ' The cap to the pile length is applied after the helical minimum, so it wins
                     ' over that minimum. Lfix plus Lfree always equals the pile length.
                     Lfree1 = Min(Lfree1, pileLength)
-                    ft1.MyPile.MyPile.Lfix = Lfree1
-                    ft1.MyPile.MyPile.Lfree = pileLength - Lfree1
+                    ft1.Element.Pile.Lfix = Lfree1
+                    ft1.Element.Pile.Lfree = pileLength - Lfree1
                     ' Pred is written only for piles in this branch and only for stage MyN. Other
                     ' piles keep their existing value.
                     PaxlSide(k).Pred(MyN) = 1
                 Else
-                    Dim ft1 As MOD_Footings.FootingPile = FT.Piles(k)
-                    Dim pileLength As Double = ft1.MyPile.MyPile.GetLength
+                    Dim ft1 As FootingModule.FootingPile = FT.Piles(k)
+                    Dim pileLength As Double = ft1.Element.Pile.GetLength
                     Dim minPileLength As Double
                     minPileLength = Min(minPileLength, pileLength)
                     ' In this branch the pile is treated as almost fully fixed, with a free length
                     ' of 0.1 and the rest fixed.
-                    ft1.MyPile.MyPile.Lfix = pileLength - 0.1
-                    ft1.MyPile.MyPile.Lfree = 0.1
+                    ft1.Element.Pile.Lfix = pileLength - 0.1
+                    ft1.Element.Pile.Lfree = 0.1
                 End If
             Next
         End Sub
@@ -132,16 +132,16 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Stages run from 0 to GetNumberOfStages inclusive, so FlowDirectionCalcRAD is sized to
         ''' that upper bound.
         ''' </summary>
-        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
+        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As FootingModule.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
             RES.Groups.Clear()
-            ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
+            ReDim F.SectionStations(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
 
                 Dim waveResults As New DeformationPlotHelpers.PileRecord
                 If F.IsActive(i) Then
                     Dim WaveAxialAngleRAD As Double = 0
                     'determine flow direction RAD
-                    F.FlowDirectionCalcRAD(i) = MOD_WavePressures.WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
+                    F.SectionStations(i) = MOD_WavePressures.WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
 
                     If DS.Stages(i).WaveSettings.DesignMethod > 0 Then
 
@@ -169,12 +169,12 @@ Partial Module MOD_PileSettlementAnalysis
                             End If
                             DS.Stages(i).WaveSettings.CalculateWavePressures(i, DS, F, RES.MyXML(i), waveResults, ZeroWaveDepthsInWater, MyCode, WaveActivelyBypassWallsReduction, GlobalUnitWeightFactor)
 
-                            Dim zPileTopElev As Double = F.z
+                            Dim zPileTopElev As Double = F.BaseElevation
                             ' IgnorePiles skips only the transfer to the piles. The footing side
                             ' walls are still loaded.
                             If Not IgnorePiles Then
                                 For Each pile In F.Piles
-                                    PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(i, pile.MyPile.MyRes, waveResults, WaveAxialAngleRAD, True, zPileTopElev)
+                                    PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(i, pile.Element.Results, waveResults, WaveAxialAngleRAD, True, zPileTopElev)
                                 Next
                             End If
 
@@ -199,8 +199,8 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Adds one entry per stage, 0 to GetNumberOfStages. Every entry copies the slab envelope
         ''' of pile group Indx, which does not depend on i.
         ''' </summary>
-        Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef Indx As Integer)
-            F.CapMeshResults.Clear()
+        Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef Indx As Integer)
+            F.PileSprings.Clear()
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
                 Dim c As New DeformationPlotHelpers.DeformationPlot
@@ -227,7 +227,7 @@ Partial Module MOD_PileSettlementAnalysis
                 c.MaxStress = P.slab.PileCapResults.Recmax
                 c.MinStress = P.slab.PileCapResults.Recmin
 
-                F.CapMeshResults.Add(c)
+                F.PileSprings.Add(c)
             Next
 
         End Sub

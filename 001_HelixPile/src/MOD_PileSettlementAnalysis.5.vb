@@ -4,7 +4,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Math.Sqrt((STRP.X(i2) - STRP.X(i1)) ^ 2 + (STRP.Y(i2) - STRP.Y(i1)) ^ 2 + (STRP.Z(i2) - STRP.Z(i1)) ^ 2)
         End Function
         '-------------------------------------------------------------------------------------------
-        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef flowDirectionRAD As Double) As Double
+        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of FootingModule.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef flowDirectionRAD As Double) As Double
             ' For each other pile in L, take its projection point on the flow line through SP.
             ' Only piles whose projection lands within one basic diameter of SP count. The
             ' result is the smallest distance from such a pile to its projection point.
@@ -21,10 +21,10 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To L.Count - 1
                 ' iSP must be SP's own index in L, so SP is not measured against itself.
                 If i <> iSP Then
-                    If FindProjectionPointToLine(SP.Y, SP.X, flowDirectionRAD, L(i).MyPile.X, L(i).MyPile.Y, Debug_xx, Debug_yy) Then
+                    If FindProjectionPointToLine(SP.Y, SP.X, flowDirectionRAD, L(i).Element.XCoordinate, L(i).Element.YCoordinate, Debug_xx, Debug_yy) Then
                         '--------------
                         If Math.Sqrt((SP.X - Debug_xx) ^ 2 + (SP.Y - Debug_yy) ^ 2) <= d Then
-                            Dim temp_Dist As Double = Math.Sqrt((L(i).MyPile.X - Debug_xx) ^ 2 + (L(i).MyPile.Y - Debug_yy) ^ 2)
+                            Dim temp_Dist As Double = Math.Sqrt((L(i).Element.XCoordinate - Debug_xx) ^ 2 + (L(i).Element.YCoordinate - Debug_yy) ^ 2)
                             If temp_Dist < min_Dist Then
                                 found = True
                                 min_Dist = temp_Dist

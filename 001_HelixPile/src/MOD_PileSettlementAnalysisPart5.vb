@@ -168,7 +168,7 @@ Partial Module MOD_PileSettlementAnalysis
         '*************************************************************************************************************************
         '      PILE CAP FLOW CALCULATIONS
         Public Sub CalculateFlowPressuresPileCapAllPiles(ByRef MyN As Integer,
-                                                         ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef FlowAngleRAD As Double, ByRef IgnorePiles As Boolean)
+                                                         ByRef DS As MOD_DesignSection.DesignSection, ByRef F As FootingModule.Footing, ByRef FlowAngleRAD As Double, ByRef IgnorePiles As Boolean)
 
 
             ' Exiting here also skips the side-wall flow calculation below, not only the per-pile
@@ -177,7 +177,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If Not IgnorePiles Then
                 For ii As Integer = 0 To F.Piles.Count - 1
-                    CalculateFlowPressuresPileCapSinglePile(MyN, DS, F.Piles(ii).MyPile.MyPile, F.Piles(ii).MyPile.MyRes, F, FlowAngleRAD, ii)
+                    CalculateFlowPressuresPileCapSinglePile(MyN, DS, F.Piles(ii).Element.Pile, F.Piles(ii).Element.Results, F, FlowAngleRAD, ii)
                 Next
             End If
 
@@ -192,7 +192,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
         Public Sub CalculateFlowPressuresPileCapSinglePile(ByRef MyN As Integer,
                                                            ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile,
-                                                           ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef F As MOD_Footings.Footing,
+                                                           ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef F As FootingModule.Footing,
                                                            ByRef FlowAngleRAD As Double, ByRef iSP As Integer)
 
             'Check for flow
@@ -218,7 +218,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
         End Sub
-        Public Function PileIsInFlowZoneOfAnotherPile(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef AngFlowRad As Double,
+        Public Function PileIsInFlowZoneOfAnotherPile(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of FootingModule.FootingPile), ByRef AngFlowRad As Double,
                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByRef angShapeDEG As Double = 30.0#) As Boolean
 
             'The angle is defined positive starting from -Y positive direction, clockwise
@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If Not ii = iSP Then 'Check flow form all other piles to this one
                     Dim aX(3) As Double, aY(3) As Double 'Coordinates of the four points
 
-                    Dim D As Double = L(ii).MyPile.MyPile.GetDiameterBasic(0, MyI)
+                    Dim D As Double = L(ii).Element.Pile.GetDiameterBasic(0, MyI)
                     Dim H As Double = 30.0#
                     aX(0) = 0.0#
                     aX(1) = H * D
@@ -256,8 +256,8 @@ Partial Module MOD_PileSettlementAnalysis
                         ' the global origin. The rotation is skipped when the angle is 0.
                         GeometryHelpers.Rotate_CoordinatesMult(aX, aY, MiX, MiY, AngFlowRad)
                     End If
-                    MiX = L(ii).MyPile.X
-                    MiY = CDbl(L(ii).MyPile.Y)
+                    MiX = L(ii).Element.XCoordinate
+                    MiY = CDbl(L(ii).Element.YCoordinate)
                     GeometryHelpers.Move_Coordinates(aX, aY, MiX, MiY)
 
                     ' The function returns True on the first pile whose trapezoid contains this

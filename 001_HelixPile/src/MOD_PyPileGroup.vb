@@ -34,7 +34,7 @@ Module MOD_PyPileGroup
                 Pypiles.Add(piles(i))
             Next
         End Sub
-        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef meshresultsDYN As List(Of DeformationPlotHelpers.DeformationPlot), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
+        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingModule.FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef meshresultsDYN As List(Of DeformationPlotHelpers.DeformationPlot), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -67,10 +67,10 @@ Module MOD_PyPileGroup
                 ' The flag is set only for helical piles whose cylinder-method ultimate capacity
                 ' is below the individual-plate tension capacity at this stage. It is passed on to
                 ' ParseMeshPilegroup.
-                If ppiles(i).MyPile.IsHelical AndAlso ppiles(i).MyPile.MyRes.FXcylinderMethod_ULT(ist) < ppiles(i).MyPile.MyRes.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
-                Pypiles(i).ParseMeshPilegroup(nodeindex, materialindex, elementindex, sectionindex, ppiles(i).MyPile.MyRes.StressPoints(ist), ist, ppiles(i).MyPile.MyRes.MyTipPlate, ppiles(i).MyPile.MyRes.MyPlates, OptForceHedInPlaneLoadToNode)
+                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.Results.FXcylinderMethod_ULT(ist) < ppiles(i).Element.Results.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
+                Pypiles(i).ParseMeshPilegroup(nodeindex, materialindex, elementindex, sectionindex, ppiles(i).Element.Results.StressPoints(ist), ist, ppiles(i).Element.Results.MyTipPlate, ppiles(i).Element.Results.MyPlates, OptForceHedInPlaneLoadToNode)
                 If slab.RigidPerimeterConnection Then
-                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).MyPile.MyPile, materialindex, sectionindex, nodeindex2, FS_RES)
+                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialindex, sectionindex, nodeindex2, FS_RES)
 
                     For j = 0 To slab.slabnodes.Count - 1
                         ' WithinPerimeterTop takes coordinates relative to the pile centre, so the
@@ -90,7 +90,7 @@ Module MOD_PyPileGroup
 
                     Next
                 Else
-                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).MyPile.MyPile, materialindex, sectionindex, nodeindex2, FS_RES)
+                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialindex, sectionindex, nodeindex2, FS_RES)
                     If Pypiles(i).lateralinfo.HeadIsFixedForRotation Then
                         ' The slab node is the retained node and the pile head is constrained. A
                         ' fixed head shares the three translations and rotations about x and y.
@@ -131,12 +131,12 @@ Module MOD_PyPileGroup
                 meshresults.allocateEigenResults(latoptions.NumModes)
 
                 For i = 0 To Pypiles.Count - 1
-                    For j = 0 To ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRES.GetUpperBound(0)
+                    For j = 0 To ppiles(i).Element.Results.StressPoints(ist).PYpileRES.GetUpperBound(0)
                         ' ReDim without Preserve discards any earlier mode shapes. The arrays hold
                         ' NumModes entries, indexed 0 to NumModes - 1.
-                        ReDim ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(j).DxEigen(latoptions.NumModes - 1)
-                        ReDim ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(j).DyEigen(latoptions.NumModes - 1)
-                        ReDim ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(j).DzEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DxEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DyEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DzEigen(latoptions.NumModes - 1)
                     Next
                 Next
                 ' The eigen command is written ahead of the static analysis lines, so it runs on
@@ -188,7 +188,7 @@ Module MOD_PyPileGroup
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
             For i = 0 To Pypiles.Count - 1
-                Pypiles(i).analysisResultsPilegroup(i, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+                Pypiles(i).analysisResultsPilegroup(i, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
             Next
 
             analysisResultsSprings(tclSaveDir, ist, slabsprings)
@@ -198,7 +198,7 @@ Module MOD_PyPileGroup
                 For mode = 1 To latoptions.NumModes
                     analysisResultsPilegroupSLabEigen(meshresults, mode, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
                     For i = 0 To Pypiles.Count - 1
-                        Pypiles(i).analysisResultsPilegroupEigen(i, mode, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+                        Pypiles(i).analysisResultsPilegroupEigen(i, mode, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
                     Next
                 Next
             End If
@@ -217,11 +217,11 @@ Module MOD_PyPileGroup
                 For i = 0 To Pypiles.Count - 1
                     ' The per-step pile results are rebuilt on every call. Each step gets a fresh
                     ' array the same length as PYpileRES, before the reader fills it.
-                    ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRESDyn = New List(Of PYpileResult())
+                    ppiles(i).Element.Results.StressPoints(ist).PYpileRESDyn = New List(Of PYpileResult())
                     For j = 0 To latoptions.DYN_N - 1
-                        Dim respy(ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRES.GetUpperBound(0)) As PYpileResult
-                        ppiles(i).MyPile.MyRes.StressPoints(ist).PYpileRESDyn.Add(respy)
-                        Pypiles(i).analysisResultsPilegroupdyna(i, j, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+                        Dim respy(ppiles(i).Element.Results.StressPoints(ist).PYpileRES.GetUpperBound(0)) As PYpileResult
+                        ppiles(i).Element.Results.StressPoints(ist).PYpileRESDyn.Add(respy)
+                        Pypiles(i).analysisResultsPilegroupdyna(i, j, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
                     Next
 
                 Next
@@ -250,7 +250,7 @@ Module MOD_PyPileGroup
             End While
             reader.Dispose()
         End Sub
-        Public Sub CreateTclModelLORNETIA(ByRef F As MOD_Footings.Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
+        Public Sub CreateTclModelLORNETIA(ByRef F As FootingModule.Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingModule.FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -278,10 +278,10 @@ Module MOD_PyPileGroup
                 ' as in CreateTclModel.
                 Dim nodeindex2 As Integer = ElementIndex + 1
                 Dim OptForceHedInPlaneLoadToNode As Boolean = False
-                If ppiles(i).MyPile.IsHelical AndAlso ppiles(i).MyPile.MyRes.FXcylinderMethod_ULT(ist) < ppiles(i).MyPile.MyRes.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
-                Pypiles(i).ParseMeshPilegroup(NodeIndex, materialIndex, ElementIndex, sectionIndex, ppiles(i).MyPile.MyRes.StressPoints(ist), ist, ppiles(i).MyPile.MyRes.MyTipPlate, ppiles(i).MyPile.MyRes.MyPlates, OptForceHedInPlaneLoadToNode)
+                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.Results.FXcylinderMethod_ULT(ist) < ppiles(i).Element.Results.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
+                Pypiles(i).ParseMeshPilegroup(NodeIndex, materialIndex, ElementIndex, sectionIndex, ppiles(i).Element.Results.StressPoints(ist), ist, ppiles(i).Element.Results.MyTipPlate, ppiles(i).Element.Results.MyPlates, OptForceHedInPlaneLoadToNode)
 
-                Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).MyPile.MyPile, materialIndex, sectionIndex, nodeindex2, FS_RES)
+                Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialIndex, sectionIndex, nodeindex2, FS_RES)
                 If Pypiles(i).lateralinfo.HeadIsFixedForRotation Then
                     PrintLine(1, "equalDOF " & slab.getNode(xc(i), yc(i)) & "  " & TCLstring & " 1 2 3 4 5")
                 Else
@@ -295,7 +295,7 @@ Module MOD_PyPileGroup
             ' Slab coordinates are local to the footing centroid, so the bent position is shifted
             ' by xg and yg before the nearest slab node is looked up. All six DOFs are tied, with
             ' the slab node retained.
-            PrintLine(1, "equalDOF " & slab.getNode(bentid.x - F.xg, bentid.y - F.yg) & "  " & bentid.id & " 1 2 3 4 5 6")
+            PrintLine(1, "equalDOF " & slab.getNode(bentid.x - F.Width, bentid.y - F.Depth) & "  " & bentid.id & " 1 2 3 4 5 6")
 
             ' The pattern tag is 2 + foundationID, so each foundation's loads form their own
             ' pattern.
@@ -323,7 +323,7 @@ Module MOD_PyPileGroup
 
 
         End Sub
-        Public Sub getresultsLORNETIA(ByRef foundation As MOD_Footings.Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean)
+        Public Sub getresultsLORNETIA(ByRef foundation As FootingModule.Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of FootingModule.FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean)
 
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, False, foundation.id)
@@ -331,7 +331,7 @@ Module MOD_PyPileGroup
             For i = 0 To Pypiles.Count - 1
                 ' The footing centroid coordinates are passed so pile results can be placed
                 ' relative to the footing.
-                Pypiles(i).analysisResultsPilegroupLORNETIA(foundation.xg, foundation.yg, foundation.zg, foundation.id & "p" & i, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+                Pypiles(i).analysisResultsPilegroupLORNETIA(foundation.Width, foundation.Depth, foundation.Length2, foundation.id & "p" & i, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
             Next
 
 
@@ -647,80 +647,80 @@ Module MOD_PyPileGroup
 
         End Sub
 
-        Public Sub AddSlabPostProcessing(ByVal F As MOD_Footings.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
-            F.CapMeshResults(iST).Nodes.Clear()
+        Public Sub AddSlabPostProcessing(ByVal F As FootingModule.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
+            F.PileSprings(iST).Nodes.Clear()
             For i = 0 To slab.slabnodes.Count - 1
                 ' Plot node ids are 1-based and follow slabnodes order, which is why element node
                 ' numbers are reduced by 1 when indexing. All plot nodes lie at z = 0.
-                F.CapMeshResults(iST).Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                F.PileSprings(iST).Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
             Next
             'now we assign the perimeter
             For i = 0 To Perimeter.Count - 1
-                F.CapMeshResults(iST).BoundaryNodes.Add(Perimeter(i).clone)
+                F.PileSprings(iST).BoundaryNodes.Add(Perimeter(i).clone)
             Next
             'now we assign the elements
-            F.CapMeshResults(iST).Quads.Clear()
+            F.PileSprings(iST).Quads.Clear()
             ' Each quad keeps the solver's node numbers together with their plot coordinates.
             For i = 0 To slab.slabElements.Count - 1
                 Dim X1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double
                 Dim iN1 As Integer, iN2 As Integer, iN3 As Integer, iN4 As Integer
-                X1 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).Node1 - 1).x
-                y1 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).Node1 - 1).y
-                x2 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node2 - 1).x
-                y2 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node2 - 1).y
-                x3 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node3 - 1).x
-                y3 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node3 - 1).y
-                x4 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node4 - 1).x
-                y4 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node4 - 1).y
+                X1 = F.PileSprings(iST).Nodes(slab.slabElements(i).Node1 - 1).x
+                y1 = F.PileSprings(iST).Nodes(slab.slabElements(i).Node1 - 1).y
+                x2 = F.PileSprings(iST).Nodes(slab.slabElements(i).node2 - 1).x
+                y2 = F.PileSprings(iST).Nodes(slab.slabElements(i).node2 - 1).y
+                x3 = F.PileSprings(iST).Nodes(slab.slabElements(i).node3 - 1).x
+                y3 = F.PileSprings(iST).Nodes(slab.slabElements(i).node3 - 1).y
+                x4 = F.PileSprings(iST).Nodes(slab.slabElements(i).node4 - 1).x
+                y4 = F.PileSprings(iST).Nodes(slab.slabElements(i).node4 - 1).y
                 iN1 = slab.slabElements(i).Node1
                 iN2 = slab.slabElements(i).node2
                 iN3 = slab.slabElements(i).node3
                 iN4 = slab.slabElements(i).node4
-                F.CapMeshResults(iST).Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
+                F.PileSprings(iST).Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
             Next
 
         End Sub
-        Public Sub AddSlabPostProcessingdyn(ByVal F As MOD_Footings.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer, ByVal N As Integer)
-            F.CapMeshResultsDyn(iST) = New List(Of DeformationPlotHelpers.DeformationPlot)
+        Public Sub AddSlabPostProcessingdyn(ByVal F As FootingModule.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer, ByVal N As Integer)
+            F.PileSpringGroups(iST) = New List(Of DeformationPlotHelpers.DeformationPlot)
 
             ' The loop runs from 0 to N inclusive, so N + 1 result sets are created.
             For j = 0 To N
-                F.CapMeshResultsDyn(iST).Add(New DeformationPlotHelpers.DeformationPlot)
-                F.CapMeshResultsDyn(iST).Last.Nodes.Clear()
+                F.PileSpringGroups(iST).Add(New DeformationPlotHelpers.DeformationPlot)
+                F.PileSpringGroups(iST).Last.Nodes.Clear()
                 For i = 0 To slab.slabnodes.Count - 1
-                    F.CapMeshResultsDyn(iST).Last.Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                    F.PileSpringGroups(iST).Last.Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
                 Next
                 'now we assign the perimeter
                 For i = 0 To Perimeter.Count - 1
-                    F.CapMeshResultsDyn(iST).Last.BoundaryNodes.Add(Perimeter(i).clone)
+                    F.PileSpringGroups(iST).Last.BoundaryNodes.Add(Perimeter(i).clone)
                 Next
                 'now we assign the elements
-                F.CapMeshResultsDyn(iST).Last.Quads.Clear()
+                F.PileSpringGroups(iST).Last.Quads.Clear()
                 For i = 0 To slab.slabElements.Count - 1
                     Dim X1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double
                     Dim iN1 As Integer, iN2 As Integer, iN3 As Integer, iN4 As Integer
-                    X1 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).x
-                    y1 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).y
-                    x2 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node2 - 1).x
-                    y2 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node2 - 1).y
-                    x3 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node3 - 1).x
-                    y3 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node3 - 1).y
-                    x4 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node4 - 1).x
-                    y4 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node4 - 1).y
+                    X1 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).x
+                    y1 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).y
+                    x2 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node2 - 1).x
+                    y2 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node2 - 1).y
+                    x3 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node3 - 1).x
+                    y3 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node3 - 1).y
+                    x4 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node4 - 1).x
+                    y4 = F.PileSpringGroups(iST).Last.Nodes(slab.slabElements(i).node4 - 1).y
                     iN1 = slab.slabElements(i).Node1
                     iN2 = slab.slabElements(i).node2
                     iN3 = slab.slabElements(i).node3
                     iN4 = slab.slabElements(i).node4
-                    F.CapMeshResultsDyn(iST).Last.Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
+                    F.PileSpringGroups(iST).Last.Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
                 Next
             Next
         End Sub
-        Public Sub addraftproperties(ByVal pyraftC As PYresponse, ByVal F As MOD_Footings.Footing, ByRef Klat As Double)
+        Public Sub addraftproperties(ByVal pyraftC As PYresponse, ByVal F As FootingModule.Footing, ByRef Klat As Double)
 
             slab.addraftproperties(pyraftC, F, Klat)
 
         End Sub
-        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As FootingModule.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
 
             slab.addraftpropertiesFullPYanalysis(tempFTC, F, MySoils, Qfinal, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, MyN)
         End Sub

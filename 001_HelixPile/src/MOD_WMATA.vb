@@ -359,7 +359,7 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
@@ -380,22 +380,22 @@ Module MOD_WMATA
             XX = MyW.x
             ' The load point is the footing edge rotated by THETA. For example, Bx = 4, By = 2,
             ' THETA = 0 places it 2 from F.X, on the side set by DR_SIDE.
-            XfootBL = F.X - DR_SIDE * (F.Bx / 2 * Math.Cos(ToRadians(F.THETA)) + F.By / 2 * Math.Sin(ToRadians(F.THETA)))
+            XfootBL = F.CenterX - DR_SIDE * (F.BaseWidthX / 2 * Math.Cos(ToRadians(F.THETA)) + F.BaseWidthY / 2 * Math.Sin(ToRadians(F.THETA)))
 
 
             Dim Yload As Double
             Dim DFPROJECTED_ACROSSWALL As Double
             Dim X_FROM_WALL_POINTLOAD As Double
 
-            Yload = F.z
+            Yload = F.BaseElevation
 
             X_FROM_WALL_POINTLOAD = Math.Abs(XX - XfootBL)
 
             'FOR SHALLOW FOOTING Q2 is the distance of footing from inside of wall L-(B2/2*Sin(Theta +B5/2*cos(theta)
-            DFPROJECTED_ACROSSWALL = Math.Abs(F.Bx * Math.Cos(ToRadians(F.THETA))) + Math.Abs(F.By * Math.Sin(ToRadians(F.THETA)))
+            DFPROJECTED_ACROSSWALL = Math.Abs(F.BaseWidthX * Math.Cos(ToRadians(F.THETA))) + Math.Abs(F.BaseWidthY * Math.Sin(ToRadians(F.THETA)))
             ' Footings pass the projected width and F.y, which turn on the band factor in
             ' SetWMATAsurcharge.
-            SetWMATAsurcharge(MyN, DQy, DR_SIDE, ST, MyW, LOADTYPE_INDIVIDUAL_FOOTING_AS_POINTLOAD, Yload, X_FROM_WALL_POINTLOAD, DFPROJECTED_ACROSSWALL, F.y)
+            SetWMATAsurcharge(MyN, DQy, DR_SIDE, ST, MyW, LOADTYPE_INDIVIDUAL_FOOTING_AS_POINTLOAD, Yload, X_FROM_WALL_POINTLOAD, DFPROJECTED_ACROSSWALL, F.CenterY)
 
 
         End Sub

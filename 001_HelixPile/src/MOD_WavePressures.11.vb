@@ -5,7 +5,7 @@ Partial Module MOD_WavePressures
         '-------------------------------------------------------------
         '---- CALCULATION OF OVERTOPPING RATE
 
-        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Double
+        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As FootingModule.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Double
             EQ_USED = 0
             ' Zero or less means overtopping is not calculated: the sentinel -1 is returned and
             ' EQ_USED stays 0. A steep foreshore returns -2 further down, so callers can tell the

@@ -361,7 +361,7 @@ Partial Module MOD_WavePressures
         ''' <param name="AmplifyWavePressures">Whether the wave pressure should be amplified or not.</param>
         ''' <param name="StandardFactor">The factor by which the wave load factor is divided (standard specification method).</param>
         ''' <param name="UseStandardFactor">Whether the wave load factor should be divided by the standard factor.</param>
-        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
+        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As FootingModule.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
             If EnableQuayModule = False Then Exit Sub   ' skip when disabled
             Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim ang As Double = AngleWaveDEG
@@ -377,11 +377,11 @@ Partial Module MOD_WavePressures
 
             ' Exits before any wall points are added to Wres, so a stage skipped here stores
             ' neither points nor an overtopping rate.
-            If FT.z + FT.T <= Math.Min(rsl, lsl) Then Exit Sub  ' skip when the lowest point is above the surface levels
+            If FT.BaseElevation + FT.Thickness <= Math.Min(rsl, lsl) Then Exit Sub  ' skip when the lowest point is above the surface levels
 
             Wres.Layers.AddRange(PT_wall)
-            Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.x)  ' water level
-            Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.x)  ' water level
+            Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.CenterX)  ' water level
+            Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.CenterX)  ' water level
 
             ' From here on MyXML is called without a Nothing check, so the caller must pass a
             ' report.

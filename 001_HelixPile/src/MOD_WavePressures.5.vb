@@ -8,7 +8,7 @@ Partial Module MOD_WavePressures
         ''' that exits early also skips the seaward uplift adjustments at the end.
         ''' </summary>
         Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
-                                                  ByRef FT As MOD_Footings.Footing,
+                                                  ByRef FT As FootingModule.Footing,
                                                   ByRef ELW As Double, ByRef EL_SUR As Double,
                                                ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                ByRef SIDE As Integer, ByRef EL_TOP As Double, ByRef EL_MAX As Double,
@@ -151,7 +151,7 @@ Partial Module MOD_WavePressures
                     Dim d_use As Double = goda_alpha_2
                     If MyDesignMethod = 7 Then
                         Dim Bw As Double = Return_BermWidthTop(MyN,
-                                            ST, SIDE, FT.x)
+                                            ST, SIDE, FT.CenterX)
                         Dim HOR_ALPHA_i0_1 As Double
                         Dim HOR_ALPHA_i0_2 As Double
                         Dim goda_alpha_i2 As Double

@@ -3,7 +3,7 @@ Partial Module MOD_WavePressures
 
 
 
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef PTFT As List(Of SlabReinforcement.SlabPoint))
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")

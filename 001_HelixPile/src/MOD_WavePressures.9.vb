@@ -228,9 +228,9 @@ Partial Module MOD_WavePressures
         ' /// 8 = waves are classified as impact.
         ' /// DesignMethod_Blackmore = waves are classified as broken.
         ' /// -1 = PROVERBS does not have an applicable method.</returns>
-        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
+        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As FootingModule.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
             Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
-            Dim Y_FT As Double = ModMain.Y_Surface(FT.x, ST)
+            Dim Y_FT As Double = ModMain.Y_Surface(FT.CenterX, ST)
             ' A footing surface above the water level has no wave case.
             If ELW - Y_FT < 0 Then Return -1
 

@@ -114,7 +114,7 @@ Module MOD_3D_Project
         Public SPT_Records As New List(Of MOD_SPT.SPT_Record)
         Public DCP_Records As New List(Of MOD_DCP.DCP_Record)
 
-        Public Footings As New List(Of MOD_Footings.Footing)
+        Public Footings As New List(Of FootingModule.Footing)
         Public Buildings As New List(Of BuildingModel.Building)
 
         Public UniformAreaSurcharges As New List(Of UniformSurchargeTools.UniformSurcharge)

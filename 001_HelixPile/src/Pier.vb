@@ -45,13 +45,13 @@ Friend Class Pier
     ''' <summary>
     ''' commom footing of the pier
     ''' </summary>
-    Public commonfoundation As New MOD_Footings.Footing(False)
+    Public commonfoundation As New FootingModule.Footing(False)
 
     ''' <summary>
     ''' This is inly in the case there is no commom foundation
     ''' for the time being consider one pilegroup common for both foundation
     ''' </summary>
-    Public Bentfoundations As New List(Of MOD_Footings.Footing)
+    Public Bentfoundations As New List(Of FootingModule.Footing)
 
 
 
@@ -146,10 +146,10 @@ Friend Class Pier
             Bentfoundations.Add(MOD_3D_Project.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, 2.5, 2.5, copypile.MyPile))
             ' The footing origin is reset from the bent position in createFoundationFiles and
             ' update3DGraphics, so zero here only lasts until then.
-            Bentfoundations(Bentfoundations.Count - 1).T = 0.5
-            Bentfoundations(Bentfoundations.Count - 1).xg = 0
-            Bentfoundations(Bentfoundations.Count - 1).yg = 0
-            Bentfoundations(Bentfoundations.Count - 1).zg = 0
+            Bentfoundations(Bentfoundations.Count - 1).Thickness = 0.5
+            Bentfoundations(Bentfoundations.Count - 1).Width = 0
+            Bentfoundations(Bentfoundations.Count - 1).Depth = 0
+            Bentfoundations(Bentfoundations.Count - 1).Length2 = 0
         Next
 
         Dim copyCommonpile As New MOD_PileClass.Pile
@@ -163,7 +163,7 @@ Friend Class Pier
         copyCommonpile.MyPile.Lfix = 9
         copyCommonpile.MyPile.Lfree = 1
         commonfoundation = MOD_3D_Project.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, 2.5, 2.5, copyCommonpile.MyPile)
-        commonfoundation.T = 0.5
+        commonfoundation.Thickness = 0.5
 
     End Sub
 
@@ -235,7 +235,7 @@ Friend Class Pier
         commonfoundation.Copy(DummyPier.commonfoundation, True, True)
 
         For index As Integer = 0 To Bentfoundations.Count - 1
-            Dim footing As New MOD_Footings.Footing(True)
+            Dim footing As New FootingModule.Footing(True)
             Bentfoundations(index).Copy(footing, True, True)
             DummyPier.Bentfoundations.Add(footing)
         Next
@@ -279,7 +279,7 @@ Friend Class Pier
 
         Bentfoundations.Clear()
         For index As Integer = 0 To pier.Bentfoundations.Count - 1
-            Dim footing As New MOD_Footings.Footing(True)
+            Dim footing As New FootingModule.Footing(True)
             pier.Bentfoundations(index).Copy(footing, True, True)
             Bentfoundations.Add(footing)
         Next
@@ -429,11 +429,11 @@ Friend Class Pier
 
                 Bentfoundations(k).id = foundationid
 
-                Bentfoundations(k).xg = startpoint.x + Bents(k).startpoint.x
-                Bentfoundations(k).yg = startpoint.y + Bents(k).startpoint.y
+                Bentfoundations(k).Width = startpoint.x + Bents(k).startpoint.x
+                Bentfoundations(k).Depth = startpoint.y + Bents(k).startpoint.y
                 ' The footing sits at the bent bottom: pier z 0, bent z 0 and length 4.6 give zg =
                 ' -4.6.
-                Bentfoundations(k).zg = startpoint.z + Bents(k).startpoint.z - Bents(k).Length
+                Bentfoundations(k).Length2 = startpoint.z + Bents(k).startpoint.z - Bents(k).Length
 
                 ' The last node in Nodes is the bent bottom, and it is the node handed to the
                 ' foundation model.
@@ -576,8 +576,8 @@ Friend Class Pier
             For k = 0 To Bentfoundations.Count - 1
                 ' Results are read into CapMeshResults(stg), so that stage entry must already
                 ' exist.
-                Bentfoundations(k).pilegroupAnalysis.getresultsLORNETIA(Bentfoundations(k), ModMain.OpenSeesDIR, Bentfoundations(k).Piles,
-                                                                stg, Bentfoundations(k).CapMeshResults(stg), Bentfoundations(k).TreatAsPileRaft)
+                Bentfoundations(k).SoilProfile.getresultsLORNETIA(Bentfoundations(k), ModMain.OpenSeesDIR, Bentfoundations(k).Piles,
+                                                                stg, Bentfoundations(k).PileSprings(stg), Bentfoundations(k).TreatAsPileRaft)
             Next
         End If
 
@@ -603,14 +603,14 @@ Friend Class Pier
     ''' </summary>
     Public Sub Design(ByRef DS As MOD_DesignSection.DesignSection, ByRef pileanalyzer As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef OptUsePileProfileSettings As Boolean)
         For index As Integer = 0 To Bentfoundations.Count - 1
-            Dim footing As MOD_Footings.Footing = Bentfoundations(index)
+            Dim footing As FootingModule.Footing = Bentfoundations(index)
             With footing
                 pileanalyzer.SetPileCombinedDXallStages(.Piles)
                 pileanalyzer.SetCombinedMomentsAllStages(.Piles)
                 pileanalyzer.CalculatePileCapsAndChecksAllStages(footing, DS, OptUsePileProfileSettings, True)
                 pileanalyzer.Set3DgraphCapResults(footing)
                 pileanalyzer.SummarizeCriticalLateralPileResultsFooting(footing)
-                pileanalyzer.SetCriticalSummaryResults(.RES.Axial, .CapMeshResults)
+                pileanalyzer.SetCriticalSummaryResults(.RES.Axial, .PileSprings)
                 .RES.CalculatePileCapSummary(footing)
             End With
         Next
@@ -641,11 +641,11 @@ Friend Class Pier
         End If
 
         For index As Integer = 0 To Bentfoundations.Count - 1
-            Bentfoundations(index).xg = startpoint.x + Bents(index).startpoint.x
-            Bentfoundations(index).yg = startpoint.y + Bents(index).startpoint.y
+            Bentfoundations(index).Width = startpoint.x + Bents(index).startpoint.x
+            Bentfoundations(index).Depth = startpoint.y + Bents(index).startpoint.y
             ' Unlike in createFoundationFiles, the drawn footing is also lowered by hco, keeping
             ' it under the bents that draw places at the same offset.
-            Bentfoundations(index).zg = startpoint.z + Bents(index).startpoint.z - Bents(index).Length - hco
+            Bentfoundations(index).Length2 = startpoint.z + Bents(index).startpoint.z - Bents(index).Length - hco
 
             With Bentfoundations(index)
 
@@ -676,7 +676,7 @@ Friend Class Pier
                 Dim deformationscale As Double
                 If SlabDeformedMeshIsVisible Then
                     ' CapMeshResults must already hold an entry for currentstg.
-                    deformationscale = 0.1 * SModelSize * .CapMeshResults(currentstg).getDeformScale
+                    deformationscale = 0.1 * SModelSize * .PileSprings(currentstg).getDeformScale
                 End If
 
                 .updateloadgraphics(currentstg, 0.1 * SModelSize)
@@ -737,16 +737,16 @@ Friend Class Pier
                 .renderpilegraphics()
 
                 ' Result plots need cap results and a calculated design section.
-                If .CapMeshResults.Count And MOD_3D_Project.DesignSections(currentDS).IsCalculated Then
+                If .PileSprings.Count And MOD_3D_Project.DesignSections(currentDS).IsCalculated Then
                     For k = 0 To .Piles.Count - 1
-                        With .Piles(k).MyPile
+                        With .Piles(k).Element
 
                             ' Stops at the first pile without stress points, so later piles in
                             ' this footing are not plotted.
-                            If .MyRes.StressPoints Is Nothing Then Exit For
+                            If .Results.StressPoints Is Nothing Then Exit For
                             ' Plot scale is 0.3 of the last segment's end length: Lf 10 gives 3.
-                            Dim PQRmax As Double = 0.3 * .MyPile.Li(.MyPile.Li.Count - 1).Lf
-                            renderPlotMQdx(.MyRes.StressPoints(currentstg).X3D, .MyRes.StressPoints(currentstg).Y3D, .MyRes.StressPoints(currentstg).Z3D, .MyRes.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.Summary)
+                            Dim PQRmax As Double = 0.3 * .Pile.Li(.Pile.Li.Count - 1).Lf
+                            renderPlotMQdx(.Results.StressPoints(currentstg).X3D, .Results.StressPoints(currentstg).Y3D, .Results.StressPoints(currentstg).Z3D, .Results.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.Summary)
                         End With
                     Next
                 End If
@@ -811,7 +811,7 @@ Friend Class Pier
                     End If
                     ' Layer elevations are shifted by the footing's zg, and box height is top
                     ' minus bottom elevation.
-                    GraphicsSubroutines.renderBox(xB + .xg, yB + .yg, height_i + .zg, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Soils(Boring.Layers(index1).SoilTypeIndex).Color)
+                    GraphicsSubroutines.renderBox(xB + .Width, yB + .Depth, height_i + .Length2, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Soils(Boring.Layers(index1).SoilTypeIndex).Color)
                 Next
             End With
         Next

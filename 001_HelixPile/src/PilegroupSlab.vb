@@ -123,7 +123,7 @@ Friend Class PilegroupSlab
     ''' Builds one spring element per slab node from the raft curve scaled by that node's tributary
     ''' area; the slab mesh must exist first.
     ''' </summary>
-    Sub addraftproperties(pyraftComp As PYresponse, F As MOD_Footings.Footing, ByRef klat As Double)
+    Sub addraftproperties(pyraftComp As PYresponse, F As FootingModule.Footing, ByRef klat As Double)
         treatasraft = True
         includeraftLatRes = F.PileRaftLateralResMethod <> 0
         ''correct slab if to form raft properties
@@ -217,7 +217,7 @@ Friend Class PilegroupSlab
     ''' <summary>
     ''' includeraftLatRes is left as it was here, and material ids follow the one-per-node scheme.
     ''' </summary>
-    Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+    Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As FootingSettlementCalculator, ByRef F As FootingModule.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
         treatasraft = True
         ''correct slab if to form raft properties
         raftfixedNodes.Clear()

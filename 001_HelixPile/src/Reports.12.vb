@@ -387,7 +387,7 @@ Partial Module Reports
                         If thisDs.DeepFNDanalysisMode > 0 Then
                             If thisDs.Footings.Count > 0 Then
                                 If thisDs.iCritFoot >= 0 And thisDs.iCritFTpile >= 0 Then
-                                    thisPile = thisDs.Footings(thisDs.iCritFoot).Piles(thisDs.iCritFTpile).MyPile
+                                    thisPile = thisDs.Footings(thisDs.iCritFoot).Piles(thisDs.iCritFTpile).Element
                                     ' The caption is printed only when the critical pile replaces
                                     ' the support.
                                     tmpRep.addText(0, "Results for pile " & thisPile.MyPile.Name & " at pile cap " & thisDs.Footings(thisDs.iCritFoot).Name, SECTION_TEXT_FONT)

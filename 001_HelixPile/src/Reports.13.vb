@@ -65,20 +65,20 @@ Partial Module Reports
                                 If pc.IsActive(stageIndex) Then
                                     myRep.addText(0, "Individual plate results for pile cap:" & pc.Name, SECTION_TEXT_FONT)
                                     For Each mypile In pc.Piles
-                                        If (mypile.MyPile.IsActive(stageIndex)) Then
+                                        If (mypile.Element.IsActive(stageIndex)) Then
                                             Dim sName = "helical plate results"
-                                            If Not mypile.MyPile.IsHelical Then
+                                            If Not mypile.Element.IsHelical Then
                                                 sName = " end bearing results"
                                             End If
 
                                             Dim arrString(,) As String
-                                            mypile.MyPile.MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, mypile.MyPile.MyRes)
+                                            mypile.Element.Pile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, mypile.Element.Results)
                                             Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                                             For i = 1 To myWidth.GetUpperBound(0)
                                                 myWidth(i) = 60
                                             Next
                                             myWidth(0) = 80
-                                            myRep.addTable(0, "Table: Pile " & mypile.MyPile.MyPile.Name & ", " & sName & ", stage " & stageIndex, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                                            myRep.addTable(0, "Table: Pile " & mypile.Element.Pile.Name & ", " & sName & ", stage " & stageIndex, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                                             myRep.addSpace(10)
                                         End If
 

@@ -271,7 +271,7 @@ Partial Module Reports
                 If DS.DeepFNDanalysisMode = 0 Then
                     sp = DS.Supports(0)
                 Else
-                    If DS.iCritFoot >= 0 And DS.iCritFTpile >= 0 Then sp = DS.Footings(DS.iCritFoot).Piles(DS.iCritFTpile).MyPile
+                    If DS.iCritFoot >= 0 And DS.iCritFTpile >= 0 Then sp = DS.Footings(DS.iCritFoot).Piles(DS.iCritFTpile).Element
                 End If
                 ' If no pile was picked, sp stays Nothing and nothing is reported. An exception
                 ' lands in the empty Catch, and the function returns Nothing, its default value.

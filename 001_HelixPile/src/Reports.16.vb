@@ -279,21 +279,21 @@ Partial Module Reports
                     rb.addLine(0, "Pile cap: " & Foot.Name, SubReport.SECTION_TEXT_FONT)
                     rb.addLine(0, "Shape: " & Foot.ReturnShapeDescription(), SubReport.SECTION_TEXT_FONT)
                     ' The length unit is appended once, after the base elevation only.
-                    rb.addLine(0, "Coordinates: x= " & System.Math.Round(Foot.x, 3) & ", y= " & System.Math.Round(Foot.y, 3) & ", Base Elev.= " & System.Math.Round(Foot.z, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
-                    rb.addLine(0, "Thickness T= " & System.Math.Round(Foot.T, 3) & MOD_3D_Project.GeneralInfo().UnitL, SubReport.SECTION_TEXT_FONT)
+                    rb.addLine(0, "Coordinates: x= " & System.Math.Round(Foot.CenterX, 3) & ", y= " & System.Math.Round(Foot.CenterY, 3) & ", Base Elev.= " & System.Math.Round(Foot.BaseElevation, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
+                    rb.addLine(0, "Thickness T= " & System.Math.Round(Foot.Thickness, 3) & MOD_3D_Project.GeneralInfo().UnitL, SubReport.SECTION_TEXT_FONT)
 
                     ' Shape codes: 0 rectangle, 1 radius, 2 rectangle with chamfer, 3 and 4 radius
                     ' to corners, 5 user defined (heading only). Any other value prints no
                     ' dimension line.
                     Select Case Foot.Shape
                         Case 0
-                            rb.addLine(0, "Dimensions Bx = " & System.Math.Round(Foot.Bx, 3) & myDS.ProjectInfo.UnitL & ", By= " & System.Math.Round(Foot.By, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
+                            rb.addLine(0, "Dimensions Bx = " & System.Math.Round(Foot.BaseWidthX, 3) & myDS.ProjectInfo.UnitL & ", By= " & System.Math.Round(Foot.BaseWidthY, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
                         Case 1
-                            rb.addLine(0, "Radius r= " & System.Math.Round(Foot.r, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
+                            rb.addLine(0, "Radius r= " & System.Math.Round(Foot.Radius, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
                         Case 3, 4
-                            rb.addLine(0, "Radius to corners r= " & System.Math.Round(Foot.r, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
+                            rb.addLine(0, "Radius to corners r= " & System.Math.Round(Foot.Radius, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
                         Case 2
-                            rb.addLine(0, "Dimensions Bx = " & System.Math.Round(Foot.Bx, 3) & myDS.ProjectInfo.UnitL & ", By= " & System.Math.Round(Foot.By, 3) & myDS.ProjectInfo.UnitL & ", chamfer c= " & System.Math.Round(Foot.chamfer, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
+                            rb.addLine(0, "Dimensions Bx = " & System.Math.Round(Foot.BaseWidthX, 3) & myDS.ProjectInfo.UnitL & ", By= " & System.Math.Round(Foot.BaseWidthY, 3) & myDS.ProjectInfo.UnitL & ", chamfer c= " & System.Math.Round(Foot.Eccentricity, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
                         Case 5
                             rb.addLine(0, "User defined pile cap coordinates:", SubReport.SECTION_TEXT_FONT)
                     End Select
@@ -343,7 +343,7 @@ Partial Module Reports
 
                     ' Mode 0 prints one summary table and mode 1 prints one table per sub-load at
                     ' each load point. Any other mode prints no load data.
-                    Select Case Foot.LoadingMode
+                    Select Case Foot.LoadType
                         Case 0
                             rb.addLine(0, ("Single load defined at pile cap center:"), SubReport.SECTION_TEXT_FONT)
                             Dim Res = Foot.GenerateSingleLoadSummary(myDS.ProjectInfo)

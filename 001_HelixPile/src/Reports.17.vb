@@ -33,7 +33,7 @@ Partial Public Class SubReport
             label.Width = 600
 
             Dim numberOfStages As Integer = DrawMyResults.GetUpperBound(0)
-            For Each FTG As MOD_Footings.Footing In ds.Footings
+            For Each FTG As FootingModule.Footing In ds.Footings
                 ' Stages follow the footing's IsActive array, which assumes ds.Stages has at least
                 ' that many entries.
                 For s As Integer = 0 To FTG.IsActive.GetUpperBound(0)
@@ -65,7 +65,7 @@ Partial Public Class SubReport
                 If ds.Stages(s).IncludeInReport Then
                     ' text, y-longitudinal F1 F2 P1 P2 Pt Pb UFz 
                     Dim table(,) As String
-                    For Each FTG As MOD_Footings.Footing In ds.Footings
+                    For Each FTG As FootingModule.Footing In ds.Footings
                         'summary table message
                         report.addText(0, "Pile reactions for pile cap: " & FTG.Name & ", stage: " & ds.Stages(s).Name, SECTION_TEXT_FONT)
                         ' summary table for each stage
@@ -110,7 +110,7 @@ Partial Public Class SubReport
             If ds.Footings.Count = 0 Then Return Nothing
             ' text, y-longitudinal F1 F2 P1 P2 Pt Pb UFz 
             Dim table(,) As String
-            For Each FTG As MOD_Footings.Footing In ds.Footings
+            For Each FTG As FootingModule.Footing In ds.Footings
                 'summary table message
                 report.addText(0, "Critical Pile results for pile cap: " & FTG.Name, SECTION_TEXT_FONT)
                 ' summary table for each stage
@@ -140,7 +140,7 @@ Partial Public Class SubReport
             label.Borders = BorderSide.Bottom
             label.BorderWidth = 2
             label.Width = 600
-            For Each FTG As MOD_Footings.Footing In ds.Footings
+            For Each FTG As FootingModule.Footing In ds.Footings
                 Dim stripSummary(,) As String = FTG.GenerateSlabStripSummaryTable(ds.ProjectInfo)
 
                 report.addLine(0, "Pile cap: " & FTG.Name & " Reinforcement Checks Summary:", SECTION_TEXT_FONT)
@@ -225,7 +225,7 @@ Partial Public Class SubReport
     Public Shared Function PileCapPunchingChecks(ByRef dsIndex As Integer, ByVal OptShowGraphs As Boolean) As DevExpress.XtraReports.UI.XtraReport
         ' Set before any plan is drawn so the draw calls below see it. It is cleared again only on
         ' the exception path.
-        MOD_Footings.Footing.ShowPunchingChecks = True
+        FootingModule.Footing.ShowDimensions = True
         Try
             Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
@@ -236,9 +236,9 @@ Partial Public Class SubReport
             label.BorderWidth = 2
             label.Width = 600
 
-            For Each FTG As MOD_Footings.Footing In ds.Footings
+            For Each FTG As FootingModule.Footing In ds.Footings
                 ' compression checks
-                Dim punchingSummary(,) As String = FTG.PunchingResults.GenerateSummaryTable(ds.ProjectInfo, False)
+                Dim punchingSummary(,) As String = FTG.PunchingShearData.GenerateSummaryTable(ds.ProjectInfo, False)
                 report.addLine(0, "Pile cap: " & FTG.Name & " Compression Punching Checks Summary:", SECTION_TEXT_FONT)
 
                 ' '''''''''''''''''''''''
@@ -267,7 +267,7 @@ Partial Public Class SubReport
                 report.addTable(0, w, s2, BorderSide.All, TABLE_FONT, 2, True)
 
                 ' tension checks
-                Dim punchingSummaryTension(,) As String = FTG.PunchingResults.GenerateSummaryTable(ds.ProjectInfo, True)
+                Dim punchingSummaryTension(,) As String = FTG.PunchingShearData.GenerateSummaryTable(ds.ProjectInfo, True)
                 report.addLine(0, "Pile cap: " & FTG.Name & " Tension Punching Checks Summary:", SECTION_TEXT_FONT)
 
                 numCol = punchingSummaryTension.GetUpperBound(0)
@@ -286,7 +286,7 @@ Partial Public Class SubReport
 
             Return report.getReport
         Catch ex As Exception
-            MOD_Footings.Footing.ShowPunchingChecks = False
+            FootingModule.Footing.ShowDimensions = False
             Return Nothing
         End Try
     End Function

@@ -33,19 +33,19 @@ Module MOD_SlabStripGenerator
     End Enum
     Public Class SlabStripGenerator
 
-        Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
-            Dim FT As MOD_Footings.Footing
+        Public Shared Function GenerateSlabStripsRect(ByRef f As FootingModule.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
+            Dim FT As FootingModule.Footing
             FT = f
             Dim myStrips As New List(Of SlabStrip)
             Dim W As Double
 
-            W = FT.T
+            W = FT.Thickness
             ' PrefWidth, which defaults to -1, only takes effect when it is wider than T.
             If PrefWidth > W Then W = PrefWidth
             If FT.Piles.Count = 0 Then
                 ' A footing without piles gets a regular grid of strips in both directions.
-                myStrips.AddRange(GenerateStripsAtXintervals(-FT.BX / 2, FT.BX / 2, FT.By / 2, -FT.By / 2, W))
-                myStrips.AddRange(GenerateStripsAtYintervals(-FT.By / 2, FT.By / 2, -FT.BX / 2, FT.BX / 2, W))
+                myStrips.AddRange(GenerateStripsAtXintervals(-FT.BaseWidthX / 2, FT.BaseWidthX / 2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2, W))
+                myStrips.AddRange(GenerateStripsAtYintervals(-FT.BaseWidthY / 2, FT.BaseWidthY / 2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2, W))
 
             Else
                 Dim Xr As New List(Of Double)
@@ -95,10 +95,10 @@ Module MOD_SlabStripGenerator
                     Dim pW As Double
                     pW = GetPileStripWidth(f, columnIndices(0), W)
                     x1 = Xr(0) - 0.5 * pW
-                    x1 = Math.Max(x1, -FT.BX / 2)
+                    x1 = Math.Max(x1, -FT.BaseWidthX / 2)
                     x2 = Xr(0) + 0.5 * pW
-                    x2 = Math.Min(x2, FT.BX / 2)
-                    myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
+                    x2 = Math.Min(x2, FT.BaseWidthX / 2)
+                    myStrips.Add(GenerateStripAtX(x1, x2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2))
                     iLastCenter = myStrips.Count - 1
                     myStrips(iLastCenter).UsePileRef = True
                     myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(0)).localX, .Y = f.Piles(columnIndices(0)).localY}
@@ -114,11 +114,11 @@ Module MOD_SlabStripGenerator
                             ' overlap.
                             x1 = Math.Max(x2, Xr(i) - 0.5 * pW)
                             x2 = Xr(i) + 0.5 * pW
-                            x2 = Math.Min(x2, FT.BX / 2)
+                            x2 = Math.Min(x2, FT.BaseWidthX / 2)
                             ' Strips that shrink to nothing after clipping at the footing edge are
                             ' skipped.
                             If x2 > x1 Then
-                                myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
+                                myStrips.Add(GenerateStripAtX(x1, x2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2))
                                 iLastCenter = myStrips.Count - 1
                                 myStrips(iLastCenter).UsePileRef = True
                                 myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(i)).localX, .Y = f.Piles(columnIndices(i)).localY}
@@ -135,7 +135,7 @@ Module MOD_SlabStripGenerator
                     Next
                 End If
 
-                x1 = -f.BX / 2
+                x1 = -f.BaseWidthX / 2
                 Dim dMin_X_Between_Strips As Double
                 ' W here is its value after the column loop.
                 dMin_X_Between_Strips = W / 4
@@ -152,18 +152,18 @@ Module MOD_SlabStripGenerator
                         x2 = myStrips(IC + 1).StartNode.X - myStrips(IC + 1).Width / 2
                         ' Gaps wider than a quarter of W are filled. Example: W 0.8 fills gaps
                         ' wider than 0.2.
-                        If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.By / 2, -FT.By / 2, W))
+                        If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2, W))
                     Next
                 End If
 
                 If myStrips.Count > 0 Then  'We need a strip from (-bx/2) to (a2(0)-width(0)/2)
-                    x1 = -f.BX / 2
+                    x1 = -f.BaseWidthX / 2
                     x2 = myStrips(0).StartNode.X - myStrips(0).Width / 2
                     ' The edge strip is skipped when the footing edge already falls inside a
                     ' strip.
                     If Not XCoordinateAlreadyInStrips(myStrips, x1) Then
 
-                        If (x2 - x1 > MyTolProj) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.By / 2, -FT.By / 2, W))
+                        If (x2 - x1 > MyTolProj) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2, W))
                     End If
 
 
@@ -173,10 +173,10 @@ Module MOD_SlabStripGenerator
                     For j = 0 To myStrips.Count - 1
                         x1 = Math.Max(x1, myStrips(j).StartNode.X + myStrips(j).Width / 2)
                     Next
-                    x2 = FT.BX / 2
+                    x2 = FT.BaseWidthX / 2
                     If Not XCoordinateAlreadyInStrips(myStrips, x2) Then
 
-                        If (x2 - x1 > MyTolProj) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.By / 2, -FT.By / 2, W))
+                        If (x2 - x1 > MyTolProj) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.BaseWidthY / 2, -FT.BaseWidthY / 2, W))
                     End If
                 End If
                 Dim myHorStrips As New List(Of SlabStrip)
@@ -184,10 +184,10 @@ Module MOD_SlabStripGenerator
                     Dim pW As Double
                     pW = GetPileStripWidth(f, rowIndices(0), W)
                     x1 = Yr(0) - 0.5 * pW
-                    x1 = Math.Max(x1, -FT.By / 2)
+                    x1 = Math.Max(x1, -FT.BaseWidthY / 2)
                     x2 = Yr(0) + 0.5 * pW
-                    x2 = Math.Min(x2, FT.By / 2)
-                    myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
+                    x2 = Math.Min(x2, FT.BaseWidthY / 2)
+                    myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2))
                     iLastCenter = myHorStrips.Count - 1
                     myHorStrips(iLastCenter).UsePileRef = True
                     myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(0)).localX, .Y = f.Piles(rowIndices(0)).localY}
@@ -199,9 +199,9 @@ Module MOD_SlabStripGenerator
                             pW = GetPileStripWidth(f, rowIndices(i), W)
                             x1 = Math.Max(x2, Yr(i) - 0.5 * pW)
                             x2 = Yr(i) + 0.5 * pW
-                            x2 = Math.Min(x2, FT.By / 2)
+                            x2 = Math.Min(x2, FT.BaseWidthY / 2)
                             If x2 > x1 Then
-                                myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
+                                myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2))
                                 iLastCenter = myHorStrips.Count - 1
                                 myHorStrips(iLastCenter).UsePileRef = True
                                 myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(i)).localX, .Y = f.Piles(rowIndices(i)).localY}
@@ -223,15 +223,15 @@ Module MOD_SlabStripGenerator
                         x2 = myHorStrips(IC + 1).StartNode.Y - myHorStrips(IC + 1).Width / 2
                         ' Fill strips between rows go straight into myStrips. The edge checks
                         ' below look only at myHorStrips.
-                        If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BX / 2, FT.BX / 2, W))
+                        If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2, W))
                     Next
                 End If
 
                 If myHorStrips.Count > 0 Then  'We need a strip from (-by/2) to (a2(0)-width(0)/2)
-                    x1 = -FT.By / 2
+                    x1 = -FT.BaseWidthY / 2
                     x2 = myHorStrips(0).StartNode.Y - myHorStrips(0).Width / 2
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x1) Then
-                        If (x2 - x1 > MyTolProj) Then myHorStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BX / 2, FT.BX / 2, W))
+                        If (x2 - x1 > MyTolProj) Then myHorStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2, W))
                     End If
 
                     x1 = myHorStrips(0).StartNode.Y + myHorStrips(0).Width / 2
@@ -239,10 +239,10 @@ Module MOD_SlabStripGenerator
                     For j = 0 To myHorStrips.Count - 1
                         x1 = Math.Max(x1, myHorStrips(j).StartNode.Y + myHorStrips(j).Width / 2)
                     Next
-                    x2 = FT.By / 2
+                    x2 = FT.BaseWidthY / 2
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x2) Then
 
-                        If (x2 - x1 > MyTolProj) Then myHorStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BX / 2, FT.BX / 2, W))
+                        If (x2 - x1 > MyTolProj) Then myHorStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BaseWidthX / 2, FT.BaseWidthX / 2, W))
                     End If
 
                 End If
@@ -253,21 +253,21 @@ Module MOD_SlabStripGenerator
             End If
             Return myStrips
         End Function
-        Public Shared Function GetPileStripWidth(ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
+        Public Shared Function GetPileStripWidth(ByRef F As FootingModule.Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
             GetPileStripWidth = MyBaseWidth
             ' Modes other than the four below return MyBaseWidth unchanged.
-            Select Case F.PreferredReinforcements.Category
+            Select Case F.SlabDesignData.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
-                    pD = F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
+                    pD = F.Piles(iPILE).Element.Element.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
                     ' Round to 3 decimals. Example: T 0.9 with diameter 0.4567 gives 1.357.
-                    GetPileStripWidth = Math.Round(F.T + pD, 3)
+                    GetPileStripWidth = Math.Round(F.Thickness + pD, 3)
                 Case ePileCapStripMode.AutoPileDiameter
-                    GetPileStripWidth = Math.Round(F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
+                    GetPileStripWidth = Math.Round(F.Piles(iPILE).Element.Element.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
                 Case ePileCapStripMode.UseBaseWidth
-                    GetPileStripWidth = F.T
+                    GetPileStripWidth = F.Thickness
                 Case ePileCapStripMode.UseUserSelected
-                    GetPileStripWidth = F.PreferredReinforcements.PileCapWidthUser
+                    GetPileStripWidth = F.SlabDesignData.PileCapWidthUser
             End Select
         End Function
         Public Shared Function GenerateStripAtX(ByRef xmin As Double, ByRef xMax As Double,
@@ -347,7 +347,7 @@ Module MOD_SlabStripGenerator
             ls.Strips.Add(myseg)
             Return ls
         End Function
-        Public Shared Function GeneratePileXposList(ByRef F As MOD_Footings.Footing) As List(Of Double)
+        Public Shared Function GeneratePileXposList(ByRef F As FootingModule.Footing) As List(Of Double)
             GeneratePileXposList = New List(Of Double)
             For Each p In F.Piles
                 GeneratePileXposList.Add(p.localX)
@@ -356,7 +356,7 @@ Module MOD_SlabStripGenerator
             GeometryHelpers.ListRemoveDuplicates(GeneratePileXposList)
             GeneratePileXposList.Sort()
         End Function
-        Public Shared Function GeneratePileYposList(ByRef F As MOD_Footings.Footing) As List(Of Double)
+        Public Shared Function GeneratePileYposList(ByRef F As FootingModule.Footing) As List(Of Double)
             GeneratePileYposList = New List(Of Double)
             For Each p In F.Piles
                 GeneratePileYposList.Add(p.localY)
@@ -381,11 +381,11 @@ Module MOD_SlabStripGenerator
             Next
             Return False
         End Function
-        Public Shared Function GenerateSlabAnyShape(ByRef F As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
+        Public Shared Function GenerateSlabAnyShape(ByRef F As FootingModule.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
             Dim myStrips As New List(Of SlabStrip)
-            Dim FT As MOD_Footings.Footing = F
+            Dim FT As FootingModule.Footing = F
             Dim MyBaseWidth As Double
-            MyBaseWidth = FT.T
+            MyBaseWidth = FT.Thickness
             Dim Xmin As Double
             Dim Xmax As Double
             Dim Ymin As Double
@@ -826,7 +826,7 @@ Module MOD_SlabStripGenerator
             Return ls
         End Function
 
-        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
+        Public Shared Sub CalculateStripsForFooting(ByRef F As FootingModule.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
             '*( Calculate obtains the maximum moments (factored) etc. from the results by considering the minimum and maximum design cases.*
             '(  Results are stored within each class                                                 *
             '*************************************************************************************************
@@ -847,7 +847,7 @@ Module MOD_SlabStripGenerator
                     Try
                         ' Other analysis modes leave w.RES as it was.
                         If DS.DeepFNDanalysisMode = eDeepFNDanalysisMode.CAP_RIGID Then
-                            CalculateMomentsForStripSegment(w, F.CapMeshResults, MyI, F)
+                            CalculateMomentsForStripSegment(w, F.PileSprings, MyI, F)
 
                         ElseIf DS.DeepFNDanalysisMode = eDeepFNDanalysisMode.CAP_FE_MESH Then
                             CalculateMomentsForStripSegmentFE(w, DS.systematicFEMmodel.pilegroups(IndxFT), MyI, F)
@@ -876,14 +876,14 @@ Module MOD_SlabStripGenerator
 
                 Next
             Next
-            F.RAT_MAX_STR_MOMENT = RatMaxMoment
-            F.RAT_MAX_STR_SHEAR = RatmaxSHEAR
+            F.SecondaryMoment = RatMaxMoment
+            F.SlabOffsetZ = RatmaxSHEAR
             ' The footing's structural ratio is the larger of the moment and shear ratios.
-            F.RAT_MAX_STR = Math.Max(F.RAT_MAX_STR_MOMENT, F.RAT_MAX_STR_SHEAR)
+            F.ExtraDepth = Math.Max(F.SecondaryMoment, F.SlabOffsetZ)
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegment(ByRef o As StripModel.StripSegment, ByRef R As List(Of DeformationPlotHelpers.DeformationPlot),
-                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing)
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As FootingModule.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -917,7 +917,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As StripModel.StripSegment, ByRef R As FEpilegroup3D,
-                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing)
+                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As FootingModule.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1238,7 +1238,7 @@ Module MOD_SlabStripGenerator
             o.MminUglobal = o.MminU
             o.VmaxUglobal = o.VmaxU
         End Sub
-        Public Shared Sub PassStandardReinforcements(ByRef F As MOD_Footings.Footing)
+        Public Shared Sub PassStandardReinforcements(ByRef F As FootingModule.Footing)
             For Each s In F.SlabStrips
 
                 For Each x In s.Strips
@@ -1255,12 +1255,12 @@ Module MOD_SlabStripGenerator
                     ' |cos| rounds to 0.0 below 0.05, that is within about 2.9° of ±90°. Such
                     ' segments get the xx sets and all others the yy sets.
                     If Math.Round(Math.Abs(Math.Cos(myAngle)), 1) = 0.0 Then
-                        R_Top = F.PreferredReinforcements.TopPrimary.clone
-                        R_Bot = F.PreferredReinforcements.BottomPrimary.clone
+                        R_Top = F.SlabDesignData.TopPrimary.clone
+                        R_Bot = F.SlabDesignData.BottomPrimary.clone
 
                     Else
-                        R_Top = F.PreferredReinforcements.TopSecondary.clone
-                        R_Bot = F.PreferredReinforcements.BottomSecondary.clone
+                        R_Top = F.SlabDesignData.TopSecondary.clone
+                        R_Bot = F.SlabDesignData.BottomSecondary.clone
 
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
@@ -1323,11 +1323,11 @@ Module MOD_SlabStripGenerator
             End If
 
         End Function
-        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             'This strip should have been provided with the input reinforcement and with factored moments
             Dim H As Double
             ' H is the cap thickness in section units.
-            H = F.T * DS.ProjectInfo.ConvLD
+            H = F.Thickness * DS.ProjectInfo.ConvLD
 
             For Each s In F.SlabStrips
 
@@ -1405,14 +1405,14 @@ Module MOD_SlabStripGenerator
             vCAPtop = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
 
         End Sub
-        Public Shared Sub GenerateFootingCapBars(ByRef FT As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+        Public Shared Sub GenerateFootingCapBars(ByRef FT As FootingModule.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'dar los bars a los slab strips
             For Each s In FT.SlabStrips
 
                 For Each w In s.Strips
                     ' The pile-strip flag comes from the parent strip and decides which nodes the
                     ' bars are laid from.
-                    GenerateBarsSlabStrip(w, FT.z, FT.T, s.IsPileStrip, MyI, s)
+                    GenerateBarsSlabStrip(w, FT.BaseElevation, FT.Thickness, s.IsPileStrip, MyI, s)
                 Next
 
 
@@ -1426,7 +1426,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.BottomPrimary.CentreCoord * MOD_3D_Project.GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.SlabDesignData.BottomPrimary.CentreCoord * MOD_3D_Project.GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)
@@ -1711,10 +1711,10 @@ Module MOD_SlabStripGenerator
 
             End If
         End Sub
-        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef F As MOD_Footings.Footing)
+        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef F As FootingModule.Footing)
             For Each s In F.SlabStrips
                 For Each w In s.Strips
-                    RepositionSlabStripPlacedRebars(w, F.z, F.T)
+                    RepositionSlabStripPlacedRebars(w, F.BaseElevation, F.Thickness)
                 Next
             Next
         End Sub
@@ -1816,7 +1816,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
 
-        Public Shared Function Redesign_FootingReinforcement(ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+        Public Shared Function Redesign_FootingReinforcement(ByRef F As FootingModule.Footing, ByRef MyResult As String, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
             Dim pt As ConcreteCode = ConcreteCodes(DS.ConcCodeIndex)
             Dim ConcIndex As Integer = DS.ConcCodeIndex
 
@@ -1851,7 +1851,7 @@ Module MOD_SlabStripGenerator
             End If
 
         End Function
-        Public Shared Function Redesign_SlabStripSet(ByRef vps As List(Of SlabStrip), ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
+        Public Shared Function Redesign_SlabStripSet(ByRef vps As List(Of SlabStrip), ByRef F As FootingModule.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
                                                      ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal TreatAsSlab As Boolean, Optional ByVal addDescribe As String = "") As Boolean
             'this method is called to design a slab strip element, it should be used with the input from a reinforced concrete SLAB in x or y directions
             Dim PassTopRebar As Boolean = False
@@ -1918,7 +1918,7 @@ Module MOD_SlabStripGenerator
 
         End Function
         Public Shared Function Redesign_SlabStrip(ByRef MyS As SlabStrip,
-                                    ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
+                                    ByRef F As FootingModule.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
                                     ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                             ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean, ByVal AddBaseDescribe As String, Optional ByVal TreatAsSlab As Boolean = False,
                             Optional MinSpacing As Double = -1.0, Optional ByVal MaxSpacing As Double = -1.0) As Boolean
@@ -2028,7 +2028,7 @@ Module MOD_SlabStripGenerator
             S = 0
             Dim CSB As New ConcreteSection(S)
             Dim H As Double
-            H = F.T * DS.ProjectInfo.ConvLD
+            H = F.Thickness * DS.ProjectInfo.ConvLD
             ' The section comes from the first segment only, using its width and reinforcement.
             CSB = GenerateConcreteSectionFromStripSeg(MyS.Strips(0), H, DS.ProjectInfo)
             ' Exceptions are swallowed. The function then returns whatever HasDesignErrors held
@@ -2179,9 +2179,9 @@ Module MOD_SlabStripGenerator
             End If
             Return myi
         End Function
-        Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
-            F.PunchingResults.TopResults.Clear()
-            F.PunchingResults.BottomResults.Clear()
+        Public Shared Sub CalculatePunchingZones(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+            F.PunchingShearData.TopResults.Clear()
+            F.PunchingShearData.BottomResults.Clear()
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
 
             'generate a stage at a time
@@ -2208,31 +2208,31 @@ Module MOD_SlabStripGenerator
                     ' in F.Piles. iPILE relies on this later.
                     indxP += 1
 
-                    If p.MyPile.IsActive(i) Then
+                    If p.Element.IsActive(i) Then
                         Dim pv As New StripModel.LoadCase
                         'there is 1 P.shear perimeter per pile and load case
 
-                        pv = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, False)
+                        pv = GenerateInitialPunchingZone(p, F.Thickness, xF, yF, DS.ProjectInfo, F, indxP, i, False)
                         stageres.Cases.Add(pv)
                         ' Only piles with a header plate get a tension perimeter.
                         If p.UseHeaderPlate Then
                             'generate also the tension regionis different it has angle 0 with the vertical or direction same as pile
                             Dim pvT As New StripModel.LoadCase
-                            pvT = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, True)
+                            pvT = GenerateInitialPunchingZone(p, F.Thickness, xF, yF, DS.ProjectInfo, F, indxP, i, True)
                             stageResT.Cases.Add(pvT)
 
                         End If
                     End If
 
                 Next
-                F.PunchingResults.TopResults.Add(stageres)
+                F.PunchingShearData.TopResults.Add(stageres)
                 ' StageResTension gets an entry for every load case, even an empty one, so it
                 ' stays aligned with StageRes by case.
-                F.PunchingResults.BottomResults.Add(stageResT)
+                F.PunchingShearData.BottomResults.Add(stageResT)
             Next
 
         End Sub
-        Public Shared Function GenerateInitialPunchingZone(ByRef p As MOD_Footings.FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As StripModel.LoadCase
+        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingModule.FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As FootingModule.Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As StripModel.LoadCase
             GenerateInitialPunchingZone = New StripModel.LoadCase
             Dim PdZ As Double = 0.0  'Plate thickness
             If p.UseHeaderPlate Then
@@ -2257,11 +2257,11 @@ Module MOD_SlabStripGenerator
             Outerpoly = New List(Of SlabReinforcement.SlabPoint)
             Dim LX As Double
             Dim LY As Double
-            If p.MyPile.IsHelical Then
+            If p.Element.IsHelical Then
                 If p.UseHeaderPlate = False Then
-                    With p.MyPile
-                        Outerpoly = ModMain.HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
-                        If ModMain.HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalRC Then
+                    With p.Element
+                        Outerpoly = ModMain.HelicalAnchors(.Pile.Index).ReturnCoordinatePath(.XCoordinate, .YCoordinate, MyI.ConvDX, Ang)
+                        If ModMain.HelicalAnchors(.Pile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.Pile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.Pile.Index).HasExternalRC Then
                         End If
 
 
@@ -2274,7 +2274,7 @@ Module MOD_SlabStripGenerator
                         LY = p.PlateB * MyI.ConvDX
                         LX = LY
 
-                        Outerpoly = SetPathRect(LX, LY, p.MyPile.X, p.MyPile.Y, Ang, True)
+                        Outerpoly = SetPathRect(LX, LY, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
                         Outerpoly.RemoveAt(4)
                     End If
                 End If
@@ -2283,7 +2283,7 @@ Module MOD_SlabStripGenerator
                 Dim i As Integer
                 Dim CSB As New ConcreteSection(S)
 
-                i = p.MyPile.MyPile.Li(0).NonHelicalIndex
+                i = p.Element.Pile.Li(0).NonHelicalIndex
                 CopySections(ModMain.NonHelicalSections(i).getConcreteSection, CSB)
                 Dim Rdetail As New SectionAnalysis.SectionState
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
@@ -2295,7 +2295,7 @@ Module MOD_SlabStripGenerator
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
                                 D = CSB.SteelBeams(0).SteelSection.D * 0.5 * MyI.ConvDX
-                                Outerpoly = SetCircularNodePath(D, p.MyPile.X, p.MyPile.Y, True)
+                                Outerpoly = SetCircularNodePath(D, p.Element.XCoordinate, p.Element.YCoordinate, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
@@ -2303,7 +2303,7 @@ Module MOD_SlabStripGenerator
                                 H = CSB.SteelBeams(0).SteelSection.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
-                                Outerpoly = SetPathRect(H, W, p.MyPile.X, p.MyPile.Y, Ang, True)
+                                Outerpoly = SetPathRect(H, W, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
 
                         End Select
                         ' For composite piles a header plate also overrides the steel outline with
@@ -2314,7 +2314,7 @@ Module MOD_SlabStripGenerator
                                 LY = p.PlateB * MyI.ConvDX
                                 LX = LY
 
-                                Outerpoly = SetPathRect(LX, LY, p.MyPile.X, p.MyPile.Y, Ang, True)
+                                Outerpoly = SetPathRect(LX, LY, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
                             End If
 
                         End If
@@ -2328,8 +2328,8 @@ Module MOD_SlabStripGenerator
 
                         Dim xc As Double
                         Dim yc As Double
-                        xc = p.localX + F.X
-                        yc = p.localY + F.Y
+                        xc = p.localX + F.CenterX
+                        yc = p.localY + F.CenterY
                         For Each n In Outerpoly
                             n.X *= MyI.ConvDX
                             n.Y *= MyI.ConvDX
@@ -2404,7 +2404,7 @@ Module MOD_SlabStripGenerator
 
 
             GenerateInitialPunchingZone.Index = iPILE
-            GenerateInitialPunchingZone.Note = p.MyPile.MyPile.Name
+            GenerateInitialPunchingZone.Note = p.Element.Pile.Name
         End Function
         Public Shared Function CalculateShortestPath(polyOuter As ObbeNia.sPolylineType, polyInnerOriginal As ObbeNia.sPolylineType) As List(Of ObbeNia.sPolylineType)
             ' isOuterOuside(i) is True when inner vertex i is not contained in the outer polygon.
@@ -2954,11 +2954,11 @@ Module MOD_SlabStripGenerator
             End If
             Return Nothing
         End Function
-        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             'Punching Is calculated
             'the capacities are calculated
             'the capacities are compared
-            F.PunchingResults.TotalValue = 0.0
+            F.PunchingShearData.TotalValue = 0.0
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
             Dim a As New ShearDesign.ShearCalculator
@@ -2975,15 +2975,15 @@ Module MOD_SlabStripGenerator
             'solve, make sure we can solve with square or circular concrete sections with MU nu
             'The punching check is done for simplicity of a square or circular RC hole in the center, every load case                             .
             Dim htot As Double
-            htot = F.T * DS.ProjectInfo.ConvDX
-            For Each o In F.PunchingResults.TopResults
+            htot = F.Thickness * DS.ProjectInfo.ConvDX
+            For Each o In F.PunchingShearData.TopResults
                 o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
                     'get the factors from the DS
                     If d.Origin Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).MyPile.X, .Y = F.Piles(d.Index).MyPile.Y, .Z = F.Piles(d.Index).MyPile.MyPile.Z}
+                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).Element.XCoordinate, .Y = F.Piles(d.Index).Element.YCoordinate, .Z = F.Piles(d.Index).Element.Pile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
@@ -3018,10 +3018,10 @@ Module MOD_SlabStripGenerator
                         o.Demand = Math.Max(o.Demand, d.Ratio)
                     End If
                 Next
-                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
+                F.PunchingShearData.TotalValue = Math.Max(F.PunchingShearData.TotalValue, o.Demand)
             Next
             ' Tension perimeters are checked the same way and feed the same footing maximum.
-            For Each o In F.PunchingResults.BottomResults
+            For Each o In F.PunchingShearData.BottomResults
                 o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
@@ -3050,10 +3050,10 @@ Module MOD_SlabStripGenerator
 
                     End If
                 Next
-                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
+                F.PunchingShearData.TotalValue = Math.Max(F.PunchingShearData.TotalValue, o.Demand)
             Next
         End Sub
-        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
+        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As FootingModule.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
             For Each p In o.PathSegments
@@ -3072,7 +3072,7 @@ Module MOD_SlabStripGenerator
             End Select
             ' Dism is the cap depth above the pile head. Example: T = 1.0 and ecap·ConvDX = 0.2
             ' gives 0.8.
-            Dism = FT.T - ecap * (MyI.ConvDX)
+            Dism = FT.Thickness - ecap * (MyI.ConvDX)
             If OptTensionOnly Then Dism = FT.Piles(o.Index).EmbedmentIntoCap
             ' Capacity = perimeter length × stress × depth. Example: Lt = 2.0 and Dism = 0.8 gives
             ' 1.6·fvc.
@@ -3080,11 +3080,11 @@ Module MOD_SlabStripGenerator
             If Not OptTensionOnly Then
                 ' Only positive pile Fx enters the compression check; negative values are clamped
                 ' to 0.
-                o.Shear = Math.Max(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                o.Shear = Math.Max(FT.Piles(o.Index).Element.Results.Fx(MyN) * FS, 0.0)
             Else
                 ' Only negative pile Fx enters the tension check; otherwise FxU is 0.
-                If FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) < 0.0 Then
-                    o.Shear = Math.Min(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                If FT.Piles(o.Index).Element.Results.Fx(MyN) < 0.0 Then
+                    o.Shear = Math.Min(FT.Piles(o.Index).Element.Results.Fx(MyN) * FS, 0.0)
 
                 Else
                     o.Shear = 0.0

@@ -181,13 +181,13 @@ Module MOD_AreaLoad
                 End Select
             Next
         End Sub
-        Public Function GetArea(ByRef F As MOD_Footings.Footing)
+        Public Function GetArea(ByRef F As FootingModule.Footing)
             Dim Px() As Double
             Dim Py() As Double
             GetPerimeterPTS(Px, Py, F)
             Return GeometryHelpers.Region_Area(Px, Py, True)
         End Function
-        Public Sub GetPerimeterPTS(ByRef X1() As Double, ByRef Y1() As Double, ByRef F As MOD_Footings.Footing)
+        Public Sub GetPerimeterPTS(ByRef X1() As Double, ByRef Y1() As Double, ByRef F As FootingModule.Footing)
             ' A full-area load takes the footing's own outline. A partial load uses the stored
             ' perimeter, which holds points in footing-local coordinates.
             If Me.IsFullAreaLoad = True Then
@@ -208,8 +208,8 @@ Module MOD_AreaLoad
                     ' The points are shifted to the footing position first and then rotated about
                     ' that position. Reversing the order would rotate them about the global origin
                     ' instead. THETA is in degrees and is converted before rotating.
-                    GeometryHelpers.Move_Coordinates(X1, Y1, F.x, F.y)
-                    GeometryHelpers.Rotate_CoordinatesMult(X1, Y1, F.x, F.y, GeometryHelpers.ToRadians(F.THETA))
+                    GeometryHelpers.Move_Coordinates(X1, Y1, F.CenterX, F.CenterY)
+                    GeometryHelpers.Rotate_CoordinatesMult(X1, Y1, F.CenterX, F.CenterY, GeometryHelpers.ToRadians(F.THETA))
                 End If
             End If
         End Sub

@@ -86,7 +86,7 @@ Public Class systematicFEMmodel3D
     Friend Sub addPile(ByRef F As MOD_PileClass.Pile, ByVal headfix As Boolean)
         Piles.Add(New FEpile3D(F, F.MyPile.X, F.MyPile.Y, F.MyPile.Z, F.MyPile.Angle, F.MyPile.AnglePlan, F.MyPile.Li, headfix))
     End Sub
-    Friend Sub addPilegroup(ByRef F As MOD_Footings.Footing)
+    Friend Sub addPilegroup(ByRef F As FootingModule.Footing)
         Dim PilegroupNew As New FEpilegroup3D(F.PilesAreFixed)
 
         Dim XX() As Double
@@ -99,7 +99,7 @@ Public Class systematicFEMmodel3D
         For j = 0 To XX.GetUpperBound(0)
             ' Path points are added in the reverse of the order GeneratePathPTS returns them, at
             ' the footing level F.z.
-            circleNodes.Add(New MeshNode3D(0, XX(XX.GetUpperBound(0) - j), ZZ(XX.GetUpperBound(0) - j), F.z))
+            circleNodes.Add(New MeshNode3D(0, XX(XX.GetUpperBound(0) - j), ZZ(XX.GetUpperBound(0) - j), F.BaseElevation))
         Next
         ' The modulus is converted by ConvE, or by 1/ConvDX² in unit system 1.
         Dim Gmod As Double = (MOD_3D_Project.GeneralInfo.ConvE)
@@ -107,14 +107,14 @@ Public Class systematicFEMmodel3D
             Gmod = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
         End If
 
-        PilegroupNew.slab = New FEfoundationslab3D(circleNodes, DS, F.x, F.y, F.z, F.T, ModMain.Concrete(F.ConcMatIndex).E * Gmod, ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, F.IgnorePileCapWeight, F.TreatAsPileRaft)
+        PilegroupNew.slab = New FEfoundationslab3D(circleNodes, DS, F.CenterX, F.CenterY, F.BaseElevation, F.Thickness, ModMain.Concrete(F.ConcMatIndex).E * Gmod, ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, F.IgnorePileCapWeight, F.TreatAsPileRaft)
         ' Define the piles 
 
         ' adding the piles to the design section
         For j = 0 To F.Piles.Count - 1
             ' Piles start at the footing level F.z rather than at their own Z, so the pile heads
             ' meet the slab.
-            PilegroupNew.piles.Add(New FEpile3D(F.Piles(j).MyPile, F.Piles(j).MyPile.X, F.Piles(j).MyPile.Y(), F.z, F.Piles(j).MyPile.Angle(), F.Piles(j).MyPile.AnglePlan(), F.Piles(j).MyPile.MyPile.Li, False))
+            PilegroupNew.piles.Add(New FEpile3D(F.Piles(j).Element, F.Piles(j).Element.XCoordinate, F.Piles(j).Element.YCoordinate(), F.BaseElevation, F.Piles(j).Element.Angle(), F.Piles(j).Element.AnglePlan(), F.Piles(j).Element.Pile.Li, False))
         Next
         addPilegroupLoads(F, PilegroupNew)
         pilegroups.Add(PilegroupNew)
@@ -124,28 +124,28 @@ Public Class systematicFEMmodel3D
         DKlegacyRedim(F)
     End Sub
 
-    Friend Sub DKlegacyRedim(ByRef F As MOD_Footings.Footing)
+    Friend Sub DKlegacyRedim(ByRef F As FootingModule.Footing)
 
         Dim nstages As Integer = DS.GetNumberOfStages
         ' first generate the pile and critical results for the piles 
         For j = 0 To F.Piles.Count - 1
-            F.Piles(j).MyPile.MyRes.MyTipPlate.RedimStages(nstages)
+            F.Piles(j).Element.Results.MyTipPlate.RedimStages(nstages)
 
-            F.Piles(j).MyPile.MyPile.Redim_InputDataNstages(nstages, True)
-            F.Piles(j).MyPile.MyPile.IsNotRedundant = True
-            Dim nPlates As Integer = F.Piles(j).MyPile.nPlates
-            F.Piles(j).MyPile.MyRes.Redim_ResultsNstages(nstages, False, nPlates)
+            F.Piles(j).Element.Pile.Redim_InputDataNstages(nstages, True)
+            F.Piles(j).Element.Pile.IsNotRedundant = True
+            Dim nPlates As Integer = F.Piles(j).Element.nPlates
+            F.Piles(j).Element.Results.Redim_ResultsNstages(nstages, False, nPlates)
             ' The loop covers 0 through nstages inclusive, so IsActive must hold nstages + 1
             ' entries.
             For i = 0 To nstages
-                F.Piles(j).MyPile.MyRes.IsActive(i) = F.IsActive(i)
+                F.Piles(j).Element.Results.IsActive(i) = F.IsActive(i)
             Next
         Next
 
 
     End Sub
 
-    Friend Sub addPilegroupLoads(ByRef F As MOD_Footings.Footing, ByRef pilegroup As FEpilegroup3D)
+    Friend Sub addPilegroupLoads(ByRef F As FootingModule.Footing, ByRef pilegroup As FEpilegroup3D)
 
         Dim nst As Integer = DS.Nstages
         ' start from always sStage 0, since at this stage the structures existisgs
@@ -167,7 +167,7 @@ Public Class systematicFEMmodel3D
                 FS_A = Math.Max(Tempusercode.Cases(0).FS_LiveLoad.ValMax, Tempusercode.Cases(0).FS_DeadLoad.ValMax)
             End If
             ' Full-loading loads are recalculated for all stages before the point loads read them.
-            If F.LoadingMode = enumLoading.FullLoading Then
+            If F.LoadType = enumLoading.FullLoading Then
                 For Each L In F.MyLoads
                     L.CalculateAllLoadsAllStages(DS)
                 Next
@@ -195,7 +195,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
+    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
         For j = 0 To F.MyAreaLoads.Count - 1
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
@@ -217,7 +217,7 @@ Public Class systematicFEMmodel3D
                     ' the footing position.
                     If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.Points, 0, 0, ToRadians(F.THETA))
 
-                    Move_Coordinates(AreaPerim.Points, F.x + F.xg, F.y + F.yg)
+                    Move_Coordinates(AreaPerim.Points, F.CenterX + F.Width, F.CenterY + F.Depth)
 
                     pilegroup.slab.addSAreaLoad(iST1, F.MyAreaLoads(j).IsFullAreaLoad, Load, AreaPerim)
                 End If
@@ -233,7 +233,7 @@ Public Class systematicFEMmodel3D
         End If
 
     End Sub
-    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
+    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
 
         For ii = 0 To F.MyLinearLoads.Count - 1
             ' The stage index is clamped to the last defined load, as for area loads.
@@ -279,25 +279,25 @@ Public Class systematicFEMmodel3D
         Next
     End Sub
 
-    Friend Sub addPilegroupPointLoads(ByRef F As MOD_Footings.Footing, ByRef ist As Integer, ByRef FS_LL As Double, ByRef pilegroup As FEpilegroup3D)
+    Friend Sub addPilegroupPointLoads(ByRef F As FootingModule.Footing, ByRef ist As Integer, ByRef FS_LL As Double, ByRef pilegroup As FEpilegroup3D)
         Dim LX As Double
         Dim LY As Double
         Dim LN As Double
         Dim Mx As Double
         Dim My As Double
         Dim T As Double
-        Select Case F.LoadingMode
+        Select Case F.LoadType
             Case enumLoading.SimpleLoading
 
                 ' Simple loading applies the single factor FS_LL to all six resultants at the
                 ' footing position.
-                LX = F.Vx(ist) * FS_LL ' must be considered that this is positive when convex side is toward the pressuer
-                LY = F.Vy(ist) * FS_LL ' must be considered that this is positive when convex side is toward the pressuer
-                LN = -F.P(ist) * FS_LL ' - is needed cause of the coordinate system of the pile = z donwward
-                Mx = F.Mx(ist) * FS_LL
-                My = F.Myy(ist) * FS_LL
+                LX = F.ShearX(ist) * FS_LL ' must be considered that this is positive when convex side is toward the pressuer
+                LY = F.ShearY(ist) * FS_LL ' must be considered that this is positive when convex side is toward the pressuer
+                LN = -F.Pressures(ist) * FS_LL ' - is needed cause of the coordinate system of the pile = z donwward
+                Mx = F.MomentX(ist) * FS_LL
+                My = F.MomentY(ist) * FS_LL
                 T = F.Torsion(ist) * FS_LL
-                pilegroup.slab.addSlabPointLoad(ist, LX, LY, LN, My, Mx, T, F.x + F.xg, F.y + F.yg, False, 0)
+                pilegroup.slab.addSlabPointLoad(ist, LX, LY, LN, My, Mx, T, F.CenterX + F.Width, F.CenterY + F.Depth, False, 0)
             Case enumLoading.FullLoading
                 ' first generate the pile and critical results for the piles 
                 Dim slabxx As Double
@@ -338,11 +338,11 @@ Public Class systematicFEMmodel3D
             Case enumLoading.CombinedLoading
                 ' Combined loading adds the unfactored footing resultant at the origin, plus each
                 ' sub-load at its global position.
-                LX = F.Vx(ist)
-                LY = F.Vy(ist)
-                LN = -F.P(ist)
-                Mx = F.Mx(ist)
-                My = F.Myy(ist)
+                LX = F.ShearX(ist)
+                LY = F.ShearY(ist)
+                LN = -F.Pressures(ist)
+                Mx = F.MomentX(ist)
+                My = F.MomentY(ist)
                 T = F.Torsion(ist)
                 pilegroup.slab.addSlabPointLoad(ist, LX, LY, LN, Mx, My, T, 0, 0, False, 0)
                 For iLd = 0 To F.MyLoads.Count - 1
@@ -360,7 +360,7 @@ Public Class systematicFEMmodel3D
                 Next
         End Select
     End Sub
-    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
+    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
         Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
@@ -384,18 +384,18 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub addWaveFlowLoadsToPile(ByRef p As MOD_Footings.FootingPile, ByRef STG As Integer)
+    Friend Sub addWaveFlowLoadsToPile(ByRef p As FootingModule.FootingPile, ByRef STG As Integer)
 
-        If p.MyPile.MyRes IsNot Nothing Then
+        If p.Element.Results IsNot Nothing Then
             ' The loop stops one before the last point, so i + 1 is always a valid index.
-            For i = 0 To p.MyPile.MyRes.StressPoints(STG).Z.GetUpperBound(0) - 1
+            For i = 0 To p.Element.Results.StressPoints(STG).Z.GetUpperBound(0) - 1
 
-                If p.MyPile.MyRes.StressPoints(STG).uWaveX(i) <> 0 Or p.MyPile.MyRes.StressPoints(STG).uWaveY(i) <> 0 Or p.MyPile.MyRes.StressPoints(STG).uFlowX(i) <> 0 Or p.MyPile.MyRes.StressPoints(STG).uFlowY(i) <> 0 Then
+                If p.Element.Results.StressPoints(STG).uWaveX(i) <> 0 Or p.Element.Results.StressPoints(STG).uWaveY(i) <> 0 Or p.Element.Results.StressPoints(STG).uFlowX(i) <> 0 Or p.Element.Results.StressPoints(STG).uFlowY(i) <> 0 Then
 
-                    Dim uwx As Double = p.MyPile.MyRes.StressPoints(STG).uWaveX(i) + p.MyPile.MyRes.StressPoints(STG).uFlowX(i)
-                    Dim uwy As Double = p.MyPile.MyRes.StressPoints(STG).uWaveY(i) + p.MyPile.MyRes.StressPoints(STG).uFlowY(i)
-                    Dim uwx_i1 As Double = p.MyPile.MyRes.StressPoints(STG).uWaveX(i + 1) + p.MyPile.MyRes.StressPoints(STG).uFlowX(i + 1)
-                    Dim uwy_i1 As Double = p.MyPile.MyRes.StressPoints(STG).uWaveY(i + 1) + p.MyPile.MyRes.StressPoints(STG).uFlowY(i + 1)
+                    Dim uwx As Double = p.Element.Results.StressPoints(STG).uWaveX(i) + p.Element.Results.StressPoints(STG).uFlowX(i)
+                    Dim uwy As Double = p.Element.Results.StressPoints(STG).uWaveY(i) + p.Element.Results.StressPoints(STG).uFlowY(i)
+                    Dim uwx_i1 As Double = p.Element.Results.StressPoints(STG).uWaveX(i + 1) + p.Element.Results.StressPoints(STG).uFlowX(i + 1)
+                    Dim uwy_i1 As Double = p.Element.Results.StressPoints(STG).uWaveY(i + 1) + p.Element.Results.StressPoints(STG).uFlowY(i + 1)
                     Dim qUw As Double
                     Dim DH As Double = 0
                     ' Tributary height: the top point takes half the gap to the next point. An
@@ -403,13 +403,13 @@ Public Class systematicFEMmodel3D
                     ' point is loaded, and otherwise half the gap to the previous point. With Z =
                     ' 0, -1, -2 and i = 1, DH = 1.
                     If i = 0 Then
-                        DH = 0.5 * (p.MyPile.MyRes.StressPoints(STG).Z(i) - p.MyPile.MyRes.StressPoints(STG).Z(i + 1))
+                        DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i) - p.Element.Results.StressPoints(STG).Z(i + 1))
                         qUw = uwy * DH
                     Else
                         If uwx_i1 <> 0 Or uwy_i1 <> 0 Then
-                            DH = 0.5 * (p.MyPile.MyRes.StressPoints(STG).Z(i - 1) - p.MyPile.MyRes.StressPoints(STG).Z(i + 1))
+                            DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i - 1) - p.Element.Results.StressPoints(STG).Z(i + 1))
                         Else
-                            DH = 0.5 * (p.MyPile.MyRes.StressPoints(STG).Z(i - 1) - p.MyPile.MyRes.StressPoints(STG).Z(i))
+                            DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i - 1) - p.Element.Results.StressPoints(STG).Z(i))
                         End If
 
                         Dim qUx As Double = uwx * DH

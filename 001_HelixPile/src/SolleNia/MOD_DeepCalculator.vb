@@ -12,10 +12,10 @@ Partial Module MOD_DeepCalculator
         ''' For stage MyN, computes wave pressures at every wall result whose ray meets no other
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
-        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
+        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
-            If F.SideWalls.Count = 0 Then Return
+            If F.FootingLinks.Count = 0 Then Return
 
             Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim x() As Double
@@ -41,7 +41,7 @@ Partial Module MOD_DeepCalculator
             ' soil code entry is anything other than exactly 1.
             If tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True) <> 1 Then LinearWaveLoadOptimizationMode = True
 
-            For Each PW As PerimeterWall In F.SideWalls
+            For Each PW As PerimeterWall In F.FootingLinks
                 i += 1
                 Dim ANG As Double = PW.GetAngle()
 
@@ -128,10 +128,10 @@ Partial Module MOD_DeepCalculator
         ''' Same exposure test as the wave case, but it feeds ASCE 7 flood pressures, using a shape
         ''' code and a width derived from the footing.
         ''' </summary>
-        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
+        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                            ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
-            If F.SideWalls.Count = 0 Then Return
+            If F.FootingLinks.Count = 0 Then Return
 
             Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim x() As Double
@@ -157,23 +157,23 @@ Partial Module MOD_DeepCalculator
 
             'FOOTING BASE ELEMENTS
             Dim Shape As Integer = 0
-            Dim Bs As Double = F.By
+            Dim Bs As Double = F.BaseWidthY
             Select Case F.Shape
                 Case 1
                     Shape = 4
                     ' Round shapes use the diameter as the width.
-                    Bs = F.r * 2
+                    Bs = F.Radius * 2
                 Case 3, 4
                     Shape = 8
-                    Bs = F.r * 2
+                    Bs = F.Radius * 2
                 Case 0, 2
                     Shape = 0
                     Dim ANGxR As Double = GeometryHelpers.ToRadians(F.THETA) - dirAlpha
                     ' Bs is the footing width seen across the flow. Example: Bx = 4, By = 2, THETA
                     ' = 0, dirAlpha = 0 gives Bs = 2. The length along the flow is then 4 > 2, so
                     ' the optimization mode turns on.
-                    Bs = Math.Abs(F.Bx * Math.Sin(ANGxR)) + Math.Abs(F.By * Math.Cos(ANGxR))
-                    If Math.Abs(F.Bx * Math.Cos(ANGxR)) + Math.Abs(F.By * Math.Sin(ANGxR)) > Bs Then
+                    Bs = Math.Abs(F.BaseWidthX * Math.Sin(ANGxR)) + Math.Abs(F.BaseWidthY * Math.Cos(ANGxR))
+                    If Math.Abs(F.BaseWidthX * Math.Cos(ANGxR)) + Math.Abs(F.BaseWidthY * Math.Sin(ANGxR)) > Bs Then
                         LinearWaveLoadOptimizationMode = True
                     Else
                         LinearWaveLoadOptimizationMode = False
@@ -181,8 +181,8 @@ Partial Module MOD_DeepCalculator
                 Case Else
                     Shape = 0
                     Dim ANGxR As Double = GeometryHelpers.ToRadians(F.THETA) - dirAlpha
-                    Bs = Math.Abs(F.Bx * Math.Sin(ANGxR)) + Math.Abs(F.By * Math.Cos(ANGxR))
-                    If Math.Abs(F.Bx * Math.Cos(ANGxR)) + Math.Abs(F.By * Math.Sin(ANGxR)) > Bs Then
+                    Bs = Math.Abs(F.BaseWidthX * Math.Sin(ANGxR)) + Math.Abs(F.BaseWidthY * Math.Cos(ANGxR))
+                    If Math.Abs(F.BaseWidthX * Math.Cos(ANGxR)) + Math.Abs(F.BaseWidthY * Math.Sin(ANGxR)) > Bs Then
                         LinearWaveLoadOptimizationMode = True
                     Else
                         LinearWaveLoadOptimizationMode = False
@@ -196,7 +196,7 @@ Partial Module MOD_DeepCalculator
             Dim Lp As Double = 5 * Bs
             rayLength = Bs / 2
 
-            For Each PW As PerimeterWall In F.SideWalls
+            For Each PW As PerimeterWall In F.FootingLinks
                 i += 1
 
                 For Each R As WallResults In PW.RES
@@ -242,7 +242,7 @@ Partial Module MOD_DeepCalculator
 #Region "SURCHARGE LOADS"
 
 
-        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
             Dim CL As New List(Of LinearLoad)
             Dim nST As Integer = DS.GetNumberOfStages()
 
@@ -260,8 +260,8 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
 
-            For i As Integer = 0 To F.SideWalls.Count - 1
-                Dim ld As List(Of LinearLoad) = GeneratePerimeterWallLineLoads(F.SideWalls(i), nST, F, i)
+            For i As Integer = 0 To F.FootingLinks.Count - 1
+                Dim ld As List(Of LinearLoad) = GeneratePerimeterWallLineLoads(F.FootingLinks(i), nST, F, i)
                 If ld IsNot Nothing Then
                     CL.AddRange(ld)
                 End If
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             Return CL
 
         End Function
-        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As PerimeterWall, ByRef nST As Integer, ByRef F As MOD_Footings.Footing, ByRef iPER As Integer) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As PerimeterWall, ByRef nST As Integer, ByRef F As FootingModule.Footing, ByRef iPER As Integer) As List(Of LinearLoad)
 
             ' No results returns Nothing, while a single result returns an empty list, since each
             ' load spans result i to i + 1.
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
                     If F.IsActive(k) Then
 
                         'THE COS NEEDS TO BE APPLIED ON CONTROLLED LOADS IN ONE DIRECTION n>=-s
-                        Dim cosWallResult As Double = Math.Cos(F.FlowDirectionCalcRAD(k) - p.RES(i).RES.xAxisRAD)
+                        Dim cosWallResult As Double = Math.Cos(F.SectionStations(k) - p.RES(i).RES.xAxisRAD)
                         Dim cosDir As Double = 1
                         If cosWallResult < 0 Then cosDir = -1
 
@@ -356,12 +356,12 @@ Partial Module MOD_DeepCalculator
                         Dim qSl2y As Double
 
                         If qSl1 <> 0 Then
-                            qSl1x = qSl1 * Math.Cos(F.FlowDirectionCalcRAD(k)) * cosDir
-                            qSl1y = qSl1 * Math.Sin(F.FlowDirectionCalcRAD(k)) * cosDir
+                            qSl1x = qSl1 * Math.Cos(F.SectionStations(k)) * cosDir
+                            qSl1y = qSl1 * Math.Sin(F.SectionStations(k)) * cosDir
                         End If
                         If qSl2 <> 0 Then
-                            qSl2x = qSl2 * Math.Cos(F.FlowDirectionCalcRAD(k)) * cosDir
-                            qSl2y = qSl2 * Math.Sin(F.FlowDirectionCalcRAD(k)) * cosDir
+                            qSl2x = qSl2 * Math.Cos(F.SectionStations(k)) * cosDir
+                            qSl2y = qSl2 * Math.Sin(F.SectionStations(k)) * cosDir
                         End If
 
                         'ADDED THE LOADS IN NEW LINEAR LOAD VECTORS
@@ -390,9 +390,9 @@ Partial Module MOD_DeepCalculator
                             ' The moment arm is the moment centre elevation minus the footing z.
                             ' Example: qSl1x = 10, w1 = 3, F.z = 1 gives M1 = 20. No moment is
                             ' added unless at least one end lies above F.z.
-                            If w1 > F.z Or w2 > F.z Then
-                                M1 = qSl1x * (w1 - F.z)
-                                M2 = qSl2x * (w2 - F.z)
+                            If w1 > F.BaseElevation Or w2 > F.BaseElevation Then
+                                M1 = qSl1x * (w1 - F.BaseElevation)
+                                M2 = qSl2x * (w2 - F.BaseElevation)
                                 Dim dqwmx As New StageLinearLoadParameters With {.IsActive = True, .StartValue = M1, .EndValue = M2}
                                 ll3.Stages.Add(dqwmx)
                                 hasMoments1 = True
@@ -409,9 +409,9 @@ Partial Module MOD_DeepCalculator
                             Dim w2 As Double = p.RES(i + 1).WaveFloodForceMomentCenter(k)
                             Dim M1 As Double = 0
                             Dim M2 As Double = 0
-                            If w1 > F.z Or w2 > F.z Then
-                                M1 = qSl1y * (w1 - F.z)
-                                M2 = qSl2y * (w2 - F.z)
+                            If w1 > F.BaseElevation Or w2 > F.BaseElevation Then
+                                M1 = qSl1y * (w1 - F.BaseElevation)
+                                M2 = qSl2y * (w2 - F.BaseElevation)
                                 Dim dqwmy As New StageLinearLoadParameters With {.IsActive = True, .StartValue = M1, .EndValue = M2}
                                 ll4.Stages.Add(dqwmy)
                                 hasMoments2 = True
@@ -456,7 +456,7 @@ Partial Module MOD_DeepCalculator
             Return CL
         End Function
 
-        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection) As List(Of LinearLoad)
+        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection) As List(Of LinearLoad)
             Dim upliftLoads As List(Of LinearLoad) = New List(Of LinearLoad)
             Dim WWaveStability As Integer = 0
             Dim nST As Integer = DS.GetNumberOfStages
@@ -473,17 +473,17 @@ Partial Module MOD_DeepCalculator
 
             ' A missing direction array is allocated with zeros, so the lookup below reads 0 rad
             ' instead of throwing.
-            If F.FlowDirectionCalcRAD Is Nothing Then
-                ReDim Preserve F.FlowDirectionCalcRAD(DS.GetNumberOfStages())
+            If F.SectionStations Is Nothing Then
+                ReDim Preserve F.SectionStations(DS.GetNumberOfStages())
             End If
 
-            Dim dirFlowToStr As Double = F.FlowDirectionCalcRAD(WWaveStability)
+            Dim dirFlowToStr As Double = F.SectionStations(WWaveStability)
 
             Dim planPts As New List(Of NodeTools.Node)
-            For Each pw As PerimeterWall In F.SideWalls
+            For Each pw As PerimeterWall In F.FootingLinks
                 planPts.Add(New NodeTools.Node With {.X = ((pw.N1.X + pw.N2.X) * 0.5), .Y = ((pw.N1.Y + pw.N2.Y) * 0.5)})
             Next
-            TransformCoordinatesXrefNodes(planPts, F.X, F.Y, DEG(dirFlowToStr), False)
+            TransformCoordinatesXrefNodes(planPts, F.CenterX, F.CenterY, DEG(dirFlowToStr), False)
             Dim minX As Double = planPts(0).X
             Dim maxX As Double = planPts(0).X
 
@@ -507,7 +507,7 @@ Partial Module MOD_DeepCalculator
             Next
 
             Dim counterPW As Integer = -1
-            For Each pw As PerimeterWall In F.SideWalls
+            For Each pw As PerimeterWall In F.FootingLinks
                 counterPW += 1
                 Dim normAngle As Double = pw.GetNormalAngle()
                 ' Only walls whose normal lies within about 87° of the flow direction (cos > 0.05)
@@ -557,16 +557,16 @@ Partial Module MOD_DeepCalculator
         ''' Returns the wall result nearest in plan to n, or Nothing when there are no walls or
         ''' results. With `&lt;=`, a later result wins a tie.
         ''' </summary>
-        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As MOD_Footings.Footing) As WallResults
-            If F.SideWalls Is Nothing Then Return Nothing
-            If F.SideWalls.Count = 0 Then Return Nothing
+        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As FootingModule.Footing) As WallResults
+            If F.FootingLinks Is Nothing Then Return Nothing
+            If F.FootingLinks.Count = 0 Then Return Nothing
 
             Dim indexOP As Integer = -1
             Dim indexOR As Integer = -1
             Dim IndexPointOP As Integer = -1
             Dim IndexPointOR As Integer = -1
             Dim OptDist As Integer = 1000000000
-            For Each pw As PerimeterWall In F.SideWalls
+            For Each pw As PerimeterWall In F.FootingLinks
                 indexOP += 1
                 indexOR = -1
                 For Each wr As WallResults In pw.RES
@@ -581,7 +581,7 @@ Partial Module MOD_DeepCalculator
                 Next
             Next
             If IndexPointOP >= 0 And IndexPointOR >= 0 Then
-                Return F.SideWalls(IndexPointOP).RES(IndexPointOR)
+                Return F.FootingLinks(IndexPointOP).RES(IndexPointOR)
             End If
 
             Return Nothing
@@ -641,11 +641,11 @@ Partial Module MOD_DeepCalculator
         ''' SideIndex and WresIndex count every wall and result, including those that yield no
         ''' spring, so they stay positional.
         ''' </summary>
-        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef SL As List(Of EarthPressure.SoilLayer2), ByVal nST As Integer) As List(Of slabSpring)
+        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef SL As List(Of EarthPressure.SoilLayer2), ByVal nST As Integer) As List(Of slabSpring)
             Dim listSprings As New List(Of slabSpring)
             Dim x As Integer = -1
             Dim jW As Integer
-            For Each pw As PerimeterWall In F.SideWalls
+            For Each pw As PerimeterWall In F.FootingLinks
                 jW = -1
                 x += 1
                 For Each wr As WallResults In pw.RES
