@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
             Dim out As New List(Of SlabPointLoad)
             ' All side-wall moments are taken about this one elevation.
             Dim myEl As Double = F.BaseElevation + F.Thickness / 2
-            For Each w As PerimeterWall In F.FootingLinks
+            For Each w As FootingModule.FootingLink In F.FootingLinks
                 For Each ww In w.RES
 
                     Dim HDR As SlabPointLoad = GenerateSoilSlabSpringAtRestPointLoad(MyN, ww, myEl)
@@ -247,7 +247,7 @@ Partial Module MOD_DeepCalculator
             Dim tot As New NodeTools.NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
-            For Each w As PerimeterWall In F.FootingLinks
+            For Each w As FootingModule.FootingLink In F.FootingLinks
                 For Each ww In w.RES
                     Dim t1 As New NodeTools.NODE
                     t1 = ww.CalculateTotalForceXY(MyN, 0)

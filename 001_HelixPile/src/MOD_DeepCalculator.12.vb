@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
             Dim DRX As Integer = GetFootingDrivingDirectionsXY(F, MyN).X
 
 
-            For Each PW As MOD_Footings.PerimeterWall In F.FootingLinks ' - Side walls
+            For Each PW As FootingModule.FootingLink In F.FootingLinks ' - Side walls
                 Dim BFANG As Double
                 ' Uses the axis of the first wall result when there is one. Otherwise it takes the
                 ' angle from N1 to N2 less 90 degrees.

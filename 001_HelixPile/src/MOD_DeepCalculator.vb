@@ -58,7 +58,7 @@ Partial Module MOD_DeepCalculator
 
                 ' Each wall result gets a new Boring filled from the section's boring, so the
                 ' elevation setup works on its own instance rather than the project's.
-                For Each mys As MOD_Footings.PerimeterWall In F.FootingLinks
+                For Each mys As FootingModule.FootingLink In F.FootingLinks
                     For Each mys2 As MOD_WallResults.WallResults In mys.Res
                         Dim myb As New BoringHelpers.Boring(False)
                         P3.Borings(DS.BoringIndex).CopyTo(myb, False, False)

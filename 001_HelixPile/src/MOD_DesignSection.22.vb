@@ -156,7 +156,7 @@ Partial Module MOD_DesignSection
             If MySupportConcCodeULT = 0 Then MySupportConcCodeULT = 6 ''If zero toggle setting for 09xx code
             'GENERATE PILE CENTER XY VALUES FOR FOOTING PILES
             For Each fng As FootingModule.Footing In Footings
-                fng.ResetPileXYZ()
+                fng.ResetPileXYZ(CountryLookup.Project3D)
                 For Each fp As FootingModule.FootingPile In fng.Piles
                     If fp.Element.IsHelical() Then fp.Element.Pile.GeneratePlatePositions(True)
                 Next

@@ -690,7 +690,7 @@ L4:
 
 
             MyFooting.BaseElevation = z
-            MyFooting.ResetPileXYZ()
+            MyFooting.ResetPileXYZ(CountryLookup.Project3D)
             Return MyFooting
         End Function
         ''' <summary>

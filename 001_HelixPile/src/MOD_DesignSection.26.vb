@@ -14,14 +14,14 @@ Partial Module MOD_DesignSection
     Partial Public Class DesignSection
 
         Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As FootingModule.Footing
-            Dim FF As New FootingModule.Footing
+            Dim FF As New FootingModule.Footing(False)
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim y_MyPile As Double
             Dim Padding As Double
             Dim OverHang As Double
             Dim i As Integer
-            FF.RedimStages(GetNumberOfStages)
+            FF.RedimStages(GetNumberOfStages, False)
             FF.Shape = FootingModule.Footing.ShapeCircular
 
             '  Evaluating Dside of shaft
@@ -90,7 +90,7 @@ Partial Module MOD_DesignSection
 
 
         Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As FootingModule.Footing
-            Dim FF As New FootingModule.Footing
+            Dim FF As New FootingModule.Footing(False)
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim Padding As Double
@@ -99,7 +99,7 @@ Partial Module MOD_DesignSection
 
 
             Dim y_MyPile As Double
-            FF.RedimStages(GetNumberOfStages)
+            FF.RedimStages(GetNumberOfStages, False)
             FF.Shape = FootingModule.Footing.ShapeCircular
 
             '  Evaluating Dside of shaft
@@ -181,13 +181,13 @@ Partial Module MOD_DesignSection
             GenRectPileCapFixedDimensions = FF
         End Function
         Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As FootingModule.Footing
-            Dim FF As New FootingModule.Footing
+            Dim FF As New FootingModule.Footing(False)
             Dim myDside As Double
             Dim PileLength As Double
             Dim Xtri As Double
             Dim Ytri As Double
             Dim i As Integer
-            FF.RedimStages(GetNumberOfStages)
+            FF.RedimStages(GetNumberOfStages, False)
             FF.Shape = FootingModule.Footing.DesignCase2
 
             Select Case ProtoPile.GeneralType
@@ -249,7 +249,7 @@ Partial Module MOD_DesignSection
         End Function
 
         Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As FootingModule.Footing
-            Dim FF As New FootingModule.Footing
+            Dim FF As New FootingModule.Footing(False)
             Dim PileSpacingCalculated As Double
             Dim myDside As Double
             Dim cSpace As Double, dSpace As Double
@@ -260,7 +260,7 @@ Partial Module MOD_DesignSection
             Dim i As Integer, c As Integer, k As Integer
             Dim temp As Integer
 
-            FF.RedimStages(GetNumberOfStages)
+            FF.RedimStages(GetNumberOfStages, False)
             FF.Radius = D1 / 2
 
             Select Case ProtoPile.GeneralType

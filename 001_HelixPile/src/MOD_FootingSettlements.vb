@@ -130,7 +130,7 @@ Module MOD_FootingSettlements
             'the list of point loads is now adjusted to the incremental Qfi
             AdjustPointLoads(ListColElementPointLoads, Pinit, Qfinal)
             'Set the correction factor, default is 3
-            F.ReturnPlanArea(False)
+            F.ReturnPlanArea(False, CountryLookup.Project3D)
             ' The exponent spaces the steps densely at low load.
             Dim nb As Double = 3
             Dim DoTrans As Boolean = False

@@ -259,11 +259,11 @@ Module MOD_SlabStripGenerator
             Select Case F.SlabDesignData.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
-                    pD = F.Piles(iPILE).Element.Element.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
+                    pD = F.Piles(iPILE).Element.Pile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
                     ' Round to 3 decimals. Example: T 0.9 with diameter 0.4567 gives 1.357.
                     GetPileStripWidth = Math.Round(F.Thickness + pD, 3)
                 Case ePileCapStripMode.AutoPileDiameter
-                    GetPileStripWidth = Math.Round(F.Piles(iPILE).Element.Element.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
+                    GetPileStripWidth = Math.Round(F.Piles(iPILE).Element.Pile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
                 Case ePileCapStripMode.UseBaseWidth
                     GetPileStripWidth = F.Thickness
                 Case ePileCapStripMode.UseUserSelected

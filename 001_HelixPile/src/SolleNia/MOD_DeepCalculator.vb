@@ -41,7 +41,7 @@ Partial Module MOD_DeepCalculator
             ' soil code entry is anything other than exactly 1.
             If tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True) <> 1 Then LinearWaveLoadOptimizationMode = True
 
-            For Each PW As PerimeterWall In F.FootingLinks
+            For Each PW As FootingModule.FootingLink In F.FootingLinks
                 i += 1
                 Dim ANG As Double = PW.GetAngle()
 
@@ -196,7 +196,7 @@ Partial Module MOD_DeepCalculator
             Dim Lp As Double = 5 * Bs
             rayLength = Bs / 2
 
-            For Each PW As PerimeterWall In F.FootingLinks
+            For Each PW As FootingModule.FootingLink In F.FootingLinks
                 i += 1
 
                 For Each R As WallResults In PW.RES
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             Return CL
 
         End Function
-        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As PerimeterWall, ByRef nST As Integer, ByRef F As FootingModule.Footing, ByRef iPER As Integer) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As FootingModule.FootingLink, ByRef nST As Integer, ByRef F As FootingModule.Footing, ByRef iPER As Integer) As List(Of LinearLoad)
 
             ' No results returns Nothing, while a single result returns an empty list, since each
             ' load spans result i to i + 1.
@@ -480,7 +480,7 @@ Partial Module MOD_DeepCalculator
             Dim dirFlowToStr As Double = F.SectionStations(WWaveStability)
 
             Dim planPts As New List(Of NodeTools.Node)
-            For Each pw As PerimeterWall In F.FootingLinks
+            For Each pw As FootingModule.FootingLink In F.FootingLinks
                 planPts.Add(New NodeTools.Node With {.X = ((pw.N1.X + pw.N2.X) * 0.5), .Y = ((pw.N1.Y + pw.N2.Y) * 0.5)})
             Next
             TransformCoordinatesXrefNodes(planPts, F.CenterX, F.CenterY, DEG(dirFlowToStr), False)
@@ -507,7 +507,7 @@ Partial Module MOD_DeepCalculator
             Next
 
             Dim counterPW As Integer = -1
-            For Each pw As PerimeterWall In F.FootingLinks
+            For Each pw As FootingModule.FootingLink In F.FootingLinks
                 counterPW += 1
                 Dim normAngle As Double = pw.GetNormalAngle()
                 ' Only walls whose normal lies within about 87° of the flow direction (cos > 0.05)
@@ -566,7 +566,7 @@ Partial Module MOD_DeepCalculator
             Dim IndexPointOP As Integer = -1
             Dim IndexPointOR As Integer = -1
             Dim OptDist As Integer = 1000000000
-            For Each pw As PerimeterWall In F.FootingLinks
+            For Each pw As FootingModule.FootingLink In F.FootingLinks
                 indexOP += 1
                 indexOR = -1
                 For Each wr As WallResults In pw.RES
@@ -645,7 +645,7 @@ Partial Module MOD_DeepCalculator
             Dim listSprings As New List(Of slabSpring)
             Dim x As Integer = -1
             Dim jW As Integer
-            For Each pw As PerimeterWall In F.FootingLinks
+            For Each pw As FootingModule.FootingLink In F.FootingLinks
                 jW = -1
                 x += 1
                 For Each wr As WallResults In pw.RES
