@@ -539,7 +539,7 @@ Public Class FEfoundationslab3D
         PileCapResults.SmoothingStresses(slabnodes, slabElements)
         PileCapResults.getStressMinMax()
         ' Import output from push over pile groups
-        If MOD_3D_Project.DesignSections(nDesignSection).Stages(stg).HelicalSettings.LateralAssume.AnalysisType = eLateralAnalysisType.PUSHOVER Then
+        If MOD_3D_Project.DesignSections(nDesignSection).Stages(stg).GeneralInfo.LateralAssume.AnalysisType = eLateralAnalysisType.PUSHOVER Then
             ' Import output from push over pile groups (as a result of the piles constructed and initiated reactions) 'list of list    first list (pile groups) second point of few lists containing the unbalanced forces for each pile and for each pushover step
             ModMain.WaitFileToOpen(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
             ModMain.WaitIfFileExists(tclsaveDir & "PushOverOut.out", 0.1, 1.5)

@@ -5,14 +5,14 @@ Public Class FRM_DownDragSettings
         InitializeComponent()
         Dim iu As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nDES)
 
-        updateFRM(MOD_3D_Project.DesignSections(iu).Stages(iST).HelicalSettings.DownDragSettings)
+        updateFRM(MOD_3D_Project.DesignSections(iu).Stages(iST).GeneralInfo.DownDragSettings)
         ShowDialog()
 
         If GetFRM Then
-            GetForm(MOD_3D_Project.DesignSections(iu).Stages(iST).HelicalSettings.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(iST).HelicalSettings)
+            GetForm(MOD_3D_Project.DesignSections(iu).Stages(iST).GeneralInfo.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(iST).GeneralInfo)
             If ChkAllStages.Checked Then
                 For i = 1 To MOD_3D_Project.DesignSections(iu).Stages.Count - 1
-                    GetForm(MOD_3D_Project.DesignSections(iu).Stages(i).HelicalSettings.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(i).HelicalSettings)
+                    GetForm(MOD_3D_Project.DesignSections(iu).Stages(i).GeneralInfo.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(i).GeneralInfo)
                 Next
                 MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(iu), True)
                 MOD_DesignSection.ExamineAllLinks(iu, MOD_3D_Project.DesignSections())
@@ -20,7 +20,7 @@ Public Class FRM_DownDragSettings
             If ChkAllSections.Checked Then
                 For ii = 1 To MOD_3D_Project.DesignSections.GetUpperBound(0)
                     For i = 1 To MOD_3D_Project.DesignSections(ii).Stages.Count - 1
-                        GetForm(MOD_3D_Project.DesignSections(ii).Stages(i).HelicalSettings.DownDragSettings, MOD_3D_Project.DesignSections(ii).Stages(i).HelicalSettings)
+                        GetForm(MOD_3D_Project.DesignSections(ii).Stages(i).GeneralInfo.DownDragSettings, MOD_3D_Project.DesignSections(ii).Stages(i).GeneralInfo)
                     Next
                     MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(ii), True)
                 Next

@@ -272,7 +272,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
             Try
 
-                BearingFsInput.Text = MOD_3D_Project.Project3D.DesignSections(DSparent).Stages(t).FS_Bearing
+                BearingFsInput.Text = MOD_3D_Project.Project3D.DesignSections(DSparent).Stages(t).StabilityValue5
             Catch exx As Exception
 
                 BearingFsInput.Text = 1

@@ -445,7 +445,7 @@ Partial Public Class FRM_Main
 
 
             Try
-                WallLevelInput.Text = MOD_3D_Project.Project3D.DesignSections(DSi).Stages(cl).Water.Z
+                WallLevelInput.Text = MOD_3D_Project.Project3D.DesignSections(DSi).Stages(cl).WaterData.Z
             Catch ex As Exception
 
             End Try

@@ -22,7 +22,7 @@ Partial Public Class FRM_Main
 
             Y = X
 
-            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).HelicalSettings.CPT_TipMethod
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).GeneralInfo.CPT_TipMethod
 
 
             Dim ValueAs_Integer As Integer = TipMethodComboBox.SelectedIndex
@@ -41,7 +41,7 @@ Partial Public Class FRM_Main
 
                 For i As Integer = X To Y Step 1
 
-                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).HelicalSettings.CPT_TipMethod = ValueAs_Integer
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).GeneralInfo.CPT_TipMethod = ValueAs_Integer
                 Next
                 ZSval = TipMethodComboBox.Items(ValueAs_Integer)
                 TipMethodComboBox.Text = ZSval
@@ -73,7 +73,7 @@ Partial Public Class FRM_Main
 
             X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
             Y = X
-            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).HelicalSettings.CPT_fs_PercentToUpper
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).GeneralInfo.CPT_fs_PercentToUpper
 
             Dim ValueAs_Double As Double = CType(PercentBox.Text, Double)
 
@@ -85,7 +85,7 @@ Partial Public Class FRM_Main
                 End If
 
                 For i As Integer = X To Y Step 1
-                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).HelicalSettings.CPT_fs_PercentToUpper = ValueAs_Double
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).GeneralInfo.CPT_fs_PercentToUpper = ValueAs_Double
                 Next
 
             End If
@@ -125,7 +125,7 @@ Partial Public Class FRM_Main
 
             Y = X
 
-            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).HelicalSettings.CPT_EstTipProperties
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).GeneralInfo.CPT_EstTipProperties
             Dim ValueAs_Boolean As Boolean = EstTipPropToggle.Pressed
 
             If ValueAs_Boolean <> ValueBefore Then
@@ -150,7 +150,7 @@ Partial Public Class FRM_Main
                 End If
 
                 For i As Integer = X To Y Step 1
-                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).HelicalSettings.CPT_EstTipProperties = ValueAs_Boolean
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).GeneralInfo.CPT_EstTipProperties = ValueAs_Boolean
                 Next
 
             End If
@@ -181,7 +181,7 @@ Partial Public Class FRM_Main
 
             Y = X
 
-            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).HelicalSettings.IgnoreCPTsoilStrengths
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).GeneralInfo.IgnoreCPTsoilStrengths
 
             Dim ValueAs_Boolean As Boolean = IgnoreSamplePointsToggle.Pressed
 
@@ -193,7 +193,7 @@ Partial Public Class FRM_Main
                 End If
 
                 For i As Integer = X To Y Step 1
-                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).HelicalSettings.IgnoreCPTsoilStrengths = ValueAs_Boolean
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).GeneralInfo.IgnoreCPTsoilStrengths = ValueAs_Boolean
                 Next
 
             End If

@@ -43,16 +43,16 @@ Partial Public Class FormMainNew
                     Select Case ActionCode
                         Case 1 : relink = True
                         Case 2
-                            If ItemIndex > 0 And ItemIndex < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).SurfaceL.GetUpperBound(0) Then
-                                If MouseX < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).SurfaceL(ItemIndex - 1).X Or MouseX > MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).SurfaceL(ItemIndex + 1).X Then
+                            If ItemIndex > 0 And ItemIndex < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface.GetUpperBound(0) Then
+                                If MouseX < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex - 1).X Or MouseX > MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex + 1).X Then
                                     Exit Select
                                 Else
-                                    MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).SurfaceL(ItemIndex).X = MouseX
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).X = MouseX
                                     relink = True
                                 End If
                             End If
 
-                            MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).SurfaceL(ItemIndex).Y = MouseY
+                            MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).Y = MouseY
                             SummaryTableBuilder.AdjustSurfaceLoads(MOD_3D_Project.Project3D.DesignSections(iDS))
                             relink = True
                         Case 4
@@ -129,13 +129,13 @@ Partial Public Class FormMainNew
 
                         Case 7
                             If ItemIndex = 0 Then
-                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).Water.Z = MouseY
-                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).Water.Type = BinaryResources.GetInt(3)
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Z = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
 
                                 relink = True
                             ElseIf ItemIndex = 1 Then
-                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).Water.a = MouseY
-                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).Water.Type = BinaryResources.GetInt(3)
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.a = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
 
                                 relink = True
                             End If

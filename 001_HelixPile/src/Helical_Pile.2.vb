@@ -361,7 +361,7 @@ Partial Module MOD_Helical
             ReturnPYmultiliers.P = 1 : ReturnPYmultiliers.Y = 1
             Dim zDist As Double
             zDist = MOD_PileSettlementAnalysis.StressPointDistanceFromPileStart(Me, pst, iP)
-            ReturnPYmultiliers = DS.Stages(MyN).HelicalSettings.LateralAssume.ReturnPYmultsAtDepth(zDist)
+            ReturnPYmultiliers = DS.Stages(MyN).GeneralInfo.LateralAssume.ReturnPYmultsAtDepth(zDist)
 Whoa:
         End Function
         ''' <summary>

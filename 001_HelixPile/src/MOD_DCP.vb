@@ -261,7 +261,7 @@ Module MOD_DCP
         End Function
         Public Function GetLowBearingPressure(ByRef MyN As Integer,
                                                ByRef DS1 As MOD_DesignSection.DesignSection,
-                                               ByRef ST As MOD_StageClass.Stage,
+                                               ByRef ST As StageListHelpers.StageSettings,
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -290,7 +290,7 @@ Module MOD_DCP
             Dim MyU As Integer
             Dim E, G, LA As Double
             Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
-            Dim MYW As Double = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            Dim MYW As Double = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
             ' Effective stress at EL. It is recomputed per sample only when
             ' OptConsiderSressChanges is set; otherwise every sample uses this first value.
             Dim MySVE As Double = ModMain.SVE(MyN, X, EL, MYWEL, MYW, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
@@ -306,13 +306,13 @@ Module MOD_DCP
                 MySL = ModMain.SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
                 rEURcum += MySL.EurRatio
                 If OptConsiderSressChanges = True And i > 0 Then
-                    MYW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    MYW = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
                 E = MODsoils.SoilModel_ReturnE(MySL, MySVE, False)
 
-                If ST.HelicalSettings.Soil_EstimateE_FromSPT = True Then
+                If ST.GeneralInfo.Soil_EstimateE_FromSPT = True Then
                     ' Depth of EL below the ground surface, clamped at 0 for points above it.
                     Dim ELLL As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                     ELLL = ELLL - EL
@@ -362,7 +362,7 @@ Module MOD_DCP
 
         Public Function GetAverageBearingPressure(ByRef MyN As Integer,
                                                ByRef DS1 As MOD_DesignSection.DesignSection,
-                                               ByRef ST As MOD_StageClass.Stage,
+                                               ByRef ST As StageListHelpers.StageSettings,
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -397,7 +397,7 @@ Module MOD_DCP
             Dim EcumV, GmodCum, rEURcum As Double
             Dim MySPTestimate As New DCP_TRM_DuctileN10
 
-            MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
             MySVE = ModMain.SVE(MyN, X, EL, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
             ' Keeps the effective stress at EL before any per-sample update, for use in
             ' ReturnQult.
@@ -413,7 +413,7 @@ Module MOD_DCP
                 ' Sums rEur, not E, into EcumV; it becomes rEURave below.
                 EcumV += MySL.EurRatio
                 If OptConsiderSressChanges = True And i > 0 Then
-                    MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MyW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
@@ -423,7 +423,7 @@ Module MOD_DCP
                 ' pass.
                 ELLL = ELL - EL
                 ELLL = Math.Max(ELLL, 0.0#)
-                If ST.HelicalSettings.Soil_EstimateE_FromSPT = True Then
+                If ST.GeneralInfo.Soil_EstimateE_FromSPT = True Then
                     E = SetElasticityAtElevation(ELLL, MySL, MySVE, tempUserCode)
                 End If
 
@@ -441,7 +441,7 @@ Module MOD_DCP
             MyNSPT = Array_FindAverage(NSPT)
 
             ' MySL is the soil found at the last, deepest sample when the loop ends.
-            Return MySPTestimate.ReturnQult(MySL.SoilType, MyNSPT, DS1.ProjectInfo, DS1.Stages(MyN).HelicalSettings.CPT_fs_PercentToUpper, ELLL, CAP)
+            Return MySPTestimate.ReturnQult(MySL.SoilType, MyNSPT, DS1.ProjectInfo, DS1.Stages(MyN).GeneralInfo.CPT_fs_PercentToUpper, ELLL, CAP)
 
         End Function
 

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
 #Region "Surcharge loads due to strip loadsN Calculation"
 
 
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData,
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
                                                             ByRef DS As MOD_DesignSection.DesignSection,
@@ -650,21 +650,21 @@ Partial Module MOD_DeepCalculator
             End Try
             ' SurfaceL must hold at least one point. The Y of its last point is the level that
             ' left-side nodes are tested against for an exact match.
-            Dim MaxL As Integer = MyST.SurfaceL.GetUpperBound(0)
+            Dim MaxL As Integer = MyST.LeftSurface.GetUpperBound(0)
 
             Dim GWL As Double
             Dim GWLexc As Double
 
-            GWL = MyST.Water.Z
-            GWLexc = MyST.Water.Zexc
+            GWL = MyST.WaterData.Z
+            GWLexc = MyST.WaterData.Zexc
 
             ' With a custom water surface, both sides take the level of that surface at the wall's
             ' x, and Z and Zexc are not used.
-            If MyST.Water.UseCustomSurface Then
+            If MyST.WaterData.UseCustomSurface Then
 
-                GWL = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
+                GWL = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
 
-                GWLexc = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
+                GWLexc = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
             End If
 
             ' This is the ground level at the wall's x for the stage. Nodes below it carry soil.
@@ -679,7 +679,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SpLI(jj).IsActive(i) = False
                     MyW.SpLJ(jj).IsActive(i) = False
                 End If
-                If MyW.RES.EL(jj) = MyST.SurfaceL(MaxL).Y Then
+                If MyW.RES.EL(jj) = MyST.LeftSurface(MaxL).Y Then
                     MyW.SpLI(jj).IsActive(i) = False
                     MyW.SpLJ(jj).IsActive(i) = True
                 End If

@@ -289,7 +289,7 @@ Partial Module MOD_DeepCalculator
             Dim LcBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
             Dim ScratchWriter As New FileUtilities.LogFile()
-            Dim myList As New List(Of MOD_StageClass.Stage)
+            Dim myList As New List(Of StageListHelpers.StageSettings)
             'temporary soil parameters and propertied used for spring calculations
             For i As Integer = 0 To DS.GetNumberOfStages()
                 myList.Add(DS.Stages(i))
@@ -320,7 +320,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilMath.SoilData2)
+        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As StageListHelpers.StageSettings, ByRef s As SoilMath.SoilData2)
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 
@@ -366,7 +366,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As FootingModule.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
-            Dim tempStages As New List(Of MOD_StageClass.Stage)
+            Dim tempStages As New List(Of StageListHelpers.StageSettings)
             For i As Integer = 0 To DS.GetNumberOfStages()
                 tempStages.Add(DS.Stages(i))
             Next

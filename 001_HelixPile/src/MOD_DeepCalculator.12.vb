@@ -269,7 +269,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
                                                     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double,

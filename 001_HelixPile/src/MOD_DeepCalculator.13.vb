@@ -34,7 +34,7 @@ Partial Module MOD_DeepCalculator
         ''' <summary>Calculates the strip surcharge</summary>
         Public Shared Sub Calculate_StripSurcharge(ByVal MyN As Integer,
                                                    ByRef MyW As WallResults,
-                                                   ByRef MyST As MOD_StageClass.Stage,
+                                                   ByRef MyST As StageListHelpers.StageSettings,
                                                    ByRef DS As MOD_DesignSection.DesignSection,
                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                    ByRef SoilCase1 As Integer,
@@ -193,7 +193,7 @@ Partial Module MOD_DeepCalculator
                     ' field-surcharge branch then runs, and every line-load product below is zero.
                     If (S_X1 <= MyW.RES.x) Then
                         S_Z = MyW.RES.x
-                        MyST.SurfaceL.GetUpperBound(0)
+                        MyST.LeftSurface.GetUpperBound(0)
                         Zsur = ModMain.Y_Surface(S_Z, MyST)
                         P = 1.0
                         SGN = -1

@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' 0 for point loads, for loads on the wall, for sides skipped by IgnoreSide, and on any
         ''' exception.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As MOD_StageClass.Stage, ByRef MyWinst As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As StageListHelpers.StageSettings, ByRef MyWinst As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'MyWinst contains the wall in question (already copied from DS.WallResults(Winst))
             Dim IsSurfaceNew As Boolean
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
         ''' Load-factored sum of strip surcharge pressures at (x, z); y is not used. An empty list
         ''' returns 0, and an exception returns the sum reached so far.
         ''' </summary>
-        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As Project3D_Deep, Optional IgnoreSide As Integer = 0) As Double
+        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As Project3D_Deep, Optional IgnoreSide As Integer = 0) As Double
             Dim i As Integer
             Dim SH As Double, SH_Sum As Double, SH_Piece As Double
             Dim Ptmp As GraphDrawing2.DataPoint

@@ -372,7 +372,7 @@ EndSub:
 
         '''<summary>Calculate vertical stress produced by all line loads</summary>
         Public Shared Function Calculate_SZ_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
-                                ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+                                ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection,
                                 ByRef qPermCalc As Double, ByRef s As SoilCodeCase) As Double
 
             Dim f As Integer
@@ -411,7 +411,7 @@ EndSub:
         End Function
 
         Public Shared Function Calculate_SH_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
-                        ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
+                        ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults,
                         ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnoreSide As Integer, ByRef S As SoilCodeCase, ByRef mElastic As Double,
                         ByRef P3 As Project3D_Deep) As Double
 
@@ -525,7 +525,7 @@ EndSub:
         ''' <summary>
         ''' everything else is done in SurchargeApplyLateralFromVertical
         ''' </summary>
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyB As BoringHelpers.Boring,
@@ -556,7 +556,7 @@ EndSub:
 
         End Sub
 
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double)
 
             ' All four arrays use EL's upper bound, so their indices match the wall result levels.
@@ -567,8 +567,8 @@ EndSub:
             Dim ZToTotAct As Double() = New Double(mCount) {}
 
             Dim minX, maxx As Double
-            minX = ST.SurfaceL(0).X
-            maxx = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X
+            minX = ST.LeftSurface(0).X
+            maxx = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X
 
             Dim THETArad As Double
             THETArad = 90 - THETAdegV 'to support both +/- theta alternatively compare e.g. the '2 way case case3.wpf 09 07 2020 

@@ -23,7 +23,7 @@ Partial Module MOD_DeepCalculator
         ' ChApp = x in NormalX_ShearZ When thrust Applied on left side
         ' ChApp = x in NormalX_ShearZ When thrust Applied on right side
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
+                                    ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
                                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
 
@@ -35,8 +35,8 @@ Partial Module MOD_DeepCalculator
             Dim qRT(NoSp) As Double
 
             ' First and last surface X bound the spread on both sides.
-            Dim sx As Double = ST.SurfaceL(0).X
-            Dim dx As Double = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X
+            Dim sx As Double = ST.LeftSurface(0).X
+            Dim dx As Double = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X
 
             ' THETAdegV is measured from vertical; this turns it into radians from horizontal.
             ' Example: 30 becomes 60 degrees, about 1.047 rad. Callers use tgA = -Tan of it, so
@@ -66,7 +66,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilMath.SoilData2,
-                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As MOD_StageClass.Stage) As Double
+                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As StageListHelpers.StageSettings) As Double
 
             Dim OutSv As Double = 0
             ' An inactive spring or zero vertical stress returns 0 without computing Ka.
@@ -94,13 +94,13 @@ Partial Module MOD_DeepCalculator
 
         Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilMath.SoilData2,
                                                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallResults,
-                                                                    ByRef ST As MOD_StageClass.Stage) As Double
+                                                                    ByRef ST As StageListHelpers.StageSettings) As Double
 
             Dim SVa As Double = SurchargeOnSpringFromKaSV(S, MyN, SV1, ST)
             Dim SVo As Double = SurchargeOnSpringFromKoSV(S, MyN, SV1, MyW)
             ' Linear blend between active and at-rest: ratio 0 gives the Ka value, 1 the Ko value.
             ' Example: Ka part 3, Ko part 5, ratio 0.5 gives 4.
-            Dim SV As Double = SVa + (SVo - SVa) * ST.Drive_KaKoRat
+            Dim SV As Double = SVa + (SVo - SVa) * ST.DriveLimitFS
             Return SV
         End Function
 
@@ -108,21 +108,21 @@ Partial Module MOD_DeepCalculator
 
         ' Apply stripSurcharges According to Vertical stress DISTRIBUTION
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
                                                     ByRef StandardFactor As Double, ByRef MySpaceS As String)
 
-            Dim sx As Double = ST.SurfaceL(0).X
-            Dim dx As Double = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X
+            Dim sx As Double = ST.LeftSurface(0).X
+            Dim dx As Double = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X
             StripSurcharges_ApplyToVerticalStresses(S1, MyW, ST, DS, MyN, SVL, SVR, THETArad, sx, dx, TempUserCode, SoilCase1,
                 tempECHO, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
 
         End Sub
 
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
@@ -152,7 +152,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef MyLF As Double)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
 
         ' Return SV on point and subm Xlim
         Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
-                                             ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+                                             ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection,
                                              ByRef xLimL As Double, ByRef xLimR As Double,
                                              ByRef THETArad As Double, ByRef LF As Double) As Double
             Dim SVtoApply As Double
@@ -297,7 +297,7 @@ Partial Module MOD_DeepCalculator
         ' Integrates load on the nodes of Shell.LT.STRIP
         Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef z As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double,
-            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection) As Double
+            ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection) As Double
 
             Dim SV As Double
 
@@ -350,7 +350,7 @@ Partial Module MOD_DeepCalculator
 
         End Function
 
-        Public Shared Sub InsertStageSurfacePoints(ByRef X() As Double, ByRef Y() As Double, ByRef ST As MOD_StageClass.Stage,
+        Public Shared Sub InsertStageSurfacePoints(ByRef X() As Double, ByRef Y() As Double, ByRef ST As StageListHelpers.StageSettings,
             ByRef x1 As Double, ByRef x2 As Double, ByRef y1 As Double, ByRef y2 As Double)
             ' The incoming arrays are discarded and rebuilt as x1, surface vertices strictly
             ' between, then x2.
@@ -359,19 +359,19 @@ Partial Module MOD_DeepCalculator
             Dim Ni As Integer = 0
             X(0) = x1
             Y(0) = y1
-            Dim mub As Integer = ST.SurfaceL.GetUpperBound(0)
+            Dim mub As Integer = ST.LeftSurface.GetUpperBound(0)
             ' Interior vertices are added only if x2 does not pass the last surface point at 4
             ' decimals; otherwise just the two ends are kept.
-            If Round(x2, 4) <= Round(ST.SurfaceL(mub).X, 4) Then
-                For i = 0 To ST.SurfaceL.GetUpperBound(0)
+            If Round(x2, 4) <= Round(ST.LeftSurface(mub).X, 4) Then
+                For i = 0 To ST.LeftSurface.GetUpperBound(0)
                     ' Strict comparisons skip vertices equal to the ends and any not right of the
                     ' last one kept, so X stays increasing when SurfaceL is ordered by X.
-                    If ST.SurfaceL(i).X > X(Ni) And ST.SurfaceL(i).X < x2 Then
+                    If ST.LeftSurface(i).X > X(Ni) And ST.LeftSurface(i).X < x2 Then
                         Ni += 1
                         ReDim Preserve X(Ni)
                         ReDim Preserve Y(Ni)
-                        X(Ni) = ST.SurfaceL(i).X
-                        Y(Ni) = ST.SurfaceL(i).Y
+                        X(Ni) = ST.LeftSurface(i).X
+                        Y(Ni) = ST.LeftSurface(i).Y
                     End If
                 Next
             End If
@@ -575,7 +575,7 @@ Partial Module MOD_DeepCalculator
         ' FOR BOTH STRIP AND DESIGN SECTION DISTRIBUTION. The Array is transferred to be used in SLOPE.LT.STAB.
 
         Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallResults,
-            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+            ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptDistApproach As Integer,

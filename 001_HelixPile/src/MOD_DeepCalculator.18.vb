@@ -2,7 +2,7 @@ Partial Module MOD_DeepCalculator
 
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim i1, i2 As Integer
             Dim TTT As Double = THETAxRad1
@@ -50,7 +50,7 @@ Partial Module MOD_DeepCalculator
                 If tempX < EL(UBE) Then Exit Sub
                 ' Only a level stage surface between the edges takes the constant pressure
                 ' directly. Any other strip is integrated point by point below.
-                If StageSurfacePointsAreHorizontal(ST.SurfaceL, S1.x(0), S1.x(1), S1.z(0, MyN)) = True Then
+                If StageSurfacePointsAreHorizontal(ST.LeftSurface, S1.x(0), S1.x(1), S1.z(0, MyN)) = True Then
                     DetermineSurchargeProjections(S1, MyN, x, TTT, XlimL, XlimR, zint, EL, i1, i2)
                     If tempMYSIDE <= 0 Then
                         ApplyToSV(i1, i2, SVLI, SVLJ, S1.Qz(0, MyN) * LF)
@@ -123,7 +123,7 @@ Partial Module MOD_DeepCalculator
             SVI(i2) += q2
         End Sub
 
-        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
+        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
             Dim xInt(1) As Double
             Dim zInt(1) As Double
             xInt(0) = S1.x(0)
@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.
@@ -370,7 +370,7 @@ Partial Module MOD_DeepCalculator
 
             End If
         End Sub
-        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As SoilMath.SoilData2, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage) As Double
+        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As SoilMath.SoilData2, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings) As Double
             ' Elevations on or outside the band get no pressure. This also returns before the
             ' divisions below when Z1 equals Z2.
             If MyEL >= Z1 OrElse MyEL <= Z2 Then Return 0.0#

@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' vertical stress at each wall node, and adds the matching lateral load to the springs.
         ''' </summary>
         Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
-                                   ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
+                                   ByRef MyST As StageListHelpers.StageSettings, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
 
             If LF = 0 Then Exit Sub
@@ -100,14 +100,14 @@ Partial Module MOD_DeepCalculator
             N = Find_iAtEL(MyW, MyST.WallBottomActive)
 
             Ls.IsSurface = True
-            Dim ss As New MOD_StageClass.Stage
-            ReDim ss.SurfaceL(1)
-            ss.SurfaceL(0).X = MyST.SurfaceL(0).X
-            ss.SurfaceL(1).X = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X
+            Dim ss As New StageListHelpers.StageSettings
+            ReDim ss.LeftSurface(1)
+            ss.LeftSurface(0).X = MyST.LeftSurface(0).X
+            ss.LeftSurface(1).X = MyST.LeftSurface(MyST.LeftSurface.GetUpperBound(0)).X
             ' A surface set just above the higher of y1 and the first node puts the spread strip
             ' at ground level for SZ_StripLoad.
-            ss.SurfaceL(0).Y = Math.Max(y1, MyW.RES.EL(iST)) + 0.00001
-            ss.SurfaceL(1).Y = ss.SurfaceL(0).Y
+            ss.LeftSurface(0).Y = Math.Max(y1, MyW.RES.EL(iST)) + 0.00001
+            ss.LeftSurface(1).Y = ss.LeftSurface(0).Y
 
 
             If isRect Then
@@ -132,13 +132,13 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
+        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
                                                  ByRef iST As Integer, ByRef n As Integer)
 
 
             ' Method 1 uses Ko and method 8 uses Ka*Ko; every other value uses Ka. Left-side
             ' stresses are added and right-side stresses are subtracted.
-            If MyST.Drive_PressureMethod = 1 Then
+            If MyST.DriveMethod = 1 Then
 
 
                 For i = iST To n
@@ -147,7 +147,7 @@ Partial Module MOD_DeepCalculator
                     MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVRI(i), MyW)
                     MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVR(i), MyW)
                 Next
-            ElseIf MyST.Drive_PressureMethod = 8 Then
+            ElseIf MyST.DriveMethod = 8 Then
                 '''Ka*Ko method
 
                 For i = iST To n
@@ -169,13 +169,13 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
+        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
             Dim EL As Integer = MyW.RES.EL.GetUpperBound(0)
             Surcharge_ApplySVE_toQ(MyW, MyN, ST, SVLJ, SVLI, SVRJ, SVRI, 0, EL)
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As Project3D_Deep)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S

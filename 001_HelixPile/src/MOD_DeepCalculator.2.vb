@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' levels on each face. Nodes below WallBottomActive get zero pressure, but their HTL/HTR
         ''' entries are not written and keep whatever they held before.
         ''' </summary>
-        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             Dim Nstages As Integer = DS.GetNumberOfStages
             Dim S As Integer
             Dim convert As Double = 1000.0
@@ -58,13 +58,13 @@ Partial Module MOD_DeepCalculator
             Dim yRock As Double
             Dim Ysl As Double
             Dim Ysr As Double
-            S = MyST.SurfaceL.GetUpperBound(0)
+            S = MyST.LeftSurface.GetUpperBound(0)
 
             x = MyW.RES.x 'i = 0
             xr = MyW.RES.x + MyW.RES.W
             Ysl = ModMain.Y_Surface(x, MyST)
             Ysr = ModMain.Y_Surface(xr, MyST)
-            hwExSurfaceR = MODwater.Y_water(n, MyST.Water, xr, xr)
+            hwExSurfaceR = MODwater.Y_water(n, MyST.WaterData, xr, xr)
             ' If the custom surface throws, any level already assigned before the failure is kept.
             ' The left level can then come from the custom line while the right one stays at the
             ' Y_water value.
@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
@@ -194,13 +194,13 @@ Partial Module MOD_DeepCalculator
             Dim Ysr As Double 'ground surface elevation on right
             'find water level
 
-            S = MyST.SurfaceL.GetUpperBound(0)
+            S = MyST.LeftSurface.GetUpperBound(0)
             Dim x1 As Double = MyW.RES.x 'i = 0
             Dim x2 As Double = MyW.RES.x + MyW.RES.W
             Ysl = ModMain.Y_Surface(x1, MyST)
             Ysr = ModMain.Y_Surface(x2, MyST)
-            yl = MODwater.Y_water(S, MyST.Water, x1, x1)
-            yr = MODwater.Y_water(S, MyST.Water, x2, x2)
+            yl = MODwater.Y_water(S, MyST.WaterData, x1, x1)
+            yr = MODwater.Y_water(S, MyST.WaterData, x2, x2)
             Try
                 If MyGWT.UseCustomSurface Then
                     yl = MyGWT.CustomSurface.Y_Surface(x1)
@@ -654,7 +654,7 @@ Partial Module MOD_DeepCalculator
         ''' above the wall bottom, each face is replaced between its start node and the wall bottom
         ''' by a straight line to a common toe pressure.
         ''' </summary>
-        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             'find water level
             Dim x As Double
             Dim xr As Double
@@ -679,8 +679,8 @@ Partial Module MOD_DeepCalculator
             ' These levels come straight from Y_water. The custom surface and lining changes made
             ' inside Water_Hydrostatic are not applied to them, so the start nodes can differ from
             ' the levels behind the hydrostatic pressures.
-            Ywl = MODwater.Y_water(MyN, MyST.Water, x, x)
-            Ywr = MODwater.Y_water(MyN, MyST.Water, xr, xr)
+            Ywl = MODwater.Y_water(MyN, MyST.WaterData, x, x)
+            Ywr = MODwater.Y_water(MyN, MyST.WaterData, xr, xr)
             Call Water_Hydrostatic(MyN, MyW, MyST, MyGWT, DS, MyScratch)
 
             If Not ((Ywl <= MyST.WallBottomActive) And (Ywr <= MyST.WallBottomActive)) AndAlso (Ywl <> Ywr) Then

@@ -14,7 +14,7 @@ Partial Module MOD_DeepCalculator
         ''' factors first, then a load-combination override, otherwise selection by load position or
         ''' push direction, and finally optional division by StandardFactor.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyST As StageListHelpers.StageSettings,
     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String,
     ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder
@@ -157,11 +157,11 @@ CONTINUE1:
                 End If
             Else
                 'not on wall
-                n = MyST.SurfaceL.GetUpperBound(0)
+                n = MyST.LeftSurface.GetUpperBound(0)
                 ' The wall position is the X of the last SurfaceL point. Only the first load point
                 ' x(0) is compared with it, and a load exactly at the wall counts as the left
                 ' side.
-                Dim XWall As Double = MyST.SurfaceL(n).X
+                Dim XWall As Double = MyST.LeftSurface(n).X
                 If DR_Side <= 0 Then
                     If MyL.x(0) <= XWall Then
                         LoadFactor = TempUnFavourLoadFactor

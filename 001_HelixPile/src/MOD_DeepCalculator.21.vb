@@ -18,7 +18,7 @@ Partial Module MOD_DeepCalculator
         ''' vertical load relative to the unfavorable direction, and it is then divided by
         ''' StandardFactor when UseStandardFactorB is set.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyST As MOD_StageClass.Stage, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyST As StageListHelpers.StageSettings, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim EchoPart As String
             Dim tempFi As Double = 1
             Dim LoadCombinationDeterminationI As Integer = -1
@@ -179,7 +179,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the vertical stress at the point from the footings active in stage MyN. It
         ''' returns 0 when FT is Nothing.
         ''' </summary>
-        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep) As Double
             Dim i As Integer
             Dim tempSZ As Double
             Calculate_SZ_Footings_AtPoint = 0
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
         ''' strips. Each source has its own Try, so a failure in one counts as zero and the others
         ''' still add.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
+        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
             Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
             Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
@@ -283,7 +283,7 @@ Partial Module MOD_DeepCalculator
                 Dim tempX As Double = MyW.x
                 Dim tempY As Double = MyW.y
 
-                Dim tempSurface = ST.SurfaceL(0)
+                Dim tempSurface = ST.LeftSurface(0)
 
                 Dim tempXst As Double = ST.GetRightXLimit
             Catch ex As Exception
@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the horizontal stress from each load type. As with the vertical sum, a failing
         ''' source counts as zero.
         ''' </summary>
-        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
+        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
 
             Dim SXbuildings As Double
             Dim SXfooting As Double
@@ -359,7 +359,7 @@ Partial Module MOD_DeepCalculator
         ''' IgnoreSide -1 keeps only points with x &lt; FT.x, and 1 keeps only points with x &gt;
         ''' FT.x. A point exactly at FT.x is skipped for both. Any other value keeps both sides.
         ''' </summary>
-        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef ST As StageListHelpers.StageSettings, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
 
             Dim SX As Double
             ' Footing_Sx always receives one plate per metre from this routine.

@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' The `Calc_SX3D_Footings_AtPoint` function is used to calculate the horizontal stress in a structure due to footing loads, considering the load factors and the footing properties. 
         ''' This function is essential for analyzing the influence of footing loads on the structure.
         ''' </summary>
-        Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double,
+        Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef ST As StageListHelpers.StageSettings, ByRef x As Double, ByRef y As Double,
                                                           ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
                                                           ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
@@ -43,7 +43,7 @@ Partial Module MOD_DeepCalculator
         ''' <summary>
         ''' returns footing stress at X Y Z
         ''' </summary>
-        Public Shared Sub Footing_Sx(ByRef F As FootingModule.Footing, ByVal MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
+        Public Shared Sub Footing_Sx(ByRef F As FootingModule.Footing, ByVal MyN1 As Integer, ByRef ST As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
                                      ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             Dim tempQ As Double = 0
             Dim L As Double
@@ -227,7 +227,7 @@ ffffffffff:
         ''' <summary>
         ''' Vertical stress at point X, Y, Z for footing
         ''' </summary>
-        Public Shared Sub Footing_Sz(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
+        Public Shared Sub Footing_Sz(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
                                      ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As Project3D_Deep)
             Dim tempQz As Double = 0
 
@@ -570,7 +570,7 @@ ffffffffff:
         ''' USED FOR CALCULATION OF 
         ''' OF FOOTING IT CALCULATES LOAD OF FOOTINGS AT POINT
         ''' </summary>
-        Public Shared Function IntegrateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function IntegrateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep) As Double
             Dim i, j, NX, NY As Integer
             Dim dZ, L As Double
             Dim zSurface As Double

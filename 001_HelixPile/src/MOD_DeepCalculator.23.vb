@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         'for sx calclations.
 
         'purpose of the function: integrate point loads over buried footing:
-        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
+        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults,
                                                     ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double,
                                                     ByRef THETArad As Double,
                                                     ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
             Point_Load_Sx_3D_AREMA = r
 
         End Function
-        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As FootingModule.Footing, ByVal MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef IgnoreSigns As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As FootingModule.Footing, ByVal MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef IgnoreSigns As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim SxI(MyW.Nd) As Double
             Dim SxJ(MyW.Nd) As Double
             Dim sgn As Double 'find general sign and position of wall.

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="MyGWT"></param>
         ''' <param name="DS"></param>
         ''' <param name="MyScratch"></param>
-        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
 
             ' The left face is at RES.x and the right face one wall thickness further, e.g. x = 10
             ' and W = 0.6 give xR = 10.6.
@@ -26,8 +26,8 @@ Partial Module MOD_DeepCalculator
             'First find the surface left and right and the water level left and right
             SurfaceElL = ModMain.Y_Surface(xL, MyST)
             SurfaceElR = ModMain.Y_Surface(xR, MyST)
-            waterLEL = MODwater.Y_water(MyN, MyST.Water, xL, xL)
-            waterREL = MODwater.Y_water(MyN, MyST.Water, xR, xR)
+            waterLEL = MODwater.Y_water(MyN, MyST.WaterData, xL, xL)
+            waterREL = MODwater.Y_water(MyN, MyST.WaterData, xR, xR)
 
             ' Hydrostatic pressures are written first. The early exits below keep them as they
             ' are, and the rest of this sub only rescales or re-interpolates WpresL and WpresR.
@@ -61,7 +61,7 @@ Partial Module MOD_DeepCalculator
             ' does nothing when the start row is below the end row.
             If waterLEL > waterREL Then
                 iL_WLEL = Math.Max(iL_WLEL, iR_WLEL)
-                iR_SurfEL = Find_iAtEL(MyW, Math.Min(MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y, Math.Max(waterLEL, MyW.RES.Top - MyW.RES.L)))
+                iR_SurfEL = Find_iAtEL(MyW, Math.Min(MyST.LeftSurface(MyST.LeftSurface.GetUpperBound(0)).Y, Math.Max(waterLEL, MyW.RES.Top - MyW.RES.L)))
                 Dim dEL As Double = MyW.RES.EL(iR_SurfEL) - MyW.RES.EL(iR_WLEL)
                 Dim Wy As Double = waterREL - MyW.RES.Top - MyW.RES.L
                 Dim coef As Double = (2 * Wy + ScrW) / (dEL + 2 * Wy + ScrW)
@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep, ByRef SidesToInclude As Integer)
+        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep, ByRef SidesToInclude As Integer)
             If True Then
                 Dim xL As Double = MyW.RES.x
                 Dim xR As Double = MyW.RES.x + MyW.RES.W
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As MOD_StageClass.Stage, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As StageListHelpers.StageSettings, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL, iSoilR As Integer
@@ -174,14 +174,14 @@ Partial Module MOD_DeepCalculator
             ConversionFactor = 1 / MyI.ConvG
             ' These are the starting "previous soil" indices for the sample notes at the end, so a
             ' note is written where a row's soil index differs from them.
-            iSoilL = MyST.SurfaceL.GetUpperBound(0)
+            iSoilL = MyST.LeftSurface.GetUpperBound(0)
             iSoilR = 0
             Dim xL As Double = MyW.RES.x
             Dim xR As Double = MyW.RES.x + MyW.RES.W
             Dim ySurfaceL As Double = ModMain.Y_Surface(xL, MyST)
             Dim ySurfaceR As Double = ModMain.Y_Surface(xR, MyST)
-            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.Water, xL, xL)
-            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.Water, xR, xR)
+            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.WaterData, xL, xL)
+            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.WaterData, xR, xR)
             'Calculate total horizontal force on the left side
             MyW.SvTL(0, MyN) = 0
             MyW.SvTL(0, MyN) = 0
@@ -297,9 +297,9 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
             'INFO Water plug left and right: water that cannot pass in or out of the excavation
-            If MyST.Water.UseLining Then
+            If MyST.WaterData.UseLining Then
                 MyXML.Add_SimpleText("Lining is used (excavation side does not permit water to pass).")
-                If MyST.WaterIsPluggedLeft Then
+                If MyST.UseCenterWaterDrawdown Then
                     MyXML.Add_SimpleText("Left excavation side is plugged.")
                     ' A row exactly at surface level is first set to the water pressure and then
                     ' also reduced here.
@@ -316,7 +316,7 @@ Partial Module MOD_DeepCalculator
                         Next
                     End If
                 End If
-                If MyST.WaterIsPluggedRight Then
+                If MyST.UseSeepage Then
                     MyXML.Add_SimpleText("Right excavation side is plugged.")
                     dEL = ySurfaceR    'do a complete plug
                     gg = yWaterR - dEL
@@ -377,7 +377,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL As Integer
@@ -392,13 +392,13 @@ Partial Module MOD_DeepCalculator
                 MyW.SvL(i, MyN) = 0
             Next
             ConversionFactor = 1 / MyI.ConvG
-            iSoilL = MyST.SurfaceL.GetUpperBound(0)
+            iSoilL = MyST.LeftSurface.GetUpperBound(0)
             Dim xL As Double = MyW.RES.x
             Dim xR As Double = MyW.RES.x + MyW.RES.W
             Dim ySurfaceL As Double = ModMain.Y_Surface(xL, MyST)
             Dim ySurfaceR As Double = ModMain.Y_Surface(xR, MyST)
-            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.Water, xL, xL)
-            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.Water, xR, xR)
+            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.WaterData, xL, xL)
+            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.WaterData, xR, xR)
             'Calculate total horizontal force on the left side
             MyW.SvTL(0, MyN) = 0
             MyW.SvTL(0, MyN) = 0
@@ -446,13 +446,13 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
             'INFO Water plug left and right: water that cannot pass in or out of the excavation
-            If MyST.Water.UseLining Then
+            If MyST.WaterData.UseLining Then
                 MyXML.Add_SimpleText("Lining is used (excavation side does not permit water to pass).")
-                If MyST.WaterIsPluggedLeft Then
+                If MyST.UseCenterWaterDrawdown Then
                     MyXML.Add_SimpleText("Left excavation side is plugged.")
                     ' The plug depth here is the last point of SurfaceL, not ySurfaceL. It cancels
                     ' the ponded load above only when that point's Y equals ySurfaceL.
-                    dEL = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y    'do a complete plug
+                    dEL = MyST.LeftSurface(MyST.LeftSurface.GetUpperBound(0)).Y    'do a complete plug
                     gg = yWaterL - dEL
                     gg = Math.Max(gg, 0)
                     gg = gg * MyGWT.g * MyI.ConvG

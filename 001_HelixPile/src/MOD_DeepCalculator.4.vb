@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills SvTR and SvR for stage MyN on the right wall side only, using the ground and
         ''' water elevations at XRight. Earlier values for this stage are overwritten.
         ''' </summary>
-        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             'this sbr should ONLY be used for right side sressures... water from right side
             'this initializes SvTR and SvR
             Dim Indx As Integer
@@ -54,9 +54,9 @@ Partial Module MOD_DeepCalculator
             YRight = ModMain.Y_Surface(XRight, MyST)
 
             Dim WLeft As Double
-            WLeft = MODwater.Y_water(MyN, MyST.Water, XLeft, XLeft)
+            WLeft = MODwater.Y_water(MyN, MyST.WaterData, XLeft, XLeft)
             Dim WRight As Double
-            WRight = MODwater.Y_water(MyN, MyST.Water, XRight, XRight)
+            WRight = MODwater.Y_water(MyN, MyST.WaterData, XRight, XRight)
 
             MyW.SvTR(0, MyN) = 0.0
 
@@ -135,9 +135,9 @@ Partial Module MOD_DeepCalculator
             ' ground is taken off again at nodes strictly below both the water level and the
             ' ground. MyGWT.g * ConvG equals MyGWT.g / ActivePush, so at those nodes this
             ' removes the same pond load the block above added.
-            If MyST.Water.UseLining = True Then
+            If MyST.WaterData.UseLining = True Then
                 MyXML.Add_SimpleText("Lining is used (excavation side does not permit water to pass).")
-                If MyST.WaterIsPluggedRight Then
+                If MyST.UseSeepage Then
                     MyXML.Add_SimpleText("Right excavation side is plugged.")
                     y0 = YRight
                     TotalStressC = WRight - y0
@@ -176,7 +176,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection)
             'called after all other springs are activated
 
             Dim I As Integer
@@ -196,8 +196,8 @@ Partial Module MOD_DeepCalculator
             XRight = MyW.RES.x + MyW.RES.W
             YLeft = ModMain.Y_Surface(XLeft, MyST)
             YRight = ModMain.Y_Surface(XRight, MyST)
-            WLeft = MODwater.Y_water(MyN, MyST.Water, XLeft, XLeft)
-            WRight = MODwater.Y_water(MyN, MyST.Water, XRight, XRight)
+            WLeft = MODwater.Y_water(MyN, MyST.WaterData, XLeft, XLeft)
+            WRight = MODwater.Y_water(MyN, MyST.WaterData, XRight, XRight)
 
             For I = 0 To MyW.GetNd
 
@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
         ''' against the ground is redone only when CheckActivationsB is True, while submergence
         ''' is always redone.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -342,14 +342,14 @@ Partial Module MOD_DeepCalculator
             Dim IP As Integer
 
             For i = 0 To Nst
-                IP = MyST(i).SurfaceL.GetUpperBound(0)
-                YUW = MyST(i).Water.Z 'water elevation at left (Stage.water.z + upper left surcharge y1)
-                YUWE = MyST(i).Water.Zexc 'water elevation and right (Stage.water.zexc + lower right surcharge y2)
+                IP = MyST(i).LeftSurface.GetUpperBound(0)
+                YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
+                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
                 ' A custom water surface replaces both water levels with its elevation at the
                 ' wall x.
-                If MyST(i).Water.UseCustomSurface = True Then
-                    YUW = MyST(i).Water.CustomSurface.Y_Surface(MyW.RES.x)
-                    YUWE = MyST(i).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                If MyST(i).WaterData.UseCustomSurface = True Then
+                    YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                    YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
                 ' One ground elevation, taken at the wall x, is used for both sides.
@@ -420,7 +420,7 @@ Partial Module MOD_DeepCalculator
         ''' Works on a copy so the caller's boring keeps its layers. The equivalent boring is
         ''' built once from the first layer line at the wall x and used for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             'We are using dynamic layer creation here
             Dim myN As Integer
@@ -454,11 +454,11 @@ Partial Module MOD_DeepCalculator
             Next
 
             For i = 0 To Nst
-                IP = MyST(i).SurfaceL.GetUpperBound(0)
-                YUW = MyST(i).Water.Z 'water elevation at left (Stage.water.z + upper left surcharge y1)
-                YUWE = MyST(i).Water.Zexc 'water elevation and right (Stage.water.zexc + lower right surcharge y2)
-                If MyST(i).Water.UseCustomSurface = True Then
-                    YUW = MyST(i).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                IP = MyST(i).LeftSurface.GetUpperBound(0)
+                YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
+                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                If MyST(i).WaterData.UseCustomSurface = True Then
+                    YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
                 y1w = ModMain.Y_SurfaceGeneral(i, MyW.RES.x, DS)
@@ -476,7 +476,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(INDY).IsActive(i) = False
                         End If
 
-                        If MyW.RES.EL(INDY) = MyST(i).SurfaceL(IP).Y Then
+                        If MyW.RES.EL(INDY) = MyST(i).LeftSurface(IP).Y Then
                             MyW.SpLI(INDY).IsActive(i) = False
                             MyW.SpLJ(INDY).IsActive(i) = True
                         End If
@@ -522,7 +522,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds springs from a boring adjusted for the soil zones of each stage at the wall
         ''' x, then sets activation and submergence as in SetUp_SoilSpringStrengths_BASE.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -558,12 +558,12 @@ Partial Module MOD_DeepCalculator
             Dim IP As Integer
 
             For i = 0 To Nst
-                IP = MyST(i).SurfaceL.GetUpperBound(0)
-                YUW = MyST(i).Water.Z 'water elevation at left (Stage.water.z + upper left surcharge y1)
-                YUWE = MyST(i).Water.Zexc 'water elevation and right (Stage.water.zexc + lower right surcharge y2)
-                If MyST(i).Water.UseCustomSurface = True Then
-                    YUW = MyST(i).Water.CustomSurface.Y_Surface(MyW.RES.x)
-                    YUWE = MyST(i).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                IP = MyST(i).LeftSurface.GetUpperBound(0)
+                YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
+                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                If MyST(i).WaterData.UseCustomSurface = True Then
+                    YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                    YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
                 y1w = ModMain.Y_SurfaceGeneral(i, MyW.RES.x, DS)

@@ -8,7 +8,7 @@ Partial Module MOD_DeepCalculator
         ''' sets the activation and submerged flags of each spring node for every stage.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
-       ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
       ByRef DS As MOD_DesignSection.DesignSection,
       ByRef CheckActivationsB As Boolean,
@@ -74,14 +74,14 @@ Partial Module MOD_DeepCalculator
             Next j
 
             For j As Integer = 0 To NumLL
-                w = MyST(j).SurfaceL.GetUpperBound(0)
-                x = MyST(j).Water.Z
-                y = MyST(j).Water.Zexc
+                w = MyST(j).LeftSurface.GetUpperBound(0)
+                x = MyST(j).WaterData.Z
+                y = MyST(j).WaterData.Zexc
                 ' A custom water surface replaces both levels with one elevation taken at the wall
                 ' x, so both sides get the same water level.
-                If MyST(j).Water.UseCustomSurface Then
-                    x = MyST(j).Water.CustomSurface.Y_Surface(MyW.RES.x)
-                    y = MyST(j).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                If MyST(j).WaterData.UseCustomSurface Then
+                    x = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                    y = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
                 ' Yl is the ground surface elevation at the wall x for stage j. It drives the
                 ' activation of the springs.
@@ -100,7 +100,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLI(i).IsActive(j) = False
                             MyW.SpLJ(i).IsActive(j) = False
                         End If
-                        If MyW.RES.EL(i) = MyST(j).SurfaceL(w).Y Then
+                        If MyW.RES.EL(i) = MyST(j).LeftSurface(w).Y Then
                             MyW.SpLI(i).IsActive(j) = False
                             MyW.SpLJ(i).IsActive(j) = True
                         End If
@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean

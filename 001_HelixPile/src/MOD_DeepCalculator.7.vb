@@ -73,7 +73,7 @@ Partial Module MOD_DeepCalculator
 #End Region
 #Region "Setup SoilSprings CPT"
         Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection,
-                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
+                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                        ByRef Borings As List(Of BoringHelpers.Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
             ' stage.
@@ -89,7 +89,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage)
+                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
             ' stage. Only active springs are adjusted.
@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
         End Sub
         Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MyCPT As CptAnalysis.CptSounding, ByRef MyN As Integer,
                                                       ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
-                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage)
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
             ' give 7. The CPT is indexed by this depth, not by elevation.
             Dim Elevation As Double = YgroundInit - MyEL
@@ -176,12 +176,12 @@ Partial Module MOD_DeepCalculator
                 Next
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage))
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings))
             For MyN = 0 To MyST.Count - 1
                 RecheckSoilSpringAct(MyW, MyST(MyN), MyN)
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyN As Integer)
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyN As Integer)
             On Error Resume Next
             'This subroutine check's if the element has been slit in a new element. If so, the new element might be deactivated 
             Dim Y0 As Double = ModMain.Y_Surface(MyW.RES.x, MyST)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
             Next
         End Sub
 
-        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of MOD_StageClass.Stage),
+        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings),
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Without OptUpdateSu, every stage takes its clay strength from the stresses in column
             ' MyNo. With it, each stage uses its own stress column. Stages with UndrainedAnalysis
@@ -230,7 +230,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim F_Su As Double
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
             End If
             SetUp_SuSVE_ClayStrengths(MyN, MyNo, MyW, MySoils, MyST, F_Su, MyI)
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef LF_Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim ClaySoilsUsingClaySVE As Integer
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
-                                                        ByRef MyST As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+                                                        ByRef MyST As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Inactive springs keep their strength for this stage.
             If S.IsActive(MyN) = False Then Exit Sub
             If MySoils(S.SoilIndex(MyN)).SoilType = 1 AndAlso MySoils(S.SoilIndex(MyN)).UseClaySVEslope = True Then
@@ -316,7 +316,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
                                                              ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
@@ -362,7 +362,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
                                                                       ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
@@ -389,15 +389,15 @@ Partial Module MOD_DeepCalculator
             Next
 
             For I01 = 0 To ns
-                Dim MaxST0 As Integer = MyST(I01).SurfaceL.GetUpperBound(0)
+                Dim MaxST0 As Integer = MyST(I01).LeftSurface.GetUpperBound(0)
                 ' Left springs use the water level Z and right springs use Zexc. A custom water
                 ' surface replaces both with the same level at the wall x.
-                T1 = MyST(I01).Water.Z
-                T2 = MyST(I01).Water.Zexc
+                T1 = MyST(I01).WaterData.Z
+                T2 = MyST(I01).WaterData.Zexc
 
-                If MyST(I01).Water.UseCustomSurface Then
-                    T1 = MyST(I01).Water.CustomSurface.Y_Surface(MyW.RES.x)
-                    T2 = MyST(I01).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                If MyST(I01).WaterData.UseCustomSurface Then
+                    T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                    T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
                 Dim Y0_G As Double = ModMain.Y_SurfaceGeneral(I01, MyW.RES.x, DS)
@@ -452,7 +452,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
                                                                        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As Project3D_Deep)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
@@ -489,13 +489,13 @@ Partial Module MOD_DeepCalculator
 
 
             For I01 = 0 To ns
-                Dim I1 As Integer = MyST(I01).SurfaceL.GetUpperBound(0)
-                T1 = MyST(I01).Water.Z
-                T2 = MyST(I01).Water.Zexc
+                Dim I1 As Integer = MyST(I01).LeftSurface.GetUpperBound(0)
+                T1 = MyST(I01).WaterData.Z
+                T2 = MyST(I01).WaterData.Zexc
 
-                If MyST(I01).Water.UseCustomSurface Then
-                    T1 = MyST(I01).Water.CustomSurface.Y_Surface(MyW.RES.x)
-                    T2 = MyST(I01).Water.CustomSurface.Y_Surface(MyW.RES.x)
+                If MyST(I01).WaterData.UseCustomSurface Then
+                    T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                    T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
 
@@ -511,7 +511,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLI(ii).IsActive(I01) = False
                             MyW.SpLJ(ii).IsActive(I01) = False
                         End If
-                        If MyW.RES.EL(ii) = MyST(I01).SurfaceL(I1).Y Then
+                        If MyW.RES.EL(ii) = MyST(I01).LeftSurface(I1).Y Then
                             MyW.SpLI(ii).IsActive(I01) = False   'It will randomly go in one of the following if statements otherwise
                             MyW.SpLJ(ii).IsActive(I01) = True       'It will randomly go in one of the following if statements otherwise
                         End If

@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
         ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
         ''' every per-stage array on the springs must hold that many entries.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim Myi, Myj As Integer
 
@@ -55,14 +55,14 @@ Partial Module MOD_DeepCalculator
 
             ' NStages is MyST.Count - 1, the same range as the property loops above.
             For Myi = 0 To NStages
-                Dim Nsurf = MyST.Item(Myi).SurfaceL.GetUpperBound(0)
-                AmtWater = MyST.Item(Myi).Water.Z
-                AmtWaterExc = MyST.Item(Myi).Water.Zexc
+                Dim Nsurf = MyST.Item(Myi).LeftSurface.GetUpperBound(0)
+                AmtWater = MyST.Item(Myi).WaterData.Z
+                AmtWaterExc = MyST.Item(Myi).WaterData.Zexc
                 ' A custom water surface overrides both Z and Zexc with the single surface
                 ' elevation at the wall X.
-                If MyST.Item(Myi).Water.UseCustomSurface Then
-                    AmtWater = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
-                    AmtWaterExc = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
+                If MyST.Item(Myi).WaterData.UseCustomSurface Then
+                    AmtWater = MyST.Item(Myi).WaterData.CustomSurface.Y_Surface(MyW.RES.X)
+                    AmtWaterExc = MyST.Item(Myi).WaterData.CustomSurface.Y_Surface(MyW.RES.X)
 
                 End If
 
@@ -536,7 +536,7 @@ Partial Module MOD_DeepCalculator
         ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
         ''' standard mode does not use it.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then

@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef MyN As Integer,
                                             ByRef MyB As BoringHelpers.Boring,
                                             ByRef MyW As MOD_WallResults.WallResults,
-                                            ByRef MyST As MOD_StageClass.Stage,
+                                            ByRef MyST As StageListHelpers.StageSettings,
                                             ByRef MyGWT As MODwater.GroundWaterStageData,
                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2))
@@ -413,14 +413,14 @@ Partial Module MOD_DeepCalculator
 
             End Try
 
-            Dim ise As Integer = MyST.SurfaceL.GetUpperBound(0)
-            WaterY = MyST.Water.Z
-            WaterYexc = MyST.Water.Zexc
+            Dim ise As Integer = MyST.LeftSurface.GetUpperBound(0)
+            WaterY = MyST.WaterData.Z
+            WaterYexc = MyST.WaterData.Zexc
             ' A custom water surface replaces both levels with the same elevation at the wall's x.
             ' Both sides then become submerged below one level.
-            If MyST.Water.UseCustomSurface Then
-                WaterY = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
-                WaterYexc = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
+            If MyST.WaterData.UseCustomSurface Then
+                WaterY = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
+                WaterYexc = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
             End If
             ' Both sides test against this same surface elevation, taken at the wall's x.
             SurchargeY = ModMain.Y_Surface(MyW.RES.x, MyST)

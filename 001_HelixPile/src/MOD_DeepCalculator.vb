@@ -97,9 +97,9 @@ Partial Module MOD_DeepCalculator
             Dim DistanceAbove As Double
             Dim DistanceBelow As Double
             For myStage = 0 To DS.Stages.GetUpperBound(0)
-                iWall = DS.Stages(myStage).SurfaceL.GetUpperBound(0)
+                iWall = DS.Stages(myStage).LeftSurface.GetUpperBound(0)
                 ' Each stage uses the Y of its last SurfaceL point as its surface elevation.
-                ELsurface = DS.Stages(myStage).SurfaceL(iWall).Y
+                ELsurface = DS.Stages(myStage).LeftSurface(iWall).Y
                 For j = 1 To n
                     If ELsurface < myWres.EL(j - 1) And ELsurface > myWres.EL(j) Then
                         'add this elevations
@@ -157,11 +157,11 @@ Partial Module MOD_DeepCalculator
         ''' Returns the first index with EL at or below it, or nd when it lies below the toe. Equal
         ''' surfaces use the right face.
         ''' </summary>
-        Public Shared Function Find_iExc(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage) As Integer
+        Public Shared Function Find_iExc(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings) As Integer
             Dim iExc As Integer
             Dim i As Integer
             Dim iwall As Integer
-            iwall = MyST.SurfaceL.GetUpperBound(0)
+            iwall = MyST.LeftSurface.GetUpperBound(0)
             Dim ELsurface1, ELsur2ace2 As Double
             iExc = 0
             ELsurface1 = ModMain.Y_Surface(MyW.RES.x, MyST)
@@ -199,11 +199,11 @@ Partial Module MOD_DeepCalculator
         ''' Mirror of Find_iExc: the higher face surface is taken as the retained ground, with the
         ''' same nd fallback below the toe.
         ''' </summary>
-        Public Function Find_iSur(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage) As Integer
+        Public Function Find_iSur(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings) As Integer
             Dim iSur As Integer
             Dim i As Integer
             Dim iwall As Integer
-            iwall = MyST.SurfaceL.GetUpperBound(0)
+            iwall = MyST.LeftSurface.GetUpperBound(0)
             Dim ELsurface1, ELsur2ace2 As Double
             iSur = 0
             ELsurface1 = ModMain.Y_Surface(MyW.RES.x, MyST)
@@ -316,7 +316,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub CalculateLEM_WaterPressuresAndVerticalStresses(ByRef MyN As Integer,
                                                                         ByRef MyW As MOD_WallResults.WallResults,
                                                                             ByRef DS As MOD_DesignSection.DesignSection,
-                                                                            ByRef MyST As MOD_StageClass.Stage,
+                                                                            ByRef MyST As StageListHelpers.StageSettings,
                                                                             ByRef MyGWT As MODwater.GroundWater,
                                                                             ByRef MyB As BoringHelpers.Boring,
                                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
@@ -330,7 +330,7 @@ Partial Module MOD_DeepCalculator
             ' Order is kept: water pressures, then vertical stresses, then spring activation, then
             ' SV_Springs. Water pressures take the stage's own MyST.Water, while MyGWT goes only
             ' to the vertical stress call.
-            Calculate_WaterPressures(MyN, MyW, MyST, MyST.Water, MyB, MyI, MySoils, tempUserCode, DS, UseCustomLineMode, True, MyScratch, P3)
+            Calculate_WaterPressures(MyN, MyW, MyST, MyST.WaterData, MyB, MyI, MySoils, tempUserCode, DS, UseCustomLineMode, True, MyScratch, P3)
             Calculate_VerticalStresses_Soil(MyN, MyW, MyB, MyST, MyGWT, MySoils, DS.ProjectInfo, DS, UseCustomLineMode, tempUserCode, True, MyST.MyXML, P3, -1)
             Activate_Springs(MyN, MyW, MyST, DS)
             SV_Springs(MyN, MyW)
@@ -338,7 +338,7 @@ Partial Module MOD_DeepCalculator
         ''' <summary>
         ''' Summary of all used water distribution models
         ''' </summary>
-        Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, _
+        Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, _
                                                    ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
@@ -351,19 +351,19 @@ Partial Module MOD_DeepCalculator
                 ' Flow, FShyd = -1 and FShydIsCalculated are reset before the mode branch. A mode
                 ' that does not compute them therefore leaves these values, not those of an
                 ' earlier stage.
-                MyST.QwaterFlow = 0
+                MyST.WaterElevationCenter = 0
                 Dim UnitMode As Integer = DS.MyInfo.UnitSystem
                 .Xmax = MyI.Right
                 .Xmin = MyI.Left
                 .Ymax = MyI.Top
                 .Ymin = MyI.Bottom
                 '
-                MyST.FShyd = -1
-                MyST.FShydIsCalculated = False
+                MyST.ReferenceLeft = -1
+                MyST.UseStrengthReduction = False
                 'check for custom waterlines
-                Dim UseLining As Boolean = MyST.Water.UseLining
+                Dim UseLining As Boolean = MyST.WaterData.UseLining
                 '
-                Select Case MyST.Water.Mode
+                Select Case MyST.WaterData.Mode
                     Case 1 'hydrostatic
                         If MyScratch IsNot Nothing Then
                             MyMsg = vbNewLine & vbTab & "3.1.A Hydrostatic water pressures"

@@ -88,7 +88,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).Water.IsTidal = MyChoice
+                DS.Stages(i).WaterData.IsTidal = MyChoice
             Next
 
         End Sub
@@ -131,7 +131,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).Water.WavesAreFloodLoads = MyChoice
+                DS.Stages(i).WaterData.WavesAreFloodLoads = MyChoice
             Next
         End Sub
 
@@ -175,7 +175,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).Water.WaterFlowAreFloodLoads = MyChoice
+                DS.Stages(i).WaterData.WaterFlowAreFloodLoads = MyChoice
             Next
         End Sub
 

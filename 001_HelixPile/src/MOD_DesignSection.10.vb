@@ -8,7 +8,7 @@ Partial Module MOD_DesignSection
     ''' step that throws is simply left out and the rest still draws. Later steps paint over earlier
     ''' ones, so the order of the blocks sets what lies on top.
     ''' </summary>
-    Public Sub UpdateExcavationStages(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
+    Public Sub UpdateExcavationStages(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
 
         Dim Project = MOD_3D_Project.Project3D
 
@@ -74,7 +74,7 @@ Partial Module MOD_DesignSection
                 HaveRightSideInfo = True
             End If
 
-            If DS.Stages(MyN).FlowNetIsCalculated Then
+            If DS.Stages(MyN).UseReferenceFactors Then
 
                 If MyDrawMyResults(12) Then
                     HaveRightSideInfoReady = True
@@ -116,7 +116,7 @@ Partial Module MOD_DesignSection
             ' MyWidth 1000 and SideInfoWidth 220 leave 740 for the graph.
             SectionGraphWidth = CInt(MyWidth - SideInfoWidth - 40)
 
-            If DS.Stages(MyN).FlowNetIsCalculated Then
+            If DS.Stages(MyN).UseReferenceFactors Then
 
                 If MyDrawMyResults(12) Then
                     HaveRightSideInfoReady = True
@@ -320,11 +320,11 @@ Partial Module MOD_DesignSection
 
                 ' The SPT log is needed when the stage derives E, Su or friction from SPT, uses
                 ' bearing equation 2, or uses equation 7 with a Texas cone record.
-                If DS.Stages(MyN).HelicalSettings.Soil_EstimateE_FromSPT Then ShowSPT = True
-                If DS.Stages(MyN).HelicalSettings.Soil_EstimateSu_FromSPT Then ShowSPT = True
-                If DS.Stages(MyN).HelicalSettings.SoilFrictionFromSPT > 0 Then ShowSPT = True
-                If DS.Stages(MyN).HelicalSettings.BearingCapEquation = 2 Then ShowSPT = True
-                If DS.Stages(MyN).HelicalSettings.BearingCapEquation = 7 Then
+                If DS.Stages(MyN).GeneralInfo.Soil_EstimateE_FromSPT Then ShowSPT = True
+                If DS.Stages(MyN).GeneralInfo.Soil_EstimateSu_FromSPT Then ShowSPT = True
+                If DS.Stages(MyN).GeneralInfo.SoilFrictionFromSPT > 0 Then ShowSPT = True
+                If DS.Stages(MyN).GeneralInfo.BearingCapEquation = 2 Then ShowSPT = True
+                If DS.Stages(MyN).GeneralInfo.BearingCapEquation = 7 Then
                     If Project.SPT_Records(DS.SPTindex).IsTexasCone Then
                         ShowSPT = True
                     End If
@@ -376,10 +376,10 @@ Partial Module MOD_DesignSection
 
                 ' This uses the same SPT-based triggers, except bearing equation 7 does not show
                 ' the DCP log.
-                If DS.Stages(MyN).HelicalSettings.Soil_EstimateE_FromSPT Then ShowDCP = True
-                If DS.Stages(MyN).HelicalSettings.Soil_EstimateSu_FromSPT Then ShowDCP = True
-                If DS.Stages(MyN).HelicalSettings.SoilFrictionFromSPT > 0 Then ShowDCP = True
-                If DS.Stages(MyN).HelicalSettings.BearingCapEquation = 2 Then ShowDCP = True
+                If DS.Stages(MyN).GeneralInfo.Soil_EstimateE_FromSPT Then ShowDCP = True
+                If DS.Stages(MyN).GeneralInfo.Soil_EstimateSu_FromSPT Then ShowDCP = True
+                If DS.Stages(MyN).GeneralInfo.SoilFrictionFromSPT > 0 Then ShowDCP = True
+                If DS.Stages(MyN).GeneralInfo.BearingCapEquation = 2 Then ShowDCP = True
 
                 If ShowDCP Or Show_Soil_CF Then
                     If DS.DCP_Index >= 0 Then
@@ -418,9 +418,9 @@ Partial Module MOD_DesignSection
         If DS.IsCalculated Then
             ' The seepage grid needs both a calculated section and a calculated flow net for this
             ' stage.
-            If DS.Stages(MyN).FlowNetIsCalculated And MyDrawMyResults(14) Then  'Draw Seepage
+            If DS.Stages(MyN).UseReferenceFactors And MyDrawMyResults(14) Then  'Draw Seepage
                 Try
-                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).Pwp, MyG, DS.MyInfo, Xo, Zo)
+                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).ReferenceFactors, MyG, DS.MyInfo, Xo, Zo)
                 Catch ex As Exception
 
                 End Try
@@ -428,7 +428,7 @@ Partial Module MOD_DesignSection
         End If
 
         Try
-            MODwater.DrawGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.MyInfo, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
+            MODwater.DrawGroundWaterTable(g, DS.Stages(MyN).WaterData, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.MyInfo, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
         Catch ex As Exception
 
         End Try
@@ -515,7 +515,7 @@ Partial Module MOD_DesignSection
             Try
                 If MyDrawMyResults(28) And DS.IsCalculated Then
                     ' The depth analysis flag is read from stage 0, whatever MyN is.
-                    If DS.Stages(0).HelicalSettings.PerformDepthAnalysis Then
+                    If DS.Stages(0).GeneralInfo.PerformDepthAnalysis Then
 
                         ' The settlement graph is pushed 60 px down when the depth capacity graph
                         ' is drawn.
@@ -551,7 +551,7 @@ Partial Module MOD_DesignSection
 
             Try
                 If MyDrawMyResults(24) And DS.IsCalculated Then
-                    If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis Then
+                    If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis Then
 
                         DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
 
@@ -621,7 +621,7 @@ Partial Module MOD_DesignSection
 
                     If Show_AssumptionsInBottomB = False Then
 
-                        Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60, Xo - 60, DS.Stages(MyN).Water, DS.ProjectInfo, DS, SmallFont)
+                        Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60, Xo - 60, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, SmallFont)
 
                         Try
 
@@ -638,7 +638,7 @@ Partial Module MOD_DesignSection
                         ' ScaleY 30 give 660.
                         Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10)
 
-                        Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, YoLabelLowOfGraph, Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, SmallFont)
+                        Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, YoLabelLowOfGraph, Xo - 20, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, SmallFont)
                     End If
 
                 Else

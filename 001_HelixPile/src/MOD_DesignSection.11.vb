@@ -11,7 +11,7 @@ Partial Module MOD_DesignSection
 #Region "Drawing"
 
     'Draws A Typical Stage of the Excavation
-    Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As MOD_StageClass.Stage,
+    Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As StageListHelpers.StageSettings,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Zo As Integer,
                                 ByRef MyWidth As Integer, ByRef MyHeight As Integer, Show_Env As Boolean, Fill_Env As Boolean, ByRef DS As DesignSection,
                                 ByRef Show_InfoOnSideB As Boolean, ByVal Show_AssumtionsInBottomB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean)
@@ -46,7 +46,7 @@ Partial Module MOD_DesignSection
     End Sub
 
     Sub DrawStageSurface(ByRef g As Graphics, ByVal MyXo As Integer, ByVal MyZo As Integer,
-                         ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                         ByRef MyS As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                          ByRef MyG As GraphDrawing2.GraphSettings, ByRef DS As DesignSection, ByRef MyFont As Font)
 
         Dim npL As Integer
@@ -60,12 +60,12 @@ Partial Module MOD_DesignSection
         End If
 
         ' This is the upper bound of SurfaceL, i.e. the last index, not the element count.
-        npL = MyS.SurfaceL.GetUpperBound(0)
+        npL = MyS.LeftSurface.GetUpperBound(0)
 
         ' Paper style sets the stored mark style to 0 and never sets it back.
         If OptionDrawPaperStyle Then DS.SurfaceSettings(0).LineWidth = 0
 
-        DrawDataSeries(g, MyXo, MyZo, DS.SurfaceSettings(0), MyG, MyS.SurfaceL, npL, MyFont)
+        DrawDataSeries(g, MyXo, MyZo, DS.SurfaceSettings(0), MyG, MyS.LeftSurface, npL, MyFont)
 
     End Sub
 

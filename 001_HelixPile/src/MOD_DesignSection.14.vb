@@ -6,7 +6,7 @@ Partial Module MOD_DesignSection
     ''' is still drawn.
     ''' </summary>
     Public Sub UpdateExcavationStagesOnlyPile(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer,
-ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer,
+ByRef MyHeight As Integer, ByRef MyS As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer,
                                              ByVal Xo As Integer, ByVal Zo As Integer, ShowInfoOnSideB As Boolean,
 Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean,
 ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean,
@@ -51,7 +51,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
         ' AllIsCalculated, so the narrower result width below applies only when assumptions are
         ' hidden.
         If Show_AssumptionsB = False Then
-            If DS.Stages(MyN).FlowNetIsCalculated = True Then
+            If DS.Stages(MyN).UseReferenceFactors = True Then
                 If MyDrawMyResults(12) = True Then ShowCheck = True 'water pressure
                 If MyDrawMyResults(11) = True Then ShowCheck = True 'Soil load effective 
                 If MyDrawMyResults(16) = True Then ShowCheck = True 'Soil load hor effective 
@@ -70,7 +70,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
         Else
             ' Reserves the side text column (XText) plus a 40 px margin for the assumption table.
             DrawWidth = MyWidth - XText - 40
-            If DS.Stages(MyN).FlowNetIsCalculated = True Then
+            If DS.Stages(MyN).UseReferenceFactors = True Then
                 If MyDrawMyResults(12) = True Then ShowCheck = True 'water pressure
                 If MyDrawMyResults(11) = True Then ShowCheck = True 'Soil load effective 
                 If MyDrawMyResults(16) = True Then ShowCheck = True 'Soil load hor effective 
@@ -232,7 +232,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
             Try
                 If ShowInfoOnSideB = False Then 'under model
                     If Show_AssumptionsInBottomB = False Then
-                        Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60, Xo - 60, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
+                        Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60, Xo - 60, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, MyFontSmall)
                         Try
                             If DS.Stages(MyN).EQ_Use = True Then Call Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GlobalXY, Xo, Zo - 60, Xo + MyWidth, MyFontMedium)
                         Catch ex As Exception
@@ -242,7 +242,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                         ' The pixel row just below the model bottom: Zo plus the Y range in
                         ' pixels, plus 10.
                         PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10)
-                        Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, PLX, Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
+                        Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, PLX, Xo - 20, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, MyFontSmall)
                     End If
                 Else
                     Call Draw_GeneralAssumptionTableOnSide(g, MyN, DS, PointStartColumnRatio.X, FIXPOINT, XText, LoadGroup_NrOfLabels, MyFontMedium, MyFontMedium, False, DrawColor)

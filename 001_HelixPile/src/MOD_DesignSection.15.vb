@@ -28,7 +28,7 @@ Partial Module MOD_DesignSection
     ''' ratio scale, the assumptions and soil code tables, the legend, the axes and the title. Each
     ''' part sits in its own Try, so a failure in one still lets the others draw.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As MOD_PileClass.Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As MOD_PileClass.Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
 
         Dim GraphScaleGeneral As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
         Dim GraphScaleGeneralM As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
@@ -89,7 +89,7 @@ Partial Module MOD_DesignSection
 
         If Show_AssumptionsB = False Then
 
-            If DS.Stages(MyN).FlowNetIsCalculated Then
+            If DS.Stages(MyN).UseReferenceFactors Then
                 If MyDrawMyResults(ResultOptions.PliftA) Then Show_FunctionOfDisplayB = True
                 If MyDrawMyResults(ResultOptions.PliftC) Then Show_FunctionOfDisplayB = True
                 If MyDrawMyResults(ResultOptions.PliftInf) Then Show_FunctionOfDisplayB = True
@@ -118,7 +118,7 @@ Partial Module MOD_DesignSection
 
 
             MyWidthResult = MyWidth - SpaceBetweenResults - 40
-            If DS.Stages(MyN).FlowNetIsCalculated Then
+            If DS.Stages(MyN).UseReferenceFactors Then
                 If MyDrawMyResults(ResultOptions.PliftA) Then Show_FunctionOfDisplayB = True
                 If MyDrawMyResults(ResultOptions.PliftC) Then Show_FunctionOfDisplayB = True
                 If MyDrawMyResults(ResultOptions.PliftInf) Then Show_FunctionOfDisplayB = True
@@ -312,7 +312,7 @@ Partial Module MOD_DesignSection
 
                     If Not Show_AssumptionsInBottomB Then
                         Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60,
-                                                                          Xo - 60, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
+                                                                          Xo - 60, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, MyFontSmall)
                         Try
                             'Draw seismic acceleration
                             If DS.Stages(MyN).EQ_Use Then ' add seismic analysis
@@ -330,7 +330,7 @@ Partial Module MOD_DesignSection
                         ' ScaleY 30 with Zo 50 gives 360.
                         Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10
                         Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, NewZo,
-                                                                          Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
+                                                                          Xo - 20, DS.Stages(MyN).WaterData, DS.ProjectInfo, DS, MyFontSmall)
                     End If
 
 
@@ -507,10 +507,10 @@ Partial Module MOD_DesignSection
 
                 Dim J As Integer = 0
                 For J = 0 To N
-                    DS.Stages(J).Water.Z += DZ
-                    DS.Stages(J).Water.Zexc += DZ
-                    If DS.Stages(J).Water.CustomSurface IsNot Nothing Then
-                        DS.Stages(J).Water.CustomSurface.Move(DX, DZ)
+                    DS.Stages(J).WaterData.Z += DZ
+                    DS.Stages(J).WaterData.Zexc += DZ
+                    If DS.Stages(J).WaterData.CustomSurface IsNot Nothing Then
+                        DS.Stages(J).WaterData.CustomSurface.Move(DX, DZ)
                     End If
 
                 Next
@@ -661,37 +661,37 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub Move_StageWaterPoints(ByRef S As MOD_StageClass.Stage, DX As Double, DZ As Double)
+    Public Sub Move_StageWaterPoints(ByRef S As StageListHelpers.StageSettings, DX As Double, DZ As Double)
 
         Dim I, J As Integer
         Dim NI As Double, NJ As Double
         ' The pore pressure grid exists only after a flow net calculation, so uncalculated stages
         ' are skipped.
-        If S.FlowNetIsCalculated Then
+        If S.UseReferenceFactors Then
 
-            NI = S.Pwp.GetUpperBound(0)
-            NJ = S.Pwp.GetUpperBound(1)
+            NI = S.ReferenceFactors.GetUpperBound(0)
+            NJ = S.ReferenceFactors.GetUpperBound(1)
             For I = 0 To NI
                 For J = 0 To NJ
-                    S.Pwp(I, J).X = S.Pwp(I, J).X + DX
-                    S.Pwp(I, J).Y = S.Pwp(I, J).Y + DZ
+                    S.ReferenceFactors(I, J).X = S.ReferenceFactors(I, J).X + DX
+                    S.ReferenceFactors(I, J).Y = S.ReferenceFactors(I, J).Y + DZ
                     ' Heads H and Ho shift by DZ together with Y, so they stay consistent with the
                     ' moved grid points.
-                    S.Pwp(I, J).H = S.Pwp(I, J).H + DZ
-                    S.Pwp(I, J).Ho = S.Pwp(I, J).Ho + DZ
+                    S.ReferenceFactors(I, J).H = S.ReferenceFactors(I, J).H + DZ
+                    S.ReferenceFactors(I, J).Ho = S.ReferenceFactors(I, J).Ho + DZ
                 Next
             Next
         End If
 
 
     End Sub
-    Public Sub Move_Stage(ByRef S As MOD_StageClass.Stage, DX As Double, DZ As Double)
+    Public Sub Move_Stage(ByRef S As StageListHelpers.StageSettings, DX As Double, DZ As Double)
         Dim J As Integer
-        Dim N As Integer = S.SurfaceL.GetUpperBound(0)
+        Dim N As Integer = S.LeftSurface.GetUpperBound(0)
         For J = 0 To N
 
-            S.SurfaceL(J).X = S.SurfaceL(J).X + DX
-            S.SurfaceL(J).Y = S.SurfaceL(J).Y + DZ
+            S.LeftSurface(J).X = S.LeftSurface(J).X + DX
+            S.LeftSurface(J).Y = S.LeftSurface(J).Y + DZ
         Next
     End Sub
     Public Sub Move_Borings(ByRef B As List(Of BoringHelpers.Boring), DX As Double, Dz As Double)

@@ -309,7 +309,7 @@ Partial Module MOD_DesignSection
 
         'Water node
         DesignSectionStageBlockICO = 46
-        Select Case DS(i).Stages(i1).Water.Mode
+        Select Case DS(i).Stages(i1).WaterData.Mode
             Case 1
                 If LangNumber = 1 Then
                     a = "Idrostatico"
@@ -342,7 +342,7 @@ Partial Module MOD_DesignSection
         End Select
 
 
-        a = a + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).Water.Z, 2))
+        a = a + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).WaterData.Z, 2))
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Add(a)
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Item(1).ImageIndex = DesignSectionStageBlockICO
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Item(1).SelectedImageIndex = DesignSectionStageBlockICO
@@ -478,7 +478,7 @@ Partial Module MOD_DesignSection
         Dim b As String
         Dim DesignSectionStageBlockICO As Integer
         DesignSectionStageBlockICO = 46
-        Select Case DS(i).Stages(i1).Water.Mode
+        Select Case DS(i).Stages(i1).WaterData.Mode
             Case 1
                 If LangNumber <> 1 Then
                     b = "Hydrostatic: "
@@ -508,7 +508,7 @@ Partial Module MOD_DesignSection
                 End If
                 DesignSectionStageBlockICO = DesignSectionStageBlockICO + 4
         End Select
-        b = b + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).Water.Z, 2))
+        b = b + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).WaterData.Z, 2))
 
         If b <> "" Then
             Get_WaterStageTreeText = b

@@ -14,7 +14,7 @@ Partial Module MOD_DesignSection
 
 
         ' Add stage
-        Public Sub AddStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
+        Public Sub AddStage(ByRef ST() As StageListHelpers.StageSettings, ByVal MyN As Integer)
             Dim i As Integer
             Dim N1 As Integer
 
@@ -24,7 +24,7 @@ Partial Module MOD_DesignSection
             'Redim Stages
             ReDim Preserve ST(MyN)
             'Initialize new stage, when needed
-            If ST(MyN) Is Nothing Then ST(MyN) = New MOD_StageClass.Stage()
+            If ST(MyN) Is Nothing Then ST(MyN) = New StageListHelpers.StageSettings()
 
             'Name
             If LangNumber <> 1 Then
@@ -34,16 +34,16 @@ Partial Module MOD_DesignSection
             End If
 
             'Copy surface of previous stage to new stage
-            N1 = ST(N1).SurfaceL.GetUpperBound(0)
+            N1 = ST(N1).LeftSurface.GetUpperBound(0)
             ' The point count follows the previous stage. ReDim Preserve keeps points already in
             ' the new stage up to that count.
-            ReDim Preserve ST(MyN).SurfaceL(N1)
+            ReDim Preserve ST(MyN).LeftSurface(N1)
             For i = 0 To N1
-                ST(MyN).SurfaceL(i) = ST(MyN - 1).SurfaceL(i)
+                ST(MyN).LeftSurface(i) = ST(MyN - 1).LeftSurface(i)
             Next i
             'Copy stage properties from previous stage to new stage
             CopyStage_Methods(ST(MyN - 1), ST(MyN), True, True, True)
-            ST(MyN).FlowNetIsCalculated = False
+            ST(MyN).UseReferenceFactors = False
             ST(MyN).IncludeInReport = ST(MyN - 1).IncludeInReport
             ST(MyN).IncludeInReport = True
 
@@ -90,7 +90,7 @@ Partial Module MOD_DesignSection
             N1 = MyN
             ' N1 is reset to the new stage index here, because above it held surface and line
             ' counts.
-            ST(N1 - 1).Water.CopyTo(ST(N1).Water, True, True)
+            ST(N1 - 1).WaterData.CopyTo(ST(N1).WaterData, True, True)
 
             'Add Footing stage
             Try
@@ -124,7 +124,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         ' Add stage for first run (similar to AddStage, but just for 1st run) Note. This is to make code cleaner
-        Public Sub AddStage_ForStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer, ByVal CopyCustomSlopes As Boolean)
+        Public Sub AddStage_ForStage(ByRef ST() As StageListHelpers.StageSettings, ByVal MyN As Integer, ByVal CopyCustomSlopes As Boolean)
             Dim i As Integer
             Dim N1 As Integer
 
@@ -135,14 +135,14 @@ Partial Module MOD_DesignSection
             ReDim Preserve ST(MyN)
 
             'Copy surface of previous stage to new stage
-            N1 = ST(N1).SurfaceL.GetUpperBound(0)
-            ReDim Preserve ST(MyN).SurfaceL(N1)
+            N1 = ST(N1).LeftSurface.GetUpperBound(0)
+            ReDim Preserve ST(MyN).LeftSurface(N1)
             For i = 0 To N1
-                ST(MyN).SurfaceL(i) = ST(MyN - 1).SurfaceL(i)
+                ST(MyN).LeftSurface(i) = ST(MyN - 1).LeftSurface(i)
             Next i
 
             'Copy stage properties from previous stage to new stage
-            ST(MyN).FlowNetIsCalculated = False
+            ST(MyN).UseReferenceFactors = False
             ' Only the stage itself is extended here. Layer lines, piles, surcharges, line loads,
             ' water and footings are not touched.
             CopyStage_Methods(ST(MyN - 1), ST(MyN), True, True, CopyCustomSlopes)
@@ -197,7 +197,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage
-        Public Sub DeleteStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
+        Public Sub DeleteStage(ByRef ST() As StageListHelpers.StageSettings, ByVal MyN As Integer)
             Dim i As Integer
 
             ' N1 is the last stage index before anything is removed. Del_Stage shrinks ST first,
@@ -283,7 +283,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage of all ST variables at allotted stage = MyN
-        Public Sub Del_Stage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer, ByRef IncludeCustomSlopes As Boolean)
+        Public Sub Del_Stage(ByRef ST() As StageListHelpers.StageSettings, ByVal MyN As Integer, ByRef IncludeCustomSlopes As Boolean)
             Dim i, j, k, N1 As Integer
             N1 = ST.GetUpperBound(0)
 
@@ -294,17 +294,17 @@ Partial Module MOD_DesignSection
                 For i = MyN To N1 - 1
                     Dim j_ As Integer = i + 1
                     'Surface
-                    j = ST(j_).SurfaceL.GetUpperBound(0)
+                    j = ST(j_).LeftSurface.GetUpperBound(0)
 
                     ST(i).Name = ST(j_).Name
                     CopyStage_Methods(ST(j_), ST(i), True, True, IncludeCustomSlopes)
                     ST(j_).IncludeInReport = ST(i).IncludeInReport
 
                     'Now surface lines
-                    ReDim Preserve ST(i).SurfaceL(j)
+                    ReDim Preserve ST(i).LeftSurface(j)
                     For k = 0 To j
-                        ST(i).SurfaceL(k).Y = ST(j_).SurfaceL(k).Y
-                        ST(i).SurfaceL(k).X = ST(j_).SurfaceL(k).X
+                        ST(i).LeftSurface(k).Y = ST(j_).LeftSurface(k).Y
+                        ST(i).LeftSurface(k).X = ST(j_).LeftSurface(k).X
                     Next
                 Next
 
@@ -364,7 +364,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Insert stage
-        Public Sub InsertStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
+        Public Sub InsertStage(ByRef ST() As StageListHelpers.StageSettings, ByVal MyN As Integer)
             'Add stage to arrays
             Dim n1, i As Integer
             Dim NameLT As String
@@ -460,28 +460,28 @@ Partial Module MOD_DesignSection
 
         End Sub
 
-        Public Sub CopyStage_Surface(ByRef ST() As MOD_StageClass.Stage, MyN1 As Integer, MyN2 As Integer)
+        Public Sub CopyStage_Surface(ByRef ST() As StageListHelpers.StageSettings, MyN1 As Integer, MyN2 As Integer)
             Dim i As Integer
 
-            Dim n1 As Integer = ST(MyN1).SurfaceL.GetUpperBound(0)
+            Dim n1 As Integer = ST(MyN1).LeftSurface.GetUpperBound(0)
             ' The target surface is resized to the source point count, so extra points in the
             ' target are dropped.
-            ReDim Preserve ST(MyN2).SurfaceL(n1)
+            ReDim Preserve ST(MyN2).LeftSurface(n1)
             For i = 0 To n1
-                ST(MyN2).SurfaceL(i) = ST(MyN1).SurfaceL(i)
+                ST(MyN2).LeftSurface(i) = ST(MyN1).LeftSurface(i)
             Next i
 
             'Copy stage properties from previous stage to new stage
             CopyStage_Methods(ST(MyN1), ST(MyN2), False, True, False)
         End Sub
 
-        Public Sub CopyStage_Surfaces(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopyMethodsB As Boolean)
+        Public Sub CopyStage_Surfaces(ByRef ST1 As StageListHelpers.StageSettings, ByRef ST2 As StageListHelpers.StageSettings, ByRef CopyMethodsB As Boolean)
             Dim i As Integer
 
-            Dim n1 As Integer = ST1.SurfaceL.GetUpperBound(0)
-            ReDim Preserve ST2.SurfaceL(n1)
+            Dim n1 As Integer = ST1.LeftSurface.GetUpperBound(0)
+            ReDim Preserve ST2.LeftSurface(n1)
             For i = 0 To n1
-                ST2.SurfaceL(i) = ST1.SurfaceL(i)
+                ST2.LeftSurface(i) = ST1.LeftSurface(i)
             Next i
 
             'Copy stage properties from previous stage to new stage
@@ -526,7 +526,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         Public Sub CopyStage_Water(ByVal MyN1 As Integer, ByVal MyN2 As Integer)
-            Stages(MyN1).Water.CopyTo(Stages(MyN2).Water, True, True)
+            Stages(MyN1).WaterData.CopyTo(Stages(MyN2).WaterData, True, True)
         End Sub
 
         'Paste stage N1 into stage N2 of design section DS
@@ -537,7 +537,7 @@ Partial Module MOD_DesignSection
                 Try
                     'Stages
                     If DS.Stages(N2) Is Nothing Then
-                        DS.Stages(N2) = New MOD_StageClass.Stage()
+                        DS.Stages(N2) = New StageListHelpers.StageSettings()
                     End If
                     'Surfaces
                     CopyStage_Surface(DS.Stages, N1, N2)

@@ -7,13 +7,13 @@ Partial Module MOD_DesignSection
         ''' settings are created on it before copying. ST1.HelicalSettings must already exist,
         ''' because only ST2's is created when missing.
         ''' </summary>
-        Public Sub CopyStage_Methods(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
-            If ST2.HelicalSettings Is Nothing Then
-                ST2.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
+        Public Sub CopyStage_Methods(ByRef ST1 As StageListHelpers.StageSettings, ByRef ST2 As StageListHelpers.StageSettings, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
+            If ST2.GeneralInfo Is Nothing Then
+                ST2.GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
             End If
             ' CopyTo writes into the existing object on ST2, which is why ST2's settings must
             ' exist first.
-            ST1.HelicalSettings.CopyTo(ST2.HelicalSettings)
+            ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
 
             If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
             If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
@@ -174,14 +174,14 @@ Partial Module MOD_DesignSection
             ST2.PARATIE_UseConventionalFS = ST1.PARATIE_UseConventionalFS
             ST2.UseLongTermConditions = ST1.UseLongTermConditions
             ST2.UseWedgeOptimization = ST1.UseWedgeOptimization
-            ST2.Wedge_PAS_DX = ST1.Wedge_PAS_DX
-            ST2.Wedge_ACT_DX = ST1.Wedge_ACT_DX
-            ST2.Wedge_ForceACT = ST1.Wedge_ForceACT
-            ST2.Wedge_ForcePAS = ST1.Wedge_ForcePAS
-            ST2.Wedge_ACTmax = ST1.Wedge_ACTmax
-            ST2.Wedge_ACTmin = ST1.Wedge_ACTmin
-            ST2.Wedge_PASmax = ST1.Wedge_PASmax
-            ST2.Wedge_PASmin = ST1.Wedge_PASmin
+            ST2.LimitValue5 = ST1.LimitValue5
+            ST2.LimitValue6 = ST1.LimitValue6
+            ST2.UseLowerLimit = ST1.UseLowerLimit
+            ST2.UseUpperLimit = ST1.UseUpperLimit
+            ST2.LimitValue2 = ST1.LimitValue2
+            ST2.LimitValue1 = ST1.LimitValue1
+            ST2.LimitValue4 = ST1.LimitValue4
+            ST2.LimitValue3 = ST1.LimitValue3
             ST2.UseDifferentCenterWaterEL = ST1.UseDifferentCenterWaterEL
             ST2.OptionStoreIntermediateSlopes = ST1.OptionStoreIntermediateSlopes
             ST2.IncludeWallFrictionForClays = ST1.IncludeWallFrictionForClays
@@ -201,8 +201,8 @@ Partial Module MOD_DesignSection
         ''' </summary>
         Public Sub ResetLeftRightLimits()
             For i = 0 To Stages.GetUpperBound(0)
-                Stages(i).SurfaceL(0).X = ProjectInfo.Left
-                Stages(i).SurfaceL(Stages(i).SurfaceL.GetUpperBound(0)).X = ProjectInfo.Right
+                Stages(i).LeftSurface(0).X = ProjectInfo.Left
+                Stages(i).LeftSurface(Stages(i).LeftSurface.GetUpperBound(0)).X = ProjectInfo.Right
             Next
         End Sub
 
@@ -570,8 +570,8 @@ Partial Module MOD_DesignSection
                 'in theory could still differ but we prefer to be consistent here
                 Try
                     For i = 0 To Stages.GetUpperBound(0)
-                        Stages(i).HelicalSettings.MyTB.FSgeo = FS_Geo
-                        Stages(i).HelicalSettings.MyTB.AllSTR = FS_STRhorizontalCompBrace
+                        Stages(i).GeneralInfo.MyTB.FSgeo = FS_Geo
+                        Stages(i).GeneralInfo.MyTB.AllSTR = FS_STRhorizontalCompBrace
                     Next
                 Catch ex As Exception
 

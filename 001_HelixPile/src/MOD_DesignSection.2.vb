@@ -117,7 +117,7 @@ Partial Module MOD_DesignSection
                 If n2b >= 0 Then
                     n1 = Math.Min(n2b, NStages)
                     For i = 0 To n1
-                        If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New MOD_StageClass.Stage
+                        If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New StageListHelpers.StageSettings
                         DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
                         DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
                         DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
@@ -141,14 +141,14 @@ Partial Module MOD_DesignSection
             End If
 
             For i = 0 To NStages
-                If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New MOD_StageClass.Stage
+                If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New StageListHelpers.StageSettings
                 Try
                     DS2.Stages(i).Name = DS1.Stages(i).Name
                 Catch ex As Exception
                 End Try
                 ModMain.CopyStage_Surfaces(DS1.Stages(i), DS2.Stages(i), False)
                 ModMain.CopyStage_Methods(DS1.Stages(i), DS2.Stages(i), CopySoilCodeOptionsB, True, True)
-                DS1.Stages(i).Water.CopyTo(DS2.Stages(i).Water, True, True)
+                DS1.Stages(i).WaterData.CopyTo(DS2.Stages(i).WaterData, True, True)
             Next
             ' Surfaces are not copied. The target gets one surface rebuilt from the borings.
             ReDim DS2.Surfaces(0)
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
         End Try
 
     End Sub
-    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As MOD_StageClass.Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
         ' Each surcharge is drawn in its own Try, so one failure does not stop the rest.
         ' Surcharges on the wall are not drawn here.
@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
         Next
 
     End Sub
-    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As MOD_Surcharges.Surcharge, ByRef ST() As MOD_StageClass.Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As MOD_Surcharges.Surcharge, ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim ScaleR As Double = SCLload
         Dim LineSize As Integer = 8
         Dim MyPen As New Pen(Color.DimGray)
@@ -335,7 +335,7 @@ Partial Module MOD_DesignSection
             SZ(0) = MySU.Q(MyStage).Z1
             qH(0) = MySU.Q(MyStage).qX1
             qV(0) = MySU.Q(MyStage).qZ1
-            n = ST(MyStage).SurfaceL.GetUpperBound(0)
+            n = ST(MyStage).LeftSurface.GetUpperBound(0)
             Try
                 ' Vertical load varies linearly from qZ1 at X1 to qZ2 at X2. For example, qZ1 =
                 ' 10, qZ2 = 20, X1 = 0 and X2 = 5 give minc = 2, so the load at x = 2 is 14.
@@ -352,8 +352,8 @@ Partial Module MOD_DesignSection
             ' An arrow is added at each ground profile vertex inside X1..X2, so the load follows
             ' the ground shape. Its intensity is interpolated at that vertex.
             For i = 0 To n - 1
-                Xin = ST(MyStage).SurfaceL(i).X
-                Zin = ST(MyStage).SurfaceL(i).Y
+                Xin = ST(MyStage).LeftSurface(i).X
+                Zin = ST(MyStage).LeftSurface(i).Y
                 If Xin >= MySU.X1 And Xin <= MySU.X2 Then
                     j = j + 1
                     ReDim Preserve SU(j)

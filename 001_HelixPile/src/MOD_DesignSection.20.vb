@@ -152,7 +152,7 @@ Module MOD_DesignSection
             For Each HP In Me.Supports
                 ' The tip elevation is Z minus MaxDepth times the sine of the angle in degrees, so
                 ' a 90 degree pile reaches the full MaxDepth below Z.
-                tempBottom = Math.Min(HP.MyPile.Z - Me.Stages(0).HelicalSettings.MaxDepth * Math.Sin(HP.MyPile.Angle * Math.PI / 180), tempBottom)
+                tempBottom = Math.Min(HP.MyPile.Z - Me.Stages(0).GeneralInfo.MaxDepth * Math.Sin(HP.MyPile.Angle * Math.PI / 180), tempBottom)
                 'round tempbottom to 5 increment
                 tempBottom = Int(tempBottom / increment) * increment
                 tempBottom -= increment 'always dig one deeper
@@ -202,7 +202,7 @@ Module MOD_DesignSection
             If Me.DeepFNDanalysisMode > 0 Then
                 'cycle through and set all stages to not perform depth analysis
                 For i = 0 To Me.Stages.Count - 1
-                    Me.Stages(i).HelicalSettings.PerformDepthAnalysis = False
+                    Me.Stages(i).GeneralInfo.PerformDepthAnalysis = False
                 Next
 
             End If
@@ -213,25 +213,25 @@ Module MOD_DesignSection
 
             '****temp fix
             'FILL IN SOIL EQUATIONS //Temp fix only
-            If Me.Stages(0).HelicalSettings.SoilFrictionFromSPT > 0 Then
-                Me.Soil_Equation.SoilFrictionSPT_Equation = Me.Stages(0).HelicalSettings.SoilFrictionFromSPT
+            If Me.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then
+                Me.Soil_Equation.SoilFrictionSPT_Equation = Me.Stages(0).GeneralInfo.SoilFrictionFromSPT
             End If
-            If Me.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = True Then
                 Me.Soil_Equation.EstimateE_FromSPT = True
             End If
 
-            If Me.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = True Then
                 Me.Soil_Equation.EstimateSu_FromSPT = True
             End If
 
-            If Me.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT = True Then
                 Me.Soil_Equation.EstimateKoOCR_FromSPT = True
             End If
             '****temp fix
 
             For i As Integer = 0 To Me.GetNumberOfStages
                 Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
-                Me.Stages(i).HelicalSettings.CopyTo(ana_HS)
+                Me.Stages(i).GeneralInfo.CopyTo(ana_HS)
                 ana_HS.PerformTorqueAnalysis = Me.PerformTorqueAnalysis
                 ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
 
@@ -310,9 +310,9 @@ Module MOD_DesignSection
 
             If Me.DeepFNDanalysisMode = 0 Then
                 For Each HP In Me.Supports
-                    HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
-                    HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
-                    HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).HelicalSettings.LateralAssume)
+                    HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).GeneralInfo.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).GeneralInfo.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).GeneralInfo.LateralAssume)
                 Next
             End If
 

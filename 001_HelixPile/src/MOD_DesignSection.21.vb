@@ -16,7 +16,7 @@ Partial Module MOD_DesignSection
             If nDesignSection = -1 Then Exit Sub
             ' Only analysis type 2 can have per-step output. All other types read one result set
             ' per stage.
-            If MOD_3D_Project.DesignSections(nDesignSection).Stages(StageCur).HelicalSettings.LateralAssume.AnalysisType <> 2 Then
+            If MOD_3D_Project.DesignSections(nDesignSection).Stages(StageCur).GeneralInfo.LateralAssume.AnalysisType <> 2 Then
                 systematicFEMmodel.importOutputOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", StageCur)
             Else
                 If MOD_3D_Project.DesignSections(DSindex).currentDynaStep > -1 Then
@@ -51,9 +51,9 @@ Partial Module MOD_DesignSection
             For stk = 0 To Stages.Count - 1
                 Dim xC As New List(Of Double)
                 Dim yC As New List(Of Double)
-                For stp = 0 To Stages(stk).SurfaceL.GetUpperBound(0)
-                    xC.Add(Stages(stk).SurfaceL(stp).X)
-                    yC.Add(Stages(stk).SurfaceL(stp).Y)
+                For stp = 0 To Stages(stk).LeftSurface.GetUpperBound(0)
+                    xC.Add(Stages(stk).LeftSurface(stp).X)
+                    yC.Add(Stages(stk).LeftSurface(stp).Y)
                 Next
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
@@ -90,9 +90,9 @@ Partial Module MOD_DesignSection
             For stk = 0 To Stages.Count - 1
                 Dim xC As New List(Of Double)
                 Dim yC As New List(Of Double)
-                For stp = 0 To Stages(stk).SurfaceL.GetUpperBound(0)
-                    xC.Add(Stages(stk).SurfaceL(stp).X)
-                    yC.Add(Stages(stk).SurfaceL(stp).Y)
+                For stp = 0 To Stages(stk).LeftSurface.GetUpperBound(0)
+                    xC.Add(Stages(stk).LeftSurface(stp).X)
+                    yC.Add(Stages(stk).LeftSurface(stp).Y)
                 Next
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
@@ -104,7 +104,7 @@ Partial Module MOD_DesignSection
 
             For p = 0 To Supports.Count - 1
                 ' Head rotation fixity comes from stage 0 only and is applied to every pile.
-                systematicFEMmodel.addPile(Supports(p), Stages(0).HelicalSettings.LateralAssume.HeadIsFixedForRotation)
+                systematicFEMmodel.addPile(Supports(p), Stages(0).GeneralInfo.LateralAssume.HeadIsFixedForRotation)
             Next
 
         End Sub

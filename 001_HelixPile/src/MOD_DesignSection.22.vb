@@ -127,7 +127,7 @@ Partial Module MOD_DesignSection
                             ' (upper bound 4) and 3 water entries copy indices 0 to 2, and stages
                             ' 3 and 4 keep the water read with the stages.
                             For i As Integer = 0 To Math.Min(Stages.GetUpperBound(0), readWaterStages.Count - 1)
-                                readWaterStages(i).CopyTo(Stages(i).Water, True, True)
+                                readWaterStages(i).CopyTo(Stages(i).WaterData, True, True)
                             Next
                         End If
                     Case "TorqueFactorProfile" : TorqueFactorProfile = xn.InnerText

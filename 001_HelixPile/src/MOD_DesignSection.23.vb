@@ -341,7 +341,7 @@ Partial Module MOD_DesignSection
                         ReDim Stages(UBound)
                     Case "Stage"
                         Dim ID As Integer = XN.Attributes("ID").InnerText
-                        Stages(ID) = New MOD_StageClass.Stage
+                        Stages(ID) = New StageListHelpers.StageSettings
                         ModMain.StageFromXML(XN, Stages(ID))
                 End Select
             Next XN
@@ -576,7 +576,7 @@ Partial Module MOD_DesignSection
         ''' </summary>
         Sub SetGroundSurfaceArray(ByRef MyN As Integer, ByRef Xg() As Double, ByRef Zg() As Double, ByRef OptionIncludeBeyondLimits As Boolean)
             Dim Np As Integer
-            Dim Ne As Integer = Stages(MyN).SurfaceL.GetUpperBound(0)
+            Dim Ne As Integer = Stages(MyN).LeftSurface.GetUpperBound(0)
             Dim Dif As Integer
             Dim i As Integer
             ' Dif is 1 only when the ends are extended; it shifts every surface point up by one
@@ -586,13 +586,13 @@ Partial Module MOD_DesignSection
 
             If OptionIncludeBeyondLimits Then
                 Xg(0) = ProjectInfo.Left - 50 * (ProjectInfo.Right - ProjectInfo.Left)
-                Zg(0) = Stages(MyN).SurfaceL(0).Y
+                Zg(0) = Stages(MyN).LeftSurface(0).Y
             End If
 
             ' Copies the stage surface into Xg and Zg, offset by Dif, in the original point order.
             For i = Dif To Ne + Dif
-                Xg(i) = Stages(MyN).SurfaceL(i - Dif).X
-                Zg(i) = Stages(MyN).SurfaceL(i - Dif).Y
+                Xg(i) = Stages(MyN).LeftSurface(i - Dif).X
+                Zg(i) = Stages(MyN).LeftSurface(i - Dif).Y
             Next i
 
             If OptionIncludeBeyondLimits Then
@@ -619,7 +619,7 @@ Partial Module MOD_DesignSection
         ''' <param name="i_EXC1"></param>
         ''' <returns></returns>
         ''' <remarks>If TRUE then an excavation will be done</remarks>
-        Function CheckIsLevel(ByRef MyST As MOD_StageClass.Stage, ByVal i_EXC1 As Integer) As Boolean
+        Function CheckIsLevel(ByRef MyST As StageListHelpers.StageSettings, ByVal i_EXC1 As Integer) As Boolean
 
 
             ' Returns True only if some segment has an end off the last point's elevation and
@@ -632,11 +632,11 @@ Partial Module MOD_DesignSection
             Dim X1, X2, J1, J2 As Double
             Dim AX, AZ1, AZ2 As Double
 
-            Dim UB As Integer = MyST.SurfaceL.GetUpperBound(0)
+            Dim UB As Integer = MyST.LeftSurface.GetUpperBound(0)
             ' The last surface point sets both the reference elevation and the start of the test
             ' line.
-            Dim BAS_LEVEL As Double = MyST.SurfaceL(UB).Y
-            Dim I1x As Double = MyST.SurfaceL(UB).X
+            Dim BAS_LEVEL As Double = MyST.LeftSurface(UB).Y
+            Dim I1x As Double = MyST.LeftSurface(UB).X
             Dim I1z As Double
             Dim k1 As Double = BAS_LEVEL
             Dim I2x As Double
@@ -646,10 +646,10 @@ Partial Module MOD_DesignSection
 
             AX = 0
             For i = 0 To UB - 1
-                X1 = MyST.SurfaceL(i).X
-                X2 = MyST.SurfaceL(i + 1).X
-                AZ1 = MyST.SurfaceL(i).Y
-                AZ2 = MyST.SurfaceL(i + 1).Y
+                X1 = MyST.LeftSurface(i).X
+                X2 = MyST.LeftSurface(i + 1).X
+                AZ1 = MyST.LeftSurface(i).Y
+                AZ2 = MyST.LeftSurface(i + 1).Y
                 HasX = GeometryHelpers.LinesIntersect(I1x, k1, AX, X1, AZ1, X2, AZ2, J1, I1z)
                 ' Segments lying wholly at the reference elevation never change the result,
                 ' whatever LinesIntersect returns.

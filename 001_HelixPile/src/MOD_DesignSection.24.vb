@@ -10,8 +10,8 @@ Partial Module MOD_DesignSection
             Try
                 Dim I As Integer, j As Integer
                 For I = n1 To n2
-                    For j = 0 To Stages(I).SurfaceL.GetUpperBound(0)
-                        Stages(I).SurfaceL(j).Y = MyEL
+                    For j = 0 To Stages(I).LeftSurface.GetUpperBound(0)
+                        Stages(I).LeftSurface(j).Y = MyEL
                     Next
                 Next
             Catch ex As Exception
@@ -37,7 +37,7 @@ Partial Module MOD_DesignSection
             ' A user FS below 1 is raised to 1 (0.8 becomes 1). The stage's custom FS on the next
             ' line is not clamped.
             FS = Math.Max(1, HA.FS_HelicalBearing)
-            If DS.Stages(MyN).UseCustomFSpiles Then FS = DS.Stages(MyN).FS_PILE_BEARING
+            If DS.Stages(MyN).UseWave Then FS = DS.Stages(MyN).WaveValue2
             ' This return sits outside the Try, so an exception from Return_PHI_g_ULT reaches the
             ' caller. The non-helical versions swallow it.
             If HA.RiskSettings.RiskMethod > 0 Then
@@ -68,8 +68,8 @@ Partial Module MOD_DesignSection
             Dim FS As Double
             FS = Math.Max(1, HA.FS_HelicalShaft)
             Dim F_Skin As Double
-            If DS.Stages(MyN).UseCustomFSpiles Then
-                FS = DS.Stages(MyN).FS_PILE_SHAFT
+            If DS.Stages(MyN).UseWave Then
+                FS = DS.Stages(MyN).WaveValue1
             End If
             If HA.RiskSettings.RiskMethod > 0 Then
                 Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, -1)
@@ -105,7 +105,7 @@ Partial Module MOD_DesignSection
         Public Function Return_FS_Bearing(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer, ByRef SL As EarthPressure.SoilLayer2, ByRef HA As Helical_Analysis_Settings) As Double
             Dim FS As Double
             FS = Math.Max(1, HA.FS_HelicalBearing)
-            If DS.Stages(MyN).UseCustomFSpiles Then FS = DS.Stages(MyN).FS_PILE_BEARING
+            If DS.Stages(MyN).UseWave Then FS = DS.Stages(MyN).WaveValue2
             ' The default index 2 remains only when no soil code is active, or when the pile type
             ' is not listed in the Select.
             Dim QCindex As Integer = 2
@@ -203,7 +203,7 @@ Partial Module MOD_DesignSection
             Dim QCindex As Integer
             Dim FS As Double
             FS = Math.Max(1, HA.FS_HelicalShaft)
-            If DS.Stages(MyN).UseCustomFSpiles Then FS = DS.Stages(MyN).FS_PILE_SHAFT
+            If DS.Stages(MyN).UseWave Then FS = DS.Stages(MyN).WaveValue1
 
             Dim F_Skin As Double
             F_Skin = FS
@@ -372,8 +372,8 @@ Partial Module MOD_DesignSection
                 ' With a soil code, the factors come from the code's load combination, so no
                 ' single number is shown.
                 If Stages(I).SoilCode_Use = False Then
-                    S(1, KK) = Math.Round(Stages(I).HelicalSettings.FS_HelicalBearing, 3)
-                    S(2, KK) = Math.Round(Stages(I).HelicalSettings.FS_HelicalShaft, 3)
+                    S(1, KK) = Math.Round(Stages(I).GeneralInfo.FS_HelicalBearing, 3)
+                    S(2, KK) = Math.Round(Stages(I).GeneralInfo.FS_HelicalShaft, 3)
                 Else
                     S(1, KK) = "Load comb."
                     S(2, KK) = "Load comb."
@@ -381,10 +381,10 @@ Partial Module MOD_DesignSection
 
                 ' Design time and corrosion method only mean something when design life is
                 ' examined. An unknown corrosion approach shows N/A.
-                If Stages(I).HelicalSettings.ExamineDesignLife = True Then
-                    S(3, KK) = Stages(I).HelicalSettings.TimeDesign
+                If Stages(I).GeneralInfo.ExamineDesignLife = True Then
+                    S(3, KK) = Stages(I).GeneralInfo.TimeDesign
                     T = "N/A"
-                    Select Case Stages(I).HelicalSettings.CorrosionApproach
+                    Select Case Stages(I).GeneralInfo.CorrosionApproach
                         Case 0
                             T = "ICC AC355"
                         Case 1
@@ -396,25 +396,25 @@ Partial Module MOD_DesignSection
                     S(8, KK) = "N/A"
                 End If
 
-                If Stages(I).HelicalSettings.IncludeTipResistance = True Then
+                If Stages(I).GeneralInfo.IncludeTipResistance = True Then
                     S(4, KK) = "Included"
                 Else
                     S(4, KK) = "Ignored"
                 End If
 
-                If Stages(I).HelicalSettings.UseLimitingEffectiveStress = True Then
-                    S(5, KK) = Math.Round(Stages(I).HelicalSettings.LimitSVE, 2) & " " & MOD_3D_Project.GeneralInfo.UnitS
+                If Stages(I).GeneralInfo.UseLimitingEffectiveStress = True Then
+                    S(5, KK) = Math.Round(Stages(I).GeneralInfo.LimitSVE, 2) & " " & MOD_3D_Project.GeneralInfo.UnitS
                 Else
                     S(5, KK) = "N/A"
                 End If
 
-                If Stages(I).HelicalSettings.IncludeShaftFriction = True Then
+                If Stages(I).GeneralInfo.IncludeShaftFriction = True Then
                     S(6, KK) = "Included"
                     ' Supports must hold at least one pile. Only the first pile's shaft decides
                     ' the friction method for every stage. Soil bonds apply only when the grout
                     ' diameter exceeds the anchor's Dp.
                     If Supports(0).MyPile.ShaftIsGrouted = True Then
-                        If Stages(I).HelicalSettings.UseSoilBonds = False Then
+                        If Stages(I).GeneralInfo.UseSoilBonds = False Then
                             S(7, KK) = "Effective stress"
                         Else
                             If Supports(0).MyPile.ShaftGroutDiameter > ModMain.HelicalAnchors(Supports(0).MyPile.Index).Dp Then
@@ -434,7 +434,7 @@ Partial Module MOD_DesignSection
                 T = " "
                 ' An unlisted equation code leaves a blank. "+T-z" is added only when settlement
                 ' analysis also sets the capacity.
-                Select Case Stages(I).HelicalSettings.BearingCapEquation
+                Select Case Stages(I).GeneralInfo.BearingCapEquation
                     Case 1
                         T = "Meyerhof/Hansen"
                     Case 0
@@ -458,7 +458,7 @@ Partial Module MOD_DesignSection
                     Case 10
                         T = "IS 2911 (2010)"
                 End Select
-                If Stages(I).HelicalSettings.PerformSettlementAnalysis = True And Stages(I).HelicalSettings.DefineCapFromSettlement = True Then
+                If Stages(I).GeneralInfo.PerformSettlementAnalysis = True And Stages(I).GeneralInfo.DefineCapFromSettlement = True Then
                     T = T & "+T-z"
                 End If
                 S(9, KK) = T 'bearing analysis method
@@ -493,26 +493,26 @@ Partial Module MOD_DesignSection
                 S(0, KK) = Stages(I).Name
                 ' Rows 1 to 7 describe the effective stress method only. They are N/A when
                 ' friction is ignored or soil bonds are used.
-                If Stages(I).HelicalSettings.IncludeShaftFriction = True And Stages(I).HelicalSettings.UseSoilBonds = False Then
-                    S(1, KK) = Math.Round(Stages(I).HelicalSettings.DFRP, 2)
-                    S(2, KK) = Math.Round(Stages(I).HelicalSettings.DFRC, 2)
-                    If Stages(I).HelicalSettings.MyTB.Adhesion_Mode = 1 Then 'if load dependent, adhesion value is fixed
-                        S(3, KK) = Math.Round(Stages(I).HelicalSettings.MyTB.Cmult, 3)
+                If Stages(I).GeneralInfo.IncludeShaftFriction = True And Stages(I).GeneralInfo.UseSoilBonds = False Then
+                    S(1, KK) = Math.Round(Stages(I).GeneralInfo.DFRP, 2)
+                    S(2, KK) = Math.Round(Stages(I).GeneralInfo.DFRC, 2)
+                    If Stages(I).GeneralInfo.MyTB.Adhesion_Mode = 1 Then 'if load dependent, adhesion value is fixed
+                        S(3, KK) = Math.Round(Stages(I).GeneralInfo.MyTB.Cmult, 3)
                     Else
                         S(3, KK) = "N/A"
                     End If
                     ' Only adhesion mode 0 uses the two limit/factor pairs. Every other mode shows
                     ' N/A for all four.
-                    If Stages(I).HelicalSettings.MyTB.Adhesion_Mode <> 0 Then
+                    If Stages(I).GeneralInfo.MyTB.Adhesion_Mode <> 0 Then
                         S(4, KK) = "N/A"
                         S(5, KK) = "N/A"
                         S(6, KK) = "N/A"
                         S(7, KK) = "N/A"
                     Else
-                        S(4, KK) = Math.Round(Stages(I).HelicalSettings.MyTB.Clim1, 3)
-                        S(5, KK) = Math.Round(Stages(I).HelicalSettings.MyTB.aC1, 3)
-                        S(6, KK) = Math.Round(Stages(I).HelicalSettings.MyTB.Clim2, 3)
-                        S(7, KK) = Math.Round(Stages(I).HelicalSettings.MyTB.aC2, 3)
+                        S(4, KK) = Math.Round(Stages(I).GeneralInfo.MyTB.Clim1, 3)
+                        S(5, KK) = Math.Round(Stages(I).GeneralInfo.MyTB.aC1, 3)
+                        S(6, KK) = Math.Round(Stages(I).GeneralInfo.MyTB.Clim2, 3)
+                        S(7, KK) = Math.Round(Stages(I).GeneralInfo.MyTB.aC2, 3)
                     End If
                 Else
                     S(1, KK) = "N/A"
@@ -527,13 +527,13 @@ Partial Module MOD_DesignSection
         End Sub
         Public Sub GenerateSurfaceArray(ByRef MyN As Integer, ByRef x() As Double, ByRef y() As Double)
             Dim I As Integer, J As Integer
-            J = Stages(MyN).SurfaceL.GetUpperBound(0)
+            J = Stages(MyN).LeftSurface.GetUpperBound(0)
             ' ReDim replaces the caller's arrays with new ones sized to the stage's surface point
             ' count.
             ReDim x(J), y(J)
             For I = 0 To J
-                x(I) = Stages(MyN).SurfaceL(I).X
-                y(I) = Stages(MyN).SurfaceL(I).Y
+                x(I) = Stages(MyN).LeftSurface(I).X
+                y(I) = Stages(MyN).LeftSurface(I).Y
             Next
         End Sub
 #End Region

@@ -19,7 +19,7 @@ Imports HelixPile.MOD_StoneColumn
 Imports HelixPile.MOD_SoilChanges
 
 Partial Module MOD_DesignSection
-    ' How a stage takes Su of clays (MOD_StageClass.Stage.UndrainedAnalysis, 0 drained, 1 all
+    ' How a stage takes Su of clays (StageListHelpers.StageSettings.UndrainedAnalysis, 0 drained, 1 all
     ' cohesive layers undrained, 2 only the flagged ones, as SoilAt_XYZ_BASE reads it).
     Private Enum UstrengthOption
         UseTopOFlayerSu = 0
@@ -348,7 +348,7 @@ Partial Module MOD_DesignSection
             Next MyP
 
             For Each MyST In Stages
-                If MyST.HelicalSettings.LateralAssume.AnalysisType = 1 Then Return True
+                If MyST.GeneralInfo.LateralAssume.AnalysisType = 1 Then Return True
             Next 'MyST
 
 L1:
@@ -407,7 +407,7 @@ L0:
             On Error GoTo L0
             Dim result As Boolean
             For i = 0 To Stages.GetUpperBound(0)
-                If Stages(i).HelicalSettings.LateralAssume.AnalysisType = 1 Then result = True : Exit For
+                If Stages(i).GeneralInfo.LateralAssume.AnalysisType = 1 Then result = True : Exit For
             Next i
 L0:
             Return result
@@ -418,8 +418,8 @@ L0:
         ''' </summary>
         Public Sub ApplySameFShelicalToAllStages(ByRef tempFSshaft As Double, ByRef tempFSbearing As Double)
             For i = 0 To Stages.GetUpperBound(0)
-                Stages(i).HelicalSettings.FS_HelicalShaft = tempFSshaft
-                Stages(i).HelicalSettings.FS_HelicalBearing = tempFSbearing
+                Stages(i).GeneralInfo.FS_HelicalShaft = tempFSshaft
+                Stages(i).GeneralInfo.FS_HelicalBearing = tempFSbearing
             Next i
         End Sub
         Public Sub ApplySameFShelicalToAllStages(ByRef tempFSshaft As Double, ByRef tempFSbearing As Double, ByRef DS() As DesignSection)
@@ -444,7 +444,7 @@ L0:
         Public Sub ApplyOptimizeDepthToAll(ByRef VAL As Boolean, ByRef DS() As DesignSection)
             For j = 0 To DS.GetUpperBound(0)
                 For i = 0 To DS(j).Stages.GetUpperBound(0)
-                    DS(j).Stages(i).HelicalSettings.PerformDepthAnalysis = VAL
+                    DS(j).Stages(i).GeneralInfo.PerformDepthAnalysis = VAL
                 Next i
             Next j
 
@@ -457,7 +457,7 @@ L0:
         Public Function NHsettingsAreSuggested() As Boolean
             Dim result As Boolean = True
             For i = 0 To Stages.GetUpperBound(0)
-                If Supports(0).MyPile.RecommendedNHmethodsAreSame(Stages(i).HelicalSettings) = False Then result = False : Exit For
+                If Supports(0).MyPile.RecommendedNHmethodsAreSame(Stages(i).GeneralInfo) = False Then result = False : Exit For
             Next i
             Return result
         End Function
@@ -468,7 +468,7 @@ L0:
         ''' </summary>
         Public Sub ApplyAxialGeoSuggestedSettings()
             For i = 0 To Stages.GetUpperBound(0)
-                Supports(0).MyPile.ApplyRecommendedNHmethods(Stages(i).HelicalSettings)
+                Supports(0).MyPile.ApplyRecommendedNHmethods(Stages(i).GeneralInfo)
             Next i
         End Sub
 
@@ -476,7 +476,7 @@ L0:
             Dim result As Boolean
 
             For i = 0 To Stages.GetUpperBound(0)
-                If Stages(i).HelicalSettings.BearingCapacityFormulation = 6 Then result = True : Exit For
+                If Stages(i).GeneralInfo.BearingCapacityFormulation = 6 Then result = True : Exit For
             Next i
 
             Return result
@@ -495,7 +495,7 @@ L0:
         ''' Gives the undrained strength at (X, Z) for stage MyN, starting from MySoil.c. With
         ''' UseTopOFlayerSu, that value is returned unchanged and no strength factor is applied.
         ''' </summary>
-        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
+        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                      ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As EarthPressure.SoilLayer2, ByRef DS As DesignSection) As Double
 
             Dim MyLayerIndex As Integer

@@ -422,16 +422,16 @@ Partial Module MOD_DesignSection
                 If Xo > MinX Then
                     For k = 0 To Stages.Count - 1
                         Dim lastindex As Integer
-                        lastindex = Stages(k).SurfaceL.Count
+                        lastindex = Stages(k).LeftSurface.Count
                         ' The surface line grows by one point at the front. The new point copies
                         ' the old first point's height, so the ground is extended flat. Each stage
                         ' needs at least one surface point.
-                        ReDim Preserve Stages(k).SurfaceL(lastindex)
+                        ReDim Preserve Stages(k).LeftSurface(lastindex)
                         For i = lastindex To 1 Step -1
-                            Stages(k).SurfaceL(i) = Stages(k).SurfaceL(i - 1)
+                            Stages(k).LeftSurface(i) = Stages(k).LeftSurface(i - 1)
                         Next
-                        Stages(k).SurfaceL(0).X = MinX
-                        Stages(k).SurfaceL(0).Y = Stages(k).SurfaceL(1).Y
+                        Stages(k).LeftSurface(0).X = MinX
+                        Stages(k).LeftSurface(0).Y = Stages(k).LeftSurface(1).Y
                     Next
 
                     ProjectInfo.Left = MinX
@@ -445,11 +445,11 @@ Partial Module MOD_DesignSection
 
                     For k = 0 To Stages.Count - 1
                         Dim lastindex As Integer
-                        lastindex = Stages(k).SurfaceL.Count
+                        lastindex = Stages(k).LeftSurface.Count
                         ' A flat end point is appended at MaxX with the last point's height.
-                        ReDim Preserve Stages(k).SurfaceL(lastindex)
-                        Stages(k).SurfaceL(lastindex).X = MaxX
-                        Stages(k).SurfaceL(lastindex).Y = Stages(k).SurfaceL(lastindex - 1).Y
+                        ReDim Preserve Stages(k).LeftSurface(lastindex)
+                        Stages(k).LeftSurface(lastindex).X = MaxX
+                        Stages(k).LeftSurface(lastindex).Y = Stages(k).LeftSurface(lastindex - 1).Y
                     Next
 
                     ProjectInfo.Right = MaxX
@@ -616,7 +616,7 @@ Partial Module MOD_DesignSection
 
         Public Sub SetWaterElevationsForFloods()
             For i = 0 To GetNumberOfStages()
-                MODwater.AdjustWaterElevationsForFlooding(Stages(i), Stages(i).Water)
+                MODwater.AdjustWaterElevationsForFlooding(Stages(i), Stages(i).WaterData)
             Next
         End Sub
 

@@ -48,7 +48,7 @@ Partial Module MOD_DesignSection
                 ' Each new stage gets SurfaceL with upper bound 1.
                 ReDim Me.Stages(nST)
                 For i = 0 To nST
-                    ReDim Me.Stages(i).SurfaceL(1)
+                    ReDim Me.Stages(i).LeftSurface(1)
                 Next
 
             End If
@@ -56,7 +56,7 @@ Partial Module MOD_DesignSection
         End Sub
         Public Sub SetLateralAnalysisModeAllStagesIgnore(ByRef val As Boolean)
             For Each st In Me.Stages
-                st.HelicalSettings.LateralAssume.IgnoreLateralAnalysisSinglepiles = val
+                st.GeneralInfo.LateralAssume.IgnoreLateralAnalysisSinglepiles = val
             Next
         End Sub
         Public Sub AddStagesForCPTmethods()
@@ -64,13 +64,13 @@ Partial Module MOD_DesignSection
             Dim n As Integer = Me.GetNumberOfStages()
             Dim fsSideKerisel As Boolean, fsSideLCPC As Boolean, fsSideEC7 As Boolean
             For i = 0 To n
-                Dim st As MOD_StageClass.Stage = Me.Stages(i)
+                Dim st As StageListHelpers.StageSettings = Me.Stages(i)
                 ' Presence is judged by the side-friction method code alone. A stage using code 5,
                 ' 4 or 3 blocks the matching stage whatever its tip settings, so a second call
                 ' adds nothing.
-                If st.HelicalSettings.CPT_fsSideMethod = 5 Then fsSideKerisel = True
-                If st.HelicalSettings.CPT_fsSideMethod = 4 Then fsSideLCPC = True
-                If st.HelicalSettings.CPT_fsSideMethod = 3 Then fsSideEC7 = True
+                If st.GeneralInfo.CPT_fsSideMethod = 5 Then fsSideKerisel = True
+                If st.GeneralInfo.CPT_fsSideMethod = 4 Then fsSideLCPC = True
+                If st.GeneralInfo.CPT_fsSideMethod = 3 Then fsSideEC7 = True
             Next
 
             ' Code 5 is added under the "CPT Eslami" label, 4 under "CPT LCPC" and 3 under "CPT
@@ -79,29 +79,29 @@ Partial Module MOD_DesignSection
                 AddStage(Me.Stages, n + 1)
                 n = n + 1
                 Me.Stages(n).Name = "CPT Eslami - " & Me.Stages(n).Name
-                Me.Stages(n).HelicalSettings.CPT_fsSideMethod = 5
-                Me.Stages(n).HelicalSettings.CPT_TipMethod = 5
-                Me.Stages(n).HelicalSettings.CPT_TipSearchMethod = 2
-                Me.Stages(n).HelicalSettings.CPT_TipUseGeometricAverage = True
+                Me.Stages(n).GeneralInfo.CPT_fsSideMethod = 5
+                Me.Stages(n).GeneralInfo.CPT_TipMethod = 5
+                Me.Stages(n).GeneralInfo.CPT_TipSearchMethod = 2
+                Me.Stages(n).GeneralInfo.CPT_TipUseGeometricAverage = True
             End If
             If Not fsSideLCPC Then
                 AddStage(Me.Stages, n + 1)
                 n = n + 1
                 Me.Stages(n).Name = "CPT LCPC - " & Me.Stages(n).Name
-                Me.Stages(n).HelicalSettings.CPT_fsSideMethod = 4
-                Me.Stages(n).HelicalSettings.CPT_TipMethod = 4
-                Me.Stages(n).HelicalSettings.CPT_TipSearchMethod = 2
-                Me.Stages(n).HelicalSettings.CPT_TipUseGeometricAverage = True
+                Me.Stages(n).GeneralInfo.CPT_fsSideMethod = 4
+                Me.Stages(n).GeneralInfo.CPT_TipMethod = 4
+                Me.Stages(n).GeneralInfo.CPT_TipSearchMethod = 2
+                Me.Stages(n).GeneralInfo.CPT_TipUseGeometricAverage = True
             End If
 
             If Not fsSideEC7 Then
                 AddStage(Me.Stages, n + 1)
                 n = n + 1
                 Me.Stages(n).Name = "CPT EC7 - " & Me.Stages(n).Name
-                Me.Stages(n).HelicalSettings.CPT_fsSideMethod = 3
-                Me.Stages(n).HelicalSettings.CPT_TipMethod = 3
-                Me.Stages(n).HelicalSettings.CPT_TipSearchMethod = 2
-                Me.Stages(n).HelicalSettings.CPT_TipUseGeometricAverage = True
+                Me.Stages(n).GeneralInfo.CPT_fsSideMethod = 3
+                Me.Stages(n).GeneralInfo.CPT_TipMethod = 3
+                Me.Stages(n).GeneralInfo.CPT_TipSearchMethod = 2
+                Me.Stages(n).GeneralInfo.CPT_TipUseGeometricAverage = True
             End If
         End Sub
 

@@ -356,7 +356,7 @@ Partial Module MOD_DesignSection
             ' draws.
             Try
                 Dim sx As Double
-                sx = DS.Stages(0).SurfaceL(0).X
+                sx = DS.Stages(0).LeftSurface(0).X
                 xo = CInt(MyXo + (sx - MyG.Xmin) * MyG.XScale)
                 SurfaceLineModule.DrawBoringSectionTableFormat(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, BoringIsDrawnOnRight, Soils)
             Catch ex As Exception
@@ -409,7 +409,7 @@ Partial Module MOD_DesignSection
     ''' Fills the soil layers of one boring under each surface segment of the stage, down to BotEL,
     ''' in the soils' colours.
     ''' </summary>
-    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
         Dim i As Integer, ii As Integer
         Dim Ltot As Integer
@@ -436,7 +436,7 @@ Partial Module MOD_DesignSection
         If MyG.DrawCurve = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
 
         Dim ISUPb As Integer
-        ISUPb = MyST.SurfaceL.GetUpperBound(0)
+        ISUPb = MyST.LeftSurface.GetUpperBound(0)
 
         Dim XP(ISUPb) As GraphDrawing2.DataPoint
 
@@ -457,7 +457,7 @@ Partial Module MOD_DesignSection
         Dim XP0 As Integer
         Dim xB1m As Double
         For i = 0 To ISUPb
-            XP(i) = MyST.SurfaceL(i)
+            XP(i) = MyST.LeftSurface(i)
         Next
         ' Xb0 and Xb1 hold screen Y values of elevations, despite the X in their names.
         Xb1 = CInt(MyYo + (BelowGradeElevation - Ymin) * ySign * ScaleY)

@@ -66,11 +66,11 @@ Partial Module MOD_DesignSection
     ''' Fills the zone between the stage's excavation line and the ground surface one segment at a
     ''' time. The inputs are only read; sorting and added points go into working copies.
     ''' </summary>
-    Public Sub DrawExcavationSurface(ByRef g As Graphics, ByRef target As Object, MyST As MOD_StageClass.Stage, MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyBackFillColor As Color)
+    Public Sub DrawExcavationSurface(ByRef g As Graphics, ByRef target As Object, MyST As StageListHelpers.StageSettings, MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyBackFillColor As Color)
         Dim i As Integer
         Dim k As Integer
         Dim iNT As Integer
-        Dim i1 As Integer = MyST.SurfaceL.GetUpperBound(0)
+        Dim i1 As Integer = MyST.LeftSurface.GetUpperBound(0)
         Dim i2 As Integer = MyS.ValuesX.GetUpperBound(0)
         Dim Ax As Double
         Dim Az As Double
@@ -118,8 +118,8 @@ Partial Module MOD_DesignSection
         Dim tmpSL As Double
         '===========================================SORT X ASC===================================================================================
         For i = 0 To i1
-            MyXT(i) = MyST.SurfaceL(i).X
-            MyZT(i) = MyST.SurfaceL(i).Y
+            MyXT(i) = MyST.LeftSurface(i).X
+            MyZT(i) = MyST.LeftSurface(i).Y
         Next
         iNT = i1
         k = iNT
@@ -629,7 +629,7 @@ Partial Module MOD_DesignSection
                     Case 2
                 End Select
 
-                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.Cases(CaseIndex), True, SC.Name, ShowAllFactors, DS.Supports(0).MyLoads, MyN, SC.Reinforcements(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).HelicalSettings.Shaft_Friction_Method, RedundencyCases)
+                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.Cases(CaseIndex), True, SC.Name, ShowAllFactors, DS.Supports(0).MyLoads, MyN, SC.Reinforcements(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).GeneralInfo.Shaft_Friction_Method, RedundencyCases)
             End If
 
 

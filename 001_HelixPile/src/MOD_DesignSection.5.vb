@@ -25,7 +25,7 @@ Imports netDxf.Objects
 Partial Module MOD_DesignSection
     ' Option codes of the stage settings that the assumption texts spell out.
     Private Class clsINCis
-        ' MOD_StageClass.Stage.UndrainedAnalysis as SoilAt_XYZ_BASE reads it: 0 drained, 1 every
+        ' StageListHelpers.StageSettings.UndrainedAnalysis as SoilAt_XYZ_BASE reads it: 0 drained, 1 every
         ' cohesive layer undrained, 2 only the layers flagged undrained.
         Public Enum clsUndrainedAnalysisOption
             Drained = 0
@@ -58,7 +58,7 @@ Partial Module MOD_DesignSection
         ' because the assignment is only reached after DrawTableGR returns.
         Try
 
-            DS.Stages(MyN).HelicalSettings.Generate_AssumptionsQuickTable(S, MyN, DS, MyFontCells, DS.Supports(0))
+            DS.Stages(MyN).GeneralInfo.Generate_AssumptionsQuickTable(S, MyN, DS, MyFontCells, DS.Supports(0))
 
             ' Rows 0 to GetUpperBound(1) are passed, so every row slot the generator allocated is
             ' drawn, filled or not.
@@ -107,7 +107,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Draw seismic accelerations and seismic method
     ''' </summary>
-    Public Sub Draw_SeismicAccel(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef Xloc As Integer, ByRef MyFont As Font)
+    Public Sub Draw_SeismicAccel(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef Xloc As Integer, ByRef MyFont As Font)
         Dim s0 As String
         Dim s1 As String
         Dim MyBrushB As New SolidBrush(Color.Black)
@@ -157,7 +157,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Draw soil code safety factors
     ''' </summary>
-    Public Sub Draw_SoilCode(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double, ByRef Xloc As Integer,
+    Public Sub Draw_SoilCode(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double, ByRef Xloc As Integer,
                              ByRef AllignFromRightB As Boolean, ByRef MyFont As Font)
         Dim s As String
         Dim MyBrushB As New SolidBrush(Color.Black)
@@ -195,7 +195,7 @@ Partial Module MOD_DesignSection
 
     End Sub 'Draw_SoilCode
 
-    Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double,
+    Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double,
                                  ByRef Xloc As Integer,
                                  ByRef GWT As GroundWaterStageData,
                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2,
@@ -368,7 +368,7 @@ Partial Module MOD_DesignSection
     ''' Fills S as a two-column table, with the label in S(0, i) and the value in S(1, i).
     ''' LangNumber 1 gives Italian text; any other value gives English.
     ''' </summary>
-    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyFont As Font)
         Dim MyBrushB As New SolidBrush(Color.Black)
         Dim MyWIDTH As Integer
         Dim Xloc As Integer

@@ -5,7 +5,7 @@ Partial Module MOD_DesignSection
     ''' line, then the driving and resisting choices, with DIVS closing each part. Values are
     ''' rounded for display, e.g. a multiplier of 1.23456 shows as 1.235.
     ''' </summary>
-    Public Function GET_ClassicalAssumptions(ByRef ST As MOD_StageClass.Stage, ByRef DIVS As String) As String
+    Public Function GET_ClassicalAssumptions(ByRef ST As StageListHelpers.StageSettings, ByRef DIVS As String) As String
         Dim SoilCode_Index As Integer = ST.SoilCode_Index
         Dim SoilCode_Case As Integer = ST.SoilCode_Case
         Dim DriveS As String
@@ -259,7 +259,7 @@ Partial Module MOD_DesignSection
     ''' crosses them, drop duplicate points, add cut vertices that lie below the surface, then lower
     ''' every surface point inside each cut span onto the cut.
     ''' </summary>
-    Public Sub PerformExcavation(ByVal MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
+    Public Sub PerformExcavation(ByVal MyN As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef Xcut() As Double, ByVal Ycut() As Double)
         Dim Nold As Integer
         Dim i As Integer
         Dim ii As Integer
@@ -295,15 +295,15 @@ Partial Module MOD_DesignSection
                 Y3 = Ycut(i + 1)
             End If
 
-            Nold = MyST.SurfaceL.GetUpperBound(0)
+            Nold = MyST.LeftSurface.GetUpperBound(0)
             If X3 <> X4 Then
                 ' The For bound is fixed when the loop starts, so the points inserted here do not
                 ' extend the scan. The segment starting at a new point is still visited at ii + 1.
                 For ii = 0 To Nold - 1
-                    X1 = MyST.SurfaceL(ii).X
-                    Y1 = MyST.SurfaceL(ii).Y
-                    X2 = MyST.SurfaceL(ii + 1).X
-                    Y2 = MyST.SurfaceL(ii + 1).Y
+                    X1 = MyST.LeftSurface(ii).X
+                    Y1 = MyST.LeftSurface(ii).Y
+                    X2 = MyST.LeftSurface(ii + 1).X
+                    Y2 = MyST.LeftSurface(ii + 1).Y
 
                     If LineSegmentsIntesect(X1, Y1, X2, Y2, X3, Y3, X4, Y4, X5, Y5) = True Then
                         ' Crossings that coincide with a cut endpoint, compared to 3 decimals, are
@@ -311,13 +311,13 @@ Partial Module MOD_DesignSection
                         If Math.Round(X5, 3) <> Math.Round(X3, 3) Then
                             If Math.Round(X5, 3) <> Math.Round(X4, 3) Then
                                 Nold = Nold + 1
-                                ReDim Preserve MyST.SurfaceL(Nold)
+                                ReDim Preserve MyST.LeftSurface(Nold)
                                 For iii = Nold To ii + 1 Step -1
-                                    MyST.SurfaceL(iii).X = MyST.SurfaceL(iii - 1).X
-                                    MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii - 1).Y
+                                    MyST.LeftSurface(iii).X = MyST.LeftSurface(iii - 1).X
+                                    MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii - 1).Y
                                 Next
-                                MyST.SurfaceL(ii + 1).X = X5
-                                MyST.SurfaceL(ii + 1).Y = Y5
+                                MyST.LeftSurface(ii + 1).X = X5
+                                MyST.LeftSurface(ii + 1).Y = Y5
                             End If
                         End If
                     End If
@@ -335,20 +335,20 @@ L1:
         'we assume that the highest wall height is defined at a point equal to one of the X point defined in MyST.SurfaceL
         '************************************************************************
         Dim Nsize As Integer
-        Nsize = MyST.SurfaceL.GetUpperBound(0)
+        Nsize = MyST.LeftSurface.GetUpperBound(0)
         For i = 0 To Nsize
             For ii = 1 To Nsize
                 If ii <> i Then
-                    If Math.Round(MyST.SurfaceL(i).X, 3) = Math.Round(MyST.SurfaceL(ii).X, 3) And Math.Round(MyST.SurfaceL(i).Y, 3) = Math.Round(MyST.SurfaceL(ii).Y, 3) Then
+                    If Math.Round(MyST.LeftSurface(i).X, 3) = Math.Round(MyST.LeftSurface(ii).X, 3) And Math.Round(MyST.LeftSurface(i).Y, 3) = Math.Round(MyST.LeftSurface(ii).Y, 3) Then
                         If ii < Nsize Then ' ---> then check if there is only one strata
                             For iii = ii To Nsize - 1
-                                MyST.SurfaceL(iii).X = MyST.SurfaceL(iii + 1).X
-                                MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii + 1).Y
+                                MyST.LeftSurface(iii).X = MyST.LeftSurface(iii + 1).X
+                                MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii + 1).Y
                             Next
                         End If
                         ' The shift above has already moved the later points down over index ii,
                         ' so only the last slot is dropped.
-                        ReDim Preserve MyST.SurfaceL(Nsize - 1)
+                        ReDim Preserve MyST.LeftSurface(Nsize - 1)
                         GoTo L1
                     End If
                 End If
@@ -366,12 +366,12 @@ ContSTEPS:
             X3 = Xcut(i)
             Y3 = Ycut(i)
 
-            Nold = MyST.SurfaceL.GetUpperBound(0)
+            Nold = MyST.LeftSurface.GetUpperBound(0)
             For ii = 0 To Nold - 1
-                X1 = MyST.SurfaceL(ii).X
-                Y1 = MyST.SurfaceL(ii).Y
-                X2 = MyST.SurfaceL(ii + 1).X
-                Y2 = MyST.SurfaceL(ii + 1).Y
+                X1 = MyST.LeftSurface(ii).X
+                Y1 = MyST.LeftSurface(ii).Y
+                X2 = MyST.LeftSurface(ii + 1).X
+                Y2 = MyST.LeftSurface(ii + 1).Y
                 If X3 > X1 And X3 < X2 Then
                     Yc1 = Find_VALinBetweenX(X3, X1, Y1, X2, Y2)
 
@@ -379,13 +379,13 @@ ContSTEPS:
                     'add the node
                     If Yc1 > Y3 Then
                         Nold = Nold + 1
-                        ReDim Preserve MyST.SurfaceL(Nold)
+                        ReDim Preserve MyST.LeftSurface(Nold)
                         For iii = Nold To ii + 1 Step -1
-                            MyST.SurfaceL(iii).X = MyST.SurfaceL(iii - 1).X
-                            MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii - 1).Y
+                            MyST.LeftSurface(iii).X = MyST.LeftSurface(iii - 1).X
+                            MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii - 1).Y
                         Next iii
-                        MyST.SurfaceL(ii + 1).X = X3
-                        MyST.SurfaceL(ii + 1).Y = Y3
+                        MyST.LeftSurface(ii + 1).X = X3
+                        MyST.LeftSurface(ii + 1).Y = Y3
                     End If
 
                 End If
@@ -408,13 +408,13 @@ ContSTEPS:
             End If
 
             If X3 <> X4 Then
-                Nold = MyST.SurfaceL.GetUpperBound(0)
+                Nold = MyST.LeftSurface.GetUpperBound(0)
                 For ii = 0 To Nold
-                    X1 = MyST.SurfaceL(ii).X
-                    Y1 = MyST.SurfaceL(ii).Y
+                    X1 = MyST.LeftSurface(ii).X
+                    Y1 = MyST.LeftSurface(ii).Y
                     If X3 <= X1 And X1 <= X4 Then
                         Yc1 = Find_VALinBetweenX(X1, X3, Y3, X4, Y4)
-                        If Y1 > Yc1 Then MyST.SurfaceL(ii).Y = Yc1
+                        If Y1 > Yc1 Then MyST.LeftSurface(ii).Y = Yc1
                     End If
                 Next ii
             End If
@@ -426,7 +426,7 @@ ContSTEPS:
     ''' Mirror of PerformExcavation: the surface is raised to the fill polyline Xcut/Ycut, never
     ''' lowered. It uses the same passes and the same ascending-X assumption.
     ''' </summary>
-    Public Sub PerformBackfill(ByVal MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
+    Public Sub PerformBackfill(ByVal MyN As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef Xcut() As Double, ByVal Ycut() As Double)
         Dim Nold As Integer
         Dim i As Integer
         Dim ii As Integer
@@ -465,25 +465,25 @@ ContSTEPS:
                 Y3 = Ycut(i + 1)
             End If
 
-            Nold = MyST.SurfaceL.GetUpperBound(0)
+            Nold = MyST.LeftSurface.GetUpperBound(0)
             If X3 <> X4 Then
                 For ii = 0 To Nold - 1
-                    X1 = MyST.SurfaceL(ii).X
-                    Y1 = MyST.SurfaceL(ii).Y
-                    X2 = MyST.SurfaceL(ii + 1).X
-                    Y2 = MyST.SurfaceL(ii + 1).Y
+                    X1 = MyST.LeftSurface(ii).X
+                    Y1 = MyST.LeftSurface(ii).Y
+                    X2 = MyST.LeftSurface(ii + 1).X
+                    Y2 = MyST.LeftSurface(ii + 1).Y
 
                     If LineSegmentsIntesect(X1, Y1, X2, Y2, X3, Y3, X4, Y4, X5, Y5) = True Then
                         If Math.Round(X5, 3) <> Math.Round(X3, 3) Then
                             If Math.Round(X5, 3) <> Math.Round(X4, 3) Then
                                 Nold = Nold + 1
-                                ReDim Preserve MyST.SurfaceL(Nold)
+                                ReDim Preserve MyST.LeftSurface(Nold)
                                 For iii = Nold To ii + 1 Step -1
-                                    MyST.SurfaceL(iii).X = MyST.SurfaceL(iii - 1).X
-                                    MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii - 1).Y
+                                    MyST.LeftSurface(iii).X = MyST.LeftSurface(iii - 1).X
+                                    MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii - 1).Y
                                 Next
-                                MyST.SurfaceL(ii + 1).X = X5
-                                MyST.SurfaceL(ii + 1).Y = Y5
+                                MyST.LeftSurface(ii + 1).X = X5
+                                MyST.LeftSurface(ii + 1).Y = Y5
                             End If
                         End If
                     End If
@@ -500,19 +500,19 @@ L1:
         'we assume that the highest wall height is defined at a point equal to one of the X point defined in MyST.SurfaceL
         '************************************************************************
         Dim Nsize As Integer
-        Nsize = MyST.SurfaceL.GetUpperBound(0)
+        Nsize = MyST.LeftSurface.GetUpperBound(0)
         For i = 0 To Nsize
-            Nold = MyST.SurfaceL.GetUpperBound(0)
+            Nold = MyST.LeftSurface.GetUpperBound(0)
             For ii = 1 To Nold
                 If ii <> i Then
-                    If Math.Round(MyST.SurfaceL(i).X, 3) = Math.Round(MyST.SurfaceL(ii).X, 3) And Math.Round(MyST.SurfaceL(i).Y, 3) = Math.Round(MyST.SurfaceL(ii).Y, 3) Then
+                    If Math.Round(MyST.LeftSurface(i).X, 3) = Math.Round(MyST.LeftSurface(ii).X, 3) And Math.Round(MyST.LeftSurface(i).Y, 3) = Math.Round(MyST.LeftSurface(ii).Y, 3) Then
                         If ii < Nold Then ' ---> then check if there is only one strata
                             For iii = ii To Nold - 1
-                                MyST.SurfaceL(iii).X = MyST.SurfaceL(iii + 1).X
-                                MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii + 1).Y
+                                MyST.LeftSurface(iii).X = MyST.LeftSurface(iii + 1).X
+                                MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii + 1).Y
                             Next
                         End If
-                        ReDim Preserve MyST.SurfaceL(Nold - 1)
+                        ReDim Preserve MyST.LeftSurface(Nold - 1)
                         GoTo L1
                     End If
                 End If
@@ -528,12 +528,12 @@ ContSTEPS:
             X3 = Xcut(i)
             Y3 = Ycut(i)
 
-            Nold = MyST.SurfaceL.GetUpperBound(0)
+            Nold = MyST.LeftSurface.GetUpperBound(0)
             For ii = 0 To Nold - 1
-                X1 = MyST.SurfaceL(ii).X
-                Y1 = MyST.SurfaceL(ii).Y
-                X2 = MyST.SurfaceL(ii + 1).X
-                Y2 = MyST.SurfaceL(ii + 1).Y
+                X1 = MyST.LeftSurface(ii).X
+                Y1 = MyST.LeftSurface(ii).Y
+                X2 = MyST.LeftSurface(ii + 1).X
+                Y2 = MyST.LeftSurface(ii + 1).Y
                 If X3 > X1 And X3 < X2 Then
                     Yc1 = Find_VALinBetweenX(X3, X1, Y1, X2, Y2)
 
@@ -541,13 +541,13 @@ ContSTEPS:
                     'add the node
                     If Yc1 < Y3 Then
                         Nold = Nold + 1
-                        ReDim Preserve MyST.SurfaceL(Nold)
+                        ReDim Preserve MyST.LeftSurface(Nold)
                         For iii = Nold To ii + 1 Step -1
-                            MyST.SurfaceL(iii).X = MyST.SurfaceL(iii - 1).X
-                            MyST.SurfaceL(iii).Y = MyST.SurfaceL(iii - 1).Y
+                            MyST.LeftSurface(iii).X = MyST.LeftSurface(iii - 1).X
+                            MyST.LeftSurface(iii).Y = MyST.LeftSurface(iii - 1).Y
                         Next iii
-                        MyST.SurfaceL(ii + 1).X = X3
-                        MyST.SurfaceL(ii + 1).Y = Y3
+                        MyST.LeftSurface(ii + 1).X = X3
+                        MyST.LeftSurface(ii + 1).Y = Y3
                         'skip the new node in case two cuts occur in the same segment
                         ii = ii + 1
                     End If
@@ -571,13 +571,13 @@ ContSTEPS:
             End If
 
             If X3 <> X4 Then
-                Nold = MyST.SurfaceL.GetUpperBound(0)
+                Nold = MyST.LeftSurface.GetUpperBound(0)
                 For ii = 0 To Nold
-                    X1 = MyST.SurfaceL(ii).X
-                    Y1 = MyST.SurfaceL(ii).Y
+                    X1 = MyST.LeftSurface(ii).X
+                    Y1 = MyST.LeftSurface(ii).Y
                     If X3 <= X1 And X1 <= X4 Then
                         Yc1 = Find_VALinBetweenX(X1, X3, Y3, X4, Y4)
-                        If Y1 < Yc1 Then MyST.SurfaceL(ii).Y = Yc1
+                        If Y1 < Yc1 Then MyST.LeftSurface(ii).Y = Yc1
                     End If
                 Next ii
             End If

@@ -230,7 +230,7 @@ Partial Module MOD_DesignSection
     ''' For each stage, sets Z1 and Z2 to the ground elevation under X1 and X2 on that stage's
     ''' surface. MyS.Q needs at least as many entries as MyST.
     ''' </summary>
-    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As DesignSection)
         Dim JS As Integer
 
         Dim nStages1 As Integer
@@ -239,16 +239,16 @@ Partial Module MOD_DesignSection
             ' A field surcharge spans the whole surface of each stage. X1 and X2 are overwritten
             ' every stage, so after the loop they hold the last stage's ends.
             If MyS.IsFieldSurcharge Then
-                MyS.X1 = MyST(JS).SurfaceL(0).X
-                MyS.X2 = MyST(JS).SurfaceL(MyST(JS).SurfaceL.GetUpperBound(0)).X
+                MyS.X1 = MyST(JS).LeftSurface(0).X
+                MyS.X2 = MyST(JS).LeftSurface(MyST(JS).LeftSurface.GetUpperBound(0)).X
             End If
-            MyS.Q(JS).Z1 = SurfaceElevationAtX(MyST(JS).SurfaceL, MyS.X1)
-            MyS.Q(JS).Z2 = SurfaceElevationAtX(MyST(JS).SurfaceL, MyS.X2)
+            MyS.Q(JS).Z1 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X1)
+            MyS.Q(JS).Z2 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X2)
         Next JS
 
     End Sub
 
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef MySTR() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef MySTR() As StageListHelpers.StageSettings, ByRef DS As DesignSection)
 
     End Sub
     ''' <summary>
@@ -279,13 +279,13 @@ Partial Module MOD_DesignSection
     ''' Sets the load's elevation in each stage to the ground surface under its X. Loads that are
     ''' not surface loads keep their Z.
     ''' </summary>
-    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyST() As StageListHelpers.StageSettings, ByRef DS As DesignSection)
         Dim JS, nStages1 As Integer
 
         nStages1 = MyST.GetUpperBound(0)
         If MyL.IsSurface Then
             For JS = 0 To nStages1
-                MyL.ZPositions(JS) = SurfaceElevationAtX(DS.Stages(JS).SurfaceL, MyL.XPosition)
+                MyL.ZPositions(JS) = SurfaceElevationAtX(DS.Stages(JS).LeftSurface, MyL.XPosition)
         Next JS
         End If
     End Sub
@@ -414,18 +414,18 @@ Partial Module MOD_DesignSection
     ''' Removes surface point MyN by shifting the later points down one place and dropping the last
     ''' slot.
     ''' </summary>
-    Public Sub Erase_SurfacePoint(ByRef MyST As MOD_StageClass.Stage, ByVal MyN As Integer, ByVal IsLeft As Boolean)
+    Public Sub Erase_SurfacePoint(ByRef MyST As StageListHelpers.StageSettings, ByVal MyN As Integer, ByVal IsLeft As Boolean)
         Dim i As Integer
         Dim nL As Integer
 
 
-        nL = MyST.SurfaceL.GetUpperBound(0)
+        nL = MyST.LeftSurface.GetUpperBound(0)
         If MyN < nL Then
             For i = MyN To nL - 1
-                MyST.SurfaceL(i) = MyST.SurfaceL(i + 1)
+                MyST.LeftSurface(i) = MyST.LeftSurface(i + 1)
             Next i
         End If
-        ReDim Preserve MyST.SurfaceL(nL - 1)
+        ReDim Preserve MyST.LeftSurface(nL - 1)
 
 
     End Sub

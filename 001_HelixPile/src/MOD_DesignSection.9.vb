@@ -477,7 +477,7 @@ Partial Module MOD_DesignSection
     ''' Nstages1 is always 0 here and ST is rebuilt with a single stage, so any stages passed in are
     ''' discarded.
     ''' </summary>
-    Public Sub SetUpDefaultStages(ByRef ST() As MOD_StageClass.Stage, ByRef Nstages1 As Integer, ByRef DS As DesignSection)
+    Public Sub SetUpDefaultStages(ByRef ST() As StageListHelpers.StageSettings, ByRef Nstages1 As Integer, ByRef DS As DesignSection)
         Dim i As Integer
         Dim I1 As Integer
         Dim I2 As Integer
@@ -491,40 +491,40 @@ Partial Module MOD_DesignSection
         End If
         ReDim ST(0 To I1)
         For i = 0 To I1
-            ST(i) = New MOD_StageClass.Stage
-            ReDim ST(i).SurfaceL(0 To 3)
+            ST(i) = New StageListHelpers.StageSettings
+            ReDim ST(i).LeftSurface(0 To 3)
             ST(i).Name = "Stage " & i
-            ST(i).SurfaceL(0).X = DS.ProjectInfo.Left
+            ST(i).LeftSurface(0).X = DS.ProjectInfo.Left
             ' All four surface points start level at the elevation of MyLayers(1) in the section's
             ' boring, so BoringIndex and that layer must exist.
-            ST(i).SurfaceL(0).Y = MOD_3D_Project.Project3D.Borings(DS.BoringIndex).Layers(1).EL
+            ST(i).LeftSurface(0).Y = MOD_3D_Project.Project3D.Borings(DS.BoringIndex).Layers(1).EL
             ' The intermediate points split the section into thirds, rounded to 2 decimals. With
             ' Left -30 and Right 30, the X values are -30, -10, 10 and 30.
-            ST(i).SurfaceL(1).X = Math.Round((DS.ProjectInfo.Right - ST(i).SurfaceL(0).X) / 3 + ST(i).SurfaceL(0).X, 2)
-            ST(i).SurfaceL(2).X = Math.Round((DS.ProjectInfo.Right - ST(i).SurfaceL(0).X) * 2 / 3 + ST(i).SurfaceL(0).X, 2)
-            ST(i).SurfaceL(3).X = DS.ProjectInfo.Right
-            ST(i).SurfaceL(1).Y = ST(i).SurfaceL(0).Y
-            ST(i).SurfaceL(2).Y = ST(i).SurfaceL(0).Y
-            ST(i).SurfaceL(3).Y = ST(i).SurfaceL(0).Y
-            ST(i).FlowNetIsCalculated = False
-            ST(i).HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
+            ST(i).LeftSurface(1).X = Math.Round((DS.ProjectInfo.Right - ST(i).LeftSurface(0).X) / 3 + ST(i).LeftSurface(0).X, 2)
+            ST(i).LeftSurface(2).X = Math.Round((DS.ProjectInfo.Right - ST(i).LeftSurface(0).X) * 2 / 3 + ST(i).LeftSurface(0).X, 2)
+            ST(i).LeftSurface(3).X = DS.ProjectInfo.Right
+            ST(i).LeftSurface(1).Y = ST(i).LeftSurface(0).Y
+            ST(i).LeftSurface(2).Y = ST(i).LeftSurface(0).Y
+            ST(i).LeftSurface(3).Y = ST(i).LeftSurface(0).Y
+            ST(i).UseReferenceFactors = False
+            ST(i).GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
         Next
 
         If VersionDemo = True Then
             I2 = 2
             If I2 <= Nstages1 Then
-                ST(I2).SurfaceL(2).X = -12
-                ST(I2).SurfaceL(2).Y = ST(I2).SurfaceL(2).Y + 10
-                ST(I2).SurfaceL(1).Y = ST(I2).SurfaceL(2).Y
-                ST(I2).SurfaceL(0).Y = ST(I2).SurfaceL(2).Y
+                ST(I2).LeftSurface(2).X = -12
+                ST(I2).LeftSurface(2).Y = ST(I2).LeftSurface(2).Y + 10
+                ST(I2).LeftSurface(1).Y = ST(I2).LeftSurface(2).Y
+                ST(I2).LeftSurface(0).Y = ST(I2).LeftSurface(2).Y
                 I2 = 3
                 If I2 <= Nstages1 Then
-                    ST(I2).SurfaceL(0).Y = ST(I2).SurfaceL(0).Y
-                    ST(I2).SurfaceL(1).Y = ST(I2).SurfaceL(1).Y
+                    ST(I2).LeftSurface(0).Y = ST(I2).LeftSurface(0).Y
+                    ST(I2).LeftSurface(1).Y = ST(I2).LeftSurface(1).Y
                     I2 = 4
                     If I2 <= Nstages1 Then
-                        ST(I2).SurfaceL(0).Y = ST(I2).SurfaceL(0).Y + 15
-                        ST(I2).SurfaceL(1).Y = ST(I2).SurfaceL(1).Y + 15
+                        ST(I2).LeftSurface(0).Y = ST(I2).LeftSurface(0).Y + 15
+                        ST(I2).LeftSurface(1).Y = ST(I2).LeftSurface(1).Y + 15
                     End If
                 End If
 
@@ -536,10 +536,10 @@ Partial Module MOD_DesignSection
             ' off.
             ST(i).MultCode = New List(Of MultCodeUse)
             ST(i).MultCode.Add(New MultCodeUse With {.UserCodeIndex = 0, .UseCode = False})
-            ST(i).CustomSlopeSurface.Clear()
-            If ST(i).HelicalSettings Is Nothing = True Then ST(i).HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
-            ST(i).HelicalSettings.FS_HelicalBearing = 2
-            ST(i).HelicalSettings.FS_HelicalShaft = 2
+            ST(i).SurfaceLineList.Clear()
+            If ST(i).GeneralInfo Is Nothing = True Then ST(i).GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
+            ST(i).GeneralInfo.FS_HelicalBearing = 2
+            ST(i).GeneralInfo.FS_HelicalShaft = 2
 
             ST(i).UseConventional = True
             ' This is overwritten near the end of the loop, where UseSprings is set to False. The
@@ -664,14 +664,14 @@ Partial Module MOD_DesignSection
             ST(i).PARATIE_UseConventionalFS = False
             ST(i).STRIP_BETA = 45
             ST(i).UseWedgeOptimization = True
-            ST(i).Wedge_ForceACT = False
-            ST(i).Wedge_ForcePAS = False
-            ST(i).Wedge_ACT_DX = 0.25
-            ST(i).Wedge_PAS_DX = 0.25
-            ST(i).Wedge_ACTmax = 1.25
-            ST(i).Wedge_ACTmin = 0.75
-            ST(i).Wedge_PASmax = 1.25
-            ST(i).Wedge_PASmin = 0.75
+            ST(i).UseLowerLimit = False
+            ST(i).UseUpperLimit = False
+            ST(i).LimitValue6 = 0.25
+            ST(i).LimitValue5 = 0.25
+            ST(i).LimitValue2 = 1.25
+            ST(i).LimitValue1 = 0.75
+            ST(i).LimitValue4 = 1.25
+            ST(i).LimitValue3 = 0.75
 
             ST(i).Use_UserTiebackSTRFS = False
             ST(i).FS_TiebackSTR = 0.6
@@ -696,7 +696,7 @@ Partial Module MOD_DesignSection
         If VersionDemo = True Then
             ' In demo mode, the project top is set 20 above the initial ground surface, and the
             ' section copies that value.
-            MOD_3D_Project.Project3D.GeneralInfo.Top = ST(0).SurfaceL(0).Y + 20
+            MOD_3D_Project.Project3D.GeneralInfo.Top = ST(0).LeftSurface(0).Y + 20
             DS.MyInfo.Top = MOD_3D_Project.GeneralInfo.Top
             DS.ProjectInfo.Top = MOD_3D_Project.GeneralInfo.Top
         End If

@@ -392,19 +392,19 @@ Partial Module MOD_DesignSection
     ''' With ResetAll True, every stage is cleared and MyN is ignored. Otherwise only stage MyN is
     ''' cleared, and it must be a valid index.
     ''' </summary>
-    Sub ResetCalculated(ByRef MyST As MOD_StageClass.Stage(), MyN As Integer, ResetAll As Boolean)
+    Sub ResetCalculated(ByRef MyST As StageListHelpers.StageSettings(), MyN As Integer, ResetAll As Boolean)
         Dim ii As Integer
         If ResetAll = True Then
             IsCalculated = False
             For ii = 0 To MyST.GetUpperBound(0)
                 MyST(ii).IsCalculated = False
                 MyST(ii).SpringIsCalculated = False
-                MyST(ii).FlowNetIsCalculated = False
+                MyST(ii).UseReferenceFactors = False
             Next
         Else
             MyST(MyN).IsCalculated = False
             MyST(MyN).SpringIsCalculated = False
-            MyST(MyN).FlowNetIsCalculated = False
+            MyST(MyN).UseReferenceFactors = False
         End If
     End Sub
 

@@ -119,7 +119,7 @@ Module MOD_DetectItems
         Dim i As Integer
         Dim retval As Integer = -1
         Try
-            If DetectGroundWater(DS.Stages(MyN).Water, MyN, Xcur, Zcur, DS) Then
+            If DetectGroundWater(DS.Stages(MyN).WaterData, MyN, Xcur, Zcur, DS) Then
                 retval = i
             End If
         Catch ex As Exception
@@ -149,9 +149,9 @@ Module MOD_DetectItems
                 Dim xC() As Double = New Double() {MySU.X1}
                 Dim yC() As Double = New Double() {MySU.Q(MyStage).Z1}
 
-                For imem = 0 To DS.Stages(MyStage).SurfaceL.GetUpperBound(0) - 1
-                    Dim Xe As Double = DS.Stages(MyStage).SurfaceL(imem).X
-                    Dim Ye As Double = DS.Stages(MyStage).SurfaceL(imem).Y
+                For imem = 0 To DS.Stages(MyStage).LeftSurface.GetUpperBound(0) - 1
+                    Dim Xe As Double = DS.Stages(MyStage).LeftSurface(imem).X
+                    Dim Ye As Double = DS.Stages(MyStage).LeftSurface(imem).Y
                     If Xe >= MySU.X1 And Xe <= MySU.X2 Then
                         nPoints += 1
                         ReDim Preserve xC(nPoints)
@@ -265,15 +265,15 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectStagePointL(ByVal MyST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Integer
+    Public Function DetectStagePointL(ByVal MyST As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Integer
         Dim dY As Double = 1
         dY = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
         Dim IsFound As Integer = -1
         Dim imem As Integer
         ' Returns the first surface point whose square box holds the cursor, or -1.
-        For imem = 0 To MyST.SurfaceL.GetUpperBound(0)
-            If Y >= MyST.SurfaceL(imem).Y - dY And Y <= MyST.SurfaceL(imem).Y + dY Then
-                If X >= MyST.SurfaceL(imem).X - dY And X <= MyST.SurfaceL(imem).X + dY Then
+        For imem = 0 To MyST.LeftSurface.GetUpperBound(0)
+            If Y >= MyST.LeftSurface(imem).Y - dY And Y <= MyST.LeftSurface(imem).Y + dY Then
+                If X >= MyST.LeftSurface(imem).X - dY And X <= MyST.LeftSurface(imem).X + dY Then
                     IsFound = imem
                     Exit For
                 End If

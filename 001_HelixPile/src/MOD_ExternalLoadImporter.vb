@@ -466,8 +466,8 @@ Module MOD_ExternalLoadImporter
                     e.DSindex = DSindex
                     Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(DSindex)
                     For Each sg In DS.Stages
-                        sg.HelicalSettings.LateralAssume.MomentDirectionXX = -1
-                        sg.HelicalSettings.LateralAssume.MomentDirectionYY = -1
+                        sg.GeneralInfo.LateralAssume.MomentDirectionXX = -1
+                        sg.GeneralInfo.LateralAssume.MomentDirectionYY = -1
                     Next
                     If o.ImportToSingleMat = True Then
                         ' In single-mat mode every item is pointed at this one section. The

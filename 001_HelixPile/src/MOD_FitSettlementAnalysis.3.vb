@@ -185,10 +185,10 @@ Partial Module MOD_FitSettlementAnalysis
                 ' ==================== MAJOR BOTTLENECK: Create temporary analysis configuration ====================
 
                 ' Modify for this single stage
-                DS.Stages(stageNum).HelicalSettings.CPT_fs_PercentToUpper = cptParams.CPT_fs_PercentToUpper
+                DS.Stages(stageNum).GeneralInfo.CPT_fs_PercentToUpper = cptParams.CPT_fs_PercentToUpper
                 ' Only stageNum's PHI is written into the settings. Other stages' values reach the
                 ' analysis only through the list built below.
-                DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = cptParams.PHI_SIDE(stageNum)
+                DS.Stages(stageNum).GeneralInfo.PHI_SIDE_LOADTESTFIT = cptParams.PHI_SIDE(stageNum)
 
                 ' Still need to update PHI_SIDE_LOADTESTFIT array for soil generation functions
                 Dim PHI_SIDE_LOADTESTFIT_TEMP As New List(Of Double)
@@ -207,7 +207,7 @@ Partial Module MOD_FitSettlementAnalysis
                 For i = 0 To NSTAGES
                     ' Create NEW settings object for each stage (expensive)
                     Dim stageSettings As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(i).HelicalSettings.CopyTo(stageSettings)
+                    DS.Stages(i).GeneralInfo.CopyTo(stageSettings)
 
                     ' **CRITICAL FIX**: Disable torque and depth analysis for GA runs
                     ' The GA only needs PY curve generation for settlement analysis, not torque/depth analysis
@@ -301,8 +301,8 @@ Partial Module MOD_FitSettlementAnalysis
         ''' </summary>
         Private Function ApplyCPTParameters(bestParams As CPTOptimizationParameters, originalSoils As List(Of EarthPressure.SoilLayer2), DS As MOD_DesignSection.DesignSection, stageNum As Integer) As List(Of EarthPressure.SoilLayer2)
             ' Update design section instance for future use
-            DS.Stages(stageNum).HelicalSettings.CPT_fs_PercentToUpper = bestParams.CPT_fs_PercentToUpper
-            DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
+            DS.Stages(stageNum).GeneralInfo.CPT_fs_PercentToUpper = bestParams.CPT_fs_PercentToUpper
+            DS.Stages(stageNum).GeneralInfo.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
 
             ' Create output soils instance and copy original
             Dim MySoilsOutput As New List(Of EarthPressure.SoilLayer2)

@@ -132,7 +132,7 @@ Partial Module MOD_FitSettlementAnalysis
             Try
 
                 'PHI_SIDE CHANGED BY SOLVER - INITIALIZE DS FOR SOIL PARAMETER FITTING
-                DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = sptParams.PHI_SIDE(stageNum)  'Initialize
+                DS.Stages(stageNum).GeneralInfo.PHI_SIDE_LOADTESTFIT = sptParams.PHI_SIDE(stageNum)  'Initialize
 
                 'COPY SOILS
                 Dim modifiedSoils As New List(Of EarthPressure.SoilLayer2)
@@ -149,7 +149,7 @@ Partial Module MOD_FitSettlementAnalysis
                 ' gets this candidate's tip parameters.
                 For i = 0 To n
                     Dim mySET As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(i).HelicalSettings.CopyTo(mySET)
+                    DS.Stages(i).GeneralInfo.CopyTo(mySET)
                     mySET.PerformTorqueAnalysis = False
                     mySET.TorqueFactorProfile = 0
                     mySET.PerformDepthAnalysis = False
@@ -200,7 +200,7 @@ Partial Module MOD_FitSettlementAnalysis
                       MyST As Helical_Analysis_Settings) As List(Of EarthPressure.SoilLayer2)
 
             'APPLY OPTIMAL PARAMETERS BACK TO ACTUAL DATA STRUCTURES
-            DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
+            DS.Stages(stageNum).GeneralInfo.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
 
             'UPDATE GLOBAL SETTINGS FOR FINAL CALCULATION
             MyST.mTipBaseResistance = bestParams.mTipBaseResistance
@@ -259,7 +259,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings
-            DS.Stages(MyN).HelicalSettings.CopyTo(MyST)
+            DS.Stages(MyN).GeneralInfo.CopyTo(MyST)
             MyST.PerformSettlementAnalysis = True
             ' The limit comes from the largest measured settlement, so each load test sets its own
             ' limit.
@@ -330,7 +330,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings
-            DS.Stages(MyN).HelicalSettings.CopyTo(MyST)
+            DS.Stages(MyN).GeneralInfo.CopyTo(MyST)
             MyST.PerformSettlementAnalysis = True
             MyST.Settlement_Ymax = Array_FindMax(PYsettlement.y)
 

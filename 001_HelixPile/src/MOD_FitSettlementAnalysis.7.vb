@@ -30,25 +30,25 @@ Partial Module MOD_FitSettlementAnalysis
             Dim threadSafeStageSettings As New List(Of Helical_Analysis_Settings)
 
             ' If we have specific friction SPT value set, use it
-            If DS.Stages(0).HelicalSettings.SoilFrictionFromSPT > 0 Then
+            If DS.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then
                 ' These assignments write into DS.Soil_Equation directly rather than into a copy,
                 ' so they persist after this call and apply to every later evaluation that uses
                 ' this DS.
-                DS.Soil_Equation.SoilFrictionSPT_Equation = DS.Stages(0).HelicalSettings.SoilFrictionFromSPT
+                DS.Soil_Equation.SoilFrictionSPT_Equation = DS.Stages(0).GeneralInfo.SoilFrictionFromSPT
             End If
 
             ' If the soil variation should use SPT-based E, set the flag
-            If DS.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT Then
+            If DS.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT Then
                 DS.Soil_Equation.EstimateE_FromSPT = True
             End If
 
             ' If the soil variation should use SPT-based Su, set the flag
-            If DS.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT Then
+            If DS.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT Then
                 DS.Soil_Equation.EstimateE_FromSPT = True
             End If
 
             ' If the soil variation should use SPT-based OCR, set the flag
-            If DS.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT Then
+            If DS.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT Then
                 DS.Soil_Equation.EstimateKoOCR_FromSPT = True
             End If
 
@@ -57,7 +57,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' was.
             For i As Integer = 0 To NumStages
                 Dim tempStage = New Helical_Analysis_Settings(DS.ProjectInfo)
-                DS.Stages(i).HelicalSettings.CopyTo(tempStage)
+                DS.Stages(i).GeneralInfo.CopyTo(tempStage)
                 tempStage.PerformTorqueAnalysis = False
                 tempStage.TorqueFactorProfile = 0
                 tempStage.PerformDepthAnalysis = False

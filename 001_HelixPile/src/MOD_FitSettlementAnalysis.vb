@@ -106,14 +106,14 @@ Partial Module MOD_FitSettlementAnalysis
             Dim PerformSPTfitting As Boolean = False
 
             ' Reset stage-specific PHI_SIDE factor
-            DS.Stages(MyN).HelicalSettings.PHI_SIDE_LOADTESTFIT = 1.0
+            DS.Stages(MyN).GeneralInfo.PHI_SIDE_LOADTESTFIT = 1.0
 
             ' Determine which fitting method to use
-            If DS.CPTindex >= 0 AndAlso DS.Stages(MyN).HelicalSettings.CPT_fsSideMethod > 0 Then
+            If DS.CPTindex >= 0 AndAlso DS.Stages(MyN).GeneralInfo.CPT_fsSideMethod > 0 Then
                 PerformCPTfitting = True
             End If
 
-            If DS.SPTindex >= 0 AndAlso DS.Stages(MyN).HelicalSettings.UsesSPTestimations() Then
+            If DS.SPTindex >= 0 AndAlso DS.Stages(MyN).GeneralInfo.UsesSPTestimations() Then
                 PerformSPTfitting = True
             End If
 
@@ -162,7 +162,7 @@ Partial Module MOD_FitSettlementAnalysis
             Dim Mycalc As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
             Dim myST As New Helical_Analysis_Settings
             ' The fit works on myST and leaves the stage's own settings object as the source.
-            DS.Stages(MyN).HelicalSettings.CopyTo(myST)
+            DS.Stages(MyN).GeneralInfo.CopyTo(myST)
             myST.PerformSettlementAnalysis = True
             ' The analysis settlement limit is the largest measured displacement, so predictions
             ' cover the same range as the test curve.

@@ -24,7 +24,7 @@ Module MOD_FloodLoads
             ' degrees cosW is 0, the method carries on, and every velocity comes out 0.
             If cosW < 0 Then Exit Sub
 
-            Dim MySTAGE As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MySTAGE As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim DistF As Double = Wres.RES.x
             Dim SideToCheck As Integer = -1 '-1 = left; +1 right
             Dim IsCoastal As Boolean = MySTAGE.FloodSettings.IsCoastal
@@ -40,7 +40,7 @@ Module MOD_FloodLoads
             Dim NewYr As Double = 0
             Dim GroundEL As Double = 0
 
-            NewY = MODwater.Y_water(MyN, MySTAGE.Water, DistF, DistF)
+            NewY = MODwater.Y_water(MyN, MySTAGE.WaterData, DistF, DistF)
             NewYr = NewY
             GroundEL = ModMain.Y_Surface(DistF, MySTAGE) 'get ground EL at x
 
@@ -275,7 +275,7 @@ Module MOD_FloodLoads
                                                              ByRef Bstructure As Double, ByRef FlowDirectionRAD As Double, ByRef ClearDistance As Double, ByRef ReferenceAngleRAD As Double)
 
 
-            Dim MySTAGE As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MySTAGE As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim DistF As Double = MyPileX
             Dim localFlowAngleRAD As Double = FlowDirectionRAD
             ' This overwrites the value set on the line above. The angle is the pile plan angle
@@ -296,7 +296,7 @@ Module MOD_FloodLoads
                     SideToCheck = 1
             End Select
 
-            Dim NewY As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, DistF, DistF)
+            Dim NewY As Double = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, DistF, DistF)
             ' Ground here is the Z of the pile stress point found at ground, not the surface
             ' profile the wall method reads.
             Dim Ry_sideX As Double = Wres.StressPoints(MyN).Z(Iindex)

@@ -373,7 +373,7 @@ Module MOD_FootingSettlements
                     Col.zBot = Col.zTop - DL
                     Col.z = 0.5 * (Col.zBot + Col.zTop)
                     Col.DL = DL
-                    Dim WaterEL As Double = MODwater.Water_EL(MyN, DS.Stages(MyN).Water, x)
+                    Dim WaterEL As Double = MODwater.Water_EL(MyN, DS.Stages(MyN).WaterData, x)
                     Dim U As Double = MODwater.Water_UatXYZ(0, DS, x, Col.z, y, DS.ProjectInfo)
                     ' svo is taken at stage 0 and sv at stage MyN, so svPast is the initial stress
                     ' times the layer OCR.

@@ -120,7 +120,7 @@ Partial Module MOD_Footings
         Next
     End Sub
 
-    Public Function MP_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef ST As MOD_StageClass.Stage, ByRef myW As WallInstance, ByRef zB1 As Double, ByRef zB2 As Double, ByRef xC As Double, ByRef zC As Double, ByRef P3 As Project3D_Deep) As Double
+    Public Function MP_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef ST As StageListHelpers.StageSettings, ByRef myW As WallInstance, ByRef zB1 As Double, ByRef zB2 As Double, ByRef xC As Double, ByRef zC As Double, ByRef P3 As Project3D_Deep) As Double
         Dim Mp As Double = 0
         Dim L1, Xf1, Xf2 As Double
         Dim X5, Y5 As Double

@@ -22,7 +22,7 @@ Partial Module MOD_PileClass
             Dim MyPMAX    As Double
             Dim MyXo, MyYo As Integer
             'SettlementPY_ReturnYmax function will have to check the P-y curve as well
-            MyYmax = DS.Stages(MyN).HelicalSettings.Settlement_Ymax
+            MyYmax = DS.Stages(MyN).GeneralInfo.Settlement_Ymax
             ' The result never exceeds the stage's Settlement_Ymax.
             MyYmax = Math.Min(SettlementPY_ReturnYmax(MyN, DS), MyYmax)  'THIS WILL CHECK P-Y
 
@@ -312,7 +312,7 @@ L0:
             Dim MyString  As String
             Dim MyXo, MyYo As Integer
 
-            Ymax = DS.Stages(MyN).HelicalSettings.Settlement_Ymax
+            Ymax = DS.Stages(MyN).GeneralInfo.Settlement_Ymax
 
             ' Unlike the full graph, the axis here may grow past Settlement_Ymax to fit the
             ' criteria curves.
@@ -520,7 +520,7 @@ L0:
             'April 3rd, 2013
             Dim Ymax  As Double
             Dim I     As Integer
-            Ymax = DS.Stages(MyN).HelicalSettings.Settlement_Ymax
+            Ymax = DS.Stages(MyN).GeneralInfo.Settlement_Ymax
             If IsNothing(MyRes.PYcriteria) = False AndAlso IsNothing(MyRes.PYcriteria(MyN).PY) = False Then
                 For I = 0 To MyRes.PYcriteria(MyN).PY.GetUpperBound(0)
                     If IsNothing(MyRes.PYcriteria(MyN).PY) = False Then

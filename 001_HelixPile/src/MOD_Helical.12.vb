@@ -601,13 +601,13 @@ Partial Module MOD_Helical
         ''' PY stays Nothing when there are no lateral DX values; otherwise it gets the same upper
         ''' bound as DX.
         ''' </summary>
-        Public Sub Redim_LateralStageResults(ByRef LYres As LateralPileStagePYresults, ByRef ST As MOD_StageClass.Stage)
+        Public Sub Redim_LateralStageResults(ByRef LYres As LateralPileStagePYresults, ByRef ST As StageListHelpers.StageSettings)
             'depends on Type (Seizm o Static)
             LYres.PY = Nothing
 
-            If ST.HelicalSettings.LateralAssume.DX IsNot Nothing Then
+            If ST.GeneralInfo.LateralAssume.DX IsNot Nothing Then
                 Dim DimLat As Integer
-                DimLat = ST.HelicalSettings.LateralAssume.DX.GetUpperBound(0)
+                DimLat = ST.GeneralInfo.LateralAssume.DX.GetUpperBound(0)
                 ReDim LYres.PY(DimLat)
             End If
 

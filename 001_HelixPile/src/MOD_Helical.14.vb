@@ -417,7 +417,7 @@ Partial Module MOD_Helical
 
             iR = 3
             S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i_C), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-            If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing And DS.Stages(i_C).HelicalSettings.DefineCapFromSettlement Then
+            If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing And DS.Stages(i_C).GeneralInfo.DefineCapFromSettlement Then
                 ' The settlement-based capacity replaces the geotechnical one only when it is
                 ' positive and smaller. The row label changes to match it.
                 If DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO > 0 And DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO < DS.Supports(iH).MyRes.PallGEO(i_C) Then
@@ -462,7 +462,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                 n = Me.MyPlates.GetUpperBound(0)
             End If
             itip = n + 2
-            If DS.Stages(MyN).HelicalSettings.IncludeTipResistance = True Then itip = itip + 1
+            If DS.Stages(MyN).GeneralInfo.IncludeTipResistance = True Then itip = itip + 1
 
             ReDim S(10, itip)
 
@@ -541,7 +541,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                 '10
                 S(10, iR) = Math.Round(RES.MyPlates(i).CAPGEOULT_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
             Next
-            If DS.Stages(MyN).HelicalSettings.IncludeTipResistance Then
+            If DS.Stages(MyN).GeneralInfo.IncludeTipResistance Then
                 iR = itip
                 S(0, iR) = "Tip"
                 '1 area

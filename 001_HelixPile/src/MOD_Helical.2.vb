@@ -53,7 +53,7 @@ Partial Module MOD_Helical
         S = New Helical_Pile()
         ' The pile is centred in the project, e.g. Left 0 and Right 100 give X = 50.
         S.X = (DS.ProjectInfo.Right + DS.ProjectInfo.Left) / 2
-        S.Z = DS.Stages(0).SurfaceL(0).Y
+        S.Z = DS.Stages(0).LeftSurface(0).Y
         S.Type = 0
         S.Index = 0
         S.Angle = 90

@@ -64,10 +64,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' The stage's own risk method only switches off the FS rows when soil codes are not in
             ' use. The risk rows themselves (ConsUplToRisk) do not depend on this.
             If DS.Stages(MyN).SoilCode_Use = False Then
-                If DS.Stages(MyN).HelicalSettings.RiskSettings.RiskMethod > 0 Then Risk_method = True
+                If DS.Stages(MyN).GeneralInfo.RiskSettings.RiskMethod > 0 Then Risk_method = True
             End If
             ConsUplToRisk = False
-            If DS.Stages(MyN).HelicalSettings.RiskSettings.RiskMethod > 0 Then ConsUplToRisk = True
+            If DS.Stages(MyN).GeneralInfo.RiskSettings.RiskMethod > 0 Then ConsUplToRisk = True
 
             ' ConsUplToRisk can also come from the soil codes, even when the stage risk method is
             ' 0.
@@ -92,8 +92,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' has to fit inside these reserved counts.
             If ConsUplToRisk = True Then KUP += 3
             If ConsUplToRisk = True Then KUP += 10
-            If DS.Stages(MyN).Water.Mode = 4 Then KUP += 1
-            If DS.Stages(MyN).HelicalSettings.PileSTRcode >= 0 Then KUP += 1
+            If DS.Stages(MyN).WaterData.Mode = 4 Then KUP += 1
+            If DS.Stages(MyN).GeneralInfo.PileSTRcode >= 0 Then KUP += 1
 
             If MyPil.MyPile.IsHelical = True Then
                 KUP += 4
@@ -130,30 +130,30 @@ Partial Module MOD_HelicalPileAnalysisSettings
             KUP += 1
             ' Depth analysis is read from stage 0 whatever MyN is. The writing block also uses
             ' Stages(0), so the two stay in step.
-            If DS.Stages(0).HelicalSettings.PerformDepthAnalysis = True Then KUP += 1
+            If DS.Stages(0).GeneralInfo.PerformDepthAnalysis = True Then KUP += 1
 
-            If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then
+            If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = True Then
                 KUP += 1
                 If MyPil.MyPile.IsHelical = True Then
                     If MyPil.MyPile.ShaftIsGrouted = True Then
                         If ModMain.HelicalAnchors(MyPil.MyPile.Index).SectionType <> 1 Then KUP += 1
                     End If
                 End If
-                If DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves > 0 Then KUP += 1
+                If DS.Stages(MyN).GeneralInfo.SettlementAnalysisCurves > 0 Then KUP += 1
             End If
 
-            If DS.Stages(MyN).HelicalSettings.DownDragSettings.ANALYSIS_TYPE > 0 Then KUP += 1
+            If DS.Stages(MyN).GeneralInfo.DownDragSettings.ANALYSIS_TYPE > 0 Then KUP += 1
             ' Disturbance effects add "Bearing disturb reduce" in every case. They add "PL install
             ' E factors" only when settlement analysis is also on.
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
+            If DS.Stages(MyN).GeneralInfo.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 KUP += 1
-                If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then KUP += 1
+                If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = True Then KUP += 1
             End If
             ' Custom tip response gives "Base resist x", plus "Base stiffness x" when settlement
             ' analysis runs.
-            If DS.Stages(MyN).HelicalSettings.ConsiderCustomTipResponse = True Then
+            If DS.Stages(MyN).GeneralInfo.ConsiderCustomTipResponse = True Then
                 KUP += 1
-                If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then KUP += 1
+                If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = True Then KUP += 1
             End If
 
             ' The plug analysis row applies only to general-type driven piles whose plug condition
@@ -199,10 +199,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             ' The lateral rows always written are analysis type, pile head, cyclic loading and
             ' pile section. PY multipliers and a nonzero lateral load add one row each.
-            If DS.LateralAnalysisToBePerformed = True AndAlso (DS.LateralAnalysisToBePerformed(MyN) = True Or DS.Stages(MyN).HelicalSettings.LateralAssume.AnalysisType = 1) Then
+            If DS.LateralAnalysisToBePerformed = True AndAlso (DS.LateralAnalysisToBePerformed(MyN) = True Or DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = 1) Then
                 UseLateral = True
                 KUP += 4
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.UsePYmultipliers = True Then KUP += 1
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.UsePYmultipliers = True Then KUP += 1
                 If MyPil.MyLoads.HorizontalXPrimary(MyN) <> 0 Or MyPil.MyLoads.HorizontalXSecondary(MyN) <> 0 Then KUP += 1
 
             End If
@@ -242,46 +242,46 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             End If
 
-            If DS.Stages(MyN).Water.Mode = 4 Then
+            If DS.Stages(MyN).WaterData.Mode = 4 Then
                 L += 1
                 S(0, L) = "Water pressures"
                 S(1, L) = "User defined"
 
             End If
 
-            If DS.Stages(MyN).HelicalSettings.PileSTRcode >= 0 Then
+            If DS.Stages(MyN).GeneralInfo.PileSTRcode >= 0 Then
                 L += 1
                 S(0, L) = "Pile STR code"
-                S(1, L) = PileSTRCodes(DS.Stages(MyN).HelicalSettings.PileSTRcode).Decribe
+                S(1, L) = PileSTRCodes(DS.Stages(MyN).GeneralInfo.PileSTRcode).Decribe
 
             End If
 
-            If DS.Stages(0).HelicalSettings.PerformDepthAnalysis = True Then
+            If DS.Stages(0).GeneralInfo.PerformDepthAnalysis = True Then
                 L += 1
                 S(0, L) = "Depth investigation"
                 ' Values are rounded to 3 decimals and shown as max depth / depth step, each
                 ' followed by the length unit.
-                S(1, L) = "Max " & Math.Round(DS.Stages(0).HelicalSettings.MaxDepth, 3) & MOD_3D_Project.GeneralInfo.UnitL & "/" & Math.Round(DS.Stages(0).HelicalSettings.DeltaDepth, 3) & MOD_3D_Project.GeneralInfo.UnitL
+                S(1, L) = "Max " & Math.Round(DS.Stages(0).GeneralInfo.MaxDepth, 3) & MOD_3D_Project.GeneralInfo.UnitL & "/" & Math.Round(DS.Stages(0).GeneralInfo.DeltaDepth, 3) & MOD_3D_Project.GeneralInfo.UnitL
 
             End If
 
 
-            If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then
+            If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = True Then
                 L += 1
                 S(0, L) = "Pile settlements P-y"
-                S(1, L) = "Soil E, rM= " & Math.Round(DS.Stages(MyN).HelicalSettings.Settlement_Shaft_RM, 3)
-                If DS.Stages(MyN).HelicalSettings.Settlement_Shaft_EXP <> 1.0# Then S(1, L) = S(1, L) & ", mS= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Shaft_EXP, 3)
-                If DS.Stages(MyN).HelicalSettings.Settlement_Aeffect <> 1.0# Then S(1, L) = S(1, L) & ", Aeff= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Aeffect, 1) & "%"
-                If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
+                S(1, L) = "Soil E, rM= " & Math.Round(DS.Stages(MyN).GeneralInfo.Settlement_Shaft_RM, 3)
+                If DS.Stages(MyN).GeneralInfo.Settlement_Shaft_EXP <> 1.0# Then S(1, L) = S(1, L) & ", mS= " & Math.Round(DS.Stages(0).GeneralInfo.Settlement_Shaft_EXP, 3)
+                If DS.Stages(MyN).GeneralInfo.Settlement_Aeffect <> 1.0# Then S(1, L) = S(1, L) & ", Aeff= " & Math.Round(DS.Stages(0).GeneralInfo.Settlement_Aeffect, 1) & "%"
+                If DS.Stages(MyN).GeneralInfo.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                     L += 1
                     S(0, L) = "PL install E factors"
                     S(1, L) = CodeTables.PileHandler.Return_String_Elastic
                 End If
 
-                If DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves > 0 Then
+                If DS.Stages(MyN).GeneralInfo.SettlementAnalysisCurves > 0 Then
                     L += 1
                     S(0, L) = "Pile settlements FHWA-99"
-                    Select Case DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves
+                    Select Case DS.Stages(MyN).GeneralInfo.SettlementAnalysisCurves
                         Case = 1
                             S(1, L) = "O'Neil-Reese, Rollins, ADOT"
                     End Select
@@ -290,27 +290,27 @@ Partial Module MOD_HelicalPileAnalysisSettings
             End If
 
 
-            If DS.Stages(MyN).HelicalSettings.ConsiderCustomTipResponse = True Then
+            If DS.Stages(MyN).GeneralInfo.ConsiderCustomTipResponse = True Then
                 L += 1
                 S(0, L) = "Base resist x"
                 ' Math.Round returns a Double. It is converted implicitly into the string cell, so
                 ' the number format follows the current culture.
-                S(1, L) = Math.Round(DS.Stages(MyN).HelicalSettings.mTipBaseResistance, 3)
+                S(1, L) = Math.Round(DS.Stages(MyN).GeneralInfo.mTipBaseResistance, 3)
 
-                If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then
+                If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = True Then
                     L += 1
                     S(0, L) = "Base stiffness x"
-                    S(1, L) = Math.Round(DS.Stages(MyN).HelicalSettings.mTipElasticResponse, 3)
+                    S(1, L) = Math.Round(DS.Stages(MyN).GeneralInfo.mTipElasticResponse, 3)
 
                 End If
             End If
 
-            If DS.Stages(MyN).HelicalSettings.DownDragSettings.ANALYSIS_TYPE > 0 Then
+            If DS.Stages(MyN).GeneralInfo.DownDragSettings.ANALYSIS_TYPE > 0 Then
                 L += 1
                 S(0, L) = "Downdrag Neutral Zone"
-                Select Case DS.Stages(MyN).HelicalSettings.DownDragSettings.ANALYSIS_TYPE
+                Select Case DS.Stages(MyN).GeneralInfo.DownDragSettings.ANALYSIS_TYPE
                     Case = 1
-                        Select Case DS.Stages(MyN).HelicalSettings.DownDragSettings.NeutralZoneDefinition
+                        Select Case DS.Stages(MyN).GeneralInfo.DownDragSettings.NeutralZoneDefinition
                             Case = 1
                                 S(1, L) = "@Depth= " & Math.Round(DS.Stages(MyN).HelicalSettings.DownDragSettings.Depth, 3) & DS.ProjectInfo.UnitL
                             Case = 0
@@ -331,7 +331,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If DS.Stages(MyN).Use_UserTiebackSTRFS = True Then
                 S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).FS_TiebackSTR, 3)
             Else
-                S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).HelicalSettings.MyTB.AllSTR, 3)
+                S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).GeneralInfo.MyTB.AllSTR, 3)
             End If
 
             If LangNumber = 1 Then S(0, L) = "Codice Acciaio:"
@@ -377,7 +377,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If DS.Stages(MyN).Use_UserTiebackSTRFS = True Then
                     S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).FS_TiebackSTR, 3)
                 Else
-                    S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).HelicalSettings.MyTB.AllSTR, 3)
+                    S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).GeneralInfo.MyTB.AllSTR, 3)
                 End If
                 S(1, L) = TimberCodes(DS.TimberCodeIndex).Name
                 If TimberCodes(DS.TimberCodeIndex).IsService = False Then
@@ -700,7 +700,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 End Select
             End If
 
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
+            If DS.Stages(MyN).GeneralInfo.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 L += 1
                 S(0, L) = "Bearing disturb reduce"
                 S(1, L) = CodeTables.PileHandler.Return_String_Bearing
@@ -1053,23 +1053,23 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 L += 1
                 S(0, L) = "Lateral analysis"
                 MyS = "Single load"
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.AnalysisType = 1 Then MyS = "Pushover"
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = 1 Then MyS = "Pushover"
                 S(1, L) = MyS
 
                 L += 1
                 MyS = "Free head"
                 S(0, L) = "Pile head (rotation)"
 
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.HeadIsFixedForRotation = True Then MyS = "Fixed head"
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.HeadIsFixedForRotation = True Then MyS = "Fixed head"
                 S(1, L) = MyS
 
                 L += 1
                 MyS = "No"
                 S(0, L) = "Cyclic loading"
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.IsCyclicLoading = True Then MyS = DS.Stages(MyN).HelicalSettings.LateralAssume.NoCycles & " cycles"
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.IsCyclicLoading = True Then MyS = DS.Stages(MyN).GeneralInfo.LateralAssume.NoCycles & " cycles"
 
                 S(1, L) = MyS
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.UsePYmultipliers = True Then
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.UsePYmultipliers = True Then
                     L += 1
                     S(0, L) = "Lateral PY"
                     S(1, L) = "Multipliers assumed"
@@ -1077,7 +1077,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 L += 1
                 MyS = "Elastic"
                 S(0, L) = "Pile section"
-                If DS.Stages(MyN).HelicalSettings.LateralAssume.NonLinearPile = True Then MyS = "Nonlinear"
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.NonLinearPile = True Then MyS = "Nonlinear"
                 S(1, L) = MyS
 
                 If MyPil.MyLoads.HorizontalXPrimary(MyN) <> 0.0# Or MyPil.MyLoads.HorizontalXSecondary(MyN) <> 0.0# Then

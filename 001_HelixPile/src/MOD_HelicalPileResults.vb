@@ -1691,15 +1691,15 @@ L0:
                 i = ST + 2
                 S(0, i) = DS.Stages(ST).Name
                 MyS = "Free"
-                If DS.Stages(ST).HelicalSettings.LateralAssume.HeadIsFixedForRotation Then MyS = "Fixed"
+                If DS.Stages(ST).GeneralInfo.LateralAssume.HeadIsFixedForRotation Then MyS = "Fixed"
                 S(1, i) = MyS
 
                 MyS = "No"
                 ' Cyclic loading is reported with its cycle count; static loading shows No.
-                If DS.Stages(ST).HelicalSettings.LateralAssume.IsCyclicLoading Then MyS = DS.Stages(ST).HelicalSettings.LateralAssume.NoCycles & " cycles"
+                If DS.Stages(ST).GeneralInfo.LateralAssume.IsCyclicLoading Then MyS = DS.Stages(ST).GeneralInfo.LateralAssume.NoCycles & " cycles"
                 S(2, i) = MyS
                 MyS = "Elastic"
-                If DS.Stages(ST).HelicalSettings.LateralAssume.NonLinearPile Then MyS = "Nonlinear"
+                If DS.Stages(ST).GeneralInfo.LateralAssume.NonLinearPile Then MyS = "Nonlinear"
                 S(3, i) = MyS
                 ' Head values come from point 0 of each stage. DS.Stages must hold at least as
                 ' many stages as IsActive.
@@ -1929,7 +1929,7 @@ L0:
                         LateralCritical.M = ReturnMaxLatMoment(i)
                     End If
                 Else
-                    Select Case DS.Stages(i).HelicalSettings.LateralAssume.AnalysisType
+                    Select Case DS.Stages(i).GeneralInfo.LateralAssume.AnalysisType
                         Case 0
                             If Math.Abs(LateralCritical.DX) < Math.Abs(StressPoints(i).PYpileRES(0).DX) Then
                                 LateralCritical.DX = Math.Abs(StressPoints(i).PYpileRES(0).DX)
@@ -2001,7 +2001,7 @@ L0:
                         LateralCritical_YY.M = ReturnMaxLatMomentYY(i)
                     End If
                 Else
-                    Select Case DS.Stages(i).HelicalSettings.LateralAssume.AnalysisType
+                    Select Case DS.Stages(i).GeneralInfo.LateralAssume.AnalysisType
                         Case 0
                             If Math.Abs(LateralCritical_YY.DX) < Math.Abs(StressPoints(i).PYpileRES(0).DY) Then
                                 LateralCritical_YY.DX = Math.Abs(StressPoints(i).PYpileRES(0).DY)

@@ -208,26 +208,26 @@ Partial Friend Module MOD_ImportDingo
                         .ProjectInfo.Left = -15
 
                         ' Set surface level
-                        ReDim .Stages(0).SurfaceL(1)
-                        .Stages(0).SurfaceL(0).X = .ProjectInfo.Left
-                        .Stages(0).SurfaceL(1).X = .ProjectInfo.Right
-                        .Stages(0).SurfaceL(0).Y = Z0
-                        .Stages(0).SurfaceL(1).Y = Z0
+                        ReDim .Stages(0).LeftSurface(1)
+                        .Stages(0).LeftSurface(0).X = .ProjectInfo.Left
+                        .Stages(0).LeftSurface(1).X = .ProjectInfo.Right
+                        .Stages(0).LeftSurface(0).Y = Z0
+                        .Stages(0).LeftSurface(1).Y = Z0
 
                         ' Set groundwater
-                        .Stages(0).Water.Z = Z0 - 3.0
-                        .Stages(0).Water.Mode = 1
+                        .Stages(0).WaterData.Z = Z0 - 3.0
+                        .Stages(0).WaterData.Mode = 1
                         If d.ProjectInfo.GroundWaterLevel IsNot Nothing Then
-                            .Stages(0).Water.Z = Math.Max(Z0, P3.Borings(.BoringIndex).EL(1)) - CDbl(d.ProjectInfo.GroundWaterLevel)
+                            .Stages(0).WaterData.Z = Math.Max(Z0, P3.Borings(.BoringIndex).EL(1)) - CDbl(d.ProjectInfo.GroundWaterLevel)
                         End If
 
                         ' Default analysis settings
-                        .Stages(0).HelicalSettings.PerformDepthAnalysis = False
-                        .Stages(0).HelicalSettings.BearingCapEquation = 1 ' assume Terzaghi
-                        .Stages(0).HelicalSettings.DFRC = 100 ' assume 100 kPa
+                        .Stages(0).GeneralInfo.PerformDepthAnalysis = False
+                        .Stages(0).GeneralInfo.BearingCapEquation = 1 ' assume Terzaghi
+                        .Stages(0).GeneralInfo.DFRC = 100 ' assume 100 kPa
                         'if driven, use a lower DFRC = 50 kPa ' 25/04/2023
                         If .Supports(0).MyPile.PileInstallMethod = 2 Then
-                            .Stages(0).HelicalSettings.DFRC = 50 'kPa
+                            .Stages(0).GeneralInfo.DFRC = 50 'kPa
                         End If
                         Dim sitepressIdx As Integer = -1
                         Dim elementID As Integer = -1
@@ -240,10 +240,10 @@ Partial Friend Module MOD_ImportDingo
                             ' found.
                             If elementID >= 0 Then
                                 .Stages(0).UPRESSL = envelopes(elementID).Clone
-                                .Stages(0).Water.Mode = 4
+                                .Stages(0).WaterData.Mode = 4
                             ElseIf sitepressIdx >= 0 Then
                                 .Stages(0).UPRESSL = envelopes(sitepressIdx).Clone
-                                .Stages(0).Water.Mode = 4
+                                .Stages(0).WaterData.Mode = 4
                             End If
 
                         End If
@@ -278,7 +278,7 @@ Partial Friend Module MOD_ImportDingo
                                 ' "void" and "base" may appear anywhere in the remarks, in any
                                 ' case and in any order.
                                 If MyPile.Remarks.ToLower.Contains("void") And MyPile.Remarks.ToLower.Contains("base") Then
-                                    .Stages(0).HelicalSettings.BearingCapacityFormulation = 6
+                                    .Stages(0).GeneralInfo.BearingCapacityFormulation = 6
                                     .Name += " (voided base)"
                                 End If
                             End If
@@ -294,42 +294,42 @@ Partial Friend Module MOD_ImportDingo
                         If .Stages(0).LoadTestIndex >= 0 Then
                             .Name += " - Test: " + MOD_LoadTest.LoadTestRecords(.Stages(0).LoadTestIndex).Name
                             .Stages(0).Name = "Test: " + MOD_LoadTest.LoadTestRecords(.Stages(0).LoadTestIndex).Name
-                            .Stages(0).HelicalSettings.PerformSettlementAnalysis = True
-                            .Stages(0).HelicalSettings.PerformDepthAnalysis = False
-                            .Stages(0).HelicalSettings.Settlement_Ymax = 5.0
-                            .Stages(0).HelicalSettings.MaxDepth = 30.0
-                            .Stages(0).HelicalSettings.DeltaDepth = 0.25
+                            .Stages(0).GeneralInfo.PerformSettlementAnalysis = True
+                            .Stages(0).GeneralInfo.PerformDepthAnalysis = False
+                            .Stages(0).GeneralInfo.Settlement_Ymax = 5.0
+                            .Stages(0).GeneralInfo.MaxDepth = 30.0
+                            .Stages(0).GeneralInfo.DeltaDepth = 0.25
                         End If
 
                         ' Handle base grout / installation info
                         If MyPile.Remarks IsNot Nothing Then
                             ' **CRITICAL: Use "base grouted" not "grouted base" to match Dingo's exact phrase**
-                            .Stages(0).HelicalSettings.ConsiderDisturbanceEffects = True
+                            .Stages(0).GeneralInfo.ConsiderDisturbanceEffects = True
                             ' "not base grouted" must be tested first because it contains
                             ' "base grouted". Swapping the order would give non-grouted piles
                             ' the grouted tip multipliers.
                             If MyPile.Remarks.ToLower.Contains("not base grouted") Then
-                                .Stages(0).HelicalSettings.ConsiderDisturbanceEffects = True
+                                .Stages(0).GeneralInfo.ConsiderDisturbanceEffects = True
 
-                                .Stages(0).HelicalSettings.ConsiderCustomTipResponse = False
-                                .Stages(0).HelicalSettings.mTipBaseResistance = 1.0
-                                .Stages(0).HelicalSettings.mTipElasticResponse = 1.0
+                                .Stages(0).GeneralInfo.ConsiderCustomTipResponse = False
+                                .Stages(0).GeneralInfo.mTipBaseResistance = 1.0
+                                .Stages(0).GeneralInfo.mTipElasticResponse = 1.0
                             Else
                                 If MyPile.Remarks.ToLower.Contains("base grouted") Then
                                     ' Reduced disturbance due to cementitious nature and enhanced strength
-                                    .Stages(0).HelicalSettings.ConsiderDisturbanceEffects = False
-                                    .Stages(0).HelicalSettings.ConsiderCustomTipResponse = True
-                                    .Stages(0).HelicalSettings.mTipBaseResistance = GW_in_sand_factor
-                                    .Stages(0).HelicalSettings.mTipElasticResponse = GW_in_int_factor
+                                    .Stages(0).GeneralInfo.ConsiderDisturbanceEffects = False
+                                    .Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
+                                    .Stages(0).GeneralInfo.mTipBaseResistance = GW_in_sand_factor
+                                    .Stages(0).GeneralInfo.mTipElasticResponse = GW_in_int_factor
                                 End If
                                 ' This runs after the base-grouted branch, so remarks that
                                 ' also mention a voided base override the grouted settings and
                                 ' leave almost no tip resistance (0.0001).
                                 If MyPile.Remarks.ToLower.Contains("voided") And MyPile.Remarks.ToLower.Contains("base") Then
-                                    .Stages(0).HelicalSettings.ConsiderDisturbanceEffects = False
-                                    .Stages(0).HelicalSettings.ConsiderCustomTipResponse = True
-                                    .Stages(0).HelicalSettings.mTipBaseResistance = 0.0001
-                                    .Stages(0).HelicalSettings.mTipElasticResponse = 1
+                                    .Stages(0).GeneralInfo.ConsiderDisturbanceEffects = False
+                                    .Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
+                                    .Stages(0).GeneralInfo.mTipBaseResistance = 0.0001
+                                    .Stages(0).GeneralInfo.mTipElasticResponse = 1
                                 End If
                             End If
                         End If
@@ -343,8 +343,8 @@ Partial Friend Module MOD_ImportDingo
 
                         ' GEWI bar adhesion
                         If IsGEWI Then
-                            .Stages(0).HelicalSettings.MyTB.Adhesion_Mode = 1
-                            .Stages(0).HelicalSettings.MyTB.Cmult = 0.7
+                            .Stages(0).GeneralInfo.MyTB.Adhesion_Mode = 1
+                            .Stages(0).GeneralInfo.MyTB.Cmult = 0.7
                         End If
 
                         ' === ADD ADDITIONAL STAGES FOR LOAD TESTS ===
@@ -383,8 +383,8 @@ Partial Friend Module MOD_ImportDingo
                                 If jidx > ns Then
                                     Call .AddStage(.Stages, jidx)
                                 End If
-                                .Stages(jidx).LateralLoadIndex = myidxa.Item(jidx)
-                                .Stages(jidx).Name = "Lat Test: " + MOD_LoadTest.LoadTestRecordsLat(.Stages(jidx).LateralLoadIndex).Name
+                                .Stages(jidx).SafetyFactorMode = myidxa.Item(jidx)
+                                .Stages(jidx).Name = "Lat Test: " + MOD_LoadTest.LoadTestRecordsLat(.Stages(jidx).SafetyFactorMode).Name
                             Next
                         End If
 

@@ -406,26 +406,26 @@ Partial Module MOD_ImportDingo
                             section.AddStage(section.Stages, currentStageCount + 1)
                             currentStageCount += 1
                             section.Stages(currentStageCount).Name = "CPT Eslami - " & section.Stages(currentStageCount).Name
-                            section.Stages(currentStageCount).HelicalSettings.CPT_fsSideMethod = CPTmethodsEnum.Eslami_Fellenius
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipMethod = CPTmethodsEnum.Eslami_Fellenius
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipUseGeometricAverage = True
+                            section.Stages(currentStageCount).GeneralInfo.CPT_fsSideMethod = CPTmethodsEnum.Eslami_Fellenius
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipMethod = CPTmethodsEnum.Eslami_Fellenius
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipUseGeometricAverage = True
 
                             section.AddStage(section.Stages, currentStageCount + 1)
                             currentStageCount += 1
                             section.Stages(currentStageCount).Name = "CPT LCPC - " & section.Stages(currentStageCount).Name
-                            section.Stages(currentStageCount).HelicalSettings.CPT_fsSideMethod = CPTmethodsEnum.LCPC_BustamanteDoix
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipMethod = CPTmethodsEnum.LCPC_BustamanteDoix
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipUseGeometricAverage = True
+                            section.Stages(currentStageCount).GeneralInfo.CPT_fsSideMethod = CPTmethodsEnum.LCPC_BustamanteDoix
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipMethod = CPTmethodsEnum.LCPC_BustamanteDoix
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipUseGeometricAverage = True
 
                             section.AddStage(section.Stages, currentStageCount + 1)
                             currentStageCount += 1
                             section.Stages(currentStageCount).Name = "CPT EC7 - " & section.Stages(currentStageCount).Name
-                            section.Stages(currentStageCount).HelicalSettings.CPT_fsSideMethod = CPTmethodsEnum.EC7_Method
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipMethod = CPTmethodsEnum.EC7_Method
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
-                            section.Stages(currentStageCount).HelicalSettings.CPT_TipUseGeometricAverage = True
+                            section.Stages(currentStageCount).GeneralInfo.CPT_fsSideMethod = CPTmethodsEnum.EC7_Method
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipMethod = CPTmethodsEnum.EC7_Method
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipSearchMethod = CPTtipSearchMethodEnum.AutomaticMinOverDefinedRange
+                            section.Stages(currentStageCount).GeneralInfo.CPT_TipUseGeometricAverage = True
                         End If
                     End If
                 End If

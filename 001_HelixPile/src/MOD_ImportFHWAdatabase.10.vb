@@ -121,7 +121,7 @@ Partial Module MOD_ImportFHWAdatabase
                             Dim newLoadTest As MOD_LoadTest.LoadTest = MOD_LoadTest.LoadTestRecords(newIndex)
                             Dim P_ult As Double
                             P_ult = newLoadTest.ReturnMaxY(5.0#)
-                            ds.Stages(stageIdx).HelicalSettings.Settlement_Ymax = P_ult
+                            ds.Stages(stageIdx).GeneralInfo.Settlement_Ymax = P_ult
                             Console.WriteLine($"Updated DS {dsIdx}, Stage {stageIdx}: LoadTestIndex {originalIndex} -> {newIndex}")
                         Else
                             ' A stage that pointed at a removed record is cleared to -1 rather

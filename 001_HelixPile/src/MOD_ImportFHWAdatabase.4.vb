@@ -315,19 +315,19 @@ Partial Module MOD_ImportFHWAdatabase
                     End If
 
                     'Review top soil to be coherent with pile Zi
-                    If CurrentSection.Stages(0).SurfaceL(0).Y <> P3.Borings(CurrentSection.BoringIndex).Layers(1).EL Then
+                    If CurrentSection.Stages(0).LeftSurface(0).Y <> P3.Borings(CurrentSection.BoringIndex).Layers(1).EL Then
                         ' Moves the boring vertically so its top layer elevation matches the
                         ' stage-0 surface. A surface at -1.5 with a layer top at 0 gives a shift
                         ' of -1.5.
-                        Dim dShift = CurrentSection.Stages(0).SurfaceL(0).Y - P3.Borings(CurrentSection.BoringIndex).Layers(1).EL
+                        Dim dShift = CurrentSection.Stages(0).LeftSurface(0).Y - P3.Borings(CurrentSection.BoringIndex).Layers(1).EL
                         MOD_DesignSection.Move_Boring(P3.Borings(CurrentSection.BoringIndex), 0, dShift)
                     End If
 
                     For Each currentStage In CurrentSection.Stages
                         'Check If Water level Is at Or above Surface Level
-                        If currentStage.SurfaceL(0).Y < currentStage.Water.Z AndAlso currentStage.SurfaceL(0).Y < 0 Then
-                            currentStage.Water.Z = 0
-                            currentStage.Water.Zexc = 0
+                        If currentStage.LeftSurface(0).Y < currentStage.WaterData.Z AndAlso currentStage.LeftSurface(0).Y < 0 Then
+                            currentStage.WaterData.Z = 0
+                            currentStage.WaterData.Zexc = 0
                         End If
                     Next
 
@@ -344,9 +344,9 @@ Partial Module MOD_ImportFHWAdatabase
                     ' enabled only when an SPT record with the boring's name is found.
                     CurrentSection.SPTindex = -1
                     'Set default Helical Settings for Soils
-                    CurrentSection.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = False
-                    CurrentSection.Stages(0).HelicalSettings.SoilFrictionFromSPT = SoilInputType.None
-                    CurrentSection.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = False
+                    CurrentSection.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = False
+                    CurrentSection.Stages(0).GeneralInfo.SoilFrictionFromSPT = SoilInputType.None
+                    CurrentSection.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = False
 
                     If P3.SPT_Records.Count > 0 Then
 
@@ -357,9 +357,9 @@ Partial Module MOD_ImportFHWAdatabase
                             CurrentSection.SPTindex = iSPTIndex
 
                             'Add correlation rules if Styn available
-                            CurrentSection.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = True
-                            CurrentSection.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = True
-                            CurrentSection.Stages(0).HelicalSettings.SoilFrictionFromSPT = SoilInputType.FHWA
+                            CurrentSection.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = True
+                            CurrentSection.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = True
+                            CurrentSection.Stages(0).GeneralInfo.SoilFrictionFromSPT = SoilInputType.FHWA
                         End If
                     End If
 

@@ -160,11 +160,11 @@ Partial Module MOD_ImportFHWAdatabase
             ds.MyInfo.UnitSystem = 2
             ResetProjectInfo(ds.MyInfo, 2)
             ' Configure surface line
-            ds.Stages(0).SurfaceL = New GraphDrawing2.DataPoint(1) {}
-            ds.Stages(0).SurfaceL(0).X = ds.ProjectInfo.Left
-            ds.Stages(0).SurfaceL(1).X = ds.ProjectInfo.Right
-            ds.Stages(0).SurfaceL(0).Y = GLvlX
-            ds.Stages(0).SurfaceL(1).Y = GLvlX
+            ds.Stages(0).LeftSurface = New GraphDrawing2.DataPoint(1) {}
+            ds.Stages(0).LeftSurface(0).X = ds.ProjectInfo.Left
+            ds.Stages(0).LeftSurface(1).X = ds.ProjectInfo.Right
+            ds.Stages(0).LeftSurface(0).Y = GLvlX
+            ds.Stages(0).LeftSurface(1).Y = GLvlX
 
             ' Configure stage properties
             Dim embeddedLength = GetFoundationEmbeddedLength(foundation)
@@ -176,25 +176,25 @@ Partial Module MOD_ImportFHWAdatabase
                 pile.MyPile.Z = pile.MyPile.Z + lcase1
             End If
             ' Configure water level
-            ds.Stages(0).Water.Z = GLvlX - 3.0
-            ds.Stages(0).Water.Mode = 1
+            ds.Stages(0).WaterData.Z = GLvlX - 3.0
+            ds.Stages(0).WaterData.Mode = 1
             If projectData.ProjectInfo.GroundWaterLevel IsNot Nothing Then
                 Dim fwDTW As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(projectData.ProjectInfo.GroundWaterLevel, "tbl_Project", "dbl_DepthToWaterStatic")
                 If fwDTW IsNot Nothing Then
-                    ds.Stages(0).Water.Z = Math.Round(GLvlX - fwDTW.Value, 3)
+                    ds.Stages(0).WaterData.Z = Math.Round(GLvlX - fwDTW.Value, 3)
                 End If
 
             End If
 
             ' Configure analysis settings
-            ds.Stages(0).HelicalSettings.PerformDepthAnalysis = False
-            ds.Stages(0).HelicalSettings.PerformSettlementAnalysis = True
-            ds.Stages(0).HelicalSettings.BearingCapEquation = 1
-            ds.Stages(0).HelicalSettings.Settlement_Ymax = 5.0
-            ds.Stages(0).HelicalSettings.MaxDepth = 30.0
-            ds.Stages(0).HelicalSettings.DeltaDepth = 0.25
+            ds.Stages(0).GeneralInfo.PerformDepthAnalysis = False
+            ds.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
+            ds.Stages(0).GeneralInfo.BearingCapEquation = 1
+            ds.Stages(0).GeneralInfo.Settlement_Ymax = 5.0
+            ds.Stages(0).GeneralInfo.MaxDepth = 30.0
+            ds.Stages(0).GeneralInfo.DeltaDepth = 0.25
             ' Install method 2 gives 50 and every other method gives 100.
-            ds.Stages(0).HelicalSettings.DFRC = If(pile.MyPile.PileInstallMethod = 2, 50, 100)
+            ds.Stages(0).GeneralInfo.DFRC = If(pile.MyPile.PileInstallMethod = 2, 50, 100)
             ds.ConcCodeIndex = 25
             ds.SteelCodeIndex = 37
             ' The code indices are mirrored into the fields used for steel and for all support
@@ -270,13 +270,13 @@ Partial Module MOD_ImportFHWAdatabase
                     ds.Name = ds.Name + $" - Test: {MOD_LoadTest.LoadTestRecords(loadTestIndex).Name}"
 
                     ' Turn on settlement analysis for the first stage
-                    ds.Stages(0).HelicalSettings.PerformSettlementAnalysis = True
-                    ds.Stages(0).HelicalSettings.PerformDepthAnalysis = False
-                    ds.Stages(0).HelicalSettings.Settlement_Ymax = 5.0 ' default
-                    ds.Stages(0).HelicalSettings.MaxDepth = 30.0
-                    ds.Stages(0).HelicalSettings.DeltaDepth = 0.25
+                    ds.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
+                    ds.Stages(0).GeneralInfo.PerformDepthAnalysis = False
+                    ds.Stages(0).GeneralInfo.Settlement_Ymax = 5.0 ' default
+                    ds.Stages(0).GeneralInfo.MaxDepth = 30.0
+                    ds.Stages(0).GeneralInfo.DeltaDepth = 0.25
                     ' This replaces the 5.0 set just above with a value from the record.
-                    ds.Stages(0).HelicalSettings.Settlement_Ymax = MOD_LoadTest.LoadTestRecords(loadTestIndex).ReturnMaxY(5)
+                    ds.Stages(0).GeneralInfo.Settlement_Ymax = MOD_LoadTest.LoadTestRecords(loadTestIndex).ReturnMaxY(5)
 
                     Console.WriteLine($"Assigned load test index {loadTestIndex} to design section {ds.Name}")
                 Else
@@ -307,9 +307,9 @@ Partial Module MOD_ImportFHWAdatabase
                         ds.Stages(i).Name = $"Test: {MOD_LoadTest.LoadTestRecords(additionalTestIndices(s)).Name}"
 
                         ' Turn on settlement analysis for this stage
-                        ds.Stages(i).HelicalSettings.PerformSettlementAnalysis = True
-                        ds.Stages(i).HelicalSettings.PerformDepthAnalysis = False
-                        ds.Stages(i).HelicalSettings.Settlement_Ymax = 5.0
+                        ds.Stages(i).GeneralInfo.PerformSettlementAnalysis = True
+                        ds.Stages(i).GeneralInfo.PerformDepthAnalysis = False
+                        ds.Stages(i).GeneralInfo.Settlement_Ymax = 5.0
 
                         Console.WriteLine($"Added additional stage {i} with load test index {additionalTestIndices(s)}")
                     Next
@@ -363,7 +363,7 @@ Partial Module MOD_ImportFHWAdatabase
                             End If
 
                             ' Set lateral load test index
-                            ds.Stages(newStageIndex).LateralLoadIndex = latTestIndices(l)
+                            ds.Stages(newStageIndex).SafetyFactorMode = latTestIndices(l)
                             ds.Stages(newStageIndex).Name = $"Lat Test: {MOD_LoadTest.LoadTestRecordsLat(latTestIndices(l)).Name}"
 
                             Console.WriteLine($"Added lateral load test index {latTestIndices(l)} to stage {newStageIndex}")

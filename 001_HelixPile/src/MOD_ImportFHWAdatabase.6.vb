@@ -255,7 +255,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="P3"></param>
     Private Sub AdjustBoringsAtZeroFromDS0(ByRef P3 As Project3D_Deep)
         ' Ground level is the first surface point of the first stage of design section 0.
-        Dim zedElev As Double = P3.DesignSections(0).Stages(0).SurfaceL(0).Y
+        Dim zedElev As Double = P3.DesignSections(0).Stages(0).LeftSurface(0).Y
 
         Dim ListdsBor As New List(Of Integer)
 

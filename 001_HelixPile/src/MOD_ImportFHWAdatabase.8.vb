@@ -532,23 +532,23 @@ Partial Module MOD_ImportFHWAdatabase
         ' here. That case is then handled by the next branch.
         If lCmt.Contains("base grouted") AndAlso Not lCmt.Contains("not base grouted") Then
             ' Base grouted pipe
-            ds.Stages(0).HelicalSettings.ConsiderDisturbanceEffects = False
-            ds.Stages(0).HelicalSettings.ConsiderCustomTipResponse = True
-            ds.Stages(0).HelicalSettings.mTipBaseResistance = 3.3
-            ds.Stages(0).HelicalSettings.mTipElasticResponse = 4.0
+            ds.Stages(0).GeneralInfo.ConsiderDisturbanceEffects = False
+            ds.Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
+            ds.Stages(0).GeneralInfo.mTipBaseResistance = 3.3
+            ds.Stages(0).GeneralInfo.mTipElasticResponse = 4.0
             ds.Name &= " (base grouted)"
         ElseIf lCmt.Contains("not base grouted") Then
-            ds.Stages(0).HelicalSettings.ConsiderDisturbanceEffects = True
-            ds.Stages(0).HelicalSettings.ConsiderCustomTipResponse = False
-            ds.Stages(0).HelicalSettings.mTipBaseResistance = 1.0
-            ds.Stages(0).HelicalSettings.mTipElasticResponse = 1.0
+            ds.Stages(0).GeneralInfo.ConsiderDisturbanceEffects = True
+            ds.Stages(0).GeneralInfo.ConsiderCustomTipResponse = False
+            ds.Stages(0).GeneralInfo.mTipBaseResistance = 1.0
+            ds.Stages(0).GeneralInfo.mTipElasticResponse = 1.0
         ElseIf (lCmt.Contains("void") And lCmt.Contains("base")) Then
-            ds.Stages(0).HelicalSettings.BearingCapacityFormulation = 6
+            ds.Stages(0).GeneralInfo.BearingCapacityFormulation = 6
             ' Voided base
-            ds.Stages(0).HelicalSettings.ConsiderCustomTipResponse = True
+            ds.Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
             ' A tiny factor is used instead of zero, which leaves almost no tip resistance.
-            ds.Stages(0).HelicalSettings.mTipBaseResistance = 0.0001
-            ds.Stages(0).HelicalSettings.mTipElasticResponse = 1.0
+            ds.Stages(0).GeneralInfo.mTipBaseResistance = 0.0001
+            ds.Stages(0).GeneralInfo.mTipElasticResponse = 1.0
             ds.Name &= " (voided base)"
         End If
     End Sub

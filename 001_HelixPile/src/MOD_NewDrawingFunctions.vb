@@ -14,9 +14,9 @@ Module MOD_NewDrawingFunctions
             myP.Width = 2
             Try
                 With .Stages(iST)
-                    For n = 0 To .SurfaceL.GetUpperBound(0)
-                        If .SurfaceL(n).DetectPath.IsSelected = True Then
-                            g.DrawPath(myP, .SurfaceL(n).DetectPath.GRP)
+                    For n = 0 To .LeftSurface.GetUpperBound(0)
+                        If .LeftSurface(n).DetectPath.IsSelected = True Then
+                            g.DrawPath(myP, .LeftSurface(n).DetectPath.GRP)
                         End If
                     Next n
                 End With
@@ -44,9 +44,9 @@ Module MOD_NewDrawingFunctions
             End Try
             Try
                 With .Stages(iST)
-                    For n = 0 To .CustomSlopeSurface.Count - 1
-                        If .CustomSlopeSurface(n).DetectPath.IsSelected = True Then
-                            .CustomSlopeSurface(n).DetectPath.Draw(g, MyColor)
+                    For n = 0 To .SurfaceLineList.Count - 1
+                        If .SurfaceLineList(n).DetectPath.IsSelected = True Then
+                            .SurfaceLineList(n).DetectPath.Draw(g, MyColor)
                         End If
                     Next n
                 End With
@@ -121,7 +121,7 @@ Module MOD_NewDrawingFunctions
             Try
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
-                If .Stages(iST).Water.UseCustomSurface = False Then
+                If .Stages(iST).WaterData.UseCustomSurface = False Then
                     If .Water.DetectPathL.IsSelected = True Then
                         .Water.DetectPathL.Draw(g, MyColor)
                     End If
@@ -129,8 +129,8 @@ Module MOD_NewDrawingFunctions
                         .Water.DetectPathR.Draw(g, MyColor)
                     End If
                 Else
-                    If .Stages(iST).Water.CustomSurface.DetectPath.IsSelected = True Then
-                        .Stages(iST).Water.CustomSurface.DetectPath.Draw(g, MyColor)
+                    If .Stages(iST).WaterData.CustomSurface.DetectPath.IsSelected = True Then
+                        .Stages(iST).WaterData.CustomSurface.DetectPath.Draw(g, MyColor)
                     End If
                 End If
             Catch ex As Exception
@@ -148,19 +148,19 @@ Module MOD_NewDrawingFunctions
         Dim x1, y1 As Double
         Try
             With DS.Stages(MyN)
-                For i = 0 To .SurfaceL.GetUpperBound(0)
-                    x1 = DS.Stages(MyN).SurfaceL(i).X
-                    y1 = DS.Stages(MyN).SurfaceL(i).Y
+                For i = 0 To .LeftSurface.GetUpperBound(0)
+                    x1 = DS.Stages(MyN).LeftSurface(i).X
+                    y1 = DS.Stages(MyN).LeftSurface(i).Y
                     ' Each item first regenerates into its existing path. If that throws, for
                     ' example on a Nothing path, a fresh DetectionPath is made and generation runs
                     ' once more. A second failure reaches the outer Catch, which ends the loop,
                     ' and the items after it keep their old paths.
                     Try
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).LeftSurface(i).DetectPath)
                     Catch ex As Exception
                         ' Fresh paths carry design section nDES, type 0, index 0 and stage 0.
-                        DS.Stages(MyN).SurfaceL(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).LeftSurface(i).DetectPath)
                     End Try
                 Next
             End With
@@ -255,20 +255,20 @@ Module MOD_NewDrawingFunctions
             End Try
         Next i
         Try
-            If DS.Stages(MyN).Water.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
                 Try
                     If DS.Water.DetectPathL Is Nothing Then DS.Water.DetectPathL = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
                     ' band spans the full graph width.
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).WaterData, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).LeftSurface(0).X, DS.Stages(0).LeftSurface(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
                 Catch ex As Exception
                     DS.Water.DetectPathL = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
+                    DS.Water.DetectPathL.GenerateFromGroundWaterTable(g, DS.Stages(MyN).WaterData, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).LeftSurface(0).X, DS.Stages(0).LeftSurface(0).X, Xo, Yo, DS.Water.DetectPathL, DS)
                 End Try
             Else
                 ' The custom water surface path records MyN as its stage.
-                If DS.Stages(MyN).Water.CustomSurface.DetectPath Is Nothing Then DS.Stages(MyN).Water.CustomSurface.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, MyN)
-                DS.Stages(MyN).Water.CustomSurface.DetectPath.GenerateFromGroundWaterSurface(g, DS.Stages(MyN).Water, MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).Water.CustomSurface.DetectPath, nDES)
+                If DS.Stages(MyN).WaterData.CustomSurface.DetectPath Is Nothing Then DS.Stages(MyN).WaterData.CustomSurface.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, MyN)
+                DS.Stages(MyN).WaterData.CustomSurface.DetectPath.GenerateFromGroundWaterSurface(g, DS.Stages(MyN).WaterData, MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).WaterData.CustomSurface.DetectPath, nDES)
             End If
         Catch ex As Exception
         End Try
@@ -286,11 +286,11 @@ Module MOD_NewDrawingFunctions
             End Try
         End If
         Try
-            For i = 0 To DS.Stages(MyN).CustomSlopeSurface.Count - 1
-                If DS.Stages(MyN).CustomSlopeSurface(i).DetectPath Is Nothing Then
-                    DS.Stages(MyN).CustomSlopeSurface(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+            For i = 0 To DS.Stages(MyN).SurfaceLineList.Count - 1
+                If DS.Stages(MyN).SurfaceLineList(i).DetectPath Is Nothing Then
+                    DS.Stages(MyN).SurfaceLineList(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                 End If
-                DS.Stages(MyN).CustomSlopeSurface(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).CustomSlopeSurface(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).CustomSlopeSurface(i).DetectPath, nDES, DS.SurfaceSettings(0))
+                DS.Stages(MyN).SurfaceLineList(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).SurfaceLineList(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).SurfaceLineList(i).DetectPath, nDES, DS.SurfaceSettings(0))
             Next
         Catch ex As Exception
         End Try
@@ -320,31 +320,31 @@ Module MOD_NewDrawingFunctions
     ''' cleared and at most one is selected again. ChangeHasOccured is only ever set True and never
     ''' reset, so the caller starts it False and can pass it through several detectors in turn.
     ''' </summary>
-    Public Function DetectStagePointLpixel(ByVal MyST As MOD_StageClass.Stage, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectStagePointLpixel(ByVal MyST As StageListHelpers.StageSettings, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         ' An empty array gives nmax = -1, all loops are skipped and -1 is returned.
-        nmax = MyST.SurfaceL.GetUpperBound(0)
+        nmax = MyST.LeftSurface.GetUpperBound(0)
         Dim SelPileIndex As Integer = -1
         ' The previous flags are kept so the method can tell whether this click changed the
         ' selection and the view needs a redraw.
         Dim CurentState(nmax) As Boolean
         For n = 0 To nmax
-            CurentState(n) = MyST.SurfaceL(n).DetectPath.IsSelected
-            MyST.SurfaceL(n).DetectPath.IsSelected = False
+            CurentState(n) = MyST.LeftSurface(n).DetectPath.IsSelected
+            MyST.LeftSurface(n).DetectPath.IsSelected = False
         Next n
         ' Exit For stops at the first hit, so where outlines overlap the lowest index wins.
         For n = 0 To nmax
             Try
-                If MyST.SurfaceL(n).DetectPath.IsDetected(MyX, MyY) = True Then
+                If MyST.LeftSurface(n).DetectPath.IsDetected(MyX, MyY) = True Then
                     SelPileIndex = n
-                    MyST.SurfaceL(n).DetectPath.IsSelected = True
+                    MyST.LeftSurface(n).DetectPath.IsSelected = True
                     Exit For
                 End If
             Catch ex As Exception
             End Try
         Next n
         For n = 0 To nmax
-            If CurentState(n) <> MyST.SurfaceL(n).DetectPath.IsSelected Then
+            If CurentState(n) <> MyST.LeftSurface(n).DetectPath.IsSelected Then
                 ChangeHasOccured = True
                 Exit For
             End If
@@ -649,7 +649,7 @@ Module MOD_NewDrawingFunctions
             DS.Water.DetectPathL.IsSelected = False
             CurentState(1) = DS.Water.DetectPathR.IsSelected
             DS.Water.DetectPathR.IsSelected = False
-            If DS.Stages(MyN).Water.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
                 Try
                     If DS.Water.DetectPathL.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
@@ -663,13 +663,13 @@ Module MOD_NewDrawingFunctions
                 End Try
             Else
                 Try
-                    CurentState(0) = DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected
-                    DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected = False
+                    CurentState(0) = DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsSelected
+                    DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsSelected = False
                 Catch ex As Exception
                 End Try
-                If DS.Stages(MyN).Water.CustomSurface.DetectPath.IsDetected(MyX, MyY) = True Then
+                If DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsDetected(MyX, MyY) = True Then
                     SelPileIndex = 0
-                    DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected = True
+                    DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsSelected = True
                 End If
             End If
             If CurentState(0) <> DS.Water.DetectPathL.IsSelected Then
@@ -1360,7 +1360,7 @@ Module MOD_NewDrawingFunctions
         ''' straight band between their two end points.
         ''' </summary>
         Public Sub GenerateFromSurcharge(ByRef MySU As MOD_Surcharges.Surcharge,
-                                         ByRef ST() As MOD_StageClass.Stage,
+                                         ByRef ST() As StageListHelpers.StageSettings,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphDrawing2.GraphSettings,
                                          ByRef MyI As ProjectInfoHelper.ProjectInfo2,
@@ -1383,7 +1383,7 @@ Module MOD_NewDrawingFunctions
         ''' Band between the ground surface points and the load tips above them, for stage MyStage.
         ''' </summary>
         Public Sub GenerateFromSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge,
-                                         ByRef ST() As MOD_StageClass.Stage,
+                                         ByRef ST() As StageListHelpers.StageSettings,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphDrawing2.GraphSettings,
                                          ByRef MyI As ProjectInfoHelper.ProjectInfo2,
@@ -1418,7 +1418,7 @@ Module MOD_NewDrawingFunctions
                 YSU(0) = MySU.Q(MyStage).Z1
                 Qx(0) = MySU.Q(MyStage).qX1
                 Qy(0) = MySU.Q(MyStage).qZ1
-                iMAX = ST(MyStage).SurfaceL.GetUpperBound(0)
+                iMAX = ST(MyStage).LeftSurface.GetUpperBound(0)
                 Try
                     ' Load intensities vary linearly from X1 to X2. With X1 = 0, X2 = 10, qZ1 = 2
                     ' and qZ2 = 6 the slope is 0.4, so a surface point at X = 5 gets qZ = 4.
@@ -1434,8 +1434,8 @@ Module MOD_NewDrawingFunctions
                 ' Surface points with X inside [X1, X2] are inserted in array order between the
                 ' two end points.
                 For n = 0 To iMAX - 1
-                    Dim MyX As Double = ST(MyStage).SurfaceL(n).X
-                    Dim MyY As Double = ST(MyStage).SurfaceL(n).Y
+                    Dim MyX As Double = ST(MyStage).LeftSurface(n).X
+                    Dim MyY As Double = ST(MyStage).LeftSurface(n).Y
                     If MyX >= MySU.X1 And MyX <= MySU.X2 Then
                         i = i + 1
                         ReDim Preserve XSU(i)
@@ -1502,7 +1502,7 @@ Module MOD_NewDrawingFunctions
         ''' set here.
         ''' </summary>
         Public Sub GenerateFromSurchargeGeneral(ByRef MySU As MOD_Surcharges.Surcharge,
-                                         ByRef ST() As MOD_StageClass.Stage,
+                                         ByRef ST() As StageListHelpers.StageSettings,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphDrawing2.GraphSettings,
                                          ByRef MyI As ProjectInfoHelper.ProjectInfo2,
@@ -1531,7 +1531,7 @@ Module MOD_NewDrawingFunctions
                 Qx(0) = MySU.Q(MyStage).qX1
                 Qy(0) = MySU.Q(MyStage).qZ1
                 Dim iMAX As Integer
-                iMAX = ST(MyStage).SurfaceL.GetUpperBound(0)
+                iMAX = ST(MyStage).LeftSurface.GetUpperBound(0)
                 XSU(1) = MySU.X2
                 YSU(1) = MySU.Q(MyStage).Z2
                 Qy(1) = MySU.Q(MyStage).qZ2
@@ -2002,7 +2002,7 @@ Module MOD_NewDrawingFunctions
                 Dim myValuesC(Nlayers) As Double
                 y1 = Yo + (MyG.Ymax - MyB.EL(1)) * Ratio_Y 'top
                 y2 = Math.Abs(MyG.Ymax - MyG.Ymin) * Ratio_Y + Yo 'bottom
-                x1 = Xo + (DS.Stages(0).SurfaceL(0).X - MyG.Xmin) * Ratio_X
+                x1 = Xo + (DS.Stages(0).LeftSurface(0).X - MyG.Xmin) * Ratio_X
                 ' Layers are 1-based. The text is only measured to size the box, and c and Fr
                 ' count toward the width only when above 0.
                 For i = 1 To Nlayers
@@ -2064,7 +2064,7 @@ Module MOD_NewDrawingFunctions
 
         Public Sub GenerateFromGroundWaterTable(ByRef g As Graphics,
                                                 ByVal MyWT As GroundWaterStageData,
-                                                ByVal MyST As MOD_StageClass.Stage,
+                                                ByVal MyST As StageListHelpers.StageSettings,
                                                 ByVal MyStage As Integer,
                                                 ByRef MyG As GraphDrawing2.GraphSettings,
                                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2,

@@ -109,9 +109,9 @@ Partial Module MOD_PileClass
                         ' plain side arrows are drawn.
                         If DS.IsCalculated = False Or MyRes.ResultsExist(MyStage) = False Then
                             If IsHelical() Then
-                                MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, ResultTension)
+                                MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, ResultTension)
                             Else
-                                MyPile.DrawSideArrowNH(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, ResultTension)
+                                MyPile.DrawSideArrowNH(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, ResultTension)
                             End If
                         Else
 
@@ -121,11 +121,11 @@ Partial Module MOD_PileClass
                             ' here.
                             If ShowResultPlate Or Not ShowResultCylinder Then
                                 If IsHelical() Then
-                                    MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, ResultTension)
+                                    MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, ResultTension)
                                 End If
                             Else
                                 If IsHelical() Then
-                                    MyPile.DrawSideArrowBeyondPlates(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, ResultTension)
+                                    MyPile.DrawSideArrowBeyondPlates(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ShowOldReactions, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, ResultTension)
                                 End If
                             End If
                         End If
@@ -210,7 +210,7 @@ Partial Module MOD_PileClass
                         ' PYcriteria may be Nothing. The settlement capacity is listed only when
                         ' it is positive and both settlement options are on for the stage.
                         If IsNothing(MyRes.PYcriteria) = False Then
-                            If MyRes.PYcriteria(MyStage).PallGEO > 0 And DS.Stages(MyStage).HelicalSettings.DefineCapFromSettlement And DS.Stages(MyStage).HelicalSettings.PerformSettlementAnalysis Then
+                            If MyRes.PYcriteria(MyStage).PallGEO > 0 And DS.Stages(MyStage).GeneralInfo.DefineCapFromSettlement And DS.Stages(MyStage).GeneralInfo.PerformSettlementAnalysis Then
                                 LoadSettlementCurve = "Fcap.comp.PY= " & Math.Round(MyRes.PYcriteria(MyStage).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                         End If

@@ -518,9 +518,9 @@ Partial Module MOD_PileClass
                     If IsHelical() Then
                         ' The stage's IncludeShaftFriction setting is passed through to the arrow
                         ' routines.
-                        MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, DrawB, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, OptShowInTension)
+                        MyPile.DrawSideArrow(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, DrawB, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, OptShowInTension)
                     Else
-                        MyPile.DrawSideArrowNH(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, DrawB, MyFont, DS.Stages(MyStage).HelicalSettings.IncludeShaftFriction, OptShowInTension)
+                        MyPile.DrawSideArrowNH(g, MyTB, MyStage, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, DrawB, MyFont, DS.Stages(MyStage).GeneralInfo.IncludeShaftFriction, OptShowInTension)
                     End If
                 End If
             End If

@@ -249,11 +249,11 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 ' These calls fill RES.PallGEO(MyN) and the stress points used below.
                 If SP.IsHelical Then
-                    SetPlate_Strengths(MyN, DS.Stages(MyN), HP(SP.Index), TB, SP, MyB, DS.Stages(MyN).Water, DS.ProjectInfo.UnitSystem, MySoils, tSoilCase, DS, BFS, SFS, RES.PallGEO(MyN), DS.UseCustomLineMode, False, SP, HA, RES, P3, ISETUP)
+                    SetPlate_Strengths(MyN, DS.Stages(MyN), HP(SP.Index), TB, SP, MyB, DS.Stages(MyN).WaterData, DS.ProjectInfo.UnitSystem, MySoils, tSoilCase, DS, BFS, SFS, RES.PallGEO(MyN), DS.UseCustomLineMode, False, SP, HA, RES, P3, ISETUP)
                     SetAllStressPoints(P3, MyN, MyB, MZ, MySoils, tSoilCase, DS, HA.UseSoilBonds, DS.UseCustomLineMode, False, IsStiffness, RES.StressPoints(MyN), SFS, BFS, MyXL, SP, HA, RES, OptionLimitSVEtoTopOfPile, IsExaminingTorque)
                 Else
                     'For Non helical
-                    SetTipPlate_StrengthsNH(P3, MyN, DS.Stages(MyN), TB, SP, MyB, DS.Stages(MyN).Water, DS.ProjectInfo.UnitSystem, MySoils, tSoilCase, DS, BFS, SFS, RES.PallGEO(MyN), DS.UseCustomLineMode, False, HA, RES, 1)
+                    SetTipPlate_StrengthsNH(P3, MyN, DS.Stages(MyN), TB, SP, MyB, DS.Stages(MyN).WaterData, DS.ProjectInfo.UnitSystem, MySoils, tSoilCase, DS, BFS, SFS, RES.PallGEO(MyN), DS.UseCustomLineMode, False, HA, RES, 1)
                     SetAllStressPointsNH(P3, MyN, MyB, MZ, MySoils, tSoilCase, DS, HA.UseSoilBonds, DS.UseCustomLineMode, False, IsStiffness, RES.StressPoints(MyN), SFS, BFS, MyXL, SP, HA, RES, OptionLimitSVEtoTopOfPile, PRED_SIDE, False)
                 End If
 

@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Function CalculatePlateCapGEO_ULT_CPT(ByRef P As HelicPlateResults,
                                                      ByRef MyN As Integer,
-                                                     ByRef ST As MOD_StageClass.Stage,
+                                                     ByRef ST As StageListHelpers.StageSettings,
                                                      ByRef GWT As GroundWaterStageData,
                                                      ByRef MyB As BoringHelpers.Boring,
                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2),

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Q1T. Both are unit pressures multiplied by the plate area Ah, and the compression value
         ''' is returned.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             Dim Out As Double
 
             ' Q1T is both an output by reference and the tension result, so it is cleared before
@@ -334,7 +334,7 @@ Partial Module MOD_PileSettlementAnalysis
             'CREATES SHARED PATH FOR POTENTIAL FAILURE ENVELOPE FOR CONE
             'IF SOIL DIT IS > HELIX DIA, ASSUMES SOI BETWEEN HELIX AND SHEAR SURFACE IS EFFECTIVELY REMOUVED DUE TO HELIX ROTATION
 
-            Dim Uat As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, p.X, p.X)
+            Dim Uat As Double = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, p.X, p.X)
             Dim Q1Lim As Double = 0.0
             Dim WedgeArea As Double = ModMain.SVE(MyN, p.X, p.Z, Uat, Q1Lim, P3.Borings(DS.BoringIndex), False, DS.ProjectInfo.UnitSystem,
                                     MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, False, P3)
@@ -401,7 +401,7 @@ Partial Module MOD_PileSettlementAnalysis
                 W = W + dZ0
                 W = Math.Min(W, MaxWidth)
 
-                Uat = MODwater.Y_water(MyN, DS.Stages(MyN).Water, X, Y)
+                Uat = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, X, Y)
                 If Y > Uat Then sa = MySoil.UnitWeightDry
 
                 ' 45° in radians is π/4, so this is the mean of the circle areas for width W and

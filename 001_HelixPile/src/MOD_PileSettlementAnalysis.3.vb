@@ -126,7 +126,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' The tip strength uses the FS values as adjusted above. RES.PallGEO(MyN) is
                 ' passed ByRef into this call.
-                SetTipPlate_StrengthsNH(P3, MyN, DS.Stages(MyN), MyTB, SP, MyB, DS.Stages(MyN).Water, DS.ProjectInfo.UnitSystem, MySoils, SoilsToUseNeg,
+                SetTipPlate_StrengthsNH(P3, MyN, DS.Stages(MyN), MyTB, SP, MyB, DS.Stages(MyN).WaterData, DS.ProjectInfo.UnitSystem, MySoils, SoilsToUseNeg,
                                         DS, FS_Bearing, FS_Side, RES.PallGEO(MyN), DS.UseCustomLineMode, False, HA, RES, PRED_Axial)
 
                 'non of the tension piles have plates
@@ -295,7 +295,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 End If
 
-                SetTipPlate_StrengthsStoneC(P3, MyN, DS.Stages(MyN), MyTB, SP, MyB, DS.Stages(MyN).Water, DS.ProjectInfo.UnitSystem, MySoils, SoilsToUseNeg,
+                SetTipPlate_StrengthsStoneC(P3, MyN, DS.Stages(MyN), MyTB, SP, MyB, DS.Stages(MyN).WaterData, DS.ProjectInfo.UnitSystem, MySoils, SoilsToUseNeg,
                                         DS, FS_Bearing, FS_Side, RES.PallGEO(MyN), DS.UseCustomLineMode, False, HA, RES, PRED_Axial)
 
                 'non of the tension piles have plates

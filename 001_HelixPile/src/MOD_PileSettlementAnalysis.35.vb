@@ -266,7 +266,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then IsClay = True
                     End If
                     ' The percent-to-upper setting comes from stage MyN1, not from HA.
-                    STRP.tf_shaft(i) = CPT_GermanCode.Return_fs(MyPileInstallMethod, STRP.SL(i).qC, IsClay, DS.ProjectInfo, DS.Stages(MyN1).HelicalSettings.CPT_fs_PercentToUpper, IsPlugged, IsInnerPlug, MySu, IsServiceValue)
+                    STRP.tf_shaft(i) = CPT_GermanCode.Return_fs(MyPileInstallMethod, STRP.SL(i).qC, IsClay, DS.ProjectInfo, DS.Stages(MyN1).GeneralInfo.CPT_fs_PercentToUpper, IsPlugged, IsInnerPlug, MySu, IsServiceValue)
                 End If
             Next
         End Sub

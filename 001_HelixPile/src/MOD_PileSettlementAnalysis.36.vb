@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PerformLateralAnalysisOneStageBasic(ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FS_RES As Double, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef P3 As Project3D_Deep, OptExamineFINS As Boolean)
 
-            PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.Supports(0).MyPile, DS.Stages(iST).HelicalSettings, DS.Supports(0).MyRes, DS.Supports(0).MyLoads, DS.Supports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
+            PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.Supports(0).MyPile, DS.Stages(iST).GeneralInfo, DS.Supports(0).MyRes, DS.Supports(0).MyLoads, DS.Supports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
 
         End Sub
 
@@ -242,7 +242,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)
                     PA.H = New Helical_Analysis_Settings(DS.ProjectInfo)
                     PA.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
-                    DS.Stages(0).HelicalSettings.CopyTo(PA.H)
+                    DS.Stages(0).GeneralInfo.CopyTo(PA.H)
                 End If
                 ' These overrides apply whichever way the profile was obtained.
                 PA.H.LateralAssume.AnalysisType = 0
@@ -348,10 +348,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                     Select Case DS.ModelType
                         Case 0
-                            PA1.PerformPYAnalysisPilegroup(F, s, DS.Stages(s).HelicalSettings.LateralAssume.AnalysisType, False, DS, F.Piles, FmyAssume, MyLoadGroup, TTLgrp, PXLATres, PZAub, PZaud, PY_YYRes, PZaxialSX, P0con, MySoils, DZsettle, P0incr, OptBoundSurchargeForBearingOnly, ReducStage, iMode, P3)
+                            PA1.PerformPYAnalysisPilegroup(F, s, DS.Stages(s).GeneralInfo.LateralAssume.AnalysisType, False, DS, F.Piles, FmyAssume, MyLoadGroup, TTLgrp, PXLATres, PZAub, PZaud, PY_YYRes, PZaxialSX, P0con, MySoils, DZsettle, P0incr, OptBoundSurchargeForBearingOnly, ReducStage, iMode, P3)
 
                         Case 1
-                            PA1.PerformFEMAnalysisPilegroup(F, s, DS.Stages(s).HelicalSettings.LateralAssume.AnalysisType, False, DS, F.Piles, FmyAssume, MyLoadGroup, TTLgrp, PXLATres, PZAub, PZaud, PY_YYRes, PZaxialSX, P0con, MySoils, DZsettle, P0incr, OptBoundSurchargeForBearingOnly, ReducStage, iMode)
+                            PA1.PerformFEMAnalysisPilegroup(F, s, DS.Stages(s).GeneralInfo.LateralAssume.AnalysisType, False, DS, F.Piles, FmyAssume, MyLoadGroup, TTLgrp, PXLATres, PZAub, PZaud, PY_YYRes, PZaxialSX, P0con, MySoils, DZsettle, P0incr, OptBoundSurchargeForBearingOnly, ReducStage, iMode)
                     End Select
                 End If
             Next

@@ -27,7 +27,7 @@ Partial Module MOD_PileSettlementAnalysis
                     pile.H.PerformSettlementAnalysis = True
 
                     Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    Dim hpBase = DS.Stages(MyN).HelicalSettings
+                    Dim hpBase = DS.Stages(MyN).GeneralInfo
                     ' Each pile gets its own settings object, seeded from the stage settings,
                     ' then overridden for the group run.
                     hpBase.CopyTo(hp)
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
                     Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(MyN).HelicalSettings.CopyTo(hp)
+                    DS.Stages(MyN).GeneralInfo.CopyTo(hp)
                     hp.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
                     hp.PerformSettlementAnalysis = True
@@ -383,7 +383,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' unchanged.
             pg.DefineSlabandPiles(gmsh1, MND, F.Thickness, F.CenterX, F.CenterY, F.BaseElevation, EX * Esteel, Usteel, gsteel, Pile, xv, xy, F.IgnorePileCapWeight, F.RigidPerimeterConnection, F.THETA)
             Call pg.AddSlabPostProcessing(F, MND, iST)
-            If DS.Stages(iST).HelicalSettings.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).HelicalSettings.LateralAssume.DYN_N)
+            If DS.Stages(iST).GeneralInfo.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).GeneralInfo.LateralAssume.DYN_N)
 
             If F.TreatAsPileRaft = True Then
                 ' Method 0 uses one lateral stiffness for the whole raft. Method 1 sets
@@ -414,7 +414,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The model is written under the OpenSees directory with the fixed name, so each
             ' call replaces the previous group model.
-            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.PileSpringGroups(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.PileSpringGroups(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.Cases(0).F_RES, DS.Stages(iST).GeneralInfo.LateralAssume)
             ' Runs after the model is created, because it reads the slab springs for this
             ' stage.
             Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)

@@ -265,7 +265,7 @@ Partial Module MOD_PileSettlementAnalysis
             'record tcl model
             Dim OPENdirTemp As String = OpenSeesDIR
             ' The resistance factor comes from the first code set, S(0).
-            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.DeformModels(iST), F.TreatAsPileRaft, PCSs.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.PileSprings(iST), F.DeformModels(iST), F.TreatAsPileRaft, PCSs.Cases(0).F_RES, DS.Stages(iST).GeneralInfo.LateralAssume)
 
         End Sub
 

@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 WaveAxialAngleRAD = PI
                         End Select
                         'set wave results 
-                        If Not DS.Stages(i).HelicalSettings.LateralAssume.IgnoreWaveLoads Then
+                        If Not DS.Stages(i).GeneralInfo.LateralAssume.IgnoreWaveLoads Then
 
                             ' Reset runs only when MyXML is missing or empty, so an existing MyXML
                             ' is kept before MyXML(i) is read.
@@ -235,7 +235,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' PallSTR and PultSTR start at 1e8 so that Min picks the first real value. RES is written
         ''' only if at least one point had a matching geotextile.
         ''' </summary>
-        Public Sub SetStoneColumnChecks(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef P3 As Project3D_Deep, ByRef ST As MOD_StageClass.Stage, ByRef MyN As Integer, ByRef RES As HelicalPileResults)
+        Public Sub SetStoneColumnChecks(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef P3 As Project3D_Deep, ByRef ST As StageListHelpers.StageSettings, ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             Dim MyCheckOption As Integer = 0
             Dim PallSTR As Double = 100000000
             Dim PultSTR As Double = 100000000
@@ -256,7 +256,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If Not GeogridStructuralInput Is Nothing Then
                             Dim PultGrid As Double = GeogridStructuralInput.ReturnStrength(MyCheckOption)
                             DoneSTR = True
-                            Dim F As Double = ST.GeoTextileFS.ReturnRfactor
+                            Dim F As Double = ST.SoilLayerData.ReturnRfactor
                             ' PultADIAL is read here, before the factor on the next line, so it
                             ' uses the unfactored geotextile strength. PaxialRes below uses the
                             ' factored one.

@@ -188,12 +188,12 @@ Partial Module MOD_PileSettlementAnalysis
             Return dPlugInternalGeo
         End Function 'CalculatePlugInnerResistance
 
-        Function SetInnerPlugStressPoints(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef SP As Helical_Pile, ByRef iPLUG1 As Integer) As MOD_HelicalPileResults.StressPoint
+        Function SetInnerPlugStressPoints(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef SP As Helical_Pile, ByRef iPLUG1 As Integer) As MOD_HelicalPileResults.StressPoint
             'set geological properties of stress points
 
 
             Dim myPlugDepth As Double = STRP.D_Shaft(0) * 0.2
-            If ST.HelicalSettings.PlugDepthMode = 1 Then myPlugDepth = ST.HelicalSettings.PlugDepthUser
+            If ST.GeneralInfo.PlugDepthMode = 1 Then myPlugDepth = ST.GeneralInfo.PlugDepthUser
 
             Dim SCR As New MOD_HelicalPileResults.StressPoint
 

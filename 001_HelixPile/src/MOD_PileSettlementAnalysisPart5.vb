@@ -125,7 +125,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If DS.Stages(MyN).WaveSettings.DesignMethod > 0 Then
                         ' This flag suppresses only waves. Flood loads below are still calculated
                         ' for the same pile.
-                        If DS.Stages(MyN).HelicalSettings.LateralAssume.IgnoreWaveLoads = False Then 'If this pile is not flagged as not loaded by waves...
+                        If DS.Stages(MyN).GeneralInfo.LateralAssume.IgnoreWaveLoads = False Then 'If this pile is not flagged as not loaded by waves...
                             Dim myWres As New DeformationPlotHelpers.PileRecord()
                             Dim isCheckingThrust As Boolean = False
                             Dim myUS As New SoilCodeDefaults.SoilCodeSet

@@ -122,7 +122,7 @@ Module MOD_PyPileGroup
             ' Tolerances and the pushover displacement list come from the first stage of the first
             ' design section, not from latoptions. The dynamic run further down uses latoptions
             ' instead.
-            Dim latoptionsLPILE As LateralPileAnalysisAssumptions = MOD_3D_Project.DesignSections(st).Stages(0).HelicalSettings.LateralAssume
+            Dim latoptionsLPILE As LateralPileAnalysisAssumptions = MOD_3D_Project.DesignSections(st).Stages(0).GeneralInfo.LateralAssume
 
             If latoptions.RunEigenAnalysis Then
 

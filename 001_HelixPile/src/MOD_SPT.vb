@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -616,7 +616,7 @@ Module MOD_SPT
 
             Dim VoidLoad As Double
             'here ne need to look whether water elevation is above of below
-            VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
 
             'here reference was initial effective stress
             Dim MySelectedSVE As Double = ModMain.SVE(MyN, X, EL, WaterElevation, VoidLoad, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
@@ -643,13 +643,13 @@ Module MOD_SPT
                 ' pressure and stress only when the option is on; otherwise every sample uses the
                 ' stress at EL. WaterElevation stays fixed throughout.
                 If OptConsiderSressChanges And i > 0 Then
-                    VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dZ, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).WaterData, X, EL - i * dZ, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     'here reference to IINITIAL load for effective stress
                     MySelectedSVE = ModMain.SVE(MyN, X, EL - i * dZ, WaterElevation, VoidLoad, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
                 Dim soilE As Double = MODsoils.SoilModel_ReturnE(MyTempSoil, MySelectedSVE, False)
-                If ST.HelicalSettings.Soil_EstimateE_FromSPT Then
+                If ST.GeneralInfo.Soil_EstimateE_FromSPT Then
                     Dim elevSoil As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                     Dim Zbelow As Double = Math.Max(elevSoil - EL, 0)
                     ' The stiffness estimate uses the section's selected record, not Me. Its depth

@@ -1,6 +1,6 @@
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
-        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
+        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
             'calculates Richards Shi earthquake pressure
             Dim h As Integer = MyW.Nd
             Dim nSupL As Integer = MyW.RES.Nd
@@ -40,8 +40,8 @@ Partial Module MOD_Seismic
             Dim PhiFifty As Double
             Dim sigHAE As Double
             Dim YAE As Double
-            Dim gwL As Double = MODwater.Y_water(MyN, ST.Water, MyW.RES.x, MyW.RES.x)
-            Dim gwR As Double = MODwater.Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
+            Dim gwL As Double = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x, MyW.RES.x)
+            Dim gwR As Double = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
             Dim dKAE As Double
             Dim UAE As Double
             Dim a As Integer
@@ -281,7 +281,7 @@ EndSub:
                 Next a
             End If
         End Sub
-        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim h As Integer = MyW.Nd
             Dim i As Integer
             Dim Hei As Double
@@ -418,7 +418,7 @@ EndSub:
             Catch ex As Exception
             End Try
         End Sub
-        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'calculates user input EQ pressure
             Dim i As Integer
             Dim nn As Integer = MyW.Nd
@@ -472,7 +472,7 @@ EndSub:
 
             End Try
         End Sub
-        Public Shared Sub Calc_EQ_Custom(ByRef MyN As Integer, ByRef DR_Side As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage)
+        Public Shared Sub Calc_EQ_Custom(ByRef MyN As Integer, ByRef DR_Side As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings)
             'calculates user custom EQ pressure:
             Dim i As Integer
             Dim nn As Integer = MyW.Nd
@@ -488,54 +488,54 @@ EndSub:
 
             ' Points are read from top to bottom. A pair whose Y rises is skipped, a falling pair
             ' is interpolated, and an equal pair is treated as a step.
-            NumH = ST.EQ_Press.PT.Count - 1
+            NumH = ST.PressureSettings.PT.Count - 1
             If NumH > 0 Then
                 For j = 0 To NumH - 1
-                    If ST.EQ_Press.Y(j + 1) < ST.EQ_Press.Y(j) Then
+                    If ST.PressureSettings.Y(j + 1) < ST.PressureSettings.Y(j) Then
                         Try
-                            Slope = (ST.EQ_Press.P(j + 1) - ST.EQ_Press.P(j)) / (ST.EQ_Press.Y(j + 1) - ST.EQ_Press.Y(j))
+                            Slope = (ST.PressureSettings.P(j + 1) - ST.PressureSettings.P(j)) / (ST.PressureSettings.Y(j + 1) - ST.PressureSettings.Y(j))
                         Catch ex As Exception
                         End Try
                         For k = 0 To MyW.Nd
                             ' Example: Y 10 with P 0 and Y 5 with P 25 give a slope of -5, so a
                             ' node at EL 8 gets 10. A node sitting on a shared point is written
                             ' again by the next pair.
-                            If MyW.RES.EL(k) <= ST.EQ_Press.Y(j) And MyW.RES.EL(k) >= ST.EQ_Press.Y(j + 1) Then
-                                EQP = ST.EQ_Press.P(j) + Slope * (MyW.RES.EL(k) - ST.EQ_Press.Y(j))
+                            If MyW.RES.EL(k) <= ST.PressureSettings.Y(j) And MyW.RES.EL(k) >= ST.PressureSettings.Y(j + 1) Then
+                                EQP = ST.PressureSettings.P(j) + Slope * (MyW.RES.EL(k) - ST.PressureSettings.Y(j))
                                 EQI(k) = EQP
                                 EQJ(k) = EQP
                             End If
                             ' Nodes are ordered top down, so the scan stops once it is below this
                             ' pair.
-                            If MyW.RES.EL(k) < ST.EQ_Press.Y(j + 1) Then Exit For
+                            If MyW.RES.EL(k) < ST.PressureSettings.Y(j + 1) Then Exit For
                         Next
-                    ElseIf ST.EQ_Press.Y(j) = ST.EQ_Press.Y(j + 1) Then
+                    ElseIf ST.PressureSettings.Y(j) = ST.PressureSettings.Y(j + 1) Then
                         'vertical line
                         For k = 0 To MyW.Nd - 1
-                            If ST.EQ_Press.Y(j) <= MyW.RES.EL(k) And ST.EQ_Press.Y(j) > MyW.RES.EL(k + 1) Then 'within y-range are effected, if y-range is within elev range of wall
-                                EQI(k) = ST.EQ_Press.P(j)
-                                EQJ(k) = ST.EQ_Press.P(j + 1)
+                            If ST.PressureSettings.Y(j) <= MyW.RES.EL(k) And ST.PressureSettings.Y(j) > MyW.RES.EL(k + 1) Then 'within y-range are effected, if y-range is within elev range of wall
+                                EQI(k) = ST.PressureSettings.P(j)
+                                EQJ(k) = ST.PressureSettings.P(j + 1)
                             End If
                         Next
                     End If
                 Next j
                 ' The J value at the last point's elevation is zeroed so the profile ends there.
                 ' Index 0 is never cleared by this test.
-                i = MyW.Find_iAtEL(ST.EQ_Press.Y(NumH))
+                i = MyW.Find_iAtEL(ST.PressureSettings.Y(NumH))
                 If i > 0 And i <= nn Then
                     EQJ(i) = 0.0#
                 End If
             ElseIf NumH = 0 Then
                 'Fill out top values:
-                EQP = ST.EQ_Press.P(0)
+                EQP = ST.PressureSettings.P(0)
                 ' With a single point, every node below Y(0) gets P(0), and a node exactly at Y(0)
                 ' starts the step with I = 0. With no points, all pressures stay zero.
                 For k = 0 To MyW.Nd
-                    If MyW.RES.EL(k) < ST.EQ_Press.Y(0) Then
+                    If MyW.RES.EL(k) < ST.PressureSettings.Y(0) Then
                         EQI(k) = EQP
                         EQJ(k) = EQP
                     End If
-                    If MyW.RES.EL(k) = ST.EQ_Press.Y(0) Then
+                    If MyW.RES.EL(k) = ST.PressureSettings.Y(0) Then
                         EQI(k) = 0
                         EQJ(k) = EQP
                     End If

@@ -7,7 +7,7 @@ Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
         Public Shared Sub Draw_SeismicP(ByRef target As PrintPageEventArgs, ByRef MyFontSize As Integer,
                      ByVal MyWidth As Integer, ByVal MyHeight As Integer,
-                     ByRef ST As List(Of MOD_StageClass.Stage),
+                     ByRef ST As List(Of StageListHelpers.StageSettings),
                      ByVal MyXo As Integer, ByRef MyYo As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim DrawLine As Boolean
@@ -208,7 +208,7 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                 ByRef MyW As WallResults,
-                                ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
+                                ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                 ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection,
                                 ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
@@ -241,7 +241,7 @@ Partial Module MOD_Seismic
         End Sub
         Public Shared Sub CALC_EQ_Wood_Impervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
+                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
@@ -455,7 +455,7 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood_Pervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
+                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
@@ -523,7 +523,7 @@ Partial Module MOD_Seismic
             If DR_SIDE = -1 Then
                 'Vertical effective stress at toe of the wall
 
-                ST.SurfaceL.GetUpperBound(0) 'unused
+                ST.LeftSurface.GetUpperBound(0) 'unused
 
                 Ztop = ModMain.Y_Surface(MyW.x(), ST)
                 itip = MyW.Find_iAtEL(Ztop)

@@ -8,7 +8,7 @@ Partial Module MOD_Seismic
         ''' anything else the right. tempECHO collects the report text, and XML records are written
         ''' only when OptRecordXML is True.
         ''' </summary>
-        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             Dim Find_iL As Integer
             Dim answer As String
             Dim NumId As Integer
@@ -52,7 +52,7 @@ Partial Module MOD_Seismic
             If DR_SIDE <= 0 Then
                 LeftSeismicPressureMOanalysisStartsAt = NumId
             Else
-                BelowGroundCriteria = UBound(ST.SurfaceL)
+                BelowGroundCriteria = UBound(ST.LeftSurface)
                 LeftSeismicPressureMOanalysisStartsAt = NumId
             End If
             If ST.EQ_Hexc = True Then
@@ -148,8 +148,8 @@ Partial Module MOD_Seismic
             Dim Hw1 As Double 'hydrostatic water table at left
             Dim Hw2 As Double 'hydrostatic water table at right
             ' Water elevations at the same two wall faces.
-            Hw1 = MODwater.Y_water(MyN, ST.Water, MyW.RES.x, MyW.RES.x)
-            Hw2 = MODwater.Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
+            Hw1 = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x, MyW.RES.x)
+            Hw2 = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
             'this step is to find the seismic loads for both left and right sides of the wall
 
             Ax = Math.Abs(ST.EQ_ax)

@@ -4,7 +4,7 @@ Imports System.Math
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
 
-        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As MODwater.GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             'Mononobe Okabe seismic earth pressure analysis.
             'Mononobe-Okabe equation is used instead of Rankine
 
@@ -84,7 +84,7 @@ Partial Module MOD_Seismic
             If DR_SIDE <= 0 Then
                 EQ_BottomC_End = MyW.Nd
             Else
-                EQ_TopC_End = ST.SurfaceL.GetUpperBound(0)
+                EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
                 EQ_BottomC_End = MyW.Nd
             End If
 
@@ -568,7 +568,7 @@ gotTopRockC:
             v_adj = 1
 
             If DR_SIDE <= 0 Then 'Left side
-                EQ_TopC_End = ST.SurfaceL.GetUpperBound(0)
+                EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
                 bm = ModMain.Y_Surface(MyW.x, ST)
                 MyW.Find_iAtEL(bm)
                 bw = A_adjusted
@@ -578,8 +578,8 @@ gotTopRockC:
                 EQ_TopC_End = 0
                 bm = ModMain.Y_Surface(MyW.x, ST)
                 MyW.Find_iAtEL(bm)
-                EQ_TopC_End = ST.SurfaceL.GetUpperBound(0)
-                bx = ST.SurfaceL(EQ_TopC_End).Y
+                EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
+                bx = ST.LeftSurface(EQ_TopC_End).Y
                 bw = Ay_i
                 by = A_adjusted
             End If

@@ -22,7 +22,7 @@ Partial Module MOD_Seismic
         ''' in MyW.RES.EL fall as the index rises, so H is positive. H is ByRef and returns the
         ''' height used.
         ''' </summary>
-        Public Shared Sub EQ_DistributeTrapezoid(ByRef ST As MOD_StageClass.Stage, ByRef MyW As MOD_WallResults.WallResults, ByRef iSUR As Integer,
+        Public Shared Sub EQ_DistributeTrapezoid(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As MOD_WallResults.WallResults, ByRef iSUR As Integer,
                         ByRef H As Double, ByRef FEQ As Double, ByRef nBase As Integer, ByRef nEXC As Integer, ByRef tempECHO As String, ByRef MySpaceS As String,
                         ByRef EQ_I() As Double, ByRef EQ_J() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim i As Integer
@@ -169,7 +169,7 @@ Partial Module MOD_Seismic
 #Region "CALC EQ_R Mononobe-Okabe Values-- Machairas Iskander    4 Nov 2015"
         '
         Public Shared Sub EQ_PassToWall(ByRef MyW As MOD_WallResults.WallResults, ByRef MyN As Integer, ByRef DR_SIDE As Integer,
-                                        ByRef EQI() As Double, ByRef EQJ() As Double, ByRef ST As MOD_StageClass.Stage, ByRef n As Integer)
+                                        ByRef EQI() As Double, ByRef EQJ() As Double, ByRef ST As StageListHelpers.StageSettings, ByRef n As Integer)
             '--------------------------------
             '/ ASSIGN SEISMIC PRESSURE TO WALL
             Select Case DR_SIDE
@@ -206,7 +206,7 @@ Partial Module MOD_Seismic
             End If
         End Sub
 
-        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim iSUR As Integer
             Dim iLR_ As Integer
 
@@ -274,7 +274,7 @@ Partial Module MOD_Seismic
             If DR_SIDE = -1 Then
 #Region "LEFT SOIL"
                 '/ FIND WATER FORCE FROM GROUND WATER TABLE- point of the EQ application
-                Ysur = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
+                Ysur = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).Y
                 If (Ysur < alL) Then WL_EQ = (alL - Ysur) * GWT.g * MyI.ConvG
 
                 For i As Integer = 0 To iLR_

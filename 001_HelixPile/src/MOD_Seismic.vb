@@ -13,7 +13,7 @@ Partial Module MOD_Seismic
         ''' </summary>
         Public Shared Sub Calculate_Seismic_Pres(ByRef MyN As Integer,
                                                   ByRef MyW As WallResults,
-                                                  ByVal ST As MOD_StageClass.Stage,
+                                                  ByVal ST As StageListHelpers.StageSettings,
                                                   ByRef MyB As BoringHelpers.Boring,
                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                   ByVal IncludeOnlyHydrodynamicB As Boolean,
@@ -73,7 +73,7 @@ Partial Module MOD_Seismic
         ''' soil and hydrodynamic thrusts are stored on the stage.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_PresBase(
-                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
+                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef MySpaceS As String,
@@ -89,8 +89,8 @@ Partial Module MOD_Seismic
             If PassSeismicToStageB Then
                 ' Totals are cleared first, so a stage with EQ_Use False, or a failed calculation,
                 ' reports zero thrust.
-                ST.EQ_FEQsoil = 0
-                ST.EQ_FEQwater = 0
+                ST.EQ_Factor1 = 0
+                ST.EQ_Factor2 = 0
             End If
             ' HydroFlag follows EQ_kFlag: -1 uses EC8 permeability limits, 0 treats all soils as
             ' impervious, 1 as pervious. Other values write no hydrodynamic message, but the
@@ -310,8 +310,8 @@ Partial Module MOD_Seismic
                             sumCW = sumCW + Abs(PW(T1) + PS(T1 + 1)) * tempFSeq * 0.5 * (MyW.RES.EL(T1) - MyW.RES.EL(T1 + 1))
                             sumCS = sumCS + Abs(MyW.EQJ(T1, MyN) + MyW.EQI(T1 + 1, MyN)) * tempFSeq * 0.5 * (MyW.RES.EL(T1) - MyW.RES.EL(T1 + 1))
                         Next
-                        ST.EQ_FEQsoil = sumCS
-                        ST.EQ_FEQwater = sumCW
+                        ST.EQ_Factor1 = sumCS
+                        ST.EQ_Factor2 = sumCW
                         If OptRecordXML Then
                             MyXML.Add_SimpleEqual("F", "eq.Soil", Math.Round(sumCS, MyI.RoundF), MyI.UnitS & " (total factored seismic thrust due to soil)")
                             MyXML.Add_SimpleEqual("F", "eq.Water", Math.Round(sumCW, MyI.RoundF), MyI.UnitS & " (total factored hydrodynamic thrust due to soil)")
@@ -335,7 +335,7 @@ Partial Module MOD_Seismic
             End If
         End Sub
 
-        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage,
+        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings,
                                                  ByRef MyW As WallResults, ByVal DR_Side As Integer)
             Dim TL As Double = Max(Abs(ModMain.Y_Surface(MyW.DXmax, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
             Dim MaximumHeight As Double = MyW.RES.Top

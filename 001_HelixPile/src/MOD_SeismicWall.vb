@@ -9,7 +9,7 @@ Partial Module MOD_Seismic
         ''' to EQI/EQJ and the stage EQ_* fields, appended to tempECHO, and added to MyXML only when
         ''' OptRecordXML is set.
         ''' </summary>
-        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
 
             ' Set the boundary between pervious and impervious soils
             Dim MyIMPERVIOUS_Klimit As Double = 0.0005 ' [m/sec]
@@ -51,8 +51,8 @@ Partial Module MOD_Seismic
 
             Ytop = MyW.RES.Top
             LinearDEQ_a1 = MyW.RES.L
-            YwB = MODwater.Y_water(MyN, ST.Water, MyW.RES.x)
-            YwT = MODwater.Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W)
+            YwB = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x)
+            YwT = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x + MyW.RES.W)
             ELB = MyW.RES.Top - MyW.RES.L
             ELT = ELB
             Nexc = MyW.Nd
@@ -92,7 +92,7 @@ Partial Module MOD_Seismic
                 "Az= " & PEQ_b_Max & "g" & vbNewLine
 
             If DR_SIDE <= 0 Then
-                NexcUpper = ST.SurfaceL.GetUpperBound(0)
+                NexcUpper = ST.LeftSurface.GetUpperBound(0)
                 Ztop_Free = ModMain.Y_Surface(MyW.RES.x, ST)
                 ' The index is clamped to 0 so that a negative result from Find_iAtEL never
                 ' indexes the stress or elevation arrays.

@@ -921,7 +921,7 @@ Module MOD_Tiebacks
         ''' with Type 0 are computed; any other type returns 0.
         ''' </summary>
         Public Function Tieback_R(ByVal MyN As Integer, ByVal dx As Double, ByRef MyTB As ModMain.Support, _
-                                    ByRef MyST As MOD_StageClass.Stage, _
+                                    ByRef MyST As StageListHelpers.StageSettings, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
@@ -1255,7 +1255,7 @@ Module MOD_Tiebacks
         ''' cohesion. A is converted from degrees.
         ''' </summary>
         Public Function tf_R(ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByVal A As Double, ByVal D As Double, _
-                                    ByRef MyST As MOD_StageClass.Stage, _
+                                    ByRef MyST As StageListHelpers.StageSettings, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
@@ -1317,7 +1317,7 @@ Module MOD_Tiebacks
         ''' as the running sum and starts at 0.
         ''' </summary>
         Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
-                                     ByRef MyST As MOD_StageClass.Stage, _
+                                     ByRef MyST As StageListHelpers.StageSettings, _
                                      ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
@@ -1592,7 +1592,7 @@ Module MOD_Tiebacks
         ''' and STRP.Y is left zeroed.
         ''' </summary>
         Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
-                                                    ByRef MyST As MOD_StageClass.Stage, _
+                                                    ByRef MyST As StageListHelpers.StageSettings, _
                                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
                                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _

@@ -18,7 +18,7 @@ Module MOD_WMATA
         ''' exposed height MaxH and the horizontal limit xLIM1 of the influence zone. DR_SIDE &lt;=
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
-        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
             Dim Ysur As Double = ModMain.Y_Surface(MyW.x, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
@@ -56,13 +56,13 @@ Module MOD_WMATA
             If constantSlope And (Math.Round(betaNotUsed, 2) = 0) Then
                 Dim iTemp As Integer
                 If DR_SIDE <= 0 Then
-                    iTemp = ST.SurfaceL.GetUpperBound(0)
+                    iTemp = ST.LeftSurface.GetUpperBound(0)
 
                     TEMPNODE.X = MyW.x
                     AngleVector1 = 135 * Math.PI / 180
-                    InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, True)
+                    InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, True)
 
-                    xLIM1 = ST.SurfaceL(iTemp).X - xLIM_1_5H
+                    xLIM1 = ST.LeftSurface(iTemp).X - xLIM_1_5H
                     ' A ray hit overrides the default limit; with no hit the default stands.
                     If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
 
@@ -70,7 +70,7 @@ Module MOD_WMATA
                     xLIM1 = xLIM_1_5H
                     TEMPNODE.X = MyW.x
                     AngleVector1 = 45 * Math.PI / 180
-                    InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, False)
+                    InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, False)
                     If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
                 End If
 
@@ -82,37 +82,37 @@ Module MOD_WMATA
 
             If DR_SIDE <= 0 Then
                 Dim iTemp As Integer
-                iTemp = ST.SurfaceL.GetUpperBound(0)
+                iTemp = ST.LeftSurface.GetUpperBound(0)
 
-                TEMPNODE.X = ST.SurfaceL(iTemp).X
+                TEMPNODE.X = ST.LeftSurface(iTemp).X
                 AngleVector1 = 135 * Math.PI / 180
-                InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, True)
+                InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, True)
 
-                xLIM1 = ST.SurfaceL(iTemp).X - xLIM_1_5H
+                xLIM1 = ST.LeftSurface(iTemp).X - xLIM_1_5H
                 If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
 
                 ' The surface is re-read at the zone limit, so MaxH below is measured from that
                 ' elevation rather than from the wall.
                 Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
                 For ii = iTemp To 0 Step -1
-                    If ST.SurfaceL(ii).X >= xLIM1 Then
-                        Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
+                    If ST.LeftSurface(ii).X >= xLIM1 Then
+                        Ysur = Math.Max(Ysur, ST.LeftSurface(ii).X)
                     End If
 
                 Next
             Else
                 Dim iTemp As Integer
-                iTemp = ST.SurfaceL.GetUpperBound(0)
+                iTemp = ST.LeftSurface.GetUpperBound(0)
 
                 xLIM1 = MyW.x + xLIM_1_5H
                 TEMPNODE.X = MyW.x
                 AngleVector1 = 45 * Math.PI / 180
-                InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, False)
+                InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, False)
                 If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
                 Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
                 For ii = 0 To 1 Step -1
-                    If ST.SurfaceL(ii).X <= xLIM1 Then
-                        Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
+                    If ST.LeftSurface(ii).X <= xLIM1 Then
+                        Ysur = Math.Max(Ysur, ST.LeftSurface(ii).X)
                     End If
 
                 Next
@@ -126,7 +126,7 @@ Module MOD_WMATA
         ''' added when the wall has no exposed height, the load sits at or below the wall bottom,
         ''' the peak point falls at or below the bottom, or the coefficient clips to zero.
         ''' </summary>
-        Public Shared Sub SetWMATAsurcharge(ByRef MyN As Integer, ByRef Q As Double, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef LOAD_TYPE As Integer, ByRef LOAD_ELEV As Double, ByRef X_FROM_WALL As Double, Optional ByRef Bfooting As Double = -1, Optional ByRef Yfooting As Double = -1)
+        Public Shared Sub SetWMATAsurcharge(ByRef MyN As Integer, ByRef Q As Double, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef LOAD_TYPE As Integer, ByRef LOAD_ELEV As Double, ByRef X_FROM_WALL As Double, Optional ByRef Bfooting As Double = -1, Optional ByRef Yfooting As Double = -1)
             'go vertically to surface,
             'calculate H at location of surcharge
             'find the top of the influence area
@@ -274,7 +274,7 @@ Module MOD_WMATA
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
@@ -284,13 +284,13 @@ Module MOD_WMATA
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
             ' Strips on the wall or flagged as field surcharges are left out.
             If S.IsOnWall OrElse S.IsFieldSurcharge Then Exit Sub
-            ITOP = ST.SurfaceL.GetUpperBound(0)
+            ITOP = ST.LeftSurface.GetUpperBound(0)
             Dim XX As Double = MyW.x
 
             ' DQy is the strip's vertical force inside the zone slice.
@@ -322,7 +322,7 @@ Module MOD_WMATA
 
 
         'tested
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
@@ -331,11 +331,11 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             If S.IsOnWall Then Exit Sub
-            ITOP = ST.SurfaceL.GetUpperBound(0)
+            ITOP = ST.LeftSurface.GetUpperBound(0)
             Dim XX As Double = MyW.x
 
             Dim DQy As Double
@@ -359,7 +359,7 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
@@ -375,7 +375,7 @@ Module MOD_WMATA
 
 
 
-            ITOP = ST.SurfaceL.GetUpperBound(0)
+            ITOP = ST.LeftSurface.GetUpperBound(0)
 
             XX = MyW.x
             ' The load point is the footing edge rotated by THETA. For example, Bx = 4, By = 2,
@@ -405,7 +405,7 @@ Module MOD_WMATA
         ''' base drops DelSlice below the surface at the wall. xmax is also returned through
         ''' XlimSearch.
         ''' </summary>
-        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlopeStability2.SlopeAnalysis
+        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlopeStability2.SlopeAnalysis
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim MaxH, xmax As Double
@@ -421,7 +421,7 @@ Module MOD_WMATA
             If DR_SIDE <= 0 Then
                 A3.Slices(0).LeftX = xmax
                 A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, xmax, ST)
-                Dim ITOP As Integer = ST.SurfaceL.GetUpperBound(0)
+                Dim ITOP As Integer = ST.LeftSurface.GetUpperBound(0)
                 A3.Slices(0).RightX = MyW.x
                 A3.Slices(0).Eta = A3.Slices(0).BottomLeftY
                 A3.Slices(0).RightSurfaceY = ModMain.Y_Surface(MyN, MyW.x, ST)

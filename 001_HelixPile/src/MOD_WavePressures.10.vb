@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
                                           ByRef MyXML As FormulaFormatting.FractionBuilder,
                                           ByRef MySIDE As Integer, ByRef P3 As Project3D_Deep) As Integer
 
-            Dim MyST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MyST As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim EL_layer_head As Double = ModMain.Y_Surface(Wres.RES.x, MyST)
             Dim Ymudline As Double = Wres.RES.Top
             Dim BERM_ALPHA_RAD As Double = ToRadians(BETA)

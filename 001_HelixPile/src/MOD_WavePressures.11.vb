@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
             Dim bb As Double, hh As Double, hb As Double, hw As Double
 
             Dim EQ As Integer
-            Dim MyStage As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MyStage As StageListHelpers.StageSettings = DS.Stages(MyN)
             a = EL_SUR
             ' The berm is read at the first footing point, or at the last one when MySIDE is
             ' positive.

@@ -363,7 +363,7 @@ Partial Module MOD_WavePressures
         ''' <param name="UseStandardFactor">Whether the wave load factor should be divided by the standard factor.</param>
         Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As FootingModule.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
             If EnableQuayModule = False Then Exit Sub   ' skip when disabled
-            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MySt As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim ang As Double = AngleWaveDEG
             ' This reads this object's Side, while the side selection below reads the stage's
             ' WaveSettings.Side. Side 2 ignores AngleWaveDEG and always uses 180 degrees.
@@ -380,8 +380,8 @@ Partial Module MOD_WavePressures
             If FT.BaseElevation + FT.Thickness <= Math.Min(rsl, lsl) Then Exit Sub  ' skip when the lowest point is above the surface levels
 
             Wres.Layers.AddRange(PT_wall)
-            Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.CenterX)  ' water level
-            Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.CenterX)  ' water level
+            Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, PT_wall(0).X, FT.CenterX)  ' water level
+            Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, PT_wall(1).X, FT.CenterX)  ' water level
 
             ' From here on MyXML is called without a Nothing check, so the caller must pass a
             ' report.

@@ -28,7 +28,7 @@ Partial Module MOD_WavePressures
             ' untouched.
             If EnableQuayModule Then
 
-                Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+                Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
 
                 'Get general data
                 Dim Input As New List(Of SlabReinforcement.SlabPoint)
@@ -41,7 +41,7 @@ Partial Module MOD_WavePressures
                 ' returns before anything is written to the report or to Wres.
                 If P.Z <= Math.Min(ELGR, ELGL) Then Exit Sub
 
-                Dim ELwL As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, Input(0).X, P.X)
+                Dim ELwL As Double = MODwater.Y_water(MyN, DS.Stages(MyN).WaterData, Input(0).X, P.X)
                 Dim ELwR As Double = ELwL
 
                 'Show in xml
@@ -207,7 +207,7 @@ Partial Module MOD_WavePressures
         ''' Returns the wave type on the left side: -1 = retreating, 1 = high, 0 = inactive.
         ''' </summary>
         ''' <param name="ST">The stage to which to apply.</param>
-        Public Function WaterTypeDirectionLeft(ByRef ST As MOD_StageClass.Stage) As Integer
+        Public Function WaterTypeDirectionLeft(ByRef ST As StageListHelpers.StageSettings) As Integer
             Select Case Side
                 ' In mode 0 the stage's DR_Side picks the direction: zero or negative gives high
                 ' pressures on the left, positive gives retreating ones; the right side always
@@ -236,7 +236,7 @@ Partial Module MOD_WavePressures
         ''' Returns the wave type on the right side: -1 = retreating, 1 = high, 0 = inactive.
         ''' </summary>
         ''' <param name="ST">The current stage.</param>
-        Public Function WaterTypeDirectionRight(ByVal ST As MOD_StageClass.Stage) As Integer
+        Public Function WaterTypeDirectionRight(ByVal ST As StageListHelpers.StageSettings) As Integer
             Select Case Side
                 Case 0 : Return If(ST.DR_Side <= 0, -1, 1)
                 Case 1 : Return 0 'Always right is non-active

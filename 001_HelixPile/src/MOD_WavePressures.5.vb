@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
             If MyDesignMethod = 0 Then Exit Sub
 
 
-            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim ANG As Double = AngleWaveDEG
             Dim SIDE2 As Integer = Me.Side
             ' Side 2 always reads the footing extremes along 180 degrees, whatever AngleWaveDEG
@@ -96,20 +96,20 @@ Partial Module MOD_WavePressures
                     ' This is negative when the surface is above the water level.
                     Dim d_sur_smaller_EL As Double = ELW - EL_SUR
                     Dim deltaEL As Double = d
-                    Dim nstations As Integer = ST.SurfaceL.GetUpperBound(0)
+                    Dim nstations As Integer = ST.LeftSurface.GetUpperBound(0)
                     ' Only SIDE = -1 works from the toe and the first station; every other value
                     ' works from the heel and the last station.
                     If SIDE = -1 Then
                         X_far = PTS(0).X
                         X_front = X_far
                         X_far -= LmultFar * L
-                        X_far = Math.Max(X_far, ST.SurfaceL(0).X)
+                        X_far = Math.Max(X_far, ST.LeftSurface(0).X)
                         X_front = X_far - LmultFront * Hs
                     Else
                         X_far = PTS(1).X
                         X_front = X_far
                         X_far += LmultFar * L
-                        X_far = Math.Min(X_far, ST.SurfaceL(nstations).X)
+                        X_far = Math.Min(X_far, ST.LeftSurface(nstations).X)
                         X_front = X_far + LmultFront * Hs
 
                     End If
@@ -237,10 +237,10 @@ Partial Module MOD_WavePressures
                     ' two otherwise. The profile needs at least two stations, and two stations
                     ' with equal X give an infinite or NaN slope.
                     If SIDE <= 0 Then
-                        SURFACE_SLOPE = Math.Abs(ST.SurfaceL(1).Y - ST.SurfaceL(0).Y) / (ST.SurfaceL(1).X - ST.SurfaceL(0).X)
+                        SURFACE_SLOPE = Math.Abs(ST.LeftSurface(1).Y - ST.LeftSurface(0).Y) / (ST.LeftSurface(1).X - ST.LeftSurface(0).X)
                     Else
-                        Dim nstations As Integer = ST.SurfaceL.GetUpperBound(0)
-                        SURFACE_SLOPE = Math.Abs(ST.SurfaceL(nstations).Y - ST.SurfaceL(nstations - 1).Y) / (ST.SurfaceL(nstations).X - ST.SurfaceL(nstations - 1).X)
+                        Dim nstations As Integer = ST.LeftSurface.GetUpperBound(0)
+                        SURFACE_SLOPE = Math.Abs(ST.LeftSurface(nstations).Y - ST.LeftSurface(nstations - 1).Y) / (ST.LeftSurface(nstations).X - ST.LeftSurface(nstations - 1).X)
                     End If
                     MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(SURFACE_SLOPE, 3), " (i.e. Delta EL/Delta X ratio)")
 

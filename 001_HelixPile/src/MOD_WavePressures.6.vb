@@ -3,7 +3,7 @@ Partial Module MOD_WavePressures
 
 
 
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef PTFT As List(Of SlabReinforcement.SlabPoint))
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
@@ -21,11 +21,11 @@ Partial Module MOD_WavePressures
             If Side = -1 Then
                 HtFar = PTFT(0).X
                 HtFar = HtFar - FarAway * Lwave
-                HtFar = Math.Max(HtFar, ST.SurfaceL(0).X)
+                HtFar = Math.Max(HtFar, ST.LeftSurface(0).X)
             Else
                 HtFar = PTFT(WI).X
                 HtFar = HtFar + FarAway * Lwave
-                HtFar = Math.Min(HtFar, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X)
+                HtFar = Math.Min(HtFar, ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X)
             End If
 
             Dim eGR As Double = ModMain.Y_Surface(MyN, HtFar, DS)
@@ -95,7 +95,7 @@ Partial Module MOD_WavePressures
         ''' This overload takes the wall position from Wres.RES.x for both sides, not from footing
         ''' points. The right clamp comes from GetRightXLimit.
         ''' </summary>
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef P3 As Project3D_Deep)
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
@@ -108,7 +108,7 @@ Partial Module MOD_WavePressures
             If Side = -1 Then
                 xWall = Wres.RES.x
                 xWall = xWall - FarAway * Lwave
-                xWall = Math.Max(xWall, ST.SurfaceL(0).X)
+                xWall = Math.Max(xWall, ST.LeftSurface(0).X)
             Else
                 xWall = Wres.RES.x
                 xWall = xWall + FarAway * Lwave
@@ -233,34 +233,34 @@ Partial Module MOD_WavePressures
         ''' <summary>
         ''' Returns the flat top width of a berm next to the footing at xFT.
         ''' </summary>
-        Public Function Return_BermWidthTop(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef xFT As Double) As Double
+        Public Function Return_BermWidthTop(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MySide As Integer, ByRef xFT As Double) As Double
             Dim HTop As Double
             Select Case MySide
                 Case -1
-                    Dim UB As Integer = ST.SurfaceL.GetUpperBound(0)
+                    Dim UB As Integer = ST.LeftSurface.GetUpperBound(0)
                     Dim Yfoot As Double = ModMain.Y_Surface(MyN, xFT, ST)
-                    HTop = xFT - ST.SurfaceL(0).X
+                    HTop = xFT - ST.LeftSurface(0).X
                     Dim i As Integer
                     For i = UB - 1 To 0 Step -1
                         ' This looks for the first vertex left of xFT that lies below the footing
                         ' surface. The top width then runs from the vertex after it to xFT. If no
                         ' vertex qualifies, the width runs to the surface start.
-                        If ST.SurfaceL(i).X < xFT AndAlso ST.SurfaceL(i).Y < Yfoot Then
-                            HTop = xFT - Math.Min(ST.SurfaceL(i + 1).X, xFT)
+                        If ST.LeftSurface(i).X < xFT AndAlso ST.LeftSurface(i).Y < Yfoot Then
+                            HTop = xFT - Math.Min(ST.LeftSurface(i + 1).X, xFT)
                             Exit For
                         End If
                     Next
 
                 Case Else
-                    Dim UB As Integer = ST.SurfaceL.GetUpperBound(0)
+                    Dim UB As Integer = ST.LeftSurface.GetUpperBound(0)
                     Dim Yfoot As Double = ModMain.Y_Surface(MyN, xFT, ST)
-                    HTop = ST.SurfaceL(UB).X - xFT
+                    HTop = ST.LeftSurface(UB).X - xFT
                     Dim i As Integer
                     ' Both end vertices are skipped. If no vertex qualifies, the width runs to the
                     ' surface end.
                     For i = 1 To UB - 1
-                        If ST.SurfaceL(i).X > xFT AndAlso ST.SurfaceL(i).Y < Yfoot Then
-                            HTop = Math.Max(xFT, ST.SurfaceL(i - 1).X) - xFT
+                        If ST.LeftSurface(i).X > xFT AndAlso ST.LeftSurface(i).Y < Yfoot Then
+                            HTop = Math.Max(xFT, ST.LeftSurface(i - 1).X) - xFT
                             Exit For
                         End If
                     Next
@@ -270,7 +270,7 @@ Partial Module MOD_WavePressures
         End Function
 
         '---------------------- BEACH FILL SECTION ---------------------------
-        Public Function Return_BermHeightAndBaseWidth(ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef Width As Double, ByRef Xtoe As Double, ByRef TopBermWidth As Double,
+        Public Function Return_BermHeightAndBaseWidth(ByRef ST As StageListHelpers.StageSettings, ByRef MySide As Integer, ByRef Width As Double, ByRef Xtoe As Double, ByRef TopBermWidth As Double,
                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef xFT As Double) As Double
             ' This is reset so the fixed-base and flat paths report no top width.
             TopBermWidth = 0
@@ -288,9 +288,9 @@ Partial Module MOD_WavePressures
             If UseFixedBase And Math.Round(BermALPHA, 2) = 0 Then
                 'do not apply to flat surfaces
                 If MySide <= 0 Then
-                    Width = xFT - ST.SurfaceL(0).X
+                    Width = xFT - ST.LeftSurface(0).X
                 Else
-                    Width = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - xFT
+                    Width = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X - xFT
                 End If
                 Xtoe = xFT
                 Return 0
@@ -304,11 +304,11 @@ Partial Module MOD_WavePressures
             ' Unlike the dynamic branch, this height is not clamped at zero.
             If UseFixedBase Then
                 If MySide <= 0 Then
-                    Width = Xtoe - ST.SurfaceL(0).X
-                    Return yFt - ST.SurfaceL(0).Y
+                    Width = Xtoe - ST.LeftSurface(0).X
+                    Return yFt - ST.LeftSurface(0).Y
                 Else
-                    Width = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - Xtoe
-                    Return yFt - ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
+                    Width = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).X - Xtoe
+                    Return yFt - ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).Y
                 End If
             Else
                 Xtoe = ReturnToeLocationX(ST, MySide, yTOe, MyI, xFT)
@@ -330,7 +330,7 @@ Partial Module MOD_WavePressures
         ''' Finds the beach toe on the MySide side of xFT and returns its X. The toe elevation comes
         ''' back through yTOE.
         ''' </summary>
-        Public Function ReturnToeLocationX(ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef xFT As Double) As Double
+        Public Function ReturnToeLocationX(ByRef ST As StageListHelpers.StageSettings, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef xFT As Double) As Double
             Dim Xtoe As Double
             Dim SlopiDelta As Double
             Dim BermSlope As Double
@@ -343,9 +343,9 @@ Partial Module MOD_WavePressures
             Dim i As Integer
 
             If MySide <= 0 Then
-                For i = 0 To ST.SurfaceL.GetUpperBound(0)
-                    If ST.SurfaceL(i).X < xFT Then
-                        MyT.Add(ST.SurfaceL(i))
+                For i = 0 To ST.LeftSurface.GetUpperBound(0)
+                    If ST.LeftSurface(i).X < xFT Then
+                        MyT.Add(ST.LeftSurface(i))
                     End If
                 Next
                 ' The footing point goes last on the left and first on the right, so each loop
@@ -353,9 +353,9 @@ Partial Module MOD_WavePressures
                 MyT.Add(New GraphDrawing2.DataPoint With {.X = xFT, .Y = yFt})
             Else
                 MyT.Add(New GraphDrawing2.DataPoint With {.X = xFT, .Y = yFt})
-                For i = 0 To ST.SurfaceL.GetUpperBound(0)
-                    If ST.SurfaceL(i).X > xFT Then
-                        MyT.Add(ST.SurfaceL(i))
+                For i = 0 To ST.LeftSurface.GetUpperBound(0)
+                    If ST.LeftSurface(i).X > xFT Then
+                        MyT.Add(ST.LeftSurface(i))
                     End If
                 Next
             End If
@@ -395,7 +395,7 @@ Partial Module MOD_WavePressures
         ''' No return type is declared, so the angle comes back in radians as an Object. Side 2
         ''' turns the direction by pi. Every other side keeps the wave angle.
         ''' </summary>
-        Public Shared Function GetFlowDirection(ByRef ST As MOD_StageClass.Stage)
+        Public Shared Function GetFlowDirection(ByRef ST As StageListHelpers.StageSettings)
             Dim alpha As Double = ToRadians(ST.WaveSettings.AngleWaveDEG)
             Select Case ST.WaveSettings.Side
 

@@ -21,7 +21,7 @@ Partial Module MOD_WavePressures
 
             If Not EnableQuayModule Then Exit Sub
 
-            Dim BAT As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim BAT As StageListHelpers.StageSettings = DS.Stages(MyN)
 
             Dim zg_L As Double = ModMain.Y_Surface(Wres.RES.x, BAT) ' Ground level on the left side of wall
             Dim zg_R As Double = zg_L 'Ground level on the right side of wall
@@ -32,7 +32,7 @@ Partial Module MOD_WavePressures
 
             Dim dz_wave As Double = 0 'Extra vertical distance for high wave pressures
 
-            Dim zw_L As Double = MODwater.Y_water(MyN, BAT.Water, Wres.RES.x, Wres.RES.x) ' water level on the left side of the wall
+            Dim zw_L As Double = MODwater.Y_water(MyN, BAT.WaterData, Wres.RES.x, Wres.RES.x) ' water level on the left side of the wall
             ' Both sides share one water level and one ground level, and dz_wave is 0. So the side
             ' test below depends only on the sign of Cos_a and on whether water stands above
             ' ground.

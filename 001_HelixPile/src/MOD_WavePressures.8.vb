@@ -38,7 +38,7 @@ Partial Module MOD_WavePressures
             End If
 
 
-            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
 
             'assume wave towards dike, set EL to level of current vertical wall in stage
 
@@ -128,7 +128,7 @@ Partial Module MOD_WavePressures
                         XFAR = XFAR - farXLimit * Twave
                         ' The clamp keeps XFAR on the profile so Y_Surface samples real ground.
                         ' MIDH2 is offset from the clamped value by 5*Hs.
-                        XFAR = Math.Max(XFAR, ST.SurfaceL(0).X)           'set max distance to start of profile left
+                        XFAR = Math.Max(XFAR, ST.LeftSurface(0).X)           'set max distance to start of profile left
 
                         'Find position of berm.  Assume that waves do not change until first change in profile (the berm)
                         ' waves then directed seaward
@@ -266,9 +266,9 @@ Partial Module MOD_WavePressures
                         ' Slope of the first surface segment for SIDE <= 0, else of the last
                         ' segment, with its run measured to the right x limit. Double division
                         ' gives Infinity or NaN on a zero run, not an exception.
-                        SLOPE = Math.Abs(ST.SurfaceL(1).Y - ST.SurfaceL(0).Y) / (ST.SurfaceL(1).X - ST.SurfaceL(0).X)
+                        SLOPE = Math.Abs(ST.LeftSurface(1).Y - ST.LeftSurface(0).Y) / (ST.LeftSurface(1).X - ST.LeftSurface(0).X)
                     Else
-                        SLOPE = Math.Abs(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y - ST.SurfaceL(ST.SurfaceL.GetUpperBound(0) - 1).Y) / (ST.GetRightXLimit - ST.SurfaceL(ST.SurfaceL.GetUpperBound(0) - 1).X)
+                        SLOPE = Math.Abs(ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).Y - ST.LeftSurface(ST.LeftSurface.GetUpperBound(0) - 1).Y) / (ST.GetRightXLimit - ST.LeftSurface(ST.LeftSurface.GetUpperBound(0) - 1).X)
                     End If
 
 

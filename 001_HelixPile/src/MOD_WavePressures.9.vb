@@ -15,7 +15,7 @@ Partial Module MOD_WavePressures
             ' -1 means overtopping is not requested, and nothing is written to the report.
             If EuroTopEquation <= 0 Then Return -1
             MyXML.Add_SimpleText("Calculate water overtopping flow rates:")
-            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim EL_WALL_TOP As Double = Wres.RES.Top
             Dim Y_TOP As Double = ModMain.Y_Surface(Wres.DXmax, ST)
             ' Depth from the water level to the surface at the wall's maximum X. For example, ELW
@@ -229,7 +229,7 @@ Partial Module MOD_WavePressures
         ' /// DesignMethod_Blackmore = waves are classified as broken.
         ' /// -1 = PROVERBS does not have an applicable method.</returns>
         Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As FootingModule.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
-            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim Y_FT As Double = ModMain.Y_Surface(FT.CenterX, ST)
             ' A footing surface above the water level has no wave case.
             If ELW - Y_FT < 0 Then Return -1

@@ -145,13 +145,13 @@ Module MODwater
         ' Stages run 0 to Nstages inclusive. Z is set to -15 without unit conversion.
         ' UseCustomSurface, Zexc, Dexc and the flood flags keep their previous values.
         For i = 0 To DS.Nstages
-            DS.Stages(i).Water.Z = -15
-            DS.Stages(i).Water.Mode = 1
-            DS.Stages(i).Water.Type = 0
-            DS.Stages(i).Water.CustomSurface = New SurfaceLine
-            DS.Stages(i).Water.ConstantHead = False
-            DS.Stages(i).Water.UsePorePressureLines = False
-            DS.Stages(i).Water.UpdatePressures = True
+            DS.Stages(i).WaterData.Z = -15
+            DS.Stages(i).WaterData.Mode = 1
+            DS.Stages(i).WaterData.Type = 0
+            DS.Stages(i).WaterData.CustomSurface = New SurfaceLine
+            DS.Stages(i).WaterData.ConstantHead = False
+            DS.Stages(i).WaterData.UsePorePressureLines = False
+            DS.Stages(i).WaterData.UpdatePressures = True
         Next i
 
     End Sub
@@ -163,10 +163,10 @@ Module MODwater
     Sub Set_GroundWaterEL(ByRef val As Double, n1 As Integer, n2 As Integer, ByRef DS As MOD_DesignSection.DesignSection)
         Dim Nmax As Integer = DS.GetNumberOfStages()
         For g = n1 To Math.Min(n2, Nmax)
-            DS.Stages(g).Water.Z = val
-            DS.Stages(g).Water.Zexc = val
-            If DS.Stages(g).Water.UseCustomSurface = False Then
-                AdjustWaterElevationsForFlooding(DS.Stages(g), DS.Stages(g).Water)
+            DS.Stages(g).WaterData.Z = val
+            DS.Stages(g).WaterData.Zexc = val
+            If DS.Stages(g).WaterData.UseCustomSurface = False Then
+                AdjustWaterElevationsForFlooding(DS.Stages(g), DS.Stages(g).WaterData)
             End If
         Next
     End Sub
@@ -195,7 +195,7 @@ Module MODwater
         Dim j As Integer
         For i = 0 To DS2.GetNumberOfStages()
             j = Math.Min(i, N1)
-            DS1.Stages(j).Water.CopyTo(DS2.Stages(i).Water, True)
+            DS1.Stages(j).WaterData.CopyTo(DS2.Stages(i).WaterData, True)
         Next
     End Sub
     Sub CopyWaterCustomSurfacesFor2ndWall(ByVal DS As MOD_DesignSection.DesignSection)
@@ -238,7 +238,7 @@ Module MODwater
     ''' Draws the stage water as a custom surface, or as a flat line across the plot. When
     ''' UseCustomXLIMs is set, the line spans XcL1 to XcR1 instead.
     ''' </summary>
-    Sub DrawGroundWaterTable(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyST As MOD_StageClass.Stage,
+    Sub DrawGroundWaterTable(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyST As StageListHelpers.StageSettings,
                              ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                              ByRef UseCustomXLIMs As Boolean, ByRef XcL1 As Double, ByRef XcR1 As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFontC As Font)
 
@@ -315,7 +315,7 @@ Module MODwater
 
         ' Bounds are inclusive, so a level exactly at MyI.Top or MyI.Bottom is still drawn.
         If Not (MyWT.Z > MyI.Top Or MyWT.Z < MyI.Bottom) Then
-            If MyST.WaterIsPluggedLeft Then MyPen.DashStyle = Drawing2D.DashStyle.Dash
+            If MyST.UseCenterWaterDrawdown Then MyPen.DashStyle = Drawing2D.DashStyle.Dash
             g.DrawLine(MyPen, x1, y1, x2, y2)
 
             ' Marks sit at a quarter and three quarters of the line. Example: x1 100 and x2 500
@@ -962,10 +962,10 @@ Module MODwater
     Function Water_EL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef ReturnGWTindex As Integer) As Double
 
         ReturnGWTindex = 0
-        Water_EL = DS.Stages(MyN).Water.Z
+        Water_EL = DS.Stages(MyN).WaterData.Z
         Try
-            If DS.Stages(MyN).Water.UseCustomSurface Then
-                Water_EL = DS.Stages(MyN).Water.CustomSurface.Y_Surface(X)
+            If DS.Stages(MyN).WaterData.UseCustomSurface Then
+                Water_EL = DS.Stages(MyN).WaterData.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
 
@@ -1007,7 +1007,7 @@ Module MODwater
         U = (Math.Max(U - Z, 0.0#)) * DS.Water.g / ConvF
         ' The user-mode test reads the stage's settings in DS, not GWT, so GWT should be that
         ' stage's water data.
-        If DS.Stages(MyN).Water.Mode = GroundWaterStageData.Mode_User Then
+        If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
             If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
                 U = (DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z))
 
@@ -1020,7 +1020,7 @@ Module MODwater
     ''' Water_UatXYZ. The length is split into N2 = L / DX + 1 pieces, rounded. Example: L 2 and DX
     ''' 0.1 give N2 21 and a step of about 0.095. A zero-length segment or any exception returns 0.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1087,14 +1087,14 @@ Module MODwater
     ''' in DS.
     ''' </summary>
     Function Water_LineF(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
-        Return Water_LineF(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS)
+        Return Water_LineF(MyN, DS.Stages(MyN).WaterData, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS)
     End Function
 
     ''' <summary>
     ''' Same precedence as Water_U, with Y as the elevation of the point; Z does not enter the
     ''' result. The user-mode test here uses GWT.Mode and MyST.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByRef MySTF As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByRef MySTF As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
@@ -1135,7 +1135,7 @@ Module MODwater
     Function Water_UatXYZ(ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal X As Double, ByVal Z As Double, ByVal Y As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim U As Double
         Try
-            If DS.Stages(MyN).Water.UsePorePressureLines Then
+            If DS.Stages(MyN).WaterData.UsePorePressureLines Then
                 Return DS.PorePressureLines(0).ReturnWaterUAtXZ(MyN, X, Z, DS, DS.PorePressureLines, 0)
             End If
         Catch ex As Exception
@@ -1146,17 +1146,17 @@ Module MODwater
             Case Is >= 2 : ConvF = 1 / MyI.ConvG ' lb/ft3
         End Select
         'First Value is for when Z represents Depth
-        U = (Math.Max(DS.Stages(MyN).Water.Z - Z, 0.0#)) * DS.Water.g / ConvF
+        U = (Math.Max(DS.Stages(MyN).WaterData.Z - Z, 0.0#)) * DS.Water.g / ConvF
         Try
-            If DS.Stages(MyN).Water.UseCustomSurface Then
-                U = DS.Stages(MyN).Water.CustomSurface.Y_Surface(X)
+            If DS.Stages(MyN).WaterData.UseCustomSurface Then
+                U = DS.Stages(MyN).WaterData.CustomSurface.Y_Surface(X)
                 U = (Math.Max(U - Z, 0.0#)) * DS.Water.g / ConvF
                 'max function prevents negative water pressures due to fluid flow up past pile etc
             End If
         Catch ex As Exception
 
         End Try
-        If DS.Stages(MyN).Water.Mode = GroundWaterStageData.Mode_User Then
+        If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
             If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
                 U = DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z)
 
@@ -1254,7 +1254,7 @@ Module MODwater
     ''' As Water_LineF, and also sets F_Elev from the pressures at the two ends only, so the
     ''' elevation treats the distribution between them as linear.
     ''' </summary>
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef F_Elev As Double) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1327,7 +1327,7 @@ Module MODwater
     End Function
 
     Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F_Elev As Double) As Double
-        Return Water_LineF_and_F_Elevation(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, F_Elev)
+        Return Water_LineF_and_F_Elevation(MyN, DS.Stages(MyN).WaterData, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, F_Elev)
     End Function
 
 
@@ -1353,7 +1353,7 @@ Module MODwater
     ''' nonzero water elevation mode, and a SWEL100 above Zdatum. Mode 1 sets Z and Zexc, mode 2
     ''' only Z, mode 3 only Zexc. Other modes change nothing.
     ''' </summary>
-    Sub AdjustWaterElevationsForFlooding(ByRef ST As MOD_StageClass.Stage, ByRef MyW As GroundWaterStageData)
+    Sub AdjustWaterElevationsForFlooding(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As GroundWaterStageData)
 
         If ST.FloodSettings.CalculationMode = 1 Then
             If ST.FloodSettings.WaterElevationMode <> 0 Then

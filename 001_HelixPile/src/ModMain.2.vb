@@ -46,17 +46,17 @@ Partial Module ModMain
             SP(i).uBottom(n2) = SP(i).uBottom(n1)
         Next i
     End Sub
-    Public Sub CopyStage_Surfaces(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopyMethodsB As Boolean)
+    Public Sub CopyStage_Surfaces(ByRef ST1 As StageListHelpers.StageSettings, ByRef ST2 As StageListHelpers.StageSettings, ByRef CopyMethodsB As Boolean)
         Dim i, N As Integer
 
-        N = ST1.SurfaceL.GetUpperBound(0)
+        N = ST1.LeftSurface.GetUpperBound(0)
 
         ' Resizes the target to the source's length, so extra target points are dropped and
         ' missing ones are added.
-        ReDim Preserve ST2.SurfaceL(0 To N)
+        ReDim Preserve ST2.LeftSurface(0 To N)
 
         For i = 0 To N
-            ST2.SurfaceL(i) = ST1.SurfaceL(i)
+            ST2.LeftSurface(i) = ST1.LeftSurface(i)
         Next i
         If CopyMethodsB Then
             CopyStage_Methods(ST1, ST2, False, True, False)

@@ -181,9 +181,9 @@ Partial Module ModMain
             ' This must run before the IsCalculated flags are cleared below, because it only
             ' converts pore pressures for stages that are both flow-net-calculated and calculated.
             For II = 0 To DS(I).Stages.GetUpperBound(0)
-                If DS(I).Stages(II).FlowNetIsCalculated And DS(I).Stages(II).IsCalculated Then
+                If DS(I).Stages(II).UseReferenceFactors And DS(I).Stages(II).IsCalculated Then
                     Try
-                        ModifyUnits_FlowNet(DS(I).Stages(II).Pwp, U, DoRound)
+                        ModifyUnits_FlowNet(DS(I).Stages(II).ReferenceFactors, U, DoRound)
                     Catch ex As Exception
 
                     End Try
@@ -364,30 +364,30 @@ Partial Module ModMain
     ''' Converts every stage in place. Lengths are rounded to fixed or U.r* decimals when DoRound is
     ''' set. DX_Clough and the EQ_U values are scaled but never rounded.
     ''' </summary>
-    Public Sub ModifyUnits_Stage(ByRef ST() As MOD_StageClass.Stage, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_Stage(ByRef ST() As StageListHelpers.StageSettings, ByVal U As UnitConversion, ByVal DoRound As Boolean)
 
         Dim J, I As Integer
         Dim UB As Integer = ST.GetUpperBound(0)
 
         For I = 0 To UB
-            For J = 0 To ST(I).SurfaceL.GetUpperBound(0)
-                ST(I).SurfaceL(J).X *= U.L
-                ST(I).SurfaceL(J).Y *= U.L
+            For J = 0 To ST(I).LeftSurface.GetUpperBound(0)
+                ST(I).LeftSurface(J).X *= U.L
+                ST(I).LeftSurface(J).Y *= U.L
                 If DoRound = True Then
-                    ST(I).SurfaceL(J).X = Math.Round(ST(I).SurfaceL(J).X, 3)
-                    ST(I).SurfaceL(J).Y = Math.Round(ST(I).SurfaceL(J).Y, 3)
+                    ST(I).LeftSurface(J).X = Math.Round(ST(I).LeftSurface(J).X, 3)
+                    ST(I).LeftSurface(J).Y = Math.Round(ST(I).LeftSurface(J).Y, 3)
                 End If
 
             Next
-            ST(I).Water.Z *= U.L
-            ST(I).Water.Zexc *= U.L
-            ST(I).ReqToe *= U.L
+            ST(I).WaterData.Z *= U.L
+            ST(I).WaterData.Zexc *= U.L
+            ST(I).bl *= U.L
             ST(I).Zcut *= U.L
             If DoRound = True Then
-                ST(I).ReqToe = Math.Round(ST(I).ReqToe, 3)
+                ST(I).bl = Math.Round(ST(I).bl, 3)
                 ST(I).Zcut = Math.Round(ST(I).Zcut, 3)
-                ST(I).Water.Z = Math.Round(ST(I).Water.Z, 3)
-                ST(I).Water.Zexc = Math.Round(ST(I).Water.Zexc, 3)
+                ST(I).WaterData.Z = Math.Round(ST(I).WaterData.Z, 3)
+                ST(I).WaterData.Zexc = Math.Round(ST(I).WaterData.Zexc, 3)
             End If
         Next
 
@@ -422,12 +422,12 @@ Partial Module ModMain
 
         Next
         For I = 0 To UB
-            ST(I).DX_Clough *= U.Dx
+            ST(I).StabilityValue2 *= U.Dx
         Next
 
 
         For I = 0 To UB
-            ST(I).HelicalSettings.ModifyUnits(U, DoRound)
+            ST(I).GeneralInfo.ModifyUnits(U, DoRound)
         Next
 
 

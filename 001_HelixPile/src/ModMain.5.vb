@@ -31,7 +31,7 @@ Partial Module ModMain
     ''' reduction factors applied. At points above the ground surface the strength fields stay at
     ''' the zeros set below. FR, FRcv and FRpeak are in degrees unless UseRadians is set.
     ''' </summary>
-    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As EarthPressure.SoilLayer2
+    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As EarthPressure.SoilLayer2
         Dim TopSubLayer As Integer
         Dim L As Integer
         Dim MySoil As New EarthPressure.SoilLayer2
@@ -168,7 +168,7 @@ Partial Module ModMain
     ''' Same strength rules as SoilAt_XYZ_BASE, but for a soil passed in rather than one found by
     ''' location. Su profiles are not applied here.
     ''' </summary>
-    Public Function SoilAt_Stage(ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As EarthPressure.SoilLayer2) As EarthPressure.SoilLayer2
+    Public Function SoilAt_Stage(ByRef MyST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As EarthPressure.SoilLayer2) As EarthPressure.SoilLayer2
         Dim MySoil_OUT As New EarthPressure.SoilLayer2
         MySoil_OUT.Cohesion = 0
         MySoil_OUT.FrictionAngle = 0
@@ -261,7 +261,7 @@ Partial Module ModMain
     ''' Returns -1 when Z is at or above the surface; SoilAt_XYZ_BASE instead accepts Z equal to the
     ''' surface. Below it, the last layer whose top EL is above Z is returned.
     ''' </summary>
-    Public Function LayerAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring) As Integer
+    Public Function LayerAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring) As Integer
         Dim L As Integer
         Dim TopSubLayer As Integer
         Dim TopElev As Double
@@ -281,7 +281,7 @@ Partial Module ModMain
     ''' Returns the layer's LayerIndx, or -1 at or above the surface, using the same layer search as
     ''' LayerAt_XYZ_BASE.
     ''' </summary>
-    Public Function soilIDAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring) As Integer
+    Public Function soilIDAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As StageListHelpers.StageSettings, ByRef MyB As BoringHelpers.Boring) As Integer
         Dim L As Integer
         Dim TopSubLayer As Integer
         Dim TopElev As Double
@@ -338,29 +338,29 @@ Partial Module ModMain
     ''' Searches only when LookLeft is True; otherwise it returns False and leaves xi and yi
     ''' unchanged.
     ''' </summary>
-    Public Function Find_Line_StageIntersection(LookLeft As Boolean, ByRef X0 As Double, ByRef Y0 As Double, ByRef m As Double, ByRef ST As MOD_StageClass.Stage, ByRef xi As Double, ByRef yi As Double) As Boolean
+    Public Function Find_Line_StageIntersection(LookLeft As Boolean, ByRef X0 As Double, ByRef Y0 As Double, ByRef m As Double, ByRef ST As StageListHelpers.StageSettings, ByRef xi As Double, ByRef yi As Double) As Boolean
         Dim iSeg As Integer, mm As Integer
         Dim found As Boolean, xout As Double, yout As Double
         Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double
         Dim Ye As Double
         If LookLeft = True Then
             'Look for intersection over the stage
-            mm = (ST.SurfaceL.GetUpperBound(0))
-            Ye = Y0 + m * (X0 - ST.SurfaceL(0).X)
+            mm = (ST.LeftSurface.GetUpperBound(0))
+            Ye = Y0 + m * (X0 - ST.LeftSurface(0).X)
             ' If the first surface point is above Ye and m > 0, the line is treated as missing the
             ' stage. Otherwise the hit is set at that point's elevation along the line.
-            If ST.SurfaceL(0).Y > Ye Then
+            If ST.LeftSurface(0).Y > Ye Then
                 If m > 0 Then
                     found = False
                 Else
                     found = True
-                    yout = ST.SurfaceL(0).Y
+                    yout = ST.LeftSurface(0).Y
                     xout = (yout - Y0) / m + X0
                 End If
             Else
-                X1 = ST.SurfaceL(0).X : Y1 = ST.SurfaceL(0).Y
+                X1 = ST.LeftSurface(0).X : Y1 = ST.LeftSurface(0).Y
                 For iSeg = 1 To mm
-                    X2 = ST.SurfaceL(iSeg).X : Y2 = ST.SurfaceL(iSeg).Y
+                    X2 = ST.LeftSurface(iSeg).X : Y2 = ST.LeftSurface(iSeg).Y
                     found = LinesIntersect(X0, Y0, m, X1, Y1, X2, Y2, xout, yout)
                     If found Then
                         Exit For

@@ -130,7 +130,7 @@ Partial Module ModMain
                 Else
                     LineWidth = MyG.YScale * GraphLinescale * 1.5
                 End If
-                If DS.Stages(MyN).HelicalSettings.IncludeTipResistance = True Then
+                If DS.Stages(MyN).GeneralInfo.IncludeTipResistance = True Then
                     p = DS.Supports(i).MyRes.MyTipPlate.CAPGEO(MyN) / DS.Supports(i).MyRes.MyTipPlate.Ah
                     ' The tip uses whichever LineWidth was set last for this support.
                     DeterminePlateLoadDrawingScale = Min(DeterminePlateLoadDrawingScale, LineWidth * 0.4 / p)
@@ -140,7 +140,7 @@ Partial Module ModMain
         End Try
     End Function
 #End Region
-    Public Sub Recheck_Stages(ByRef S() As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_Stages(ByRef S() As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
         Dim i As Integer
         ' Stage surfaces are trimmed first because the later load checks take their X bounds from
         ' stage 0's surface.
@@ -179,7 +179,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Recheck_StageCoord(ByRef S() As MOD_StageClass.Stage, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_StageCoord(ByRef S() As StageListHelpers.StageSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
         Dim k As Integer, j As Integer, MyU As Integer, i As Integer
         Dim leftlimit As Double = MyI.Left
 
@@ -188,66 +188,66 @@ Partial Module ModMain
 1:
             ' MyU is reused for the point count; the stage loop is unaffected because a For bound
             ' is read only once when the loop starts.
-            MyU = S(j).SurfaceL.GetUpperBound(0)
+            MyU = S(j).LeftSurface.GetUpperBound(0)
             For i = 0 To MyU
                 ' Interior points left of the limit are removed by shifting later points down; the
                 ' first and last points are never removed here.
-                If S(j).SurfaceL(i).X < leftlimit And i > 0 And i < MyU Then
+                If S(j).LeftSurface(i).X < leftlimit And i > 0 And i < MyU Then
 
                     For k = i To MyU - 1
-                        S(j).SurfaceL(k).X = S(j).SurfaceL(k + 1).X
-                        S(j).SurfaceL(k).Y = S(j).SurfaceL(k + 1).Y
+                        S(j).LeftSurface(k).X = S(j).LeftSurface(k + 1).X
+                        S(j).LeftSurface(k).Y = S(j).LeftSurface(k + 1).Y
                     Next
-                    ReDim Preserve S(j).SurfaceL(MyU - 1)
+                    ReDim Preserve S(j).LeftSurface(MyU - 1)
                     ' The scan restarts because the array has shrunk and the inner loop bound is
                     ' stale.
                     GoTo 1
                 End If
                 ' Together with the next test, this always moves the first point onto leftlimit.
-                If S(j).SurfaceL(i).X < leftlimit And i = 0 Then
-                    S(j).SurfaceL(i).X = leftlimit
+                If S(j).LeftSurface(i).X < leftlimit And i = 0 Then
+                    S(j).LeftSurface(i).X = leftlimit
                 End If
-                If S(j).SurfaceL(i).X > leftlimit And i = 0 Then
-                    S(j).SurfaceL(i).X = leftlimit
+                If S(j).LeftSurface(i).X > leftlimit And i = 0 Then
+                    S(j).LeftSurface(i).X = leftlimit
                 End If
             Next
         Next
     End Sub
-    Public Sub Recheck_StageCoord_OneWall(ByRef S() As MOD_StageClass.Stage, MyI As ProjectInfoHelper.ProjectInfo2)
+    Public Sub Recheck_StageCoord_OneWall(ByRef S() As StageListHelpers.StageSettings, MyI As ProjectInfoHelper.ProjectInfo2)
         Dim k As Integer, j As Integer, MyU As Integer, i As Integer
         ' The limit comes from stage 0's first point, so that point itself is never changed.
-        Dim leftlimit As Double = S(0).SurfaceL(0).X
+        Dim leftlimit As Double = S(0).LeftSurface(0).X
 
         MyU = S.GetUpperBound(0)
         For j = 0 To MyU
 1:
-            MyU = S(j).SurfaceL.GetUpperBound(0)
+            MyU = S(j).LeftSurface.GetUpperBound(0)
             For i = 0 To MyU
-                If S(j).SurfaceL(i).X < leftlimit And i > 0 And i < MyU Then
+                If S(j).LeftSurface(i).X < leftlimit And i > 0 And i < MyU Then
 
                     For k = i To MyU - 1
-                        S(j).SurfaceL(k).X = S(j).SurfaceL(k + 1).X
-                        S(j).SurfaceL(k).Y = S(j).SurfaceL(k + 1).Y
+                        S(j).LeftSurface(k).X = S(j).LeftSurface(k + 1).X
+                        S(j).LeftSurface(k).Y = S(j).LeftSurface(k + 1).Y
                     Next
-                    ReDim Preserve S(j).SurfaceL(MyU - 1)
+                    ReDim Preserve S(j).LeftSurface(MyU - 1)
                     GoTo 1
                 End If
-                If S(j).SurfaceL(i).X < leftlimit And i = 0 Then
-                    S(j).SurfaceL(i).X = leftlimit
+                If S(j).LeftSurface(i).X < leftlimit And i = 0 Then
+                    S(j).LeftSurface(i).X = leftlimit
                 End If
-                If S(j).SurfaceL(i).X > leftlimit And i = 0 Then
-                    S(j).SurfaceL(i).X = leftlimit
+                If S(j).LeftSurface(i).X > leftlimit And i = 0 Then
+                    S(j).LeftSurface(i).X = leftlimit
                 End If
             Next
         Next
     End Sub
-    Public Sub Recheck_SurchargeXY(ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_SurchargeXY(ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection)
         Dim i As Integer
         ' The bounds come from the first and last surface points, so X is taken to be in ascending
         ' order.
-        Dim MyU As Integer = ST.SurfaceL.GetUpperBound(0)
-        Dim xMaxS As Double = ST.SurfaceL(MyU).X
-        Dim xMinS As Double = ST.SurfaceL(0).X
+        Dim MyU As Integer = ST.LeftSurface.GetUpperBound(0)
+        Dim xMaxS As Double = ST.LeftSurface(MyU).X
+        Dim xMinS As Double = ST.LeftSurface(0).X
 1:
         Try
             MyU = S.Count - 1
@@ -274,12 +274,12 @@ Partial Module ModMain
             If S(i).X2 > xMaxS Then S(i).X2 = xMaxS
         Next
     End Sub
-    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoads.LineLoad), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoads.LineLoad), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection)
         Dim i As Integer
-        Dim MyU As Integer = ST.SurfaceL.GetUpperBound(0)
+        Dim MyU As Integer = ST.LeftSurface.GetUpperBound(0)
 
-        Dim xMinS As Double = ST.SurfaceL(0).X
-        Dim xMaxS As Double = ST.SurfaceL(MyU).X
+        Dim xMinS As Double = ST.LeftSurface(0).X
+        Dim xMaxS As Double = ST.LeftSurface(MyU).X
 1:
         Try
             MyU = L.Count - 1
@@ -313,7 +313,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of MOD_Surcharges.Surcharge), ByRef MyST() As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of MOD_Surcharges.Surcharge), ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As MOD_DesignSection.DesignSection)
         Dim MyU As Integer = MyST.GetUpperBound(0)
         Dim index As Integer
         ' The flags all start False.
@@ -326,19 +326,19 @@ Partial Module ModMain
         Next
     End Sub
 
-    Public Function SurfaceAngle_AtX(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef LookLeft As Boolean, ByRef X As Double) As Double
+    Public Function SurfaceAngle_AtX(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef LookLeft As Boolean, ByRef X As Double) As Double
         Dim L1 As Double, L2 As Double, ZS1 As Double
         Dim i As Integer
         SurfaceAngle_AtX = 0
         Try
             L1 = Y_Surface(MyN, X, ST)
 
-            For i = 0 To ST.SurfaceL.GetUpperBound(0) - 1
+            For i = 0 To ST.LeftSurface.GetUpperBound(0) - 1
                 ' Finds the segment whose left point lies strictly left of X; when X is at or left
                 ' of the first point, no segment matches and the result stays 0.
-                If ST.SurfaceL(i).X < X And ST.SurfaceL(i + 1).X >= X Then
-                    L2 = ST.SurfaceL(i).X
-                    ZS1 = ST.SurfaceL(i).Y
+                If ST.LeftSurface(i).X < X And ST.LeftSurface(i + 1).X >= X Then
+                    L2 = ST.LeftSurface(i).X
+                    ZS1 = ST.LeftSurface(i).Y
                     GoTo 1
                 End If
             Next
@@ -352,7 +352,7 @@ Partial Module ModMain
 2:
     End Function
 
-    Public Function SurfaceAngle_X1X2(ByRef MyN As Integer, ByRef X1 As Double, ByRef X2 As Double, ByRef ST As MOD_StageClass.Stage) As Double
+    Public Function SurfaceAngle_X1X2(ByRef MyN As Integer, ByRef X1 As Double, ByRef X2 As Double, ByRef ST As StageListHelpers.StageSettings) As Double
         Dim L1 As Double, L2 As Double
         Try
             L1 = Y_Surface(MyN, X1, ST)
@@ -364,7 +364,7 @@ Partial Module ModMain
 
         End Try
     End Function
-    Public Function SingleStageSurfaceAlpha(ByRef AlphaRad As Double, ByRef ST As MOD_StageClass.Stage, ByVal LookLeft As Boolean) As Boolean
+    Public Function SingleStageSurfaceAlpha(ByRef AlphaRad As Double, ByRef ST As StageListHelpers.StageSettings, ByVal LookLeft As Boolean) As Boolean
 
         Dim j As Double
         Dim myConstraint As Integer = 3
@@ -373,18 +373,18 @@ Partial Module ModMain
 
         SingleStageSurfaceAlpha = False
         Try
-            Dim MyU As Double = ST.SurfaceL.GetUpperBound(0)
+            Dim MyU As Double = ST.LeftSurface.GetUpperBound(0)
             ' The result is positive when the left end is higher; for example, Y values of 10 and
             ' 4 over a span of 12 give Atan(0.5) = 0.4636 rad.
-            AlphaRad = Atan((ST.SurfaceL(0).Y - ST.SurfaceL(MyU).Y) / Abs(ST.SurfaceL(MyU).X - ST.SurfaceL(0).X))
+            AlphaRad = Atan((ST.LeftSurface(0).Y - ST.LeftSurface(MyU).Y) / Abs(ST.LeftSurface(MyU).X - ST.LeftSurface(0).X))
 
             ReDim Xs(MyU)
             ReDim Zs(MyU)
             For j = 0 To MyU
-                Xs(j) = ST.SurfaceL(j).X
-                Zs(j) = ST.SurfaceL(j).Y
+                Xs(j) = ST.LeftSurface(j).X
+                Zs(j) = ST.LeftSurface(j).Y
             Next
-            MyR = PointsBelongToLine(ST.SurfaceL(0).X, ST.SurfaceL(0).Y, ST.SurfaceL(MyU).X, ST.SurfaceL(MyU).Y, Xs, Zs, myConstraint)
+            MyR = PointsBelongToLine(ST.LeftSurface(0).X, ST.LeftSurface(0).Y, ST.LeftSurface(MyU).X, ST.LeftSurface(MyU).Y, Xs, Zs, myConstraint)
 
 
         Catch ex As Exception
@@ -397,18 +397,18 @@ Partial Module ModMain
         SingleStageSurfaceAlpha = MyR
 
     End Function
-    Public Function SingleStageSurfaceAlpha(ByRef AlphaRad As Double, ByRef ST As MOD_StageClass.Stage, ByVal LookLeft As Boolean, ByRef Xbase As Double) As Boolean
+    Public Function SingleStageSurfaceAlpha(ByRef AlphaRad As Double, ByRef ST As StageListHelpers.StageSettings, ByVal LookLeft As Boolean, ByRef Xbase As Double) As Boolean
         Dim i As Integer
         Dim myConstraint As Integer = 3
         Dim Xs() As Double, Zs() As Double, MyU As Integer, upto As Integer, zz As Double
         Dim MyR As Boolean
         SingleStageSurfaceAlpha = False
         Try
-            MyU = ST.SurfaceL.GetUpperBound(0)
+            MyU = ST.LeftSurface.GetUpperBound(0)
             ReDim Xs(MyU), Zs(MyU)
             For i = 0 To MyU
-                Xs(i) = ST.SurfaceL(i).X
-                Zs(i) = ST.SurfaceL(i).Y
+                Xs(i) = ST.LeftSurface(i).X
+                Zs(i) = ST.LeftSurface(i).Y
             Next
             ' The surface is cut at Xbase, keeping points up to index upto and then appending the
             ' surface point at Xbase.
@@ -418,7 +418,7 @@ Partial Module ModMain
             Zs(upto + 1) = zz
             MyU = Xs.GetUpperBound(0)
             AlphaRad = Atan((Zs(0) - Zs(MyU)) / Abs(Xs(MyU) - Xs(0)))
-            MyR = PointsBelongToLine(ST.SurfaceL(0).X, ST.SurfaceL(0).Y, ST.SurfaceL(MyU).X, ST.SurfaceL(MyU).Y, Xs, Zs, myConstraint)
+            MyR = PointsBelongToLine(ST.LeftSurface(0).X, ST.LeftSurface(0).Y, ST.LeftSurface(MyU).X, ST.LeftSurface(MyU).Y, Xs, Zs, myConstraint)
         Catch ex As Exception
         End Try
         If MyR = False Then

@@ -10,7 +10,7 @@ Partial Module ModMain
     ''' parent element, and this method leaves it back at that level once the stage is closed.
     ''' Values are turned into text implicitly, so reloading must parse the same text form.
     ''' </summary>
-    Sub StageToXML(ByRef x As Xml.XmlWriter, ByRef S As MOD_StageClass.Stage, ByRef ID As String)
+    Sub StageToXML(ByRef x As Xml.XmlWriter, ByRef S As StageListHelpers.StageSettings, ByRef ID As String)
         x.WriteStartElement("Stage")
         ' The same ID also tags the surface points ("Stage" & ID) and the helical settings, so
         ' those nested records belong to this stage.
@@ -181,7 +181,7 @@ Partial Module ModMain
 
         x.WriteElementString("UseLongTermConditions", S.UseLongTermConditions)
         x.WriteElementString("UseWedgeOptimization", S.UseWedgeOptimization)
-        x.WriteElementString("WallIsActive", S.WallIsActive)
+        x.WriteElementString("WallIsActive", S.IsRightTopLimited)
         x.WriteElementString("WallBottomActive", S.WallBottomActive)
         x.WriteElementString("WallTopActive", S.WallTopActive)
         x.WriteElementString("UseDifferentCenterWaterEL", S.UseDifferentCenterWaterEL)
@@ -198,24 +198,24 @@ Partial Module ModMain
         MOD_StageClass.MultCodeUse.WriteXMLlist(x, "MultCode", S.MultCode)
 
         'Surface points
-        MOD_HelicalPileAnalysisSettings.WriteDpointArrayToXML(x, S.SurfaceL, "SurfacePoints", "Stage" & ID)
+        MOD_HelicalPileAnalysisSettings.WriteDpointArrayToXML(x, S.LeftSurface, "SurfacePoints", "Stage" & ID)
 
         'Helix 
-        S.HelicalSettings.WriteToXML(x, ID)
+        S.GeneralInfo.WriteToXML(x, ID)
 
         x.WriteElementString("LoadTestIndex", S.LoadTestIndex)
         ' The element name differs from the property name; reloading must map
         ' "LateralLoadTestIndex" back to LateralLoadIndex.
-        x.WriteElementString("LateralLoadTestIndex", S.LateralLoadIndex)
+        x.WriteElementString("LateralLoadTestIndex", S.SafetyFactorMode)
 
         ' No WaterData element is written when Water is Nothing, so reloading has to handle its
         ' absence.
-        If S.Water IsNot Nothing Then S.Water.WriteToXML(x, "WaterData", "GWT")
+        If S.WaterData IsNot Nothing Then S.WaterData.WriteToXML(x, "WaterData", "GWT")
 
         'Wave settings
         S.WaveSettings.WriteToXml(x, "Waves")
 
-        x.WriteElementString("Water.IsTidal", S.Water.IsTidal)
+        x.WriteElementString("Water.IsTidal", S.WaterData.IsTidal)
 
         ' Flood and UPRESSL blocks are also optional and are left out entirely when Nothing.
         If S.FloodSettings IsNot Nothing Then S.FloodSettings.WriteToXML(x, "Flood", "FloodSettings")

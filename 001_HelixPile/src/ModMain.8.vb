@@ -12,7 +12,7 @@ Partial Module ModMain
     ''' it was, except for the two indices reset below and UseSprings. Unknown element names are
     ''' ignored. A repeated element overwrites the earlier value.
     ''' </summary>
-    Public Sub StageFromXML(ByRef xL As Xml.XmlNode, ByRef S As MOD_StageClass.Stage)
+    Public Sub StageFromXML(ByRef xL As Xml.XmlNode, ByRef S As StageListHelpers.StageSettings)
         '****************************************************************
         'Read the values of the stage from XML
         '****************************************************************
@@ -20,7 +20,7 @@ Partial Module ModMain
         S.LoadTestIndex = -1
         ' -1 means no test is linked. This holds when the file has no LoadTestIndex or
         ' LateralLoadTestIndex element.
-        S.LateralLoadIndex = -1
+        S.SafetyFactorMode = -1
         ' Stays Nothing unless a Mult_Codes element is found. That is what decides whether
         ' MultCode is rebuilt after the loop.
         Dim multCodes() As Boolean
@@ -39,7 +39,7 @@ Partial Module ModMain
                     ' way, leaving S partly filled.
                     S.Converge = CDbl(xLine.InnerText)
                 Case "SurfacePoints"
-                    MOD_HelicalPileAnalysisSettings.ReadDpointArrayFromXML(xLine, S.SurfaceL)
+                    MOD_HelicalPileAnalysisSettings.ReadDpointArrayFromXML(xLine, S.LeftSurface)
                 Case "DR_Side"
                     S.DR_Side = xLine.InnerText
                 Case "UseConventional"
@@ -348,7 +348,7 @@ Partial Module ModMain
                     S.UseWedgeOptimization = xLine.InnerText
 
                 Case "WallIsActive"
-                    S.WallIsActive = xLine.InnerText
+                    S.IsRightTopLimited = xLine.InnerText
                 Case "WallBottomActive"
                     S.WallBottomActive = xLine.InnerText
                 Case "WallTopActive"
@@ -371,8 +371,8 @@ Partial Module ModMain
                 Case "HelicalAnalysisSettings"
                     ' A fresh object replaces any existing one, so no helical settings carry over
                     ' from what S held before.
-                    S.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
-                    S.HelicalSettings.ReadFromXML(xLine)
+                    S.GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
+                    S.GeneralInfo.ReadFromXML(xLine)
 
 
                 Case "LoadTestIndex"
@@ -381,14 +381,14 @@ Partial Module ModMain
                     ' The element name LateralLoadTestIndex feeds the property LateralLoadIndex.
                     ' The two names differ on purpose of mapping and must not be aligned on one
                     ' side only.
-                    S.LateralLoadIndex = xLine.InnerText
+                    S.SafetyFactorMode = xLine.InnerText
 
                 Case "WaterData"
                     ' Replaces S.Water entirely. A Water.IsTidal element placed before WaterData
                     ' in the file is lost, because its value is written to the object discarded
                     ' here.
-                    S.Water = New MODwater.GroundWaterStageData
-                    S.Water.ReadFromXML(xLine.ChildNodes)
+                    S.WaterData = New MODwater.GroundWaterStageData
+                    S.WaterData.ReadFromXML(xLine.ChildNodes)
 
                 Case "WaveAnalysisSettings"
                     ' Reads into the existing WaveSettings object rather than creating one, so S
@@ -398,7 +398,7 @@ Partial Module ModMain
                 Case "Water.IsTidal"
                     ' Writes into whatever S.Water is at this point. This must come after
                     ' WaterData in the file to survive.
-                    S.Water.IsTidal = xLine.InnerText
+                    S.WaterData.IsTidal = xLine.InnerText
 
                 Case "FloodSettings"
                     S.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings

@@ -439,18 +439,18 @@ Partial Module ModMain
     ''' Copies analysis methods and options from stage ST1 to stage ST2. ST1 is the source and ST2
     ''' the target.
     ''' </summary>
-    Public Sub CopyStage_Methods(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
+    Public Sub CopyStage_Methods(ByRef ST1 As StageListHelpers.StageSettings, ByRef ST2 As StageListHelpers.StageSettings, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
 
         Dim i As Integer
 
         ' Missing settings on the source stage are created first, so this call can change ST1 as
         ' well as ST2.
-        If ST1.HelicalSettings Is Nothing Then ST1.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
-        If ST2.HelicalSettings Is Nothing Then ST2.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
+        If ST1.GeneralInfo Is Nothing Then ST1.GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
+        If ST2.GeneralInfo Is Nothing Then ST2.GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
 
         ' The helical settings are copied into ST2's own instance, while the wave and flood
         ' settings below replace ST2's objects with clones of ST1's.
-        ST1.HelicalSettings.CopyTo(ST2.HelicalSettings)
+        ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
 
         If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
 
@@ -601,14 +601,14 @@ Partial Module ModMain
         ST2.PARATIE_UseConventionalFS = ST1.PARATIE_UseConventionalFS
         ST2.UseLongTermConditions = ST1.UseLongTermConditions
         ST2.UseWedgeOptimization = ST1.UseWedgeOptimization
-        ST2.Wedge_PAS_DX = ST1.Wedge_PAS_DX
-        ST2.Wedge_ACT_DX = ST1.Wedge_ACT_DX
-        ST2.Wedge_ForceACT = ST1.Wedge_ForceACT
-        ST2.Wedge_ForcePAS = ST1.Wedge_ForcePAS
-        ST2.Wedge_ACTmax = ST1.Wedge_ACTmax
-        ST2.Wedge_ACTmin = ST1.Wedge_ACTmin
-        ST2.Wedge_PASmax = ST1.Wedge_PASmax
-        ST2.Wedge_PASmin = ST1.Wedge_PASmin
+        ST2.LimitValue5 = ST1.LimitValue5
+        ST2.LimitValue6 = ST1.LimitValue6
+        ST2.UseLowerLimit = ST1.UseLowerLimit
+        ST2.UseUpperLimit = ST1.UseUpperLimit
+        ST2.LimitValue2 = ST1.LimitValue2
+        ST2.LimitValue1 = ST1.LimitValue1
+        ST2.LimitValue4 = ST1.LimitValue4
+        ST2.LimitValue3 = ST1.LimitValue3
         ST2.UseDifferentCenterWaterEL = ST1.UseDifferentCenterWaterEL
         ST2.OptionStoreIntermediateSlopes = ST1.OptionStoreIntermediateSlopes
         ST2.IncludeWallFrictionForClays = ST1.IncludeWallFrictionForClays
@@ -616,18 +616,18 @@ Partial Module ModMain
         ST2.FSslopeMinSuggested = ST1.FSslopeMinSuggested
         ST2.Calculate_AxialGEO = ST1.Calculate_AxialGEO
         ST2.LoadTestIndex = ST1.LoadTestIndex
-        ST2.LateralLoadIndex = ST1.LateralLoadIndex
+        ST2.SafetyFactorMode = ST1.SafetyFactorMode
 
         If CopyCustomSlopeSurfaces Then
             Dim MyS2 As New SurfaceLine
             ' A source with no custom surfaces clears the target's list. Otherwise each source
             ' surface is copied into a newly added SurfaceLine.
-            If ST1.CustomSlopeSurface Is Nothing Then
-                ST2.CustomSlopeSurface.Clear()
+            If ST1.SurfaceLineList Is Nothing Then
+                ST2.SurfaceLineList.Clear()
             Else
-                For i = 0 To ST1.CustomSlopeSurface.Count - 1
-                    ST2.CustomSlopeSurface.Add(New SurfaceLine)
-                    MyS2.Copy(ST1.CustomSlopeSurface(i), ST2.CustomSlopeSurface(i))
+                For i = 0 To ST1.SurfaceLineList.Count - 1
+                    ST2.SurfaceLineList.Add(New SurfaceLine)
+                    MyS2.Copy(ST1.SurfaceLineList(i), ST2.SurfaceLineList(i))
                 Next i
             End If
         End If

@@ -7,7 +7,7 @@ Imports HelixPile.Mod_WallResults
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
 
-    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
+    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef P3 As Project3D_Deep)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
@@ -78,7 +78,7 @@ Partial Public Class SeismicWallResultCalculator
             ZSR = MyW.ReturnBottom
             iZwallBot = MyW.Nd
         Else
-            Dim tempID As Integer = ST.SurfaceL.GetUpperBound(0)
+            Dim tempID As Integer = ST.LeftSurface.GetUpperBound(0)
             iZwallBot = CInt(MyW.ReturnBottom)
             ZSL = ModMain.Y_Surface(MyW.x, ST)
         End If
@@ -89,15 +89,15 @@ Partial Public Class SeismicWallResultCalculator
         ' left loop.
         If DR_SIDE <= 0 Then
             'Left side (default )   
-            Dim tempID As Integer = ST.SurfaceL.GetUpperBound(0)
+            Dim tempID As Integer = ST.LeftSurface.GetUpperBound(0)
             Z = ModMain.Y_Surface(MyW.x, ST)
-            ELw = ST.Water.Z
+            ELw = ST.WaterData.Z
             ZSL = Z
         Else
             'opposite side (DR_SIDE = 1)
             Z = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
             iLtopEL = MyW.Find_iAtEL(Z)
-            ELw = ST.Water.Zexc
+            ELw = ST.WaterData.Zexc
             ZSR = Z
         End If
         iLtopEL = Math.Max(iLtopEL, 0)
@@ -128,7 +128,7 @@ Partial Public Class SeismicWallResultCalculator
                 GoTo Continuation
             Else
                 firstOne = False
-                If ST.WaterIsPluggedLeft AndAlso MyW.RES.EL(i) >= ZSL Then GoTo Continuation
+                If ST.UseCenterWaterDrawdown AndAlso MyW.RES.EL(i) >= ZSL Then GoTo Continuation
                 'Hydrodynamic pressure, Westergaard
                 Wtype = DynamicWaterPressure(gw, kH, LeftActiveL, preZWL, MyW.RES.EL(i), ModelFromWaterPressureB,
                                               MyW.WpresL(i, MyN))
@@ -218,7 +218,7 @@ Continuation:
                 GoTo Continuation2
             Else
                 firstOne = False
-                If ST.WaterIsPluggedRight AndAlso MyW.RES.EL(i) >= ZSR Then GoTo Continuation2
+                If ST.UseSeepage AndAlso MyW.RES.EL(i) >= ZSR Then GoTo Continuation2
                 'Hydrodynamic pressure, Westergaard
                 Wtype = _
             DynamicWaterPressure(gw, kH, RightActiveL, preZWR, MyW.RES.EL(i), ModelFromWaterPressureB, _
@@ -359,7 +359,7 @@ Continuation2:
 
  
     'Return the soil factors calculated with user-defined building code options
-    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef MyU As Integer, ByRef nCode As Integer)
+    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByRef nCode As Integer)
 
         Try
 
@@ -387,7 +387,7 @@ Continuation2:
 
     End Sub
 
-    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyU As Integer)
+    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyU As Integer)
         'A research article from DURAND E AND MEZOUAR C
         'Earthquake Design of Gravity Wall Including Soil-Structure Interaction: #Case Study in Marrakech, 2009
         'this modification is appropriate for Moroccan Construction practices
@@ -430,7 +430,7 @@ Continuation2:
         MyST.EQ_az = Math.Round(MyST.EQ_az, 3)
 
     End Sub
-    Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef MyU As Integer, ByVal SoilType As String) As Double
+    Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByVal SoilType As String) As Double
         'use soil type and wall height to determine 'a' coefficient
         Dim Hwall As Double 
         DM08_EQ_a = 1.0
@@ -584,7 +584,7 @@ Continuation2:
     ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsSubmerged As Boolean, _
     ByRef MyPermeabilityCheck As Integer, ByVal BetaWall As Double, ByRef AlphaSurface As Double, _
     ByRef EQisVALID As Boolean, ByRef echo As String, ByRef tempSpace As String, ByRef OptRecordXML As Boolean,
-    ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Winst As WallInstance, ByRef ST As MOD_StageClass.Stage) As Double
+    ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Winst As WallInstance, ByRef ST As StageListHelpers.StageSettings) As Double
         Dim UsePerviousB As Boolean, _
             DeltaRAD As Double
 

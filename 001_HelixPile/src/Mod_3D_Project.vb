@@ -1422,7 +1422,7 @@ Module MOD_3D_Project
 
                         ' One qualifying stage is enough, so the method returns on the first
                         ' match.
-                        If (Stage.HelicalSettings.CPT_fsSideMethod > 0) Then Return True
+                        If (Stage.GeneralInfo.CPT_fsSideMethod > 0) Then Return True
 
                     Next
 
@@ -1458,7 +1458,7 @@ Module MOD_3D_Project
 
                     For Each Stage In DES.Stages
 
-                        If (Stage.HelicalSettings.SoilFrictionFromSPT > 0) Then Return True
+                        If (Stage.GeneralInfo.SoilFrictionFromSPT > 0) Then Return True
 
                     Next
 

@@ -29,7 +29,7 @@ Partial Public Class DesignSection
     Public WaterSettings() As GraphDrawing2.SeriesStyle 'settings to draw surfaces
     Public LayerLineSettings() As GraphDrawing2.SeriesStyle
     Public Water As MODwater.GroundWater 'water profile
-    Public Stages() As MOD_StageClass.Stage 'Stages to analyze
+    Public Stages() As StageListHelpers.StageSettings 'Stages to analyze
     Public UseRightWall As Boolean
     Public UseSprings As Boolean
     Public Surfaces() As SurfaceLineModule.LabelSeries 'Surface of soil to analyze
@@ -334,7 +334,7 @@ Public Sub CheckASloadCombOldVersion(ByRef v1 As Double)
     If v1 > 24000208 Then Exit Sub 'there was no suitable converted index prior this version
 
     Dim D As MOD_DesignSection.DesignSection() = MOD_3D_Project.Project3D.DesignSections
-    Dim LOA As MOD_StageClass.Stage()
+    Dim LOA As StageListHelpers.StageSettings()
 
 
     Dim i As Integer

@@ -45,7 +45,7 @@ Partial Module Reports
                     If thisDs.Stages(i).IncludeInReport Then
                         ' When capacity comes from settlement, a warning line is printed above
                         ' that stage's sketches.
-                        If thisDs.Stages(i).HelicalSettings.DefineCapFromSettlement Then
+                        If thisDs.Stages(i).GeneralInfo.DefineCapFromSettlement Then
                             MyString = "Warning stage " & thisDs.Stages(i).Name & ": Design capacity determined from settlement P-y response and acceptance criteria."
                             tmpRep.addText(0, MyString, ModMain.MyFontSmall)
                         End If

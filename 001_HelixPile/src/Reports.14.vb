@@ -144,7 +144,7 @@ Partial Module Reports
                 Dim flag As Boolean
 
                 For i = 0 To DS.Stages.GetUpperBound(0)
-                    If DS.Stages(i).HelicalSettings.PerformSettlementAnalysis = True Then flag = True
+                    If DS.Stages(i).GeneralInfo.PerformSettlementAnalysis = True Then flag = True
 
                 Next
 
@@ -178,7 +178,7 @@ Partial Module Reports
             Try
                 ' A stage without settlement analysis throws here and yields Nothing for that
                 ' stage.
-                If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = False Then Throw New Exception
+                If DS.Stages(MyN).GeneralInfo.PerformSettlementAnalysis = False Then Throw New Exception
                 Dim rb = New XtraReportBuilder()
                 rb.addLine(16, "Settlement response for helical pile, stage " & DS.Stages(MyN).Name, TABLE_TITLE_FONT)
 
@@ -440,7 +440,7 @@ Partial Module Reports
                 ' One sketch is drawn per stage that has a calculated flow net and is marked for
                 ' the report. The same bitmap is cleared and redrawn for each stage.
                 For ii = 0 To Ds.Stages.GetUpperBound(0)
-                    If Ds.Stages(ii).FlowNetIsCalculated And Ds.Stages(ii).IncludeInReport Then
+                    If Ds.Stages(ii).UseReferenceFactors And Ds.Stages(ii).IncludeInReport Then
 
                         g.Clear(Drawing.Color.White)
 

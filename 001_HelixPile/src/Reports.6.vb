@@ -129,7 +129,7 @@ Partial Module Reports
                     ' If DATA is still Nothing after this call, GetUpperBound throws and the outer
                     ' Catch returns Nothing for the whole report. The same holds for every table
                     ' below that has no Nothing check.
-                    MyDesignSection.Stages(NumStages).HelicalSettings.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Supports(0))
+                    MyDesignSection.Stages(NumStages).GeneralInfo.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Supports(0))
 
                     ' There is one width, 250, per index of DATA's first dimension.
                     Dim clm1width(DATA.GetUpperBound(0)) As Integer
@@ -174,7 +174,7 @@ Partial Module Reports
 
                             ' The depth analysis switch is read from stage 0 and applies to every
                             ' support.
-                            If MyDesignSection.Stages(0).HelicalSettings.PerformDepthAnalysis Then
+                            If MyDesignSection.Stages(0).GeneralInfo.PerformDepthAnalysis Then
                                 If MyDesignSection.Supports(i).MyRes.Zdepth IsNot Nothing Then
                                     MyDesignSection.Supports(i).MyRes.GenerateDepthCapacityTable(DATA, MyDesignSection.Supports(i).MyPile)
                                     Dim clm3width(DATA.GetUpperBound(0)) As Integer

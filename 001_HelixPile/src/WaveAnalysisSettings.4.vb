@@ -27,7 +27,7 @@ Partial Module MOD_WavePressures
             End If
             'Input values
 
-            Dim MyStage As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MyStage As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim Surface As New List(Of SlabReinforcement.SlabPoint)
             ' The list holds only the pile point, so Surface(0) and Surface(Count - 1) are the
             ' same node and ti reaches the same X on either side.
@@ -89,7 +89,7 @@ Partial Module MOD_WavePressures
                     Dim SWLdist As Double = ELW - EL_SUR 'SWL above surface at wall 
                     Dim dWall As Double = d 'ELW - Y_BOT at wall
                     ' i is the last surface index and bounds xfar on the positive-X side.
-                    Dim i As Integer = MyStage.SurfaceL.GetUpperBound(0)
+                    Dim i As Integer = MyStage.LeftSurface.GetUpperBound(0)
                     Dim xfar As Double
                     Dim xFront As Double
                     Dim ti As Integer
@@ -103,14 +103,14 @@ Partial Module MOD_WavePressures
                         xfar = Surface(ti).X
                         xFront = xfar
                         xfar = xfar - lamdaHs * WaveLen
-                        xfar = System.Math.Max(xfar, MyStage.SurfaceL(0).X)
+                        xfar = System.Math.Max(xfar, MyStage.LeftSurface(0).X)
                         xFront = xfar - lamdaHs_base * Hs
                     Else
                         ti = Surface.Count - 1
                         xfar = Surface(ti).X
                         xFront = xfar
                         xfar = xfar + lamdaHs * WaveLen
-                        xfar = System.Math.Min(xfar, MyStage.SurfaceL(i).X)
+                        xfar = System.Math.Min(xfar, MyStage.LeftSurface(i).X)
                         xFront = xfar + lamdaHs_base * Hs
                     End If
                     MyXML.Add_SimpleEqual("x", "far", System.Math.Round(xfar, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
@@ -220,10 +220,10 @@ Partial Module MOD_WavePressures
                     ' division does not throw.
                     Dim slope As Double
                     If SIDE <= 0 Then
-                        slope = (System.Math.Abs((MyStage.SurfaceL(1).Y) - MyStage.SurfaceL(0).Y)) / (MyStage.SurfaceL(1).X - MyStage.SurfaceL(0).X)
+                        slope = (System.Math.Abs((MyStage.LeftSurface(1).Y) - MyStage.LeftSurface(0).Y)) / (MyStage.LeftSurface(1).X - MyStage.LeftSurface(0).X)
                     Else
-                        Dim iU As Integer = MyStage.SurfaceL.GetUpperBound(0)
-                        slope = (System.Math.Abs((MyStage.SurfaceL(iU).Y) - MyStage.SurfaceL(iU - 1).Y)) / (MyStage.SurfaceL(iU).X - MyStage.SurfaceL(iU - 1).X)
+                        Dim iU As Integer = MyStage.LeftSurface.GetUpperBound(0)
+                        slope = (System.Math.Abs((MyStage.LeftSurface(iU).Y) - MyStage.LeftSurface(iU - 1).Y)) / (MyStage.LeftSurface(iU).X - MyStage.LeftSurface(iU - 1).X)
                     End If
                     MyXML.Add_SimpleEqual("Slope", "surface", System.Math.Round(slope, 3), " (i.e. Delta EL/Delta X ratio)")
 

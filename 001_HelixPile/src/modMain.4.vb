@@ -85,27 +85,27 @@ Partial Module ModMain
         Return finalColor
     End Function
 
-    Public Function Y_Surface(MyN As Integer, ByVal X As Double, ByRef MyST As MOD_StageClass.Stage) As Double
+    Public Function Y_Surface(MyN As Integer, ByVal X As Double, ByRef MyST As StageListHelpers.StageSettings) As Double
 
-        Dim upb As Integer = MyST.SurfaceL.GetUpperBound(0)
+        Dim upb As Integer = MyST.LeftSurface.GetUpperBound(0)
 
         Dim i As Integer
         ' This needs at least one point. When no segment holds X, the first point's Y is returned.
         ' That covers X at or before the first point, X beyond the last, and a one-point line.
-        Dim Y_Surf As Double = MyST.SurfaceL(0).Y
+        Dim Y_Surf As Double = MyST.LeftSurface(0).Y
         Dim slope As Double
         ' Segments are half-open, (x_i, x_i+1], so at a shared vertex the left segment matches and
         ' returns that vertex's Y. Example: points (0,10) and (10,5) with X = 4 give slope -0.5
         ' and Y 8.
         For i = 0 To upb - 1
-            If X > MyST.SurfaceL(i).X And X <= MyST.SurfaceL(i + 1).X Then
-                slope = (MyST.SurfaceL(i + 1).Y - MyST.SurfaceL(i).Y) /
-                    (MyST.SurfaceL(i + 1).X - MyST.SurfaceL(i).X)
-                Y_Surf = (MyST.SurfaceL(i).Y + (slope * (X - MyST.SurfaceL(i).X)))
+            If X > MyST.LeftSurface(i).X And X <= MyST.LeftSurface(i + 1).X Then
+                slope = (MyST.LeftSurface(i + 1).Y - MyST.LeftSurface(i).Y) /
+                    (MyST.LeftSurface(i + 1).X - MyST.LeftSurface(i).X)
+                Y_Surf = (MyST.LeftSurface(i).Y + (slope * (X - MyST.LeftSurface(i).X)))
                 Exit For
-            ElseIf MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X Then
-                If MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y Then
-                    Y_Surf = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
+            ElseIf MyST.LeftSurface(i).X = MyST.LeftSurface(i + 1).X And MyST.LeftSurface(i).X = X Then
+                If MyST.LeftSurface(i).Y <> MyST.LeftSurface(i + 1).Y Then
+                    Y_Surf = Math.Max(MyST.LeftSurface(i).Y, MyST.LeftSurface(i + 1).Y)
                     Exit For
                 End If
             End If
@@ -118,22 +118,22 @@ Partial Module ModMain
     ''' <summary>
     ''' Same lookup as the overload above.
     ''' </summary>
-    Public Function Y_Surface(ByVal X As Double, ByRef MyST As MOD_StageClass.Stage) As Double
+    Public Function Y_Surface(ByVal X As Double, ByRef MyST As StageListHelpers.StageSettings) As Double
 
-        Dim upb As Integer = MyST.SurfaceL.GetUpperBound(0)
+        Dim upb As Integer = MyST.LeftSurface.GetUpperBound(0)
 
         Dim i As Integer
-        Dim Y_Surf As Double = MyST.SurfaceL(0).Y
+        Dim Y_Surf As Double = MyST.LeftSurface(0).Y
         Dim slope As Double
         For i = 0 To upb - 1
-            If X > MyST.SurfaceL(i).X And X <= MyST.SurfaceL(i + 1).X Then
-                slope = (MyST.SurfaceL(i + 1).Y - MyST.SurfaceL(i).Y) /
-                    (MyST.SurfaceL(i + 1).X - MyST.SurfaceL(i).X)
-                Y_Surf = (MyST.SurfaceL(i).Y + (slope * (X - MyST.SurfaceL(i).X)))
+            If X > MyST.LeftSurface(i).X And X <= MyST.LeftSurface(i + 1).X Then
+                slope = (MyST.LeftSurface(i + 1).Y - MyST.LeftSurface(i).Y) /
+                    (MyST.LeftSurface(i + 1).X - MyST.LeftSurface(i).X)
+                Y_Surf = (MyST.LeftSurface(i).Y + (slope * (X - MyST.LeftSurface(i).X)))
                 Exit For
-            ElseIf MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X Then
-                If MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y Then
-                    Y_Surf = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
+            ElseIf MyST.LeftSurface(i).X = MyST.LeftSurface(i + 1).X And MyST.LeftSurface(i).X = X Then
+                If MyST.LeftSurface(i).Y <> MyST.LeftSurface(i + 1).Y Then
+                    Y_Surf = Math.Max(MyST.LeftSurface(i).Y, MyST.LeftSurface(i + 1).Y)
                     Exit For
                 End If
             End If
@@ -167,7 +167,7 @@ Partial Module ModMain
                          ByVal Y As Double,
                          ByVal ELW As Double,
                          ByVal u As Double,
-                         ByRef MyST As MOD_StageClass.Stage,
+                         ByRef MyST As StageListHelpers.StageSettings,
                          ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
@@ -199,7 +199,7 @@ Partial Module ModMain
                          ByVal Y As Double,
                          ByVal ELW As Double,
                          ByVal u As Double,
-                         ByRef MyST As MOD_StageClass.Stage,
+                         ByRef MyST As StageListHelpers.StageSettings,
                          ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
@@ -262,7 +262,7 @@ Partial Module ModMain
                         ByVal Y As Double,
                         ByVal ELW As Double,
                         ByVal u As Double,
-                        ByRef MyST As MOD_StageClass.Stage,
+                        ByRef MyST As StageListHelpers.StageSettings,
                         ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
                         ByRef MySoils As List(Of EarthPressure.SoilLayer2),
@@ -504,7 +504,7 @@ Partial Module ModMain
     Public Function SoilAt_XYZ(ByVal MyN As Integer,
                               ByVal X As Double,
                               ByVal Z As Double,
-                              ByRef MyST As MOD_StageClass.Stage,
+                              ByRef MyST As StageListHelpers.StageSettings,
                               ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -545,7 +545,7 @@ Partial Module ModMain
     Public Function SoilAt_XYZ(ByRef MyN As Integer,
                               ByRef X As Double,
                               ByRef Z As Double,
-                              ByRef MyST As MOD_StageClass.Stage,
+                              ByRef MyST As StageListHelpers.StageSettings,
                               ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -563,7 +563,7 @@ Partial Module ModMain
     Public Function soilIDAt_XYZ(ByVal MyN As Integer,
                               ByVal X As Double,
                               ByVal Z As Double,
-                              ByRef MyST As MOD_StageClass.Stage,
+                              ByRef MyST As StageListHelpers.StageSettings,
                               ByRef MyB As BoringHelpers.Boring,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean) As Integer
@@ -594,7 +594,7 @@ Partial Module ModMain
     Public Function LayerAt_XYZ(ByVal MyN As Integer,
                                   ByVal X As Double,
                                   ByVal Z As Double,
-                                  ByRef MyST As MOD_StageClass.Stage,
+                                  ByRef MyST As StageListHelpers.StageSettings,
                                   ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
@@ -614,7 +614,7 @@ Partial Module ModMain
     Public Function LayerOCR_At_XYZ(ByVal MyN As Integer,
                                   ByVal X As Double,
                                   ByVal Z As Double,
-                                  ByRef MyST As MOD_StageClass.Stage,
+                                  ByRef MyST As StageListHelpers.StageSettings,
                                   ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer

@@ -33,7 +33,7 @@ Partial Module Reports
                 Dim ST_data(,) As String
                 ' The depth table depends only on the first stage's setting and reads results from
                 ' the first support only.
-                If MOD_3D_Project.DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then
+                If MOD_3D_Project.DesignSections(dsIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then
                     ST_width(0) = 120
                     ST_width(1) = 120
                     ST_width(2) = 120
@@ -187,7 +187,7 @@ Partial Module Reports
                 ds = MOD_3D_Project.DesignSections(dsIndex)
                 ub = ds.Stages.GetUpperBound(0)
                 For i2 As Integer = 0 To ub
-                    If MOD_3D_Project.DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then haveSettlementAnalysis = True
+                    If MOD_3D_Project.DesignSections(dsIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then haveSettlementAnalysis = True
                 Next
                 ' Jumps to the Catch, so the function returns Nothing and no settlement section is
                 ' produced.
@@ -205,7 +205,7 @@ Partial Module Reports
                 For i As Integer = 0 To ub
                     ' NOTE: important to generate the stages here - otherwise only the last stage in the ds will be displayed in the sketch!
 
-                    If Not (ds.Stages(i).IncludeInReport And ds.Stages(i).HelicalSettings.PerformSettlementAnalysis) Then Continue For
+                    If Not (ds.Stages(i).IncludeInReport And ds.Stages(i).GeneralInfo.PerformSettlementAnalysis) Then Continue For
 
                     Dim ST_width(1) As Integer
                     ST_width(0) = 200

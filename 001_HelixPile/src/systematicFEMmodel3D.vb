@@ -1165,7 +1165,7 @@ Public Class systematicFEMmodel3D
         Dim linearprobfilename As String = tclSaveDir & tclfileName & ".tcl"
         'make it start from stage zero and generate all solutions with the green field conditions
 
-        Dim LateralAssum As LateralPileAnalysisAssumptions = DS.Stages(0).HelicalSettings.LateralAssume
+        Dim LateralAssum As LateralPileAnalysisAssumptions = DS.Stages(0).GeneralInfo.LateralAssume
 
 
         ' 1. Green Field conditions
@@ -1229,7 +1229,7 @@ Public Class systematicFEMmodel3D
         For istg = 1 To DS.Nstages
             ' Each later stage first adds or removes soil, then writes the boundary fixities again
             ' so newly added boundary nodes are restrained, and only then loads and analyses.
-            LateralAssum = DS.Stages(istg).HelicalSettings.LateralAssume
+            LateralAssum = DS.Stages(istg).GeneralInfo.LateralAssume
             recordsoilNodesOPENSEES(istg)
             recordsoilElementsOPENSEES(istg)
             recordConstraintsOPENSEES()
@@ -1296,7 +1296,7 @@ Public Class systematicFEMmodel3D
             If soilElements(i).Active(0) = True Then soilElements(i).recordBodyloadOpensees()
         Next
         PrintLine(1, "}")
-        Dim LateralAssum As LateralPileAnalysisAssumptions = DS.Stages(0).HelicalSettings.LateralAssume
+        Dim LateralAssum As LateralPileAnalysisAssumptions = DS.Stages(0).GeneralInfo.LateralAssume
         OpenSeesOperator.recordStaticANalysisFullFEM(LateralAssum.UseCustomTolerance, LateralAssum.CustomTolerancePercent, 1)
 
         ' Manage the HSS stresses

@@ -17,7 +17,7 @@ Partial Module MOD_DeepCalculator
 
             If F.FootingLinks.Count = 0 Then Return
 
-            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MySt As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim x() As Double
             Dim y() As Double
             F.GenerateCoordinatePath(x, y)
@@ -133,7 +133,7 @@ Partial Module MOD_DeepCalculator
 
             If F.FootingLinks.Count = 0 Then Return
 
-            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MySt As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim x() As Double
             Dim y() As Double
             F.GenerateCoordinatePath(x, y)
