@@ -191,7 +191,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing,
+        Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As FootingModule.Footing,
                                                                      ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                      ByRef P3 As CountryLookup.ProjectModel,
                                                                      ByRef UserSoilCase1 As Integer, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
             Dim DRX As Integer = GetFootingDrivingDirectionsXY(F, MyN).X
 
 
-            For Each PW As MOD_Footings.PerimeterWall In F.SideWalls ' - Side walls
+            For Each PW As FootingModule.FootingLink In F.FootingLinks ' - Side walls
                 Dim BFANG As Double
                 ' Uses the axis of the first wall result when there is one. Otherwise it takes the
                 ' angle from N1 to N2 less 90 degrees.
@@ -269,7 +269,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
                                                     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double,

@@ -144,7 +144,7 @@ Partial Module MOD_DesignSection
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).SelectedImageIndex = 10
                     Try
                         Dim s3 As Integer = -1
-                        For Each MyF As MOD_Footings.Footing In DS(i2).Footings
+                        For Each MyF As FootingModule.Footing In DS(i2).Footings
                             s3 = s3 + 1
                             b = ""
                             ' Cap nodes copy the icon of the Piles group, node 1, not the Pile
@@ -158,9 +158,9 @@ Partial Module MOD_DesignSection
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).SelectedImageIndex = DesignSectionStageBlockICO
 
                             Dim sp As Integer = -1
-                            For Each MyP As MOD_Footings.FootingPile In MyF.Piles
+                            For Each MyP As FootingModule.FootingPile In MyF.Piles
                                 sp = sp + 1
-                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.MyPile.X(), 3)) + ", y= " & Math.Round(MyP.MyPile.Y(), 3)
+                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.Element.XCoordinate(), 3)) + ", y= " & Math.Round(MyP.Element.YCoordinate(), 3)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Add(a)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).ImageIndex = 18
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).SelectedImageIndex = 18
@@ -309,7 +309,7 @@ Partial Module MOD_DesignSection
 
         'Water node
         DesignSectionStageBlockICO = 46
-        Select Case DS(i).Stages(i1).Water.Mode
+        Select Case DS(i).Stages(i1).WaterData.Mode
             Case 1
                 If LangNumber = 1 Then
                     a = "Idrostatico"
@@ -342,7 +342,7 @@ Partial Module MOD_DesignSection
         End Select
 
 
-        a = a + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).Water.Z, 2))
+        a = a + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).WaterData.Z, 2))
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Add(a)
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Item(1).ImageIndex = DesignSectionStageBlockICO
         TR.Nodes.Item(0).Nodes.Item(i).Nodes.Item(0).Nodes.Item(i1).Nodes.Item(1).SelectedImageIndex = DesignSectionStageBlockICO
@@ -478,7 +478,7 @@ Partial Module MOD_DesignSection
         Dim b As String
         Dim DesignSectionStageBlockICO As Integer
         DesignSectionStageBlockICO = 46
-        Select Case DS(i).Stages(i1).Water.Mode
+        Select Case DS(i).Stages(i1).WaterData.Mode
             Case 1
                 If LangNumber <> 1 Then
                     b = "Hydrostatic: "
@@ -508,7 +508,7 @@ Partial Module MOD_DesignSection
                 End If
                 DesignSectionStageBlockICO = DesignSectionStageBlockICO + 4
         End Select
-        b = b + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).Water.Z, 2))
+        b = b + " Elev.= " + CStr(Math.Round(DS(i).Stages(i1).WaterData.Z, 2))
 
         If b <> "" Then
             Get_WaterStageTreeText = b

@@ -19,7 +19,7 @@ Imports HelixPile.MOD_StoneColumn
 Imports HelixPile.MOD_SoilChanges
 
 Partial Module MOD_DesignSection
-    ' How a stage takes Su of clays (MOD_StageClass.Stage.UndrainedAnalysis, 0 drained, 1 all
+    ' How a stage takes Su of clays (StageListHelpers.StageSettings.UndrainedAnalysis, 0 drained, 1 all
     ' cohesive layers undrained, 2 only the flagged ones, as SoilAt_XYZ_BASE reads it).
     Private Enum UstrengthOption
         UseTopOFlayerSu = 0

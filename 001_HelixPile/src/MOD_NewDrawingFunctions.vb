@@ -14,9 +14,9 @@ Module MOD_NewDrawingFunctions
             myP.Width = 2
             Try
                 With .Stages(iST)
-                    For n = 0 To .SurfaceL.GetUpperBound(0)
-                        If .SurfaceL(n).DetectPath.IsEnabled = True Then
-                            g.DrawPath(myP, .SurfaceL(n).DetectPath.Path)
+                    For n = 0 To .LeftSurface.GetUpperBound(0)
+                        If .LeftSurface(n).DetectPath.IsEnabled = True Then
+                            g.DrawPath(myP, .LeftSurface(n).DetectPath.Path)
                         End If
                     Next n
                 End With
@@ -44,9 +44,9 @@ Module MOD_NewDrawingFunctions
             End Try
             Try
                 With .Stages(iST)
-                    For n = 0 To .CustomSlopeSurface.Count - 1
-                        If .CustomSlopeSurface(n).DetectPath.IsEnabled = True Then
-                            .CustomSlopeSurface(n).DetectPath.Draw(g, MyColor)
+                    For n = 0 To .SurfaceLineList.Count - 1
+                        If .SurfaceLineList(n).DetectPath.IsEnabled = True Then
+                            .SurfaceLineList(n).DetectPath.Draw(g, MyColor)
                         End If
                     Next n
                 End With
@@ -82,13 +82,13 @@ Module MOD_NewDrawingFunctions
             End If
             If .DeepFNDanalysisMode = 1 Then
                 Try
-                    For Each myF As MOD_Footings.Footing In .Footings
-                        If myF.DetectPath.IsEnabled = True Then
-                            g.DrawPath(myP, myF.DetectPath.Path)
+                    For Each myF As FootingModule.Footing In .Footings
+                        If myF.DetectionSideView.IsEnabled = True Then
+                            g.DrawPath(myP, myF.DetectionSideView.Path)
                         End If
-                        For Each myFP As MOD_Footings.FootingPile In myF.Piles
-                            If myFP.MyPile.MyPile.DetectPath.IsEnabled = True Then
-                                g.DrawPath(myP, myFP.MyPile.MyPile.DetectPath.Path)
+                        For Each myFP As FootingModule.FootingPile In myF.Piles
+                            If myFP.Element.Pile.DetectPath.IsEnabled = True Then
+                                g.DrawPath(myP, myFP.Element.Pile.DetectPath.Path)
                             End If
                         Next
                     Next
@@ -121,7 +121,7 @@ Module MOD_NewDrawingFunctions
             Try
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
-                If .Stages(iST).Water.UseCustomSurface = False Then
+                If .Stages(iST).WaterData.UseCustomSurface = False Then
                     If .Water.Upper.IsEnabled = True Then
                         .Water.Upper.Draw(g, MyColor)
                     End If
@@ -129,8 +129,8 @@ Module MOD_NewDrawingFunctions
                         .Water.Lower.Draw(g, MyColor)
                     End If
                 Else
-                    If .Stages(iST).Water.CustomSurface.DetectPath.IsEnabled = True Then
-                        .Stages(iST).Water.CustomSurface.DetectPath.Draw(g, MyColor)
+                    If .Stages(iST).WaterData.CustomSurface.DetectPath.IsEnabled = True Then
+                        .Stages(iST).WaterData.CustomSurface.DetectPath.Draw(g, MyColor)
                     End If
                 End If
             Catch ex As Exception
@@ -148,19 +148,19 @@ Module MOD_NewDrawingFunctions
         Dim x1, y1 As Double
         Try
             With DS.Stages(MyN)
-                For i = 0 To .SurfaceL.GetUpperBound(0)
-                    x1 = DS.Stages(MyN).SurfaceL(i).X
-                    y1 = DS.Stages(MyN).SurfaceL(i).Y
+                For i = 0 To .LeftSurface.GetUpperBound(0)
+                    x1 = DS.Stages(MyN).LeftSurface(i).X
+                    y1 = DS.Stages(MyN).LeftSurface(i).Y
                     ' Each item first regenerates into its existing path. If that throws, for
                     ' example on a Nothing path, a fresh DetectionPath is made and generation runs
                     ' once more. A second failure reaches the outer Catch, which ends the loop,
                     ' and the items after it keep their old paths.
                     Try
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).LeftSurface(i).DetectPath)
                     Catch ex As Exception
                         ' Fresh paths carry design section nDES, type 0, index 0 and stage 0.
-                        DS.Stages(MyN).SurfaceL(i).DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
+                        DS.Stages(MyN).LeftSurface(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).LeftSurface(i).DetectPath)
                     End Try
                 Next
             End With
@@ -177,10 +177,10 @@ Module MOD_NewDrawingFunctions
             Next i
         Catch ex As Exception
         End Try
-        For Each myF As MOD_Footings.Footing In DS.Footings
+        For Each myF As FootingModule.Footing In DS.Footings
             ' Each footing has its own Try, so a failing footing does not stop the others.
             Try
-                If myF.DetectPath Is Nothing Then myF.DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
+                If myF.DetectionSideView Is Nothing Then myF.DetectionSideView = New PathDetection.PathShape(nDES, 0, 0, 0)
                 myF.GenerateDetectionPathSideView(nDES, DS.ViewY, MyG, MyN, Xo, Yo, MyViewInfo, DS, SCLload)
             Catch ex As Exception
 
@@ -255,20 +255,20 @@ Module MOD_NewDrawingFunctions
             End Try
         Next i
         Try
-            If DS.Stages(MyN).Water.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
                 Try
                     If DS.Water.Upper Is Nothing Then DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
                     ' band spans the full graph width.
-                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).WaterData, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).LeftSurface(0).X, DS.Stages(0).LeftSurface(0).X, Xo, Yo, DS.Water.Upper, DS)
                 Catch ex As Exception
                     DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(nDES, 0, 0, 0)
-                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).SurfaceL(0).X, DS.Stages(0).SurfaceL(0).X, Xo, Yo, DS.Water.Upper, DS)
+                    DS.Water.Upper.GenerateFromGroundWaterTable(g, DS.Stages(MyN).WaterData, DS.Stages(MyN), MyN, MyG, MyViewInfo, False, DS.Stages(0).LeftSurface(0).X, DS.Stages(0).LeftSurface(0).X, Xo, Yo, DS.Water.Upper, DS)
                 End Try
             Else
                 ' The custom water surface path records MyN as its stage.
-                If DS.Stages(MyN).Water.CustomSurface.DetectPath Is Nothing Then DS.Stages(MyN).Water.CustomSurface.DetectPath = New PathDetection.PathShape(nDES, 0, 0, MyN)
-                DS.Stages(MyN).Water.CustomSurface.DetectPath.GenerateFromGroundWaterSurface(g, DS.Stages(MyN).Water, MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).Water.CustomSurface.DetectPath, nDES)
+                If DS.Stages(MyN).WaterData.CustomSurface.DetectPath Is Nothing Then DS.Stages(MyN).WaterData.CustomSurface.DetectPath = New PathDetection.PathShape(nDES, 0, 0, MyN)
+                DS.Stages(MyN).WaterData.CustomSurface.DetectPath.GenerateFromGroundWaterSurface(g, DS.Stages(MyN).WaterData, MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).WaterData.CustomSurface.DetectPath, nDES)
             End If
         Catch ex As Exception
         End Try
@@ -286,11 +286,11 @@ Module MOD_NewDrawingFunctions
             End Try
         End If
         Try
-            For i = 0 To DS.Stages(MyN).CustomSlopeSurface.Count - 1
-                If DS.Stages(MyN).CustomSlopeSurface(i).DetectPath Is Nothing Then
-                    DS.Stages(MyN).CustomSlopeSurface(i).DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
+            For i = 0 To DS.Stages(MyN).SurfaceLineList.Count - 1
+                If DS.Stages(MyN).SurfaceLineList(i).DetectPath Is Nothing Then
+                    DS.Stages(MyN).SurfaceLineList(i).DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
                 End If
-                DS.Stages(MyN).CustomSlopeSurface(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).CustomSlopeSurface(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).CustomSlopeSurface(i).DetectPath, nDES, DS.SoilLayers(0))
+                DS.Stages(MyN).SurfaceLineList(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).SurfaceLineList(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).SurfaceLineList(i).DetectPath, nDES, DS.SoilLayers(0))
             Next
         Catch ex As Exception
         End Try
@@ -320,31 +320,31 @@ Module MOD_NewDrawingFunctions
     ''' cleared and at most one is selected again. ChangeHasOccured is only ever set True and never
     ''' reset, so the caller starts it False and can pass it through several detectors in turn.
     ''' </summary>
-    Public Function DetectStagePointLpixel(ByVal MyST As MOD_StageClass.Stage, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectStagePointLpixel(ByVal MyST As StageListHelpers.StageSettings, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         ' An empty array gives nmax = -1, all loops are skipped and -1 is returned.
-        nmax = MyST.SurfaceL.GetUpperBound(0)
+        nmax = MyST.LeftSurface.GetUpperBound(0)
         Dim SelPileIndex As Integer = -1
         ' The previous flags are kept so the method can tell whether this click changed the
         ' selection and the view needs a redraw.
         Dim CurentState(nmax) As Boolean
         For n = 0 To nmax
-            CurentState(n) = MyST.SurfaceL(n).DetectPath.IsEnabled
-            MyST.SurfaceL(n).DetectPath.IsEnabled = False
+            CurentState(n) = MyST.LeftSurface(n).DetectPath.IsEnabled
+            MyST.LeftSurface(n).DetectPath.IsEnabled = False
         Next n
         ' Exit For stops at the first hit, so where outlines overlap the lowest index wins.
         For n = 0 To nmax
             Try
-                If MyST.SurfaceL(n).DetectPath.IsDetected(MyX, MyY) = True Then
+                If MyST.LeftSurface(n).DetectPath.IsDetected(MyX, MyY) = True Then
                     SelPileIndex = n
-                    MyST.SurfaceL(n).DetectPath.IsEnabled = True
+                    MyST.LeftSurface(n).DetectPath.IsEnabled = True
                     Exit For
                 End If
             Catch ex As Exception
             End Try
         Next n
         For n = 0 To nmax
-            If CurentState(n) <> MyST.SurfaceL(n).DetectPath.IsEnabled Then
+            If CurentState(n) <> MyST.LeftSurface(n).DetectPath.IsEnabled Then
                 ChangeHasOccured = True
                 Exit For
             End If
@@ -391,28 +391,28 @@ Module MOD_NewDrawingFunctions
     ''' Applies the same exclusive selection to the pile caps' own outlines, not to the piles inside
     ''' them.
     ''' </summary>
-    Public Function DetectPileCapPixel(ByVal MySP As List(Of MOD_Footings.Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectPileCapPixel(ByVal MySP As List(Of FootingModule.Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).DetectPath.IsEnabled
-                MySP(n).DetectPath.IsEnabled = False
+                CurentState(n) = MySP(n).DetectionSideView.IsEnabled
+                MySP(n).DetectionSideView.IsEnabled = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).DetectionSideView.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).DetectPath.IsEnabled = True
+                        MySP(n).DetectionSideView.IsEnabled = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).DetectPath.IsEnabled Then
+                If CurentState(n) <> MySP(n).DetectionSideView.IsEnabled Then
                     ChangeHasOccured = True
                     Exit For
                 End If
@@ -428,7 +428,7 @@ Module MOD_NewDrawingFunctions
     ''' nothing is hit. Caps after the hit are not visited, so their piles keep their earlier
     ''' selection flags.
     ''' </summary>
-    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of MOD_Footings.Footing),
+    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of FootingModule.Footing),
                                                          ByRef MyX As Integer,
                                                          ByRef MyY As Integer,
                                                          ByRef ChangeHasOccured As Boolean,
@@ -453,7 +453,7 @@ Module MOD_NewDrawingFunctions
     ''' Applies exclusive selection among one cap's piles, whose outline sits two levels down at
     ''' MyPile.MyPile.
     ''' </summary>
-    Public Function DetectFootingPilePixel(ByVal MySP As List(Of MOD_Footings.FootingPile),
+    Public Function DetectFootingPilePixel(ByVal MySP As List(Of FootingModule.FootingPile),
                                               ByRef MyX As Integer,
                                               ByRef MyY As Integer,
                                               ByRef ChangeHasOccured As Boolean) As Integer
@@ -463,21 +463,21 @@ Module MOD_NewDrawingFunctions
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).MyPile.MyPile.DetectPath.IsEnabled
-                MySP(n).MyPile.MyPile.DetectPath.IsEnabled = False
+                CurentState(n) = MySP(n).Element.Pile.DetectPath.IsEnabled
+                MySP(n).Element.Pile.DetectPath.IsEnabled = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).MyPile.MyPile.DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).Element.Pile.DetectPath.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).MyPile.MyPile.DetectPath.IsEnabled = True
+                        MySP(n).Element.Pile.DetectPath.IsEnabled = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).MyPile.MyPile.DetectPath.IsEnabled Then
+                If CurentState(n) <> MySP(n).Element.Pile.DetectPath.IsEnabled Then
                     ChangeHasOccured = True
                     Exit For
                 End If
@@ -649,7 +649,7 @@ Module MOD_NewDrawingFunctions
             DS.Water.Upper.IsEnabled = False
             CurentState(1) = DS.Water.Lower.IsEnabled
             DS.Water.Lower.IsEnabled = False
-            If DS.Stages(MyN).Water.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
                 Try
                     If DS.Water.Upper.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
@@ -663,13 +663,13 @@ Module MOD_NewDrawingFunctions
                 End Try
             Else
                 Try
-                    CurentState(0) = DS.Stages(MyN).Water.CustomSurface.DetectPath.IsEnabled
-                    DS.Stages(MyN).Water.CustomSurface.DetectPath.IsEnabled = False
+                    CurentState(0) = DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsEnabled
+                    DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsEnabled = False
                 Catch ex As Exception
                 End Try
-                If DS.Stages(MyN).Water.CustomSurface.DetectPath.IsDetected(MyX, MyY) = True Then
+                If DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsDetected(MyX, MyY) = True Then
                     SelPileIndex = 0
-                    DS.Stages(MyN).Water.CustomSurface.DetectPath.IsEnabled = True
+                    DS.Stages(MyN).WaterData.CustomSurface.DetectPath.IsEnabled = True
                 End If
             End If
             If CurentState(0) <> DS.Water.Upper.IsEnabled Then

@@ -5,7 +5,7 @@ Partial Module MOD_WavePressures
         '-------------------------------------------------------------
         '---- CALCULATION OF OVERTOPPING RATE
 
-        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Double
+        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FT As FootingModule.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Double
             EQ_USED = 0
             ' Zero or less means overtopping is not calculated: the sentinel -1 is returned and
             ' EQ_USED stays 0. A steep foreshore returns -2 further down, so callers can tell the
@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
             Dim bb As Double, hh As Double, hb As Double, hw As Double
 
             Dim EQ As Integer
-            Dim MyStage As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim MyStage As StageListHelpers.StageSettings = DS.Stages(MyN)
             a = EL_SUR
             ' The berm is read at the first footing point, or at the last one when MySIDE is
             ' positive.

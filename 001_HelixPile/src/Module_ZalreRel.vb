@@ -229,7 +229,7 @@ Public Sub CheckASloadCombOldVersion(ByRef v1 As Double)
     If v1 > 24000208 Then Exit Sub 'there was no suitable converted index prior this version
 
     Dim D As SummaryTableBuilder.DesignSection() = MOD_3D_Project.Project3D.DesignSections
-    Dim LOA As MOD_StageClass.Stage()
+    Dim LOA As StageListHelpers.StageSettings()
 
 
     Dim i As Integer

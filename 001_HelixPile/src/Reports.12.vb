@@ -45,7 +45,7 @@ Partial Module Reports
                     If thisDs.Stages(i).IncludeInReport Then
                         ' When capacity comes from settlement, a warning line is printed above
                         ' that stage's sketches.
-                        If thisDs.Stages(i).HelicalSettings.DefineCapFromSettlement Then
+                        If thisDs.Stages(i).GeneralInfo.DefineCapFromSettlement Then
                             MyString = "Warning stage " & thisDs.Stages(i).Name & ": Design capacity determined from settlement P-y response and acceptance criteria."
                             tmpRep.addText(0, MyString, ModMain.MyFontSmall)
                         End If
@@ -387,7 +387,7 @@ Partial Module Reports
                         If thisDs.DeepFNDanalysisMode > 0 Then
                             If thisDs.Footings.Count > 0 Then
                                 If thisDs.ActiveStage >= 0 And thisDs.ActiveStage2 >= 0 Then
-                                    thisPile = thisDs.Footings(thisDs.ActiveStage).Piles(thisDs.ActiveStage2).MyPile
+                                    thisPile = thisDs.Footings(thisDs.ActiveStage).Piles(thisDs.ActiveStage2).Element
                                     ' The caption is printed only when the critical pile replaces
                                     ' the support.
                                     tmpRep.addText(0, "Results for pile " & thisPile.MyPile.Name & " at pile cap " & thisDs.Footings(thisDs.ActiveStage).Name, SECTION_TEXT_FONT)

@@ -129,7 +129,7 @@ Partial Module Reports
                     ' If DATA is still Nothing after this call, GetUpperBound throws and the outer
                     ' Catch returns Nothing for the whole report. The same holds for every table
                     ' below that has no Nothing check.
-                    MyDesignSection.Stages(NumStages).HelicalSettings.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Anchors3(0))
+                    MyDesignSection.Stages(NumStages).GeneralInfo.Generate_AssumptionsQuickTable(DATA, NumStages, MyDesignSection, MyFontMedium, MyDesignSection.Anchors3(0))
 
                     ' There is one width, 250, per index of DATA's first dimension.
                     Dim clm1width(DATA.GetUpperBound(0)) As Integer
@@ -174,7 +174,7 @@ Partial Module Reports
 
                             ' The depth analysis switch is read from stage 0 and applies to every
                             ' support.
-                            If MyDesignSection.Stages(0).HelicalSettings.PerformDepthAnalysis Then
+                            If MyDesignSection.Stages(0).GeneralInfo.PerformDepthAnalysis Then
                                 If MyDesignSection.Anchors3(i).MyRes.Zdepth IsNot Nothing Then
                                     MyDesignSection.Anchors3(i).MyRes.GenerateDepthCapacityTable(DATA, MyDesignSection.Anchors3(i).MyPile)
                                     Dim clm3width(DATA.GetUpperBound(0)) As Integer
@@ -280,8 +280,8 @@ Partial Module Reports
                     Dim nonHelicalIndexes As New List(Of Integer)
                     For Each footing In MyDesignSection.Footings
                         For Each footingPile In footing.Piles
-                            If footingPile.MyPile.IsHelical = False Then
-                                For Each section As Lsection In footingPile.MyPile.MyPile.Li
+                            If footingPile.Element.IsHelical = False Then
+                                For Each section As Lsection In footingPile.Element.Pile.Li
                                     nonHelicalIndexes.Add(section.NonHelicalIndex)
                                 Next
                             End If
@@ -292,7 +292,7 @@ Partial Module Reports
                     ' non-helical. It is always built from the first pile of the first footing.
                     If nonHelicalIndexes.Count > 0 Then
                         ListRemoveDuplicates(nonHelicalIndexes)
-                        Dim footingReport As XtraReport = PileSectionData(MyDesignSection.Footings(0).Piles(0).MyPile.MyPile, True)
+                        Dim footingReport As XtraReport = PileSectionData(MyDesignSection.Footings(0).Piles(0).Element.Pile, True)
                         myBuilder.addSubreport(0, footingReport)
                     End If
 
