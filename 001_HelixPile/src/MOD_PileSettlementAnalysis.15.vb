@@ -254,13 +254,13 @@ liGood:
 
                 'get the length of the pile
                 Dim LPILE As Double = HP.GetLength
-                Dim MyHFINS As New List(Of MOD_PileFins.PileFinConfiguration)
+                Dim MyHFINS As New List(Of PileFinModule.PileFinConfiguration)
                 ' LSTARTF and MyHFINS are filled together, so equal indices refer to the same fin.
                 ' Fins with an unknown config tag or a negative start are left out of both lists.
                 For Each ff In HP.MyFins
 
                     'find the relevant config
-                    Dim IDXCF As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, ff.CONFIG_TAG)
+                    Dim IDXCF As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, ff.CONFIG_TAG)
                     If IDXCF < 0 Then Continue For
                     Dim LS As Double = ff.GetLstart(LPILE, 0.0#)
                     If LS < 0 Then Continue For
@@ -316,11 +316,11 @@ liGoodA:
         ''' Perimeter at point i, allowing for the fin configuration found at that length. The
         ''' lesser of the perimeter enclosing the fins and the perimeter traced around them is used.
         ''' </summary>
-        Public Function GetPerimeterForDfinsNH(ByRef MyPER As Double, ByRef LSTARTF As List(Of Double), ByRef MyFINS As List(Of MOD_PileFins.PileFinConfiguration), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef i As Integer)
+        Public Function GetPerimeterForDfinsNH(ByRef MyPER As Double, ByRef LSTARTF As List(Of Double), ByRef MyFINS As List(Of PileFinModule.PileFinConfiguration), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef i As Integer)
 
             Dim LAT As Double = StressPointDistanceFromStart(i, SP)
 
-            Dim IDxCFG As Integer = MOD_PileFins.PileFinConfiguration.ReturnFinConfigIndexAtLength(LSTARTF, MyFINS, LAT, MyI)
+            Dim IDxCFG As Integer = PileFinModule.PileFinConfiguration.ReturnFinConfigIndexAtLength(LSTARTF, MyFINS, LAT, MyI)
             Dim Dfin As Double = MyFINS(IDxCFG).ReturnFinAtDepth(LAT, MyI.ConvLD, LSTARTF(IDxCFG), True)
 
             Dim PEROUTZ As Double = MyFINS(IDxCFG).ReturnPerimeterFullNH(MyPER, Dfin, MyI)
@@ -354,7 +354,7 @@ liGoodA:
             If H.HasExternalRC Then defualMethod = False
             Dim FinCONdx As Integer = -1
             If H.HasFins Then
-                FinCONdx = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                 If FinCONdx >= 0 Then defualMethod = False
             End If
 
@@ -387,7 +387,7 @@ liGoodA:
                 Dim PerZ As Double = 0
                 Dim PerimeterZk As Double
                 Dim DLen As Double
-                Dim MyCONFIG As MOD_PileFins.PileFinConfiguration = Nothing
+                Dim MyCONFIG As PileFinModule.PileFinConfiguration = Nothing
                 If FinCONdx >= 0 Then MyCONFIG = MOD_3D_Project.Project3D.PileFinConfigs(FinCONdx)
 
                 PerimeterZk = Return_ShaftGroutPerimeterAtPoint(SP, 0, H, DS, HP, MyCONFIG)
@@ -428,10 +428,10 @@ liGoodA:
             If H.HasExternalPipe Then defualMethod = False
             If H.HasExternalRC Then defualMethod = False
             Dim FinCONdx As Integer = -1
-            Dim MyCONFIG As MOD_PileFins.PileFinConfiguration = Nothing
+            Dim MyCONFIG As PileFinModule.PileFinConfiguration = Nothing
             If OptConsiderFINS Then
                 If H.HasFins Then
-                    FinCONdx = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If FinCONdx >= 0 Then
                         defualMethod = False
                         MyCONFIG = MOD_3D_Project.Project3D.PileFinConfigs(FinCONdx)

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As PileFinModule.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             ans = H.DP * DS.ProjectInfo.ConvDX
@@ -81,7 +81,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Passing DP = 0 yields the fin depth alone. The span start comes from the anchor's fin
         ''' arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As MOD_PileFins.PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinModule.PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = H.MyFin.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same as the overload above, but the span start comes from the given arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As MOD_PileFins.PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As MOD_PileFins.PileFinArrangement, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinModule.PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As MOD_PileFins.PileFinArrangement, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = MyA.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As PileFinModule.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             Dim ShaftDIAMETER As Double = H.DP * DS.ProjectInfo.ConvDX
@@ -332,10 +332,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 For Each FINO As MOD_PileFins.PileFinArrangement In HP.MyFins
 
-                    Dim iNAGRANG2 As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, FINO.CONFIG_TAG)
+                    Dim iNAGRANG2 As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, FINO.CONFIG_TAG)
                     ' Arrangements whose tag finds no configuration are skipped.
                     If iNAGRANG2 >= 0 Then
-                        Dim MyFIN As MOD_PileFins.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG2).Clone(True)
+                        Dim MyFIN As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG2).Clone(True)
                         Dim LFINSTART As Double = FINO.GetLstart(LPILE, 0)
                         Dim _Ltot As Double = MyFIN.GetLength(MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
                         Dim LFINSTOP As Double = LFINSTART + _Ltot
@@ -518,11 +518,11 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub Set_Dshaft_AtStressPoints(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
 
 
-            Dim MyFIN As MOD_PileFins.PileFinConfiguration = Nothing
+            Dim MyFIN As PileFinModule.PileFinConfiguration = Nothing
             ' Fins are looked up only when the anchor has them and the caller asks for them.
             ' Otherwise every point gets D_FINS = 0 and square widths equal to D_Shaft.
             If H.HasFins And OptConsiderFINS Then
-                Dim iNAGRANG As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                Dim iNAGRANG As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                 MyFIN = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG)
             End If
 

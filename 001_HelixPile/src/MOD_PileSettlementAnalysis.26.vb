@@ -513,7 +513,7 @@ Partial Module MOD_PileSettlementAnalysis
         ByRef HP As MOD_Helical.Helical_Pile, _
         ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, _
         ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, _
-        ByVal MyFIN As MOD_PileFins.PileFinConfiguration _
+        ByVal MyFIN As PileFinModule.PileFinConfiguration _
         )
 
             Dim myPShaft As Double
@@ -714,11 +714,11 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Zbot, Xbot, Ybot, Dbot, DTop As Double
             Dim Fins_Activated As Boolean
             Dim myIndex As Integer
-            Dim myFIN As MOD_PileFins.PileFinConfiguration = Nothing
+            Dim myFIN As PileFinModule.PileFinConfiguration = Nothing
             If OptExamineFins = True Then
                 If H.HasFins = True Then
 
-                    myIndex = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    myIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     ' A negative index means the tag was not found. myFIN then stays Nothing and
                     ' is passed on that way.
                     If myIndex >= 0 Then

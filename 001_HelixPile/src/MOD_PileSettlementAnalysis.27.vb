@@ -18,10 +18,10 @@ Partial Module MOD_PileSettlementAnalysis
                 UseShaftJexception = True
             End If
 
-            Dim MyFinConfig As MOD_PileFins.PileFinConfiguration = Nothing
+            Dim MyFinConfig As PileFinModule.PileFinConfiguration = Nothing
             If OptExamineFins Then
                 If H.HasFins Then
-                    Dim Findex As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If Findex >= 0 Then
                         MyFinConfig = MOD_3D_Project.Project3D.PileFinConfigs(Findex)
                     End If

@@ -56,7 +56,7 @@ Partial Module MOD_PyPile
         'Fins Check
         Private HasFINS As Boolean = False
         Private FINstartTHETA As Double = 0
-        Private MyFINS As New List(Of MOD_PileFins.PileFinConfiguration)
+        Private MyFINS As New List(Of PileFinModule.PileFinConfiguration)
         Private LSTARTFIN As New List(Of Double)
 
         ''' <summary>
@@ -219,7 +219,7 @@ Partial Module MOD_PyPile
             ' A pile angle of 90 gives theta = 0.
             theta = pile.Angle - 90.0
             planAngle = pile.AnglePlan
-            MyFINS = New List(Of MOD_PileFins.PileFinConfiguration)
+            MyFINS = New List(Of PileFinModule.PileFinConfiguration)
             LSTARTFIN = New List(Of Double)
             HasFINS = False
             FINstartTHETA = 0.0
@@ -232,7 +232,7 @@ Partial Module MOD_PyPile
                     ' with a negative start length is not stored, yet HasFINS still becomes
                     ' True.
                     For Each fin As MOD_PileFins.PileFinArrangement In pile.MyFins
-                        Dim Index As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
+                        Dim Index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
                         If Index >= 0 Then
                             Dim lsia As Double = fin.GetLstart(PileLength, 0.0#)
                             If lsia >= 0.0 Then
@@ -247,7 +247,7 @@ Partial Module MOD_PyPile
                     helicalProperties(section, pile)
                     Dim Index As Integer
                     If section.HasFins Then
-                        Index = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, section.MyFin.CONFIG_TAG)
+                        Index = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, section.MyFin.CONFIG_TAG)
                         If Index >= 0 Then
                             ' Only helical-pile fins set a start angle; for other piles
                             ' FINstartTHETA stays 0.

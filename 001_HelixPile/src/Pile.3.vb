@@ -261,9 +261,9 @@ Partial Module MOD_PileClass
                     'draw the plates
 
                     'get the plate configuration
-                    Dim INDEX_FinConfig As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, MyTB.MyFin.CONFIG_TAG)
+                    Dim INDEX_FinConfig As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, MyTB.MyFin.CONFIG_TAG)
                     If INDEX_FinConfig >= 0 Then
-                        Dim MyFinConfig As MOD_PileFins.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(INDEX_FinConfig)
+                        Dim MyFinConfig As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(INDEX_FinConfig)
                         Dim pPLATES As New Pen(p.Color)
 
 

@@ -206,9 +206,9 @@ Partial Module Reports
 
                     ' A negative index is treated as not found. The report then prints a note
                     ' instead of failing.
-                    Dim Indx As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Indx As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If (Indx >= 0) Then
-                        Dim MyFinConf As MOD_PileFins.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(Indx)
+                        Dim MyFinConf As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(Indx)
                         My_XtraReportBuilder.addSubreport(0, GenerateFinConfgig(MyFinConf, MOD_3D_Project.Project3D.GeneralInfo))
 
                     Else

@@ -174,9 +174,9 @@ Partial Module Reports
                         Call REP1.addTable(0, widths, tableFin, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, MyFontMedium, 1, True)
                         ' Each configuration returned for the fins gets its own subreport after
                         ' the arrangement table.
-                        Dim Flist As List(Of MOD_PileFins.PileFinConfiguration) = MOD_PileFins.PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
+                        Dim Flist As List(Of PileFinModule.PileFinConfiguration) = MOD_PileFins.PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
                         If (Flist Is Nothing) = False AndAlso Flist.Count > 0 Then
-                            For Each configFin As MOD_PileFins.PileFinConfiguration In Flist
+                            For Each configFin As PileFinModule.PileFinConfiguration In Flist
                                 Call REP1.addSubreport(0, GenerateFinConfgig(configFin, MOD_3D_Project.Project3D.GeneralInfo))
                             Next
                         End If
@@ -188,17 +188,17 @@ Partial Module Reports
         ''' <summary>
         ''' Prints one fin configuration. Any exception returns Nothing.
         ''' </summary>
-        Public Shared Function GenerateFinConfgig(ByRef o As MOD_PileFins.PileFinConfiguration, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As XtraReport
+        Public Shared Function GenerateFinConfgig(ByRef o As PileFinModule.PileFinConfiguration, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As XtraReport
             Dim REP1 As New XtraReportBuilder
             Try
                 Call REP1.addText(0, "Fin configuration name: " & o.NAME, SECTION_TEXT_FONT)
                 ' Lengths are rounded to MyI.RoundDX decimals and use the diameter unit.
-                Call REP1.addText(0, "Thickness= " & Math.Round(o.t, MyI.RoundDX) & MyI.UnitD, SECTION_TEXT_FONT)
+                Call REP1.addText(0, "Thickness= " & Math.Round(o.WebThickness, MyI.RoundDX) & MyI.UnitD, SECTION_TEXT_FONT)
                 Call REP1.addText(0, "Plates= " & o.NPLATES, SECTION_TEXT_FONT)
                 ' Rectangular profiles print only depth and length. Any other profile prints its
                 ' point table, or nothing when that table is Nothing.
-                If o.PROFILE_TYPE = PileFinProfileType.Rectangular Then
-                    Call REP1.addText(0, "Shape: Rectangular - Depth= " & Math.Round(o.D, MyI.RoundDX) & MyI.UnitD & ", Length= " & Math.Round(o.L, MyI.RoundDX) & MyI.UnitD, SECTION_TEXT_FONT)
+                If o.PROFILE_TYPE = PileFinModule.PileFinConfiguration.ProfileTypeLinear Then
+                    Call REP1.addText(0, "Shape: Rectangular - Depth= " & Math.Round(o.Diameter, MyI.RoundDX) & MyI.UnitD & ", Length= " & Math.Round(o.Length, MyI.RoundDX) & MyI.UnitD, SECTION_TEXT_FONT)
                 Else
                     Dim tableFin(,) As String = o.GenerateUserPTtable(MyI)
                     If (tableFin Is Nothing) = False Then
