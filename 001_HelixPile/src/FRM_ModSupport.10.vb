@@ -98,12 +98,12 @@ Partial Public Class FRM_ModSupport
 
                         Case 1  ' Channel Profile 
 
-                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Hangers.Count - NumericConstants.GetInt(0))
                             Me.IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ChanelProfiles.Item(i).Name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Hangers.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Hangers.Item(i).Name)
                             Next i
-                            If CurrentIndex <= CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.Hangers.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -114,12 +114,12 @@ Partial Public Class FRM_ModSupport
 
                         Case 2  ' Tubulares    
 
-                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0))
                             IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Utubes.Item(i).Name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Stiffeners.Item(i).Name)
                             Next i
-                            If CurrentIndex <= CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -468,14 +468,14 @@ Partial Public Class FRM_ModSupport
                 IndexComboBox.Items.Clear()
                 Select Case Me.SectionTypeCombo.SelectedIndex
                     Case NumericConstants.GetInt(0)  ' Channel
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ChanelProfiles.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Hangers.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Hangers.Item(i).Name)
                         Next i
                         IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
                     Case NumericConstants.GetInt(3) ' tubulares   
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Utubes.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Stiffeners.Item(i).Name)
                         Next i
                         IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
