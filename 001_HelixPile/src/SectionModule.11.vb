@@ -7,14 +7,14 @@ Partial Module SectionModule
         Public Function returnTotalprestressForce() As Double
             Dim Fp As Double = Nothing
             If Prestress.PrestressBarLayout = PrestressLayoutEnum.SingleLine Then
-                Fp = Prestress.PrestressSet_NbarsX * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = Prestress.PrestressSet_NbarsX * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.TwoLine Then
-                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.RectangularGrid Then
-                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.ThreeOrMoreLines Then
                 For j = 0 To Prestress.Layers.Count - 1
-                    Fp += Prestress.Layers(j).nBars * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                    Fp += Prestress.Layers(j).nBars * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area)
                 Next
             End If
 
@@ -24,14 +24,14 @@ Partial Module SectionModule
         Public Function ReturnTotalprestressTensionCap() As Double
             Dim Fp As Double = Nothing
             If Prestress.PrestressBarLayout = PrestressLayoutEnum.SingleLine Then
-                Fp = Prestress.PrestressSet_NbarsX * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = Prestress.PrestressSet_NbarsX * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.TwoLine Then
-                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.RectangularGrid Then
-                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.ThreeOrMoreLines Then
                 For j = 0 To Prestress.Layers.Count - 1
-                    Fp += Prestress.Layers(j).nBars * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
+                    Fp += Prestress.Layers(j).nBars * MOD_3D_Project.Project3D.RebarUnitEntries(Prestress.PrestressBarIndex).Area
                 Next
             End If
             Return Fp
