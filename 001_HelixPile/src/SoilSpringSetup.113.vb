@@ -199,7 +199,7 @@ Partial Friend Module SoilSpringSetup
                     myboring = .BoringAtX(ReturnLine.xp(i), s, GLOBAL_WallObject, MyProject.Borings, MyProject, False)
                     Dim SoilAtThisBoring As EarthPressure.SoilLayer2
                     SoilAtThisBoring = UnitConversions.SoilAt_XYZ_DS(s, TempX, ReturnLine.yp(i), MyWall, myboring, GLOBAL_WallObject, UserSoilOption, False,
-                                                     MyWall.UseCustomLineMode, False, False, False, MyProject.Slabs, MyProject, 0)
+                                                     MyWall.UseCustomLineMode, False, False, MyProject.Slabs, MyProject, 0)
                     ReturnLine.fri(i) = SoilAtThisBoring.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                     ReturnLine.frj(i) = ReturnLine.fri(i)
                     ReturnLine.ci(i) = SoilAtThisBoring.Cohesion * MyWall.ProjectInfo.w
