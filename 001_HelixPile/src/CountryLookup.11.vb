@@ -447,7 +447,7 @@ Partial Friend Module CountryLookup
             End If
 
             For Each Record In Me.DCP_Records
-                Dim newRec As New SoilPileModels.BoreholeData
+                Dim newRec As New MOD_DCP.DCP_Record
                 Call Record.CopyTo(newRec)
 
                 NewSource.DCP_Records.Add(newRec)

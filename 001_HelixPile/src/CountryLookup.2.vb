@@ -87,7 +87,7 @@ Partial Friend Module CountryLookup
         Public Borings As New List(Of BoringHelpers.Boring)
         Public CptRecords As New List(Of CptAnalysis.CptSounding)
         Public SptRecords As New List(Of SptAnalysis.BoringRecord)
-        Public DCP_Records As New List(Of SoilPileModels.BoreholeData)
+        Public DCP_Records As New List(Of MOD_DCP.DCP_Record)
         Public SuProfiles As New List(Of ProfileStore.Profile)
         Public WallDataItems As New List(Of WallStressCalculator.WallData)
         Public LiningSections As New List(Of LiningSection)

@@ -1,6 +1,6 @@
 Partial Public Class FRM_DCP
     Public GetValues As Boolean
-    Private Layers As New List(Of SoilPileModels.BoreholeData)
+    Private Layers As New List(Of MOD_DCP.DCP_Record)
     Private GridLoaded As Boolean = False
     Private DCPindex_To_DSindex As Integer()
 
@@ -16,7 +16,7 @@ Partial Public Class FRM_DCP
                 ReDim DCPindex_To_DSindex(nn)
                 For i As Integer = 0 To CountryLookup.Project3D.DCP_Records.Count - 1
                     DCPindex_To_DSindex(i) = i
-                    Layers.Add(New SoilPileModels.BoreholeData)
+                    Layers.Add(New MOD_DCP.DCP_Record)
                     CountryLookup.Project3D.DCP_Records(i).CopyTo(Layers(i))
                     ListLayers.Items.Add(CountryLookup.Project3D.DCP_Records(i).Name)
                 Next
@@ -33,7 +33,7 @@ Partial Public Class FRM_DCP
                 Dim n As Integer = Layers.Count - 1
                 CountryLookup.Project3D.DCP_Records.Clear()
                 For i As Integer = 0 To n
-                    CountryLookup.Project3D.DCP_Records.Add(New SoilPileModels.BoreholeData)
+                    CountryLookup.Project3D.DCP_Records.Add(New MOD_DCP.DCP_Record)
                     Layers(i).CopyTo(CountryLookup.Project3D.DCP_Records(i))
                 Next
             Else
@@ -43,7 +43,7 @@ Partial Public Class FRM_DCP
         End If
     End Sub
 #Region "Layers"
-    Private Sub UpdateDCPgrid(ByRef a As SoilPileModels.BoreholeData)
+    Private Sub UpdateDCPgrid(ByRef a As MOD_DCP.DCP_Record)
         Dim i As Integer
         Dim CLRamax As Boolean = False
         GridLoaded = False
@@ -53,11 +53,11 @@ Partial Public Class FRM_DCP
             If GridPoints.Rows.Count > 0 Then CLRamax = True
         End Try
         Try
-            For i = 0 To a.Points.Count - 1
+            For i = 0 To a.DP.Count - 1
                 Dim myn As Integer = GridPoints.Rows.Count - 1
                 If CLRamax = False Or i > myn Then GridPoints.Rows.Add()
-                GridPoints.Item(0, i).Value = a.Points(i).Depth
-                GridPoints.Item(1, i).Value = a.Points(i).BlowCount
+                GridPoints.Item(0, i).Value = a.DP(i).Z
+                GridPoints.Item(1, i).Value = a.DP(i).N10
             Next
         Catch ex As Exception
 
@@ -80,7 +80,7 @@ Partial Public Class FRM_DCP
         If Layers IsNot Nothing Then nB = Layers.Count - 1
 
         nB = nB + 1
-        Dim nR As New SoilPileModels.BoreholeData
+        Dim nR As New MOD_DCP.DCP_Record
         ReDim Preserve DCPindex_To_DSindex(nB)
         Layers.Add(nR)
 
@@ -89,7 +89,7 @@ Partial Public Class FRM_DCP
         Layers(nB).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex).Z
         If nB > 0 Then
             Call Layers(nB - 1).CopyTo(Layers(nB))
-            Layers(nB).Points.Clear()
+            Layers(nB).DP.Clear()
         End If
         Layers(nB).Name = "DCP-" & nB + 1
         ListLayers.Items.Add(Layers(nB).Name)
@@ -101,7 +101,7 @@ Partial Public Class FRM_DCP
     Private Sub RBTN_Delete_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles BtnRemoveLayer.Click
         If Layers IsNot Nothing Then
             Dim ix As Integer = ListLayers.SelectedIndex
-            Dim dummyLayer As New SoilPileModels.BoreholeData
+            Dim dummyLayer As New MOD_DCP.DCP_Record
             Layers.RemoveAt(ix)
             Call GeometryHelpers.Array_RemoveItem(DCPindex_To_DSindex, ix)
             ListLayers.Items.RemoveAt(ix)
@@ -113,7 +113,7 @@ Partial Public Class FRM_DCP
 
         End If
     End Sub
-    Private Sub EnableBoxes(ByRef a As List(Of SoilPileModels.BoreholeData))
+    Private Sub EnableBoxes(ByRef a As List(Of MOD_DCP.DCP_Record))
         Dim bEnable As Boolean = True
         If a Is Nothing Then bEnable = False
         If a.Count = 0 Then bEnable = False
@@ -127,7 +127,7 @@ Partial Public Class FRM_DCP
         Dim iLayer As Integer = ListLayers.SelectedIndex
         Dim nrow As Integer = GridPoints.Rows.Count
         Try
-            If nrow > 1 And iRow < 0 = False And Layers(iLayer).Points.Count - 1 > 1 Then
+            If nrow > 1 And iRow < 0 = False And Layers(iLayer).DP.Count - 1 > 1 Then
                 GridPoints.Rows.RemoveAt(iRow)
                 Call GetDCPFromDG(Layers(iLayer), GridPoints)
                 Call SortLayerData(Layers(iLayer))
@@ -159,20 +159,20 @@ Partial Public Class FRM_DCP
                 Select Case Col
                     Case 0
                         y = VV
-                        Layers(ix).Points(Row).Depth = VV
+                        Layers(ix).DP(Row).Z = VV
                         Call SortLayerData(Layers(ix))
                         Call UpdateDCPgrid(Layers(ix))
                     Case 1
-                        Layers(ix).Points(Row).BlowCount = VV
+                        Layers(ix).DP(Row).N10 = VV
                 End Select
 
             Catch ex As Exception
                 Try
                     Select Case Col
                         Case 0
-                            VV = Layers(ix).Points(Row).Depth
+                            VV = Layers(ix).DP(Row).Z
                         Case 1
-                            VV = Layers(ix).Points(Row).BlowCount
+                            VV = Layers(ix).DP(Row).N10
                     End Select
                     GridPoints.Item(Col, Row).Value = VV
                 Catch ex2 As Exception
@@ -188,12 +188,12 @@ Partial Public Class FRM_DCP
         Dim zud As Double = Math.Round(2 * 1601 / 1000, 3)
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then zud = 0.05
         Try
-            Layers(ix).Points.Add(New SoilPileModels.SptPoint)
+            Layers(ix).DP.Add(New MOD_DCP.DCP_Point)
             GridLoaded = False
             Try
-                i = Layers(ix).Points.Count - 1
-                Layers(ix).Points(i).BlowCount = Layers(ix).Points(i - 1).BlowCount
-                GridPoints.Item(0, i).Value = Layers(ix).Points(i - 1).Depth + zud
+                i = Layers(ix).DP.Count - 1
+                Layers(ix).DP(i).N10 = Layers(ix).DP(i - 1).N10
+                GridPoints.Item(0, i).Value = Layers(ix).DP(i - 1).Z + zud
             Catch ex As Exception
             End Try
         Catch ex As Exception
@@ -219,18 +219,18 @@ Partial Public Class FRM_DCP
         Call SortLayerData(Layers(ix))
         If nrow >= 1 Then Call UpdateDCPgrid(Layers(ix))
     End Sub
-    Private Sub SortLayerData(ByRef a As SoilPileModels.BoreholeData)
+    Private Sub SortLayerData(ByRef a As MOD_DCP.DCP_Record)
         Dim i As Integer, j As Integer
         Dim ny As Integer
         Dim HasChanged As Boolean = False
         Try
-            ny = a.Points.Count - 1
+            ny = a.DP.Count - 1
             If ny > 0 Then
                 For i = 0 To ny - 1
                     For j = i + 1 To ny
-                        If a.Points(i).Depth > a.Points(j).Depth Then
-                            Call GeometryHelpers.SwapValues(a.Points(i).Depth, a.Points(j).Depth)
-                            Call GeometryHelpers.SwapValues(a.Points(i).BlowCount, a.Points(j).BlowCount)
+                        If a.DP(i).Z > a.DP(j).Z Then
+                            Call GeometryHelpers.SwapValues(a.DP(i).Z, a.DP(j).Z)
+                            Call GeometryHelpers.SwapValues(a.DP(i).N10, a.DP(j).N10)
                             HasChanged = True
                         End If
                     Next
@@ -246,17 +246,17 @@ Partial Public Class FRM_DCP
         End Try
 
     End Sub
-    Private Sub GetDCPFromDG(ByRef a As SoilPileModels.BoreholeData, ByRef b As DataGridView)
+    Private Sub GetDCPFromDG(ByRef a As MOD_DCP.DCP_Record, ByRef b As DataGridView)
         Dim i As Integer
-        Dim dp As SoilPileModels.SptPoint
+        Dim dp As MOD_DCP.DCP_Point
         Try
             Dim n As Integer = b.Rows.Count - 1
-            a.Points.Clear()
+            a.DP.Clear()
             For i = 0 To n - 1
-                dp = New SoilPileModels.SptPoint
-                dp.Depth = b.Item(0, i).Value
-                dp.BlowCount = b.Item(1, i).Value
-                a.Points.Add(dp)
+                dp = New MOD_DCP.DCP_Point
+                dp.Z = b.Item(0, i).Value
+                dp.N10 = b.Item(1, i).Value
+                a.DP.Add(dp)
             Next
         Catch ex As Exception
 

@@ -371,7 +371,7 @@ Partial Public Class FRM_HelicalWizard
         End If
     End Sub
 
-    Private Sub Update_DCP_ListElegant(ByRef a As Elegant.Ui.ComboBox, ByRef b As List(Of SoilPileModels.BoreholeData))
+    Private Sub Update_DCP_ListElegant(ByRef a As Elegant.Ui.ComboBox, ByRef b As List(Of MOD_DCP.DCP_Record))
         a.Items.Clear()
         a.Items.Add("No Dynamic Cone Penetration (DCP)")
         If b IsNot Nothing Then

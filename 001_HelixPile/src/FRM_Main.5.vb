@@ -187,7 +187,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub Update_DCPListElegant(ByRef ComboBox As ComboBox, ByRef DCPprofiles As List(Of SoilPileModels.BoreholeData))
+    Private Sub Update_DCPListElegant(ByRef ComboBox As ComboBox, ByRef DCPprofiles As List(Of MOD_DCP.DCP_Record))
 
         ComboBox.Items.Clear()
 

@@ -162,7 +162,7 @@ Partial Module PileAnalysisModule4
             End Select
 
         End Sub
-        Public Sub AdjustStressPointsFromDCPrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As SoilPileModels.BoreholeData, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef ThisPile As CodeTables.PileModel, ByRef TestLayer As PileResultCopier.PileAnalysis)
+        Public Sub AdjustStressPointsFromDCPrecord(OriginalLayerID As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisExcavation As MOD_DCP.DCP_Record, ByRef EffectiveStresses As SoilCodeDefaults.SoilCodeSet, ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ReadDatFile As Integer, ByRef ProjectSettings As PileAnalysisModule3.PileAnalysisSettings, ByRef ThisPile As CodeTables.PileModel, ByRef TestLayer As PileResultCopier.PileAnalysis)
 
             If ProjectSettings.SoilFrictionFromSPT < BinaryResources.GetInt(0) And ProjectSettings.Soil_EstimateE_FromSPT = False And ProjectSettings.Soil_EstimateSu_FromSPT = False Then
                 Exit Sub

@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As SoilPileModels.BoreholeData, ByRef Pile As PileResultCopier.StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
+        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As MOD_DCP.DCP_Record, ByRef Pile As PileResultCopier.StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
 
             If theAnalysisPrefs.Multipliers.i = True Then
 

@@ -167,7 +167,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As PileResultCopier.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As PileAnalysisModule3.PileAnalysisSettings, ByRef StrType As String, ByRef critsoil As CodeTables.HelicalAnchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As CodeTables.PileModel, ByRef nlbNcor As SoilPileModels.BoreholeData)
+        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As PileResultCopier.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As PileAnalysisModule3.PileAnalysisSettings, ByRef StrType As String, ByRef critsoil As CodeTables.HelicalAnchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As CodeTables.PileModel, ByRef nlbNcor As MOD_DCP.DCP_Record)
 
             'grab the assumed depth of the bottom of the DIP
             'For further scour, the group contribution is probably the worst case because it is possible that the last few piles are at the elevation of the cap with no DIP... the scour increases the likelihood

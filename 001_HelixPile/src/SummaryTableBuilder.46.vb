@@ -11,7 +11,7 @@ Partial Friend Module SummaryTableBuilder
             For Each recordNode As Xml.XmlNode In node.ChildNodes
                 Select Case recordNode.LocalName
                     Case "DCP_Record"
-                        Dim record As New SoilPileModels.BoreholeData
+                        Dim record As New MOD_DCP.DCP_Record
                         record.ReadFromXML(recordNode)
                         CountryLookup.Project3D.DCP_Records.Add(record)
                 End Select
