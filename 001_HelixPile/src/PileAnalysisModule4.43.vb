@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As SoilPileModels.BoreholeData, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef theAnalysisPrefs As Helical_Analysis_Settings)
+        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As MOD_DCP.DCP_Record, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef theAnalysisPrefs As Helical_Analysis_Settings)
 
             If theAnalysisPrefs.LateralAssume.i = True Then
 
