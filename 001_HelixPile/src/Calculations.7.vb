@@ -42,7 +42,7 @@ Partial Module Calculations
             ReDim res.uWaveY(NumSegments + BinaryResources.GetInt(0) - 1)
             ReDim res.uFlowX(NumSegments + BinaryResources.GetInt(0) - 1)
             ReDim res.[as](NumSegments + BinaryResources.GetInt(0) - 1)
-            ReDim res.PYResponsesAt(NumSegments + BinaryResources.GetInt(0) - 1)
+            ReDim res.FRADIAL(NumSegments + BinaryResources.GetInt(0) - 1)
             Dim j As Integer
             Dim Pelm() As Double = New Double(NumSegments + BinaryResources.GetInt(0) - 1) {}
             Dim FT_iv() As Double = New Double(NumSegments + BinaryResources.GetInt(0) - 1) {}

@@ -100,12 +100,12 @@ Partial Public Class FRM_HelicalAnalysisSettings
         _analysisSettings.IntegrityTestSoilForPY(CountryLookup.Project3D.Helix)
 
 
-        _analysisSettings.CopyTo(gen, CountryLookup.Project3D.GeneralInfo)
+        _analysisSettings.CopyTo(gen)
 
         If RockOptionCheck.Checked Then
             For p = 0 To S.GetNumberOfWalls
                 For q = 0 To HI
-                    _analysisSettings.CopyTo(S.Walls(p).Stages(q).GeneralInfo, S.ProjectInfo)
+                    _analysisSettings.CopyTo(S.Walls(p).Stages(q).GeneralInfo)
                 Next
             Next
         End If

@@ -77,12 +77,12 @@ Partial Module MOD_Helical
                 If ProjectID.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
                     'write design life
                     CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
-                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.aq(i), 2) 'Cum head of steel loss
+                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.TlossSteel(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
-                    CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
+                    CompiledData(4, k) = Math.Round(Math.Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
 
                     'check if necking can be doable
-                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Sqrt(Pi ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
+                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Math.Sqrt(Math.PI ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
                         'define one string to significy the necking of the rod
                         CompiledData(5, k) = "X"
                     Else

@@ -256,9 +256,9 @@ Partial Module MOD_HelicalPileResults
             STRmax = Math.Max(STRmax, GeometryHelpers.Array_FindMax(StressCheck))
             Rmax = GeometryHelpers.Array_FindMax(Fx)
             Rmin = GeometryHelpers.Array_FindMin(FxTension)
-            MaxMomentComb = ReturnMaxLatMomentComb()
-            MaxMomentXX = ReturnMaxLatMoment()
-            MaxMomentYY = ReturnMaxLatMomentYY()
+            MaxMomentComb = GetMaxAbsMomentComb()
+            MaxMomentXX = GetMaxAbsMomentXX()
+            MaxMomentYY = GetMaxAbsMomentYY()
             MaxShearXX = GetMaxAbsShearXX()
             MaxShearYY = GetMaxAbsShearYY()
             MaxShearXY = GetMaxAbsShearXY()
@@ -293,5 +293,204 @@ Partial Module MOD_HelicalPileResults
         Public CorrosionRate() As Double
         Public HeadResponse() As PileEndResponse
         Public TipResponse() As PileEndResponse
+        Public MaxShearXX As Double
+        Public MaxShearYY As Double
+        Public MaxShearXY As Double
+        Public Dxmax As Double
+        Public Dymax As Double
+        Public CumulativeLossFactored() As Double
+        Public Sub SetEnvelopeShears(ByRef firstStage As Integer, ByRef lastStage As Integer, ByRef shears() As Double, ByRef applyFactor As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
+            Dim startStage As Integer = 0
+            Dim endStage As Integer = IsActive.GetUpperBound(0)
+            If lastStage >= 0 Then
+                endStage = lastStage
+            End If
+            If firstStage >= 0 Then
+                startStage = firstStage
+            End If
+            Dim lastPoint As Integer = StressPoints(firstStage).PYpileRES.GetUpperBound(0)
+            ReDim shears(lastPoint)
+            Dim factor As Double
+            For stage As Integer = startStage To endStage
+                factor = 1
+                If applyFactor Then
+                    factor = section.Stages(stage).FS_STR_Wall
+                End If
+                For i As Integer = 0 To lastPoint
+                    shears(i) = Math.Max(shears(i), Math.Abs(StressPoints(stage).PYpileRES(i).VTOP_XX * factor))
+                    shears(i) = Math.Max(shears(i), Math.Abs(StressPoints(stage).PYpileRES(i).VBOT_XX * factor))
+                Next
+            Next
+        End Sub
+        Public Sub RedimStressPoint(ByRef point As StressPoint, ByRef pointCount As Integer)
+            ReDim point.c(pointCount)
+            ReDim point.X(pointCount)
+            ReDim point.Y(pointCount)
+            ReDim point.Z(pointCount)
+            ReDim point.z(pointCount)
+            ReDim point.Omega(pointCount)
+            ReDim point.NHsectionID(pointCount)
+            ReDim point.percentageL(pointCount)
+            ReDim point.Lid(pointCount)
+            ReDim point.PER(pointCount)
+            ReDim point.SHeff(pointCount)
+            ReDim point.SVeff(pointCount)
+            ReDim point.SVtot(pointCount)
+            ReDim point.fr(pointCount)
+            ReDim point.tf_shaft(pointCount)
+            ReDim point.tf_shaftForTorque(pointCount)
+            ReDim point.tf_cylinder(pointCount)
+            ReDim point.q(pointCount)
+            ReDim point.U(pointCount)
+            ReDim point.SL(pointCount)
+            ReDim point.OCR(pointCount)
+            ReDim Preserve point.D_Shaft(pointCount)
+            ReDim Preserve point.D_Cylinder(pointCount)
+            ReDim point.MyXML(pointCount)
+            ReDim point.PYpileRES(pointCount)
+            ReDim point.AxialSpring(pointCount)
+            ReDim point.AxialSpringTension(pointCount)
+            ReDim point.MySurfaceAng(pointCount)
+            ReDim point.KaLat(pointCount)
+            ReDim point.KhLat(pointCount)
+            ReDim point.KpLat(pointCount)
+            ReDim point.N60(pointCount)
+            ReDim point.N60(pointCount)
+            ReDim point.N60_NotDepthCorrected(pointCount)
+            ReDim point.Nspt(pointCount)
+        End Sub
+        Public Function GetMaxAbsShearYY() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, GetMaxAbsShearYY(stage))
+            Next
+            Return maxValue
+        End Function
+        Public Function GetMaxAbsShearYY(ByRef stage As Integer) As Double
+            Dim result As Double, maxValue As Double = 0
+            If StressPoints(stage).PYpileRES Is Nothing Then
+                result = 0
+            Else
+                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
+                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VTOP_YY))
+                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VBOT_YY))
+                Next
+                result = maxValue
+            End If
+            Return result
+        End Function
+        Public Function GetMaxDx() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, GetMaxDx(stage))
+            Next
+            Return maxValue
+        End Function
+        Public Function GetMaxDx(ByRef stage As Integer) As Double
+            Dim result As Double, maxValue As Double = 0
+            If StressPoints(stage).PYpileRES Is Nothing Then
+                result = 0
+            Else
+                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
+                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).DX))
+                Next
+                result = maxValue
+            End If
+            Return result
+        End Function
+        Public Function GetMaxDy() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, GetMaxDy(stage))
+            Next
+            Return maxValue
+        End Function
+        Public Function GetMaxDy(ByRef stage As Integer) As Double
+            Dim result As Double, maxValue As Double = 0
+            If StressPoints(stage).PYpileRES Is Nothing Then
+                result = 0
+            Else
+                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
+                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).DY))
+                Next
+                result = maxValue
+            End If
+            Return result
+        End Function
+        Public Sub SetEnvelopeMoments(ByRef firstStage As Integer, ByRef lastStage As Integer, ByRef minMoments() As Double, ByRef maxMoments() As Double, ByRef applyFactor As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
+            Dim startStage As Integer = 0
+            Dim endStage As Integer = IsActive.GetUpperBound(0)
+            If lastStage >= 0 Then
+                endStage = lastStage
+            End If
+            If firstStage >= 0 Then
+                startStage = firstStage
+            End If
+            Dim lastPoint As Integer = StressPoints(firstStage).PYpileRES.GetUpperBound(0)
+            ReDim minMoments(lastPoint)
+            ReDim maxMoments(lastPoint)
+            Dim factor As Double
+            For stage As Integer = startStage To endStage
+                factor = 1
+                If applyFactor Then
+                    factor = section.Stages(stage).FS_STR_Wall
+                End If
+                For i As Integer = 0 To lastPoint
+                    maxMoments(i) = Math.Max(maxMoments(i), StressPoints(stage).PYpileRES(i).MTOP_XX * factor)
+                    maxMoments(i) = Math.Max(maxMoments(i), StressPoints(stage).PYpileRES(i).MBOT_XX * factor)
+                    minMoments(i) = Math.Min(minMoments(i), StressPoints(stage).PYpileRES(i).MTOP_XX * factor)
+                    minMoments(i) = Math.Min(minMoments(i), StressPoints(stage).PYpileRES(i).MBOT_XX * factor)
+                Next
+            Next
+        End Sub
+        Public Shared Sub AmplifyStressPointResults(ByRef point As StressPoint, ByRef factor As Double)
+            If point.PYpileRES IsNot Nothing Then
+                For i As Integer = 0 To point.PYpileRES.GetUpperBound(0)
+                    AmplifyPYStressResult(point.PYpileRES(i), factor)
+                Next
+            End If
+        End Sub
+        Public Shared Sub AmplifyPYStressResult(ByRef result As PYpileResult, ByRef factor As Double)
+            result.MTOP_XX *= factor
+            result.MomentYYTop *= factor
+            result.MomentBottom *= factor
+            result.MomentYYBottom *= factor
+            result.ShearTop *= factor
+            result.ShearYYTop *= factor
+            result.ShearBottom *= factor
+            result.ShearYYBottom *= factor
+            result.Paxial *= factor
+            result.AxialLoad *= factor
+        End Sub
+        Public Function GetMaxAbsMomentXX() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, ReturnMaxLatMoment(stage))
+            Next
+            Return maxValue
+        End Function
+        Public Function GetMaxAbsMomentYY() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, ReturnMaxLatMomentYY(stage))
+            Next
+            Return maxValue
+        End Function
+        Public Function GetMaxAbsMomentComb() As Double
+            Dim maxValue As Double = 0
+            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, ReturnMaxLatMomentComb(stage))
+            Next
+            Return maxValue
+        End Function
     End Class
+    Partial Public Structure StressPoint
+        Public Enum Analysistype
+            [STATIC]
+            STATICImposedDisp
+            DYNAMIC
+            DYNAMICwithEarthquake
+            DYNAMICImposedDisp
+        End Enum
+    End Structure
 End Module

@@ -61,7 +61,7 @@ Partial Friend Module PileAnalysisModule4
             ReDim z.uWaveY(zo + GetInt(0) - 1)
             ReDim z.uFlowX(zo + GetInt(0) - 1)
             ReDim z.[as](zo + GetInt(0) - 1)
-            ReDim z.PYResponsesAt(zo + GetInt(0) - 1)
+            ReDim z.FRADIAL(zo + GetInt(0) - 1)
             Dim nhLayerArray(zo + GetInt(0) - 1) As Double
             pileBetaAlpha = GetDouble(86)
             Dim Diameter As Double

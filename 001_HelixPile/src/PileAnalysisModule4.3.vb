@@ -128,7 +128,7 @@ Partial Module PileAnalysisModule4
                     FemtoPileresults(i4, Results.StressPoints(i4))
 
                     Dim SaveOrigInput As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(MyStages.ProjectInfo)
-                    UserInput.CopyTo(UserInput, MyStages.ProjectInfo)
+                    UserInput.CopyTo(UserInput)
 
                     SaveOrigInput.UseMobAxialForSTRcheckAxial = True
 

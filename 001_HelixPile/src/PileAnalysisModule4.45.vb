@@ -193,7 +193,7 @@ Partial Module PileAnalysisModule4
                     stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
                     stResults.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(P.ProjectInfo)
                     stResults.MethodCodes.Add(Capi.Piles(i).Element.Pile.PileInstallMethod)
-                    P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options, P.ProjectInfo)
+                    P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options)
                 End If
                 stResults.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                 stResults.Options.LateralAssume.HeadIsFixedForRotation = Capi.PilesAreFixed

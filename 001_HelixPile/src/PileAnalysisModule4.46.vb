@@ -84,7 +84,7 @@ Partial Friend Module PileAnalysisModule4
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
-                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
+                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options)
                     End If
                     ' These overrides apply to whichever profile was chosen, looked up or freshly
                     ' built.
@@ -220,7 +220,7 @@ Partial Friend Module PileAnalysisModule4
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
-                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
+                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options)
                     End If
                     profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
@@ -341,7 +341,7 @@ Partial Friend Module PileAnalysisModule4
                 profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
                     Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings)
                     stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
@@ -360,7 +360,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
                     Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings)
                     stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.LateralAssume.g = BinaryResources.GetInt(0) <> 0
@@ -388,7 +388,7 @@ Partial Friend Module PileAnalysisModule4
                     profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
                     profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings)
                     stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
@@ -406,7 +406,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim stageSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings)
                     stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0

@@ -122,8 +122,8 @@ Partial Module PileAnalysisModule4
             'calculate pcap and compare with max simulation external force
             For kk As Integer = 0 To LeadPile.Z.GetUpperBound(0)
                 'check axial
-                If LeadPile.PYResponsesAt(kk).Pressure Is Nothing = False Then
-                    LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.PYResponsesAt(kk), LeadPile.PYpileRES(kk).Paxial)
+                If LeadPile.FRADIAL(kk).P Is Nothing = False Then
+                    LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.FRADIAL(kk), LeadPile.PYpileRES(kk).Paxial)
 
                     Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.NHsectionID(kk))
                     Unity = CType(SC.GeosyntheticStrengthMode, Integer)
@@ -132,10 +132,10 @@ Partial Module PileAnalysisModule4
                         Dim TultGEOSYNTHETIC As Double = GCSTRobbject.ReturnStrength(Unity)
                         ValidCheck = True
                         Dim PHIfs As Double = g.SoilLayerData.ReturnRfactor()
-                        Dim Pult As Double = ReturnPatY(LeadPile.PYResponsesAt(kk), TultGEOSYNTHETIC) '  kilonewtons
+                        Dim Pult As Double = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC) '  kilonewtons
                         TultGEOSYNTHETIC *= PHIfs
                         LeadPile.PYpileRES(kk).StressCheckP = LeadPile.PYpileRES(kk).Yaxial / TultGEOSYNTHETIC
-                        Dim Pcap = ReturnPatY(LeadPile.PYResponsesAt(kk), TultGEOSYNTHETIC)
+                        Dim Pcap = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC)
                         LeadPile.PYpileRES(kk).Pcap = Pcap
                         MinPcap = Math.Min(MinPcap, Pcap)
                         MinPult = Math.Min(MinPult, Pult)

@@ -15,8 +15,7 @@ Module PileProfileModule
             P.Name = Me.Name
             P.MethodCodes.AddRange(MethodCodes)
 
-            Me.Options.CopyTo(P.Options,
-                            MyI)
+            Me.Options.CopyTo(P.Options)
 
         End Sub
 

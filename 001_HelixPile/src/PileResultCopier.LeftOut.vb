@@ -115,11 +115,6 @@ Module PileResultCopier
         Public LoadSeries3 As New LoadAnalysis.LoadSeries
         Public LoadSeries4 As New LoadAnalysis.LoadSeries
         Public GraphicsData As New List(Of DeformationPlotHelpers.PileGraphicsData)
-        Public MaxShearXX As Double
-        Public MaxShearYY As Double
-        Public MaxShearXY As Double
-        Public Dxmax As Double
-        Public Dymax As Double
         Public PermanentGEO() As PermanentGeoCheck
         Public PallAPI() As Double
         Public Pld() As Double
@@ -131,7 +126,6 @@ Module PileResultCopier
         Public Bpan() As Double
         Public yi() As Double
         Public USEDdz() As DesignDisplacement
-        Public CumulativeLossFactored() As Double
 
         Public Sub UpdateCorrelationControlPYlateral(ByRef results As LateralStageResult, ByRef picker As correlationControl.CorrelationValuePicker, ByRef stage As Integer)
             If ResultsExist(stage) Then
@@ -497,43 +491,6 @@ Module PileResultCopier
         End Sub
 
 
-        Public Sub RedimStressPoint(ByRef point As StressPoint, ByRef pointCount As Integer)
-            ReDim point.c(pointCount)
-            ReDim point.XCoord(pointCount)
-            ReDim point.YCoord(pointCount)
-            ReDim point.ZCoord(pointCount)
-            ReDim point.z(pointCount)
-            ReDim point.aa(pointCount)
-            ReDim point.ab(pointCount)
-            ReDim point.ThicknessOfEquivalentLayer(pointCount)
-            ReDim point.UpperLayerIndex(pointCount)
-            ReDim point.PileEccentricityRatio(pointCount)
-            ReDim point.a(pointCount)
-            ReDim point.SVeff(pointCount)
-            ReDim point.SVtot(pointCount)
-            ReDim point.FrictionResistance(pointCount)
-            ReDim point.d(pointCount)
-            ReDim point.h(pointCount)
-            ReDim point.k(pointCount)
-            ReDim point.q(pointCount)
-            ReDim point.PorePressure(pointCount)
-            ReDim point.SoilLayers(pointCount)
-            ReDim point.OverConsolidationRatio(pointCount)
-            ReDim Preserve point.i(pointCount)
-            ReDim Preserve point.l(pointCount)
-            ReDim point.MyXML(pointCount)
-            ReDim point.PYpileRES(pointCount)
-            ReDim point.PYResponsesP(pointCount)
-            ReDim point.PYResponsesR(pointCount)
-            ReDim point.LateralValue1(pointCount)
-            ReDim point.LateralValue2(pointCount)
-            ReDim point.OverburdenIntensity(pointCount)
-            ReDim point.LateralValue3(pointCount)
-            ReDim point.SptN60(pointCount)
-            ReDim point.SptN60(pointCount)
-            ReDim point.w(pointCount)
-            ReDim point.PointValue14(pointCount)
-        End Sub
 
         Public Sub DetermineCriticalLoadsAndStages()
             Dim maxStructural As Double = 0
@@ -669,13 +626,6 @@ Module PileResultCopier
             Return maxValue
         End Function
 
-        Public Function GetMaxAbsMomentXX() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxAbsMomentXX(stage))
-            Next
-            Return maxValue
-        End Function
 
         Public Function GetMaxAbsMomentXX(ByRef stage As Integer) As Double
             Dim result As Double, maxValue As Double = 0
@@ -691,13 +641,6 @@ Module PileResultCopier
             Return result
         End Function
 
-        Public Function GetMaxAbsMomentYY() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxAbsMomentYY(stage))
-            Next
-            Return maxValue
-        End Function
 
         Public Function GetMaxAbsMomentYY(ByRef stage As Integer) As Double
             Dim result As Double, maxValue As Double = 0
@@ -713,13 +656,6 @@ Module PileResultCopier
             Return result
         End Function
 
-        Public Function GetMaxAbsMomentComb() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxAbsMomentComb(stage))
-            Next
-            Return maxValue
-        End Function
 
         Public Function GetMaxAbsMomentComb(ByRef stage As Integer) As Double
             Dim result As Double, maxValue As Double = 0
@@ -737,73 +673,15 @@ Module PileResultCopier
 
 
 
-        Public Function GetMaxAbsShearYY() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxAbsShearYY(stage))
-            Next
-            Return maxValue
-        End Function
-
-        Public Function GetMaxAbsShearYY(ByRef stage As Integer) As Double
-            Dim result As Double, maxValue As Double = 0
-            If StressPoints(stage).PYpileRES Is Nothing Then
-                result = 0
-            Else
-                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).ShearYYTop))
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).ShearYYBottom))
-                Next
-                result = maxValue
-            End If
-            Return result
-        End Function
 
 
 
 
 
-        Public Function GetMaxDx() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxDx(stage))
-            Next
-            Return maxValue
-        End Function
 
-        Public Function GetMaxDx(ByRef stage As Integer) As Double
-            Dim result As Double, maxValue As Double = 0
-            If StressPoints(stage).PYpileRES Is Nothing Then
-                result = 0
-            Else
-                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).DX))
-                Next
-                result = maxValue
-            End If
-            Return result
-        End Function
 
-        Public Function GetMaxDy() As Double
-            Dim maxValue As Double = 0
-            For stage As Integer = 0 To StressPoints.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, GetMaxDy(stage))
-            Next
-            Return maxValue
-        End Function
 
-        Public Function GetMaxDy(ByRef stage As Integer) As Double
-            Dim result As Double, maxValue As Double = 0
-            If StressPoints(stage).PYpileRES Is Nothing Then
-                result = 0
-            Else
-                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).DY))
-                Next
-                result = maxValue
-            End If
-            Return result
-        End Function
+
 
 
 
@@ -1216,56 +1094,7 @@ Module PileResultCopier
 
 
 
-        Public Sub SetEnvelopeMoments(ByRef firstStage As Integer, ByRef lastStage As Integer, ByRef minMoments() As Double, ByRef maxMoments() As Double, ByRef applyFactor As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
-            Dim startStage As Integer = 0
-            Dim endStage As Integer = IsActive.GetUpperBound(0)
-            If lastStage >= 0 Then
-                endStage = lastStage
-            End If
-            If firstStage >= 0 Then
-                startStage = firstStage
-            End If
-            Dim lastPoint As Integer = StressPoints(firstStage).PYpileRES.GetUpperBound(0)
-            ReDim minMoments(lastPoint)
-            ReDim maxMoments(lastPoint)
-            Dim factor As Double
-            For stage As Integer = startStage To endStage
-                factor = 1
-                If applyFactor Then
-                    factor = section.Stages(stage).FS_STR_Wall
-                End If
-                For i As Integer = 0 To lastPoint
-                    maxMoments(i) = Math.Max(maxMoments(i), StressPoints(stage).PYpileRES(i).MTOP_XX * factor)
-                    maxMoments(i) = Math.Max(maxMoments(i), StressPoints(stage).PYpileRES(i).MomentBottom * factor)
-                    minMoments(i) = Math.Min(minMoments(i), StressPoints(stage).PYpileRES(i).MTOP_XX * factor)
-                    minMoments(i) = Math.Min(minMoments(i), StressPoints(stage).PYpileRES(i).MomentBottom * factor)
-                Next
-            Next
-        End Sub
 
-        Public Sub SetEnvelopeShears(ByRef firstStage As Integer, ByRef lastStage As Integer, ByRef shears() As Double, ByRef applyFactor As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
-            Dim startStage As Integer = 0
-            Dim endStage As Integer = IsActive.GetUpperBound(0)
-            If lastStage >= 0 Then
-                endStage = lastStage
-            End If
-            If firstStage >= 0 Then
-                startStage = firstStage
-            End If
-            Dim lastPoint As Integer = StressPoints(firstStage).PYpileRES.GetUpperBound(0)
-            ReDim shears(lastPoint)
-            Dim factor As Double
-            For stage As Integer = startStage To endStage
-                factor = 1
-                If applyFactor Then
-                    factor = section.Stages(stage).FS_STR_Wall
-                End If
-                For i As Integer = 0 To lastPoint
-                    shears(i) = Math.Max(shears(i), Math.Abs(StressPoints(stage).PYpileRES(i).ShearTop * factor))
-                    shears(i) = Math.Max(shears(i), Math.Abs(StressPoints(stage).PYpileRES(i).ShearBottom * factor))
-                Next
-            Next
-        End Sub
 
 
         Public Function SupportStressColor(ByRef stage As Integer, ByRef checkType As Integer, ByRef scope As Integer) As Color
@@ -1861,26 +1690,7 @@ Module PileResultCopier
 
 
 
-        Public Shared Sub AmplifyStressPointResults(ByRef point As StressPoint, ByRef factor As Double)
-            If point.PYpileRES IsNot Nothing Then
-                For i As Integer = 0 To point.PYpileRES.GetUpperBound(0)
-                    AmplifyPYStressResult(point.PYpileRES(i), factor)
-                Next
-            End If
-        End Sub
 
-        Public Shared Sub AmplifyPYStressResult(ByRef result As PileResult, ByRef factor As Double)
-            result.MTOP_XX *= factor
-            result.MomentYYTop *= factor
-            result.MomentBottom *= factor
-            result.MomentYYBottom *= factor
-            result.ShearTop *= factor
-            result.ShearYYTop *= factor
-            result.ShearBottom *= factor
-            result.ShearYYBottom *= factor
-            result.Paxial *= factor
-            result.AxialLoad *= factor
-        End Sub
     End Class
     Public Structure StressPoint
         Public ZCoord() As Double
@@ -1945,13 +1755,6 @@ Module PileResultCopier
         Public ar() As Double
         Public [as]() As Double
         Public PYResponsesAt() As PYCurve
-        Public Enum Analysistype
-            [STATIC]
-            STATICImposedDisp
-            DYNAMIC
-            DYNAMICwithEarthquake
-            DYNAMICImposedDisp
-        End Enum
     End Structure
     Public Structure PileResult
         Dim MTOP_XX As Double

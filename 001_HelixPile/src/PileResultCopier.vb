@@ -51,7 +51,7 @@ Module PileResultCopier
         CopyPYresponse(source.AxialSpringTension, target.AxialSpringTension)
         CopyPYresponse(source.PYpileSTR, target.PYpileSTR)
         target.PYpileRES3D = CopyPYpileResult(source.PYpileRES3D)
-        CopyPYresponse(source.PYResponsesAt, target.PYResponsesAt)
+        CopyPYresponse(source.FRADIAL, target.FRADIAL)
         target.Vxmax = source.Vxmax
         target.Vymax = source.Vymax
         target.Mxmax = source.Mxmax

@@ -212,8 +212,8 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             ' The per-point curve arrays are re-created with the returned curve's length, which
             ' discards earlier values for this index.
             Dim K0column As Integer = ColumnSettlementForStressPoint.P.GetUpperBound(BinaryResources.GetInt(1))
-            cl.PYResponsesAt(cli).Pressure = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
-            cl.PYResponsesAt(cli).Displacement = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
+            cl.FRADIAL(cli).P = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
+            cl.FRADIAL(cli).y = New Double(K0column + BinaryResources.GetInt(0) - 1) {}
             Dim FgeoHc As Double
 
             Dim sigmaVC As Double
@@ -345,10 +345,10 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
                 ColumnSettlementForStressPoint.y(m) = -Sxe * ld.Scale
 
                 ColumnSettlementForStressPoint.y(m) = qi_inc * ld.Scale
-                cl.PYResponsesAt(cli).P(m) = ColumnSettlementForStressPoint.P(m)
+                cl.FRADIAL(cli).P(m) = ColumnSettlementForStressPoint.P(m)
                 ' The per-point curve stores FgeoHc as its displacement, while the returned curve
                 ' stores qi_inc.
-                cl.PYResponsesAt(cli).Displacement(m) = FgeoHc
+                cl.FRADIAL(cli).y(m) = FgeoHc
 
             Next
 
@@ -360,8 +360,8 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
                 If ColumnSettlementForStressPoint.y(k) < BinaryResources.GetDouble(8) Then
                     GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.y, k)
                     GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPoint.P, k)
-                    GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Displacement, k)
-                    GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Pressure, k)
+                    GeometryHelpers.Array_RemoveItem(cl.FRADIAL(cli).y, k)
+                    GeometryHelpers.Array_RemoveItem(cl.FRADIAL(cli).P, k)
 
                 End If
             Next
@@ -557,8 +557,8 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
 
             Dim pit As Integer = BinaryResources.GetInt(0)
             Dim lastF As Integer = ColumnSettlementForStressPointRadialIncrease.P.GetUpperBound(BinaryResources.GetInt(1))
-            cl.PYResponsesAt(cli).Pressure = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
-            cl.PYResponsesAt(cli).Displacement = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
+            cl.FRADIAL(cli).P = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
+            cl.FRADIAL(cli).y = New Double(lastF + BinaryResources.GetInt(0) - 1) {}
             Dim FGeoHc_Delta_rc As Double
 
             Dim pi As Double
@@ -614,10 +614,10 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
                 ColumnSettlementForStressPointRadialIncrease.P(m) = Delta_shc * K0c * ((R2 + aDepth) ^ BinaryResources.GetDouble(11) / (R2 ^ BinaryResources.GetDouble(11)))
                 ColumnSettlementForStressPointRadialIncrease.y(m) = sigmaHi1 * ld.Scale
 
-                cl.PYResponsesAt(cli).P(m) = ColumnSettlementForStressPointRadialIncrease.P(m)
+                cl.FRADIAL(cli).P(m) = ColumnSettlementForStressPointRadialIncrease.P(m)
                 ' The per-point curve stores the geotextile term as its displacement, while the
                 ' returned curve stores the settlement sigmaHi1.
-                cl.PYResponsesAt(cli).Displacement(m) = FGeoHc_Delta_rc
+                cl.FRADIAL(cli).y(m) = FGeoHc_Delta_rc
 
 
             Next
@@ -630,8 +630,8 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
                 If ColumnSettlementForStressPointRadialIncrease.y(k) < BinaryResources.GetDouble(8) Then
                     GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.y, k)
                     GeometryHelpers.Array_RemoveItem(ColumnSettlementForStressPointRadialIncrease.P, k)
-                    GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Displacement, k)
-                    GeometryHelpers.Array_RemoveItem(cl.PYResponsesAt(cli).Pressure, k)
+                    GeometryHelpers.Array_RemoveItem(cl.FRADIAL(cli).y, k)
+                    GeometryHelpers.Array_RemoveItem(cl.FRADIAL(cli).P, k)
 
                 End If
             Next

@@ -309,7 +309,7 @@ Partial Module SettlementFitting
                 For stageIndex As Integer = 1 To stageCount
                     'Pilas
                     Dim stageSetting As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSetting, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSetting)
                     stageSetting.PerformTorqueAnalysis = True
                     stageSetting.TorqueFactorProfile = 1
                     stageSetting.PerformDepthAnalysis = True

@@ -61,7 +61,7 @@ Partial Friend Module SettlementFitting
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
             Dim StageBACKUP As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
-            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
+            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
             StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.y)
@@ -111,7 +111,7 @@ Partial Friend Module SettlementFitting
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
             Dim StageBACKUP As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
-            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
+            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
             StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.y)

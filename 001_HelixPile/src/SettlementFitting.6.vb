@@ -270,7 +270,7 @@ Partial Module SettlementFitting
             ' For each Stage
             For j As Integer = 0 To nStages
                 Dim ohu As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(Project.ProjectInfo)
-                Project.Stages(j).GeneralInfo.CopyTo(ohu, Project.ProjectInfo)
+                Project.Stages(j).GeneralInfo.CopyTo(ohu)
                 ohu.PerformTorqueAnalysis = False
                 ohu.TorqueFactorProfile = 0
                 ohu.PerformDepthAnalysis = False
@@ -278,7 +278,7 @@ Partial Module SettlementFitting
                 OuterStagesList.Add(ohu)
             Next
 
-            oPile.CopyTo(OuterStagesList(PileIndex), Project.ProjectInfo)
+            oPile.CopyTo(OuterStagesList(PileIndex))
 
             Dim LastLoadIndex As Integer = FFEM.y.Count - 1
 

@@ -352,13 +352,13 @@ Partial Module SettlementFitting
                 Dim __StressBarTable As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 For _nodeID = 0 To NumberOfNodes
                     Dim _StressBarTable As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(_StructureModel.ProjectInfo)
-                    _StructureModel.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable, _StructureModel.ProjectInfo)
+                    _StructureModel.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable)
                     _StressBarTable.PerformTorqueAnalysis = False
                     _StressBarTable.TorqueFactorProfile = 0
                     _StressBarTable.PerformDepthAnalysis = False
                     __StressBarTable.Add(_StressBarTable)
                 Next
-                stressBarTable1.CopyTo(__StressBarTable(BoringIndex), _StructureModel.ProjectInfo)
+                stressBarTable1.CopyTo(__StressBarTable(BoringIndex))
 
                 Dim __DataSeries1 As New BoringHelpers.Boring(False, False)
                 _SupportedStructureSoilParams.Borings(_StructureModel.BoringIndex).CopyTo(__DataSeries1, False, False)

@@ -1476,7 +1476,7 @@ Module StageListHelpers
         Sub Copy_Methods(ByRef target As StageSettings, ByRef copySoilCodes As Boolean, ByRef copyUpperPressure As Boolean, ByRef option3 As Boolean, _
                          Optional ByRef option4 As Boolean = False, Optional ByRef option5 As Boolean = False)
             If target.GeneralInfo Is Nothing Then target.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo())
-            Me.GeneralInfo.CopyTo(target.GeneralInfo, CountryLookup.GeneralInfo())
+            Me.GeneralInfo.CopyTo(target.GeneralInfo)
             If target.WaveSettings Is Nothing Then target.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If Me.WaveSettings Is Nothing Then Me.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
 

@@ -33,7 +33,7 @@ Partial Module SummaryTableBuilder
         Public Sub CopyStage_Methods(ByRef source As StageListHelpers.StageSettings, ByRef target As StageListHelpers.StageSettings, ByRef copySoilCodes As Boolean, ByRef copyPressures As Boolean, ByRef reserved As Boolean)
 
             If target.GeneralInfo Is Nothing Then target.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.GeneralInfo())
-            source.GeneralInfo.CopyTo(target.GeneralInfo, ProjectInfo)
+            source.GeneralInfo.CopyTo(target.GeneralInfo)
             If target.WaveSettings Is Nothing Then target.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If source.WaveSettings Is Nothing Then source.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If (source.FloodSettings Is Nothing) Then source.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings

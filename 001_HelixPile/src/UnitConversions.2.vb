@@ -149,7 +149,7 @@ Partial Module UnitConversions
         If pa.GeneralInfo Is Nothing Then pa.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.Project3D.GeneralInfo)
         If pb.GeneralInfo Is Nothing Then pb.GeneralInfo = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(CountryLookup.Project3D.GeneralInfo)
 
-        pa.GeneralInfo.CopyTo(pb.GeneralInfo, CountryLookup.Project3D.GeneralInfo)
+        pa.GeneralInfo.CopyTo(pb.GeneralInfo)
 
         '=========First Method are copied
 

@@ -133,7 +133,7 @@ Partial Module SettlementFitting
 
             Dim analyzer As New PileAnalysisModule4.PileAnalyzer()
             Dim settings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings()
-            section.Stages(stageIndex).GeneralInfo.CopyTo(settings, project.GeneralInfo)
+            section.Stages(stageIndex).GeneralInfo.CopyTo(settings)
             settings.PerformSettlementAnalysis = True
             settings.Settlement_Ymax = GeometryHelpers.Array_FindMax(curve.y)
             Dim analysis As New MOD_HelicalPileResults.HelicalPileResults()
