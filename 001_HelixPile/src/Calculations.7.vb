@@ -41,7 +41,7 @@ Partial Module Calculations
             ReDim res.uWaveX(NumSegments + BinaryResources.GetInt(0) - 1)
             ReDim res.uWaveY(NumSegments + BinaryResources.GetInt(0) - 1)
             ReDim res.uFlowX(NumSegments + BinaryResources.GetInt(0) - 1)
-            ReDim res.[as](NumSegments + BinaryResources.GetInt(0) - 1)
+            ReDim res.uFlowY(NumSegments + BinaryResources.GetInt(0) - 1)
             ReDim res.FRADIAL(NumSegments + BinaryResources.GetInt(0) - 1)
             Dim j As Integer
             Dim Pelm() As Double = New Double(NumSegments + BinaryResources.GetInt(0) - 1) {}

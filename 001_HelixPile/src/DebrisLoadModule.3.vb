@@ -130,7 +130,7 @@ Partial Friend Module DebrisLoadModule
             '---------------FLOOD IN UNIT LOAD---------------------
             For ii As Integer = 0 To SplitIndex
                 OutputPileStructure.StressPoints(stage_index).uFlowX(ii) = BinaryResources.GetDouble(8)
-                OutputPileStructure.StressPoints(stage_index).[as](ii) = BinaryResources.GetDouble(8)
+                OutputPileStructure.StressPoints(stage_index).uFlowY(ii) = BinaryResources.GetDouble(8)
             Next
             If IsDistributedLoad = True Then
                 Call render.Add_SimpleText("FLOOD Dynamic GF incorporated to total load")
@@ -153,7 +153,7 @@ Partial Friend Module DebrisLoadModule
                 For ii As Integer = 0 To SplitIndex
                     If (OutputPileStructure.StressPoints(stage_index).Z(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).Z(ii) >= Elevation_TopPile) Then
                         OutputPileStructure.StressPoints(stage_index).uFlowX(ii) += (OutputPileStructure.StressPoints(stage_index).xWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
-                        OutputPileStructure.StressPoints(stage_index).[as](ii) += (OutputPileStructure.StressPoints(stage_index).yWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).uFlowY(ii) += (OutputPileStructure.StressPoints(stage_index).yWidth(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
                     End If
                 Next
             End If

@@ -48,7 +48,7 @@ Partial Public Class FRM_Main
                     Dim riskSettings As New FRM_RiskSettings(CountryLookup.Project3D.DesignSections(currentSection), 0)
                 End If
                 For k As Integer = 0 To CountryLookup.Project3D.DesignSections(currentSection).GetNumberOfStages()
-                    CountryLookup.Project3D.DesignSections(currentSection).Stages(k).GeneralInfo.cn.RiskMethod = SoilCodeDefaults.Columns(pileCode).Cases(0).RiskBasedMethodForPileCapacity
+                    CountryLookup.Project3D.DesignSections(currentSection).Stages(k).GeneralInfo.RiskSettings.RiskMethod = SoilCodeDefaults.Columns(pileCode).Cases(0).RiskBasedMethodForPileCapacity
                 Next
                 Call UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(currentSection), CountryLookup.Project3D.DesignSections(currentSection).Stages(CountryLookup.Project3D.DesignSections(currentSection).CurrentStage))
             End If

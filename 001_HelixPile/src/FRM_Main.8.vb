@@ -294,7 +294,7 @@ Partial Public Class FRM_Main
         UsePileAnalysisProfilesCheck.Checked = section.UseDeepFoundation
 
         HelicalDisturbanceComboBox.SelectedIndex = section.Stages(i).GeneralInfo.ce + 1
-        DepthOptionCheck.Checked = section.Stages(i).GeneralInfo.aw
+        DepthOptionCheck.Checked = section.Stages(i).GeneralInfo.IgnoreStemResistance
 
         'ADDITIONAL LOADING PAGE
         EquipmentCheck.Checked = section.Stages(i).EQ_Use

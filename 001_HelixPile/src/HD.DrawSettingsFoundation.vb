@@ -968,8 +968,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.uFlowX.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.[as](i))
-                xmin = Math.Min(xmin, a.[as](i))
+                xmax = Math.Max(xmax, a.uFlowY(i))
+                xmin = Math.Min(xmin, a.uFlowY(i))
             Next
 
         End Sub
@@ -978,7 +978,7 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.uFlowX.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.uFlowX(i), BinaryResources.GetDouble(11)) + Math.Pow(a.[as](i), BinaryResources.GetDouble(11))))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.uFlowX(i), BinaryResources.GetDouble(11)) + Math.Pow(a.uFlowY(i), BinaryResources.GetDouble(11))))
             Next
 
         End Sub

@@ -5,5 +5,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' </summary>
         ''' <remarks></remarks>
         Public NorlandAdjustmentMethod As Integer
+        ''' <summary>
+        ''' Set from the main window's depth option check box and shown there again.
+        ''' </summary>
+        Public IgnoreStemResistance As Boolean
     End Class
 End Module

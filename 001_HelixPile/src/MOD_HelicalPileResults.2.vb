@@ -452,15 +452,15 @@ Partial Module MOD_HelicalPileResults
         End Sub
         Public Shared Sub AmplifyPYStressResult(ByRef result As PYpileResult, ByRef factor As Double)
             result.MTOP_XX *= factor
-            result.MomentYYTop *= factor
-            result.MomentBottom *= factor
-            result.MomentYYBottom *= factor
-            result.ShearTop *= factor
-            result.ShearYYTop *= factor
-            result.ShearBottom *= factor
-            result.ShearYYBottom *= factor
+            result.MTOP_YY *= factor
+            result.MBOT_XX *= factor
+            result.MBOT_YY *= factor
+            result.VTOP_XX *= factor
+            result.VTOP_YY *= factor
+            result.VBOT_XX *= factor
+            result.VBOT_YY *= factor
             result.Paxial *= factor
-            result.AxialLoad *= factor
+            result.PaxialBot *= factor
         End Sub
         Public Function GetMaxAbsMomentXX() As Double
             Dim maxValue As Double = 0

@@ -100,7 +100,7 @@ Partial Module PileAnalysisModule4
                 NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
                 NewTrapLoad.ResetStages(lg.GetNumberOfStages)
 
-                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.[as](i) = 0 = False Then
+                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.uFlowY(i) = 0 = False Then
 
                     NewTrapLoad.IsActive(Stage) = True
                     NewTrapLoad.name = "Stress Load on Node " & i
@@ -108,8 +108,8 @@ Partial Module PileAnalysisModule4
 
                     NewTrapLoad.Qxs(Stage) = WaveGlobal.uWaveX(i - 1) + WaveGlobal.uFlowX(i - 1)
                     NewTrapLoad.Qxf(Stage) = WaveGlobal.uWaveX(i) + WaveGlobal.uFlowX(i)
-                    NewTrapLoad.Qys(Stage) = WaveGlobal.uWaveY(i - 1) + WaveGlobal.[as](i - 1)
-                    NewTrapLoad.Qyf(Stage) = WaveGlobal.uWaveY(i) + WaveGlobal.[as](i)
+                    NewTrapLoad.Qys(Stage) = WaveGlobal.uWaveY(i - 1) + WaveGlobal.uFlowY(i - 1)
+                    NewTrapLoad.Qyf(Stage) = WaveGlobal.uWaveY(i) + WaveGlobal.uFlowY(i)
 
                     Dim Lsi, Lfi As Double
 

@@ -75,7 +75,7 @@ Partial Module PileAnalysisModule4
                 H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
                 H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
                 Try
-                    GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.PYcriteria(0), oPile, UW, H)
+                    GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
                 Catch EX As Exception
                 End Try
 
@@ -102,7 +102,7 @@ Partial Module PileAnalysisModule4
                 PileLength(i) = LfixInitial
                 H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
                 H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
-                GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.PYcriteria(0), oPile, UW, H)
+                GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
             End If
 
             ReDim GW.Ztorque(N)
@@ -189,9 +189,9 @@ Partial Module PileAnalysisModule4
                     ' The allowable is capped by the critical P-y design load whenever one is
                     ' found.
                     If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.FdepthCOMP(j) = Math.Min(CriticalValues.FdepthCOMP(j), DesignResult_P_cr)
-                    ' Pile.u at this length is kept per length as the pile-weight allowance used
+                    ' Pile.PileWeight at this length is kept per length as the pile-weight allowance used
                     ' in selection.
-                    Pshear(j) = Pile.u
+                    Pshear(j) = Pile.PileWeight
                 Next
 
                 ' Floating-point stepping can stop short of LfreeHere; for example, LfreeHere 10
@@ -234,7 +234,7 @@ Partial Module PileAnalysisModule4
 
                     Dim DesignResult_P_cr As Double = 0
                     If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.FdepthCOMP(j) = Math.Min(CriticalValues.FdepthCOMP(j), DesignResult_P_cr)
-                    Pshear(j) = Pile.u
+                    Pshear(j) = Pile.PileWeight
                 End If
 
 
@@ -266,7 +266,7 @@ Partial Module PileAnalysisModule4
                     'Reconsider result of uz with respect to design values(to avoid errors)
                     CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
                     CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
-                    Pshear(j) = Pile.u
+                    Pshear(j) = Pile.PileWeight
                 Next
 
                 ' Same closing pass as in the settlement branch, without settlement analysis.
@@ -302,7 +302,7 @@ Partial Module PileAnalysisModule4
                     'Reconsider result of uz with respect to design values(to avoid errors)
                     CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
                     CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
-                    Pshear(j) = Pile.u
+                    Pshear(j) = Pile.PileWeight
                 End If
 
 

@@ -60,7 +60,7 @@ Partial Friend Module PileAnalysisModule4
             ReDim z.uWaveX(zo + GetInt(0) - 1)
             ReDim z.uWaveY(zo + GetInt(0) - 1)
             ReDim z.uFlowX(zo + GetInt(0) - 1)
-            ReDim z.[as](zo + GetInt(0) - 1)
+            ReDim z.uFlowY(zo + GetInt(0) - 1)
             ReDim z.FRADIAL(zo + GetInt(0) - 1)
             Dim nhLayerArray(zo + GetInt(0) - 1) As Double
             pileBetaAlpha = GetDouble(86)

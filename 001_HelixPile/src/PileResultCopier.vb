@@ -44,7 +44,7 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.uWaveX, target.uWaveX)
         GeometryHelpers.Array_Copy(source.uWaveY, target.uWaveY)
         GeometryHelpers.Array_Copy(source.uFlowX, target.uFlowX)
-        GeometryHelpers.Array_Copy(source.[as], target.[as])
+        GeometryHelpers.Array_Copy(source.uFlowY, target.uFlowY)
         target.PYpileRES = CopyPYpileResult(source.PYpileRES)
         target.PYpileRESDyn = CopyPYpileResult(source.PYpileRESDyn)
         CopyPYresponse(source.AxialSpring, target.AxialSpring)

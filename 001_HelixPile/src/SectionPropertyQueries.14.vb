@@ -115,7 +115,7 @@ Partial Module SectionPropertyQueries
     End Sub
     Private Sub SetFHWAConstructionDetails(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord)
         If b.InstallDate.HasValue Then
-            a.Pile.ConstructionDetails = CStr(b.InstallDate.Value)
+            a.Pile.InstallationDate = CStr(b.InstallDate.Value)
         End If
         If Not String.IsNullOrEmpty(b.Inspector) Then
             a.Pile.Contractor = b.Inspector

@@ -292,7 +292,7 @@ Partial Module SummaryTableBuilder
         Select Case ResultToBePloted
             Case 0 ' displacement
                 Dim j As Integer
-                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber))
+                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -305,7 +305,7 @@ Partial Module SummaryTableBuilder
             Case 1
                 Dim j As Integer
 
-                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber), UnitConversions.ForceRecalc)
+                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber), UnitConversions.ForceRecalc)
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -315,7 +315,7 @@ Partial Module SummaryTableBuilder
 
             Case 2 ' shear soil pressure
 
-                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber), ShearConsidersUniformLoad)
+                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber), ShearConsidersUniformLoad)
 
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
@@ -329,7 +329,7 @@ Partial Module SummaryTableBuilder
 
             Case 3 ' SOIL PRESSURE - FEA
 
-                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.Results.PYcriteria(LastPrintedStageNumber))
+                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
