@@ -154,7 +154,7 @@ Partial Module PileAnalysisModule2
                 Case MOD_HelicalPileResults.StressPoint.Analysistype.STATIC
                     'impose point load
                     For i = 0 To Me.PointLoads.Count - 1
-                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).Z)
+                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).CoordZ)
                         Dim myload = New FEpointload3D(Math.Round(lNode.x, nPrecision), Math.Round(lNode.y, nPrecision), Math.Round(lNode.z, nPrecision), {Me.PointLoads(i).ForceX}, {Me.PointLoads(i).ForceY}, {Me.PointLoads(i).ForceZ}, {Me.PointLoads(i).MomentXX}, {Me.PointLoads(i).MomentYY}, {0.0}, New Boolean(0) {True})
                         np.Piles(0).addpointload(myload)
                     Next i
@@ -177,7 +177,7 @@ Partial Module PileAnalysisModule2
                     np.StageProperties(0).dynaDt = Me.PrimaryResults.DYN_dt
                     np.StageProperties(0).dynaN = Me.PrimaryResults.DYN_N
                     For i = 0 To Me.PointLoads.Count - 1
-                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).Z)
+                        Dim lNode = pile.getNodeAtL(pile.Z - Me.PointLoads(i).CoordZ)
                         Dim myload = New FEpointload3D(Math.Round(lNode.x, nPrecision), Math.Round(lNode.y, nPrecision), Math.Round(lNode.z, nPrecision), {Me.PointLoads(i).ForceX}, {Me.PointLoads(i).ForceY}, {Me.PointLoads(i).ForceZ}, {Me.PointLoads(i).MomentXX}, {Me.PointLoads(i).MomentYY}, {0.0}, New Boolean(0) {True})
                         np.Piles(0).addpointload(myload)
                     Next i

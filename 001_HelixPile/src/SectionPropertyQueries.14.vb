@@ -170,7 +170,7 @@ Partial Module SectionPropertyQueries
                     ReDim lx.Curve.y(points.Count - 1)
                     For i = 0 To points.Count - 1
                         lx.Curve.P(i) = Math.Abs(points(i).Load)
-                        lx.Curve.y(i) = Math.Abs(points(i).y)
+                        lx.Curve.y(i) = Math.Abs(points(i).Displacement)
                         Console.WriteLine($"{i} {lx.Curve.P(i)} kN {lx.Curve.y(i)} mm")
                     Next
                     If (lx.Curve.P(0) <> t Or lx.Curve.y(0) <> t) Then

@@ -33,7 +33,7 @@ Partial Module SettlementFitting
             Dim SortedDisplacement As New List(Of DisplacementPoint)
             'Store the values from GroundModel
             For n As Integer = 0 To RefGroundModel.P.GetUpperBound(0)
-                SortedDisplacement.Add(New DisplacementPoint With {.Load = RefGroundModel.P(n), .y = RefGroundModel.y(n)})
+                SortedDisplacement.Add(New DisplacementPoint With {.Load = RefGroundModel.P(n), .Displacement = RefGroundModel.y(n)})
             Next
 
             'Find if elastic and plastic part of the curve.

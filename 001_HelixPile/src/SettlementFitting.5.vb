@@ -29,7 +29,7 @@ Partial Module SettlementFitting
             Dim designCurve As New FitState()
             Dim esiCurvePoints As New List(Of DisplacementPoint)
             For i As Integer = 0 To GeosResult.P.GetUpperBound(0)
-                esiCurvePoints.Add(New DisplacementPoint() With {.Load = GeosResult.P(i), .y = GeosResult.y(i)})
+                esiCurvePoints.Add(New DisplacementPoint() With {.Load = GeosResult.P(i), .Displacement = GeosResult.y(i)})
             Next
             designCurve.Multiplier = BinaryResources.GetDouble(17)
             If ProjectInfo.ProjectInfo.UnitSystem > 0 Then designCurve.Multiplier = BinaryResources.GetDouble(626) * ProjectInfo.ProjectInfo.UnitFactor

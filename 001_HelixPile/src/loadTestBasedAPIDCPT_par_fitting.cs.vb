@@ -180,7 +180,7 @@ Partial Module SettlementFitting
             state = New FitState()
             points = New List(Of DisplacementPoint)()
             For i As Integer = 0 To curve.P.GetUpperBound(0)
-                points.Add(New DisplacementPoint() With {.Load = curve.P(i), .y = curve.y(i)})
+                points.Add(New DisplacementPoint() With {.Load = curve.P(i), .Displacement = curve.y(i)})
             Next
 
             state.Multiplier = BinaryResources.GetDouble(17)
