@@ -33,7 +33,7 @@ Partial Friend Module PileAnalysisModule4
 
                 End If
                 If Stage.SPTindex <= profile.SptRecords.Count - BinaryResources.GetInt(0) Then
-                    If AnalysisOptions.LateralAssume.UserIsAppliedLateralAnalysisInputOptions Then
+                    If AnalysisOptions.LateralAssume.EstimatePropertiesFromSPTOrCPT Then
                         AdjustStressPointsLateralAnalysisParameters(profileIndex, Stage, profile.SptRecords(Stage.SPTindex), HPILE, AnalysisOptions)
 
                     End If
@@ -44,7 +44,7 @@ Partial Friend Module PileAnalysisModule4
                 If Stage.DCP_Index <= profile.DCP_Records.Count - BinaryResources.GetInt(0) Then
                     AdjustStressPointsFromDCPrecord(profileIndex, Stage, profile.DCP_Records(Stage.DCP_Index), WEDGEeffect, HPILE, AnalysisOptions.SoilFrictionFromSPT, AnalysisOptions, material, switches)
                     DCPIndex = Stage.DCP_Index
-                    If AnalysisOptions.LateralAssume.UserIsAppliedLateralAnalysisInputOptions Then
+                    If AnalysisOptions.LateralAssume.EstimatePropertiesFromSPTOrCPT Then
 
                         AdjustStressPointsLateralAnalysisParametersDCP(profileIndex, Stage, profile.DCP_Records(Stage.DCP_Index), HPILE, AnalysisOptions)
 

@@ -55,7 +55,7 @@ Partial Module PileAnalysisModule4
                     If HelModule.DCP_Index <= AxialSets.DCP_Records.Count - 1 Then
                         ky = HelModule.DCP_Index
                         AdjustStressPointsFromDCPrecord(index_StressPoint, HelModule, AxialSets.DCP_Records(HelModule.DCP_Index), CodeSet, StressPointRec, PAram.SoilFrictionFromSPT, PAram, PileProperties, PileResults)
-                        If PAram.LateralAssume.i Then
+                        If PAram.LateralAssume.EstimatePropertiesFromSPTOrCPT Then
                             AdjustStressPointsLateralAnalysisParametersDCP(index_StressPoint, HelModule, AxialSets.DCP_Records(HelModule.DCP_Index), StressPointRec, PAram)
                         End If
                     End If

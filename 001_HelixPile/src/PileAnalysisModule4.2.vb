@@ -96,7 +96,7 @@ Partial Friend Module PileAnalysisModule4
                 Dim DD_load As SummaryTableBuilder.LoadCalculator
                 Dim waveTrapLoad As SummaryTableBuilder.LoadCalculator
 
-                If CalculationResults.IsActive(j) AndAlso Not pileInfo(j).LateralAssume.LateralDisabled Then
+                If CalculationResults.IsActive(j) AndAlso Not pileInfo(j).LateralAssume.IgnoreLateralAnalysisSinglepiles Then
                     Dim firstAltFloodStageRan As Integer = -1
                     If pileInfo(j).DownDragSettings.ANALYSIS_TYPE > 0 Then
 

@@ -152,7 +152,7 @@ Partial Module PileAnalysisModule4
         End Sub
         Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef S As SptAnalysis.BoringRecord, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef theAnalysisPrefs As Helical_Analysis_Settings)
 
-            If theAnalysisPrefs.LateralAssume.i = True Then
+            If theAnalysisPrefs.LateralAssume.EstimatePropertiesFromSPTOrCPT = True Then
 
                 For i = 0 To Pile.SL.GetUpperBound(0)
 
@@ -165,7 +165,7 @@ Partial Module PileAnalysisModule4
 
         Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As SoilPileModels.BoreholeData, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef theAnalysisPrefs As Helical_Analysis_Settings)
 
-            If theAnalysisPrefs.LateralAssume.i = True Then
+            If theAnalysisPrefs.LateralAssume.EstimatePropertiesFromSPTOrCPT = True Then
 
                 For i = 0 To Pile.SL.GetUpperBound(0)
 

@@ -349,7 +349,7 @@ Partial Friend Module PileAnalysisModule4
                     stageSettings.Shaft_Friction_Method = profile.Options.Shaft_Friction_Method
                     stageSettings.MyTB.Adhesion_Mode = profile.Options.MyTB.Adhesion_Mode
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
-                    stageSettings.LateralAssume.g = BinaryResources.GetInt(0) <> 0
+                    stageSettings.LateralAssume.IgnoreWaveLoads = BinaryResources.GetInt(0) <> 0
                     ' DfrCurrent from the profile replaces the stage value only when it exceeds
                     ' the reference value. Otherwise the stage's own value stays.
                     If profile.Options.DFRC > BinaryResources.GetDouble(8) Then
@@ -363,7 +363,7 @@ Partial Friend Module PileAnalysisModule4
                     section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings)
                     stageSettings.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
-                    stageSettings.LateralAssume.g = BinaryResources.GetInt(0) <> 0
+                    stageSettings.LateralAssume.IgnoreWaveLoads = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     stageSettings.PerformDepthAnalysis = BinaryResources.GetInt(1) <> 0
                     result.Add(stageSettings)

@@ -539,7 +539,7 @@ Partial Module SummaryTableBuilder
 
         Public Sub SetLateralAnalysisModeAllStagesIgnore(ByRef ignore As Boolean)
             For Each stageSettings As StageListHelpers.StageSettings In Stages()
-                stageSettings.GeneralInfo.LateralAssume.h = ignore
+                stageSettings.GeneralInfo.LateralAssume.IgnoreLateralAnalysisSinglepiles = ignore
             Next
         End Sub
     End Class
