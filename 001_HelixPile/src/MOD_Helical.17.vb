@@ -236,11 +236,11 @@ Partial Module MOD_Helical
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUlt, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUltGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yAll, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yALLGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows
