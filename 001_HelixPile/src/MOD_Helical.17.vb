@@ -77,12 +77,12 @@ Partial Module MOD_Helical
                 If ProjectID.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
                     'write design life
                     CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
-                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.aq(i), 2) 'Cum head of steel loss
+                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.TlossSteel(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
-                    CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
+                    CompiledData(4, k) = Math.Round(Math.Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
 
                     'check if necking can be doable
-                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Sqrt(Pi ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
+                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Math.Sqrt(Math.PI ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
                         'define one string to significy the necking of the rod
                         CompiledData(5, k) = "X"
                     Else
@@ -236,11 +236,11 @@ Partial Module MOD_Helical
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUlt, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUltGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yAll, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yALLGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows

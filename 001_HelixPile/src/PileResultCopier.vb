@@ -44,14 +44,14 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.uWaveX, target.uWaveX)
         GeometryHelpers.Array_Copy(source.uWaveY, target.uWaveY)
         GeometryHelpers.Array_Copy(source.uFlowX, target.uFlowX)
-        GeometryHelpers.Array_Copy(source.[as], target.[as])
+        GeometryHelpers.Array_Copy(source.uFlowY, target.uFlowY)
         target.PYpileRES = CopyPYpileResult(source.PYpileRES)
         target.PYpileRESDyn = CopyPYpileResult(source.PYpileRESDyn)
         CopyPYresponse(source.AxialSpring, target.AxialSpring)
         CopyPYresponse(source.AxialSpringTension, target.AxialSpringTension)
         CopyPYresponse(source.PYpileSTR, target.PYpileSTR)
         target.PYpileRES3D = CopyPYpileResult(source.PYpileRES3D)
-        CopyPYresponse(source.PYResponsesAt, target.PYResponsesAt)
+        CopyPYresponse(source.FRADIAL, target.FRADIAL)
         target.Vxmax = source.Vxmax
         target.Vymax = source.Vymax
         target.Mxmax = source.Mxmax

@@ -133,7 +133,7 @@ Partial Module SettlementFitting
 
             Dim analyzer As New PileAnalysisModule4.PileAnalyzer()
             Dim settings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings()
-            section.Stages(stageIndex).GeneralInfo.CopyTo(settings, project.GeneralInfo)
+            section.Stages(stageIndex).GeneralInfo.CopyTo(settings)
             settings.PerformSettlementAnalysis = True
             settings.Settlement_Ymax = GeometryHelpers.Array_FindMax(curve.y)
             Dim analysis As New MOD_HelicalPileResults.HelicalPileResults()
@@ -180,7 +180,7 @@ Partial Module SettlementFitting
             state = New FitState()
             points = New List(Of DisplacementPoint)()
             For i As Integer = 0 To curve.P.GetUpperBound(0)
-                points.Add(New DisplacementPoint() With {.Load = curve.P(i), .y = curve.y(i)})
+                points.Add(New DisplacementPoint() With {.Load = curve.P(i), .Displacement = curve.y(i)})
             Next
 
             state.Multiplier = BinaryResources.GetDouble(17)
