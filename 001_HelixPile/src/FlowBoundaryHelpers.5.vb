@@ -69,7 +69,7 @@ Partial Module FlowBoundaryHelpers
                         SoilModel.SoilZone.AdjustBoringForZones(PassiveWallOuterBoring, g_i_WallIndex, ActiveWall.RightSurface(BinaryResources.GetInt(1)).X, FEM_Data, Project_Settings.SoilZones)
                     End If
 
-                    Water_SimpleFlow(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, ActiveWallOuterBoring, FEM_Data, Project_Settings.ProjectInfo, Project_Settings.Walls(BinaryResources.GetInt(1)).Layer_Info, GUI_Progress, PassiveWallOuterBoring)
+                    Water_SimpleFlow(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, ActiveWallOuterBoring, FEM_Data, Project_Settings.ProjectInfo, Project_Settings.Walls(BinaryResources.GetInt(1)).GroundWater, GUI_Progress, PassiveWallOuterBoring)
 
                 Else
 

@@ -44,6 +44,11 @@ Partial Friend Module SummaryTableBuilder
 
     End Sub
 
+    ' The support type of the default helical pile, the 0 the twin SetDefaultSupports (MOD_DesignSection.7) gives it.
+    Private Enum xcSupportType
+        HELICALPILES_Type = 0
+    End Enum
+
     Public Sub SetDefaultSupports(ByRef HPs As List(Of CylinderDrawings.PileRenderer), ByVal stage As Integer, ByRef sp As DesignSection)
         Dim i As Integer
         Dim Lfree As Double

@@ -182,7 +182,7 @@ Partial Module WarningChecks
             For i = 1 To DeepExCase.GetNumberOfWalls
 
                 Dim isRT As Boolean = False
-                If DeepExCase.UseRT_Wall(i) And DeepExCase.Walls(i).SectionData.GeneralType = 3 Then
+                If DeepExCase.UseRT_Wall(i) And DeepExCase.Walls(i).TieRods.GeneralType = 3 Then
                     isRT = True
                 End If
 
