@@ -240,7 +240,7 @@ Partial Module AlignmentModule
         End Sub
         Function GetLength() As Double
 
-            Dim pl As List(Of SlabReinforcement.SlabPoint) = GenerateNodes()
+            Dim pl As List(Of SlabReinforcement.SlabPoint) = GenereratePathPointList()
             If pl Is Nothing Then Return 0
 
             If pl.Count <= 1 Then Return 0

@@ -3,6 +3,30 @@ Imports HelixPile.ObbeNia
 
 Partial Module AlignmentModule
 
+    ''' <summary>
+    ''' The points where the segment a-b crosses the path in plan, each with the elevation of the
+    ''' path interpolated at the crossing; Nothing for a path of fewer than two points.
+    ''' </summary>
+    Public Function Path3D_Segment_Intersect_List(ByRef path As List(Of SlabReinforcement.SlabPoint), ByRef a As SlabReinforcement.SlabPoint, ByRef b As SlabReinforcement.SlabPoint) As List(Of SlabReinforcement.SlabPoint)
+        If path Is Nothing OrElse path.Count < 2 Then Return Nothing
+        Dim found As New List(Of SlabReinforcement.SlabPoint)
+        For i As Integer = 1 To path.Count - 1
+            Dim p0 As SlabReinforcement.SlabPoint = path(i - 1)
+            Dim p1 As SlabReinforcement.SlabPoint = path(i)
+            Dim cross As New SlabReinforcement.SlabPoint
+            If GeometryHelpers.LineSegmentsIntesect(p0, p1, a, b, cross) Then
+                Dim L As Double = GeometryHelpers.Node_DistancePlan(p0, p1)
+                If L > 0 Then
+                    cross.Z = p0.Z + (p1.Z - p0.Z) * GeometryHelpers.Node_DistancePlan(p0, cross) / L
+                Else
+                    cross.Z = p0.Z
+                End If
+                found.Add(cross)
+            End If
+        Next
+        Return found
+    End Function
+
 
     Partial Public Class Station
 

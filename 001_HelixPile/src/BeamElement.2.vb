@@ -220,7 +220,7 @@ Partial Friend Class BeamElement
         If WithSteel Then 'if withsteel input is true .
             Dim a0 As New SectionModule.ConcreteSection(0)
             SectionConcreteSection.Copy(a0) 'the concrete section is copied t the temp a0
-            a0 = a0.RescaleSection(scale)
+            a0 = a0.RescaleSection(scale, False)
             getConcreteSection = a0
         Else
             getConcreteSection = SectionConcreteSection

@@ -395,7 +395,7 @@ Public Class FRM_RadiusAnalysis
         Dim NewPoint1 = Point1.Clone
         Dim NewPoint2 = Point1.Clone
         Dim NewPoint2_3 = Point1.Clone
-        Dim Circlepoints As List(Of SlabReinforcement.SlabPoint) = AlignmentModule.Alignment.ArcPoints(Point2, Point2_3, Point1, 1)
+        Dim Circlepoints As List(Of SlabReinforcement.SlabPoint) = AlignmentModule.Alignment.ArcPoints(Point2, Point2_3, Point1, 1, 42)
         Dim PAEnlarged As Double = 0.0#
         Dim BAEnlarged As Double = 0.0#
         If GeometryHelpers.Node_Distance(Point3, Point1) > GeometryHelpers.Node_Distance(Point2, Point1) Then

@@ -45,11 +45,11 @@ Partial Module MOD_PileClass
             GS.MinValue = 10
             GS.MaxValue = 5
             Select Case MyInfo.UnitSystem
-                Case UnitSystems.Metric
+                Case SegmentalJointTools.eUnitSystem.Metric
                     Xmin = 0
                     GS.MinValue = 10
                     GS.MaxValue = 5
-                Case Is >= UnitSystems.US
+                Case Is >= SegmentalJointTools.eUnitSystem.US
                     Xmin = 0
                     GS.MinValue = 50
                     GS.MaxValue = 10

@@ -2,6 +2,14 @@ Partial Friend Module SummaryTableBuilder
 
     Partial Public Class DesignSection
 
+        ''' <summary>
+        ''' A second (right) wall analysed by the conventional method works as a dead man: the case
+        ''' the calculation checks with ExamineDeadManWallSafetyFactors (SoilSpringSetup.105).
+        ''' </summary>
+        Public Function IsDeadManWall() As Boolean
+            Return UseRightWall AndAlso UseConventional
+        End Function
+
         Public Function GenerateDescription(ByRef myRetainingWalls As CountryLookup.ProjectModel) As List(Of String)
             Dim sout As New List(Of String)
             Dim numWall As Integer = GetNumberOfWalls()

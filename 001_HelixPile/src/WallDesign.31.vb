@@ -74,7 +74,7 @@ Partial Friend Module WallDesign
             modulus = materialModulus
             thickness = SlopeStability.PAR_GEN_WALL_TH(section, modulus, units.UnitSystem, units, label, thicknessNote, True, 1, Nothing, project, True)
             concreteModulus = project.Concrete(section.ConcMatIndex).ElasticModulus
-            If units.UnitSystem = UnitSystemENUM.Imperial Then modulus *= BinaryResources.GetDouble(305) : concreteModulus *= BinaryResources.GetDouble(305) Else modulus *= units.Width : concreteModulus *= units.Width
+            If units.UnitSystem = SegmentalJointTools.eUnitSystem.IMP Then modulus *= BinaryResources.GetDouble(305) : concreteModulus *= BinaryResources.GetDouble(305) Else modulus *= units.Width : concreteModulus *= units.Width
             inertia = thickness ^ 3 / 12.0#
             plate.ElasticModulus1 = ReturnEquivalentE(modulus, inertia, plate.Depth)
             inertia = plate.Depth ^ 3 / 12.0#
@@ -230,7 +230,7 @@ Partial Friend Module WallDesign
             Dim plate As New UserPlate
             Dim modulus As Double
             modulus = material.ElasticModulus
-            If units.UnitSystem = UnitSystemENUM.Imperial Then modulus *= BinaryResources.GetDouble(305) Else modulus *= units.Width
+            If units.UnitSystem = SegmentalJointTools.eUnitSystem.IMP Then modulus *= BinaryResources.GetDouble(305) Else modulus *= units.Width
             plate.Depth = thickness
             plate.ElasticModulus1 = modulus
             plate.ElasticModulus2 = modulus
