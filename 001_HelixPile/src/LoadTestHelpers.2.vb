@@ -11,7 +11,7 @@ Partial Module LoadTestHelpers
                                  Optional counties As Dictionary(Of Integer, String) = Nothing) As ImportContext
         If pileTypes Is Nothing Then pileTypes = LoadPileTypes(conn)
         If soilClasses Is Nothing Then soilClasses = LoadSoilClassifications(conn)
-        If counties Is Nothing Then counties = LoadZallerelCounties(conn)
+        If counties Is Nothing Then counties = LoadIowaCounties(conn)
 
         Dim test As New ImportContext
 

@@ -266,7 +266,7 @@ Partial Module LoadTestHelpers
                     For ii As Integer = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
                         If MyBoring.LoadTestRecords(ii) IsNot Nothing Then
                             'and the pile ID matches the current pile
-                            If CDbl(MyBoring.LoadTestRecords(ii).d) = pileRecord.ID OrElse IsExactPileMatch(MyBoring.LoadTestRecords(ii).Name, pileRecord.ID) Then
+                            If CDbl(MyBoring.LoadTestRecords(ii).PileID) = pileRecord.ID OrElse IsExactPileMatch(MyBoring.LoadTestRecords(ii).Name, pileRecord.ID) Then
                                 additionalLateraladditionalCompressionIndices.Add(ii)
                             End If
                         End If
