@@ -259,5 +259,37 @@ Partial Module SteelDesignChecks
             F.Add_SimpleEqual(TextDecoder.Decode("", 62805), "", Math.Round(PostP.StressCheck, BinaryResources.GetInt(2)), Symbol)
 
         End Sub
+
+        ''' <summary>
+        ''' EN 1993-1-1 (6.61), member in bending and axial compression: NEd / (chi NRk / gammaM1)
+        ''' + kyy (My,Ed + dMy,Ed) / (chiLT My,Rk / gammaM1) + kyz (Mz,Ed + dMz,Ed) / (Mz,Rk / gammaM1).
+        ''' Returns the utilization; NbRd, MbRd and MzRd take the three design resistances.
+        ''' </summary>
+        Private Function EC7_CombinedCheck_General_EQ_661(ByRef NEd As Double, ByRef khi As Double, ByRef NRk As Double, ByRef k_y As Double, ByRef MyEd As Double, ByRef dMyEd As Double, ByRef khiLT As Double, ByRef MyRk As Double,
+                                                          ByRef k_z As Double, ByRef MzEd As Double, ByRef dMzEd As Double, ByRef MzRk As Double, ByRef gammaM1 As Double, ByRef F As FormulaFormatting.FractionBuilder, ByRef US As ProjectInfoHelper.ProjectInfo2,
+                                                          ByRef MbRd As Double, ByRef MzRd As Double, ByRef NbRd As Double) As Double
+            Return EC7_CombinedCheck_Sum("(6.61)", NEd, khi, NRk, k_y, MyEd + dMyEd, khiLT, MyRk, k_z, MzEd + dMzEd, MzRk, gammaM1, F, US, MbRd, MzRd, NbRd)
+        End Function
+
+        ''' <summary>
+        ''' EN 1993-1-1 (6.62): the same sum with the buckling factor chi about z and the factors kzy and kzz
+        ''' in the places of (6.61)'s.
+        ''' </summary>
+        Private Function EC7_CombinedCheck_General_EQ_662(ByRef NEd As Double, ByRef khi As Double, ByRef NRk As Double, ByRef k_y As Double, ByRef MyEd As Double, ByRef dMyEd As Double, ByRef khiLT As Double, ByRef MyRk As Double,
+                                                          ByRef k_z As Double, ByRef MzEd As Double, ByRef dMzEd As Double, ByRef MzRk As Double, ByRef gammaM1 As Double, ByRef F As FormulaFormatting.FractionBuilder, ByRef US As ProjectInfoHelper.ProjectInfo2,
+                                                          ByRef MbRd As Double, ByRef MzRd As Double, ByRef NbRd As Double) As Double
+            Return EC7_CombinedCheck_Sum("(6.62)", NEd, khi, NRk, k_y, MyEd + dMyEd, khiLT, MyRk, k_z, MzEd + dMzEd, MzRk, gammaM1, F, US, MbRd, MzRd, NbRd)
+        End Function
+
+        Private Function EC7_CombinedCheck_Sum(ByVal equation As String, ByVal NEd As Double, ByVal khi As Double, ByVal NRk As Double, ByVal k_y As Double, ByVal MyEd As Double, ByVal khiLT As Double, ByVal MyRk As Double,
+                                               ByVal k_z As Double, ByVal MzEd As Double, ByVal MzRk As Double, ByVal gammaM1 As Double, ByRef F As FormulaFormatting.FractionBuilder, ByRef US As ProjectInfoHelper.ProjectInfo2,
+                                               ByRef MbRd As Double, ByRef MzRd As Double, ByRef NbRd As Double) As Double
+            NbRd = khi * NRk / gammaM1
+            MbRd = khiLT * MyRk / gammaM1
+            MzRd = MzRk / gammaM1
+            Dim ratio As Double = NEd / NbRd + k_y * MyEd / MbRd + k_z * MzEd / MzRd
+            F.Add_SimpleEqual("EN 1993-1-1 " & equation, "", CStr(Math.Round(ratio, US.Flags)), "")
+            Return ratio
+        End Function
     End Class
 End Module
