@@ -289,7 +289,7 @@ Module MOD_DCP
             Dim MySL As New Soil
             Dim MyU As Integer
             Dim E, G, LA As Double
-            Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
+            Dim MYWEL As Double = FlowBoundaryHelpers.Water_EL(MyN, X, DS1)
             Dim MYW As Double = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
             ' Effective stress at EL. It is recomputed per sample only when
             ' OptConsiderSressChanges is set; otherwise every sample uses this first value.
@@ -388,7 +388,7 @@ Module MOD_DCP
             Dim MySL As New Soil
             Dim MyU As Integer
             Dim E, G, LA, ELLL As Double
-            Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
+            Dim MYWEL As Double = FlowBoundaryHelpers.Water_EL(MyN, X, DS1)
             Dim MYW As Double
             Dim MySVE As Double
             Dim Ecum, Gcum As Double

@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' passed in is the first layer of the stage's temporary user code.
                         FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, myUS.Cases(0),
                                         FlowActive, MyCloadQ, False, False, RES.MyXML(MyN),
-                                       Vflow, myFlowANG, PILEx)
+                                       Vflow, myFlowANG, PILEx, BinaryResources.GetDouble(8))
                     End If
                 End If
             Next
@@ -214,7 +214,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, TempUserCode.Cases(0),
                                                                     isFLOWcheckingThrust, myCLQload, False, False, RES.MyXML(MyN),
-                                                                    Vflow, myFlowANG, PILEx)
+                                                                    Vflow, myFlowANG, PILEx, BinaryResources.GetDouble(8))
             End If
 
         End Sub

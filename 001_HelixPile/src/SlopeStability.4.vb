@@ -25,8 +25,8 @@ Partial Module SlopeStability
         Dim tk As Double = BinaryResources.GetDouble(86)
         If AnalysisType = 0 Then tk = BinaryResources.GetDouble(305)
         If AnalysisType > 2 Then tk = cncate.Width
-        PAR_ADD_MAT = "(k=" & WallName & TAB & WallData.Esteel * tk & "/in/ft)"
-        PAR_ADD_MAT = PAR_ADD_MAT & "(k=" & WallName & "_C" & TAB & WallData.Econc * tk & "/in/ft)"
+        PAR_ADD_MAT = "(k=" & WallName & vbTab & WallData.Esteel * tk & "/in/ft)"
+        PAR_ADD_MAT = PAR_ADD_MAT & "(k=" & WallName & "_C" & vbTab & WallData.Econc * tk & "/in/ft)"
 
         Return PAR_ADD_MAT
     End Function
