@@ -653,7 +653,7 @@ addStagePoint5:
                         _clickXs(BinaryResources.GetInt(3)) = MouseX
                         _clickYs(BinaryResources.GetInt(3)) = _clickYs(BinaryResources.GetInt(0))
                         Try
-                            CalculationModule.WallBuilder.AddNewSurfaceSurchargeWithForm(CountryLookup.Project3D.DesignSections, sectionIndex, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), _clickXs(BinaryResources.GetInt(3)), _clickYs(BinaryResources.GetInt(3)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), stageIndex, BinaryResources.GetInt(0) <> 0)
+                            CalculationModule.DefaultHandler.AddNewSurfaceSurchargeWithForm(CountryLookup.Project3D.DesignSections, sectionIndex, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), _clickXs(BinaryResources.GetInt(3)), _clickYs(BinaryResources.GetInt(3)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), stageIndex, BinaryResources.GetInt(0) <> 0)
                         Catch ex As Exception
                         End Try
                         CachedStageIndex = BinaryResources.GetInt(1)
