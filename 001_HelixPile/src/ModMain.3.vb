@@ -82,9 +82,9 @@ Partial Module ModMain
 
 
         Try
-            Dim UB As Integer = PrestressedReinforcements.Count - 1
+            Dim UB As Integer = MOD_Strands.SteelStrands.Count - 1
             For I = 0 To UB
-                PrestressedReinforcements(I).ModifyUnits(U, DoRound)
+                MOD_Strands.SteelStrands(I).ModifyUnits(U, DoRound)
             Next
 
         Catch ex As Exception
