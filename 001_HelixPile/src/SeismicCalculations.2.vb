@@ -2,6 +2,8 @@ Imports System.Math
 
 Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
+        ' Half the sum of the pressures at a layer's two ends: the trapezoid rule of the seismic thrust (as MOD_Seismic sums it)
+        Private Const EQ_Wall_density As Double = 0.5
 #Region "CALCULATE SEISMIC PRESSURES ON WALL GRID OF BASE/COMBINE"
         Public Shared Sub Calculate_Seismic_PresBase(ByRef i_Input1 As Integer, ByRef i_Input2 As Integer, ByRef c As WallAnalysis.WallSolver, ByRef d_Wall As StageListHelpers.StageSettings, ByRef f As FlowBoundaryHelpers.FlowSettings, ByRef ic As ProjectInfoHelper.ProjectInfo2, ByRef hb As BoringHelpers.Boring, ByRef h As SoilCodeDefaults.SoilCodeSet, ByVal CalculateSeismicPressure As Boolean, ByRef s_MSG As String, ByVal i_BaseCombine_flg As Boolean, ByRef j As SummaryTableBuilder.DesignSection, ByRef b_ShowCalcHandlers As Boolean, ByRef ThisLayerSeismic As List(Of EarthPressure.SoilLayer2), ByRef s_MSG_AddSpace As String, ByRef b_CollectDeltas As Boolean, ByRef e As FormulaFormatting.FractionBuilder, ByRef Kwritter As FileUtilities.LogFile, ByRef d As CountryLookup.ProjectModel)
             'Calculate Earthquake loads
