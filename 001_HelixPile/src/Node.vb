@@ -49,7 +49,7 @@ Public Class FEquadTriangle
         Me.LoadY = wy
         Me.StiffnessX = kx
         Me.StiffnessY = ky
-        If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = unitSys.KNm Then
+        If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = UnitConversions.UnitConversion.enumUnitSystem.SI Then
             mass = -wy / 9.81
         Else
             mass = -wy / 386
