@@ -301,6 +301,26 @@ Public Class FRM_EditSurfaceLine
 
     End Sub
 
+    ''' <summary>
+    ''' Reads the parameter grid back into the line's properties, one row per segment: the first column
+    ''' only when the line uses one parameter (ParametersUsed 0, as Update_GRIDPROP shows it), else all three.
+    ''' </summary>
+    Private Sub GetParameterGrid(ByVal parametersUsed As Integer, ByRef line As SurfaceLineModule.SurfaceLine)
+        Dim lastRow As Integer = ParametersGrid.Rows.Count - 1
+        If lastRow >= 0 AndAlso ParametersGrid.Rows(lastRow).IsNewRow Then lastRow -= 1
+        If lastRow < 0 Then Exit Sub
+        ReDim Preserve line.Property1(lastRow)
+        ReDim Preserve line.Property2(lastRow)
+        ReDim Preserve line.Property3(lastRow)
+        For i As Integer = 0 To lastRow
+            line.Property1(i) = ParametersGrid.Rows(i).Cells(0).Value
+            If parametersUsed <> 0 Then
+                line.Property2(i) = ParametersGrid.Rows(i).Cells(1).Value
+                line.Property3(i) = ParametersGrid.Rows(i).Cells(2).Value
+            End If
+        Next
+    End Sub
+
     Private Sub DGR_L_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles PointsGrid.UserDeletingRow
 
 
