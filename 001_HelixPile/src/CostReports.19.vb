@@ -4,6 +4,8 @@ Partial Module CostReports
 
     Public Sub Draw_TotalCostGraph_vs_Time(ByRef g As Object, ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef Boundaries As ConstructionTeamXml.DateBoundaries, ByRef mgrph As CostInputs, ByVal UseUPB As Boolean, ByRef MainFrmMain1 As CountryLookup.ProjectModel)
 
+        ' Minor ticks per labelled step of the cost axis, as the cost-by-stage graph divides it
+        Const Axis_Tick_Count As Integer = 10
         Dim gz As Drawing.Graphics = g.Graphics
         Dim ScrnWidth As Integer
         Dim ScrnHeight As Integer
