@@ -8,7 +8,7 @@ Partial Public Class FRM_ModSupport
     Public Sub New(ByRef MyCurrentSP As Integer, ByVal MyStage As Integer, ByVal nSectionCur1 As Integer, ByRef ValuesAreChangedB As Boolean)
 
         ' This call is required by the designer.
-        Elegant.Ui.RibbonLicenser.LicenseKey = RibbonLicense.LicenseKey
+        Elegant.Ui.RibbonLicenser.LicenseKey = Elegant.Ui.RibbonLicenser.LicenseKey
         InitializeComponent()
         InitFormLocale()
         ' Add any initialization after the InitializeComponent() call.

@@ -75,8 +75,8 @@ Public Module MOD_Anchor3Dintersectors
             Next
 
             Dim Table(1, ROWS) As String
-            Table(0, 0) = dk.Long_Strings(552, par.language)
-            Table(1, 0) = dk.Long_Strings(553, par.language)
+            Table(0, 0) = dk.Long_Strings(552, Localization.language)
+            Table(1, 0) = dk.Long_Strings(553, Localization.language)
 
             Dim i As Integer = 0
 
@@ -92,7 +92,7 @@ Public Module MOD_Anchor3Dintersectors
                         If k >= 0 Then st = st + M1.Anchors(k).Name + ", "
                     Next
                     If st.EndsWith(", ") Then st = st.Substring(0, st.Length - 2)
-                    If st = "" Then st = dk.Long_Strings(1028, par.language)
+                    If st = "" Then st = dk.Long_Strings(1028, Localization.language)
                     Table(1, i) = st
 
                 End If

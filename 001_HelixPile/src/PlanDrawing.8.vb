@@ -39,10 +39,10 @@ Partial Friend Module PlanDrawing
             Dim x As Integer = Math.Min(stage, CostStatics.Current.nrw.GetUpperBound(0))
             If x < 0 Then Return
             Dim pl As CostReports.CostResult = CostStatics.Current.nrw(x)
-            Dim str As String = dk.Long_Strings(485, par.language) & Math.Round(pl.Factor1, 2) & dk.Long_Strings(486, par.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, par.language)
+            Dim str As String = dk.Long_Strings(485, Localization.language) & Math.Round(pl.Factor1, 2) & dk.Long_Strings(486, Localization.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, Localization.language)
             If (pl.dn > 0) Then
-                str += dk.Long_Strings(488, par.language) & Math.Round(pl.Factor1 - pl.dn, 2) & dk.Long_Strings(486, par.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, par.language)
-                str += dk.Long_Strings(489, par.language) & Math.Round(pl.dn, 2) & dk.Long_Strings(486, par.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, par.language)
+                str += dk.Long_Strings(488, Localization.language) & Math.Round(pl.Factor1 - pl.dn, 2) & dk.Long_Strings(486, Localization.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, Localization.language)
+                str += dk.Long_Strings(489, Localization.language) & Math.Round(pl.dn, 2) & dk.Long_Strings(486, Localization.language) & M.CostInputs(0).CUR.DES & dk.Long_Strings(487, Localization.language)
             End If
 
             Dim x1 As Single = X0 + (d30.XScale * (d30.Xmax - d30.Xmin) / 2)

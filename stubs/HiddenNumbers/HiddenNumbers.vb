@@ -76,3 +76,19 @@ Public Module HiddenNumberNames
     Public ReadOnly Property singleIni As Single = 1
     Public ReadOnly Property single3 As Single = 1
 End Module
+
+' Hidden numbers read by id under other names: PW and mm2gf (GeotacImporter's triaxial graph
+' settings, Class_TriaxialTest.vb, whose twin in GeotacImporter.6 reads BinaryResources.GetFloat(0)
+' and GetDouble(17) in the same places) and ToMétric (the CPT bottom buffer in FRM_Main.5). They
+' reach the same stand-in: the double read, whatever the id.
+Public Module HiddenNumberLookups
+    Public Function PW(id As Integer) As Double
+        Return BinaryResources.GetDouble(id)
+    End Function
+    Public Function mm2gf(id As Integer) As Double
+        Return BinaryResources.GetDouble(id)
+    End Function
+    Public Function ToMétric(id As Integer) As Double
+        Return BinaryResources.GetDouble(id)
+    End Function
+End Module
