@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' levels on each face. Nodes below WallBottomActive get zero pressure, but their HTL/HTR
         ''' entries are not written and keep whatever they held before.
         ''' </summary>
-        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             Dim Nstages As Integer = DS.GetNumberOfStages
             Dim S As Integer
             Dim convert As Double = 1000.0
@@ -69,7 +69,7 @@ Partial Module MOD_DeepCalculator
             ' The left level can then come from the custom line while the right one stays at the
             ' Y_water value.
             Try
-                If MyGWT.UseCustomSurface Then
+                If MyGWT.UseWaterLine Then
                     hwExSurfaceL = MyGWT.CustomSurface.Y_Surface(MyW.RES.x)
                     hwExSurfaceR = MyGWT.CustomSurface.Y_Surface(xr)
 
@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
@@ -202,7 +202,7 @@ Partial Module MOD_DeepCalculator
             yl = MODwater.Y_water(S, MyST.WaterData, x1, x1)
             yr = MODwater.Y_water(S, MyST.WaterData, x2, x2)
             Try
-                If MyGWT.UseCustomSurface Then
+                If MyGWT.UseWaterLine Then
                     yl = MyGWT.CustomSurface.Y_Surface(x1)
                     yr = MyGWT.CustomSurface.Y_Surface(x2)
 
@@ -654,7 +654,7 @@ Partial Module MOD_DeepCalculator
         ''' above the wall bottom, each face is replaced between its start node and the wall bottom
         ''' by a straight line to a common toe pressure.
         ''' </summary>
-        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             'find water level
             Dim x As Double
             Dim xr As Double
@@ -670,7 +670,7 @@ Partial Module MOD_DeepCalculator
 
             'find water level
             Ywl = MyGWT.Z
-            Ywr = MyGWT.Zexc
+            Ywr = MyGWT.PrimaryValue
             x = MyW.RES.x 'i = 0
             xr = MyW.RES.x + MyW.RES.W
             ysl = ModMain.Y_Surface(x, MyST)

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="MyGWT"></param>
         ''' <param name="DS"></param>
         ''' <param name="MyScratch"></param>
-        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
 
             ' The left face is at RES.x and the right face one wall thickness further, e.g. x = 10
             ' and W = 0.6 give xR = 10.6.

@@ -344,10 +344,10 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.PrimaryValue + lower right surcharge y2)
                 ' A custom water surface replaces both water levels with its elevation at the
                 ' wall x.
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
@@ -456,8 +456,8 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.PrimaryValue + lower right surcharge y2)
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
@@ -560,8 +560,8 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.PrimaryValue + lower right surcharge y2)
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

@@ -76,10 +76,10 @@ Partial Module MOD_DeepCalculator
             For j As Integer = 0 To NumLL
                 w = MyST(j).LeftSurface.GetUpperBound(0)
                 x = MyST(j).WaterData.Z
-                y = MyST(j).WaterData.Zexc
+                y = MyST(j).WaterData.PrimaryValue
                 ' A custom water surface replaces both levels with one elevation taken at the wall
                 ' x, so both sides get the same water level.
-                If MyST(j).WaterData.UseCustomSurface Then
+                If MyST(j).WaterData.UseWaterLine Then
                     x = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     y = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

@@ -393,9 +393,9 @@ Partial Module MOD_DeepCalculator
                 ' Left springs use the water level Z and right springs use Zexc. A custom water
                 ' surface replaces both with the same level at the wall x.
                 T1 = MyST(I01).WaterData.Z
-                T2 = MyST(I01).WaterData.Zexc
+                T2 = MyST(I01).WaterData.PrimaryValue
 
-                If MyST(I01).WaterData.UseCustomSurface Then
+                If MyST(I01).WaterData.UseWaterLine Then
                     T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
@@ -491,9 +491,9 @@ Partial Module MOD_DeepCalculator
             For I01 = 0 To ns
                 Dim I1 As Integer = MyST(I01).LeftSurface.GetUpperBound(0)
                 T1 = MyST(I01).WaterData.Z
-                T2 = MyST(I01).WaterData.Zexc
+                T2 = MyST(I01).WaterData.PrimaryValue
 
-                If MyST(I01).WaterData.UseCustomSurface Then
+                If MyST(I01).WaterData.UseWaterLine Then
                     T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

@@ -99,7 +99,7 @@ Partial Module MOD_DesignSection
                     ' True. This line is outside any Try, so an exception here leaves the method.
                     Dim dummy = SoilCodeDefaults.ColumnList.Count - 1
                     If ST2.MultCode.Count = 0 Then
-                        ST2.MultCode.Add(New MultCodeUse With {.UseCode = True})
+                        ST2.MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = True})
                     End If
                 End Try
             Else
@@ -107,7 +107,7 @@ Partial Module MOD_DesignSection
                     ' If this throws, ST2 gets no default entry and the exception is dropped.
                     Dim dummy = SoilCodeDefaults.ColumnList.Count - 1
                     If ST2.MultCode.Count = 0 Then
-                        ST2.MultCode.Add(New MultCodeUse With {.UseCode = False})
+                        ST2.MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = False})
                     End If
                 Catch ex As Exception
 

@@ -101,8 +101,8 @@ Module MOD_DesignSection
                     ' codes are off, none is selected or the lookup throws, which cannot be told
                     ' apart from a real index 0.
                     For i = 0 To Me.Stages(0).MultCode.Count - 1
-                        If Me.Stages(0).MultCode(i).UseCode = True Then
-                            tempCodeIndex = Me.Stages(0).MultCode(i).UserCodeIndex
+                        If Me.Stages(0).MultCode(i).Enabled = True Then
+                            tempCodeIndex = Me.Stages(0).MultCode(i).CodeIndex
                             Exit For
                         End If
                     Next

@@ -38,7 +38,7 @@ Partial Module MOD_DesignSection
             ' Water data is held here until the Stages node is read. It is applied only if
             ' WaterData comes before Stages in the file, otherwise this list is still empty at
             ' that point.
-            Dim readWaterStages As New List(Of GroundWaterStageData) 'Temporary list to store water data
+            Dim readWaterStages As New List(Of FlowBoundaryHelpers.AnalysisOptions) 'Temporary list to store water data
             ' Unknown node names are ignored. A text value that cannot be converted to its field's
             ' type throws and leaves the section partly loaded.
             For Each xn As Xml.XmlNode In XL.ChildNodes

@@ -114,7 +114,7 @@ Partial Module MOD_DesignSection
             MODwater.WaterToXML(x, Water, "General")
             x.WriteEndElement() '"WaterData"
         End Sub
-        Sub ReadAllWaterDataFromXML(ByRef XL As System.Xml.XmlNode, ByRef W As GroundWater, ByRef DS As DesignSection, ByRef WL As List(Of GroundWaterStageData))
+        Sub ReadAllWaterDataFromXML(ByRef XL As System.Xml.XmlNode, ByRef W As GroundWater, ByRef DS As DesignSection, ByRef WL As List(Of FlowBoundaryHelpers.AnalysisOptions))
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number" 'Is 3D

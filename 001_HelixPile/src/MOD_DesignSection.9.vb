@@ -534,8 +534,8 @@ Partial Module MOD_DesignSection
         For i = 0 To Nstages1
             ' Any existing multiplier codes are replaced by one entry that has its code turned
             ' off.
-            ST(i).MultCode = New List(Of MultCodeUse)
-            ST(i).MultCode.Add(New MultCodeUse With {.UserCodeIndex = 0, .UseCode = False})
+            ST(i).MultCode = New List(Of StageListHelpers.SoilCodeEntry)
+            ST(i).MultCode.Add(New StageListHelpers.SoilCodeEntry With {.CodeIndex = 0, .Enabled = False})
             ST(i).SurfaceLineList.Clear()
             If ST(i).GeneralInfo Is Nothing = True Then ST(i).GeneralInfo = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
             ST(i).GeneralInfo.FS_HelicalBearing = 2

@@ -312,9 +312,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     Case = 1
                         Select Case DS.Stages(MyN).GeneralInfo.DownDragSettings.NeutralZoneDefinition
                             Case = 1
-                                S(1, L) = "@Depth= " & Math.Round(DS.Stages(MyN).HelicalSettings.DownDragSettings.Depth, 3) & DS.ProjectInfo.UnitL
+                                S(1, L) = "@Depth= " & Math.Round(DS.Stages(MyN).GeneralInfo.DownDragSettings.Depth, 3) & DS.ProjectInfo.UnitL
                             Case = 0
-                                S(1, L) = "@EL= " & Math.Round(DS.Stages(MyN).HelicalSettings.DownDragSettings.NeutralZoneElevation, 3) & DS.ProjectInfo.UnitL
+                                S(1, L) = "@EL= " & Math.Round(DS.Stages(MyN).GeneralInfo.DownDragSettings.NeutralZoneElevation, 3) & DS.ProjectInfo.UnitL
                             Case = 2
                                 S(1, L) = "Unified method"
 

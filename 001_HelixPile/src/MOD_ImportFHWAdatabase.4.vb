@@ -327,7 +327,7 @@ Partial Module MOD_ImportFHWAdatabase
                         'Check If Water level Is at Or above Surface Level
                         If currentStage.LeftSurface(0).Y < currentStage.WaterData.Z AndAlso currentStage.LeftSurface(0).Y < 0 Then
                             currentStage.WaterData.Z = 0
-                            currentStage.WaterData.Zexc = 0
+                            currentStage.WaterData.PrimaryValue = 0
                         End If
                     Next
 

@@ -121,7 +121,7 @@ Module MOD_NewDrawingFunctions
             Try
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
-                If .Stages(iST).WaterData.UseCustomSurface = False Then
+                If .Stages(iST).WaterData.UseWaterLine = False Then
                     If .Water.DetectPathL.IsSelected = True Then
                         .Water.DetectPathL.Draw(g, MyColor)
                     End If
@@ -255,7 +255,7 @@ Module MOD_NewDrawingFunctions
             End Try
         Next i
         Try
-            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseWaterLine = False Then
                 Try
                     If DS.Water.DetectPathL Is Nothing Then DS.Water.DetectPathL = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
@@ -649,7 +649,7 @@ Module MOD_NewDrawingFunctions
             DS.Water.DetectPathL.IsSelected = False
             CurentState(1) = DS.Water.DetectPathR.IsSelected
             DS.Water.DetectPathR.IsSelected = False
-            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseWaterLine = False Then
                 Try
                     If DS.Water.DetectPathL.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0
@@ -2063,7 +2063,7 @@ Module MOD_NewDrawingFunctions
         End Sub
 
         Public Sub GenerateFromGroundWaterTable(ByRef g As Graphics,
-                                                ByVal MyWT As GroundWaterStageData,
+                                                ByVal MyWT As FlowBoundaryHelpers.AnalysisOptions,
                                                 ByVal MyST As StageListHelpers.StageSettings,
                                                 ByVal MyStage As Integer,
                                                 ByRef MyG As GraphDrawing2.GraphSettings,
@@ -2164,7 +2164,7 @@ Module MOD_NewDrawingFunctions
         ''' Reads the water settings of Project3D.DesignSections(nDES), so nDES must index an
         ''' existing design section.
         ''' </summary>
-        Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer)
+        Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer)
             MyWT.CustomSurface.GenerateDetectionPaths(Xo, Yo, MyG, DP, MOD_3D_Project.Project3D.DesignSections(nDES).WaterSettings(0), nDES, g)
         End Sub
         Public Sub GenerateFromSurfaceLine(ByRef g As Graphics, ByVal MySL As SurfaceLine, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer, ByRef MyD As GraphDrawing2.SeriesStyle)

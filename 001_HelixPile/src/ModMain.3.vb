@@ -380,14 +380,14 @@ Partial Module ModMain
 
             Next
             ST(I).WaterData.Z *= U.L
-            ST(I).WaterData.Zexc *= U.L
+            ST(I).WaterData.PrimaryValue *= U.L
             ST(I).bl *= U.L
             ST(I).Zcut *= U.L
             If DoRound = True Then
                 ST(I).bl = Math.Round(ST(I).bl, 3)
                 ST(I).Zcut = Math.Round(ST(I).Zcut, 3)
                 ST(I).WaterData.Z = Math.Round(ST(I).WaterData.Z, 3)
-                ST(I).WaterData.Zexc = Math.Round(ST(I).WaterData.Zexc, 3)
+                ST(I).WaterData.PrimaryValue = Math.Round(ST(I).WaterData.PrimaryValue, 3)
             End If
         Next
 

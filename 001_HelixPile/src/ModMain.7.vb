@@ -195,7 +195,7 @@ Partial Module ModMain
 
         x.WriteElementString("UseMultipleCodes", S.UseMultipleCodes)
         ' The shared helper writes the whole MultCode list under the "MultCode" name.
-        MOD_StageClass.MultCodeUse.WriteXMLlist(x, "MultCode", S.MultCode)
+        StageListHelpers.SoilCodeEntry.WriteXMLlist(x, "MultCode", S.MultCode)
 
         'Surface points
         MOD_HelicalPileAnalysisSettings.WriteDpointArrayToXML(x, S.LeftSurface, "SurfacePoints", "Stage" & ID)
@@ -215,7 +215,7 @@ Partial Module ModMain
         'Wave settings
         S.WaveSettings.WriteToXml(x, "Waves")
 
-        x.WriteElementString("Water.IsTidal", S.WaterData.IsTidal)
+        x.WriteElementString("Water.UseDrainage", S.WaterData.UseDrainage)
 
         ' Flood and UPRESSL blocks are also optional and are left out entirely when Nothing.
         If S.FloodSettings IsNot Nothing Then S.FloodSettings.WriteToXML(x, "Flood", "FloodSettings")

@@ -527,20 +527,20 @@ Partial Module ModMain
             ST2.MultCode.Clear()
             Try
                 Dim MyDummyMin As Integer = 0, MyMaxSoil As Integer = ST1.MultCode.Count - 1
-                For Each My As MultCodeUse In ST1.MultCode
+                For Each My As StageListHelpers.SoilCodeEntry In ST1.MultCode
                     ST2.MultCode.Add(My.Clone)
                 Next
             Catch ex As Exception
                 Dim MyMaxSoil As Integer = SoilCodeDefaults.ColumnList.Count - 1
                 If ST2.MultCode.Count = 0 Then
-                    ST2.MultCode.Add(New MultCodeUse With {.UseCode = True})
+                    ST2.MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = True})
                 End If
             End Try
         Else
             Try
                 Dim MyDummy As Integer = SoilCodeDefaults.ColumnList.Count - 1
                 If ST2.MultCode.Count = 0 Then
-                    ST2.MultCode.Add(New MultCodeUse With {.UseCode = False})
+                    ST2.MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = False})
                 End If
             Catch ex As Exception
 

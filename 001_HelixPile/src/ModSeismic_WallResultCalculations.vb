@@ -97,7 +97,7 @@ Partial Public Class SeismicWallResultCalculator
             'opposite side (DR_SIDE = 1)
             Z = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
             iLtopEL = MyW.Find_iAtEL(Z)
-            ELw = ST.WaterData.Zexc
+            ELw = ST.WaterData.PrimaryValue
             ZSR = Z
         End If
         iLtopEL = Math.Max(iLtopEL, 0)
