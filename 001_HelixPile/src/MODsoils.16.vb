@@ -44,18 +44,4 @@ Partial Module MODsoils
         End Function
 
     End Class
-    Partial Public Class StrengthAnisotropyLayer
-        ''' <summary>
-        ''' SetAdjustedStrength passes angles in degrees to AppliesToAngle and copies c and FR from
-        ''' the matching layer.
-        ''' </summary>
-        Public AngleMin As Double
-        Public AngleMax As Double
-        Public AppliesToPlus180 As Boolean
-
-        Public Su As Double
-        Public c As Double
-        Public FR As Double
-
-    End Class
 End Module
