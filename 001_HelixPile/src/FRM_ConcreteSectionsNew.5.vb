@@ -98,6 +98,10 @@ Partial Public Class FRM_ConcreteSectionsNew
             .SelectedIndex = tmpIndex
         End With
     End Sub
+    ' ConcreteSection.ClearanceType: 0, its default, takes the typed value as C (SetCclearFromC); 1 sets C from the clear cover.
+    Private Enum ConcreteClearanceType
+        equalsC = 0
+    End Enum
     Private Sub TXT_C_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CclearStopBox.Validating
         Try
             ValidateNumber(sender)

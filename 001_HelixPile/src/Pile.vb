@@ -469,7 +469,7 @@ Friend Class Pile
         End If
         If Me.FoundationsDisabled = False Then
             For j As Integer = 0 To Me.PileCaps.Count - 1
-                Me.PileCaps(j).SoilProfile.getresultsLORNETIA(Me.PileCaps(j), UnitConversions.ax, Me.PileCaps(j).Piles, c, Me.PileCaps(j).PileSprings(c), Me.PileCaps(j).TreatAsPileRaft)
+                Me.PileCaps(j).SoilProfile.getresultsLORNETIA(Me.PileCaps(j), ModMain.OpenSeesDIR, Me.PileCaps(j).Piles, c, Me.PileCaps(j).PileSprings(c), Me.PileCaps(j).TreatAsPileRaft)
 
             Next
         End If

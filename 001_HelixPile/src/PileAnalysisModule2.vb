@@ -232,6 +232,36 @@ Partial Module PileAnalysisModule2
 
         End Sub
 
+        ''' <summary>
+        ''' The sections of a pile that is not helical: nonlinear ones from nonlinearpilesNH, else one
+        ''' elastic section per layer section, in the units StoneColumnProperties uses.
+        ''' </summary>
+        Public Sub NonHelicalProperties(ByRef pile As CodeTables.PileModel)
+            _topDepth = pile.CoordZ
+            _layerSections = pile.Sections
+            If PrimaryResults.NonLinearPile Then
+                nonlinearpilesNH(pile)
+            Else
+                For i = BinaryResources.GetInt(0) To _layerSections.Count Step BinaryResources.GetInt(0)
+                    addLsec(i)
+                Next
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Adds the elastic section of layer section i (counted from 1) of the pile in hand.
+        ''' </summary>
+        Public Sub addLsec(ByVal i As Integer)
+            Dim Len2unit As Double = Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(15))
+            Dim Len3unit As Double = Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11))
+            Dim Lenunit As Double = CountryLookup.GeneralInfo.x
+            Dim Eunit As Double
+            If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) Or
+                CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) Or
+                CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(2) Then Eunit = BinaryResources.GetDouble(9) / Math.Pow(CountryLookup.GeneralInfo.x, BinaryResources.GetDouble(11)) Else Eunit = CountryLookup.GeneralInfo.s
+            _sections.Add(CountryLookup.NonHelicalSections(_layerSections(i - BinaryResources.GetInt(0)).NonHelicalIndex).getElasticSection(i - BinaryResources.GetInt(0), Len3unit, Lenunit, Eunit, Len2unit))
+        End Sub
+
         Public Sub StoneColumnProperties(ByRef pile As CodeTables.PileModel)
             _topDepth = pile.CoordZ
 
