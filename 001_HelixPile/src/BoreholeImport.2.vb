@@ -78,9 +78,9 @@ Partial Module BoreholeImport
                         End If
                     End If
                     'Create New DesignSection
-                    Dim nsec = New CylinderDrawings.PileRenderer
+                    Dim nsec = New MOD_PileClass.Pile
 
-                    nsec.Pile.Name = p.Id
+                    nsec.MyPile.Name = p.Id
 
                     Dim Len As Double = 0 'm
                     Dim PhiDouble As Boolean = False
@@ -105,18 +105,18 @@ Partial Module BoreholeImport
                         lsec.Increment = CSng(p.Length)
                         lsec.NonHelicalIndex = 0
 
-                        nsec.Pile.Index = helicalndx
+                        nsec.MyPile.Index = helicalndx
 
-                        nsec.Pile.Li.Add(lsec)
-                        nsec.Pile.Lfix = p.Length - 17.5
-                        nsec.Pile.Lfree = 17.5
+                        nsec.MyPile.Li.Add(lsec)
+                        nsec.MyPile.Lfix = p.Length - 17.5
+                        nsec.MyPile.Lfree = 17.5
 
-                        nsec.Pile.GeneratePlatePositions(False, ee.ExtraSettings)
-                        nsec.Pile.GeneralType = 1
-                        nsec.Pile.kUnbraced = 0.65
-                        nsec.Pile.Redim_Support_Nstages(0)
+                        nsec.MyPile.GeneratePlatePositions(False, ee.ExtraSettings)
+                        nsec.MyPile.GeneralType = 1
+                        nsec.MyPile.kUnbraced = 0.65
+                        nsec.MyPile.Redim_Support_Nstages(0)
                         nsec.Redim_ResultsNstages(0, False)
-                        nsec.Pile.IsActive(0) = True
+                        nsec.MyPile.IsActive(0) = True
 
                     Else
                         Dim nonhelicsect = ImportPileNonHelicalSection(p, nsec, ee.Borings(1), borindex)
@@ -130,15 +130,15 @@ Partial Module BoreholeImport
                             lsec.UpperBound = CSng(p.Length)
                             lsec.Increment = CSng(p.Length)
                             lsec.NonHelicalIndex = nonhelicindex
-                            nsec.Pile.Li.Add(lsec)
+                            nsec.MyPile.Li.Add(lsec)
 
                         Else
                             'ADD 2 LAYERS
                             Dim lstart As Double = 0 'cause the p.Length is the total length
                             Dim lsleeve As Double = 17.5
                             Dim reduce As Boolean = False
-                            If nsec.Pile.PileInstallMethod = 17 Then
-                                If nsec.Pile.PileTypeDD > 0 And Not (nsec.Pile.PileTypeDD = 16) Then
+                            If nsec.MyPile.PileInstallMethod = 17 Then
+                                If nsec.MyPile.PileTypeDD > 0 And Not (nsec.MyPile.PileTypeDD = 16) Then
                                     lsleeve = 50
                                     reduce = True
                                 End If
@@ -152,7 +152,7 @@ Partial Module BoreholeImport
                                         .Increment = .UpperBound - .LowerBound,
                                         .NonHelicalIndex = iii
                                     }
-                                    nsec.Pile.Li.Add(l)
+                                    nsec.MyPile.Li.Add(l)
                                     lstart = lstart + lsleeve
                                 Next
                             Else
@@ -164,7 +164,7 @@ Partial Module BoreholeImport
                                 l.UpperBound = CSng(lstart + p.Length - lsleeve)
                                 l.Increment = l.UpperBound - l.LowerBound
                                 l.NonHelicalIndex = countold + 1
-                                nsec.Pile.Li.Add(l)
+                                nsec.MyPile.Li.Add(l)
 
 
 
@@ -174,7 +174,7 @@ Partial Module BoreholeImport
                                 l2.Increment = l2.UpperBound - l2.LowerBound
                                 l2.NonHelicalIndex = countnew
 
-                                nsec.Pile.Li.Add(l2)
+                                nsec.MyPile.Li.Add(l2)
                                 lstart += lsleeve
 
                             End If
@@ -184,10 +184,10 @@ Partial Module BoreholeImport
                             End If
                         End If
 
-                        nsec.Pile.Lfree = 15
+                        nsec.MyPile.Lfree = 15
                         If p.Capacity.HasValue Then
                             If p.Material.ToLower.Contains("ph") Or p.Material.ToLower.Contains("[unreadable]") Then
-                                nsec.Pile.Lfree = p.Capacity.Value
+                                nsec.MyPile.Lfree = p.Capacity.Value
                             End If
                         End If
                         If p.Category IsNot Nothing Then
@@ -195,8 +195,8 @@ Partial Module BoreholeImport
                                 If p.Name3 IsNot Nothing Then
                                     'get d
                                     If p.Name3.ToLower.Contains("Φ") Then
-                                        nsec.Pile.PileInstallMethod = 17
-                                        nsec.Pile.PileTypeDD = 16
+                                        nsec.MyPile.PileInstallMethod = 17
+                                        nsec.MyPile.PileTypeDD = 16
                                         PhiDouble = True
 
                                     End If
@@ -204,22 +204,22 @@ Partial Module BoreholeImport
                             End If
                         End If
 
-                        nsec.Pile.Lfix = p.Length - nsec.Lfree
-                        nsec.Pile.kUnbraced = 0.65
-                        nsec.Pile.Redim_Support_Nstages(0)
+                        nsec.MyPile.Lfix = p.Length - nsec.Lfree
+                        nsec.MyPile.kUnbraced = 0.65
+                        nsec.MyPile.Redim_Support_Nstages(0)
                         nsec.Redim_ResultsNstages(0, False)
-                        nsec.Pile.IsActive(0) = True
+                        nsec.MyPile.IsActive(0) = True
                         If p.Finish IsNot Nothing Then
-                            nsec.Pile.DrillingFluid = RecognizeDrillingFluid(p.Finish)
+                            nsec.MyPile.DrillingFluid = RecognizeDrillingFluid(p.Finish)
                         End If
                     End If
                     If p.Width IsNot Nothing Then
-                        nsec.Pile.Z = p.Width
-                        If nsec.Pile.Z = 0 Then
+                        nsec.MyPile.Z = p.Width
+                        If nsec.MyPile.Z = 0 Then
                             If dd.ProjectInfo.Contractor <> "" Then
                                 Try
                                     Dim Planea As Double = dd.ProjectInfo.Contractor
-                                    nsec.Pile.Z = Planea
+                                    nsec.MyPile.Z = Planea
                                 Catch ex As Exception
 
                                 End Try
@@ -228,12 +228,12 @@ Partial Module BoreholeImport
                     Else
                         If dd.ProjectInfo.Contractor IsNot Nothing Then
                             If dd.ProjectInfo.Contractor <> "" Then
-                                nsec.Pile.Z = CDbl(dd.ProjectInfo.Contractor)
+                                nsec.MyPile.Z = CDbl(dd.ProjectInfo.Contractor)
                             End If
                         End If
                     End If
-                    Dim planeinitial As Double = nsec.Pile.Z
-                    nsec.Pile.Z += Len
+                    Dim planeinitial As Double = nsec.MyPile.Z
+                    nsec.MyPile.Z += Len
 
                     index = index + 1
 
@@ -241,27 +241,27 @@ Partial Module BoreholeImport
                     If index > UB Then SummaryTableBuilder.ADD_DesignSection(ee.DesignSections, False)
                     Dim d As SummaryTableBuilder.DesignSection = ee.DesignSections(index)
 
-                    d.BoringIndex = Math.Max(1, BoringHelpers.Boring.ReturnIndexFromName(ee.Borings, nsec.Pile.Name))
+                    d.BoringIndex = Math.Max(1, BoringHelpers.Boring.ReturnIndexFromName(ee.Borings, nsec.MyPile.Name))
                     If p.Width IsNot Nothing Then
-                        If nsec.Pile.Z < 0 Then
+                        If nsec.MyPile.Z < 0 Then
                             If ee.Borings(d.BoringIndex).EL(1) > 0 Then
-                                nsec.Pile.Z = ee.Borings(d.BoringIndex).EL(1) + nsec.Pile.Z
-                                planeinitial = nsec.Pile.Z
+                                nsec.MyPile.Z = ee.Borings(d.BoringIndex).EL(1) + nsec.MyPile.Z
+                                planeinitial = nsec.MyPile.Z
                             End If
                         End If
                     End If
 
                     d.ResetStages(0)
-                    d.Anchors3 = New List(Of CylinderDrawings.PileRenderer)
+                    d.Anchors3 = New List(Of MOD_PileClass.Pile)
                     Dim nwalls As Integer = d.GetNumberOfWalls
                     For iww As Integer = 0 To nwalls
                         d.Walls(iww).GroundWater.Height = 5
                     Next
                     d.Anchors3.Add(nsec)
 
-                    d.ProjectInfo.Top = nsec.ZCoordinate + 5
+                    d.ProjectInfo.Top = nsec.Z + 5
                     d.ProjectInfo.Name = "Location " & p.Id
-                    d.ProjectInfo.Bottom = nsec.ZCoordinate - nsec.Lfix - nsec.Lfree - 5
+                    d.ProjectInfo.Bottom = nsec.Z - nsec.Lfix - nsec.Lfree - 5
                     d.ProjectInfo.Right = 6
                     d.ProjectInfo.Left = -6
 
@@ -282,7 +282,7 @@ Partial Module BoreholeImport
                     d.Stages(0).GeneralInfo.BearingCapEquation = 1
                     d.Stages(0).GeneralInfo.DFRC = 2.0
                     'change DFRC
-                    If d.Anchors3(0).Pile.PileInstallMethod = 3 Then
+                    If d.Anchors3(0).MyPile.PileInstallMethod = 3 Then
                         d.Stages(0).GeneralInfo.DFRC = 1.8
                     End If
 
@@ -313,13 +313,13 @@ Partial Module BoreholeImport
 
                     d.Stages(0).LoadTestIndex = LoadTestModule.LoadTestData.ReturnIndexFromPileID(CountryLookup.LoadTestRecords, p.Id)
                     If ee.Borings(d.BoringIndex).EL(1) = 0 Then
-                        If nsec.Pile.Z > 0 Then
-                            ee.Borings(d.BoringIndex).Move(0, nsec.Pile.Z)
+                        If nsec.MyPile.Z > 0 Then
+                            ee.Borings(d.BoringIndex).Move(0, nsec.MyPile.Z)
                         End If
                     End If
 
                     d.SPTindex = -1
-                    d.Name = "no." & nsec.Pile.Name
+                    d.Name = "no." & nsec.MyPile.Name
                     If p.Remarks IsNot Nothing Then
                         If p.Remarks <> "" Then
                             If p.Remarks.ToLower.Contains("clipper") And p.Remarks.ToLower.Contains("cpt") Then
@@ -422,7 +422,7 @@ Partial Module BoreholeImport
 
 
                     If ee.SptRecords.Count > 0 Then
-                        d.SPTindex = SptAnalysis.BoringRecord.ReturnIndexFromName(ee.SptRecords, nsec.Pile.Name, True)
+                        d.SPTindex = SptAnalysis.BoringRecord.ReturnIndexFromName(ee.SptRecords, nsec.MyPile.Name, True)
                     End If
                 Catch ex As Exception
                     iter = iter

@@ -2,7 +2,7 @@ Partial Module BoreholeImport
 
     Partial Public Class BoreholeRowExtractor
 
-        Public Function ImportPileNonHelicalSection(ByRef Sec As PileRecord, ByRef lpSection As PileRenderer, ByRef sSoilProf As BoringHelpers.Boring, ByRef IdConc As Integer) As Object
+        Public Function ImportPileNonHelicalSection(ByRef Sec As PileRecord, ByRef lpSection As MOD_PileClass.Pile, ByRef sSoilProf As BoringHelpers.Boring, ByRef IdConc As Integer) As Object
 
             Dim AutoEstimateElasticProperties As Boolean = True
 
@@ -10,7 +10,7 @@ Partial Module BoreholeImport
 
             If Sec.Name3.ToLower.StartsWith("circular") Then AutoEstimateElasticProperties = True
 
-            lpSection.Pile.Name = Sec.Id
+            lpSection.MyPile.Name = Sec.Id
             Dim PileType As Integer = 4
             ImportedPLsection.Name = Sec.Id
 
@@ -18,7 +18,7 @@ Partial Module BoreholeImport
             targetSteel.Type = 0
 
             If Sec.Category.ToLower.StartsWith(TextDecoder.Decode("", 59801)) Or Sec.Category.ToLower.StartsWith(TextDecoder.Decode("", 57715)) Then
-                lpSection.Pile.PileInstallMethod = 1
+                lpSection.MyPile.PileInstallMethod = 1
             End If
 
             Dim SectionMode As Integer = 0
@@ -26,12 +26,12 @@ Partial Module BoreholeImport
             Dim AddOverSection As Boolean = False
 
             If Sec.Category.ToLower.StartsWith(TextDecoder.Decode("", 60002)) Then
-                lpSection.Pile.PileInstallMethod = 2
-                lpSection.Pile.PileTipPlugCondition = 1
+                lpSection.MyPile.PileInstallMethod = 2
+                lpSection.MyPile.PileTipPlugCondition = 1
                 If Sec.Category.ToLower.Contains(TextDecoder.Decode("", 60748)) Then
-                    lpSection.Pile.IsPermanent = True
+                    lpSection.MyPile.IsPermanent = True
                     PileType = 0
-                    lpSection.Pile.PrecastTypeDriven = 1
+                    lpSection.MyPile.PrecastTypeDriven = 1
                 ElseIf Sec.Category.ToLower.Contains(TextDecoder.Decode("", 63628)) And Sec.Category.ToLower.Contains("circular") Then
                     ConcreteUpon = True
                 End If
@@ -60,11 +60,11 @@ Partial Module BoreholeImport
             End If
 
             If Sec.Category.ToLower.StartsWith(TextDecoder.Decode("", 61226)) Then
-                lpSection.Pile.PileInstallMethod = 5
+                lpSection.MyPile.PileInstallMethod = 5
             End If
 
             If Sec.Category.ToLower.StartsWith(TextDecoder.Decode("", 57827)) Then
-                lpSection.Pile.PileInstallMethod = 6
+                lpSection.MyPile.PileInstallMethod = 6
                 Dim CategoryText As String = Sec.Category.ToLower
                 Dim DrilledInType As Integer = 0
                 For k As Integer = 1 To BinaryResources.GetInt(19)
@@ -73,7 +73,7 @@ Partial Module BoreholeImport
                         Exit For
                     End If
                 Next
-                lpSection.Pile.PileTypeDD = DrilledInType
+                lpSection.MyPile.PileTypeDD = DrilledInType
                 PileType = 4
                 If DrilledInType <> 5 Then
                     AddOverSection = True
@@ -81,11 +81,11 @@ Partial Module BoreholeImport
             End If
 
             If Not Sec.Width.HasValue Then
-                lpSection.Pile.Z = sSoilProf.Layers(1).EL
+                lpSection.MyPile.Z = sSoilProf.Layers(1).EL
             Else
-                lpSection.Pile.Z = Sec.Width.Value
+                lpSection.MyPile.Z = Sec.Width.Value
             End If
-            lpSection.Pile.Angle = BinaryResources.GetDouble(198)
+            lpSection.MyPile.Angle = BinaryResources.GetDouble(198)
 
             targetSteel.Fy = CountryLookup.Steel(0).BaseStrength
             targetSteel.E = CountryLookup.Steel(0).ElasticModulus

@@ -1123,7 +1123,7 @@ Partial Module BoringReassignment
 
                                 u.Stages(i).GeneralInfo.Settlement_Ymax = qLTtrimmed.y(qLTtrimmed.y.GetUpperBound(0))
 
-                                Dim qSim As MOD_HelicalPileResults.PYresponse = u.Anchors3(0).Results.PYresponse(i)
+                                Dim qSim As MOD_HelicalPileResults.PYresponse = u.Anchors3(0).MyRes.PYresponse(i)
 
                                 Dim assignElevation As Double = 8
 

@@ -73,17 +73,17 @@ Friend Class BridgeModel
                 pier.modifySection(1)
                 PierComponents(C).Bents.Add(pier)
                 'selected pier must be in metric units
-                Dim section As New CylinderDrawings.PileRenderer()
+                Dim section As New MOD_PileClass.Pile()
                 db.Anchors3(0).Copy(section, True, True)
-                section.Pile.Index = 0
-                section.Pile.GeneralType = 0
-                section.Pile.Li(0).LowerBound = 3.048 / 2
-                section.Pile.Li(0).UpperBound = 3.048 / 2
-                section.Pile.Li(0).Increment = 3.048 - 3.048 / 2
-                section.Pile.Li(0).NonHelicalIndex = 0
-                section.Pile.Lfix = 1305 / 3.28084
-                section.Pile.Lfree = 1 / 3.28084
-                PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.Pile))
+                section.MyPile.Index = 0
+                section.MyPile.GeneralType = 0
+                section.MyPile.Li(0).LowerBound = 3.048 / 2
+                section.MyPile.Li(0).UpperBound = 3.048 / 2
+                section.MyPile.Li(0).Increment = 3.048 - 3.048 / 2
+                section.MyPile.Li(0).NonHelicalIndex = 0
+                section.MyPile.Lfix = 1305 / 3.28084
+                section.MyPile.Lfree = 1 / 3.28084
+                PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.MyPile))
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Thickness = 0.5 / 3.28084
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Width = 0
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Depth = 0
@@ -92,17 +92,17 @@ Friend Class BridgeModel
                 i += 1
             Loop While i <= 1
 
-            Dim beamsection As New CylinderDrawings.PileRenderer()
+            Dim beamsection As New MOD_PileClass.Pile()
             db.Anchors3(0).Copy(beamsection, True, True)
-            beamsection.Pile.Index = 0
-            beamsection.Pile.GeneralType = 0 'general
-            beamsection.Pile.Li(0).LowerBound = 3.048 / 2
-            beamsection.Pile.Li(0).UpperBound = 3.048 / 2
-            beamsection.Pile.Li(0).Increment = 3.048 - 3.048 / 2
-            beamsection.Pile.Li(0).NonHelicalIndex = 0
-            beamsection.Pile.Lfix = 1305 / 3.28084
-            beamsection.Pile.Lfree = 1 / 3.28084
-            PierComponents(C).PileCap = db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, beamsection.Pile)
+            beamsection.MyPile.Index = 0
+            beamsection.MyPile.GeneralType = 0 'general
+            beamsection.MyPile.Li(0).LowerBound = 3.048 / 2
+            beamsection.MyPile.Li(0).UpperBound = 3.048 / 2
+            beamsection.MyPile.Li(0).Increment = 3.048 - 3.048 / 2
+            beamsection.MyPile.Li(0).NonHelicalIndex = 0
+            beamsection.MyPile.Lfix = 1305 / 3.28084
+            beamsection.MyPile.Lfree = 1 / 3.28084
+            PierComponents(C).PileCap = db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, beamsection.MyPile)
             PierComponents(C).PileCap.Thickness = 0.5 / 3.28084
         Next
 
@@ -158,17 +158,17 @@ Friend Class BridgeModel
                 pier.modifySection(1)
                 PierComponents(C).Bents.Add(pier)
                 'selected pier must be in metric units
-                Dim section As New CylinderDrawings.PileRenderer()
+                Dim section As New MOD_PileClass.Pile()
                 db.Anchors3(0).Copy(section, True, True)
-                section.Pile.Index = 0
-                section.Pile.GeneralType = 0
-                section.Pile.Li.Add(New Lsection(0, 0))
-                section.Pile.Li(0).LowerBound = 3.048 / 2
-                section.Pile.Li(0).UpperBound = 3.048 / 2
-                section.Pile.Li(0).NonHelicalIndex = 0
-                section.Pile.Lfix = 15
-                section.Pile.Lfree = 1 / 3.28084
-                PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.Pile))
+                section.MyPile.Index = 0
+                section.MyPile.GeneralType = 0
+                section.MyPile.Li.Add(New Lsection(0, 0))
+                section.MyPile.Li(0).LowerBound = 3.048 / 2
+                section.MyPile.Li(0).UpperBound = 3.048 / 2
+                section.MyPile.Li(0).NonHelicalIndex = 0
+                section.MyPile.Lfix = 15
+                section.MyPile.Lfree = 1 / 3.28084
+                PierComponents(C).PileCaps.Add(db.GenRectPileCapFixedDimensions(2, 2, 2.5 / 3.28084, 2.5 / 3.28084, section.MyPile))
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Thickness = 0.5 / 3.28084
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Width = pier.startpoint.X
                 PierComponents(C).PileCaps(PierComponents(C).PileCaps.Count - 1).Depth = pier.startpoint.Y

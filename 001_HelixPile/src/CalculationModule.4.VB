@@ -177,22 +177,22 @@ Partial Module CalculationModule
             SummaryTableBuilder.ActivateSupportForStages(su_syz_s(n), False, True, stageIndex, k, k)
             'add pile section
             su_syz_s(n).Footing = New FootingModule.FootingPile
-            su_syz_s(n).Footing.Element.Pile.Name = GetCaption("PILES No") & CStr((n + 1))
-            su_syz_s(n).Footing.Element.Pile.Type = 0
-            su_syz_s(n).Footing.Element.Pile.GeneralType = 1
-            su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
-            su_syz_s(n).Footing.Element.Pile.X = su_syz_s(n).BaseOffset
-            su_syz_s(n).Footing.Element.Pile.Z = su_syz_s(n).Elevation
-            su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
+            su_syz_s(n).Footing.Element.MyPile.Name = GetCaption("PILES No") & CStr((n + 1))
+            su_syz_s(n).Footing.Element.MyPile.Type = 0
+            su_syz_s(n).Footing.Element.MyPile.GeneralType = 1
+            su_syz_s(n).Footing.Element.MyPile.Angle = su_syz_s(n).Angle
+            su_syz_s(n).Footing.Element.MyPile.X = su_syz_s(n).BaseOffset
+            su_syz_s(n).Footing.Element.MyPile.Z = su_syz_s(n).Elevation
+            su_syz_s(n).Footing.Element.MyPile.Angle = su_syz_s(n).Angle
             su_syz_s(n).Type = elmPileL2
-            su_syz_s(n).Footing.Element.Pile.PileInstallMethod = 0
+            su_syz_s(n).Footing.Element.MyPile.PileInstallMethod = 0
             'in order to transfer values to others parameters
             Dim Ltotal As Double
             Ltotal = su_syz_s(n).Lfree + su_syz_s(n).Lfix
             Dim Length As New HelixPile.Lsection(Ltotal, 1)
-            su_syz_s(n).Footing.Element.Pile.Lfree = su_syz_s(n).Lfree
-            su_syz_s(n).Footing.Element.Pile.Lfix = su_syz_s(n).Lfix
-            su_syz_s(n).Footing.Element.Pile.Li.Add(Length)
+            su_syz_s(n).Footing.Element.MyPile.Lfree = su_syz_s(n).Lfree
+            su_syz_s(n).Footing.Element.MyPile.Lfix = su_syz_s(n).Lfix
+            su_syz_s(n).Footing.Element.MyPile.Li.Add(Length)
             su_syz_s(n).Footing.ResetDetailedSection(pr)
             'to change section
             su_syz_s(n).Type = elmPileL2

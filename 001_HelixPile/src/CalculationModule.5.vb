@@ -30,24 +30,24 @@ Partial Module CalculationModule
                         newSP.Spacing = 5.0
                         newSP.Footing = New FootingModule.FootingPile
                         newID = elements.Count
-                        newSP.Footing.Element.Pile.Name = "P" & CStr(newID + 1)
-                        newSP.Footing.Element.Pile.Type = 1
-                        newSP.Footing.Element.Pile.GeneralType = 0
-                        newSP.Footing.Element.Pile.Angle = newSP.Angle
-                        newSP.Footing.Element.Pile.X = newSP.StartX
-                        newSP.Footing.Element.Pile.Z = newSP.StartZ
-                        newSP.Footing.Element.Pile.Angle = newSP.Angle
+                        newSP.Footing.Element.MyPile.Name = "P" & CStr(newID + 1)
+                        newSP.Footing.Element.MyPile.Type = 1
+                        newSP.Footing.Element.MyPile.GeneralType = 0
+                        newSP.Footing.Element.MyPile.Angle = newSP.Angle
+                        newSP.Footing.Element.MyPile.X = newSP.StartX
+                        newSP.Footing.Element.MyPile.Z = newSP.StartZ
+                        newSP.Footing.Element.MyPile.Angle = newSP.Angle
                         newSP.Type = 36
                         newSP.LOff1 = 0.5
 
                         Dim pl As Double = Math.Sqrt((newSP.EndX - newSP.StartX) ^ 2 + (newSP.EndZ - newSP.StartZ) ^ 2)
                         Dim newSection As New HelixPile.Lsection(pl, 0)
-                        newSP.Footing.Element.Pile.Lfree = 2 'ft
-                        If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.Pile.Lfree = 1.55 'm
-                        newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
+                        newSP.Footing.Element.MyPile.Lfree = 2 'ft
+                        If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.MyPile.Lfree = 1.55 'm
+                        newSP.Footing.Element.MyPile.Lfix = pl - newSP.Footing.Element.Lfree
                         newSP.Lfree = newSP.Footing.Element.Lfree
                         newSP.Lfix = newSP.Footing.Element.Lfix
-                        newSP.Footing.Element.Pile.Li.Add(newSection)
+                        newSP.Footing.Element.MyPile.Li.Add(newSection)
 
                         newSP.Footing.ResetDetailedSection(af)
                         newSP.SetStages(Sp.GetNumberOfStages)
@@ -85,24 +85,24 @@ Partial Module CalculationModule
                             newSP.Spacing = 5.0
                             newSP.Footing = New FootingModule.FootingPile
                             newID = elements.Count
-                            newSP.Footing.Element.Pile.Name = "P" & CStr(newID + 1)
-                            newSP.Footing.Element.Pile.Type = 1
-                            newSP.Footing.Element.Pile.GeneralType = 0
-                            newSP.Footing.Element.Pile.Angle = newSP.Angle
-                            newSP.Footing.Element.Pile.X = newSP.StartX
-                            newSP.Footing.Element.Pile.Z = newSP.StartZ
-                            newSP.Footing.Element.Pile.Angle = newSP.Angle
+                            newSP.Footing.Element.MyPile.Name = "P" & CStr(newID + 1)
+                            newSP.Footing.Element.MyPile.Type = 1
+                            newSP.Footing.Element.MyPile.GeneralType = 0
+                            newSP.Footing.Element.MyPile.Angle = newSP.Angle
+                            newSP.Footing.Element.MyPile.X = newSP.StartX
+                            newSP.Footing.Element.MyPile.Z = newSP.StartZ
+                            newSP.Footing.Element.MyPile.Angle = newSP.Angle
                             newSP.Type = 36
                             newSP.LOff1 = Abs((newSP.StartX - s.BaseOffset) / Cos(GeometryHelpers.ToRadians(s.Angle)))
 
                             Dim pl As Double = Math.Sqrt((newSP.EndX - newSP.StartX) ^ 2 + (newSP.EndZ - newSP.StartZ) ^ 2)
                             Dim newSection As New HelixPile.Lsection(pl, 0)
-                            newSP.Footing.Element.Pile.Lfree = 2 'ft
-                            If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.Pile.Lfree = 1.55 'm
-                            newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
+                            newSP.Footing.Element.MyPile.Lfree = 2 'ft
+                            If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.MyPile.Lfree = 1.55 'm
+                            newSP.Footing.Element.MyPile.Lfix = pl - newSP.Footing.Element.Lfree
                             newSP.Lfree = newSP.Footing.Element.Lfree
                             newSP.Lfix = newSP.Footing.Element.Lfix
-                            newSP.Footing.Element.Pile.Li.Add(newSection)
+                            newSP.Footing.Element.MyPile.Li.Add(newSection)
 
                             newSP.Footing.ResetDetailedSection(af)
                             newSP.SetStages(Sp.GetNumberOfStages)
@@ -142,23 +142,23 @@ Partial Module CalculationModule
                             newSP.Spacing = 5.0
                             newSP.Footing = New FootingModule.FootingPile
                             newID = elements.Count
-                            newSP.Footing.Element.Pile.Name = "P" & CStr(newID + 1)
-                            newSP.Footing.Element.Pile.Type = 1
-                            newSP.Footing.Element.Pile.GeneralType = 0
-                            newSP.Footing.Element.Pile.Angle = newSP.Angle
-                            newSP.Footing.Element.Pile.X = newSP.StartX
-                            newSP.Footing.Element.Pile.Z = newSP.StartZ
-                            newSP.Footing.Element.Pile.Angle = newSP.Angle
+                            newSP.Footing.Element.MyPile.Name = "P" & CStr(newID + 1)
+                            newSP.Footing.Element.MyPile.Type = 1
+                            newSP.Footing.Element.MyPile.GeneralType = 0
+                            newSP.Footing.Element.MyPile.Angle = newSP.Angle
+                            newSP.Footing.Element.MyPile.X = newSP.StartX
+                            newSP.Footing.Element.MyPile.Z = newSP.StartZ
+                            newSP.Footing.Element.MyPile.Angle = newSP.Angle
                             newSP.Type = 36
 
                             Dim pl As Double = Math.Sqrt((newSP.EndX - newSP.StartX) ^ 2 + (newSP.EndZ - newSP.StartZ) ^ 2)
                             Dim newSection As New HelixPile.Lsection(pl, 0)
-                            newSP.Footing.Element.Pile.Lfree = 2 'ft
-                            If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.Pile.Lfree = 1.55 'm
-                            newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
+                            newSP.Footing.Element.MyPile.Lfree = 2 'ft
+                            If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.MyPile.Lfree = 1.55 'm
+                            newSP.Footing.Element.MyPile.Lfix = pl - newSP.Footing.Element.Lfree
                             newSP.Lfree = newSP.Footing.Element.Lfree
                             newSP.Lfix = newSP.Footing.Element.Lfix
-                            newSP.Footing.Element.Pile.Li.Add(newSection)
+                            newSP.Footing.Element.MyPile.Li.Add(newSection)
 
                             newSP.Footing.ResetDetailedSection(af)
                             newSP.SetStages(Sp.GetNumberOfStages)
@@ -192,24 +192,24 @@ Partial Module CalculationModule
                         newSP.Spacing = 5.0
                         newSP.Footing = New FootingModule.FootingPile
                         newID = elements.Count
-                        newSP.Footing.Element.Pile.Name = "P" & CStr(newID + 1)
-                        newSP.Footing.Element.Pile.Type = 1
-                        newSP.Footing.Element.Pile.GeneralType = 0
-                        newSP.Footing.Element.Pile.Angle = newSP.Angle
-                        newSP.Footing.Element.Pile.X = newSP.StartX
-                        newSP.Footing.Element.Pile.Z = newSP.StartZ
-                        newSP.Footing.Element.Pile.Angle = newSP.Angle
+                        newSP.Footing.Element.MyPile.Name = "P" & CStr(newID + 1)
+                        newSP.Footing.Element.MyPile.Type = 1
+                        newSP.Footing.Element.MyPile.GeneralType = 0
+                        newSP.Footing.Element.MyPile.Angle = newSP.Angle
+                        newSP.Footing.Element.MyPile.X = newSP.StartX
+                        newSP.Footing.Element.MyPile.Z = newSP.StartZ
+                        newSP.Footing.Element.MyPile.Angle = newSP.Angle
                         newSP.Type = 36
                         newSP.LOff1 = 0.5
 
                         Dim pl As Double = Math.Sqrt((newSP.EndX - newSP.StartX) ^ 2 + (newSP.EndZ - newSP.StartZ) ^ 2)
                         Dim newSection As New HelixPile.Lsection(pl, 0)
-                        newSP.Footing.Element.Pile.Lfree = 2 'ft
-                        If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.Pile.Lfree = 1.55 'm
-                        newSP.Footing.Element.Pile.Lfix = pl - newSP.Footing.Element.Lfree
+                        newSP.Footing.Element.MyPile.Lfree = 2 'ft
+                        If Sp.ProjectInfo.UnitSystem > 1 Then newSP.Footing.Element.MyPile.Lfree = 1.55 'm
+                        newSP.Footing.Element.MyPile.Lfix = pl - newSP.Footing.Element.Lfree
                         newSP.Lfree = newSP.Footing.Element.Lfree
                         newSP.Lfix = newSP.Footing.Element.Lfix
-                        newSP.Footing.Element.Pile.Li.Add(newSection)
+                        newSP.Footing.Element.MyPile.Li.Add(newSection)
 
                         newSP.Footing.ResetDetailedSection(af)
                         newSP.SetStages(Sp.GetNumberOfStages)

@@ -29,10 +29,10 @@ Partial Friend Module Calculations
         Dim used As Boolean
         If section.Anchors3 IsNot Nothing Then
             For index = BinaryResources.GetInt(1) To section.Anchors3.Count - BinaryResources.GetInt(0)
-                If section.Anchors3(index).Pile.Type = 0 Then
+                If section.Anchors3(index).MyPile.Type = 0 Then
                     last += BinaryResources.GetInt(0)
                     ReDim Preserve indices(last)
-                    indices(last) = section.Anchors3(index).Pile.Index
+                    indices(last) = section.Anchors3(index).MyPile.Index
                     used = BinaryResources.GetInt(0) <> 0
                 End If
             Next

@@ -232,8 +232,8 @@ Partial Module CodeTables
         Dim i As Int32
         For i = 0 To A.GetUpperBound(0)
             For j As Int32 = 0 To A(i).Anchors3.Count - 1
-                A(i).Anchors3(j).Pile.Index = Math.Min(iHmax, A(i).Anchors3(j).Pile.Index)
-                A(i).Anchors3(j).Pile.Index = Math.Max(A(i).Anchors3(j).Pile.Index, 0)
+                A(i).Anchors3(j).MyPile.Index = Math.Min(iHmax, A(i).Anchors3(j).MyPile.Index)
+                A(i).Anchors3(j).MyPile.Index = Math.Max(A(i).Anchors3(j).MyPile.Index, 0)
             Next
         Next
 

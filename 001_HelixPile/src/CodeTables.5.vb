@@ -46,12 +46,12 @@ Partial Friend Module CodeTables
 
             'search
             For runloop = 0 To TowerLeg.Anchors3.Count - 1
-                If TowerLeg.Anchors3(runloop).Pile.Type = 0 And TowerLeg.Anchors3(runloop).IsHelical Then
+                If TowerLeg.Anchors3(runloop).MyPile.Type = 0 And TowerLeg.Anchors3(runloop).IsHelical Then
                     'count 
                     CurrentCount += 1
                     ReDim Preserve iHelical(CurrentCount)
 
-                    iHelical(CurrentCount) = TowerLeg.Anchors3(runloop).Pile.Index
+                    iHelical(CurrentCount) = TowerLeg.Anchors3(runloop).MyPile.Index
                     flag = BinaryResources.GetDouble(3)
 
 

@@ -106,15 +106,15 @@ Partial Module CountryLookup
 
                 End Try
                 Try
-                    For Each renderer As CylinderDrawings.PileRenderer In DesignSections(i).Anchors3
+                    For Each renderer As MOD_PileClass.Pile In DesignSections(i).Anchors3
                         renderer.ModifyUnits(sc, IsKG, DesignSections(i))
                     Next
                 Catch
                 End Try
 
                 Try
-                    For Each st As CylinderDrawings.PileRenderer In DesignSections(i).Anchors3
-                        st.Pile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, Project3D.ExtraSettings)
+                    For Each st As MOD_PileClass.Pile In DesignSections(i).Anchors3
+                        st.MyPile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, Project3D.ExtraSettings)
                         DesignSections(i).UpdateAllPlatePositions(BinaryResources.GetInt(0) <> 0)
                     Next
                 Catch

@@ -205,7 +205,7 @@ Partial Module SummaryTableBuilder
                 Dim gtotalx As Integer = 1
                 If MyCase.Anchors3.Count > 1 Then
 
-                    AdjustingFactor = (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 88 - x0
+                    AdjustingFactor = (MyCase.Anchors3.Item(1).MyPile.X - Sc.Xmin) * Sc.XScale - 88 - x0
 
                 Else
 
@@ -281,7 +281,7 @@ Partial Module SummaryTableBuilder
                     Dim gtotalx As Integer = 1
 
                     If MyCase.Anchors3.Count > 1 Then
-                        If (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
+                        If (MyCase.Anchors3.Item(1).MyPile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
                             gtotalx = 37
                         End If
                     End If
@@ -316,7 +316,7 @@ Partial Module SummaryTableBuilder
 
                     Dim gtotalx As Integer = 1
                     If MyCase.Anchors3.Count > 1 Then
-                        If (MyCase.Anchors3.Item(1).Pile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
+                        If (MyCase.Anchors3.Item(1).MyPile.X - Sc.Xmin) * Sc.XScale - 619 - 88 - x0 < 137 Then
                             gtotalx = 37
                         End If
                     End If
@@ -405,12 +405,12 @@ Partial Module SummaryTableBuilder
         End Try
         Try
             If MyCase.DeepFNDanalysisMode = 0 Then
-                For Each SP As PileRenderer In MyCase.Anchors3
+                For Each SP As MOD_PileClass.Pile In MyCase.Anchors3
 
 
-                    Dim ReverseDirection As Boolean = SP.MyLoads.DetermineLoadDirection(IndexToStage, MyCase, SP.Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                    Call SP.MyLoads.Draw(g, IndexToStage, x0, y0, Sc, MyCase.Geometry, ReductionFactor, CBool(1), FirstmessageY, LoadLegendFont, SP.Pile, ReverseDirection, GetLetModificationFactors, calculated)
-                    Call SP.Calculation.Draw(g, IndexToStage, x0, y0, Sc, MyCase.Geometry, ReductionFactor, CBool(1), FirstmessageY, LoadLegendFont, SP.Pile, ReverseDirection, GetLetModificationFactors)
+                    Dim ReverseDirection As Boolean = SP.MyLoads.DetermineLoadDirection(IndexToStage, MyCase, SP.MyRes, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                    Call SP.MyLoads.Draw(g, IndexToStage, x0, y0, Sc, MyCase.Geometry, ReductionFactor, CBool(1), FirstmessageY, LoadLegendFont, SP.MyPile, ReverseDirection, GetLetModificationFactors, calculated)
+                    Call SP.myLoadsTrap.Draw(g, IndexToStage, x0, y0, Sc, MyCase.Geometry, ReductionFactor, CBool(1), FirstmessageY, LoadLegendFont, SP.MyPile, ReverseDirection, GetLetModificationFactors)
                     Call SP.MyLoads.DrawMoment(g, IndexToStage, Sc.XScale, Sc.YScale, x0, y0, MyCase.Geometry, ReductionFactor, MaterialLegendFont)
                 Next
             End If
@@ -446,9 +446,9 @@ Partial Module SummaryTableBuilder
             Try
 
                 If ShowTheseStages(257) And MyCase.IsCalculated AndAlso MyCase.Anchors3(1).IsHelical Then
-                    If MyCase.Anchors3(1).Results.ShowTorqueGraph Then
+                    If MyCase.Anchors3(1).MyRes.ShowTorqueGraph Then
                         Dim gtotalx As Integer = StartGraphPos + GraphDepthReductionFromGround
-                        Call MyCase.Anchors3(1).Results.DrawTorqueGraph(IndexToStage, g, MyCase.Geometry, Sc.YScale, Project3D.Borings(MyCase.BoringIndex).Z, x0, y0, LoadLegendFont, MaterialLegendFont,
+                        Call MyCase.Anchors3(1).MyRes.DrawTorqueGraph(IndexToStage, g, MyCase.Geometry, Sc.YScale, Project3D.Borings(MyCase.BoringIndex).Z, x0, y0, LoadLegendFont, MaterialLegendFont,
                                                 GraphDepthReductionFromGround, Sc, MyCase, ShowTheseStages(37), 1, gtotalx, MyCase.Anchors3(1))
                     End If
                 End If

@@ -2,22 +2,22 @@ Imports System.Text.RegularExpressions
 
 Partial Module BoreholeImport
     Partial Public Class BoreholeRowExtractor
-        Public Shared Function ImportHelicalSection(ByRef helixBasicData As BoreholeImport.PileRecord, ByRef helixBar As CylinderDrawings.PileRenderer, ByRef soilLayers As BoringHelpers.Boring, ByRef DefaultSteelTypeID As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As CodeTables.HelicalAnchor
+        Public Shared Function ImportHelicalSection(ByRef helixBasicData As BoreholeImport.PileRecord, ByRef helixBar As MOD_PileClass.Pile, ByRef soilLayers As BoringHelpers.Boring, ByRef DefaultSteelTypeID As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As CodeTables.HelicalAnchor
             Dim anchor As New CodeTables.HelicalAnchor
-            helixBar.Pile.Name = helixBasicData.Id
-            helixBar.Pile.GeneralType = BinaryResources.GetInt(0)
+            helixBar.MyPile.Name = helixBasicData.Id
+            helixBar.MyPile.GeneralType = BinaryResources.GetInt(0)
             Dim steelPipe = New SteelBeamXml.SteelBeamSection()
             steelPipe.Type = BinaryResources.GetInt(1)
             Dim SectionHeight As Double
             Dim SectionThickness As Double
 
             If helixBasicData.Width Is Nothing Then
-                helixBar.Pile.Z = soilLayers.Layers(BinaryResources.GetInt(0)).EL
+                helixBar.MyPile.Z = soilLayers.Layers(BinaryResources.GetInt(0)).EL
             Else
-                helixBar.Pile.Z = helixBasicData.Width
+                helixBar.MyPile.Z = helixBasicData.Width
 
             End If
-            helixBar.Pile.Angle = BinaryResources.GetDouble(198)
+            helixBar.MyPile.Angle = BinaryResources.GetDouble(198)
             steelPipe.Fy = CountryLookup.Steel(BinaryResources.GetInt(1)).Fb
             steelPipe.E = CountryLookup.Steel(BinaryResources.GetInt(1)).E
             steelPipe.Type = BinaryResources.GetInt(0)

@@ -49,8 +49,8 @@ Module PathDetection
         If Ku.DeepFNDanalysisMode = 0 Then
             Try
                 For i = BinaryResources.GetInt(1) To Ku.Anchors3.Count - BinaryResources.GetInt(0)
-                    If Ku.Anchors3(i).Pile.Details.IsEnabled Then
-                        gr.DrawPath(pn, Ku.Anchors3(i).Pile.Details.Path)
+                    If Ku.Anchors3(i).MyPile.Details.IsEnabled Then
+                        gr.DrawPath(pn, Ku.Anchors3(i).MyPile.Details.Path)
                     End If
                 Next
             Catch ex As Exception
@@ -66,9 +66,9 @@ Module PathDetection
 
             End Try
             Try
-                For i = BinaryResources.GetInt(1) To Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.Segments.Count - BinaryResources.GetInt(0)
-                    If Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(i).FoundationModel.IsEnabled Then
-                        gr.DrawPath(pn, Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(i).FoundationModel.Path)
+                For i = BinaryResources.GetInt(1) To Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.Segments.Count - BinaryResources.GetInt(0)
+                    If Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(i).FoundationModel.IsEnabled Then
+                        gr.DrawPath(pn, Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(i).FoundationModel.Path)
                     End If
                 Next
             Catch ex As Exception
@@ -84,8 +84,8 @@ Module PathDetection
                     End If
 
                     For Each pl As FootingModule.FootingPile In fl.Piles
-                        If pl.Element.Pile.Details.IsEnabled Then
-                            gr.DrawPath(pn, pl.Element.Pile.Details.Path)
+                        If pl.Element.MyPile.Details.IsEnabled Then
+                            gr.DrawPath(pn, pl.Element.MyPile.Details.Path)
                         End If
                     Next
                 Next
@@ -166,12 +166,12 @@ Module PathDetection
             For i = BinaryResources.GetInt(1) To Ku.Anchors3.Count - BinaryResources.GetInt(0)
 
                 Try
-                    Ku.Anchors3(i).Pile.Details.GenerateFromSupport(Ku.Anchors3(i).Pile, StageNumber, SC, tr, Ku.Anchors3(i).Pile.Details, SectionNumber, PY, CurDrag, Ku)
+                    Ku.Anchors3(i).MyPile.Details.GenerateFromSupport(Ku.Anchors3(i).MyPile, StageNumber, SC, tr, Ku.Anchors3(i).MyPile.Details, SectionNumber, PY, CurDrag, Ku)
 
                 Catch ex As Exception
 
-                    Ku.Anchors3(i).Pile.Details = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
-                    Ku.Anchors3(i).Pile.Details.GenerateFromSupport(Ku.Anchors3(i).Pile, StageNumber, SC, tr, Ku.Anchors3(i).Pile.Details, SectionNumber, PY, CurDrag, Ku)
+                    Ku.Anchors3(i).MyPile.Details = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+                    Ku.Anchors3(i).MyPile.Details.GenerateFromSupport(Ku.Anchors3(i).MyPile, StageNumber, SC, tr, Ku.Anchors3(i).MyPile.Details, SectionNumber, PY, CurDrag, Ku)
 
                 End Try
 
@@ -259,13 +259,13 @@ Module PathDetection
             For i = BinaryResources.GetInt(1) To Ku.Anchors3.Count - BinaryResources.GetInt(0)
 
                 Try
-                    Ku.Anchors3(i).MyLoads.Foundation.GenerateFromLoadGroup(gr, Ku.Anchors3(i).MyLoads, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(i).MyLoads.Foundation, Ku.Anchors3(BinaryResources.GetInt(1)).Pile)
+                    Ku.Anchors3(i).MyLoads.Foundation.GenerateFromLoadGroup(gr, Ku.Anchors3(i).MyLoads, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(i).MyLoads.Foundation, Ku.Anchors3(BinaryResources.GetInt(1)).MyPile)
 
                 Catch ex As Exception
 
                     Ku.Anchors3(i).MyLoads.Foundation = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
 
-                    Ku.Anchors3(i).MyLoads.Foundation.GenerateFromLoadGroup(gr, Ku.Anchors3(i).MyLoads, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(i).MyLoads.Foundation, Ku.Anchors3(BinaryResources.GetInt(1)).Pile)
+                    Ku.Anchors3(i).MyLoads.Foundation.GenerateFromLoadGroup(gr, Ku.Anchors3(i).MyLoads, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(i).MyLoads.Foundation, Ku.Anchors3(BinaryResources.GetInt(1)).MyPile)
 
                 End Try
             Next
@@ -273,15 +273,15 @@ Module PathDetection
         Catch ex As Exception
 
         End Try
-        For Q = BinaryResources.GetInt(1) To Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments.Count - BinaryResources.GetInt(0)
+        For Q = BinaryResources.GetInt(1) To Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments.Count - BinaryResources.GetInt(0)
             Try
                 Try
-                    Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(Q).FoundationModel.GenerateFromLoadGroupTrap(gr, Q, Ku.Anchors3(BinaryResources.GetInt(1)).Calculation, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(Q).FoundationModel, Ku.Anchors3(BinaryResources.GetInt(1)).Pile)
+                    Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(Q).FoundationModel.GenerateFromLoadGroupTrap(gr, Q, Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(Q).FoundationModel, Ku.Anchors3(BinaryResources.GetInt(1)).MyPile)
 
                 Catch ex As Exception
-                    Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(Q).FoundationModel = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+                    Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(Q).FoundationModel = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
 
-                    Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(Q).FoundationModel.GenerateFromLoadGroupTrap(gr, Q, Ku.Anchors3(BinaryResources.GetInt(1)).Calculation, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(Q).FoundationModel, Ku.Anchors3(BinaryResources.GetInt(1)).Pile)
+                    Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(Q).FoundationModel.GenerateFromLoadGroupTrap(gr, Q, Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap, StageNumber, SC, tr, d0001, SectionNumber, PY, Ku.Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(Q).FoundationModel, Ku.Anchors3(BinaryResources.GetInt(1)).MyPile)
 
                 End Try
             Catch ex As Exception
@@ -389,7 +389,7 @@ Module PathDetection
             End If
         Next
     End Function
-    Function DetectHelicalSupportPixel(ByVal Supports As List(Of CylinderDrawings.PileRenderer), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
+    Function DetectHelicalSupportPixel(ByVal Supports As List(Of MOD_PileClass.Pile), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         Dim m As Integer
         Dim i As Integer
 
@@ -399,15 +399,15 @@ Module PathDetection
             Dim Sgn(m) As Boolean
 
             For i = BinaryResources.GetInt(1) To m
-                Sgn(i) = Supports(i).Pile.Details.IsEnabled
-                Supports(i).Pile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
+                Sgn(i) = Supports(i).MyPile.Details.IsEnabled
+                Supports(i).MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To m
 
                 Try
-                    If Supports(i).Pile.Details.IsDetected(PX, PY) Then
+                    If Supports(i).MyPile.Details.IsDetected(PX, PY) Then
                         DetectHelicalSupportPixel = i
-                        Supports(i).Pile.Details.IsEnabled = CBool(BinaryResources.GetInt(0))
+                        Supports(i).MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(0))
                         Exit For
                     End If
                 Catch ex As Exception
@@ -416,7 +416,7 @@ Module PathDetection
 
             Next
             For i = BinaryResources.GetInt(1) To m
-                If Sgn(i) <> Supports(i).Pile.Details.IsEnabled Then
+                If Sgn(i) <> Supports(i).MyPile.Details.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -498,15 +498,15 @@ Module PathDetection
             Dim Sgn(fomd) As Boolean
 
             For i = BinaryResources.GetInt(1) To fomd
-                Sgn(i) = fom(i).Element.Pile.Details.IsEnabled
-                fom(i).Element.Pile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
+                Sgn(i) = fom(i).Element.MyPile.Details.IsEnabled
+                fom(i).Element.MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To fomd
 
                 Try
-                    If fom(i).Element.Pile.Details.IsDetected(PX, PY) Then
+                    If fom(i).Element.MyPile.Details.IsDetected(PX, PY) Then
                         DetectFootingPilePixel = i
-                        fom(i).Element.Pile.Details.IsEnabled = CBool(BinaryResources.GetInt(0))
+                        fom(i).Element.MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(0))
                         Exit For
                     End If
                 Catch ex As Exception
@@ -515,7 +515,7 @@ Module PathDetection
 
             Next
             For i = BinaryResources.GetInt(1) To fomd
-                If Sgn(i) <> fom(i).Element.Pile.Details.IsEnabled Then
+                If Sgn(i) <> fom(i).Element.MyPile.Details.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -603,7 +603,7 @@ Module PathDetection
         End Try
 
     End Function
-    Function DetectLoadGroupPixel(ByRef LoadGroups As List(Of CylinderDrawings.PileRenderer), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
+    Function DetectLoadGroupPixel(ByRef LoadGroups As List(Of MOD_PileClass.Pile), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         Dim i As Integer
         Dim occ As Integer
 

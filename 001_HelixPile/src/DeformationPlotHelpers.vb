@@ -62,54 +62,54 @@ Partial Module DeformationPlotHelpers
                     Dim MomComb As Double
                     Dim Shear1, Shear2 As Double
                     Dim P1, P2 As Double
-                    H.Element.ReturnMaxMinDX(i, Val1, Val2, H.Element.Results.StressPoints(i))
+                    H.Element.ReturnMaxMinDX(i, Val1, Val2, H.Element.MyRes.StressPoints(i))
                     Summary.Dxmax = Math.Max(Summary.Dxmax, Math.Abs(Val1))
                     Summary.Dxmax = Math.Max(Summary.Dxmax, Math.Abs(Val2))
                     ' Per-stage fields start at zero, so folding in absolute values with Math.Max
                     ' leaves the largest magnitude over all piles.
                     Me.Stages(i).Dxmax = Math.Max(Me.Stages(i).Dxmax, Math.Abs(Val1))
                     Me.Stages(i).Dxmax = Math.Max(Me.Stages(i).Dxmax, Math.Abs(Val2))
-                    H.Element.ReturnMaxMinDy(i, Val1, Val2, H.Element.Results.StressPoints(i))
+                    H.Element.ReturnMaxMinDy(i, Val1, Val2, H.Element.MyRes.StressPoints(i))
                     Summary.Dymax = Math.Max(Summary.Dymax, Math.Abs(Val1))
                     Summary.Dymax = Math.Max(Summary.Dymax, Math.Abs(Val2))
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val1))
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val2))
-                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.StressPoints(i), False)
+                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.MyRes.StressPoints(i), False)
                     Summary.MaxValue3 = Math.Max(Summary.MaxValue3, Math.Abs(Mom1))
                     Summary.MaxValue3 = Math.Max(Summary.MaxValue3, Math.Abs(Mom2))
                     Me.Stages(i).MaxValue3 = Math.Max(Me.Stages(i).MaxValue3, Math.Abs(Mom1))
                     Me.Stages(i).MaxValue3 = Math.Max(Me.Stages(i).MaxValue3, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMomentXXComb(i, MomComb, H.Element.Results.StressPoints(i))
+                    H.Element.ReturnMaxMomentXXComb(i, MomComb, H.Element.MyRes.StressPoints(i))
                     Summary.Mmax = Math.Max(Summary.Mmax, MomComb)
                     Me.Stages(i).Mmax = Math.Max(Me.Stages(i).Mmax, MomComb)
-                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.StressPoints(i), False)
+                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.MyRes.StressPoints(i), False)
                     Summary.MaxValue4 = Math.Max(Summary.MaxValue4, Math.Abs(Mom1))
                     Summary.MaxValue4 = Math.Max(Summary.MaxValue4, Math.Abs(Mom2))
                     Me.Stages(i).MaxValue4 = Math.Max(Me.Stages(i).MaxValue4, Math.Abs(Mom1))
                     Me.Stages(i).MaxValue4 = Math.Max(Me.Stages(i).MaxValue4, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.StressPoints(i), True)
+                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.MyRes.StressPoints(i), True)
                     Summary.MaxValue5 = Math.Max(Summary.MaxValue5, Math.Abs(Mom1))
                     Summary.MaxValue5 = Math.Max(Summary.MaxValue5, Math.Abs(Mom2))
                     Me.Stages(i).MaxValue5 = Math.Max(Me.Stages(i).MaxValue5, Math.Abs(Mom1))
                     Me.Stages(i).MaxValue5 = Math.Max(Me.Stages(i).MaxValue5, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.StressPoints(i), True)
+                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.MyRes.StressPoints(i), True)
                     Summary.MaxValue6 = Math.Max(Summary.MaxValue6, Math.Abs(Mom1))
                     Summary.MaxValue6 = Math.Max(Summary.MaxValue6, Math.Abs(Mom2))
                     Me.Stages(i).MaxValue6 = Math.Max(Me.Stages(i).MaxValue6, Math.Abs(Mom1))
                     Me.Stages(i).MaxValue6 = Math.Max(Me.Stages(i).MaxValue6, Math.Abs(Mom2))
 
-                    H.Element.ReturnMaxMinShear(i, Shear1, Shear2, H.Element.Results.StressPoints(i), False)
+                    H.Element.ReturnMaxMinShear(i, Shear1, Shear2, H.Element.MyRes.StressPoints(i), False)
                     Summary.MaxValue1 = Math.Max(Summary.MaxValue1, Math.Abs(Shear1))
                     Summary.MaxValue1 = Math.Max(Summary.MaxValue1, Math.Abs(Shear2))
                     Me.Stages(i).MaxValue1 = Math.Max(Me.Stages(i).MaxValue1, Math.Abs(Shear1))
                     Me.Stages(i).MaxValue1 = Math.Max(Me.Stages(i).MaxValue1, Math.Abs(Shear2))
-                    H.Element.ReturnMaxMinShearYY(i, Shear1, Shear2, H.Element.Results.StressPoints(i))
+                    H.Element.ReturnMaxMinShearYY(i, Shear1, Shear2, H.Element.MyRes.StressPoints(i))
                     Summary.MaxValue2 = Math.Max(Summary.MaxValue2, Math.Abs(Shear1))
                     Summary.MaxValue2 = Math.Max(Summary.MaxValue2, Math.Abs(Shear2))
                     Me.Stages(i).MaxValue2 = Math.Max(Me.Stages(i).MaxValue2, Math.Abs(Shear1))
                     Me.Stages(i).MaxValue2 = Math.Max(Me.Stages(i).MaxValue2, Math.Abs(Shear2))
 
-                    H.Element.ReturnMaxMinP(i, P1, P2, H.Element.Results.StressPoints(i), False)
+                    H.Element.ReturnMaxMinP(i, P1, P2, H.Element.MyRes.StressPoints(i), False)
                     Summary.Pmax = Math.Max(Summary.Pmax, Math.Abs(P1))
                     Summary.Pmax = Math.Max(Summary.Pmax, Math.Abs(P2))
                     ' P2 is folded in unsigned, so the stage value never drops below its starting
@@ -118,8 +118,8 @@ Partial Module DeformationPlotHelpers
                     Me.Stages(i).i = Math.Min(Me.Stages(i).i, P1)
                     ' Reads only the first PYpileRES entry of the pile, so that array must hold at
                     ' least one entry for this stage.
-                    Me.Stages(i).h = Math.Min(Me.Stages(i).h, H.Element.Results.StressPoints(i).PYpileRES(0).DZ)
-                    Me.Stages(i).g = Math.Max(Me.Stages(i).g, H.Element.Results.StressPoints(i).PYpileRES(0).DZ)
+                    Me.Stages(i).h = Math.Min(Me.Stages(i).h, H.Element.MyRes.StressPoints(i).PYpileRES(0).DZ)
+                    Me.Stages(i).g = Math.Max(Me.Stages(i).g, H.Element.MyRes.StressPoints(i).PYpileRES(0).DZ)
                     ' The summary takes the running stage value after each pile, so it ends with
                     ' the extreme over all stages.
                     Summary.g = Math.Max(Summary.g, Me.Stages(i).g)
@@ -245,15 +245,15 @@ Partial Module DeformationPlotHelpers
 
                 Dim xSin As Double = Math.Sin(GeometryHelpers.ToRadians(pAngle))
 
-                results.Stages(stage).ac += pile.Element.Results.Pall(stage) * xSin
-                results.Stages(stage).ad += pile.Element.Results.PallTension(stage) * xSin
-                results.Stages(stage).y += pile.Element.Results.PallGEO(stage) * xSin
-                results.Stages(stage).aa += pile.Element.Results.PallGEOtension(stage) * xSin
-                results.Stages(stage).z += pile.Element.Results.PultGEO(stage) * xSin
-                results.Stages(stage).ab += pile.Element.Results.PultGEOtension(stage) * xSin
-                results.Stages(stage).ae += pile.Element.Results.Pult(stage) * xSin
-                results.Stages(stage).af += pile.Element.Results.PultTension(stage) * xSin
-                results.Stages(stage).ag += pile.Element.Results.Fx(stage) * xSin
+                results.Stages(stage).ac += pile.Element.MyRes.Pall(stage) * xSin
+                results.Stages(stage).ad += pile.Element.MyRes.PallTension(stage) * xSin
+                results.Stages(stage).y += pile.Element.MyRes.PallGEO(stage) * xSin
+                results.Stages(stage).aa += pile.Element.MyRes.PallGEOtension(stage) * xSin
+                results.Stages(stage).z += pile.Element.MyRes.PultGEO(stage) * xSin
+                results.Stages(stage).ab += pile.Element.MyRes.PultGEOtension(stage) * xSin
+                results.Stages(stage).ae += pile.Element.MyRes.Pult(stage) * xSin
+                results.Stages(stage).af += pile.Element.MyRes.PultTension(stage) * xSin
+                results.Stages(stage).ag += pile.Element.MyRes.Fx(stage) * xSin
 
             Next
 

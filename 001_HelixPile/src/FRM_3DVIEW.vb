@@ -281,14 +281,14 @@ Public Class FRM_3DVIEW
     Friend Sub renderMNQpiles(ByRef pileFooting As FootingModule.Footing, ByRef currentds As Integer)
 
         For jpile = 0 To pileFooting.Piles.Count - 1
-            If pileFooting.Piles(jpile).Element.Results.Forces Is Nothing Then
+            If pileFooting.Piles(jpile).Element.MyRes.Forces Is Nothing Then
                 Exit For
             End If
 
             Try
-                Dim scalocal = 0.05 * pileFooting.Piles(jpile).Element.Pile.Li(pileFooting.Piles(jpile).Element.Pile.Li.Count - 1).Lf
+                Dim scalocal = 0.05 * pileFooting.Piles(jpile).Element.MyPile.Li(pileFooting.Piles(jpile).Element.MyPile.Li.Count - 1).Lf
 
-                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).Element.Results.Forces(currentStage).X, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Y, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Z, pileFooting.Piles(jpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
+                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).Element.MyRes.Forces(currentStage).X, pileFooting.Piles(jpile).Element.MyRes.Forces(currentStage).Y, pileFooting.Piles(jpile).Element.MyRes.Forces(currentStage).Z, pileFooting.Piles(jpile).Element.MyRes.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
             Catch ex As Exception
 
             End Try
@@ -389,14 +389,14 @@ Public Class FRM_3DVIEW
 
 
                         For Eachpile = 0 To currentfooting.Piles.Count - 1
-                            If currentfooting.Piles(Eachpile).Element.Results.Forces Is Nothing Then
+                            If currentfooting.Piles(Eachpile).Element.MyRes.Forces Is Nothing Then
                                 Exit For
                             End If
 
                             Try
-                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
+                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.MyPile.Li(currentfooting.Piles(Eachpile).Element.MyPile.Li.Count - 1).Lf
 
-                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).X, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Y, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Z, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).X, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).Y, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).Z, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
@@ -405,14 +405,14 @@ Public Class FRM_3DVIEW
 
 
                         For Eachpile = 0 To currentfooting.Piles.Count - 1
-                            If currentfooting.Piles(Eachpile).Element.Results.Forces Is Nothing Then
+                            If currentfooting.Piles(Eachpile).Element.MyRes.Forces Is Nothing Then
                                 Exit For
                             End If
 
                             Try
-                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
+                                Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.MyPile.Li(currentfooting.Piles(Eachpile).Element.MyPile.Li.Count - 1).Lf
 
-                                renderPlotMQdx(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdx(currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).Element.MyRes.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
@@ -606,9 +606,9 @@ Public Class FRM_3DVIEW
         Dim xmid As Double = (CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left + CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
         Dim ymid As Double = (CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left + CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
         If CountryLookup.Project3D.DesignSections(currentds).ModelType = 0 Then
-            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).YCoordinate
+            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).Y
         Else
-            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).YCoordinate
+            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).Y
             If (ymid = CountryLookup.Project3D.DesignSections(currentds).Footings.Count) > 0 Then
 
                 ymid = CountryLookup.Project3D.DesignSections(currentds).Footings(0).CenterY

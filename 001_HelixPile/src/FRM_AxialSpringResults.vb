@@ -104,9 +104,9 @@ Partial Public Class FRM_AxialSpringResults
 
         ResultsGrid.Rows.Clear()
         If (a.Stages(b).IsCalculated = True) Then
-            UpdateDGV_PY(a.Anchors3(0).Results.StressPoints(b), ResultsGrid)
-            UpdateDGV_PY_LAT(a.Anchors3(0).Results.PYCurves2)
-            UpdateDGV_PLATES(a.Anchors3(0).Results, PlatesGrid, b)
+            UpdateDGV_PY(a.Anchors3(0).MyRes.StressPoints(b), ResultsGrid)
+            UpdateDGV_PY_LAT(a.Anchors3(0).MyRes.PYCurves2)
+            UpdateDGV_PLATES(a.Anchors3(0).MyRes, PlatesGrid, b)
         End If
 
     End Sub
@@ -203,10 +203,10 @@ Partial Public Class FRM_AxialSpringResults
             If AxialOnXCheck.Checked = True Then
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).Z.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z(k), 2)
-                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).AxialSpring(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).Z(k), 2)
+                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).AxialSpring(k), c)
                     End If
                 Next
 
@@ -218,10 +218,10 @@ Partial Public Class FRM_AxialSpringResults
             Else
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).Z.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).Z(k), 2)
-                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).AxialSpring(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).SL(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).Z(k), 2)
+                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).AxialSpring(k), c)
                     End If
                 Next
 
@@ -253,10 +253,10 @@ Partial Public Class FRM_AxialSpringResults
         If a(MyDesign).IsCalculated = True Then
 
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).MyRes.PYCurves2.Count - 1
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SL(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
-                    UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).Results.PYCurves2(k), c)
+                    Dim c As String = a(MyDesign).Anchors3(0).MyRes.StressPoints(MyStage).SL(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).POS, 2)
+                    UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).MyRes.PYCurves2(k), c)
                 End If
             Next
 
@@ -537,23 +537,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'plotto la linea dei p vs y
                 Dim z As Integer = -1
-                If a(MyDesign).Anchors3(0).Results.MyTipPlate Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).MyRes.MyTipPlate Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyTipPlate.MyPY(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).MyRes.MyTipPlate.MyPY(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).Anchors3(0).Results.MyPlates Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.MyPlates.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).MyRes.MyPlates Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).MyRes.MyPlates.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyPlates(k).MyPY(MyStage), c1)
+                                UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).MyRes.MyPlates(k).MyPY(MyStage), c1)
 
                             End If
                         Next
@@ -570,23 +570,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'PECK - plotto la linea dei P/y vc Z
                 Dim z As Integer = -1
-                If a(MyDesign).Anchors3(0).Results.MyTipPlate Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).MyRes.MyTipPlate Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.MyTipPlate.MyPY(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).MyRes.MyTipPlate.MyPY(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).Anchors3(0).Results.MyPlates Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.MyPlates.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).MyRes.MyPlates Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).MyRes.MyPlates.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsYP_PLATES(a(MyDesign).Anchors3(0).Results.MyPlates(k).MyPY(MyStage), c1)
+                                UpdateMyGraphsYP_PLATES(a(MyDesign).Anchors3(0).MyRes.MyPlates(k).MyPY(MyStage), c1)
 
                             End If
                         Next
@@ -636,19 +636,19 @@ Partial Public Class FRM_AxialSpringResults
 
         If a(MyDesign).IsCalculated = True Then
 
-            Dim b(a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1) As List(Of String)
+            Dim b(a(MyDesign).Anchors3(0).MyRes.PYCurves2.Count - 1) As List(Of String)
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).MyRes.PYCurves2.Count - 1
                 b(k) = New List(Of String)
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
+                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).POS, 2)
 
                     b(k).Add("P" & pos & vbTab & "y" & pos & vbTab)
 
-                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.PYCurves2(k).P.Count)
+                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).P.Count)
 
-                    For i = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2(k).P.GetUpperBound(0)
-                        b(k).Add(a(MyDesign).Anchors3(0).Results.PYCurves2(k).y(i) & vbTab & a(MyDesign).Anchors3(0).Results.PYCurves2(k).P(i) & vbTab)
+                    For i = 0 To a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).P.GetUpperBound(0)
+                        b(k).Add(a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).y(i) & vbTab & a(MyDesign).Anchors3(0).MyRes.PYCurves2(k).P(i) & vbTab)
                     Next
 
                 End If

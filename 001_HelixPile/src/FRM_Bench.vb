@@ -361,9 +361,9 @@ Public Class FRM_Bench
                 CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(1) {}
                 CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
                 CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
-                p = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).XCoordinate()
+                p = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).X()
                 CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = z + Math.Tan(A) * p
-                p = Math.Abs(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).XCoordinate())
+                p = Math.Abs(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).X())
                 CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z + Math.Tan(A) * p
             End If
             If Me.SlopeBenchRadio.Checked Then 'Bench_Slope

@@ -104,7 +104,7 @@ Public Class FRM_DrawPlanNew
         Try
             CountryLookup.DesignSections(0).Anchors3(0).Copy(tempPile.Element, False, False)
             tempPile.ResetDetailedSection(CountryLookup.Project3D)
-            tempPile.Element.Pile.IsActive(0) = True
+            tempPile.Element.MyPile.IsActive(0) = True
 
         Catch ex As Exception
 
@@ -148,7 +148,7 @@ Public Class FRM_DrawPlanNew
                                 CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).BaseSoil.IsEnabled = True
                             Case 2
                                 'Pile Support DML
-                                CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile.BottomEnd.IsEnabled = True
+                                CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.MyPile.BottomEnd.IsEnabled = True
                         End Select
 
                     End If
@@ -352,7 +352,7 @@ Public Class FRM_DrawPlanNew
                     Dim Fkw = CountryLookup.DesignSections(sectionIndex).Footings(c)
                     If Fkw.IsActive(CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
                         If Fkw.BaseSoil.IsDetected(mousePoint.X, mousePoint.Y) Then
-                            Fkw.AddPile(tempPile.Element.XCoordinate, CDbl(tempPile.Element.YCoordinate), tempPile, CountryLookup.Project3D)
+                            Fkw.AddPile(tempPile.Element.X, CDbl(tempPile.Element.Y), tempPile, CountryLookup.Project3D)
                             SummaryTableBuilder.ExamineAllLinks(sectionIndex, CountryLookup.DesignSections())
                             Parent.Invalidate()
                         End If
@@ -507,8 +507,8 @@ Public Class FRM_DrawPlanNew
         ' ==================MOVE PILE OR FOOTING=========================================
         If DeepCommandManager.IsActive(cmdMOVEFOOTING) Then
             'Move Top View
-            tempPile.Element.Pile.X = mouseX
-            tempPile.Element.Pile.Y = mouseY
+            tempPile.Element.MyPile.X = mouseX
+            tempPile.Element.MyPile.Y = mouseY
             itemChanged = False
         End If
 
@@ -732,7 +732,7 @@ Public Class FRM_DrawPlanNew
                 Case 2
                     If detectedPile >= 0 Then
                         'Pile Support DML
-                        Dim pileForm As New FRM_HelicalPileSupport(CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile, currentStage, pileChanged, sectionIndex, CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Results)
+                        Dim pileForm As New FRM_HelicalPileSupport(CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.MyPile, currentStage, pileChanged, sectionIndex, CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.MyRes)
                         Refresh()
 
                     End If
@@ -980,13 +980,13 @@ Public Class FRM_DrawPlanNew
 
                                 For pileIndex = 0 To kw.Piles.Count - 1
 
-                                    If kw.Piles(pileIndex).Element.Pile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
+                                    If kw.Piles(pileIndex).Element.MyPile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
 
-                                        kw.Piles(pileIndex).Element.Pile.BottomEnd.IsEnabled = True
+                                        kw.Piles(pileIndex).Element.MyPile.BottomEnd.IsEnabled = True
                                         lh.Add(nF)
-                                        kC = "Pile " & kw.Piles(pileIndex).Element.Pile.Name & "'s Footing with No: " & nF & " of " & kw.Name
+                                        kC = "Pile " & kw.Piles(pileIndex).Element.MyPile.Name & "'s Footing with No: " & nF & " of " & kw.Name
                                     Else
-                                        kw.Piles(pileIndex).Element.Pile.BottomEnd.IsEnabled = False
+                                        kw.Piles(pileIndex).Element.MyPile.BottomEnd.IsEnabled = False
                                     End If
                                 Next
 
@@ -1120,8 +1120,8 @@ Public Class FRM_DrawPlanNew
 
 
                     For Each it1 In it.Piles
-                        If it1.Element.Pile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
-                            g.DrawPath(myPen, it1.Element.Pile.BottomEnd.Path)
+                        If it1.Element.MyPile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
+                            g.DrawPath(myPen, it1.Element.MyPile.BottomEnd.Path)
                         End If
 
                     Next
@@ -1341,7 +1341,7 @@ Public Class FRM_DrawPlanNew
                 Dim fok As FootingModule.Footing = CountryLookup.DesignSections(sectionIndex).Footings(footingIds(0))
                 Dim foMn As FootingModule.FootingPile = fok.Piles(pileIds(0))
                 Dim nIopid As MsgBoxResult
-                nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.Pile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...Pile")
+                nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.MyPile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...MyPile")
 
                 If nIopid = MsgBoxResult.Yes Then
                     fok.Piles.RemoveAt(pileIds(0))
@@ -1501,7 +1501,7 @@ Public Class FRM_DrawPlanNew
         For pile1 = 0 To np
             Dim ew = footing.Piles(pile1).Element
 
-            If ew.Pile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
+            If ew.MyPile.BottomEnd.IsDetected(mousePoint.X, mousePoint.Y) Then
 
                 ff.Add(pile1)
             End If

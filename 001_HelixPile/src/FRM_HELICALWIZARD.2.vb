@@ -1,7 +1,7 @@
 Partial Public Class FRM_HelicalWizard
     Inherits System.Windows.Forms.Form
 
-    Private _settingsSource As New CylinderDrawings.PileRenderer
+    Private _settingsSource As New MOD_PileClass.Pile
     Private _pendingItems As New List(Of Object)
     Private LatLongValuesPassed As Boolean = False
 
@@ -77,9 +77,9 @@ Partial Public Class FRM_HelicalWizard
         End If
         ChkLimitTension.Checked = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.UseMaximumUpliftQultAsPercentageOfSVE
         RiskTextBox.Text = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.PercentMaxUpliftSVE
-        _settingsSource.Pile.IsActive = New Boolean(0) {}
-        _settingsSource.Pile.IsActive(0) = True
-        _settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
+        _settingsSource.MyPile.IsActive = New Boolean(0) {}
+        _settingsSource.MyPile.IsActive(0) = True
+        _settingsSource.MyPile.Lexternal = CDbl(DescriptionTextBox.Text)
         DrivenHTypeRadio2.Checked = True
         If OptUseStartUpType Then
             If UnitConversions.ShowWarnings Then
@@ -160,11 +160,11 @@ Partial Public Class FRM_HelicalWizard
         Dim nSEC As Integer = PileSectionComboBox.SelectedIndex
         If _previewImage Is Nothing OrElse _items Is Nothing OrElse nSEC < 0 OrElse nSEC > _items.GetUpperBound(0) Then Exit Sub
         Dim plotter As New SectionPlotter()
-        plotter.addL(CSng(_settingsSource.Pile.Lfree), CSng(_settingsSource.Pile.Lfix), 1)
+        plotter.addL(CSng(_settingsSource.MyPile.Lfree), CSng(_settingsSource.MyPile.Lfix), 1)
         Using g As Graphics = Graphics.FromImage(_previewImage)
             g.Clear(FirstPictureBox.BackColor)
-            plotter.DrawSectionPlot(_items(nSEC), FirstPictureBox, g, _settingsSource.Pile.ShaftIsGrouted, _settingsSource.Pile.ShaftGroutLimitLength,
-                                    CSng(_settingsSource.Pile.ShaftGroutDiameter), CSng(_settingsSource.Pile.ShaftGrout_Offset), CSng(_settingsSource.Pile.Lfree), 0)
+            plotter.DrawSectionPlot(_items(nSEC), FirstPictureBox, g, _settingsSource.MyPile.ShaftIsGrouted, _settingsSource.MyPile.ShaftGroutLimitLength,
+                                    CSng(_settingsSource.MyPile.ShaftGroutDiameter), CSng(_settingsSource.MyPile.ShaftGrout_Offset), CSng(_settingsSource.MyPile.Lfree), 0)
         End Using
         FirstPictureBox.Image = _previewImage
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class FRM_HelicalWizard
         ExamineCorrosionCheckBox.Checked = True
         CodeComboBox.SelectedIndex = 1
         ProtectTypeComboBox.SelectedIndex = 0
-        Dim ZResist As Double = CountryLookup.DesignSections(0).Anchors3(0).ZCoordinate() - CountryLookup.DesignSections(0).Stages(0).Pier.Z
+        Dim ZResist As Double = CountryLookup.DesignSections(0).Anchors3(0).Z() - CountryLookup.DesignSections(0).Stages(0).Pier.Z
         ThirdTextBox.Text = Math.Round(ZResist, 1)
 
         'update to new design tables
@@ -251,36 +251,36 @@ Partial Public Class FRM_HelicalWizard
         Dim nSEC As Integer = PileSectionComboBox.SelectedIndex
         If AutoDepthRadio.Checked Then
             'al pile modified by user (auto)
-            _settingsSource.Pile.Lfix = DepthUpDown.Text  'set initial intended depth
+            _settingsSource.MyPile.Lfix = DepthUpDown.Text  'set initial intended depth
         Else
             'all pile modified by user, manual
-            _settingsSource.Pile.Lfix = PipeNameTextBox.Text 'set initial intended depth
+            _settingsSource.MyPile.Lfix = PipeNameTextBox.Text 'set initial intended depth
         End If
-        _settingsSource.Pile.Lfree = SixthTextBox.Text 'free length
-        _settingsSource.Pile.Lfix = _settingsSource.Lfix() - _settingsSource.Lfree()
+        _settingsSource.MyPile.Lfree = SixthTextBox.Text 'free length
+        _settingsSource.MyPile.Lfix = _settingsSource.Lfix() - _settingsSource.Lfree()
 
-        _settingsSource.Pile.Index = nSEC      'sel
+        _settingsSource.MyPile.Index = nSEC      'sel
         If HelicalPileRadio1.Checked Then
-            WizardpileNH(_settingsSource.Pile, _pendingItems, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase))
+            WizardpileNH(_settingsSource.MyPile, _pendingItems, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase))
         Else
-            _settingsSource.Pile.GeneralType = 0
-            _settingsSource.Pile.ShaftIsGrouted = SquareGroutedRadio.Checked
-            _settingsSource.Pile.ShaftGroutDiameter = SecondaryTextBox.Text
-            _settingsSource.Pile.ShaftGroutLimitLength = False
-            _settingsSource.Pile.ShaftGrout_Offset = FourthTextBox.Text
-            _settingsSource.Pile.GeneratePlatePositions(_items(nSEC), True)
+            _settingsSource.MyPile.GeneralType = 0
+            _settingsSource.MyPile.ShaftIsGrouted = SquareGroutedRadio.Checked
+            _settingsSource.MyPile.ShaftGroutDiameter = SecondaryTextBox.Text
+            _settingsSource.MyPile.ShaftGroutLimitLength = False
+            _settingsSource.MyPile.ShaftGrout_Offset = FourthTextBox.Text
+            _settingsSource.MyPile.GeneratePlatePositions(_items(nSEC), True)
             'check for external pile
             If PipeSquareGroutedRadio.Checked Then
                 _items(nSEC).HasExternalPipe = True
                 _items(nSEC).ExternalPipe.OuterDiameter = LengthTextBox.Text
                 _items(nSEC).ExternalPipe.WallThickness = DiameterTextBox.Text
-                _settingsSource.Pile.Lexternal = DescriptionTextBox.Text
+                _settingsSource.MyPile.Lexternal = DescriptionTextBox.Text
             Else
                 _items(nSEC).HasExternalPipe = False
             End If
         End If
 
-        _settingsSource.Pile.Z = 0
+        _settingsSource.MyPile.Z = 0
         'define the design section from real coordinates
         _profileStore.Top = _profileStore.Right
         _profileStore.Bottom = -_settingsSource.Lfree() - _settingsSource.Lfix() - _profileStore.Right

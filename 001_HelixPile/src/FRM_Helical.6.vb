@@ -115,7 +115,7 @@ Partial Public Class FRM_Helical
                 Try
 
                     For k = 0 To CountryLookup.DesignSections(J).Anchors3.Count - 1
-                        If CountryLookup.DesignSections(J).Anchors3(k).Pile.Type = 0 Then CountryLookup.DesignSections(J).Anchors3(k).Pile.Index = Math.Min(CountryLookup.DesignSections(J).Anchors3(k).Pile.Index, N)
+                        If CountryLookup.DesignSections(J).Anchors3(k).MyPile.Type = 0 Then CountryLookup.DesignSections(J).Anchors3(k).MyPile.Index = Math.Min(CountryLookup.DesignSections(J).Anchors3(k).MyPile.Index, N)
                         CountryLookup.DesignSections(J).UpdateAllPlatePositions(True)
 
                     Next k

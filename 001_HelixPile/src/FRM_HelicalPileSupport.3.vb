@@ -31,9 +31,9 @@ Partial Public Class FRM_HelicalPileSupport
             ExtraBox.Items.Add(MOD_Helical.Helical_Pile.GetDrilledInDescription(i))
         Next
 
-        CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.Copy(HelixStart)
+        CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyPile.Copy(HelixStart)
         DefaultStatus = MyCurrentSP
-        SelectedRow = CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile.PileInstallMethod
+        SelectedRow = CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).MyPile.PileInstallMethod
         ShaftLength = CountryLookup.DesignSections(RowCount).ProjectInfo.Left
         ShaftDiameter = CountryLookup.DesignSections(RowCount).ProjectInfo.Right
         If BeamDrawing.ShowWarnings = False Then SectionComboBox.Enabled = False
@@ -96,8 +96,8 @@ Partial Public Class FRM_HelicalPileSupport
         Next
         Call UpdateFHWADFLTOpts()
 
-        UpdateSupportForm(HelixStart, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
-        UpdateResults(CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
+        UpdateSupportForm(HelixStart, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).MyRes)
+        UpdateResults(CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).MyPile, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).MyRes)
         SelectedIndex = HelixStart.Index
 
         If CountryLookup.DesignSections.GetUpperBound(0) = 0 Then
@@ -108,20 +108,20 @@ Partial Public Class FRM_HelicalPileSupport
         ValuesAreChangedB = False
         If GetValues Then
             ValuesAreChangedB = True
-            Call GetSupport(CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile, MyStage)
+            Call GetSupport(CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyPile, MyStage)
 
 
             If CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).IsHelical Then CountryLookup.DesignSections(RowCount).UpdateAllPlatePositions(True)
 
 
-            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).XCoordinate
-            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).X
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z
             Dim minLground As Double = NumericConstants.GetDouble(85)
             If MOD_3D_Project.GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
             If CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom >
-                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate - CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
                  CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground Then
-                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate -
+                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z -
                     CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
                     CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground
 
@@ -131,7 +131,7 @@ Partial Public Class FRM_HelicalPileSupport
             SummaryTableBuilder.ExamineAllLinks(RowCount, CountryLookup.DesignSections())
 
             Dim MyAnswerizedOK As Boolean
-            If SelectedRow <> CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.PileInstallMethod AndAlso
+            If SelectedRow <> CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyPile.PileInstallMethod AndAlso
                     Not CountryLookup.DesignSections(RowCount).NHsettingsAreSuggested Then
                 If MsgBox("The geometry/axial geometry settings have been changed." & vbNewLine &
                     "Would you like to apply the suggested geometry/axial geometry configuration ?", MsgBoxStyle.YesNo, "New settings") = vbYes Then
@@ -145,16 +145,16 @@ Partial Public Class FRM_HelicalPileSupport
                 For i = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                     MyF = MyStage
                     MyF = Math.Min(MyF, CountryLookup.DesignSections(i).Stages.Count - 1)
-                    Call GetSupport(CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Pile, MyF)
+                    Call GetSupport(CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyPile, MyF)
 
                     MOD_3D_Project.DesignSections(i).UpdateAllPlatePositions(True)
-                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).XCoordinate
-                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).X
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z
 
                     If CountryLookup.DesignSections(i).ProjectInfo.Bottom >
-                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate - CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground Then
-                        CountryLookup.DesignSections(i).ProjectInfo.Bottom = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate -
+                        CountryLookup.DesignSections(i).ProjectInfo.Bottom = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground
 

@@ -365,7 +365,7 @@ Partial Public Class FRM_HelicalPileSupport
                 tCaption = "_Plate Design Calculations"
                 Dim tWindow As FRM_XMLcalcReview
                 If IsNothing(SupportResult) Then
-                    tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).Results.MyXML(ColumnCount), _
+                    tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).MyRes.MyXML(ColumnCount), _
                                          UnitConversions.HeaderText, tCaption)
                 Else
                     tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, SupportResult.MyXML(ColumnCount), _
@@ -389,7 +389,7 @@ Partial Public Class FRM_HelicalPileSupport
                 tCaption = "_Plate Design Calculations"
                 Dim IRW As Integer = e.RowIndex
                 Dim tWindow As FRM_XMLcalcReview
-                tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).Results.MyPlates(IRW).MyXML(ColumnCount), _
+                tWindow = New FRM_XMLcalcReview(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(DefaultStatus).MyRes.MyPlates(IRW).MyXML(ColumnCount), _
                                      UnitConversions.HeaderText, tCaption)
             Catch ex As Exception
                 MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & "_error")

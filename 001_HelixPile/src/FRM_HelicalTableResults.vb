@@ -100,7 +100,7 @@ Public Class FRM_HelicalTableResults
 
             If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
 
-                section.Anchors3(0).Results.GenerateStressPointTable(section.Anchors3(0).Results.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).Pile)
+                section.Anchors3(0).MyRes.GenerateStressPointTable(section.Anchors3(0).MyRes.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).MyPile)
 
                 SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
@@ -108,7 +108,7 @@ Public Class FRM_HelicalTableResults
                 If pileCap < 0 OrElse pile < 0 Then Exit Sub
 
 
-                section.Footings(pileCap).Piles(pile).Element.Results.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Results.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).Pile)
+                section.Footings(pileCap).Piles(pile).Element.MyRes.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.MyRes.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).MyPile)
 
                 SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
@@ -129,11 +129,11 @@ Public Class FRM_HelicalTableResults
         If Not section.IsCalculated Then Exit Sub
         Dim S(,) As String = Nothing
         If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
-            Dim results = section.Anchors3(0).Results
+            Dim results = section.Anchors3(0).MyRes
             results.GenerateLateralAnalysisPointResultsTable(results.StressPoints(stage), S, True, section.ProjectInfo, stage)
         ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
             If pileCap < 0 OrElse pile < 0 Then Exit Sub
-            Dim results = section.Footings(pileCap).Piles(pile).Element.Results
+            Dim results = section.Footings(pileCap).Piles(pile).Element.MyRes
             results.GenerateLateralAnalysisPointResultsTable(results.StressPoints(stage), S, True, section.ProjectInfo, stage)
         End If
         If S IsNot Nothing Then SummaryTableBuilder.GenerateGridFromString(grid, S, True, True)
@@ -148,11 +148,11 @@ Public Class FRM_HelicalTableResults
         If Not section.IsCalculated Then Exit Sub
         Dim S(,) As String = Nothing
         If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
-            section.Anchors3(0).Results.GenerateDepthCapacityTable(S, section.Anchors3(0).Pile)
+            section.Anchors3(0).MyRes.GenerateDepthCapacityTable(S, section.Anchors3(0).MyPile)
         ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
             If pileCap < 0 OrElse pile < 0 Then Exit Sub
             Dim element = section.Footings(pileCap).Piles(pile).Element
-            element.Results.GenerateDepthCapacityTable(S, element.Pile)
+            element.MyRes.GenerateDepthCapacityTable(S, element.MyPile)
         End If
         If S IsNot Nothing Then SummaryTableBuilder.GenerateGridFromString(grid, S, True, True)
     End Sub
@@ -188,7 +188,7 @@ Public Class FRM_HelicalTableResults
 
         For Each item In CountryLookup.DesignSections(iDES).Footings(iFC).Piles
             iPILE += 1
-            Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.Pile.Name)
+            Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.MyPile.Name)
         Next
 
         If iPILE > 0 Then Me.PileCapComboBox.SelectedIndex = 0

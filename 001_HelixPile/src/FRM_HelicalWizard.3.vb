@@ -92,7 +92,7 @@ Partial Public Class FRM_HelicalWizard
             Me._items(h).HasExternalPipe = True
             Me._items(h).ExternalPipe.OuterDiameter = CDbl(LengthTextBox.Text)
             Me._items(h).ExternalPipe.WallThickness = CDbl(DiameterTextBox.Text)
-            Me._settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
+            Me._settingsSource.MyPile.Lexternal = CDbl(DescriptionTextBox.Text)
         End If
 
         MainPanel2.Visible = SquareGroutedRadio.Checked
@@ -192,12 +192,12 @@ Partial Public Class FRM_HelicalWizard
 
         Next
 
-        If xx.Anchors3.Count = 0 Then xx.Anchors3.Add(New CylinderDrawings.PileRenderer)
-        xx.Anchors3(0).Pile.Redim_Support_Nstages(NumStages)
+        If xx.Anchors3.Count = 0 Then xx.Anchors3.Add(New MOD_PileClass.Pile)
+        xx.Anchors3(0).MyPile.Redim_Support_Nstages(NumStages)
         xx.Anchors3(0).Redim_ResultsNstages(NumStages, True)
 
         For h = 0 To NumStages
-            xx.Anchors3(0).Pile.IsActive(h) = True
+            xx.Anchors3(0).MyPile.IsActive(h) = True
         Next
         Dim Lfix = CDbl(PipeNameTextBox.Text)
 
@@ -207,56 +207,56 @@ Partial Public Class FRM_HelicalWizard
         End If
 
         Dim Lfree = CDbl(SixthTextBox.Text)
-        xx.Anchors3(0).Pile.Lfree = Lfree
-        xx.Anchors3(0).Pile.Lfix = Lfix
-        xx.Anchors3(0).Pile.Lfix = xx.Anchors3(0).Lfix - Lfree 'porque el programa manda la longitud de barreno en total
+        xx.Anchors3(0).MyPile.Lfree = Lfree
+        xx.Anchors3(0).MyPile.Lfix = Lfix
+        xx.Anchors3(0).MyPile.Lfix = xx.Anchors3(0).Lfix - Lfree 'porque el programa manda la longitud de barreno en total
         Dim mind = BinaryResources.GetDouble(60)
         If CountryLookup.GeneralInfo().UnitSystem > 0 Then mind = BinaryResources.GetDouble(83)
         If xx.Anchors3(0).Lfix < mind Then
 
-            xx.Anchors3(0).Pile.Lfix = mind
-            xx.Anchors3(0).Pile.Lfree = Lfix
-            xx.Anchors3(0).Pile.Lfree -= mind
-            xx.Anchors3(0).Pile.Lfree = Math.Max(xx.Anchors3(0).Lfree, BinaryResources.GetDouble(17))
+            xx.Anchors3(0).MyPile.Lfix = mind
+            xx.Anchors3(0).MyPile.Lfree = Lfix
+            xx.Anchors3(0).MyPile.Lfree -= mind
+            xx.Anchors3(0).MyPile.Lfree = Math.Max(xx.Anchors3(0).Lfree, BinaryResources.GetDouble(17))
 
         End If
 
 
-        xx.Anchors3(0).Pile.Index = PileSectionComboBox.SelectedIndex
-        xx.Anchors3(0).Pile.LuV = Lfree
-        xx.Anchors3(0).Pile.UseCustomUnbraced = UserUnbracedCheckBox.Checked
+        xx.Anchors3(0).MyPile.Index = PileSectionComboBox.SelectedIndex
+        xx.Anchors3(0).MyPile.LuV = Lfree
+        xx.Anchors3(0).MyPile.UseCustomUnbraced = UserUnbracedCheckBox.Checked
         If UserUnbracedCheckBox.Checked Then
-            xx.Anchors3(0).Pile.LuV = CDbl(FifthTextBox.Text)
+            xx.Anchors3(0).MyPile.LuV = CDbl(FifthTextBox.Text)
         End If
 
         If ExamineCorrosionCheckBox.Checked Then
-            xx.Anchors3(0).Pile.UseProtection = IncludeCorrosionCheck.Checked
+            xx.Anchors3(0).MyPile.UseProtection = IncludeCorrosionCheck.Checked
             If IncludeCorrosionCheck.Checked Then
-                xx.Anchors3(0).Pile.Tgalvanize = CDbl(ShapeTextBox.Text)
+                xx.Anchors3(0).MyPile.Tgalvanize = CDbl(ShapeTextBox.Text)
             End If
         Else
-            xx.Anchors3(0).Pile.UseProtection = False
-            xx.Anchors3(0).Pile.Tgalvanize = BinaryResources.GetDouble(8)
+            xx.Anchors3(0).MyPile.UseProtection = False
+            xx.Anchors3(0).MyPile.Tgalvanize = BinaryResources.GetDouble(8)
         End If
 
-        xx.Anchors3(0).Pile.kUnbraced = BinaryResources.GetDouble(9)
+        xx.Anchors3(0).MyPile.kUnbraced = BinaryResources.GetDouble(9)
 
-        xx.Anchors3(0).Pile.IncludeShaftFriction = False
+        xx.Anchors3(0).MyPile.IncludeShaftFriction = False
 
-        If Not TypeSquareShaftRadio.Checked Then xx.Anchors3(0).Pile.IncludeShaftFriction = True
-        xx.Anchors3(0).Pile.ShaftIsGrouted = False
-        xx.Anchors3(0).Pile.Z = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
-        xx.Anchors3(0).Pile.X = BinaryResources.GetDouble(8)
+        If Not TypeSquareShaftRadio.Checked Then xx.Anchors3(0).MyPile.IncludeShaftFriction = True
+        xx.Anchors3(0).MyPile.ShaftIsGrouted = False
+        xx.Anchors3(0).MyPile.Z = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
+        xx.Anchors3(0).MyPile.X = BinaryResources.GetDouble(8)
 
-        xx.Anchors3(0).Pile.ShaftGroutLimitLength = False
+        xx.Anchors3(0).MyPile.ShaftGroutLimitLength = False
 
-        If HelicalPileRadio2.Checked = False Then WizardpileNH(xx.Anchors3(0).Pile, CountryLookup.NonHelicalSections(), xx)
+        If HelicalPileRadio2.Checked = False Then WizardpileNH(xx.Anchors3(0).MyPile, CountryLookup.NonHelicalSections(), xx)
 
 
         If OptionCheckBox.Checked Then
-            xx.Anchors3(0).Pile.PileTipPlugCondition = 1
+            xx.Anchors3(0).MyPile.PileTipPlugCondition = 1
         Else
-            xx.Anchors3(0).Pile.PileTipPlugCondition = 0
+            xx.Anchors3(0).MyPile.PileTipPlugCondition = 0
         End If
 
 
@@ -264,37 +264,37 @@ Partial Public Class FRM_HelicalWizard
 
         If HelicalPileRadio2.Checked Then
 
-            xx.Anchors3(0).Pile.GeneralType = 1
+            xx.Anchors3(0).MyPile.GeneralType = 1
 
             If SquareGroutedRadio.Checked Or PipeGroutedRadioButton.Checked Then
                 Dim ofix = BinaryResources.GetDouble(11)
                 If CountryLookup.GeneralInfo().UnitSystem > 0 Then ofix = BinaryResources.GetDouble(17)
-                xx.Anchors3(0).Pile.ShaftIsGrouted = True
-                xx.Anchors3(0).Pile.ShaftGroutDiameter = CDbl(SecondaryTextBox.Text)
-                xx.Anchors3(0).Pile.ShaftGroutDiameter = Math.Max(xx.Anchors3(0).Pile.ShaftGroutDiameter, CountryLookup.HelicalAnchors(xx.Anchors3(0).Pile.Index).PipeDiameter)
-                xx.Anchors3(0).Pile.ShaftGroutLimitLength = True
-                xx.Anchors3(0).Pile.ShaftGrout_Offset = CDbl(FourthTextBox.Text)
+                xx.Anchors3(0).MyPile.ShaftIsGrouted = True
+                xx.Anchors3(0).MyPile.ShaftGroutDiameter = CDbl(SecondaryTextBox.Text)
+                xx.Anchors3(0).MyPile.ShaftGroutDiameter = Math.Max(xx.Anchors3(0).MyPile.ShaftGroutDiameter, CountryLookup.HelicalAnchors(xx.Anchors3(0).MyPile.Index).PipeDiameter)
+                xx.Anchors3(0).MyPile.ShaftGroutLimitLength = True
+                xx.Anchors3(0).MyPile.ShaftGrout_Offset = CDbl(FourthTextBox.Text)
 
 
-                xx.Anchors3(0).Pile.Lfix = (xx.Anchors3(0).Lfree + xx.Anchors3(0).Lfix) - ofix
-                xx.Anchors3(0).Pile.Lfree = ofix
+                xx.Anchors3(0).MyPile.Lfix = (xx.Anchors3(0).Lfree + xx.Anchors3(0).Lfix) - ofix
+                xx.Anchors3(0).MyPile.Lfree = ofix
 
             End If
 
             If PipeSquareGroutedRadio.Checked Then
                 Dim ofix = BinaryResources.GetDouble(11)
                 If CountryLookup.GeneralInfo().UnitSystem > 0 Then ofix = BinaryResources.GetDouble(17)
-                xx.Anchors3(0).Pile.Lexternal = CDbl(DescriptionTextBox.Text)
-                xx.Anchors3(0).Pile.ShaftIsGrouted = False
-                xx.Anchors3(0).Pile.Lfix = xx.Anchors3(0).Lfree + xx.Anchors3(0).Lfix - ofix
-                xx.Anchors3(0).Pile.Lfree = ofix
+                xx.Anchors3(0).MyPile.Lexternal = CDbl(DescriptionTextBox.Text)
+                xx.Anchors3(0).MyPile.ShaftIsGrouted = False
+                xx.Anchors3(0).MyPile.Lfix = xx.Anchors3(0).Lfree + xx.Anchors3(0).Lfix - ofix
+                xx.Anchors3(0).MyPile.Lfree = ofix
 
             End If
 
         End If
 
 
-        Dim z = xx.Anchors3(0).ZCoordinate - CDbl(ThirdTextBox.Text)
+        Dim z = xx.Anchors3(0).Z - CDbl(ThirdTextBox.Text)
         For h = 0 To NumStages
 
             xx.Walls(0).Stages(h).WaterData.Z = z
@@ -401,7 +401,7 @@ Partial Public Class FRM_HelicalWizard
         xx.DCP_Index = CmbDcp.SelectedIndex - 1
 
         If Not xx.Anchors3(0).IsHelical Then
-            If xx.Anchors3(0).Pile.PileInstallMethod = BinaryResources.GetInt(15) Then
+            If xx.Anchors3(0).MyPile.PileInstallMethod = BinaryResources.GetInt(15) Then
 
                 For h = 0 To xx.Stages.Count - 1
                     xx.Walls(0).Stages(h).GeneralInfo.UseSoilBonds = True
@@ -470,7 +470,7 @@ Partial Public Class FRM_HelicalWizard
         xx.Geometry.Bottom = xx.ProjectInfo.Bottom
 
         xx.Anchors3(0).MyLoads.CalculateAllLoadsAllStages(xx, -1)
-        xx.Anchors3(0).Calculation.CalculateAllLoadsAllStages(xx, 0)
+        xx.Anchors3(0).myLoadsTrap.CalculateAllLoadsAllStages(xx, 0)
 
 
         If EstimatePyCheckBox.Checked Then

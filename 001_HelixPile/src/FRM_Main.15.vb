@@ -58,7 +58,7 @@ Partial Public Class FRM_Main
                                             Try
                                                 If a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2)) >= BinaryResources.GetInt(1) Then
                                                     zIex = Math.Max(CountryLookup.Project3D.DesignSections(zDSi).CurrentStage, BinaryResources.GetInt(1))
-                                                    CountryLookup.Project3D.DesignSections(zDSi).Anchors3(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2))).Pile.IsActive(zIex) = BinaryResources.GetInt(0)
+                                                    CountryLookup.Project3D.DesignSections(zDSi).Anchors3(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2))).MyPile.IsActive(zIex) = BinaryResources.GetInt(0)
                                                     SummaryTableBuilder.ExamineAllLinks(zDSi, CountryLookup.Project3D.DesignSections)
                                                 End If
                                             Catch ex As Exception
@@ -67,7 +67,7 @@ Partial Public Class FRM_Main
                                             Try
                                                 If a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2)) >= BinaryResources.GetInt(1) Then
                                                     zIex = Math.Max(CountryLookup.Project3D.DesignSections(zDSi).CurrentStage, BinaryResources.GetInt(1))
-                                                    CountryLookup.Project3D.DesignSections(zDSi).Anchors3(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2))).Pile.IsActive(zIex) = BinaryResources.GetInt(1)
+                                                    CountryLookup.Project3D.DesignSections(zDSi).Anchors3(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2))).MyPile.IsActive(zIex) = BinaryResources.GetInt(1)
                                                     SummaryTableBuilder.ExamineAllLinks(zDSi, CountryLookup.Project3D.DesignSections)
                                                 End If
                                             Catch ex As Exception
@@ -121,9 +121,9 @@ Partial Public Class FRM_Main
                                                     End Try
                                                 End If
                                             Case = 2
-                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(0)
+                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.MyPile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(0)
                                             Case = 3
-                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(1)
+                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.MyPile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(1)
                                         End Select
                                 End Select
                         End Select
@@ -269,7 +269,7 @@ Partial Public Class FRM_Main
                     zS_Text = SummaryTableBuilder.Get_SupportStageTreeText(a_DesignSectionIndex, a_DesignSectionStageIndex, zInd, CountryLookup.Project3D.DesignSections)
                     zZm = BinaryResources.GetInt(1)
                     If a_Section.Anchors3(zInd).IsActive(a_DesignSectionStageIndex) Then
-                        zZm = BinaryResources.GetInt(263) + a_Section.Anchors3(zInd).Pile.Type
+                        zZm = BinaryResources.GetInt(263) + a_Section.Anchors3(zInd).MyPile.Type
                     End If
                 Case TextDecoder.Decode("WATER", 62874)
                     zS_Text = SummaryTableBuilder.Get_SurchargeStageTreeText(a_DesignSectionIndex, a_DesignSectionStageIndex, zInd, CountryLookup.Project3D.DesignSections)

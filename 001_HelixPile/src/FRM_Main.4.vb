@@ -147,8 +147,8 @@ Partial Public Class FRM_Main
         CodeTables.SetDefault_HelicalAnchors(CountryLookup.HelicalAnchors(), TheUnitSystem)
 
         googl(0).Anchors3.Clear()
-        googl(0).Anchors3.Add(New CylinderDrawings.PileRenderer)
-        CodeTables.CreateDefaultHelicalPile(googl(0).Anchors3(0).Pile, googl(0))
+        googl(0).Anchors3.Add(New MOD_PileClass.Pile)
+        CodeTables.CreateDefaultHelicalPile(googl(0).Anchors3(0).MyPile, googl(0))
 
         googl(0).UpdateAllPlatePositions(False)
 
@@ -244,7 +244,7 @@ Partial Public Class FRM_Main
         End Try
 
         googl(0).Anchors3(0).MyLoads.CalculateAllLoadsAllStages(googl(0), -1)
-        googl(0).Anchors3(0).Calculation.CalculateAllLoadsAllStages(googl(0), 0)
+        googl(0).Anchors3(0).myLoadsTrap.CalculateAllLoadsAllStages(googl(0), 0)
         googl(0).IncludeInReport = True
         Dim projectInfo As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo()
 
@@ -304,11 +304,11 @@ Partial Public Class FRM_Main
         If UnitConversions.EnableLogging And UnitConversions.ShowWarnings Then
 
             If SettingsStore.Current.Value = -1 Then
-                CountryLookup.Project3D.DesignSections(0).Anchors3(0).Pile.GeneralType = 1
+                CountryLookup.Project3D.DesignSections(0).Anchors3(0).MyPile.GeneralType = 1
             Else
-                CountryLookup.Project3D.DesignSections(0).Anchors3(0).Pile.GeneralType = 0
+                CountryLookup.Project3D.DesignSections(0).Anchors3(0).MyPile.GeneralType = 0
 
-                CountryLookup.Project3D.DesignSections(0).Anchors3(0).Pile.Type = SettingsStore.Current.Value
+                CountryLookup.Project3D.DesignSections(0).Anchors3(0).MyPile.Type = SettingsStore.Current.Value
             End If
         End If
         Dim blah As New FRM_START_OPTIONS()

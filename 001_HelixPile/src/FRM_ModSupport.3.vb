@@ -475,7 +475,7 @@ Partial Public Class FRM_ModSupport
         Me.BaseReactionCombo.SelectedIndex = a.BaseSpringMethod
         Me.NameTextBox2.Text = CStr(a.BaseSubgradeReaction)
 
-        With a.Footing.Element.Pile
+        With a.Footing.Element.MyPile
             idx = .PileInstallMethod
             idx = Math.Max(idx, 1)
             Me.PileTypeCombo.SelectedIndex = idx - 1

@@ -166,16 +166,16 @@ Partial Public Class FRM_ModSupport
 
                 spacing = STextBox.Text
                 'get angle at support
-                support.Footing.Element.Pile.X = support.BaseOffset
-                support.Footing.Element.Pile.Z = support.Elevation
+                support.Footing.Element.MyPile.X = support.BaseOffset
+                support.Footing.Element.MyPile.Z = support.Elevation
                 support.Angle = angle
-                support.Footing.Element.Pile.Angle = support.Angle
+                support.Footing.Element.MyPile.Angle = support.Angle
                 'get length at support
 
-                support.Footing.Element.Pile.Li(0).Lf = support.Lfix + support.Lfree
-                support.Footing.Element.Pile.Lfree = lFree
-                support.Footing.Element.Pile.Lfix = lFix
-                support.Footing.Element.Pile.Index = support.Index
+                support.Footing.Element.MyPile.Li(0).Lf = support.Lfix + support.Lfree
+                support.Footing.Element.MyPile.Lfree = lFree
+                support.Footing.Element.MyPile.Lfix = lFix
+                support.Footing.Element.MyPile.Index = support.Index
 
         End Select
         support.AnglePlane = ValueTextBox.Text
@@ -376,11 +376,11 @@ Partial Public Class FRM_ModSupport
 
 
         'Heel block pile
-        support.Footing.Element.Pile.Type = 0
-        support.Footing.Element.Pile.PileInstallMethod = PileTypeCombo.SelectedIndex + 1
-        support.Footing.Element.Pile.PrecastTypeDriven = ReactionTypeCombo.SelectedIndex
-        support.Footing.Element.Pile.PileTipPlugCondition = 0
-        If ReactionCheckBox.Checked Then support.Footing.Element.Pile.PileTipPlugCondition = 1
+        support.Footing.Element.MyPile.Type = 0
+        support.Footing.Element.MyPile.PileInstallMethod = PileTypeCombo.SelectedIndex + 1
+        support.Footing.Element.MyPile.PrecastTypeDriven = ReactionTypeCombo.SelectedIndex
+        support.Footing.Element.MyPile.PileTipPlugCondition = 0
+        If ReactionCheckBox.Checked Then support.Footing.Element.MyPile.PileTipPlugCondition = 1
         UnitConversions.GetTextBox(PileTextBox, BinaryResources.GetDouble(8), 1, support.AnchorLimit, 1)
 
 

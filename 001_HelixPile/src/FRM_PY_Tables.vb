@@ -45,14 +45,14 @@ Partial Public Class FRM_PY_Tables
             StageComboBox.Items.Add(DS.Stages(i).Name)
         Next
     End Sub
-    Private Sub UpdateMyTable(ByRef rc As CylinderDrawings.PileRenderer, ByRef iST As Integer)
+    Private Sub UpdateMyTable(ByRef rc As MOD_PileClass.Pile, ByRef iST As Integer)
         ResultsGrid.Rows.Clear()
-        If rc.Results.ResultsExist(iST) Then
-            If rc.Results.PYresponse(iST).y Is Nothing Then Exit Sub
-            For j = 0 To rc.Results.PYresponse(iST).y.GetUpperBound(0)
+        If rc.MyRes.ResultsExist(iST) Then
+            If rc.MyRes.PYresponse(iST).y Is Nothing Then Exit Sub
+            For j = 0 To rc.MyRes.PYresponse(iST).y.GetUpperBound(0)
                 ResultsGrid.Rows.Add()
-                ResultsGrid.Item(1, j).Value = Math.Round(rc.Results.PYresponse(iST).P(j), CountryLookup.GeneralInfo.RoundingDigits)
-                ResultsGrid.Item(0, j).Value = Math.Round(rc.Results.PYresponse(iST).y(j), CountryLookup.GeneralInfo.Decimals_delta)
+                ResultsGrid.Item(1, j).Value = Math.Round(rc.MyRes.PYresponse(iST).P(j), CountryLookup.GeneralInfo.RoundingDigits)
+                ResultsGrid.Item(0, j).Value = Math.Round(rc.MyRes.PYresponse(iST).y(j), CountryLookup.GeneralInfo.Decimals_delta)
             Next
         End If
     End Sub
@@ -70,14 +70,14 @@ Partial Public Class FRM_PY_Tables
             UpdateMyGraphs(a(i).Anchors3(0), a(i))
         Next
     End Sub
-    Private Sub UpdateMyGraphs(ByRef a As CylinderDrawings.PileRenderer, ByRef b As SummaryTableBuilder.DesignSection)
+    Private Sub UpdateMyGraphs(ByRef a As MOD_PileClass.Pile, ByRef b As SummaryTableBuilder.DesignSection)
         For j = 0 To a.Nstages
             UpdateMyGraphs(a, b, True, j)
         Next
     End Sub
-    Private Sub UpdateMyGraphs(ByRef a As CylinderDrawings.PileRenderer, ByRef b As SummaryTableBuilder.DesignSection, ByRef c As Boolean, ByRef d As Integer)
-        If a.Results.ResultsExist(d) Then
-            If a.Results.PYresponse(d).y Is Nothing Then Exit Sub
+    Private Sub UpdateMyGraphs(ByRef a As MOD_PileClass.Pile, ByRef b As SummaryTableBuilder.DesignSection, ByRef c As Boolean, ByRef d As Integer)
+        If a.MyRes.ResultsExist(d) Then
+            If a.MyRes.PYresponse(d).y Is Nothing Then Exit Sub
             Dim title As String = "Tests"
             If c Then title = b.Name & " " & b.Stages(d).Name
             iSS += 1
@@ -85,7 +85,7 @@ Partial Public Class FRM_PY_Tables
             If iSS_AUX > 54 Then iSS_AUX = 1
             Dim myColor As Color = Color.FromArgb(iSS * 26, iSS_AUX * 16, iSS_AUX)
             If iSS = 22 Then iSS = 1
-            Dim aa As correlationControl.GraphCurve = New correlationControl.GraphCurve(title, myColor, a.Results.PYresponse(d).P, a.Results.PYresponse(d).y)
+            Dim aa As correlationControl.GraphCurve = New correlationControl.GraphCurve(title, myColor, a.MyRes.PYresponse(d).P, a.MyRes.PYresponse(d).y)
             aa.ShowMarker = False
             aa.Symbol = CType(iSS, ZedGraph.SymbolType)
             GraphPicker.addCurve(aa, False)

@@ -65,7 +65,7 @@ Partial Public Class FRM_SummaryPage
 
 
             Dim stageval As Integer
-            Dim pileView As CylinderDrawings.PileRenderer
+            Dim pileView As MOD_PileClass.Pile
 
             If pl.DeepFNDanalysisMode = 0 Then
                 pileView = pl.Anchors3(all_Stages_index)
@@ -75,7 +75,7 @@ Partial Public Class FRM_SummaryPage
                 pileView = pl.Footings(stageval).Piles(all_Stages_index).Element
             End If
 
-            pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput, pl, pileView)
+            pileView.MyPile.GenerateSummaryTableAllStagesReportPile(strOutput, pl, pileView)
             Dim r, c As Integer
 
             For j = 1 To strOutput.GetUpperBound(0) ' 0 based index for columns
@@ -133,21 +133,21 @@ Partial Public Class FRM_SummaryPage
         Try
             Dim strOutput(,) As String
             Dim strOutput2(,) As String
-            Dim pileView As CylinderDrawings.PileRenderer
+            Dim pileView As MOD_PileClass.Pile
             Dim r, c As Integer
             grid.Rows.Clear()
             grid.Columns.Clear()
 
             If pl.DeepFNDanalysisMode = 0 Then
                 pileView = pl.Anchors3(0)
-                pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput, pl, pileView)
+                pileView.MyPile.GenerateSummaryTableAllStagesReportPile(strOutput, pl, pileView)
             Else 'multiple piles
                 Dim stageval As Integer
                 stageval = CapsSelector.SelectedIndex
                 stageval = Math.Max(0, stageval)
 
                 pileView = pl.Footings(stageval).Piles(0).Element
-                pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
+                pileView.MyPile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
                 ReDim strOutput(strOutput2.GetUpperBound(0), pl.Footings(stageval).Piles.Count * strOutput2.GetUpperBound(1))
                 For r = 0 To strOutput2.GetUpperBound(0)
                     For j = 0 To strOutput2.GetUpperBound(1)
@@ -156,12 +156,12 @@ Partial Public Class FRM_SummaryPage
                 Next
                 For g = 0 To pl.Footings(stageval).Piles.Count - 1
                     pileView = pl.Footings(stageval).Piles(g).Element
-                    pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
+                    pileView.MyPile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
                     Dim cc As Integer = g + 1
                     For j = 1 To strOutput2.GetUpperBound(1)
                         For r = 0 To strOutput2.GetUpperBound(0)
                             If r = 0 Then
-                                strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = "Pile: " & pl.Footings(stageval).Piles(g).Element.Pile.Name & " " & strOutput2(r, j)
+                                strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = "Pile: " & pl.Footings(stageval).Piles(g).Element.MyPile.Name & " " & strOutput2(r, j)
                             Else
                                 strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = strOutput2(r, j)
                             End If
@@ -228,7 +228,7 @@ Partial Public Class FRM_SummaryPage
             grid.Rows.Clear()
             grid.Columns.Clear()
 
-            pl.Anchors3(all_Stages_index).Results.GenerateSummaryTablePYcriteria(strOutput, CodeTables.PileSettlementCriteria, pl)
+            pl.Anchors3(all_Stages_index).MyRes.GenerateSummaryTablePYcriteria(strOutput, CodeTables.PileSettlementCriteria, pl)
 
 
             Dim r, c As Integer
@@ -264,7 +264,7 @@ Partial Public Class FRM_SummaryPage
             grid.Rows.Clear()
             grid.Columns.Clear()
 
-            pl.Anchors3(all_Stages_index).Pile.GenerateSummaryTable_IndividualPlates(strOutput, pl, index_dir, pl.Anchors3(all_Stages_index).Results)
+            pl.Anchors3(all_Stages_index).MyPile.GenerateSummaryTable_IndividualPlates(strOutput, pl, index_dir, pl.Anchors3(all_Stages_index).MyRes)
 
             Dim r, c As Integer
 

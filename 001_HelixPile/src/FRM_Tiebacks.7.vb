@@ -73,8 +73,8 @@ Partial Public Class FRM_Tiebacks
                 Try
                     Dim FC As Integer = CountryLookup.DesignSections(sect).Anchors3.Count - 1
                     For i As Integer = 0 To FC
-                        If CountryLookup.DesignSections(sect).Anchors3(i).Pile.Type = eObjType.TBPull Then
-                            CountryLookup.DesignSections(sect).Anchors3(i).Pile.Index = Math.Min(CountryLookup.DesignSections(sect).Anchors3(i).Pile.Index, n)
+                        If CountryLookup.DesignSections(sect).Anchors3(i).MyPile.Type = eObjType.TBPull Then
+                            CountryLookup.DesignSections(sect).Anchors3(i).MyPile.Index = Math.Min(CountryLookup.DesignSections(sect).Anchors3(i).MyPile.Index, n)
 
                         End If
                     Next

@@ -8,8 +8,8 @@ Public Class FRM_TorqueTable
 
         Dim strTable(,) As String
         If CountryLookup.DesignSections(nDES).IsCalculated Then
-            If CountryLookup.DesignSections(nDES).Anchors3(1).Results.TorqueIsCalculated Then
-                Call CountryLookup.DesignSections(nDES).Anchors3(1).Results.GenerateTorqueInstallationTable(strTable)
+            If CountryLookup.DesignSections(nDES).Anchors3(1).MyRes.TorqueIsCalculated Then
+                Call CountryLookup.DesignSections(nDES).Anchors3(1).MyRes.GenerateTorqueInstallationTable(strTable)
                 SummaryTableBuilder.GenerateGridFromString(TorqueGrid, strTable, False, False)
             End If
         End If

@@ -68,11 +68,11 @@ Partial Friend Class FeModelImporter
         Dim pilebeamsList As List(Of FEbeamEuler3D) = ListOfPileElements(fpile, pilekey, name, activestages, EffectiveLength, coarsegeniousity)
 
         For pindex As Integer = 0 To pilebeamsList.Count - 1
-            Dim SP = fpile.GetNodePositionAtLength(EffectiveLength, fpile.Element.Pile.Li(pindex).Li)
-            Dim FP = fpile.GetNodePositionAtLength(EffectiveLength, fpile.Element.Pile.Li(pindex).Lf)
+            Dim SP = fpile.GetNodePositionAtLength(EffectiveLength, fpile.Element.MyPile.Li(pindex).Li)
+            Dim FP = fpile.GetNodePositionAtLength(EffectiveLength, fpile.Element.MyPile.Li(pindex).Lf)
 
             Dim pileSection As Graphics3DbeamSection = getPileGraphicOjbject(
-            Project.NonHelicalSections(fpile.Element.Pile.Li(pindex).NonHelicalIndex), Color.IndianRed)
+            Project.NonHelicalSections(fpile.Element.MyPile.Li(pindex).NonHelicalIndex), Color.IndianRed)
             Dim pileElementI As New FEgenericBeam3D(PILE3Dname & " Beam" & pindex, 1,
                                         Math.Round(SP.X, BinaryResources.GetInt(ArgSlotSeventeen)), Math.Round(SP.Y, BinaryResources.GetInt(ArgSlotSeventeen)), SP.Z,
                                         Math.Round(FP.X, BinaryResources.GetInt(ArgSlotSeventeen)), Math.Round(FP.Y, BinaryResources.GetInt(ArgSlotSeventeen)), FP.Z,

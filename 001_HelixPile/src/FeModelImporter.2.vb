@@ -38,22 +38,22 @@ Partial Friend Class FeModelImporter
             Dim beamelements As List(Of FEbeamEuler3D)
             Dim beamSections As List(Of Lsection)
             'beam euler------------
-            If pilegroup.Piles(kp).Element.Pile.IsHelical = True Then
-                Dim helAnchors As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Element.Pile.Index)
-                beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Element.Pile, beamSections)
+            If pilegroup.Piles(kp).Element.MyPile.IsHelical = True Then
+                Dim helAnchors As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Element.MyPile.Index)
+                beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Element.MyPile, beamSections)
             Else
-                beamelements = ListOfPileElements(pilegroup.Piles(kp).Element.Pile) 'list of pile elements ..divided by sections
-                beamSections = pilegroup.Piles(kp).Element.Pile.Li
+                beamelements = ListOfPileElements(pilegroup.Piles(kp).Element.MyPile) 'list of pile elements ..divided by sections
+                beamSections = pilegroup.Piles(kp).Element.MyPile.Li
                 For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Element.Pile.Li(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
+                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Element.MyPile.Li(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
                 Next
             End If
 
             For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Dim Sp As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).LowerBound)
-                Dim Ep As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).UpperBound)
-                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.Z
-                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.Z
+                Dim Sp As FEnode3D = pilegroup.Piles(kp).Element.MyPile.getNodeAtL(beamSections(i).LowerBound)
+                Dim Ep As FEnode3D = pilegroup.Piles(kp).Element.MyPile.getNodeAtL(beamSections(i).UpperBound)
+                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.MyPile.Z
+                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.MyPile.Z
 
                 Dim S As Graphics3DbeamSection = segmentSecs(i)
                 Dim segment As New FEgenericBeam3D(TextDecoder.Decode("", 62597) & kp & TextDecoder.Decode("", 61367) & i, BinaryResources.GetInt(0), Math.Round(Sp.x, dgt), Math.Round(Sp.y, dgt), Math.Round(Sp.z, dgt), Math.Round(Ep.x, dgt), Math.Round(Ep.y, dgt), Math.Round(Ep.z, dgt), pilegroup.IsActive, S, BinaryResources.GetInt(0) <> 0)
@@ -132,11 +132,11 @@ Partial Friend Class FeModelImporter
     End Function
     Friend Sub ImportPilegroupProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pilegroup As FootingModule.Footing)
         For kp As Integer = BinaryResources.GetInt(1) To pilegroup.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.StressPoints(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
+            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.MyRes.StressPoints(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
         Next
     End Sub
-    Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As CylinderDrawings.PileRenderer)
-        ParsePilePropertiesToStressPoint(pile.Results.StressPoints(nStep), Piles(BinaryResources.GetInt(1)))
+    Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As MOD_PileClass.Pile)
+        ParsePilePropertiesToStressPoint(pile.MyRes.StressPoints(nStep), Piles(BinaryResources.GetInt(1)))
     End Sub
     Sub ParsePilePropertiesToStressPoint(ByRef PYmodel As MOD_HelicalPileResults.StressPoint, ByRef Pile As FEpile3D)
         Dim distance_to_section_z As Double = BinaryResources.GetDouble(241)

@@ -213,9 +213,9 @@ Partial Friend Class FeModelImporter
     Public Sub ParseResizeDKfootingPileResults(ByRef NfazaTotal As Integer)
         For Each Isa In Project.Footings
             For Each j In Isa.Piles
-                If j.Element.Results Is Nothing Then j.Element.Results = New MOD_HelicalPileResults.HelicalPileResults
+                If j.Element.MyRes Is Nothing Then j.Element.MyRes = New MOD_HelicalPileResults.HelicalPileResults
                 Dim NPLATE = j.Element.nPlates()
-                j.Element.Results.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
+                j.Element.MyRes.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
             Next j
         Next Isa
 
@@ -235,9 +235,9 @@ Partial Friend Class FeModelImporter
             If Pile3D Is Nothing Then Exit Sub
             Dim NPLATE = faa.Piles(i).Element.nPlates()
             Dim iDK = Math.Min(nfi, faa.IsActive.GetUpperBound(0))
-            faa.Piles(i).Element.Results.IsActive(nfi) = faa.Piles(i).Element.IsActive(iDK)
-            If faa.IsActive(iDK) = False Then faa.Piles(i).Element.Results.IsActive(nfi) = False
-            Call ParseFEgenericBeamToHelicalPileResults(Pile3D, nfi, faa.Piles(i).Element.Results, NPLATE)
+            faa.Piles(i).Element.MyRes.IsActive(nfi) = faa.Piles(i).Element.IsActive(iDK)
+            If faa.IsActive(iDK) = False Then faa.Piles(i).Element.MyRes.IsActive(nfi) = False
+            Call ParseFEgenericBeamToHelicalPileResults(Pile3D, nfi, faa.Piles(i).Element.MyRes, NPLATE)
         Next i
     End Sub
     ' Building footing pile results
@@ -245,9 +245,9 @@ Partial Friend Class FeModelImporter
         For Each Bd In Project.FoundationElements
             For Each Isa As FootingModule.Footing In Bd.Foot
                 For Each j In Isa.Piles
-                    If j.Element.Results Is Nothing Then j.Element.Results = New MOD_HelicalPileResults.HelicalPileResults
+                    If j.Element.MyRes Is Nothing Then j.Element.MyRes = New MOD_HelicalPileResults.HelicalPileResults
                     Dim NPLATE = j.Element.nPlates()
-                    j.Element.Results.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
+                    j.Element.MyRes.Redim_ResultsNstages(NfazaTotal, False, NPLATE)
                 Next j
             Next Isa
         Next Bd

@@ -326,18 +326,18 @@ Partial Friend Class FeModelImporter
         'B5. REDIM NULL RESULT MATRICES TO ALLOW IMPORT OF RESULTS OUTSIDE OF DeepEX2
         Dim StagesNlist As Integer = Nstages
         For i = 0 To Fo.Piles.Count() - 1
-            Fo.Piles(i).Element.Results.MyTipPlate.RedimStages(StagesNlist) 'multiple stages
-            Fo.Piles(i).Element.Pile.Redim_InputDataNstages(StagesNlist, True)
-            Fo.Piles(i).Element.Pile.IsNotRedundant = True
+            Fo.Piles(i).Element.MyRes.MyTipPlate.RedimStages(StagesNlist) 'multiple stages
+            Fo.Piles(i).Element.MyPile.Redim_InputDataNstages(StagesNlist, True)
+            Fo.Piles(i).Element.MyPile.IsNotRedundant = True
             Dim NPlates As Integer = Fo.Piles(i).Element.nPlates()
             ' NPlates is read before the resize so the results arrays are sized for this pile's
             ' plates.
-            Fo.Piles(i).Element.Results.Redim_ResultsNstages(StagesNlist, False, NPlates)
+            Fo.Piles(i).Element.MyRes.Redim_ResultsNstages(StagesNlist, False, NPlates)
             ' The loop runs from 0 to Nstages inclusive, so Fo.IsActive and the pile's IsActive
             ' must both accept index Nstages. The flags are copied after the resize so they land
             ' in the resized arrays.
             For stage1 = 0 To StagesNlist
-                Fo.Piles(i).Element.Results.IsActive(stage1) = Fo.IsActive(stage1)
+                Fo.Piles(i).Element.MyRes.IsActive(stage1) = Fo.IsActive(stage1)
             Next
         Next
     End Sub

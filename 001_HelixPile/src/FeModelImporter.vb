@@ -157,7 +157,7 @@ Partial Friend Class FeModelImporter
         Next
     End Sub
 
-    Friend Sub addPile(ByRef section As SummaryTableBuilder.DesignSection, ByRef renderer As CylinderDrawings.PileRenderer)
+    Friend Sub addPile(ByRef section As SummaryTableBuilder.DesignSection, ByRef renderer As MOD_PileClass.Pile)
         Dim digits As Integer = BinaryResources.GetInt(3)
         Dim active(Nstages + BinaryResources.GetInt(0) - 1) As Boolean
         Dim beams As System.Collections.Generic.List(Of FEgenericBeam3D)
@@ -169,21 +169,21 @@ Partial Friend Class FeModelImporter
             active(stage) = renderer.IsActive(stage)
         Next
         beams = New System.Collections.Generic.List(Of FEgenericBeam3D)()
-        elements = ListOfPileElements(renderer.Pile)
+        elements = ListOfPileElements(renderer.MyPile)
         sections = New System.Collections.Generic.List(Of Graphics3DbeamSection)()
         If renderer.IsHelical() Then
-            Dim anchor As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(renderer.Pile.Index)
-            elements = ListOfPileElementsHelical(anchor, sections, renderer.Pile, lengths)
+            Dim anchor As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(renderer.MyPile.Index)
+            elements = ListOfPileElementsHelical(anchor, sections, renderer.MyPile, lengths)
         Else
-            elements = ListOfPileElements(renderer.Pile)
-            lengths = renderer.Pile.Li
+            elements = ListOfPileElements(renderer.MyPile)
+            lengths = renderer.MyPile.Li
             For segment As Integer = BinaryResources.GetInt(1) To elements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                sections.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(renderer.Pile.Li(segment).NonHelicalIndex), Color.IndianRed))
+                sections.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(renderer.MyPile.Li(segment).NonHelicalIndex), Color.IndianRed))
             Next
         End If
         For segment As Integer = BinaryResources.GetInt(1) To elements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            Dim startNode As FEnode3D = renderer.Pile.getNodeAtL(lengths(segment).LowerBound)
-            Dim endNode As FEnode3D = renderer.Pile.getNodeAtL(lengths(segment).UpperBound)
+            Dim startNode As FEnode3D = renderer.MyPile.getNodeAtL(lengths(segment).LowerBound)
+            Dim endNode As FEnode3D = renderer.MyPile.getNodeAtL(lengths(segment).UpperBound)
             Dim graphic As Graphics3DbeamSection = sections(segment)
             Dim beam As FEgenericBeam3D = New FEgenericBeam3D(TextDecoder.Decode("", 59169) & CStr(segment), BinaryResources.GetInt(0), Math.Round(startNode.x, digits), Math.Round(startNode.y, digits), Math.Round(startNode.z, digits), Math.Round(endNode.x, digits), Math.Round(endNode.y, digits), Math.Round(endNode.z, digits), active, graphic, BinaryResources.GetInt(0) <> 0)
             Dim refinement As Double = (renderer.Lfix() + renderer.Lfree()) / BinaryResources.GetDouble(195)
@@ -202,7 +202,7 @@ Partial Friend Class FeModelImporter
         Next
     End Sub
 
-    Public Sub addPileLoads(ByRef skipLoads As Boolean, ByRef renderer As CylinderDrawings.PileRenderer, ByRef pile As FEpile3D)
+    Public Sub addPileLoads(ByRef skipLoads As Boolean, ByRef renderer As MOD_PileClass.Pile, ByRef pile As FEpile3D)
         Dim loadX(Nstages + BinaryResources.GetInt(0) - 1) As Double
         Dim loadY(Nstages + BinaryResources.GetInt(0) - 1) As Double
         Dim loadZ(Nstages + BinaryResources.GetInt(0) - 1) As Double

@@ -220,7 +220,7 @@ Partial Friend Module FootingModule
             Dim keepValues As Boolean = BinaryResources.GetInt(0) <> 0
             RedimStages(stage, keepValues)
             For Each pile As FootingPile In Me.Piles
-                pile.Element.Pile.AddStage(stage)
+                pile.Element.MyPile.AddStage(stage)
             Next
             CopyStage(stage - BinaryResources.GetInt(0), stage, section)
             For Each groupLoad As Loads.LoadGroup In MyLoads
@@ -445,7 +445,7 @@ Partial Friend Module FootingModule
         Public Sub CopyStage(fromStage As Integer, toStage As Integer, ByRef section As SummaryTableBuilder.DesignSection)
             CopyStageBasic(fromStage, toStage)
             For Each pile As FootingPile In Me.Piles
-                pile.Element.Pile.CopyStage(fromStage, toStage)
+                pile.Element.MyPile.CopyStage(fromStage, toStage)
             Next
         End Sub
 
@@ -460,7 +460,7 @@ Partial Friend Module FootingModule
             GeometryHelpers.Array_RemoveItem(ShearX, stage)
             GeometryHelpers.Array_RemoveItem(ShearY, stage)
             For Each pile As FootingPile In Me.Piles
-                pile.Element.Pile.DeleteStage(stage, lastStage)
+                pile.Element.MyPile.DeleteStage(stage, lastStage)
             Next
             For Each groupLoad As Loads.LoadGroup In MyLoads
                 groupLoad.DeleteStage(stage)

@@ -31,7 +31,7 @@ Partial Module FootingModule
                 MM.Ymax = Me.BaseElevation + Math.Max(Me.Thickness * BinaryResources.GetDouble(43), Me.Thickness + Me.Length * BinaryResources.GetDouble(11))
                 MM.Ymin = Me.BaseElevation
                 For Each pile As FootingPile In Me.Piles
-                    MM.Ymin = Math.Min(MM.Ymin, Me.BaseElevation - pile.Element.Pile.GetLength)
+                    MM.Ymin = Math.Min(MM.Ymin, Me.BaseElevation - pile.Element.MyPile.GetLength)
                 Next
                 MM.Ymin = MM.Ymin - Me.Thickness * BinaryResources.GetDouble(43)
                 MM.XScale = Width / (MM.Xmax - MM.Xmin)
@@ -136,21 +136,21 @@ Partial Module FootingModule
             returnarray(BinaryResources.GetInt(19), rownum) = TextDecoder.Decode("Axial(", 59882) & ProjInfo.Finish & TextDecoder.Decode(")", 62423)
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
-                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                If Math.Abs(Me.Piles(i).Element.Results.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.Results.FxTension(CurrentStage)) Then
-                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Fx(CurrentStage), ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.MyPile.Name
+                If Math.Abs(Me.Piles(i).Element.MyRes.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.MyRes.FxTension(CurrentStage)) Then
+                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.Fx(CurrentStage), ProjInfo.Style))
                 Else
-                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.FxTension(CurrentStage), ProjInfo.Style))
+                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.FxTension(CurrentStage), ProjInfo.Style))
 
                 End If
 
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_XX, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_YY, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Mxmax, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Mymax, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DZ, ProjInfo.Alignment))
-                returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DX, ProjInfo.Alignment))
-                returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DY, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_XX, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).VBOT_YY, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).Mxmax, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).Mymax, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DZ, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DX, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DY, ProjInfo.Alignment))
             Next
             Return returnarray
         End Function
@@ -181,13 +181,13 @@ Partial Module FootingModule
 
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
-                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Pz_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Pz_Bearing_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Px_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Py_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.MyPile.Name
+                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.Pz_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.Pz_Bearing_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.Px_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.Py_Group.Values(CurrentStage), BinaryResources.GetInt(2)))
                 returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Lfree, BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Pile.GetLength, BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyPile.GetLength, BinaryResources.GetInt(2)))
 
 
             Next
@@ -230,7 +230,7 @@ Partial Module FootingModule
 
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
-                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
+                returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.MyPile.Name
                 returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.ReturnMaxMinAxialCritical, ProjInfo.Style))
 
                 returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.ReturnMaxShearXX(BinaryResources.GetInt(1) <> 0), ProjInfo.Style))
@@ -244,7 +244,7 @@ Partial Module FootingModule
                 returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(maxdz, ProjInfo.Alignment))
                 returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.ReturnMaxDispDX, ProjInfo.Alignment))
                 returnarray(BinaryResources.GetInt(20), rownum) = CStr(Math.Round(Me.Piles(i).Element.ReturnMaxDispDY, ProjInfo.Alignment))
-                returnarray(BinaryResources.GetInt(21), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressCheckMax, BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(21), rownum) = CStr(Math.Round(Me.Piles(i).Element.MyRes.StressCheckMax, BinaryResources.GetInt(2)))
             Next
             Return returnarray
         End Function
@@ -252,7 +252,7 @@ Partial Module FootingModule
         Public Function ListOfPileY() As List(Of Double)
             Dim l As New List(Of Double)
             For Each pile As FootingPile In Me.Piles
-                l.Add(pile.Element.YCoordinate)
+                l.Add(pile.Element.Y)
             Next
             If l.Count > BinaryResources.GetInt(0) Then GeometryHelpers.ListRemoveDuplicates(l)
             Return (l)

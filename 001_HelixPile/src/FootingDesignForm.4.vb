@@ -325,7 +325,7 @@ Partial Friend Class FootingDesignForm
                 Me._footing.Piles(i).Copy(tempP)
                 thisFooting.Piles.Add(tempP)
                 If thisFooting.Piles(i).Element.IsHelical Then
-                    thisFooting.Piles(i).Element.Pile.GeneratePlatePositions(BinaryResources.GetInt(0), CountryLookup.Project3D.ExtraSettings)
+                    thisFooting.Piles(i).Element.MyPile.GeneratePlatePositions(BinaryResources.GetInt(0), CountryLookup.Project3D.ExtraSettings)
                 End If
             Next
         End If
@@ -441,7 +441,7 @@ Partial Friend Class FootingDesignForm
             tempstring = Split(tempRow, vbTab)
             If tempstring.Length = BinaryResources.GetInt(2) Then
                 Me._footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
-                Me._footing.Piles.Last.Element.Pile.Name = tempstring(BinaryResources.GetInt(1))
+                Me._footing.Piles.Last.Element.MyPile.Name = tempstring(BinaryResources.GetInt(1))
                 Dim NewxLocal As Double = tempstring(BinaryResources.GetInt(0))
                 Dim NewyLocal As Double = tempstring(BinaryResources.GetInt(3))
                 Me._footing.Piles.Last.localX = NewxLocal
@@ -453,15 +453,15 @@ Partial Friend Class FootingDesignForm
                 Me.AutoSizeCheckBox.Visible = BinaryResources.GetInt(0)
             ElseIf tempstring.Length = BinaryResources.GetInt(16) Then
                 Me._footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
-                Me._footing.Piles.Last.Element.Pile.Name = tempstring(BinaryResources.GetInt(1))
+                Me._footing.Piles.Last.Element.MyPile.Name = tempstring(BinaryResources.GetInt(1))
                 Dim NewxLocal As Double = tempstring(BinaryResources.GetInt(0))
                 Dim NewyLocal As Double = tempstring(BinaryResources.GetInt(3))
                 Me._footing.Piles.Last.localX = NewxLocal
                 Me._footing.Piles.Last.localY = NewyLocal
-                Me._footing.Piles.Last.Element.Pile.Li.Clear()
-                Me._footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), CountryLookup.NonHelicalSections.Count - BinaryResources.GetInt(0))))
-                Me._footing.Piles.Last.Element.Pile.Lfree = BinaryResources.GetDouble(16) * tempstring(BinaryResources.GetInt(2))
-                Me._footing.Piles.Last.Element.Pile.Lfix = BinaryResources.GetDouble(247) * tempstring(BinaryResources.GetInt(2))
+                Me._footing.Piles.Last.Element.MyPile.Li.Clear()
+                Me._footing.Piles.Last.Element.MyPile.Li.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), CountryLookup.NonHelicalSections.Count - BinaryResources.GetInt(0))))
+                Me._footing.Piles.Last.Element.MyPile.Lfree = BinaryResources.GetDouble(16) * tempstring(BinaryResources.GetInt(2))
+                Me._footing.Piles.Last.Element.MyPile.Lfix = BinaryResources.GetDouble(247) * tempstring(BinaryResources.GetInt(2))
                 Me.PilesGrid.Rows.Add()
                 UpdatePileGridRow(Me._footing.Piles(Me._footing.Piles.Count - BinaryResources.GetInt(0)), Me.PilesGrid, Me._footing.Piles.Count - BinaryResources.GetInt(0))
                 Me.DetailPanel.Visible = BinaryResources.GetInt(0)

@@ -134,7 +134,7 @@ Partial Friend Class FootingDesignForm
             Case 5
                 Try
                     With Me._footing.Piles(r)
-                        Dim fh As New HelixPile.FRM_HelicalPileSupport(.Element.Pile, 0, optimize_for, UnitConversions.SelectedLoadCase, .Element.Results)
+                        Dim fh As New HelixPile.FRM_HelicalPileSupport(.Element.MyPile, 0, optimize_for, UnitConversions.SelectedLoadCase, .Element.MyRes)
                         If fh.GetValues Then
                             UpdatePileGridRow(Me._footing.Piles(r), Me.PilesGrid, r)
                         End If
@@ -162,7 +162,7 @@ Partial Friend Class FootingDesignForm
 
         Select Case c
             Case 0 'name
-                _footing.Piles(r).Element.Pile.Name = PilesGrid.Item(0, r).Value
+                _footing.Piles(r).Element.MyPile.Name = PilesGrid.Item(0, r).Value
             Case 1 ' x
                 _footing.Piles(r).localX = PilesGrid.Item(1, r).Value
             Case 2 'y
@@ -201,14 +201,14 @@ Partial Friend Class FootingDesignForm
         Dim lold As Double
 
         lold = pile.Element.Lfix
-        pile.Element.Pile.Lfix = length - pile.Element.Pile.Lfree
-        If pile.Element.Pile.Li.Count = 1 Then
-            pile.Element.Pile.Li(0).Lf = length
-            pile.Element.Pile.Li(0).dL = pile.Element.Pile.Li(0).Lf - pile.Element.Pile.Li(0).Li
+        pile.Element.MyPile.Lfix = length - pile.Element.MyPile.Lfree
+        If pile.Element.MyPile.Li.Count = 1 Then
+            pile.Element.MyPile.Li(0).Lf = length
+            pile.Element.MyPile.Li(0).dL = pile.Element.MyPile.Li(0).Lf - pile.Element.MyPile.Li(0).Li
         Else
-            Dim i As Integer = pile.Element.Pile.Li.Count - 1
-            pile.Element.Pile.Li(i).Lf += (pile.Element.Pile.Lfix - lold)
-            pile.Element.Pile.Li(i).dL = pile.Element.Pile.Li(i).Lf - pile.Element.Pile.Li(i).Li
+            Dim i As Integer = pile.Element.MyPile.Li.Count - 1
+            pile.Element.MyPile.Li(i).Lf += (pile.Element.MyPile.Lfix - lold)
+            pile.Element.MyPile.Li(i).dL = pile.Element.MyPile.Li(i).Lf - pile.Element.MyPile.Li(i).Li
         End If
     End Sub
 
@@ -285,10 +285,10 @@ Partial Friend Class FootingDesignForm
 
     End Sub
     Private Sub UpdatePileGridRow(ByRef pile As FootingModule.FootingPile, ByRef grid As DataGridView, ByRef row As Integer)
-        grid(0, row).Value = pile.Element.Pile.Name
+        grid(0, row).Value = pile.Element.MyPile.Name
         grid(1, row).Value = pile.localX
         grid(2, row).Value = pile.localY
-        grid(3, row).Value = pile.Element.Pile.GetLength
+        grid(3, row).Value = pile.Element.MyPile.GetLength
         grid(15, row).Value = pile.localROT
         grid(16, row).Value = ""
         grid(17, row).Value = pile.PyGroup.FourthFactor

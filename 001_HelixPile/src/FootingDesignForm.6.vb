@@ -53,7 +53,7 @@ Partial Friend Class FootingDesignForm
             Case 1
                 If MsgBox("Assume free pile head fixity for pile group analysis?", MsgBoxStyle.YesNo, UnitConversions.AppTitle) = vbYes Then
                     For Each o In Me._footing.Piles
-                        o.Element.Pile.Lfree = BinaryResources.GetDouble(16)
+                        o.Element.MyPile.Lfree = BinaryResources.GetDouble(16)
                     Next
                 End If
         End Select
@@ -139,7 +139,7 @@ Partial Friend Class FootingDesignForm
                 Dim values1() = newrow.Split({vbTab, vbNewLine, ","}, StringSplitOptions.RemoveEmptyEntries)
                 If values1.GetUpperBound(0) = 2 Then
                     _footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
-                    _footing.Piles.Last.Element.Pile.Name = values1(0)
+                    _footing.Piles.Last.Element.MyPile.Name = values1(0)
                     Dim xx As Double = CDbl(values1(1))
                     Dim yy As Double = CDbl(values1(2))
 
@@ -153,19 +153,19 @@ Partial Friend Class FootingDesignForm
                     AutoSizeCheckBox.Visible = True
                 ElseIf values1.GetUpperBound(0) = 4 Then
                     _footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
-                    _footing.Piles.Last.Element.Pile.Name = values1(0)
+                    _footing.Piles.Last.Element.MyPile.Name = values1(0)
                     Dim xx As Double = CDbl(values1(1))
                     Dim yy As Double = CDbl(values1(2))
 
                     _footing.Piles.Last.localX = xx
                     _footing.Piles.Last.localY = yy
 
-                    _footing.Piles.Last.Element.Pile.Li.Clear()
-                    _footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(values1(3), Math.Min(Convert.ToInt32(values1(4)) - 1, CountryLookup.NonHelicalSections().Count - 1)))
+                    _footing.Piles.Last.Element.MyPile.Li.Clear()
+                    _footing.Piles.Last.Element.MyPile.Li.Add(New HelixPile.Lsection(values1(3), Math.Min(Convert.ToInt32(values1(4)) - 1, CountryLookup.NonHelicalSections().Count - 1)))
 
 
-                    _footing.Piles.Last.Element.Pile.Lfree = BinaryResources.GetDouble(16) * CDbl(values1(3))
-                    _footing.Piles.Last.Element.Pile.Lfix = BinaryResources.GetDouble(247) * CDbl(values1(3))
+                    _footing.Piles.Last.Element.MyPile.Lfree = BinaryResources.GetDouble(16) * CDbl(values1(3))
+                    _footing.Piles.Last.Element.MyPile.Lfix = BinaryResources.GetDouble(247) * CDbl(values1(3))
                     PilesGrid.Rows.Add()
                     Dim Index2 As Integer = _footing.Piles.Count - 1
                     UpdatePileGridRow(_footing.Piles(Index2), PilesGrid, Index2)

@@ -287,7 +287,7 @@ Partial Class FootingDesignForm
 
             Dim rdc As Integer = Me._footing.Piles.Count - 1
             For j As Integer = 1 To rdc
-                Me.PilesGrid.Item(2, j).Value = Me._footing.Piles(j).Element.Pile.GetLength
+                Me.PilesGrid.Item(2, j).Value = Me._footing.Piles(j).Element.MyPile.GetLength
             Next
         End If
     End Sub
@@ -296,11 +296,11 @@ Partial Class FootingDesignForm
             Dim s As Integer = 0
             Dim rcx As Integer = Me._footing.Piles.Count - 1
             For i As Integer = 1 To rcx
-                Me._footing.Piles(i).Element.Pile.kUnbraced = Me._footing.Piles(s).Element.Pile.kUnbraced
-                Me._footing.Piles(i).Element.Pile.LuH = Me._footing.Piles(s).Element.Pile.LuH
-                Me._footing.Piles(i).Element.Pile.LuV = Me._footing.Piles(s).Element.Pile.LuV
-                Me._footing.Piles(i).Element.Pile.UseCustomUnbraced = Me._footing.Piles(s).Element.Pile.UseCustomUnbraced
-                Me._footing.Piles(i).Element.Pile.UnbracedMainShaftDoNotUse = Me._footing.Piles(s).Element.Pile.UnbracedMainShaftDoNotUse
+                Me._footing.Piles(i).Element.MyPile.kUnbraced = Me._footing.Piles(s).Element.MyPile.kUnbraced
+                Me._footing.Piles(i).Element.MyPile.LuH = Me._footing.Piles(s).Element.MyPile.LuH
+                Me._footing.Piles(i).Element.MyPile.LuV = Me._footing.Piles(s).Element.MyPile.LuV
+                Me._footing.Piles(i).Element.MyPile.UseCustomUnbraced = Me._footing.Piles(s).Element.MyPile.UseCustomUnbraced
+                Me._footing.Piles(i).Element.MyPile.UnbracedMainShaftDoNotUse = Me._footing.Piles(s).Element.MyPile.UnbracedMainShaftDoNotUse
             Next
         End If
     End Sub

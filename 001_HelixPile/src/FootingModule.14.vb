@@ -56,16 +56,16 @@ Partial Module FootingModule
         Public Sub AddPile(ByRef r As CountryLookup.ProjectModel)
             Dim nvp As New FootingPile
             Dim pp As Integer = Piles.Count - 1
-            nvp.Element.Pile.Name = "Pile " & pp + 2
-            nvp.Element.Pile.Type = 1
-            nvp.Element.Pile.GeneralType = 0
-            nvp.Element.Pile.Angle = 99999
+            nvp.Element.MyPile.Name = "Pile " & pp + 2
+            nvp.Element.MyPile.Type = 1
+            nvp.Element.MyPile.GeneralType = 0
+            nvp.Element.MyPile.Angle = 99999
             If Piles.Count > 0 Then
                 Piles(pp).Copy(nvp)
-                nvp.Element.Pile.Name = "Pile " & pp + 2
+                nvp.Element.MyPile.Name = "Pile " & pp + 2
             Else
                 Dim xp As New HelixPile.Lsection(If(CountryLookup.GeneralInfo().UnitSystem > 0, 85.0, 195.0), 0)
-                nvp.Element.Pile.Li.Add(xp)
+                nvp.Element.MyPile.Li.Add(xp)
             End If
             nvp.ResetDetailedSection(r)
             Piles.Add(nvp)
@@ -74,17 +74,17 @@ Partial Module FootingModule
         Public Sub AddPile(ByRef nvPile As SummaryTableBuilder.DesignSection, ByRef r As CountryLookup.ProjectModel)
             Dim nvp As New FootingPile
             Dim pp As Integer = Piles.Count - 1
-            nvp.Element.Pile.Name = "Jet Grout " & pp + 2
-            nvp.Element.Pile.Type = 1
-            nvp.Element.Pile.GeneralType = 0
-            nvp.Element.Pile.Angle = 99999
+            nvp.Element.MyPile.Name = "Jet Grout " & pp + 2
+            nvp.Element.MyPile.Type = 1
+            nvp.Element.MyPile.GeneralType = 0
+            nvp.Element.MyPile.Angle = 99999
             If Piles.Count > 0 Then
                 Piles(pp).Copy(nvp)
-                nvp.Element.Pile.Name = "Jet Grout " & pp + 2
+                nvp.Element.MyPile.Name = "Jet Grout " & pp + 2
             Else
 
                 nvPile.Anchors3(0).Copy(nvp.Element, False, True)
-                nvp.Element.Pile.Name = "Jet Grout " & pp + 2
+                nvp.Element.MyPile.Name = "Jet Grout " & pp + 2
             End If
             nvp.ResetDetailedSection(r)
             Piles.Add(nvp)
@@ -94,9 +94,9 @@ Partial Module FootingModule
             Dim nvp As New FootingPile
             oen.Copy(nvp)
             nvp.ResetDetailedSection(r)
-            nvp.Element.Pile.X = x
-            nvp.Element.Pile.Y = y
-            nvp.Element.Pile.Z = BaseElevation
+            nvp.Element.MyPile.X = x
+            nvp.Element.MyPile.Y = y
+            nvp.Element.MyPile.Z = BaseElevation
             '' transform coordinates to local system
             Dim xin(0) As Double
             Dim yin(0) As Double
@@ -108,7 +108,7 @@ Partial Module FootingModule
 
             Dim pp As Integer = Piles.Count + 1
 
-            nvp.Element.Pile.Name = "Node" & pp
+            nvp.Element.MyPile.Name = "Node" & pp
 
             Piles.Add(nvp)
 
@@ -125,10 +125,10 @@ Partial Module FootingModule
                 If THETA <> 0 Then
                     GeometryHelpers.Rotate_Coordinates(lx, ly, 0, 0, ba)
                 End If
-                Piles(c).Element.Pile.X = CenterX + lx
-                Piles(c).Element.Pile.Y = CenterY + ly
-                Piles(c).Element.Pile.Z = BaseElevation
-                Piles(c).Element.Pile.AnglePlan = THETA + Piles(c).localROT
+                Piles(c).Element.MyPile.X = CenterX + lx
+                Piles(c).Element.MyPile.Y = CenterY + ly
+                Piles(c).Element.MyPile.Z = BaseElevation
+                Piles(c).Element.MyPile.AnglePlan = THETA + Piles(c).localROT
                 Piles(c).ResetDetailedSection(r)
             Next
         End Sub
@@ -143,7 +143,7 @@ Partial Module FootingModule
         Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As CodeTables.HelicalAnchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef YommiLimit As Double, ByRef YommiMIN As Double, ByVal SHEARWALL As Boolean)
             If JOINTLO = True Then
                 For c As Integer = 0 To Piles.Count - 1
-                    If (Piles(c).Element.Pile.Y >= YommiLimit) And (Piles(c).Element.Pile.Y <= YommiMIN) Then
+                    If (Piles(c).Element.MyPile.Y >= YommiLimit) And (Piles(c).Element.MyPile.Y <= YommiMIN) Then
                         Piles(c).DrawSide(ct, i, scala, XD, YD, im, dss, cont, ISCAD, conète, OTR, Y, THETA, SHEARWALL)
                     End If
                 Next
@@ -288,8 +288,8 @@ Partial Module FootingModule
                     Dim oen As New FootingPile
                     oen.localX = xxx
                     oen.localY = yyy
-                    tp.Copy(oen.Element.Pile)
-                    oen.Element.Pile.Name = "Row " & c & " - Col " & ct
+                    tp.Copy(oen.Element.MyPile)
+                    oen.Element.MyPile.Name = "Row " & c & " - Col " & ct
 
                     Me.Piles.Add(oen)
 
@@ -306,8 +306,8 @@ Partial Module FootingModule
                 c += 1
                 oen.localX = h.X
                 oen.localY = h.Y
-                tp.Copy(oen.Element.Pile)
-                oen.Element.Pile.Name = "Node" & c
+                tp.Copy(oen.Element.MyPile)
+                oen.Element.MyPile.Name = "Node" & c
 
                 Me.Piles.Add(oen)
                 counter += 1
@@ -326,8 +326,8 @@ Partial Module FootingModule
 
                 oen.localX = xcenter + radius * Math.Cos(pilepositionsonradialintervals(p))
                 oen.localY = ycenter + radius * Math.Sin(pilepositionsonradialintervals(p))
-                tp.Copy(oen.Element.Pile)
-                oen.Element.Pile.Name = "Pile " & c
+                tp.Copy(oen.Element.MyPile)
+                oen.Element.MyPile.Name = "Pile " & c
 
                 Me.Piles.Add(oen)
                 counter += 1

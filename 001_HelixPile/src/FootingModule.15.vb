@@ -184,7 +184,7 @@ Partial Friend Module FootingModule
         Public Function TotalPileArea(ByRef GF1 As CountryLookup.ProjectModel) As Double
             Dim fd3 As FootingPile
             For Each fd3 In Piles
-                TotalPileArea += fd3.Element.Pile.GetDiameterBasic(0, GF1.GeneralInfo, GF1.ExtraSettings, GF1.NonHelicalSections) * Math.PI / 4
+                TotalPileArea += fd3.Element.MyPile.GetDiameterBasic(0, GF1.GeneralInfo, GF1.ExtraSettings, GF1.NonHelicalSections) * Math.PI / 4
             Next
         End Function
         ' retruns hte global coordinate of a node on the footing plan point is either a load group or anything else
@@ -288,13 +288,13 @@ Partial Friend Module FootingModule
                 For Each FD4 As FootingPile In Piles
                     fd3 += 1
 
-                    If FD4.Element.Pile.Details Is Nothing Then FD4.Element.Pile.Details = New PathDetection.PathShape(UnitConversions.SelectedLoadCase, 1, fd3, 0)
+                    If FD4.Element.MyPile.Details Is Nothing Then FD4.Element.MyPile.Details = New PathDetection.PathShape(UnitConversions.SelectedLoadCase, 1, fd3, 0)
 
-                    If FD4.Element.Pile.Y >= YBar - Elev1.ViewWidth / 2 And FD4.Element.Pile.Y <= YBar + Elev1.ViewWidth / 2 Then
+                    If FD4.Element.MyPile.Y >= YBar - Elev1.ViewWidth / 2 And FD4.Element.MyPile.Y <= YBar + Elev1.ViewWidth / 2 Then
                         'Start Maping Piles
-                        FD4.Element.Pile.Details.GenerateFromSupport(FD4.Element.Pile, ViewFlag, DR1, GF1, FD4.Element.Pile.Details, im2, iLL, np1, Elev1)
+                        FD4.Element.MyPile.Details.GenerateFromSupport(FD4.Element.MyPile, ViewFlag, DR1, GF1, FD4.Element.MyPile.Details, im2, iLL, np1, Elev1)
                     Else
-                        FD4.Element.Pile.Details.Path.Reset()
+                        FD4.Element.MyPile.Details.Path.Reset()
                     End If
                 Next
 
@@ -326,12 +326,12 @@ Partial Friend Module FootingModule
             Dim fd3 As Int32 = -1
             For Each FD4 As FootingPile In Piles
                 fd3 = fd3 + 1
-                If FD4.Element.Pile.BottomEnd Is Nothing Then FD4.Element.Pile.BottomEnd = New PathDetection.PathShape(UnitConversions.SelectedLoadCase, 2, fd3, 0)
+                If FD4.Element.MyPile.BottomEnd Is Nothing Then FD4.Element.MyPile.BottomEnd = New PathDetection.PathShape(UnitConversions.SelectedLoadCase, 2, fd3, 0)
 
-                If Not FD4.Element.Pile.IsHelical Then
+                If Not FD4.Element.MyPile.IsHelical Then
 
-                    FD4.Element.Pile.BottomEnd.Path.Reset()
-                    If Not FD4.ConcreteSectionDrawer.Outline Is Nothing Then FD4.Element.Pile.BottomEnd.Path.AddPath(FD4.ConcreteSectionDrawer.Outline, False)
+                    FD4.Element.MyPile.BottomEnd.Path.Reset()
+                    If Not FD4.ConcreteSectionDrawer.Outline Is Nothing Then FD4.Element.MyPile.BottomEnd.Path.AddPath(FD4.ConcreteSectionDrawer.Outline, False)
                 End If
             Next
 
@@ -433,13 +433,13 @@ Partial Friend Module FootingModule
 
                 j += 1
                 PileTable(1, j) = LocalIndex + 1
-                PileTable(0, j) = Piles(LocalIndex).Element.Pile.Name
+                PileTable(0, j) = Piles(LocalIndex).Element.MyPile.Name
                 PileTable(3, j) = Piles(LocalIndex).GetPileName
-                PileTable(2, j) = Math.Round(Piles(LocalIndex).Element.Pile.GetLength(), 3)
+                PileTable(2, j) = Math.Round(Piles(LocalIndex).Element.MyPile.GetLength(), 3)
                 PileTable(4, j) = Math.Round(Piles(LocalIndex).localX, 3)
                 PileTable(5, j) = Math.Round(Piles(LocalIndex).localY, 3)
                 PileTable(6, j) = Math.Round(Piles(LocalIndex).localROT, 3)
-                PileTable(7, j) = Math.Round(Piles(LocalIndex).Element.Pile.Angle, 3)
+                PileTable(7, j) = Math.Round(Piles(LocalIndex).Element.MyPile.Angle, 3)
 
             Next
             Return PileTable

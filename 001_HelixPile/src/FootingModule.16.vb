@@ -69,8 +69,8 @@ Partial Module FootingModule
 
             For IDX2 = BinaryResources.GetInt(1) To Piles.Count - BinaryResources.GetInt(0)
                 ' find the x y coordinates of the Pile center 
-                dp.X = Piles(IDX2).Element.XCoordinate
-                dp.Y = Piles(IDX2).Element.YCoordinate
+                dp.X = Piles(IDX2).Element.X
+                dp.Y = Piles(IDX2).Element.Y
                 ' load pile center into a list 
                 Perimeter.Add(dp)
                 ' get the piles to draw 
@@ -166,7 +166,7 @@ Partial Module FootingModule
 
             For IDX As Integer = BinaryResources.GetInt(1) To Piles.Count - BinaryResources.GetInt(0)
                 If Not IDX = Pileindex Then
-                    pipdist = Math.Sqrt(Math.Pow(Piles(Pileindex).Element.XCoordinate - Piles(IDX).Element.XCoordinate, BinaryResources.GetDouble(11)) + (Piles(Pileindex).Element.YCoordinate - Piles(IDX).Element.YCoordinate) ^ BinaryResources.GetInt(3))
+                    pipdist = Math.Sqrt(Math.Pow(Piles(Pileindex).Element.X - Piles(IDX).Element.X, BinaryResources.GetDouble(11)) + (Piles(Pileindex).Element.Y - Piles(IDX).Element.Y) ^ BinaryResources.GetInt(3))
                     mnpipdist = Math.Min(mnpipdist, pipdist)
                 End If
             Next

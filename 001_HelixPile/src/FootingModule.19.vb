@@ -7,7 +7,7 @@ Partial Module FootingModule
         Public localX As Double
         Public localY As Double
         Public localROT As Double
-        Public Element As CylinderDrawings.PileRenderer = New CylinderDrawings.PileRenderer()
+        Public Element As MOD_PileClass.Pile = New MOD_PileClass.Pile()
         Public PileIsFixed As Boolean
         Public PyGroup As FactorTools.PYgroupFactors = New FactorTools.PYgroupFactors
         Public ConcreteSectionDrawer As SectionAnalysis.SectionState = New SectionAnalysis.SectionState
@@ -24,7 +24,7 @@ Partial Module FootingModule
             F.localROT = localROT
             F.PileIsFixed = PileIsFixed
 
-            F.Element = New CylinderDrawings.PileRenderer()
+            F.Element = New MOD_PileClass.Pile()
             F.PyGroup = New FactorTools.PYgroupFactors
             F.EmbedmentIntoCap = EmbedmentIntoCap
             F.UseHeaderPlate = UseHeaderPlate
@@ -33,7 +33,7 @@ Partial Module FootingModule
 
             PyGroup.Copy(F.PyGroup)
 
-            Element.Pile.CopySupport(Element.Pile, F.Element.Pile, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)))
+            Element.MyPile.CopySupport(Element.MyPile, F.Element.MyPile, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)))
 
         End Sub
 
@@ -41,7 +41,7 @@ Partial Module FootingModule
             Dim maxReinf As Boolean
 
             Dim NewCSEC As New SectionModule.ConcreteSection(BinaryResources.GetInt(0))
-            SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 63699), CallType.Get), NewCSEC)
+            SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.MyPile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 63699), CallType.Get), NewCSEC)
 
             If NewCSEC.Type = BinaryResources.GetInt(18) Then maxReinf = CBool(BinaryResources.GetInt(0))
             ConcreteSectionDrawer.SetFromConcreteSection(NewCSEC, BinaryResources.GetDouble(8), CBool(BinaryResources.GetInt(0)), maxReinf, CBool(BinaryResources.GetInt(1)), BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetInt(1), project.Concrete, project.RebarSteel, project.GeneralInfo, project)
@@ -49,7 +49,7 @@ Partial Module FootingModule
         End Sub
 
         Sub Draw(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
-            Draw(gr, graph, stage, x0, y0, info, Element.Pile.X, Element.Pile.Y, RotDEG)
+            Draw(gr, graph, stage, x0, y0, info, Element.MyPile.X, Element.MyPile.Y, RotDEG)
         End Sub
 
         Sub Draw(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef DEEPEXrotX As Double, ByRef DEEPEXrotY As Double, Optional ByVal RotDEG As Double = 0)
@@ -74,12 +74,12 @@ Partial Module FootingModule
             p1Y = CInt(y0 + (graph.Ymax - DEEPEXrotY) * graph.XScale)
 
 
-            If Element.Pile.IsHelical() Then
-                Element.Pile.DrawPlanHelicalPile(gr, stage, x0, y0, graph, info, CountryLookup.HelicalAnchors(Element.Pile.Index), DEEPEXrotX, DEEPEXrotY, ROT, Element.Pile.BottomEnd)
+            If Element.MyPile.IsHelical() Then
+                Element.MyPile.DrawPlanHelicalPile(gr, stage, x0, y0, graph, info, CountryLookup.HelicalAnchors(Element.MyPile.Index), DEEPEXrotX, DEEPEXrotY, ROT, Element.MyPile.BottomEnd)
             Else
 
                 Dim RotCSEC As New SectionModule.ConcreteSection(BinaryResources.GetInt(0))
-                SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59750), CallType.Get), RotCSEC)
+                SectionModule.CopySections(CallByName(CountryLookup.NonHelicalSections(Element.MyPile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59750), CallType.Get), RotCSEC)
 
                 ConcreteSectionDrawer.Outline = New GraphicsPath
                 ConcreteSectionDrawer.SetFromConcreteSection(RotCSEC, BinaryResources.GetDouble(8), CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(0)), BinaryResources.GetInt(1), RotCSEC.IsEnabled, BinaryResources.GetInt(0), CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
@@ -99,7 +99,7 @@ Partial Module FootingModule
                     PlanRenderer2.DrawClosedNodePathPlan(P1Path, gr, x0, y0, graph, ShearPen)
                 End If
             End If
-            gr.DrawString(Element.Pile.Name, New Font(TextDecoder.Decode("", 62265), BinaryResources.GetFloat(5), CType(BinaryResources.GetInt(1), FontStyle)), Brushes.Black, p1X - BinaryResources.GetInt(15), p1Y - BinaryResources.GetInt(15))
+            gr.DrawString(Element.MyPile.Name, New Font(TextDecoder.Decode("", 62265), BinaryResources.GetFloat(5), CType(BinaryResources.GetInt(1), FontStyle)), Brushes.Black, p1X - BinaryResources.GetInt(15), p1Y - BinaryResources.GetInt(15))
 
         End Sub
 
@@ -107,7 +107,7 @@ Partial Module FootingModule
             Dim cdLimit As Boolean
 
             Try
-                Select Case Element.Pile.GeneralType
+                Select Case Element.MyPile.GeneralType
                     Case 0
                         Element.Pile.drawNH(gr, CountryLookup.NonHelicalSections(), stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                         If UseHeaderPlate AndAlso Element.IsActive(stage) Then
@@ -121,7 +121,7 @@ Partial Module FootingModule
                         Element.Pile.drawStoneColumn(gr, CountryLookup.Project3D.StoneColumnSections, stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                 End Select
 
-                If DrawText Then gr.DrawString(Element.Pile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.Pile.X - Element.Pile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.ZCoordinate() - Element.Pile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
+                If DrawText Then gr.DrawString(Element.MyPile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.MyPile.X - Element.MyPile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.Z() - Element.MyPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
             Catch ex As Exception
 
             End Try
@@ -151,7 +151,7 @@ Partial Module FootingModule
         End Sub
         Sub WriteToXML(ByRef w As XmlWriter)
             w.WriteStartElement(TextDecoder.Decode("", 58525))
-            w.WriteAttributeString(TextDecoder.Decode("", 62490), Element.Pile.Name)
+            w.WriteAttributeString(TextDecoder.Decode("", 62490), Element.MyPile.Name)
 
             w.WriteElementString(TextDecoder.Decode("", 63255), CStr(localX))
             w.WriteElementString(TextDecoder.Decode("", 60491), CStr(localY))
@@ -164,7 +164,7 @@ Partial Module FootingModule
 
 
             PyGroup.WriteToXML(w, TextDecoder.Decode("", 57918))
-            Element.Pile.WriteToXML(w, Element.Pile.Name)
+            Element.MyPile.WriteToXML(w, Element.MyPile.Name)
             w.WriteEndElement()
         End Sub
 
@@ -186,7 +186,7 @@ Partial Module FootingModule
                     Case TextDecoder.Decode("", 61126)
                         EmbedmentIntoCap = CDbl(xmlF.InnerText)
                     Case TextDecoder.Decode("", 59891)
-                        Element.Pile.ReadFromXML(xmlF)
+                        Element.MyPile.ReadFromXML(xmlF)
                     Case TextDecoder.Decode("", 62389)
                         PileIsFixed = CBool(xmlF.InnerText)
                     Case TextDecoder.Decode("", 63269)
@@ -198,10 +198,10 @@ Partial Module FootingModule
         Function GetPileName() As String
             Try
                 If Element.IsHelical() Then
-                    GetPileName = CountryLookup.HelicalAnchors(Element.Pile.Index).Name
+                    GetPileName = CountryLookup.HelicalAnchors(Element.MyPile.Index).Name
                 Else
 
-                    GetPileName = CStr(CallByName(CountryLookup.NonHelicalSections(Element.Pile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59883), CallType.Get))
+                    GetPileName = CStr(CallByName(CountryLookup.NonHelicalSections(Element.MyPile.Li(BinaryResources.GetInt(1)).NonHelicalIndex), TextDecoder.Decode("", 59883), CallType.Get))
 
                 End If
             Catch ex As Exception
@@ -210,8 +210,8 @@ Partial Module FootingModule
         End Function
 
         Function GetPileTipElevation() As Double
-            Dim Len As Double = Element.Pile.GetLength
-            Return Element.ZCoordinate() - Len * Math.Sin(GeometryHelpers.ToRadians(Element.Pile.Angle))
+            Dim Len As Double = Element.MyPile.GetLength
+            Return Element.Z() - Len * Math.Sin(GeometryHelpers.ToRadians(Element.MyPile.Angle))
         End Function
 
         Sub modifyunits(ByRef conv As UnitConversions.UnitConversion, ByRef roundValues As Boolean, ByRef CSEC_CON As SummaryTableBuilder.DesignSection)
@@ -233,7 +233,7 @@ Partial Module FootingModule
         End Sub
 
         Sub DrawPlanShearReaction(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
-            With Element.Results.StressPoints(stage).PYpileRES3D(BinaryResources.GetInt(1))
+            With Element.MyRes.StressPoints(stage).PYpileRES3D(BinaryResources.GetInt(1))
             End With
         End Sub
 
@@ -241,7 +241,7 @@ Partial Module FootingModule
             Dim PileDeepCradleCoords As New List(Of SlabReinforcement.SlabPoint)
             Dim EmbedsP As Double = PlateB * info.Span / BinaryResources.GetDouble(11)
 
-            Dim ZP As Double = Element.ZCoordinate()
+            Dim ZP As Double = Element.Z()
             If EmbedmentIntoCap > BinaryResources.GetDouble(8) Then
                 ZP += EmbedmentIntoCap * info.Span
                 If AddPlate Then ZP += PlateT * info.Span
@@ -251,15 +251,15 @@ Partial Module FootingModule
             RotRad = GeometryHelpers.ToRadians(PlanDrawingAngle + localROT)
 
 
-            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.XCoordinate() - EmbedsP, .Y = Element.YCoordinate() - EmbedsP, .Z = ZP})
+            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.X() - EmbedsP, .Y = Element.Y() - EmbedsP, .Z = ZP})
 
-            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.XCoordinate() - EmbedsP, .Y = Element.YCoordinate() + EmbedsP, .Z = ZP})
+            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.X() - EmbedsP, .Y = Element.Y() + EmbedsP, .Z = ZP})
 
-            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.XCoordinate() + EmbedsP, .Y = Element.YCoordinate() + EmbedsP, .Z = ZP})
+            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.X() + EmbedsP, .Y = Element.Y() + EmbedsP, .Z = ZP})
 
-            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.XCoordinate() + EmbedsP, .Y = Element.YCoordinate() - EmbedsP, .Z = ZP})
+            PileDeepCradleCoords.Add(New SlabReinforcement.SlabPoint With {.X = Element.X() + EmbedsP, .Y = Element.Y() - EmbedsP, .Z = ZP})
 
-            If RotRad <> BinaryResources.GetDouble(8) Then GeometryHelpers.Rotate_CoordinatesMult(PileDeepCradleCoords, Element.XCoordinate(), Element.YCoordinate(), RotRad)
+            If RotRad <> BinaryResources.GetDouble(8) Then GeometryHelpers.Rotate_CoordinatesMult(PileDeepCradleCoords, Element.X(), Element.Y(), RotRad)
             Return PileDeepCradleCoords
         End Function
 
@@ -270,9 +270,9 @@ Partial Module FootingModule
             Dim ROT As Double = localROT + PlanAngle
             rotRad = GeometryHelpers.ToRadians(ROT)
 
-            Dim DEPTHNodeDim As New NodeTools.Node(CBool(BinaryResources.GetInt(1))) With {.X = Element.XCoordinate() - AxialLen * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) * Math.Cos(rotRad) _
-            , .Y = Element.YCoordinate() - AxialLen * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) * Math.Sin(rotRad) _
-            , .Z = Element.ZCoordinate() - AxialLen * Math.Sin(GeometryHelpers.ToRadians(Element.Angle()))}
+            Dim DEPTHNodeDim As New NodeTools.Node(CBool(BinaryResources.GetInt(1))) With {.X = Element.X() - AxialLen * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) * Math.Cos(rotRad) _
+            , .Y = Element.Y() - AxialLen * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) * Math.Sin(rotRad) _
+            , .Z = Element.Z() - AxialLen * Math.Sin(GeometryHelpers.ToRadians(Element.Angle()))}
 
 
             Return DEPTHNodeDim

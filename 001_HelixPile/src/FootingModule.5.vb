@@ -150,7 +150,7 @@ Partial Module FootingModule
 
             For Each pile In Piles
                 ' Each pile's shears are drawn for case iC from that pile's own StressPoints entry.
-                LateralPileDrawing.DrawingSettings.DrawShearsOnPlan(g, iC, pile.Element.Results.StressPoints(iC), GS, originsLeft, originsTop, pile, formX, Apen, scaleUsual, UnitSystem_Pascals, IsPost)
+                LateralPileDrawing.DrawingSettings.DrawShearsOnPlan(g, iC, pile.Element.MyRes.StressPoints(iC), GS, originsLeft, originsTop, pile, formX, Apen, scaleUsual, UnitSystem_Pascals, IsPost)
             Next
             For Each sl In RestrainSlabSprings
                 LateralPileDrawing.DrawingSettings.DrawSpringReactionsOnPlan(g, iC, sl.xc, sl.yc, sl.Rx(iC), sl.Ry(iC), sl.Rz(iC), GS, originsLeft, originsTop, formX, Apen, scaleUsual, UnitSystem_Pascals)
@@ -164,7 +164,7 @@ Partial Module FootingModule
                 ' The axial term is added after Math.Max, so it is summed over piles rather than
                 ' compared; 5 times the vertical part of the axial force counts against the
                 ' lateral resultant.
-                MaxV = Math.Max(MaxV, Math.Sqrt(pile.Element.Results.StressPoints(iC).PYpileRES(0).VBOT_XX ^ 2 + pile.Element.Results.StressPoints(iC).PYpileRES(0).VBOT_YY ^ 2)) + 5 * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(pile.Element.Pile.Angle)) * pile.Element.Results.StressPoints(iC).PYpileRES(0).Paxial)
+                MaxV = Math.Max(MaxV, Math.Sqrt(pile.Element.MyRes.StressPoints(iC).PYpileRES(0).VBOT_XX ^ 2 + pile.Element.MyRes.StressPoints(iC).PYpileRES(0).VBOT_YY ^ 2)) + 5 * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(pile.Element.MyPile.Angle)) * pile.Element.MyRes.StressPoints(iC).PYpileRES(0).Paxial)
             Next
             For Each slb In RestrainSlabSprings
                 MaxV = Math.Max(MaxV, Math.Sqrt(slb.Rx(iC) ^ 2 + slb.Ry(iC) ^ 2))
@@ -191,7 +191,7 @@ Partial Module FootingModule
                     ' skipped, but the maximum gathered so far is kept.
                     Try
                         For Each pile In ft.Piles
-                            MaxV = Math.Max(MaxV, Math.Sqrt(pile.Element.Results.StressPoints(iC2).PYpileRES(0).VBOT_XX ^ 2 + pile.Element.Results.StressPoints(iC2).PYpileRES(0).VBOT_YY ^ 2)) + 5 * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(pile.Element.Pile.Angle)) * pile.Element.Results.StressPoints(iC2).PYpileRES(0).Paxial)
+                            MaxV = Math.Max(MaxV, Math.Sqrt(pile.Element.MyRes.StressPoints(iC2).PYpileRES(0).VBOT_XX ^ 2 + pile.Element.MyRes.StressPoints(iC2).PYpileRES(0).VBOT_YY ^ 2)) + 5 * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(pile.Element.MyPile.Angle)) * pile.Element.MyRes.StressPoints(iC2).PYpileRES(0).Paxial)
                         Next
                     Catch ex As Exception
                     End Try

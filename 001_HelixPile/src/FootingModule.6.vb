@@ -270,11 +270,11 @@ Partial Module FootingModule
             For i1 = 0 To Piles.Count - 1
                 If deformed = False Then
                     ' Z minus itself passes zero as the z argument for undeformed piles.
-                    Piles(i1).Element.updateGraphics3D(Piles(i1).Element.XCoordinate, Piles(i1).Element.YCoordinate, Piles(i1).Element.ZCoordinate - Piles(i1).Element.ZCoordinate, 0)
+                    Piles(i1).Element.updateGraphics3D(Piles(i1).Element.X, Piles(i1).Element.Y, Piles(i1).Element.Z - Piles(i1).Element.Z, 0)
                 Else
                     ' The deformed pile shape takes the pile's own Z, the scale and the section
                     ' index.
-                    Piles(i1).Element.updateGraphics3Ddeformed(Piles(i1).Element.XCoordinate, Piles(i1).Element.YCoordinate, Piles(i1).Element.ZCoordinate, scale, sectionIndex)
+                    Piles(i1).Element.updateGraphics3Ddeformed(Piles(i1).Element.X, Piles(i1).Element.Y, Piles(i1).Element.Z, scale, sectionIndex)
                 End If
             Next
         End Sub
@@ -289,10 +289,10 @@ Partial Module FootingModule
                 For i1 = 0 To Piles.Count - 1
                     ' sectionIndex must be a valid index into each pile's [as] list. Every am
                     ' entry of that section is set to the pile's localY.
-                    For i2 = 0 To Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D.Count - 1
-                        Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D(i2) = Piles(i1).localY
+                    For i2 = 0 To Piles(i1).Element.MyRes.StressPoints(sectionIndex).Y3D.Count - 1
+                        Piles(i1).Element.MyRes.StressPoints(sectionIndex).Y3D(i2) = Piles(i1).localY
                     Next
-                    Dim q1 As Double = Piles(i1).Element.Pile.Li(Piles(i1).Element.Pile.Li.Count - 1).Lf
+                    Dim q1 As Double = Piles(i1).Element.MyPile.Li(Piles(i1).Element.MyPile.Li.Count - 1).Lf
 
                 Next
             End If

@@ -70,7 +70,7 @@ Partial Public Class FormMainNew
                     Dim PilePC As Integer = -1
                     PilePC = PathDetection.DetectPileCapandFootingPilePixel(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting, si)
                     If PilePC >= 0 And si >= 0 Then
-                        strToolTipAxialCapacity = "Footing name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Name & "; Boring name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Piles(si).Element.Pile.Name
+                        strToolTipAxialCapacity = "Footing name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Name & "; Boring name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Piles(si).Element.MyPile.Name
                         HasToolTip = 1
                     End If
                 Catch ex As Exception

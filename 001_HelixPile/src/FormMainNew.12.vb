@@ -122,13 +122,13 @@ Partial Public Class FormMainNew
     Private Sub TempSupport_AddFirstPoint(ByRef proj As SummaryTableBuilder.DesignSection, ByRef iSt As Integer, ByRef IsSurface As Boolean, ByRef IsOnWall As Boolean, ByVal X2 As Integer, ByVal Y2 As Integer)
         Dim nSt As Integer = proj.Stages.Count - 1
 
-        _support.Pile.Redim_Support_Nstages(nSt)
-        _support.Pile.X = MouseX
-        _support.Pile.Z = MouseY
+        _support.MyPile.Redim_Support_Nstages(nSt)
+        _support.MyPile.X = MouseX
+        _support.MyPile.Z = MouseY
         For iStg = 0 To nSt
-            _support.Pile.IsActive(iStg) = True
+            _support.MyPile.IsActive(iStg) = True
         Next
-        _support.Pile.Type = Y2
+        _support.MyPile.Type = Y2
     End Sub
 
     Private Sub TempHelicalSupport_Draw(ByRef g As Graphics,
@@ -137,17 +137,17 @@ Partial Public Class FormMainNew
             Dim dL As Double
             Dim Ang As Double
             Try
-                Ang = GeometryHelpers.FindAnglefromX(MouseX, MouseY, _support.XCoordinate, _support.ZCoordinate) - BinaryResources.GetDouble(10)
+                Ang = GeometryHelpers.FindAnglefromX(MouseX, MouseY, _support.X, _support.Z) - BinaryResources.GetDouble(10)
             Catch ex As Exception
                 Ang = BinaryResources.GetDouble(8)
             End Try
             Ang *= BinaryResources.GetDouble(194)
-            dL = Math.Sqrt((_support.XCoordinate - MouseX) ^ BinaryResources.GetDouble(11) + (_support.ZCoordinate - MouseY) ^ BinaryResources.GetDouble(11))
+            dL = Math.Sqrt((_support.X - MouseX) ^ BinaryResources.GetDouble(11) + (_support.Z - MouseY) ^ BinaryResources.GetDouble(11))
             Dim dL1 As Double = BinaryResources.GetDouble(17) * dL
             Dim dL2 As Double = BinaryResources.GetDouble(17) * dL
-            _support.Pile.Angle = Ang
-            _support.Pile.Lfix = dL2
-            _support.Pile.Lfree = dL1
+            _support.MyPile.Angle = Ang
+            _support.MyPile.Lfix = dL2
+            _support.MyPile.Lfree = dL1
             SummaryTableBuilder.DrawSupport(g, _support, XY, proj.Geometry, off2X, off2Y, k,
                            iSt, False, 0, False, 0, UnitConversions.LabelFont, proj)
         End If

@@ -25,7 +25,7 @@ Partial Class FormMainNew
     Public ActionCode As Integer = -1
     Public RedrawPending As Boolean = NumericConstants.GetInt(1) <> 0
     Private _lineLoadBuffer As LineLoads.LineLoad = New LineLoads.LineLoad()
-    Private _support As CylinderDrawings.PileRenderer = New CylinderDrawings.PileRenderer()
+    Private _support As MOD_PileClass.Pile = New MOD_PileClass.Pile()
     Friend Structures As SurchargeCalculations.Surcharge = New SurchargeCalculations.Surcharge()
     Private _isDirty As Boolean = NumericConstants.GetInt(1) <> 0
 

@@ -323,7 +323,7 @@ Partial Public Class FormMainNew
                         sTemp = " Are you sure you want " + vbCrLf + "to Apply current Pile " + vbCrLf + "to all Load Stages?"
                         If MsgBox(sTemp, MsgBoxStyle.YesNo, UnitConversions.AppTitle & TextDecoder.Decode("", 61324)) = MsgBoxResult.Yes Then
 
-                            CountryLookup.Project3D.DesignSections(nSectionCur).ApplySamePileSectionToAll(CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(0).Pile.Index, CountryLookup.Project3D.DesignSections)
+                            CountryLookup.Project3D.DesignSections(nSectionCur).ApplySamePileSectionToAll(CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(0).MyPile.Index, CountryLookup.Project3D.DesignSections)
                         End If
                     End If
                     Try

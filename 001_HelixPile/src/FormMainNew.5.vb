@@ -93,18 +93,18 @@ Partial Public Class FormMainNew
                         ActionCode = BinaryResources.GetInt(15)
                         ItemIndex = anchorHits(BinaryResources.GetInt(1))
                         SubItemIndex = BinaryResources.GetInt(1)
-                        coordA = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).XCoordinate() - CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() * Math.Cos(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                        coordB = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).ZCoordinate() - CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() * Math.Sin(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                        coordA = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).X() - CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() * Math.Cos(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                        coordB = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Z() - CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() * Math.Sin(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                         itemDetected = BinaryResources.GetInt(1) <> 0
                         itemDetected = ProfileHitDetector.DetectPoint(MouseX, MouseY, coordA, coordB, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile)
                         If itemDetected Then
                             SubItemIndex = -1
-                            If CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Pile.Type = BinaryResources.GetInt(3) Then
+                            If CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).MyPile.Type = BinaryResources.GetInt(3) Then
                                 SubItemIndex = BinaryResources.GetInt(176)
                             End If
                         Else
-                            coordA = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).XCoordinate() - (CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() + CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfix()) * Math.Cos(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                            coordB = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).ZCoordinate() - (CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() + CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfix()) * Math.Sin(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                            coordA = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).X() - (CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() + CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfix()) * Math.Cos(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                            coordB = CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Z() - (CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfree() + CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Lfix()) * Math.Sin(CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(ItemIndex).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                             itemDetected = ProfileHitDetector.DetectPoint(MouseX, MouseY, coordA, coordB, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile)
                             If itemDetected Then
                                 SubItemIndex = BinaryResources.GetInt(176)
@@ -435,10 +435,10 @@ Partial Public Class FormMainNew
                             ShowContextMenu = BinaryResources.GetInt(1) <> 0
                             GoTo extrabjump18
                         End If
-                        For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments.Count Step BinaryResources.GetInt(0)
-                            groupIndex = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(i - BinaryResources.GetInt(0)), AnchorPoint.X, AnchorPoint.Y, diameterIsComplex)
+                        For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments.Count Step BinaryResources.GetInt(0)
+                            groupIndex = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).myLoadsTrap.StageSegments(i - BinaryResources.GetInt(0)), AnchorPoint.X, AnchorPoint.Y, diameterIsComplex)
                             If groupIndex >= BinaryResources.GetInt(1) Then
-                                Dim trapForm As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(BinaryResources.GetInt(1)).Calculation, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
+                                Dim trapForm As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(BinaryResources.GetInt(1)).myLoadsTrap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
                                 trapForm.ShowDialog()
                                 refreshNeeded = BinaryResources.GetInt(0) <> 0
                                 HelicalEnabled = BinaryResources.GetInt(1) <> 0
@@ -718,7 +718,7 @@ skipcode:
             If CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3.Count <> 0 Then
                 For i = BinaryResources.GetInt(1) To CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(i).MyLoads.CalculateAllLoadsAllStages(CountryLookup.Project3D.DesignSections(sectionIndex), -1)
-                    CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(i).Calculation.CalculateAllLoadsAllStages(CountryLookup.Project3D.DesignSections(sectionIndex), i)
+                    CountryLookup.Project3D.DesignSections(sectionIndex).Anchors3(i).myLoadsTrap.CalculateAllLoadsAllStages(CountryLookup.Project3D.DesignSections(sectionIndex), i)
                 Next i
             End If
             SummaryTableBuilder.ExamineAllLinks(sectionIndex, CountryLookup.Project3D.DesignSections)

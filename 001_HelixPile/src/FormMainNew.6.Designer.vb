@@ -274,7 +274,7 @@ Partial Public Class FormMainNew
         Try
             If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CPTindex >= 0 Then
                 Dim CPTrqdPosition As Integer = 0
-                Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                 If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
                 If CptAnalysis.UseLegacyFormat Then
                     CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
@@ -326,7 +326,7 @@ Partial Public Class FormMainNew
                 If DrawSPT = True Or UnitConversions.HasUnsavedChanges Then
                     If CountryLookup.Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
                         Dim SPTrqdPosition As Integer = 0
-                        Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                        Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                         If dSoilLayerLegendOffset < 91 Then SPTrqdPosition = 290
                         CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
                         If CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
@@ -439,9 +439,9 @@ Partial Public Class FormMainNew
         If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
             Try
                 If CountryLookup.Project3D.DesignSections(nSectionD).Anchors3.Count <> 0 Then
-                    Dim LoadDirection As Boolean = CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, CountryLookup.Project3D.DesignSections(MyDSsectionIndex), CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Calculation.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup)
+                    Dim LoadDirection As Boolean = CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, CountryLookup.Project3D.DesignSections(MyDSsectionIndex), CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).myLoadsTrap.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup)
                     CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.HitIndex, Me.HitColumn, dsData, Me.DetectionScale, SoilCodeFont)
                 End If
             Catch ex As Exception
@@ -477,9 +477,9 @@ Partial Public Class FormMainNew
 
             'draw torque graph
             Try
-                If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
+                If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes.UseTorque Then
                     Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
                 End If
             Catch ex As Exception
 

@@ -50,7 +50,7 @@ Partial Public Class FormMainNew
                         nPile = PathDetection.DetectHelicalSupportPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3, AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                         If nPile >= 0 Then
                             If (CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).IsHelical()) Then
-                                strMouseOverObject = CountryLookup.HelicalAnchors(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.Index).Name
+                                strMouseOverObject = CountryLookup.HelicalAnchors(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyPile.Index).Name
                                 strMouseOverObject = TextDecoder.Decode("E0364", 59124) & nPile & TextDecoder.Decode("E0365", 57413) & strMouseOverObject
                             Else
                                 strMouseOverObject = TextDecoder.Decode("E0363", 57843) & nPile
@@ -58,11 +58,11 @@ Partial Public Class FormMainNew
                             Try
                                 Select Case CountryLookup.Project3D.DesignSections(DSmodel).Geometry.UnitSystem
                                     Case 1
-                                        strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1303", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection), 1) & TextDecoder.Decode("E1304", 58086) &
-                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.S, 2) & TextDecoder.Decode("E1305", 57355)
+                                        strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1303", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyRes.Fx(nSection), 1) & TextDecoder.Decode("E1304", 58086) &
+                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyRes.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyPile.S, 2) & TextDecoder.Decode("E1305", 57355)
                                     Case 2
-                                        strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1306", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection), 1) & TextDecoder.Decode("E1304", 60462) &
-                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Results.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).Pile.S, 2) & TextDecoder.Decode("E1305", 61229)
+                                        strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1306", 62515) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyRes.Fx(nSection), 1) & TextDecoder.Decode("E1304", 60462) &
+                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyRes.Fx(nSection) / CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nPile).MyPile.S, 2) & TextDecoder.Decode("E1305", 61229)
                                 End Select
                             Catch ex As Exception
                             End Try
@@ -92,13 +92,13 @@ Partial Public Class FormMainNew
                             Catch ex As Exception
                             End Try
 
-                            For K = 0 To CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.Segments.Count - 1
+                            For K = 0 To CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).myLoadsTrap.Segments.Count - 1
                                 Try
-                                    nTemp = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.Segments(K), AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
+                                    nTemp = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).myLoadsTrap.Segments(K), AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                                     Select Case nTemp
                                         Case Is >= 0
                                             If HelicalPending And HelicalEnabled Then
-                                                Dim sss As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).Calculation, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
+                                                Dim sss As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).myLoadsTrap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
                                                 sss.ShowDialog()
                                                 UnitConversions.ShowNews = True
                                                 HelicalPending = False
@@ -127,7 +127,7 @@ Partial Public Class FormMainNew
                             iPCpile = -1
                             iPCpile = PathDetection.DetectPileCapandFootingPilePixel(CountryLookup.Project3D.DesignSections(DSmodel).Footings, AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged, nPile)
                             If iPCpile >= 0 And nPile >= 0 AndAlso (HelicalPending And HelicalEnabled) Then
-                                Dim APileLoads As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.Pile, nSection, DSmodel, SelectedItemChanged, CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.Results)
+                                Dim APileLoads As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.MyPile, nSection, DSmodel, SelectedItemChanged, CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.MyRes)
                                 UnitConversions.ShowNews = True
                                 HelicalPending = False
                                 GoTo UpdateStatus

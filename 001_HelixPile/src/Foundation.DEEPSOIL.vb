@@ -96,8 +96,8 @@ goToExit:
             If ProjectInfo.UnitSystem > 1 Then
                 stepSize = 2
             End If
-            For Each pile As CylinderDrawings.PileRenderer In Me.Anchors3
-                modelBottom = Math.Min(pile.Pile.Z - Stages(0).Excavation.MaxDepth * Math.Sin(pile.Pile.Angle * Math.PI / 180), modelBottom)
+            For Each pile As MOD_PileClass.Pile In Me.Anchors3
+                modelBottom = Math.Min(pile.MyPile.Z - Stages(0).Excavation.MaxDepth * Math.Sin(pile.MyPile.Angle * Math.PI / 180), modelBottom)
                 modelBottom = Int(modelBottom / stepSize) * stepSize - stepSize
             Next
             If modelBottom < ProjectInfo.Bottom Then
@@ -107,7 +107,7 @@ goToExit:
         End Sub
 
         Sub CalculateAllLoads()
-            For Each pile As CylinderDrawings.PileRenderer In Me.Anchors3
+            For Each pile As MOD_PileClass.Pile In Me.Anchors3
                 pile.MyLoads.CalculateAllLoadsAllStages(Me, -1)
             Next
         End Sub

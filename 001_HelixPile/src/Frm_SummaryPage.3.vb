@@ -116,7 +116,7 @@ Partial Public Class FRM_SummaryPage
                     Me.CapsSelector.Items.Add(k.ToString + " " + foot.Name)
                 Next
                 For Each Pile As FootingModule.FootingPile In section.Footings.Item(0).Piles
-                    Me.WallSelector.Items.Add("Element " + Pile.Element.Pile.Name)
+                    Me.WallSelector.Items.Add("Element " + Pile.Element.MyPile.Name)
                 Next
             End If
         Catch e As Exception
@@ -311,7 +311,7 @@ Partial Public Class FRM_SummaryPage
             Dim idx As Integer = 0
             For Each PILE As FootingModule.FootingPile In CountryLookup.DesignSections(DSidx).Footings.Item(CapIdx).Piles
                 idx = idx + 1
-                Me.WallSelector.Items.Add(idx.ToString + "  Pile " + PILE.Element.Pile.Name)
+                Me.WallSelector.Items.Add(idx.ToString + "  Pile " + PILE.Element.MyPile.Name)
             Next
             If idx > 0 Then
                 Me.WallSelector.SelectedIndex = 0

@@ -63,7 +63,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinHreact(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
+                            ReturnMaxMinHreact(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -72,7 +72,7 @@ Partial Module LateralPileDrawing
                         For Each fnd As FootingModule.Footing In ofoots
                             For Each fpile As FootingModule.FootingPile In fnd.Piles
                                 Dim XminT As Double, XmaxT As Double
-                                ReturnMaxMinUwave(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
+                                ReturnMaxMinUwave(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), rescat)
                                 gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                                 gs.Xmin = Math.Max(gs.Xmin, XminT)
                             Next
@@ -82,7 +82,7 @@ Partial Module LateralPileDrawing
                         For Each fnd As FootingModule.Footing In ofoots
                             For Each fpile As FootingModule.FootingPile In fnd.Piles
                                 Dim XminT As Double, XmaxT As Double
-                                ReturnMaxMinUflow(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
+                                ReturnMaxMinUflow(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), rescat)
                                 gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                                 gs.Xmin = Math.Max(gs.Xmin, XminT)
                             Next
@@ -92,7 +92,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinMoment(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), UnitConversions.ForceRecalc, rescat)
+                            ReturnMaxMinMoment(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), UnitConversions.ForceRecalc, rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -101,7 +101,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinShear(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
+                            ReturnMaxMinShear(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -110,7 +110,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinDX(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj))
+                            ReturnMaxMinDX(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj))
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -119,7 +119,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinP(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), nodedrawingoptions(BinaryResources.GetInt(82)))
+                            ReturnMaxMinP(leftadj, XminT, XmaxT, fpile.Element.MyRes.StressPoints(leftadj), nodedrawingoptions(BinaryResources.GetInt(82)))
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -192,8 +192,8 @@ Partial Module LateralPileDrawing
 
             For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
 
-                If If(Not (fnd.Piles(i).Element.Pile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
-                    DrawLateralAnalysisResults(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, fnd.Piles(i).Element.Pile, fnd.Piles(i).Element.Results, gsf, xtypef, rescat)
+                If If(Not (fnd.Piles(i).Element.MyPile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.MyPile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                    DrawLateralAnalysisResults(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, fnd.Piles(i).Element.MyPile, fnd.Piles(i).Element.MyRes, gsf, xtypef, rescat)
                 End If
 
             Next
@@ -413,7 +413,7 @@ Partial Module LateralPileDrawing
 
 
         End Sub
-        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As CylinderDrawings.PileRenderer, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gridid As Integer)
+        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As MOD_PileClass.Pile, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gridid As Integer)
 
             Dim md_def As Integer = BinaryResources.GetInt(1)
             Dim tmpwidth As Double = Math.Max(UnitConversions.PressureUnitScale, linetoused)
@@ -424,9 +424,9 @@ Partial Module LateralPileDrawing
             End If
             'Calculate Base line location of pile
             If fpile.IsHelical() Then
-                fpile.Draw(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                fpile.Draw(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Else
-                fpile.Pile.drawNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                fpile.MyPile.drawNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             End If
 
             Select Case momentfullload
@@ -474,11 +474,11 @@ Partial Module LateralPileDrawing
             End Select
             If UnitConversions.IsCalibrated Then 'draw dimensions
                 If fpile.IsHelical() Then
-                    fpile.Pile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                    fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
                 Else
-                    fpile.Pile.drawdimensionsNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                    fpile.MyPile.drawdimensionsNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
                 End If
-                fpile.Pile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
             End If
 
 
@@ -491,8 +491,8 @@ Partial Module LateralPileDrawing
                 If apf.Footings(i).IsActive(ch) Then
                     If apf.Footings(i).Piles.Count > BinaryResources.GetInt(1) Then 'For Generation Purposes
                         For j As Integer = BinaryResources.GetInt(1) To apf.Footings(i).Piles.Count - BinaryResources.GetInt(0)
-                            HeightMax = Math.Max(HeightMax, Math.Abs(apf.Footings(i).Piles(j).Element.Results.Fx(ch)))
-                            MaxLoad = Math.Max(MaxLoad, apf.Footings(i).Piles(j).Element.Pile.GetLength())
+                            HeightMax = Math.Max(HeightMax, Math.Abs(apf.Footings(i).Piles(j).Element.MyRes.Fx(ch)))
+                            MaxLoad = Math.Max(MaxLoad, apf.Footings(i).Piles(j).Element.MyPile.GetLength())
                         Next
                     End If
                     MaxDiatoTake = Math.Max(MaxDiatoTake, apf.Footings(i).Thickness)
@@ -517,7 +517,7 @@ Partial Module LateralPileDrawing
             fxaddl = Math.Max(fxLUA, fxWaveA)
         End Sub
         Public Shared Sub SetGraphPositionsFromRight(ByRef PS As SummaryTableBuilder.DesignSection, ByRef gs As GraphDrawing2.GraphSettings, ByRef myLeft As Integer, ByRef myleft2 As Integer, ByRef nodedrawingoptions() As Boolean, ByRef fpile As MOD_Helical.Helical_Pile, ByRef APileresdraw As MOD_HelicalPileResults.HelicalPileResults)
-            Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).XCoordinate()) * gs.XScale
+            Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).X()) * gs.XScale
             rightLeft -= BinaryResources.GetInt(38)
             myLeft = rightLeft - BinaryResources.GetInt(37)
             myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))
@@ -1274,22 +1274,22 @@ Partial Module LateralPileDrawing
             'Draw pilecap Paxial
             Dim papercap As New Pen(Color.DarkGreen, BinaryResources.GetFloat(2))
             For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
-                If If(Not (fnd.Piles(i).Element.Pile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
-                    xadj = leftadj + (fnd.Piles(i).Element.Pile.X - gs.Xmin) * gs.XScale
-                    yadj = topadj + (gs.Ymax - fnd.Piles(i).Element.Pile.Z) * gs.YScale
-                    Dim tmpload As Double = fnd.Piles(i).Element.Results.Fx(loadcase) * Fymax
-                    Dim VECTORAngle As Double = GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.Angle)
-                    VECTORAngle = Math.Acos(Math.Cos(VECTORAngle) * Math.Cos(GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.AnglePlan)))
+                If If(Not (fnd.Piles(i).Element.MyPile.Y >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.MyPile.Y <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                    xadj = leftadj + (fnd.Piles(i).Element.MyPile.X - gs.Xmin) * gs.XScale
+                    yadj = topadj + (gs.Ymax - fnd.Piles(i).Element.MyPile.Z) * gs.YScale
+                    Dim tmpload As Double = fnd.Piles(i).Element.MyRes.Fx(loadcase) * Fymax
+                    Dim VECTORAngle As Double = GeometryHelpers.ToRadians(fnd.Piles(i).Element.MyPile.Angle)
+                    VECTORAngle = Math.Acos(Math.Cos(VECTORAngle) * Math.Cos(GeometryHelpers.ToRadians(fnd.Piles(i).Element.MyPile.AnglePlan)))
                     Dim sinvect As Double = Math.Sin(VECTORAngle)
                     VECTORAngle = Math.Atan(Math.Tan(VECTORAngle) * gs.YScale / gs.XScale)
                     If Math.Sin(VECTORAngle) < BinaryResources.GetDouble(8) And sinvect > BinaryResources.GetDouble(8) Then VECTORAngle += BinaryResources.GetDouble(10)
                     Dim rstrtext As String
-                    If fnd.Piles(i).Element.Results.FxTension(loadcase) < -fnd.Piles(i).Element.Results.Fx(loadcase) Then
-                        tmpload = Math.Abs(fnd.Piles(i).Element.Results.FxTension(loadcase) * Fymax)
+                    If fnd.Piles(i).Element.MyRes.FxTension(loadcase) < -fnd.Piles(i).Element.MyRes.Fx(loadcase) Then
+                        tmpload = Math.Abs(fnd.Piles(i).Element.MyRes.FxTension(loadcase) * Fymax)
                         VECTORAngle += BinaryResources.GetDouble(10)
-                        rstrtext = Math.Round(Math.Abs(fnd.Piles(i).Element.Results.FxTension(loadcase)), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+                        rstrtext = Math.Round(Math.Abs(fnd.Piles(i).Element.MyRes.FxTension(loadcase)), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
                     Else
-                        rstrtext = Math.Round(fnd.Piles(i).Element.Results.Fx(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+                        rstrtext = Math.Round(fnd.Piles(i).Element.MyRes.Fx(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
                     End If
                     GraphDrawing2.DrawLeaderTo(g, xadj, yadj, tmpload, VECTORAngle, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, papercap, UnitConversions.TitleFont, BinaryResources.GetDouble(8))
                 End If
@@ -1440,17 +1440,17 @@ Partial Module LateralPileDrawing
         Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
 
             'Use connection member input values instead
-            Dim fx As Double = fpile.Element.Pile.X
-            Dim fy As Double = fpile.Element.Pile.Y
+            Dim fx As Double = fpile.Element.MyPile.X
+            Dim fy As Double = fpile.Element.MyPile.Y
             Dim Lx As Double, Ly As Double, LCAP As Double 'LCAP = is axial
-            Dim Langle As Double = GeometryHelpers.ToRadians(fpile.Element.Pile.AnglePlan)
+            Dim Langle As Double = GeometryHelpers.ToRadians(fpile.Element.MyPile.AnglePlan)
             Dim pAngle As Double = Langle - BinaryResources.GetDouble(12)
-            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
-            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
+            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle)) * Math.Cos(pAngle)
+            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY - a.PYpileRES(BinaryResources.GetInt(1)).FReaction_YY) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX + a.PYpileRES(BinaryResources.GetInt(1)).FReaction_XX) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle)) * Math.Sin(Langle)
 
             If AxialLoadOff = False Then
-                LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
-                Dim absdev As Double = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Cos(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle))
+                Dim absdev As Double = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Cos(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle))
                 If absdev <> BinaryResources.GetDouble(8) Then
                     Lx += absdev * Math.Cos(Langle)
                     Ly += -absdev * Math.Sin(Langle)
@@ -1500,8 +1500,8 @@ Partial Module LateralPileDrawing
                     End If
                 Case 5 'Cap
                     'Use side values and not discretized values
-                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
-                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_XX * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle))
+                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).VBOT_YY * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.MyPile.Angle))
                     drawloadmult = Langle
                     If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
                     paddloadmult = Math.Abs(Lx) * Lload
@@ -1526,7 +1526,7 @@ Partial Module LateralPileDrawing
             If ShowLeaderLines Then 'dimension line along plan
                 Dim DimensionLineAlongPlanOrientation As New Pen(Color.DarkCyan)
                 DimensionLineAlongPlanOrientation.DashStyle = Drawing2D.DashStyle.Dash
-                GraphDrawing2.DrawLeaderFrom(g, sxf, syf, BinaryResources.GetDouble(195), Langle, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), Math.Round(fpile.Element.Pile.AnglePlan) & TextDecoder.Decode("", 59087), DimensionLineAlongPlanOrientation, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                GraphDrawing2.DrawLeaderFrom(g, sxf, syf, BinaryResources.GetDouble(195), Langle, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), Math.Round(fpile.Element.MyPile.AnglePlan) & TextDecoder.Decode("", 59087), DimensionLineAlongPlanOrientation, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
             End If
         End Sub
 

@@ -509,7 +509,7 @@ Module LoadImportData
             Select Case elc.DeepFNDTYPE
                 Case 0
 
-                    Dim ss As CylinderDrawings.PileRenderer = ds.Anchors3(elc.ItemIndex)
+                    Dim ss As MOD_PileClass.Pile = ds.Anchors3(elc.ItemIndex)
                     Dim gtl As List(Of Integer) = Loads.BasicLoad.ReturnListMatchingExternalConnectionTagIndex(elc.TAG, ss.MyLoads.MyLoads)
                     If elc.Load.Name = "" Then elc.Load.Name = elc.JointName
                     Dim NDA As Integer = ds.GetNumberOfStages

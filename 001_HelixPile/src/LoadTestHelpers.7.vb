@@ -155,7 +155,7 @@ Partial Module LoadTestHelpers
                 ProjectInfoHelper.ResetProjectInfo(Project.DesignSections(NewSectionIndex).Geometry, 1)
 
                 ' Create pile from PILOT data
-                Dim newPile As CylinderDrawings.PileRenderer
+                Dim newPile As MOD_PileClass.Pile
                 Dim pressureProfiles As New List(Of UnitConversions.PressureProfile)
                 Dim AddNonHelicalToTheStart As Integer
 
@@ -188,17 +188,17 @@ Partial Module LoadTestHelpers
 
                     Dim NonHelicalSectionIndex As Integer = CountryLookup.NonHelicalSections().Count - 1 'For the last uncasingrd segment
 
-                    newPile.Pile.X = BinaryResources.GetDouble(8)
+                    newPile.MyPile.X = BinaryResources.GetDouble(8)
 
                     Dim NonHelical_AllowableDepth As Double = BinaryResources.GetDouble(8)
 
                     If numSections_End - numSections_Start = 1 Then
                         Dim Lnh As New HelixPile.Lsection(3, 0)
                         Lnh.LowerBound = BinaryResources.GetFloat(20)
-                        Lnh.UpperBound = newPile.Pile.Lfix
-                        Lnh.Increment = newPile.Pile.Lfix
+                        Lnh.UpperBound = newPile.MyPile.Lfix
+                        Lnh.Increment = newPile.MyPile.Lfix
                         Lnh.NonHelicalIndex = NonHelicalSectionIndex
-                        newPile.Pile.Li.Add(Lnh) 'This is all uncased soil
+                        newPile.MyPile.Li.Add(Lnh) 'This is all uncased soil
                     Else
                         'Since it can be done only with single pile will do it here (but there are other configurations as well...
                         Dim PileStartElevation As Double = BinaryResources.GetDouble(8)
@@ -206,47 +206,47 @@ Partial Module LoadTestHelpers
                         Dim Active_Casing As Boolean = False
                         If PILOT.Section?.ToUpper.Contains("PILOT HELICAL OVER CASING WITH INTERIOR AUGER") AndAlso numSections_End - numSections_Start = 2 Then
                             'Update the cased portion
-                            Last_Casing_Length = Math.Min(BinaryResources.GetDouble(92), Math.Max(BinaryResources.GetDouble(9), newPile.Pile.Lfix - BinaryResources.GetDouble(9)))
+                            Last_Casing_Length = Math.Min(BinaryResources.GetDouble(92), Math.Max(BinaryResources.GetDouble(9), newPile.MyPile.Lfix - BinaryResources.GetDouble(9)))
                             Active_Casing = True
 
                             System.Console.WriteLine($"Home made Fix on DeepPile Last Casing Length: {Last_Casing_Length}m, Cased = {Active_Casing}")
 
                             Dim L1 As New HelixPile.Lsection(3, 0)
                             L1.LowerBound = PileStartElevation
-                            L1.UpperBound = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
+                            L1.UpperBound = PileStartElevation + newPile.MyPile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
                             L1.Increment = L1.UpperBound - L1.LowerBound
                             L1.NonHelicalIndex = (numSections_End - 1)
-                            newPile.Pile.Li.Add(L1) 'This is all uncased soil
-                            PileStartElevation = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length
+                            newPile.MyPile.Li.Add(L1) 'This is all uncased soil
+                            PileStartElevation = PileStartElevation + newPile.MyPile.Lfix - Last_Casing_Length
                             Dim L2 As New HelixPile.Lsection(3, 0)
                             L2.LowerBound = PileStartElevation 'This is the updated cased part
-                            L2.UpperBound = newPile.Pile.Lfix
+                            L2.UpperBound = newPile.MyPile.Lfix
                             L2.Increment = L2.UpperBound - L2.LowerBound
                             L2.NonHelicalIndex = numSections_End
                             L2.IsTampered = True
-                            newPile.Pile.Li.Add(L2) 'This is the cased part
+                            newPile.MyPile.Li.Add(L2) 'This is the cased part
 
                         ElseIf PILOT.Section.Contains("Pilot Helical over Casing with Interior Auger over Helical") AndAlso numSections_End - numSections_Start = 2 Then
                             'Update the cased portion
-                            Last_Casing_Length = Math.Min(BinaryResources.GetDouble(60), Math.Max(BinaryResources.GetDouble(9), newPile.Pile.Lfix - BinaryResources.GetDouble(9)))
+                            Last_Casing_Length = Math.Min(BinaryResources.GetDouble(60), Math.Max(BinaryResources.GetDouble(9), newPile.MyPile.Lfix - BinaryResources.GetDouble(9)))
                             Active_Casing = True
 
                             System.Console.WriteLine($"Home made Fix on DeepPile Last Casing Length: {Last_Casing_Length}m, Cased = {Active_Casing}")
 
                             Dim L1 As New HelixPile.Lsection(3, 0)
                             L1.LowerBound = PileStartElevation
-                            L1.UpperBound = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
+                            L1.UpperBound = PileStartElevation + newPile.MyPile.Lfix - Last_Casing_Length 'Although it doesnt matter but still will update
                             L1.Increment = L1.UpperBound - L1.LowerBound
                             L1.NonHelicalIndex = (numSections_End - 1)
-                            newPile.Pile.Li.Add(L1) 'This is all uncased soil
-                            PileStartElevation = PileStartElevation + newPile.Pile.Lfix - Last_Casing_Length
+                            newPile.MyPile.Li.Add(L1) 'This is all uncased soil
+                            PileStartElevation = PileStartElevation + newPile.MyPile.Lfix - Last_Casing_Length
                             Dim L2 As New HelixPile.Lsection(3, 0)
                             L2.LowerBound = PileStartElevation 'This is the updated cased part
-                            L2.UpperBound = newPile.Pile.Lfix
+                            L2.UpperBound = newPile.MyPile.Lfix
                             L2.Increment = L2.UpperBound - L2.LowerBound
                             L2.NonHelicalIndex = numSections_End
                             L2.IsTampered = True
-                            newPile.Pile.Li.Add(L2) 'This is the cased part
+                            newPile.MyPile.Li.Add(L2) 'This is the cased part
 
                         Else
                             For nnn As Integer = numSections_End To numSections_Start + 1 Step -1
@@ -255,18 +255,18 @@ Partial Module LoadTestHelpers
                                 Lnh.UpperBound = PileStartElevation + Last_Casing_Length
                                 Lnh.Increment = Lnh.UpperBound - Lnh.LowerBound
                                 Lnh.NonHelicalIndex = nnn
-                                newPile.Pile.Li.Add(Lnh)
+                                newPile.MyPile.Li.Add(Lnh)
                                 PileStartElevation = PileStartElevation + Last_Casing_Length
                             Next
 
                         End If
 
-                        If newPile.Pile.Li.Count > 1 Then
-                            newPile.Pile.Li(newPile.Pile.Li.Count - 1).IsTampered = Active_Casing
+                        If newPile.MyPile.Li.Count > 1 Then
+                            newPile.MyPile.Li(newPile.MyPile.Li.Count - 1).IsTampered = Active_Casing
                         End If
 
-                        If PileStartElevation >= newPile.Pile.Lfix Then
-                            NonHelical_AllowableDepth = PileStartElevation - newPile.Pile.Lfix
+                        If PileStartElevation >= newPile.MyPile.Lfix Then
+                            NonHelical_AllowableDepth = PileStartElevation - newPile.MyPile.Lfix
                         End If
 
                     End If
@@ -285,11 +285,11 @@ Partial Module LoadTestHelpers
                         Dim BaselineDepth As Double = newPile.Lfix() + newPile.Lfree()
                         If targetDepth > BaselineDepth Then
                             Dim AdditionalDepth As Double = targetDepth - BaselineDepth
-                            newPile.Pile.Lfree += AdditionalDepth
-                            newPile.Pile.Z += AdditionalDepth
-                            Dim numSections As Integer = newPile.Pile.Li.Count - 1
-                            newPile.Pile.Li(numSections).Increment += AdditionalDepth
-                            newPile.Pile.Li(numSections).UpperBound += AdditionalDepth
+                            newPile.MyPile.Lfree += AdditionalDepth
+                            newPile.MyPile.Z += AdditionalDepth
+                            Dim numSections As Integer = newPile.MyPile.Li.Count - 1
+                            newPile.MyPile.Li(numSections).Increment += AdditionalDepth
+                            newPile.MyPile.Li(numSections).UpperBound += AdditionalDepth
                         End If
                     End If
 
@@ -309,7 +309,7 @@ Partial Module LoadTestHelpers
                     Next
 
                     Dim UserDesignSection_Bottom_Elevation As Double = Project.Borings(UserDesignSection.BoringIndex).ReturnBottomElevation(UserDesignSection.ProjectInfo.Bottom)
-                    UserDesignSection_Bottom_Elevation = Math.Min(UserDesignSection_Bottom_Elevation, UserDesignSection.Anchors3(0).Pile.Z - UserDesignSection.Anchors3(0).Pile.Lfix)
+                    UserDesignSection_Bottom_Elevation = Math.Min(UserDesignSection_Bottom_Elevation, UserDesignSection.Anchors3(0).MyPile.Z - UserDesignSection.Anchors3(0).MyPile.Lfix)
                     UserDesignSection_Bottom_Elevation = UserDesignSection_Bottom_Elevation - BinaryResources.GetDouble(15)
                     UserDesignSection.ProjectInfo.Bottom = UserDesignSection_Bottom_Elevation
                     UserDesignSection.Geometry.Bottom = UserDesignSection_Bottom_Elevation

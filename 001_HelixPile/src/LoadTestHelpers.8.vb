@@ -3,12 +3,12 @@ Partial Module LoadTestHelpers
     ' Importation
     Private Function ImportPilotNonHelicalSectionFixed(ByRef MyProject As CountryLookup.ProjectModel,
                                                ByVal pileRecord As ImportContext,
-                                               ByRef Pile As CylinderDrawings.PileRenderer,
+                                               ByRef Pile As MOD_PileClass.Pile,
                                                ByRef MyConc As BoringHelpers.Boring, ByRef concretecodeindex As Integer, ByRef steelcodeindex As Integer) As List(Of Object)
 
         Dim newSections As New List(Of Object)
 
-        Pile.Pile.PileTipPlugCondition = 1
+        Pile.MyPile.PileTipPlugCondition = 1
 
         Dim sectionType As String = If(pileRecord.PileType, "").ToUpper
 
@@ -42,7 +42,7 @@ Partial Module LoadTestHelpers
                     If steelPileSection IsNot Nothing Then
                         newSections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(steelPileSection))
                     End If
-                    Pile.Pile.PileTipPlugCondition = 0
+                    Pile.MyPile.PileTipPlugCondition = 0
 
                 Case "PIPE"
                     Dim res As SectionModule.ConcreteSection = CreateSteelPipeSection(pileRecord, steelcodeindex)
@@ -73,7 +73,7 @@ Partial Module LoadTestHelpers
                     If steelPileSection IsNot Nothing Then
                         newSections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(steelPileSection))
                     End If
-                    Pile.Pile.PileTipPlugCondition = 0
+                    Pile.MyPile.PileTipPlugCondition = 0
             End Select
         Catch ex As Exception
             Console.WriteLine(String.Format("导入PILOT桩截面 {0} 时出错: {1}", pileRecord.Section, ex.Message))
@@ -89,14 +89,14 @@ Partial Module LoadTestHelpers
 
     Private Sub ConfigurePilotDesignSectionFixed(ByRef MyProject As SummaryTableBuilder.DesignSection,
                                         ByVal pileRecord As ImportContext,
-                                        ByVal Pile As CylinderDrawings.PileRenderer,
+                                        ByVal Pile As MOD_PileClass.Pile,
                                         ByVal Z_Design As Double, ByRef MyBoring As CountryLookup.ProjectModel)
         Try
 
-            MyProject.Name = String.Format("由PILOT文件导入的设计剖面:{0}", Pile.Pile.Name)
+            MyProject.Name = String.Format("由PILOT文件导入的设计剖面:{0}", Pile.MyPile.Name)
             MyProject.ProjectInfo.Name = MyProject.Name
             MyProject.ResetStages(0)
-            MyProject.Anchors3 = New List(Of CylinderDrawings.PileRenderer)
+            MyProject.Anchors3 = New List(Of MOD_PileClass.Pile)
             MyProject.Anchors3.Add(Pile)
             With MyProject
                 For jj As Integer = 0 To .GetNumberOfWalls
@@ -104,14 +104,14 @@ Partial Module LoadTestHelpers
                 Next
             End With
             Dim orgtopZ As Double
-            Pile.Pile.Z = Math.Round(Pile.Pile.Z)
-            orgtopZ = Math.Round(Pile.Pile.Z, 2)
-            Pile.Pile.Z += Z_Design
+            Pile.MyPile.Z = Math.Round(Pile.MyPile.Z)
+            orgtopZ = Math.Round(Pile.MyPile.Z, 2)
+            Pile.MyPile.Z += Z_Design
 
 
             With MyProject.ProjectInfo
-                .Top = Pile.Pile.Z + BinaryResources.GetDouble(288)
-                .Bottom = Pile.Pile.Z - Pile.Pile.Lfix - Pile.Pile.Lfree - BinaryResources.GetDouble(85)
+                .Top = Pile.MyPile.Z + BinaryResources.GetDouble(288)
+                .Bottom = Pile.MyPile.Z - Pile.MyPile.Lfix - Pile.MyPile.Lfree - BinaryResources.GetDouble(85)
                 .Right = BinaryResources.GetDouble(96)
                 .Left = BinaryResources.GetDouble(381)
                 .UnitSystem = 1
@@ -128,9 +128,9 @@ Partial Module LoadTestHelpers
 
             Dim pileLength As Double = pileRecord.Length
             If pileLength > BinaryResources.GetDouble(8) Then
-                If Math.Round(Pile.ZCoordinate(), 3) = Math.Round(orgtopZ, 3) Then
-                    Dim v2 As Double = Math.Max(Pile.Pile.GetLength() - pileLength, BinaryResources.GetDouble(8))
-                    Pile.Pile.Z += Math.Round(v2, 3)
+                If Math.Round(Pile.Z(), 3) = Math.Round(orgtopZ, 3) Then
+                    Dim v2 As Double = Math.Max(Pile.MyPile.GetLength() - pileLength, BinaryResources.GetDouble(8))
+                    Pile.MyPile.Z += Math.Round(v2, 3)
                 End If
             End If
 
@@ -148,7 +148,7 @@ Partial Module LoadTestHelpers
             MyProject.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
             MyProject.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(198)
             MyProject.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(17)
-            MyProject.Stages(0).GeneralInfo.DFRC = If(Pile.Pile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
+            MyProject.Stages(0).GeneralInfo.DFRC = If(Pile.MyPile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
 
             MyProject.ConcCodeIndex = BinaryResources.GetInt(71)
             MyProject.SteelCodeIndex = BinaryResources.GetInt(82)
@@ -310,11 +310,11 @@ Partial Module LoadTestHelpers
     ''' <summary>
     ''' Creates a pile object by transferring relevant information from a PILOT pile record.
     ''' </summary>
-    Private Function CreatePileFromPILOT(ByVal pileRecord As ImportContext, ByRef steelCodeIndex As Integer) As CylinderDrawings.PileRenderer
-        Dim newPile As New CylinderDrawings.PileRenderer()
+    Private Function CreatePileFromPILOT(ByVal pileRecord As ImportContext, ByRef steelCodeIndex As Integer) As MOD_PileClass.Pile
+        Dim newPile As New MOD_PileClass.Pile()
         Try
 
-            newPile.Pile.Name = If(String.IsNullOrEmpty(pileRecord.ProjectNumber),
+            newPile.MyPile.Name = If(String.IsNullOrEmpty(pileRecord.ProjectNumber),
                                         String.Format("桩 {0}", pileRecord.ID),
                                         String.Format("桩 {0}", pileRecord.ProjectNumber))
 
@@ -331,16 +331,16 @@ Partial Module LoadTestHelpers
             SetPILOTConstructionDetails(newPile, pileRecord)
 
             ' Initialize
-            newPile.Pile.Redim_Support_Nstages(0)
+            newPile.MyPile.Redim_Support_Nstages(0)
             newPile.Redim_ResultsNstages(0, False)
-            newPile.Pile.IsActive(0) = True
-            newPile.Pile.Angle = BinaryResources.GetDouble(198)
-            newPile.Pile.IsPermanent = True
+            newPile.MyPile.IsActive(0) = True
+            newPile.MyPile.Angle = BinaryResources.GetDouble(198)
+            newPile.MyPile.IsPermanent = True
 
 
             Try
                 If Not String.IsNullOrEmpty(pileRecord.PileType) Then
-                    newPile.Pile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(pileRecord.PileType)
+                    newPile.MyPile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(pileRecord.PileType)
                 End If
             Catch ex As Exception
 
@@ -355,25 +355,25 @@ Partial Module LoadTestHelpers
 
     End Function
 
-    Private Sub SetPILOTPileGeometry(ByRef Pile As CylinderDrawings.PileRenderer, ByVal pileVert As ImportContext)
+    Private Sub SetPILOTPileGeometry(ByRef Pile As MOD_PileClass.Pile, ByVal pileVert As ImportContext)
         Try
             Dim pileLength = pileVert.Length
-            Pile.Pile.Lfix = pileLength
-            Pile.Pile.Lfree = BinaryResources.GetDouble(16)
+            Pile.MyPile.Lfix = pileLength
+            Pile.MyPile.Lfree = BinaryResources.GetDouble(16)
 
-            If Pile.Pile.Lfix <= BinaryResources.GetDouble(8) Then
-                Pile.Pile.Lfix = BinaryResources.GetDouble(316)
+            If Pile.MyPile.Lfix <= BinaryResources.GetDouble(8) Then
+                Pile.MyPile.Lfix = BinaryResources.GetDouble(316)
             End If
 
-            If Pile.Pile.Lfix < BinaryResources.GetDouble(9) Then
-                Pile.Pile.Lfix = BinaryResources.GetDouble(43)
+            If Pile.MyPile.Lfix < BinaryResources.GetDouble(9) Then
+                Pile.MyPile.Lfix = BinaryResources.GetDouble(43)
             End If
 
-            Console.WriteLine(String.Format("导入桩长 {0}m，调整后 {1}m", pileLength, Pile.Pile.Lfix))
+            Console.WriteLine(String.Format("导入桩长 {0}m，调整后 {1}m", pileLength, Pile.MyPile.Lfix))
         Catch ex As Exception
             Console.WriteLine(String.Format("设置桩几何时出错: {0}", ex.Message))
-            Pile.Pile.Lfix = BinaryResources.GetDouble(135) 'fail-save
-            Pile.Pile.Lfree = BinaryResources.GetDouble(43)
+            Pile.MyPile.Lfix = BinaryResources.GetDouble(135) 'fail-save
+            Pile.MyPile.Lfree = BinaryResources.GetDouble(43)
         End Try
 
     End Sub

@@ -1,9 +1,9 @@
 Partial Module LoadTestHelpers
 
-    Private Sub SetPILOTPilePosition(ByRef pile As CylinderDrawings.PileRenderer, ByVal row As ImportContext)
+    Private Sub SetPILOTPilePosition(ByRef pile As MOD_PileClass.Pile, ByVal row As ImportContext)
         Try
-            pile.Pile.X = BinaryResources.GetDouble(8)
-            pile.Pile.Y = BinaryResources.GetDouble(8)
+            pile.MyPile.X = BinaryResources.GetDouble(8)
+            pile.MyPile.Y = BinaryResources.GetDouble(8)
 
             ' Calculate depth
             Dim baseDepth As Double = BinaryResources.GetDouble(8)
@@ -12,59 +12,59 @@ Partial Module LoadTestHelpers
             Dim offset As Double = row.Length
 
             Dim calculatedZ As Double = baseDepth + offset
-            pile.Pile.Z = calculatedZ
+            pile.MyPile.Z = calculatedZ
 
-            Console.WriteLine($"  Position: Z = {calculatedZ:F2} m (Pile Z={pile.Pile.Z:F2})")
+            Console.WriteLine($"  Position: Z = {calculatedZ:F2} m (Pile Z={pile.MyPile.Z:F2})")
         Catch ex As Exception
             Console.WriteLine($"  Warning: Error setting pile position: {ex.Message}")
-            pile.Pile.X = BinaryResources.GetDouble(8)
-            pile.Pile.Y = BinaryResources.GetDouble(8)
-            pile.Pile.Z = BinaryResources.GetDouble(8)
+            pile.MyPile.X = BinaryResources.GetDouble(8)
+            pile.MyPile.Y = BinaryResources.GetDouble(8)
+            pile.MyPile.Z = BinaryResources.GetDouble(8)
         End Try
     End Sub
 
-    Private Sub SetPILOTPileInstallationMethod(ByRef pile As CylinderDrawings.PileRenderer, ByVal row As ImportContext)
+    Private Sub SetPILOTPileInstallationMethod(ByRef pile As MOD_PileClass.Pile, ByVal row As ImportContext)
         Try
             Dim pileType As String = If(row.PileType, "").ToUpper()
 
-            pile.Pile.PileInstallMethod = BinaryResources.GetInt(3) ' Default
+            pile.MyPile.PileInstallMethod = BinaryResources.GetInt(3) ' Default
 
             If pileType.Contains("HP") OrElse pileType.Contains("HP 14x73") OrElse pileType.Contains("HP 18x204") OrElse pileType.Contains("HP 14") OrElse pileType.Contains("Steel_HP") OrElse pileType.Contains("RC_Square") OrElse pileType.Contains("Timber_Square") Then
-                pile.Pile.PileInstallMethod = BinaryResources.GetInt(3)
+                pile.MyPile.PileInstallMethod = BinaryResources.GetInt(3)
             ElseIf pileType.Contains("Pipe") OrElse pileType.Contains("Pipe_Φ150mm") OrElse pileType.Contains("Pipe_Φ165mm") Then
-                pile.Pile.PileInstallMethod = BinaryResources.GetInt(0)
+                pile.MyPile.PileInstallMethod = BinaryResources.GetInt(0)
             ElseIf pileType.Contains("Precast") OrElse pileType.Contains("Precast_35x35") Then
-                pile.Pile.PileInstallMethod = BinaryResources.GetInt(16)
+                pile.MyPile.PileInstallMethod = BinaryResources.GetInt(16)
             End If
 
             ' Tip condition logic
             If pileType.Contains("Closed") OrElse pileType.Contains("Closed_End") Then
-                pile.Pile.PileTipPlugCondition = BinaryResources.GetInt(1)
+                pile.MyPile.PileTipPlugCondition = BinaryResources.GetInt(1)
             ElseIf pileType.Contains("Open") OrElse pileType.Contains("Open_End") Then
-                pile.Pile.PileTipPlugCondition = BinaryResources.GetInt(0)
+                pile.MyPile.PileTipPlugCondition = BinaryResources.GetInt(0)
             Else
-                pile.Pile.PileTipPlugCondition = BinaryResources.GetInt(0)
+                pile.MyPile.PileTipPlugCondition = BinaryResources.GetInt(0)
             End If
 
 
         Catch ex As Exception
             Console.WriteLine($"  Warning: Error setting installation method: {ex.Message}")
-            pile.Pile.PileInstallMethod = BinaryResources.GetInt(3)
-            pile.Pile.PileTipPlugCondition = BinaryResources.GetInt(0)
+            pile.MyPile.PileInstallMethod = BinaryResources.GetInt(3)
+            pile.MyPile.PileTipPlugCondition = BinaryResources.GetInt(0)
         End Try
     End Sub
 
 
-    Private Sub SetPILOTConstructionDetails(ByRef pile As CylinderDrawings.PileRenderer, ByVal row As ImportContext)
+    Private Sub SetPILOTConstructionDetails(ByRef pile As MOD_PileClass.Pile, ByVal row As ImportContext)
         Try
             ' --- Set Construction Year ---
             If row.InstallDate.HasValue Then
-                pile.Pile.y = CStr(row.InstallDate.Value)
+                pile.MyPile.y = CStr(row.InstallDate.Value)
             End If
 
             ' --- Set Contractor ---
             If Not String.IsNullOrEmpty(row.Contractor) Then
-                pile.Pile.Contractor = row.Contractor
+                pile.MyPile.Contractor = row.Contractor
             End If
 
             ' --- Set Notes ---
@@ -87,7 +87,7 @@ Partial Module LoadTestHelpers
             End If
 
             If notesBuilder.Length > BinaryResources.GetInt(1) Then ' Only add if there's actual text
-                pile.Pile.Notes = notesBuilder.ToString()
+                pile.MyPile.Notes = notesBuilder.ToString()
             End If
 
         Catch ex As Exception

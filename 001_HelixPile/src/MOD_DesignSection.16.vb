@@ -160,7 +160,7 @@ Partial Module MOD_DesignSection
                             Dim sp As Integer = -1
                             For Each MyP As FootingModule.FootingPile In MyF.Piles
                                 sp = sp + 1
-                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.Element.XCoordinate(), 3)) + ", y= " & Math.Round(MyP.Element.YCoordinate(), 3)
+                                a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.Element.X(), 3)) + ", y= " & Math.Round(MyP.Element.Y(), 3)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Add(a)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).ImageIndex = 18
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Item(sp).SelectedImageIndex = 18

@@ -432,7 +432,7 @@ Module MOD_Draw2DPlan
         Try
             For I = 0 To DS.Footings.Count - 1
                 For J = 0 To DS.Footings(I).Piles.Count - 1
-                    If DS.Footings(I).Piles(J).Element.Pile.DetectPathPlan.IsDetected(MouseCur.X, MouseCur.Y) Then
+                    If DS.Footings(I).Piles(J).Element.MyPile.DetectPathPlan.IsDetected(MouseCur.X, MouseCur.Y) Then
                         SEL_T = 2
                         SEL_i = J
                         SEL_j = -1

@@ -102,15 +102,15 @@ Partial Module MOD_Helical
         Public Sub GenerateSummaryTableAllStagesReportPile(
                                                                     ByRef Table(,) As String,
                                                                     ByRef Design As SummaryTableBuilder.DesignSection,
-                                                                    ByRef Renderer As CylinderDrawings.PileRenderer)
+                                                                    ByRef Renderer As MOD_PileClass.Pile)
             Dim iStageCounter As Integer
             Dim j1 As Integer
             Dim MaxNumberOfStages As Integer = Me.IsActive.GetUpperBound(0)
             Dim ExtraRows As Integer, ContainsGEO As Boolean
 
-            If Renderer.Results.PYcriteria IsNot Nothing Then
-                For i = 0 To Renderer.Results.IsActive.GetUpperBound(0)
-                    If Renderer.Results.PYcriteria(i).PallGEO > 0 Then
+            If Renderer.MyRes.PYcriteria IsNot Nothing Then
+                For i = 0 To Renderer.MyRes.IsActive.GetUpperBound(0)
+                    If Renderer.MyRes.PYcriteria(i).PallGEO > 0 Then
                         ContainsGEO = True
                         ExtraRows = 4
                         Exit For
@@ -201,7 +201,7 @@ Partial Module MOD_Helical
                 iStageCounter = n1 + 1
                 Table(0, iStageCounter) = Design.Stages(n1).Name
 
-                If Renderer.Pile.IsActive(n1) Then
+                If Renderer.MyPile.IsActive(n1) Then
                     If Design.DeepFNDanalysisMode = 0 Then
                         j1 = 1
                         Try
@@ -218,63 +218,63 @@ Partial Module MOD_Helical
                     Else
                         j1 = 1
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.Results.StressPoints(n1).PYpileRES(0).Paxial, 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.MyRes.StressPoints(n1).PYpileRES(0).Paxial, 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try
                         j1 = 2
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.Results.StressPoints(n1).PYpileRES(0).Paxial, 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.MyRes.StressPoints(n1).PYpileRES(0).Paxial, 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try
                     End If
 
                     j1 = 3
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PallGEO(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PallGEO(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     If ContainsGEO Then
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PYcriteria(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yUltGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PYcriteria(n1).yUltGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PYcriteria(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PYcriteria(n1).yALLGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PYcriteria(n1).yALLGEO, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.UltimateSTR(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.UltimateSTR(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 5 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PallSTR(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.PallSTR(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 6 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.FactoredLoad(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.FactoredLoad(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 7 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.DesignLoad(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.DesignLoad(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 8 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.GeoCapacity(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.GeoCapacity(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 9 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StrCapacity(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.StrCapacity(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     j1 = 10 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StressCheck(n1), 3)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.StressCheck(n1), 3)
                     j1 = 11 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StabilityRatio(n1), 3)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.StabilityRatio(n1), 3)
                     j1 = 12 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.LengthRatio(n1), 3)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.LengthRatio(n1), 3)
                     j1 = 13 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CriticalLength(n1), 3)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.CriticalLength(n1), 3)
 
-                    If Design.Stages(n1).GeneralInfo.ExamineDesignLife And Renderer.Results.IsActive(n1) Then
+                    If Design.Stages(n1).GeneralInfo.ExamineDesignLife And Renderer.MyRes.IsActive(n1) Then
                         j1 = 14 + ExtraRows
                         Table(j1, iStageCounter) = Design.Stages(n1).GeneralInfo.TimeDesign
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CorrosionRate(n1), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.CorrosionRate(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.TlossSteel(n1), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.TlossSteel(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.TlossSteel(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.MyRes.TlossSteel(n1) / CountryLookup.HelicalAnchors(Renderer.MyPile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
                         j1 += 1
-                        If Renderer.Results.TlossSteel(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
+                        If Renderer.MyRes.TlossSteel(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.MyPile.Index).Helices(0).HelixThickness Then
                             Table(j1, iStageCounter) = GeometryHelpers.bhk
                         Else
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
@@ -289,12 +289,12 @@ Partial Module MOD_Helical
                     End If
 
                     j1 = 19 + ExtraRows
-                    Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.HeadResponse(n1).DXreport, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                    Table(j1 + 1, iStageCounter) = System.Math.Round(Renderer.Results.TipResponse(n1).DXreport, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                    Table(j1 + 2, iStageCounter) = System.Math.Round(Renderer.Results.HeadResponse(n1).Shear, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                    Table(j1 + 3, iStageCounter) = System.Math.Round(Renderer.Results.HeadResponse(n1).Rotation, CountryLookup.Project3D.GeneralInfo.RotationDigits)
-                    Table(j1 + 4, iStageCounter) = System.Math.Round(Renderer.Results.TipResponse(n1).Shear, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                    Table(j1 + 5, iStageCounter) = System.Math.Round(Renderer.Results.TipResponse(n1).Rotation, CountryLookup.Project3D.GeneralInfo.RotationDigits)
+                    Table(j1, iStageCounter) = System.Math.Round(Renderer.MyRes.HeadResponse(n1).DXreport, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                    Table(j1 + 1, iStageCounter) = System.Math.Round(Renderer.MyRes.TipResponse(n1).DXreport, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                    Table(j1 + 2, iStageCounter) = System.Math.Round(Renderer.MyRes.HeadResponse(n1).Shear, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1 + 3, iStageCounter) = System.Math.Round(Renderer.MyRes.HeadResponse(n1).Rotation, CountryLookup.Project3D.GeneralInfo.RotationDigits)
+                    Table(j1 + 4, iStageCounter) = System.Math.Round(Renderer.MyRes.TipResponse(n1).Shear, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Table(j1 + 5, iStageCounter) = System.Math.Round(Renderer.MyRes.TipResponse(n1).Rotation, CountryLookup.Project3D.GeneralInfo.RotationDigits)
                 Else
                     For i1 = 1 To Table.GetUpperBound(0)
                         Table(i1, iStageCounter) = GeometryHelpers.avtv

@@ -87,8 +87,8 @@ Module MOD_NewDrawingFunctions
                             g.DrawPath(myP, myF.DetectionSideView.Path)
                         End If
                         For Each myFP As FootingModule.FootingPile In myF.Piles
-                            If myFP.Element.Pile.DetectPath.IsEnabled = True Then
-                                g.DrawPath(myP, myFP.Element.Pile.DetectPath.Path)
+                            If myFP.Element.MyPile.DetectPath.IsEnabled = True Then
+                                g.DrawPath(myP, myFP.Element.MyPile.DetectPath.Path)
                             End If
                         Next
                     Next
@@ -463,21 +463,21 @@ Module MOD_NewDrawingFunctions
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).Element.Pile.DetectPath.IsEnabled
-                MySP(n).Element.Pile.DetectPath.IsEnabled = False
+                CurentState(n) = MySP(n).Element.MyPile.DetectPath.IsEnabled
+                MySP(n).Element.MyPile.DetectPath.IsEnabled = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).Element.Pile.DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).Element.MyPile.DetectPath.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).Element.Pile.DetectPath.IsEnabled = True
+                        MySP(n).Element.MyPile.DetectPath.IsEnabled = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).Element.Pile.DetectPath.IsEnabled Then
+                If CurentState(n) <> MySP(n).Element.MyPile.DetectPath.IsEnabled Then
                     ChangeHasOccured = True
                     Exit For
                 End If

@@ -141,12 +141,12 @@ Partial Module MOD_PileSettlementAnalysis
                 P2.AddSoilPostProcessing(RES.soilMeshResults, iST)
 
                 Dim FP As New FootingModule.FootingPile
-                FP.Element.Pile = SP
+                FP.Element.MyPile = SP
                 FP.localX = 0#
                 FP.localY = 0#
-                FP.Element.Results = RES
+                FP.Element.MyRes = RES
                 FP.Element.MyLoads = MyAxLoads
-                FP.Element.Calculation = MyLoadsTrap
+                FP.Element.myLoadsTrap = MyLoadsTrap
 
                 Dim TLL As New List(Of FootingModule.FootingPile)
                 TLL.Add(FP)
@@ -231,17 +231,17 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i = 0 To MaxI
 
-                F.Piles(i).Element.Results.MyTipPlate.RedimStages(nStagesIn)
+                F.Piles(i).Element.MyRes.MyTipPlate.RedimStages(nStagesIn)
                 Dim PA As PIleAnalysisProfile
                 ' When no profile applies or profiles are not used, a new profile is built with a
                 ' copy of stage 0 settings.
                 If OptUsePileProfileSettings Then
-                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
                 End If
                 If OptUsePileProfileSettings = False Or PA Is Nothing Then
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)
                     PA.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    PA.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
+                    PA.PileInstallMethods.Add(F.Piles(i).Element.MyPile.PileInstallMethod)
                     DS.Stages(0).GeneralInfo.CopyTo(PA.H)
                 End If
                 ' These overrides apply whichever way the profile was obtained.
@@ -258,14 +258,14 @@ Partial Module MOD_PileSettlementAnalysis
 
                 TTLgrp.Add(New TrapLoadGroup())
                 Dim SPcopy = New Helical_Pile
-                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, SPcopy, True, True)
+                F.Piles(i).Element.MyPile.CopySupport(F.Piles(i).Element.MyPile, SPcopy, True, True)
                 ' The copy gets the footing elevation only when it has at least one segment.
                 For j = 0 To SPcopy.Li.Count - 1
                     SPcopy.z = F.BaseElevation
                 Next
                 SPlist.Add(SPcopy)
                 HAgrp.Add(PA.H)
-                F.Piles(i).Element.Pile.Redim_InputDataNstages(nStages, True)
+                F.Piles(i).Element.MyPile.Redim_InputDataNstages(nStages, True)
             Next
 
             Dim PA1 As New PileAnalysisCalculator()
@@ -275,32 +275,32 @@ Partial Module MOD_PileSettlementAnalysis
             ' IsNotRedundant is set only when the footing has more than one pile.
             If F.Piles.Count > 1 Then
                 For i = 0 To F.Piles.Count - 1
-                    F.Piles(i).Element.Pile.IsNotRedundant = True
+                    F.Piles(i).Element.MyPile.IsNotRedundant = True
                 Next
             End If
             For i = 0 To F.Piles.Count - 1
                 Dim nPlateStations As Integer = F.Piles(i).Element.nPlates
-                F.Piles(i).Element.Results.Redim_ResultsNstages(nStages, False, nPlateStations)
+                F.Piles(i).Element.MyRes.Redim_ResultsNstages(nStages, False, nPlateStations)
 
                 ' Stage arrays run from 0 to nStages inclusive.
                 For j = 0 To nStages
-                    F.Piles(i).Element.Results.IsActive(j) = F.IsActive(j)
+                    F.Piles(i).Element.MyRes.IsActive(j) = F.IsActive(j)
                 Next
 
-                Dim B = DS.BoringAtX(F.Piles(i).Element.XCoordinate, 0, MySoils)
+                Dim B = DS.BoringAtX(F.Piles(i).Element.X, 0, MySoils)
                 Dim FA = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i), F, DS, OptUsePileProfileSettings)
-                PA1.Analyze(P3, MySoils, DS, DSindex, F.Piles(i).Element.Pile, FA, F.Piles(i).Element.Results, B, MyLoadGroup(i), TTLgrp(i), True, PXLATres(i).Pred, PY_YYRes(i).Pred, PZaxialSX(i).Pred, PZaud(i).Pred, PZAub(i).Pred)
+                PA1.Analyze(P3, MySoils, DS, DSindex, F.Piles(i).Element.MyPile, FA, F.Piles(i).Element.MyRes, B, MyLoadGroup(i), TTLgrp(i), True, PXLATres(i).Pred, PY_YYRes(i).Pred, PZaxialSX(i).Pred, PZaud(i).Pred, PZAub(i).Pred)
 
                 ' Single-pile lateral criticals are cleared here. Per-stage lateral arrays are
                 ' resized for both directions for the group analysis to fill.
-                F.Piles(i).Element.Results.LateralCritical_COMB.DX = 0.0
-                F.Piles(i).Element.Results.LateralCritical_COMB.M = 0.0
-                F.Piles(i).Element.Results.LateralCritical_COMB.Fx = 0.0
-                ReDim Preserve F.Piles(i).Element.Results.LateralPY(nStages)
+                F.Piles(i).Element.MyRes.LateralCritical_COMB.DX = 0.0
+                F.Piles(i).Element.MyRes.LateralCritical_COMB.M = 0.0
+                F.Piles(i).Element.MyRes.LateralCritical_COMB.Fx = 0.0
+                ReDim Preserve F.Piles(i).Element.MyRes.LateralPY(nStages)
 
                 For j = 0 To nStages
-                    F.Piles(i).Element.Results.Redim_LateralStageResults(F.Piles(i).Element.Results.LateralPY(j), FA(j))
-                    F.Piles(i).Element.Results.Redim_LateralStageResults(F.Piles(i).Element.Results.LateralPY_YY(j), FA(j))
+                    F.Piles(i).Element.MyRes.Redim_LateralStageResults(F.Piles(i).Element.MyRes.LateralPY(j), FA(j))
+                    F.Piles(i).Element.MyRes.Redim_LateralStageResults(F.Piles(i).Element.MyRes.LateralPY_YY(j), FA(j))
                 Next
             Next
 

@@ -113,14 +113,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' up by pile index, so their order must stay in step with F.Piles.
             For i As Integer = 0 To F.Piles.Count - 1
 
-                F.Piles(i).Element.Results.MyTipPlate.RedimStages(NB)
+                F.Piles(i).Element.MyRes.MyTipPlate.RedimStages(NB)
 
                 Dim f2PRO As PileAnalysisProfile
 
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -130,7 +130,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     f2PRO = New PileAnalysisProfile(DS.ProjectInfo)
                     f2PRO.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
+                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.MyPile.PileInstallMethod)
 
                     ' Only stage 0 settings seed the fallback profile. The per-stage settings
                     ' passed to Analyze come from SetPileGroupHelicalAssumptionsListForFTpile.
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim p12 As New Helical_Pile
 
                 'copy INPUT DATA - use the graph as input with updated lateral supports
-                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, p12, True, True)
+                F.Piles(i).Element.MyPile.CopySupport(F.Piles(i).Element.MyPile, p12, True, True)
 
                 'ASSUME Z of each L[i] to be equal to F.z
                 For k1 As Integer = 0 To p12.Li.Count - 1
@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
                 H2.Add(f2PRO.H)
 
                 'ASSUME YES TO INIT  === prob not required - but can't initiate H False otherwise the model is not converging
-                F.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, True)
+                F.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, True)
 
             Next
 
@@ -184,7 +184,7 @@ Partial Module MOD_PileSettlementAnalysis
             'make sure we disable checks at the piles because the footing has checks instead
             If F.Piles.Count > 1 Then
                 For j2 As Integer = 0 To F.Piles.Count - 1
-                    F.Piles(j2).Element.Pile.IsNotRedundant = True
+                    F.Piles(j2).Element.MyPile.IsNotRedundant = True
                 Next
             End If
 
@@ -192,34 +192,34 @@ Partial Module MOD_PileSettlementAnalysis
 
                 Dim nres = F.Piles(i2).Element.nPlates
 
-                F.Piles(i2).Element.Results.Redim_ResultsNstages(nstages, False, nres)
+                F.Piles(i2).Element.MyRes.Redim_ResultsNstages(nstages, False, nres)
                 ' Stage indexes run from 0 to nstages inclusive, so every per-stage array needs
                 ' nstages + 1 slots. H22 from SetPileGroupHelicalAssumptionsListForFTpile is built
                 ' over the same range, so H22(i3) below is always in range.
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).Element.Results.IsActive(i3) = F.IsActive(i3)
+                    F.Piles(i2).Element.MyRes.IsActive(i3) = F.IsActive(i3)
                 Next
 
-                Dim xplace As Double = F.Piles(i2).Element.XCoordinate
+                Dim xplace As Double = F.Piles(i2).Element.X
                 ' The boring is taken at the pile's x position with y fixed at 0.
                 Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
-                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.Pile, H22, F.Piles(i2).Element.Results, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
+                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.MyPile, H22, F.Piles(i2).Element.MyRes, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
 
                 'make sure we zero out the DX for the stresses - accumulated from piles that are treated as superstructure on springs
-                F.Piles(i2).Element.Results.LateralCritical_COMB.DX = 0.0
-                F.Piles(i2).Element.Results.LateralCritical_COMB.M = 0.0
-                F.Piles(i2).Element.Results.LateralCritical_COMB.Fx = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.DX = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.M = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.Fx = 0.0
 
                 ' Preserve keeps any stage results already held while extending the array to
                 ' nstages + 1 entries.
-                ReDim Preserve F.Piles(i2).Element.Results.LateralPY(nstages)
+                ReDim Preserve F.Piles(i2).Element.MyRes.LateralPY(nstages)
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY(i3), H22(i3))
+                    F.Piles(i2).Element.MyRes.Redim_LateralStageResults(F.Piles(i2).Element.MyRes.LateralPY(i3), H22(i3))
 
-                    F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY_YY(i3), H22(i3))
+                    F.Piles(i2).Element.MyRes.Redim_LateralStageResults(F.Piles(i2).Element.MyRes.LateralPY_YY(i3), H22(i3))
                 Next
 
             Next
@@ -335,14 +335,14 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Stage storage is resized only on the first stage. Later calls for stg > 0 reuse
                 ' the arrays and keep the results already stored for earlier stages.
-                If stg = 0 Then F.Piles(i).Element.Results.MyTipPlate.RedimStages(NB)
+                If stg = 0 Then F.Piles(i).Element.MyRes.MyTipPlate.RedimStages(NB)
 
                 Dim f2PRO As PileAnalysisProfile
 
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -350,7 +350,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     f2PRO = New PileAnalysisProfile(DS.ProjectInfo)
                     f2PRO.H = New Helical_Analysis_Settings(DS.ProjectInfo)
-                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
+                    f2PRO.PileInstallMethods.Add(F.Piles(i).Element.MyPile.PileInstallMethod)
 
                     DS.Stages(0).GeneralInfo.CopyTo(f2PRO.H)
 
@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim p12 As New Helical_Pile
 
                 'copy INPUT DATA - use the graph as input with updated lateral supports
-                F.Piles(i).Element.Pile.CopySupport(F.Piles(i).Element.Pile, p12, True, True)
+                F.Piles(i).Element.MyPile.CopySupport(F.Piles(i).Element.MyPile, p12, True, True)
 
                 'ASSUME Z of each L[i] to be equal to F.z
                 For k1 As Integer = 0 To p12.Li.Count - 1
@@ -388,7 +388,7 @@ Partial Module MOD_PileSettlementAnalysis
                 H2.Add(f2PRO.H)
 
                 'ASSUME YES TO INIT  === prob not required - but can't initiate H False otherwise the model is not converging
-                If stg = 0 Then F.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, True)
+                If stg = 0 Then F.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, True)
 
             Next
 
@@ -403,28 +403,28 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Results are resized only on stage 0. IsActive is still refreshed for every stage
                 ' on every call.
-                If stg = 0 Then F.Piles(i2).Element.Results.Redim_ResultsNstages(nstages, False, nres)
+                If stg = 0 Then F.Piles(i2).Element.MyRes.Redim_ResultsNstages(nstages, False, nres)
                 For i3 As Integer = 0 To nstages
-                    F.Piles(i2).Element.Results.IsActive(i3) = F.IsActive(i3)
+                    F.Piles(i2).Element.MyRes.IsActive(i3) = F.IsActive(i3)
                 Next
 
-                Dim xplace As Double = F.Piles(i2).Element.XCoordinate
+                Dim xplace As Double = F.Piles(i2).Element.X
                 Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
-                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.Pile, H22, F.Piles(i2).Element.Results, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
+                PAC.Analyze(P3, MySoils, DS, DSindex, F.Piles(i2).Element.MyPile, H22, F.Piles(i2).Element.MyRes, Boring1, LG(i2), TLG2(i2), True, PX(i2).Pred, PY(i2).Pred, PY_geoppl(i2).Pred, PZ(i2).Pred, PZ_EXCLUSIONZONE(i2).Pred)
 
                 'make sure we zero out the DX for the stresses - accumulated from piles that are treated as superstructure on springs
-                F.Piles(i2).Element.Results.LateralCritical_COMB.DX = 0.0
-                F.Piles(i2).Element.Results.LateralCritical_COMB.M = 0.0
-                F.Piles(i2).Element.Results.LateralCritical_COMB.Fx = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.DX = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.M = 0.0
+                F.Piles(i2).Element.MyRes.LateralCritical_COMB.Fx = 0.0
 
-                If stg = 0 Then ReDim Preserve F.Piles(i2).Element.Results.LateralPY(nstages)
+                If stg = 0 Then ReDim Preserve F.Piles(i2).Element.MyRes.LateralPY(nstages)
                 For i3 As Integer = 0 To nstages
-                    If stg = 0 Then F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY(i3), H22(i3))
+                    If stg = 0 Then F.Piles(i2).Element.MyRes.Redim_LateralStageResults(F.Piles(i2).Element.MyRes.LateralPY(i3), H22(i3))
 
-                    If stg = 0 Then F.Piles(i2).Element.Results.Redim_LateralStageResults(F.Piles(i2).Element.Results.LateralPY_YY(i3), H22(i3))
+                    If stg = 0 Then F.Piles(i2).Element.MyRes.Redim_LateralStageResults(F.Piles(i2).Element.MyRes.LateralPY_YY(i3), H22(i3))
                 Next
 
             Next
@@ -487,7 +487,7 @@ Partial Module MOD_PileSettlementAnalysis
                 For i As Integer = 0 To F.Piles.Count - 1
 
                     Dim T1 As TrapLoadGroup
-                    T1 = GenerateWaveTrapLoadForLateralAnalysis(F.Piles(i).Element.Results.StressPoints(stg), F.Piles(i).Element.Pile, DS, stg)
+                    T1 = GenerateWaveTrapLoadForLateralAnalysis(F.Piles(i).Element.MyRes.StressPoints(stg), F.Piles(i).Element.MyPile, DS, stg)
 
                     LoadsTrap(i).myLoads.AddRange(T1.myLoads)
                     LoadsTrap(i).Combinations.AddRange(T1.Combinations)
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' With profiles enabled, an applicable profile must exist for the pile's install
                 ' method, because f2 is used without a Nothing check.
-                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 'create FOUNTATION analysis Method - same for every pile???
                 f2.H.LateralAssume.AnalysisType = 0      'user defined group

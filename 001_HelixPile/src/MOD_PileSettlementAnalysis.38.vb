@@ -26,7 +26,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If UseProfiles = True Then
                 For i = 0 To F.Piles.Count - 1 Step 1
-                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.Pile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                     pile.H.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     pile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
@@ -100,27 +100,27 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i = 0 To F.Piles.Count - 1
 
-                Call AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.Pile.GetLength())
+                Call AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.MyPile.GetLength())
 
 
-                Dim x As Double = SP(i).Element.Pile.X
+                Dim x As Double = SP(i).Element.MyPile.X
                 ' The boring and the water table are taken where the pile crosses the ground
                 ' surface. For a battered pile this differs from the head X.
-                Dim Locj As Point = SP(i).Element.Pile.PileSurfaceIntersect(iST, DS)
+                Dim Locj As Point = SP(i).Element.MyPile.PileSurfaceIntersect(iST, DS)
                 x = Locj.X
 
 
                 Dim Bor As BoringHelpers.Boring = DS.BoringAtX(x, iST, MySoils)
 
 
-                Dim myind As Integer = SP(i).Element.Pile.Index
+                Dim myind As Integer = SP(i).Element.MyPile.Index
 
                 ' Non-helical piles use entry 0 of HelicalAnchors when pile properties are
                 ' added below.
-                If SP(i).Element.Pile.IsHelical = False Then myind = 0
+                If SP(i).Element.MyPile.IsHelical = False Then myind = 0
 
                 ' The axial springs must exist before the group factors below scale them.
-                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.Pile, HA(i), SP(i).Element.Results, True)
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.MyPile, HA(i), SP(i).Element.MyRes, True)
 
                 ' In Y-reduction mode the factor enters inverted as the second multiplier. For
                 ' example, Pred 0.8 gives 1.25 and leaves the first multiplier at 1.0.
@@ -128,33 +128,33 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Y-reduction mode.
                 If PRedAxial(i).IsYreduction = True Then
 
-                    Call AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), 1.0, 1 / PRedAxial(i).Pred(iST), 0)
+                    Call AdjustStressPointAxialPY(SP(i).Element.MyRes.StressPoints(iST), 1.0, 1 / PRedAxial(i).Pred(iST), 0)
 
                 Else
 
 
-                    Call AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), PRedAxial(i).Pred(iST), 1.0, 0)
+                    Call AdjustStressPointAxialPY(SP(i).Element.MyRes.StressPoints(iST), PRedAxial(i).Pred(iST), 1.0, 0)
 
                 End If
                 ' Plates may be absent. The tip plate below is used without a check, so it
                 ' must exist.
-                If SP(i).Element.Results.MyPlates IsNot Nothing Then
+                If SP(i).Element.MyRes.MyPlates IsNot Nothing Then
 
 
-                    For j = 0 To SP(i).Element.Results.MyPlates.GetUpperBound(0) Step 1
+                    For j = 0 To SP(i).Element.MyRes.MyPlates.GetUpperBound(0) Step 1
                         If PRedAxialBearing(i).IsYreduction = True Then
 
                             ' Compression and tension plate responses get the same bearing
                             ' factor.
-                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(j).MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
-                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPYtension(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(j).MyPYtension(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
                         Else
 
-                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(j).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
-                            Call AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(j).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                            Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(j).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
                         End If
 
@@ -165,11 +165,11 @@ Partial Module MOD_PileSettlementAnalysis
 
                 If PRedAxialBearing(i).IsYreduction = True Then
 
-                    Call AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                    Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyTipPlate.MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
 
                 Else
 
-                    Call AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+                    Call AdjustPYresponseByFactors(SP(i).Element.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
 
                 End If
 
@@ -217,15 +217,15 @@ Partial Module MOD_PileSettlementAnalysis
                         Next
                     End If
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxxp, LAN1, iST, SP(i).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyyp, LAN2, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxxp, LAN1, iST, SP(i).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyyp, LAN2, iST, SP(i).Element.MyPile.GetLength)
 
                     MyP.inputGeneral(LAN1, LAN2, 0)
 
                 Else
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, LAN1, iST, SP(i).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, LAN2, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, LAN1, iST, SP(i).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, LAN2, iST, SP(i).Element.MyPile.GetLength)
 
                     MyP.inputGeneral(LAN1, LAN2, 0)
 
@@ -256,12 +256,12 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The correction is referenced to the top of the first layer.
                     MyP.ImplementGeorgiadisCorrection(Bor.EL(1))
                 End If
-                MyP.addPileProperties(ModMain.HelicalAnchors(myind), SP(i).Element.Pile, SP(i).Element.Results)
+                MyP.addPileProperties(ModMain.HelicalAnchors(myind), SP(i).Element.MyPile, SP(i).Element.MyRes)
                 MyP.addPointDynamicLoads(MyAxLoads(i), iST)
 
                 ' Prestress is read from F.Piles(i) while the other data come from SP(i), so
                 ' both lists must share pile order.
-                MyP.addPrestress(F.Piles.Item(i).Element.Pile.IsPrestressed(iST), F.Piles.Item(i).Element.Pile.Prestress(iST), F.Piles.Item(i).Element.Pile.Lfree)
+                MyP.addPrestress(F.Piles.Item(i).Element.MyPile.IsPrestressed(iST), F.Piles.Item(i).Element.MyPile.Prestress(iST), F.Piles.Item(i).Element.MyPile.Lfree)
 
                 If MyLoadsTrap IsNot Nothing Then
 
@@ -284,11 +284,11 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To F.Piles.Count - 1
 
                 'response lists to hold pile results for subsequent raft analysis
-                F.Piles(i).Element.Results.Px_Group.Pred.Add(Predxx(i).Pred(iST))
-                F.Piles(i).Element.Results.Py_Group.Pred.Add(Predyy(i).Pred(iST))
+                F.Piles(i).Element.MyRes.Px_Group.Pred.Add(Predxx(i).Pred(iST))
+                F.Piles(i).Element.MyRes.Py_Group.Pred.Add(Predyy(i).Pred(iST))
 
-                F.Piles(i).Element.Results.Pz_Group.Pred.Add(PRedAxial(i).Pred(iST))
-                F.Piles(i).Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i).Pred(iST))
+                F.Piles(i).Element.MyRes.Pz_Group.Pred.Add(PRedAxial(i).Pred(iST))
+                F.Piles(i).Element.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i).Pred(iST))
 
             Next
 
@@ -299,8 +299,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Cap pile coordinates are the pile head plan positions, not the surface
             ' intersections used above.
             For ii = 0 To F.Piles.Count - 1
-                xv.Add(F.Piles(ii).Element.XCoordinate)
-                xy.Add(F.Piles(ii).Element.YCoordinate)
+                xv.Add(F.Piles(ii).Element.X)
+                xy.Add(F.Piles(ii).Element.Y)
             Next
 
 

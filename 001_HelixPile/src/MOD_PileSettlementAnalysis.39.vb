@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' more are set.
             If F.Piles.Count > 1 Then
                 For i = 0 To F.Piles.Count - 1
-                    F.Piles(i).Element.Pile.IsNotRedundant = True
+                    F.Piles(i).Element.MyPile.IsNotRedundant = True
                 Next
             End If
 
@@ -44,49 +44,49 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PCX As Double
             Dim PCS As Point
             For I2 = 0 To F.Piles.Count - 1
-                Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).Element.Pile.GetLength)
+                Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).Element.MyPile.GetLength)
                 Dim BB As BoringHelpers.Boring
-                PCX = SP(I2).Element.Pile.X
-                PCS = SP(I2).Element.Pile.PileSurfaceIntersect(iST, DS)
+                PCX = SP(I2).Element.MyPile.X
+                PCS = SP(I2).Element.MyPile.PileSurfaceIntersect(iST, DS)
                 ' The boring is chosen at the X where the pile crosses the ground surface for this
                 ' stage, not at the pile head.
                 PCX = PCS.X
                 BB = DS.BoringAtX(PCX, iST, MySoils)
-                Dim PID As Integer = SP(I2).Element.Pile.Index
+                Dim PID As Integer = SP(I2).Element.MyPile.Index
                 ' Non-helical piles all take HelicalAnchors(0) when pile properties are added
                 ' below.
-                If SP(I2).Element.Pile.IsHelical = False Then PID = 0
+                If SP(I2).Element.MyPile.IsHelical = False Then PID = 0
 
                 'set axial springs
-                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(I2), DS, SP(I2).Element.Pile, HA(I2), SP(I2).Element.Results, True)
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(I2), DS, SP(I2).Element.MyPile, HA(I2), SP(I2).Element.MyRes, True)
 
                 ' With a Y reduction the factor is inverted and passed in the second slot, leaving
                 ' the first at 1. For example, Pred 0.8 passes 1.25. Otherwise Pred itself goes in
                 ' the first slot.
                 If PRedAxial(I2).IsYreduction = True Then
-                    Call AdjustStressPointAxialPY(SP(I2).Element.Results.StressPoints(iST), 1, 1 / PRedAxial(I2).Pred(iST), 0)
+                    Call AdjustStressPointAxialPY(SP(I2).Element.MyRes.StressPoints(iST), 1, 1 / PRedAxial(I2).Pred(iST), 0)
                 Else
-                    Call AdjustStressPointAxialPY(SP(I2).Element.Results.StressPoints(iST), PRedAxial(I2).Pred(iST), 1, 0)
+                    Call AdjustStressPointAxialPY(SP(I2).Element.MyRes.StressPoints(iST), PRedAxial(I2).Pred(iST), 1, 0)
                 End If
 
                 'then recalculate axial capacity of the shaft at each platediplacement
                 Dim I3 As Integer
                 ' Piles without plates skip this loop, but the tip plate below is always adjusted.
-                If SP(I2).Element.Results.MyPlates Is Nothing = False Then
-                    For I3 = 0 To SP(I2).Element.Results.MyPlates.GetUpperBound(0)
+                If SP(I2).Element.MyRes.MyPlates Is Nothing = False Then
+                    For I3 = 0 To SP(I2).Element.MyRes.MyPlates.GetUpperBound(0)
                         If PRedAxialBearing(I2).IsYreduction = True Then
-                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
-                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPYtension(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyPlates(I3).MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyPlates(I3).MyPYtension(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
                         Else
-                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
-                            Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyPlates(I3).MyPYtension(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyPlates(I3).MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                            Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyPlates(I3).MyPYtension(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
                         End If
                     Next
                 End If
                 If PRedAxialBearing(I2).IsYreduction = True Then
-                    Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                    Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
                 Else
-                    Call AdjustPYresponseByFactors(SP(I2).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                    Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
                 End If
 
                 Dim Pycv As New PyPile
@@ -132,12 +132,12 @@ Partial Module MOD_PileSettlementAnalysis
                             YY.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
                         Next
                     End If
-                    Call AdjustPYfactorsForLatAnalysisXY(XX, AnlgX, iST, SP(I2).Element.Pile.GetLength)
-                    Call AdjustPYfactorsForLatAnalysisXY(YY, AnlgY, iST, SP(I2).Element.Pile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(XX, AnlgX, iST, SP(I2).Element.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(YY, AnlgY, iST, SP(I2).Element.MyPile.GetLength)
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 Else
-                    Call AdjustPYfactorsForLatAnalysisXY(Predxx(I2).Pred, AnlgX, iST, SP(I2).Element.Pile.GetLength)
-                    Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).Element.Pile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(Predxx(I2).Pred, AnlgX, iST, SP(I2).Element.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).Element.MyPile.GetLength)
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 End If
                 Dim WT As Double = MODwater.Water_EL(iST, PCX, DS, 0)
@@ -158,20 +158,20 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA(I2).LateralAssume.IgnoreGeorgiadisCorrect = False Then
                     Pycv.ImplementGeorgiadisCorrection(BB.EL(1))
                 End If
-                Pycv.addPileProperties(ModMain.HelicalAnchors(PID), SP(I2).Element.Pile, SP(I2).Element.Results)
+                Pycv.addPileProperties(ModMain.HelicalAnchors(PID), SP(I2).Element.MyPile, SP(I2).Element.MyRes)
                 Pycv.addPointLoads(MyAxLoads(I2), iST)
                 Pycv.addPointDynamicLoads(MyAxLoads(I2), iST)
-                Pycv.addPrestress(F.Piles(I2).Element.Pile.IsPrestressed(iST), F.Piles(I2).Element.Pile.Prestress(iST), F.Piles(I2).Element.Pile.Lfree)
+                Pycv.addPrestress(F.Piles(I2).Element.MyPile.IsPrestressed(iST), F.Piles(I2).Element.MyPile.Prestress(iST), F.Piles(I2).Element.MyPile.Lfree)
                 Pycv.addTrapezoidLoads(MyLoadsTrap(I2), iST)
 
-                Pycv.Xinit = SP(I2).Element.Pile.X
-                Pycv.Yinit = SP(I2).Element.Pile.Y
-                Pycv.Zinit = SP(I2).Element.Pile.Z
-                Pycv.Xf = SP(I2).Element.Pile.X
-                Pycv.Yf = SP(I2).Element.Pile.Y
+                Pycv.Xinit = SP(I2).Element.MyPile.X
+                Pycv.Yinit = SP(I2).Element.MyPile.Y
+                Pycv.Zinit = SP(I2).Element.MyPile.Z
+                Pycv.Xf = SP(I2).Element.MyPile.X
+                Pycv.Yf = SP(I2).Element.MyPile.Y
                 ' X and Y are unchanged, so the pile is modelled vertical. The tip lies the last
                 ' Li entry's Lf below the head.
-                Pycv.Zf = SP(I2).Element.Pile.Z - SP(I2).Element.Pile.Li(SP(I2).Element.Pile.Li.Count - 1).Lf
+                Pycv.Zf = SP(I2).Element.MyPile.Z - SP(I2).Element.MyPile.Li(SP(I2).Element.MyPile.Li.Count - 1).Lf
                 siViewLateral.Add(Pycv)
             Next
 
@@ -180,10 +180,10 @@ Partial Module MOD_PileSettlementAnalysis
             ' which stages are analysed.
             Dim iGrp As Integer
             For iGrp = 0 To F.Piles.Count - 1
-                F.Piles(iGrp).Element.Results.Px_Group.Pred.Add(Predxx(iGrp).Pred(iST))
-                F.Piles(iGrp).Element.Results.Py_Group.Pred.Add(Predyy(iGrp).Pred(iST))
-                F.Piles(iGrp).Element.Results.Pz_Group.Pred.Add(PRedAxial(iGrp).Pred(iST))
-                F.Piles(iGrp).Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.MyRes.Px_Group.Pred.Add(Predxx(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.MyRes.Py_Group.Pred.Add(Predyy(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.MyRes.Pz_Group.Pred.Add(PRedAxial(iGrp).Pred(iST))
+                F.Piles(iGrp).Element.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(iGrp).Pred(iST))
             Next
 
 
@@ -193,8 +193,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PDistY As New List(Of Single)
             Dim i5 As Integer
             For i5 = 0 To F.Piles.Count - 1
-                PDistX.Add(F.Piles(i5).Element.XCoordinate)
-                PDistY.Add(F.Piles(i5).Element.YCoordinate)
+                PDistX.Add(F.Piles(i5).Element.X)
+                PDistY.Add(F.Piles(i5).Element.Y)
             Next
             Dim ECF As Double
             If MOD_3D_Project.GeneralInfo.UnitSystem = eUnitSystem.English Then

@@ -44,7 +44,7 @@ Partial Module MOD_PileSettlementAnalysis
             If F.Piles.Count > 1 Then
 
                 For iP As Integer = 0 To F.Piles.Count - 1
-                    F.Piles(iP).Element.Pile.IsNotRedundant = True
+                    F.Piles(iP).Element.MyPile.IsNotRedundant = True
                 Next
 
             End If
@@ -68,54 +68,54 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'SET PY FOR HELICAL ANCHORS
 
-                AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.Pile.GetLength)
+                AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).Element.MyPile.GetLength)
 
-                Dim XL As Double = SP(i).Element.Pile.X
-                Dim pIP As Point = SP(i).Element.Pile.PileSurfaceIntersect(iST, DS)
+                Dim XL As Double = SP(i).Element.MyPile.X
+                Dim pIP As Point = SP(i).Element.MyPile.PileSurfaceIntersect(iST, DS)
                 XL = pIP.X
                 Dim MyBoring As BoringHelpers.Boring
                 MyBoring = DS.BoringAtX(XL, iST, MySoils)
                 Dim anchorIndex As Integer
-                anchorIndex = SP(i).Element.Pile.Index
+                anchorIndex = SP(i).Element.MyPile.Index
                 ' Non-helical piles always use anchor entry 0 when HelicalAnchors is looked up.
-                If SP(i).Element.Pile.IsHelical Then
+                If SP(i).Element.MyPile.IsHelical Then
                 Else
                     anchorIndex = 0
                 End If
 
                 'helical anchor properties
-                SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.Pile, HA(i), SP(i).Element.Results, True)
+                SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).Element.MyPile, HA(i), SP(i).Element.MyRes, True)
 
 
                 ' With a y-reduction the stage factor goes in as its inverse in the second factor
                 ' slot. Otherwise it goes in directly in the first slot. A stage factor of 0 with
                 ' a y-reduction gives 1 / 0 = +Infinity in Double, not an exception.
                 If PRedAxial(i).IsYreduction Then
-                    AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), 1, 1 / PRedAxial(i).Pred(iST), 0)
+                    AdjustStressPointAxialPY(SP(i).Element.MyRes.StressPoints(iST), 1, 1 / PRedAxial(i).Pred(iST), 0)
                 Else
-                    AdjustStressPointAxialPY(SP(i).Element.Results.StressPoints(iST), PRedAxial(i).Pred(iST), 1, 0)
+                    AdjustStressPointAxialPY(SP(i).Element.MyRes.StressPoints(iST), PRedAxial(i).Pred(iST), 1, 0)
                 End If
 
                 ' Helical plates are optional, but the tip plate below is always adjusted, so
                 ' MyTipPlate must exist.
-                If SP(i).Element.Results.MyPlates IsNot Nothing Then
-                    For ig As Integer = 0 To SP(i).Element.Results.MyPlates.GetUpperBound(0)
+                If SP(i).Element.MyRes.MyPlates IsNot Nothing Then
+                    For ig As Integer = 0 To SP(i).Element.MyRes.MyPlates.GetUpperBound(0)
 
                         If PRedAxialBearing(i).IsYreduction Then
-                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
-                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPYtension(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(ig).MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                            AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(ig).MyPYtension(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
                         Else
-                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
-                            AdjustPYresponseByFactors(SP(i).Element.Results.MyPlates(ig).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                            AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(ig).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                            AdjustPYresponseByFactors(SP(i).Element.MyRes.MyPlates(ig).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
                         End If
 
                     Next
                 End If
 
                 If PRedAxialBearing(i).IsYreduction Then
-                    AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
+                    AdjustPYresponseByFactors(SP(i).Element.MyRes.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(i).Pred(iST), 0)
                 Else
-                    AdjustPYresponseByFactors(SP(i).Element.Results.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
+                    AdjustPYresponseByFactors(SP(i).Element.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
                 End If
 
                 Dim myPyPile As New MOD_PyPile.PyPile
@@ -130,8 +130,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' With no plan rotation the X and Y factors are used as given.
                 If SP(i).Element.AnglePlan = 0 Then
 
-                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, MyLatAnalysisOptionsPX, iST, SP(i).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, MyLatAnalysisOptionsPY, iST, SP(i).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, MyLatAnalysisOptionsPX, iST, SP(i).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, MyLatAnalysisOptionsPY, iST, SP(i).Element.MyPile.GetLength)
                     myPyPile.inputGeneral(MyLatAnalysisOptionsPX, MyLatAnalysisOptionsPY, LatAnalysisType)
 
                 Else
@@ -188,11 +188,11 @@ Partial Module MOD_PileSettlementAnalysis
                     AdjustPYfactorsForLatAnalysisXY(MyPredxxList,
                                                     MyLatAnalysisOptionsPX,
                                                     iST,
-                                                    SP(i).Element.Pile.GetLength)
+                                                    SP(i).Element.MyPile.GetLength)
                     AdjustPYfactorsForLatAnalysisXY(MyPredyyList,
                                                     MyLatAnalysisOptionsPY,
                                                     iST,
-                                                    SP(i).Element.Pile.GetLength)
+                                                    SP(i).Element.MyPile.GetLength)
                     myPyPile.inputGeneral(MyLatAnalysisOptionsPX,
                                           MyLatAnalysisOptionsPY,
                                           LatAnalysisType)
@@ -224,11 +224,11 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
 
                 myPyPile.addPileProperties(ModMain.HelicalAnchors(anchorIndex),
-                                           SP(i).Element.Pile,
-                                           SP(i).Element.Results)
+                                           SP(i).Element.MyPile,
+                                           SP(i).Element.MyRes)
                 myPyPile.addPointLoads(MyAxLoads(i), iST)
                 myPyPile.addPointDynamicLoads(MyAxLoads(i), iST)
-                myPyPile.addPrestress(F.Piles(i).Element.Pile.IsPrestressed(iST), F.Piles(i).Element.Pile.Prestress(iST), F.Piles(i).Element.Pile.Lfree)
+                myPyPile.addPrestress(F.Piles(i).Element.MyPile.IsPrestressed(iST), F.Piles(i).Element.MyPile.Prestress(iST), F.Piles(i).Element.MyPile.Lfree)
                 myPyPile.addTrapezoidLoads(MyLoadsTrap(i), iST)
 
                 Mypiles.Add(myPyPile)
@@ -241,10 +241,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' One entry is appended per call. The list position matches the stage only if each
                 ' stage is processed once, in order.
                 With F.Piles(i2)
-                    .Element.Results.Px_Group.Pred.Add(Predxx(i2).Pred(iST))
-                    .Element.Results.Py_Group.Pred.Add(Predyy(i2).Pred(iST))
-                    .Element.Results.Pz_Group.Pred.Add(PRedAxial(i2).Pred(iST))
-                    .Element.Results.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i2).Pred(iST))
+                    .Element.MyRes.Px_Group.Pred.Add(Predxx(i2).Pred(iST))
+                    .Element.MyRes.Py_Group.Pred.Add(Predyy(i2).Pred(iST))
+                    .Element.MyRes.Pz_Group.Pred.Add(PRedAxial(i2).Pred(iST))
+                    .Element.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i2).Pred(iST))
                 End With
             Next
 
@@ -496,7 +496,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'get interaction factor from table
 
-            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile,
+            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile,
                                                                      F.Piles,
                                                                      iPile,
                                                                      Rot,

@@ -318,7 +318,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef F As FootingModule.Footing)
             For Each PI In F.Piles
-                PlaceAxialLoadFromMobilizedAxial(PI.Element.Results)
+                PlaceAxialLoadFromMobilizedAxial(PI.Element.MyRes)
             Next
         End Sub
         Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
@@ -370,7 +370,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage only decides whether the pile is active. Every active stage gets the same
             ' factor.
-            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
 
             Return PyRed
         End Function
@@ -443,13 +443,13 @@ Partial Module MOD_PileSettlementAnalysis
                 For ist = 0 To N1
                     ' The load is the axial force mobilized in the group analysis, taken from the
                     ' first result of each stress point.
-                    MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).Element.Results.StressPoints(ist).PYpileRES(0).Paxial
+                    MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).Element.MyRes.StressPoints(ist).PYpileRES(0).Paxial
                     If MyLoads.MyLoads(0).FZ(ist) >= 0 Then
-                        F.Piles(i).Element.Results.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        F.Piles(i).Element.MyRes.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
                         MyLoads.AxialPrimary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     Else
-                        F.Piles(i).Element.Results.Fx(ist) = 0
-                        F.Piles(i).Element.Results.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        F.Piles(i).Element.MyRes.Fx(ist) = 0
+                        F.Piles(i).Element.MyRes.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
                         MyLoads.AxialSecondary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     End If
                 Next
@@ -458,18 +458,18 @@ Partial Module MOD_PileSettlementAnalysis
 
                 For ist = 0 To N1
                     ' Reset so that a check result from a previous run cannot carry over.
-                    F.Piles(i).Element.Results.StressCheckSTR(ist) = 0
-                    PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).Element.Pile, DS, ModMain.HelicalAnchors, F.Piles(i).Element.Results.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).Element.Results, MyLoads, False, OptPassCriticalToRES)
+                    F.Piles(i).Element.MyRes.StressCheckSTR(ist) = 0
+                    PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).Element.MyPile, DS, ModMain.HelicalAnchors, F.Piles(i).Element.MyRes.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).Element.MyRes, MyLoads, False, OptPassCriticalToRES)
                     ' When the check returns a zero tension capacity, the separate axial capacity
                     ' calculation is used instead.
-                    If F.Piles(i).Element.Results.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).Element.Pile, helicalAnalSettinglist(ist), ist, ModMain.HelicalAnchors, F.Piles(i).Element.Results.MyXML(ist), F.Piles(i).Element.Results)
-                    F.Piles(i).Element.Results.DetermineCriticalStructuralCheck(ist)
+                    If F.Piles(i).Element.MyRes.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).Element.MyPile, helicalAnalSettinglist(ist), ist, ModMain.HelicalAnchors, F.Piles(i).Element.MyRes.MyXML(ist), F.Piles(i).Element.MyRes)
+                    F.Piles(i).Element.MyRes.DetermineCriticalStructuralCheck(ist)
                 Next
                 ' Runs only after every stage has been checked, because the ratios and critical
                 ' loads span all stages.
-                PAC.CalculateRatiosAndPassLoads(MyLoads, F.Piles(i).Element.Results.MyXML, DS, True, F.Piles(i).Element.Pile, F.Piles(i).Element.Results, helicalAnalSettinglist, F.Piles(i).Element.Calculation)
-                PAC.SetStressRatios_PYresponseList(DS, F.Piles(i).Element.Results, MyLoads)
-                F.Piles(i).Element.Results.DetermineCriticalLoadsAndStages()
+                PAC.CalculateRatiosAndPassLoads(MyLoads, F.Piles(i).Element.MyRes.MyXML, DS, True, F.Piles(i).Element.MyPile, F.Piles(i).Element.MyRes, helicalAnalSettinglist, F.Piles(i).Element.myLoadsTrap)
+                PAC.SetStressRatios_PYresponseList(DS, F.Piles(i).Element.MyRes, MyLoads)
+                F.Piles(i).Element.MyRes.DetermineCriticalLoadsAndStages()
 
             Next
 

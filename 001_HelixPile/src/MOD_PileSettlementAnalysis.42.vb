@@ -16,8 +16,8 @@ Partial Module MOD_PileSettlementAnalysis
         End Class
         Public Sub Set3DgraphCapResults(ByRef F As FootingModule.Footing)
             For Each P In F.Piles
-                For j As Integer = 0 To P.Element.Results.StressPoints.GetUpperBound(0)
-                    PyPile.InterpolateStresspointfor3Dcapacities(40, P.Element.Results.StressPoints(j))
+                For j As Integer = 0 To P.Element.MyRes.StressPoints.GetUpperBound(0)
+                    PyPile.InterpolateStresspointfor3Dcapacities(40, P.Element.MyRes.StressPoints(j))
                 Next
             Next
 
@@ -109,7 +109,7 @@ myerror:
         End Function
         Public Sub SetPileCombinedDXallStages(ByRef PL As List(Of FootingModule.FootingPile))
             For Each P In PL
-                SetPileCombinedDXallStages(P.Element.Results)
+                SetPileCombinedDXallStages(P.Element.MyRes)
             Next
         End Sub
         Public Sub SetPileCombinedDXallStages(ByRef R As HelicalPileResults)
@@ -133,7 +133,7 @@ myerror:
         End Sub
         Public Sub SetCombinedMomentsAllStages(ByRef PL As List(Of FootingModule.FootingPile))
             For Each MyP In PL
-                MyP.Element.Results.SetCombinedStressPointResults()
+                MyP.Element.MyRes.SetCombinedStressPointResults()
             Next
         End Sub
         Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As FootingModule.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
@@ -177,17 +177,17 @@ myerror:
         Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI)
+            Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile, F.Piles, iPile, MyI)
         End Function
         Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI, DS, Soils)
+            Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).Element.MyPile, F.Piles, iPile, MyI, DS, Soils)
         End Function
         Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingModule.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
             Dim Zinteraction As New List(Of Double)
             For i = 0 To P.Count - 1
-                Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).Element.Pile, P, i, MyI))
+                Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).Element.MyPile, P, i, MyI))
             Next
             Return Zinteraction
         End Function
@@ -196,7 +196,7 @@ myerror:
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
                 If i <> iPignore Then
-                    Dim dx As Double = CalculateAxialInteractionEffectBetweenTwoPiles(P1(i).Element.Pile, P2, MyI)
+                    Dim dx As Double = CalculateAxialInteractionEffectBetweenTwoPiles(P1(i).Element.MyPile, P2, MyI)
                     ' Reductions add up, they do not multiply. Two neighbours with dx 0.92 each
                     ' give 1 - 0.08 - 0.08 = 0.84. The result is floored at 0.2. An empty or
                     ' single-pile list returns 1.
@@ -215,8 +215,8 @@ myerror:
                 If i <> iPignore Then
                     ' Length and spacing are made dimensionless by the neighbour's segment-0
                     ' diameter, not by this pile's.
-                    Dim L As Double = (P1(i).Element.Pile.Lfree + P1(i).Element.Pile.Lfix) / P1(i).Element.Pile.GetDiameterBasic(0, MyI)
-                    Dim S As Double = Math.Sqrt(((P2.X - P1(i).Element.Pile.X) ^ 2 + (P2.Y - P1(i).Element.Pile.Y) ^ 2)) / P1(i).Element.Pile.GetDiameterBasic(0, MyI)
+                    Dim L As Double = (P1(i).Element.MyPile.Lfree + P1(i).Element.MyPile.Lfix) / P1(i).Element.MyPile.GetDiameterBasic(0, MyI)
+                    Dim S As Double = Math.Sqrt(((P2.X - P1(i).Element.MyPile.X) ^ 2 + (P2.Y - P1(i).Element.MyPile.Y) ^ 2)) / P1(i).Element.MyPile.GetDiameterBasic(0, MyI)
                     Dim Z As Double = Math.Max(P2.Z - MyI.Bottom, P2.Lfix + P2.Lfree)
                     Dim EsAvegare As Double = 0
                     Dim VsAvegare As Double = 0
@@ -315,29 +315,29 @@ myerror:
             Dim i As Integer = 0
             ' Non-helical piles use the last segment's diameter for the bearing zone. A belled
             ' caisson uses the bell diameter instead.
-            If P1.Element.IsHelical = False Then i = P1.Element.Pile.Li.Count - 1
-            Dim D1 As Double = P1.Element.Pile.GetDiameterBasic(i, MyI) * 6
-            If P1.Element.IsHelical = False AndAlso P1.Element.Pile.UseBelledCaisson Then D1 = P1.Element.Pile.BelledDiam
-            If P2.Element.IsHelical = False Then i = P2.Element.Pile.Li.Count - 1
-            Dim D2 As Double = P2.Element.Pile.GetDiameterBasic(i, MyI) * 6
-            If P2.Element.IsHelical = False AndAlso P2.Element.Pile.UseBelledCaisson Then D2 = P2.Element.Pile.BelledDiam
+            If P1.Element.IsHelical = False Then i = P1.Element.MyPile.Li.Count - 1
+            Dim D1 As Double = P1.Element.MyPile.GetDiameterBasic(i, MyI) * 6
+            If P1.Element.IsHelical = False AndAlso P1.Element.MyPile.UseBelledCaisson Then D1 = P1.Element.MyPile.BelledDiam
+            If P2.Element.IsHelical = False Then i = P2.Element.MyPile.Li.Count - 1
+            Dim D2 As Double = P2.Element.MyPile.GetDiameterBasic(i, MyI) * 6
+            If P2.Element.IsHelical = False AndAlso P2.Element.MyPile.UseBelledCaisson Then D2 = P2.Element.MyPile.BelledDiam
             'get bearing location of pile 1
-            Dim X1 As Double = P1.Element.Pile.X
-            Dim Y1 As Double = P1.Element.Pile.Y
+            Dim X1 As Double = P1.Element.MyPile.X
+            Dim Y1 As Double = P1.Element.MyPile.Y
             ' A battered pile bears away from its head. The horizontal reach is length *
             ' cos(Angle), where 90 means vertical, and it is applied against the AnglePlan
             ' direction. A length of 10 at 60 degrees shifts the tip 5.
-            If P1.Element.Pile.Angle <> 90 Then
-                Dim Lx As Double = -P1.Element.Pile.GetLength() * Math.Cos(ToRadians(P1.Element.Pile.Angle))
-                X1 += Lx * Math.Cos(ToRadians(P1.Element.Pile.AnglePlan))
-                Y1 += Lx * Math.Sin(ToRadians(P1.Element.Pile.AnglePlan))
+            If P1.Element.MyPile.Angle <> 90 Then
+                Dim Lx As Double = -P1.Element.MyPile.GetLength() * Math.Cos(ToRadians(P1.Element.MyPile.Angle))
+                X1 += Lx * Math.Cos(ToRadians(P1.Element.MyPile.AnglePlan))
+                Y1 += Lx * Math.Sin(ToRadians(P1.Element.MyPile.AnglePlan))
             End If
-            Dim X2 As Double = P2.Element.Pile.X
-            Dim Y2 As Double = P2.Element.Pile.Y
-            If P2.Element.Pile.Angle <> 90 Then
-                Dim Lx As Double = -P2.Element.Pile.GetLength() * Math.Cos(ToRadians(P2.Element.Pile.Angle))
-                X2 += Lx * Math.Cos(ToRadians(P2.Element.Pile.AnglePlan))
-                Y2 += Lx * Math.Sin(ToRadians(P2.Element.Pile.AnglePlan))
+            Dim X2 As Double = P2.Element.MyPile.X
+            Dim Y2 As Double = P2.Element.MyPile.Y
+            If P2.Element.MyPile.Angle <> 90 Then
+                Dim Lx As Double = -P2.Element.MyPile.GetLength() * Math.Cos(ToRadians(P2.Element.MyPile.Angle))
+                X2 += Lx * Math.Cos(ToRadians(P2.Element.MyPile.AnglePlan))
+                Y2 += Lx * Math.Sin(ToRadians(P2.Element.MyPile.AnglePlan))
             End If
             Dim Ainter As Double = GeometryHelpers.Area_InteresectionCircles(D1, D2, X1, Y1, X2, Y2)
 
@@ -371,14 +371,14 @@ myerror:
         Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
-            Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.Pile, F.Piles, iPile, MyI)
+            Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile, F.Piles, iPile, MyI)
         End Function
         Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingModule.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
                 If i <> iPignore Then
-                    Dim dx As Double = CalculateBearingInteractionEffectBetweenTwoPiles(P1(i).Element.Pile, P2, MyI)
+                    Dim dx As Double = CalculateBearingInteractionEffectBetweenTwoPiles(P1(i).Element.MyPile, P2, MyI)
                     Zinteraction += (-(1.0R - dx))
                 End If
             Next
@@ -458,7 +458,7 @@ myerror:
                 ' A failure on one pile is swallowed so that the remaining piles are still
                 ' summarized.
                 Try
-                    P.Element.Results.UpdateAlllateralReported(Nothing, False)
+                    P.Element.MyRes.UpdateAlllateralReported(Nothing, False)
                 Catch ex As Exception
                 End Try
             Next

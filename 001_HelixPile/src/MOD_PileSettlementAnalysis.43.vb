@@ -21,9 +21,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             k = -1
             For Each footingPile As FootingModule.FootingPile In FT.Piles
-                pileXsect = footingPile.Element.Pile
+                pileXsect = footingPile.Element.MyPile
                 Dim dd As Double = pileXsect.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo) * 2.95
-                isOutside.Add(FT.PointIsWithinOffset(footingPile.Element.XCoordinate, footingPile.Element.YCoordinate, dd))
+                isOutside.Add(FT.PointIsWithinOffset(footingPile.Element.X, footingPile.Element.Y, dd))
                 ' k is incremented before ClosestPileDistance is called, so k is the index of this
                 ' pile in FT.Piles. It starts at -1 for that reason.
                 k += 1
@@ -38,30 +38,30 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim ft1 As FootingModule.FootingPile = FT.Piles(k)
                     Dim elev As Double = ft1.GetPileTipElevation
 
-                    sp = ModMain.SoilAt_XYZ(MyN, ft1.Element.XCoordinate, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
+                    sp = ModMain.SoilAt_XYZ(MyN, ft1.Element.X, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
                     ' The fixed length is half the spacing divided by Tan(45 degrees minus FR/2),
                     ' with FR in radians. For example, an offset of 2.0 and FR of 30 degrees give
                     ' 1.0 / Tan(30 degrees) = 1.73.
                     Dim Lfree1 As Double = pileOffset(k) * 0.5 / Tan(PI / 4 - sp.FrictionAngle / 2)
-                    If ft1.Element.Pile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.Element.Pile.Index).Return_MinFixedLength)
-                    Dim pileLength As Double = ft1.Element.Pile.GetLength
+                    If ft1.Element.MyPile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.Element.MyPile.Index).Return_MinFixedLength)
+                    Dim pileLength As Double = ft1.Element.MyPile.GetLength
                     ' The cap to the pile length is applied after the helical minimum, so it wins
                     ' over that minimum. Lfix plus Lfree always equals the pile length.
                     Lfree1 = Min(Lfree1, pileLength)
-                    ft1.Element.Pile.Lfix = Lfree1
-                    ft1.Element.Pile.Lfree = pileLength - Lfree1
+                    ft1.Element.MyPile.Lfix = Lfree1
+                    ft1.Element.MyPile.Lfree = pileLength - Lfree1
                     ' Pred is written only for piles in this branch and only for stage MyN. Other
                     ' piles keep their existing value.
                     PaxlSide(k).Pred(MyN) = 1
                 Else
                     Dim ft1 As FootingModule.FootingPile = FT.Piles(k)
-                    Dim pileLength As Double = ft1.Element.Pile.GetLength
+                    Dim pileLength As Double = ft1.Element.MyPile.GetLength
                     Dim minPileLength As Double
                     minPileLength = Min(minPileLength, pileLength)
                     ' In this branch the pile is treated as almost fully fixed, with a free length
                     ' of 0.1 and the rest fixed.
-                    ft1.Element.Pile.Lfix = pileLength - 0.1
-                    ft1.Element.Pile.Lfree = 0.1
+                    ft1.Element.MyPile.Lfix = pileLength - 0.1
+                    ft1.Element.MyPile.Lfree = 0.1
                 End If
             Next
         End Sub
@@ -174,7 +174,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' walls are still loaded.
                             If Not IgnorePiles Then
                                 For Each pile In F.Piles
-                                    PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(i, pile.Element.Results, waveResults, WaveAxialAngleRAD, True, zPileTopElev)
+                                    PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(i, pile.Element.MyRes, waveResults, WaveAxialAngleRAD, True, zPileTopElev)
                                 Next
                             End If
 

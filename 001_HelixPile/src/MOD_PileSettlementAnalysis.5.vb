@@ -21,10 +21,10 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To L.Count - 1
                 ' iSP must be SP's own index in L, so SP is not measured against itself.
                 If i <> iSP Then
-                    If FindProjectionPointToLine(SP.Y, SP.X, flowDirectionRAD, L(i).Element.XCoordinate, L(i).Element.YCoordinate, Debug_xx, Debug_yy) Then
+                    If FindProjectionPointToLine(SP.Y, SP.X, flowDirectionRAD, L(i).Element.X, L(i).Element.Y, Debug_xx, Debug_yy) Then
                         '--------------
                         If Math.Sqrt((SP.X - Debug_xx) ^ 2 + (SP.Y - Debug_yy) ^ 2) <= d Then
-                            Dim temp_Dist As Double = Math.Sqrt((L(i).Element.XCoordinate - Debug_xx) ^ 2 + (L(i).Element.YCoordinate - Debug_yy) ^ 2)
+                            Dim temp_Dist As Double = Math.Sqrt((L(i).Element.X - Debug_xx) ^ 2 + (L(i).Element.Y - Debug_yy) ^ 2)
                             If temp_Dist < min_Dist Then
                                 found = True
                                 min_Dist = temp_Dist

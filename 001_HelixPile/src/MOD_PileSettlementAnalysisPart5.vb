@@ -177,7 +177,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If Not IgnorePiles Then
                 For ii As Integer = 0 To F.Piles.Count - 1
-                    CalculateFlowPressuresPileCapSinglePile(MyN, DS, F.Piles(ii).Element.Pile, F.Piles(ii).Element.Results, F, FlowAngleRAD, ii)
+                    CalculateFlowPressuresPileCapSinglePile(MyN, DS, F.Piles(ii).Element.MyPile, F.Piles(ii).Element.MyRes, F, FlowAngleRAD, ii)
                 Next
             End If
 
@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If Not ii = iSP Then 'Check flow form all other piles to this one
                     Dim aX(3) As Double, aY(3) As Double 'Coordinates of the four points
 
-                    Dim D As Double = L(ii).Element.Pile.GetDiameterBasic(0, MyI)
+                    Dim D As Double = L(ii).Element.MyPile.GetDiameterBasic(0, MyI)
                     Dim H As Double = 30.0#
                     aX(0) = 0.0#
                     aX(1) = H * D
@@ -256,8 +256,8 @@ Partial Module MOD_PileSettlementAnalysis
                         ' the global origin. The rotation is skipped when the angle is 0.
                         GeometryHelpers.Rotate_CoordinatesMult(aX, aY, MiX, MiY, AngFlowRad)
                     End If
-                    MiX = L(ii).Element.XCoordinate
-                    MiY = CDbl(L(ii).Element.YCoordinate)
+                    MiX = L(ii).Element.X
+                    MiY = CDbl(L(ii).Element.Y)
                     GeometryHelpers.Move_Coordinates(aX, aY, MiX, MiY)
 
                     ' The function returns True on the first pile whose trapezoid contains this

@@ -67,10 +67,10 @@ Module MOD_PyPileGroup
                 ' The flag is set only for helical piles whose cylinder-method ultimate capacity
                 ' is below the individual-plate tension capacity at this stage. It is passed on to
                 ' ParseMeshPilegroup.
-                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.Results.FXcylinderMethod_ULT(ist) < ppiles(i).Element.Results.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
-                Pypiles(i).ParseMeshPilegroup(nodeindex, materialindex, elementindex, sectionindex, ppiles(i).Element.Results.StressPoints(ist), ist, ppiles(i).Element.Results.MyTipPlate, ppiles(i).Element.Results.MyPlates, OptForceHedInPlaneLoadToNode)
+                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.MyRes.FXcylinderMethod_ULT(ist) < ppiles(i).Element.MyRes.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
+                Pypiles(i).ParseMeshPilegroup(nodeindex, materialindex, elementindex, sectionindex, ppiles(i).Element.MyRes.StressPoints(ist), ist, ppiles(i).Element.MyRes.MyTipPlate, ppiles(i).Element.MyRes.MyPlates, OptForceHedInPlaneLoadToNode)
                 If slab.RigidPerimeterConnection Then
-                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialindex, sectionindex, nodeindex2, FS_RES)
+                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.MyPile, materialindex, sectionindex, nodeindex2, FS_RES)
 
                     For j = 0 To slab.slabnodes.Count - 1
                         ' WithinPerimeterTop takes coordinates relative to the pile centre, so the
@@ -90,7 +90,7 @@ Module MOD_PyPileGroup
 
                     Next
                 Else
-                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialindex, sectionindex, nodeindex2, FS_RES)
+                    Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.MyPile, materialindex, sectionindex, nodeindex2, FS_RES)
                     If Pypiles(i).lateralinfo.HeadIsFixedForRotation Then
                         ' The slab node is the retained node and the pile head is constrained. A
                         ' fixed head shares the three translations and rotations about x and y.
@@ -131,12 +131,12 @@ Module MOD_PyPileGroup
                 meshresults.allocateEigenResults(latoptions.NumModes)
 
                 For i = 0 To Pypiles.Count - 1
-                    For j = 0 To ppiles(i).Element.Results.StressPoints(ist).PYpileRES.GetUpperBound(0)
+                    For j = 0 To ppiles(i).Element.MyRes.StressPoints(ist).PYpileRES.GetUpperBound(0)
                         ' ReDim without Preserve discards any earlier mode shapes. The arrays hold
                         ' NumModes entries, indexed 0 to NumModes - 1.
-                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DxEigen(latoptions.NumModes - 1)
-                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DyEigen(latoptions.NumModes - 1)
-                        ReDim ppiles(i).Element.Results.StressPoints(ist).PYpileRES(j).DzEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.MyRes.StressPoints(ist).PYpileRES(j).DxEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.MyRes.StressPoints(ist).PYpileRES(j).DyEigen(latoptions.NumModes - 1)
+                        ReDim ppiles(i).Element.MyRes.StressPoints(ist).PYpileRES(j).DzEigen(latoptions.NumModes - 1)
                     Next
                 Next
                 ' The eigen command is written ahead of the static analysis lines, so it runs on
@@ -188,7 +188,7 @@ Module MOD_PyPileGroup
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
             For i = 0 To Pypiles.Count - 1
-                Pypiles(i).analysisResultsPilegroup(i, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
+                Pypiles(i).analysisResultsPilegroup(i, ppiles(i).Element.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).Element.MyRes.LateralPY(ist).PY)
             Next
 
             analysisResultsSprings(tclSaveDir, ist, slabsprings)
@@ -198,7 +198,7 @@ Module MOD_PyPileGroup
                 For mode = 1 To latoptions.NumModes
                     analysisResultsPilegroupSLabEigen(meshresults, mode, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
                     For i = 0 To Pypiles.Count - 1
-                        Pypiles(i).analysisResultsPilegroupEigen(i, mode, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
+                        Pypiles(i).analysisResultsPilegroupEigen(i, mode, ppiles(i).Element.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).Element.MyRes.LateralPY(ist).PY)
                     Next
                 Next
             End If
@@ -217,11 +217,11 @@ Module MOD_PyPileGroup
                 For i = 0 To Pypiles.Count - 1
                     ' The per-step pile results are rebuilt on every call. Each step gets a fresh
                     ' array the same length as PYpileRES, before the reader fills it.
-                    ppiles(i).Element.Results.StressPoints(ist).PYpileRESDyn = New List(Of PYpileResult())
+                    ppiles(i).Element.MyRes.StressPoints(ist).PYpileRESDyn = New List(Of PYpileResult())
                     For j = 0 To latoptions.DYN_N - 1
-                        Dim respy(ppiles(i).Element.Results.StressPoints(ist).PYpileRES.GetUpperBound(0)) As PYpileResult
-                        ppiles(i).Element.Results.StressPoints(ist).PYpileRESDyn.Add(respy)
-                        Pypiles(i).analysisResultsPilegroupdyna(i, j, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
+                        Dim respy(ppiles(i).Element.MyRes.StressPoints(ist).PYpileRES.GetUpperBound(0)) As PYpileResult
+                        ppiles(i).Element.MyRes.StressPoints(ist).PYpileRESDyn.Add(respy)
+                        Pypiles(i).analysisResultsPilegroupdyna(i, j, ppiles(i).Element.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).Element.MyRes.LateralPY(ist).PY)
                     Next
 
                 Next
@@ -278,10 +278,10 @@ Module MOD_PyPileGroup
                 ' as in CreateTclModel.
                 Dim nodeindex2 As Integer = ElementIndex + 1
                 Dim OptForceHedInPlaneLoadToNode As Boolean = False
-                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.Results.FXcylinderMethod_ULT(ist) < ppiles(i).Element.Results.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
-                Pypiles(i).ParseMeshPilegroup(NodeIndex, materialIndex, ElementIndex, sectionIndex, ppiles(i).Element.Results.StressPoints(ist), ist, ppiles(i).Element.Results.MyTipPlate, ppiles(i).Element.Results.MyPlates, OptForceHedInPlaneLoadToNode)
+                If ppiles(i).Element.IsHelical AndAlso ppiles(i).Element.MyRes.FXcylinderMethod_ULT(ist) < ppiles(i).Element.MyRes.FXindividualPlateTension_ULT(ist) Then OptForceHedInPlaneLoadToNode = True
+                Pypiles(i).ParseMeshPilegroup(NodeIndex, materialIndex, ElementIndex, sectionIndex, ppiles(i).Element.MyRes.StressPoints(ist), ist, ppiles(i).Element.MyRes.MyTipPlate, ppiles(i).Element.MyRes.MyPlates, OptForceHedInPlaneLoadToNode)
 
-                Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.Pile, materialIndex, sectionIndex, nodeindex2, FS_RES)
+                Dim TCLstring As Object = Pypiles(i).modelTCLpilegroup(ppiles(i).Element.MyPile, materialIndex, sectionIndex, nodeindex2, FS_RES)
                 If Pypiles(i).lateralinfo.HeadIsFixedForRotation Then
                     PrintLine(1, "equalDOF " & slab.getNode(xc(i), yc(i)) & "  " & TCLstring & " 1 2 3 4 5")
                 Else
@@ -331,7 +331,7 @@ Module MOD_PyPileGroup
             For i = 0 To Pypiles.Count - 1
                 ' The footing centroid coordinates are passed so pile results can be placed
                 ' relative to the footing.
-                Pypiles(i).analysisResultsPilegroupLORNETIA(foundation.Width, foundation.Depth, foundation.Length2, foundation.id & "p" & i, ppiles(i).Element.Results.StressPoints(ist), tclSaveDir, ppiles(i).Element.Results.LateralPY(ist).PY)
+                Pypiles(i).analysisResultsPilegroupLORNETIA(foundation.Width, foundation.Depth, foundation.Length2, foundation.id & "p" & i, ppiles(i).Element.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).Element.MyRes.LateralPY(ist).PY)
             Next
 
 

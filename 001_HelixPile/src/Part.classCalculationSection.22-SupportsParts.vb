@@ -64,7 +64,7 @@ Partial Public Class DesignSection
         Next
 
         For Each sne In Surcharges2
-            sne.Footing.Element.Pile.X += DX
+            sne.Footing.Element.MyPile.X += DX
         Next
 
         For Each s In Supports2

@@ -743,10 +743,10 @@ Friend Class Pier
 
                             ' Stops at the first pile without stress points, so later piles in
                             ' this footing are not plotted.
-                            If .Results.StressPoints Is Nothing Then Exit For
+                            If .MyRes.StressPoints Is Nothing Then Exit For
                             ' Plot scale is 0.3 of the last segment's end length: Lf 10 gives 3.
-                            Dim PQRmax As Double = 0.3 * .Pile.Li(.Pile.Li.Count - 1).Lf
-                            renderPlotMQdx(.Results.StressPoints(currentstg).X3D, .Results.StressPoints(currentstg).Y3D, .Results.StressPoints(currentstg).Z3D, .Results.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.Summary)
+                            Dim PQRmax As Double = 0.3 * .MyPile.Li(.MyPile.Li.Count - 1).Lf
+                            renderPlotMQdx(.MyRes.StressPoints(currentstg).X3D, .MyRes.StressPoints(currentstg).Y3D, .MyRes.StressPoints(currentstg).Z3D, .MyRes.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.Summary)
                         End With
                     Next
                 End If

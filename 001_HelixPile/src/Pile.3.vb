@@ -37,6 +37,12 @@ Partial Module MOD_PileClass
         Function Lfree() As Double
             Return MyPile.Lfree
         End Function
+        Function Name() As String
+            Name = MyPile.Name
+        End Function
+        Function GetLength() As Double
+            GetLength = MyPile.GetLength()
+        End Function
         ''' <summary>
         ''' Draws an inactive pile as a dashed grey line. An active pile is drawn in full: grout,
         ''' shaft, casing, fins, helices, header plate and stress labels.

@@ -47,34 +47,34 @@ Friend Class Pile
             fg26.modifySection(0)
             Me.Bents.Add(fg26)
 
-            Dim fg27 As New CylinderDrawings.PileRenderer
+            Dim fg27 As New MOD_PileClass.Pile
             CountryLookup.Project3D.DesignSections(0).Anchors3(0).Copy(fg27, False, False)
-            fg27.Pile.Index = 0
-            fg27.Pile.GeneralType = 0
-            fg27.Pile.Li(0).Li = BinaryResources.GetFloat(20)
-            fg27.Pile.Li(0).Lf = BinaryResources.GetFloat(14)
-            fg27.Pile.Li(0).dL = BinaryResources.GetFloat(14)
-            fg27.Pile.Li(0).NonHelicalIndex = 0
-            fg27.Pile.Lfix = BinaryResources.GetDouble(690)
-            fg27.Pile.Lfree = BinaryResources.GetDouble(9)
-            Me.PileCaps.Add(CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), fg27.Pile))
+            fg27.MyPile.Index = 0
+            fg27.MyPile.GeneralType = 0
+            fg27.MyPile.Li(0).Li = BinaryResources.GetFloat(20)
+            fg27.MyPile.Li(0).Lf = BinaryResources.GetFloat(14)
+            fg27.MyPile.Li(0).dL = BinaryResources.GetFloat(14)
+            fg27.MyPile.Li(0).NonHelicalIndex = 0
+            fg27.MyPile.Lfix = BinaryResources.GetDouble(690)
+            fg27.MyPile.Lfree = BinaryResources.GetDouble(9)
+            Me.PileCaps.Add(CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), fg27.MyPile))
             Me.PileCaps(Me.PileCaps.Count - 1).Thickness = BinaryResources.GetDouble(17)
             Me.PileCaps(Me.PileCaps.Count - 1).Width = BinaryResources.GetDouble(8)
             Me.PileCaps(Me.PileCaps.Count - 1).Eccentricity = BinaryResources.GetDouble(8)
             Me.PileCaps(Me.PileCaps.Count - 1).Length2 = BinaryResources.GetDouble(8)
             b += 1
         Loop While b <= 1
-        Dim tyu As New CylinderDrawings.PileRenderer
+        Dim tyu As New MOD_PileClass.Pile
         CountryLookup.DesignSections(0).Anchors3(0).Copy(tyu, False, False)
-        tyu.Pile.Index = 0
-        tyu.Pile.GeneralType = 0
-        tyu.Pile.Li(0).Li = BinaryResources.GetFloat(20)
-        tyu.Pile.Li(0).Lf = BinaryResources.GetFloat(14)
-        tyu.Pile.Li(0).dL = BinaryResources.GetFloat(14)
-        tyu.Pile.Li(0).NonHelicalIndex = 0
-        tyu.Pile.Lfix = BinaryResources.GetDouble(690)
-        tyu.Pile.Lfree = BinaryResources.GetDouble(9)
-        Me.PileCap = CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), tyu.Pile)
+        tyu.MyPile.Index = 0
+        tyu.MyPile.GeneralType = 0
+        tyu.MyPile.Li(0).Li = BinaryResources.GetFloat(20)
+        tyu.MyPile.Li(0).Lf = BinaryResources.GetFloat(14)
+        tyu.MyPile.Li(0).dL = BinaryResources.GetFloat(14)
+        tyu.MyPile.Li(0).NonHelicalIndex = 0
+        tyu.MyPile.Lfix = BinaryResources.GetDouble(690)
+        tyu.MyPile.Lfree = BinaryResources.GetDouble(9)
+        Me.PileCap = CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), tyu.MyPile)
         Me.PileCap.Thickness = BinaryResources.GetDouble(17)
     End Sub
     Sub New(ByVal startpt As pointLornetia, ByVal id As Integer)
@@ -601,10 +601,10 @@ Friend Class Pile
             foot.renderpilegraphics()
             If foot.PileSprings.Count > 0 And CountryLookup.DesignSections(secID).IsCalculated = True Then
                 For j As Integer = 0 To foot.Piles.Count - 1
-                    If foot.Piles(j).Element.Results.StressPoints Is Nothing Then
+                    If foot.Piles(j).Element.MyRes.StressPoints Is Nothing Then
                         Exit For
                     End If
-                    Dim TotalPileLength As Double = foot.Piles(j).Element.Pile.Li(foot.Piles(j).Element.Pile.Li.Count() - 1).Lf
+                    Dim TotalPileLength As Double = foot.Piles(j).Element.MyPile.Li(foot.Piles(j).Element.MyPile.Li.Count() - 1).Lf
                 Next
             End If
         Next

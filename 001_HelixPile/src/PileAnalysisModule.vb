@@ -26,11 +26,11 @@ Module PileAnalysisModule
             Next
             LoadGroup.Z = section.StartZ
 
-            If section.Footing.Element.Pile.PileInstallMethod = 0 Then
-                section.Footing.Element.Pile.PileInstallMethod = 1
+            If section.Footing.Element.MyPile.PileInstallMethod = 0 Then
+                section.Footing.Element.MyPile.PileInstallMethod = 1
             End If
 
-            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
+            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
             AP.Options.LateralAssume.AnalysisType = AnalysisType
             AP.Options.LateralAssume.HeadIsFixedForRotation = section.Footing.PileIsFixed
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
@@ -40,10 +40,10 @@ Module PileAnalysisModule
 
             Dim bh1 As BoringHelpers.Boring
             If Not IncludeFOS Then
-                bh1 = wall.BoringAtX(section.Footing.Element.XCoordinate(), 0, BH, pr.Borings, pr, False)
+                bh1 = wall.BoringAtX(section.Footing.Element.X(), 0, BH, pr.Borings, pr, False)
             Else
-                bh1 = pr.GetBoringAtFEM3D(section.Footing.Element.XCoordinate(), CDbl(section.Footing.Element.YCoordinate()), 0)
-                If bh1 Is Nothing Then bh1 = wall.BoringAtX(section.Footing.Element.XCoordinate(), 0, BH, pr.Borings, pr, False)
+                bh1 = pr.GetBoringAtFEM3D(section.Footing.Element.X(), CDbl(section.Footing.Element.Y()), 0)
+                If bh1 Is Nothing Then bh1 = wall.BoringAtX(section.Footing.Element.X(), 0, BH, pr.Borings, pr, False)
 
             End If
             Dim wbh As New SummaryTableBuilder.LoadCalculator
@@ -53,7 +53,7 @@ Module PileAnalysisModule
             cult.Values.Add(BinaryResources.GetDouble(9))
 
             Try
-                Call NHbar.AnalyzeDeepEX(pr, BH, wall, section.Footing.Element.Pile, AP.Options, section.Results, bh1, LoadGroup, wbh, True, False, Nothing)
+                Call NHbar.AnalyzeDeepEX(pr, BH, wall, section.Footing.Element.MyPile, AP.Options, section.Results, bh1, LoadGroup, wbh, True, False, Nothing)
             Catch ex As Exception
 
             End Try
@@ -123,11 +123,11 @@ Module PileAnalysisModule
             Next
             LoadGroup.Z = section.StartZ
 
-            If section.Footing.Element.Pile.PileInstallMethod = 0 Then
-                section.Footing.Element.Pile.PileInstallMethod = 1
+            If section.Footing.Element.MyPile.PileInstallMethod = 0 Then
+                section.Footing.Element.MyPile.PileInstallMethod = 1
             End If
 
-            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
+            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
             AP.Options.LateralAssume.AnalysisType = 5
             AP.Options.LateralAssume.HeadIsFixedForRotation = section.Footing.PileIsFixed
 
@@ -135,11 +135,11 @@ Module PileAnalysisModule
             NHbar.IsGrouted = False
             Dim bh1 As BoringHelpers.Boring
             Dim L As Double
-            bh1 = wall.BoringAtX(section.Footing.Element.XCoordinate(), 0, BH, pr.Borings, pr, False)
+            bh1 = wall.BoringAtX(section.Footing.Element.X(), 0, BH, pr.Borings, pr, False)
             Dim series As New LoadAnalysis.LoadSeries
-            L = section.Footing.Element.Pile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            L = section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
             series.Values.Add(BinaryResources.GetDouble(9))
-            Dim dwall As Double = section.Footing.Element.ZCoordinate() - LoadHeightAboveGround
+            Dim dwall As Double = section.Footing.Element.Z() - LoadHeightAboveGround
             Dim LengthOfpile As Double = dwall / System.Math.Sin(GeometryHelpers.ToRadians(section.Footing.Element.Angle()))
             Dim axialforceAtpilehead As Double = BinaryResources.GetDouble(9)
 
@@ -153,7 +153,7 @@ Module PileAnalysisModule
             AP.Options.LateralAssume.PYmult(3).P = axialforceAtpilehead
             AP.Options.LateralAssume.PYmult(3).y = BinaryResources.GetDouble(9)
 
-            AP.Options.LateralAssume.PYmult(2).D = section.Footing.Element.Pile.GetLength
+            AP.Options.LateralAssume.PYmult(2).D = section.Footing.Element.MyPile.GetLength
             AP.Options.LateralAssume.PYmult(2).P = axialforceAtpilehead
             AP.Options.LateralAssume.PYmult(2).y = BinaryResources.GetDouble(9)
 
@@ -173,7 +173,7 @@ Module PileAnalysisModule
                 AP.Options.LateralAssume.AnalysisType = 1
             End If
             Try
-                Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
+                Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.MyPile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
             Catch ex As Exception
             End Try
             Return outputCurve
@@ -200,16 +200,16 @@ Module PileAnalysisModule
 
 
 
-            If section.Footing.Element.Pile.PileInstallMethod = 0 Then
-                section.Footing.Element.Pile.PileInstallMethod = 1
+            If section.Footing.Element.MyPile.PileInstallMethod = 0 Then
+                section.Footing.Element.MyPile.PileInstallMethod = 1
             End If
-            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
+            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
             AP.Options.LateralAssume.AnalysisType = 0
             AP.Options.LateralAssume.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             NHbar.SupportElements = section.FemResults
-            section.Footing.Element.Pile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
             Dim cult As New LoadAnalysis.LoadSeries
             cult.Values.Add(BinaryResources.GetDouble(9))
 
@@ -236,12 +236,12 @@ Module PileAnalysisModule
                 outputCurve.FxTension(ss) = Math.Min(section.AxialForces(ss), BinaryResources.GetDouble(8))
             Next
 
-            section.Footing.Element.Pile.LuV = section.LuV
+            section.Footing.Element.MyPile.LuV = section.LuV
 
 
             Try
-                section.Footing.Element.Pile.Li(0).NonHelicalIndex = section.Index
-                Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
+                section.Footing.Element.MyPile.Li(0).NonHelicalIndex = section.Index
+                Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.MyPile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
             Catch ex As Exception
             End Try
 
@@ -267,16 +267,16 @@ Module PileAnalysisModule
 
 
 
-            If section.Footing.Element.Pile.PileInstallMethod = 0 Then
-                section.Footing.Element.Pile.PileInstallMethod = 1
+            If section.Footing.Element.MyPile.PileInstallMethod = 0 Then
+                section.Footing.Element.MyPile.PileInstallMethod = 1
             End If
-            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
+            Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
             AP.Options.LateralAssume.AnalysisType = -1
             AP.Options.PerformDepthAnalysis = False
             AP.Options.LateralAssume.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
-            section.Footing.Element.Pile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
             Dim cult As New LoadAnalysis.LoadSeries
             cult.Values.Add(BinaryResources.GetDouble(9))
 
@@ -306,7 +306,7 @@ Module PileAnalysisModule
                     Try
 
                         Dim bhindex As Integer = wall.Walls(piinde).Stages(i).DR_Side
-                        NHbar.AnalyzeOneStageDeepEX(pr, i, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bhh, LoadGroup, wbh, True, False, Nothing, bhindex)
+                        NHbar.AnalyzeOneStageDeepEX(pr, i, BH, wall, section.Footing.Element.MyPile, AP.Options, outputCurve, bhh, LoadGroup, wbh, True, False, Nothing, bhindex)
                     Catch ex As Exception
 
                     End Try

@@ -154,7 +154,7 @@ Partial Module PileAnalysisModule4
                     Dim OnLine As Boolean
                     Dim x0, y0 As Double
 
-                    OnLine = GeometryHelpers.FindProjectionPointToLine(Piles.Y, Piles.X, z0, FootingPiles(i).Element.XCoordinate, FootingPiles(i).Element.YCoordinate, x0, y0)
+                    OnLine = GeometryHelpers.FindProjectionPointToLine(Piles.Y, Piles.X, z0, FootingPiles(i).Element.X, FootingPiles(i).Element.Y, x0, y0)
 
                     If OnLine = True Then
 
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
                         If PerpendicularDistance <= ClearDistanceDefault Then
 
                             Dim ParallelDistance As Double
-                            ParallelDistance = Math.Sqrt((FootingPiles(i).Element.XCoordinate - x0) ^ 2 + (FootingPiles(i).Element.YCoordinate - y0) ^ 2)
+                            ParallelDistance = Math.Sqrt((FootingPiles(i).Element.X - x0) ^ 2 + (FootingPiles(i).Element.Y - y0) ^ 2)
 
                             If ParallelDistance < ClearDistance Then
 

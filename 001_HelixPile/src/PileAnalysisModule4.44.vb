@@ -321,7 +321,7 @@ Partial Friend Module PileAnalysisModule4
             Dim firstLoads As SummaryTableBuilder.LoadCalculator = Nothing
             Dim secondLoads As SummaryTableBuilder.LoadCalculator = Nothing
             Dim startIndex As Integer = 0
-            Return PerformLateralAnalysisOneStage(WallSpecies, CalculatedPhase, True, CProject, CProject.Anchors3(0).Pile, CProject.Stages(WallSpecies).GeneralInfo, CProject.Anchors3(0).Results, CProject.Anchors3(0).MyLoads, CProject.Anchors3(0).Calculation, Tolerance, firstLoads, IterationCount, ShowProgress, secondLoads, CModel, IsSilent, startIndex)
+            Return PerformLateralAnalysisOneStage(WallSpecies, CalculatedPhase, True, CProject, CProject.Anchors3(0).MyPile, CProject.Stages(WallSpecies).GeneralInfo, CProject.Anchors3(0).MyRes, CProject.Anchors3(0).MyLoads, CProject.Anchors3(0).myLoadsTrap, Tolerance, firstLoads, IterationCount, ShowProgress, secondLoads, CModel, IsSilent, startIndex)
         End Function
 
     End Class

@@ -185,14 +185,14 @@ Partial Module PileAnalysisModule4
             Dim sp = New List(Of MOD_Helical.Helical_Pile)
             Dim stResults As PileProfileModule.AnalysisProfile
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Capi.Piles(i).Element.Results.MyTipPlate.RedimStages(current_stage)
+                Capi.Piles(i).Element.MyRes.MyTipPlate.RedimStages(current_stage)
                 If Optimize Then
-                    stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
+                    stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
                 End If
                 If (If(Optimize, 1, 0) = BinaryResources.GetInt(1)) Or (stResults Is Nothing) Then
                     stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
                     stResults.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(P.ProjectInfo)
-                    stResults.MethodCodes.Add(Capi.Piles(i).Element.Pile.PileInstallMethod)
+                    stResults.MethodCodes.Add(Capi.Piles(i).Element.MyPile.PileInstallMethod)
                     P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options)
                 End If
                 stResults.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
@@ -204,44 +204,44 @@ Partial Module PileAnalysisModule4
                 Piloadlist(i).CalculateAllLoadsAllStages(P, -1)
                 BeamElementloadlist.Add(New SummaryTableBuilder.LoadCalculator)
                 Dim Fy As New MOD_Helical.Helical_Pile
-                Capi.Piles(i).Element.Pile.CopySupport(Capi.Piles(i).Element.Pile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
+                Capi.Piles(i).Element.MyPile.CopySupport(Capi.Piles(i).Element.MyPile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
                 For j = BinaryResources.GetInt(1) To Fy.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Fy.Z = Capi.BaseElevation
                 Next
                 sp.Add(Fy)
                 stlists.Add(stResults.Options)
-                Capi.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
+                Capi.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
             Next
             Dim bo1 As New PileAnalyzer
             LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
             If Capi.Piles.Count > BinaryResources.GetInt(0) Then
                 For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Capi.Piles(i).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                    Capi.Piles(i).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 Dim Length1 = Capi.Piles(i).Element.nPlates()
-                Capi.Piles(i).Element.Results.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
+                Capi.Piles(i).Element.MyRes.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Capi.Piles(i).Element.Results.IsActive(j) = Capi.IsActive(j)
+                    Capi.Piles(i).Element.MyRes.IsActive(j) = Capi.IsActive(j)
                 Next
 
-                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.XCoordinate(), BinaryResources.GetInt(1), Soils)
+                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.X(), BinaryResources.GetInt(1), Soils)
 
                 Dim st = SetPileGroupHelicalAssumptionsListForFTpile(Capi.Piles(i), Capi, P, Optimize)
 
-                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Results, BH, Piloadlist(i), BeamElementloadlist(i),
+                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.MyPile, st, Capi.Piles(i).Element.MyRes, BH, Piloadlist(i), BeamElementloadlist(i),
                                  BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
 
-                Capi.Piles(i).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
 
 
-                ReDim Preserve Capi.Piles(i).Element.Results.LateralPY(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Preserve Capi.Piles(i).Element.MyRes.LateralPY(nstages + BinaryResources.GetInt(0) - 1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralPY(j), st(j))
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralPY_YY(j), st(j))
+                    Call Capi.Piles(i).Element.MyRes.Redim_LateralStageResults(Capi.Piles(i).Element.MyRes.LateralPY(j), st(j))
+                    Call Capi.Piles(i).Element.MyRes.Redim_LateralStageResults(Capi.Piles(i).Element.MyRes.LateralPY_YY(j), st(j))
 
                 Next
 

@@ -73,17 +73,17 @@ Partial Friend Module PileAnalysisModule4
                 Dim loadGroups As New List(Of Loads.LoadGroup)
                 Dim supports As New List(Of MOD_Helical.Helical_Pile)
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    footingData.Piles(pileIndex).Element.Results.MyTipPlate.RedimStages(nStagesRedim)
+                    footingData.Piles(pileIndex).Element.MyRes.MyTipPlate.RedimStages(nStagesRedim)
                     Dim profile As PileProfileModule.AnalysisProfile = Nothing
                     If useProfiles Then
-                        profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, project.GeneralInfo)
+                        profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, project.GeneralInfo)
                     End If
                     ' Falls back to a fresh profile built from one stage's settings when no
                     ' applicable profile was found.
                     If If(useProfiles, 1, 0) = BinaryResources.GetInt(1) Or profile Is Nothing Then
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                        profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
+                        profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod)
                         section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options)
                     End If
                     ' These overrides apply to whichever profile was chosen, looked up or freshly
@@ -97,7 +97,7 @@ Partial Friend Module PileAnalysisModule4
                     loadGroups(pileIndex).CalculateAllLoadsAllStages(section, -1)
                     loadCombinations.Add(New SummaryTableBuilder.LoadCalculator)
                     Dim support As New MOD_Helical.Helical_Pile
-                    footingData.Piles(pileIndex).Element.Pile.CopySupport(footingData.Piles(pileIndex).Element.Pile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
+                    footingData.Piles(pileIndex).Element.MyPile.CopySupport(footingData.Piles(pileIndex).Element.MyPile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
                     For k As Integer = BinaryResources.GetInt(1) To support.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         support.Z = footingData.BaseElevation
                     Next
@@ -105,7 +105,7 @@ Partial Friend Module PileAnalysisModule4
                     analysisSettings.Add(profile.Options)
                     ' Input data is resized for nStages only after CopySupport above, so the
                     ' support copy sees the pile's data before the resize.
-                    footingData.Piles(pileIndex).Element.Pile.Redim_InputDataNstages(nStages, BinaryResources.GetInt(0) <> 0)
+                    footingData.Piles(pileIndex).Element.MyPile.Redim_InputDataNstages(nStages, BinaryResources.GetInt(0) <> 0)
                 Next
                 Dim analyzer As New PileAnalyzer
                 ' Module-level flag that brackets the per-pile analysis loop. Other code reading
@@ -113,37 +113,37 @@ Partial Friend Module PileAnalysisModule4
                 PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
                 If footingData.Piles.Count > BinaryResources.GetInt(0) Then
                     For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        footingData.Piles(pileIndex).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                        footingData.Piles(pileIndex).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                     Next
                 End If
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim plateCount As Integer = footingData.Piles(pileIndex).Element.nPlates()
                     ' Results must be resized for nStages before the per-stage active flags and
                     ' Analyze write into them.
-                    footingData.Piles(pileIndex).Element.Results.Redim_ResultsNstages(nStages, BinaryResources.GetInt(1) <> 0, plateCount)
+                    footingData.Piles(pileIndex).Element.MyRes.Redim_ResultsNstages(nStages, BinaryResources.GetInt(1) <> 0, plateCount)
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
                         ' Each pile takes the footing's active flag for every stage, so an
                         ' inactive footing stage is inactive for all its piles.
-                        footingData.Piles(pileIndex).Element.Results.IsActive(stageIndex) = footingData.IsActive(stageIndex)
+                        footingData.Piles(pileIndex).Element.MyRes.IsActive(stageIndex) = footingData.IsActive(stageIndex)
                     Next
                     ' The boring is picked at the pile's own X, so piles at different X positions
                     ' can see different soil profiles.
-                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
+                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
                     ' Holds one settings entry per stage, in stage order. It is indexed by
                     ' stageIndex below with the same bounds.
                     Dim stageAssumptions As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
-                    analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
+                    analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.MyPile, stageAssumptions, footingData.Piles(pileIndex).Element.MyRes, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
                     ' Overwritten after Analyze, so whatever Analyze left in cb for DX, M and Fx
                     ' is not kept.
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
                     ' Preserve keeps existing per-stage entries of bx. by is not resized here, so
                     ' it must already hold an entry for every stageIndex used below.
-                    ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve footingData.Piles(pileIndex).Element.MyRes.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY(stageIndex), stageAssumptions(stageIndex))
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.MyRes.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.MyRes.LateralPY(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.MyRes.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.MyRes.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
                     Next
                 Next
                 PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
@@ -210,16 +210,16 @@ Partial Friend Module PileAnalysisModule4
                     ' Resizing only at stage 0 keeps results written by earlier stages when later
                     ' stages are built.
                     If stage = 0 Then
-                        footingData.Piles(pileIndex).Element.Results.MyTipPlate.RedimStages(nStagesRedim)
+                        footingData.Piles(pileIndex).Element.MyRes.MyTipPlate.RedimStages(nStagesRedim)
                     End If
                     Dim profile As PileProfileModule.AnalysisProfile = Nothing
                     If useProfiles Then
-                        profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, project.GeneralInfo)
+                        profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, project.GeneralInfo)
                     End If
                     If If(useProfiles, 1, 0) = BinaryResources.GetInt(1) Or profile Is Nothing Then
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(section.ProjectInfo)
-                        profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
+                        profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod)
                         section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options)
                     End If
                     profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
@@ -231,14 +231,14 @@ Partial Friend Module PileAnalysisModule4
                     loadGroups(pileIndex).CalculateAllLoadsAllStages(section, -1)
                     loadCombinations.Add(New SummaryTableBuilder.LoadCalculator)
                     Dim support As New MOD_Helical.Helical_Pile
-                    footingData.Piles(pileIndex).Element.Pile.CopySupport(footingData.Piles(pileIndex).Element.Pile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
+                    footingData.Piles(pileIndex).Element.MyPile.CopySupport(footingData.Piles(pileIndex).Element.MyPile, support, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
                     For k As Integer = BinaryResources.GetInt(1) To support.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         support.Z = footingData.BaseElevation
                     Next
                     supports.Add(support)
                     analysisSettings.Add(profile.Options)
                     If stage = 0 Then
-                        footingData.Piles(pileIndex).Element.Pile.Redim_InputDataNstages(nStages, BinaryResources.GetInt(0) <> 0)
+                        footingData.Piles(pileIndex).Element.MyPile.Redim_InputDataNstages(nStages, BinaryResources.GetInt(0) <> 0)
                     End If
                 Next
                 Dim analyzer As New PileAnalyzer
@@ -246,26 +246,26 @@ Partial Friend Module PileAnalysisModule4
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim plateCount As Integer = footingData.Piles(pileIndex).Element.nPlates()
                     If stage = 0 Then
-                        footingData.Piles(pileIndex).Element.Results.Redim_ResultsNstages(nStages, BinaryResources.GetInt(1) <> 0, plateCount)
+                        footingData.Piles(pileIndex).Element.MyRes.Redim_ResultsNstages(nStages, BinaryResources.GetInt(1) <> 0, plateCount)
                     End If
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
-                        footingData.Piles(pileIndex).Element.Results.IsActive(stageIndex) = footingData.IsActive(stageIndex)
+                        footingData.Piles(pileIndex).Element.MyRes.IsActive(stageIndex) = footingData.IsActive(stageIndex)
                     Next
-                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
+                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
                     Dim stageAssumptions As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
-                    analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
+                    analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.MyPile, stageAssumptions, footingData.Piles(pileIndex).Element.MyRes, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.MyRes.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
                     If stage = 0 Then
-                        ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
+                        ReDim Preserve footingData.Piles(pileIndex).Element.MyRes.LateralPY(nStages + BinaryResources.GetInt(0) - 1)
                     End If
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.MyRes.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.MyRes.LateralPY(stageIndex), stageAssumptions(stageIndex))
                         End If
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.MyRes.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.MyRes.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
                         End If
                     Next
                 Next
@@ -313,7 +313,7 @@ Partial Friend Module PileAnalysisModule4
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' Uses this pile's stage entry from b.as, so that entry must exist for the
                     ' given stage.
-                    Dim trapLoads As SummaryTableBuilder.LoadCalculator = GenerateWaveTrapLoadForLateralAnalysis(footingData.Piles(pileIndex).Element.Results.StressPoints(stage), footingData.Piles(pileIndex).Element.Pile, section, stage)
+                    Dim trapLoads As SummaryTableBuilder.LoadCalculator = GenerateWaveTrapLoadForLateralAnalysis(footingData.Piles(pileIndex).Element.MyRes.StressPoints(stage), footingData.Piles(pileIndex).Element.MyPile, section, stage)
                     ' Segments are appended, not replaced. Calling this twice for the same stage
                     ' adds the trap loads twice.
                     combinations(pileIndex).Segments.AddRange(trapLoads.Segments)
@@ -331,7 +331,7 @@ Partial Friend Module PileAnalysisModule4
             If useProfiles Then
                 ' When useProfiles is set, a profile matching the pile's install method is
                 ' required, because the result is used without a Nothing check.
-                Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
+                Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
                 ' These overrides change profile.Options only. The per-stage settings receive just
                 ' the bearing capacity, shaft friction, adhesion and DfrCurrent values copied
                 ' below.
@@ -382,7 +382,7 @@ Partial Friend Module PileAnalysisModule4
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' When useProfiles is set, every pile's install method must have an applicable
                     ' profile, because it is dereferenced directly.
-                    Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
+                    Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
                     profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)

@@ -44,47 +44,47 @@ Partial Module PileAnalysisModule4
                 Call SetFreeLengthForInternalPilesAuto(stage, footing, section, soilLayers, axialFactors, project)
             End If
             For pileIndex As Integer = 0 To footing.Piles.Count - 1
-                Call AdjustPYfactorsForLatAnalysis(lateralFactors(pileIndex).Values, pySettings(pileIndex), stage, piles(pileIndex).Element.Pile.GetLength())
-                pileX = piles(pileIndex).Element.Pile.X
+                Call AdjustPYfactorsForLatAnalysis(lateralFactors(pileIndex).Values, pySettings(pileIndex), stage, piles(pileIndex).Element.MyPile.GetLength())
+                pileX = piles(pileIndex).Element.MyPile.X
                 ' The boring is chosen at the X where the pile meets the surface in this stage,
                 ' not at the pile's plan X.
-                Dim surfacePoint As System.Drawing.Point = piles(pileIndex).Element.Pile.PileSurfaceIntersect(stage, section)
+                Dim surfacePoint As System.Drawing.Point = piles(pileIndex).Element.MyPile.PileSurfaceIntersect(stage, section)
                 pileX = CDbl(surfacePoint.X)
                 Dim boring As BoringHelpers.Boring = section.BoringAtX(pileX, stage, soilLayers)
-                Dim anchorIndex As Integer = piles(pileIndex).Element.Pile.Index
+                Dim anchorIndex As Integer = piles(pileIndex).Element.MyPile.Index
                 ' Piles that are not helical use entry 0 of the helical anchor table at the
                 ' addPileProperties call.
-                If piles(pileIndex).Element.Pile.IsHelical = False Then
+                If piles(pileIndex).Element.MyPile.IsHelical = False Then
                     anchorIndex = 0
                 End If
                 'Add springs
-                Call SetPileAxialPYspringsForOpenSees(stage, loadGroups(pileIndex), section, piles(pileIndex).Element.Pile, pySettings(pileIndex), piles(pileIndex).Element.Results, True)
+                Call SetPileAxialPYspringsForOpenSees(stage, loadGroups(pileIndex), section, piles(pileIndex).Element.MyPile, pySettings(pileIndex), piles(pileIndex).Element.MyRes, True)
                 'Adjust pile resonse for lateral group analysis
                 If axialFactors(pileIndex).IsValid = True Then
                     ' The two branches mirror each other: a valid series passes its factor as a
                     ' divisor of the constant, otherwise the factor is passed directly. With
                     ' Double division, a zero factor gives an infinite value rather than an error.
-                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Results.StressPoints(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / axialFactors(pileIndex).Values(stage), 0)
+                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.MyRes.StressPoints(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / axialFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Results.StressPoints(stage), axialFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.MyRes.StressPoints(stage), axialFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 ' Helix responses are optional. Forward and reverse curves of each helix get the
                 ' same factor.
-                If piles(pileIndex).Element.Results.MyPlates IsNot Nothing Then
-                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.MyPlates.GetUpperBound(0)
+                If piles(pileIndex).Element.MyRes.MyPlates IsNot Nothing Then
+                    For helixIndex As Integer = 0 To piles(pileIndex).Element.MyRes.MyPlates.GetUpperBound(0)
                         If pyFactors(pileIndex).IsValid = True Then
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPYtension(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyPlates(helixIndex).MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyPlates(helixIndex).MyPYtension(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                         Else
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyPlates(helixIndex).MyPYtension(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyPlates(helixIndex).MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyPlates(helixIndex).MyPYtension(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                         End If
                     Next
                 End If
                 If pyFactors(pileIndex).IsValid = True Then
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyTipPlate.MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyTipPlate.MyPY(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.MyTipPlate.MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.MyRes.MyTipPlate.MyPY(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 Dim pileSoilModel As New PileAnalysisModule2.PileModel
                 Dim multipliersX As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
@@ -127,12 +127,12 @@ Partial Module PileAnalysisModule4
                             factorsAlongY.Add(factorsX(pileIndex).Values(valueIndex) + ratio * (factorsY(pileIndex).Values(valueIndex) - factorsX(pileIndex).Values(valueIndex)))
                         Next
                     End If
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongX, multipliersX, stage, piles(pileIndex).Element.Pile.GetLength())
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongY, multipliersY, stage, piles(pileIndex).Element.Pile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongX, multipliersX, stage, piles(pileIndex).Element.MyPile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongY, multipliersY, stage, piles(pileIndex).Element.MyPile.GetLength())
                     pileSoilModel.inputGeneral(multipliersX, multipliersY, 0)
                 Else
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsX(pileIndex).Values, multipliersX, stage, piles(pileIndex).Element.Pile.GetLength())
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsY(pileIndex).Values, multipliersY, stage, piles(pileIndex).Element.Pile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsX(pileIndex).Values, multipliersX, stage, piles(pileIndex).Element.MyPile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsY(pileIndex).Values, multipliersY, stage, piles(pileIndex).Element.MyPile.GetLength())
                     pileSoilModel.inputGeneral(multipliersX, multipliersY, 0)
                 End If
                 Dim waterLevel As Double = FlowBoundaryHelpers.Water_EL(stage, pileX, section, waterIndex)
@@ -153,9 +153,9 @@ Partial Module PileAnalysisModule4
                 Next
                 ' The correction is referenced to the top of the first layer of the boring.
                 If pySettings(pileIndex).LateralAssume.IgnoreGeorgiadisCorrect = False Then Call pileSoilModel.ImplementGeorgiadisCorrection(boring.EL(1))
-                Call pileSoilModel.addPileProperties(CountryLookup.HelicalAnchors(anchorIndex), piles(pileIndex).Element.Pile, piles(pileIndex).Element.Results)
+                Call pileSoilModel.addPileProperties(CountryLookup.HelicalAnchors(anchorIndex), piles(pileIndex).Element.MyPile, piles(pileIndex).Element.MyRes)
                 Call pileSoilModel.addPointDynamicLoads(loadGroups(pileIndex), stage)
-                Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.Pile.IsPrestressed(stage), footing.Piles(pileIndex).Element.Pile.Prestress(stage), footing.Piles(pileIndex).Element.Pile.Lfree)
+                Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.MyPile.IsPrestressed(stage), footing.Piles(pileIndex).Element.MyPile.Prestress(stage), footing.Piles(pileIndex).Element.MyPile.Lfree)
                 ' Trapezoid loads are optional: the list may be Nothing or hold Nothing entries.
                 If trapezoidLoads Is Nothing = False AndAlso trapezoidLoads.Count - 1 > pileIndex AndAlso trapezoidLoads(pileIndex) Is Nothing = False Then
                     Call pileSoilModel.addTrapezoidLoads(trapezoidLoads(pileIndex), stage)
@@ -167,18 +167,18 @@ Partial Module PileAnalysisModule4
                 Dim footingPile As FootingModule.FootingPile = footing.Piles(pileIndex)
                 ' Each call appends one entry per pile and nothing is cleared here, so running the
                 ' same stage again adds another entry.
-                footingPile.Element.Results.Px_Group.Values.Add(factorsX(pileIndex).Values(stage))
-                footingPile.Element.Results.Py_Group.Values.Add(factorsY(pileIndex).Values(stage))
-                footingPile.Element.Results.Pz_Group.Values.Add(axialFactors(pileIndex).Values(stage))
-                footingPile.Element.Results.Pz_Bearing_Group.Values.Add(pyFactors(pileIndex).Values(stage))
+                footingPile.Element.MyRes.Px_Group.Values.Add(factorsX(pileIndex).Values(stage))
+                footingPile.Element.MyRes.Py_Group.Values.Add(factorsY(pileIndex).Values(stage))
+                footingPile.Element.MyRes.Pz_Group.Values.Add(axialFactors(pileIndex).Values(stage))
+                footingPile.Element.MyRes.Pz_Bearing_Group.Values.Add(pyFactors(pileIndex).Values(stage))
             Next
             slabModel = New PileSlabAnalysis.SlabPileModel
             pileXs = New List(Of Single)
             pileYs = New List(Of Single)
             For pileIndex As Integer = 0 To footing.Piles.Count - 1
                 ' Pile positions are passed in single precision.
-                pileXs.Add(CSng(footing.Piles(pileIndex).Element.XCoordinate))
-                pileYs.Add(CSng(footing.Piles(pileIndex).Element.YCoordinate))
+                pileXs.Add(CSng(footing.Piles(pileIndex).Element.X))
+                pileYs.Add(CSng(footing.Piles(pileIndex).Element.Y))
             Next
             ' For these three unit systems the modulus factor comes from the length unit factor.
             ' Otherwise the stress unit factor is used. Only the elastic modulus is scaled by it.

@@ -25,60 +25,60 @@ Partial Module PileAnalysisModule4
             ' the threshold. Smaller groups keep whatever flag they already had.
             If Struc.Piles.Count > BinaryResources.GetInt(0) Then
                 For ini = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Struc.Piles(ini).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                    Struc.Piles(ini).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
 
             For mpi As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
 
-                AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.Pile.GetLength)
+                AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.MyPile.GetLength)
 
                 Dim MyLayer As Integer
-                Dim hrn As Double = MyPiles(mpi).Element.Pile.X
-                Dim op As Point = MyPiles(mpi).Element.Pile.PileSurfaceIntersect(g, Boring)
+                Dim hrn As Double = MyPiles(mpi).Element.MyPile.X
+                Dim op As Point = MyPiles(mpi).Element.MyPile.PileSurfaceIntersect(g, Boring)
                 ' The boring is sampled where the pile crosses the ground surface, not at the
                 ' pile's head X.
                 hrn = op.X
 
                 Dim s As BoringHelpers.Boring = Boring.BoringAtX(hrn, g, CinaticLayers)
 
-                Dim id As Integer = MyPiles(mpi).Element.Pile.Index
+                Dim id As Integer = MyPiles(mpi).Element.MyPile.Index
 
-                If MyPiles(mpi).Element.Pile.IsHelical = False Then id = BinaryResources.GetInt(1)
+                If MyPiles(mpi).Element.MyPile.IsHelical = False Then id = BinaryResources.GetInt(1)
 
-                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), Boring, MyPiles(mpi).Element.Pile, SoilProperties(mpi), MyPiles(mpi).Element.Results, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), Boring, MyPiles(mpi).Element.MyPile, SoilProperties(mpi), MyPiles(mpi).Element.MyRes, BinaryResources.GetInt(0) <> 0)
 
                 ' A valid N22 series puts the constant divided by the stage value into the third
                 ' slot. Otherwise the raw stage value goes into the second slot.
                 If N22(mpi).IsValid = True Then
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.StressPoints(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.MyRes.StressPoints(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.StressPoints(g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.MyRes.StressPoints(g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
-                If MyPiles(mpi).Element.Results.MyPlates IsNot Nothing Then
+                If MyPiles(mpi).Element.MyRes.MyPlates IsNot Nothing Then
 
                     Dim l As Integer
                     ' Both the p and q curves of every ar set get the same T11 factor, so the two
                     ' stay consistent with each other.
-                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.MyRes.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                         If T11(mpi).IsValid = True Then
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPYtension(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyPlates(l).MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyPlates(l).MyPYtension(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyPlates(l).MyPYtension(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyPlates(l).MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyPlates(l).MyPYtension(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 ' The bh curve is scaled with the same T11 rule as the ar curves above.
                 If T11(mpi).IsValid = True Then
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyTipPlate.MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyTipPlate.MyPY(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.MyTipPlate.MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.MyRes.MyTipPlate.MyPY(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim TimorProgram As New PileAnalysisModule2.PileModel
@@ -142,16 +142,16 @@ Partial Module PileAnalysisModule4
                         Next
 
                     End If
-                    AdjustPYfactorsForLatAnalysisXY(N22_rot, Timor_lProgram, g, MyPiles(mpi).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(N11_bak, Timor_LLL, g, MyPiles(mpi).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(N22_rot, Timor_lProgram, g, MyPiles(mpi).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(N11_bak, Timor_LLL, g, MyPiles(mpi).Element.MyPile.GetLength)
 
                     TimorProgram.inputGeneral(Timor_lProgram, Timor_LLL, BinaryResources.GetInt(1))
 
 
                 Else
 
-                    AdjustPYfactorsForLatAnalysisXY(T22(mpi).Values, Timor_lProgram, g, MyPiles(mpi).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(T12(mpi).Values, Timor_LLL, g, MyPiles(mpi).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(T22(mpi).Values, Timor_lProgram, g, MyPiles(mpi).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(T12(mpi).Values, Timor_LLL, g, MyPiles(mpi).Element.MyPile.GetLength)
 
                     TimorProgram.inputGeneral(Timor_lProgram, Timor_LLL, BinaryResources.GetInt(1))
 
@@ -184,20 +184,20 @@ Partial Module PileAnalysisModule4
                     TimorProgram.ImplementGeorgiadisCorrection(s.EL(BinaryResources.GetInt(0)))
                 End If
 
-                TimorProgram.addPileProperties(CountryLookup.HelicalAnchors(id), MyPiles(mpi).Element.Pile, MyPiles(mpi).Element.Results)
+                TimorProgram.addPileProperties(CountryLookup.HelicalAnchors(id), MyPiles(mpi).Element.MyPile, MyPiles(mpi).Element.MyRes)
                 TimorProgram.addPointLoads(MyLoads(mpi), g)
                 TimorProgram.addPointDynamicLoads(MyLoads(mpi), g)
                 ' Prestress is read from Struc.Piles while the other properties come from MyPiles,
                 ' so both lists must describe the same pile at each index.
-                TimorProgram.addPrestress(Struc.Piles(mpi).Element.Pile.IsPrestressed(g), Struc.Piles(mpi).Element.Pile.Prestress(g), Struc.Piles(mpi).Element.Pile.Lfree)
+                TimorProgram.addPrestress(Struc.Piles(mpi).Element.MyPile.IsPrestressed(g), Struc.Piles(mpi).Element.MyPile.Prestress(g), Struc.Piles(mpi).Element.MyPile.Lfree)
                 TimorProgram.addTrapezoidLoads(MyAppliedLoads(mpi), g)
-                TimorProgram.CenterX = MyPiles(mpi).Element.Pile.X
-                TimorProgram.BaselineValue = MyPiles(mpi).Element.Pile.Y
-                TimorProgram.DepthY = MyPiles(mpi).Element.Pile.Z
-                TimorProgram.DeckHeight = MyPiles(mpi).Element.Pile.X
-                TimorProgram.Thickness = MyPiles(mpi).Element.Pile.Y
+                TimorProgram.CenterX = MyPiles(mpi).Element.MyPile.X
+                TimorProgram.BaselineValue = MyPiles(mpi).Element.MyPile.Y
+                TimorProgram.DepthY = MyPiles(mpi).Element.MyPile.Z
+                TimorProgram.DeckHeight = MyPiles(mpi).Element.MyPile.X
+                TimorProgram.Thickness = MyPiles(mpi).Element.MyPile.Y
                 ' The final depth is the head Z less the Lf of the last section.
-                TimorProgram.FinalDepth = MyPiles(mpi).Element.Pile.Z - MyPiles(mpi).Element.Pile.Li(MyPiles(mpi).Element.Pile.Li.Count - BinaryResources.GetInt(0)).Lf
+                TimorProgram.FinalDepth = MyPiles(mpi).Element.MyPile.Z - MyPiles(mpi).Element.MyPile.Li(MyPiles(mpi).Element.MyPile.Li.Count - BinaryResources.GetInt(0)).Lf
                 MyProgram.Add(TimorProgram)
             Next
 
@@ -205,10 +205,10 @@ Partial Module PileAnalysisModule4
 
                 ' Each call appends one entry per pile, so these lists grow with every call and
                 ' stage.
-                Struc.Piles(id).Element.Results.Px_Group.Values.Add(T22(id).Values(g))
-                Struc.Piles(id).Element.Results.Py_Group.Values.Add(T12(id).Values(g))
-                Struc.Piles(id).Element.Results.Pz_Group.Values.Add(N22(id).Values(g))
-                Struc.Piles(id).Element.Results.Pz_Bearing_Group.Values.Add(T11(id).Values(g))
+                Struc.Piles(id).Element.MyRes.Px_Group.Values.Add(T22(id).Values(g))
+                Struc.Piles(id).Element.MyRes.Py_Group.Values.Add(T12(id).Values(g))
+                Struc.Piles(id).Element.MyRes.Pz_Group.Values.Add(N22(id).Values(g))
+                Struc.Piles(id).Element.MyRes.Pz_Bearing_Group.Values.Add(T11(id).Values(g))
 
             Next
 
@@ -216,8 +216,8 @@ Partial Module PileAnalysisModule4
             Dim yHelixJoint As New List(Of Single)
 
             For q As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                xHelixJoint.Add(Struc.Piles(q).Element.XCoordinate)
-                yHelixJoint.Add(Struc.Piles(q).Element.YCoordinate)
+                xHelixJoint.Add(Struc.Piles(q).Element.X)
+                yHelixJoint.Add(Struc.Piles(q).Element.Y)
             Next
 
             If Struc.LoadType = BinaryResources.GetInt(0) Then

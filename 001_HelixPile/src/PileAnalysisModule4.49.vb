@@ -21,7 +21,7 @@ Partial Module PileAnalysisModule4
             ' check. Otherwise the flags keep whatever values they already had.
             If theFooting.Piles.Count > BinaryResources.GetInt(0) Then
                 For lc1 = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    theFooting.Piles(lc1).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                    theFooting.Piles(lc1).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
 
@@ -47,19 +47,19 @@ Partial Module PileAnalysisModule4
             ' the same order as theFooting.Piles, or the wrong factors and loads attach to a pile.
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                AdjustPYfactorsForLatAnalysis(UserCodePX(lc1).Values, xlsSoils(lc1), SerialKey, Piles(lc1).Element.Pile.GetLength)
-                Dim X As Double = Piles(lc1).Element.Pile.X
+                AdjustPYfactorsForLatAnalysis(UserCodePX(lc1).Values, xlsSoils(lc1), SerialKey, Piles(lc1).Element.MyPile.GetLength)
+                Dim X As Double = Piles(lc1).Element.MyPile.X
                 'determine pilecap interaction
-                Dim pntInt As Point = Piles(lc1).Element.Pile.PileSurfaceIntersect(SerialKey, GeotechProject)
+                Dim pntInt As Point = Piles(lc1).Element.MyPile.PileSurfaceIntersect(SerialKey, GeotechProject)
                 X = pntInt.X
                 Dim bor As BoringHelpers.Boring = GeotechProject.BoringAtX(X, SerialKey, VR)
-                Dim casenum As Integer = Piles(lc1).Element.Pile.Index
+                Dim casenum As Integer = Piles(lc1).Element.MyPile.Index
                 ' Non-helical piles all share one fixed entry of CountryLookup.HelicalAnchors.
                 ' Only helical piles use their own Index.
-                If Piles(lc1).Element.Pile.IsHelical = False Then casenum = BinaryResources.GetInt(1)
+                If Piles(lc1).Element.MyPile.IsHelical = False Then casenum = BinaryResources.GetInt(1)
                 ' Builds the axial and tip springs for this stage. The factor adjustments below
                 ' scale these curves, so this call must come first.
-                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), GeotechProject, Piles(lc1).Element.Pile, xlsSoils(lc1), Piles(lc1).Element.Results, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), GeotechProject, Piles(lc1).Element.MyPile, xlsSoils(lc1), Piles(lc1).Element.MyRes, BinaryResources.GetInt(0) <> 0)
 
                 If UserCodePY(lc1).IsValid Then
                     ' The group factor enters in one of two ways. When IsValid is set, it is
@@ -67,29 +67,29 @@ Partial Module PileAnalysisModule4
                     ' directly as the first argument. VerticalGroupMode in
                     ' CalculatePZaxialInteractiorFactors clears IsValid and so switches the form
                     ' for PZ.
-                    AdjustStressPointAxialPY(Piles(lc1).Element.Results.StressPoints(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePY(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(Piles(lc1).Element.MyRes.StressPoints(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePY(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustStressPointAxialPY(Piles(lc1).Element.Results.StressPoints(SerialKey), UserCodePY(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(Piles(lc1).Element.MyRes.StressPoints(SerialKey), UserCodePY(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 ' Helix up and down curves get the same PZ scaling as the tip, so a helical pile's
                 ' shaft, helices and tip stay consistent.
-                If Piles(lc1).Element.Results.MyPlates IsNot Nothing Then
-                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If Piles(lc1).Element.MyRes.MyPlates IsNot Nothing Then
+                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.MyRes.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If UserCodePZ(lc1).IsValid Then
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPYtension(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyPlates(lc2).MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyPlates(lc2).MyPYtension(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyPlates(lc2).MyPYtension(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyPlates(lc2).MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyPlates(lc2).MyPYtension(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 If UserCodePZ(lc1).IsValid Then
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyTipPlate.MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyTipPlate.MyPY(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.MyTipPlate.MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyTipPlate.MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim clsa As New PileAnalysisModule2.PileModel
@@ -139,14 +139,14 @@ Partial Module PileAnalysisModule4
 
                     ' Both lists have one entry per stage because they are built index by index
                     ' from UserCodeMX_Plan(lc1).Values.
-                    AdjustPYfactorsForLatAnalysisXY(avpY_minus_side1, elastpart, SerialKey, Piles(lc1).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(avpY_minus_side2, techpart, SerialKey, Piles(lc1).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(avpY_minus_side1, elastpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(avpY_minus_side2, techpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
 
 
                     clsa.inputGeneral(elastpart, techpart, nli)
                 Else
-                    AdjustPYfactorsForLatAnalysisXY(UserCodeMX_Plan(lc1).Values, elastpart, SerialKey, Piles(lc1).Element.Pile.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(UserCodeMY_Plan(lc1).Values, techpart, SerialKey, Piles(lc1).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(UserCodeMX_Plan(lc1).Values, elastpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(UserCodeMY_Plan(lc1).Values, techpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
 
 
                     clsa.inputGeneral(elastpart, techpart, nli)
@@ -168,13 +168,13 @@ Partial Module PileAnalysisModule4
 
                 ' The correction is referenced to the top elevation of the boring.
                 If xlsSoils(lc1).LateralAssume.IgnoreGeorgiadisCorrect = False Then clsa.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
-                clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.Pile, Piles(lc1).Element.Results)
+                clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.MyPile, Piles(lc1).Element.MyRes)
 
                 clsa.addPointLoads(LoadingGroups(lc1), SerialKey)
                 clsa.addPointDynamicLoads(LoadingGroups(lc1), SerialKey)
                 ' Prestress reads theFooting.Piles while the rest of the loop reads Piles. Both
                 ' lists must refer to the same piles in the same order.
-                clsa.addPrestress(theFooting.Piles(lc1).Element.Pile.IsPrestressed(SerialKey), theFooting.Piles(lc1).Element.Pile.Prestress(SerialKey), theFooting.Piles(lc1).Element.Pile.Lfree)
+                clsa.addPrestress(theFooting.Piles(lc1).Element.MyPile.IsPrestressed(SerialKey), theFooting.Piles(lc1).Element.MyPile.Prestress(SerialKey), theFooting.Piles(lc1).Element.MyPile.Lfree)
                 clsa.addTrapezoidLoads(TrapeziodalLoadingGroups(lc1), SerialKey)
                 analpy.Add(clsa)
             Next
@@ -182,11 +182,11 @@ Partial Module PileAnalysisModule4
             ' These lists are appended on every call, not replaced. Each run adds one entry per
             ' pile, holding the factor for stage SerialKey.
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                theFooting.Piles(lc1).Element.Results.Px_Group.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.Py_Group.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.MyRes.Px_Group.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.MyRes.Py_Group.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
 
-                theFooting.Piles(lc1).Element.Results.Pz_Group.Values.Add(UserCodePY(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.Pz_Bearing_Group.Values.Add(UserCodePZ(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.MyRes.Pz_Group.Values.Add(UserCodePY(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.MyRes.Pz_Bearing_Group.Values.Add(UserCodePZ(lc1).Values(SerialKey))
             Next
 
             ' A fresh slab model replaces the previous stage's model. It must exist before the
@@ -362,7 +362,7 @@ Partial Module PileAnalysisModule4
             End If
             Dim loadingAngle As Double = GeometryHelpers.FindAnglefromX(X, Y, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Dim M11num As New FootingPileAnalysis.PileGroupLoadCalculator
-            Return M11num.CalculateInteractionEffectBetweenPileAndPileList(theFooting.Piles(colIndex).Element.Pile, theFooting.Piles, colIndex, loadingAngle, eqx, eqy, eqz, M11, GeotechProject, MyPileEffCode)
+            Return M11num.CalculateInteractionEffectBetweenPileAndPileList(theFooting.Piles(colIndex).Element.MyPile, theFooting.Piles, colIndex, loadingAngle, eqx, eqy, eqz, M11, GeotechProject, MyPileEffCode)
 
         End Function
 

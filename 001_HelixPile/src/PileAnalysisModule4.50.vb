@@ -151,8 +151,8 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub Set3DgraphCapResults(ByRef myFooting As FootingModule.Footing)
             For Each pile As FootingModule.FootingPile In myFooting.Piles
-                For i As Integer = 0 To pile.Element.Results.StressPoints.GetUpperBound(0)
-                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(70, pile.Element.Results.StressPoints(i))
+                For i As Integer = 0 To pile.Element.MyRes.StressPoints.GetUpperBound(0)
+                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(70, pile.Element.MyRes.StressPoints(i))
                 Next
             Next
         End Sub
@@ -185,7 +185,7 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myFooting As FootingModule.Footing)
             For Each pile As FootingModule.FootingPile In myFooting.Piles
-                PlaceAxialLoadFromMobilizedAxial(pile.Element.Results)
+                PlaceAxialLoadFromMobilizedAxial(pile.Element.MyRes)
             Next
         End Sub
 
@@ -237,7 +237,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 Dim myInteraction As New FootingPileAnalysis.PileGroupLoadCalculator
 
-                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.Pile, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
+                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.MyPile, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
             End If
 
             Return pinteractionfactor
@@ -305,34 +305,34 @@ Partial Friend Module PileAnalysisModule4
                 MemberNodeLoads.AddLoad(iNumberOfStages)
                 MemberNodeLoads.ResizeResults(modelMessaging)
                 For jstage As Integer = 0 To iNumberOfStages
-                    MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.Results.StressPoints(jstage).PYpileRES(0).Paxial
+                    MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.MyRes.StressPoints(jstage).PYpileRES(0).Paxial
                     If MemberNodeLoads.MyLoads(0).FZ(jstage) >= 0 Then
-                        myFooting.Piles(i).Element.Results.Fx(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        myFooting.Piles(i).Element.MyRes.Fx(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                         MemberNodeLoads.AxialPrimary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     Else
-                        myFooting.Piles(i).Element.Results.Fx(jstage) = 0.0
-                        myFooting.Piles(i).Element.Results.FxTension(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        myFooting.Piles(i).Element.MyRes.Fx(jstage) = 0.0
+                        myFooting.Piles(i).Element.MyRes.FxTension(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                         MemberNodeLoads.AxialSecondary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     End If
                 Next
                 If Not modelMessaging.Stages(0).SoilCode_Use Then MemberNodeLoads.CalculateAllLoadsAllStages(modelMessaging, -1)
 
                 For jstage As Integer = 0 To iNumberOfStages
-                    myFooting.Piles(i).Element.Results.Beta(jstage) = 0
+                    myFooting.Piles(i).Element.MyRes.Beta(jstage) = 0
 
-                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.Pile, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Results.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.Results, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
+                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.MyPile, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.MyRes, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
 
-                    If myFooting.Piles(i).Element.Results.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
+                    If myFooting.Piles(i).Element.MyRes.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
 
-                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.Pile, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Results.MyXML(jstage), myFooting.Piles(i).Element.Results, smemberResultsLists)
+                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.MyPile, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.MyXML(jstage), myFooting.Piles(i).Element.MyRes, smemberResultsLists)
                     End If
 
-                    myFooting.Piles(i).Element.Results.DetermineCriticalStructuralCheck(jstage)
+                    myFooting.Piles(i).Element.MyRes.DetermineCriticalStructuralCheck(jstage)
                 Next
 
-                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Results.MyXML, modelMessaging, True, myFooting.Piles(i).Element.Pile, myFooting.Piles(i).Element.Results, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.Results)
-                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.Results, MemberNodeLoads)
-                myFooting.Piles(i).Element.Results.DetermineCriticalLoadsAndStages()
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.MyRes.MyXML, modelMessaging, True, myFooting.Piles(i).Element.MyPile, myFooting.Piles(i).Element.MyRes, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.MyRes)
+                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.MyRes, MemberNodeLoads)
+                myFooting.Piles(i).Element.MyRes.DetermineCriticalLoadsAndStages()
             Next
         End Sub
 
@@ -396,7 +396,7 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub SetPileCombinedDXallStages(ByRef pileList As List(Of FootingModule.FootingPile))
             For Each pile As FootingModule.FootingPile In pileList
-                SetPileCombinedDXallStages(pile.Element.Results)
+                SetPileCombinedDXallStages(pile.Element.MyRes)
             Next
         End Sub
         Public Sub SetPileCombinedDXallStages(ByRef myPile As MOD_HelicalPileResults.HelicalPileResults)
@@ -415,7 +415,7 @@ Partial Friend Module PileAnalysisModule4
         End Sub
         Public Sub SetCombinedMomentsAllStages(ByRef pileList As List(Of FootingModule.FootingPile))
             For Each pile As FootingModule.FootingPile In pileList
-                pile.Element.Results.SetCombinedStressPointResults()
+                pile.Element.MyRes.SetCombinedStressPointResults()
             Next
 
         End Sub

@@ -30,7 +30,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef, oP)
             End If
 
         End Function
@@ -49,7 +49,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
             End If
 
         End Function
@@ -61,7 +61,7 @@ Partial Module PileAnalysisModule4
             Dim R As New List(Of Double)
 
             For i = 0 To FootingPiles.Count - 1
-                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.Pile, FootingPiles, i, SoilDef, oP))
+                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.MyPile, FootingPiles, i, SoilDef, oP))
             Next
 
             Return R
@@ -76,7 +76,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.Pile, TargetPile, SoilDef, oP)
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, SoilDef, oP)
                         R += -(1 - xr)
 
                     End If
@@ -106,10 +106,10 @@ Partial Module PileAnalysisModule4
                 R = 0.0
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        L_i = Piles(k).Element.Pile.Lfree + Piles(k).Element.Pile.Lfix
-                        s = L_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
-                        Dim r_i = Math.Sqrt((RefPile.X - Piles(k).Element.Pile.X) ^ 2 + (RefPile.Y - Piles(k).Element.Pile.Y) ^ 2)
-                        sfig = r_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        L_i = Piles(k).Element.MyPile.Lfree + Piles(k).Element.MyPile.Lfix
+                        s = L_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        Dim r_i = Math.Sqrt((RefPile.X - Piles(k).Element.MyPile.X) ^ 2 + (RefPile.Y - Piles(k).Element.MyPile.Y) ^ 2)
+                        sfig = r_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
                         Lj = Math.Max(RefPile.Z - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
 
                         dj = RefPile.X
@@ -193,35 +193,35 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
-            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.Pile.Li.Count - 1
-            Dim Ai = PileThis.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.MyPile.Li.Count - 1
+            Dim Ai = PileThis.Element.MyPile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThis.Element.IsHelical Then
-                If PileThis.Element.Pile.UseBelledCaisson Then
-                    Ai = PileThis.Element.Pile.BelledDiam
+                If PileThis.Element.MyPile.UseBelledCaisson Then
+                    Ai = PileThis.Element.MyPile.BelledDiam
                 End If
             End If
-            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.Pile.Li.Count - 1
-            Dim An = PileThat.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.MyPile.Li.Count - 1
+            Dim An = PileThat.Element.MyPile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThat.Element.IsHelical Then
-                If PileThat.Element.Pile.UseBelledCaisson Then
-                    An = PileThat.Element.Pile.BelledDiam
+                If PileThat.Element.MyPile.UseBelledCaisson Then
+                    An = PileThat.Element.MyPile.BelledDiam
                 End If
             End If
-            Dim xa = PileThis.Element.Pile.X
-            Dim ya = PileThis.Element.Pile.Y
-            If PileThis.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
-                Dim ll = -(PileThis.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.Angle))
-                xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.AnglePlan))
-                ya += ll * Math.Sin(GeometryHelpers.ToRadians(PileThis.Element.Pile.AnglePlan))
+            Dim xa = PileThis.Element.MyPile.X
+            Dim ya = PileThis.Element.MyPile.Y
+            If PileThis.Element.MyPile.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThis.Element.MyPile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.MyPile.Angle))
+                xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.MyPile.AnglePlan))
+                ya += ll * Math.Sin(GeometryHelpers.ToRadians(PileThis.Element.MyPile.AnglePlan))
             End If
 
             Dim yb As Double
-            Dim xb = PileThat.Element.Pile.X
-            yb = PileThat.Element.Pile.Y
-            If PileThat.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
-                Dim ll = -(PileThat.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.Angle))
-                xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.AnglePlan))
-                yb += ll * Math.Sin(GeometryHelpers.ToRadians(PileThat.Element.Pile.AnglePlan))
+            Dim xb = PileThat.Element.MyPile.X
+            yb = PileThat.Element.MyPile.Y
+            If PileThat.Element.MyPile.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThat.Element.MyPile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.MyPile.Angle))
+                xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.MyPile.AnglePlan))
+                yb += ll * Math.Sin(GeometryHelpers.ToRadians(PileThat.Element.MyPile.AnglePlan))
             End If
 
             Dim x = GeometryHelpers.Area_InteresectionCircles(Ai, An, xa, ya, xb, yb)
@@ -273,7 +273,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef)
+                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef)
             End If
 
         End Function
@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.Pile, TargetPile, SoilDef)
+                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, SoilDef)
                         R1 += -(1 - xr)
 
                     End If
@@ -447,7 +447,7 @@ Partial Module PileAnalysisModule4
             For Each Pile In Footing.Piles
                 Try
 
-                    Pile.Element.Results.UpdateAlllateralReported(Nothing, False) 'This additionally works with pullout condition but actually the values are not the same....
+                    Pile.Element.MyRes.UpdateAlllateralReported(Nothing, False) 'This additionally works with pullout condition but actually the values are not the same....
                 Catch ex As Exception
                 End Try
 
@@ -463,8 +463,8 @@ Partial Module PileAnalysisModule4
             SoilCodeDefaults.Reset_SoilCode(oilopro)
             Dim il As Integer = -1
             For Each Pile In ActiveFooting.Piles
-                d1 = Pile.Element.Pile.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
-                boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.XCoordinate, Pile.Element.YCoordinate, d1))
+                d1 = Pile.Element.MyPile.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
+                boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
                 il += 1
                 arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))
             Next
@@ -473,24 +473,24 @@ Partial Module PileAnalysisModule4
                     Dim SoilAtTip As New EarthPressure.SoilLayer2(False)
                     With ActiveFooting.Piles(il)
                         Dim TipElevation = .GetPileTipElevation()
-                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.XCoordinate, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
+                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
                         ilo = arr(il) * 1.02 / Math.Tan(Math.PI / 4 - SoilAtTip.FrictionAngle / 2.0)
-                        If .Element.Pile.IsHelical() Then
-                            ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.Pile.Index).Return_MinFixedLength())
+                        If .Element.MyPile.IsHelical() Then
+                            ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.MyPile.Index).Return_MinFixedLength())
                         End If
 
-                        Dim PileLength = .Element.Pile.GetLength()
+                        Dim PileLength = .Element.MyPile.GetLength()
                         ilo = Math.Min(ilo, PileLength)
-                        .Element.Pile.Lfix = ilo
-                        .Element.Pile.Lfree = PileLength - ilo
+                        .Element.MyPile.Lfix = ilo
+                        .Element.MyPile.Lfree = PileLength - ilo
                         Series(il).Values(Stage) = 1.0
                     End With
                 Else
                     Dim OuterPile = ActiveFooting.Piles(il)
-                    Dim v = OuterPile.Element.Pile.GetLength
+                    Dim v = OuterPile.Element.MyPile.GetLength
                     d = Math.Min(d, v)
-                    OuterPile.Element.Pile.Lfix = v - 0.005
-                    OuterPile.Element.Pile.Lfree = 0.005
+                    OuterPile.Element.MyPile.Lfix = v - 0.005
+                    OuterPile.Element.MyPile.Lfree = 0.005
                 End If
             Next
         End Sub

@@ -89,7 +89,7 @@ Partial Module PileAnalysisModule4
                             Dim Z31 As Double = f.BaseElevation
                             If CallFromAllPiles = False Then
                                 For Each item In f.Piles
-                                    Call PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(Stage, item.Element.Results, waveandflowpressures, q, True, Z31)
+                                    Call PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(Stage, item.Element.MyRes, waveandflowpressures, q, True, Z31)
                                 Next
                             End If
                             SoilSpringSetup.MseCalculator.WaveCalculationsFootingSideWalls(Stage, f, p, cm, DPW, Floodway, MinFlowDepth)

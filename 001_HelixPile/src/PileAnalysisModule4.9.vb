@@ -111,7 +111,7 @@ Partial Module PileAnalysisModule4
             If section.Stages(stage).FloodSettings.CalculationMode <> 0 Then
                 If Not skipPiles Then
                     For i As Integer = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        CalculateFlowPressuresPileCapSinglePile(stage, section, footing.Piles(i).Element.Pile, footing.Piles(i).Element.Results, footing, angle, i, project)
+                        CalculateFlowPressuresPileCapSinglePile(stage, section, footing.Piles(i).Element.MyPile, footing.Piles(i).Element.MyRes, footing, angle, i, project)
                     Next
                 End If
                 If footing.UseSideWalls Then
@@ -144,7 +144,7 @@ Partial Module PileAnalysisModule4
                 If i <> pileIndex Then
                     Dim xs(BinaryResources.GetInt(15) - 1) As Double
                     Dim ys(BinaryResources.GetInt(15) - 1) As Double
-                    Dim other As MOD_Helical.Helical_Pile = piles(i).Element.Pile
+                    Dim other As MOD_Helical.Helical_Pile = piles(i).Element.MyPile
                     Dim diameter, zoneLength As Double
                     diameter = other.GetDiameterBasic(BinaryResources.GetInt(1), info, project.ExtraSettings, project.NonHelicalSections)
                     zoneLength = BinaryResources.GetDouble(195)
@@ -162,8 +162,8 @@ Partial Module PileAnalysisModule4
                         moveX = BinaryResources.GetDouble(8)
                         GeometryHelpers.Rotate_CoordinatesMult(xs, ys, moveY, moveX, angle)
                     End If
-                    moveX = piles(i).Element.XCoordinate()
-                    moveY = CDbl(piles(i).Element.YCoordinate())
+                    moveX = piles(i).Element.X()
+                    moveY = CDbl(piles(i).Element.Y())
                     GeometryHelpers.Move_Coordinates(xs, ys, moveX, moveY)
                     If GeometryHelpers.PointInPolygon(xs, ys, pile.X, pile.Y) Then
                         Return BinaryResources.GetInt(0) <> 0

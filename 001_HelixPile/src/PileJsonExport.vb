@@ -12,7 +12,7 @@ Partial Module PileJsonExport
                 Dim options As New System.Text.Json.JsonSerializerOptions()
                 options.WriteIndented = True
 
-                Dim pile As MOD_Helical.Helical_Pile = designSection.Anchors3(pileIndex).Pile
+                Dim pile As MOD_Helical.Helical_Pile = designSection.Anchors3(pileIndex).MyPile
                 If pile Is Nothing Then Return ""
 
                 '==per-pile data
@@ -62,20 +62,20 @@ Partial Module PileJsonExport
                     assumptions = GeneratePileAnalysisAssumptionsJSON(assumptionTable)
                     stageData.Add("StageAssumptions", assumptions)
 
-                    Dim pileRenderer As CylinderDrawings.PileRenderer = designSection.Anchors3(pileIndex)
+                    Dim pileRenderer As MOD_PileClass.Pile = designSection.Anchors3(pileIndex)
                     If designSection.Stages(stageIndex).GeneralInfo.LateralAssume.HeadIsFixedForRotation = True Then
                         stageData.Add("HeadFixity", "For forces and moments")
                     Else : stageData.Add("HeadFixity", "For forces only")
                     End If
                     If pileRenderer.IsActive(stageIndex) Then
-                        If designSection.Stages(stageIndex).IsCalculated = True AndAlso pileRenderer.Results IsNot Nothing Then
+                        If designSection.Stages(stageIndex).IsCalculated = True AndAlso pileRenderer.MyRes IsNot Nothing Then
                             If designSection.Stages(stageIndex).GeneralInfo.PerformSettlementAnalysis Then
-                                Dim settlementData = GeneratePYResponseJSON(pileRenderer.Results.PYresponse(stageIndex), "Initial settlement (no liq.)")
+                                Dim settlementData = GeneratePYResponseJSON(pileRenderer.MyRes.PYresponse(stageIndex), "Initial settlement (no liq.)")
                                 stageData.Add("SettlementResponse", settlementData)
                             End If
 
                             If designSection.Stages(stageIndex).GeneralInfo.LateralAssume.AnalysisType = 1 Then
-                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.Results.LateralPY(stageIndex), "Settlement response (no liq.)")
+                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.MyRes.LateralPY(stageIndex), "Settlement response (no liq.)")
                                 stageData.Add("LateralResponse", lateralData)
                             End If
                         End If
@@ -773,7 +773,7 @@ Partial Module PileJsonExport
 
                 ' Loop through all piles
                 For pileIndex As Integer = 0 To designSection.Anchors3.Count - 1
-                    If TypeOf designSection.Anchors3(pileIndex) Is CylinderDrawings.PileRenderer Then
+                    If TypeOf designSection.Anchors3(pileIndex) Is MOD_PileClass.Pile Then
                         Dim json As String = GenerateDeepFoundationJSON(designSection, pileIndex, project, includeInSituFit, True)
                         Dim fileName As String = String.Format("DesignSection_{0}_pile__{1}.json", designSection.ProjectInfo.Name.Replace("_", "-"), pileIndex)
                         File.WriteAllText(Path.Combine(folderPath, fileName), json)
@@ -837,7 +837,7 @@ Partial Module PileJsonExport
                     If currentSection IsNot Nothing AndAlso currentSection.Anchors3 IsNot Nothing Then
                         Dim pilesCount As Integer = 0
                         For pileIndex As Integer = 0 To currentSection.Anchors3.Count - 1
-                            If TypeOf currentSection.Anchors3(pileIndex) Is CylinderDrawings.PileRenderer Then
+                            If TypeOf currentSection.Anchors3(pileIndex) Is MOD_PileClass.Pile Then
                                 If pilesCount > 0 Then
                                     json.AppendLine(",")
                                 End If
@@ -922,7 +922,7 @@ Partial Module PileJsonExport
             If mainSection IsNot Nothing AndAlso mainSection.Anchors3 IsNot Nothing Then
                 Dim pilesCount As Integer = 0
                 For pileIndex As Integer = 0 To mainSection.Anchors3.Count - 1
-                    If TypeOf mainSection.Anchors3(pileIndex) Is CylinderDrawings.PileRenderer Then
+                    If TypeOf mainSection.Anchors3(pileIndex) Is MOD_PileClass.Pile Then
                         If pilesCount > 0 Then
                             json.AppendLine(",")
                         End If
@@ -1006,7 +1006,7 @@ Partial Module PileJsonExport
                     If currentSection IsNot Nothing AndAlso currentSection.Anchors3 IsNot Nothing Then
                         Dim pilesCount As Integer = 0
                         For pileIndex As Integer = 0 To currentSection.Anchors3.Count - 1
-                            If TypeOf currentSection.Anchors3(pileIndex) Is CylinderDrawings.PileRenderer Then
+                            If TypeOf currentSection.Anchors3(pileIndex) Is MOD_PileClass.Pile Then
                                 Dim pileJson As String = GenerateDeepFoundationJSON(currentSection, pileIndex, project, includeInSituFit, True)
                                 If pileJson <> "" And pileJson IsNot Nothing AndAlso pilesCount > 0 Then
                                     json.AppendLine(TextDecoder.Decode("", 62897))
@@ -1046,7 +1046,7 @@ Partial Module PileJsonExport
             For Each section In sections
                 If section IsNot Nothing AndAlso section.Anchors3 IsNot Nothing Then
                     For Each Item In section.Anchors3
-                        If TypeOf Item Is CylinderDrawings.PileRenderer Then totalCount += 1
+                        If TypeOf Item Is MOD_PileClass.Pile Then totalCount += 1
                     Next
                 End If
             Next

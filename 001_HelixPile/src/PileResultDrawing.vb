@@ -42,105 +42,105 @@ Module PileResultDrawing
             SideShear = New GraphSeries(TextDecoder.Decode("", 59040))
         End Sub
 
-        Public Sub SetFromHreaction(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromHreaction(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
 
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).HReaction_XX
+                PileRed(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).HReaction_XX
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
 
-        Public Sub SetFromMoment(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromMoment(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If Moment Is Nothing Then Moment = New GraphSeries("Moment")
             If Me.Moment.Geometry Is Nothing Then Me.Moment.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim MTOP_XX(nLayers), MBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                MTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MTOP_XX
-                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MBOT_XX
+                MTOP_XX(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).MTOP_XX
+                MBOT_XX(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).MBOT_XX
 
 
             Next
 
-            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
+            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
 
         End Sub
 
-        Public Sub SetFromShear(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromShear(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If Me.Shear Is Nothing Then Me.Shear = New GraphSeries("Moment")
             If Me.Shear.Geometry Is Nothing Then Me.Shear.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim VTOP_XX(nLayers), VBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VTOP_XX
-                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VBOT_XX
+                VTOP_XX(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).VTOP_XX
+                VBOT_XX(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).VBOT_XX
 
 
             Next
 
-            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
+            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
 
         End Sub
 
-        Public Sub SetFromDX(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromDX(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If DeflectionX Is Nothing Then DeflectionX = New GraphSeries("Displacement in X direction")
             If Me.DeflectionX.Geometry Is Nothing Then Me.DeflectionX.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).DX
+                PileRed(i) = PileResult.MyRes.StressPoints(stage_i).PYpileRES(i).DX
 
             Next
 
 
-            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
 
-        Public Sub SetFromGEOALL(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings, ByRef Plus As Boolean)
+        Public Sub SetFromGEOALL(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings, ByRef Plus As Boolean)
             If Me.Geo Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.Geo.Geometry Is Nothing Then Me.Geo.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.Zdepth.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.Zdepth.GetUpperBound(0)
             Dim GEOALL(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
 
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.FdepthTEN(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
+                    GEOALL(i) = PileResult.MyRes.FdepthTEN(i)
+                    Z(i) = PileResult.Z - PileResult.MyRes.Zdepth(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.FdepthCOMP(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
+                    GEOALL(i) = PileResult.MyRes.FdepthCOMP(i)
+                    Z(i) = PileResult.Z - PileResult.MyRes.Zdepth(i)
 
                 Next
             End If
@@ -149,26 +149,26 @@ Module PileResultDrawing
 
         End Sub
 
-        Public Sub SetFromGEOULT(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings, ByRef Plus As Boolean)
+        Public Sub SetFromGEOULT(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings, ByRef Plus As Boolean)
             If Me.GeoUlt Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.GeoUlt.Geometry Is Nothing Then Me.GeoUlt.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.Zdepth.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.Zdepth.GetUpperBound(0)
             Dim GEOULT(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
 
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.FdepthTEN_ULT(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
+                    GEOULT(i) = PileResult.MyRes.FdepthTEN_ULT(i)
+                    Z(i) = PileResult.Z - PileResult.MyRes.Zdepth(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.FdepthCOMP_ULT(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Zdepth(i)
+                    GEOULT(i) = PileResult.MyRes.FdepthCOMP_ULT(i)
+                    Z(i) = PileResult.Z - PileResult.MyRes.Zdepth(i)
 
                 Next
             End If
@@ -177,18 +177,18 @@ Module PileResultDrawing
 
         End Sub
 
-        Public Sub SetFromTorque(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings)
+        Public Sub SetFromTorque(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings)
             If Me.Torque Is Nothing Then Me.Torque = New GraphSeries("Moment")
             If Me.Torque.Geometry Is Nothing Then Me.Torque.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.Ztorque.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.Ztorque.GetUpperBound(0)
 
             Dim TorqueVals(nLayers), Z(nLayers) As Double
             For i = 0 To nLayers
 
-                TorqueVals(i) = PileResult.Results.TtorqueCalc(i)
-                Z(i) = PileResult.ZCoordinate - PileResult.Results.Ztorque(i)
+                TorqueVals(i) = PileResult.MyRes.TtorqueCalc(i)
+                Z(i) = PileResult.Z - PileResult.MyRes.Ztorque(i)
 
 
             Next
@@ -198,18 +198,18 @@ Module PileResultDrawing
         End Sub
 
 
-        Public Sub SetFromDY(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings)
+        Public Sub SetFromDY(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef sideframe2 As GraphSettings)
             If DeflectionY Is Nothing Then Torque = New GraphSeries("Moment")
             If Me.DeflectionY.Geometry Is Nothing Then Me.DeflectionY.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.PYresponse(stage_i).P.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.PYresponse(stage_i).P.GetUpperBound(0)
 
             Dim P(nLayers), y(nLayers) As Double
             For i = 0 To nLayers
 
-                P(i) = PileResult.Results.PYresponse(stage_i).P(i)
-                y(i) = -PileResult.Results.PYresponse(stage_i).y(i)
+                P(i) = PileResult.MyRes.PYresponse(stage_i).P(i)
+                y(i) = -PileResult.MyRes.PYresponse(stage_i).y(i)
 
 
             Next
@@ -219,58 +219,58 @@ Module PileResultDrawing
         End Sub
 
 
-        Public Sub SetFromSideShear(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromSideShear(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If Me.SideShear Is Nothing Then Me.SideShear = New GraphSeries("Side Shear")
             If Me.SideShear.Geometry Is Nothing Then Me.SideShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Qs(nLayers), Qs2(nLayers) As Double
             For i = 0 To nLayers
 
-                Qs(i) = PileResult.Results.StressPoints(stage_i).tf_shaft(i)
-                Qs2(i) = PileResult.Results.StressPoints(stage_i).tf_shaft(i)
+                Qs(i) = PileResult.MyRes.StressPoints(stage_i).tf_shaft(i)
+                Qs2(i) = PileResult.MyRes.StressPoints(stage_i).tf_shaft(i)
 
             Next
 
 
-            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
+            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
 
         End Sub
 
-        Public Sub SetFromUwave(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromUwave(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Uwave(nLayers) As Double
             For i = 0 To nLayers
 
-                Uwave(i) = PileResult.Results.StressPoints(stage_i).uWaveX(i)
+                Uwave(i) = PileResult.MyRes.StressPoints(stage_i).uWaveX(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
 
         End Sub
 
-        Public Sub SetFromUFlow(ByRef stage_i As Int32, ByRef PileResult As PileRenderer, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
+        Public Sub SetFromUFlow(ByRef stage_i As Int32, ByRef PileResult As MOD_PileClass.Pile, ByRef sideframe As GraphSettings, ByRef zhist As Double, ByRef marginwidth As Int32, ByRef marginheight As Int32, ByRef VerticalExagScale As Double)
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.MyRes.StressPoints(stage_i).Z.GetUpperBound(0)
 
             Dim Uflow(nLayers) As Double
             For i = 0 To nLayers
 
-                Uflow(i) = PileResult.Results.StressPoints(stage_i).uFlowX(i)
+                Uflow(i) = PileResult.MyRes.StressPoints(stage_i).uFlowX(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).X, PileResult.Results.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.MyRes.StressPoints(stage_i).X, PileResult.MyRes.StressPoints(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
 
 
         End Sub

@@ -55,12 +55,12 @@ Module PileSlabAnalysis
             For i1 As Integer = 0 To PileGroups.Count - 1
                 Dim sectionIndex As Integer = i1 + 1
                 Dim helicalToe As Boolean = True
-                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
+                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.MyRes.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.MyRes.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.MyTipPlate, piles(i1).Element.Results.MyPlates, helicalToe)
+                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.MyRes.StressPoints(loadCase), loadCase, piles(i1).Element.MyRes.MyTipPlate, piles(i1).Element.MyRes.MyPlates, helicalToe)
                 If slab.RigidPerimeterConnection = True Then
-                    Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, NodeID, EndSection, sectionIndex, headOffset)
+                    Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.MyPile, NodeID, EndSection, sectionIndex, headOffset)
                     For i2 As Integer = 0 To slab.Nodes.Count - 1
                         If PileGroups(i1).WithinPerimeterTop(slab.Nodes(i2).x - slab.GridXs(i1), slab.Nodes(i2).y - slab.GridYs(i1)) Then
                             If Not (slab.Nodes(i2).x = slab.GridXs(i1) And slab.Nodes(i2).y = slab.GridYs(i1)) Then
@@ -70,7 +70,7 @@ Module PileSlabAnalysis
                         End If
                     Next
                 Else
-                    Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, NodeID, EndSection, sectionIndex, headOffset)
+                    Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.MyPile, NodeID, EndSection, sectionIndex, headOffset)
                     If PileGroups(i1).PrimaryResults.HeadIsFixedForRotation Then
                         PrintLine(1, "equalDOF" & " " & slab.getNode(Me.PileX(i1), PileY(i1)) & " " & m1 & " " & 1 & " " & 2 & " " & 3 & " " & 4 & " " & 5 & " " & 6)
                     Else
@@ -93,10 +93,10 @@ Module PileSlabAnalysis
 
                 For n1 = 0 To PileGroups.Count - 1
                     'strength degradation stress points
-                    For i1 As Integer = 0 To piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DxEigen(settings.NumModes - 1)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DyEigen(settings.NumModes - 1)
-                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).DzEigen(settings.NumModes - 1)
+                    For i1 As Integer = 0 To piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRES.GetUpperBound(0)
+                        ReDim piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRES(i1).DxEigen(settings.NumModes - 1)
+                        ReDim piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRES(i1).DyEigen(settings.NumModes - 1)
+                        ReDim piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRES(i1).DzEigen(settings.NumModes - 1)
                     Next
                 Next
 
@@ -139,7 +139,7 @@ Module PileSlabAnalysis
 
             analysisResultsPilegroupSLab(plot, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
+                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.MyRes.StressPoints(loadCase), path, piles(n1).Element.MyRes.LateralPY(loadCase).PY)
             Next
             Me.analysisResultsSprings(path, loadCase, springs)
 
@@ -149,7 +149,7 @@ Module PileSlabAnalysis
                 For n1 = 1 To settings.NumModes
                     analysisResultsPilegroupSLabEigen(plot, n1, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
                     For n2 = 0 To PileGroups.Count - 1
-                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralPY(loadCase).PY)
+                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.MyRes.StressPoints(loadCase), path, piles(n2).Element.MyRes.LateralPY(loadCase).PY)
                     Next
                 Next
 
@@ -164,10 +164,10 @@ Module PileSlabAnalysis
                     dynamicPlots(n1).DynamicMaxValues(dynamicPlots)
                 Next
                 For n1 = 0 To PileGroups.Count - 1
-                    piles(n1).Element.Results.StressPoints(loadCase).PYpileRESDyn = New List(Of MOD_HelicalPileResults.PYpileResult())
+                    piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRESDyn = New List(Of MOD_HelicalPileResults.PYpileResult())
                     For n2 = 0 To settings.DYN_N - 1
-                        piles(n1).Element.Results.StressPoints(loadCase).PYpileRESDyn.Add(New MOD_HelicalPileResults.PYpileResult(piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
-                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
+                        piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRESDyn.Add(New MOD_HelicalPileResults.PYpileResult(piles(n1).Element.MyRes.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
+                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.MyRes.StressPoints(loadCase), path, piles(n1).Element.MyRes.LateralPY(loadCase).PY)
                     Next
                 Next
             End If
@@ -203,11 +203,11 @@ Module PileSlabAnalysis
             For i1 As Integer = 0 To PileGroups.Count - 1
                 Dim sectionIndex As Integer = endElem + 1
                 Dim helicalToe As Boolean = True
-                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
+                If piles(i1).Element.IsHelical AndAlso piles(i1).Element.MyRes.FXcylinderMethod_ULT(loadCase) < piles(i1).Element.MyRes.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.MyTipPlate, piles(i1).Element.Results.MyPlates, helicalToe)
-                Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, nodeID, endSection, sectionIndex, headOffset)
+                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.MyRes.StressPoints(loadCase), loadCase, piles(i1).Element.MyRes.MyTipPlate, piles(i1).Element.MyRes.MyPlates, helicalToe)
+                Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.MyPile, nodeID, endSection, sectionIndex, headOffset)
                 If PileGroups(i1).PrimaryResults.HeadIsFixedForRotation Then
                     PrintLine(1, "equalDOF" & " " & slab.getNode(Me.PileX(i1), PileY(i1)) & " " & m1 & " " & 1 & " " & 2 & " " & 3 & " " & 4 & " " & 5 & " " & 6)
                 Else
@@ -235,7 +235,7 @@ Module PileSlabAnalysis
         Public Sub getresultsLORNETIA(ByRef footing As FootingModule.Footing, ByVal path As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef readReactions As Boolean)
             analysisResultsPilegroupSLab(plot, path, readReactions, False, footing.id)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralPY(loadCase).PY)
+                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.MyRes.StressPoints(loadCase), path, piles(n1).Element.MyRes.LateralPY(loadCase).PY)
             Next
         End Sub
         Public Sub analysisResultsPilegroupSLab(ByRef plot As DeformationPlotHelpers.DeformationPlot, ByVal path As String, ByRef readReactions As Boolean, ByRef readCalibration As Boolean, Optional ByRef suffix As String = "")
@@ -631,10 +631,10 @@ Module PileSlabAnalysis
             Dim EndMaterial As Integer, EndSection As Integer
             For n As Integer = 0 To piles.Count - 1
                 Dim helicalToe As Boolean = True
-                If piles(n).Element.IsHelical AndAlso piles(n).Element.Results.FXcylinderMethod_ULT(loadCase) < piles(n).Element.Results.FXindividualPlateTension_ULT(loadCase) Then
+                If piles(n).Element.IsHelical AndAlso piles(n).Element.MyRes.FXcylinderMethod_ULT(loadCase) < piles(n).Element.MyRes.FXindividualPlateTension_ULT(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.Results.StressPoints(loadCase), loadCase, piles(n).Element.Results.MyTipPlate, piles(n).Element.Results.MyPlates, helicalToe)
+                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.MyRes.StressPoints(loadCase), loadCase, piles(n).Element.MyRes.MyTipPlate, piles(n).Element.MyRes.MyPlates, helicalToe)
             Next
 
             Dim Gausspoints As Integer = 2
@@ -666,22 +666,22 @@ Module PileSlabAnalysis
                 Dim GraphicSections As New List(Of HelixPile.Graphics3DbeamSection)
                 Dim Lsections As List(Of HelixPile.Lsection)
 
-                If piles(n).Element.Pile.IsHelical Then
-                    beamROtations = pilegroupFEM.ListOfPileElementsHelical(CountryLookup.HelicalAnchors(piles(n).Element.Pile.Index), GraphicSections, piles(n).Element.Pile, Lsections)
+                If piles(n).Element.MyPile.IsHelical Then
+                    beamROtations = pilegroupFEM.ListOfPileElementsHelical(CountryLookup.HelicalAnchors(piles(n).Element.MyPile.Index), GraphicSections, piles(n).Element.MyPile, Lsections)
                 Else
-                    beamROtations = pilegroupFEM.ListOfPileElements(piles(n).Element.Pile)
-                    Lsections = piles(n).Element.Pile.Li
+                    beamROtations = pilegroupFEM.ListOfPileElements(piles(n).Element.MyPile)
+                    Lsections = piles(n).Element.MyPile.Li
                     For i As Integer = 0 To beamROtations.Count - 1
-                        GraphicSections.Add(pilegroupFEM.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(piles(n).Element.Pile.Li(i).NonHelicalIndex), Drawing.Color.IndianRed))
+                        GraphicSections.Add(pilegroupFEM.getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(piles(n).Element.MyPile.Li(i).NonHelicalIndex), Drawing.Color.IndianRed))
                     Next
                 End If
 
                 For i1 As Integer = 0 To beamROtations.Count - 1
-                    Dim node1 As HelixPile.FEnode3D = piles(n).Element.Pile.getNodeAtL(Lsections(i1).LowerBound)
-                    Dim node2 As HelixPile.FEnode3D = piles(n).Element.Pile.getNodeAtL(Lsections(i1).UpperBound)
+                    Dim node1 As HelixPile.FEnode3D = piles(n).Element.MyPile.getNodeAtL(Lsections(i1).LowerBound)
+                    Dim node2 As HelixPile.FEnode3D = piles(n).Element.MyPile.getNodeAtL(Lsections(i1).UpperBound)
 
-                    node1.z = node1.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.Z)
-                    node2.z = node2.z + (PileGroups(0).Nodes(0).z - piles(0).Element.Pile.Z)
+                    node1.z = node1.z + (PileGroups(0).Nodes(0).z - piles(0).Element.MyPile.Z)
+                    node2.z = node2.z + (PileGroups(0).Nodes(0).z - piles(0).Element.MyPile.Z)
 
                     Dim grapSection As HelixPile.Graphics3DbeamSection = GraphicSections(i1)
                     text = "piloyroup" & n & "pile" & i1
@@ -702,7 +702,7 @@ Module PileSlabAnalysis
                     pile3D.pileSegments(0).addBeamToSlabConnection(foundation.slab.tag, 2, 1.0E+15, 1.0E+15, 1.0E+15, 1.0E-09, 1.0E-09, 1.0E-09)
                 End If
 
-                PileGroups(n).recordUniaxialMatsDeepFEM(pilegroupFEM, pile3D, piles(n).Element.Pile, Gausspoints, 0)
+                PileGroups(n).recordUniaxialMatsDeepFEM(pilegroupFEM, pile3D, piles(n).Element.MyPile, Gausspoints, 0)
 
                 foundation.AddPile(pile3D)
             Next
@@ -719,9 +719,9 @@ Module PileSlabAnalysis
                 'if model is calculated then:
                 pilegroupFEM.readResults(lengthElements)
                 For n1 = 0 To piles.Count - 1
-                    PileGroups(n1).ParsePilePropertiesToStressPoint(piles(n1).Element.Results.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
+                    PileGroups(n1).ParsePilePropertiesToStressPoint(piles(n1).Element.MyRes.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
                     'this is for storing the springs
-                    PileGroups(n1).ParsePYspringPropertiesToStressPoint(piles(n1).Element.Results.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
+                    PileGroups(n1).ParsePYspringPropertiesToStressPoint(piles(n1).Element.MyRes.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
                 Next
 
                 footing.FeSlabs.Add(pilegroupFEM.Foundations(0).slab)

@@ -25,7 +25,7 @@ Partial Friend Module PlanDrawing
                 Case 0
                     DrawSupportElementPlanTiebackType(sp, g, X0, Y0, d30, M1.GeneralInfo, stage, DrawProfile, M1)
                 Case 4
-                    sp.Footing.Draw(g, d30, stage, X0, Y0, M1.GeneralInfo, sp.Footing.Element.XCoordinate(), CDbl(sp.Footing.Element.YCoordinate()), 0)
+                    sp.Footing.Draw(g, d30, stage, X0, Y0, M1.GeneralInfo, sp.Footing.Element.X(), CDbl(sp.Footing.Element.Y()), 0)
                 Case 1, 2, 3
 
                     Dim UY5 As StrutFunctions.StrutSection = M1.Corners(sp.MySupport.Index)

@@ -529,7 +529,7 @@ Module PlanRenderer2
         Try
             For i = 0 To BG.Footings.Count - 1
                 For j = 0 To BG.Footings(i).Piles.Count - 1
-                    If BG.Footings(i).Piles(j).Element.Pile.BottomEnd.IsDetected(MousePt.X, MousePt.Y) Then
+                    If BG.Footings(i).Piles(j).Element.MyPile.BottomEnd.IsDetected(MousePt.X, MousePt.Y) Then
                         SelType = BinaryResources.GetInt(3)
                         SelItem = j
                         SelSubItem = -1

@@ -29,11 +29,11 @@ Module ProfileHitDetector
         For i = 0 To n
             ang = ds.Anchors3(i).Angle * Math.PI / 180
             lt = ds.Anchors3(i).Lfix + ds.Anchors3(i).Lfree
-            ppx = ds.Anchors3(i).XCoordinate() : ppz = ds.Anchors3(i).ZCoordinate()
+            ppx = ds.Anchors3(i).X() : ppz = ds.Anchors3(i).Z()
             xx = ppx - lt * Math.Cos(ang)
             zz = ppz - lt * Math.Sin(ang)
             tol = 17.5
-            Select Case ds.Anchors3(i).Pile.Type
+            Select Case ds.Anchors3(i).MyPile.Type
                 Case 2
                     tol = 15 / fy
                 Case 3

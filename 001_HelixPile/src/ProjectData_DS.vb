@@ -353,17 +353,17 @@ Public Class ProjectData_DS
 
     Private Sub TXT_Xleft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LeftLimitBox.Validating
 
-        Dim Xn As Double = NumericConstants.GetDouble(1653) + CountryLookup.DesignSections(iSelect).Anchors3(0).XCoordinate
+        Dim Xn As Double = NumericConstants.GetDouble(1653) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
         Try
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
-                Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).XCoordinate
+                Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
             End If
 
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
-            If MetricRadio.Checked Then Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).XCoordinate
+            If MetricRadio.Checked Then Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
             If val > Xn Then
                 Beep()
@@ -382,14 +382,14 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_Right_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RightLimitBox.Validating
-        Dim Xn As Double = NumericConstants.GetDouble(92) + CountryLookup.DesignSections(iSelect).Anchors3(0).XCoordinate
+        Dim Xn As Double = NumericConstants.GetDouble(92) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
         Try
 
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
-            If MetricRadio.Checked = True Then Xn = NumericConstants.GetDouble(60) + CountryLookup.DesignSections(iSelect).Anchors3(0).XCoordinate
+            If MetricRadio.Checked = True Then Xn = NumericConstants.GetDouble(60) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
             If val < Xn Then
                 Beep()
@@ -409,18 +409,18 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_TOP_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TopLimitBox.Validating
-        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate + NumericConstants.GetDouble(60)
+        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
         Try
             ValidateNumber(sender)
             Dim val As Double = sender.Text
             If EnglishRadio.Checked = True Then
-                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate + NumericConstants.GetDouble(85)
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(85)
                 If val < Yn Then
                     Beep()
                     Throw New Exception("必须大于以前的值" & CType(Yn, String) & "(请留出空间放置冠梁(" & CType(Yn, String) & ")).")
                 End If
             Else
-                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate + NumericConstants.GetDouble(60)
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
                 If val < Yn Then
                     Beep()
                     Throw New Exception("必须大于以前的值" & CType(Yn, String) & "(请留出空间放置冠梁(" & CType(Yn, String) & ")).")
@@ -439,13 +439,13 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_BOT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles BottomLimitBox.Validating
-        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate - (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix - CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - NumericConstants.GetDouble(60)
+        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix - CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - NumericConstants.GetDouble(60)
         Try
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
             If EnglishRadio.Checked = True Then
-                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate - _
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - _
                      (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix - _
                       CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - _
                      NumericConstants.GetDouble(60)
@@ -454,7 +454,7 @@ Public Class ProjectData_DS
                     Throw New Exception("必须小于以前  : " & CType(Yn, String) & "(请留出空间离开基槽底(" & CType(Yn, String) & "))")
                 End If
             Else
-                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).ZCoordinate - _
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - _
                 (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix + _
                      CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - _
                 NumericConstants.GetDouble(11)

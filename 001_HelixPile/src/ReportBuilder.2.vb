@@ -6,7 +6,7 @@ Partial Friend Module ReportModule
 
     Partial Public Class ReportBuilder
 
-        Public Shared Function InsertPileStageEquations(ByRef p As CylinderDrawings.PileRenderer, ByVal StageName As String, ByRef j As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquations(ByRef p As MOD_PileClass.Pile, ByVal StageName As String, ByRef j As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Try
 
@@ -24,16 +24,16 @@ Partial Friend Module ReportModule
                     r.addLine(BinaryResources.GetInt(27), TextDecoder.Decode("", 60889) & j, SectionFont)
                 End If
 
-                If Not p.Results.MyPlates Is Nothing Then
+                If Not p.MyRes.MyPlates Is Nothing Then
                     xmls.Add_SimpleText("General Design Equations")
-                    xmls.Formulas.AddRange(p.Results.MyTipPlate.MyXML(j).Formulas)
+                    xmls.Formulas.AddRange(p.MyRes.MyTipPlate.MyXML(j).Formulas)
                     xmls.Add_SimpleText("Insert Pile Design Equations " & j)
-                    For i = BinaryResources.GetInt(1) To p.Results.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                        xmls.Formulas.AddRange(p.Results.MyPlates(i).MyXML(j).Formulas)
+                    For i = BinaryResources.GetInt(1) To p.MyRes.MyPlates.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        xmls.Formulas.AddRange(p.MyRes.MyPlates(i).MyXML(j).Formulas)
                     Next
                 End If
 
-                xmls.Formulas.AddRange(p.Results.MyXML(j).Formulas)
+                xmls.Formulas.AddRange(p.MyRes.MyXML(j).Formulas)
 
                 r.addSubreport(BinaryResources.GetInt(1), InsertXMLresults(xmls))
                 Return r.getReport()

@@ -45,13 +45,13 @@ Partial Module ReportModule
                         Dim colW(BinaryResources.GetInt(3) - 1) As Integer
                         colW(BinaryResources.GetInt(1)) = BinaryResources.GetInt(41)
                         colW(BinaryResources.GetInt(0)) = BinaryResources.GetInt(41)
-                        Dim tableStrData(BinaryResources.GetInt(3) - 1, CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).Results.AnalysisResults(k).LateralDisp.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)) As String
+                        Dim tableStrData(BinaryResources.GetInt(3) - 1, CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).MyRes.AnalysisResults(k).LateralDisp.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)) As String
                         tableStrData(BinaryResources.GetInt(1), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59793) & CountryLookup.GeneralInfo.Depth & TextDecoder.Decode("", 62683)
                         tableStrData(BinaryResources.GetInt(0), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59039) & CountryLookup.GeneralInfo.PileLoad & TextDecoder.Decode("", 62683)
 
-                        For i2 = BinaryResources.GetInt(1) To CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).Results.AnalysisResults(k).LateralDisp.GetUpperBound(BinaryResources.GetInt(1))
-                            tableStrData(BinaryResources.GetInt(1), i2 + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).Results.AnalysisResults(k).PrvdStiffness(i2), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                            tableStrData(BinaryResources.GetInt(0), i2 + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).Results.AnalysisResults(k).LateralDisp(i2), BinaryResources.GetInt(2))
+                        For i2 = BinaryResources.GetInt(1) To CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).MyRes.AnalysisResults(k).LateralDisp.GetUpperBound(BinaryResources.GetInt(1))
+                            tableStrData(BinaryResources.GetInt(1), i2 + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).MyRes.AnalysisResults(k).PrvdStiffness(i2), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            tableStrData(BinaryResources.GetInt(0), i2 + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(cur_sect).Anchors3(BinaryResources.GetInt(1)).MyRes.AnalysisResults(k).LateralDisp(i2), BinaryResources.GetInt(2))
                         Next
 
                         my_str = TextDecoder.Decode("", 57761) & k
@@ -324,7 +324,7 @@ Partial Module ReportModule
 
                         Dim preInf = excavation_stages.GroundProfile
                         Dim pro = excavation_stages.Geometry
-                        excavation_stages.Anchors3(pile_num).Pile.SetProjectInfoForPile(pro, k, excavation_stages)
+                        excavation_stages.Anchors3(pile_num).MyPile.SetProjectInfoForPile(pro, k, excavation_stages)
 
                         Dim yPos As Integer = BinaryResources.GetDouble(288) * defMultXSizeWinForm
                         Dim xPos As Integer = UnitConversions.ActiveZoneCount * defMultXSizeWinForm
@@ -352,7 +352,7 @@ Partial Module ReportModule
 
                             pro = excavation_stages.Geometry
                             preInf = excavation_stages.GroundProfile
-                            excavation_stages.Anchors3(pile_num).Pile.SetProjectInfoForPile(pro, k, excavation_stages)
+                            excavation_stages.Anchors3(pile_num).MyPile.SetProjectInfoForPile(pro, k, excavation_stages)
 
                             SummaryTableBuilder.UpdateExcavationStagesOnlyPile(excavation_stages, gr1, offY, restY, excavation_stages.Stages(k), pro, preInf,
                                                               k, xPos, yPos, UnitConversions.ShowBoltMarks, BinaryResources.GetInt(1), BinaryResources.GetInt(0) <> 0, UnitConversions.MemberFlags, cur_sect, BinaryResources.GetInt(1) <> 0, pile_num, BinaryResources.GetInt(0) <> 0, "", BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0) <> 0)

@@ -334,17 +334,17 @@ Partial Module ReportModule
                     Dim colWidth(BinaryResources.GetInt(15) - 1) As Integer
                     colWidth(BinaryResources.GetInt(1)) = BinaryResources.GetInt(38) : colWidth(BinaryResources.GetInt(0)) = BinaryResources.GetInt(38) : colWidth(BinaryResources.GetInt(3)) = BinaryResources.GetInt(38)
 
-                    Dim utext(BinaryResources.GetInt(2) - 1, CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).Results.Zdepth.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)) As String
+                    Dim utext(BinaryResources.GetInt(2) - 1, CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).MyRes.Zdepth.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)) As String
 
                     utext(BinaryResources.GetInt(1), BinaryResources.GetInt(1)) = "Pan( " & CountryLookup.GeneralInfo().pan & ")"
                     utext(BinaryResources.GetInt(0), BinaryResources.GetInt(1)) = "Aequilibrium [ " & CountryLookup.GeneralInfo().b & ")"
                     utext(BinaryResources.GetInt(3), BinaryResources.GetInt(1)) = "Deformation [ " & CountryLookup.GeneralInfo().b & ")"
 
-                    For j As Integer = BinaryResources.GetInt(1) To CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).Results.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
-                        utext(BinaryResources.GetInt(1), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).Results.Zdepth(j), BinaryResources.GetInt(2))
+                    For j As Integer = BinaryResources.GetInt(1) To CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).MyRes.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
+                        utext(BinaryResources.GetInt(1), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).MyRes.Zdepth(j), BinaryResources.GetInt(2))
 
-                        utext(BinaryResources.GetInt(0), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).Results.FdepthCOMP(j), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        utext(BinaryResources.GetInt(3), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).Results.FdepthTEN(j), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        utext(BinaryResources.GetInt(0), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).MyRes.FdepthCOMP(j), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        utext(BinaryResources.GetInt(3), j + BinaryResources.GetInt(0)) = Math.Round(CountryLookup.DesignSections(itemNo).Anchors3(BinaryResources.GetInt(1)).MyRes.FdepthTEN(j), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     Next
 
                     rep.addTable(BinaryResources.GetInt(1), "pan - analysis", colWidth, utext, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, BinaryResources.GetInt(3), BinaryResources.GetInt(0) <> 0)

@@ -83,14 +83,14 @@ Partial Module ReportModule
                         Dim xplate1 As ProjectInfoHelper.ProjectInfo2
                         Dim library_plate As GraphDrawing2.GraphSettings = csect.GroundProfile
                         xplate1 = csect.Geometry
-                        Dim anchorProperties As CylinderDrawings.PileRenderer = csect.Anchors3(pileIndex)
+                        Dim anchorProperties As MOD_PileClass.Pile = csect.Anchors3(pileIndex)
 
                         If csect.DeepFNDanalysisMode > 0 AndAlso csect.Footings.Count > 0 AndAlso (csect.ActiveStage >= 0 And csect.ActiveStage2 >= 0) Then
                             anchorProperties = csect.Footings(csect.ActiveStage).Piles(csect.ActiveStage2).Element
-                            thisReport.addText(0, "Lateral Qu, Ap and Kh : from Column " & anchorProperties.Pile.Name & "  in Footing " & csect.Footings(csect.ActiveStage).Name, BodyFont)
+                            thisReport.addText(0, "Lateral Qu, Ap and Kh : from Column " & anchorProperties.MyPile.Name & "  in Footing " & csect.Footings(csect.ActiveStage).Name, BodyFont)
                         End If
 
-                        anchorProperties.Pile.SetProjectInfoForPile(xplate1, stage, csect)
+                        anchorProperties.MyPile.SetProjectInfoForPile(xplate1, stage, csect)
 
                         Dim totalHeight As Integer = BinaryResources.GetInt(42), labelX As Integer = BinaryResources.GetInt(307)
 
@@ -270,7 +270,7 @@ Partial Module ReportModule
                         If section.Anchors3(0).IsActive(i) Then
 
                             If Not section.Anchors3(0).IsHelical Then lbl = "Pile Plates:"
-                            section.Anchors3(0).Pile.GenerateSummaryTable_IndividualPlates(tableData, section, i, section.Anchors3(0).Results)
+                            section.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(tableData, section, i, section.Anchors3(0).MyRes)
                             ReDim columnWidths(tableData.GetUpperBound(0))
                             For c = 1 To columnWidths.GetUpperBound(0)
                                 columnWidths(c) = BinaryResources.GetInt(290)
@@ -305,14 +305,14 @@ Partial Module ReportModule
                                             Dim lbl_st As String = "Superimposed: "
                                             If Not column.Element.IsHelical Then lbl_st = "Pile Superimposed Plates: "
 
-                                            column.Element.Pile.GenerateSummaryTable_IndividualPlates(tableData, section, i, column.Element.Results)
+                                            column.Element.MyPile.GenerateSummaryTable_IndividualPlates(tableData, section, i, column.Element.MyRes)
                                             ReDim columnWidths(tableData.GetUpperBound(0))
                                             For c = 1 To columnWidths.GetUpperBound(0)
                                                 columnWidths(c) = BinaryResources.GetInt(290)
                                             Next
                                             columnWidths(0) = BinaryResources.GetInt(364)
 
-                                            thisReport.addTable(0, "Column: " & column.Element.Pile.Name & " - " & lbl_st & " Stage " & i, columnWidths, tableData, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), BodyFont, 2, True)
+                                            thisReport.addTable(0, "Column: " & column.Element.MyPile.Name & " - " & lbl_st & " Stage " & i, columnWidths, tableData, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), BodyFont, 2, True)
                                             thisReport.addSpace(BinaryResources.GetInt(21))
 
                                         End If
@@ -350,7 +350,7 @@ Partial Module ReportModule
 
                 Dim tableData(,) As String, columnWidths() As Integer
 
-                section.Anchors3(0).Pile.GenerateSummaryTable_IndividualPlates(tableData, section, stageIndex, section.Anchors3(0).Results)
+                section.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(tableData, section, stageIndex, section.Anchors3(0).MyRes)
                 ReDim columnWidths(tableData.GetUpperBound(0))
                 For c = 1 To columnWidths.GetUpperBound(0)
                     columnWidths(c) = BinaryResources.GetInt(290)

@@ -32,21 +32,21 @@ Partial Module ReportModule
                         r.addSpace(10)
                     Next
 
-                    If section.Anchors3(anchorIndex).Calculation.Segments.Count > 0 Then
+                    If section.Anchors3(anchorIndex).myLoadsTrap.Segments.Count > 0 Then
                         Dim combinationLabel As XRLabel = r.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextDecoder.Decode("", 58245), TitleFont)
                         combinationLabel.Borders = BorderSide.Bottom
                         combinationLabel.BorderWidth = BinaryResources.GetFloat(2)
-                        For i As Integer = 0 To section.Anchors3(anchorIndex).Calculation.Segments.Count - 1
+                        For i As Integer = 0 To section.Anchors3(anchorIndex).myLoadsTrap.Segments.Count - 1
 
-                            r.addLine(0, TextDecoder.Decode("", 58559) & section.Anchors3(anchorIndex).Calculation.Segments(i).name & TextDecoder.Decode("", 63004) & LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(section.Anchors3(anchorIndex).Calculation.Segments(i).Type), BodyFont)
+                            r.addLine(0, TextDecoder.Decode("", 58559) & section.Anchors3(anchorIndex).myLoadsTrap.Segments(i).name & TextDecoder.Decode("", 63004) & LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(section.Anchors3(anchorIndex).myLoadsTrap.Segments(i).Type), BodyFont)
                             Dim lnbl(,) As String
-                            section.Anchors3(anchorIndex).Calculation.Segments(i).GenerateTable(lnbl)
+                            section.Anchors3(anchorIndex).myLoadsTrap.Segments(i).GenerateTable(lnbl)
                             Dim pw(lnbl.GetUpperBound(0)) As Integer
                             For j As Integer = 0 To pw.GetUpperBound(0)
                                 pw(j) = BinaryResources.GetInt(364)
                             Next
                             pw(0) = BinaryResources.GetInt(364)
-                            r.addTable(0, TextDecoder.Decode("", 57547) & section.Anchors3(anchorIndex).Calculation.Segments(i).name & TextDecoder.Decode("", 58517), pw, lnbl, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, 2, True)
+                            r.addTable(0, TextDecoder.Decode("", 57547) & section.Anchors3(anchorIndex).myLoadsTrap.Segments(i).name & TextDecoder.Decode("", 58517), pw, lnbl, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, 2, True)
                             r.addLine(0, TextDecoder.Decode("", 58322), BodyFont)
                             r.addSpace(10)
                         Next
@@ -106,7 +106,7 @@ Partial Module ReportModule
         Public Shared Function supportProperties(sectionIndex As Integer) As XtraReport
             Try
                 Dim section As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionIndex)
-                Dim lst As List(Of CylinderDrawings.PileRenderer) = CountryLookup.DesignSections(sectionIndex).Anchors3
+                Dim lst As List(Of MOD_PileClass.Pile) = CountryLookup.DesignSections(sectionIndex).Anchors3
                 If lst Is Nothing = False Then
                     Dim r As New Reports.XtraReportBuilder
                     r.addPageBreak()
@@ -117,17 +117,17 @@ Partial Module ReportModule
                     r.addSpace(4)
                     r.addLines(0, TextBlocks.getBlock(TextDecoder.Decode("", 60548), TextDecoder.Decode("", 58182)), BodyFont)
                     For i As Integer = 0 To lst.Count - 1
-                        r.addLine(0, SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & i & TextDecoder.Decode("", 63041) & SelectConfigTextByIndex(BinaryResources.GetInt(842)) & SelectConfigTextByIndex(BinaryResources.GetInt(2272) + lst(i).Pile.Type), BodyFont)
-                        r.addLine(0, TextDecoder.Decode("", 58283) & lst(i).Pile.X & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62075) & lst(i).Pile.Z & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62775) & lst(i).Pile.S & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
+                        r.addLine(0, SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & i & TextDecoder.Decode("", 63041) & SelectConfigTextByIndex(BinaryResources.GetInt(842)) & SelectConfigTextByIndex(BinaryResources.GetInt(2272) + lst(i).MyPile.Type), BodyFont)
+                        r.addLine(0, TextDecoder.Decode("", 58283) & lst(i).MyPile.X & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62075) & lst(i).MyPile.Z & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62775) & lst(i).MyPile.S & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
 
-                        If lst(i).Pile.Type = 0 Then
-                            Dim bbb As String = TextDecoder.Decode("", 62323) & Math.Round(lst(i).Pile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 61594) & Math.Round(lst(i).Pile.Lfix, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan
+                        If lst(i).MyPile.Type = 0 Then
+                            Dim bbb As String = TextDecoder.Decode("", 62323) & Math.Round(lst(i).MyPile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 61594) & Math.Round(lst(i).MyPile.Lfix, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan
                             If section.Stages(0).UseSprings Then
-                                bbb &= TextDecoder.Decode("", 58201) & lst(i).Pile.Rfix & TextDecoder.Decode("", 63140)
+                                bbb &= TextDecoder.Decode("", 58201) & lst(i).MyPile.Rfix & TextDecoder.Decode("", 63140)
                             End If
                             r.addLine(0, bbb, BodyFont)
-                        ElseIf (lst(i).Pile.Type = 1 Or lst(i).Pile.Type = 2 Or lst(i).Pile.Type = 3) Then
-                            r.addLine(0, TextDecoder.Decode("", 62947) & Math.Round(lst(i).Pile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
+                        ElseIf (lst(i).MyPile.Type = 1 Or lst(i).MyPile.Type = 2 Or lst(i).MyPile.Type = 3) Then
+                            r.addLine(0, TextDecoder.Decode("", 62947) & Math.Round(lst(i).MyPile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
                         End If
                         Dim pipipi As String = TextDecoder.Decode("", 60668)
                         r.addLine(0, SelectConfigTextByIndex(BinaryResources.GetInt(799)) & pipipi, BodyFont)
@@ -141,7 +141,7 @@ Partial Module ReportModule
 
                         Dim IsActiveInnerText As String = ConfigNode.SelectSingleNode(TextDecoder.Decode("", 61465)).InnerText
                         Dim IsNotActiveInnerText As String = ConfigNode.SelectSingleNode(TextDecoder.Decode("", 63255)).InnerText
-                        Dim bust(5, lst(i).Pile.IsActive.GetUpperBound(0) + 2) As String
+                        Dim bust(5, lst(i).MyPile.IsActive.GetUpperBound(0) + 2) As String
                         bust(0, 0) = TextDecoder.Decode("", 60701)
                         bust(1, 0) = TextDecoder.Decode("", 61524)
                         bust(2, 0) = TextDecoder.Decode("", 58816)
@@ -154,13 +154,13 @@ Partial Module ReportModule
                         bust(3, 1) = TextDecoder.Decode("", 60783) & CountryLookup.GeneralInfo.c & TextDecoder.Decode("", 60897)
                         bust(4, 1) = TextDecoder.Decode("", 57371)
                         bust(5, 1) = TextDecoder.Decode("", 57385)
-                        For j As Integer = 0 To lst(i).Pile.IsActive.GetUpperBound(0) Step 1
+                        For j As Integer = 0 To lst(i).MyPile.IsActive.GetUpperBound(0) Step 1
                             bust(0, j + 2) = j.ToString
                             bust(1, j + 2) = IIf(lst(i).IsActive(j), IsActiveInnerText, IsNotActiveInnerText)
 
-                            If lst(i).Pile.Type = 3 = False And lst(i).Pile.Type = 4 = False Then
-                                If lst(i).Pile.IsPrestressed(j) Then
-                                    bust(2, j + 2) = Math.Round(lst(i).Pile.Prestress(j), 3).ToString
+                            If lst(i).MyPile.Type = 3 = False And lst(i).MyPile.Type = 4 = False Then
+                                If lst(i).MyPile.IsPrestressed(j) Then
+                                    bust(2, j + 2) = Math.Round(lst(i).MyPile.Prestress(j), 3).ToString
                                 Else
                                     bust(2, j + 2) = TextDecoder.Decode("", 59289)
                                 End If
@@ -168,7 +168,7 @@ Partial Module ReportModule
                                 bust(2, j + 2) = TextDecoder.Decode("", 59289)
                             End If
 
-                            If lst(i).Pile.Type = 3 Then
+                            If lst(i).MyPile.Type = 3 Then
                                 bust(3, j + 2) = TextDecoder.Decode("", 61669)
                             Else
                                 bust(3, j + 2) = TextDecoder.Decode("", 59289)
@@ -191,21 +191,21 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Private Shared Function reaction(ByRef pile As CylinderDrawings.PileRenderer, number As Integer) As XtraReport
+        Private Shared Function reaction(ByRef pile As MOD_PileClass.Pile, number As Integer) As XtraReport
             Try
                 Dim r As New Reports.XtraReportBuilder
                 Dim siz(1) As Integer
                 siz(0) = BinaryResources.GetInt(45)
                 siz(1) = BinaryResources.GetInt(45)
 
-                Dim bust(1, pile.Results.Fx.Length + 1) As String
+                Dim bust(1, pile.MyRes.Fx.Length + 1) As String
                 bust(0, 0) = TextDecoder.Decode("", 59557)
                 bust(1, 0) = TextDecoder.Decode("", 62767)
                 bust(0, 1) = ""
                 bust(1, 1) = TextDecoder.Decode("", 59410) & CountryLookup.GeneralInfo.b & TextDecoder.Decode("", 59815)
-                For j As Integer = 0 To pile.Results.Fx.GetUpperBound(0) Step 1
+                For j As Integer = 0 To pile.MyRes.Fx.GetUpperBound(0) Step 1
                     bust(0, j + 2) = j.ToString
-                    bust(1, j + 2) = Math.Round(pile.Results.Fx(j), 3).ToString
+                    bust(1, j + 2) = Math.Round(pile.MyRes.Fx(j), 3).ToString
                 Next
                 r.addTable(0, SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & number, siz, bust, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, 2, True)
                 Return r.getReport

@@ -33,7 +33,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Private Shared Function stressCheck(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function stressCheck(ByRef pileData As MOD_PileClass.Pile, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 Dim sp As New Reports.XtraReportBuilder
@@ -44,19 +44,19 @@ Partial Module ReportModule
                 columnWidths(BinaryResources.GetInt(0)) = BinaryResources.GetInt(364)
                 columnWidths(BinaryResources.GetInt(3)) = BinaryResources.GetInt(364)
                 columnWidths(BinaryResources.GetInt(2)) = BinaryResources.GetInt(364)
-                Dim table(BinaryResources.GetInt(15) - 1, pileData.Results.Fx.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As String
+                Dim table(BinaryResources.GetInt(15) - 1, pileData.MyRes.Fx.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As String
                 table(BinaryResources.GetInt(1), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58656)
                 table(BinaryResources.GetInt(0), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62232)
                 table(BinaryResources.GetInt(3), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58766)
                 table(BinaryResources.GetInt(2), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62099)
 
 
-                For stage = BinaryResources.GetInt(1) To pileData.Results.Fx.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                For stage = BinaryResources.GetInt(1) To pileData.MyRes.Fx.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     table(BinaryResources.GetInt(1), stage + BinaryResources.GetInt(0)) = stage.ToString
                     If pileData.IsActive(stage) Then
-                        table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheck(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheckSTR(stage), BinaryResources.GetInt(2))).ToString
-                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheckGEO(stage), BinaryResources.GetInt(2))).ToString
+                        table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.MyRes.StressCheck(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.MyRes.StressCheckSTR(stage), BinaryResources.GetInt(2))).ToString
+                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.MyRes.StressCheckGEO(stage), BinaryResources.GetInt(2))).ToString
                     Else
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)
@@ -83,7 +83,7 @@ Partial Module ReportModule
                     titleLabel.BorderWidth = BinaryResources.GetFloat(2)
                     titleLabel.Width = BinaryResources.GetInt(340)
                     For pileIndex As Integer = BinaryResources.GetInt(1) To piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        If piles(pileIndex).Pile.Type = BinaryResources.GetInt(1) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(0) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(3) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(2) Then
+                        If piles(pileIndex).MyPile.Type = BinaryResources.GetInt(1) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(0) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(3) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(2) Then
                             pLine.addSpace(BinaryResources.GetInt(15))
                             pLine.addSubreport(BinaryResources.GetInt(1), stressCheck(piles(pileIndex), pileIndex))
                         End If
@@ -99,7 +99,7 @@ Partial Module ReportModule
         End Function
 
 
-        Private Shared Function capacity(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function capacity(ByRef pileData As MOD_PileClass.Pile, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 Dim sp As New Reports.XtraReportBuilder
@@ -110,7 +110,7 @@ Partial Module ReportModule
                 columnWidths(BinaryResources.GetInt(3)) = BinaryResources.GetInt(364)
                 columnWidths(BinaryResources.GetInt(2)) = BinaryResources.GetInt(364)
                 columnWidths(BinaryResources.GetInt(15)) = BinaryResources.GetInt(364)
-                Dim table(BinaryResources.GetInt(15) - 1, pileData.Results.Pall.Length + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As String
+                Dim table(BinaryResources.GetInt(15) - 1, pileData.MyRes.Pall.Length + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As String
                 table(BinaryResources.GetInt(1), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58189)
                 table(BinaryResources.GetInt(0), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59013)
                 table(BinaryResources.GetInt(3), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58866)
@@ -123,13 +123,13 @@ Partial Module ReportModule
                 table(BinaryResources.GetInt(2), BinaryResources.GetInt(0)) = table(BinaryResources.GetInt(0), BinaryResources.GetInt(0))
                 table(BinaryResources.GetInt(15), BinaryResources.GetInt(0)) = table(BinaryResources.GetInt(0), BinaryResources.GetInt(0))
 
-                For stage = BinaryResources.GetInt(1) To pileData.Results.Fx.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                For stage = BinaryResources.GetInt(1) To pileData.MyRes.Fx.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     table(BinaryResources.GetInt(1), stage + BinaryResources.GetInt(3)) = stage.ToString
                     If pileData.IsActive(stage) Then
-                        table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.Pall(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallSTR(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallGEO(stage), BinaryResources.GetInt(2)).ToString)
-                        table(BinaryResources.GetInt(15), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.Results.PallGEOtension(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.MyRes.Pall(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.MyRes.PallSTR(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.MyRes.PallGEO(stage), BinaryResources.GetInt(2)).ToString)
+                        table(BinaryResources.GetInt(15), stage + BinaryResources.GetInt(3)) = (Math.Round(pileData.MyRes.PallGEOtension(stage), BinaryResources.GetInt(2)).ToString)
                     Else
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 57739)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 57739)
@@ -160,7 +160,7 @@ Partial Module ReportModule
 
 
                     For pileIndex As Integer = BinaryResources.GetInt(1) To piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        If piles(pileIndex).Pile.Type = BinaryResources.GetInt(1) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(0) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(3) Or piles(pileIndex).Pile.Type = BinaryResources.GetInt(2) Then
+                        If piles(pileIndex).MyPile.Type = BinaryResources.GetInt(1) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(0) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(3) Or piles(pileIndex).MyPile.Type = BinaryResources.GetInt(2) Then
                             pLine.addSpace(BinaryResources.GetInt(15))
                             pLine.addSubreport(BinaryResources.GetInt(1), capacity(piles(pileIndex), pileIndex))
                         End If
@@ -200,7 +200,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Private Shared Function InsertPYcriteriaSummary(ByRef pileData As CylinderDrawings.PileRenderer, ByRef DF As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYcriteriaSummary(ByRef pileData As MOD_PileClass.Pile, ByRef DF As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim hasSettlement As Boolean = False
                 For intStageIndex = BinaryResources.GetInt(1) To DF.Stages.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -213,7 +213,7 @@ Partial Module ReportModule
                 Dim columnWidths As Integer()
                 Dim table(,) As String
 
-                pileData.Results.GenerateSummaryTablePYcriteria(table, CodeTables.PileSettlementCriteria, DF)
+                pileData.MyRes.GenerateSummaryTablePYcriteria(table, CodeTables.PileSettlementCriteria, DF)
 
                 ReDim columnWidths(table.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1)
                 For col = BinaryResources.GetInt(1) To table.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -229,7 +229,7 @@ Partial Module ReportModule
         End Function
 
 
-        Private Shared Function InsertPYresponse(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer, ByRef DF As SummaryTableBuilder.DesignSection, intStageIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYresponse(ByRef pileData As MOD_PileClass.Pile, pileNumber As Integer, ByRef DF As SummaryTableBuilder.DesignSection, intStageIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 If DF.Stages(intStageIndex).GeneralInfo.PerformSettlementAnalysis = False Then Throw New Exception
                 Dim Pline As New Reports.XtraReportBuilder
@@ -237,7 +237,7 @@ Partial Module ReportModule
 
                 Dim table(,) As String
 
-                pileData.Results.GenerateSummaryPYdata(table, pileData.Results.PYresponse(intStageIndex))
+                pileData.MyRes.GenerateSummaryPYdata(table, pileData.MyRes.PYresponse(intStageIndex))
                 Dim columnWidths As Integer() = {}
                 ReDim columnWidths(table.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1)
                 For col = BinaryResources.GetInt(1) To table.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -285,13 +285,13 @@ Partial Module ReportModule
 
         End Function
 
-        Public Shared Function InstallationTorqueTable(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InstallationTorqueTable(ByRef pileData As MOD_PileClass.Pile, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim report As New Reports.XtraReportBuilder
-                If pileData.Results.TorqueIsCalculated = False Then Throw New Exception
+                If pileData.MyRes.TorqueIsCalculated = False Then Throw New Exception
                 report.addLine(BinaryResources.GetInt(27), SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & pileNumber, SectionFont)
                 Dim table(,) As String
-                pileData.Results.GenerateTorqueInstallationTable(table)
+                pileData.MyRes.GenerateTorqueInstallationTable(table)
                 Dim columnWidths As Integer()
                 ReDim columnWidths(table.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1)
                 For col = BinaryResources.GetInt(1) To table.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -308,7 +308,7 @@ Partial Module ReportModule
 
         '2021.04.28--------------------------------------------------------------------------------------------------------------------------------
         Public Shared Function InsertPileStageEquationsCritical(ByRef DF As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
-            Dim pileData As CylinderDrawings.PileRenderer = Nothing
+            Dim pileData As MOD_PileClass.Pile = Nothing
             Try
                 Dim pLine = New Reports.XtraReportBuilder
 
@@ -333,7 +333,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Function InsertPileStageEquations(ByRef pileData As CylinderDrawings.PileRenderer, title As String) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquations(ByRef pileData As MOD_PileClass.Pile, title As String) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim pline = New Reports.XtraReportBuilder
                 For Stage As Integer = BinaryResources.GetInt(1) To pileData.Nstages Step BinaryResources.GetInt(0)

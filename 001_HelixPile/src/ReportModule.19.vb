@@ -155,7 +155,7 @@ Partial Module ReportModule
 
     Partial Class ReportBuilder
 
-        Public Shared Function StressPointsAlongPile(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPile(ByRef renderer As MOD_PileClass.Pile, ByVal pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
 
@@ -181,7 +181,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Function StressPointsAlongPile(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPile(ByRef renderer As MOD_PileClass.Pile, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 Dim s As New Reports.XtraReportBuilder
@@ -190,7 +190,7 @@ Partial Module ReportModule
 
                 Dim x(,) As String
 
-                renderer.Pile.GenerateStressPointTable(renderer.Results.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
+                renderer.MyPile.GenerateStressPointTable(renderer.MyRes.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
                 Dim y As Integer = x.GetUpperBound(BinaryResources.GetInt(1))
                 Dim k(y + BinaryResources.GetInt(0)) As Integer
                 Dim l As Integer
@@ -209,7 +209,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Function StressPointsAlongPileLateral(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPileLateral(ByRef renderer As MOD_PileClass.Pile, ByVal pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
 
@@ -235,7 +235,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Function StressPointsAlongPileLateral(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPileLateral(ByRef renderer As MOD_PileClass.Pile, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 Dim s As New Reports.XtraReportBuilder
@@ -244,7 +244,7 @@ Partial Module ReportModule
 
                 Dim x(,) As String
 
-                renderer.Pile.GenerateStressPointTableLateral(renderer.Results.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
+                renderer.MyPile.GenerateStressPointTableLateral(renderer.MyRes.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
                 Dim y As Integer = x.GetUpperBound(BinaryResources.GetInt(1))
                 Dim k(y + BinaryResources.GetInt(0)) As Integer
                 Dim l As Integer
@@ -263,7 +263,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer, ByRef section As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef renderer As MOD_PileClass.Pile, ByVal pileNumber As Integer, ByRef section As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
 
             Try
 
@@ -278,11 +278,11 @@ Partial Module ReportModule
                 End With
 
                 If renderer.IsHelical Then
-                    rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("AnchorCategory", 58762) & CountryLookup.HelicalAnchors(renderer.Pile.Index).Name, BodyFont)
+                    rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("AnchorCategory", 58762) & CountryLookup.HelicalAnchors(renderer.MyPile.Index).Name, BodyFont)
                 Else
                     rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("", 63659), BodyFont)
-                    For j As Integer = BinaryResources.GetInt(1) To renderer.Pile.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.Pile.Li(j).LowerBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.Pile.Li(j).UpperBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.Pile.Li(j).NonHelicalIndex).Name, BodyFont)
+                    For j As Integer = BinaryResources.GetInt(1) To renderer.MyPile.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.MyPile.Li(j).LowerBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.MyPile.Li(j).UpperBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.MyPile.Li(j).NonHelicalIndex).Name, BodyFont)
                     Next
                 End If
 

@@ -5,12 +5,12 @@ Partial Module ReportModule
 
     Partial Public Class ReportBuilder
 
-        Public Shared Function StressPointsAlongPileLateralTableR(ByRef pileresults As CylinderDrawings.PileRenderer, ByVal expandnumoutput As Integer, ByRef LoadingNum As Integer, ByRef PileGroup As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableR(ByRef pileresults As MOD_PileClass.Pile, ByVal expandnumoutput As Integer, ByRef LoadingNum As Integer, ByRef PileGroup As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim R As New Reports.XtraReportBuilder
                 If Not pileresults.IsActive(LoadingNum) Then Throw New Exception
                 Dim Tbl(,) As String
-                pileresults.Results.GenerateLateralAnalysisPointResultsTable(pileresults.Results.StressPoints(LoadingNum), Tbl, True, CountryLookup.Project3D.GeneralInfo, LoadingNum)
+                pileresults.MyRes.GenerateLateralAnalysisPointResultsTable(pileresults.MyRes.StressPoints(LoadingNum), Tbl, True, CountryLookup.Project3D.GeneralInfo, LoadingNum)
                 Dim LengthforCellCount As Integer = Tbl.GetUpperBound(0)
                 Dim ColWidthsData(LengthforCellCount) As Integer
                 For k = 0 To LengthforCellCount

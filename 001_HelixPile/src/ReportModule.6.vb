@@ -90,7 +90,7 @@ Partial Module ReportModule
 
                         myGraphic.Clear(Color.White)
                         CodeTables.IsPileVisible = BinaryResources.GetInt(0) <> 0
-                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).Results.iSTmaxCHK
+                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).MyRes.iSTmaxCHK
                         UnitConversions.ShowSplashOnStart = BinaryResources.GetInt(0) <> 0
 
                         Dim crst = designSection.Stages(cstage)
@@ -138,7 +138,7 @@ Partial Module ReportModule
 
                     If Not designSection.Anchors3 Is Nothing Then
                         For k As Integer = BinaryResources.GetInt(1) To designSection.Anchors3.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            designSection.Anchors3(k).Pile.GenerateSummaryCriticalStage(tableData, designSection, k)
+                            designSection.Anchors3(k).MyPile.GenerateSummaryCriticalStage(tableData, designSection, k)
                             Dim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1))) As Integer
                             For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                 cwidth(i) = BinaryResources.GetInt(364)
@@ -149,7 +149,7 @@ Partial Module ReportModule
                             myReportManager.addLine(BinaryResources.GetInt(1), lineTitle, UnitConversions.ValueFont)
                             myReportManager.addTable(BinaryResources.GetInt(1), cwidth, tableData, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), UnitConversions.LabelFont, BinaryResources.GetInt(3), BinaryResources.GetInt(0) <> 0)
                             tableData = Nothing
-                            designSection.Anchors3(k).Results.GenerateSummaryPYresponse(tableData, designSection.Anchors3, k, designSection.GetNumberOfStages)
+                            designSection.Anchors3(k).MyRes.GenerateSummaryPYresponse(tableData, designSection.Anchors3, k, designSection.GetNumberOfStages)
                             If Not tableData Is Nothing Then
                                 ReDim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1)))
                                 For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -161,8 +161,8 @@ Partial Module ReportModule
 
                             End If
 
-                            If designSection.Anchors3(k).Results.OriginalLateralLoading IsNot Nothing Then
-                                designSection.Anchors3(k).Results.GenerateDepthCapacityTable(tableData, designSection.Anchors3(k).Pile)
+                            If designSection.Anchors3(k).MyRes.OriginalLateralLoading IsNot Nothing Then
+                                designSection.Anchors3(k).MyRes.GenerateDepthCapacityTable(tableData, designSection.Anchors3(k).MyPile)
                                 ReDim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1)))
                                 For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                     cwidth(i) = BinaryResources.GetInt(364)
@@ -175,7 +175,7 @@ Partial Module ReportModule
 
                             If designSection.LateralAnalysisToBePerformed Then
                                 tableData = Nothing
-                                designSection.Anchors3(k).Results.GenerateLateralPY_ResultTable(tableData, designSection)
+                                designSection.Anchors3(k).MyRes.GenerateLateralPY_ResultTable(tableData, designSection)
                                 ReDim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1)))
                                 For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                     cwidth(i) = BinaryResources.GetInt(364)
@@ -194,7 +194,7 @@ Partial Module ReportModule
                                     pyControl.Width = picWidthP1
                                     pyControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
                                     pyControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
-                                    designSection.Anchors3(k).Results.UpdateCorrelationControlPYlateralAllStages(pyControl, BinaryResources.GetInt(1) <> 0)
+                                    designSection.Anchors3(k).MyRes.UpdateCorrelationControlPYlateralAllStages(pyControl, BinaryResources.GetInt(1) <> 0)
                                     Dim img1 As Image = pyControl.GraphControl.GetImage
                                     myGraphic1.Clear(Color.White)
                                     myGraphic1.DrawImage(img1, BinaryResources.GetInt(54), BinaryResources.GetInt(1))
@@ -205,7 +205,7 @@ Partial Module ReportModule
                                     pmControl.Width = picWidthP1
                                     pmControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
                                     pmControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
-                                    designSection.Anchors3(k).Results.UpdateCorrelationControlPMlateralAllStages(pmControl, BinaryResources.GetInt(1) <> 0)
+                                    designSection.Anchors3(k).MyRes.UpdateCorrelationControlPMlateralAllStages(pmControl, BinaryResources.GetInt(1) <> 0)
                                     img1 = pmControl.GraphControl.GetImage
                                     myGraphic1.Clear(Color.White)
                                     myGraphic1.DrawImage(img1, BinaryResources.GetInt(54), BinaryResources.GetInt(1))
@@ -214,7 +214,7 @@ Partial Module ReportModule
                                     If showBaseline Then
                                         pyControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
                                         pyControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
-                                        designSection.Anchors3(k).Results.UpdateCorrelationControlPYlateralAllStages(pyControl, BinaryResources.GetInt(0) <> 0)
+                                        designSection.Anchors3(k).MyRes.UpdateCorrelationControlPYlateralAllStages(pyControl, BinaryResources.GetInt(0) <> 0)
                                         img1 = pyControl.GraphControl.GetImage
                                         myGraphic1.Clear(Color.White)
                                         myGraphic1.DrawImage(img1, BinaryResources.GetInt(54), BinaryResources.GetInt(1))
@@ -225,7 +225,7 @@ Partial Module ReportModule
                                         pmControl.Width = picWidthP1
                                         pmControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
                                         pmControl.GraphControl.GraphPane.Border.IsVisible = BinaryResources.GetInt(1) <> 0
-                                        designSection.Anchors3(k).Results.UpdateCorrelationControlPMlateralAllStages(pmControl, BinaryResources.GetInt(0) <> 0)
+                                        designSection.Anchors3(k).MyRes.UpdateCorrelationControlPMlateralAllStages(pmControl, BinaryResources.GetInt(0) <> 0)
                                         img1 = pmControl.GraphControl.GetImage
                                         myGraphic1.Clear(Color.White)
                                         myGraphic1.DrawImage(img1, BinaryResources.GetInt(54), BinaryResources.GetInt(1))

@@ -97,7 +97,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
 
                         CodeTables.IsPileVisible = False
-                        EncGofSelectedStage = sect.Anchors3(1).Results.SelectedStageIndex
+                        EncGofSelectedStage = sect.Anchors3(1).MyRes.SelectedStageIndex
                         UnitConversions.ShowSplashOnStart = False
                         SummaryTableBuilder.UpdateExcavationStages(sect, g, width_cm, height_cm, sect.Stages(EncGofSelectedStage),
                                               sect.ProjectInfo, sect.GroundProfile, EncGofSelectedStage, 54, 45,
@@ -167,7 +167,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         Dim numcases_g = sect.Anchors3.Count - 1
 
                         For id = 1 To sect.Anchors3.Count - 1
-                            sect.Anchors3.Item(id).Pile.GenerateSummaryCriticalStage(outTable_z,
+                            sect.Anchors3.Item(id).MyPile.GenerateSummaryCriticalStage(outTable_z,
                                                                     sect, id)
 
                             w = New Integer(outTable_z.GetUpperBound(1)) {}
@@ -189,7 +189,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                             outTable_z = Nothing
 
-                            sect.Anchors3.Item(id).Results.GenerateSummaryPYresponse(outTable_z, sect.Anchors3, id,
+                            sect.Anchors3.Item(id).MyRes.GenerateSummaryPYresponse(outTable_z, sect.Anchors3, id,
                                                                 sect.GetNumberOfStages)
 
                             If outTable_z IsNot Nothing Then
@@ -209,9 +209,9 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                             End If
 
                             If sect.Stages(1).GeneralInfo.PerformDepthAnalysis AndAlso
-                               sect.Anchors3.Item(id).Results.DepthCapacityResults IsNot Nothing Then
+                               sect.Anchors3.Item(id).MyRes.DepthCapacityResults IsNot Nothing Then
 
-                                sect.Anchors3.Item(id).Results.GenerateDepthCapacityTable(outTable_z, sect.Anchors3.Item(id).Pile)
+                                sect.Anchors3.Item(id).MyRes.GenerateDepthCapacityTable(outTable_z, sect.Anchors3.Item(id).MyPile)
 
                                 w = New Integer(outTable_z.GetUpperBound(1)) {}
 
@@ -229,7 +229,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         Next
 
-                        rpt.addSubreport(1, PileSectionData(sect.Anchors3.Item(1).Pile, False))
+                        rpt.addSubreport(1, PileSectionData(sect.Anchors3.Item(1).MyPile, False))
 
                         Dim textLine As String = "Helical Piles (Ds denotes Square Side)"
 
@@ -239,7 +239,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         End If
 
-                        sect.Anchors3.Item(1).Pile.GenerateSummaryTableAllStages(outTable_z,
+                        sect.Anchors3.Item(1).MyPile.GenerateSummaryTableAllStages(outTable_z,
                                                                         sect, 1)
 
                         w = New Integer(outTable_z.GetUpperBound(1)) {}
@@ -255,7 +255,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                                     UnitConversions.ValueFont)
                         rpt.addTable(1, w, outTable_z, borderSide, TableFont, 9)
 
-                        sect.Anchors3.Item(1).Pile.GenerateSummaryTableAllStagesUltimate(outTable_z,
+                        sect.Anchors3.Item(1).MyPile.GenerateSummaryTableAllStagesUltimate(outTable_z,
                                                                                 sect, 1)
 
                         w = New Integer(outTable_z.GetUpperBound(1)) {}
@@ -274,10 +274,10 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         outTable_z = Nothing
 
-                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).Results.iSTmaxSTR
+                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).MyRes.iSTmaxSTR
 
-                        sect.Anchors3(1).Pile.GenerateSummaryTable_IndividualPlates(outTable_z, sect,
-                                                            EncGofSelectedStage, sect.Anchors3(1).Results)
+                        sect.Anchors3(1).MyPile.GenerateSummaryTable_IndividualPlates(outTable_z, sect,
+                                                            EncGofSelectedStage, sect.Anchors3(1).MyRes)
 
                         If outTable_z IsNot Nothing Then
 
@@ -303,17 +303,17 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         End If
 
-                        If sect.Anchors3.Item(1).Results.iSTmaxGEOtension <> EncGofSelectedStage Then
+                        If sect.Anchors3.Item(1).MyRes.iSTmaxGEOtension <> EncGofSelectedStage Then
 
                             outTable_z = Nothing
 
-                            EncGofSelectedStage = sect.Anchors3(1).Results.iSTmaxGEOtension
+                            EncGofSelectedStage = sect.Anchors3(1).MyRes.iSTmaxGEOtension
 
                             If sect.Anchors3.Item(1).IsHelical Then
 
-                                sect.Anchors3.Item(1).Pile.
+                                sect.Anchors3.Item(1).MyPile.
                                 GenerateSummaryTable_IndividualPlates(outTable_z,
-                                 sect, EncGofSelectedStage, sect.Anchors3(1).Results)
+                                 sect, EncGofSelectedStage, sect.Anchors3(1).MyRes)
 
                                 If outTable_z IsNot Nothing Then
 
@@ -340,8 +340,8 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         If sect.Anchors3.Item(1).IsHelical Then
 
-                            sect.Anchors3.Item(1).Pile.GenerateSummaryCorrosionLosses(outTable_z, sect,
-                                                                              sect.Anchors3(1).Results)
+                            sect.Anchors3.Item(1).MyPile.GenerateSummaryCorrosionLosses(outTable_z, sect,
+                                                                              sect.Anchors3(1).MyRes)
 
                             w = New Integer(outTable_z.GetUpperBound(1)) {}
 
@@ -371,7 +371,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                             If Not pl.Element.IsHelical Then
 
-                                For Each pile_layer In pl.Element.Pile.Li
+                                For Each pile_layer In pl.Element.MyPile.Li
 
                                     numOfSC_Cases.Add(pile_layer.NonHelicalIndex)
 
@@ -387,7 +387,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         GeometryHelpers.ListRemoveDuplicates(numOfSC_Cases)
 
-                        rpt.addSubreport(1, PileSectionData(sect.Footings(1).Piles.Item(1).Element.Pile, False))
+                        rpt.addSubreport(1, PileSectionData(sect.Footings(1).Piles.Item(1).Element.MyPile, False))
 
 
                     End If
@@ -397,7 +397,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                 If sect.LateralAnalysisToBePerformed And sect.DeepFNDanalysisMode = 1 Then
 
                     outTable_z = Nothing
-                    sect.Anchors3(1).Results.GenerateLateralPY_ResultTable(outTable_z, sect)
+                    sect.Anchors3(1).MyRes.GenerateLateralPY_ResultTable(outTable_z, sect)
 
                     w = New Integer(outTable_z.GetUpperBound(1)) {}
 
@@ -426,7 +426,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         cc.GraphTitle = "PxY Curve for All Stages"
                         cc.GraphControl.GraphPane.Border.IsVisible = True
 
-                        sect.Anchors3(1).Results.UpdateCorrelationControlPYlateralAllStages(cc, True)
+                        sect.Anchors3(1).MyRes.UpdateCorrelationControlPYlateralAllStages(cc, True)
 
                         Dim bmp_ As Image = cc.GraphControl.GetImage
                         g_.Clear(Color.White)
@@ -444,7 +444,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         cc1.GraphControl.GraphPane.Border.IsVisible = True
                         cc1.GraphControl.GraphPane.Border.IsVisible = True
 
-                        sect.Anchors3(1).Results.UpdateCorrelationControlPMlateralAllStages(cc1, True)
+                        sect.Anchors3(1).MyRes.UpdateCorrelationControlPMlateralAllStages(cc1, True)
 
                         Dim bmp2_ As Image = cc1.GraphControl.GetImage
                         g_2.Clear(Color.White)
@@ -455,7 +455,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         cc.GraphTitle = "MxY Curve for All Stages"
                         cc.GraphControl.GraphPane.Border.IsVisible = True
 
-                        sect.Anchors3(1).Results.UpdateCorrelationControlPYlateralAllStages(cc, False)
+                        sect.Anchors3(1).MyRes.UpdateCorrelationControlPYlateralAllStages(cc, False)
 
                         bmp_ = cc.GraphControl.GetImage
                         g_.Clear(Color.White)
@@ -469,7 +469,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         cc1.GraphControl.GraphPane.Border.IsVisible = True
                         cc1.GraphControl.GraphPane.Border.IsVisible = True
 
-                        sect.Anchors3(1).Results.UpdateCorrelationControlPMlateralAllStages(cc1, False)
+                        sect.Anchors3(1).MyRes.UpdateCorrelationControlPMlateralAllStages(cc1, False)
 
                         bmp2_ = cc1.GraphControl.GetImage
                         g_2.Clear(Color.White)

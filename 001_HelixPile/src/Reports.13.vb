@@ -72,13 +72,13 @@ Partial Module Reports
                                             End If
 
                                             Dim arrString(,) As String
-                                            mypile.Element.Pile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, mypile.Element.Results)
+                                            mypile.Element.MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, mypile.Element.MyRes)
                                             Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                                             For i = 1 To myWidth.GetUpperBound(0)
                                                 myWidth(i) = 60
                                             Next
                                             myWidth(0) = 80
-                                            myRep.addTable(0, "Table: Pile " & mypile.Element.Pile.Name & ", " & sName & ", stage " & stageIndex, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                                            myRep.addTable(0, "Table: Pile " & mypile.Element.MyPile.Name & ", " & sName & ", stage " & stageIndex, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                                             myRep.addSpace(10)
                                         End If
 

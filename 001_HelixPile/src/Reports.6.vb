@@ -281,7 +281,7 @@ Partial Module Reports
                     For Each footing In MyDesignSection.Footings
                         For Each footingPile In footing.Piles
                             If footingPile.Element.IsHelical = False Then
-                                For Each section As Lsection In footingPile.Element.Pile.Li
+                                For Each section As Lsection In footingPile.Element.MyPile.Li
                                     nonHelicalIndexes.Add(section.NonHelicalIndex)
                                 Next
                             End If
@@ -292,7 +292,7 @@ Partial Module Reports
                     ' non-helical. It is always built from the first pile of the first footing.
                     If nonHelicalIndexes.Count > 0 Then
                         ListRemoveDuplicates(nonHelicalIndexes)
-                        Dim footingReport As XtraReport = PileSectionData(MyDesignSection.Footings(0).Piles(0).Element.Pile, True)
+                        Dim footingReport As XtraReport = PileSectionData(MyDesignSection.Footings(0).Piles(0).Element.MyPile, True)
                         myBuilder.addSubreport(0, footingReport)
                     End If
 

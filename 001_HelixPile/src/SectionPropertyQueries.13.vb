@@ -275,7 +275,7 @@ Partial Module SectionPropertyQueries
     ''' <summary>
     ''' Set pile geometry data based on FHWA input data
     ''' </summary>
-    Private Sub SetFHWAPileGeometryFixed(ByRef b As CylinderDrawings.PileRenderer, a As PileRecord)
+    Private Sub SetFHWAPileGeometryFixed(ByRef b As MOD_PileClass.Pile, a As PileRecord)
 
         ' Are both lengths given?
         If a.Length.HasValue And a.Embedment.HasValue Then
@@ -294,25 +294,25 @@ Partial Module SectionPropertyQueries
         If a.Length.HasValue Then
             Dim L1 = FieldConverter.ConvertFHWAFieldToDeepFND(a.Length, "LBot", "ft")
             If L1.HasValue AndAlso L1.Value > 0.0 Then
-                b.Pile.Lfix = L1.Value
+                b.MyPile.Lfix = L1.Value
                 Console.WriteLine(String.Format("LBot: {0} ft -> {1} ft", a.Length, L1.Value))
             End If
         End If
         If a.Volume.HasValue Then
             Dim Ltop = FieldConverter.ConvertFHWAFieldToDeepFND(a.Volume, "LBot", "ft")
             If Ltop.HasValue AndAlso Ltop.Value > 0.0 Then
-                b.Pile.Lfree = Ltop.Value
-                b.Pile.Lfix -= b.Pile.Lfree
+                b.MyPile.Lfree = Ltop.Value
+                b.MyPile.Lfix -= b.MyPile.Lfree
                 Console.WriteLine(String.Format("ltop: {0} ft -> {1} ft", a.Volume, Ltop.Value))
             End If
         Else
             ' No free length given, set default
-            b.Pile.Lfree = 0.8
+            b.MyPile.Lfree = 0.8
         End If
 
         ' Some more last-second controls
-        If b.Pile.Lfix <= 0.0 Then b.Pile.Lfix = 8.0 'set a default dummy length
-        If b.Pile.Lfix < 0.1 Then b.Pile.Lfix = 0.1
+        If b.MyPile.Lfix <= 0.0 Then b.MyPile.Lfix = 8.0 'set a default dummy length
+        If b.MyPile.Lfix < 0.1 Then b.MyPile.Lfix = 0.1
 
     End Sub
 

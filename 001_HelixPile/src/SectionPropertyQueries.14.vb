@@ -27,101 +27,101 @@ Partial Module SectionPropertyQueries
         Alternate_Method = 4
     End Enum
 
-    Private Sub SetFHWAPilePositionFixed(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord, c As FhwaProject)
+    Private Sub SetFHWAPilePositionFixed(ByRef a As MOD_PileClass.Pile, b As PileRecord, c As FhwaProject)
         Dim t As Double
         If b.WallThickness.HasValue Then
             Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , CountryLookup.GeneralInfo().LengthUnit)
             If z.HasValue Then
-                a.Pile.Z = z.Value
+                a.MyPile.Z = z.Value
                 Console.WriteLine($"Z position {b.WallThickness}ft {z.Value}m converted")
             End If
         ElseIf c.ProjectInfo.SiteElevation.HasValue Then
             Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , CountryLookup.GeneralInfo().LengthUnit)
             If value.HasValue Then
-                a.Pile.Z = value.Value
+                a.MyPile.Z = value.Value
             End If
         Else
-            a.Pile.Z = t
+            a.MyPile.Z = t
         End If
 
         If b.Latitude.HasValue And b.Longitude.HasValue Then
             Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
             Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
             If x.HasValue Then
-                a.Pile.X = x.Value
+                a.MyPile.X = x.Value
             End If
             If y.HasValue Then
-                a.Pile.Y = y.Value
+                a.MyPile.Y = y.Value
             End If
         Else
-            a.Pile.X = b.PileNumber * 21
-            a.Pile.Y = t
+            a.MyPile.X = b.PileNumber * 21
+            a.MyPile.Y = t
         End If
 
     End Sub
 
-    Private Sub SetFHWAPileInstallationMethod(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord)
+    Private Sub SetFHWAPileInstallationMethod(ByRef a As MOD_PileClass.Pile, b As PileRecord)
         Select Case b.Material?.ToUpper()
             Case "DC"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "DT"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "ES"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft_Sound_Socket
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft_Sound_Socket
             Case "LD"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Push_In
             Case "PB"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "PD"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case Else
                 Select Case b.PileType?.ToUpper()
                     Case "CFA"
-                        a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
+                        a.MyPile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
                     Case "HELICAL"
-                        a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+                        a.MyPile.PileInstallMethod = InstallMethodEnum.Push_In
                     Case Else
                         If b.PileGroup = "Cast-in-Place" Then
-                            a.Pile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
+                            a.MyPile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
                         End If
                 End Select
         End Select
         Select Case b.PileType?.ToUpper()
             Case "STEEL H-PILE"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "WOOD"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "CONC PRECAST"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Push_In
             Case "UNREINFORCED CONC DRIL. PIL SEC"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
             Case "CONC CAISSON"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
             Case Else
-                a.Pile.PileInstallMethod = InstallMethodEnum.Undefined
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Undefined
         End Select
         Select Case b.PileType?.ToUpper()
             Case "CONC PRECAST", "HELICAL", "UNREINFORCED CONC DRIL. PIL SEC"
-                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Closed_Sealed
+                a.MyPile.PileTipPlugCondition = PileTipPlugConditionEnum.Closed_Sealed
             Case "WOOD"
-                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+                a.MyPile.PileInstallMethod = InstallMethodEnum.Driven
             Case "STEEL PIPE"
-                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Open_Unsealed
+                a.MyPile.PileTipPlugCondition = PileTipPlugConditionEnum.Open_Unsealed
             Case Else
-                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Undefined
+                a.MyPile.PileTipPlugCondition = PileTipPlugConditionEnum.Undefined
         End Select
-        a.Pile.IsPermanent = True  ' will be updated in Section "CalculateTestingMetaData"
+        a.MyPile.IsPermanent = True  ' will be updated in Section "CalculateTestingMetaData"
 
     End Sub
-    Private Sub SetFHWAConstructionDetails(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord)
+    Private Sub SetFHWAConstructionDetails(ByRef a As MOD_PileClass.Pile, b As PileRecord)
         If b.InstallDate.HasValue Then
-            a.Pile.InstallationDate = CStr(b.InstallDate.Value)
+            a.MyPile.InstallationDate = CStr(b.InstallDate.Value)
         End If
         If Not String.IsNullOrEmpty(b.Inspector) Then
-            a.Pile.Contractor = b.Inspector
+            a.MyPile.Contractor = b.Inspector
         End If
         If Not String.IsNullOrEmpty(b.Remarks) Then
-            a.Pile.Notes = b.Remarks
+            a.MyPile.Notes = b.Remarks
         End If
     End Sub
     Private Sub ImportLoadTestsFromFHWA(a As FhwaProject, ByRef b As CountryLookup.ProjectModel, c As ProjectRepository)

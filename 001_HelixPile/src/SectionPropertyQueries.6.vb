@@ -59,7 +59,7 @@ Partial Module SectionPropertyQueries
 
                 Try
                     'STEP 5B: Create pile from FHWA data
-                    Dim newPile As CylinderDrawings.PileRenderer = CreatePileFromFHWAFixed(iPile, dbFHWA, iAssigned_NonHelicalSection)
+                    Dim newPile As MOD_PileClass.Pile = CreatePileFromFHWAFixed(iPile, dbFHWA, iAssigned_NonHelicalSection)
 
                     If newPile IsNot Nothing Then
 
@@ -70,23 +70,23 @@ Partial Module SectionPropertyQueries
                         Dim iNH As Integer = CountryLookup.NonHelicalSections().Count - 1
 
 
-                        newPile.Pile.X = 0
+                        newPile.MyPile.X = 0
                         Dim acts As Double = 0
                         If (endNH - startNH = 1) Then
                             Dim Section1 As New HelixPile.Lsection(1, 0)
                             Section1.LowerBound = 0.0
-                            Section1.UpperBound = newPile.Pile.Lfix
-                            Section1.Increment = newPile.Pile.Lfix
+                            Section1.UpperBound = newPile.MyPile.Lfix
+                            Section1.Increment = newPile.MyPile.Lfix
                             Section1.NonHelicalIndex = iNH
 
-                            newPile.Pile.Li.Add(Section1)
+                            newPile.MyPile.Li.Add(Section1)
                         Else
                             Dim ACT_L As Double = 0
-                            Dim dLi As Double = newPile.Pile.Y
+                            Dim dLi As Double = newPile.MyPile.Y
                             Dim isTampered As Boolean = False
 
                             If iPile.PileType?.ToUpper = "STEEL" AndAlso (endNH - startNH = 3) Then
-                                dLi = Math.Min(30.48, Math.Max(0.3, newPile.Pile.Lfix - 0.3)) 'zero is not admissable as length of a section 
+                                dLi = Math.Min(30.48, Math.Max(0.3, newPile.MyPile.Lfix - 0.3)) 'zero is not admissable as length of a section 
 
                                 isTampered = True
                                 Console.WriteLine(String.Format("AVOIDING INTRODUCING A TAMPERED SECTION AT PILE TIP SINCE BOTTOM CLEAN OUT WAS USED ---dLi= {0} --Tamped= {1}", dLi, isTampered))
@@ -96,25 +96,25 @@ Partial Module SectionPropertyQueries
                                 Dim indexBC As Integer = endNH - 1
                                 Dim secBC As New HelixPile.Lsection(1, 0)
                                 secBC.LowerBound = ACT_L
-                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.UpperBound = ACT_L + newPile.MyPile.Lfix - dLi
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Li.Add(secBC)
+                                newPile.MyPile.Li.Add(secBC)
 
-                                ACT_L += newPile.Pile.Lfix - dLi
+                                ACT_L += newPile.MyPile.Lfix - dLi
 
                                 Dim secMidTip As New HelixPile.Lsection(1, 0)
                                 secMidTip.LowerBound = ACT_L
-                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.UpperBound = newPile.MyPile.Lfix
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Li.Add(secMidTip)
+                                newPile.MyPile.Li.Add(secMidTip)
 
                             ElseIf iPile.PileType?.ToUpper = "CASED" AndAlso endNH - startNH = 3 Then ' Different for benchmark
 
-                                dLi = Math.Min(0.6, Math.Max(0.3, newPile.Pile.Lfix - 0.3)) 'zero is not admissable as length of a section 
+                                dLi = Math.Min(0.6, Math.Max(0.3, newPile.MyPile.Lfix - 0.3)) 'zero is not admissable as length of a section 
 
                                 isTampered = True
                                 Console.WriteLine(String.Format("AVOIDING INTRODUCING A TAMPERED SECTION AT PILE TIP SINCE BOTTOM CLEAN OUT WAS USED ---dLi= {0} --Tamped= {1}", dLi, isTampered))
@@ -124,21 +124,21 @@ Partial Module SectionPropertyQueries
                                 Dim indexBC As Integer = endNH - 1
                                 Dim secBC As New HelixPile.Lsection(1, 0)
                                 secBC.LowerBound = ACT_L
-                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.UpperBound = ACT_L + newPile.MyPile.Lfix - dLi
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Li.Add(secBC)
+                                newPile.MyPile.Li.Add(secBC)
 
-                                ACT_L += newPile.Pile.Lfix - dLi
+                                ACT_L += newPile.MyPile.Lfix - dLi
 
                                 Dim secMidTip As New HelixPile.Lsection(1, 0)
                                 secMidTip.LowerBound = ACT_L
-                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.UpperBound = newPile.MyPile.Lfix
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Li.Add(secMidTip)
+                                newPile.MyPile.Li.Add(secMidTip)
 
                             ElseIf iPile.PileType?.ToUpper = "DRILLED" AndAlso endNH - startNH = 3 Then 'Different for benchmark
 
@@ -151,23 +151,23 @@ Partial Module SectionPropertyQueries
                                 Dim indexBC As Integer = endNH - 1
                                 Dim secBC As New HelixPile.Lsection(1, 0)
                                 secBC.LowerBound = ACT_L
-                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.UpperBound = ACT_L + newPile.MyPile.Lfix - dLi
                                 secBC.Increment = secBC.UpperBound - secBC.LowerBound
                                 secBC.NonHelicalIndex = indexBC
 
-                                newPile.Pile.Li.Add(secBC)
+                                newPile.MyPile.Li.Add(secBC)
 
-                                ACT_L += newPile.Pile.Lfix - dLi
+                                ACT_L += newPile.MyPile.Lfix - dLi
 
                                 'TIP
 
                                 Dim secMidTip As New HelixPile.Lsection(1, 0)
                                 secMidTip.LowerBound = ACT_L
-                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.UpperBound = newPile.MyPile.Lfix
                                 secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
                                 secMidTip.NonHelicalIndex = endNH
                                 secMidTip.IsTampered = True
-                                newPile.Pile.Li.Add(secMidTip)
+                                newPile.MyPile.Li.Add(secMidTip)
 
 
                             Else
@@ -182,7 +182,7 @@ Partial Module SectionPropertyQueries
                                     iSection.Increment = iSection.UpperBound - iSection.LowerBound
 
                                     iSection.NonHelicalIndex = [iN]
-                                    newPile.Pile.Li.Add(iSection)
+                                    newPile.MyPile.Li.Add(iSection)
 
                                     ACT_L += dLi
                                 Next
@@ -190,12 +190,12 @@ Partial Module SectionPropertyQueries
 
                             End If
 
-                            If newPile.Pile.Li.Count > 1 Then
+                            If newPile.MyPile.Li.Count > 1 Then
 
-                                newPile.Pile.Li.Item(newPile.Pile.Li.Count - 1).IsTampered = isTampered
+                                newPile.MyPile.Li.Item(newPile.MyPile.Li.Count - 1).IsTampered = isTampered
                             End If
 
-                            If ACT_L >= newPile.Pile.Lfix Then acts = ACT_L - newPile.Pile.Lfix
+                            If ACT_L >= newPile.MyPile.Lfix Then acts = ACT_L - newPile.MyPile.Lfix
 
                         End If
 
@@ -269,7 +269,7 @@ Partial Module SectionPropertyQueries
                         'STEP 5H: Set bottom elevation
                         Dim bot_Absolute As Double = Model.Borings(pile.BoringIndex).ReturnBottomElevation(pile.ProjectInfo.Bottom)
 
-                        bot_Absolute = Math.Min(bot_Absolute, pile.Anchors3(0).Pile.Z - pile.Anchors3(0).Pile.Lfix)
+                        bot_Absolute = Math.Min(bot_Absolute, pile.Anchors3(0).MyPile.Z - pile.Anchors3(0).MyPile.Lfix)
 
                         bot_Absolute = bot_Absolute - 0.5
 
@@ -331,12 +331,12 @@ Partial Module SectionPropertyQueries
     ''' <summary>
     ''' Create pile analysis object from FHWA pile data with enhanced error handling
     ''' </summary>
-    Private Function CreatePileFromFHWAFixed(ByVal sourcePile As PileRecord, ByVal dbFHWA As FhwaProject, ByRef v As Integer) As CylinderDrawings.PileRenderer
-        Dim final_pile As New CylinderDrawings.PileRenderer
+    Private Function CreatePileFromFHWAFixed(ByVal sourcePile As PileRecord, ByVal dbFHWA As FhwaProject, ByRef v As Integer) As MOD_PileClass.Pile
+        Dim final_pile As New MOD_PileClass.Pile
         Try
 
             'Basic identification
-            final_pile.Pile.Name = If(String.IsNullOrEmpty(sourcePile.PileGroup),
+            final_pile.MyPile.Name = If(String.IsNullOrEmpty(sourcePile.PileGroup),
                                String.Format("Pile_{0}", sourcePile.PileNumber),
                                sourcePile.PileGroup)
 
@@ -352,20 +352,20 @@ Partial Module SectionPropertyQueries
             SetFHWAPilePositionFixed(final_pile, sourcePile, dbFHWA)
             SetFHWAConstructionDetails(final_pile, sourcePile)
 
-            final_pile.Pile.Redim_Support_Nstages(0)
+            final_pile.MyPile.Redim_Support_Nstages(0)
             final_pile.Redim_ResultsNstages(0, False)
 
             'Configuration settings
-            final_pile.Pile.IsActive(0) = True
-            final_pile.Pile.kUnbraced = 0.3
-            final_pile.Pile.Angle = 0
+            final_pile.MyPile.IsActive(0) = True
+            final_pile.MyPile.kUnbraced = 0.3
+            final_pile.MyPile.Angle = 0
 
             'Pile type configuration with error handling
             Try
-                final_pile.Pile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(sourcePile.PileType)
-                final_pile.Pile.PileTipTreatment = MOD_Helical.Helical_Pile.GetPileTipTreatmentFromCode(sourcePile.Tip)
-                final_pile.Pile.BottomCleanOutMethod = CodeTables.WorkHandler.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
-                final_pile.Pile.ConcretePlacementMethod = MOD_Helical.Helical_Pile.GetConstructionMethodConstant(sourcePile.Hammer)
+                final_pile.MyPile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(sourcePile.PileType)
+                final_pile.MyPile.PileTipTreatment = MOD_Helical.Helical_Pile.GetPileTipTreatmentFromCode(sourcePile.Tip)
+                final_pile.MyPile.BottomCleanOutMethod = CodeTables.WorkHandler.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
+                final_pile.MyPile.ConcretePlacementMethod = MOD_Helical.Helical_Pile.GetConstructionMethodConstant(sourcePile.Hammer)
 
             Catch propEx As Exception
                 ' Continue with pile creation even if some settings fail

@@ -106,18 +106,18 @@ Partial Module SectionPropertyQueries
     ''' Sets standard FHWA Design Information and sets the condition for the Design section
     ''' :Stage 1:
     ''' </summary>
-    Private Sub ConfigureFHWADesignSectionFixed(ByRef deepFNDFoundation As SummaryTableBuilder.DesignSection, ByVal fhwafnd As PileRecord, ByVal fhwaSoil As FhwaProject, ByVal designSoil As CylinderDrawings.PileRenderer, ByVal designSoilLength As Double)
+    Private Sub ConfigureFHWADesignSectionFixed(ByRef deepFNDFoundation As SummaryTableBuilder.DesignSection, ByVal fhwafnd As PileRecord, ByVal fhwaSoil As FhwaProject, ByVal designSoil As MOD_PileClass.Pile, ByVal designSoilLength As Double)
         ' Check userinput data
         Try
             ' Set Title information for Exporting an individual design
-            deepFNDFoundation.Name = $"DEEPFND FHWA Shaft results: For pile Design {designSoil.Pile.Name}"
+            deepFNDFoundation.Name = $"DEEPFND FHWA Shaft results: For pile Design {designSoil.MyPile.Name}"
             deepFNDFoundation.ProjectInfo.Name = deepFNDFoundation.Name
 
             ' Set to single State
             deepFNDFoundation.ResetStages(BinaryResources.GetInt(1))
 
             ' Reset Soil 
-            deepFNDFoundation.Anchors3 = New List(Of CylinderDrawings.PileRenderer)
+            deepFNDFoundation.Anchors3 = New List(Of MOD_PileClass.Pile)
             deepFNDFoundation.Anchors3.Add(designSoil)
 
             ' Update the Pier Columns
@@ -126,13 +126,13 @@ Partial Module SectionPropertyQueries
             Next index
 
             ' Set the soil type plus soil length
-            designSoil.Pile.Z = Math.Round(designSoil.Pile.Z) ' Force roundign of field test above grade length
-            Dim GEOPierTopElevation As Double = Math.Round(designSoil.Pile.Z, BinaryResources.GetInt(3))
-            designSoil.Pile.Z += designSoilLength  ' Set the soil layer down
+            designSoil.MyPile.Z = Math.Round(designSoil.MyPile.Z) ' Force roundign of field test above grade length
+            Dim GEOPierTopElevation As Double = Math.Round(designSoil.MyPile.Z, BinaryResources.GetInt(3))
+            designSoil.MyPile.Z += designSoilLength  ' Set the soil layer down
 
             ' update surface
-            deepFNDFoundation.ProjectInfo.Top = designSoil.Pile.Z + BinaryResources.GetDouble(85)
-            deepFNDFoundation.ProjectInfo.Bottom = designSoil.Pile.Z - designSoil.Pile.Lfix - designSoil.Pile.Lfree - BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Top = designSoil.MyPile.Z + BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Bottom = designSoil.MyPile.Z - designSoil.MyPile.Lfix - designSoil.MyPile.Lfree - BinaryResources.GetDouble(85)
             deepFNDFoundation.ProjectInfo.Right = BinaryResources.GetDouble(96)
             deepFNDFoundation.ProjectInfo.Left = BinaryResources.GetDouble(381)
             deepFNDFoundation.ProjectInfo.UnitSystem = BinaryResources.GetInt(3)
@@ -151,9 +151,9 @@ Partial Module SectionPropertyQueries
             Dim transitionDepth As Double
             transitionDepth = GetFoundationEmbeddedLength(fhwafnd)
 
-            If transitionDepth > BinaryResources.GetDouble(8) AndAlso Math.Round(designSoil.ZCoordinate(), BinaryResources.GetInt(2)) = Math.Round(GEOPierTopElevation, BinaryResources.GetInt(2)) Then
-                Dim embeddedLe = Math.Max(designSoil.Pile.GetLength() - transitionDepth, BinaryResources.GetDouble(8))
-                designSoil.Pile.Z += Math.Round(embeddedLe, BinaryResources.GetInt(2))
+            If transitionDepth > BinaryResources.GetDouble(8) AndAlso Math.Round(designSoil.Z(), BinaryResources.GetInt(2)) = Math.Round(GEOPierTopElevation, BinaryResources.GetInt(2)) Then
+                Dim embeddedLe = Math.Max(designSoil.MyPile.GetLength() - transitionDepth, BinaryResources.GetDouble(8))
+                designSoil.MyPile.Z += Math.Round(embeddedLe, BinaryResources.GetInt(2))
             End If
 
             ' Set pier bottoms and tops - 
@@ -173,7 +173,7 @@ Partial Module SectionPropertyQueries
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.MaxDepth = BinaryResources.GetDouble(195)
             deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(1)
-            deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DFRC = (If(designSoil.Pile.PileInstallMethod = BinaryResources.GetInt(3), BinaryResources.GetInt(54), BinaryResources.GetInt(45)))
+            deepFNDFoundation.Stages(BinaryResources.GetInt(1)).GeneralInfo.DFRC = (If(designSoil.MyPile.PileInstallMethod = BinaryResources.GetInt(3), BinaryResources.GetInt(54), BinaryResources.GetInt(45)))
 
             deepFNDFoundation.ConcCodeIndex = BinaryResources.GetInt(71)
             deepFNDFoundation.SteelCodeIndex = BinaryResources.GetInt(82)

@@ -687,7 +687,7 @@ Partial Module SettlementFitting
                 End If
             Next
 
-            Dim pileZ As Double = moving_node.Anchors3(BinaryResources.GetInt(1)).ZCoordinate()
+            Dim pileZ As Double = moving_node.Anchors3(BinaryResources.GetInt(1)).Z()
 
             ' Determine if it intersects
             If area_pileTop >= steelPile_Cross_EI AndAlso area_pileBottom <= pileZ Then

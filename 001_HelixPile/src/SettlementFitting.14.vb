@@ -42,7 +42,7 @@ Partial Module SettlementFitting
             End If
 
             ' Get ground level for sand detection
-            Dim groundLevel As Double = FEMmodel.Anchors3(0).ZCoordinate
+            Dim groundLevel As Double = FEMmodel.Anchors3(0).Z
             Dim soilTopLayer As Double = FEMmodel.Anchors3(0).Lfree + FEMmodel.Anchors3(0).Lfix
             Dim sandThreshold As Double = groundLevel - soilTopLayer
 
@@ -200,7 +200,7 @@ Partial Module SettlementFitting
             ' Mutate the stiffness parameter (E) for Sand/Clay/Glacial Till/Marl/Chalk and Boundary based on the specified layerID.
 
             ' Get ground level for sand detection
-            Dim groundLevel As Double = FEMmodel.Anchors3(0).ZCoordinate
+            Dim groundLevel As Double = FEMmodel.Anchors3(0).Z
             Dim soilTopLayer As Double = FEMmodel.Anchors3(0).Lfree + FEMmodel.Anchors3(0).Lfix
             Dim sandThreshold As Double = groundLevel - soilTopLayer
 

@@ -140,7 +140,7 @@ Partial Friend Module SettlementFitting
 
 #Region "Main Calibration Sub"
         Private Sub MutateStiffnessOnly(ByVal soilList As List(Of EarthPressure.SoilLayer2), ByVal layers As BoringHelpers.Boring, ByVal CDict As SummaryTableBuilder.DesignSection, ByVal pointIndex As Integer, ByVal rnd As Random, ByVal mutationChance As Double, Optional ByVal isStrengthMutation As Boolean? = Nothing, Optional ByVal maxChangePct As Double = 0.15, Optional ByVal layersToSpecificallyMutate As List(Of Integer) = Nothing)
-            Dim zGW As Double = CDict.Anchors3(0).ZCoordinate
+            Dim zGW As Double = CDict.Anchors3(0).Z
             Dim zBot As Double = CDict.Anchors3(0).Lfree + CDict.Anchors3(0).Lfix
             Dim Z As Double = zGW - zBot
             Dim useEnglish As Boolean = (CDict.ProjectInfo.UnitSystem = 1)

@@ -44,7 +44,7 @@ Partial Friend Module SettlementFitting
 
             Console.WriteLine(TextDecoder.Decode("f_3", 62743) & pPile.SPTindex)
 
-            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
+            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).Z - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
             Dim sptSPTMM As MOD_HelicalPileResults.PYresponse = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex
@@ -77,7 +77,7 @@ Partial Friend Module SettlementFitting
             Try
                 Console.WriteLine(TextDecoder.Decode("f_5", 59498))
                 Return FitSPTParametersCascaded(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
-                                              pPile, pPile.Anchors3(BinaryResources.GetInt(1)).Pile, StageBACKUP, pSoilLayers, mResults, iStage,
+                                              pPile, pPile.Anchors3(BinaryResources.GetInt(1)).MyPile, StageBACKUP, pSoilLayers, mResults, iStage,
                                               pFittingInformation)
             Catch ex As Exception
                 Console.WriteLine(TextDecoder.Decode("f_6", 62349) & ex.Message)
@@ -95,7 +95,7 @@ Partial Friend Module SettlementFitting
             ElseIf pPile.Stages(iStage).LoadTestIndex > CountryLookup.LoadTestRecords.GetUpperBound(BinaryResources.GetInt(1)) Then
                 Return Nothing
             End If
-            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
+            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).Z - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
             Dim sptSPTMM As MOD_HelicalPileResults.PYresponse = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex
@@ -128,7 +128,7 @@ Partial Friend Module SettlementFitting
             Try
 
                 Return FitSoilsToSettlementCurve_OLD(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
-                                                     pPile, pPile.Anchors3(BinaryResources.GetInt(1)).Pile, StageBACKUP, pSoilLayers, mResults, iStage, pFittingInformation.UseRestart, BinaryResources.GetInt(1) <> 0, pFittingInformation)
+                                                     pPile, pPile.Anchors3(BinaryResources.GetInt(1)).MyPile, StageBACKUP, pSoilLayers, mResults, iStage, pFittingInformation.UseRestart, BinaryResources.GetInt(1) <> 0, pFittingInformation)
             Catch ex As Exception
                 method = method
             End Try

@@ -87,7 +87,7 @@ Partial Module SettlementFitting
 
             Dim VariationFindInterval As Double = BinaryResources.GetDouble(17)
             Dim LayerMatches As New Dictionary(Of Integer, Integer)
-            For SearchElevation As Double = Project.Anchors3(0).ZCoordinate - BinaryResources.GetDouble(241) To FindLayerElevation Step -VariationFindInterval
+            For SearchElevation As Double = Project.Anchors3(0).Z - BinaryResources.GetDouble(241) To FindLayerElevation Step -VariationFindInterval
                 Dim IndependentLayerNo As Integer = UnitConversions.LayerAt_XYZ_Simple(BoringNumber, 0.0, SearchElevation, Borings, Project)
 
                 If IndependentLayerNo > 0 Then

@@ -330,7 +330,7 @@ Partial Module SettlementFitting
             If Not WorkResult.IsCalculated Then
                 retVal = GetDouble(3)
             Else
-                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).Results.PYresponse(pointID), ObservedCurve)
+                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).MyRes.PYresponse(pointID), ObservedCurve)
             End If
             Return retVal
         End Function

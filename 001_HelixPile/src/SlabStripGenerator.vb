@@ -273,11 +273,11 @@ Module MOD_SlabStripGenerator
             Select Case F.SlabDesignData.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
-                    pD = F.Piles(iPILE).Element.Pile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
+                    pD = F.Piles(iPILE).Element.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
                     ' Round to 3 decimals. Example: T 0.9 with diameter 0.4567 gives 1.357.
                     GetPileStripWidth = Math.Round(F.Thickness + pD, 3)
                 Case ePileCapStripMode.AutoPileDiameter
-                    GetPileStripWidth = Math.Round(F.Piles(iPILE).Element.Pile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
+                    GetPileStripWidth = Math.Round(F.Piles(iPILE).Element.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
                 Case ePileCapStripMode.UseBaseWidth
                     GetPileStripWidth = F.Thickness
                 Case ePileCapStripMode.UseUserSelected
@@ -2274,8 +2274,8 @@ Module MOD_SlabStripGenerator
             If p.Element.IsHelical Then
                 If p.UseHeaderPlate = False Then
                     With p.Element
-                        Outerpoly = ModMain.HelicalAnchors(.Pile.Index).ReturnCoordinatePath(.XCoordinate, .YCoordinate, MyI.ConvDX, Ang)
-                        If ModMain.HelicalAnchors(.Pile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.Pile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.Pile.Index).HasExternalRC Then
+                        Outerpoly = ModMain.HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
+                        If ModMain.HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalRC Then
                         End If
 
 
@@ -2288,7 +2288,7 @@ Module MOD_SlabStripGenerator
                         LY = p.PlateB * MyI.ConvDX
                         LX = LY
 
-                        Outerpoly = SetPathRect(LX, LY, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
+                        Outerpoly = SetPathRect(LX, LY, p.Element.X, p.Element.Y, Ang, True)
                         Outerpoly.RemoveAt(4)
                     End If
                 End If
@@ -2297,7 +2297,7 @@ Module MOD_SlabStripGenerator
                 Dim i As Integer
                 Dim CSB As New ConcreteSection(S)
 
-                i = p.Element.Pile.Li(0).NonHelicalIndex
+                i = p.Element.MyPile.Li(0).NonHelicalIndex
                 CopySections(ModMain.NonHelicalSections(i).getConcreteSection, CSB)
                 Dim Rdetail As New SectionAnalysis.SectionState
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
@@ -2309,7 +2309,7 @@ Module MOD_SlabStripGenerator
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
                                 D = CSB.SteelBeams(0).SteelSection.D * 0.5 * MyI.ConvDX
-                                Outerpoly = SetCircularNodePath(D, p.Element.XCoordinate, p.Element.YCoordinate, True)
+                                Outerpoly = SetCircularNodePath(D, p.Element.X, p.Element.Y, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
@@ -2317,7 +2317,7 @@ Module MOD_SlabStripGenerator
                                 H = CSB.SteelBeams(0).SteelSection.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
-                                Outerpoly = SetPathRect(H, W, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
+                                Outerpoly = SetPathRect(H, W, p.Element.X, p.Element.Y, Ang, True)
 
                         End Select
                         ' For composite piles a header plate also overrides the steel outline with
@@ -2328,7 +2328,7 @@ Module MOD_SlabStripGenerator
                                 LY = p.PlateB * MyI.ConvDX
                                 LX = LY
 
-                                Outerpoly = SetPathRect(LX, LY, p.Element.XCoordinate, p.Element.YCoordinate, Ang, True)
+                                Outerpoly = SetPathRect(LX, LY, p.Element.X, p.Element.Y, Ang, True)
                             End If
 
                         End If
@@ -2418,7 +2418,7 @@ Module MOD_SlabStripGenerator
 
 
             GenerateInitialPunchingZone.Index = iPILE
-            GenerateInitialPunchingZone.Note = p.Element.Pile.Name
+            GenerateInitialPunchingZone.Note = p.Element.MyPile.Name
         End Function
         Public Shared Function CalculateShortestPath(polyOuter As ObbeNia.sPolylineType, polyInnerOriginal As ObbeNia.sPolylineType) As List(Of ObbeNia.sPolylineType)
             ' isOuterOuside(i) is True when inner vertex i is not contained in the outer polygon.
@@ -2997,7 +2997,7 @@ Module MOD_SlabStripGenerator
                     'get the factors from the DS
                     If d.Origin Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).Element.XCoordinate, .Y = F.Piles(d.Index).Element.YCoordinate, .Z = F.Piles(d.Index).Element.Pile.Z}
+                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).Element.X, .Y = F.Piles(d.Index).Element.Y, .Z = F.Piles(d.Index).Element.MyPile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
@@ -3094,11 +3094,11 @@ Module MOD_SlabStripGenerator
             If Not OptTensionOnly Then
                 ' Only positive pile Fx enters the compression check; negative values are clamped
                 ' to 0.
-                o.Shear = Math.Max(FT.Piles(o.Index).Element.Results.Fx(MyN) * FS, 0.0)
+                o.Shear = Math.Max(FT.Piles(o.Index).Element.MyRes.Fx(MyN) * FS, 0.0)
             Else
                 ' Only negative pile Fx enters the tension check; otherwise FxU is 0.
-                If FT.Piles(o.Index).Element.Results.Fx(MyN) < 0.0 Then
-                    o.Shear = Math.Min(FT.Piles(o.Index).Element.Results.Fx(MyN) * FS, 0.0)
+                If FT.Piles(o.Index).Element.MyRes.Fx(MyN) < 0.0 Then
+                    o.Shear = Math.Min(FT.Piles(o.Index).Element.MyRes.Fx(MyN) * FS, 0.0)
 
                 Else
                     o.Shear = 0.0

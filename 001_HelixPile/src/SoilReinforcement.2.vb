@@ -405,22 +405,22 @@ Partial Module SoilReinforcement
         If target.Type = BinaryResources.GetInt(18) Then
             Dim totalLength As Double = target.Lfix + target.Lfree
             Dim section As New HelixPile.Lsection(totalLength, 0)
-            target.Footing.Element.Pile.GeneralType = 0
-            target.Footing.Element.Pile.Lfree = target.Lfree
-            target.Footing.Element.Pile.Lfix = target.Lfix
-            target.Footing.Element.Pile.Angle = target.Angle
-            target.Footing.Element.Pile.Li.Add(section)
+            target.Footing.Element.MyPile.GeneralType = 0
+            target.Footing.Element.MyPile.Lfree = target.Lfree
+            target.Footing.Element.MyPile.Lfix = target.Lfix
+            target.Footing.Element.MyPile.Angle = target.Angle
+            target.Footing.Element.MyPile.Li.Add(section)
 
             target.Footing.ResetDetailedSection(CountryLookup.Project3D)
 
         End If
         If version >= 225 Then
-            target.Footing.Element.Pile.PileInstallMethod = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
-            target.Footing.Element.Pile.PrecastTypeDriven = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
+            target.Footing.Element.MyPile.PileInstallMethod = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
+            target.Footing.Element.MyPile.PrecastTypeDriven = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
             If CBool(UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))) Then
-                target.Footing.Element.Pile.PileTipPlugCondition = 1
+                target.Footing.Element.MyPile.PileTipPlugCondition = 1
             Else
-                target.Footing.Element.Pile.PileTipPlugCondition = 0
+                target.Footing.Element.MyPile.PileTipPlugCondition = 0
             End If
         End If
         If version >= 226 Then

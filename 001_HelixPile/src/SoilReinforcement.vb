@@ -138,9 +138,9 @@ Partial Module SoilReinforcement
             line += Support.BaseSpringMethod & mysplit & Support.BaseSubgradeReaction & vbTab
         End If
         If Saveversion >= 225 Then
-            line += Support.Footing.Element.Pile.PileInstallMethod & vbTab
-            line += Support.Footing.Element.Pile.PrecastTypeDriven & vbTab
-            line += Support.Footing.Element.Pile.PileTipIsPlugged() & vbTab
+            line += Support.Footing.Element.MyPile.PileInstallMethod & vbTab
+            line += Support.Footing.Element.MyPile.PrecastTypeDriven & vbTab
+            line += Support.Footing.Element.MyPile.PileTipIsPlugged() & vbTab
         End If
         If Saveversion >= 226 Then
             line += Support.ReleaseSlabVerticalEnds & vbTab

@@ -109,8 +109,8 @@ Partial Module SoilSpringSetup
 
             For Each Item In SupportItems
                 If Item.Type = enumSupportElementType.Pile Then
-                    Dim PileAnalysisProfileIndex = Item.Footing.Element.Pile.PileInstallMethod
-                    If Item.Footing.Element.Pile.PileInstallMethod = enumPile_Design_Cases.Direct_Cast_In_Place Then
+                    Dim PileAnalysisProfileIndex = Item.Footing.Element.MyPile.PileInstallMethod
+                    If Item.Footing.Element.MyPile.PileInstallMethod = enumPile_Design_Cases.Direct_Cast_In_Place Then
                         PileAnalysisProfileIndex = enumPile_Design_Cases.Direct_Drive_Open_End
                     End If
                     Dim PileAnalysisProfile =
@@ -121,9 +121,9 @@ Partial Module SoilSpringSetup
                     PileAnalysisProfile.Options.LateralAssume.HeadIsFixedForRotation = Item.Footing.PileIsFixed
                     PileAnalysisProfile.Options.LateralAssume.SetDefaultDX(Project.GeneralInfo)
                     PileAnalysisProfile.Options.PerformSettlementAnalysis = True
-                    Dim B As BoringHelpers.Boring = Project.GetBoringAtFEM3D(Item.Footing.Element.XCoordinate(), Item.Footing.Element.XCoordinate(), 0)
+                    Dim B As BoringHelpers.Boring = Project.GetBoringAtFEM3D(Item.Footing.Element.X(), Item.Footing.Element.X(), 0)
                     FEM3D.AnalyzeDeepEX(Project, PilesMohr, Project.DesignSections(0),
-                                        Item.Footing.Element.Pile, PileAnalysisProfile.Options, Item.Results, B,
+                                        Item.Footing.Element.MyPile, PileAnalysisProfile.Options, Item.Results, B,
                                         Nothing, Nothing, True, False, Nothing)
                 End If
             Next
@@ -142,8 +142,8 @@ Partial Module SoilSpringSetup
                 FEM3D.AllowableLoads = True
                 For Each Item In SupportItems
                     If Item.Type = enumSupportElementType.Pile Then
-                        Dim PileAnalysisProfileIndex = Item.Footing.Element.Pile.PileInstallMethod
-                        If Item.Footing.Element.Pile.PileInstallMethod = enumPile_Design_Cases.Direct_Cast_In_Place Then
+                        Dim PileAnalysisProfileIndex = Item.Footing.Element.MyPile.PileInstallMethod
+                        If Item.Footing.Element.MyPile.PileInstallMethod = enumPile_Design_Cases.Direct_Cast_In_Place Then
                             PileAnalysisProfileIndex = enumPile_Design_Cases.Direct_Drive_Open_End
                         End If
                         Dim PileAnalysisProfile =
@@ -154,9 +154,9 @@ Partial Module SoilSpringSetup
                         PileAnalysisProfile.Options.LateralAssume.HeadIsFixedForRotation = Item.Footing.PileIsFixed
                         PileAnalysisProfile.Options.LateralAssume.SetDefaultDX(CountryLookup.Project3D.GeneralInfo)
                         PileAnalysisProfile.Options.PerformSettlementAnalysis = True
-                        Dim B As BoringHelpers.Boring = CountryLookup.Project3D.GetBoringAtFEM3D(Item.Footing.Element.XCoordinate(), Item.Footing.Element.XCoordinate(), 0)
+                        Dim B As BoringHelpers.Boring = CountryLookup.Project3D.GetBoringAtFEM3D(Item.Footing.Element.X(), Item.Footing.Element.X(), 0)
                         FEM3D.AnalyzeDeepEX(CountryLookup.Project3D, PilesMohr, CountryLookup.Project3D.DesignSections(0),
-                                            Item.Footing.Element.Pile, PileAnalysisProfile.Options, Item.Results, B,
+                                            Item.Footing.Element.MyPile, PileAnalysisProfile.Options, Item.Results, B,
                                             Nothing, Nothing, True, False, Nothing)
                     End If
                 Next

@@ -519,7 +519,7 @@ Partial Friend Module SoilSpringSetup
                     For p As Integer = 0 To pGlobal.Anchors3.Count - 1
                         Try
                             For stage As Integer = 0 To pGlobal.GetNumberOfStages()
-                                pGlobal.Anchors3(p).Results.AmplifyResults(stage, BinaryResources.GetDouble(450))
+                                pGlobal.Anchors3(p).MyRes.AmplifyResults(stage, BinaryResources.GetDouble(450))
                             Next stage
                         Catch ex As Exception
 
@@ -532,7 +532,7 @@ Partial Friend Module SoilSpringSetup
                             For stage As Integer = 0 To pGlobal.GetNumberOfStages()
                                 For Each footing As FootingModule.Footing In pGlobal.Footings
                                     For Each pile As FootingModule.FootingPile In footing.Piles
-                                        pile.Element.Results.AmplifyResults(stage, BinaryResources.GetDouble(450))
+                                        pile.Element.MyRes.AmplifyResults(stage, BinaryResources.GetDouble(450))
                                     Next pile
                                 Next footing
                             Next stage
@@ -548,7 +548,7 @@ Partial Friend Module SoilSpringSetup
                 For p As Integer = 0 To pGlobal.Anchors3.Count - 1
                     Try
                         For stage As Integer = 0 To pGlobal.GetNumberOfStages()
-                            pGlobal.Anchors3(p).Results.AmplifyResults(stage, BinaryResources.GetDouble(450))
+                            pGlobal.Anchors3(p).MyRes.AmplifyResults(stage, BinaryResources.GetDouble(450))
                         Next stage
                     Catch ex As Exception
 
@@ -560,7 +560,7 @@ Partial Friend Module SoilSpringSetup
                         For stage As Integer = 0 To pGlobal.GetNumberOfStages()
                             For Each footing As FootingModule.Footing In pGlobal.Footings
                                 For Each pile As FootingModule.FootingPile In footing.Piles
-                                    pile.Element.Results.AmplifyResults(stage, BinaryResources.GetDouble(450))
+                                    pile.Element.MyRes.AmplifyResults(stage, BinaryResources.GetDouble(450))
                                 Next pile
                             Next footing
                         Next stage

@@ -19,10 +19,10 @@ Partial Module SummaryTableBuilder
             If proj.Cases(side).UseExtendedAASHTOdefinitions = False And proj.IsActive6 = False Then
                 SoilCodeDefaults.GenerateSoilCodeCaseTableVertical(table, proj.Cases(side), CType(1, Boolean), proj.Name, show_units, alls, show_headers, CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), AutoCADprofile)
             Else
-                Dim pileTypeAASHTO As Integer = dev.Anchors3(0).Pile.ReturnAASHTOpileType()
+                Dim pileTypeAASHTO As Integer = dev.Anchors3(0).MyPile.ReturnAASHTOpileType()
                 Dim showOEdata As Boolean
                 Select Case dev.DeepFNDanalysisMode
-                    Case 0 : showOEdata = dev.Anchors3(0).Pile.IsNotRedundant
+                    Case 0 : showOEdata = dev.Anchors3(0).MyPile.IsNotRedundant
                     Case 1 : If dev.Footings(0).Piles.Count = 1 Then showOEdata = 1
                     Case 2
                 End Select

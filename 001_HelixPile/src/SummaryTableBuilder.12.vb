@@ -169,7 +169,7 @@ Partial Module SummaryTableBuilder
             st1 = "Not Defined"         'Parameter
 
 
-            Dim iFND As CylinderDrawings.PileRenderer
+            Dim iFND As MOD_PileClass.Pile
 
             If DS(i).DeepFNDanalysisMode = 0 Then  'Conventional Single Pile Analysis
                 iFND = DS(i).Anchors3(0)
@@ -188,7 +188,7 @@ Partial Module SummaryTableBuilder
             If DS(i).Anchors3(0).IsHelical = True Then
                 st1 = "Helical Anchors"
             Else
-                Select Case iFND.Pile.PileInstallMethod
+                Select Case iFND.MyPile.PileInstallMethod
                     Case -1 : st1 = "Helical Anchors"
                     Case 3 : st1 = "Jacked"
                     Case 5 : st1 = "Quasi-Static"
@@ -199,7 +199,7 @@ Partial Module SummaryTableBuilder
                 End Select
             End If
 
-            If DS(i).DeepFNDanalysisMode > 0 Then If DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0 Then st1 = "Normal w/ Footing: " & iFND.Pile.Name & ", " & st1
+            If DS(i).DeepFNDanalysisMode > 0 Then If DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0 Then st1 = "Normal w/ Footing: " & iFND.MyPile.Name & ", " & st1
 
             Table(2, j) = st1           'Parameters/Mod
 
@@ -229,11 +229,11 @@ Partial Module SummaryTableBuilder
 
                 If iFND IsNot Nothing Then
                     If DS(i).Anchors3(0).IsHelical = True Then     'HELICALs ONES
-                        Table(9, j) = Math.Round(CountryLookup.HelicalAnchors(iFND.Pile.Index).PipeDiameter, DS(i).ProjectInfo.LengthDigits)
-                        Table(10, j) = CountryLookup.HelicalAnchors(iFND.Pile.Index).Return_HelixStringSummary
+                        Table(9, j) = Math.Round(CountryLookup.HelicalAnchors(iFND.MyPile.Index).PipeDiameter, DS(i).ProjectInfo.LengthDigits)
+                        Table(10, j) = CountryLookup.HelicalAnchors(iFND.MyPile.Index).Return_HelixStringSummary
                     Else
-                        Table(9, j) = Math.Round(iFND.Results.GetNHpileDmax, DS(i).ProjectInfo.LengthDigits)
-                        Table(10, j) = "PIPE, Dia: " & Math.Round(iFND.Pile.MyTipPlate.D, DS(i).ProjectInfo.DiameterDigits) & " mm , t: " & DS(i).ProjectInfo.LengthUnit
+                        Table(9, j) = Math.Round(iFND.MyRes.GetNHpileDmax, DS(i).ProjectInfo.LengthDigits)
+                        Table(10, j) = "PIPE, Dia: " & Math.Round(iFND.MyPile.MyTipPlate.D, DS(i).ProjectInfo.DiameterDigits) & " mm , t: " & DS(i).ProjectInfo.LengthUnit
                     End If
                 Else
                     Table(9, j) = " mm , t: "
@@ -255,13 +255,13 @@ Partial Module SummaryTableBuilder
 
                 'Soil Reaction at Top DX:
                 If DS(i).DeepFNDanalysisMode = 0 Then
-                    Table(15, j) = Math.Round(iFND.Results.staticLoadSolSummary.DX, CountryLookup.Project3D.GeneralInfo.LengthDigits) 'DX
-                    Table(16, j) = Math.Round(iFND.Results.staticLoadSolSummary.Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)    'FX
-                    Table(17, j) = Math.Round(iFND.Results.staticLoadSolSummary.M, CountryLookup.Project3D.GeneralInfo.MomentDigits)  'MX
+                    Table(15, j) = Math.Round(iFND.MyRes.staticLoadSolSummary.DX, CountryLookup.Project3D.GeneralInfo.LengthDigits) 'DX
+                    Table(16, j) = Math.Round(iFND.MyRes.staticLoadSolSummary.Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)    'FX
+                    Table(17, j) = Math.Round(iFND.MyRes.staticLoadSolSummary.M, CountryLookup.Project3D.GeneralInfo.MomentDigits)  'MX
                 Else
-                    Table(15, j) = Math.Round(iFND.Results.FoundationAnalysis.DX, CountryLookup.Project3D.GeneralInfo.LengthDigits) 'DX
-                    Table(16, j) = Math.Round(iFND.Results.FoundationAnalysis.Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)    'FX
-                    Table(17, j) = Math.Round(iFND.Results.FoundationAnalysis.M, CountryLookup.Project3D.GeneralInfo.MomentDigits)  'MX
+                    Table(15, j) = Math.Round(iFND.MyRes.FoundationAnalysis.DX, CountryLookup.Project3D.GeneralInfo.LengthDigits) 'DX
+                    Table(16, j) = Math.Round(iFND.MyRes.FoundationAnalysis.Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)    'FX
+                    Table(17, j) = Math.Round(iFND.MyRes.FoundationAnalysis.M, CountryLookup.Project3D.GeneralInfo.MomentDigits)  'MX
 
                 End If
 

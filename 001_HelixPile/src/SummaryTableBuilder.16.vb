@@ -49,33 +49,33 @@ Partial Friend Module SummaryTableBuilder
         HELICALPILES_Type = 0
     End Enum
 
-    Public Sub SetDefaultSupports(ByRef HPs As List(Of CylinderDrawings.PileRenderer), ByVal stage As Integer, ByRef sp As DesignSection)
+    Public Sub SetDefaultSupports(ByRef HPs As List(Of MOD_PileClass.Pile), ByVal stage As Integer, ByRef sp As DesignSection)
         Dim i As Integer
         Dim Lfree As Double
         Dim Lfix As Double
         If UnitConversions.DataFileFound = True Then
             HPs.Clear()
-            HPs.Add(New CylinderDrawings.PileRenderer)  ' defaults 1 support!
+            HPs.Add(New MOD_PileClass.Pile)  ' defaults 1 support!
             For i = 0 To HPs.Count - 1
-                HPs(i).Pile.Type = xcSupportType.HELICALPILES_Type
-                HPs(i).Pile.Index = 1
-                HPs(i).Pile.X = 0.2
-                HPs(i).Pile.Z = 266 - 21 * i
-                HPs(i).Pile.S = 8.95
-                HPs(i).Pile.Angle = 10.95
-                ReDim HPs(i).Pile.IsActive(stage)
-                ReDim HPs(i).Pile.IsPrestressed(stage)
-                ReDim HPs(i).Pile.Prestress(stage)
-                HPs(i).Pile.EI = 30000.0#
-                HPs(i).Pile.EA = 30000.0#
+                HPs(i).MyPile.Type = xcSupportType.HELICALPILES_Type
+                HPs(i).MyPile.Index = 1
+                HPs(i).MyPile.X = 0.2
+                HPs(i).MyPile.Z = 266 - 21 * i
+                HPs(i).MyPile.S = 8.95
+                HPs(i).MyPile.Angle = 10.95
+                ReDim HPs(i).MyPile.IsActive(stage)
+                ReDim HPs(i).MyPile.IsPrestressed(stage)
+                ReDim HPs(i).MyPile.Prestress(stage)
+                HPs(i).MyPile.EI = 30000.0#
+                HPs(i).MyPile.EA = 30000.0#
                 Lfree = 1.68
                 Lfix = 9.6
                 If (sp.ProjectInfo.UnitSystem > 0) Then
                     Lfree = 5.12
                     Lfix = 29.26
                 End If
-                HPs(i).Pile.Lfree = Lfree
-                HPs(i).Pile.Lfix = Lfix
+                HPs(i).MyPile.Lfree = Lfree
+                HPs(i).MyPile.Lfix = Lfix
                 Dim Section1 As New HelixPile.Lsection(2, 1)
                 Section1.LowerBound = 1.2
                 Section1.UpperBound = HPs(i).Lfree + HPs(i).Lfix
@@ -85,10 +85,10 @@ Partial Friend Module SummaryTableBuilder
                     Section1.Increment = 0
                 End If
                 Section1.NonHelicalIndex = 1
-                HPs(i).Pile.Li.Add(Section1)
+                HPs(i).MyPile.Li.Add(Section1)
             Next i
 
-            HPs(0).Pile.ActivateSupportForStages(True, True, 3, stage, stage)
+            HPs(0).MyPile.ActivateSupportForStages(True, True, 3, stage, stage)
         End If
 
     End Sub
@@ -96,20 +96,20 @@ Partial Friend Module SummaryTableBuilder
         Dim i As Integer
         sp.Anchors3.Clear()
         For i = 0 To 0
-            sp.Anchors3.Add(New CylinderDrawings.PileRenderer)
-            sp.Anchors3(i).Pile.Type = 0
-            sp.Anchors3(i).Pile.Index = 0
-            sp.Anchors3(i).Pile.X = 0.2
-            sp.Anchors3(i).Pile.Z = 262 + 21 * 3 - 21 * i
-            sp.Anchors3(i).Pile.S = 8.95
-            sp.Anchors3(i).Pile.Angle = 10.95
-            ReDim sp.Anchors3(i).Pile.IsActive(sp.Stages.Count - 1)
-            ReDim sp.Anchors3(i).Pile.IsPrestressed(sp.Stages.Count - 1)
-            ReDim sp.Anchors3(i).Pile.Prestress(sp.Stages.Count - 1)
-            sp.Anchors3(i).Pile.EI = 30000.0#
-            sp.Anchors3(i).Pile.EA = 30000.0#
-            sp.Anchors3(i).Pile.Lfree = 1.56 - i * 0.34
-            sp.Anchors3(i).Pile.Lfix = 10.95
+            sp.Anchors3.Add(New MOD_PileClass.Pile)
+            sp.Anchors3(i).MyPile.Type = 0
+            sp.Anchors3(i).MyPile.Index = 0
+            sp.Anchors3(i).MyPile.X = 0.2
+            sp.Anchors3(i).MyPile.Z = 262 + 21 * 3 - 21 * i
+            sp.Anchors3(i).MyPile.S = 8.95
+            sp.Anchors3(i).MyPile.Angle = 10.95
+            ReDim sp.Anchors3(i).MyPile.IsActive(sp.Stages.Count - 1)
+            ReDim sp.Anchors3(i).MyPile.IsPrestressed(sp.Stages.Count - 1)
+            ReDim sp.Anchors3(i).MyPile.Prestress(sp.Stages.Count - 1)
+            sp.Anchors3(i).MyPile.EI = 30000.0#
+            sp.Anchors3(i).MyPile.EA = 30000.0#
+            sp.Anchors3(i).MyPile.Lfree = 1.56 - i * 0.34
+            sp.Anchors3(i).MyPile.Lfix = 10.95
         Next i
     End Sub
     Public Sub RedimMySupports(ByRef sp() As SoilReinforcement.Support, ByRef sp2 As DesignSection)

@@ -17,7 +17,7 @@ Partial Module SummaryTableBuilder
         Public MomentLoads As New List(Of MomentLoads2.MomentLoad)
         Public Anchors2 As New List(Of PrescribedLoads.PrescribedLoad)
         Public Surcharges As New List(Of SurchargeCalculations.Surcharge)
-        Public Anchors3 As New List(Of CylinderDrawings.PileRenderer)
+        Public Anchors3 As New List(Of MOD_PileClass.Pile)
         Public Trains As New List(Of RailwayModel.TrackConfiguration)
         Public Supports2 As New List(Of SoilReinforcement.Support)
         Public Beams As New List(Of BeamDesignHelpers.LoadRecord)

@@ -146,26 +146,26 @@ Partial Module SummaryTableBuilder
 
     End Sub
 
-    Public Sub DrawPileSupports(ByRef g As Graphics, ByRef p As List(Of CylinderDrawings.PileRenderer), ByRef zgraph As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection)
+    Public Sub DrawPileSupports(ByRef g As Graphics, ByRef p As List(Of MOD_PileClass.Pile), ByRef zgraph As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection)
         Dim pileWidth As Double = Math.Max(UnitConversions.PressureUnitScale, LastStageIndex)
 
         For i = 0 To p.Count - 1
 
             If UnitConversions.ShowTextBoxes = True Then
                 pileWidth = 91
-                If p(i).Pile.IsActive(LastPrintedStageNumber) = False Then
+                If p(i).MyPile.IsActive(LastPrintedStageNumber) = False Then
                     Continue For
                 End If
             End If
 
             If p(i).IsHelical() Then
-                p(i).ControlResultDrawingsCylinder(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+                p(i).ControlResultDrawingsCylinder(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
             Else
-                p(i).ControlResultDrawingsCylinderNH(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+                p(i).ControlResultDrawingsCylinderNH(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
 
             End If
 
-            Select Case p(i).Pile.GeneralType
+            Select Case p(i).MyPile.GeneralType
                 Case 1
 
                     p(i).Draw(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, False, 0, 0, 0)
@@ -189,10 +189,10 @@ Partial Module SummaryTableBuilder
             End Select
 
             If FEARadio.IsCalculated = True Then
-                Call p(i).DrawCorrosion(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
+                Call p(i).DrawCorrosion(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
             End If
 
-            p(i).DrawCapacity(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
+            p(i).DrawCapacity(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
                               Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio,
                               CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked, False, CodeTables.IsPileRounded)
 
@@ -200,11 +200,11 @@ Partial Module SummaryTableBuilder
                 If p(i).IsHelical Then
 
 
-                    p(i).Pile.DrawDimensions(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
+                    p(i).MyPile.DrawDimensions(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
                                                  Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
                 Else
 
-                    p(i).Pile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
+                    p(i).MyPile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
                 End If
             End If
         Next
@@ -219,30 +219,30 @@ Partial Module SummaryTableBuilder
 
 
     End Sub
-    Public Sub DrawPile(ByRef g As Graphics, p As CylinderDrawings.PileRenderer, ByRef zgraph As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection, ByRef PrintStoneColumnResults As Boolean, ByRef PrintPileResults As Boolean)
+    Public Sub DrawPile(ByRef g As Graphics, p As MOD_PileClass.Pile, ByRef zgraph As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection, ByRef PrintStoneColumnResults As Boolean, ByRef PrintPileResults As Boolean)
         Dim pileWidth As Double
 
 
         pileWidth = Math.Max(UnitConversions.PressureUnitScale, LastStageIndex)
         If UnitConversions.ShowTextBoxes = True Then
             pileWidth = 91
-            If p.Pile.IsActive(LastPrintedStageNumber) = False Then
+            If p.MyPile.IsActive(LastPrintedStageNumber) = False Then
                 Exit Sub
             End If
         End If
 
         If p.IsHelical() Then
-            p.ControlResultDrawingsCylinder(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
-            p.Draw(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, False, 0, 0, 0)
-            p.ControlResultDrawingsPlates(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+            p.ControlResultDrawingsCylinder(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+            p.Draw(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, False, 0, 0, 0)
+            p.ControlResultDrawingsPlates(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
 
         Else
-            p.ControlResultDrawingsCylinderNH(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
-            p.Pile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
-            p.ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+            p.ControlResultDrawingsCylinderNH(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+            p.MyPile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
+            p.ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
         End If
 
-        p.DrawCapacity(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
+        p.DrawCapacity(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
                        Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio,
                       CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked, PrintStoneColumnResults, PrintPileResults)
 
@@ -250,17 +250,17 @@ Partial Module SummaryTableBuilder
             If p.IsHelical Then
 
 
-                p.Pile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
+                p.MyPile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph,
                                              Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
             Else
 
-                p.Pile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
+                p.MyPile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
             End If
         End If
 
 
     End Sub
-    Public Sub DrawPileAndLateralResult(ByRef g As Graphics, ByRef p As CylinderDrawings.PileRenderer, ByRef zg As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection, ByRef CaseIsActive As Boolean, ByRef PrintLegend As Boolean, ByRef ResultToBePloted As Integer, ByRef startingY As Integer, ByRef DX_displacement As Integer, ByRef ShearConsidersUniformLoad As Boolean)
+    Public Sub DrawPileAndLateralResult(ByRef g As Graphics, ByRef p As MOD_PileClass.Pile, ByRef zg As GraphDrawing2.GraphSettings, ByVal Data As ProjectInfoHelper.ProjectInfo2, ByVal startingX As Integer, ByVal y0 As Integer, ByVal dx As Double, ByRef LastPrintedStageNumber As Integer, ByRef FirstTimeDrawn As Boolean, ByRef LastStageIndex As Integer, ByRef isPileDrawn As Boolean, ByRef x0 As Integer, ByRef Fontused As Font, ByRef FEARadio As DesignSection, ByRef CaseIsActive As Boolean, ByRef PrintLegend As Boolean, ByRef ResultToBePloted As Integer, ByRef startingY As Integer, ByRef DX_displacement As Integer, ByRef ShearConsidersUniformLoad As Boolean)
         Dim pileWidth As Integer
         pileWidth = 0
 
@@ -276,24 +276,24 @@ Partial Module SummaryTableBuilder
 
         If UnitConversions.ShowTextBoxes = True Then
             pileWidth2 = 91
-            If p.Pile.IsActive(LastPrintedStageNumber) = False Then
+            If p.MyPile.IsActive(LastPrintedStageNumber) = False Then
                 Exit Sub
             End If
         End If
 
 
         If p.IsHelical Then
-            p.Draw(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused, False, 0, 0, 0)
+            p.Draw(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused, False, 0, 0, 0)
 
         Else
-            p.Pile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
+            p.MyPile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
 
         End If
 
         Select Case ResultToBePloted
             Case 0 ' displacement
                 Dim j As Integer
-                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber))
+                p.ReturnMaxMinDX(LastPrintedStageNumber, minValue, maxvalue, p.MyRes.StressPoints(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -301,22 +301,22 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
 
             Case 1
                 Dim j As Integer
 
-                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber), UnitConversions.ForceRecalc)
+                p.ReturnMaxMinMomentXXbase(LastPrintedStageNumber, minValue, maxvalue, p.MyRes.StressPoints(LastPrintedStageNumber), UnitConversions.ForceRecalc)
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
                     myScale = 1.5
                 End If
-                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
 
             Case 2 ' shear soil pressure
 
-                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber), ShearConsidersUniformLoad)
+                p.ReturnMaxMinShear(LastPrintedStageNumber, minValue, maxvalue, p.MyRes.StressPoints(LastPrintedStageNumber), ShearConsidersUniformLoad)
 
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
@@ -326,11 +326,11 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
 
             Case 3 ' SOIL PRESSURE - FEA
 
-                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.Results.StressPoints(LastPrintedStageNumber))
+                p.ReturnMaxMinHreact(LastPrintedStageNumber, minValue, maxvalue, p.MyRes.StressPoints(LastPrintedStageNumber))
                 If Not maxvalue - minValue = 0 Then
                     myScale = (0 - startingY) / (maxvalue - minValue)
                 Else
@@ -339,21 +339,21 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.Results.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
 
         End Select
 
         If UnitConversions.IsCalibrated = True Then
-            If p.Pile.IsHelical() Then
+            If p.MyPile.IsHelical() Then
 
-                p.Pile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zg,
+                p.MyPile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zg,
                                                  Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused)
             Else
 
-                p.Pile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused)
+                p.MyPile.drawdimensionsNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zg, Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused)
             End If
 
-            p.Pile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.Pile.Index), LastPrintedStageNumber, startingX, y0, zg,
+            p.MyPile.DrawDimensions(g, CountryLookup.HelicalAnchors(p.MyPile.Index), LastPrintedStageNumber, startingX, y0, zg,
                                                  Data, FirstTimeDrawn, pileWidth2, isPileDrawn, x0, Fontused)
 
         End If

@@ -189,9 +189,9 @@ ByRef DrawSpecs As Boolean, ByRef groupNumber As Integer, ByRef IsDisplayed As B
         Try
             If MyProject.Anchors3(groupNumber).MyLoads IsNot Nothing Then
 
-                IsDrectionChanged = MyProject.Anchors3(groupNumber).MyLoads.DetermineLoadDirection(StageNumber, MyProject, MyProject.Anchors3(groupNumber).Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                MyProject.Anchors3(groupNumber).MyLoads.Draw(g, StageNumber, II, JJ, GlobalAxesDrawScale, GeneralDrawScale, MaximumLoad, BinaryResources.GetInt(1) <> 0, DrawPileResultStep, LocalFont, MyProject.Anchors3(BinaryResources.GetInt(1)).Pile, IsDrectionChanged, BinaryResources.GetInt(1) <> 0, DrawingScale_Change_OnResultsPage)
-                MyProject.Anchors3(groupNumber).Calculation.Draw(g, StageNumber, II, JJ, GlobalAxesDrawScale, GeneralDrawScale, MaximumLoad, BinaryResources.GetInt(1) <> 0, DrawPileResultStep, LocalFont, MyProject.Anchors3(BinaryResources.GetInt(1)).Pile, IsDrectionChanged, BinaryResources.GetInt(1) <> 0)
+                IsDrectionChanged = MyProject.Anchors3(groupNumber).MyLoads.DetermineLoadDirection(StageNumber, MyProject, MyProject.Anchors3(groupNumber).MyRes, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                MyProject.Anchors3(groupNumber).MyLoads.Draw(g, StageNumber, II, JJ, GlobalAxesDrawScale, GeneralDrawScale, MaximumLoad, BinaryResources.GetInt(1) <> 0, DrawPileResultStep, LocalFont, MyProject.Anchors3(BinaryResources.GetInt(1)).MyPile, IsDrectionChanged, BinaryResources.GetInt(1) <> 0, DrawingScale_Change_OnResultsPage)
+                MyProject.Anchors3(groupNumber).myLoadsTrap.Draw(g, StageNumber, II, JJ, GlobalAxesDrawScale, GeneralDrawScale, MaximumLoad, BinaryResources.GetInt(1) <> 0, DrawPileResultStep, LocalFont, MyProject.Anchors3(BinaryResources.GetInt(1)).MyPile, IsDrectionChanged, BinaryResources.GetInt(1) <> 0)
             End If
         Catch ex As Exception
 

@@ -1,7 +1,7 @@
 Partial Module SummaryTableBuilder
 
 
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef MySection As DesignSection, ByRef G As Graphics, ByRef xShift As Integer, ByRef ysh As Integer, ByRef Set_Color As StageListHelpers.StageSettings, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef g_Set As GraphDrawing2.GraphSettings, ByRef SIdx As Integer, ByVal x_Shift As Integer, ByVal y_Shift As Integer, ByVal ShowAnchorLoadTable As Boolean, ByVal ShowStrutLoadtable As Boolean, ByRef UseWBB As Boolean, ByRef IsRedundant As Boolean(), ByRef Nexp As Integer, ByRef ShowBuilding As Boolean, ByRef LoadDrawingParameter As CylinderDrawings.PileRenderer, ByRef UseMultiplecodes As Boolean, ByRef NResultSegment As Integer, ByRef NsegmentStart As Integer, ByRef Resultstring As String, ByRef StepbyStepLabel As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef MySection As DesignSection, ByRef G As Graphics, ByRef xShift As Integer, ByRef ysh As Integer, ByRef Set_Color As StageListHelpers.StageSettings, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef g_Set As GraphDrawing2.GraphSettings, ByRef SIdx As Integer, ByVal x_Shift As Integer, ByVal y_Shift As Integer, ByVal ShowAnchorLoadTable As Boolean, ByVal ShowStrutLoadtable As Boolean, ByRef UseWBB As Boolean, ByRef IsRedundant As Boolean(), ByRef Nexp As Integer, ByRef ShowBuilding As Boolean, ByRef LoadDrawingParameter As MOD_PileClass.Pile, ByRef UseMultiplecodes As Boolean, ByRef NResultSegment As Integer, ByRef NsegmentStart As Integer, ByRef Resultstring As String, ByRef StepbyStepLabel As Integer)
 
         Dim ResultIndex As Integer, ResultStart As Integer
         Dim ShowResults As Boolean, bEQ As Boolean, IsSimpleSectionView As Boolean
@@ -170,9 +170,9 @@ Partial Module SummaryTableBuilder
 
         Try
             If LoadDrawingParameter.MyLoads IsNot Nothing Then
-                Dim Pos As Boolean = LoadDrawingParameter.MyLoads.DetermineLoadDirection(SIdx, MySection, LoadDrawingParameter.Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                LoadDrawingParameter.MyLoads.Draw(G, SIdx, x_Shift, y_Shift, g_Set, ProjInfo, w1, CBool(BinaryResources.GetInt(1)), ResultStart, fontstyle1, MySection.Anchors3(BinaryResources.GetInt(1)).Pile, Pos, CBool(BinaryResources.GetInt(1)), StepbyStepLabel)
-                LoadDrawingParameter.Calculation.Draw(G, SIdx, x_Shift, y_Shift, g_Set, ProjInfo, w1, CBool(BinaryResources.GetInt(1)), ResultStart, fontstyle1, MySection.Anchors3(BinaryResources.GetInt(1)).Pile, Pos, CBool(BinaryResources.GetInt(1)))
+                Dim Pos As Boolean = LoadDrawingParameter.MyLoads.DetermineLoadDirection(SIdx, MySection, LoadDrawingParameter.MyRes, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                LoadDrawingParameter.MyLoads.Draw(G, SIdx, x_Shift, y_Shift, g_Set, ProjInfo, w1, CBool(BinaryResources.GetInt(1)), ResultStart, fontstyle1, MySection.Anchors3(BinaryResources.GetInt(1)).MyPile, Pos, CBool(BinaryResources.GetInt(1)), StepbyStepLabel)
+                LoadDrawingParameter.myLoadsTrap.Draw(G, SIdx, x_Shift, y_Shift, g_Set, ProjInfo, w1, CBool(BinaryResources.GetInt(1)), ResultStart, fontstyle1, MySection.Anchors3(BinaryResources.GetInt(1)).MyPile, Pos, CBool(BinaryResources.GetInt(1)))
             End If
         Catch ex_A As Exception
 
@@ -394,7 +394,7 @@ Partial Module SummaryTableBuilder
             Try
                 For Each drsec In MySection.Anchors3
 
-                    drsec.Pile.Move(dx, dy)
+                    drsec.MyPile.Move(dx, dy)
                 Next
             Catch ex As Exception
 

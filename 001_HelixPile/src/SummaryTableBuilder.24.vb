@@ -206,7 +206,7 @@ Partial Module SummaryTableBuilder
                                 For Each PL In Zapata.Piles
                                     PileNo += 1
                                     Dim SL As String
-                                    SL = "Pile " & PileNo + 1 & ") " & PL.GetPileName & " (x = " & Math.Round(PL.Element.XCoordinate, 3) & ", y = " & Math.Round(PL.Element.YCoordinate, 3)
+                                    SL = "Pile " & PileNo + 1 & ") " & PL.GetPileName & " (x = " & Math.Round(PL.Element.X, 3) & ", y = " & Math.Round(PL.Element.Y, 3)
                                     .Nodes(0).Nodes(i).Nodes(3).Nodes(j).Nodes.Add(SL)
                                     .Nodes(0).Nodes(i).Nodes(3).Nodes(j).Nodes(PileNo).ImageIndex = 14
                                     .Nodes(0).Nodes(i).Nodes(3).Nodes(j).Nodes(PileNo).SelectedImageIndex = 14

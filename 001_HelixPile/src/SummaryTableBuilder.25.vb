@@ -79,7 +79,7 @@ Partial Module SummaryTableBuilder
                 If myText <> "" Then
                     myTree.Nodes(0).Nodes(tmpROWi).Nodes(0).Nodes(tmpSTGi).Nodes.Add(myText)
                     nodeImageIndex = 0
-                    If tmpDS(tmpROWi).Anchors3(plyrTemp).Pile.IsActive(tmpSTGi) = True Then nodeImageIndex = SAP_TreeNodeImageIndex.Spring_Active + tmpDS(tmpROWi).Anchors3(plyrTemp).Pile.Type
+                    If tmpDS(tmpROWi).Anchors3(plyrTemp).MyPile.IsActive(tmpSTGi) = True Then nodeImageIndex = SAP_TreeNodeImageIndex.Spring_Active + tmpDS(tmpROWi).Anchors3(plyrTemp).MyPile.Type
                     Dim upperBound = myTree.Nodes(0).Nodes(tmpROWi).Nodes(0).Nodes(tmpSTGi).Nodes.Count - 1
                     myTree.Nodes(0).Nodes(tmpROWi).Nodes(0).Nodes(tmpSTGi).Nodes(upperBound).ImageIndex = nodeImageIndex
                     myTree.Nodes(0).Nodes(tmpROWi).Nodes(0).Nodes(tmpSTGi).Nodes(upperBound).SelectedImageIndex = nodeImageIndex
@@ -146,14 +146,14 @@ Partial Module SummaryTableBuilder
         Dim myText As String = ""
         Try
             If stgI = 0 Then
-                If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) = True Then
-                    myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.Z, 3))
+                If mySTGarray(rowI).Anchors3(boundaryI).MyPile.IsActive(stgI) = True Then
+                    myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).MyPile.Z, 3))
                 End If
             Else
                 myText = ""
-                If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) <> mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI - 1) Then
-                    If mySTGarray(rowI).Anchors3(boundaryI).Pile.IsActive(stgI) = True Then
-                        myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).Pile.Z, 3))
+                If mySTGarray(rowI).Anchors3(boundaryI).MyPile.IsActive(stgI) <> mySTGarray(rowI).Anchors3(boundaryI).MyPile.IsActive(stgI - 1) Then
+                    If mySTGarray(rowI).Anchors3(boundaryI).MyPile.IsActive(stgI) = True Then
+                        myText = "run " & CStr(boundaryI) & ": ENABLED...k=" & CStr(Math.Round(mySTGarray(rowI).Anchors3(boundaryI).MyPile.Z, 3))
                     Else
                         myText = "run " & CStr(boundaryI) & " DISABLED..."
                     End If

@@ -127,7 +127,7 @@ Partial Module SummaryTableBuilder
         If PileProfileModule.PileAnalysisProfiles.Count = 0 Then Call New AnalysisProfile(CountryLookup.GeneralInfo()).SetDefaultProfiles(PileProfileModule.PileAnalysisProfiles, CountryLookup.Project3D.GeneralInfo)
 
         For Each section As DesignSection In CountryLookup.DesignSections()
-            For Each aH As PileRenderer In section.Anchors3
+            For Each aH As MOD_PileClass.Pile In section.Anchors3
                 If aH.IsHelical Then
                     section.UpdateAllPlatePositions(True)
                 End If

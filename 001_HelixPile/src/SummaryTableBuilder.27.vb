@@ -168,7 +168,7 @@ Partial Module SummaryTableBuilder
                 For j As Integer = 0 To q
                     For j2 As Integer = 0 To b(j).Anchors3.Count - 1
                         If b(j).Anchors3(j2).IsHelical Then
-                            b(j).Anchors3(j2).Pile.GeneralType = 0
+                            b(j).Anchors3(j2).MyPile.GeneralType = 0
                         End If
                     Next
                 Next
@@ -178,9 +178,9 @@ Partial Module SummaryTableBuilder
             For j As Integer = 0 To q
                 For j2 As Integer = 0 To b(j).Anchors3.Count - 1
                     If Not b(j).Anchors3(j2).IsHelical Then
-                        b(j).Anchors3(j2).Pile.GeneralType = 1
-                        b(j).Anchors3(j2).Pile.Index = 0
-                        b(j).Anchors3(j2).Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
+                        b(j).Anchors3(j2).MyPile.GeneralType = 1
+                        b(j).Anchors3(j2).MyPile.Index = 0
+                        b(j).Anchors3(j2).MyPile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                     End If
                 Next
             Next

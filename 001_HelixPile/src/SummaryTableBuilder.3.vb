@@ -222,7 +222,7 @@ Partial Module SummaryTableBuilder
                 target.Anchors3.Clear()
                 bc = source.Anchors3.Count - 1
                 For bw = 0 To bc
-                    target.Anchors3.Add(New CylinderDrawings.PileRenderer)
+                    target.Anchors3.Add(New MOD_PileClass.Pile)
                     source.Anchors3(bw).Copy(target.Anchors3(bw), False, True)
                 Next bw
             Catch ex As Exception

@@ -14,7 +14,7 @@ Partial Module SummaryTableBuilder
             ' With Resume Next, a pile that fails is skipped and the loop goes on to the next one.
             On Error Resume Next
             For I As Integer = 0 To Anchors3.Count - 1
-                Anchors3(I).Pile.GeneratePlatePositions(OptIncludeExternalRC, CountryLookup.HelicalAnchors())
+                Anchors3(I).MyPile.GeneratePlatePositions(OptIncludeExternalRC, CountryLookup.HelicalAnchors())
             Next
         End Sub
 

@@ -289,7 +289,7 @@ Partial Friend Module SummaryTableBuilder
             End Try
 
 
-            For Each StrutRow As CylinderDrawings.PileRenderer In Anchors3
+            For Each StrutRow As MOD_PileClass.Pile In Anchors3
                 Try
                     StrutRow.AddStage(StageIndex)
                 Catch ex As Exception
@@ -444,7 +444,7 @@ Partial Friend Module SummaryTableBuilder
 
             End Try
 
-            For Each StrutRow As CylinderDrawings.PileRenderer In Anchors3
+            For Each StrutRow As MOD_PileClass.Pile In Anchors3
                 StrutRow.DeleteStage(StageIndex, NoOfStagesBeforeDEl)
             Next
 

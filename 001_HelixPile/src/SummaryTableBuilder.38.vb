@@ -314,7 +314,7 @@ Partial Module SummaryTableBuilder
                     End Try
                     For Each item In Anchors3
                         Try
-                            item.Pile.CopyStage(i - 1, i)
+                            item.MyPile.CopyStage(i - 1, i)
                         Catch ex As Exception
                         End Try
                     Next

@@ -285,21 +285,21 @@ Partial Module SummaryTableBuilder
             Me.DisplacementX = BinaryResources.GetDouble(3)
             Me.CutLevel = BinaryResources.GetDouble(8)
             Me.MaxDemand = BinaryResources.GetDouble(8)
-            For Each renderer As CylinderDrawings.PileRenderer In Me.Anchors3
-                For i As Integer = 0 To renderer.Pile.IsActive.GetUpperBound(0)
-                    If renderer.Results.m(i) >= Me.CriticalMoment Then
+            For Each renderer As MOD_PileClass.Pile In Me.Anchors3
+                For i As Integer = 0 To renderer.MyPile.IsActive.GetUpperBound(0)
+                    If renderer.MyRes.m(i) >= Me.CriticalMoment Then
                         Me.CriticalMomentIndex = i
-                        Me.CriticalMoment = renderer.Results.m(i)
-                        Me.CriticalUplift = renderer.Results.PallGEOtension(i)
-                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.FxTension(i), BinaryResources.GetDouble(8)))
+                        Me.CriticalMoment = renderer.MyRes.m(i)
+                        Me.CriticalUplift = renderer.MyRes.PallGEOtension(i)
+                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.MyRes.FxTension(i), BinaryResources.GetDouble(8)))
                     End If
-                    If renderer.Results.StressCheckGEOcomp(i) >= Me.BendingStress Then
+                    If renderer.MyRes.StressCheckGEOcomp(i) >= Me.BendingStress Then
                         Me.CriticalShearIndex = i
-                        Me.BendingStress = renderer.Results.StressCheckGEO(i)
-                        Me.CriticalPullGeo = renderer.Results.PallGEO(i)
-                        Me.BaseLevel = renderer.Results.Fx(i)
+                        Me.BendingStress = renderer.MyRes.StressCheckGEO(i)
+                        Me.CriticalPullGeo = renderer.MyRes.PallGEO(i)
+                        Me.BaseLevel = renderer.MyRes.Fx(i)
                     End If
-                    maxRatio = Math.Max(maxRatio, renderer.Results.StressCheckMaxSTR)
+                    maxRatio = Math.Max(maxRatio, renderer.MyRes.StressCheckMaxSTR)
                 Next
             Next
             Me.MaxDemand = Math.Max(Me.BendingStress, Me.CriticalMoment)
@@ -338,21 +338,21 @@ Partial Module SummaryTableBuilder
                 pileIndex = -1
                 For Each footingPile As FootingModule.FootingPile In footing.Piles
                     pileIndex += 1
-                    Dim renderer As CylinderDrawings.PileRenderer = footingPile.Element
-                    For i As Integer = 0 To renderer.Pile.IsActive.GetUpperBound(0)
-                        If renderer.Results.m(i) >= Me.CriticalMoment Then
+                    Dim renderer As MOD_PileClass.Pile = footingPile.Element
+                    For i As Integer = 0 To renderer.MyPile.IsActive.GetUpperBound(0)
+                        If renderer.MyRes.m(i) >= Me.CriticalMoment Then
                             Me.CriticalMomentIndex = i
-                            Me.CriticalMoment = renderer.Results.m(i)
-                            Me.CriticalUplift = renderer.Results.PallGEOtension(i)
-                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.FxTension(i), BinaryResources.GetDouble(8)))
+                            Me.CriticalMoment = renderer.MyRes.m(i)
+                            Me.CriticalUplift = renderer.MyRes.PallGEOtension(i)
+                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.MyRes.FxTension(i), BinaryResources.GetDouble(8)))
                         End If
-                        If renderer.Results.StressCheckGEOcomp(i) >= Me.BendingStress Then
+                        If renderer.MyRes.StressCheckGEOcomp(i) >= Me.BendingStress Then
                             Me.CriticalShearIndex = i
-                            Me.BendingStress = renderer.Results.StressCheckGEO(i)
-                            Me.CriticalPullGeo = renderer.Results.PallGEO(i)
-                            Me.BaseLevel = renderer.Results.Fx(i)
+                            Me.BendingStress = renderer.MyRes.StressCheckGEO(i)
+                            Me.CriticalPullGeo = renderer.MyRes.PallGEO(i)
+                            Me.BaseLevel = renderer.MyRes.Fx(i)
                         End If
-                        maxRatio = Math.Max(maxRatio, renderer.Results.StressCheckMaxSTR)
+                        maxRatio = Math.Max(maxRatio, renderer.MyRes.StressCheckMaxSTR)
                         If Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio) > maxValue Then
                             maxValue = Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio)
                             Me.ActiveStage = footingIndex
@@ -373,8 +373,8 @@ Partial Module SummaryTableBuilder
 
         Public Sub DetermineCriticalStructuralCheck(ByRef index As Int32)
             For i As Integer = 0 To Me.Anchors3.Count - 1
-                If Me.Anchors3(i).Pile.IsActive(index) Then
-                    Me.Anchors3(i).Results.StressCheckMaxSTR = Math.Max(Me.Anchors3(i).Results.StressCheckMaxSTR, Me.Anchors3(i).Results.StressCheckSTR(index))
+                If Me.Anchors3(i).MyPile.IsActive(index) Then
+                    Me.Anchors3(i).MyRes.StressCheckMaxSTR = Math.Max(Me.Anchors3(i).MyRes.StressCheckMaxSTR, Me.Anchors3(i).MyRes.StressCheckSTR(index))
                 End If
             Next
         End Sub

@@ -106,7 +106,7 @@ Partial Module SummaryTableBuilder
             For Each F As FootingModule.Footing In Footings
                 F.ResetPileXYZ(CountryLookup.Project3D)
                 For Each P As FootingModule.FootingPile In F.Piles
-                    If P.Element.IsHelical Then P.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
+                    If P.Element.IsHelical Then P.Element.MyPile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                 Next
             Next
             For q = 0 To Walls.Count - 1

@@ -110,7 +110,7 @@ Partial Module SummaryTableBuilder
             writer.WriteElementString(TextDecoder.Decode("", 60388), count)
             If count >= BinaryResources.GetInt(1) Then
                 For index = BinaryResources.GetInt(1) To count
-                    Anchors3(index).Calculation.WriteToXML(writer, BinaryResources.GetInt(1))
+                    Anchors3(index).myLoadsTrap.WriteToXML(writer, BinaryResources.GetInt(1))
                 Next
             End If
             writer.WriteEndElement()
@@ -141,7 +141,7 @@ Partial Module SummaryTableBuilder
                 Select Case xmlNode.LocalName
                     Case TextDecoder.Decode("", 61390)
                         index += BinaryResources.GetInt(0)
-                        Anchors3(index).Calculation.ReadFromXML(xmlNode)
+                        Anchors3(index).myLoadsTrap.ReadFromXML(xmlNode)
                 End Select
             Next
 
@@ -188,7 +188,7 @@ Partial Module SummaryTableBuilder
             End If
             writer.WriteElementString(TextDecoder.Decode("", 60666), count)
             If count >= BinaryResources.GetInt(1) Then
-                Anchors3(index).Pile.WriteToXML(writer, index)
+                Anchors3(index).MyPile.WriteToXML(writer, index)
             End If
             writer.WriteEndElement()
         End Sub
@@ -201,10 +201,10 @@ Partial Module SummaryTableBuilder
                         Dim count As Integer = child.InnerText
                         Anchors3.Clear()
                     Case TextDecoder.Decode("", 58907)
-                        Anchors3.Add(New CylinderDrawings.PileRenderer)
+                        Anchors3.Add(New MOD_PileClass.Pile)
                         index = Anchors3.Count - BinaryResources.GetInt(0)
-                        Anchors3(index).Pile.ReadFromXML(child)
-                        Anchors3(index).Pile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, CountryLookup.Project3D.ExtraSettings)
+                        Anchors3(index).MyPile.ReadFromXML(child)
+                        Anchors3(index).MyPile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, CountryLookup.Project3D.ExtraSettings)
                 End Select
             Next child
         End Sub

@@ -159,11 +159,11 @@ Partial Friend Module SummaryTableBuilder
 
                 If Stages(st).GeneralInfo.IncludeShaftFriction Then
                     TextTable(17, stn) = "True"
-                    If Anchors3(0).Pile.ShaftIsGrouted Then
+                    If Anchors3(0).MyPile.ShaftIsGrouted Then
                         If Not Stages(st).GeneralInfo.UseSoilBonds Then
                             TextTable(18, stn) = "soil-to-helix surrogate"
                         Else
-                            If Anchors3(0).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Anchors3(0).Pile.Index).PipeDiameter Then
+                            If Anchors3(0).MyPile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Anchors3(0).MyPile.Index).PipeDiameter Then
                                 TextTable(18, stn) = "grout-to-soil"
                             Else
                                 TextTable(18, stn) = "soil-to-helix surrogate"
@@ -284,7 +284,7 @@ Partial Friend Module SummaryTableBuilder
                 Yary(i) = Stages(st).LeftSurface(i).Y
             Next
         End Sub
-        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef os As Integer, ByRef og As CylinderDrawings.PileRenderer, ByRef ptnShow As Boolean(), ByRef goj As GraphDrawing2.GraphSettings, ByRef xo As Integer, ByRef yo As Integer, ByRef xhwm As Integer)
+        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef os As Integer, ByRef og As MOD_PileClass.Pile, ByRef ptnShow As Boolean(), ByRef goj As GraphDrawing2.GraphSettings, ByRef xo As Integer, ByRef yo As Integer, ByRef xhwm As Integer)
             Dim MaxHydroPlots As Integer = -1
             If ptnShow(0) Then MaxHydroPlots += 1
             If ptnShow(17) Then MaxHydroPlots += 1
@@ -298,13 +298,13 @@ Partial Friend Module SummaryTableBuilder
             If ptnShow(263) Then MaxHydroPlots += 1
             If ptnShow(306) Then MaxHydroPlots += 1
             If MaxHydroPlots < 0 Then Exit Sub
-            Dim hpl As Double = (og.Pile.X - ProjectInfo.Left) * goj.XScale
+            Dim hpl As Double = (og.MyPile.X - ProjectInfo.Left) * goj.XScale
             hpl -= 90
             hpl = Math.Max(hpl, 85)
             hpl /= MaxHydroPlots + 1
             Dim hwso As Double = hpl / goj.XScale
 
-            DrawLateralAnalysisResults(g, os, og, ptnShow, goj, xo, yo, hpl, hwso, og.Results, xhwm)
+            DrawLateralAnalysisResults(g, os, og, ptnShow, goj, xo, yo, hpl, hwso, og.MyRes, xhwm)
         End Sub
 #End Region
 

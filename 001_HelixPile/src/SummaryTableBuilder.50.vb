@@ -3,7 +3,7 @@ Partial Module SummaryTableBuilder
         Public UpdateSuAtEveryStage As Boolean
 
 #Region "Analysis results functions"
-        Public Sub DrawLateralAnalysisResults(ByRef G As Graphics, ByRef i As Integer, ByRef o As CylinderDrawings.PileRenderer, ByRef TLayerToBeDrawn() As Boolean,
+        Public Sub DrawLateralAnalysisResults(ByRef G As Graphics, ByRef i As Integer, ByRef o As MOD_PileClass.Pile, ByRef TLayerToBeDrawn() As Boolean,
                                               ByRef pr2 As GraphDrawing2.GraphSettings, ByRef ix As Integer, ByRef iy As Integer, ByRef DrawR As Double,
                                               ByRef DrawT0 As Double, ByRef Sw2 As MOD_HelicalPileResults.HelicalPileResults, ByRef DirInd As Integer)
             Dim Fp0 As Double, DrawT As Double
@@ -288,7 +288,7 @@ Partial Module SummaryTableBuilder
         ''' </summary>
         Public Function LateralAnalysisToBePerformed() As Boolean
             On Error GoTo L1
-            For Each MyP As CylinderDrawings.PileRenderer In Anchors3
+            For Each MyP As MOD_PileClass.Pile In Anchors3
                 For i As Integer = 0 To MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0)
                     If MyP.MyLoads.HorizontalXSecondary(i) <> 0 Or MyP.MyLoads.HorizontalXPrimary(i) <> 0 Then Return True
                 Next
@@ -309,7 +309,7 @@ L1:
         ''' </summary>
         Public Function LateralAnalysisToBePerformed(ByRef MyN As Integer) As Boolean
             On Error GoTo L1
-            For Each MyP As CylinderDrawings.PileRenderer In Anchors3
+            For Each MyP As MOD_PileClass.Pile In Anchors3
                 Dim N As Integer = Math.Min(MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0), MyN)
                 If MyP.MyLoads.HorizontalXSecondary(N) <> 0 Or MyP.MyLoads.HorizontalXPrimary(N) <> 0 Then Return True
             Next
@@ -340,7 +340,7 @@ L1:
         Public Sub ApplySamePileSectionToAll(ByRef GtypeIndex As Integer)
             If Anchors3 IsNot Nothing Then
                 For i As Integer = 0 To Anchors3.Count - 1
-                    Anchors3(i).Pile.Index = GtypeIndex
+                    Anchors3(i).MyPile.Index = GtypeIndex
                 Next
             End If
         End Sub
@@ -362,13 +362,13 @@ L1:
         Public Function NHsettingsAreSuggested() As Boolean
             NHsettingsAreSuggested = True
             For s As Integer = 0 To Stages.Count - 1
-                If Not Anchors3(0).Pile.RecommendedNHmethodsAreSame(Stages(s).GeneralInfo) Then Return False
+                If Not Anchors3(0).MyPile.RecommendedNHmethodsAreSame(Stages(s).GeneralInfo) Then Return False
             Next
         End Function
 
         Public Sub ApplyAxialGeoSuggestedSettings()
             For s As Integer = 0 To Stages.Count - 1
-                Anchors3(0).Pile.ApplyRecommendedNHmethods(Stages(s).GeneralInfo)
+                Anchors3(0).MyPile.ApplyRecommendedNHmethods(Stages(s).GeneralInfo)
             Next
         End Sub
 
@@ -475,37 +475,37 @@ SVEnoLT:
                                         ByRef initsection As Integer, ByRef initSecIndex As Integer, ByRef GType As Integer, ByVal hp As Boolean) As FootingModule.Footing
             Dim section As Double = BinaryResources.GetDouble(83)
             If ProjectInfo.UnitSystem > 0 Then section = BinaryResources.GetDouble(17)
-            Dim CapPile As New CylinderDrawings.PileRenderer 'create a pile
+            Dim CapPile As New MOD_PileClass.Pile 'create a pile
             Anchors3(0).Copy(CapPile, True, True)
             If runp = False Then
                 Select Case initsection
                     Case 1
-                        CapPile.Pile.Index = initSecIndex
-                        CapPile.Pile.GeneralType = 1
+                        CapPile.MyPile.Index = initSecIndex
+                        CapPile.MyPile.GeneralType = 1
                     Case 0
-                        CapPile.Pile.GeneralType = 0
-                        CapPile.Pile.Index = GType
-                        If CapPile.Pile.Li.Count > 0 Then
-                            For s As Integer = CapPile.Pile.Li.Count - 1 To 1 Step -1
-                                CapPile.Pile.Li.RemoveAt(s)
+                        CapPile.MyPile.GeneralType = 0
+                        CapPile.MyPile.Index = GType
+                        If CapPile.MyPile.Li.Count > 0 Then
+                            For s As Integer = CapPile.MyPile.Li.Count - 1 To 1 Step -1
+                                CapPile.MyPile.Li.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Li(0).UpperBound = frp
-                        CapPile.Pile.Li(0).NonHelicalIndex = GType
-                        CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
-                        CapPile.Pile.Lfree = BinaryResources.GetDouble(9)
+                        CapPile.MyPile.Li(0).UpperBound = frp
+                        CapPile.MyPile.Li(0).NonHelicalIndex = GType
+                        CapPile.MyPile.Lfix = frp - BinaryResources.GetDouble(9)
+                        CapPile.MyPile.Lfree = BinaryResources.GetDouble(9)
                     Case 2
-                        CapPile.Pile.GeneralType = 2
-                        CapPile.Pile.Index = GType
-                        If CapPile.Pile.Li.Count > 0 Then
-                            For s As Integer = CapPile.Pile.Li.Count - 1 To 1 Step -1
-                                CapPile.Pile.Li.RemoveAt(s)
+                        CapPile.MyPile.GeneralType = 2
+                        CapPile.MyPile.Index = GType
+                        If CapPile.MyPile.Li.Count > 0 Then
+                            For s As Integer = CapPile.MyPile.Li.Count - 1 To 1 Step -1
+                                CapPile.MyPile.Li.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Li(0).UpperBound = frp
-                        CapPile.Pile.Li(0).NonHelicalIndex = GType
-                        CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
-                        CapPile.Pile.Lfree = BinaryResources.GetDouble(9)
+                        CapPile.MyPile.Li(0).UpperBound = frp
+                        CapPile.MyPile.Li(0).NonHelicalIndex = GType
+                        CapPile.MyPile.Lfix = frp - BinaryResources.GetDouble(9)
+                        CapPile.MyPile.Lfree = BinaryResources.GetDouble(9)
 
                 End Select
             End If
@@ -514,25 +514,25 @@ SVEnoLT:
             Select Case gshape
                 Case 0 'rectangular pile cap
                     If Not hp Then
-                        oPileCap = GenRectPileCapFixedDimensions(nx, ny, Bg, Tg, CapPile.Pile)
+                        oPileCap = GenRectPileCapFixedDimensions(nx, ny, Bg, Tg, CapPile.MyPile)
                     Else
-                        oPileCap = GenRectPileCapIfNotExists(nx, ny, g2, CapPile.Pile)
+                        oPileCap = GenRectPileCapIfNotExists(nx, ny, g2, CapPile.MyPile)
                     End If
                     oPileCap.Shape = 1
                 Case 1
                     'circular pile cap
                     Dim xdim As Double = BinaryResources.GetDouble(Code11) * gr
-                    oPileCap = GenPileCapCircular(xdim, g2, section, CapPile.Pile, g3, g4)
+                    oPileCap = GenPileCapCircular(xdim, g2, section, CapPile.MyPile, g3, g4)
                     oPileCap.Shape = 0
                 Case 2
                     'Triangular pile cap
-                    oPileCap = GenPileCapTriangular(Bg, Tg, g1, CapPile.Pile, g3, g4)
+                    oPileCap = GenPileCapTriangular(Bg, Tg, g1, CapPile.MyPile, g3, g4)
                     oPileCap.Shape = 2
 
             End Select
             For Each p As FootingModule.FootingPile In oPileCap.Piles
                 If p.Element.IsHelical Then
-                    p.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
+                    p.Element.MyPile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                 End If
             Next
             oPileCap.BaseElevation = zpc
@@ -543,7 +543,7 @@ SVEnoLT:
 
         Public Sub AddPileCapIfNotExists(ByRef ix As Integer, ByRef iy As Integer)
             If Footings.Count <= 0 Then
-                Dim pc = GenRectPileCapIfNotExists(3, 3, BinaryResources.GetDouble(43), Anchors3(0).Pile)
+                Dim pc = GenRectPileCapIfNotExists(3, 3, BinaryResources.GetDouble(43), Anchors3(0).MyPile)
                 Footings.Add(pc)
             End If
         End Sub
@@ -567,8 +567,8 @@ SVEnoLT:
             End If
             hs = Math.Round(spacing * hst, 3)
             Bg = hs
-            Dim pileCapHeight = Anchors3(0).Pile.GetLength
-            p1.GenerateRectPileCap(RowNo, ColNo, hs, Bg, pileCapHeight, Anchors3(0).Pile)
+            Dim pileCapHeight = Anchors3(0).MyPile.GetLength
+            p1.GenerateRectPileCap(RowNo, ColNo, hs, Bg, pileCapHeight, Anchors3(0).MyPile)
             h1 = BinaryResources.GetDouble(43)
             If ProjectInfo.UnitSystem > 0 Then h1 = BinaryResources.GetDouble(9)
             h1 = Math.Min(h1, Math.Round(BinaryResources.GetDouble(Code11) * Db, 1))

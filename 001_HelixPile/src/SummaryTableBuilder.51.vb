@@ -62,7 +62,7 @@ Partial Module SummaryTableBuilder
                 spacingY = Math.Round((sizeY - edgeDistance * BinaryResources.GetDouble(Code11)) / (pilesY - 1), 3)
             End If
 
-            pileLength = Anchors3(0).Pile.GetLength()
+            pileLength = Anchors3(0).MyPile.GetLength()
             footing.GenerateRectPileCap(pilesX, pilesY, spacingX, spacingY, pileLength, pile)
 
             If pilesX = 1 Or pilesY = 1 Then
@@ -428,7 +428,7 @@ Partial Module SummaryTableBuilder
         Public Function CalculateCost() As Object
             Dim result As Object
             If DaldaDexanalysisMode = 0 Then
-                result = Anchors3(0).Pile.calculateCost()
+                result = Anchors3(0).MyPile.calculateCost()
             Else
                 result = 0
             End If
@@ -438,7 +438,7 @@ Partial Module SummaryTableBuilder
         Public Function CalculateCostGradient() As Object
             Dim result As Object
             If DaldaDexanalysisMode = 0 Then
-                result = Anchors3(0).Pile.CalculatesinglepileCostGradient()
+                result = Anchors3(0).MyPile.CalculatesinglepileCostGradient()
             Else
                 result = 0
             End If
@@ -487,10 +487,10 @@ Partial Module SummaryTableBuilder
 
         Public Sub CalculateLoadsAllStages()
             Try
-                For Each pileRenderer As CylinderDrawings.PileRenderer In Anchors3
+                For Each pileRenderer As MOD_PileClass.Pile In Anchors3
                     Dim pileLoads As Loads.LoadGroup = pileRenderer.MyLoads
                     pileLoads.CalculateAllLoadsAllStages(Me, -1)
-                    Dim calculator As LoadCalculator = pileRenderer.Calculation
+                    Dim calculator As LoadCalculator = pileRenderer.myLoadsTrap
                     calculator.CalculateAllLoadsAllStages(Me, 0)
                 Next
             Catch ex As Exception

@@ -26,8 +26,8 @@ Partial Module SummaryTableBuilder
 
 
             For Each renderer In Anchors3
-                renderer.Pile.X += shiftX
-                renderer.Pile.Y += shiftY
+                renderer.MyPile.X += shiftX
+                renderer.MyPile.Y += shiftY
             Next
 
             For Each wall In Walls

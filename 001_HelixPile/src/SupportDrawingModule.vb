@@ -35,8 +35,8 @@ Partial Friend Module SupportDrawingModule
                 Case 6
                     DrawWaleSupport(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, Design, ShowStress, UnitConversions.IsMetric, UnitConversions.IsSolving, IsPressure, SoilInputData)
                 Case 7
-                    Support.Footing.Element.Pile.X = Support.BaseOffset
-                    Support.Footing.Element.Pile.Z = Support.Elevation
+                    Support.Footing.Element.MyPile.X = Support.BaseOffset
+                    Support.Footing.Element.MyPile.Z = Support.Elevation
                     Support.Footing.DrawSide(graph, Coord, Stagecount, Left, BottomLevel, Wall, SoilInputData.NonHelicalSections, SoilInputData.ExtraSettings, IsStagewise, DisplacementStage, FontType, SelectedParam, CInt(Support.IsActive(Stagecount)), False)
                     DrawSupportStressCheck(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, ShowAxialForce, Design)
                 Case 8, 9, 10

@@ -24,8 +24,8 @@ Partial Friend Module SupportDrawingModule
 			If CORE.WaveSettings.DesignMethod > 0 Then
 
 				Dim x1 As Double = expar.Xmin
-				Dim x2 As Double = core_.Anchors3(0).XCoordinate
-				Dim x2right As Double = core_.Anchors3(0).XCoordinate
+				Dim x2 As Double = core_.Anchors3(0).X
+				Dim x2right As Double = core_.Anchors3(0).X
 				Dim x_right As Double = expar.Xmax
 
 				' The printing range replaces only the outer left edge and the right train's
@@ -502,8 +502,8 @@ Partial Friend Module SupportDrawingModule
 						DrawWaleSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, core_, islayer, UnitConversions.IsMetric, UnitConversions.IsSolving, _highlighValue, ThisGeometry)
 					Case = 7
 						'Footing as support
-						externalsupports(ii).Footing.Element.Pile.X = externalsupports(ii).BaseOffset
-						externalsupports(ii).Footing.Element.Pile.Z = externalsupports(ii).Elevation
+						externalsupports(ii).Footing.Element.MyPile.X = externalsupports(ii).BaseOffset
+						externalsupports(ii).Footing.Element.MyPile.Z = externalsupports(ii).Elevation
 						externalsupports(ii).Footing.DrawSide(gx, expar, numstage, x, z, DrawingData, ThisGeometry.NonHelicalSections, ThisGeometry.ExtraSettings, _ShowOCR, dxx, expf, i_layer1, externalsupports(ii).IsActive(numstage), False)
 						DrawSupportStressCheck(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, ShowSoilReinf, core_)
 

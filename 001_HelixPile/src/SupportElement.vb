@@ -91,16 +91,16 @@ Module SupportElements
                 StageInput.Add(New SupportElementStageParameters)
             Next
 
-            Footing.Element.Pile.IsActive = New Boolean(n) {}
+            Footing.Element.MyPile.IsActive = New Boolean(n) {}
 
         End Sub
         Public Sub ResetPileActiveStages()
 
             Dim n = StageInput.Count - 1
-            Footing.Element.Pile.IsActive = New Boolean(n) {}
+            Footing.Element.MyPile.IsActive = New Boolean(n) {}
             For i = 0 To n
 
-                Footing.Element.Pile.IsActive(i) = StageInput(i).IsActive
+                Footing.Element.MyPile.IsActive(i) = StageInput(i).IsActive
 
             Next
 
@@ -156,7 +156,7 @@ Module SupportElements
             Try
                 For i = a To b
 
-                    Footing.Element.Pile.IsActive(i) = c
+                    Footing.Element.MyPile.IsActive(i) = c
 
                 Next
 
@@ -915,7 +915,7 @@ Module SupportElements
                     MySupport.WallIndexEnd = -1
                     MySupport.WallIndexEnd = -1
 
-                    Dim f1 As Double = Footing.Element.XCoordinate()
+                    Dim f1 As Double = Footing.Element.X()
 
                     Dim onExcavationLine As Boolean = False
 
@@ -929,8 +929,8 @@ Module SupportElements
                         Me.Lfree = Footing.Element.Lfree()
                         Me.Lfix = Footing.Element.Lfix()
                         Me.SectionIndex = MySupport.Index
-                        StartNode.Z = Footing.Element.ZCoordinate()
-                        StartNode.X = Footing.Element.XCoordinate()
+                        StartNode.Z = Footing.Element.Z()
+                        StartNode.X = Footing.Element.X()
 
                         'Now compute the change in LOff
                         If ForceList = False Then
@@ -947,7 +947,7 @@ Module SupportElements
                                                     Case 2
                                                         Dim DeltaZtieback = S.MySupport.Elevation + Math.Sin(ToRadians(S.Angle)) * LOff1
                                                         StartNode.Z = DeltaZtieback
-                                                        Me.Footing.Element.Pile.Z = DeltaZtieback
+                                                        Me.Footing.Element.MyPile.Z = DeltaZtieback
                                                 End Select
 
                                             End If
@@ -993,8 +993,8 @@ Module SupportElements
 
                             Me.MySupport.BaseOffset = StartX()
                             Me.MySupport.Elevation = StartZ()
-                            Me.Footing.Element.Pile.X = StartX()
-                            Me.Footing.Element.Pile.Z = StartZ()
+                            Me.Footing.Element.MyPile.X = StartX()
+                            Me.Footing.Element.MyPile.Z = StartZ()
 
                             Me.Lfree = MySupport.Lfree
 
@@ -1011,8 +1011,8 @@ Module SupportElements
 
                             Me.MySupport.BaseOffset = StartX()
                             Me.MySupport.Elevation = StartZ()
-                            Me.Footing.Element.Pile.X = StartX()
-                            Me.Footing.Element.Pile.Z = StartZ()
+                            Me.Footing.Element.MyPile.X = StartX()
+                            Me.Footing.Element.MyPile.Z = StartZ()
 
                             Me.Lfree = MySupport.Lfree
                         End If
@@ -1130,7 +1130,7 @@ Module SupportElements
 
                         Case 4
                             If Footing.Element IsNot Nothing Then
-                                Footing.Element.Pile.Z = StartNode.Z
+                                Footing.Element.MyPile.Z = StartNode.Z
                             End If
 
                         Case 1
@@ -1147,9 +1147,9 @@ Module SupportElements
 
                             If Footing.Element IsNot Nothing Then
 
-                                StartNode.Z = Footing.Element.Pile.Z
-                                StartNode.X = Footing.Element.Pile.X
-                                StartNode.Y = Footing.Element.Pile.Y
+                                StartNode.Z = Footing.Element.MyPile.Z
+                                StartNode.X = Footing.Element.MyPile.X
+                                StartNode.Y = Footing.Element.MyPile.Y
 
                             End If
 
@@ -1165,13 +1165,13 @@ Module SupportElements
 
                                         If v IsNot Nothing Then
 
-                                            Footing.Element.Pile.Z = Math.Max(v.Z, Footing.Element.Pile.Z)
-                                            Footing.Element.Pile.X = v.X
-                                            Footing.Element.Pile.Y = v.Y
+                                            Footing.Element.MyPile.Z = Math.Max(v.Z, Footing.Element.MyPile.Z)
+                                            Footing.Element.MyPile.X = v.X
+                                            Footing.Element.MyPile.Y = v.Y
 
-                                            StartNode.Z = Footing.Element.Pile.Z
-                                            StartNode.X = Footing.Element.Pile.X
-                                            StartNode.Y = Footing.Element.Pile.Y
+                                            StartNode.Z = Footing.Element.MyPile.Z
+                                            StartNode.X = Footing.Element.MyPile.X
+                                            StartNode.Y = Footing.Element.MyPile.Y
 
                                         End If
 
@@ -1471,7 +1471,7 @@ Module SupportElements
                 Return -1
             Else
                 If Footing.Element.IsHelical() = False Then Return -1
-                Return CountryLookup.Project3D.ExtraSettings(Footing.Element.Pile.Index).NumberOfHelixPlatesZeroBased()
+                Return CountryLookup.Project3D.ExtraSettings(Footing.Element.MyPile.Index).NumberOfHelixPlatesZeroBased()
             End If
 
         End Function
@@ -1552,8 +1552,8 @@ Module SupportElements
 
                 Case 4
 
-                    If Footing.Element.Pile.BottomEnd Is Nothing Then Footing.Element.Pile.BottomEnd = New PathDetection.PathShape
-                    Return Footing.Element.Pile.BottomEnd
+                    If Footing.Element.MyPile.BottomEnd Is Nothing Then Footing.Element.MyPile.BottomEnd = New PathDetection.PathShape
+                    Return Footing.Element.MyPile.BottomEnd
 
                 Case Else
                     If MySupport.PileModel Is Nothing Then MySupport.PileModel = New PathDetection.PathShape

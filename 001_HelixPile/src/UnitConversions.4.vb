@@ -133,10 +133,10 @@ Partial Module UnitConversions
             End Try
 
             Try
-                For Each S As CylinderDrawings.PileRenderer In foundation(n).Anchors3
+                For Each S As MOD_PileClass.Pile In foundation(n).Anchors3
 
 
-                    S.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
+                    S.MyPile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
 
                     foundation(n).UpdateAllPlatePositions(True)
                 Next

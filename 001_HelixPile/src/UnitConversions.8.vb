@@ -112,18 +112,18 @@ Partial Module UnitConversions
         Try
             For i = 0 To Deep.Anchors3.Count - 1
                 If Deep.Anchors3(i).IsHelical Then
-                    Dim a2 As Integer = Deep.Anchors3(i).Pile.MyPlates.GetUpperBound(0)
-                    For j = 0 To Deep.Anchors3(i).Pile.MyPlates.GetUpperBound(0)
-                        Dim Qult As Double = Deep.Anchors3(i).Results.MyPlates(j).CAPGEO(Stage) / Deep.Anchors3(i).Results.MyPlates(j).Ah
+                    Dim a2 As Integer = Deep.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)
+                    For j = 0 To Deep.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)
+                        Dim Qult As Double = Deep.Anchors3(i).MyRes.MyPlates(j).CAPGEO(Stage) / Deep.Anchors3(i).MyRes.MyPlates(j).Ah
                         Dim spacing As Double
                         If a2 > 0 And j > 0 Then
-                            spacing = System.Math.Sqrt((Deep.Anchors3(i).Pile.MyPlates(j).X - Deep.Anchors3(i).Pile.MyPlates(j - 1).X) ^ 2 + (Deep.Anchors3(i).Pile.MyPlates(j).Z - Deep.Anchors3(i).Pile.MyPlates(j - 1).Z) ^ 2)
+                            spacing = System.Math.Sqrt((Deep.Anchors3(i).MyPile.MyPlates(j).X - Deep.Anchors3(i).MyPile.MyPlates(j - 1).X) ^ 2 + (Deep.Anchors3(i).MyPile.MyPlates(j).Z - Deep.Anchors3(i).MyPile.MyPlates(j - 1).Z) ^ 2)
                             ' Plates after the first are sized by their distance from the previous
                             ' plate, with a floor of temp. Example: YScale 1, spacing 2 and Qult
                             ' 200 give factor 40 and a scale of 40 * 200 / 200 = 40.
                             factor = CInt(Plate.YScale * System.Math.Max(spacing, temp))
                         Else
-                            factor = CInt(Plate.YScale * System.Math.Max(Deep.Anchors3(i).Pile.MyPlates(j).D * Plate.XScale / Plate.YScale * CountryLookup.GeneralInfo().x, temp))
+                            factor = CInt(Plate.YScale * System.Math.Max(Deep.Anchors3(i).MyPile.MyPlates(j).D * Plate.XScale / Plate.YScale * CountryLookup.GeneralInfo().x, temp))
                         End If
                         ' Only plates with Qult above 5 can lower the scale.
                         If Qult > 5 / 1 Then
@@ -134,7 +134,7 @@ Partial Module UnitConversions
                     factor = CInt(Plate.YScale * temp * 2)
                 End If
                 If Deep.Stages(Stage).GeneralInfo.IncludeTipResistance Then
-                    Dim Qult As Double = Deep.Anchors3(i).Results.MyTipPlate.CAPGEO(Stage) / Deep.Anchors3(i).Results.MyTipPlate.Ah
+                    Dim Qult As Double = Deep.Anchors3(i).MyRes.MyTipPlate.CAPGEO(Stage) / Deep.Anchors3(i).MyRes.MyTipPlate.Ah
                     DeterminePlateLoadDrawingScale = System.Math.Min(DeterminePlateLoadDrawingScale, factor * 200 / Qult)
                 End If
             Next i

@@ -95,7 +95,7 @@ Partial Module WallStressCalculator
 
             For Each pile In Me.FootingPiles
                 If pile.Element.IsHelical Then
-                    pile.Element.Pile.GeneratePlatePositions(True, MyNodes)
+                    pile.Element.MyPile.GeneratePlatePositions(True, MyNodes)
                 End If
             Next
 
@@ -106,22 +106,22 @@ Partial Module WallStressCalculator
             Dim pi As New FootingModule.FootingPile
             Dim FootingPiles_IDX As Integer = Me.FootingPiles.Count - 1
 
-            pi.Element.Pile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
-            pi.Element.Pile.Type = 0 ' αλλιώς στην προέλαση δεν έχουμε πασσάλους αλλά έχουμε αύξηση φορτίου κατά 0
-            pi.Element.Pile.GeneralType = 1
-            pi.Element.Pile.Angle = 0
+            pi.Element.MyPile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
+            pi.Element.MyPile.Type = 0 ' αλλιώς στην προέλαση δεν έχουμε πασσάλους αλλά έχουμε αύξηση φορτίου κατά 0
+            pi.Element.MyPile.GeneralType = 1
+            pi.Element.MyPile.Angle = 0
             If Me.FootingPiles.Count > 1 Then
                 Me.FootingPiles(FootingPiles_IDX).Copy(pi)
-                pi.Element.Pile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
+                pi.Element.MyPile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
             ElseIf Me.FootingPiles.Count = 1 Then
                 Dim NEWlength = 20.0
                 If MyApp.GeneralInfo.UnitSystem > 0 Then NEWlength = NEWlength * 3.28084
                 Dim dum = New HelixPile.Lsection(NEWlength, 1)
                 dum.Increment = NEWlength
-                pi.Element.Pile.Li.Add(dum)
-                pi.Element.Pile.Lfix = NEWlength
-                pi.Element.Pile.Redim_InputDataNstages(nstage, 1)
-                Call ArraySetVal(pi.Element.Pile.IsActive, 0)
+                pi.Element.MyPile.Li.Add(dum)
+                pi.Element.MyPile.Lfix = NEWlength
+                pi.Element.MyPile.Redim_InputDataNstages(nstage, 1)
+                Call ArraySetVal(pi.Element.MyPile.IsActive, 0)
             End If
             pi.ResetDetailedSection(MyApp)
             Me.FootingPiles.Add(pi)
@@ -136,9 +136,9 @@ Partial Module WallStressCalculator
                 Dim xx = Me.FootingPiles(i).localX
                 Dim yy = Me.FootingPiles(i).localY
                 If gamma <> 0.0 Then Call GeometryHelpers.Rotate_Coordinates(xx, yy, 0.0, 0.0, ga)
-                Me.FootingPiles(i).Element.Pile.X = X + xx
-                Me.FootingPiles(i).Element.Pile.Y = Y + yy
-                Me.FootingPiles(i).Element.Pile.Z = Z
+                Me.FootingPiles(i).Element.MyPile.X = X + xx
+                Me.FootingPiles(i).Element.MyPile.Y = Y + yy
+                Me.FootingPiles(i).Element.MyPile.Z = Z
                 Try
                     Me.FootingPiles(i).ResetDetailedSection(MyApp)
                 Catch ex As Exception
@@ -161,7 +161,7 @@ Partial Module WallStressCalculator
 
 
             For i = 1 To Me.FootingPiles.Count - 1
-                If Me.FootingPiles(i).Element.YCoordinate >= min And Me.FootingPiles(i).Element.YCoordinate <= max Then
+                If Me.FootingPiles(i).Element.Y >= min And Me.FootingPiles(i).Element.Y <= max Then
                     Call Me.FootingPiles(i).DrawSide(g, MyView, FirstIndex, XO, YO, MyScale, MyStoreys, MyNodes, DisplayMid, JS, MyFont, Dimmension, 1, False)
                 End If
             Next
@@ -223,7 +223,7 @@ Partial Module WallStressCalculator
             For i = 1 To k
                 aaXplot = CInt(YC + (xg(i) - MyView.Xmin) * MyView.XScale) - 3 * 30
                 aaYplot = CInt(scale_ + (MyView.Ymax - yg(i)) * MyView.YScale) - 3 * 30
-                aaa = Me.FootingPiles(i).Element.Pile.Name
+                aaa = Me.FootingPiles(i).Element.MyPile.Name
                 g.DrawString(aaa, LabelFont, Brushes.Black, aaXplot, aaYplot)
             Next
 

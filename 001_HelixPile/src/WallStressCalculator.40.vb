@@ -38,12 +38,12 @@ Partial Module WallStressCalculator
             Dim yk As Integer = 2
             For i = 0 To NoP
                 yk = i + 2
-                M(0, yk) = FootingPiles(i).Element.Pile.Name
-                M(1, yk) = Math.Round(FootingPiles(i).Element.XCoordinate, 3)
-                M(2, yk) = Math.Round(FootingPiles(i).Element.YCoordinate, 3)
-                M(3, yk) = Math.Round(FootingPiles(i).Element.ZCoordinate, 3)
+                M(0, yk) = FootingPiles(i).Element.MyPile.Name
+                M(1, yk) = Math.Round(FootingPiles(i).Element.X, 3)
+                M(2, yk) = Math.Round(FootingPiles(i).Element.Y, 3)
+                M(3, yk) = Math.Round(FootingPiles(i).Element.Z, 3)
                 M(4, yk) = Math.Round(FootingPiles(i).Element.Angle, 3)
-                M(5, yk) = Math.Round(FootingPiles(i).Element.Pile.GetLength, 3)
+                M(5, yk) = Math.Round(FootingPiles(i).Element.MyPile.GetLength, 3)
                 M(6, yk) = FootingPiles(i).GetPileName
                 M(8, yk) = Math.Round(Analysis.Junctions(i).PallSTR(ikh), PR.Style)
                 If Math.Abs(Analysis.Junctions(i).Fx(ikh)) > Math.Abs(Analysis.Junctions(i).FxTension(ikh)) Then
@@ -86,12 +86,12 @@ Partial Module WallStressCalculator
             Dim yk As Integer = 2
             For i = 0 To NoP
                 yk = i + 2
-                M(0, yk) = FootingPiles(i).Element.Pile.Name
-                M(1, yk) = Math.Round(FootingPiles(i).Element.XCoordinate, 3)
-                M(2, yk) = Math.Round(FootingPiles(i).Element.YCoordinate, 3)
-                M(3, yk) = Math.Round(FootingPiles(i).Element.ZCoordinate, 3)
+                M(0, yk) = FootingPiles(i).Element.MyPile.Name
+                M(1, yk) = Math.Round(FootingPiles(i).Element.X, 3)
+                M(2, yk) = Math.Round(FootingPiles(i).Element.Y, 3)
+                M(3, yk) = Math.Round(FootingPiles(i).Element.Z, 3)
                 M(4, yk) = Math.Round(FootingPiles(i).Element.Angle, 3)
-                M(5, yk) = Math.Round(FootingPiles(i).Element.Pile.GetLength, 3)
+                M(5, yk) = Math.Round(FootingPiles(i).Element.MyPile.GetLength, 3)
                 M(6, yk) = Math.Round(FootingPiles(i).Element.Lfree, 3)
                 M(7, yk) = FootingPiles(i).GetPileName
             Next i
@@ -238,7 +238,7 @@ Partial Module WallStressCalculator
             zMin = 0
             zMax = 0
             For i = 0 To FootingPiles.Count - 1
-                For j = 0 To FootingPiles(i).Element.Pile.IsActive.GetUpperBound(0)
+                For j = 0 To FootingPiles(i).Element.MyPile.IsActive.GetUpperBound(0)
                     If FootingPiles(i).Element.IsActive(j) Then
                         zMin = Math.Min(Analysis.Junctions(i).StressPoints(j).PYpileRES(0).DZ, zMin)
                         zMax = Math.Max(Analysis.Junctions(i).StressPoints(j).PYpileRES(0).DZ, zMax)

@@ -112,7 +112,7 @@ Partial Module SettlementFitting
             Else
                 Dim targetDepthStart As Double = targetDepth - If(BelowZero, 35, 20)
                 Dim targetDepthStep As Double = 0.25 * 68
-                For cDepth As Double = iAnalysis.Anchors3(0).ZCoordinate() - 20 To targetDepthStart Step -targetDepthStep
+                For cDepth As Double = iAnalysis.Anchors3(0).Z() - 20 To targetDepthStart Step -targetDepthStep
                     Dim foundLayer As Integer = UnitConversions.LayerAt_XYZ_Simple(optStage, 0, cDepth, MC, iAnalysis)
                     If foundLayer > 0 Then
                         Dim origIdx As Integer = MC.Layers(foundLayer).SoilTypeIndex

@@ -315,7 +315,7 @@ Partial Public Class FRM_Main
 
 
             CountryLookup.Project3D.DesignSections(zIparent).UseCpt = ProfileCheck.Checked
-            CountryLookup.Project3D.DesignSections(zIparent).Anchors3(0).Pile.CalculateTorqueCapacityWithFactorLimit = False
+            CountryLookup.Project3D.DesignSections(zIparent).Anchors3(0).MyPile.CalculateTorqueCapacityWithFactorLimit = False
 
             If CountryLookup.DesignSections().GetUpperBound(0) > 0 Then
                 Dim vbvbvb As String
@@ -325,7 +325,7 @@ Partial Public Class FRM_Main
 
                     For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                         CountryLookup.Project3D.DesignSections(i).UseCpt = CountryLookup.Project3D.DesignSections(zIparent).UseCpt
-                        CountryLookup.Project3D.DesignSections(i).Anchors3(0).Pile.CalculateTorqueCapacityWithFactorLimit = False
+                        CountryLookup.Project3D.DesignSections(i).Anchors3(0).MyPile.CalculateTorqueCapacityWithFactorLimit = False
                     Next
                 End If
             End If

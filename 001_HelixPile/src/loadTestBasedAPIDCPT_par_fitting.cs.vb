@@ -119,7 +119,7 @@ Partial Module SettlementFitting
                 Return Nothing
             End If
 
-            Dim tipElevation As Double = section.Anchors3(0).ZCoordinate() - section.Anchors3(0).Lfree() - section.Anchors3(0).Lfix()
+            Dim tipElevation As Double = section.Anchors3(0).Z() - section.Anchors3(0).Lfree() - section.Anchors3(0).Lfix()
             Dim curve As MOD_HelicalPileResults.PYresponse = Nothing
             Dim loadTestIndex As Integer = section.Stages(stageIndex).LoadTestIndex
             Select Case options.Mode
@@ -145,7 +145,7 @@ Partial Module SettlementFitting
             Dim copyFlagB As Boolean = False
             sourceBoring.CopyTo(boringCopy, copyFlagA, copyFlagB)
             Try
-                Return FitCPTParametersCascaded(tipElevation, curve, analyzer, project, boringCopy, section, section.Anchors3(0).Pile, settings, soilLayers, analysis, stageIndex, options)
+                Return FitCPTParametersCascaded(tipElevation, curve, analyzer, project, boringCopy, section, section.Anchors3(0).MyPile, settings, soilLayers, analysis, stageIndex, options)
             Catch ex As Exception
                 Console.WriteLine(TextDecoder.Decode("", 62348) & ex.Message)
                 Return Nothing

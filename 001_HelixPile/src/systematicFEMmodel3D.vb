@@ -114,7 +114,7 @@ Public Class systematicFEMmodel3D
         For j = 0 To F.Piles.Count - 1
             ' Piles start at the footing level F.z rather than at their own Z, so the pile heads
             ' meet the slab.
-            PilegroupNew.piles.Add(New FEpile3D(F.Piles(j).Element, F.Piles(j).Element.XCoordinate, F.Piles(j).Element.YCoordinate(), F.BaseElevation, F.Piles(j).Element.Angle(), F.Piles(j).Element.AnglePlan(), F.Piles(j).Element.Pile.Li, False))
+            PilegroupNew.piles.Add(New FEpile3D(F.Piles(j).Element, F.Piles(j).Element.X, F.Piles(j).Element.Y(), F.BaseElevation, F.Piles(j).Element.Angle(), F.Piles(j).Element.AnglePlan(), F.Piles(j).Element.MyPile.Li, False))
         Next
         addPilegroupLoads(F, PilegroupNew)
         pilegroups.Add(PilegroupNew)
@@ -129,16 +129,16 @@ Public Class systematicFEMmodel3D
         Dim nstages As Integer = DS.GetNumberOfStages
         ' first generate the pile and critical results for the piles 
         For j = 0 To F.Piles.Count - 1
-            F.Piles(j).Element.Results.MyTipPlate.RedimStages(nstages)
+            F.Piles(j).Element.MyRes.MyTipPlate.RedimStages(nstages)
 
-            F.Piles(j).Element.Pile.Redim_InputDataNstages(nstages, True)
-            F.Piles(j).Element.Pile.IsNotRedundant = True
+            F.Piles(j).Element.MyPile.Redim_InputDataNstages(nstages, True)
+            F.Piles(j).Element.MyPile.IsNotRedundant = True
             Dim nPlates As Integer = F.Piles(j).Element.nPlates
-            F.Piles(j).Element.Results.Redim_ResultsNstages(nstages, False, nPlates)
+            F.Piles(j).Element.MyRes.Redim_ResultsNstages(nstages, False, nPlates)
             ' The loop covers 0 through nstages inclusive, so IsActive must hold nstages + 1
             ' entries.
             For i = 0 To nstages
-                F.Piles(j).Element.Results.IsActive(i) = F.IsActive(i)
+                F.Piles(j).Element.MyRes.IsActive(i) = F.IsActive(i)
             Next
         Next
 
@@ -386,16 +386,16 @@ Public Class systematicFEMmodel3D
     End Sub
     Friend Sub addWaveFlowLoadsToPile(ByRef p As FootingModule.FootingPile, ByRef STG As Integer)
 
-        If p.Element.Results IsNot Nothing Then
+        If p.Element.MyRes IsNot Nothing Then
             ' The loop stops one before the last point, so i + 1 is always a valid index.
-            For i = 0 To p.Element.Results.StressPoints(STG).Z.GetUpperBound(0) - 1
+            For i = 0 To p.Element.MyRes.StressPoints(STG).Z.GetUpperBound(0) - 1
 
-                If p.Element.Results.StressPoints(STG).uWaveX(i) <> 0 Or p.Element.Results.StressPoints(STG).uWaveY(i) <> 0 Or p.Element.Results.StressPoints(STG).uFlowX(i) <> 0 Or p.Element.Results.StressPoints(STG).uFlowY(i) <> 0 Then
+                If p.Element.MyRes.StressPoints(STG).uWaveX(i) <> 0 Or p.Element.MyRes.StressPoints(STG).uWaveY(i) <> 0 Or p.Element.MyRes.StressPoints(STG).uFlowX(i) <> 0 Or p.Element.MyRes.StressPoints(STG).uFlowY(i) <> 0 Then
 
-                    Dim uwx As Double = p.Element.Results.StressPoints(STG).uWaveX(i) + p.Element.Results.StressPoints(STG).uFlowX(i)
-                    Dim uwy As Double = p.Element.Results.StressPoints(STG).uWaveY(i) + p.Element.Results.StressPoints(STG).uFlowY(i)
-                    Dim uwx_i1 As Double = p.Element.Results.StressPoints(STG).uWaveX(i + 1) + p.Element.Results.StressPoints(STG).uFlowX(i + 1)
-                    Dim uwy_i1 As Double = p.Element.Results.StressPoints(STG).uWaveY(i + 1) + p.Element.Results.StressPoints(STG).uFlowY(i + 1)
+                    Dim uwx As Double = p.Element.MyRes.StressPoints(STG).uWaveX(i) + p.Element.MyRes.StressPoints(STG).uFlowX(i)
+                    Dim uwy As Double = p.Element.MyRes.StressPoints(STG).uWaveY(i) + p.Element.MyRes.StressPoints(STG).uFlowY(i)
+                    Dim uwx_i1 As Double = p.Element.MyRes.StressPoints(STG).uWaveX(i + 1) + p.Element.MyRes.StressPoints(STG).uFlowX(i + 1)
+                    Dim uwy_i1 As Double = p.Element.MyRes.StressPoints(STG).uWaveY(i + 1) + p.Element.MyRes.StressPoints(STG).uFlowY(i + 1)
                     Dim qUw As Double
                     Dim DH As Double = 0
                     ' Tributary height: the top point takes half the gap to the next point. An
@@ -403,13 +403,13 @@ Public Class systematicFEMmodel3D
                     ' point is loaded, and otherwise half the gap to the previous point. With Z =
                     ' 0, -1, -2 and i = 1, DH = 1.
                     If i = 0 Then
-                        DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i) - p.Element.Results.StressPoints(STG).Z(i + 1))
+                        DH = 0.5 * (p.Element.MyRes.StressPoints(STG).Z(i) - p.Element.MyRes.StressPoints(STG).Z(i + 1))
                         qUw = uwy * DH
                     Else
                         If uwx_i1 <> 0 Or uwy_i1 <> 0 Then
-                            DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i - 1) - p.Element.Results.StressPoints(STG).Z(i + 1))
+                            DH = 0.5 * (p.Element.MyRes.StressPoints(STG).Z(i - 1) - p.Element.MyRes.StressPoints(STG).Z(i + 1))
                         Else
-                            DH = 0.5 * (p.Element.Results.StressPoints(STG).Z(i - 1) - p.Element.Results.StressPoints(STG).Z(i))
+                            DH = 0.5 * (p.Element.MyRes.StressPoints(STG).Z(i - 1) - p.Element.MyRes.StressPoints(STG).Z(i))
                         End If
 
                         Dim qUx As Double = uwx * DH

@@ -11,9 +11,6 @@ Partial Module CylinderDrawings
         Private _cachedObjects As New List(Of HelixPile.GraphicsObjectInt)
         Public GraphicsObjects As New List(Of HelixPile.GraphicsObjectInt)
 
-        Function Name() As String
-            Name = Pile.Name
-        End Function
         Function ZCoordinate() As Double
             ZCoordinate = Pile.Z
         End Function
@@ -35,9 +32,6 @@ Partial Module CylinderDrawings
         End Function
         Function Lfree() As Double
             Lfree = Pile.Lfree
-        End Function
-        Function GetLength() As Double
-            GetLength = Pile.GetLength()
         End Function
 
         Sub Draw(ByRef gr As Graphics, ByVal anchor As CodeTables.HelicalAnchor, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings,
