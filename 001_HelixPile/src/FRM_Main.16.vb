@@ -265,7 +265,7 @@ RefreshOnly:
 
         Dim ik As Integer = CountryLookup.DesignSections().GetUpperBound(0)
         Try
-            MOD_3D_Project.Project3D.DesignSections(ik).Anchors3(0).oen.GeneratePlatePositions(True, MOD_3D_Project.Project3D.ExtraSettings)
+            MOD_3D_Project.Project3D.DesignSections(ik).Anchors3(0).MyPile.GeneratePlatePositions(True, MOD_3D_Project.Project3D.ExtraSettings)
         Catch ex As Exception
 
         End Try
@@ -297,7 +297,7 @@ RefreshOnly:
 
         End Try
         Try
-            MOD_3D_Project.Project3D.DesignSections(MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0)).Anchors3(0).oen.GeneratePlatePositions(True, MOD_3D_Project.Project3D.ExtraSettings)
+            MOD_3D_Project.Project3D.DesignSections(MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0)).Anchors3(0).MyPile.GeneratePlatePositions(True, MOD_3D_Project.Project3D.ExtraSettings)
         Catch ex As Exception
 
         End Try

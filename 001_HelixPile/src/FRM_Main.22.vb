@@ -305,7 +305,7 @@ Partial Public Class FRM_Main
 
 
     Private Sub BTN_TrapezoidalLoads_Click(a As Object, b As EventArgs) Handles TrapezoidalLoadsButton.Click
-        Dim Tcal As New TrapSetupForm(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).ALS, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Nstages)
+        Dim Tcal As New TrapSetupForm(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).myLoadsTrap, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Nstages)
         Tcal.ShowDialog()
         refreshViews()
     End Sub

@@ -45,7 +45,7 @@ Public Class FRM_XMLcalcReview
 
             MathReport.MathSources.Clear()
 
-            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).myMath.MyXML(1).AddToListOfString(MathReport.MathSources)
+            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).MyRes.MyXML(1).AddToListOfString(MathReport.MathSources)
 
             MathReport.produceMathReport()
 

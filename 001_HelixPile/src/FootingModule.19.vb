@@ -109,16 +109,16 @@ Partial Module FootingModule
             Try
                 Select Case Element.MyPile.GeneralType
                     Case 0
-                        Element.Pile.drawNH(gr, CountryLookup.NonHelicalSections(), stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                        Element.MyPile.drawNH(gr, CountryLookup.NonHelicalSections(), stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                         If UseHeaderPlate AndAlso Element.IsActive(stage) Then
                             Dim Angle As Double = Math.Cos(Element.AnglePlan() / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
                             Element.DrawHeaderPlate(gr, stage, EmbedmentIntoCap, PlateT, PlateB, x0, y0, graph, Pens.Black, info, Angle)
                         End If
                     Case 1
-                        Element.Draw(gr, anchors(Element.Pile.Index), stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, UseHeaderPlate, EmbedmentIntoCap, PlateB, PlateT)
+                        Element.Draw(gr, anchors(Element.MyPile.Index), stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, UseHeaderPlate, EmbedmentIntoCap, PlateB, PlateT)
 
                     Case 2
-                        Element.Pile.drawStoneColumn(gr, CountryLookup.Project3D.StoneColumnSections, stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                        Element.MyPile.drawStoneColumn(gr, CountryLookup.Project3D.StoneColumnSections, stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                 End Select
 
                 If DrawText Then gr.DrawString(Element.MyPile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.MyPile.X - Element.MyPile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.Z() - Element.MyPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))

@@ -37,12 +37,12 @@ Module ProfileHitDetector
                 Case 2
                     tol = 15 / fy
                 Case 3
-                    xx = ds.Anchors3(i).XCoordinate() - 245 / fx
-                    ppx = ds.Anchors3(i).XCoordinate() + 245 / fx
+                    xx = ds.Anchors3(i).X() - 245 / fx
+                    ppx = ds.Anchors3(i).X() + 245 / fx
                     tol = 245 / fy
                 Case 4
-                    xx = ds.Anchors3(i).XCoordinate() - 15 / fx
-                    ppx = ds.Anchors3(i).XCoordinate() + 245 / fx
+                    xx = ds.Anchors3(i).X() - 15 / fx
+                    ppx = ds.Anchors3(i).X() + 245 / fx
                     tol = 245 / fy
             End Select
             If ppx < xx Then

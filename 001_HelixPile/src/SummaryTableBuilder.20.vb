@@ -168,23 +168,23 @@ Partial Module SummaryTableBuilder
             Select Case p(i).MyPile.GeneralType
                 Case 1
 
-                    p(i).Draw(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, False, 0, 0, 0)
-                    p(i).ControlResultDrawingsPlates(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+                    p(i).Draw(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, False, 0, 0, 0)
+                    p(i).ControlResultDrawingsPlates(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
 
                 Case 0
 
-                    p(i).Pile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
-                    p(i).ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+                    p(i).MyPile.drawNH(g, CountryLookup.NonHelicalSections(), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
+                    p(i).ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
 
                 Case 2
-                    p(i).Pile.drawStoneColumn(g, CountryLookup.Project3D.StoneColumnSections, LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
+                    p(i).MyPile.drawStoneColumn(g, CountryLookup.Project3D.StoneColumnSections, LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
                     If isPileDrawn = True Then
                         If FEARadio.IsCalculated = True And FEARadio.Stages(LastPrintedStageNumber).IsCalculated = True Then
-                            p(i).Pile.drawStoneColumnStressCheck(g, p(i).Results, LastPrintedStageNumber, startingX, y0, zgraph, Fontused)
+                            p(i).MyPile.drawStoneColumnStressCheck(g, p(i).MyRes, LastPrintedStageNumber, startingX, y0, zgraph, Fontused)
                         End If
                     End If
 
-                    p(i).ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
+                    p(i).ControlResultDrawingsPlatesNH(g, CountryLookup.HelicalAnchors(p(i).MyPile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, Fontused, dx, FEARadio, CodeTables.IsPileHidden, CodeTables.IsPileAutoSaveEnabled, CodeTables.IsPileLocked)
 
             End Select
 
