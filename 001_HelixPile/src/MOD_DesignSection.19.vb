@@ -13,7 +13,7 @@ Partial Module MOD_DesignSection
             End If
             ' CopyTo writes into the existing object on ST2, which is why ST2's settings must
             ' exist first.
-            ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
+            ST1.GeneralInfo.CopyTo(ST2.GeneralInfo, CountryLookup.GeneralInfo())
 
             If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
             If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings

@@ -231,7 +231,7 @@ Module MOD_DesignSection
 
             For i As Integer = 0 To Me.GetNumberOfStages
                 Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
-                Me.Stages(i).GeneralInfo.CopyTo(ana_HS)
+                Me.Stages(i).GeneralInfo.CopyTo(ana_HS, CountryLookup.GeneralInfo())
                 ana_HS.PerformTorqueAnalysis = Me.PerformTorqueAnalysis
                 ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
 

@@ -242,7 +242,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)
                     PA.H = New Helical_Analysis_Settings(DS.ProjectInfo)
                     PA.PileInstallMethods.Add(F.Piles(i).Element.Pile.PileInstallMethod)
-                    DS.Stages(0).GeneralInfo.CopyTo(PA.H)
+                    DS.Stages(0).GeneralInfo.CopyTo(PA.H, CountryLookup.GeneralInfo())
                 End If
                 ' These overrides apply whichever way the profile was obtained.
                 PA.H.LateralAssume.AnalysisType = 0

@@ -30,7 +30,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim hpBase = DS.Stages(MyN).GeneralInfo
                     ' Each pile gets its own settings object, seeded from the stage settings,
                     ' then overridden for the group run.
-                    hpBase.CopyTo(hp)
+                    hpBase.CopyTo(hp, CountryLookup.GeneralInfo())
                     ' The group run switches off the separate lateral analysis and depth
                     ' analysis and switches on settlement. Only the pile head fixity comes
                     ' from the footing.
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
                     Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(MyN).GeneralInfo.CopyTo(hp)
+                    DS.Stages(MyN).GeneralInfo.CopyTo(hp, CountryLookup.GeneralInfo())
                     hp.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
                     hp.PerformSettlementAnalysis = True
