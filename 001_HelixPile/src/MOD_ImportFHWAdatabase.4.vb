@@ -82,7 +82,7 @@ Partial Module MOD_ImportFHWAdatabase
             ReDim Preserve P3.DesignSections(0)
 
             'Clear existing custom pressure envelopes
-            Dim customPressureEnvelopes As New List(Of CustomPressureEnvelope)
+            Dim customPressureEnvelopes As New List(Of UnitConversions.PressureProfile)
 
             'Apply project reference elevation if available
             Dim dElevationAtZero As Double

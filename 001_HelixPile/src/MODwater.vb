@@ -886,7 +886,7 @@ Module MODwater
         ' The user-mode test reads the stage's settings in DS, not GWT, so GWT should be that
         ' stage's water data.
         If DS.Stages(MyN).WaterData.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
-            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
+            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.Points.Count > 1 Then
                 U = (DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z))
 
             End If
@@ -998,7 +998,7 @@ Module MODwater
 
         End Try
         If GWT.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
-            If MyST.UPRESSL IsNot Nothing AndAlso MyST.UPRESSL.PT.Count > 1 Then
+            If MyST.UPRESSL IsNot Nothing AndAlso MyST.UPRESSL.Points.Count > 1 Then
                 U = (MyST.UPRESSL.ReturnPressureAtElevation(Y))
 
             End If
@@ -1035,7 +1035,7 @@ Module MODwater
 
         End Try
         If DS.Stages(MyN).WaterData.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
-            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
+            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.Points.Count > 1 Then
                 U = DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z)
 
             End If
