@@ -456,7 +456,7 @@ Partial Module ModMain
 
         ST2.WaveSettings = ST1.WaveSettings.Clone
 
-        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
+        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
 
         ST2.FloodSettings = ST1.FloodSettings.Clone
 
