@@ -401,11 +401,11 @@ Partial Module ModMain
                     S.WaterData.UseDrainage = xLine.InnerText
 
                 Case "FloodSettings"
-                    S.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
+                    S.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
                     S.FloodSettings.ReadXML(xLine.ChildNodes)
 
                 Case "UPRESSL"
-                    S.UPRESSL = New CustomPressureEnvelope
+                    S.UPRESSL = New UnitConversions.PressureProfile
                     S.UPRESSL.ReadFromXML(xLine.ChildNodes)
 
             End Select

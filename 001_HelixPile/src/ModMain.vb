@@ -457,13 +457,13 @@ Partial Module ModMain
 
         ' The helical settings are copied into ST2's own instance, while the wave and flood
         ' settings below replace ST2's objects with clones of ST1's.
-        ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
+        ST1.GeneralInfo.CopyTo(ST2.GeneralInfo, CountryLookup.GeneralInfo())
 
         If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
 
         ST2.WaveSettings = ST1.WaveSettings.Clone
 
-        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
+        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
 
         ST2.FloodSettings = ST1.FloodSettings.Clone
 
