@@ -175,7 +175,7 @@ Partial Friend Class DxfConverter
 
         If b IsNot Nothing Then
 
-            For Each lay As Layer In b.Layers
+            For Each lay As netDxf.Tables.Layer In b.Layers
                 a.addLayer(readLayer(lay))
             Next
 
@@ -440,7 +440,7 @@ Partial Friend Class DxfConverter
                 entityToNetDxfEntity.Color = New netDxf.AciColor(Val(a.color))
             End If
 
-            entityToNetDxfEntity.Layer = New Layer(a.layer)
+            entityToNetDxfEntity.Layer = New netDxf.Tables.Layer(a.layer)
             Dim sf As netDxf.Lineweight
             Select Case a.lineWeight
                 Case -3 To 0

@@ -143,7 +143,7 @@ Partial Module SummaryTableBuilder
                                 Dim SType As String
 
                                 im = .Nodes(0).Nodes(i).Nodes(1).ImageIndex
-                                SType = j & ") z = " & Math.Round(BMs(i).Anchors3(j).Location.Z, 2) & type
+                                SType = j & ") z = " & Math.Round(BMs(i).Anchors3(j).Pile.CoordZ, 2) & type
 
                                 .Nodes(0).Nodes(i).Nodes(1).Nodes.Add(SType)
                                 .Nodes(0).Nodes(i).Nodes(1).Nodes(j).ImageIndex = im

@@ -206,7 +206,7 @@ Partial Friend Module SummaryTableBuilder
                         CapEqn = "CDGSB(ED6180-Type)"
                 End Select
 
-                If Stages(st).GeneralInfo.PerformSettlementAnalysis() And Stages(st).GeneralInfo.DefineCapFromSettlement Then
+                If Stages(st).GeneralInfo.PerformSettlementAnalysis And Stages(st).GeneralInfo.DefineCapFromSettlement Then
                     CapEqn = CapEqn & " Verified by Settlement Analysis"
                 End If
 

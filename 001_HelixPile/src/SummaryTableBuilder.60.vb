@@ -582,7 +582,7 @@ Partial Module SummaryTableBuilder
                     'Round bp location
                     For Each w In MyWall.TieRods.FootingPiles
                         If w.Element.IsHelical() Then
-                            w.Element.oen.GeneratePlatePositions(True, MyProject2D.ExtraSettings)
+                            w.Element.Pile.GeneratePlatePositions(True, MyProject2D.ExtraSettings)
                         End If
                     Next
 

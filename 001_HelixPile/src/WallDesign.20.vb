@@ -7,6 +7,10 @@ Partial Module WallDesign
     Private Const NewLineChar As String = vbCrLf
     Private Const lineChar As String = vbCrLf
     Private Const PI_Number As Double = Math.PI
+    ' The hoop factor of safety of a stage without hoop buckling (the 100 the stages are reset to),
+    ' which the corrugated search starts from, and gravity for the metric hoop load.
+    Private Const maxFoSHoopSymmetry As Double = 100.0
+    Private Const g_acceleration As Double = 9.81
     ''' <summary>
     ''' Convert a user defined beam to string
     ''' </summary>
