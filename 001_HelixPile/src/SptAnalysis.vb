@@ -905,6 +905,205 @@ Friend Module SptAnalysis
         End Sub
     End Class
 
+    Partial Public Class BoringRecord
+        ' The SPT and RQD columns beside a section's borings, as the twin SPT record draws them (MOD_SPT).
+
+        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef AddYtittle As Integer)
+            ' Any drawing error jumps to L0 and leaves the graph unfinished without notice.
+            On Error GoTo L0
+
+            Dim MaxSPTvalue As Integer
+            Dim SX() As Double
+            Dim SY() As Double
+            Dim UpperBound As Integer
+
+
+            MaxSPTvalue = MaxSPT()
+            ' Rounds up to the next multiple of 10 strictly above the maximum. Example: 27 and 30
+            ' give 30 and 40, and an all-zero record gives 10.
+            MaxSPTvalue = Int(MaxSPTvalue / 10) * 10 + 10
+
+            Dim MyGSS As GraphDrawing2.GraphSettings
+
+            MyGSS.Xmax = MaxSPTvalue
+            MyGSS.Xmin = 0
+            MyGSS.MinValue = 10
+            MyGSS.MaxValue = 5
+            MyGSS.FramePen = New Pen(System.Drawing.Color.Black)
+            MyGSS.FramePen.Width = 1
+            MyGSS.ShowGrid = False
+            MyGSS.MinorGridPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.MinorGridPen.Width = 1
+
+            MyGSS.ZeroLinePen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.ZeroLinePen.Width = 1
+            MyGSS.MajorGridPen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.MajorGridPen.Width = 1
+
+            MyGSS.TickPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.TickPen.Width = 1
+
+            MyGSS.SelectedIndex = 3
+            MyGSS.ShowLegend = True
+
+            MyGSS.PlotWidth = 8
+            MyGSS.PlotHeight = 10
+
+            MyGSS.ShowPoints = True
+            MyGSS.Enabled = True
+
+            MyGSS.ShowFill = True
+            MyGSS.ShowBorder = True
+            MyGSS.AutoScale = False
+            MyGSS.Visible = False
+            MyGSS.AbsoluteLabels = True
+            MyGSS.ShowAxisNames = False
+
+            MyGSS.DrawCurve = True
+
+            If MyInfo.UnitSystem = 1 Then
+                MyGSS.XLabel = "SPT N/ft"
+            Else
+                MyGSS.XLabel = "SPT N/30cm"
+            End If
+
+
+            MyGSS.YScale = SCLy
+
+            MyGSS.ShowGrid = False
+
+            MyGSS.ReverseXAxis = False
+
+
+            MyGSS.Ymax = MyGS.Ymax
+            MyGSS.Ymin = MyGS.Ymin
+
+            MyGSS.HasCustomPosition = True
+
+            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
+            ' The width is used only to set the axis scale; the caller receives 100 back.
+            MyWidth = Math.Max(70, 0.25 * ((DS.Anchors3(0).Pile.CoordX - DS.ProjectInfo.Left) * MyGS.XScale - 100))
+            Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
+            MyGSS.CustomPosition.X = Xtemp
+            MyGSS.CustomPosition.Y = Yorigin
+
+            MyGSS.XScale = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
+
+            GraphDrawing2.DrawXAxis(g, Xtemp, Yorigin - 40 - AddYtittle, MyGSS, MyFontTitle, MyFont)
+            MyWidth = 100
+
+            UpperBound = Me.Points.GetUpperBound(0)
+            ReDim SX(UpperBound)
+            ReDim SY(UpperBound)
+
+            For i = 0 To UpperBound
+
+                ' Depth is turned into a plot ordinate measured down from Ymax.
+                SY(i) = Ymax - Me.Points(i).Z
+                SX(i) = Me.Points(i).SPT
+            Next
+
+            GraphDrawing2.Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, UnitConversions.GroundLayers(35), MyGSS.XScale, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
+L0:
+        End Sub
+
+        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef AddYtittle As Integer)
+            On Error GoTo L0
+
+            Dim MaxSPTvalue As Integer = 100
+            Dim SX() As Double
+            Dim SY() As Double
+            Dim UpperBound As Integer
+
+
+            ' The RQD axis is fixed at 0 to 110.
+            MaxSPTvalue = Int(MaxSPTvalue / 10) * 10 + 10
+
+
+            Dim MyGSS As GraphDrawing2.GraphSettings
+
+            MyGSS.Xmax = MaxSPTvalue
+            MyGSS.Xmin = 0
+            MyGSS.MinValue = 25
+            MyGSS.MaxValue = 5
+            MyGSS.FramePen = New Pen(System.Drawing.Color.Black)
+            MyGSS.FramePen.Width = 1
+            MyGSS.ShowGrid = False
+            MyGSS.MinorGridPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.MinorGridPen.Width = 1
+
+            MyGSS.ZeroLinePen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.ZeroLinePen.Width = 1
+            MyGSS.MajorGridPen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.MajorGridPen.Width = 1
+
+            MyGSS.TickPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.TickPen.Width = 1
+
+            MyGSS.SelectedIndex = 3
+            MyGSS.ShowLegend = True
+
+            MyGSS.PlotWidth = 8
+            MyGSS.PlotHeight = 10
+
+            MyGSS.ShowPoints = True
+            MyGSS.Enabled = True
+
+            MyGSS.ShowFill = True
+            MyGSS.ShowBorder = True
+            MyGSS.AutoScale = False
+            MyGSS.Visible = False
+            MyGSS.AbsoluteLabels = True
+            MyGSS.ShowAxisNames = False
+
+            MyGSS.DrawCurve = True
+
+            MyGSS.XLabel = "RQD (%)"
+
+            MyGSS.YScale = SCLy
+
+            MyGSS.ShowGrid = False
+
+            MyGSS.ReverseXAxis = False
+            MyGSS.Ymax = MyGS.Ymax
+            MyGSS.Ymin = MyGS.Ymin
+
+            MyGSS.HasCustomPosition = True
+
+            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
+            MyWidth = Math.Max(70, 0.25 * ((DS.Anchors3(0).Pile.CoordX - DS.ProjectInfo.Left) * MyGS.XScale - 100))
+            Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
+            MyGSS.CustomPosition.X = Xtemp
+            MyGSS.CustomPosition.Y = Yorigin
+
+            MyGSS.XScale = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
+
+            ' This axis sits 80 pixels above the origin, against 40 for the SPT axis, so the two
+            ' graphs' axes stack.
+            GraphDrawing2.DrawXAxis(g, Xtemp, Yorigin - 80 - AddYtittle, MyGSS, MyFontTitle, MyFont)
+
+            MyWidth = 100
+
+
+            UpperBound = -1
+            For i = 0 To Me.Points.GetUpperBound(0)
+
+                ' Only points with RQD above zero are plotted. If none qualify, SX and SY are
+                ' Nothing when passed on.
+                If Points(i).RQD > 0 Then
+                    UpperBound += 1
+                    ReDim Preserve SX(UpperBound)
+                    ReDim Preserve SY(UpperBound)
+                    SY(UpperBound) = Ymax - Me.Points(i).Z
+                    SX(UpperBound) = Me.Points(i).RQD
+                End If
+            Next
+
+            GraphDrawing2.Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, UnitConversions.GroundLayers(43), MyGSS.XScale, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
+L0:
+        End Sub
+    End Class
+
     Public Structure SPT_Point
         Public Z As Double
         Public SPT As Double
