@@ -228,7 +228,7 @@ Module MOD_CPTprofiler
                         ' Water elevation is the CPT top minus the water depth. For z = 10 and a
                         ' depth of 3 it is 7.
                         DS(j3).Stages(0).WaterData.Z = c(i2).CoordinateZ - c(i2).WaterDepth
-                        DS(j3).Stages(0).WaterData.Zexc = DS(j3).Stages(0).WaterData.Z
+                        DS(j3).Stages(0).WaterData.PrimaryValue = DS(j3).Stages(0).WaterData.Z
                         '
                         IsFound = True
                         Exit For
@@ -243,7 +243,7 @@ Module MOD_CPTprofiler
                     ds1.BoringIndex = oldC + 1 + i2 ' boring index
                     ds1.CPTindex = i2 ' cpt index
                     ds1.Stages(0).WaterData.Z = c(i2).CoordinateZ - c(i2).WaterDepth
-                    ds1.Stages(0).WaterData.Zexc = ds1.Stages(0).WaterData.Z
+                    ds1.Stages(0).WaterData.PrimaryValue = ds1.Stages(0).WaterData.Z
                     '
                     ds1.SetLevelSurface(c(i2).CoordinateZ, -1, 0, ds1.GetNumberOfStages())
                     ds1.Name = c(i2).Name

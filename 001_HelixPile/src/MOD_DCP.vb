@@ -862,7 +862,7 @@ L0:
         ''' Shifts each following record down by copying it into its predecessor, then shrinks the
         ''' array by one. A single-entry array becomes Nothing.
         ''' </summary>
-        Public Sub RemoveAt(ByRef iDEL As Integer, ByRef T() As SPT_Record)
+        Public Sub RemoveAt(ByRef iDEL As Integer, ByRef T() As SptAnalysis.BoringRecord)
             If T Is Nothing Then Exit Sub
             Dim i As Integer
             Dim QTY As Integer = T.GetUpperBound(0)

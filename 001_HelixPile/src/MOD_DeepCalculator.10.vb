@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
 #Region "Surcharge loads due to strip loadsN Calculation"
 
 
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData,
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
                                                             ByRef DS As SummaryTableBuilder.DesignSection,
@@ -656,11 +656,11 @@ Partial Module MOD_DeepCalculator
             Dim GWLexc As Double
 
             GWL = MyST.WaterData.Z
-            GWLexc = MyST.WaterData.Zexc
+            GWLexc = MyST.WaterData.PrimaryValue
 
             ' With a custom water surface, both sides take the level of that surface at the wall's
             ' x, and Z and Zexc are not used.
-            If MyST.WaterData.UseCustomSurface Then
+            If MyST.WaterData.UseWaterLine Then
 
                 GWL = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
 

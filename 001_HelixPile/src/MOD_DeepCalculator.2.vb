@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' levels on each face. Nodes below WallBottomActive get zero pressure, but their HTL/HTR
         ''' entries are not written and keep whatever they held before.
         ''' </summary>
-        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             Dim Nstages As Integer = DS.GetNumberOfStages
             Dim S As Integer
             Dim convert As Double = 1000.0
@@ -69,7 +69,7 @@ Partial Module MOD_DeepCalculator
             ' The left level can then come from the custom line while the right one stays at the
             ' Y_water value.
             Try
-                If MyGWT.UseCustomSurface Then
+                If MyGWT.UseWaterLine Then
                     hwExSurfaceL = MyGWT.CustomSurface.Y_Surface(MyW.RES.x)
                     hwExSurfaceR = MyGWT.CustomSurface.Y_Surface(xr)
 
@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As FlowBoundaryHelpers.FlowSettings, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
@@ -202,7 +202,7 @@ Partial Module MOD_DeepCalculator
             yl = MODwater.Y_water(S, MyST.WaterData, x1, x1)
             yr = MODwater.Y_water(S, MyST.WaterData, x2, x2)
             Try
-                If MyGWT.UseCustomSurface Then
+                If MyGWT.UseWaterLine Then
                     yl = MyGWT.CustomSurface.Y_Surface(x1)
                     yr = MyGWT.CustomSurface.Y_Surface(x2)
 
@@ -449,7 +449,7 @@ Partial Module MOD_DeepCalculator
                             If (MyW.RES.EL(i) >= yw) Then
                                 If (MyW.RES.EL(i) >= Ysl) And (MyW.RES.EL(i) <= yl) Then
                                     yll = yl - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (yll * GW.g) / convert  'Set hydrostatic pressure = Water specific gravity * depth below water table
+                                    MyW.WpresL(i, MyN) = (yll * GW.Height) / convert  'Set hydrostatic pressure = Water specific gravity * depth below water table
 
                                 Else 'exposed wall
                                     MyW.WpresL(i, MyN) = 0.0
@@ -468,7 +468,7 @@ Partial Module MOD_DeepCalculator
                             If (MyW.RES.EL(i) >= yw) Then
                                 If (MyW.RES.EL(i) >= Ysl) And (MyW.RES.EL(i) <= yr) Then
                                     yrr = yr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (yrr * GW.g) / convert 'Set hydrostatic pressure = Water specific gravity * depth below water table
+                                    MyW.WpresR(i, MyN) = (yrr * GW.Height) / convert 'Set hydrostatic pressure = Water specific gravity * depth below water table
                                 Else 'exposed wall
                                     MyW.WpresR(i, MyN) = 0.0
                                 End If
@@ -541,14 +541,14 @@ Partial Module MOD_DeepCalculator
                                     ' pressure head at 9 is 0.75 instead of 1.
                                     yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yll - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (hp * GW.g) / convert
+                                    MyW.WpresL(i, MyN) = (hp * GW.Height) / convert
                                 End If
                             Else 'exposed wall
                                 If MyW.RES.EL(i) <= yl Then
                                     ' Above the ground there is no soil, so the head carried down
                                     ' from the free water is used unchanged.
                                     hp = yll - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (hp * GW.g) / convert
+                                    MyW.WpresL(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             End If
@@ -566,7 +566,7 @@ Partial Module MOD_DeepCalculator
                     ' node above; it gets plain hydrostatic pressure.
                     i = 0
                     If MyW.RES.EL(0) <= yl Then
-                        MyW.WpresL(0, MyN) = ((yl - MyW.RES.EL(0)) * GW.g / convert)
+                        MyW.WpresL(0, MyN) = ((yl - MyW.RES.EL(0)) * GW.Height / convert)
                         If InEx = True And SignCentrifuge = -1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysl Then
                                 MyW.WpresL(i, MyN) = 0.0
@@ -596,7 +596,7 @@ Partial Module MOD_DeepCalculator
                                 If yr > MyW.RES.EL(i) Then 'regular water
                                     yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yrr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (hp * GW.g) / convert
+                                    MyW.WpresR(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             Else 'exposed wall
@@ -604,7 +604,7 @@ Partial Module MOD_DeepCalculator
                                     ' On the right, free water above the ground uses the static
                                     ' level yr.
                                     hp = yr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (hp * GW.g) / convert
+                                    MyW.WpresR(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             End If
@@ -619,7 +619,7 @@ Partial Module MOD_DeepCalculator
                     Next
                     i = 0
                     If MyW.RES.EL(0) <= yr Then
-                        MyW.WpresR(0, MyN) = ((yr - MyW.RES.EL(0)) * GW.g / convert)
+                        MyW.WpresR(0, MyN) = ((yr - MyW.RES.EL(0)) * GW.Height / convert)
                         If InEx = True And SignCentrifuge = 1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysr Then
                                 MyW.WpresR(i, MyN) = 0.0
@@ -654,7 +654,7 @@ Partial Module MOD_DeepCalculator
         ''' above the wall bottom, each face is replaced between its start node and the wall bottom
         ''' by a straight line to a common toe pressure.
         ''' </summary>
-        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             'find water level
             Dim x As Double
             Dim xr As Double
@@ -670,7 +670,7 @@ Partial Module MOD_DeepCalculator
 
             'find water level
             Ywl = MyGWT.Z
-            Ywr = MyGWT.Zexc
+            Ywr = MyGWT.PrimaryValue
             x = MyW.RES.x 'i = 0
             xr = MyW.RES.x + MyW.RES.W
             ysl = ModMain.Y_Surface(x, MyST)

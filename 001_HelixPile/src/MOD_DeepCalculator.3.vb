@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="MyGWT"></param>
         ''' <param name="DS"></param>
         ''' <param name="MyScratch"></param>
-        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWaterStageData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
 
             ' The left face is at RES.x and the right face one wall thickness further, e.g. x = 10
             ' and W = 0.6 give xR = 10.6.
@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel, ByRef SidesToInclude As Integer)
+        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel, ByRef SidesToInclude As Integer)
             If True Then
                 Dim xL As Double = MyW.RES.x
                 Dim xR As Double = MyW.RES.x + MyW.RES.W
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As StageListHelpers.StageSettings, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As StageListHelpers.StageSettings, ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL, iSoilR As Integer
@@ -232,7 +232,7 @@ Partial Module MOD_DeepCalculator
             If yWaterL > ySurfaceL Then
                 For i = 1 To MyW.RES.EL.GetUpperBound(0)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        gg = (yWaterL - ySurfaceL) * MyGWT.g / ConversionFactor
+                        gg = (yWaterL - ySurfaceL) * MyGWT.Height / ConversionFactor
                         ' The scan starts at the first row at or below the water level. Earlier
                         ' rows keep their soil-only value.
                         For k = i To MyW.Nd
@@ -286,7 +286,7 @@ Partial Module MOD_DeepCalculator
                 'Lower the line till you reach the water or tip
                 For i = 0 To MyW.Nd
                     If MyW.RES.EL(i) <= yWaterR Then
-                        gg = (yWaterR - ySurfaceR) * MyGWT.g / ConversionFactor
+                        gg = (yWaterR - ySurfaceR) * MyGWT.Height / ConversionFactor
                         For k = i To MyW.Nd
                             ' This is the right-side form of the ponded-water step: rows at or
                             ' above the surface take WpresR, and lower rows gain gg.
@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
                     dEL = ySurfaceL    'do a complete plug
                     gg = yWaterL - dEL
                     gg = Math.Max(gg, 0)
-                    gg = gg * MyGWT.g * MyI.ConvG
+                    gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
                         For i = 0 To MyW.Nd
                             If MyW.RES.EL(i) <= yWaterL And MyW.RES.EL(i) <= dEL Then
@@ -321,7 +321,7 @@ Partial Module MOD_DeepCalculator
                     dEL = ySurfaceR    'do a complete plug
                     gg = yWaterR - dEL
                     gg = Math.Max(gg, 0)
-                    gg = gg * MyGWT.g * MyI.ConvG
+                    gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
                         For i = 0 To MyW.Nd
                             If MyW.RES.EL(i) <= yWaterR And MyW.RES.EL(i) <= dEL Then
@@ -377,7 +377,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL As Integer
@@ -437,7 +437,7 @@ Partial Module MOD_DeepCalculator
             If yWaterL > ySurfaceL Then
                 For i = 1 To MyW.RES.EL.GetUpperBound(0)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        gg = (yWaterL - ySurfaceL) * MyGWT.g / ConversionFactor
+                        gg = (yWaterL - ySurfaceL) * MyGWT.Height / ConversionFactor
                         For k = i To MyW.Nd
                             If MyW.RES.EL(k) >= ySurfaceL Then MyW.SvTL(k, MyN) = MyW.WpresL(k, MyN) Else If MyW.RES.EL(k) < ySurfaceL Then MyW.SvTL(k, MyN) += gg
                         Next
@@ -455,7 +455,7 @@ Partial Module MOD_DeepCalculator
                     dEL = MyST.LeftSurface(MyST.LeftSurface.GetUpperBound(0)).Y    'do a complete plug
                     gg = yWaterL - dEL
                     gg = Math.Max(gg, 0)
-                    gg = gg * MyGWT.g * MyI.ConvG
+                    gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
                         For i = 0 To MyW.Nd
                             If MyW.RES.EL(i) <= yWaterL And MyW.RES.EL(i) <= dEL Then MyW.SvTL(i, MyN) += -gg

@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills SvTR and SvR for stage MyN on the right wall side only, using the ground and
         ''' water elevations at XRight. Earlier values for this stage are overwritten.
         ''' </summary>
-        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             'this sbr should ONLY be used for right side sressures... water from right side
             'this initializes SvTR and SvR
             Dim Indx As Integer
@@ -118,7 +118,7 @@ Partial Module MOD_DeepCalculator
                     If MyW.RES.EL(i) <= WRight Then
                         ' Example: water 2.0 above the ground, g of 10 and ConvG of 1 give 2.0
                         ' * 10 / 1 = 20 added at every node below the ground.
-                        TotalStressC = (WRight - YRight) * MyGWT.g / ActivePush
+                        TotalStressC = (WRight - YRight) * MyGWT.Height / ActivePush
                         For Indx = i To MyW.Nd
                             If MyW.RES.EL(Indx) >= YRight Then
                                 MyW.SvTR(Indx, MyN) = MyW.WpresR(Indx, MyN)
@@ -143,7 +143,7 @@ Partial Module MOD_DeepCalculator
                     TotalStressC = WRight - y0
 
                     TotalStressC = Math.Max(TotalStressC, 0)
-                    TotalStressC = TotalStressC * MyGWT.g * MyI.ConvG
+                    TotalStressC = TotalStressC * MyGWT.Height * MyI.ConvG
                     If TotalStressC > 0 Then
                         For i = 0 To MyW.Nd
                             If MyW.RES.EL(i) <= WRight And MyW.RES.EL(i) <= y0 Then MyW.SvTR(i, MyN) -= TotalStressC
@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of SptAnalysis.BoringRecord), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As CountryLookup.ProjectModel)
 
 
             If UseCustomLineMode = False Then
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
         ''' against the ground is redone only when CheckActivationsB is True, while submergence
         ''' is always redone.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -344,10 +344,10 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
                 ' A custom water surface replaces both water levels with its elevation at the
                 ' wall x.
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
@@ -420,7 +420,7 @@ Partial Module MOD_DeepCalculator
         ''' Works on a copy so the caller's boring keeps its layers. The equivalent boring is
         ''' built once from the first layer line at the wall x and used for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
 
             'We are using dynamic layer creation here
             Dim myN As Integer
@@ -456,8 +456,8 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
 
@@ -522,7 +522,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds springs from a boring adjusted for the soil zones of each stage at the wall
         ''' x, then sets activation and submergence as in SetUp_SoilSpringStrengths_BASE.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -560,8 +560,8 @@ Partial Module MOD_DeepCalculator
             For i = 0 To Nst
                 IP = MyST(i).LeftSurface.GetUpperBound(0)
                 YUW = MyST(i).WaterData.Z 'water elevation at left (Stage.WaterData.z + upper left surcharge y1)
-                YUWE = MyST(i).WaterData.Zexc 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
-                If MyST(i).WaterData.UseCustomSurface = True Then
+                YUWE = MyST(i).WaterData.PrimaryValue 'water elevation and right (Stage.WaterData.zexc + lower right surcharge y2)
+                If MyST(i).WaterData.UseWaterLine = True Then
                     YUW = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     YUWE = MyST(i).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

@@ -8,7 +8,7 @@ Partial Module MOD_DeepCalculator
         ''' sets the activation and submerged flags of each spring node for every stage.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
-       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
       ByRef DS As SummaryTableBuilder.DesignSection,
       ByRef CheckActivationsB As Boolean,
@@ -76,10 +76,10 @@ Partial Module MOD_DeepCalculator
             For j As Integer = 0 To NumLL
                 w = MyST(j).LeftSurface.GetUpperBound(0)
                 x = MyST(j).WaterData.Z
-                y = MyST(j).WaterData.Zexc
+                y = MyST(j).WaterData.PrimaryValue
                 ' A custom water surface replaces both levels with one elevation taken at the wall
                 ' x, so both sides get the same water level.
-                If MyST(j).WaterData.UseCustomSurface Then
+                If MyST(j).WaterData.UseWaterLine Then
                     x = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     y = MyST(j).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

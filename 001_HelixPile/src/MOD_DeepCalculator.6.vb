@@ -347,7 +347,7 @@ Partial Module MOD_DeepCalculator
         ''' silently when the list is missing or empty, the index is negative, or no soil equations
         ''' are given.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of MOD_SPT.SPT_Record))
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of SptAnalysis.BoringRecord))
             If MySPT Is Nothing Then Exit Sub
             If MySPT.Count = 0 Then Exit Sub
             If DS.SPTindex < 0 Then Exit Sub
@@ -363,7 +363,7 @@ Partial Module MOD_DeepCalculator
         ''' UserSoilCode1. Otherwise each stage loads its own temporary code into basecode1, and
         ''' that one object is refilled for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As MOD_SPT.SPT_Record)
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As SptAnalysis.BoringRecord)
 
             Dim Ncodes As Integer
             Dim Nstages As Integer
@@ -427,7 +427,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT(ByRef MyW As MOD_WallResults.WallResults, ByRef MySPT As MOD_SPT.SPT_Record, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer)
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT(ByRef MyW As MOD_WallResults.WallResults, ByRef MySPT As SptAnalysis.BoringRecord, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer)
             Dim Upto As Integer
             Dim IE As Integer
             ' IE starts at -1 once, and the same variable is passed to every spring call for this

@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
 #Region "Setup SoilSprings"
 
 #Region "SetUpSPT"
-        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MySPT As SPT_Record, ByRef MyN As Integer, ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
+        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MySPT As SptAnalysis.BoringRecord, ByRef MyN As Integer, ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
             ' This is the depth below the top of the SPT record. For example, TopEL 10 and node EL
             ' 4 give a depth of 6.
             Dim Elevation As Double = MySPT.TopEL - MyEL
@@ -36,7 +36,7 @@ Partial Module MOD_DeepCalculator
                 ' The cohesion routine takes friction as an Integer. CInt rounds to the nearest
                 ' whole number, so 31.6 becomes 32.
                 tempVal = CInt(TempFriction)
-                SPT_Record.SetEffectiveCohesionMudstonesEtc(tempS0, tempVal, MyI, tempUserCode, TempCohesion)
+                SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(tempS0, tempVal, MyI, tempUserCode, TempCohesion)
                 TempFriction = tempVal
             End If
             If SL_EQ.EstimateSu_FromSPT Then
@@ -50,7 +50,7 @@ Partial Module MOD_DeepCalculator
                         TempSoil.FrictionAngle = MySP.FrictionAngle(MyN)
                         TempSoil.Cohesion = MySP.Cohesion(MyN)
                         Dim R0 As New FormulaFormatting.FractionBuilder
-                        MySP.c(MyN) = MySPT.SetUndrainedStrengthAtElevation(Elevation, TempSoil, MySVE, tempUserCode, R0)
+                        MySP.c(MyN) = MySPT.SetUndrainedStrengthAtElevation(Elevation, TempSoil, MySVE, tempUserCode, R0, MOD_3D_Project.GeneralInfo())
                     End If
                 End If
             End If
@@ -65,7 +65,7 @@ Partial Module MOD_DeepCalculator
                     Dim R0 As New FormulaFormatting.FractionBuilder
                     ' OCR is written first because the Ko line below reads it back from the
                     ' spring.
-                    MySP.OCR(MyN) = MySPT.SetOCRatElevation(Elevation, TempSoil, MySVE, TempSigV0, MySVEcurrent)
+                    MySP.OCR(MyN) = MySPT.SetOCRatElevation(Elevation, TempSoil, MySVE, TempSigV0, MySVEcurrent, MOD_3D_Project.GeneralInfo())
                     MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), TempSoil.FrictionAngle, True)
                 End If
             End If
@@ -316,7 +316,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                              ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
@@ -362,7 +362,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                       ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
@@ -393,9 +393,9 @@ Partial Module MOD_DeepCalculator
                 ' Left springs use the water level Z and right springs use Zexc. A custom water
                 ' surface replaces both with the same level at the wall x.
                 T1 = MyST(I01).WaterData.Z
-                T2 = MyST(I01).WaterData.Zexc
+                T2 = MyST(I01).WaterData.PrimaryValue
 
-                If MyST(I01).WaterData.UseCustomSurface Then
+                If MyST(I01).WaterData.UseWaterLine Then
                     T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If
@@ -452,7 +452,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As CountryLookup.ProjectModel)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
@@ -491,9 +491,9 @@ Partial Module MOD_DeepCalculator
             For I01 = 0 To ns
                 Dim I1 As Integer = MyST(I01).LeftSurface.GetUpperBound(0)
                 T1 = MyST(I01).WaterData.Z
-                T2 = MyST(I01).WaterData.Zexc
+                T2 = MyST(I01).WaterData.PrimaryValue
 
-                If MyST(I01).WaterData.UseCustomSurface Then
+                If MyST(I01).WaterData.UseWaterLine Then
                     T1 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                     T2 = MyST(I01).WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 End If

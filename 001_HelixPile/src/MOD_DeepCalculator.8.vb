@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
         ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
         ''' every per-stage array on the springs must hold that many entries.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim Myi, Myj As Integer
 
@@ -57,10 +57,10 @@ Partial Module MOD_DeepCalculator
             For Myi = 0 To NStages
                 Dim Nsurf = MyST.Item(Myi).LeftSurface.GetUpperBound(0)
                 AmtWater = MyST.Item(Myi).WaterData.Z
-                AmtWaterExc = MyST.Item(Myi).WaterData.Zexc
+                AmtWaterExc = MyST.Item(Myi).WaterData.PrimaryValue
                 ' A custom water surface overrides both Z and Zexc with the single surface
                 ' elevation at the wall X.
-                If MyST.Item(Myi).WaterData.UseCustomSurface Then
+                If MyST.Item(Myi).WaterData.UseWaterLine Then
                     AmtWater = MyST.Item(Myi).WaterData.CustomSurface.Y_Surface(MyW.RES.X)
                     AmtWaterExc = MyST.Item(Myi).WaterData.CustomSurface.Y_Surface(MyW.RES.X)
 
@@ -536,7 +536,7 @@ Partial Module MOD_DeepCalculator
         ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
         ''' standard mode does not use it.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
 
 
             If UseCustomLineMode = False Then

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
                                             ByRef MyB As BoringHelpers.Boring,
                                             ByRef MyW As MOD_WallResults.WallResults,
                                             ByRef MyST As StageListHelpers.StageSettings,
-                                            ByRef MyGWT As MODwater.GroundWaterStageData,
+                                            ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions,
                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2))
 
@@ -415,10 +415,10 @@ Partial Module MOD_DeepCalculator
 
             Dim ise As Integer = MyST.LeftSurface.GetUpperBound(0)
             WaterY = MyST.WaterData.Z
-            WaterYexc = MyST.WaterData.Zexc
+            WaterYexc = MyST.WaterData.PrimaryValue
             ' A custom water surface replaces both levels with the same elevation at the wall's x.
             ' Both sides then become submerged below one level.
-            If MyST.WaterData.UseCustomSurface Then
+            If MyST.WaterData.UseWaterLine Then
                 WaterY = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
                 WaterYexc = MyST.WaterData.CustomSurface.Y_Surface(MyW.RES.x)
             End If

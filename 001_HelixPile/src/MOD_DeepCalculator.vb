@@ -317,7 +317,7 @@ Partial Module MOD_DeepCalculator
                                                                         ByRef MyW As MOD_WallResults.WallResults,
                                                                             ByRef DS As SummaryTableBuilder.DesignSection,
                                                                             ByRef MyST As StageListHelpers.StageSettings,
-                                                                            ByRef MyGWT As MODwater.GroundWater,
+                                                                            ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                             ByRef MyB As BoringHelpers.Boring,
                                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -339,7 +339,7 @@ Partial Module MOD_DeepCalculator
         ''' Summary of all used water distribution models
         ''' </summary>
         Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, _
-                                                   ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
+                                                   ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyBR As BoringHelpers.Boring, _
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _

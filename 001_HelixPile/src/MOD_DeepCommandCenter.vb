@@ -88,7 +88,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).WaterData.IsTidal = MyChoice
+                DS.Stages(i).WaterData.UseDrainage = MyChoice
             Next
 
         End Sub
@@ -131,7 +131,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).WaterData.WavesAreFloodLoads = MyChoice
+                DS.Stages(i).WaterData.UseInitialHead = MyChoice
             Next
         End Sub
 
@@ -175,7 +175,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
-                DS.Stages(i).WaterData.WaterFlowAreFloodLoads = MyChoice
+                DS.Stages(i).WaterData.UseBoundaryCondition = MyChoice
             Next
         End Sub
 

@@ -508,7 +508,7 @@ Partial Module MOD_DesignSection
                 Dim J As Integer = 0
                 For J = 0 To N
                     DS.Stages(J).WaterData.Z += DZ
-                    DS.Stages(J).WaterData.Zexc += DZ
+                    DS.Stages(J).WaterData.PrimaryValue += DZ
                     If DS.Stages(J).WaterData.CustomSurface IsNot Nothing Then
                         DS.Stages(J).WaterData.CustomSurface.Move(DX, DZ)
                     End If

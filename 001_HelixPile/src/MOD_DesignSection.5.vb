@@ -197,7 +197,7 @@ Partial Module MOD_DesignSection
 
     Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double,
                                  ByRef Xloc As Integer,
-                                 ByRef GWT As GroundWaterStageData,
+                                 ByRef GWT As FlowBoundaryHelpers.AnalysisOptions,
                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                  ByRef DS As SummaryTableBuilder.DesignSection,
                                  ByRef MyFont As Font)
@@ -368,7 +368,7 @@ Partial Module MOD_DesignSection
     ''' Fills S as a two-column table, with the label in S(0, i) and the value in S(1, i).
     ''' LangNumber 1 gives Italian text; any other value gives English.
     ''' </summary>
-    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
+    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
         Dim MyBrushB As New SolidBrush(Color.Black)
         Dim MyWIDTH As Integer
         Dim Xloc As Integer

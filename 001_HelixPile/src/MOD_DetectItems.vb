@@ -281,7 +281,7 @@ Module MOD_DetectItems
         Next
         Return IsFound
     End Function
-    Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
+    Public Function DetectGroundWater(ByVal MyW As FlowBoundaryHelpers.AnalysisOptions, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim dY As Double = 1
         dY = 6 / Math.Max(Math.Min(DS.GroundProfile.YScale, DS.GroundProfile.XScale), 1)
         Dim IsFound As Boolean = False

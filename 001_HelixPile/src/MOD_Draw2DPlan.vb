@@ -21,7 +21,7 @@ Module MOD_Draw2DPlan
     Public D3_ShowAllLevels As Boolean = False
     Public D3_ShowBlackWhite As Boolean = False
 
-    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of FootingModule.Footing), ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of FootingModule.Footing), ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim myXP As Double, myYP As Double
         Dim myColor As Color = Color.Empty
         Call Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)

@@ -390,7 +390,7 @@ Partial Friend Module MOD_ImportDingo
 
                         ' Try to link SPT if available
                         If P3.SptRecords.Count > 0 Then
-                            .SPTindex = SPT_Record.ReturnIndexFromName(P3.SptRecords, newPile.MyPile.Name, True)
+                            .SPTindex = SptAnalysis.BoringRecord.ReturnIndexFromName(P3.SptRecords, newPile.MyPile.Name, True)
                         End If
 
                     End With

@@ -438,7 +438,7 @@ Partial Public Class DingoImporter
 
         ' Any existing records are always discarded. With Nothing or an empty source the project
         ' keeps an empty list.
-        P3.SptRecords = New List(Of MOD_SPT.SPT_Record)
+        P3.SptRecords = New List(Of SptAnalysis.BoringRecord)
         If d.SPTResults IsNot Nothing AndAlso d.SPTResults.Count <> 0 Then
             P3.SptRecords = ParseSPTDataFromDingo(d.SPTResults)
         End If

@@ -30,8 +30,8 @@ Partial Module MOD_ImportDingo
 #Region "Dingo Parsers"
 
     Partial Public Class DingoImporter
-        Public Function ParseSPTDataFromDingo(ByVal dingoSPTResults As List(Of DingoSPTResult)) As List(Of SPT_Record)
-            Dim boreholes As New List(Of SPT_Record)
+        Public Function ParseSPTDataFromDingo(ByVal dingoSPTResults As List(Of DingoSPTResult)) As List(Of SptAnalysis.BoringRecord)
+            Dim boreholes As New List(Of SptAnalysis.BoringRecord)
 
             ' Group SPT results by location ID
             Dim groupedResults = dingoSPTResults.GroupBy(Function(s) s.LocationId)
@@ -43,7 +43,7 @@ Partial Module MOD_ImportDingo
                 If String.IsNullOrWhiteSpace(locationName) Then Continue For
 
                 ' Create a new SPT_Record object for each borehole
-                Dim borehole As New SPT_Record()
+                Dim borehole As New SptAnalysis.BoringRecord()
 
                 borehole.Name = locationName
                 ' Import time, not the test date; these fields are defaults, since the file values
@@ -72,11 +72,11 @@ Partial Module MOD_ImportDingo
                     Next
                 End If
 
-                ReDim borehole.DP(orderedResults.Count - 1)
+                ReDim borehole.Points(orderedResults.Count - 1)
 
                 ' Create a new SPT_Point object for each sample
                 For i = 0 To orderedResults.Count - 1
-                    Dim point As New MOD_SPT.SPT_Point()
+                    Dim point As New SptAnalysis.SPT_Point()
                     ' A missing depth or test value becomes zero.
                     point.Z = If(orderedResults(i).Depth, 0)
                     point.SPT = If(orderedResults(i).TestValue, 0)
@@ -118,7 +118,7 @@ Partial Module MOD_ImportDingo
                     point.RQD = 0
                     point.REC = 0
 
-                    borehole.DP(i) = point
+                    borehole.Points(i) = point
                 Next
 
                 boreholes.Add(borehole)

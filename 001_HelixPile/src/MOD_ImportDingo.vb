@@ -161,7 +161,7 @@ Partial Module MOD_ImportDingo
                 ' Unlike the text import, the Excel import also clears any existing CPT logs and
                 ' SPT records before adding the imported ones.
                 P3.CptRecords = New List(Of CptAnalysis.CptSounding)
-                P3.SptRecords = New List(Of SPT_Record)
+                P3.SptRecords = New List(Of SptAnalysis.BoringRecord)
                 ModMain.NonHelicalSections.Clear()
 
                 Call SetProjectInfoFromInfo(DingoF, P3.GeneralInfo)

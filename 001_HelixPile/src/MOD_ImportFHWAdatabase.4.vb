@@ -11,7 +11,7 @@ Partial Module MOD_ImportFHWAdatabase
         Dim groupedSPT = projectData.SPTData.GroupBy(Function(s) s.ExplorationName)
 
         For Each group In groupedSPT
-            Dim sptRecord As New SPT_Record()
+            Dim sptRecord As New SptAnalysis.BoringRecord()
             ' Readings with no exploration name form one group whose key, and so the record name,
             ' is Nothing.
             sptRecord.Name = group.Key
@@ -20,35 +20,35 @@ Partial Module MOD_ImportFHWAdatabase
             Dim sptPoints = group.OrderBy(Function(p) p.Depth).ToList()
 
             ' GroupBy never yields an empty group, so DP always has at least one point.
-            ReDim sptRecord.DP(sptPoints.Count - 1)
+            ReDim sptRecord.Points(sptPoints.Count - 1)
 
             For i As Integer = 0 To sptPoints.Count - 1
-                sptRecord.DP(i) = New MOD_SPT.SPT_Point()
-                sptRecord.DP(i).Z = sptPoints(i).Depth / 1000 'Convert mm To m
-                sptRecord.DP(i).SPT = sptPoints(i).SPTValue
-                sptRecord.DP(i).RQD = sptPoints(i).RQD
+                sptRecord.Points(i) = New SptAnalysis.SPT_Point()
+                sptRecord.Points(i).Z = sptPoints(i).Depth / 1000 'Convert mm To m
+                sptRecord.Points(i).SPT = sptPoints(i).SPTValue
+                sptRecord.Points(i).RQD = sptPoints(i).RQD
 
                 'Set individual sub-increment values if available
                 If sptPoints(i).BlowCount1.HasValue Then
-                    sptRecord.DP(i).SPT1 = sptPoints(i).BlowCount1.Value
+                    sptRecord.Points(i).SPT1 = sptPoints(i).BlowCount1.Value
                 Else
                     'Estimate sub-increments from total blow count
-                    sptRecord.DP(i).SPT1 = sptPoints(i).SPTValue \ 3
+                    sptRecord.Points(i).SPT1 = sptPoints(i).SPTValue \ 3
                 End If
 
                 If sptPoints(i).BlowCount2.HasValue Then
-                    sptRecord.DP(i).SPT2 = sptPoints(i).BlowCount2.Value
+                    sptRecord.Points(i).SPT2 = sptPoints(i).BlowCount2.Value
                 Else
-                    sptRecord.DP(i).SPT2 = sptPoints(i).SPTValue \ 3
+                    sptRecord.Points(i).SPT2 = sptPoints(i).SPTValue \ 3
                 End If
 
                 If sptPoints(i).BlowCount3.HasValue Then
-                    sptRecord.DP(i).SPT3 = sptPoints(i).BlowCount3.Value
+                    sptRecord.Points(i).SPT3 = sptPoints(i).BlowCount3.Value
                 Else
                     ' SPT3 takes the remainder so the three increments add up to SPTValue. With
                     ' all increments missing, 20 gives 6, 6 and 8, because integer division pushes
                     ' the leftover blows into SPT3.
-                    sptRecord.DP(i).SPT3 = sptPoints(i).SPTValue - (sptRecord.DP(i).SPT1 + sptRecord.DP(i).SPT2)
+                    sptRecord.Points(i).SPT3 = sptPoints(i).SPTValue - (sptRecord.Points(i).SPT1 + sptRecord.Points(i).SPT2)
                 End If
             Next
 
@@ -327,7 +327,7 @@ Partial Module MOD_ImportFHWAdatabase
                         'Check If Water level Is at Or above Surface Level
                         If currentStage.LeftSurface(0).Y < currentStage.WaterData.Z AndAlso currentStage.LeftSurface(0).Y < 0 Then
                             currentStage.WaterData.Z = 0
-                            currentStage.WaterData.Zexc = 0
+                            currentStage.WaterData.PrimaryValue = 0
                         End If
                     Next
 
@@ -350,7 +350,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                     If P3.SptRecords.Count > 0 Then
 
-                        Dim iSPTIndex = SPT_Record.ReturnIndexFromName(P3.SptRecords, P3.Borings(CurrentSection.BoringIndex).Name, True)
+                        Dim iSPTIndex = SptAnalysis.BoringRecord.ReturnIndexFromName(P3.SptRecords, P3.Borings(CurrentSection.BoringIndex).Name, True)
                         ' A result of zero or less leaves SPTindex at -1 and the three
                         ' correlations off.
                         If iSPTIndex > 0 Then

@@ -38,7 +38,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' imported soil or boring.
         P3.Borings.Clear()
         P3.CptRecords = New List(Of CptAnalysis.CptSounding)
-        P3.SptRecords = New List(Of SPT_Record)
+        P3.SptRecords = New List(Of SptAnalysis.BoringRecord)
 
         ImportBoringDataFromFHWAEnhanced(projectData, P3)
         ' Runs after the boring import because SPT records are stored on the borings.

@@ -121,7 +121,7 @@ Module MOD_NewDrawingFunctions
             Try
                 ' With a level water table both side paths live on DS.Water. A custom surface
                 ' keeps its path on the stage.
-                If .Stages(iST).WaterData.UseCustomSurface = False Then
+                If .Stages(iST).WaterData.UseWaterLine = False Then
                     If .Water.Upper.IsEnabled = True Then
                         .Water.Upper.Draw(g, MyColor)
                     End If
@@ -255,7 +255,7 @@ Module MOD_NewDrawingFunctions
             End Try
         Next i
         Try
-            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseWaterLine = False Then
                 Try
                     If DS.Water.Upper Is Nothing Then DS.Walls(0).GroundWater.Upper = New PathDetection.PathShape(nDES, 0, 0, 0)
                     ' UseCustomXLIMs is False here, so the two X limits passed are ignored and the
@@ -649,7 +649,7 @@ Module MOD_NewDrawingFunctions
             DS.Water.Upper.IsEnabled = False
             CurentState(1) = DS.Water.Lower.IsEnabled
             DS.Water.Lower.IsEnabled = False
-            If DS.Stages(MyN).WaterData.UseCustomSurface = False Then
+            If DS.Stages(MyN).WaterData.UseWaterLine = False Then
                 Try
                     If DS.Water.Upper.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = 0

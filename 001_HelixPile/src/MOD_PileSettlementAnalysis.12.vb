@@ -18,7 +18,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' cohesion, then Su and E, then RQD in rock, then OCR. The Su pass relies on FR values
         ''' written by the friction pass, so the passes must stay in this order.
         ''' </summary>
-        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As SptAnalysis.BoringRecord, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
             ' When friction, E and Su estimation are all off, the RQD and OCR passes below are
             ' skipped as well, even if their own flags are set.
             If HA.SoilFrictionFromSPT < 1 And Not HA.Soil_EstimateE_FromSPT And Not HA.Soil_EstimateSu_FromSPT Then Exit Sub
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If EQ_TYPE > 0 Then fr_soil(j1) = MySPT.SetFrictionAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, EQ_TYPE, False, DS.ProjectInfo, STRP.MyXML(j1), STRP.N60(j1), STRP.Nspt(j1), STRP.N60_NotDepthCorrected(j1), HA.Shaft_Friction_Method)
                 STRP.fr(j1) = fr_soil(j1)
                 STRP.SL(j1).FrictionAngle = fr_soil(j1)
-                Call SPT_Record.SetEffectiveCohesionMudstonesEtc(STRP.SL(j1), STRP.N60_NotDepthCorrected(j1), DS.ProjectInfo, tempUserCode, STRP.c(j1))
+                Call SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(STRP.SL(j1), STRP.N60_NotDepthCorrected(j1), DS.ProjectInfo, tempUserCode, STRP.c(j1))
 
             Next j1
 
@@ -65,7 +65,7 @@ Partial Module MOD_PileSettlementAnalysis
             For j1 = 0 To j2
                 ZZSoil = ZZpile - STRP.Z(j1)
                 If STRP.SL(j1).SoilType = SoilType.CLAY And HA.Soil_EstimateSu_FromSPT AndAlso STRP.SL(j1).FrictionAngle = 0 Then
-                    STRP.SL(j1).Cohesion = MySPT.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1))
+                    STRP.SL(j1).Cohesion = MySPT.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1), MOD_3D_Project.GeneralInfo())
                     STRP.c(j1) = STRP.SL(j1).Cohesion
                 End If
                 If Not STRP.SL(j1).SoilType = SoilType.VOID And HA.Soil_EstimateE_FromSPT Then
@@ -105,7 +105,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If STRP.SL(j1).SoilType = SoilType.CLAY Or STRP.SL(j1).SoilType = SoilType.SANDSILT Or STRP.SL(j1).SoilType = SoilType.SAND Then
                         ' Takes effective stress from two stages: the reference stage jL1 and the
                         ' stage MyN1.
-                        STRP.OCR(j1) = MySPT.SetOCRatElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), STRP.N60(j1), HRES.StressPoints(MyN1).SVeff(j1))
+                        STRP.OCR(j1) = MySPT.SetOCRatElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), STRP.N60(j1), HRES.StressPoints(MyN1).SVeff(j1), MOD_3D_Project.GeneralInfo())
                     End If
 
                 Next j1

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Points without a value keep what earlier methods set. One value fills the shaft, torque
         ''' and cylinder arrays, so they always agree at overridden points.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasCone(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasCone(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SptAnalysis.BoringRecord)
             Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT methods used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
@@ -59,7 +59,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Same flow as the plain Texas cone method, but RQD at the same depth and the
         ''' ForceHardShale setting are also passed to the side shear calculation.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SptAnalysis.BoringRecord)
             Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
@@ -106,7 +106,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same flow again, adding recovery at depth and the rock qu and TCP limit settings.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SptAnalysis.BoringRecord)
             Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")

@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function CalculatePlateCapGEO_ULT_CPT(ByRef P As HelicPlateResults,
                                                      ByRef MyN As Integer,
                                                      ByRef ST As StageListHelpers.StageSettings,
-                                                     ByRef GWT As GroundWaterStageData,
+                                                     ByRef GWT As FlowBoundaryHelpers.AnalysisOptions,
                                                      ByRef MyB As BoringHelpers.Boring,
                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,

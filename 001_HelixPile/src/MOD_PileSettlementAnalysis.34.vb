@@ -345,7 +345,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Function
-        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As SptAnalysis.BoringRecord, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
 
 
             '*****************************************************
@@ -384,7 +384,7 @@ Partial Module MOD_PileSettlementAnalysis
                         t_fr(i) = MySPT.SetFrictionAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, EQ_TYPE, False, MOD_3D_Project.GeneralInfo, STRP.MyXML(i), STRP.N60(i), STRP.Nspt(i), STRP.N60_NotDepthCorrected(i), HA.Shaft_Friction_Method)
                         STRP.fr(i) = t_fr(i)
                         STRP.SL(i).FrictionAngle = t_fr(i)
-                        SPT_Record.SetEffectiveCohesionMudstonesEtc(STRP.SL(i), STRP.N60_NotDepthCorrected(i), DS.ProjectInfo, tempUserCode, STRP.c(i))
+                        SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(STRP.SL(i), STRP.N60_NotDepthCorrected(i), DS.ProjectInfo, tempUserCode, STRP.c(i))
                     End If
 
                     If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then 'Soil_EstimateSu_FromSPT
@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
                             If STRP.SL(i).FrictionAngle = 0 Then
 
                                 ' This section can be repeated with Appropriate EQtype
-                                STRP.SL(i).Cohesion = MySPT.SetUndrainedStrengthAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, STRP.MyXML(i))
+                                STRP.SL(i).Cohesion = MySPT.SetUndrainedStrengthAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, STRP.MyXML(i), MOD_3D_Project.GeneralInfo())
                                 STRP.c(i) = STRP.SL(i).Cohesion
 
                             End If
@@ -448,7 +448,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If STRP.SL(i).SoilType = 0 Or STRP.SL(i).SoilType = 2 Or STRP.SL(i).SoilType = 3 Then
                             ' This passes effective stress from both the first active section
                             ' (Ymy) and section MyN1.
-                            STRP.OCR(i) = MySPT.SetOCRatElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), STRP.N60(i), HRES.StressPoints(MyN1).SVeff(i))
+                            STRP.OCR(i) = MySPT.SetOCRatElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), STRP.N60(i), HRES.StressPoints(MyN1).SVeff(i), MOD_3D_Project.GeneralInfo())
                         End If
                     Next
                 End If

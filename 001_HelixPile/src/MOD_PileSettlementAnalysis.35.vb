@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 #Region "Adjust spt going by section and factors"
 
-        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As SptAnalysis.BoringRecord, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             ' Each stress level is overwritten in place, and only when property estimation from
             ' SPT or CPT is on.

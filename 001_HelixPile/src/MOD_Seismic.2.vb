@@ -1,6 +1,6 @@
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
-        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
+        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
             'calculates Richards Shi earthquake pressure
             Dim h As Integer = MyW.Nd
             Dim nSupL As Integer = MyW.RES.Nd
@@ -57,7 +57,7 @@ Partial Module MOD_Seismic
             If DR_SIDE = -1 Then
                 WSLeft = ModMain.Y_Surface(MyW.RES.x, ST)
                 If WSLeft < gwL Then
-                    sigPAE = (gwL - WSLeft) * GWT.g * MyI.ConvG 'in kPA
+                    sigPAE = (gwL - WSLeft) * GWT.Height * MyI.ConvG 'in kPA
                 End If
                 For i = 0 To h
                     SVT = MyW.SvTL(i, MyN)
@@ -138,7 +138,7 @@ Partial Module MOD_Seismic
                 'calculate water pressure
                 WSRight = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 If WSRight < gwR Then
-                    sigPAE = (gwR - WSRight) * GWT.g * MyI.ConvG 'in kPA
+                    sigPAE = (gwR - WSRight) * GWT.Height * MyI.ConvG 'in kPA
                 End If
                 iSoilI = -1
                 For i = 0 To h
@@ -281,7 +281,7 @@ EndSub:
                 Next a
             End If
         End Sub
-        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim h As Integer = MyW.Nd
             Dim i As Integer
             Dim Hei As Double

@@ -208,7 +208,7 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                 ByRef MyW As WallResults,
-                                ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
+                                ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                 ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As SummaryTableBuilder.DesignSection,
                                 ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
@@ -241,7 +241,7 @@ Partial Module MOD_Seismic
         End Sub
         Public Shared Sub CALC_EQ_Wood_Impervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
+                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
@@ -455,7 +455,7 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood_Pervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater,
+                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:

@@ -8,7 +8,7 @@ Partial Module MOD_Seismic
         ''' anything else the right. tempECHO collects the report text, and XML records are written
         ''' only when OptRecordXML is True.
         ''' </summary>
-        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             Dim Find_iL As Integer
             Dim answer As String
             Dim NumId As Integer
@@ -144,7 +144,7 @@ Partial Module MOD_Seismic
 
             ' Water unit weight converted to project units. Mononobe_Kae uses it for submerged
             ' soil.
-            gw = GWT.g * MyI.ConvG
+            gw = GWT.Height * MyI.ConvG
             Dim Hw1 As Double 'hydrostatic water table at left
             Dim Hw2 As Double 'hydrostatic water table at right
             ' Water elevations at the same two wall faces.
@@ -465,7 +465,7 @@ Partial Module MOD_Seismic
             EQ_DistributeTrapezoid(ST, MyW, Find_iL, xLM, sumDU, NumId, LeftSeismicPressureMOanalysisStartsAt, tempECHO, MySpaceS, PeqLDomain, PeqRDomain, MyI, OptRecordXML, MyXML)
             'MyW.SpLJ(i). andMyW.SpRJ(i). could also be separately defined but let, simply use the surface, wall and the bottom of wall.
             'note MyW.SpLJ(i).gT(MyN) IS THE sume AS MyW.SpLI(i).gT(MyN) BUT THE ONLY DIFFERENCE IS THAT WITHIN THE WALL THE MyW.SpLJ(i).gT(MyN) REPLACES FOR THE GICKET  VALUE MyW.GamG FROM AFTER PRESSURE DISTRIBUTION
-            gw = GWT.g * MyI.ConvG
+            gw = GWT.Height * MyI.ConvG
             Dim tmpLeftGHlimit As Double
             Dim tmpRightGHlimit As Double
             BETA_USE = 1

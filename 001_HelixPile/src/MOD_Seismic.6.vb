@@ -4,7 +4,7 @@ Imports System.Math
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
 
-        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As MODwater.GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             'Mononobe Okabe seismic earth pressure analysis.
             'Mononobe-Okabe equation is used instead of Rankine
 
@@ -191,7 +191,7 @@ gotTopRockC:
             allowKaEError = False
             ReDim SvEQ_L(num_EQ_Layers)
             ' Unit weight of water in project units.
-            gammaW = GWT.g * MyI.ConvG
+            gammaW = GWT.Height * MyI.ConvG
 
             'water elevations on both sides of the wall
             Call ST.GetLeftRightWaterElev(A_adjusted, Ay_i, MyW)
@@ -564,7 +564,7 @@ gotTopRockC:
             'calc location of Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P on wall for trapezoidal distribution
             EQ_DistributeTrapezoid(ST, MyW, i_EQ_Surface, rollerH, Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P, num_EQ_Layers, EQ_BottomC_End, tempECHO, MySpaceS, Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos, Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin, MyI, OptRecordXML, MyXML)
 
-            gammaW = GWT.g * MyI.ConvG
+            gammaW = GWT.Height * MyI.ConvG
             v_adj = 1
 
             If DR_SIDE <= 0 Then 'Left side

@@ -206,7 +206,7 @@ Partial Module MOD_Seismic
             End If
         End Sub
 
-        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim iSUR As Integer
             Dim iLR_ As Integer
 
@@ -275,7 +275,7 @@ Partial Module MOD_Seismic
 #Region "LEFT SOIL"
                 '/ FIND WATER FORCE FROM GROUND WATER TABLE- point of the EQ application
                 Ysur = ST.LeftSurface(ST.LeftSurface.GetUpperBound(0)).Y
-                If (Ysur < alL) Then WL_EQ = (alL - Ysur) * GWT.g * MyI.ConvG
+                If (Ysur < alL) Then WL_EQ = (alL - Ysur) * GWT.Height * MyI.ConvG
 
                 For i As Integer = 0 To iLR_
                     SV = MyW.SvL(i, MyN) 'Overburden pressures
@@ -321,7 +321,7 @@ Partial Module MOD_Seismic
 #Region "RIGHT SOIL"
                 '/ FIND WATER FORCE FROM GROUND WATER TABLE- point of the EQ application
                 Ysur = ModMain.Y_Surface(MyW.x() + MyW.RES.W, ST)
-                If (Ysur < alR) Then WL_EQ = (alR - Ysur) * GWT.g * MyI.ConvG
+                If (Ysur < alR) Then WL_EQ = (alR - Ysur) * GWT.Height * MyI.ConvG
                 ' Starting at -1 makes any soil index of 0 or more differ at the first node.
                 totKEAA = -1
                 '

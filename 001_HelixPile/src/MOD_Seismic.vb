@@ -73,7 +73,7 @@ Partial Module MOD_Seismic
         ''' soil and hydrodynamic thrusts are stored on the stage.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_PresBase(
-                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
+                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef MySpaceS As String,

@@ -922,7 +922,7 @@ Module MOD_Tiebacks
         ''' </summary>
         Public Function Tieback_R(ByVal MyN As Integer, ByVal dx As Double, ByRef MyTB As ModMain.Support, _
                                     ByRef MyST As StageListHelpers.StageSettings, _
-                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
+                                    ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, _
@@ -1256,7 +1256,7 @@ Module MOD_Tiebacks
         ''' </summary>
         Public Function tf_R(ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByVal A As Double, ByVal D As Double, _
                                     ByRef MyST As StageListHelpers.StageSettings, _
-                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
+                                    ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
@@ -1318,7 +1318,7 @@ Module MOD_Tiebacks
         ''' </summary>
         Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
                                      ByRef MyST As StageListHelpers.StageSettings, _
-                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
+                                     ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                      ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
@@ -1593,7 +1593,7 @@ Module MOD_Tiebacks
         ''' </summary>
         Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
                                                     ByRef MyST As StageListHelpers.StageSettings, _
-                                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
+                                                    ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyB As BoringHelpers.Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
                                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                      ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean, _

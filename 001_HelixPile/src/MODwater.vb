@@ -2,140 +2,18 @@ Imports HelixPile.ModBorings
 
 Module MODwater
 
-    Public Class GroundWaterStageData
-        Public Z As Double 'ground water elevation (ft/m)
-        Public Type As Integer
-        Public Zexc As Double 'sea level for flood
-        Public Dexc As Double 'water depth during exceptional event
-        Public Mode As Integer = 1
-        Public Const Mode_Hydrostatic As Integer = 1
-        Public Const Mode_User As Integer = 4
-
-        Public UseLining As Boolean
-        Public UpdatePressures As Boolean
-        Public CustomSurface As New SurfaceLine(" ")
-        Public UseCustomSurface As Boolean
-        Public ConstantHead As Boolean
-        Public UsePorePressureLines As Boolean
-
-        Public IsTidal As Boolean
-        Public WavesAreFloodLoads As Boolean = False
-        Public WaterFlowAreFloodLoads As Boolean = True
-
-        ''' <summary>
-        ''' Copies the levels and, by default, the method flags and the custom surface into W. Type
-        ''' and ConstantHead are not copied.
-        ''' </summary>
-        Sub CopyTo(ByRef W As GroundWaterStageData, Optional OptCopyMethods As Boolean = True, Optional OptCopyCustomSurface As Boolean = True)
-            W.Z = Z
-            W.Zexc = Zexc
-            W.Dexc = Dexc
-            If OptCopyMethods Then
-                CopyMethods(W)
-            End If
-            If OptCopyCustomSurface Then
-                If CustomSurface IsNot Nothing Then
-                    CustomSurface.Copy(CustomSurface, W.CustomSurface)
-                End If
-            End If
-
-        End Sub
-        ''' <summary>
-        ''' Copies the flags that select how pressures are computed and leaves the levels alone.
-        ''' </summary>
-        Sub CopyMethods(ByRef W As GroundWaterStageData)
-            W.Mode = Mode
-
-            W.UseLining = UseLining
-            W.UpdatePressures = UpdatePressures
-            W.UseCustomSurface = UseCustomSurface
-            W.UsePorePressureLines = UsePorePressureLines
-            W.IsTidal = IsTidal
-            W.WavesAreFloodLoads = WavesAreFloodLoads
-            W.WaterFlowAreFloodLoads = WaterFlowAreFloodLoads
-        End Sub
-
-        ''' <summary>
-        ''' Element names must match the cases in ReadFromXML. Values go through VB's implicit
-        ''' string conversion, which follows the current culture, and are read back the same way.
-        ''' </summary>
-        Sub WriteToXML(ByRef w As Xml.XmlWriter, ByRef GENNAME As String, ByRef ID As String)
-            w.WriteStartElement(GENNAME) : w.WriteAttributeString("ID", ID)
-
-            w.WriteElementString("Z", Z)
-            w.WriteElementString("Type", Type)
-            w.WriteElementString("Zexc", Zexc)
-            w.WriteElementString("Dexc", Dexc)
-            w.WriteElementString("Mode", Mode)
-
-            w.WriteElementString("UseLining", UseLining)
-            w.WriteElementString("UpdatePressures", UpdatePressures)
-            If CustomSurface IsNot Nothing Then
-                CustomSurface.WriteToXML(w, "user", "CustomSurface")
-            End If
-            w.WriteElementString("UseCustomSurface", UseCustomSurface)
-            w.WriteElementString("ConstantHead", ConstantHead)
-            w.WriteElementString("UsePorePressureLines", UsePorePressureLines)
-            w.WriteElementString("IsTidal", IsTidal)
-            w.WriteElementString("WavesAreFloodLoads", WavesAreFloodLoads)
-            w.WriteElementString("WaterFlowAreFloodLoads", WaterFlowAreFloodLoads)
-
-            w.WriteEndElement()
-
-        End Sub
-        ''' <summary>
-        ''' Elements not listed are ignored, and missing ones keep their current values. Text that
-        ''' does not convert to the field's type throws.
-        ''' </summary>
-        Sub ReadFromXML(ByRef wl As Xml.XmlNodeList)
-            Dim PRP As Xml.XmlNode
-            For Each PRP In wl
-                Select Case PRP.LocalName
-                    Case "Z" : Z = PRP.InnerText
-                    Case "Type" : Type = PRP.InnerText
-                    Case "Zexc" : Zexc = PRP.InnerText
-                    Case "Dexc" : Dexc = PRP.InnerText
-                    Case "Mode" : Mode = PRP.InnerText
-
-
-                    Case "UseLining" : UseLining = PRP.InnerText
-                    Case "UpdatePressures" : UpdatePressures = PRP.InnerText
-
-                    ' Reads into the existing CustomSurface object.
-                    Case "CustomSurface" : CustomSurface.ReadFromXML(PRP)
-                    Case "UseCustomSurface" : UseCustomSurface = PRP.InnerText
-                    Case "ConstantHead" : ConstantHead = PRP.InnerText
-                    Case "UsePorePressureLines" : UsePorePressureLines = PRP.InnerText
-                    Case "IsTidal" : IsTidal = PRP.InnerText
-                    Case "WavesAreFloodLoads" : WavesAreFloodLoads = PRP.InnerText
-                    Case "WaterFlowAreFloodLoads" : WaterFlowAreFloodLoads = PRP.InnerText
-                End Select
-            Next PRP
-        End Sub
-
-        ''' <summary>
-        ''' Every mode other than Mode_User is reported as hydrostatic.
-        ''' </summary>
-        Function ReturnModeDescription() As String
-            If Mode = Mode_User Then
-                Return "User defined water pressures"
-            End If
-            Return "Hydrostatic"
-
-        End Function
-    End Class
 
     ''' <summary>
     ''' Restores the section's water defaults. Setting the structure to Nothing clears every field,
     ''' including the detection paths and both options, before g and the flags are set.
     ''' </summary>
-    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+    Sub ResetWater(ByRef MyW As FlowBoundaryHelpers.FlowSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim N As Integer = DS.Nstages, S As Integer
         MyW = Nothing
         MyW.X = 0 : MyW.Y = 0
         ' g starts as 62.4 in the units of UnitConvert(0) and is converted to the project's unit
         ' system just after.
-        MyW.g = 62.4
+        MyW.Height = 62.4
         MyW.Vary = False
         Dim Cnv As UnitConversions.UnitConversion
 
@@ -164,8 +42,8 @@ Module MODwater
         Dim Nmax As Integer = DS.GetNumberOfStages()
         For g = n1 To Math.Min(n2, Nmax)
             DS.Stages(g).WaterData.Z = val
-            DS.Stages(g).WaterData.Zexc = val
-            If DS.Stages(g).WaterData.UseCustomSurface = False Then
+            DS.Stages(g).WaterData.PrimaryValue = val
+            If DS.Stages(g).WaterData.UseWaterLine = False Then
                 AdjustWaterElevationsForFlooding(DS.Stages(g), DS.Stages(g).WaterData)
             End If
         Next
@@ -174,9 +52,9 @@ Module MODwater
     ''' Copies only g, Vary, X and Y. The detection paths and the two options in W2 keep their
     ''' values.
     ''' </summary>
-    Sub CopyWater(ByRef W1 As GroundWater, ByRef W2 As GroundWater, CopyStageStatus As Boolean, CheckMin1 As Boolean)
+    Sub CopyWater(ByRef W1 As FlowBoundaryHelpers.FlowSettings, ByRef W2 As FlowBoundaryHelpers.FlowSettings, CopyStageStatus As Boolean, CheckMin1 As Boolean)
         Try
-            W2.g = W1.g
+            W2.Height = W1.Height
             W2.Vary = W1.Vary
             W2.X = W1.X
             W2.Y = W1.Y
@@ -206,28 +84,28 @@ Module MODwater
     ''' <summary>
     ''' Flat level Z unless a custom surface is used. If the surface lookup throws, Z is returned.
     ''' </summary>
-    Function Y_water(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByVal X As Double, ByVal Xwall As Double) As Double
+    Function Y_water(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double, ByVal Xwall As Double) As Double
         Y_water = GWT.Z
         Try
-            If GWT.UseCustomSurface Then
+            If GWT.UseWaterLine Then
                 Y_water = GWT.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
         End Try
     End Function
-    Function Y_water(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByVal X As Double) As Double
+    Function Y_water(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double) As Double
         Y_water = GWT.Z
         Try
-            If GWT.UseCustomSurface Then
+            If GWT.UseWaterLine Then
                 Y_water = GWT.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
         End Try
     End Function
-    Function Y_water(ByRef GWT As GroundWaterStageData, ByVal X As Double) As Double
+    Function Y_water(ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double) As Double
         Y_water = GWT.Z
         Try
-            If GWT.UseCustomSurface Then
+            If GWT.UseWaterLine Then
                 Y_water = GWT.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
@@ -238,7 +116,7 @@ Module MODwater
     ''' Draws the stage water as a custom surface, or as a flat line across the plot. When
     ''' UseCustomXLIMs is set, the line spans XcL1 to XcR1 instead.
     ''' </summary>
-    Sub DrawGroundWaterTable(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyST As StageListHelpers.StageSettings,
+    Sub DrawGroundWaterTable(ByRef g As Graphics, ByVal MyWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyST As StageListHelpers.StageSettings,
                              ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                              ByRef UseCustomXLIMs As Boolean, ByRef XcL1 As Double, ByRef XcR1 As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFontC As Font)
 
@@ -266,7 +144,7 @@ Module MODwater
         Try
             ' The custom surface draws itself and the sub returns. If that drawing throws, the
             ' flat line is drawn instead.
-            If MyWT.UseCustomSurface Then
+            If MyWT.UseWaterLine Then
                 MyWT.CustomSurface.Draw(g, Xo, Yo, MyI, MOD_3D_Project.DesignSections(0).BearingLayers(0), MyG, MyFontSmall)
                 Exit Sub
             End If
@@ -895,9 +773,9 @@ Module MODwater
     ''' <summary>
     ''' Writes the section-wide water values; WaterFromXML reads the same element names.
     ''' </summary>
-    Sub WaterToXML(ByRef X As Xml.XmlWriter, ByRef W As GroundWater, ByRef ID As String)
+    Sub WaterToXML(ByRef X As Xml.XmlWriter, ByRef W As FlowBoundaryHelpers.FlowSettings, ByRef ID As String)
         X.WriteStartElement("Water") : X.WriteAttributeString("ID", ID)
-        X.WriteElementString("g", W.g)
+        X.WriteElementString("g", W.Height)
         X.WriteElementString("Vary", W.Vary)
         X.WriteElementString("X", W.X)
         X.WriteElementString("Y", W.Y)
@@ -907,12 +785,12 @@ Module MODwater
     ''' Reads the section values into W1 and appends one GroundWaterStageData to WL per WaterStage
     ''' element, in document order.
     ''' </summary>
-    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef WL As List(Of GroundWaterStageData))
+    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As FlowBoundaryHelpers.FlowSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef WL As List(Of FlowBoundaryHelpers.AnalysisOptions))
         Dim PRP, PRP2, Act As Xml.XmlNode
-        Dim WG As GroundWaterStageData, WGsi As Integer
+        Dim WG As FlowBoundaryHelpers.AnalysisOptions, WGsi As Integer
         For Each PRP In XL.ChildNodes
             Select Case PRP.LocalName
-                Case "g" : W1.g = PRP.InnerText
+                Case "g" : W1.Height = PRP.InnerText
                 Case "Vary" : W1.Vary = PRP.InnerText
                 Case "X" : W1.X = PRP.InnerText
                 Case "Y" : W1.Y = PRP.InnerText
@@ -921,7 +799,7 @@ Module MODwater
                 Case "WaterStage" : Dim Nz As Integer, i As Integer
                     ' No must be an integer or CType throws.
                     Nz = CType(PRP.Attributes("No").InnerText, Integer)
-                    WG = New MODwater.GroundWaterStageData
+                    WG = New FlowBoundaryHelpers.AnalysisOptions
                     For Each PRP2 In PRP.ChildNodes
                         Select Case PRP2.LocalName
                             Case "Mode" : WG.Mode = CType(PRP2.InnerText, Integer)
@@ -932,7 +810,7 @@ Module MODwater
                             Case "Z" : WG.Z = CType(PRP2.InnerText, Double)
                             ' Element names here are matched exactly as spelled, including
                             ' UseCustomeSurface and SurfaceLine.
-                            Case "UseCustomeSurface" : WG.UseCustomSurface = CType(PRP2.InnerText, Boolean)
+                            Case "UseCustomeSurface" : WG.UseWaterLine = CType(PRP2.InnerText, Boolean)
                             Case "SurfaceLine" : WG.CustomSurface = New SurfaceLine
                                 WG.CustomSurface.ReadFromXML(PRP2)
                             Case "ConstantHead" : WG.ConstantHead = CType(PRP2.InnerText, Boolean)
@@ -946,10 +824,10 @@ Module MODwater
 
 
     End Sub
-    Function Water_EL(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByVal X As Double) As Double
+    Function Water_EL(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double) As Double
         Water_EL = GWT.Z
         Try
-            If (GWT.UseCustomSurface) Then
+            If (GWT.UseWaterLine) Then
                 Water_EL = GWT.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
@@ -964,7 +842,7 @@ Module MODwater
         ReturnGWTindex = 0
         Water_EL = DS.Stages(MyN).WaterData.Z
         Try
-            If DS.Stages(MyN).WaterData.UseCustomSurface Then
+            If DS.Stages(MyN).WaterData.UseWaterLine Then
                 Water_EL = DS.Stages(MyN).WaterData.CustomSurface.Y_Surface(X)
             End If
         Catch ex As Exception
@@ -977,7 +855,7 @@ Module MODwater
     ''' line then replaces it when the stage is in user mode and that line has at least two points.
     ''' If the pore-pressure lookup throws, the hydrostatic value is used.
     ''' </summary>
-    Function Water_U(ByVal MyN As Integer, ByVal GWT As GroundWaterStageData, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
+    Function Water_U(ByVal MyN As Integer, ByVal GWT As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
@@ -999,7 +877,7 @@ Module MODwater
         U = GWT.Z : Water_U = U
 
         Try
-            If GWT.UseCustomSurface Then U = GWT.CustomSurface.Y_Surface(X)
+            If GWT.UseWaterLine Then U = GWT.CustomSurface.Y_Surface(X)
         Catch ex As Exception
 
         End Try
@@ -1007,7 +885,7 @@ Module MODwater
         U = (Math.Max(U - Z, 0.0#)) * DS.Water.Height / ConvF
         ' The user-mode test reads the stage's settings in DS, not GWT, so GWT should be that
         ' stage's water data.
-        If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
+        If DS.Stages(MyN).WaterData.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
             If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
                 U = (DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z))
 
@@ -1020,7 +898,7 @@ Module MODwater
     ''' Water_UatXYZ. The length is split into N2 = L / DX + 1 pieces, rounded. Example: L 2 and DX
     ''' 0.1 give N2 21 and a step of about 0.095. A zero-length segment or any exception returns 0.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1094,7 +972,7 @@ Module MODwater
     ''' Same precedence as Water_U, with Y as the elevation of the point; Z does not enter the
     ''' result. The user-mode test here uses GWT.Mode and MyST.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByRef MySTF As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyST As StageListHelpers.StageSettings, ByRef MySTF As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
@@ -1111,7 +989,7 @@ Module MODwater
         'First Value is for when Z represents Depth
         U = (Math.Max(GWT.Z - Y, 0.0#)) * DS.Water.Height / ConvF
         Try
-            If GWT.UseCustomSurface Then
+            If GWT.UseWaterLine Then
                 U = GWT.CustomSurface.Y_Surface(X)
                 U = (Math.Max(U - Y, 0.0#)) * DS.Water.Height / ConvF
                 'max function prevents negative water pressures due to fluid flow up past pile etc
@@ -1119,7 +997,7 @@ Module MODwater
         Catch ex As Exception
 
         End Try
-        If GWT.Mode = GroundWaterStageData.Mode_User Then
+        If GWT.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
             If MyST.UPRESSL IsNot Nothing AndAlso MyST.UPRESSL.PT.Count > 1 Then
                 U = (MyST.UPRESSL.ReturnPressureAtElevation(Y))
 
@@ -1148,7 +1026,7 @@ Module MODwater
         'First Value is for when Z represents Depth
         U = (Math.Max(DS.Stages(MyN).WaterData.Z - Z, 0.0#)) * DS.Water.Height / ConvF
         Try
-            If DS.Stages(MyN).WaterData.UseCustomSurface Then
+            If DS.Stages(MyN).WaterData.UseWaterLine Then
                 U = DS.Stages(MyN).WaterData.CustomSurface.Y_Surface(X)
                 U = (Math.Max(U - Z, 0.0#)) * DS.Water.Height / ConvF
                 'max function prevents negative water pressures due to fluid flow up past pile etc
@@ -1156,7 +1034,7 @@ Module MODwater
         Catch ex As Exception
 
         End Try
-        If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
+        If DS.Stages(MyN).WaterData.Mode = FlowBoundaryHelpers.AnalysisOptions.ModeExtended Then
             If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
                 U = DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z)
 
@@ -1254,7 +1132,7 @@ Module MODwater
     ''' As Water_LineF, and also sets F_Elev from the pressures at the two ends only, so the
     ''' elevation treats the distribution between them as linear.
     ''' </summary>
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyST As StageListHelpers.StageSettings, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef F_Elev As Double) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1335,15 +1213,15 @@ Module MODwater
     ''' Only g is converted: it is multiplied by U.g and, when DoRound is set, rounded to U.rg
     ''' digits. Stage levels are not touched.
     ''' </summary>
-    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
+    Sub ModifyUnits_GroundWater(ByRef GW As FlowBoundaryHelpers.FlowSettings, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim N As Integer = DS.Stages.Count - 1
 
 
         With GW
-            .g *= U.Gravity
+            .Height *= U.Gravity
 
             If DoRound Then
-                .g = Math.Round(.g, U.k)
+                .Height = Math.Round(.Height, U.k)
             End If
         End With
 
@@ -1353,7 +1231,7 @@ Module MODwater
     ''' nonzero water elevation mode, and a SWEL100 above Zdatum. Mode 1 sets Z and Zexc, mode 2
     ''' only Z, mode 3 only Zexc. Other modes change nothing.
     ''' </summary>
-    Sub AdjustWaterElevationsForFlooding(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As GroundWaterStageData)
+    Sub AdjustWaterElevationsForFlooding(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As FlowBoundaryHelpers.AnalysisOptions)
 
         If ST.FloodSettings.CalculationMode = 1 Then
             If ST.FloodSettings.WaterElevationMode <> 0 Then
@@ -1364,33 +1242,19 @@ Module MODwater
                         Case 1
                             'assign it to GWL as well and move on
                             MyW.Z = SWEL
-                            MyW.Zexc = SWEL
+                            MyW.PrimaryValue = SWEL
 
                         Case 2
                             MyW.Z = SWEL
                         Case 3
                             'now it is used as the exceptional value, not the GWT anymore
-                            MyW.Zexc = SWEL
+                            MyW.PrimaryValue = SWEL
 
                     End Select
                 End If
             End If
         End If
     End Sub
-
-    ''' <summary>
-    ''' Structure, so routines that change it take it ByRef.
-    ''' </summary>
-    Public Structure GroundWater
-        Public X As Double
-        Public Y As Double
-        Public g As Double
-        Public Vary As Boolean
-        Public DetectPathL As PathDetection.PathShape
-        Public DetectPathR As PathDetection.PathShape
-        Public OptionDewaterOnBothSides As Boolean
-        Public AllowFlowThroughWall As Boolean
-    End Structure
 
     ''' <summary>
     ''' One seepage grid node. Fr is read at indices 0 to n when n &gt; 0.

@@ -380,14 +380,14 @@ Partial Module ModMain
 
             Next
             ST(I).WaterData.Z *= U.L
-            ST(I).WaterData.Zexc *= U.L
+            ST(I).WaterData.PrimaryValue *= U.L
             ST(I).bl *= U.L
             ST(I).Zcut *= U.L
             If DoRound = True Then
                 ST(I).bl = Math.Round(ST(I).bl, 3)
                 ST(I).Zcut = Math.Round(ST(I).Zcut, 3)
                 ST(I).WaterData.Z = Math.Round(ST(I).WaterData.Z, 3)
-                ST(I).WaterData.Zexc = Math.Round(ST(I).WaterData.Zexc, 3)
+                ST(I).WaterData.PrimaryValue = Math.Round(ST(I).WaterData.PrimaryValue, 3)
             End If
         Next
 
@@ -506,14 +506,14 @@ Partial Module ModMain
 
         End If
     End Sub
-    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub ModifyUnits_GroundWater(ByRef GW As FlowBoundaryHelpers.FlowSettings, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim UB As Integer = DS.Stages.Count - 1
         ' Only the unit weight is converted here. Stage water levels are scaled in
         ' ModifyUnits_Stage.
-        GW.g *= U.Gravity
+        GW.Height *= U.Gravity
 
         If DoRound = True Then
-            GW.g = Math.Round(GW.g, U.k)
+            GW.Height = Math.Round(GW.Height, U.k)
         End If
     End Sub
 

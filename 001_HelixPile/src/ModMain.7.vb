@@ -215,7 +215,7 @@ Partial Module ModMain
         'Wave settings
         S.WaveSettings.WriteToXml(x, "Waves")
 
-        x.WriteElementString("Water.IsTidal", S.WaterData.IsTidal)
+        x.WriteElementString("Water.IsTidal", S.WaterData.UseDrainage)
 
         ' Flood and UPRESSL blocks are also optional and are left out entirely when Nothing.
         If S.FloodSettings IsNot Nothing Then S.FloodSettings.WriteToXML(x, "Flood", "FloodSettings")

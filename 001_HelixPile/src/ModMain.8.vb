@@ -387,7 +387,7 @@ Partial Module ModMain
                     ' Replaces S.Water entirely. A Water.IsTidal element placed before WaterData
                     ' in the file is lost, because its value is written to the object discarded
                     ' here.
-                    S.WaterData = New MODwater.GroundWaterStageData
+                    S.WaterData = New FlowBoundaryHelpers.AnalysisOptions
                     S.WaterData.ReadFromXML(xLine.ChildNodes)
 
                 Case "WaveAnalysisSettings"
@@ -398,7 +398,7 @@ Partial Module ModMain
                 Case "Water.IsTidal"
                     ' Writes into whatever S.Water is at this point. This must come after
                     ' WaterData in the file to survive.
-                    S.WaterData.IsTidal = xLine.InnerText
+                    S.WaterData.UseDrainage = xLine.InnerText
 
                 Case "FloodSettings"
                     S.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings

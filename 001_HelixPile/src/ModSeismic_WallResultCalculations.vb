@@ -7,7 +7,7 @@ Imports HelixPile.Mod_WallResults
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
 
-    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
+    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef P3 As CountryLookup.ProjectModel)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
@@ -97,7 +97,7 @@ Partial Public Class SeismicWallResultCalculator
             'opposite side (DR_SIDE = 1)
             Z = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
             iLtopEL = MyW.Find_iAtEL(Z)
-            ELw = ST.WaterData.Zexc
+            ELw = ST.WaterData.PrimaryValue
             ZSR = Z
         End If
         iLtopEL = Math.Max(iLtopEL, 0)
@@ -111,7 +111,7 @@ Partial Public Class SeismicWallResultCalculator
         RightActiveL = Math.Max(preZWR - MyW.RES.EL(WresultsNDIR), 0.0)
 
 
-        gw = GWT.g * MyI.ConvG
+        gw = GWT.Height * MyI.ConvG
         Outcrop = 1.0
         ' With Outcrop fixed at 1, the horizontal coefficient equals |ax|.
         kH = rMINW * Outcrop

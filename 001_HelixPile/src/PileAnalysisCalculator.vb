@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' writes it to QT. Along the way it fills the per-stage arrays of P, so they must be sized
         ''' past MyN. Report lines are appended to MyXL in calculation order.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
 
             'bearing capacity of the plate from the bearing capacity equations at the plate elevation
 
@@ -102,7 +102,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             'estimate OCR from SPT
             If (HA.Soil_EstimateOCR_FromSPT And DS1.SPTindex >= 0) AndAlso (s.SoilType = 0 Or s.SoilType = 2 Or s.SoilType = 3) Then
-                If P3.SptRecords(DS1.SPTindex).DP IsNot Nothing Then
+                If P3.SptRecords(DS1.SPTindex).Points IsNot Nothing Then
                     Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                     s.OCR = P3.SptRecords(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate) 'passing average n-spt at plate.
                 End If
@@ -145,7 +145,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' effective cohesion.
                 s.FrictionAngle = P3.SptRecords(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
 
-                SPT_Record.SetEffectiveCohesionMudstonesEtc(s, FRspt, DS1.ProjectInfo, tempUserCode, Math.Abs(s.Cohesion))
+                SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(s, FRspt, DS1.ProjectInfo, tempUserCode, Math.Abs(s.Cohesion))
                 is_SPT_Used_4_Phi = True
             End If
             'estimate friction angle and Su from CPT
