@@ -8,7 +8,7 @@ Partial Module MOD_DeepCalculator
         ''' sets the activation and submerged flags of each spring node for every stage.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
-       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As GroundWater,
+       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
       ByRef DS As SummaryTableBuilder.DesignSection,
       ByRef CheckActivationsB As Boolean,

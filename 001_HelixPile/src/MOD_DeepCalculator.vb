@@ -317,7 +317,7 @@ Partial Module MOD_DeepCalculator
                                                                         ByRef MyW As MOD_WallResults.WallResults,
                                                                             ByRef DS As SummaryTableBuilder.DesignSection,
                                                                             ByRef MyST As StageListHelpers.StageSettings,
-                                                                            ByRef MyGWT As MODwater.GroundWater,
+                                                                            ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                             ByRef MyB As BoringHelpers.Boring,
                                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,

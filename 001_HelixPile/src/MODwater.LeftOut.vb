@@ -1,4 +1,5 @@
 Module MODwater
+
     Public Class GroundWaterStageData
         Public Z As Double 'ground water elevation (ft/m)
         Public Type As Integer
@@ -121,4 +122,19 @@ Module MODwater
 
         End Function
     End Class
+
+    ''' <summary>
+    ''' Structure, so routines that change it take it ByRef.
+    ''' </summary>
+    Public Structure GroundWater
+        Public X As Double
+        Public Y As Double
+        Public g As Double
+        Public Vary As Boolean
+        Public DetectPathL As PathDetection.PathShape
+        Public DetectPathR As PathDetection.PathShape
+        Public OptionDewaterOnBothSides As Boolean
+        Public AllowFlowThroughWall As Boolean
+    End Structure
+
 End Module

@@ -7,13 +7,13 @@ Module MODwater
     ''' Restores the section's water defaults. Setting the structure to Nothing clears every field,
     ''' including the detection paths and both options, before g and the flags are set.
     ''' </summary>
-    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+    Sub ResetWater(ByRef MyW As FlowBoundaryHelpers.FlowSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim N As Integer = DS.Nstages, S As Integer
         MyW = Nothing
         MyW.X = 0 : MyW.Y = 0
         ' g starts as 62.4 in the units of UnitConvert(0) and is converted to the project's unit
         ' system just after.
-        MyW.g = 62.4
+        MyW.Height = 62.4
         MyW.Vary = False
         Dim Cnv As UnitConversions.UnitConversion
 
@@ -52,9 +52,9 @@ Module MODwater
     ''' Copies only g, Vary, X and Y. The detection paths and the two options in W2 keep their
     ''' values.
     ''' </summary>
-    Sub CopyWater(ByRef W1 As GroundWater, ByRef W2 As GroundWater, CopyStageStatus As Boolean, CheckMin1 As Boolean)
+    Sub CopyWater(ByRef W1 As FlowBoundaryHelpers.FlowSettings, ByRef W2 As FlowBoundaryHelpers.FlowSettings, CopyStageStatus As Boolean, CheckMin1 As Boolean)
         Try
-            W2.g = W1.g
+            W2.Height = W1.Height
             W2.Vary = W1.Vary
             W2.X = W1.X
             W2.Y = W1.Y
@@ -773,9 +773,9 @@ Module MODwater
     ''' <summary>
     ''' Writes the section-wide water values; WaterFromXML reads the same element names.
     ''' </summary>
-    Sub WaterToXML(ByRef X As Xml.XmlWriter, ByRef W As GroundWater, ByRef ID As String)
+    Sub WaterToXML(ByRef X As Xml.XmlWriter, ByRef W As FlowBoundaryHelpers.FlowSettings, ByRef ID As String)
         X.WriteStartElement("Water") : X.WriteAttributeString("ID", ID)
-        X.WriteElementString("g", W.g)
+        X.WriteElementString("g", W.Height)
         X.WriteElementString("Vary", W.Vary)
         X.WriteElementString("X", W.X)
         X.WriteElementString("Y", W.Y)
@@ -785,12 +785,12 @@ Module MODwater
     ''' Reads the section values into W1 and appends one GroundWaterStageData to WL per WaterStage
     ''' element, in document order.
     ''' </summary>
-    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef WL As List(Of FlowBoundaryHelpers.AnalysisOptions))
+    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As FlowBoundaryHelpers.FlowSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef WL As List(Of FlowBoundaryHelpers.AnalysisOptions))
         Dim PRP, PRP2, Act As Xml.XmlNode
         Dim WG As FlowBoundaryHelpers.AnalysisOptions, WGsi As Integer
         For Each PRP In XL.ChildNodes
             Select Case PRP.LocalName
-                Case "g" : W1.g = PRP.InnerText
+                Case "g" : W1.Height = PRP.InnerText
                 Case "Vary" : W1.Vary = PRP.InnerText
                 Case "X" : W1.X = PRP.InnerText
                 Case "Y" : W1.Y = PRP.InnerText
@@ -1213,15 +1213,15 @@ Module MODwater
     ''' Only g is converted: it is multiplied by U.g and, when DoRound is set, rounded to U.rg
     ''' digits. Stage levels are not touched.
     ''' </summary>
-    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
+    Sub ModifyUnits_GroundWater(ByRef GW As FlowBoundaryHelpers.FlowSettings, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim N As Integer = DS.Stages.Count - 1
 
 
         With GW
-            .g *= U.Gravity
+            .Height *= U.Gravity
 
             If DoRound Then
-                .g = Math.Round(.g, U.k)
+                .Height = Math.Round(.Height, U.k)
             End If
         End With
 
@@ -1255,20 +1255,6 @@ Module MODwater
             End If
         End If
     End Sub
-
-    ''' <summary>
-    ''' Structure, so routines that change it take it ByRef.
-    ''' </summary>
-    Public Structure GroundWater
-        Public X As Double
-        Public Y As Double
-        Public g As Double
-        Public Vary As Boolean
-        Public DetectPathL As PathDetection.PathShape
-        Public DetectPathR As PathDetection.PathShape
-        Public OptionDewaterOnBothSides As Boolean
-        Public AllowFlowThroughWall As Boolean
-    End Structure
 
     ''' <summary>
     ''' One seepage grid node. Fr is read at indices 0 to n when n &gt; 0.
