@@ -230,7 +230,7 @@ Partial Module MOD_DeepCalculator
                 For Each W As MOD_WallResults.WallResults In PW.RES
                     ' A fresh list for each wall result, so surcharges picked for one result never
                     ' carry over to the next.
-                    Dim L As New List(Of MOD_Surcharges.Surcharge)
+                    Dim L As New List(Of SurchargeCalculations.Surcharge)
                     ' Only walls with |cos| of at least 0.25 take strip surcharges. That is an
                     ' angle within about 75.5 degrees of the X axis; walls closer to the Y
                     ' direction get none.
@@ -238,11 +238,11 @@ Partial Module MOD_DeepCalculator
                         ' A surcharge whose span covers W.x meets both tests, so it is picked on
                         ' either facing.
                         If Math.Cos(BFANG) > 0.0# Then 'Add surcharges to left
-                            For Each U As MOD_Surcharges.Surcharge In DS.Surcharges
+                            For Each U As SurchargeCalculations.Surcharge In DS.Surcharges
                                 If U.IsActive(MyN) AndAlso U.X1 < W.x Then L.Add(U)
                             Next
                         Else
-                            For Each U As MOD_Surcharges.Surcharge In DS.Surcharges
+                            For Each U As SurchargeCalculations.Surcharge In DS.Surcharges
                                 If U.IsActive(MyN) AndAlso U.X2 > W.x Then L.Add(U)
                             Next
                         End If
@@ -280,7 +280,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                     ByRef MyScratch As FileUtilities.LogFile,
                                                     ByRef P3 As CountryLookup.ProjectModel,
-                                                    ByRef L As List(Of MOD_Surcharges.Surcharge))
+                                                    ByRef L As List(Of SurchargeCalculations.Surcharge))
 
             ' An empty list leaves the wall unchanged.
             If L.Count = 0 Then Return

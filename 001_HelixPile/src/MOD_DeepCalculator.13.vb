@@ -50,7 +50,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef OptUseDistributionApproach As Integer,
                                                    ByRef MyB As BoringHelpers.Boring,
                                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2),
-                                                   ByRef MyS As MOD_Surcharges.Surcharge,
+                                                   ByRef MyS As SurchargeCalculations.Surcharge,
                                                    ByRef iSur As Integer,
                                                    ByRef mElasticLoads As Double,
                                                    ByRef MyScratch As FileUtilities.LogFile,
@@ -113,7 +113,7 @@ Partial Module MOD_DeepCalculator
 
                 ' mElevation is the higher of the two end elevations of the strip. It caps the
                 ' nodes loaded by the elastic solution.
-                Dim mElevation As Double = Max(MyS.z(0, MyN), MyS.z(1, MyN))
+                Dim mElevation As Double = Max(MyS.GetZ(0, MyN), MyS.GetZ(1, MyN))
 
                 'set default direction in which surcharge loads will work to none
                 SGN = 0
@@ -131,12 +131,12 @@ Partial Module MOD_DeepCalculator
                     If OptRecordXML = True Then
                         MyXML.Add_SimpleText(" ")
                         MyXML.Add_SimpleText("Examine strip surcharge " & iSur & ": " & MyS.Name)
-                        MyXML.Add_SimpleEqual("X", "1", Math.Round(MyS.x(0), 3), P3.GeneralInfo.UnitL)
-                        MyXML.Add_SimpleEqual("X", "2", Math.Round(MyS.x(1), 3), P3.GeneralInfo.UnitL)
-                        MyXML.Add_SimpleEqual("El.", "1", Math.Round(MyS.z(0, MyN), 3), P3.GeneralInfo.UnitL)
-                        MyXML.Add_SimpleEqual("El.", "2", Math.Round(MyS.z(1, MyN), 3), P3.GeneralInfo.UnitL)
-                        MyXML.Add_SimpleEqual("q", "z.1", Math.Round(MyS.Qz(0, MyN), 3), P3.GeneralInfo.UnitS & " (unfactored vertical surcharge on left point)")
-                        MyXML.Add_SimpleEqual("q", "z.2", Math.Round(MyS.Qz(1, MyN), 3), P3.GeneralInfo.UnitS & " (unfactored vertical surcharge on right point)")
+                        MyXML.Add_SimpleEqual("X", "1", Math.Round(MyS.GetX(0), 3), P3.GeneralInfo.UnitL)
+                        MyXML.Add_SimpleEqual("X", "2", Math.Round(MyS.GetX(1), 3), P3.GeneralInfo.UnitL)
+                        MyXML.Add_SimpleEqual("El.", "1", Math.Round(MyS.GetZ(0, MyN), 3), P3.GeneralInfo.UnitL)
+                        MyXML.Add_SimpleEqual("El.", "2", Math.Round(MyS.GetZ(1, MyN), 3), P3.GeneralInfo.UnitL)
+                        MyXML.Add_SimpleEqual("q", "z.1", Math.Round(MyS.GetStageZ(0, MyN), 3), P3.GeneralInfo.UnitS & " (unfactored vertical surcharge on left point)")
+                        MyXML.Add_SimpleEqual("q", "z.2", Math.Round(MyS.GetStageZ(1, MyN), 3), P3.GeneralInfo.UnitS & " (unfactored vertical surcharge on right point)")
                     End If
                     '******************************************************
 
@@ -162,12 +162,12 @@ Partial Module MOD_DeepCalculator
                     '2018 (CORRECTION: expression for surface)
                     If MyS.IsSurface = False Then
                         'determine elevation of ground surface at left or right location of strip surcharge
-                        ZP = ModMain.Y_Surface(MyN, MyS.x(0), MyST)
+                        ZP = ModMain.Y_Surface(MyN, MyS.GetX(0), MyST)
                         ' Each end of a buried strip is checked against the ground surface at its
                         ' own x. A tolerance of 1/100 length unit lets an end that sits on the
                         ' surface pass. For example, with ground at 10.000, an end at 10.005 is
                         ' kept and an end at 10.02 drops the whole surcharge.
-                        If MyS.z(0, MyN) > (ZP + 1 / 100) Then
+                        If MyS.GetZ(0, MyN) > (ZP + 1 / 100) Then
                             If OptRecordXML = True Then
                                 MyXML.Add_SimpleText("Surcharge is above ground surface at " & Math.Round(ZP, 3) & P3.GeneralInfo.UnitL & ". Surcharge ignored.")
                             End If
@@ -178,15 +178,15 @@ Partial Module MOD_DeepCalculator
                     End If
                     If MyS.IsSurface = False Then
                         'determine elevation of ground surface at left or right location of strip surcharge
-                        ZP = ModMain.Y_Surface(MyN, MyS.x(1), MyST)
-                        If MyS.z(1, MyN) > (ZP + 1 / 100) Then
+                        ZP = ModMain.Y_Surface(MyN, MyS.GetX(1), MyST)
+                        If MyS.GetZ(1, MyN) > (ZP + 1 / 100) Then
                             If OptRecordXML = True Then
                                 MyXML.Add_SimpleText("Surcharge is above ground surface at " & Math.Round(ZP, 3) & P3.GeneralInfo.UnitL & ". Surcharge ignored.")
                             End If
                             Exit Sub
                         End If
                     End If
-                    S_X1 = MyS.x(0)
+                    S_X1 = MyS.GetX(0)
                     ' A strip starting at or left of the wall face is treated as a left-side load,
                     ' and one starting at or beyond 75% of the wall width as a right-side load. A
                     ' start between the two leaves SGN and P at 0 and S_Z and Zsur unset. Neither
@@ -251,12 +251,12 @@ Partial Module MOD_DeepCalculator
                             'CALCULATE VERTICAL LOAD SOLUTION: GET SURCHARGE ON LEFT OF WALL
                             'POINT IN SOIL AT STRIP CENTERLINE ELEVATION Zs.
 
-                            mElasticLoads_Line = MyS.Qz(1, MyN) * LoadFactor / F
+                            mElasticLoads_Line = MyS.GetStageZ(1, MyN) * LoadFactor / F
                             If OptRecordXML = True Then
                                 If F <> 1 Then
-                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "stand", Math.Round(MyS.Qz(1, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
+                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "stand", Math.Round(MyS.GetStageZ(1, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
                                 Else
-                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "load." & iSur, Math.Round(MyS.Qz(1, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
+                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "load." & iSur, Math.Round(MyS.GetStageZ(1, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
                                 End If
                             End If
                             ' A positive load adds to nodes at or below Zsur. A negative load adds
@@ -289,12 +289,12 @@ Partial Module MOD_DeepCalculator
                             'CALCULATE VERTICAL LOAD SOLUTION: GET SURCHARGE ON RIGHT OF WALL
                             'AT POINT IN SOIL AT STRIP CENTERLINE ELEVATION ZS.
 
-                            mElasticLoads_Line = MyS.Qz(0, MyN) * LoadFactor / F
+                            mElasticLoads_Line = MyS.GetStageZ(0, MyN) * LoadFactor / F
                             If OptRecordXML = True Then
                                 If F <> 1 Then
-                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "stand", Math.Round(MyS.Qz(0, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
+                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "stand", Math.Round(MyS.GetStageZ(0, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
                                 Else
-                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "load." & iSur, Math.Round(MyS.Qz(0, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
+                                    MyXML.Add_TwoParameterMultiply("q", "applied", "LF", "load." & iSur, Math.Round(MyS.GetStageZ(0, MyN), 3), "", Math.Round(mElasticLoads_Line, 3), P3.GeneralInfo.UnitS & " (applied surcharge to vertical stress)")
                                 End If
                             End If
 

@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' 0 for point loads, for loads on the wall, for sides skipped by IgnoreSide, and on any
         ''' exception.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As StageListHelpers.StageSettings, ByRef MyWinst As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Shared Function SH_StripLoad(ByVal MyS As SurchargeCalculations.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As StageListHelpers.StageSettings, ByRef MyWinst As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'MyWinst contains the wall in question (already copied from DS.WallResults(Winst))
             Dim IsSurfaceNew As Boolean
@@ -23,8 +23,8 @@ Partial Module MOD_DeepCalculator
             Dim HWall As Double, HWallR As Double, HWallSide As Double
             Dim ySUR As Double, ySurfaceAtX As Double
             SH_StripLoad = 0
-            dB = MyS.x(1) - MyS.x(0)
-            dQ = MyS.z(1, MyN) - MyS.z(0, MyN)
+            dB = MyS.GetX(1) - MyS.GetX(0)
+            dQ = MyS.GetZ(1, MyN) - MyS.GetZ(0, MyN)
             If (Math.Abs(dB) > 0) Then  'NO SENSE TO DO MORE POINTS FOR SMALL LOAD AREA
                 Dim WW As Double = 0.5 'in stage screen for single point loads code uses discretization of 1 m spacing. Keep the same by default for strip load
                 If DS.ProjectInfo.UnitSystem > 1 Then WW = 0.25
@@ -47,46 +47,46 @@ Partial Module MOD_DeepCalculator
             If HWallR <= 0 Then HWallR = 1
             Try  ' ---- LATERAL SURCHARGE
                 ' Equal end coordinates mean a point load, and this function returns 0 for it.
-                If MyS.x(0) = MyS.x(1) And MyS.z(0, MyN) = MyS.z(1, MyN) Then Exit Try 'it is point load
+                If MyS.GetX(0) = MyS.GetX(1) And MyS.GetZ(0, MyN) = MyS.GetZ(1, MyN) Then Exit Try 'it is point load
                 If Not MyS.IsOnWall Then
                     ' Loads ending at or left of the wall x use the height at the wall. All others
                     ' use the height at x + RES.W.
-                    If MyS.x(1) <= MyWinst.x Then HWallSide = HWall Else HWallSide = HWallR
+                    If MyS.GetX(1) <= MyWinst.x Then HWallSide = HWall Else HWallSide = HWallR
                     If IgnoreSide <> 0 Then
                         If IgnoreSide < 0 Then
-                            If Math.Max(MyS.x(0), MyS.x(1)) < P.X Then Return 0 'surcharge is at left, point is to the right - ignore for passive - right cantilever wall
+                            If Math.Max(MyS.GetX(0), MyS.GetX(1)) < P.X Then Return 0 'surcharge is at left, point is to the right - ignore for passive - right cantilever wall
                         Else
-                            If Math.Min(MyS.x(0), MyS.x(1)) > P.X Then Return 0 'surcharge is at right, point is to the left - ignore for passive - right cantilever wall
+                            If Math.Min(MyS.GetX(0), MyS.GetX(1)) > P.X Then Return 0 'surcharge is at right, point is to the left - ignore for passive - right cantilever wall
                         End If
                         ' A point strictly between the strip ends gets nothing from the strip.
                         ' This check only matches when x(0) < x(1).
-                        If P.X > MyS.x(0) And P.X < MyS.x(1) Then Return 0 'Surcharge on the other side of the wall. No contribution
+                        If P.X > MyS.GetX(0) And P.X < MyS.GetX(1) Then Return 0 'Surcharge on the other side of the wall. No contribution
                     End If
                     If MyS.IsSurface Then
                         ' dH keeps the sign of dB, so a strip entered right to left is walked
                         ' leftward.
                         dH = dB / n  'increment in length of the surcharge line
-                        p1.X = MyS.x(0)
-                        p1.Y = MyS.z(0, MyN)
-                        q1.X = MyS.Qx(0, MyN)
-                        q1.Y = MyS.Qz(0, MyN)
+                        p1.X = MyS.GetX(0)
+                        p1.Y = MyS.GetZ(0, MyN)
+                        q1.X = MyS.GetStageX(0, MyN)
+                        q1.Y = MyS.GetStageZ(0, MyN)
                         ' A zero-width strip returns 0 here, before the slope divisions below.
                         If dB = 0 Then
                             SH_StripLoad = 0
                             Exit Try
                         End If
                         Try
-                            dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / dB 'increment in surcharge value in x direction
+                            dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / dB 'increment in surcharge value in x direction
                         Catch ex As Exception
                             dQx = 0 'first load is point load
                         End Try
                         Try
-                            dQy = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / dB 'increment in surcharge value in x direction
+                            dQy = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / dB 'increment in surcharge value in x direction
                         Catch ex As Exception
                             dQy = 0 'load is point load
                         End Try
                         ySUR = 0
-                        x1 = MyS.x(0) + dH
+                        x1 = MyS.GetX(0) + dH
                         ' Each slice runs from x1 - dH to x1 along the ground surface. q1 carries
                         ' the end load of the previous slice, so the load stays continuous. For
                         ' example, Qz from 10 to 30 over dB = 20 gives dQy = 1, so q2.Y = 15 at 5
@@ -96,46 +96,46 @@ Partial Module MOD_DeepCalculator
                             p2.Y = ModMain.Y_Surface(MyN, x1 - dH, MyST)
                             p1.X = x1
                             p1.Y = ModMain.Y_Surface(MyN, x1, MyST)
-                            q2.X = MyS.Qx(0, MyN) + dQx * (x1 - MyS.x(0))
-                            q2.Y = MyS.Qz(0, MyN) + dQy * (x1 - MyS.x(0))
+                            q2.X = MyS.GetStageX(0, MyN) + dQx * (x1 - MyS.GetX(0))
+                            q2.Y = MyS.GetStageZ(0, MyN) + dQy * (x1 - MyS.GetX(0))
                             ' The slice start at x1 - dH is passed as P1.
                             SH_StripLoad = SH_StripLoad + DH_StripLoad(q1, q2, p2, p1, P, v, IsSurface, ySUR, UseRigidityEquations, HWallSide, 0, DS.ProjectInfo)
                             q1 = q2
                             x1 = x1 + dH
                         Next i
                     Else  'NOT A SURFACE LOAD
-                        If MyS.x(0) <> MyS.x(1) Then
+                        If MyS.GetX(0) <> MyS.GetX(1) Then
                             dH = dB / n  'increment in length of the surcharge line
-                            p1.X = MyS.x(0)
-                            p1.Y = MyS.z(0, MyN)
-                            q1.X = MyS.Qx(0, MyN)
-                            q1.Y = MyS.Qz(0, MyN)
+                            p1.X = MyS.GetX(0)
+                            p1.Y = MyS.GetZ(0, MyN)
+                            q1.X = MyS.GetStageX(0, MyN)
+                            q1.Y = MyS.GetStageZ(0, MyN)
                             Try
                                 ' In this branch dQy is the slope of the load line's elevation per
                                 ' unit x, while dQz carries the change in load.
-                                dQy = (MyS.z(1, MyN) - MyS.z(0, MyN)) / dB 'increment in surcharge value in x direction
+                                dQy = (MyS.GetZ(1, MyN) - MyS.GetZ(0, MyN)) / dB 'increment in surcharge value in x direction
                             Catch ex As Exception
                                 dQy = 0 'or = dB ' first load is point load
                             End Try
                             Try
-                                dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / dB 'increment in surcharge value - force increment
+                                dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / dB 'increment in surcharge value - force increment
                             Catch ex As Exception
                                 dQx = 0 'or dB ' first load is point load
                             End Try
                             Try
-                                dQz = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / dB 'increment in surcharge z-coordinate - force increment
+                                dQz = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / dB 'increment in surcharge z-coordinate - force increment
                             Catch ex As Exception
                                 dQz = 0 'or dB ' first load is point load
                             End Try
                             ySUR = 0
                             ' A cut-off of -1 drops the whole load when the point lies at or above
                             ' the lower end of the load line.
-                            If CutOffAboveLoad = -1 And P.Y >= Math.Min(MyS.z(0, MyN), MyS.z(1, MyN)) Then Return 0 'Excavation elevation above the load. Activated for dead loads and ignored for live ones. (Live load on slope with tension crack - part of FS).
-                            x1 = MyS.x(0) + dH
+                            If CutOffAboveLoad = -1 And P.Y >= Math.Min(MyS.GetZ(0, MyN), MyS.GetZ(1, MyN)) Then Return 0 'Excavation elevation above the load. Activated for dead loads and ignored for live ones. (Live load on slope with tension crack - part of FS).
+                            x1 = MyS.GetX(0) + dH
                             For i = 1 To n
                                 p2.X = x1
                                 ySurfaceAtX = ModMain.Y_Surface(MyN, x1, MyST)
-                                p2.Y = MyS.z(0, MyN) + dQy * (x1 - MyS.x(0))
+                                p2.Y = MyS.GetZ(0, MyN) + dQy * (x1 - MyS.GetX(0))
                                 ' Slices above the ground surface carry no load. A slice exactly
                                 ' on the surface is treated as a surface load, and one below it as
                                 ' buried. IsSurface keeps the last value for the slices that
@@ -144,12 +144,12 @@ Partial Module MOD_DeepCalculator
                                     q2.X = 0
                                     q2.Y = 0
                                 ElseIf p2.Y = ySurfaceAtX Then
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (x1 - MyS.x(0))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (x1 - MyS.x(0))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (x1 - MyS.GetX(0))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (x1 - MyS.GetX(0))
                                     IsSurface = True
                                 Else
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (x1 - MyS.x(0))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (x1 - MyS.x(0))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (x1 - MyS.GetX(0))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (x1 - MyS.GetX(0))
                                     IsSurface = False
                                 End If
                                 ' MyS.IsSurface is always False in this branch, so ySUR is
@@ -166,30 +166,30 @@ Partial Module MOD_DeepCalculator
                             ' because equal x with equal z already left at the point-load check. A
                             ' negative dQ gives a negative step, so the walk goes downward.
                             dH = dQ / n  'increment in length of the surcharge line
-                            p1.X = MyS.x(0)
-                            p1.Y = MyS.z(0, MyN)
-                            q1.X = MyS.Qx(0, MyN)
-                            q1.Y = MyS.Qz(0, MyN)
+                            p1.X = MyS.GetX(0)
+                            p1.Y = MyS.GetZ(0, MyN)
+                            q1.X = MyS.GetStageX(0, MyN)
+                            q1.Y = MyS.GetStageZ(0, MyN)
                             Try
-                                dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / dQ 'increment in surcharge value in x direction
+                                dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / dQ 'increment in surcharge value in x direction
                             Catch ex As Exception
                                 dQx = 0 'first load is point load
                             End Try
                             Try
-                                dQz = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / dQ
+                                dQz = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / dQ
                             Catch ex As Exception
                                 dQz = 0 'load inclination
                             End Try
                             If Not MyS.IsSurface Then ySUR = ModMain.Y_Surface(MyN, p1.X, MyST)
-                            For y1 = MyS.z(0, MyN) + dH To MyS.z(1, MyN) Step dH
+                            For y1 = MyS.GetZ(0, MyN) + dH To MyS.GetZ(1, MyN) Step dH
                                 p2.X = p1.X
                                 p2.Y = y1
                                 ySurfaceAtX = ModMain.Y_Surface(MyN, p1.X, MyST)
                                 ' Slices above the surface add nothing but still advance p1 and
                                 ' q1.
                                 If Not (ySurfaceAtX < p2.Y) Then
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (y1 - MyS.z(0, MyN))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (y1 - MyS.z(0, MyN))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (y1 - MyS.GetZ(0, MyN))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (y1 - MyS.GetZ(0, MyN))
                                     ' ySUR - p2.Y is the depth of the slice end below the surface
                                     ' at the strip x.
                                     SH_StripLoad = SH_StripLoad + DH_StripLoad(q1, q2, p1, p2, P, v, IsSurface, ySUR - p2.Y, False, HWallSide, 0, DS.ProjectInfo)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
         ''' Same slicing as the surface branch of SH_StripLoad, but every slice sits at elevation
         ''' ELsurface and is always treated as a surface load with the given Hwall.
         ''' </summary>
-        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As SurchargeCalculations.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'Copied from SH_StripLoad to treat the loads as cut
             Dim i As Integer, n As Integer = 50
@@ -221,8 +221,8 @@ Partial Module MOD_DeepCalculator
             Dim q1 As New GraphDrawing2.DataPoint, q2 As New GraphDrawing2.DataPoint, p1 As New GraphDrawing2.DataPoint, p2 As New GraphDrawing2.DataPoint
             Dim ySUR As Double
             SH_StripLoad_ForceTreatAsSurfaceLoad = 0
-            dB = MyS.x(1) - MyS.x(0)
-            dQ = MyS.z(1, MyN) - MyS.z(0, MyN)
+            dB = MyS.GetX(1) - MyS.GetX(0)
+            dQ = MyS.GetZ(1, MyN) - MyS.GetZ(0, MyN)
             If (Math.Abs(dB) > 0) Then  'NO SENSE TO DO MORE POINTS FOR SMALL LOAD AREA
                 Dim WW As Double = 0.5 'in stage screen for single point loads code uses discretization of 1 m spacing. Keep the same by default for strip load
                 If DS.ProjectInfo.UnitSystem > 1 Then WW = 0.25
@@ -232,33 +232,33 @@ Partial Module MOD_DeepCalculator
                 ' dH is computed before the width check. A zero width gives dH = 0 and leaves at
                 ' the check below.
                 dH = dB / n  'increment in length of the surcharge line
-                p1.X = MyS.x(0)
-                p1.Y = MyS.z(0, MyN)
-                q1.X = MyS.Qx(0, MyN)
-                q1.Y = MyS.Qz(0, MyN)
+                p1.X = MyS.GetX(0)
+                p1.Y = MyS.GetZ(0, MyN)
+                q1.X = MyS.GetStageX(0, MyN)
+                q1.Y = MyS.GetStageZ(0, MyN)
                 If dB = 0 Then
                     SH_StripLoad_ForceTreatAsSurfaceLoad = 0
                     Exit Try
                 End If
                 Try
-                    dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / dB 'increment in surcharge value in x direction
+                    dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / dB 'increment in surcharge value in x direction
                 Catch ex As Exception
                     dQx = 0 'first load is point load
                 End Try
                 Try
-                    dQy = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / dB 'increment in surcharge value in x direction
+                    dQy = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / dB 'increment in surcharge value in x direction
                 Catch ex As Exception
                     dQy = 0 'load is point load
                 End Try
                 ySUR = 0
-                x1 = MyS.x(0) + dH
+                x1 = MyS.GetX(0) + dH
                 For i = 1 To n
                     p2.X = x1 - dH
                     p2.Y = ELsurface
                     p1.X = x1
                     p1.Y = ELsurface
-                    q2.X = MyS.Qx(0, MyN) + dQx * (x1 - MyS.x(0))
-                    q2.Y = MyS.Qz(0, MyN) + dQy * (x1 - MyS.x(0))
+                    q2.X = MyS.GetStageX(0, MyN) + dQx * (x1 - MyS.GetX(0))
+                    q2.Y = MyS.GetStageZ(0, MyN) + dQy * (x1 - MyS.GetX(0))
                     SH_StripLoad_ForceTreatAsSurfaceLoad = SH_StripLoad_ForceTreatAsSurfaceLoad + DH_StripLoad(q1, q2, p2, p1, P, v, True, ySUR, False, Hwall, 0, DS.ProjectInfo)
                     q1 = q2
                     x1 = x1 + dH
@@ -279,7 +279,7 @@ Partial Module MOD_DeepCalculator
             Dim DZ As Double, DX As Double, xC As Double, yC As Double, Bload As Double, Wload As Double
             Dim i1 As Double, i2 As Double, j1 As Double, j2 As Double
             Dim ss As Double, CentroidA As Double, CentroidYa As Double
-            Dim MyS As MOD_Surcharges.Surcharge, n As Integer
+            Dim MyS As SurchargeCalculations.Surcharge, n As Integer
             Dim MyN As Integer
             Dim Aload As Double, xcL As Double
             Try
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
         ''' Load-factored sum of strip surcharge pressures at (x, z); y is not used. An empty list
         ''' returns 0, and an exception returns the sum reached so far.
         ''' </summary>
-        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As CountryLookup.ProjectModel, Optional IgnoreSide As Integer = 0) As Double
+        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of SurchargeCalculations.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As CountryLookup.ProjectModel, Optional IgnoreSide As Integer = 0) As Double
             Dim i As Integer
             Dim SH As Double, SH_Sum As Double, SH_Piece As Double
             Dim Ptmp As GraphDrawing2.DataPoint

@@ -20,7 +20,7 @@ Partial Module MOD_DeepCalculator
         ''' not used for the point.
         ''' </summary>
         Public Shared Function Calculate_SZ_StripLoads_AtPoint(ByRef MyN As Integer,
-                                    ByRef S As List(Of MOD_Surcharges.Surcharge),
+                                    ByRef S As List(Of SurchargeCalculations.Surcharge),
                                     ByRef x As Double,
                                     ByRef y As Double,
                                     ByRef z As Double,
@@ -92,7 +92,7 @@ Partial Module MOD_DeepCalculator
         ''' Splits the strip into NDiv = 50 pieces, turns each piece into a line load at its
         ''' resultant, and adds their vertical stresses.
         ''' </summary>
-        Public Shared Function SZ_StripLoad(ByRef MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean,
+        Public Shared Function SZ_StripLoad(ByRef MyS As SurchargeCalculations.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean,
                                             ByRef MyST As StageListHelpers.StageSettings, ByRef MyW As MOD_WallResults.WallResults, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim P1, P2, q1, q2 As GraphDrawing2.DataPoint
             Dim xi As Double
@@ -100,83 +100,83 @@ Partial Module MOD_DeepCalculator
             Dim NDiv As Integer = 50
             Dim dStep, ySurf As Double
             SZ_StripLoad = 0
-            Lx = MyS.x(1) - MyS.x(0)
-            Lz = MyS.z(1, MyN) - MyS.z(0, MyN)
+            Lx = MyS.GetX(1) - MyS.GetX(0)
+            Lz = MyS.GetZ(1, MyN) - MyS.GetZ(0, MyN)
             Try
                 If Not MyS.IsOnWall Then
                     If MyS.IsSurface Then
                         dStep = Lx / NDiv
-                        P1.X = MyS.x(0)
-                        P1.Y = MyS.z(0, MyN)
-                        q1.X = MyS.Qx(0, MyN)
-                        q1.Y = MyS.Qz(0, MyN)
+                        P1.X = MyS.GetX(0)
+                        P1.Y = MyS.GetZ(0, MyN)
+                        q1.X = MyS.GetStageX(0, MyN)
+                        q1.Y = MyS.GetStageZ(0, MyN)
                         ' A surface strip with no horizontal length has no pieces and gives 0.
                         If Lx = 0 Then
                             SZ_StripLoad = 0
                             Exit Try
                         End If
                         Try
-                            dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / Lx
+                            dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / Lx
                         Catch ex As Exception
                             dQx = 0
                         End Try
                         Try
-                            dQz = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / Lx
+                            dQz = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / Lx
                         Catch ex As Exception
                             dQz = 0
                         End Try
                         'point directly on the loaded surface
-                        If P.Y = ModMain.Y_Surface(MyN, P.X, MyST) And P.X >= P1.X And P.X <= MyS.x(1) Then
+                        If P.Y = ModMain.Y_Surface(MyN, P.X, MyST) And P.X >= P1.X And P.X <= MyS.GetX(1) Then
                             ' The match with the ground surface is an exact Double comparison; on
                             ' a hit the local intensity is returned, e.g. Qz 10 to 20 over x 0 to
                             ' 4 gives 12.5 at x = 1.
-                            SZ_StripLoad = dQz * (P.X - P1.X) + MyS.Qz(0, MyN)
+                            SZ_StripLoad = dQz * (P.X - P1.X) + MyS.GetStageZ(0, MyN)
                             Exit Try
                         End If
                         ' For surface strips, each piece's end levels come from the current ground
                         ' profile, so the strip follows a sloped or stepped surface.
-                        For xi = MyS.x(0) + dStep To MyS.x(1) Step dStep
+                        For xi = MyS.GetX(0) + dStep To MyS.GetX(1) Step dStep
                             P1.X = xi - dStep
                             P1.Y = ModMain.Y_Surface(MyN, xi - dStep, MyST)
                             P2.X = xi
                             P2.Y = ModMain.Y_Surface(MyN, xi, MyST)
-                            q2.X = MyS.Qx(0, MyN) + dQx * (xi - MyS.x(0))
-                            q2.Y = MyS.Qz(0, MyN) + dQz * (xi - MyS.x(0))
+                            q2.X = MyS.GetStageX(0, MyN) + dQx * (xi - MyS.GetX(0))
+                            q2.Y = MyS.GetStageZ(0, MyN) + dQz * (xi - MyS.GetX(0))
                             SZ_StripLoad = SZ_StripLoad + DZ_StripLoad(q1, q2, P1, P2, P, v, IsSurface)
                             q1 = q2
                         Next
                     Else
                         ' Equal x ends mean a vertical strip, which is stepped in z.
-                        If MyS.x(0) <> MyS.x(1) Then
+                        If MyS.GetX(0) <> MyS.GetX(1) Then
                             dStep = Lx / NDiv
-                            P1.X = MyS.x(0)
-                            P1.Y = MyS.z(0, MyN)
-                            q1.X = MyS.Qx(0, MyN)
-                            q1.Y = MyS.Qz(0, MyN)
+                            P1.X = MyS.GetX(0)
+                            P1.Y = MyS.GetZ(0, MyN)
+                            q1.X = MyS.GetStageX(0, MyN)
+                            q1.Y = MyS.GetStageZ(0, MyN)
                             Try
-                                dZdX = (MyS.z(1, MyN) - MyS.z(0, MyN)) / Lx
+                                dZdX = (MyS.GetZ(1, MyN) - MyS.GetZ(0, MyN)) / Lx
                             Catch ex As Exception
                                 dZdX = 0
                             End Try
                             Try
-                                dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / Lx
+                                dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / Lx
                             Catch ex As Exception
                                 dQx = 0
                             End Try
                             Try
-                                dQz = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / Lx
+                                dQz = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / Lx
                             Catch ex As Exception
                                 dQz = 0
                             End Try
                             'point directly on the load line
-                            If P.X >= P1.X And P.X <= MyS.x(1) AndAlso P.Y = P1.Y + dZdX * (P.X - P1.X) Then
-                                SZ_StripLoad = dQz * (P.X - P1.X) + MyS.Qz(0, MyN)
+                            If P.X >= P1.X And P.X <= MyS.GetX(1) AndAlso P.Y = P1.Y + dZdX * (P.X - P1.X) Then
+                                SZ_StripLoad = dQz * (P.X - P1.X) + MyS.GetStageZ(0, MyN)
                                 Exit Try
                             End If
-                            For xi = MyS.x(0) + dStep To MyS.x(1) Step dStep
+                            For xi = MyS.GetX(0) + dStep To MyS.GetX(1) Step dStep
                                 P2.X = xi
                                 ySurf = ModMain.Y_Surface(MyN, xi, MyST)
-                                P2.Y = MyS.z(0, MyN) + dZdX * (xi - MyS.x(0))
+                                P2.Y = MyS.GetZ(0, MyN) + dZdX * (xi - MyS.GetX(0))
                                 ' Pieces above the stage's ground surface carry no load; only
                                 ' pieces on the surface switch IsSurface on, and a zero piece
                                 ' keeps the last setting.
@@ -184,12 +184,12 @@ Partial Module MOD_DeepCalculator
                                     q2.X = 0
                                     q2.Y = 0
                                 ElseIf P2.Y = ySurf Then
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (xi - MyS.x(0))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (xi - MyS.x(0))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (xi - MyS.GetX(0))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (xi - MyS.GetX(0))
                                     IsSurface = True
                                 Else
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (xi - MyS.x(0))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (xi - MyS.x(0))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (xi - MyS.GetX(0))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (xi - MyS.GetX(0))
                                     IsSurface = False
                                 End If
                                 SZ_StripLoad = SZ_StripLoad + DZ_StripLoad(q1, q2, P1, P2, P, v, IsSurface)
@@ -200,29 +200,29 @@ Partial Module MOD_DeepCalculator
                             ' dStep here takes its sign from Lz, so the loop runs from z(0) toward
                             ' z(1).
                             dStep = Lz / NDiv
-                            P1.X = MyS.x(0)
-                            P1.Y = MyS.z(0, MyN)
-                            q1.X = MyS.Qx(0, MyN)
-                            q1.Y = MyS.Qz(0, MyN)
+                            P1.X = MyS.GetX(0)
+                            P1.Y = MyS.GetZ(0, MyN)
+                            q1.X = MyS.GetStageX(0, MyN)
+                            q1.Y = MyS.GetStageZ(0, MyN)
                             Try
-                                dQx = (MyS.Qx(1, MyN) - MyS.Qx(0, MyN)) / Lz
+                                dQx = (MyS.GetStageX(1, MyN) - MyS.GetStageX(0, MyN)) / Lz
                             Catch ex As Exception
                                 dQx = 0
                             End Try
                             Try
-                                dQz = (MyS.Qz(1, MyN) - MyS.Qz(0, MyN)) / Lz
+                                dQz = (MyS.GetStageZ(1, MyN) - MyS.GetStageZ(0, MyN)) / Lz
                             Catch ex As Exception
                                 dQz = 0
                             End Try
-                            For zi = MyS.z(0, MyN) + dStep To MyS.z(1, MyN) Step dStep
+                            For zi = MyS.GetZ(0, MyN) + dStep To MyS.GetZ(1, MyN) Step dStep
                                 P2.X = P1.X
                                 P2.Y = zi
                                 ySurf = ModMain.Y_Surface(MyN, P2.X, MyST)
                                 ' A piece whose end lies above the surface adds nothing, but P1
                                 ' and q1 still move on so the next piece starts from there.
                                 If Not (ySurf < P2.Y) Then
-                                    q2.X = MyS.Qx(0, MyN) + dQx * (zi - MyS.z(0, MyN))
-                                    q2.Y = MyS.Qz(0, MyN) + dQz * (zi - MyS.z(0, MyN))
+                                    q2.X = MyS.GetStageX(0, MyN) + dQx * (zi - MyS.GetZ(0, MyN))
+                                    q2.Y = MyS.GetStageZ(0, MyN) + dQz * (zi - MyS.GetZ(0, MyN))
                                     SZ_StripLoad = SZ_StripLoad + DZ_StripLoad(q1, q2, P1, P2, P, v, IsSurface)
                                 End If
                                 P1 = P2

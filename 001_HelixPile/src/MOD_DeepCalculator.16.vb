@@ -525,7 +525,7 @@ EndSub:
         ''' <summary>
         ''' everything else is done in SurchargeApplyLateralFromVertical
         ''' </summary>
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyB As BoringHelpers.Boring,
@@ -556,7 +556,7 @@ EndSub:
 
         End Sub
 
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double)
 
             ' All four arrays use EL's upper bound, so their indices match the wall result levels.

@@ -22,7 +22,7 @@ Partial Module MOD_DeepCalculator
         ' To add strip surcharges to SV.LT.STRIP
         ' ChApp = x in NormalX_ShearZ When thrust Applied on left side
         ' ChApp = x in NormalX_ShearZ When thrust Applied on right side
-        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As SurchargeCalculations.SurCharge, ByRef MyW As WallResults,
                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
                                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As CountryLookup.ProjectModel)
@@ -107,7 +107,7 @@ Partial Module MOD_DeepCalculator
         ' ============================================================================================================
 
         ' Apply stripSurcharges According to Vertical stress DISTRIBUTION
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As SurchargeCalculations.SurCharge, ByRef MyW As WallResults,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
@@ -121,7 +121,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As SurchargeCalculations.SurCharge, ByRef MyW As WallResults,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
@@ -151,7 +151,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As SurchargeCalculations.SurCharge, ByRef MyW As WallResults,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
@@ -164,15 +164,15 @@ Partial Module MOD_DeepCalculator
             Dim xrLocal As Double = XlimRglobal
 
             ' Compared at 4 decimals, so a strip ending at the wall counts as left of it.
-            If Round(S1.x(1), 4) <= Round(MyW.RES.x, 4) Then
+            If Round(S1.GetX(1), 4) <= Round(MyW.RES.x, 4) Then
 
                 ' Strip is applied on the left of the wall
-                If S1.x(1) < XlimLglobal Then Exit Sub
+                If S1.GetX(1) < XlimLglobal Then Exit Sub
                 ' XR cannot go over MyW
                 ' This case must be reviewed to be extended
                 xrLocal = MyW.RES.x
                 ' normally xLIMl = the projection of the left end of Strip SUrcharge
-                xlLocal = Min(xlLocal, S1.x(0))
+                xlLocal = Min(xlLocal, S1.GetX(0))
 
                 ' SVL and SVR must have at least as many entries as EL.
                 For i As Integer = 0 To MyW.RES.EL.GetUpperBound(0)
@@ -189,12 +189,12 @@ Partial Module MOD_DeepCalculator
 
             Else
                 ' Strip is applied on the right of the wall
-                If S1.x(0) > XlimRglobal Then Exit Sub
+                If S1.GetX(0) > XlimRglobal Then Exit Sub
                 ' XL cannot go over MyW
                 ' This case must be reviewed to be extended
                 xlLocal = MyW.RES.x
                 ' The limit is widened to cover the strip, so it never cuts into the strip itself.
-                xrLocal = Max(xrLocal, S1.x(1))
+                xrLocal = Max(xrLocal, S1.GetX(1))
 
                 For i As Integer = 0 To MyW.RES.EL.GetUpperBound(0)
                     ' SVR valid from SoilRIGHT
@@ -210,7 +210,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         ' Return SV on point and subm Xlim
-        Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
+        Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As SurchargeCalculations.SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
                                              ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
                                              ByRef xLimL As Double, ByRef xLimR As Double,
                                              ByRef THETArad As Double, ByRef LF As Double) As Double
@@ -274,28 +274,28 @@ Partial Module MOD_DeepCalculator
         ' ===========================================================================================================================
 
         ' DISTRIBUTES surcharge q at X/Z ONTO VERTICAL STRESS
-        Public Shared Function DistributeVerticalSurchageAtXZspecial(ByRef S As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
+        Public Shared Function DistributeVerticalSurchageAtXZspecial(ByRef S As SurchargeCalculations.SurCharge, ByRef MyN As Integer,
             ByRef X As Double, ByRef Z As Double, ByRef THETArad As Double,
             ByRef XlimL As Double, ByRef XlimR As Double) As Double
 
-            If Abs(S.x(1) - S.x(0)) <> 0 Then
+            If Abs(S.GetX(1) - S.GetX(0)) <> 0 Then
                 Dim Z0rat As Double
                 Dim EffectiveBaseLength As Double = EffectiveBaseLengthAtElevation(S, MyN, X, Z, THETArad, XlimL, XlimR, True, Z0rat)
                 If EffectiveBaseLength = 0 Then Return Nothing
-                Dim ActualLength As Double = Abs(S.x(1) - S.x(0))
+                Dim ActualLength As Double = Abs(S.GetX(1) - S.GetX(0))
 
                 ' Load at the point is interpolated linearly between the end pressures with Z0rat,
                 ' then scaled by the strip width over the spread base. Example: Qz 10 and 20 with
                 ' Z0rat 0.5 gives 15; width 2 over a base of 6 gives 5.
-                Return (Z0rat * (S.Qz(1, MyN) - S.Qz(0, MyN)) + S.Qz(0, MyN)) *
-                    (S.x(1) - S.x(0)) / EffectiveBaseLength
+                Return (Z0rat * (S.GetStageZ(1, MyN) - S.GetStageZ(0, MyN)) + S.GetStageZ(0, MyN)) *
+                    (S.GetX(1) - S.GetX(0)) / EffectiveBaseLength
             End If
 
         End Function
         ' ===========================================================================================================================
 
         ' Integrates load on the nodes of Shell.LT.STRIP
-        Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
+        Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As SurchargeCalculations.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef z As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double,
             ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection) As Double
 
@@ -305,23 +305,23 @@ Partial Module MOD_DeepCalculator
             Dim xp(0 To 1) As Double
             Dim yp(0 To 1) As Double
 
-            xp(0) = S1.x(0)
-            yp(0) = S1.z(0, MyN)
-            xp(1) = S1.x(1)
-            yp(1) = S1.z(1, MyN)
+            xp(0) = S1.GetX(0)
+            yp(0) = S1.GetZ(0, MyN)
+            xp(1) = S1.GetX(1)
+            yp(1) = S1.GetZ(1, MyN)
 
             ' For strips not flagged as surface, the stage surface vertices between the ends are
             ' inserted so the integration follows the ground profile.
             If Not S1.IsSurface Then
-                InsertStageSurfacePoints(xp, yp, ST, S1.x(0), S1.x(1), S1.z(0, MyN), S1.z(1, MyN))
+                InsertStageSurfacePoints(xp, yp, ST, S1.GetX(0), S1.GetX(1), S1.GetZ(0, MyN), S1.GetZ(1, MyN))
             End If
 
             Dim Q0rat As Double
             Dim LT As Double
             Dim Nd As Double
             ' A zero-width strip integrates to 0.
-            If S1.x(0) <> S1.x(1) Then
-                Q0rat = (S1.Qz(1, MyN) - S1.Qz(0, MyN)) / (S1.x(1) - S1.x(0))
+            If S1.GetX(0) <> S1.GetX(1) Then
+                Q0rat = (S1.GetStageZ(1, MyN) - S1.GetStageZ(0, MyN)) / (S1.GetX(1) - S1.GetX(0))
                 LT = 1
                 ' Target segment length is 1, or 0.5 when UnitSystem is above 1.
                 If DS.ProjectInfo.UnitSystem > 1 Then LT = 0.5
@@ -340,7 +340,7 @@ Partial Module MOD_DeepCalculator
                         ' ZG is the mid-height of the segment while XG is its left end; Qav is
                         ' taken at the segment mid-point.
                         Dim ZG As Double = yp(i) + Hi * j + Hi * 0.5
-                        Dim Qav As Double = S1.Qz(0, MyN) + Q0rat * (XG + Li / 2 - S1.x(0))
+                        Dim Qav As Double = S1.GetStageZ(0, MyN) + Q0rat * (XG + Li / 2 - S1.GetX(0))
                         SV += DistributeVerticalSurchargeAtXZ(Qav, XG, XG + Li, ZG, x, z, xLimL, xLimR, THETArad)
                     Next
                 Next
@@ -495,7 +495,7 @@ Partial Module MOD_DeepCalculator
 
         ' Calculates EffBaseLength of ActualSurcharge q at P(X,Z)
         ' at the end of the function Z0rat is updated
-        Public Shared Function EffectiveBaseLengthAtElevation(ByRef S As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
+        Public Shared Function EffectiveBaseLengthAtElevation(ByRef S As SurchargeCalculations.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef Z As Double, ByRef THETArad As Double,
             ByRef XlimL As Double, ByRef XlimR As Double, ByVal OptLimitAt2ndProjection As Boolean,
             ByRef Z0rat As Double) As Double
@@ -506,16 +506,16 @@ Partial Module MOD_DeepCalculator
             Dim ZpR As Double
             Dim Zp2 As Double
 
-            If x >= S.x(1) Then
+            If x >= S.GetX(1) Then
                 ' LEFT CASE
-                If Z > S.z(1, MyN) Then Return Nothing
+                If Z > S.GetZ(1, MyN) Then Return Nothing
                 ' Projection of Point[x, z] on the strip slope
-                ZpR = S.z(1, MyN) + tga * (x - S.x(1))
+                ZpR = S.GetZ(1, MyN) + tga * (x - S.GetX(1))
                 ' Point below the strip slope
                 If Z > ZpR Then Return Nothing
                 ' Start of the base where the spread line from the left end reaches elevation ZpR,
                 ' then clipped to XlimL.
-                xc = S.x(0) - (ZpR - S.z(0, MyN)) / tga
+                xc = S.GetX(0) - (ZpR - S.GetZ(0, MyN)) / tga
 
                 xc = Max(xc, XlimL)
 
@@ -531,14 +531,14 @@ Partial Module MOD_DeepCalculator
 
                 EffectiveBaseLengthAtElevation = x - xc
 
-            ElseIf x <= S.x(0) Then
+            ElseIf x <= S.GetX(0) Then
                 ' RIGHT CASE
-                If Z > S.z(0, MyN) Then Return Nothing
+                If Z > S.GetZ(0, MyN) Then Return Nothing
                 'Projection of Point[x, z] on the strip slope
-                ZpR = S.z(0, MyN) - tga * (x - S.x(0))
+                ZpR = S.GetZ(0, MyN) - tga * (x - S.GetX(0))
                 ' Point below the strip slope
                 If Z > ZpR Then Return Nothing
-                xc = S.x(1) + (ZpR - S.z(1, MyN)) / tga
+                xc = S.GetX(1) + (ZpR - S.GetZ(1, MyN)) / tga
                 ' PATCH STR.LT.SANDW BEGIN
 
                 xc = Min(xc, XlimR)
@@ -552,16 +552,16 @@ Partial Module MOD_DeepCalculator
                 EffectiveBaseLengthAtElevation = xc - x
             Else
                 ' X within the plateau of the SURCHARGE
-                If Z > S.z(0, MyN) Then
+                If Z > S.GetZ(0, MyN) Then
                     Return Nothing
                 End If
-                Dim ActualLength As Double = S.x(1) - S.x(0)
+                Dim ActualLength As Double = S.GetX(1) - S.GetX(0)
                 Dim BetaAngle As Double = 2
                 ' Under the strip the base widens on both sides. Example: width 2, 4 below the
                 ' strip, 60 degrees from horizontal: 2 + 2*4/1.732 gives about 6.62. Z0rat is then
                 ' the horizontal fraction across the strip.
-                EffectiveBaseLengthAtElevation = ActualLength + Abs(BetaAngle * (Z - S.z(0, MyN)) / tga)
-                Z0rat = (x - S.x(0)) / (S.x(1) - S.x(0))
+                EffectiveBaseLengthAtElevation = ActualLength + Abs(BetaAngle * (Z - S.GetZ(0, MyN)) / tga)
+                Z0rat = (x - S.GetX(0)) / (S.GetX(1) - S.GetX(0))
             End If
 
         End Function
@@ -583,22 +583,22 @@ Partial Module MOD_DeepCalculator
 
             ' Strip width 0.5 by default, 0.2 in the other unit systems
 
-            Dim S1 As New MOD_Surcharges.SurCharge
+            Dim S1 As New SurchargeCalculations.SurCharge
             Dim Alpha As Double = 0.5
             If P3.GeneralInfo.UnitSystem > 1 Then Alpha = 0.2
             S1.RedimPreserveStages(MyN)
             S1.X1 = L.XPosition - Alpha / 2
             S1.X2 = L.XPosition + Alpha / 2
-            S1.Q(MyN).IsActive = True
+            S1.Stages(MyN).IsActive = True
             ' A strip that would cross the wall is shifted to lie against it on the load's side,
             ' keeping width Alpha. A load exactly at the wall x stays centred on it.
             If L.XPosition < MyW.RES.x Then
-                If S1.x(1) > MyW.RES.x Then
+                If S1.GetX(1) > MyW.RES.x Then
                     S1.X2 = MyW.RES.x
                     S1.X1 = MyW.RES.x - Alpha
                 End If
             ElseIf L.XPosition > MyW.RES.x Then
-                If S1.x(0) < MyW.RES.x Then
+                If S1.GetX(0) < MyW.RES.x Then
                     S1.X1 = MyW.RES.x
                     S1.X2 = MyW.RES.x + Alpha
                 End If
@@ -606,8 +606,8 @@ Partial Module MOD_DeepCalculator
 
             ' The line load becomes a uniform pressure over width Alpha so the total force stays
             ' Pz. Example: Pz 10 over 0.5 gives 20; qZ2 equals qZ1.
-            S1.Q(MyN).qZ1 = L.PzLoads(MyN) / Alpha
-            S1.Q(MyN).qZ2 = S1.Qz(0, MyN)
+            S1.Stages(MyN).qZ1 = L.PzLoads(MyN) / Alpha
+            S1.Stages(MyN).qZ2 = S1.GetStageZ(0, MyN)
 
             StripSurcharges_ApplyFromVerticalStressAndKa(S1, MyW, ST, DS, MyN, THETAdegV,
             MyLF, True, OptConsiderSoilPHI, tempUserCode, OptUseElasticToSVE, MySoils, MyB, OptDistApproach, P3)

@@ -2,7 +2,7 @@ Partial Module MOD_DeepCalculator
 
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim i1, i2 As Integer
             Dim TTT As Double = THETAxRad1
@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
             UBE = EL.GetUpperBound(0)
             ' A strip whose right edge is at or left of the wall counts as the left side (-1).
             ' Every other strip counts as the right side.
-            If S1.x(1) <= x Then tempMYSIDE = -1
+            If S1.GetX(1) <= x Then tempMYSIDE = -1
             Dim ElY As Double
             Dim tempX As Double
             ' The spread angle becomes 45 degrees plus half the friction angle of the soil 0.1
@@ -23,39 +23,39 @@ Partial Module MOD_DeepCalculator
             ' surface there; otherwise THETAxRad1 stays.
             If OptConsiderSoilPHI <> 0.0# Then
                 If tempMYSIDE <= 0 Then
-                    ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(1), DS)
-                    If S1.z(1, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(1), S1.z(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
+                    ElY = ModMain.Y_SurfaceGeneral(MyN, S1.GetX(1), DS)
+                    If S1.GetZ(1, MyN) - 0.1 < ElY Then
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.GetX(1), S1.GetZ(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
                     End If
                 Else
-                    ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(0), DS)
-                    If S1.z(0, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(0), S1.z(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
+                    ElY = ModMain.Y_SurfaceGeneral(MyN, S1.GetX(0), DS)
+                    If S1.GetZ(0, MyN) - 0.1 < ElY Then
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.GetX(0), S1.GetZ(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
                     End If
                 End If
             End If
             ' This shortcut is for a level strip with uniform load: both edges at one elevation,
             ' equal Qz at both edges, and either a surface strip or a non-zero width.
-            If (S1.IsSurface = True OrElse S1.x(0) <> S1.x(1)) AndAlso _
-          S1.z(0, MyN) = S1.z(1, MyN) AndAlso S1.Qz(0, MyN) = S1.Qz(1, MyN) Then
+            If (S1.IsSurface = True OrElse S1.GetX(0) <> S1.GetX(1)) AndAlso _
+          S1.GetZ(0, MyN) = S1.GetZ(1, MyN) AndAlso S1.GetStageZ(0, MyN) = S1.GetStageZ(1, MyN) Then
                 If tempMYSIDE <= 0 Then
                     ' This is the elevation where the spread line from the near edge meets the
                     ' wall. With TTT = 60 degrees, edge elevation 0 and the edge 2 from the wall,
                     ' tempX = 0 - 1.732*2 = -3.46.
-                    tempX = S1.z(1, MyN) + M * (x - S1.x(1))
-                Else : tempX = S1.z(0, MyN) - M * (x - S1.x(0))
+                    tempX = S1.GetZ(1, MyN) + M * (x - S1.GetX(1))
+                Else : tempX = S1.GetZ(0, MyN) - M * (x - S1.GetX(0))
                 End If
                 ' EL runs from the top (index 0) to the bottom (UBE), so a line meeting the wall
                 ' below EL(UBE) loads nothing.
                 If tempX < EL(UBE) Then Exit Sub
                 ' Only a level stage surface between the edges takes the constant pressure
                 ' directly. Any other strip is integrated point by point below.
-                If StageSurfacePointsAreHorizontal(ST.LeftSurface, S1.x(0), S1.x(1), S1.z(0, MyN)) = True Then
+                If StageSurfacePointsAreHorizontal(ST.LeftSurface, S1.GetX(0), S1.GetX(1), S1.GetZ(0, MyN)) = True Then
                     DetermineSurchargeProjections(S1, MyN, x, TTT, XlimL, XlimR, zint, EL, i1, i2)
                     If tempMYSIDE <= 0 Then
-                        ApplyToSV(i1, i2, SVLI, SVLJ, S1.Qz(0, MyN) * LF)
+                        ApplyToSV(i1, i2, SVLI, SVLJ, S1.GetStageZ(0, MyN) * LF)
 
-                    Else : ApplyToSV(i1, i2, SVRI, SVRJ, S1.Qz(0, MyN) * LF)
+                    Else : ApplyToSV(i1, i2, SVRI, SVRJ, S1.GetStageZ(0, MyN) * LF)
                     End If
                     Exit Sub
                 End If
@@ -71,19 +71,19 @@ Partial Module MOD_DeepCalculator
         ''' Finds i1 and i2, the EL indices reached by the spread lines from the near and far edges
         ''' of the strip.
         ''' </summary>
-        Private Shared Sub DetermineSurchargeProjections(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef THETAxRad As Double, ByRef XlimL As Double, ByRef XlimR As Double, ByRef Zint() As Double, ByRef EL() As Double, ByRef i1 As Integer, ByRef i2 As Integer)
+        Private Shared Sub DetermineSurchargeProjections(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef THETAxRad As Double, ByRef XlimL As Double, ByRef XlimR As Double, ByRef Zint() As Double, ByRef EL() As Double, ByRef i1 As Integer, ByRef i2 As Integer)
 
             Dim M As Double = -System.Math.Tan(THETAxRad)
             Dim UBE As Integer
             UBE = EL.GetUpperBound(0)
-            If S1.x(1) <= x Then
-                Zint(0) = S1.z(1, MyN) + M * (x - S1.x(1))
-                Zint(1) = S1.z(0, MyN) + M * (x - S1.x(0))
+            If S1.GetX(1) <= x Then
+                Zint(0) = S1.GetZ(1, MyN) + M * (x - S1.GetX(1))
+                Zint(1) = S1.GetZ(0, MyN) + M * (x - S1.GetX(0))
                 ' A far edge at or beyond the limit carries the zone down to the bottom of EL.
-                If S1.x(0) <= XlimL Then Zint(1) = EL(UBE) ' only if the surcharge drops down lower than the extraction point
-            Else : Zint(0) = S1.z(0, MyN) - M * (x - S1.x(0)) ' side B  should be lower than side C (may/may not be the case)
-                Zint(1) = S1.z(1, MyN) - M * (x - S1.x(1))
-                If S1.x(1) >= XlimR Then Zint(1) = EL(UBE)
+                If S1.GetX(0) <= XlimL Then Zint(1) = EL(UBE) ' only if the surcharge drops down lower than the extraction point
+            Else : Zint(0) = S1.GetZ(0, MyN) - M * (x - S1.GetX(0)) ' side B  should be lower than side C (may/may not be the case)
+                Zint(1) = S1.GetZ(1, MyN) - M * (x - S1.GetX(1))
+                If S1.GetX(1) >= XlimR Then Zint(1) = EL(UBE)
             End If
             ' When the near-edge projection is not above EL(UBE), i1 and i2 keep the values passed
             ' in.
@@ -123,23 +123,23 @@ Partial Module MOD_DeepCalculator
             SVI(i2) += q2
         End Sub
 
-        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
+        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
             Dim xInt(1) As Double
             Dim zInt(1) As Double
-            xInt(0) = S1.x(0)
-            zInt(0) = S1.z(0, MyN)
-            xInt(1) = S1.x(1)
-            zInt(1) = S1.z(1, MyN)
+            xInt(0) = S1.GetX(0)
+            zInt(0) = S1.GetZ(0, MyN)
+            xInt(1) = S1.GetX(1)
+            zInt(1) = S1.GetZ(1, MyN)
             ' xInt and zInt go to InsertStageSurfacePoints by reference, so their upper bounds are
             ' read only after this call.
-            InsertStageSurfacePoints(xInt, zInt, ST, S1.x(0), S1.x(1), S1.z(0, MyN), S1.z(1, MyN))
+            InsertStageSurfacePoints(xInt, zInt, ST, S1.GetX(0), S1.GetX(1), S1.GetZ(0, MyN), S1.GetZ(1, MyN))
 
             Dim VisibleDistributionSlope As Double
             ' A zero-width strip adds nothing here.
-            If S1.x(0) <> S1.x(1) Then
+            If S1.GetX(0) <> S1.GetX(1) Then
                 ' This is the factored change of load per unit x. With Qz going from 100 to 200
                 ' over x from 0 to 10 and LF = 1.5, the slope is 15.
-                VisibleDistributionSlope = LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) / (S1.x(1) - S1.x(0))
+                VisibleDistributionSlope = LF * (S1.GetStageZ(1, MyN) - S1.GetStageZ(0, MyN)) / (S1.GetX(1) - S1.GetX(0))
                 Dim UnitSystem As Integer = DS.ProjectInfo.UnitSystem
                 Dim UBE As Integer = EL.GetUpperBound(0)
                 Dim M As Double = -System.Math.Tan(THETArad)
@@ -173,10 +173,10 @@ Partial Module MOD_DeepCalculator
                         Next
                         tempJindex = UBE
                         tempzintJ = EL(UBE)
-                        tempxintJ = S1.Qz(0, MyN) * LF + (xVertical - S1.x(0)) * VisibleDistributionSlope
+                        tempxintJ = S1.GetStageZ(0, MyN) * LF + (xVertical - S1.GetX(0)) * VisibleDistributionSlope
                         sidePointIndex = firstIndex
-                        tempzintI = zInt(sidePointIndex) + M * (x - S1.x(sidePointIndex))
-                        tempxintI = S1.Qz(0, MyN) * LF + (xInt(sidePointIndex) - S1.x(0)) * VisibleDistributionSlope
+                        tempzintI = zInt(sidePointIndex) + M * (x - S1.GetX(sidePointIndex))
+                        tempxintI = S1.GetStageZ(0, MyN) * LF + (xInt(sidePointIndex) - S1.GetX(0)) * VisibleDistributionSlope
                         tempKindex = Find_iAtEL(EL, tempzintI)
                         ' A negative index means the projection falls outside EL. Requiring it
                         ' above the last index loads each wall interval once, since tempJindex
@@ -189,10 +189,10 @@ Partial Module MOD_DeepCalculator
                             tempxintJ = tempxintI
                         End If
                     Else : sidePointIndex = 0
-                        tempzintJ = zInt(sidePointIndex) + M * (x - S1.x(sidePointIndex))
+                        tempzintJ = zInt(sidePointIndex) + M * (x - S1.GetX(sidePointIndex))
                         tempJindex = Find_iAtEL(EL, tempzintJ)
                         i1 = 0
-                        tempxintJ = S1.Qz(0, MyN) * LF
+                        tempxintJ = S1.GetStageZ(0, MyN) * LF
                         ' When the far edge projects below EL, the spread line from the wall
                         ' bottom is intersected with the path to find the load at the bottom.
                         If tempJindex < 0 Then
@@ -207,7 +207,7 @@ Partial Module MOD_DeepCalculator
                             SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, Math.PI - THETArad, Vpath, False)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
-                                tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))
+                                tempxintJ = S1.GetStageZ(0, MyN) * LF + LF * (S1.GetStageZ(1, MyN) - S1.GetStageZ(0, MyN)) * (SI(0).X - S1.GetX(0)) / (S1.GetX(1) - S1.GetX(0))
                             End If
 
                         End If
@@ -217,7 +217,7 @@ Partial Module MOD_DeepCalculator
                         For iP = i1 To i2 - 1
                             sidePointIndex = iP + 1
                             tempzintI = zInt(sidePointIndex) + M * (x - xInt(sidePointIndex))
-                            tempxintI = S1.Qz(0, MyN) * LF + (xInt(sidePointIndex) - S1.x(0)) * VisibleDistributionSlope
+                            tempxintI = S1.GetStageZ(0, MyN) * LF + (xInt(sidePointIndex) - S1.GetX(0)) * VisibleDistributionSlope
                             tempKindex = Find_iAtEL(EL, tempzintI)
                             If tempKindex >= 0 And tempKindex < tempJindex Then
                                 ApplyToSV(tempKindex, tempJindex, SVI, SVJ, tempxintI, tempxintJ, EL)
@@ -243,10 +243,10 @@ Partial Module MOD_DeepCalculator
                         Next
                         tempJindex = firstIndex
                         tempzintJ = EL(UBE)
-                        tempxintJ = S1.Qz(0, MyN) * LF + (xVertical - S1.x(0)) * VisibleDistributionSlope
+                        tempxintJ = S1.GetStageZ(0, MyN) * LF + (xVertical - S1.GetX(0)) * VisibleDistributionSlope
                         sidePointIndex = firstIndex - 1
-                        tempzintI = zInt(sidePointIndex) - M * (x - S1.x(sidePointIndex))
-                        tempxintI = S1.Qz(0, MyN) * LF + (xInt(sidePointIndex) - S1.x(0)) * VisibleDistributionSlope
+                        tempzintI = zInt(sidePointIndex) - M * (x - S1.GetX(sidePointIndex))
+                        tempxintI = S1.GetStageZ(0, MyN) * LF + (xInt(sidePointIndex) - S1.GetX(0)) * VisibleDistributionSlope
                         tempKindex = Find_iAtEL(EL, tempzintI)
                         If tempKindex >= 0 And tempKindex < tempJindex Then
                             ApplyToSV(tempKindex, tempJindex, SVI, SVJ, tempxintI, tempxintJ, EL)
@@ -257,10 +257,10 @@ Partial Module MOD_DeepCalculator
                         End If
                     Else
                         sidePointIndex = 1
-                        tempzintJ = zInt(sidePointIndex) - M * (x - S1.x(sidePointIndex))
+                        tempzintJ = zInt(sidePointIndex) - M * (x - S1.GetX(sidePointIndex))
                         tempJindex = Find_iAtEL(EL, tempzintJ)
                         i1 = 1
-                        tempxintJ = S1.Qz(1, MyN)
+                        tempxintJ = S1.GetStageZ(1, MyN)
                         If tempJindex < 0 Then
                             NODE3A.X = x
                             NODE3A.Y = EL(UBE)
@@ -273,16 +273,16 @@ Partial Module MOD_DeepCalculator
                             SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, THETArad, Vpath, True)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
-                                tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))
+                                tempxintJ = S1.GetStageZ(0, MyN) * LF + LF * (S1.GetStageZ(1, MyN) - S1.GetStageZ(0, MyN)) * (SI(0).X - S1.GetX(0)) / (S1.GetX(1) - S1.GetX(0))
                             End If
                         End If
                     End If
                     If i1 > 0 Then
                         For iP = i1 To 1 Step -1
                             sidePointIndex = iP - 1
-                            tempzintI = zInt(sidePointIndex) - M * (x - S1.x(sidePointIndex))
+                            tempzintI = zInt(sidePointIndex) - M * (x - S1.GetX(sidePointIndex))
                             tempKindex = Find_iAtEL(EL, tempzintI)
-                            tempxintI = S1.Qz(0, MyN) * LF + (xInt(sidePointIndex) - S1.x(0)) * VisibleDistributionSlope
+                            tempxintI = S1.GetStageZ(0, MyN) * LF + (xInt(sidePointIndex) - S1.GetX(0)) * VisibleDistributionSlope
                             If tempKindex >= 0 And tempKindex < tempJindex Then
                                 ApplyToSV(tempKindex, tempJindex, SVI, SVJ, tempxintI, tempxintJ, EL)
                                 i1 = sidePointIndex

@@ -9,7 +9,7 @@ Partial Module MOD_DeepCalculator
         ''' phi/2. It then spreads that load sideways over the widened strip, finds the elastic
         ''' vertical stress at each wall node, and adds the matching lateral load to the springs.
         ''' </summary>
-        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
+        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
                                    ByRef MyST As StageListHelpers.StageSettings, ByRef LF As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
 
@@ -18,7 +18,7 @@ Partial Module MOD_DeepCalculator
             ' Surcharges that sit on the wall are not handled here.
             If S1.IsOnWall Then Exit Sub
 
-            Dim Ls As New MOD_Surcharges.Surcharge
+            Dim Ls As New SurchargeCalculations.Surcharge
             ' All changes to geometry and intensity below go to Ls, so S1 keeps its own values.
             S1.Copy(Ls)
 
@@ -33,13 +33,13 @@ Partial Module MOD_DeepCalculator
             Dim isRect As Boolean
             Dim d As New GraphDrawing2.DataPoint
 
-            L1 = S1.x(0)
-            R1 = S1.z(0, MyN)
+            L1 = S1.GetX(0)
+            R1 = S1.GetZ(0, MyN)
 
             sL = ModMain.SoilAt_XYZ(MyN, L1, R1, DS, MyB, MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
 
-            L2 = S1.x(1)
-            R2 = S1.z(1, MyN)
+            L2 = S1.GetX(1)
+            R2 = S1.GetZ(1, MyN)
             sR = ModMain.SoilAt_XYZ(MyN, L2, R2, DS, MyB, MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
 
             Dim hh As Double, h As Double
@@ -48,17 +48,17 @@ Partial Module MOD_DeepCalculator
             ' When the far edge x(1) is at or left of the wall, the strip lies left of the wall.
             ' Its near edge drops by tan(45° + phi/2) per metre of distance to the wall. For
             ' example, phi = 30° gives tan 60° = 1.732, so 2 m away it drops 3.46 m.
-            If S1.x(1) <= MyW.RES.x Then     '''rectangle on left side
+            If S1.GetX(1) <= MyW.RES.x Then     '''rectangle on left side
 
-                R2 = S1.z(1, MyN)
+                R2 = S1.GetZ(1, MyN)
                 h = Math.Tan(Math.PI / 4 + sR.FrictionAngle / 2)
                 hh = MyW.RES.x
-                y2 = R2 - h * (hh - S1.x(1))
+                y2 = R2 - h * (hh - S1.GetX(1))
 
                 xR = MyW.RES.x
                 ' The far edge is projected down to the same level y2 with its own soil's angle,
                 ' so the spread strip is level from xl to the wall.
-                xl = S1.x(0) - ((S1.z(0, MyN) - y2) / Math.Tan(Math.PI / 4 + sL.FrictionAngle / 2))
+                xl = S1.GetX(0) - ((S1.GetZ(0, MyN) - y2) / Math.Tan(Math.PI / 4 + sL.FrictionAngle / 2))
 
                 y1 = y2
 
@@ -68,13 +68,13 @@ Partial Module MOD_DeepCalculator
 
             Else     '''triangle due to soil
 
-                R1 = S1.z(0, MyN)
+                R1 = S1.GetZ(0, MyN)
                 h = Math.Tan(Math.PI / 4 + sL.FrictionAngle / 2)
                 hh = MyW.RES.x
-                y1 = R1 - h * (S1.x(0) - hh)
+                y1 = R1 - h * (S1.GetX(0) - hh)
 
                 xl = MyW.RES.x
-                xR = S1.x(1) + ((S1.z(1, MyN) - y1) / Math.Tan(Math.PI / 4 + sR.FrictionAngle / 2))
+                xR = S1.GetX(1) + ((S1.GetZ(1, MyN) - y1) / Math.Tan(Math.PI / 4 + sR.FrictionAngle / 2))
 
                 y2 = y1
 
@@ -89,12 +89,12 @@ Partial Module MOD_DeepCalculator
 
             Ls.X1 = xl
             Ls.X2 = xR
-            Ls.Q(MyN).Z1 = y1
-            Ls.Q(MyN).Z2 = y2
+            Ls.Stages(MyN).Z1 = y1
+            Ls.Stages(MyN).Z2 = y2
             ' Intensity is scaled by the original width over the spread width so the total load
             ' stays the same. For example, q = 10 over 2 m spread to hL = 5 m gives 4.
-            Ls.Q(MyN).qZ1 = S1.Qz(0, MyN) * (S1.x(1) - S1.x(0)) / hL
-            Ls.Q(MyN).qZ2 = S1.Qz(1, MyN) * (S1.x(1) - S1.x(0)) / hL
+            Ls.Stages(MyN).qZ1 = S1.GetStageZ(0, MyN) * (S1.GetX(1) - S1.GetX(0)) / hL
+            Ls.Stages(MyN).qZ2 = S1.GetStageZ(1, MyN) * (S1.GetX(1) - S1.GetX(0)) / hL
 
             iST = Find_iAtEL(MyW, y1)
             N = Find_iAtEL(MyW, MyST.WallBottomActive)
@@ -175,17 +175,17 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef S As SurchargeCalculations.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S
-                Dim xSL As Double = .x(1) '''xSL is the X of the Footing Start
-                Dim ySL As Double = .z(1, MyN) '''ySL is the Y of the Footing Start
-                Dim ySR As Double = .z(0, MyN) '''ySR Is the Y of the Footing End
-                Dim QVl As Double = .Qz(1, MyN) '''QVl Is the Load on Left Of The Footing Start
-                Dim QVr As Double = .Qz(0, MyN) '''QVr Is the Load on Right Of The Footing End
-                Dim qStripL As Double = .Qz(1, MyN) '''qStripL Is the Load on Left Of The Footing Start
-                Dim DxSL As Double = Math.Abs(.x(1) - .x(0)) '''DxSL Is The Leght Of The Footing
+                Dim xSL As Double = .GetX(1) '''xSL is the X of the Footing Start
+                Dim ySL As Double = .GetZ(1, MyN) '''ySL is the Y of the Footing Start
+                Dim ySR As Double = .GetZ(0, MyN) '''ySR Is the Y of the Footing End
+                Dim QVl As Double = .GetStageZ(1, MyN) '''QVl Is the Load on Left Of The Footing Start
+                Dim QVr As Double = .GetStageZ(0, MyN) '''QVr Is the Load on Right Of The Footing End
+                Dim qStripL As Double = .GetStageZ(1, MyN) '''qStripL Is the Load on Left Of The Footing Start
+                Dim DxSL As Double = Math.Abs(.GetX(1) - .GetX(0)) '''DxSL Is The Leght Of The Footing
                 Dim xSR As Double
                 Dim DxSR As Double = 0
 
@@ -197,18 +197,18 @@ Partial Module MOD_DeepCalculator
                 ' A strip whose x(0) is right of the wall has its ends swapped so that the edge
                 ' nearest the wall is used as xSL. This sets [iS] to 1, which sends the results to
                 ' the right-side arrays.
-                If .x(0) > MyW.RES.x Then
+                If .GetX(0) > MyW.RES.x Then
 
                     '''considering que a sobrecarga esta totalmente para a esquerda
                     '''considering que a sobrecarga esta total ou parcialmente para a esquerda
-                    xSL = .x(0) '''xSL Is the Footing End X
-                    ySL = .z(0, MyN) '''ySL Is the Footing End Y
-                    ySR = .z(1, MyN) '''ySR Is the Footing Start Y
-                    QVl = .Qz(0, MyN) '''QVl is the Load on left of the start
+                    xSL = .GetX(0) '''xSL Is the Footing End X
+                    ySL = .GetZ(0, MyN) '''ySL Is the Footing End Y
+                    ySR = .GetZ(1, MyN) '''ySR Is the Footing Start Y
+                    QVl = .GetStageZ(0, MyN) '''QVl is the Load on left of the start
                     xSR = MyW.RES.x
                     [iS] = 1
-                    QVr = .Qz(1, MyN) '''QVr is the Load on Right of the footing end
-                    qStripL = .Qz(0, MyN) '''qStripL Is the Load on Left Of The Footing End
+                    QVr = .GetStageZ(1, MyN) '''QVr is the Load on Right of the footing end
+                    qStripL = .GetStageZ(0, MyN) '''qStripL Is the Load on Left Of The Footing End
                 End If
 
                 DxSR = Math.Abs(xSR - xSL)

@@ -14,7 +14,7 @@ Partial Module MOD_DeepCalculator
         ''' factors first, then a load-combination override, otherwise selection by load position or
         ''' push direction, and finally optional division by StandardFactor.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyST As StageListHelpers.StageSettings,
+        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As SurchargeCalculations.Surcharge, ByRef MyIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyST As StageListHelpers.StageSettings,
     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String,
     ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder
@@ -38,9 +38,9 @@ Partial Module MOD_DeepCalculator
             'Determine load factor ********************************************************************
             If OptionIgnoreParatieCommentsB = False Then
                 Vhelp = Vhelp & MySpaceS & _
-                "* Stage: " & CStr(MyN1) & ", examine surcharge load " & CStr(MyIndex) & " 1st point at Elev. " & CStr(Math.Round(MyL.z(0, CalcStageN), 3)) & ", x= " & CStr(Math.Round(MyL.x(0), 3)) & ", qx = " & CStr(Math.Round(MyL.Qx(0, CalcStageN), 3)) & ", qz= " & CStr(Math.Round(MyL.Qz(0, CalcStageN), 3)) & vbCrLf
+                "* Stage: " & CStr(MyN1) & ", examine surcharge load " & CStr(MyIndex) & " 1st point at Elev. " & CStr(Math.Round(MyL.GetZ(0, CalcStageN), 3)) & ", x= " & CStr(Math.Round(MyL.GetX(0), 3)) & ", qx = " & CStr(Math.Round(MyL.GetStageX(0, CalcStageN), 3)) & ", qz= " & CStr(Math.Round(MyL.GetStageZ(0, CalcStageN), 3)) & vbCrLf
                 Vhelp = Vhelp & MySpaceS & _
-                "*                                   2nd point at Elev. " & CStr(Math.Round(MyL.z(1, CalcStageN), 3)) & ", x= " & CStr(Math.Round(MyL.x(1), 3)) & ", qx = " & CStr(Math.Round(MyL.Qx(1, CalcStageN), 3)) & ", qz= " & CStr(Math.Round(MyL.Qz(1, CalcStageN), 3)) & vbCrLf
+                "*                                   2nd point at Elev. " & CStr(Math.Round(MyL.GetZ(1, CalcStageN), 3)) & ", x= " & CStr(Math.Round(MyL.GetX(1), 3)) & ", qx = " & CStr(Math.Round(MyL.GetStageX(1, CalcStageN), 3)) & ", qz= " & CStr(Math.Round(MyL.GetStageZ(1, CalcStageN), 3)) & vbCrLf
             End If
             If OptRecordXML = True Then
                 MyXML.Add_SimpleText("Strip surcharge " & MyL.Name & " is a " & StringS)
@@ -121,7 +121,7 @@ CONTINUE1:
 
                 ' Only the sign of the summed horizontal load at both points matters. For example,
                 ' 5 and -8 sum to -3, which counts as pushing left.
-                XAutoSelect = MyL.Qx(0, CalcStageN) + MyL.Qx(1, CalcStageN)
+                XAutoSelect = MyL.GetStageX(0, CalcStageN) + MyL.GetStageX(1, CalcStageN)
                 ' A DR_Side of zero or below means the excavation is on the right.
                 If DR_Side <= 0 Then
                     ' A zero sum counts as unfavourable here because the test uses >=.
@@ -163,7 +163,7 @@ CONTINUE1:
                 ' side.
                 Dim XWall As Double = MyST.LeftSurface(n).X
                 If DR_Side <= 0 Then
-                    If MyL.x(0) <= XWall Then
+                    If MyL.GetX(0) <= XWall Then
                         LoadFactor = TempUnFavourLoadFactor
                         If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & "* Auto Procedure: Excavation on the right, load is on left side. Load is treated as unfavorable" & StringS & " LF=" & CStr(LoadFactor) & vbCrLf
                         If OptRecordXML = True Then
@@ -177,7 +177,7 @@ CONTINUE1:
                         End If
                     End If
                 Else
-                    If MyL.x(0) <= XWall Then
+                    If MyL.GetX(0) <= XWall Then
                         LoadFactor = TempFavourLoadFactor
                         If OptionIgnoreParatieCommentsB = False Then Vhelp = Vhelp & MySpaceS & "* Auto Procedure: Excavation on the left, load is on left side. Load is treated as favorable" & StringS & " LF=" & CStr(LoadFactor) & vbCrLf
                         If OptRecordXML = True Then

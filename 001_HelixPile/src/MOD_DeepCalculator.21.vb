@@ -18,7 +18,7 @@ Partial Module MOD_DeepCalculator
         ''' vertical load relative to the unfavorable direction, and it is then divided by
         ''' StandardFactor when UseStandardFactorB is set.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyST As StageListHelpers.StageSettings, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As SurchargeCalculations.Surcharge, ByRef MyIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyST As StageListHelpers.StageSettings, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim EchoPart As String
             Dim tempFi As Double = 1
             Dim LoadCombinationDeterminationI As Integer = -1
@@ -26,12 +26,12 @@ Partial Module MOD_DeepCalculator
 
             ' Stages past the last entry of Q reuse the last one. For example, MyN1 = 5 with
             ' Q.Count = 3 reads column 2.
-            Dim MaxN1 As Integer = Math.Min(MyN1, MyL.Q.Count - 1)
+            Dim MaxN1 As Integer = Math.Min(MyN1, MyL.Stages.Count - 1)
             Dim LoadTypeText As String = LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(MyL.Type)
 
             If OptionIgnoreParatieCommentsB = False Then
-                EchoPart = EchoPart & MySpaceS & "* Stage: " & MyN1 & ", examine surcharge load " & MyIndex & " 1st point at Elev. " & Math.Round(MyL.z(0, MaxN1), 3) & ", x= " & Math.Round(MyL.x(0), 3) & ", qx = " & Math.Round(MyL.Qx(0, MaxN1), 3) & ", qz= " & Math.Round(MyL.Qz(0, MaxN1), 3) & vbCrLf
-                EchoPart = EchoPart & MySpaceS & "*                                   2nd point at Elev. " & Math.Round(MyL.z(1, MaxN1), 3) & ", x= " & Math.Round(MyL.x(1), 3) & ", qx = " & Math.Round(MyL.Qx(1, MaxN1), 3) & ", qz= " & Math.Round(MyL.Qz(1, MaxN1), 3) & vbCrLf
+                EchoPart = EchoPart & MySpaceS & "* Stage: " & MyN1 & ", examine surcharge load " & MyIndex & " 1st point at Elev. " & Math.Round(MyL.GetZ(0, MaxN1), 3) & ", x= " & Math.Round(MyL.GetX(0), 3) & ", qx = " & Math.Round(MyL.GetStageX(0, MaxN1), 3) & ", qz= " & Math.Round(MyL.GetStageZ(0, MaxN1), 3) & vbCrLf
+                EchoPart = EchoPart & MySpaceS & "*                                   2nd point at Elev. " & Math.Round(MyL.GetZ(1, MaxN1), 3) & ", x= " & Math.Round(MyL.GetX(1), 3) & ", qx = " & Math.Round(MyL.GetStageX(1, MaxN1), 3) & ", qz= " & Math.Round(MyL.GetStageZ(1, MaxN1), 3) & vbCrLf
             End If
 
             If OptRecordXML = True Then
@@ -125,7 +125,7 @@ Partial Module MOD_DeepCalculator
             ' Wg is the sum of the vertical intensities at both ends of the strip for the clamped
             ' stage, and only its sign is used. For example, qz = 10 and -4 gives Wg = 6, which
             ' counts as pushing down.
-            Wg = MyL.Qz(0, MaxN1) + MyL.Qz(1, MaxN1)
+            Wg = MyL.GetStageZ(0, MaxN1) + MyL.GetStageZ(1, MaxN1)
 
             If UnfavorableDown = True Then
                 ' A zero Wg takes the unfavorable factor tempFi here, and it also does so in the
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
         ''' strips. Each source has its own Try, so a failure in one counts as zero and the others
         ''' still add.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
+        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of SurchargeCalculations.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
             Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
             Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the horizontal stress from each load type. As with the vertical sum, a failing
         ''' source counts as zero.
         ''' </summary>
-        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
+        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of SurchargeCalculations.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
 
             Dim SXbuildings As Double
             Dim SXfooting As Double

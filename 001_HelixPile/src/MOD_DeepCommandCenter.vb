@@ -200,7 +200,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         End Sub
 
         ''' <summary> Add a new Surface Surcharge to the List. </summary>
-        Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge),
+        Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of SurchargeCalculations.Surcharge),
                                MyX1 As Double, MyY1 As Double, MyX2 As Double, MyY2 As Double,
                                MyQz As Double, MyQx As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef StageCur As Integer)
 
@@ -211,7 +211,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
             Dim i As Integer
             'Create a new surcharge on list
-            MySUR.Add(New MOD_Surcharges.Surcharge)
+            MySUR.Add(New SurchargeCalculations.Surcharge)
             i = MySUR.Count - 1
             ' Name holds the list index at the moment of creation.
             MySUR(i).Name = i
@@ -237,13 +237,13 @@ Public DeepCommandCenter As New DeepCommandCenters
             ' Writes indexes 0 through nStages, so RedimPreserveStages(nStages) must leave nStages
             ' + 1 entries in Q.
             For j = 0 To nStages
-                MySUR(i).Q(j).qX1 = MyQx
-                MySUR(i).Q(j).qX2 = MyQx
-                MySUR(i).Q(j).qZ1 = MyQz
-                MySUR(i).Q(j).qZ2 = MyQz
+                MySUR(i).Stages(j).qX1 = MyQx
+                MySUR(i).Stages(j).qX2 = MyQx
+                MySUR(i).Stages(j).qZ1 = MyQz
+                MySUR(i).Stages(j).qZ2 = MyQz
                 ' Every stage starts inactive. Activation is decided only by the ActivateSurcharge
                 ' call below.
-                MySUR(i).Q(j).IsActive = False
+                MySUR(i).Stages(j).IsActive = False
             Next
 
             'Adjust the surface surcharge points

@@ -388,7 +388,7 @@ Partial Module MOD_DesignSection
                     DesignSectionStageBlockICO = 0
                     ' Surcharge activity is stored per stage in Q(i1). Icon 58 marks a load on the
                     ' wall, 57 one elsewhere, and a removal takes 0.
-                    If DS(i).Surcharges.Item(i6).Q(i1).IsActive = True Then
+                    If DS(i).Surcharges.Item(i6).Stages(i1).IsActive = True Then
                         If DS(i).Surcharges(i6).IsOnWall = True Then
                             DesignSectionStageBlockICO = 58
                         Else
@@ -524,14 +524,14 @@ Partial Module MOD_DesignSection
     Public Function Get_SurchargeStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection) As String
         Dim b As String
         If i1 = 0 Then
-            If DS(i).Surcharges(i6).Q(i1).IsActive = True Then
-                b = "ADD Surcharge: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).Surcharges(i6).Q(i1).qZ1, 3)) + " qX= " + CStr(Math.Round(DS(i).Surcharges(i6).Q(i1).qX1, 3))
+            If DS(i).Surcharges(i6).Stages(i1).IsActive = True Then
+                b = "ADD Surcharge: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).Surcharges(i6).Stages(i1).qZ1, 3)) + " qX= " + CStr(Math.Round(DS(i).Surcharges(i6).Stages(i1).qX1, 3))
             End If
         Else
             b = ""
-            If DS(i).Surcharges(i6).Q(i1).IsActive <> DS(i).Surcharges(i6).Q(i1 - 1).IsActive Then
-                If DS(i).Surcharges(i6).Q(i1).IsActive = True Then
-                    b = "ADD Surcharge: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).Surcharges(i6).Q(i1).qZ1, 3)) + " qX= " + CStr(Math.Round(DS(i).Surcharges(i6).Q(i1).qX1, 3))
+            If DS(i).Surcharges(i6).Stages(i1).IsActive <> DS(i).Surcharges(i6).Stages(i1 - 1).IsActive Then
+                If DS(i).Surcharges(i6).Stages(i1).IsActive = True Then
+                    b = "ADD Surcharge: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).Surcharges(i6).Stages(i1).qZ1, 3)) + " qX= " + CStr(Math.Round(DS(i).Surcharges(i6).Stages(i1).qX1, 3))
                 Else
                     b = "REMOVE Surcharge: " + CStr(i6)
                 End If

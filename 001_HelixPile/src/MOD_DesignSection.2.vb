@@ -197,7 +197,7 @@ Partial Module MOD_DesignSection
             DS2.Surcharges.Clear()
             If DS1.Surcharges.Count > 0 Then
                 For i = 0 To DS1.Surcharges.Count - 1
-                    Dim SU1 As New MOD_Surcharges.Surcharge
+                    Dim SU1 As New SurchargeCalculations.Surcharge
                     DS1.Surcharges(i).Copy(SU1)
                     DS2.Surcharges.Add(SU1)
                 Next
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
         End Try
 
     End Sub
-    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of SurchargeCalculations.Surcharge), ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
         ' Each surcharge is drawn in its own Try, so one failure does not stop the rest.
         ' Surcharges on the wall are not drawn here.
@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
         Next
 
     End Sub
-    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As MOD_Surcharges.Surcharge, ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As SurchargeCalculations.Surcharge, ByRef ST() As StageListHelpers.StageSettings, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim ScaleR As Double = SCLload
         Dim LineSize As Integer = 8
         Dim MyPen As New Pen(Color.DimGray)
@@ -314,9 +314,9 @@ Partial Module MOD_DesignSection
 
         MyPen.Width = 1
         iXo = Xo + (MySU.X1 - StartX) * x1 * ScaleX
-        iYo = Yo + (MySU.Q(0).Z1 - StartY) * y1 * ScaleY
+        iYo = Yo + (MySU.Stages(0).Z1 - StartY) * y1 * ScaleY
         MyPen.Color = Color.Red
-        If MySU.Q(MyStage).IsActive = False Then
+        If MySU.Stages(MyStage).IsActive = False Then
             MyPen.Color = Color.DimGray
             HatchBrush.Color = Color.DimGray
         End If
@@ -332,19 +332,19 @@ Partial Module MOD_DesignSection
             Dim qH(0) As Double
             Dim qV(0) As Double
             SU(0) = MySU.X1
-            SZ(0) = MySU.Q(MyStage).Z1
-            qH(0) = MySU.Q(MyStage).qX1
-            qV(0) = MySU.Q(MyStage).qZ1
+            SZ(0) = MySU.Stages(MyStage).Z1
+            qH(0) = MySU.Stages(MyStage).qX1
+            qV(0) = MySU.Stages(MyStage).qZ1
             n = ST(MyStage).LeftSurface.GetUpperBound(0)
             Try
                 ' Vertical load varies linearly from qZ1 at X1 to qZ2 at X2. For example, qZ1 =
                 ' 10, qZ2 = 20, X1 = 0 and X2 = 5 give minc = 2, so the load at x = 2 is 14.
-                minc = (MySU.Q(MyStage).qZ2 - MySU.Q(MyStage).qZ1) / (MySU.X2 - MySU.X1)
+                minc = (MySU.Stages(MyStage).qZ2 - MySU.Stages(MyStage).qZ1) / (MySU.X2 - MySU.X1)
             Catch ex As Exception
                 minc = 0
             End Try
             Try
-                ms = (MySU.Q(MyStage).qX2 - MySU.Q(MyStage).qX1) / (MySU.X2 - MySU.X1)
+                ms = (MySU.Stages(MyStage).qX2 - MySU.Stages(MyStage).qX1) / (MySU.X2 - MySU.X1)
             Catch ex As Exception
                 ms = 0
             End Try
@@ -362,8 +362,8 @@ Partial Module MOD_DesignSection
                     ReDim Preserve qV(j)
                     SU(j) = Xin
                     SZ(j) = Zin
-                    qV(j) = MySU.Q(MyStage).qZ1 + minc * (Xin - MySU.X1)
-                    qH(j) = MySU.Q(MyStage).qX1 + ms * (Xin - MySU.X1)
+                    qV(j) = MySU.Stages(MyStage).qZ1 + minc * (Xin - MySU.X1)
+                    qH(j) = MySU.Stages(MyStage).qX1 + ms * (Xin - MySU.X1)
                 End If
             Next
             ' The closing point uses the surcharge's own Z2 rather than the profile, as the first
@@ -374,16 +374,16 @@ Partial Module MOD_DesignSection
             ReDim Preserve qH(j)
             ReDim Preserve qV(j)
             SU(j) = MySU.X2
-            SZ(j) = MySU.Q(MyStage).Z2
-            qV(j) = MySU.Q(MyStage).qZ2
-            qH(j) = MySU.Q(MyStage).qX2
+            SZ(j) = MySU.Stages(MyStage).Z2
+            qV(j) = MySU.Stages(MyStage).qZ2
+            qH(j) = MySU.Stages(MyStage).qX2
             ' Tip and base start at the first point, so the first connecting lines have zero
             ' length.
             PrevTipX = Xo + (SU(0) - StartX) * x1 * ScaleX
             PrevTipY = Yo + (SZ(0) - StartY) * y1 * ScaleY
             PrevBaseX = PrevTipX
             PrevBaseY = PrevTipY
-            If MySU.Q(MyStage).IsActive = True Then
+            If MySU.Stages(MyStage).IsActive = True Then
                 MyPen.Color = Color.Red
                 MyPen.Width = 2
                 MyPen.DashStyle = Drawing2D.DashStyle.Solid
@@ -430,8 +430,8 @@ Partial Module MOD_DesignSection
                         Zin = SZ(i) + minC2 * (m - SU(i))
                         iXo = Xo + (m - StartX) * x1 * ScaleX
                         iYo = Yo + (Zin - StartY) * y1 * ScaleY
-                        qZin = MySU.Q(MyStage).qZ1 + minc * (m - MySU.X1)
-                        qXin = MySU.Q(MyStage).qX1 + ms * (m - MySU.X1)
+                        qZin = MySU.Stages(MyStage).qZ1 + minc * (m - MySU.X1)
+                        qXin = MySU.Stages(MyStage).qX1 + ms * (m - MySU.X1)
 
                         i2Xo = iXo - qXin * ScaleR
                         i2Yo = iYo - qZin * ScaleR

@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 
 Partial Module MOD_DesignSection
-    Public Sub DrawSurcharge(ByRef g As Graphics, MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, MyColor As Color)
+    Public Sub DrawSurcharge(ByRef g As Graphics, MySU As SurchargeCalculations.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, MyColor As Color)
         Dim i As Integer
         Dim x2 As Integer
         Dim y2 As Integer
@@ -32,10 +32,10 @@ Partial Module MOD_DesignSection
         MyP.Width = 1
 
         x0 = CInt(Xo + (MySU.X1 - Xmin) * xSign * ScaleX)
-        y0 = CInt(Yo + (MySU.Q(0).Z1 - Ymin) * ySign * ScaleY)
+        y0 = CInt(Yo + (MySU.Stages(0).Z1 - Ymin) * ySign * ScaleY)
 
         MyP.Color = MyColor
-        If MySU.Q(MyStage).IsActive = False Then MyP.Color = Color.DimGray : MySB.Color = Color.DimGray
+        If MySU.Stages(MyStage).IsActive = False Then MyP.Color = Color.DimGray : MySB.Color = Color.DimGray
         If ShowTransparentB = True Then
             ' Only the alpha changes and the RGB is kept. TranLevel must be 0 to 255, or
             ' Color.FromArgb throws.
@@ -52,15 +52,15 @@ Partial Module MOD_DesignSection
 
 
             MyDX(0) = MySU.X1
-            MyDy(0) = MySU.Q(MyStage).Z1
-            MyDqX(0) = MySU.Q(MyStage).qX1
-            MyDQZ(0) = MySU.Q(MyStage).qZ1
+            MyDy(0) = MySU.Stages(MyStage).Z1
+            MyDqX(0) = MySU.Stages(MyStage).qX1
+            MyDQZ(0) = MySU.Stages(MyStage).qZ1
 
 
             MyDX(1) = MySU.X2
-            MyDy(1) = MySU.Q(MyStage).Z2
-            MyDQZ(1) = MySU.Q(MyStage).qZ2
-            MyDqX(1) = MySU.Q(MyStage).qX2
+            MyDy(1) = MySU.Stages(MyStage).Z2
+            MyDQZ(1) = MySU.Stages(MyStage).qZ2
+            MyDqX(1) = MySU.Stages(MyStage).qX2
 
             x10 = CInt(Xo + (MyDX(0) - Xmin) * xSign * ScaleX)
             y10 = CInt(Yo + (MyDy(0) - Ymin) * ySign * ScaleY)
@@ -71,7 +71,7 @@ Partial Module MOD_DesignSection
 
             ' Active loads draw solid 2 px in MyColor, inactive ones dashed 1 px grey.
             ' Transparency is applied again because the colour was just reset.
-            If MySU.Q(MyStage).IsActive = True Then
+            If MySU.Stages(MyStage).IsActive = True Then
                 MyP.Color = MyColor
                 MyP.Width = 2
                 MyP.DashStyle = Drawing2D.DashStyle.Solid
@@ -140,7 +140,7 @@ Partial Module MOD_DesignSection
 
 
     End Sub
-    Public Sub DrawWallSurcharge(ByRef g As Graphics, ByRef MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawWallSurcharge(ByRef g As Graphics, ByRef MySU As SurchargeCalculations.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim x2 As Integer
         Dim y2 As Integer
         Dim x1 As Integer
@@ -169,10 +169,10 @@ Partial Module MOD_DesignSection
         MyP.Width = 1
 
         x0 = CInt(Xo + (MySU.X1 - Xmin) * xSign * ScaleX)
-        y0 = CInt(Yo + (MySU.Q(0).Z1 - Ymin) * ySign * ScaleY)
+        y0 = CInt(Yo + (MySU.Stages(0).Z1 - Ymin) * ySign * ScaleY)
 
         MyP.Color = Color.Red
-        If MySU.Q(MyStage).IsActive = False Then MyP.Color = Color.DimGray : MySB.Color = Color.DimGray
+        If MySU.Stages(MyStage).IsActive = False Then MyP.Color = Color.DimGray : MySB.Color = Color.DimGray
         If ShowTransparentB = True Then
             MyP.Color = Color.FromArgb(TranLevel, MyP.Color.R, MyP.Color.G, MyP.Color.B)
             MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
@@ -188,9 +188,9 @@ Partial Module MOD_DesignSection
 
 
             MyDX(0) = MySU.X1
-            MyDy(0) = MySU.Q(MyStage).Z1
-            MyDqX(0) = MySU.Q(MyStage).qX1
-            MyDQZ(0) = MySU.Q(MyStage).qZ1
+            MyDy(0) = MySU.Stages(MyStage).Z1
+            MyDqX(0) = MySU.Stages(MyStage).qX1
+            MyDQZ(0) = MySU.Stages(MyStage).qZ1
 
 
             PATTERN_COUNTER = 1
@@ -202,9 +202,9 @@ Partial Module MOD_DesignSection
             ReDim Preserve MyDQZ(PATTERN_COUNTER)
 
             MyDX(PATTERN_COUNTER) = MySU.X2
-            MyDy(PATTERN_COUNTER) = MySU.Q(MyStage).Z2
-            MyDQZ(PATTERN_COUNTER) = MySU.Q(MyStage).qZ2
-            MyDqX(PATTERN_COUNTER) = MySU.Q(MyStage).qX2
+            MyDy(PATTERN_COUNTER) = MySU.Stages(MyStage).Z2
+            MyDQZ(PATTERN_COUNTER) = MySU.Stages(MyStage).qZ2
+            MyDqX(PATTERN_COUNTER) = MySU.Stages(MyStage).qX2
 
             x10 = CInt(Xo + (MyDX(0) - Xmin) * xSign * ScaleX)
             y10 = CInt(Yo + (MyDy(0) - Ymin) * ySign * ScaleY)
@@ -212,7 +212,7 @@ Partial Module MOD_DesignSection
             x2 = x10
             y2 = y10
 
-            If MySU.Q(MyStage).IsActive = True Then
+            If MySU.Stages(MyStage).IsActive = True Then
                 MyP.Color = Color.Red
                 MyP.Width = 2
                 MyP.DashStyle = Drawing2D.DashStyle.Solid

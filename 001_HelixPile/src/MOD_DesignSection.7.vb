@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
 #End Region
 #Region "surcharge"
 
-    Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
+    Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of SurchargeCalculations.Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
             MOD_3D_Project.DesignSections(nSectionCur).Nstages = MOD_3D_Project.DesignSections(nSectionCur).Stages.Count - 1
             Dim idot As Integer
             Dim nStages1, StageCur As Integer
@@ -166,7 +166,7 @@ Partial Module MOD_DesignSection
             nStages1 = MOD_3D_Project.DesignSections(nSectionCur).Nstages
             StageCur = MOD_3D_Project.DesignSections(nSectionCur).CurrentStage
 
-            Dim NS As New MOD_Surcharges.Surcharge
+            Dim NS As New SurchargeCalculations.Surcharge
             Dim inew As Integer
             inew = MySUR.Count
             ' The name is the index the surcharge will have once it is added at the end of the
@@ -188,11 +188,11 @@ Partial Module MOD_DesignSection
             NS.IsElastic = True
             NS.IsOnWall = False
             NS.KeepBehindWall = False
-            Dim QQ As MOD_Surcharges.SurchargeStageParameters
+            Dim QQ As SurchargeCalculations.SurchargeStageParameters
 
 
             For idot = 0 To nStages1
-                QQ = New MOD_Surcharges.SurchargeStageParameters
+                QQ = New SurchargeCalculations.SurchargeStageParameters
                 QQ.qX1 = MyQx
                 QQ.qX2 = MyQx
                 QQ.qZ1 = MyQz
@@ -216,21 +216,21 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Resets the list to a single surcharge with stage data sized to the section's stages.
     ''' </summary>
-    Public Sub RedimMySurcharges(ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub RedimMySurcharges(ByRef SUR As List(Of SurchargeCalculations.Surcharge), ByRef DS As SummaryTableBuilder.DesignSection)
         SUR.Clear()
         Dim nStages1 As Integer
         nStages1 = DS.Stages.Count - 1
-        SUR.Add(New MOD_Surcharges.Surcharge)
+        SUR.Add(New SurchargeCalculations.Surcharge)
         SUR(0).CreateStages(nStages1)
     End Sub
-    Public Sub Redim_SurchargeNstages(ByRef SUR As MOD_Surcharges.Surcharge, ByVal Nstages As Integer)
+    Public Sub Redim_SurchargeNstages(ByRef SUR As SurchargeCalculations.Surcharge, ByVal Nstages As Integer)
         SUR.RedimPreserveStages(Nstages)
     End Sub
     ''' <summary>
     ''' For each stage, sets Z1 and Z2 to the ground elevation under X1 and X2 on that stage's
     ''' surface. MyS.Q needs at least as many entries as MyST.
     ''' </summary>
-    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub AdjustSurfaceSurcharge(ByRef MyS As SurchargeCalculations.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim JS As Integer
 
         Dim nStages1 As Integer
@@ -242,24 +242,24 @@ Partial Module MOD_DesignSection
                 MyS.X1 = MyST(JS).LeftSurface(0).X
                 MyS.X2 = MyST(JS).LeftSurface(MyST(JS).LeftSurface.GetUpperBound(0)).X
             End If
-            MyS.Q(JS).Z1 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X1)
-            MyS.Q(JS).Z2 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X2)
+            MyS.Stages(JS).Z1 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X1)
+            MyS.Stages(JS).Z2 = SurfaceElevationAtX(MyST(JS).LeftSurface, MyS.X2)
         Next JS
 
     End Sub
 
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef MySTR() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As SurchargeCalculations.Surcharge, ByRef MyST() As StageListHelpers.StageSettings, ByRef MySTR() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
 
     End Sub
     ''' <summary>
     ''' Sets stages N1 to N2 inclusive. An index outside Q is skipped silently instead of raising an
     ''' error.
     ''' </summary>
-    Public Sub ActivateSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
+    Public Sub ActivateSurcharge(ByRef MyS As SurchargeCalculations.Surcharge, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
         Dim k As Integer
         For k = N1 To N2
             Try
-                MyS.Q(k).IsActive = MyVal
+                MyS.Stages(k).IsActive = MyVal
             Catch ex As Exception
             End Try
         Next k

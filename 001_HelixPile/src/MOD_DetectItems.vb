@@ -126,7 +126,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
+    Public Function DetectSurfaceSurcharge(ByRef MySU As SurchargeCalculations.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim imem As Integer
         Dim R As Double
         Dim DistP As Double
@@ -147,7 +147,7 @@ Module MOD_DetectItems
                 ' Builds a polyline from the surcharge start, each stage surface point whose X
                 ' lies within [X1, X2] in stored order, and the surcharge end.
                 Dim xC() As Double = New Double() {MySU.X1}
-                Dim yC() As Double = New Double() {MySU.Q(MyStage).Z1}
+                Dim yC() As Double = New Double() {MySU.Stages(MyStage).Z1}
 
                 For imem = 0 To DS.Stages(MyStage).LeftSurface.GetUpperBound(0) - 1
                     Dim Xe As Double = DS.Stages(MyStage).LeftSurface(imem).X
@@ -164,7 +164,7 @@ Module MOD_DetectItems
                 ReDim Preserve xC(nPoints)
                 ReDim Preserve yC(nPoints)
                 xC(nPoints) = MySU.X2
-                yC(nPoints) = MySU.Q(MyStage).Z2
+                yC(nPoints) = MySU.Stages(MyStage).Z2
                 For imem = 0 To nPoints - 1
                     Try
                         ' Consecutive points with the same X get slope 0 rather than dividing by
@@ -194,7 +194,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
+    Public Function DetectSurcharge(ByVal MySU As SurchargeCalculations.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim i As Integer
         Dim R As Double
         Dim dY As Double = 1
@@ -207,9 +207,9 @@ Module MOD_DetectItems
                 Dim xC(1) As Double
                 Dim yC(1) As Double
                 xC(0) = MySU.X1
-                yC(0) = MySU.Q(MyStage).Z1
+                yC(0) = MySU.Stages(MyStage).Z1
                 xC(1) = MySU.X2
-                yC(1) = MySU.Q(MyStage).Z2
+                yC(1) = MySU.Stages(MyStage).Z2
                 i = 0
                 Try
                     DistP = (yC(i + 1) - yC(i)) / (xC(i + 1) - xC(i))
@@ -224,7 +224,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectWallSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
+    Public Function DetectWallSurcharge(ByVal MySU As SurchargeCalculations.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim dY As Double = 1
         If DS.Geometry.UnitSystem = 2 Then dY = 0.3
         Dim IsFound As Boolean = False
@@ -234,16 +234,16 @@ Module MOD_DetectItems
             ' hit.
             If MySU.X1 <= X + dY And MySU.X1 >= X - dY Then
                 Dim xC() As Double = New Double() {MySU.X1}
-                Dim yC() As Double = New Double() {MySU.Q(MyStage).Z1}
+                Dim yC() As Double = New Double() {MySU.Stages(MyStage).Z1}
                 nPoints += 1
                 ReDim Preserve xC(nPoints)
                 Dim yD() As Double = yC
                 ReDim Preserve yD(nPoints)
                 xC(nPoints) = MySU.X2
-                yD(nPoints) = MySU.Q(MyStage).Z2
+                yD(nPoints) = MySU.Stages(MyStage).Z2
 
                 ' A hit needs Z1 >= Z2, with Z1 as the top.
-                If Y <= MySU.Q(MyStage).Z1 And Y >= MySU.Q(MyStage).Z2 Then
+                If Y <= MySU.Stages(MyStage).Z1 And Y >= MySU.Stages(MyStage).Z2 Then
                     IsFound = True
                 End If
             End If

@@ -97,8 +97,8 @@ Module MOD_NewDrawingFunctions
             End If
             Try
                 For n = 0 To .Surcharges.Count - 1
-                    If .Surcharges(n).DetectPath.IsEnabled = True Then
-                        g.DrawPath(myP, .Surcharges(n).DetectPath.Path)
+                    If .Surcharges(n).ExtraParameters.IsEnabled = True Then
+                        g.DrawPath(myP, .Surcharges(n).ExtraParameters.Path)
                     End If
                 Next n
             Catch ex As Exception
@@ -212,10 +212,10 @@ Module MOD_NewDrawingFunctions
         Try
             For i = 0 To DS.Surcharges.Count - 1
                 Try
-                    DS.Surcharges(i).DetectPath.GenerateFromSurcharge(DS.Surcharges(i), DS.Stages, MyN, MyG, MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
+                    DS.Surcharges(i).ExtraParameters.GenerateFromSurcharge(DS.Surcharges(i), DS.Stages, MyN, MyG, MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).ExtraParameters)
                 Catch ex As Exception
-                    DS.Surcharges(i).DetectPath = New PathDetection.PathShape(nDES, 0, 0, 0)
-                    DS.Surcharges(i).DetectPath.GenerateFromSurcharge(DS.Surcharges(i), DS.Stages, MyN, MyG, MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
+                    DS.Surcharges(i).ExtraParameters = New PathDetection.PathShape(nDES, 0, 0, 0)
+                    DS.Surcharges(i).ExtraParameters.GenerateFromSurcharge(DS.Surcharges(i), DS.Stages, MyN, MyG, MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).ExtraParameters)
                 End Try
             Next i
         Catch ex As Exception
@@ -490,28 +490,28 @@ Module MOD_NewDrawingFunctions
     ''' <summary>
     ''' Applies the same exclusive selection to surcharges.
     ''' </summary>
-    Public Function DetectSurchargePixel(ByRef MySP As List(Of MOD_Surcharges.Surcharge), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectSurchargePixel(ByRef MySP As List(Of SurchargeCalculations.Surcharge), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
             nmax = MySP.Count - 1
             Dim CurentState(nmax) As Boolean
             For n = 0 To nmax
-                CurentState(n) = MySP(n).DetectPath.IsEnabled
-                MySP(n).DetectPath.IsEnabled = False
+                CurentState(n) = MySP(n).ExtraParameters.IsEnabled
+                MySP(n).ExtraParameters.IsEnabled = False
             Next n
             For n = 0 To nmax
                 Try
-                    If MySP(n).DetectPath.IsDetected(MyX, MyY) = True Then
+                    If MySP(n).ExtraParameters.IsDetected(MyX, MyY) = True Then
                         SelPileIndex = n
-                        MySP(n).DetectPath.IsEnabled = True
+                        MySP(n).ExtraParameters.IsEnabled = True
                         Exit For
                     End If
                 Catch ex As Exception
                 End Try
             Next n
             For n = 0 To nmax
-                If CurentState(n) <> MySP(n).DetectPath.IsEnabled Then
+                If CurentState(n) <> MySP(n).ExtraParameters.IsEnabled Then
                     ChangeHasOccured = True
                     Exit For
                 End If

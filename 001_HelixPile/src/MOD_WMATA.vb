@@ -274,7 +274,7 @@ Module MOD_WMATA
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
@@ -284,7 +284,7 @@ Module MOD_WMATA
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As SurchargeCalculations.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
@@ -301,11 +301,11 @@ Module MOD_WMATA
             Dim Yload As Double
             ' Strip edge index 1 is the load point on the DR_SIDE <= 0 side, index 0 on the other.
             If DR_SIDE <= 0 Then
-                Xload = S.x(1)
-                Yload = S.z(1, MyN)
+                Xload = S.GetX(1)
+                Yload = S.GetZ(1, MyN)
             Else
-                Xload = S.x(0)
-                Yload = S.z(0, MyN)
+                Xload = S.GetX(0)
+                Yload = S.GetZ(0, MyN)
             End If
 
             Dim X_FROM_WALL_LINEARLOAD As Double

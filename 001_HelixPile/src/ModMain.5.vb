@@ -886,14 +886,14 @@ Partial Module ModMain
         If IncludeStripLoadsB Then
             Try
                 For i = 0 To DS.Surcharges.Count - 1
-                    Pmax = Math.Max(Pmax, DS.Surcharges.Item(i).Q(MyN).qX1)
-                    Qmax = Math.Max(Qmax, DS.Surcharges.Item(i).Q(MyN).qZ1)
-                    Pmin = Math.Min(Pmin, DS.Surcharges.Item(i).Q(MyN).qX1)
-                    Qmin = Math.Min(Qmin, DS.Surcharges.Item(i).Q(MyN).qZ1)
-                    Pmax = Math.Max(Pmax, DS.Surcharges.Item(i).Q(MyN).qX2)
-                    Qmax = Math.Max(Qmax, DS.Surcharges.Item(i).Q(MyN).qZ2)
-                    Pmin = Math.Min(Pmin, DS.Surcharges.Item(i).Q(MyN).qX2)
-                    Qmin = Math.Min(Qmin, DS.Surcharges.Item(i).Q(MyN).qZ2)
+                    Pmax = Math.Max(Pmax, DS.Surcharges.Item(i).Stages(MyN).qX1)
+                    Qmax = Math.Max(Qmax, DS.Surcharges.Item(i).Stages(MyN).qZ1)
+                    Pmin = Math.Min(Pmin, DS.Surcharges.Item(i).Stages(MyN).qX1)
+                    Qmin = Math.Min(Qmin, DS.Surcharges.Item(i).Stages(MyN).qZ1)
+                    Pmax = Math.Max(Pmax, DS.Surcharges.Item(i).Stages(MyN).qX2)
+                    Qmax = Math.Max(Qmax, DS.Surcharges.Item(i).Stages(MyN).qZ2)
+                    Pmin = Math.Min(Pmin, DS.Surcharges.Item(i).Stages(MyN).qX2)
+                    Qmin = Math.Min(Qmin, DS.Surcharges.Item(i).Stages(MyN).qZ2)
                 Next i
             Catch ex As Exception
 

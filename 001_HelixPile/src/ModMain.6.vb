@@ -38,14 +38,14 @@ Partial Module ModMain
         If IncludeStripLoadsB Then
             Try
                 For k = 0 To DS.Surcharges.Count - 1
-                    MaxPx = Max(MaxPx, DS.Surcharges(k).Q(MyN).qX1)
-                    MaxPz = Max(MaxPz, DS.Surcharges(k).Q(MyN).qZ1)
-                    MinPx = Min(MinPx, DS.Surcharges(k).Q(MyN).qX1)
-                    MinPz = Min(MinPz, DS.Surcharges(k).Q(MyN).qZ1)
-                    MaxPx = Max(MaxPx, DS.Surcharges(k).Q(MyN).qX2)
-                    MaxPz = Max(MaxPz, DS.Surcharges(k).Q(MyN).qZ2)
-                    MinPx = Min(MinPx, DS.Surcharges(k).Q(MyN).qX2)
-                    MinPz = Min(MinPz, DS.Surcharges(k).Q(MyN).qZ2)
+                    MaxPx = Max(MaxPx, DS.Surcharges(k).Stages(MyN).qX1)
+                    MaxPz = Max(MaxPz, DS.Surcharges(k).Stages(MyN).qZ1)
+                    MinPx = Min(MinPx, DS.Surcharges(k).Stages(MyN).qX1)
+                    MinPz = Min(MinPz, DS.Surcharges(k).Stages(MyN).qZ1)
+                    MaxPx = Max(MaxPx, DS.Surcharges(k).Stages(MyN).qX2)
+                    MaxPz = Max(MaxPz, DS.Surcharges(k).Stages(MyN).qZ2)
+                    MinPx = Min(MinPx, DS.Surcharges(k).Stages(MyN).qX2)
+                    MinPz = Min(MinPz, DS.Surcharges(k).Stages(MyN).qZ2)
                 Next
             Catch ex As Exception
             End Try
@@ -241,7 +241,7 @@ Partial Module ModMain
             Next
         Next
     End Sub
-    Public Sub Recheck_SurchargeXY(ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub Recheck_SurchargeXY(ByRef S As List(Of SurchargeCalculations.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         ' The bounds come from the first and last surface points, so X is taken to be in ascending
         ' order.
@@ -313,7 +313,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of MOD_Surcharges.Surcharge), ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of SurchargeCalculations.Surcharge), ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim MyU As Integer = MyST.GetUpperBound(0)
         Dim index As Integer
         ' The flags all start False.

@@ -421,7 +421,7 @@ Partial Module ModMain
     ''' Each surcharge copies its own stage data, with MyN1 as the source stage and MyN2 as the
     ''' target. An empty list does nothing.
     ''' </summary>
-    Public Sub CopyStage_Surcharges(ByRef S As List(Of MOD_Surcharges.Surcharge), MyN1 As Integer, MyN2 As Integer)
+    Public Sub CopyStage_Surcharges(ByRef S As List(Of SurchargeCalculations.Surcharge), MyN1 As Integer, MyN2 As Integer)
         Dim i As Integer
         For i = 0 To S.Count - 1
             S(i).CopyStage(MyN1, MyN2)

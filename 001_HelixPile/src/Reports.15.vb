@@ -325,7 +325,7 @@ Partial Module Reports
 #End Region
 
 #Region "surcharge"
-        Private Shared Function surchargeReport(ByRef load As MOD_Surcharges.Surcharge, index As Integer) As XtraReport
+        Private Shared Function surchargeReport(ByRef load As SurchargeCalculations.Surcharge, index As Integer) As XtraReport
             Try
 
                 Dim rep = New XtraReport()
@@ -373,8 +373,8 @@ Partial Module Reports
                 Dim invalida = strings.SelectSingleNode("Str264").InnerText
 
                 ' Ten columns match the ten widths in colWidth. Rows are two header rows plus one
-                ' per entry in Q, so the stage count here comes from Q.
-                Dim cells(9, load.Q.Count + 1) As String
+                ' per entry in Stages, so the stage count here comes from Stages.
+                Dim cells(9, load.Stages.Count + 1) As String
                 cells(0, 0) = "Stage No"
                 cells(1, 0) = "Active"
                 cells(2, 0) = "X1"
@@ -397,24 +397,24 @@ Partial Module Reports
                 cells(9, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
 
 
-                For i = 0 To load.Q.Count - 1
+                For i = 0 To load.Stages.Count - 1
                     cells(0, i + 2) = i.ToString
 
-                    cells(1, i + 2) = IIf(load.Q(i).IsActive, valida, invalida)
+                    cells(1, i + 2) = IIf(load.Stages(i).IsActive, valida, invalida)
 
                     cells(2, i + 2) = load.X1
-                    cells(3, i + 2) = load.Q(i).Z1
-                    cells(4, i + 2) = load.Q(i).qX1
-                    cells(5, i + 2) = load.Q(i).qZ1
+                    cells(3, i + 2) = load.Stages(i).Z1
+                    cells(4, i + 2) = load.Stages(i).qX1
+                    cells(5, i + 2) = load.Stages(i).qZ1
 
                     cells(6, i + 2) = load.X2
-                    cells(7, i + 2) = load.Q(i).Z1
-                    cells(8, i + 2) = load.Q(i).qX1
-                    cells(9, i + 2) = load.Q(i).qZ1
+                    cells(7, i + 2) = load.Stages(i).Z1
+                    cells(8, i + 2) = load.Stages(i).qX1
+                    cells(9, i + 2) = load.Stages(i).qZ1
                 Next
                 ' The row count must equal the second dimension of cells, which is Q.Count plus
                 ' the two header rows.
-                Dim t = Utils.createTable(load.Q.Count + 2, 8, colWidth, cells, BorderSide.All, TABLE_FONT, Color.Black, TABLE_BACKCOLOR1, TABLE_BACKCOLOR2, 2, TABLE_HEAD_BACKCOLOR)
+                Dim t = Utils.createTable(load.Stages.Count + 2, 8, colWidth, cells, BorderSide.All, TABLE_FONT, Color.Black, TABLE_BACKCOLOR1, TABLE_BACKCOLOR2, 2, TABLE_HEAD_BACKCOLOR)
                 t.Top = 0 + top
                 t.Left = 0
                 band.Controls.Add(t)

@@ -31,7 +31,7 @@ Partial Module Reports
                 For i = 0 To myloads.Count - 1
                     ' Each surcharge gets its own subreport, with its zero-based position passed
                     ' along.
-                    rb.addSubreport(0, SurchargeCalculations.surcharge(myloads(i), i))
+                    rb.addSubreport(0, surchargeReport(myloads(i), i))
                 Next
                 rb.addLines(0, ReportContent.getBlock("SurchargeLoads", "legend"), SubReport.SECTION_TEXT_FONT)
 

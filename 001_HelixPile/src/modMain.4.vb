@@ -423,7 +423,7 @@ Partial Module ModMain
     ''' ends are included, so a point on a shared edge collects from both. Each adds
     ''' Find_VALinBetweenX of qZ1 at X1 and qZ2 at X2, taken at X.
     ''' </summary>
-    Public Function QfieldSuchargesAtX(ByRef MyN As Integer, ByRef X As Double, ByRef S As List(Of MOD_Surcharges.Surcharge)) As Double
+    Public Function QfieldSuchargesAtX(ByRef MyN As Integer, ByRef X As Double, ByRef S As List(Of SurchargeCalculations.Surcharge)) As Double
 
         Dim I As Integer
         Dim addP As Double
@@ -434,12 +434,12 @@ Partial Module ModMain
 
             Dim cnt1 As Integer = S.Count - 1
             For I = 0 To cnt1
-                If S(I).Q(MyN).IsActive Then
+                If S(I).Stages(MyN).IsActive Then
 
                     'for now only surface field surcharges
                     If S(I).IsSurface And S(I).IsFieldSurcharge Then
                         If X >= S(I).X1 And X <= S(I).X2 Then
-                            addP = Find_VALinBetweenX(X, S(I).X1, S(I).Q(MyN).qZ1, S(I).X2, S(I).Q(MyN).qZ2)
+                            addP = Find_VALinBetweenX(X, S(I).X1, S(I).Stages(MyN).qZ1, S(I).X2, S(I).Stages(MyN).qZ2)
                             sumP += addP
                         End If
                     End If
