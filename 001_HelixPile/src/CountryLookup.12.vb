@@ -269,9 +269,9 @@ Partial Module CountryLookup
             End Try
 
             Try
-                If Me.Slots IsNot Nothing Then
-                    For j As Int32 = BinaryResources.GetInt(1) To Me.Slots.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                        Me.Slots(j).ModifyUnits(sc, IsKG)
+                If Me.SecondaryLoadTests IsNot Nothing Then
+                    For j As Int32 = BinaryResources.GetInt(1) To Me.SecondaryLoadTests.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        Me.SecondaryLoadTests(j).ModifyUnits(sc, IsKG)
                     Next
 
                 End If

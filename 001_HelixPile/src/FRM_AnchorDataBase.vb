@@ -239,7 +239,7 @@ Public Class FRM_AnchorDataBase
         PassToTB(TB)
     End Sub
 
-    Private Sub PassToTB(ByRef TB As MOD_Tiebacks.Tieback)
+    Private Sub PassToTB(ByRef TB As Calculations.Tieback)
 
         Dim I3 As Integer
         I3 = 0

@@ -118,7 +118,7 @@ Partial Module MOD_DesignSection
         End If
 
     End Sub
-    Public Sub DrawTieback(ByRef g As Graphics, MySP As ModMain.Support, MyTB As MOD_Tiebacks.Tieback, MyStage As Integer, Xo As Integer, Yo As Integer,
+    Public Sub DrawTieback(ByRef g As Graphics, MySP As ModMain.Support, MyTB As Calculations.Tieback, MyStage As Integer, Xo As Integer, Yo As Integer,
                        ByRef MyG As GraphDrawing2.GraphSettings,
                            MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
                        ByRef MyFont As System.Drawing.Font)

@@ -28,7 +28,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Public TorqueRating As Double
         Public UseTorqueRatingMethod As Boolean   'if TRUE, Qtq value is used. If false, it will be the Kt * time factor method
         Public ElasticModification As Double
-        Public MyTB As MOD_Tiebacks.Tieback
+        Public MyTB As Calculations.Tieback
         Public UseShaftDisturbanceFactor As Boolean
         Public ShaftDistrurbanceFactor As Double  'resistance reduction factor
         'Corrosion
@@ -329,7 +329,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' </summary>
         Sub New(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
-            MyTB = New MOD_Tiebacks.Tieback(MOD_3D_Project.GeneralInfo)
+            MyTB = New Calculations.Tieback(MOD_3D_Project.GeneralInfo, CountryLookup.Project3D)
             ExposureClassification = 0
             TXdotMethod = 0
             ForceHardShale = False  'UPDATE 09.29.2015
@@ -399,14 +399,14 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             MyTB.Clim1 = 1.0
             MyTB.Clim2 = 2.0
-            MyTB.aC1 = 0.8
-            MyTB.aC2 = 0.5
+            MyTB.AdhesionAtLimit1 = 0.8
+            MyTB.AdhesionAtLimit2 = 0.5
             MyTB.UseDFR_mult = True
 
             MyTB.IsPressured = False
             MyTB.Pressure = 20.0
 
-            MyTB.FSgeo = 2.0
+            MyTB.GeoSafetyFactor = 2.0
             MyTB.AllSTR = 0.5
             MyTB.UseWire = True
             MyTB.StrandColor = Color.Black
@@ -476,7 +476,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' here.
         ''' </summary>
         Sub New()
-            MyTB = New MOD_Tiebacks.Tieback(MOD_3D_Project.GeneralInfo)
+            MyTB = New Calculations.Tieback(MOD_3D_Project.GeneralInfo, CountryLookup.Project3D)
             ExposureClassification = 0
             TXdotMethod = 0
             ForceHardShale = False  'UPDATE 09.29.2015
@@ -557,14 +557,14 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             C2.MyTB.Clim1 = Me.MyTB.Clim1
             C2.MyTB.Clim2 = Me.MyTB.Clim2
-            C2.MyTB.aC1 = Me.MyTB.aC1
-            C2.MyTB.aC2 = Me.MyTB.aC2
+            C2.MyTB.AdhesionAtLimit1 = Me.MyTB.AdhesionAtLimit1
+            C2.MyTB.AdhesionAtLimit2 = Me.MyTB.AdhesionAtLimit2
             C2.MyTB.UseDFR_mult = Me.MyTB.UseDFR_mult
 
             C2.MyTB.IsPressured = Me.MyTB.IsPressured
             C2.MyTB.Pressure = Me.MyTB.Pressure
 
-            C2.MyTB.FSgeo = Me.MyTB.FSgeo
+            C2.MyTB.GeoSafetyFactor = Me.MyTB.GeoSafetyFactor
             C2.MyTB.AllSTR = Me.MyTB.AllSTR
             C2.MyTB.UseWire = Me.MyTB.UseWire
             C2.MyTB.StrandColor = Me.MyTB.StrandColor
@@ -717,8 +717,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' constructor.
             TorqueRating *= U.Moment
 
-            MyTB.aC1 = 0.8
-            MyTB.aC2 = 0.5
+            MyTB.AdhesionAtLimit1 = 0.8
+            MyTB.AdhesionAtLimit2 = 0.5
 
             MyTB.Clim1 *= U.SectionModulus
             MyTB.Clim2 *= U.SectionModulus

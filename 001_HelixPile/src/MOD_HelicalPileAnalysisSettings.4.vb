@@ -96,7 +96,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     Case "MaxDepth" : MaxDepth = iNode.InnerText
                     ' Each TiebackSection node builds a new Tieback from the current project info,
                     ' so only the last one in the file survives.
-                    Case "TiebackSection" : MyTB = New MOD_Tiebacks.Tieback(MOD_3D_Project.GeneralInfo)
+                    Case "TiebackSection" : MyTB = New Calculations.Tieback(MOD_3D_Project.GeneralInfo, CountryLookup.Project3D)
                         MyTB.ReadFromXML(iNode)
 
                     Case "Shaft_Friction_Method" : Shaft_Friction_Method = iNode.InnerText

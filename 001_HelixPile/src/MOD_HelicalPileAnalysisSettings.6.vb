@@ -634,11 +634,11 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 ' in step when adding a mode.
                 Select Case MyTB.Adhesion_Mode
                     Case = 0
-                        S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) &
-                        MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                        S(1, L) = Math.Round(MyTB.AdhesionAtLimit1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) &
+                        MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.AdhesionAtLimit2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
 
                     Case = 1
-                        S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
+                        S(1, L) = Math.Round(MyTB.AdhesionAtLimit1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
                     Case = 2
                         ' The adhesion constant is 1.12 by default and 56.2 for unit system 2.
                         ' Higher systems scale 56.2 by UnitConvert(1).S / UnitConvert(system -
@@ -830,10 +830,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
             Select Case MyTB.Adhesion_Mode
                 Case = 0
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA & "c"
-                    S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                    S(1, L) = Math.Round(MyTB.AdhesionAtLimit1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.AdhesionAtLimit2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
                 Case = 1
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA
-                    S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
+                    S(1, L) = Math.Round(MyTB.AdhesionAtLimit1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
                 ' The constant is computed the same way as at 574, and the two must give the same
                 ' value.
                 Case = 2

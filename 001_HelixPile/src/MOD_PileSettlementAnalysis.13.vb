@@ -81,8 +81,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case HA.MyTB.Adhesion_Mode
                     Case 0
                         .Add_SimpleText("By using a tri-linear approach similar to API, where:")
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.AdhesionAtLimit1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.AdhesionAtLimit2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
                         .Add_SimpleText("A linear interpolation is assumed for intermediate values")
                     Case 1
                         .Add_SimpleEqual(GREEK_ALPHA, "c.single", Math.Round(HA.MyTB.Cmult, 3), " single factor for all soil types that have a cohesive component.")
@@ -207,7 +207,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' set up interface friction
                     If .c(A2) > 0 Or .SL(A2).SoilType = 4 Then
 
-                        ADJE = MOD_Tiebacks.Tieback.TB_AdhesionTB(HA.MyTB, .c(A2), ColA, ES, .SL(A2), ADJ1, .SVeff(A2), HP.PileInstallMethod, SinglesOrInitial)
+                        ADJE = Calculations.Tieback.TB_AdhesionTB(HA.MyTB, .c(A2), ColA, ES, .SL(A2), ADJ1, .SVeff(A2), HP.PileInstallMethod, SinglesOrInitial)
                         ' Writes back into STRP, so later reads of c and fr at this point return
                         ' the rock strength with zero friction.
                         If SinglesOrInitial Then ' in case it is rock... than change phi and c...

@@ -109,8 +109,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case HA.MyTB.Adhesion_Mode
                     Case 0
                         .Add_SimpleText("By using a tri-linear approach similar to API, where:")
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.AdhesionAtLimit1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.AdhesionAtLimit2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
                         .Add_SimpleText("A linear interpolation is assumed for intermediate values")
                     Case 1
                         .Add_SimpleEqual(GREEK_ALPHA, "c.single", Math.Round(HA.MyTB.Cmult, 3), " single factor for all soil types that have a cohesive component.")
@@ -183,7 +183,7 @@ Partial Module MOD_PileSettlementAnalysis
                     dpp = GrDepth / STRP.D_Shaft(a)
                     ' q0 stays 1 when c is zero or negative, so the cohesion term adds nothing
                     ' from c(a)*q0 alone.
-                    If STRP.c(a) > 0 Then q0 = MOD_Tiebacks.Tieback.TB_AdhesionTB(HA.MyTB, STRP.c(a), STRP.SVeff(a), dpp, HP.PileInstallMethod)
+                    If STRP.c(a) > 0 Then q0 = Calculations.Tieback.TB_AdhesionTB(HA.MyTB, STRP.c(a), STRP.SVeff(a), dpp, HP.PileInstallMethod)
                     ' Cylinder strength is soil-on-soil, so it uses the full friction angle. No
                     ' interface factor, multiplier or disturbance factor is applied to it.
                     STRP.tf_cylinder(a) = q_norm(a) * Math.Tan(STRP.fr(a) * Math.PI / 180) + STRP.c(a) * q0

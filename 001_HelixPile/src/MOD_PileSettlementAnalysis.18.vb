@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' structural capacities. Otherwise it is the tip bearing plus each plate's design
         ''' capacity, with plate and tip results written to HRES and SP.
         ''' </summary>
-        Public Function SetPlate_Strengths(MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef H As Helical_Anchor, ByRef TB As MOD_Tiebacks.Tieback, ByRef SP As Helical_Pile,
+        Public Function SetPlate_Strengths(MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef H As Helical_Anchor, ByRef TB As Calculations.Tieback, ByRef SP As Helical_Pile,
                                            ByRef MyB As BoringHelpers.Boring, ByRef GWT As GroundWaterStageData, ByVal MyU As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef GammaBearing As Double, ByRef GammaShaft As Double, ByRef QDES As Double, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, ByRef P3 As CountryLookup.ProjectModel, OptUseExternalRC As Boolean) As Double
 

@@ -171,7 +171,7 @@ Partial Module MOD_PileSettlementAnalysis
                                               Optional ByRef PRED_Axial As Double = 1, Optional ByRef PRED_SIDE As Double = 1)
 
 
-            Dim TB As MOD_Tiebacks.Tieback
+            Dim TB As Calculations.Tieback
             Dim JN As Integer = DS.Return_UserCodeIndex
             Dim tSoilCase As New SoilCodeDefaults.SoilCodeSet
             tSoilCase.ResetCases(0)

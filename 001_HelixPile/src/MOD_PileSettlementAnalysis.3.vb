@@ -31,7 +31,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' A stage that is not active only gets ResultsExist cleared. The tip soil, the FS
             ' values, their report lines and the mesh count are still worked out beforehand.
-            Dim MyTB As MOD_Tiebacks.Tieback
+            Dim MyTB As Calculations.Tieback
             Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
@@ -218,7 +218,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Same flow as the normal helix pile, with these differences: Lfix is reset from the
             ' pile length, column settlement runs on the stress points, and the capacities are
             ' taken from the geotechnical side only.
-            Dim MyTB As MOD_Tiebacks.Tieback
+            Dim MyTB As Calculations.Tieback
             Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double

@@ -432,7 +432,7 @@ Partial Module ModMain
 
 
     End Sub
-    Public Sub ModifyUnits_Tieback(ByRef S As MOD_Tiebacks.Tieback, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_Tieback(ByRef S As Calculations.Tieback, ByVal U As UnitConversion, ByVal DoRound As Boolean)
         S.Dfix *= U.Dx
         S.Dinternal *= U.Dx
         S.Dstrand *= U.Dx
@@ -445,8 +445,8 @@ Partial Module ModMain
         S.Sxx *= U.EnergyFactor
         S.Efix *= U.E
         S.Efree *= U.E
-        S.Fc *= U.DensityFactor
-        S.Fy *= U.DensityFactor
+        S.ConcreteStrength *= U.DensityFactor
+        S.YieldStrength *= U.DensityFactor
         S.Pressure *= U.PressureRatio
         S.Clim1 *= U.SectionModulus
         S.Clim2 *= U.SectionModulus
@@ -467,8 +467,8 @@ Partial Module ModMain
             S.Sxx = Math.Round(S.Sxx, U.Code11 + 3)
             S.Efix = Math.Round(S.Efix, U.ModulusDigits)
             S.Efree = Math.Round(S.Efree, U.ModulusDigits)
-            S.Fc = Math.Round(S.Fc, U.n)
-            S.Fy = Math.Round(S.Fy, U.n)
+            S.ConcreteStrength = Math.Round(S.ConcreteStrength, U.n)
+            S.YieldStrength = Math.Round(S.YieldStrength, U.n)
             S.Pressure = Math.Round(S.Pressure, 2)
             S.Clim1 = Math.Round(S.Clim1, U.o)
             S.Clim2 = Math.Round(S.Clim2, U.o)

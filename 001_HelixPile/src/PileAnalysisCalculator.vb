@@ -181,7 +181,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleText("Effects considered on Su or c with adhesion equations for general pile.")
                 ' The adhesion fraction is capped at 1, so installation effects can only lower
                 ' strength.
-                adhesion_fractionBEARING = MOD_Tiebacks.Tieback.TB_AdhesionTB(HA.MyTB, c, 2, L_over_d, s, distance, ERplate, -1, AdhesionFlag)
+                adhesion_fractionBEARING = Calculations.Tieback.TB_AdhesionTB(HA.MyTB, c, 2, L_over_d, s, distance, ERplate, -1, AdhesionFlag)
                 adhesion_fractionBEARING = Math.Min(adhesion_fractionBEARING, 1)
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "Su or c", Math.Round(adhesion_fractionBEARING, 3), " adjustment on Su or c")
                 MyXL.Add_SimpleEqual("Su or c", "initial", Math.Round(c, DS1.ProjectInfo.RoundF + 1), DS1.ProjectInfo.UnitS & " initial Su or c")

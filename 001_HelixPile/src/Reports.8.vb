@@ -340,8 +340,8 @@ Partial Module Reports
                     Dim ii As Integer
                     ii = UsedTiebacks(i1)
                     TS(0, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).Name
-                    TS(1, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fy, 2).ToString
-                    TS(2, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fc, 2).ToString
+                    TS(1, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).YieldStrength, 2).ToString
+                    TS(2, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).ConcreteStrength, 2).ToString
                     TS(3, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Dfix, 3).ToString
                     TS(4, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).Nstrands.ToString
                     TS(5, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Dinternal, 3).ToString
@@ -354,7 +354,7 @@ Partial Module Reports
                     Else
                         TS(10, i1 + 2) = "N/A"
                     End If
-                    TS(11, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).FSgeo, 1).ToString
+                    TS(11, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).GeoSafetyFactor, 1).ToString
                     ' This shows the flag's own text form instead of a number.
                     TS(12, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).UserGeoCap.ToString
                     'Geo capacities
