@@ -324,6 +324,22 @@ Partial Public Class DxLinkWrapperClass
 
         End Function
 
+        Public Shared Function WallTemplateToString(ByRef wTemplate As DeepExLink.WallTemplateDx) As String
+            Return DeepExLink.Utilities.XML.ExportToXMLstring(wTemplate, True)
+        End Function
+
+        Public Shared Function WallTemplateFromString(ByRef wTemplateString As String) As DeepExLink.WallTemplateDx
+            Return DeepExLink.Utilities.XML.ImportFromXMLString(Of DeepExLink.WallTemplateDx)(wTemplateString)
+        End Function
+
+        Public Shared Function WallSectionToString(ByRef wSection As DeepExLink.WallSectionDx) As String
+            Return DeepExLink.Utilities.XML.ExportToXMLstring(wSection, True)
+        End Function
+
+        Public Shared Function WallSectionFromString(ByRef wSectionString As String) As DeepExLink.WallSectionDx
+            Return DeepExLink.Utilities.XML.ImportFromXMLString(Of DeepExLink.WallSectionDx)(wSectionString)
+        End Function
+
         Public Shared Function ImportProjectFromXml(filename As String) As DeepExLink.DeepExProject
             Dim prj As DeepExLink.DeepExProject
             prj = DeepExLink.DeepExProject.ImportFromXML(filename)

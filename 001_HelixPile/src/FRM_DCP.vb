@@ -67,7 +67,7 @@ Partial Public Class FRM_DCP
 
 
     ' Shows the selected record: its details in the boxes and its points in the grid.
-    Private Sub UpdateDCP(ByRef a As SoilPileModels.BoreholeData)
+    Private Sub UpdateDCP(ByRef a As MOD_DCP.DCP_Record)
         TxtName.Text = a.Name
         TxtOperator.Text = a.MyOperator
         TxtCompany.Text = a.MyCompany
@@ -83,16 +83,16 @@ Partial Public Class FRM_DCP
         Dim ix As Integer = ListLayers.SelectedIndex
         If ix < 0 Or GridPoints.CurrentRow Is Nothing Then Exit Sub
         Dim iRow As Integer = GridPoints.CurrentRow.Index
-        If iRow < 0 Or iRow > Layers(ix).Points.Count - 1 Then Exit Sub
-        Dim dp As SoilPileModels.SptPoint = Layers(ix).Points(iRow).Clone
-        If iRow < Layers(ix).Points.Count - 1 Then
-            dp.Depth = 0.5 * (Layers(ix).Points(iRow).Depth + Layers(ix).Points(iRow + 1).Depth)
+        If iRow < 0 Or iRow > Layers(ix).DP.Count - 1 Then Exit Sub
+        Dim dp As MOD_DCP.DCP_Point = Layers(ix).DP(iRow).Clone
+        If iRow < Layers(ix).DP.Count - 1 Then
+            dp.Z = 0.5 * (Layers(ix).DP(iRow).Z + Layers(ix).DP(iRow + 1).Z)
         Else
             Dim zud As Double = Math.Round(2 * 1601 / 1000, 3)
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then zud = 0.05
-            dp.Depth = Layers(ix).Points(iRow).Depth + zud
+            dp.Z = Layers(ix).DP(iRow).Z + zud
         End If
-        Layers(ix).Points.Insert(iRow + 1, dp)
+        Layers(ix).DP.Insert(iRow + 1, dp)
         Call UpdateDCPgrid(Layers(ix))
     End Sub
     ' Reads the chosen file into the selected record's points: one point a line, depth then blow
@@ -100,19 +100,19 @@ Partial Public Class FRM_DCP
     Private Sub OpenFileDialog1_Ok(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs)
         Dim ix As Integer = ListLayers.SelectedIndex
         If ix < 0 Then Exit Sub
-        Dim pts As New List(Of SoilPileModels.SptPoint)
+        Dim pts As New List(Of MOD_DCP.DCP_Point)
         For Each line As String In System.IO.File.ReadAllLines(DialogImport.FileName)
             Dim parts() As String = line.Split(New Char() {vbTab, ","c, ";"c, " "c}, StringSplitOptions.RemoveEmptyEntries)
             Dim z As Double, n As Integer
             If parts.Length >= 2 AndAlso Double.TryParse(parts(0), z) AndAlso Integer.TryParse(parts(1), n) Then
-                Dim dp As New SoilPileModels.SptPoint
-                dp.Depth = z
-                dp.BlowCount = n
+                Dim dp As New MOD_DCP.DCP_Point
+                dp.Z = z
+                dp.N10 = n
                 pts.Add(dp)
             End If
         Next
         If pts.Count = 0 Then Exit Sub
-        Layers(ix).Points = pts
+        Layers(ix).DP = pts
         Call SortLayerData(Layers(ix))
         Call UpdateDCPgrid(Layers(ix))
     End Sub

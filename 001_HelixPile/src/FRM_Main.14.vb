@@ -689,4 +689,19 @@ Partial Public Class FRM_Main
 
     End Sub
 
+
+    ' The MemberFlags slot that each results toggle of the ribbon switches. No file gives
+    ' the numbers: the members are numbered in the order the toggles stand in this file.
+    Public Enum PlotType
+        SHT_Walls
+        M_Wall
+        AxialLoadDistribute
+        Shear
+        Displacement
+        SETTLEMENT
+        ROTATION
+        WaveLoadSeis
+        WaveLoadFlow
+        STR
+    End Enum
 End Class

@@ -655,4 +655,15 @@ Module ResultModels
             Next
         End Sub
     End Class
+
+    ' What the plan colours its result points by (OwnerResult.SharedCounter). No file gives
+    ' the numbers: the members are numbered in the order the plan drawing handles them.
+    Public Enum ColorCodings
+        Displacements_V
+        AxialStrains
+        ShearStrainsV
+        ShearStrainsH
+        ShearStrainsC
+        DamageScores
+    End Enum
 End Module

@@ -808,4 +808,18 @@ Module SteelCodes
         Catch ex As Exception
         End Try
     End Sub
+
+    ' Steel design codes by their index in CodeRecords, as the options screen picks them.
+    ' No file gives the numbers: the members are numbered in the order FRM_Main lists them.
+    Public Enum Steel_Code
+        EUROCODE
+        AASHTO_LRFD_2017
+        Taiwan_2013
+        AISC_15th_360_10
+        AS4100_1998_R2016
+        CAN_CSA_S16_19_R2023
+        CHINA_2003
+        Indian_2009
+        Indonesian_2016
+    End Enum
 End Module
