@@ -4,19 +4,6 @@ Partial Public Class FormMainNew
     Private _activeSlot As Integer
     Private _originY As Integer
 
-    ''' <summary>One tab page per stage of the section, each named as its stage (tab i shows stage i).</summary>
-    Private Sub Update_TBstages(ByRef section As SummaryTableBuilder.DesignSection, ByRef tabs As TabControl)
-        Dim stageCount As Integer = section.Stages().Count
-        While tabs.TabPages.Count > stageCount
-            tabs.TabPages.RemoveAt(tabs.TabPages.Count - 1)
-        End While
-        While tabs.TabPages.Count < stageCount
-            tabs.TabPages.Add(New TabPage())
-        End While
-        For i As Integer = 0 To stageCount - 1
-            tabs.TabPages(i).Text = section.Stages(i).Name
-        Next
-    End Sub
     Private Sub DeleteStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles DeleteStageMenuItem.Click
         _needsRepaint = True
         _stageChanged = False
