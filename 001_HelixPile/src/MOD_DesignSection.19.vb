@@ -15,8 +15,8 @@ Partial Module MOD_DesignSection
             ' exist first.
             ST1.GeneralInfo.CopyTo(ST2.GeneralInfo, CountryLookup.GeneralInfo())
 
-            If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
-            If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
+            If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
+            If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
             If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
             ' Flood and wave settings are given the result of Clone instead of ST1's reference.
             ST2.FloodSettings = ST1.FloodSettings.Clone

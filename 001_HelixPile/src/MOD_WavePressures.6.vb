@@ -396,7 +396,7 @@ Partial Module MOD_WavePressures
         ''' turns the direction by pi. Every other side keeps the wave angle.
         ''' </summary>
         Public Shared Function GetFlowDirection(ByRef ST As StageListHelpers.StageSettings)
-            Dim alpha As Double = ToRadians(ST.WaveSettings.AngleWaveDEG)
+            Dim alpha As Double = ToRadians(ST.WaveSettings.ReferenceDepth)
             Select Case ST.WaveSettings.Side
 
                 Case 2

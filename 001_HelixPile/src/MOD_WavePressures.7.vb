@@ -46,7 +46,7 @@ Partial Module MOD_WavePressures
 
             Dim zGmax_L As Double = zg_L
 
-            Dim angleLeft As Double = ToRadians(BAT.WaveSettings.AngleWaveDEG)
+            Dim angleLeft As Double = ToRadians(BAT.WaveSettings.ReferenceDepth)
             ' Adding pi flips the sign of Cos_a, so a wave given for the right side comes out
             ' negative and is routed to the right-side branch.
             If BAT.WaveSettings.Side = 2 Then angleLeft += Math.PI ' For right side the angle is reversed. This will make positive values when the wave comes from the left side.

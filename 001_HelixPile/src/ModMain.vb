@@ -452,7 +452,7 @@ Partial Module ModMain
         ' settings below replace ST2's objects with clones of ST1's.
         ST1.GeneralInfo.CopyTo(ST2.GeneralInfo, CountryLookup.GeneralInfo())
 
-        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
+        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
 
         ST2.WaveSettings = ST1.WaveSettings.Clone
 

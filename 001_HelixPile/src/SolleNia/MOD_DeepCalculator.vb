@@ -30,7 +30,7 @@ Partial Module MOD_DeepCalculator
             x(U + 1) = x(0)
             y(U + 1) = y(0)
 
-            Call ToRadians(MySt.WaveSettings.AngleWaveDEG) 'Stage wave angle (x_pos,Clockwise)
+            Call ToRadians(MySt.WaveSettings.ReferenceDepth) 'Stage wave angle (x_pos,Clockwise)
             Dim strOpt As Integer = MySt.WaveSettings.Side
             ' A fixed ray length; a footing wider than this could leave a far edge uncrossed.
             Dim rayLength As Double = 500
@@ -143,7 +143,7 @@ Partial Module MOD_DeepCalculator
             x(U + 1) = x(0)
             y(U + 1) = y(0)
 
-            Dim dirAlpha As Double = GeometryHelpers.ToRadians(MySt.WaveSettings.AngleWaveDEG)
+            Dim dirAlpha As Double = GeometryHelpers.ToRadians(MySt.WaveSettings.ReferenceDepth)
             Dim strOpt As Integer = MySt.WaveSettings.Side
             ' Side option 2 replaces the stage angle with π.
             If strOpt = 2 Then
