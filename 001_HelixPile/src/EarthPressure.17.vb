@@ -215,7 +215,7 @@ Partial Module EarthPressure
         Public FactorJ As Double
         Public userDefinedFEMmodel As Boolean
         Public FEMmodel As Integer
-        Public UnDrainedType As Integer = 1 ' 0: effective c and FR, 1: undrained Su (as EarthPressure.SoilLayer2)
+        Public UnDrainedType As Integer = 1 ' 0: effective c and FR, 1: undrained Su (as MODsoils.Soil)
         Public cElasticType As Integer ' elastic model kind of the soil's stiffness, set with the defaults
         Public Phi2Su As Double ' ratio that relates Su to the friction angle, set with the defaults
         Public FemModelIndex As Integer

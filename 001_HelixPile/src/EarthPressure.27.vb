@@ -203,7 +203,7 @@ Partial Friend Module EarthPressure
             Return result
         End Function
         ''' <summary>
-        ''' Consistency of a clay from its undrained strength, with the bands of EarthPressure.SoilLayer2: below
+        ''' Consistency of a clay from its undrained strength, with the bands of MODsoils.Soil: below
         ''' 350 very soft, 500 soft, 800 medium stiff, 1500 stiff, 2500 very stiff, else hard (scaled
         ''' to the project's cohesion unit after the first system).
         ''' </summary>
@@ -222,7 +222,7 @@ Partial Friend Module EarthPressure
             Return SuDes(SuDes.GetUpperBound(0))
         End Function
         ''' <summary>
-        ''' Cohesion bands as EarthPressure.SoilLayer2 has them: below 15 cohesionless, below 100 slightly
+        ''' Cohesion bands as MODsoils.Soil has them: below 15 cohesionless, below 100 slightly
         ''' cohesive, below 200 cohesive, from 200 up very cohesive (the bands are scaled to the
         ''' project's cohesion unit after the first system).
         ''' </summary>
