@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
             For Each fng As FootingModule.Footing In Footings
                 fng.ResetPileXYZ(CountryLookup.Project3D)
                 For Each fp As FootingModule.FootingPile In fng.Piles
-                    If fp.Element.IsHelical() Then fp.Element.Pile.GeneratePlatePositions(True)
+                    If fp.Element.IsHelical() Then fp.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                 Next
             Next
             ' Footing loads are computed last, since they need the loads and the final pile and

@@ -685,7 +685,7 @@ L4:
             End Select
             For Each MyPilecap As FootingModule.FootingPile In MyFooting.Piles
                 ' Plate positions are regenerated for the helical piles in the new cap.
-                If MyPilecap.Element.IsHelical Then MyPilecap.Element.Pile.GeneratePlatePositions(True)
+                If MyPilecap.Element.IsHelical Then MyPilecap.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
             Next MyPilecap
 
 
