@@ -531,7 +531,7 @@ Partial Module SummaryTableBuilder
                     Stage.ReferenceFactors(ii, jj).X = Stage.ReferenceFactors(ii, jj).X + DX
                     Stage.ReferenceFactors(ii, jj).Y = Stage.ReferenceFactors(ii, jj).Y + DY
                     Stage.ReferenceFactors(ii, jj).H = Stage.ReferenceFactors(ii, jj).H + DY
-                    Stage.ReferenceFactors(ii, jj).Z0 = Stage.ReferenceFactors(ii, jj).Z0 + DY
+                    Stage.ReferenceFactors(ii, jj).Cohesion = Stage.ReferenceFactors(ii, jj).Cohesion + DY
                 Next
             Next
 
