@@ -4,6 +4,14 @@ Imports System.IO
 ''' 1, which must be open before any TCL method runs.
 ''' </summary>
 Friend Class PilegroupSlab
+    ' Footing.PileRaftLateralResMethod, as the twin raft model (PileRaftSlabModel) branches on it:
+    ' 0 one p-y spring pair per slab node, 1 the springs sized from the raft stiffness.
+    Private NotInheritable Class SettingsInput
+        Public Enum PileFootingLateralResistance
+            SingleSpring = 0
+            TwoSpringsForEachNode = 1
+        End Enum
+    End Class
     Public lx As Double
     Public ly As Double
     Public Perimeter As New List(Of MeshNodeGMSH)
