@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
 #Region "Surcharge loads due to strip loadsN Calculation"
 
 
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions,
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
                                                             ByRef DS As SummaryTableBuilder.DesignSection,
@@ -52,7 +52,7 @@ Partial Module MOD_DeepCalculator
             Select Case Nlayers
                 Case 1
                     Try
-                        For jj = 0 To MyW.Nd
+                        For jj = 0 To MyW.NodeCount
                             ' The factors are reset at every node, so a soil without
                             ' UseInVariation sees 1 and the divisions below leave its c and Fr
                             ' unreduced.
@@ -90,18 +90,18 @@ Partial Module MOD_DeepCalculator
                             ' InitialUndrained can be true only for SoilType 1. Every other type
                             ' is marked drained, whatever its IsUndrained flag says.
                             If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpLI(jj).InitialUndrained(MyN) = False
-                                MyW.SpLJ(jj).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsA(jj).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsB(jj).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
-                                MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsA(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsB(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                             End If
                             If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                                 ' Only the value 1 is ever written to SoilType here. For other
                                 ' soils SoilType(MyN) keeps whatever it already held.
-                                MyW.SpLI(jj).SoilType(MyN) = 1
-                                MyW.SpLJ(jj).SoilType(MyN) = 1
+                                MyW.ActiveSpringsA(jj).SoilType(MyN) = 1
+                                MyW.ActiveSpringsB(jj).SoilType(MyN) = 1
                                 ' UndrainedAnalysis decides the strength of a type 1 soil. 0 keeps
                                 ' the drained angle and divides c by F_C. 1 uses Su / F_Su with
                                 ' zero friction for every type 1 soil. 2 does the same only for
@@ -140,43 +140,43 @@ Partial Module MOD_DeepCalculator
 
                             ' SoilIndex holds the index into MySoils, not the position in
                             ' MyB.MyLayers.
-                            MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                            MyW.ActiveSpringsA(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
                             ' Fr and c are stored at slot i, which still equals MyN here.
-                            MyW.SpLI(jj).Fr(i) = Fr
-                            MyW.SpLI(jj).c(i) = c
+                            MyW.ActiveSpringsA(jj).Fr(i) = Fr
+                            MyW.ActiveSpringsA(jj).c(i) = c
 
-                            MyW.SpLJ(jj).Fr(i) = Fr
-                            MyW.SpLJ(jj).c(i) = c
+                            MyW.ActiveSpringsB(jj).Fr(i) = Fr
+                            MyW.ActiveSpringsB(jj).c(i) = c
 
-                            MyW.SpLI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                            MyW.SpLI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                            MyW.ActiveSpringsA(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.ActiveSpringsA(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                             ' e50 is stored divided by 100, so an input of 2 becomes 0.02.
-                            MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                            MyW.ActiveSpringsA(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
                             ' k = kReese × ProjectInfo.ConvC × ProjectInfo.ConvLD². With 0.001 and
                             ' 12, kReese = 500 gives 500 × 0.001 × 144 = 72.
-                            MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                            MyW.ActiveSpringsA(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                             ' OCR always goes to index 0, and fDM7 is a single value, so each
                             ' stage overwrites them, unlike the MyN-indexed arrays.
-                            MyW.SpLI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                            MyW.SpLI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                            MyW.ActiveSpringsA(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                            MyW.ActiveSpringsA(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                            MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                            MyW.SpLJ(jj).gT(MyN) = MyW.SpLI(jj).gT(MyN)
-                            MyW.SpLJ(jj).gD(MyN) = MyW.SpLI(jj).gD(MyN)
-                            MyW.SpLJ(jj).e50(MyN) = MyW.SpLI(jj).e50(MyN)
-                            MyW.SpLJ(jj).k(MyN) = MyW.SpLI(jj).k(MyN)
-                            MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                            MyW.SpLJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
+                            MyW.ActiveSpringsB(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                            MyW.ActiveSpringsB(jj).gT(MyN) = MyW.ActiveSpringsA(jj).gT(MyN)
+                            MyW.ActiveSpringsB(jj).gD(MyN) = MyW.ActiveSpringsA(jj).gD(MyN)
+                            MyW.ActiveSpringsB(jj).e50(MyN) = MyW.ActiveSpringsA(jj).e50(MyN)
+                            MyW.ActiveSpringsB(jj).k(MyN) = MyW.ActiveSpringsA(jj).k(MyN)
+                            MyW.ActiveSpringsB(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                            MyW.ActiveSpringsB(jj).Ko(MyN) = MyW.ActiveSpringsA(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
-                            MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsA(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsB(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
-                            MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.ActiveSpringsA(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.ActiveSpringsB(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                         Next
                     Catch ex As Exception
@@ -186,7 +186,7 @@ Partial Module MOD_DeepCalculator
                     End Try
                 Case Is > 1
                     LayerIndx = 1
-                    For jj = 0 To MyW.Nd
+                    For jj = 0 To MyW.NodeCount
 
                         If LayerIndx + 1 <= Nlayers Then
                             If MyW.RES.EL(jj) < MyB.Layers(LayerIndx).EL And MyW.RES.EL(jj) > MyB.Layers(LayerIndx + 1).EL Then
@@ -220,13 +220,13 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpLJ(jj).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsB(jj).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsB(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
-                            MyW.SpLJ(jj).SoilType(MyN) = 1
+                            MyW.ActiveSpringsB(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
 
                                 Case 0 ' using C ang Frictions
@@ -251,27 +251,27 @@ Partial Module MOD_DeepCalculator
                         Else
                             c = c / F_C
                         End If
-                        MyW.SpLJ(jj).Fr(i) = Fr
-                        MyW.SpLJ(jj).c(i) = c
+                        MyW.ActiveSpringsB(jj).Fr(i) = Fr
+                        MyW.ActiveSpringsB(jj).c(i) = c
 
 
-                        MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpLJ(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLJ(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                        MyW.ActiveSpringsB(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.ActiveSpringsB(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsB(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsB(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpLJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
-                        MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                        MyW.SpLJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                        MyW.ActiveSpringsB(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                        MyW.ActiveSpringsB(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                        MyW.ActiveSpringsB(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsB(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                        MyW.ActiveSpringsB(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
-                        MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                        MyW.PressureAv(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
                     Next
                     LayerIndx = 1
-                    For jj = 0 To MyW.Nd
+                    For jj = 0 To MyW.NodeCount
                         If LayerIndx + 1 <= Nlayers Then
                             If MyW.RES.EL(jj) < MyB.Layers(LayerIndx).EL And MyW.RES.EL(jj) >= MyB.Layers(LayerIndx + 1).EL Then
                                 LayerIndx = LayerIndx
@@ -304,14 +304,14 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpLI(jj).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsA(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsA(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
-                            MyW.SpLI(jj).SoilType(MyN) = 1
+                            MyW.ActiveSpringsA(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
 
                                 Case 0 ' using C ang Frictions
@@ -337,23 +337,23 @@ Partial Module MOD_DeepCalculator
                             c = c / F_C
                         End If
 
-                        MyW.SpLI(jj).Fr(i) = Fr
-                        MyW.SpLI(jj).c(i) = c
+                        MyW.ActiveSpringsA(jj).Fr(i) = Fr
+                        MyW.ActiveSpringsA(jj).c(i) = c
 
-                        MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpLI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                        MyW.ActiveSpringsA(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.ActiveSpringsA(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsA(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsA(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
-                        MyW.SpLI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                        MyW.SpLI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                        MyW.ActiveSpringsA(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                        MyW.ActiveSpringsA(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                        MyW.ActiveSpringsA(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsA(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
-                        MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                        MyW.ActiveSpringsA(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                        MyW.PressureAu(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -369,7 +369,7 @@ Partial Module MOD_DeepCalculator
             Select Case Nlayers
                 Case 1
                     Try
-                        For jj = 0 To MyW.Nd
+                        For jj = 0 To MyW.NodeCount
                             F_C = 1
                             F_Su = 1
                             F_Fr = 1
@@ -390,17 +390,17 @@ Partial Module MOD_DeepCalculator
                                 c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                             End If
                             If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpRI(jj).InitialUndrained(MyN) = False
-                                MyW.SpRJ(jj).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsA(jj).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsB(jj).InitialUndrained(MyN) = False
 
                             Else
-                                MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
-                                MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsA(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsB(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                             End If
                             If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
-                                MyW.SpRI(jj).SoilType(MyN) = 1
-                                MyW.SpRJ(jj).SoilType(MyN) = 1
+                                MyW.PassiveSpringsA(jj).SoilType(MyN) = 1
+                                MyW.PassiveSpringsB(jj).SoilType(MyN) = 1
                                 Select Case MyST.UndrainedAnalysis
 
                                     Case 0 ' using C ang Frictions
@@ -425,39 +425,39 @@ Partial Module MOD_DeepCalculator
 
                             End If
 
-                            MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                            MyW.SpRI(jj).Fr(i) = Fr
-                            MyW.SpRI(jj).c(i) = c
+                            MyW.PassiveSpringsA(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                            MyW.PassiveSpringsA(jj).Fr(i) = Fr
+                            MyW.PassiveSpringsA(jj).c(i) = c
 
 
-                            MyW.SpRJ(jj).Fr(i) = Fr
-                            MyW.SpRJ(jj).c(i) = c
+                            MyW.PassiveSpringsB(jj).Fr(i) = Fr
+                            MyW.PassiveSpringsB(jj).c(i) = c
 
 
-                            MyW.SpRI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                            MyW.SpRI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
-                            MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
-                            MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
-                            MyW.SpRI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                            MyW.SpRI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                            MyW.PassiveSpringsA(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.PassiveSpringsA(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                            MyW.PassiveSpringsA(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                            MyW.PassiveSpringsA(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                            MyW.PassiveSpringsA(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                            MyW.PassiveSpringsA(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                            MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                            MyW.SpRJ(jj).gT(MyN) = MyW.SpLI(jj).gT(MyN)
-                            MyW.SpRJ(jj).gD(MyN) = MyW.SpLI(jj).gD(MyN)
-                            MyW.SpRJ(jj).e50(MyN) = MyW.SpLI(jj).e50(MyN)
-                            MyW.SpRJ(jj).k(MyN) = MyW.SpLI(jj).k(MyN)
-                            MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                            MyW.SpRJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
+                            MyW.PassiveSpringsB(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                            MyW.PassiveSpringsB(jj).gT(MyN) = MyW.ActiveSpringsA(jj).gT(MyN)
+                            MyW.PassiveSpringsB(jj).gD(MyN) = MyW.ActiveSpringsA(jj).gD(MyN)
+                            MyW.PassiveSpringsB(jj).e50(MyN) = MyW.ActiveSpringsA(jj).e50(MyN)
+                            MyW.PassiveSpringsB(jj).k(MyN) = MyW.ActiveSpringsA(jj).k(MyN)
+                            MyW.PassiveSpringsB(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                            MyW.PassiveSpringsB(jj).Ko(MyN) = MyW.ActiveSpringsA(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
-                            MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsA(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
-                            MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.PassiveSpringsA(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.PassiveSpringsB(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                         Next
                     Catch ex As Exception
@@ -468,7 +468,7 @@ Partial Module MOD_DeepCalculator
                     ' and then SpRI.
                     LayerIndx = 1
 
-                    For jj = 0 To MyW.Nd
+                    For jj = 0 To MyW.NodeCount
 
                         ' Right-side J walk; a node on a layer top goes to the lower layer, as on
                         ' the left.
@@ -504,14 +504,14 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpRJ(jj).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsB(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsB(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
-                            MyW.SpRJ(jj).SoilType(MyN) = 1
+                            MyW.PassiveSpringsB(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
 
                                 Case 0 ' using C ang Frictions
@@ -535,22 +535,22 @@ Partial Module MOD_DeepCalculator
                         Else
                             c = c / F_C
                         End If
-                        MyW.SpRJ(jj).Fr(i) = Fr
-                        MyW.SpRJ(jj).c(i) = c
+                        MyW.PassiveSpringsB(jj).Fr(i) = Fr
+                        MyW.PassiveSpringsB(jj).c(i) = c
 
-                        MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpRJ(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpRJ(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpRJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
-                        MyW.SpRJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
-                        MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                        MyW.SpRJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                        MyW.PassiveSpringsB(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.PassiveSpringsB(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.PassiveSpringsB(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.PassiveSpringsB(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                        MyW.PassiveSpringsB(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                        MyW.PassiveSpringsB(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                        MyW.PassiveSpringsB(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                        MyW.PassiveSpringsB(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsB(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
                     Next
                     LayerIndx = 1
-                    For jj = 0 To MyW.Nd
+                    For jj = 0 To MyW.NodeCount
 
                         If LayerIndx + 1 <= Nlayers Then
                             If MyW.RES.EL(jj) < MyB.Layers(LayerIndx).EL And MyW.RES.EL(jj) >= MyB.Layers(LayerIndx + 1).EL Then
@@ -585,14 +585,14 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpRI(jj).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsA(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsA(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
-                            MyW.SpRI(jj).SoilType(MyN) = 1
+                            MyW.PassiveSpringsA(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
 
                                 Case 0 ' using C ang Frictions
@@ -618,21 +618,21 @@ Partial Module MOD_DeepCalculator
                         Else
                             c = c / F_C
                         End If
-                        MyW.SpRI(jj).Fr(i) = Fr
-                        MyW.SpRI(jj).c(i) = c
+                        MyW.PassiveSpringsA(jj).Fr(i) = Fr
+                        MyW.PassiveSpringsA(jj).c(i) = c
 
-                        MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpRI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpRI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                        MyW.PassiveSpringsA(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.PassiveSpringsA(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.PassiveSpringsA(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.PassiveSpringsA(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
-                        MyW.SpRI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
-                        MyW.SpRI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
+                        MyW.PassiveSpringsA(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
+                        MyW.PassiveSpringsA(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
+                        MyW.PassiveSpringsA(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                        MyW.PassiveSpringsA(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsA(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                     Next
 
@@ -670,47 +670,47 @@ Partial Module MOD_DeepCalculator
             ' This is the ground level at the wall's x for the stage. Nodes below it carry soil.
             Dim MySurface As Double = ModMain.Y_Surface(MyW.RES.x, MyST)
 
-            For jj = 0 To MyW.Nd
+            For jj = 0 To MyW.NodeCount
                 If MyW.RES.EL(jj) < MySurface Then
-                    MyW.SpLI(jj).IsActive(i) = True
-                    MyW.SpLJ(jj).IsActive(i) = True
+                    MyW.ActiveSpringsA(jj).IsActive(i) = True
+                    MyW.ActiveSpringsB(jj).IsActive(i) = True
                 End If
                 If MyW.RES.EL(jj) > MySurface Then
-                    MyW.SpLI(jj).IsActive(i) = False
-                    MyW.SpLJ(jj).IsActive(i) = False
+                    MyW.ActiveSpringsA(jj).IsActive(i) = False
+                    MyW.ActiveSpringsB(jj).IsActive(i) = False
                 End If
                 If MyW.RES.EL(jj) = MyST.LeftSurface(MaxL).Y Then
-                    MyW.SpLI(jj).IsActive(i) = False
-                    MyW.SpLJ(jj).IsActive(i) = True
+                    MyW.ActiveSpringsA(jj).IsActive(i) = False
+                    MyW.ActiveSpringsB(jj).IsActive(i) = True
                 End If
 
                 If MyW.RES.EL(jj) < MySurface Then
-                    MyW.SpRI(jj).IsActive(i) = True
-                    MyW.SpRJ(jj).IsActive(i) = True
+                    MyW.PassiveSpringsA(jj).IsActive(i) = True
+                    MyW.PassiveSpringsB(jj).IsActive(i) = True
                 End If
                 If MyW.RES.EL(jj) > MySurface Then
-                    MyW.SpRI(jj).IsActive(i) = False
-                    MyW.SpRJ(jj).IsActive(i) = False
+                    MyW.PassiveSpringsA(jj).IsActive(i) = False
+                    MyW.PassiveSpringsB(jj).IsActive(i) = False
                 End If
                 If MyW.RES.EL(jj) = MySurface Then
-                    MyW.SpRI(jj).IsActive(i) = False
-                    MyW.SpRJ(jj).IsActive(i) = True
+                    MyW.PassiveSpringsA(jj).IsActive(i) = False
+                    MyW.PassiveSpringsB(jj).IsActive(i) = True
                 End If
 
                 ' The flags are cleared first, so only nodes strictly below the water level end up
                 ' True, and a node exactly at the level counts as dry. The left side uses GWL and
                 ' the right side GWLexc.
-                MyW.SpLI(jj).IsSubmerged(i) = False
-                MyW.SpLJ(jj).IsSubmerged(i) = False
+                MyW.ActiveSpringsA(jj).IsSubmerged(i) = False
+                MyW.ActiveSpringsB(jj).IsSubmerged(i) = False
                 If MyW.RES.EL(jj) < GWL Then
-                    MyW.SpLI(jj).IsSubmerged(i) = True
-                    MyW.SpLJ(jj).IsSubmerged(i) = True
+                    MyW.ActiveSpringsA(jj).IsSubmerged(i) = True
+                    MyW.ActiveSpringsB(jj).IsSubmerged(i) = True
                 End If
-                MyW.SpRI(jj).IsSubmerged(i) = False
-                MyW.SpRJ(jj).IsSubmerged(i) = False
+                MyW.PassiveSpringsA(jj).IsSubmerged(i) = False
+                MyW.PassiveSpringsB(jj).IsSubmerged(i) = False
                 If MyW.RES.EL(jj) < GWLexc Then
-                    MyW.SpRI(jj).IsSubmerged(i) = True
-                    MyW.SpRJ(jj).IsSubmerged(i) = True
+                    MyW.PassiveSpringsA(jj).IsSubmerged(i) = True
+                    MyW.PassiveSpringsB(jj).IsSubmerged(i) = True
                 End If
             Next
         End Sub

@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' curve. Returns Nothing when elevations, base width or a usable pressure range are
         ''' lacking.
         ''' </summary>
-        Public Shared Function GenerateSoilSlabSpringForWallresult(ByRef MyN As Integer, ByRef w As WallResults, ByRef TYPE As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer) As slabSpring
+        Public Shared Function GenerateSoilSlabSpringForWallresult(ByRef MyN As Integer, ByRef w As WallAnalysis.WallSolver, ByRef TYPE As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer) As slabSpring
             Dim t As New slabSpring
             If w Is Nothing Then Return Nothing
             If w.RES Is Nothing Then Return Nothing
@@ -20,7 +20,7 @@ Partial Module MOD_DeepCalculator
             Dim L1 As Integer = w.RES.EL.GetUpperBound(0)
             Dim pth, pa, FoundB As Double
             Dim l, m As Double
-            pth = w.AtRestLinearPressureThrust(MyN, 0, L1, -1) * w.S
+            pth = w.AtRestLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
             Dim B As Double = w.AverageEval(MyN, 0, L1, -1, SL, FoundB)
             ' A zero or negative base width returns no spring, which also keeps Kair and Kwall
             ' nonzero as divisors.
@@ -47,7 +47,7 @@ Partial Module MOD_DeepCalculator
                     Rot += Math.PI
                     l = Math.Cos(Rot)
                     m = Math.Sin(Rot)
-                    pa = pth - w.ActiveLinearPressureThrust(MyN, 0, L1, -1) * w.S
+                    pa = pth - w.ActiveLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
                     ' No curve when at-rest does not exceed active.
                     If pa <= 0 Then Return Nothing
                     pa = pa * -1
@@ -63,7 +63,7 @@ Partial Module MOD_DeepCalculator
                 Case 0
                     l = Math.Cos(Rot)
                     m = Math.Sin(Rot)
-                    pa = w.ActiveLinearPressureThrust(MyN, 0, L1, -1) * w.S
+                    pa = w.ActiveLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
                     ' FKact keeps the thrust before the 0.0001 floor, which applies only to the
                     ' curve and Kx.
                     t.FKact(MyN) = pa
@@ -87,7 +87,7 @@ Partial Module MOD_DeepCalculator
                     tky.Add(0.99 * pa * m)
                     TY.Add(0.0)
                     tky.Add(pth * m)
-                    Dim pp As Double = w.PassiveLinearPressureThrust(MyN, 0, L1, -1) * w.S
+                    Dim pp As Double = w.PassiveLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
                     pp = Math.Max(pp, 0.0001)
                     t.FKpass(MyN) = pp
                     ' ky is the displacement to 0.99 of passive: the rise over at-rest divided by
@@ -118,7 +118,7 @@ Partial Module MOD_DeepCalculator
                     tky.Add(0.0)
                     l = Math.Cos(Rot)
                     m = Math.Sin(Rot)
-                    Dim pp As Double = w.PassiveLinearPressureThrust(MyN, 0, L1, -1) * w.S - pth
+                    Dim pp As Double = w.PassiveLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing - pth
                     ' No curve when passive does not exceed at-rest.
                     If pp <= 0 Then Return Nothing
                     TX.Add(FoundB / 3 * l)
@@ -174,13 +174,13 @@ Partial Module MOD_DeepCalculator
         ''' when the sum is exactly zero.
         ''' </summary>
         Public Shared Function GenerateSoilSlabSpringAtRestPointLoad(ByRef MyN As Integer,
-                                                                     ByRef w As WallResults,
+                                                                     ByRef w As WallAnalysis.WallSolver,
                                                                      ByRef ELbase As Double) As SlabPointLoad
             Dim L1 As Integer = w.RES.EL.GetUpperBound(0)
-            Dim pth As Double = w.AtRestLinearPressureThrust(MyN, 0, L1, -1) * w.S
-            Dim ph2o As Double = w.WaterLinearPressureThrust(MyN, 0, L1, -1) * w.S
-            Dim psur As Double = w.SurchargeLinearPressureThrust(MyN, 0, L1) * w.S
-            Dim plateq As Double = w.EarthquakeLinearPressureThrust(MyN, 0, L1) * w.S
+            Dim pth As Double = w.AtRestLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
+            Dim ph2o As Double = w.WaterLinearPressureThrust(MyN, 0, L1, -1) * w.Spacing
+            Dim psur As Double = w.SurchargeLinearPressureThrust(MyN, 0, L1) * w.Spacing
+            Dim plateq As Double = w.EarthquakeLinearPressureThrust(MyN, 0, L1) * w.Spacing
             pth += ph2o + psur + plateq
             If pth = 0 Then Return Nothing
             Dim ELthrust As Double = w.TotalForceMomentCenter(MyN, False, 0)
@@ -218,7 +218,7 @@ Partial Module MOD_DeepCalculator
 
             Next
         End Sub
-        Public Shared Sub PassWallResultPressuresFromSlabSpringReaction(ByRef MyN As Integer, ByRef w As WallResults, ByRef v As slabSpring)
+        Public Shared Sub PassWallResultPressuresFromSlabSpringReaction(ByRef MyN As Integer, ByRef w As WallAnalysis.WallSolver, ByRef v As slabSpring)
             Dim Rot As Double = w.RES.xAxisRAD
             ' The curve was shifted by the at-rest thrust, so FKo is added back along the wall
             ' axis to get the total soil force.
@@ -228,7 +228,7 @@ Partial Module MOD_DeepCalculator
             ' Vz is a magnitude, so only its size against FKact, FKo and FKpass picks the pressure
             ' state.
             If Vz <= v.FKact(MyN) Then
-                Drive_Ka(MyN, w, -1, 0, w.Nd()) 'all Ka
+                Drive_Ka(MyN, w, -1, 0, w.NodeCount()) 'all Ka
             ElseIf Vz < v.FKo(MyN) And Vz > v.FKact(MyN) Then
                 ' With FKact = 4, FKo = 10 and Vz = 7, dd = (7 - 4) / 10 = 0.3.
                 Dim dd = ((Vz - v.FKact(MyN)) / v.FKo(MyN))
@@ -240,7 +240,7 @@ Partial Module MOD_DeepCalculator
                 Dim dd = ((Vz - v.FKo(MyN)) / v.FKo(MyN))
                 Resist_KoKp(MyN, w, -1, dd)
             Else
-                Resist_Kp(MyN, w, -1, 0, w.Nd())
+                Resist_Kp(MyN, w, -1, 0, w.NodeCount())
             End If
         End Sub
         Public Shared Function GetTotalSideWallLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer) As NodeTools.NODE
@@ -303,7 +303,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
+        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
 
             Dim xx As Boolean = True
 
@@ -312,10 +312,10 @@ Partial Module MOD_DeepCalculator
             ' Slope counts in proportion to the axis x component: 0.2 rad on an axis at 60 degrees
             ' becomes 0.1, and an axis along y sees none.
             SurfaceAngle *= Math.Abs(Math.Cos(w.RES.xAxisRAD))
-            For y As Integer = 0 To w.Nd()
+            For y As Integer = 0 To w.NodeCount()
                 ' Only the left springs are set here.
-                If w.SpLI(y).IsActive(MyN) = True Then SetSoilSpringActiveAtRestPassive(MyN, SurfaceAngle, DS.Stages(MyN), w.SpLI(y))
-                If w.SpLJ(y).IsActive(MyN) = True Then SetSoilSpringActiveAtRestPassive(MyN, SurfaceAngle, DS.Stages(MyN), w.SpLJ(y))
+                If w.ActiveSpringsA(y).IsActive(MyN) = True Then SetSoilSpringActiveAtRestPassive(MyN, SurfaceAngle, DS.Stages(MyN), w.ActiveSpringsA(y))
+                If w.ActiveSpringsB(y).IsActive(MyN) = True Then SetSoilSpringActiveAtRestPassive(MyN, SurfaceAngle, DS.Stages(MyN), w.ActiveSpringsB(y))
             Next
 
         End Sub
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Sleeves)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -447,12 +447,12 @@ Partial Module MOD_DeepCalculator
         ''' Scales all four springs per node in place; calling again for the same stage applies the
         ''' factor twice.
         ''' </summary>
-        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeSoilSprings(ByRef w As WallResults, ByRef MyN As Integer, ByRef LF As Double)
+        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeSoilSprings(ByRef w As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef LF As Double)
             For myy As Integer = 0 To w.GetNd()
-                w.SpLI(myy).Sp(MyN) *= LF
-                w.SpLJ(myy).Sp(MyN) *= LF
-                w.SpRI(myy).Sp(MyN) *= LF
-                w.SpRJ(myy).Sp(MyN) *= LF
+                w.ActiveSpringsA(myy).Sp(MyN) *= LF
+                w.ActiveSpringsB(myy).Sp(MyN) *= LF
+                w.PassiveSpringsA(myy).Sp(MyN) *= LF
+                w.PassiveSpringsB(myy).Sp(MyN) *= LF
             Next
         End Sub
         Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef FS_DR As Double)
@@ -467,12 +467,12 @@ Partial Module MOD_DeepCalculator
         ''' Scales in place on all four springs; a repeated call for the same stage compounds the
         ''' factor.
         ''' </summary>
-        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeSoilSprings(ByRef w As WallResults, ByRef MyN As Integer, ByRef LF As Double)
+        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeSoilSprings(ByRef w As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef LF As Double)
             For myy As Integer = 0 To w.GetNd()
-                w.SpLI(myy).Sa(MyN) *= LF
-                w.SpLJ(myy).Sa(MyN) *= LF
-                w.SpRI(myy).Sa(MyN) *= LF
-                w.SpRJ(myy).Sa(MyN) *= LF
+                w.ActiveSpringsA(myy).Sa(MyN) *= LF
+                w.ActiveSpringsB(myy).Sa(MyN) *= LF
+                w.PassiveSpringsA(myy).Sa(MyN) *= LF
+                w.PassiveSpringsB(myy).Sa(MyN) *= LF
             Next
         End Sub
         Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As FootingModule.Footing, ByRef FS_DR As Double)

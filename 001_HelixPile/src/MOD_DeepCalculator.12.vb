@@ -15,13 +15,13 @@ Partial Module MOD_DeepCalculator
         ''' for every node from 0 to GetNd inclusive. A second call applies LF again, so LF=1.1
         ''' twice gives 1.21 times the original.
         ''' </summary>
-        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeSoilSprings(ByRef w As HelixPile.MOD_WallResults.WallResults,
+        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeSoilSprings(ByRef w As HelixPile.WallAnalysis.WallSolver,
                                                                             ByRef MyN As Integer, ByRef LF As Double)
             For I As Integer = 0 To w.GetNd()
-                w.SpLI(I).So(MyN) *= LF
-                w.SpLJ(I).So(MyN) *= LF
-                w.SpRI(I).So(MyN) *= LF
-                w.SpRJ(I).So(MyN) *= LF
+                w.ActiveSpringsA(I).So(MyN) *= LF
+                w.ActiveSpringsB(I).So(MyN) *= LF
+                w.PassiveSpringsA(I).So(MyN) *= LF
+                w.PassiveSpringsB(I).So(MyN) *= LF
             Next
         End Sub
 
@@ -29,94 +29,94 @@ Partial Module MOD_DeepCalculator
         ''' Sets R on one wall side to a blend between active and at-rest pressure. Any MySide other
         ''' than MyLeft or MyRight leaves R unchanged.
         ''' </summary>
-        Public Shared Sub Drive_KaKo(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer, ByRef RAT_KaKo As Double)
+        Public Shared Sub Drive_KaKo(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer, ByRef RAT_KaKo As Double)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
-                For I = 0 To MyW.Nd
+                For I = 0 To MyW.NodeCount
                     ' R = |Sa + RAT_KaKo*(So - Sa)| * IsActive. A ratio of 0 gives active and 1
                     ' gives at-rest; Sa=10, So=20, ratio 0.5 gives 15. An IsActive of zero clears
                     ' the spring.
-                    MyW.SpLI(I).R(MyN) = Math.Abs((MyW.SpLI(I).Sa(MyN) + RAT_KaKo * (MyW.SpLI(I).So(MyN) - MyW.SpLI(I).Sa(MyN))) * MyW.SpLI(I).IsActive(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs((MyW.SpLJ(I).Sa(MyN) + RAT_KaKo * (MyW.SpLJ(I).So(MyN) - MyW.SpLJ(I).Sa(MyN))) * MyW.SpLJ(I).IsActive(MyN))
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs((MyW.ActiveSpringsA(I).Sa(MyN) + RAT_KaKo * (MyW.ActiveSpringsA(I).So(MyN) - MyW.ActiveSpringsA(I).Sa(MyN))) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs((MyW.ActiveSpringsB(I).Sa(MyN) + RAT_KaKo * (MyW.ActiveSpringsB(I).So(MyN) - MyW.ActiveSpringsB(I).Sa(MyN))) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 Next
                 ' The loop also writes the J spring of the last node, so this zeroing must come
                 ' after it.
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If MySide = udtSoilDirectionType.MyRight Then
-                For I = 0 To MyW.Nd
-                    MyW.SpRI(I).R(MyN) = Math.Abs((MyW.SpRI(I).Sa(MyN) + RAT_KaKo * (MyW.SpRI(I).So(MyN) - MyW.SpRI(I).Sa(MyN))) * MyW.SpRI(I).IsActive(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs((MyW.SpRJ(I).Sa(MyN) + RAT_KaKo * (MyW.SpRJ(I).So(MyN) - MyW.SpRJ(I).Sa(MyN))) * MyW.SpRJ(I).IsActive(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs((MyW.PassiveSpringsA(I).Sa(MyN) + RAT_KaKo * (MyW.PassiveSpringsA(I).So(MyN) - MyW.PassiveSpringsA(I).Sa(MyN))) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs((MyW.PassiveSpringsB(I).Sa(MyN) + RAT_KaKo * (MyW.PassiveSpringsB(I).So(MyN) - MyW.PassiveSpringsB(I).Sa(MyN))) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 Next
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
         ''' <summary>
         ''' Scales the R already stored on the chosen side, so a Drive_ routine must set R first.
         ''' Repeated calls compound, and Math.Abs keeps R non-negative even for a negative LF.
         ''' </summary>
-        Public Shared Sub Drive_KaMult(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer, ByRef LF As Double)
+        Public Shared Sub Drive_KaMult(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer, ByRef LF As Double)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
-                For I = 0 To MyW.Nd
-                    MyW.SpLI(I).R(MyN) = Math.Abs(LF * MyW.SpLI(I).R(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs(LF * MyW.SpLJ(I).R(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(LF * MyW.ActiveSpringsA(I).R(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(LF * MyW.ActiveSpringsB(I).R(MyN))
                 Next
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If MySide = udtSoilDirectionType.MyRight Then
-                For I = 0 To MyW.Nd
-                    MyW.SpRI(I).R(MyN) = Math.Abs(LF * MyW.SpRI(I).R(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs(LF * MyW.SpRJ(I).R(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(LF * MyW.PassiveSpringsA(I).R(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(LF * MyW.PassiveSpringsB(I).R(MyN))
                 Next
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
-        Public Shared Sub Drive_Ko(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer)
+        Public Shared Sub Drive_Ko(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
-                For I = 0 To MyW.Nd
-                    MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).So(MyN) * MyW.SpLI(I).IsActive(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).So(MyN) * MyW.SpLJ(I).IsActive(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).So(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).So(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 Next
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If MySide = udtSoilDirectionType.MyRight Then
-                For I = 0 To MyW.Nd
-                    MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).So(MyN) * MyW.SpRI(I).IsActive(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).So(MyN) * MyW.SpRJ(I).IsActive(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).So(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).So(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 Next
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
-        Public Shared Sub Drive_Ka(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer, ByRef Itop As Integer, ByRef Ibot As Integer)
+        Public Shared Sub Drive_Ka(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer, ByRef Itop As Integer, ByRef Ibot As Integer)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
                 I = Itop
-                MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).Sa(MyN) * MyW.SpLJ(I).IsActive(MyN))
+                MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).Sa(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 For I = Itop + 1 To Ibot - 1
-                    MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).Sa(MyN) * MyW.SpLI(I).IsActive(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).Sa(MyN) * MyW.SpLJ(I).IsActive(MyN))
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).Sa(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).Sa(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 Next
                 I = Ibot
-                MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).Sa(MyN) * MyW.SpLI(I).IsActive(MyN))
+                MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).Sa(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN))
                 ' The bottom J spring is cleared only when Ibot is the last elevation index.
                 ' Otherwise the last J spring keeps its earlier R.
                 If (MyW.RES.EL.GetUpperBound(0) = Ibot) Then
-                    MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                    MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
                 End If
             End If
             If MySide = udtSoilDirectionType.MyRight Then
                 I = Itop
-                MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).Sa(MyN) * MyW.SpRJ(I).IsActive(MyN))
+                MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).Sa(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 For I = Itop + 1 To Ibot - 1
-                    MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).Sa(MyN) * MyW.SpRI(I).IsActive(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).Sa(MyN) * MyW.SpRJ(I).IsActive(MyN))
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).Sa(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).Sa(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 Next
                 I = Ibot
-                MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).Sa(MyN) * MyW.SpRI(I).IsActive(MyN))
+                MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).Sa(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN))
                 If (MyW.RES.EL.GetUpperBound(0) = Ibot) Then
-                    MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                    MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
                 End If
             End If
         End Sub
@@ -124,70 +124,70 @@ Partial Module MOD_DeepCalculator
         ''' Same range rules as Drive_Ka, but uses passive pressure Sp and always clears the last J
         ''' spring.
         ''' </summary>
-        Public Shared Sub Resist_Kp(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer, ByRef Itop As Integer, ByRef Ibot As Integer)
+        Public Shared Sub Resist_Kp(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer, ByRef Itop As Integer, ByRef Ibot As Integer)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
                 I = Itop
-                MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).Sp(MyN) * MyW.SpLJ(I).IsActive(MyN))
+                MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).Sp(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 For I = Itop + 1 To Ibot - 1
-                    MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).Sp(MyN) * MyW.SpLI(I).IsActive(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).Sp(MyN) * MyW.SpLJ(I).IsActive(MyN))
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).Sp(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).Sp(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 Next
                 I = Ibot
-                MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).Sp(MyN) * MyW.SpLI(I).IsActive(MyN))
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).Sp(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If MySide = udtSoilDirectionType.MyRight Then
                 I = Itop
-                MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).Sp(MyN) * MyW.SpRJ(I).IsActive(MyN))
+                MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).Sp(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 For I = Itop + 1 To Ibot - 1
-                    MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).Sp(MyN) * MyW.SpRI(I).IsActive(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).Sp(MyN) * MyW.SpRJ(I).IsActive(MyN))
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).Sp(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).Sp(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 Next
                 I = Ibot
-                MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).Sp(MyN) * MyW.SpRI(I).IsActive(MyN))
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).Sp(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
         ''' <summary>
         ''' At-rest pressure scaled by MyMult; MyMult=0 clears every spring on that side.
         ''' </summary>
-        Public Shared Sub Resist_Ko(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MyMult As Double, ByVal MySide As Integer)
+        Public Shared Sub Resist_Ko(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MyMult As Double, ByVal MySide As Integer)
             Dim I As Integer
             If MySide = udtSoilDirectionType.MyLeft Then
-                For I = 0 To MyW.Nd
-                    MyW.SpLI(I).R(MyN) = Math.Abs(MyW.SpLI(I).So(MyN) * MyW.SpLI(I).IsActive(MyN) * MyMult)
-                    MyW.SpLJ(I).R(MyN) = Math.Abs(MyW.SpLJ(I).So(MyN) * MyW.SpLJ(I).IsActive(MyN) * MyMult)
+                For I = 0 To MyW.NodeCount
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs(MyW.ActiveSpringsA(I).So(MyN) * MyW.ActiveSpringsA(I).IsActive(MyN) * MyMult)
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs(MyW.ActiveSpringsB(I).So(MyN) * MyW.ActiveSpringsB(I).IsActive(MyN) * MyMult)
                 Next
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If MySide = udtSoilDirectionType.MyRight Then
-                For I = 0 To MyW.Nd
-                    MyW.SpRI(I).R(MyN) = Math.Abs(MyW.SpRI(I).So(MyN) * MyW.SpRI(I).IsActive(MyN) * MyMult)
-                    MyW.SpRJ(I).R(MyN) = Math.Abs(MyW.SpRJ(I).So(MyN) * MyW.SpRJ(I).IsActive(MyN) * MyMult)
+                For I = 0 To MyW.NodeCount
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs(MyW.PassiveSpringsA(I).So(MyN) * MyW.PassiveSpringsA(I).IsActive(MyN) * MyMult)
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs(MyW.PassiveSpringsB(I).So(MyN) * MyW.PassiveSpringsB(I).IsActive(MyN) * MyMult)
                 Next
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
 
-        Public Shared Sub Resist_KoKp(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByVal MySide As Integer, ByRef RAT_KpKo As Double)
+        Public Shared Sub Resist_KoKp(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MySide As Integer, ByRef RAT_KpKo As Double)
             Dim I As Integer
 
 
             If (MySide = udtSoilDirectionType.MyLeft) Then
-                For I = 0 To MyW.Nd
+                For I = 0 To MyW.NodeCount
                     ' R = |So + RAT_KpKo*(Sp - So)| * IsActive. So=20, Sp=60, ratio 0.25 gives 30.
-                    MyW.SpLI(I).R(MyN) = Math.Abs((MyW.SpLI(I).So(MyN) + RAT_KpKo * (MyW.SpLI(I).Sp(MyN) - MyW.SpLI(I).So(MyN))) * MyW.SpLI(I).IsActive(MyN))
-                    MyW.SpLJ(I).R(MyN) = Math.Abs((MyW.SpLJ(I).So(MyN) + RAT_KpKo * (MyW.SpLJ(I).Sp(MyN) - MyW.SpLJ(I).So(MyN))) * MyW.SpLJ(I).IsActive(MyN))
+                    MyW.ActiveSpringsA(I).R(MyN) = Math.Abs((MyW.ActiveSpringsA(I).So(MyN) + RAT_KpKo * (MyW.ActiveSpringsA(I).Sp(MyN) - MyW.ActiveSpringsA(I).So(MyN))) * MyW.ActiveSpringsA(I).IsActive(MyN))
+                    MyW.ActiveSpringsB(I).R(MyN) = Math.Abs((MyW.ActiveSpringsB(I).So(MyN) + RAT_KpKo * (MyW.ActiveSpringsB(I).Sp(MyN) - MyW.ActiveSpringsB(I).So(MyN))) * MyW.ActiveSpringsB(I).IsActive(MyN))
                 Next
-                MyW.SpLJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.ActiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
             If (MySide = udtSoilDirectionType.MyRight) Then
-                For I = 0 To MyW.Nd
-                    MyW.SpRI(I).R(MyN) = Math.Abs((MyW.SpRI(I).So(MyN) + RAT_KpKo * (MyW.SpRI(I).Sp(MyN) - MyW.SpRI(I).So(MyN))) * MyW.SpRI(I).IsActive(MyN))
-                    MyW.SpRJ(I).R(MyN) = Math.Abs((MyW.SpRJ(I).So(MyN) + RAT_KpKo * (MyW.SpRJ(I).Sp(MyN) - MyW.SpRJ(I).So(MyN))) * MyW.SpRJ(I).IsActive(MyN))
+                For I = 0 To MyW.NodeCount
+                    MyW.PassiveSpringsA(I).R(MyN) = Math.Abs((MyW.PassiveSpringsA(I).So(MyN) + RAT_KpKo * (MyW.PassiveSpringsA(I).Sp(MyN) - MyW.PassiveSpringsA(I).So(MyN))) * MyW.PassiveSpringsA(I).IsActive(MyN))
+                    MyW.PassiveSpringsB(I).R(MyN) = Math.Abs((MyW.PassiveSpringsB(I).So(MyN) + RAT_KpKo * (MyW.PassiveSpringsB(I).Sp(MyN) - MyW.PassiveSpringsB(I).So(MyN))) * MyW.PassiveSpringsB(I).IsActive(MyN))
                 Next
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0.0#
+                MyW.PassiveSpringsB(MyW.NodeCount).R(MyN) = 0.0#
             End If
         End Sub
 
@@ -227,7 +227,7 @@ Partial Module MOD_DeepCalculator
                 End If
 
 
-                For Each W As MOD_WallResults.WallResults In PW.RES
+                For Each W As WallAnalysis.WallSolver In PW.RES
                     ' A fresh list for each wall result, so surcharges picked for one result never
                     ' carry over to the next.
                     Dim L As New List(Of MOD_Surcharges.Surcharge)
@@ -239,17 +239,17 @@ Partial Module MOD_DeepCalculator
                         ' either facing.
                         If Math.Cos(BFANG) > 0.0# Then 'Add surcharges to left
                             For Each U As MOD_Surcharges.Surcharge In DS.Surcharges
-                                If U.IsActive(MyN) AndAlso U.X1 < W.x Then L.Add(U)
+                                If U.IsActive(MyN) AndAlso U.X1 < W.XCoordinate Then L.Add(U)
                             Next
                         Else
                             For Each U As MOD_Surcharges.Surcharge In DS.Surcharges
-                                If U.IsActive(MyN) AndAlso U.X2 > W.x Then L.Add(U)
+                                If U.IsActive(MyN) AndAlso U.X2 > W.XCoordinate Then L.Add(U)
                             Next
                         End If
                         If L.Count > 0 Then
 
                             Dim XML As New FormulaFormatting.FractionBuilder
-                            Dim MYB = DS.BoringAtX(W.x, MyN, MySoils)
+                            Dim MYB = DS.BoringAtX(W.XCoordinate, MyN, MySoils)
                             Dim Eco As String
                             ' Field surcharges are ignored and not added as vertical load.
                             ' Rigidity equations and XML recording are off, and no scratch writer
@@ -269,7 +269,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings,
+        Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
                                                     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double,

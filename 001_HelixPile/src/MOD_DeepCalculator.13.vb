@@ -33,7 +33,7 @@ Partial Module MOD_DeepCalculator
 
         ''' <summary>Calculates the strip surcharge</summary>
         Public Shared Sub Calculate_StripSurcharge(ByVal MyN As Integer,
-                                                   ByRef MyW As WallResults,
+                                                   ByRef MyW As WallAnalysis.WallSolver,
                                                    ByRef MyST As StageListHelpers.StageSettings,
                                                    ByRef DS As SummaryTableBuilder.DesignSection,
                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -266,10 +266,10 @@ Partial Module MOD_DeepCalculator
                                 If OptRecordXML = True Then
                                     MyXML.Add_SimpleEqual("Apply surcharge on left side below elevation Z", "sur", Math.Round(Zsur, 3), " ")
                                 End If
-                                For i As Integer = 0 To MyW.Nd()
+                                For i As Integer = 0 To MyW.NodeCount()
                                     If MyW.RES.EL(i) <= Zsur Then
-                                        MyW.SvL(i, MyN) += mElasticLoads_Line
-                                        MyW.SvTL(i, MyN) += mElasticLoads_Line
+                                        MyW.AtRestV(i, MyN) += mElasticLoads_Line
+                                        MyW.AtRestT(i, MyN) += mElasticLoads_Line
                                     End If
                                 Next
                             Else
@@ -277,10 +277,10 @@ Partial Module MOD_DeepCalculator
                                     If OptRecordXML = True Then
                                         MyXML.Add_SimpleEqual("Apply surcharge on left side above elevation Z", "sur", Math.Round(Zsur, 3), " ")
                                     End If
-                                    For i As Integer = 0 To MyW.Nd()
+                                    For i As Integer = 0 To MyW.NodeCount()
                                         If MyW.RES.EL(i) > Zsur Then
-                                            MyW.SvL(i, MyN) += mElasticLoads_Line
-                                            MyW.SvTL(i, MyN) += mElasticLoads_Line
+                                            MyW.AtRestV(i, MyN) += mElasticLoads_Line
+                                            MyW.AtRestT(i, MyN) += mElasticLoads_Line
                                         End If
                                     Next
                                 End If
@@ -304,10 +304,10 @@ Partial Module MOD_DeepCalculator
                                 If OptRecordXML = True Then
                                     MyXML.Add_SimpleEqual("Apply surcharge on right side below elevation Z", "sur", Math.Round(Zsur, 3), " ")
                                 End If
-                                For i As Integer = 0 To MyW.Nd()
+                                For i As Integer = 0 To MyW.NodeCount()
                                     If MyW.RES.EL(i) <= Zsur Then
-                                        MyW.SvR(i, MyN) += mElasticLoads_Line
-                                        MyW.SvTR(i, MyN) += mElasticLoads_Line
+                                        MyW.ResultsRa(i, MyN) += mElasticLoads_Line
+                                        MyW.AtRestU(i, MyN) += mElasticLoads_Line
                                     End If
                                 Next
                             Else
@@ -315,10 +315,10 @@ Partial Module MOD_DeepCalculator
                                     If OptRecordXML = True Then
                                         MyXML.Add_SimpleEqual("Apply surcharge on right side above elevation Z", "sur", Math.Round(Zsur, 3), " ")
                                     End If
-                                    For i As Integer = 0 To MyW.Nd()
+                                    For i As Integer = 0 To MyW.NodeCount()
                                         If MyW.RES.EL(i) > Zsur Then
-                                            MyW.SvR(i, MyN) += mElasticLoads_Line
-                                            MyW.SvTR(i, MyN) += mElasticLoads_Line
+                                            MyW.ResultsRa(i, MyN) += mElasticLoads_Line
+                                            MyW.AtRestU(i, MyN) += mElasticLoads_Line
                                         End If
                                     Next
                                 End If
@@ -430,7 +430,7 @@ Partial Module MOD_DeepCalculator
 
                         'BELOW EXCAVATION (Note.. rewrite for multiple lines)
                         'look at the negative and d wall separately
-                        For I As Integer = 0 To MyW.Nd() 'find the element that the centerline of the surcharge is on to get d
+                        For I As Integer = 0 To MyW.NodeCount() 'find the element that the centerline of the surcharge is on to get d
 
                             DesignPoint.Y = MyW.RES.EL(I)
                             ' Only nodes at or below both the ground elevation at the loaded face
@@ -438,7 +438,7 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(I) <= Zsur And MyW.RES.EL(I) <= mElevation Then
 
                                 'now get the Influences coefficients
-                                DEFLECTIONFACTOR = MyW.nPoissonI(I) 'set Poisson Ratio for wall here
+                                DEFLECTIONFACTOR = MyW.PressureAu(I) 'set Poisson Ratio for wall here
 
                                 'MAKE SURE WE ARE NOT DOUBLE COUNTING
                                 'DISTRIBUTION FACTOR ADDED IN STRIP LOAD BY CONTROLLING FROM
@@ -451,7 +451,7 @@ Partial Module MOD_DeepCalculator
                                 PForce1 = P * L_BPoint * LoadFactor * mElasticFactorApplied 'surcharge delivered on both faces
 
                                 '***LOCATION OF L2********************************************
-                                DEFLECTIONFACTOR = MyW.nPoissonJ(I) 'point to J elements
+                                DEFLECTIONFACTOR = MyW.PressureAv(I) 'point to J elements
                                 ' The J face uses its own Poisson ratio, so the two faces can
                                 ' receive different stresses from the same design point.
                                 R_BPoint = SH_StripLoad(MyS, MyN, DesignPoint, DEFLECTIONFACTOR, IsSurface, MyST, MyW, DS, UseRigidity, MyS.CutOffAboveElevation, P3, 0)
@@ -467,8 +467,8 @@ Partial Module MOD_DeepCalculator
 
                                 ' Stresses are added rather than assigned so that several
                                 ' surcharges in the same stage column MyN add up.
-                                MyW.QpresI(I, MyN) = MyW.QpresI(I, MyN) + PForce1
-                                MyW.QpresJ(I, MyN) = MyW.QpresJ(I, MyN) + PForce2
+                                MyW.SurchargeK(I, MyN) = MyW.SurchargeK(I, MyN) + PForce1
+                                MyW.SurchargeL(I, MyN) = MyW.SurchargeL(I, MyN) + PForce2
                             End If
                         Next
 

@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' 0 for point loads, for loads on the wall, for sides skipped by IgnoreSide, and on any
         ''' exception.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As StageListHelpers.StageSettings, ByRef MyWinst As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As StageListHelpers.StageSettings, ByRef MyWinst As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'MyWinst contains the wall in question (already copied from DS.WallResults(Winst))
             Dim IsSurfaceNew As Boolean
@@ -35,11 +35,11 @@ Partial Module MOD_DeepCalculator
             End If
             Try
                 ' Wall height is the surface elevation at the wall minus (Top - L).
-                HWall = ModMain.Y_Surface(MyWinst.x, MyST) - (MyWinst.Top - MyWinst.L)
+                HWall = ModMain.Y_Surface(MyWinst.XCoordinate, MyST) - (MyWinst.Top - MyWinst.Length)
             Catch ex As Exception
             End Try
             Try
-                HWallR = ModMain.Y_Surface(MyWinst.x + MyWinst.RES.W, MyST) - (MyWinst.Top - MyWinst.L)
+                HWallR = ModMain.Y_Surface(MyWinst.XCoordinate + MyWinst.RES.W, MyST) - (MyWinst.Top - MyWinst.Length)
             Catch ex As Exception
             End Try
             ' A failed or non-positive height falls back to 1, so HWallSide is always positive.
@@ -51,7 +51,7 @@ Partial Module MOD_DeepCalculator
                 If Not MyS.IsOnWall Then
                     ' Loads ending at or left of the wall x use the height at the wall. All others
                     ' use the height at x + RES.W.
-                    If MyS.x(1) <= MyWinst.x Then HWallSide = HWall Else HWallSide = HWallR
+                    If MyS.x(1) <= MyWinst.XCoordinate Then HWallSide = HWall Else HWallSide = HWallR
                     If IgnoreSide <> 0 Then
                         If IgnoreSide < 0 Then
                             If Math.Max(MyS.x(0), MyS.x(1)) < P.X Then Return 0 'surcharge is at left, point is to the right - ignore for passive - right cantilever wall
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
         ''' Load-factored sum of strip surcharge pressures at (x, z); y is not used. An empty list
         ''' returns 0, and an exception returns the sum reached so far.
         ''' </summary>
-        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As CountryLookup.ProjectModel, Optional IgnoreSide As Integer = 0) As Double
+        Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As CountryLookup.ProjectModel, Optional IgnoreSide As Integer = 0) As Double
             Dim i As Integer
             Dim SH As Double, SH_Sum As Double, SH_Piece As Double
             Dim Ptmp As GraphDrawing2.DataPoint

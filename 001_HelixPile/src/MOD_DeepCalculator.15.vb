@@ -26,7 +26,7 @@ Partial Module MOD_DeepCalculator
                                     ByRef z As Double,
                                     ByRef v As Double,
                                     ByRef ST As StageListHelpers.StageSettings,
-                                    ByRef MyW As MOD_WallResults.WallResults,
+                                    ByRef MyW As WallAnalysis.WallSolver,
                                     ByRef DS As SummaryTableBuilder.DesignSection,
                                     ByRef qPermCalculated As Double,
                                     ByRef IncludeFieldSurchargesB As Boolean,
@@ -93,7 +93,7 @@ Partial Module MOD_DeepCalculator
         ''' resultant, and adds their vertical stresses.
         ''' </summary>
         Public Shared Function SZ_StripLoad(ByRef MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean,
-                                            ByRef MyST As StageListHelpers.StageSettings, ByRef MyW As MOD_WallResults.WallResults, ByRef P3 As CountryLookup.ProjectModel) As Double
+                                            ByRef MyST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim P1, P2, q1, q2 As GraphDrawing2.DataPoint
             Dim xi As Double
             Dim zi, dQx, dQz, Lx, Lz, dZdX As Double

@@ -411,7 +411,7 @@ EndSub:
         End Function
 
         Public Shared Function Calculate_SH_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
-                        ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults,
+                        ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver,
                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnoreSide As Integer, ByRef S As SoilCodeCase, ByRef mElastic As Double,
                         ByRef P3 As CountryLookup.ProjectModel) As Double
 
@@ -429,7 +429,7 @@ EndSub:
 
             ' If the surface lookup fails, ZGWS stays 0 and is raised to 1 below.
             Try  'needed for hwall active
-                ZGWS = (ModMain.Y_Surface(MyW.x, ST) - MyW.ReturnBottom)
+                ZGWS = (ModMain.Y_Surface(MyW.XCoordinate, ST) - MyW.ReturnBottom)
             Catch ex As Exception
 
             End Try
@@ -453,7 +453,7 @@ EndSub:
                 For f = 0 To L.Count - 1
                     If L(f).IsActive(MyN) = True And L(f).IsOnWall = False Then
 
-                        If L(f).XPosition <= MyW.x Then
+                        If L(f).XPosition <= MyW.XCoordinate Then
                             HwallActive = ZGWS
                         Else
                             HwallActive = SurfaceZ
@@ -525,7 +525,7 @@ EndSub:
         ''' <summary>
         ''' everything else is done in SurchargeApplyLateralFromVertical
         ''' </summary>
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyB As BoringHelpers.Boring,
@@ -556,7 +556,7 @@ EndSub:
 
         End Sub
 
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double)
 
             ' All four arrays use EL's upper bound, so their indices match the wall result levels.

@@ -22,7 +22,7 @@ Partial Module MOD_DeepCalculator
         ' To add strip surcharges to SV.LT.STRIP
         ' ChApp = x in NormalX_ShearZ When thrust Applied on left side
         ' ChApp = x in NormalX_ShearZ When thrust Applied on right side
-        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallAnalysis.WallSolver,
                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
                                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As CountryLookup.ProjectModel)
@@ -52,7 +52,7 @@ Partial Module MOD_DeepCalculator
             If OptIgnoreBelowExc Then
                 MyiExc = Find_iExc(MyW, ST)
                 If MyiExc >= 0 Then
-                    For i As Integer = MyiExc To MyW.Nd
+                    For i As Integer = MyiExc To MyW.NodeCount
                         SVL(i) = 0
                         qLT(i) = 0
                         SVR(i) = 0
@@ -84,7 +84,7 @@ Partial Module MOD_DeepCalculator
             Return OutSv
         End Function
         Public Overloads Shared Function SurchargeOnSpringFromKoSV(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer,
-                                    ByRef SV1 As Double, ByRef MyW As WallResults) As Double
+                                    ByRef SV1 As Double, ByRef MyW As WallAnalysis.WallSolver) As Double
             Dim OutSv As Double = 0
             If (S.IsActive(MyN)) And (SV1 <> 0) Then
                 OutSv = S.Ko(MyN) * SV1
@@ -93,7 +93,7 @@ Partial Module MOD_DeepCalculator
         End Function
 
         Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilMath.SoilData2,
-                                                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallResults,
+                                                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallAnalysis.WallSolver,
                                                                     ByRef ST As StageListHelpers.StageSettings) As Double
 
             Dim SVa As Double = SurchargeOnSpringFromKaSV(S, MyN, SV1, ST)
@@ -107,7 +107,7 @@ Partial Module MOD_DeepCalculator
         ' ============================================================================================================
 
         ' Apply stripSurcharges According to Vertical stress DISTRIBUTION
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallAnalysis.WallSolver,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
@@ -121,7 +121,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallAnalysis.WallSolver,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
@@ -151,7 +151,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallAnalysis.WallSolver,
                                                     ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
@@ -177,7 +177,7 @@ Partial Module MOD_DeepCalculator
                 ' SVL and SVR must have at least as many entries as EL.
                 For i As Integer = 0 To MyW.RES.EL.GetUpperBound(0)
                     ' SVL valid from SoilLEFT
-                    If MyW.SpLJ(i).IsActive(MyN) Then
+                    If MyW.ActiveSpringsB(i).IsActive(MyN) Then
                         ' Returns in DecimalUnits
                         SVtoApply = DistributeSurchargeAtXZ(S1, MyN, MyW.RES.x, MyW.RES.EL(i), ST, DS,
                         xlLocal, xrLocal, THETArad2, MyLF)
@@ -198,9 +198,9 @@ Partial Module MOD_DeepCalculator
 
                 For i As Integer = 0 To MyW.RES.EL.GetUpperBound(0)
                     ' SVR valid from SoilRIGHT
-                    If MyW.SpRJ(i).IsActive(MyN) Then
+                    If MyW.PassiveSpringsB(i).IsActive(MyN) Then
                         ' Returns in DecimalUnits
-                        SVtoApply = DistributeSurchargeAtXZ(S1, MyN, MyW.x, MyW.RES.EL(i), ST, DS, xlLocal, xrLocal, THETArad2, MyLF)
+                        SVtoApply = DistributeSurchargeAtXZ(S1, MyN, MyW.XCoordinate, MyW.RES.EL(i), ST, DS, xlLocal, xrLocal, THETArad2, MyLF)
                         SVR(i) += SVtoApply
                     End If
                 Next
@@ -574,7 +574,7 @@ Partial Module MOD_DeepCalculator
 
         ' FOR BOTH STRIP AND DESIGN SECTION DISTRIBUTION. The Array is transferred to be used in SLOPE.LT.STAB.
 
-        Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallResults,
+        Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallAnalysis.WallSolver,
             ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,

@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.
@@ -339,7 +339,7 @@ Partial Module MOD_DeepCalculator
             If tempELw <= ST.WallBottomActive Then Return
 
 
-            Dim ZSurf As Double = ModMain.Y_Surface(MyW.x(), ST)
+            Dim ZSurf As Double = ModMain.Y_Surface(MyW.XCoordinate(), ST)
             ' SPANO is measured before the top is clipped to the ground surface at the wall.
             Dim SPANO As Double = tempELw - tempELv
             tempELw = Math.Min(tempELw, ZSurf)
@@ -359,18 +359,18 @@ Partial Module MOD_DeepCalculator
             Zmid = 0.5 * (tempELw + tempELv)
             If TRIG < 0.0# Then
                 For jj = j1 To j2 'pressure is applied in the uninterrupted length and only above surface
-                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLI(jj), MyN, MyW, ST)
-                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLJ(jj), MyN, MyW, ST)
+                    MyW.SurchargeK(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.ActiveSpringsA(jj), MyN, MyW, ST)
+                    MyW.SurchargeL(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.ActiveSpringsB(jj), MyN, MyW, ST)
                 Next
             Else
                 For jj = j1 To j2 'pressure is applied in the uninterrupted length and only above surface
-                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRI(jj), MyN, MyW, ST)
-                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRJ(jj), MyN, MyW, ST)
+                    MyW.SurchargeK(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.PassiveSpringsA(jj), MyN, MyW, ST)
+                    MyW.SurchargeL(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.PassiveSpringsB(jj), MyN, MyW, ST)
                 Next
 
             End If
         End Sub
-        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As SoilMath.SoilData2, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings) As Double
+        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As SoilMath.SoilData2, ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings) As Double
             ' Elevations on or outside the band get no pressure. This also returns before the
             ' divisions below when Z1 equals Z2.
             If MyEL >= Z1 OrElse MyEL <= Z2 Then Return 0.0#

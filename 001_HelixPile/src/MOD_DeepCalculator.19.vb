@@ -9,7 +9,7 @@ Partial Module MOD_DeepCalculator
         ''' phi/2. It then spreads that load sideways over the widened strip, finds the elastic
         ''' vertical stress at each wall node, and adds the matching lateral load to the springs.
         ''' </summary>
-        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
+        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver,
                                    ByRef MyST As StageListHelpers.StageSettings, ByRef LF As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
 
@@ -113,16 +113,16 @@ Partial Module MOD_DeepCalculator
             If isRect Then
                 For y = iST To N
                     d.Y = MyW.RES.EL(y)
-                    SVL(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.nPoissonJ(y), True, ss, MyW, P3)
-                    SVLI(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.nPoissonI(y), True, ss, MyW, P3)
+                    SVL(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.PressureAv(y), True, ss, MyW, P3)
+                    SVLI(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.PressureAu(y), True, ss, MyW, P3)
                 Next
 
                 SVLI(iST) = 0
             Else
                 For y = iST To N
                     d.Y = MyW.RES.EL(y)
-                    SVR(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.nPoissonJ(y), True, ss, MyW, P3)
-                    SVRI(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.nPoissonI(y), True, ss, MyW, P3)
+                    SVR(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.PressureAv(y), True, ss, MyW, P3)
+                    SVRI(y) = LF * SZ_StripLoad(Ls, MyN, d, MyW.PressureAu(y), True, ss, MyW, P3)
                 Next
 
                 SVRI(iST) = 0
@@ -132,7 +132,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
+        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef MyST As StageListHelpers.StageSettings, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
                                                  ByRef iST As Integer, ByRef n As Integer)
 
 
@@ -142,40 +142,40 @@ Partial Module MOD_DeepCalculator
 
 
                 For i = iST To n
-                    MyW.QpresI(i, MyN) += SurchargeOnSpringFromKoSV(MyW.SpLI(i), MyN, SVLI(i), MyW)
-                    MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKoSV(MyW.SpLJ(i), MyN, SVL(i), MyW)
-                    MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVRI(i), MyW)
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVR(i), MyW)
+                    MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKoSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyW)
+                    MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKoSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyW)
+                    MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyW)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyW)
                 Next
             ElseIf MyST.DriveMethod = 8 Then
                 '''Ka*Ko method
 
                 For i = iST To n
-                    MyW.QpresI(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.SpLI(i), MyN, SVLI(i), MyW, MyST)
-                    MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.SpLJ(i), MyN, SVL(i), MyW, MyST)
-                    MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVRI(i), MyW, MyST)
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVR(i), MyW, MyST)
+                    MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyW, MyST)
+                    MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyW, MyST)
+                    MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyW, MyST)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyW, MyST)
                 Next
             Else
 
                 For i = iST To n
-                    MyW.QpresI(i, MyN) += SurchargeOnSpringFromKaSV(MyW.SpLI(i), MyN, SVLI(i), MyST)
-                    MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaSV(MyW.SpLJ(i), MyN, SVL(i), MyST)
-                    MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVRI(i), MyST)
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVR(i), MyST)
+                    MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKaSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyST)
+                    MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKaSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyST)
+                    MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyST)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyST)
                 Next
             End If
 
 
         End Sub
 
-        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
+        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
             Dim EL As Integer = MyW.RES.EL.GetUpperBound(0)
             Surcharge_ApplySVE_toQ(MyW, MyN, ST, SVLJ, SVLI, SVRJ, SVRI, 0, EL)
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ST As StageListHelpers.StageSettings, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S
@@ -192,7 +192,7 @@ Partial Module MOD_DeepCalculator
                 Dim [iS] As Integer = -1 '''considering que a sobrecarga esta totalmente para a direita
 
 
-                Dim B As BoringHelpers.Boring = DS.BoringAtX(MyW.x, MyN, MySoils)
+                Dim B As BoringHelpers.Boring = DS.BoringAtX(MyW.XCoordinate, MyN, MySoils)
 
                 ' A strip whose x(0) is right of the wall has its ends swapped so that the edge
                 ' nearest the wall is used as xSL. This sets [iS] to 1, which sends the results to
@@ -239,7 +239,7 @@ Partial Module MOD_DeepCalculator
                     qL *= LF
                 End If
 
-                Dim C_AtElevationEL As Double = ModMain.Y_Surface(MyW.x, ST) '''Y_Surface absolute coordinates
+                Dim C_AtElevationEL As Double = ModMain.Y_Surface(MyW.XCoordinate, ST) '''Y_Surface absolute coordinates
                 Dim SVL(0 To MyW.RES.EL.GetUpperBound(0)) As Double
                 Dim SVL1(0 To MyW.RES.EL.GetUpperBound(0)) As Double
                 Dim SVR(0 To MyW.RES.EL.GetUpperBound(0)) As Double

@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' levels on each face. Nodes below WallBottomActive get zero pressure, but their HTL/HTR
         ''' entries are not written and keep whatever they held before.
         ''' </summary>
-        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             Dim Nstages As Integer = DS.GetNumberOfStages
             Dim S As Integer
             Dim convert As Double = 1000.0
@@ -25,30 +25,30 @@ Partial Module MOD_DeepCalculator
                 ' this stage count, the read throws and all eight result arrays are grown with
                 ' ReDim Preserve, which keeps the values of earlier stages.
                 Try
-                    Dim S1 As Double = MyW.HTL(MyW.Nd(), Nstages)
+                    Dim S1 As Double = MyW.PassivePressureQ(MyW.NodeCount(), Nstages)
                 Catch ex As Exception
-                    ReDim Preserve MyW.HTL(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.HTR(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.WpresL(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.WpresR(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.uWaveL(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.uWaveR(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.uFlowL(MyW.Nd(), Nstages)
-                    ReDim Preserve MyW.uFlowR(MyW.Nd(), Nstages)
+                    ReDim Preserve MyW.PassivePressureQ(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.PassivePressureR(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.WaterPressureO(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.WaterPressureP(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.WaveLoad(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.LoadZ(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.WaveAa(MyW.NodeCount(), Nstages)
+                    ReDim Preserve MyW.SeismicAb(MyW.NodeCount(), Nstages)
                 End Try
             Catch ex As Exception
                 ' ReDim Preserve may change only the last dimension. If the node count Nd no
                 ' longer matches, the preserving resize fails and control lands here. HTL, HTR,
                 ' WpresL and WpresR are then reallocated empty, so all earlier stages in them are
                 ' lost.
-                ReDim MyW.HTL(MyW.Nd(), Nstages)
-                ReDim MyW.HTR(MyW.Nd(), Nstages)
-                ReDim MyW.WpresL(MyW.Nd(), Nstages)
-                ReDim MyW.WpresR(MyW.Nd(), Nstages)
-                ReDim Preserve MyW.uWaveL(MyW.Nd(), Nstages)
-                ReDim Preserve MyW.uWaveR(MyW.Nd(), Nstages)
-                ReDim Preserve MyW.uFlowL(MyW.Nd(), Nstages)
-                ReDim Preserve MyW.uFlowR(MyW.Nd(), Nstages)
+                ReDim MyW.PassivePressureQ(MyW.NodeCount(), Nstages)
+                ReDim MyW.PassivePressureR(MyW.NodeCount(), Nstages)
+                ReDim MyW.WaterPressureO(MyW.NodeCount(), Nstages)
+                ReDim MyW.WaterPressureP(MyW.NodeCount(), Nstages)
+                ReDim Preserve MyW.WaveLoad(MyW.NodeCount(), Nstages)
+                ReDim Preserve MyW.LoadZ(MyW.NodeCount(), Nstages)
+                ReDim Preserve MyW.WaveAa(MyW.NodeCount(), Nstages)
+                ReDim Preserve MyW.SeismicAb(MyW.NodeCount(), Nstages)
             End Try
 
 
@@ -123,29 +123,29 @@ Partial Module MOD_DeepCalculator
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG(vbTab & "           Water level at right:  HWright = " & hwExSurfaceR)
 
             yRock = MyST.WallBottomActive
-            For i = 0 To MyW.Nd
+            For i = 0 To MyW.NodeCount
 
                 If MyW.RES.EL(i) >= yRock Then 'water pressure magnitude and directions
-                    MyW.HTL(i, n) = Math.Max(hwExSurfaceL - MyW.RES.EL(i), 0.0)
-                    MyW.HTR(i, n) = Math.Max(hwExSurfaceR - MyW.RES.EL(i), 0.0)
+                    MyW.PassivePressureQ(i, n) = Math.Max(hwExSurfaceL - MyW.RES.EL(i), 0.0)
+                    MyW.PassivePressureR(i, n) = Math.Max(hwExSurfaceR - MyW.RES.EL(i), 0.0)
                     ' Dividing by convert turns unit weight times head into the output pressure
                     ' unit. For example, g = 62.4 and 10 of head give 624 / 1000 = 0.624. For
                     ' UnitSystem >= 2, convert is 1/ConvG, so the division multiplies by ConvG.
-                    MyW.WpresL(i, n) = (DS.Water.Height * MyW.HTL(i, n)) / convert
+                    MyW.WaterPressureO(i, n) = (DS.Water.Height * MyW.PassivePressureQ(i, n)) / convert
                     If InEx = True And SignCentrifuge = -1 Then
                         If MyW.RES.EL(i) > Ysl Then
-                            MyW.WpresL(i, n) = 0.0
+                            MyW.WaterPressureO(i, n) = 0.0
                         End If
                     End If
-                    MyW.WpresR(i, n) = (DS.Water.Height * MyW.HTR(i, n)) / convert
+                    MyW.WaterPressureP(i, n) = (DS.Water.Height * MyW.PassivePressureR(i, n)) / convert
                     If InEx = True And SignCentrifuge = 1 Then
                         If MyW.RES.EL(i) > Ysr Then
-                            MyW.WpresR(i, n) = 0.0
+                            MyW.WaterPressureP(i, n) = 0.0
                         End If
                     End If
                 Else
-                    MyW.WpresL(i, n) = 0.0
-                    MyW.WpresR(i, n) = 0.0
+                    MyW.WaterPressureO(i, n) = 0.0
+                    MyW.WaterPressureP(i, n) = 0.0
                 End If
 
             Next
@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As FlowBoundaryHelpers.FlowSettings, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As FlowBoundaryHelpers.FlowSettings, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
@@ -444,15 +444,15 @@ Partial Module MOD_DeepCalculator
                         If MyScratch IsNot Nothing Then MyScratch.WriteMSG("          The left water table is above the wall bottom, while the right is below.")
 
                         'assign pressure on right = 0
-                        For i = 0 To MyW.Nd
-                            MyW.WpresR(i, MyN) = 0.0
+                        For i = 0 To MyW.NodeCount
+                            MyW.WaterPressureP(i, MyN) = 0.0
                             If (MyW.RES.EL(i) >= yw) Then
                                 If (MyW.RES.EL(i) >= Ysl) And (MyW.RES.EL(i) <= yl) Then
                                     yll = yl - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (yll * GW.Height) / convert  'Set hydrostatic pressure = Water specific gravity * depth below water table
+                                    MyW.WaterPressureO(i, MyN) = (yll * GW.Height) / convert  'Set hydrostatic pressure = Water specific gravity * depth below water table
 
                                 Else 'exposed wall
-                                    MyW.WpresL(i, MyN) = 0.0
+                                    MyW.WaterPressureO(i, MyN) = 0.0
                                 End If
                             End If
                         Next
@@ -463,14 +463,14 @@ Partial Module MOD_DeepCalculator
                         If MyScratch IsNot Nothing Then MyScratch.WriteMSG(WLT & "The right water table is above the wall bottom, while the left is below.")
 
                         'assign pressure on left = 0
-                        For i = 0 To MyW.Nd
-                            MyW.WpresL(i, MyN) = 0.0
+                        For i = 0 To MyW.NodeCount
+                            MyW.WaterPressureO(i, MyN) = 0.0
                             If (MyW.RES.EL(i) >= yw) Then
                                 If (MyW.RES.EL(i) >= Ysl) And (MyW.RES.EL(i) <= yr) Then
                                     yrr = yr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (yrr * GW.Height) / convert 'Set hydrostatic pressure = Water specific gravity * depth below water table
+                                    MyW.WaterPressureP(i, MyN) = (yrr * GW.Height) / convert 'Set hydrostatic pressure = Water specific gravity * depth below water table
                                 Else 'exposed wall
-                                    MyW.WpresR(i, MyN) = 0.0
+                                    MyW.WaterPressureP(i, MyN) = 0.0
                                 End If
                             End If
                         Next
@@ -484,9 +484,9 @@ Partial Module MOD_DeepCalculator
                 dhw = 0.0
                 SUM1 = 1.0
                 If MyScratch IsNot Nothing Then MyScratch.WriteMSG(WLT & "No flow to be considered.")
-                For i = 0 To MyW.Nd
-                    MyW.WpresL(i, MyN) = 0.0
-                    MyW.WpresR(i, MyN) = 0.0
+                For i = 0 To MyW.NodeCount
+                    MyW.WaterPressureO(i, MyN) = 0.0
+                    MyW.WaterPressureP(i, MyN) = 0.0
                 Next
             Else 'flow direction toward left or right
                 'convert to flow gradient
@@ -522,7 +522,7 @@ Partial Module MOD_DeepCalculator
                     ' S1 is -1 on the higher-water face, where total head falls on the way down.
                     ' It is +1 on the lower face, so head rises toward the exit level.
                     If yl >= yr Then S1 = -1 Else S1 = 1
-                    For i = 1 To MyW.Nd
+                    For i = 1 To MyW.NodeCount
                         ' k moves down at most one layer per node. It tracks the layer correctly
                         ' only while no node spacing spans more than one layer boundary.
                         If k + 1 <= L1 Then
@@ -530,7 +530,7 @@ Partial Module MOD_DeepCalculator
                         End If
                         If k > L1 Then k = L1
                         If yl <= MyW.RES.EL(i) Then
-                            MyW.WpresL(i, MyN) = 0.0
+                            MyW.WaterPressureO(i, MyN) = 0.0
                         End If
                         If MyW.RES.EL(i) >= yw Then
                             If MyW.RES.EL(i) < Ysl Then
@@ -541,23 +541,23 @@ Partial Module MOD_DeepCalculator
                                     ' pressure head at 9 is 0.75 instead of 1.
                                     yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yll - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (hp * GW.Height) / convert
+                                    MyW.WaterPressureO(i, MyN) = (hp * GW.Height) / convert
                                 End If
                             Else 'exposed wall
                                 If MyW.RES.EL(i) <= yl Then
                                     ' Above the ground there is no soil, so the head carried down
                                     ' from the free water is used unchanged.
                                     hp = yll - MyW.RES.EL(i)
-                                    MyW.WpresL(i, MyN) = (hp * GW.Height) / convert
+                                    MyW.WaterPressureO(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             End If
                         Else
-                            MyW.WpresL(i, MyN) = 0.0 'below the bottom of the wall
+                            MyW.WaterPressureO(i, MyN) = 0.0 'below the bottom of the wall
                         End If
                         If InEx = True And SignCentrifuge = -1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysl Then
-                                MyW.WpresL(i, MyN) = 0.0
+                                MyW.WaterPressureO(i, MyN) = 0.0
                             End If
                         End If
 
@@ -566,10 +566,10 @@ Partial Module MOD_DeepCalculator
                     ' node above; it gets plain hydrostatic pressure.
                     i = 0
                     If MyW.RES.EL(0) <= yl Then
-                        MyW.WpresL(0, MyN) = ((yl - MyW.RES.EL(0)) * GW.Height / convert)
+                        MyW.WaterPressureO(0, MyN) = ((yl - MyW.RES.EL(0)) * GW.Height / convert)
                         If InEx = True And SignCentrifuge = -1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysl Then
-                                MyW.WpresL(i, MyN) = 0.0
+                                MyW.WaterPressureO(i, MyN) = 0.0
                             End If
                         End If
                     End If
@@ -583,20 +583,20 @@ Partial Module MOD_DeepCalculator
                     k = 1
                     yrr = yr
                     If yr >= yl Then S1 = -1 Else S1 = 1
-                    For i = 1 To MyW.Nd
+                    For i = 1 To MyW.NodeCount
                         If k + 1 <= L2 Then
                             If MyW.RES.EL(i) < MyBR.Layers(k + 1).EL Then k += 1
                         End If
                         If k > L2 Then k = L2
                         If yr <= MyW.RES.EL(i) Then
-                            MyW.WpresR(i, MyN) = 0.0
+                            MyW.WaterPressureP(i, MyN) = 0.0
                         End If
                         If MyW.RES.EL(i) >= yw Then
                             If MyW.RES.EL(i) < Ysr Then
                                 If yr > MyW.RES.EL(i) Then 'regular water
                                     yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yrr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (hp * GW.Height) / convert
+                                    MyW.WaterPressureP(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             Else 'exposed wall
@@ -604,25 +604,25 @@ Partial Module MOD_DeepCalculator
                                     ' On the right, free water above the ground uses the static
                                     ' level yr.
                                     hp = yr - MyW.RES.EL(i)
-                                    MyW.WpresR(i, MyN) = (hp * GW.Height) / convert
+                                    MyW.WaterPressureP(i, MyN) = (hp * GW.Height) / convert
 
                                 End If
                             End If
                         Else
-                            MyW.WpresR(i, MyN) = 0.0 'below the bottom of the wall
+                            MyW.WaterPressureP(i, MyN) = 0.0 'below the bottom of the wall
                         End If
                         If InEx = True And SignCentrifuge = 1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysr Then
-                                MyW.WpresR(i, MyN) = 0.0
+                                MyW.WaterPressureP(i, MyN) = 0.0
                             End If
                         End If
                     Next
                     i = 0
                     If MyW.RES.EL(0) <= yr Then
-                        MyW.WpresR(0, MyN) = ((yr - MyW.RES.EL(0)) * GW.Height / convert)
+                        MyW.WaterPressureP(0, MyN) = ((yr - MyW.RES.EL(0)) * GW.Height / convert)
                         If InEx = True And SignCentrifuge = 1 Then 'for centrifuge idealization
                             If MyW.RES.EL(i) > Ysr Then
-                                MyW.WpresR(i, MyN) = 0.0
+                                MyW.WaterPressureP(i, MyN) = 0.0
                             End If
                         End If
                     End If
@@ -641,11 +641,11 @@ Partial Module MOD_DeepCalculator
         ''' Clips WpresL/WpresR for stage MyN to be non-negative at every node in RES.EL; both
         ''' arrays need at least that many rows.
         ''' </summary>
-        Public Shared Sub Water_DoNotAllowNeg(ByRef MyW As MOD_WallResults.WallResults, ByRef MyN As Integer)
+        Public Shared Sub Water_DoNotAllowNeg(ByRef MyW As WallAnalysis.WallSolver, ByRef MyN As Integer)
             Dim i As Integer
             For i = 0 To MyW.RES.EL.GetUpperBound(0)
-                MyW.WpresL(i, MyN) = Math.Max(MyW.WpresL(i, MyN), 0.0)
-                MyW.WpresR(i, MyN) = Math.Max(MyW.WpresR(i, MyN), 0.0)
+                MyW.WaterPressureO(i, MyN) = Math.Max(MyW.WaterPressureO(i, MyN), 0.0)
+                MyW.WaterPressureP(i, MyN) = Math.Max(MyW.WaterPressureP(i, MyN), 0.0)
             Next
         End Sub
 
@@ -654,7 +654,7 @@ Partial Module MOD_DeepCalculator
         ''' above the wall bottom, each face is replaced between its start node and the wall bottom
         ''' by a straight line to a common toe pressure.
         ''' </summary>
-        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             'find water level
             Dim x As Double
             Dim xr As Double
@@ -693,7 +693,7 @@ Partial Module MOD_DeepCalculator
                 ' bottom is zero.
                 Dim Pwben As Double
                 'Find water pressure at wall bottom
-                Pwben = 0.5 * (MyW.WpresL(iL, MyN) + MyW.WpresR(iL, MyN))
+                Pwben = 0.5 * (MyW.WaterPressureO(iL, MyN) + MyW.WaterPressureP(iL, MyN))
 
                 'calc Pbe, and connect to the actual pressure
                 iex = Find_iExc(MyW, MyST)
@@ -714,15 +714,15 @@ Partial Module MOD_DeepCalculator
                     ' Example: with 20 at the start node at EL 5 and a toe pressure of 50 at wall
                     ' bottom -5, delta is 3 per unit depth. A node at EL 0 then gets 20 + 3 * 5 =
                     ' 35.
-                    delta = (Pwben - MyW.WpresL(iL2, MyN)) / (MyW.RES.EL(iL2) - MyST.WallBottomActive)
+                    delta = (Pwben - MyW.WaterPressureO(iL2, MyN)) / (MyW.RES.EL(iL2) - MyST.WallBottomActive)
                     For i = iL2 + 1 To iL
-                        MyW.WpresL(i, MyN) = (MyW.WpresL(iL2, MyN) + (delta * (MyW.RES.EL(iL2) - MyW.RES.EL(i))))
+                        MyW.WaterPressureO(i, MyN) = (MyW.WaterPressureO(iL2, MyN) + (delta * (MyW.RES.EL(iL2) - MyW.RES.EL(i))))
                     Next i
                 End If
                 If iR2 < iL Then
-                    delta = (Pwben - MyW.WpresR(iR2, MyN)) / (MyW.RES.EL(iR2) - MyST.WallBottomActive)
+                    delta = (Pwben - MyW.WaterPressureP(iR2, MyN)) / (MyW.RES.EL(iR2) - MyST.WallBottomActive)
                     For i = iR2 + 1 To iL
-                        MyW.WpresR(i, MyN) = (MyW.WpresR(iR2, MyN) + (delta * (MyW.RES.EL(iR2) - MyW.RES.EL(i))))
+                        MyW.WaterPressureP(i, MyN) = (MyW.WaterPressureP(iR2, MyN) + (delta * (MyW.RES.EL(iR2) - MyW.RES.EL(i))))
                     Next i
                 End If
             End If

@@ -179,7 +179,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the vertical stress at the point from the footings active in stage MyN. It
         ''' returns 0 when FT is Nothing.
         ''' </summary>
-        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel) As Double
+        Public Shared Function Calculate_SZ_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim i As Integer
             Dim tempSZ As Double
             Calculate_SZ_Footings_AtPoint = 0
@@ -196,15 +196,15 @@ Partial Module MOD_DeepCalculator
                         ' tempX is the wall x shifted by the footing's y offset along the section
                         ' angle. tempX2 is the far face of the wall, at wall width w projected by
                         ' the same angle.
-                        tempX = MyW.x + (FT(i).CenterY - MyW.y) * Math.Sin(DS.AngleFromY * Math.PI / 180)
-                        tempX2 = MyW.x + MyW.w * Math.Cos(DS.AngleFromY * Math.PI / 180)
+                        tempX = MyW.XCoordinate + (FT(i).CenterY - MyW.YCoordinate) * Math.Sin(DS.AngleFromY * Math.PI / 180)
+                        tempX2 = MyW.XCoordinate + MyW.Width * Math.Cos(DS.AngleFromY * Math.PI / 180)
                         ' A footing is left out when it sits above the wall toe (z above Top - L)
                         ' and either lies within the wall span from tempX to tempX2, or lies on
                         ' the side of the wall opposite the point x. All other active footings add
                         ' their stress.
-                        If Not (FT(i).CenterX >= tempX And FT(i).CenterX <= tempX2 AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) _
-                           AndAlso Not (FT(i).CenterX <= tempX And x >= MyW.x + MyW.w AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) _
-                           AndAlso Not (FT(i).CenterX >= tempX2 And x <= MyW.x AndAlso FT(i).BaseElevation > MyW.Top - MyW.L) Then
+                        If Not (FT(i).CenterX >= tempX And FT(i).CenterX <= tempX2 AndAlso FT(i).BaseElevation > MyW.Top - MyW.Length) _
+                           AndAlso Not (FT(i).CenterX <= tempX And x >= MyW.XCoordinate + MyW.Width AndAlso FT(i).BaseElevation > MyW.Top - MyW.Length) _
+                           AndAlso Not (FT(i).CenterX >= tempX2 And x <= MyW.XCoordinate AndAlso FT(i).BaseElevation > MyW.Top - MyW.Length) Then
                             Footing_Sz(FT(i), MyN, ST, x, y, z, tempSZ, MyW, v, 0, P3)
                             Calculate_SZ_Footings_AtPoint += tempSZ
                         End If
@@ -220,7 +220,7 @@ Partial Module MOD_DeepCalculator
         ''' This takes the load lists from P3 and DS, the stage DS.Stages(MyN), and the rotation
         ''' from Wres.RES.xAxisRAD.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallResults) As Double
+        Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallAnalysis.WallSolver) As Double
             Dim THETArad As Double  'Rotation in xAxis
             THETArad = Wres.RES.xAxisRAD
             Return Calculate_SZ3D_AtPoint(MyN, P3.FoundationElements, P3.Footings, DS.LineLoads, DS.Surcharges, x, y, z, v, DS.Stages(MyN), Wres, DS, tempUserCode, qPERMcalculated, IncludeFieldSurchargesB, P3, THETArad)
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
         ''' strips. Each source has its own Try, so a failure in one counts as zero and the others
         ''' still add.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
+        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
             Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
             Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
@@ -280,8 +280,8 @@ Partial Module MOD_DeepCalculator
             Calculate_SZ3D_AtPoint = SZbuildings + SZfooting + SZll + SZstrip
 
             Try
-                Dim tempX As Double = MyW.x
-                Dim tempY As Double = MyW.y
+                Dim tempX As Double = MyW.XCoordinate
+                Dim tempY As Double = MyW.YCoordinate
 
                 Dim tempSurface = ST.LeftSurface(0)
 
@@ -294,7 +294,7 @@ Partial Module MOD_DeepCalculator
         End Function
 
 
-        Public Shared Function Calculate_SX3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallResults) As Double
+        Public Shared Function Calculate_SX3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallAnalysis.WallSolver) As Double
             ' IgnoreSide is also passed as IgnoreSideStripSurcharges, so strip surcharges follow
             ' the same side filter here. When the full routine is called directly, strips default
             ' to 0.
@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the horizontal stress from each load type. As with the vertical sum, a failing
         ''' source counts as zero.
         ''' </summary>
-        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
+        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of FootingModule.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
 
             Dim SXbuildings As Double
             Dim SXfooting As Double
@@ -359,7 +359,7 @@ Partial Module MOD_DeepCalculator
         ''' IgnoreSide -1 keeps only points with x &lt; FT.x, and 1 keeps only points with x &gt;
         ''' FT.x. A point exactly at FT.x is skipped for both. Any other value keeps both sides.
         ''' </summary>
-        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef ST As StageListHelpers.StageSettings, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Function Calc_SX3D_Footing_AtPoint(ByRef MyN As Integer, ByRef FT As FootingModule.Footing, ByRef ST As StageListHelpers.StageSettings, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallAnalysis.WallSolver, ByRef v As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim SX As Double
             ' Footing_Sx always receives one plate per metre from this routine.

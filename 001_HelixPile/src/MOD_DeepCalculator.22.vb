@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' This function is essential for analyzing the influence of footing loads on the structure.
         ''' </summary>
         Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of FootingModule.Footing), ByRef ST As StageListHelpers.StageSettings, ByRef x As Double, ByRef y As Double,
-                                                          ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
+                                                          ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallAnalysis.WallSolver,
                                                           ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
                                                           ByRef StandardFactor As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel)
@@ -29,7 +29,7 @@ Partial Module MOD_DeepCalculator
                     ' pass.
                     If FT(i).IsActive(MyN) Then
                         'factor     
-                        TempFactor = LoadFactor_Footing(MyN, FT(i), i, DS, ST, tempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, FT(i).ReturnTransformedCenterCoord(MyW.x, MyW.y, Deg(MyW.RES.xAxisRAD), MyN).X)
+                        TempFactor = LoadFactor_Footing(MyN, FT(i), i, DS, ST, tempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, FT(i).ReturnTransformedCenterCoord(MyW.XCoordinate, MyW.YCoordinate, Deg(MyW.RES.xAxisRAD), MyN).X)
                         'horizontal stress
                         TempSXfooting = Calc_SX3D_Footing_AtPoint(MyN, FT(i), ST, x, y, z, IgnoreSide, THETArad, MyW, v, TempFactor, tempWarningMindlin, DS, P3)
                     End If
@@ -44,7 +44,7 @@ Partial Module MOD_DeepCalculator
         ''' returns footing stress at X Y Z
         ''' </summary>
         Public Shared Sub Footing_Sx(ByRef F As FootingModule.Footing, ByVal MyN1 As Integer, ByRef ST As StageListHelpers.StageSettings, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
-                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
+                                     ByRef MyW As WallAnalysis.WallSolver, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
             Dim tempQ As Double = 0
             Dim L As Double
             Dim tempMyN As Integer
@@ -74,7 +74,7 @@ Partial Module MOD_DeepCalculator
                             ' The wall top is lowered to the ground surface where that is
                             ' lower. The active wall bottom for the stage is then subtracted.
                             Dim WALLBOTnew As Double = MyW.Top
-                            WALLBOTnew = Min(ModMain.Y_Surface(MyW.x, ST), WALLBOTnew)
+                            WALLBOTnew = Min(ModMain.Y_Surface(MyW.XCoordinate, ST), WALLBOTnew)
                             WALLBOTnew = WALLBOTnew - ST.WallBottomActive
                             Dim tempVerticex As Vertex = F.GetTransformedCoordinates(X, Y, THETArad * 180 / PI)
                             If THETArad <> 0 Then
@@ -86,7 +86,7 @@ Partial Module MOD_DeepCalculator
 
                         Case MOD_Surcharges.ElasticityEquation_AREMA
                             Dim WALLBOTnew As Double = MyW.Top
-                            WALLBOTnew = Min(ModMain.Y_Surface(MyW.x, ST), WALLBOTnew)
+                            WALLBOTnew = Min(ModMain.Y_Surface(MyW.XCoordinate, ST), WALLBOTnew)
                             WALLBOTnew = WALLBOTnew - ST.WallBottomActive
                             Dim tempVerticex As Vertex = F.GetTransformedCoordinates(X, Y, THETArad * 180 / PI)
                             If THETArad <> 0 Then
@@ -228,7 +228,7 @@ ffffffffff:
         ''' Vertical stress at point X, Y, Z for footing
         ''' </summary>
         Public Shared Sub Footing_Sz(ByRef F As FootingModule.Footing, ByRef MyN1 As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
-                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As CountryLookup.ProjectModel)
+                                     ByRef MyW As WallAnalysis.WallSolver, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As CountryLookup.ProjectModel)
             Dim tempQz As Double = 0
 
             Dim CoorX(3), CoorY(3), L As Double
@@ -570,7 +570,7 @@ ffffffffff:
         ''' USED FOR CALCULATION OF 
         ''' OF FOOTING IT CALCULATES LOAD OF FOOTINGS AT POINT
         ''' </summary>
-        Public Shared Function IntegrateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
+        Public Shared Function IntegrateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim i, j, NX, NY As Integer
             Dim dZ, L As Double
             Dim zSurface As Double

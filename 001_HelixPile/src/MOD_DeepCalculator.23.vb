@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         'for sx calclations.
 
         'purpose of the function: integrate point loads over buried footing:
-        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults,
+        Public Shared Function IntegrateFootingLoad_SZ(ByRef F As FootingModule.Footing, ByRef MyN As Double, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver,
                                                     ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double,
                                                     ByRef THETArad As Double,
                                                     ByRef P3 As CountryLookup.ProjectModel) As Double
@@ -216,9 +216,9 @@ Partial Module MOD_DeepCalculator
             Point_Load_Sx_3D_AREMA = r
 
         End Function
-        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As FootingModule.Footing, ByVal MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef IgnoreSigns As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel)
-            Dim SxI(MyW.Nd) As Double
-            Dim SxJ(MyW.Nd) As Double
+        Public Shared Sub Calculate_Footing_Sx_Wall(ByRef F As FootingModule.Footing, ByVal MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef IgnoreSigns As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyLF As Double, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel)
+            Dim SxI(MyW.NodeCount) As Double
+            Dim SxJ(MyW.NodeCount) As Double
             Dim sgn As Double 'find general sign and position of wall.
             Dim posV As Double
             Dim posH As Double
@@ -265,7 +265,7 @@ Partial Module MOD_DeepCalculator
                     Dim VV As New DeepExLink.Vertex
                     ' For a rotated wall, the footing's X is first transformed into the wall's
                     ' axis, with the angle passed in degrees.
-                    If F.GetTransformedCoordinates(MyW.RES.X, MyW.y, DEG(MyW.RES.xAxisRAD)).X <= MyW.RES.X Then
+                    If F.GetTransformedCoordinates(MyW.RES.X, MyW.YCoordinate, DEG(MyW.RES.xAxisRAD)).X <= MyW.RES.X Then
                         sgn = 1
                         posH = MyW.RES.X
                         WallDepthAtPileLocationY = MyW.RES.Y
@@ -276,11 +276,11 @@ Partial Module MOD_DeepCalculator
                     End If
                 End If
 
-                For ix = 0 To MyW.Nd
+                For ix = 0 To MyW.NodeCount
                     Sxl1 = 0
                     ' A failure at one node zeroes only that node, and the loop carries on.
                     Try
-                        Footing_Sx(F, MyN, ST, posH, WallDepthAtPileLocationY, MyW.RES.EL(ix), Sxl1, CInt(sgn), MyW, MyW.nPoissonI(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
+                        Footing_Sx(F, MyN, ST, posH, WallDepthAtPileLocationY, MyW.RES.EL(ix), Sxl1, CInt(sgn), MyW, MyW.PressureAu(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
                     Catch ex As Exception
                         Sxl1 = 0
                     End Try
@@ -298,11 +298,11 @@ Partial Module MOD_DeepCalculator
                         Sxl1 = 0
                     End If
 
-                    If MyW.nPoissonI(ix) <> MyW.nPoissonJ(ix) Then
+                    If MyW.PressureAu(ix) <> MyW.PressureAv(ix) Then
                         'poisson effective stress.
                         Sxl2 = 0
                         Try
-                            Footing_Sx(F, MyN, ST, posH, WallDepthAtPileLocationY, MyW.RES.EL(ix), Sxl2, CInt(sgn), MyW, MyW.nPoissonJ(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
+                            Footing_Sx(F, MyN, ST, posH, WallDepthAtPileLocationY, MyW.RES.EL(ix), Sxl2, CInt(sgn), MyW, MyW.PressureAv(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
                         Catch ex As Exception
                             Sxl2 = 0
                         End Try
@@ -324,7 +324,7 @@ Partial Module MOD_DeepCalculator
                     SxJ(ix) = Sxl2
                 Next ix
                 SxI(0) = 0
-                SxJ(MyW.Nd) = 0
+                SxJ(MyW.NodeCount) = 0
             End If
             If F.AverageLoad(MyIndex) = True Then
                 'need to lay grid.
@@ -337,7 +337,7 @@ Partial Module MOD_DeepCalculator
                     posH = MyW.RES.X
                 End If
 
-                MyS = MyW.S
+                MyS = MyW.Spacing
                 If MyScratch IsNot Nothing Then
                     MyScratch.WriteMSG("            Maximum Support Spacing: S= " & MyS)
                 End If
@@ -359,13 +359,13 @@ Partial Module MOD_DeepCalculator
                 Next
 
 
-                For ix = 0 To MyW.Nd
+                For ix = 0 To MyW.NodeCount
                     Sm1 = 0
                     Sm2 = 0
                     For ix1 = 0 To ny
                         ' ZZ is reused to hold each grid point's result. There is no Try here, so
                         ' a failure ends the whole call.
-                        Call Footing_Sx(F, MyN, ST, XX(ix1), YY(ix1), MyW.RES.EL(ix), ZZ(ix1), CInt(sgn), MyW, MyW.nPoissonI(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
+                        Call Footing_Sx(F, MyN, ST, XX(ix1), YY(ix1), MyW.RES.EL(ix), ZZ(ix1), CInt(sgn), MyW, MyW.PressureAu(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
                         If IgnoreSigns = False Then
                             If sgn = 1 Then
                                 ZZ(ix1) = Math.Max(ZZ(ix1), 0)
@@ -388,11 +388,11 @@ Partial Module MOD_DeepCalculator
                     Next
                     ' This is the plain mean over all ny + 1 points.
                     SxI(ix) = Sm1 / (ny + 1)
-                    If MyW.nPoissonI(ix) <> MyW.nPoissonJ(ix) Then
+                    If MyW.PressureAu(ix) <> MyW.PressureAv(ix) Then
                         SxI(ix) = 0
                         Sm2 = 0
                         For ix1 = 0 To ny
-                            Call Footing_Sx(F, MyN, ST, XX(ix1), YY(ix1), MyW.RES.EL(ix), ZZ(ix1), CInt(sgn), MyW, MyW.nPoissonJ(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
+                            Call Footing_Sx(F, MyN, ST, XX(ix1), YY(ix1), MyW.RES.EL(ix), ZZ(ix1), CInt(sgn), MyW, MyW.PressureAv(ix), WallAngle, MyLF, SupressMindlinWarning, DS, P3)
                             If IgnoreSigns = False Then
                                 If sgn = 1 Then
                                     ZZ(ix1) = Math.Max(ZZ(ix1), 0)
@@ -417,28 +417,28 @@ Partial Module MOD_DeepCalculator
                 Next ix
 
                 ' Here the last node is zeroed at both ends, and the first node is not.
-                SxI(MyW.Nd) = 0
-                SxJ(MyW.Nd) = 0
+                SxI(MyW.NodeCount) = 0
+                SxJ(MyW.NodeCount) = 0
             End If
 
 
             ' Supports that are inactive at this stage on the footing's side (left for sgn = +1,
             ' right for -1) receive nothing from this footing.
-            For ix = 0 To MyW.Nd
+            For ix = 0 To MyW.NodeCount
                 If sgn = 1 Then
-                    If MyW.SpLI(ix).IsActive(MyN) = False Then
+                    If MyW.ActiveSpringsA(ix).IsActive(MyN) = False Then
                         SxI(ix) = 0
                     End If
-                    If MyW.SpLJ(ix).IsActive(MyN) = False Then
+                    If MyW.ActiveSpringsB(ix).IsActive(MyN) = False Then
                         SxJ(ix) = 0
                     End If
                 End If
 
                 If sgn = -1 Then
-                    If MyW.SpRI(ix).IsActive(MyN) = False Then
+                    If MyW.PassiveSpringsA(ix).IsActive(MyN) = False Then
                         SxI(ix) = 0
                     End If
-                    If MyW.SpRJ(ix).IsActive(MyN) = False Then
+                    If MyW.PassiveSpringsB(ix).IsActive(MyN) = False Then
                         SxJ(ix) = 0
                     End If
                 End If
@@ -456,8 +456,8 @@ Partial Module MOD_DeepCalculator
 
                 ' The values are added, not assigned, so every footing processed for stage MyN
                 ' sums into the same arrays.
-                MyW.QpresI(ix, MyN) += SxI(ix)
-                MyW.QpresJ(ix, MyN) += SxJ(ix)
+                MyW.SurchargeK(ix, MyN) += SxI(ix)
+                MyW.SurchargeL(ix, MyN) += SxJ(ix)
             Next
 
             ' Footing_Sx sets this flag through its ByRef argument. The message is written only

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="MyGWT"></param>
         ''' <param name="DS"></param>
         ''' <param name="MyScratch"></param>
-        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D_WithWallThickness(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
 
             ' The left face is at RES.x and the right face one wall thickness further, e.g. x = 10
             ' and W = 0.6 give xR = 10.6.
@@ -47,11 +47,11 @@ Partial Module MOD_DeepCalculator
             ' ground surface, so the start row never lies above the ground.
             iL_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElL, Math.Max(waterLEL, MyW.RES.Top)))
             iR_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElR, Math.Max(waterREL, MyW.RES.Top)))
-            Dim presL As Double = MyW.WpresL(iL_WLEL, MyN)
-            Dim presR As Double = MyW.WpresR(iR_WLEL, MyN)
+            Dim presL As Double = MyW.WaterPressureO(iL_WLEL, MyN)
+            Dim presR As Double = MyW.WaterPressureP(iR_WLEL, MyN)
             ' lessPres is the mean of both sides' pressures at the excavation bottom row, e.g. 50
             ' and 30 give 40. It is read before the scaling below changes either array.
-            Dim lessPres As Double = 0.5 * (MyW.WpresL(iTopBot, MyN) + MyW.WpresR(iTopBot, MyN))
+            Dim lessPres As Double = 0.5 * (MyW.WaterPressureO(iTopBot, MyN) + MyW.WaterPressureP(iTopBot, MyN))
 
             'Find out which to plug
             iL_WLEL = Math.Max(iL_WLEL, iBot)
@@ -66,7 +66,7 @@ Partial Module MOD_DeepCalculator
                 Dim Wy As Double = waterREL - MyW.RES.Top - MyW.RES.L
                 Dim coef As Double = (2 * Wy + ScrW) / (dEL + 2 * Wy + ScrW)
                 For k = iR_SurfEL To iL_WLEL
-                    MyW.WpresL(k, MyN) *= coef
+                    MyW.WaterPressureO(k, MyN) *= coef
                 Next
             ElseIf waterLEL < waterREL Then
                 iR_WLEL = Math.Max(iL_WLEL, iR_WLEL)
@@ -75,7 +75,7 @@ Partial Module MOD_DeepCalculator
                 Dim Wy As Double = waterLEL - MyW.RES.Top - MyW.RES.L
                 Dim coef As Double = (2 * Wy + ScrW) / (dEL + 2 * Wy + ScrW)
                 For k = iL_SurfEL To iR_WLEL
-                    MyW.WpresR(k, MyN) *= coef
+                    MyW.WaterPressureP(k, MyN) *= coef
                 Next
             End If
             ' From the water-level row down to iTopBot, each side is replaced by a straight line
@@ -83,22 +83,22 @@ Partial Module MOD_DeepCalculator
             ' that row lies above iTopBot.
             Dim m As Double
             If iL_WLEL < iTopBot Then
-                m = (lessPres - MyW.WpresL(iL_WLEL, MyN)) / (0.5 * ScrW + MyW.RES.EL(iL_WLEL) - MyW.RES.Top - MyW.RES.L)
+                m = (lessPres - MyW.WaterPressureO(iL_WLEL, MyN)) / (0.5 * ScrW + MyW.RES.EL(iL_WLEL) - MyW.RES.Top - MyW.RES.L)
                 For k = iL_WLEL + 1 To iTopBot
-                    MyW.WpresL(k, MyN) = MyW.WpresL(iL_WLEL, MyN) + m * (MyW.RES.EL(iL_WLEL) - MyW.RES.EL(k))
+                    MyW.WaterPressureO(k, MyN) = MyW.WaterPressureO(iL_WLEL, MyN) + m * (MyW.RES.EL(iL_WLEL) - MyW.RES.EL(k))
                 Next
             End If
             If iR_WLEL < iTopBot Then
-                m = (lessPres - MyW.WpresR(iR_WLEL, MyN)) / (0.5 * ScrW + MyW.RES.EL(iR_WLEL) - MyW.RES.Top - MyW.RES.L)
+                m = (lessPres - MyW.WaterPressureP(iR_WLEL, MyN)) / (0.5 * ScrW + MyW.RES.EL(iR_WLEL) - MyW.RES.Top - MyW.RES.L)
                 For k = iR_WLEL + 1 To iTopBot
-                    MyW.WpresR(k, MyN) = MyW.WpresR(iR_WLEL, MyN) + m * (MyW.RES.EL(iR_WLEL) - MyW.RES.EL(k))
+                    MyW.WaterPressureP(k, MyN) = MyW.WaterPressureP(iR_WLEL, MyN) + m * (MyW.RES.EL(iR_WLEL) - MyW.RES.EL(k))
                 Next
             End If
 
         End Sub
 
 
-        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel, ByRef SidesToInclude As Integer)
+        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel, ByRef SidesToInclude As Integer)
             If True Then
                 Dim xL As Double = MyW.RES.x
                 Dim xR As Double = MyW.RES.x + MyW.RES.W
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As StageListHelpers.StageSettings, ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByVal MyB As BoringHelpers.Boring, ByVal MyST As StageListHelpers.StageSettings, ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL, iSoilR As Integer
@@ -164,10 +164,10 @@ Partial Module MOD_DeepCalculator
             ' All four arrays are cleared for this stage, because the loops below write only rows
             ' under the ground surface. Rows above the surface must stay zero.
             For i = 0 To MyW.RES.EL.GetUpperBound(0)
-                MyW.SvTL(i, MyN) = 0
-                MyW.SvTR(i, MyN) = 0
-                MyW.SvL(i, MyN) = 0
-                MyW.SvR(i, MyN) = 0
+                MyW.AtRestT(i, MyN) = 0
+                MyW.AtRestU(i, MyN) = 0
+                MyW.AtRestV(i, MyN) = 0
+                MyW.ResultsRa(i, MyN) = 0
             Next
             ' Dividing by ConversionFactor equals multiplying by ConvG, e.g. ConvG = 0.5 gives a
             ' factor of 2.
@@ -183,13 +183,13 @@ Partial Module MOD_DeepCalculator
             Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.WaterData, xL, xL)
             Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.WaterData, xR, xR)
             'Calculate total horizontal force on the left side
-            MyW.SvTL(0, MyN) = 0
-            MyW.SvTL(0, MyN) = 0
+            MyW.AtRestT(0, MyN) = 0
+            MyW.AtRestT(0, MyN) = 0
             ' When the wall top is below the ground surface, row 0 starts from the overburden SVE
             ' returns at the wall top, and the rows below build on it.
             If ScratchW < ySurfaceL Then
                 gg = ModMain.SVE(MyN, MyW.RES.x, ScratchW, yWaterL, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
-                MyW.SvTL(0, MyN) += gg
+                MyW.AtRestT(0, MyN) += gg
             End If
             'The gg relates to the scratch surface (scratch = ysurf or ysurf - eps) and to yw.
             If MyB.Nlayers = 1 Then
@@ -198,20 +198,20 @@ Partial Module MOD_DeepCalculator
                 ' surface, down to this row. Below the water gt is used, above it gd. For example,
                 ' EL(i-1) = 5, surface 4, EL(i) = 3 and gd = 18 with ConvG = 1 add 18. One weight
                 ' covers the whole step, even if the water table falls inside it.
-                For i = 1 To MyW.SvTL.GetUpperBound(0)
-                    MyW.SvTL(i, MyN) = 0
+                For i = 1 To MyW.AtRestT.GetUpperBound(0)
+                    MyW.AtRestT(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
-                        MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
+                        MyW.AtRestT(i, MyN) = MyW.AtRestT(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
                     End If
                 Next
             ElseIf MyB.Nlayers > 1 Then
                 m = 1
-                For i = 1 To MyW.SvTL.GetUpperBound(0)
+                For i = 1 To MyW.AtRestT.GetUpperBound(0)
                     ' m moves down at most one layer per row. MyLayers is read from index 1, and a
                     ' layer's EL marks where it begins going down.
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
@@ -222,7 +222,7 @@ Partial Module MOD_DeepCalculator
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
-                        MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
+                        MyW.AtRestT(i, MyN) = MyW.AtRestT(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
                     End If
                 Next
             End If
@@ -235,41 +235,41 @@ Partial Module MOD_DeepCalculator
                         gg = (yWaterL - ySurfaceL) * MyGWT.Height / ConversionFactor
                         ' The scan starts at the first row at or below the water level. Earlier
                         ' rows keep their soil-only value.
-                        For k = i To MyW.Nd
+                        For k = i To MyW.NodeCount
                             If MyW.RES.EL(k) >= ySurfaceL Then
-                                MyW.SvTL(k, MyN) = MyW.WpresL(k, MyN)
+                                MyW.AtRestT(k, MyN) = MyW.WaterPressureO(k, MyN)
                             ElseIf MyW.RES.EL(k) < ySurfaceL Then
-                                MyW.SvTL(k, MyN) += gg
+                                MyW.AtRestT(k, MyN) += gg
                             End If
                         Next
                         Exit For
                     End If
                 Next
             End If
-            MyW.SvTR(0, MyN) = 0
+            MyW.AtRestU(0, MyN) = 0
             If ScratchW < ySurfaceR Then
                 gg = ModMain.SVE(MyN, MyW.RES.x + MyW.RES.W, ScratchW, yWaterR, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
-                MyW.SvTR(0, MyN) += gg
+                MyW.AtRestU(0, MyN) += gg
             End If
             If MyB.Nlayers = 1 Then
                 m = 1 'Note that I changed only one as I calculate for only one
                 ' The right side loops to Nd, while the left side loops to the array's upper
                 ' bound.
-                For i = 1 To MyW.Nd
-                    MyW.SvTR(i, MyN) = 0
+                For i = 1 To MyW.NodeCount
+                    MyW.AtRestU(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterR Then
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
-                        MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
+                        MyW.AtRestU(i, MyN) = MyW.AtRestU(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
                     End If
                 Next
             ElseIf MyB.Nlayers > 1 Then
                 m = 1
-                For i = 1 To MyW.Nd
-                    MyW.SvTR(i, MyN) = 0
+                For i = 1 To MyW.NodeCount
+                    MyW.AtRestU(i, MyN) = 0
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterR Then
@@ -278,19 +278,19 @@ Partial Module MOD_DeepCalculator
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
-                        MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
+                        MyW.AtRestU(i, MyN) = MyW.AtRestU(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
                     End If
                 Next
             End If
             If yWaterR > ySurfaceR Then
                 'Lower the line till you reach the water or tip
-                For i = 0 To MyW.Nd
+                For i = 0 To MyW.NodeCount
                     If MyW.RES.EL(i) <= yWaterR Then
                         gg = (yWaterR - ySurfaceR) * MyGWT.Height / ConversionFactor
-                        For k = i To MyW.Nd
+                        For k = i To MyW.NodeCount
                             ' This is the right-side form of the ponded-water step: rows at or
                             ' above the surface take WpresR, and lower rows gain gg.
-                            If MyW.RES.EL(k) >= ySurfaceR Then MyW.SvTR(k, MyN) = MyW.WpresR(k, MyN) Else If MyW.RES.EL(k) < ySurfaceR Then MyW.SvTR(k, MyN) += gg
+                            If MyW.RES.EL(k) >= ySurfaceR Then MyW.AtRestU(k, MyN) = MyW.WaterPressureP(k, MyN) Else If MyW.RES.EL(k) < ySurfaceR Then MyW.AtRestU(k, MyN) += gg
                         Next
                         Exit For
                     End If
@@ -308,9 +308,9 @@ Partial Module MOD_DeepCalculator
                     gg = Math.Max(gg, 0)
                     gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
-                        For i = 0 To MyW.Nd
+                        For i = 0 To MyW.NodeCount
                             If MyW.RES.EL(i) <= yWaterL And MyW.RES.EL(i) <= dEL Then
-                                MyW.SvTL(i, MyN) += -gg
+                                MyW.AtRestT(i, MyN) += -gg
                             End If
 
                         Next
@@ -323,9 +323,9 @@ Partial Module MOD_DeepCalculator
                     gg = Math.Max(gg, 0)
                     gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
-                        For i = 0 To MyW.Nd
+                        For i = 0 To MyW.NodeCount
                             If MyW.RES.EL(i) <= yWaterR And MyW.RES.EL(i) <= dEL Then
-                                MyW.SvTR(i, MyN) += -gg
+                                MyW.AtRestU(i, MyN) += -gg
                             End If
                         Next
                     End If
@@ -333,34 +333,34 @@ Partial Module MOD_DeepCalculator
             End If
             'RESULT
             i = 0
-            Dim iSoilLTop As Integer = MyW.SpLI(i).SoilIndex(MyN)
-            Dim iSoilRTop As Integer = MyW.SpRI(i).SoilIndex(MyN)
+            Dim iSoilLTop As Integer = MyW.ActiveSpringsA(i).SoilIndex(MyN)
+            Dim iSoilRTop As Integer = MyW.PassiveSpringsA(i).SoilIndex(MyN)
 
-            For i = 0 To MyW.Nd
+            For i = 0 To MyW.NodeCount
                 ' Effective stress is total stress minus pore pressure, row by row, after the plug
                 ' adjustments.
-                MyW.SvL(i, MyN) = MyW.SvTL(i, MyN) - MyW.WpresL(i, MyN)
-                MyW.SvR(i, MyN) = MyW.SvTR(i, MyN) - MyW.WpresR(i, MyN)
+                MyW.AtRestV(i, MyN) = MyW.AtRestT(i, MyN) - MyW.WaterPressureO(i, MyN)
+                MyW.ResultsRa(i, MyN) = MyW.AtRestU(i, MyN) - MyW.WaterPressureP(i, MyN)
                 ' A sample is noted at the first row of each new soil on this side and at the tip
                 ' row Nd. It is skipped when the effective stress is exactly zero.
-                If MyW.SpLJ(i).SoilIndex(MyN) <> iSoilL Or i = MyW.Nd Then
-                    If MyW.SvL(i, MyN) <> 0 Then
+                If MyW.ActiveSpringsB(i).SoilIndex(MyN) <> iSoilL Or i = MyW.NodeCount Then
+                    If MyW.AtRestV(i, MyN) <> 0 Then
                         MyXML.Add_SimpleText("Sample vertical effective stress calculation on left wall side at El. " & Math.Round(MyW.RES.EL(i), 3) & " " & DS.ProjectInfo.UnitL)
                         'WATER
-                        MyXML.Add_SimpleEqual("Total vertical stress on left side " & GREEK_Sigma, "v.total.L", Math.Round(MyW.SvTL(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_SimpleEqual("Water pressure on left side at point u", "water.L", Math.Round(MyW.WpresL(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.L", "u", "water.L", Math.Round(MyW.SvL(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Total vertical stress on left side " & GREEK_Sigma, "v.total.L", Math.Round(MyW.AtRestT(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Water pressure on left side at point u", "water.L", Math.Round(MyW.WaterPressureO(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.L", "u", "water.L", Math.Round(MyW.AtRestV(i, MyN), 3), DS.ProjectInfo.UnitS)
                     End If
-                    iSoilL = MyW.SpLJ(i).SoilIndex(MyN)
+                    iSoilL = MyW.ActiveSpringsB(i).SoilIndex(MyN)
                 End If
-                If MyW.SpRJ(i).SoilIndex(MyN) <> iSoilR Or i = MyW.Nd Then
-                    If MyW.SvR(i, MyN) <> 0 Then
+                If MyW.PassiveSpringsB(i).SoilIndex(MyN) <> iSoilR Or i = MyW.NodeCount Then
+                    If MyW.ResultsRa(i, MyN) <> 0 Then
                         MyXML.Add_SimpleText("Sample vertical effective stress calculation on right wall side at El. " & Math.Round(MyW.RES.EL(i), 3) & " " & DS.ProjectInfo.UnitL)
-                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & GREEK_Sigma, "v.total.R", Math.Round(MyW.SvTR(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_SimpleEqual("Water pressure on right side at point u", "water.R", Math.Round(MyW.WpresR(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.SvR(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & GREEK_Sigma, "v.total.R", Math.Round(MyW.AtRestU(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Water pressure on right side at point u", "water.R", Math.Round(MyW.WaterPressureP(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.ResultsRa(i, MyN), 3), DS.ProjectInfo.UnitS)
                     End If
-                    iSoilR = MyW.SpRJ(i).SoilIndex(MyN)
+                    iSoilR = MyW.PassiveSpringsB(i).SoilIndex(MyN)
                 End If
             Next
         End Sub
@@ -377,7 +377,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL As Integer
@@ -388,8 +388,8 @@ Partial Module MOD_DeepCalculator
             ' Only the left arrays are cleared, so right-side results from an earlier call stay as
             ' they were.
             For i = 0 To MyW.RES.EL.GetUpperBound(0)
-                MyW.SvTL(i, MyN) = 0
-                MyW.SvL(i, MyN) = 0
+                MyW.AtRestT(i, MyN) = 0
+                MyW.AtRestV(i, MyN) = 0
             Next
             ConversionFactor = 1 / MyI.ConvG
             iSoilL = MyST.LeftSurface.GetUpperBound(0)
@@ -400,26 +400,26 @@ Partial Module MOD_DeepCalculator
             Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.WaterData, xL, xL)
             Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.WaterData, xR, xR)
             'Calculate total horizontal force on the left side
-            MyW.SvTL(0, MyN) = 0
-            MyW.SvTL(0, MyN) = 0
+            MyW.AtRestT(0, MyN) = 0
+            MyW.AtRestT(0, MyN) = 0
             ' Unlike the two-sided routine, there is no SVE start value at the wall top, so row 0
             ' stays zero and the accumulation starts from zero.
             If MyB.Nlayers = 1 Then
                 m = 1
-                For i = 1 To MyW.SvTL.GetUpperBound(0)
-                    MyW.SvTL(i, MyN) = 0
+                For i = 1 To MyW.AtRestT.GetUpperBound(0)
+                    MyW.AtRestT(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
-                        MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
+                        MyW.AtRestT(i, MyN) = MyW.AtRestT(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
                     End If
                 Next
             ElseIf MyB.Nlayers > 1 Then
                 m = 1
-                For i = 1 To MyW.SvTL.GetUpperBound(0)
+                For i = 1 To MyW.AtRestT.GetUpperBound(0)
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterL Then
@@ -428,7 +428,7 @@ Partial Module MOD_DeepCalculator
                         WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
-                        MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
+                        MyW.AtRestT(i, MyN) = MyW.AtRestT(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
                     End If
                 Next
             End If
@@ -438,8 +438,8 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.RES.EL.GetUpperBound(0)
                     If MyW.RES.EL(i) <= yWaterL Then
                         gg = (yWaterL - ySurfaceL) * MyGWT.Height / ConversionFactor
-                        For k = i To MyW.Nd
-                            If MyW.RES.EL(k) >= ySurfaceL Then MyW.SvTL(k, MyN) = MyW.WpresL(k, MyN) Else If MyW.RES.EL(k) < ySurfaceL Then MyW.SvTL(k, MyN) += gg
+                        For k = i To MyW.NodeCount
+                            If MyW.RES.EL(k) >= ySurfaceL Then MyW.AtRestT(k, MyN) = MyW.WaterPressureO(k, MyN) Else If MyW.RES.EL(k) < ySurfaceL Then MyW.AtRestT(k, MyN) += gg
                         Next
                         Exit For
                     End If
@@ -457,28 +457,28 @@ Partial Module MOD_DeepCalculator
                     gg = Math.Max(gg, 0)
                     gg = gg * MyGWT.Height * MyI.ConvG
                     If gg > 0 Then
-                        For i = 0 To MyW.Nd
-                            If MyW.RES.EL(i) <= yWaterL And MyW.RES.EL(i) <= dEL Then MyW.SvTL(i, MyN) += -gg
+                        For i = 0 To MyW.NodeCount
+                            If MyW.RES.EL(i) <= yWaterL And MyW.RES.EL(i) <= dEL Then MyW.AtRestT(i, MyN) += -gg
                         Next
                     End If
                 End If
             End If
             'RESULT
             i = 0
-            Dim iSoilLTop As Integer = MyW.SpLI(i).SoilIndex(MyN)
-            For i = 0 To MyW.Nd
-                MyW.SvL(i, MyN) = MyW.SvTL(i, MyN) - MyW.WpresL(i, MyN)
+            Dim iSoilLTop As Integer = MyW.ActiveSpringsA(i).SoilIndex(MyN)
+            For i = 0 To MyW.NodeCount
+                MyW.AtRestV(i, MyN) = MyW.AtRestT(i, MyN) - MyW.WaterPressureO(i, MyN)
                 ' iSoilL starts at the SurfaceL upper bound, so the first note appears where a
                 ' row's soil index first differs from that value.
-                If MyW.SpLJ(i).SoilIndex(MyN) <> iSoilL Or i = MyW.Nd Then
-                    If MyW.SvL(i, MyN) <> 0 Then
+                If MyW.ActiveSpringsB(i).SoilIndex(MyN) <> iSoilL Or i = MyW.NodeCount Then
+                    If MyW.AtRestV(i, MyN) <> 0 Then
                         MyXML.Add_SimpleText("Sample vertical effective stress calculation on left wall side at El. " & Math.Round(MyW.RES.EL(i), 3) & " " & DS.ProjectInfo.UnitL)
                         'WATER
-                        MyXML.Add_SimpleEqual("Total vertical stress on left side " & GREEK_Sigma, "v.total.L", Math.Round(MyW.SvTL(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_SimpleEqual("Water pressure on left side at point u", "water.L", Math.Round(MyW.WpresL(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.L", "u", "water.L", Math.Round(MyW.SvL(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Total vertical stress on left side " & GREEK_Sigma, "v.total.L", Math.Round(MyW.AtRestT(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Water pressure on left side at point u", "water.L", Math.Round(MyW.WaterPressureO(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_TwoParameterSubtract(GREEK_Sigma, "v.eff", GREEK_Sigma, "v.total.L", "u", "water.L", Math.Round(MyW.AtRestV(i, MyN), 3), DS.ProjectInfo.UnitS)
                     End If
-                    iSoilL = MyW.SpLJ(i).SoilIndex(MyN)
+                    iSoilL = MyW.ActiveSpringsB(i).SoilIndex(MyN)
                 End If
             Next
         End Sub

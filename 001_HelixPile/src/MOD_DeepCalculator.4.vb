@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills SvTR and SvR for stage MyN on the right wall side only, using the ground and
         ''' water elevations at XRight. Earlier values for this stage are overwritten.
         ''' </summary>
-        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyB As BoringHelpers.Boring, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             'this sbr should ONLY be used for right side sressures... water from right side
             'this initializes SvTR and SvR
             Dim Indx As Integer
@@ -32,8 +32,8 @@ Partial Module MOD_DeepCalculator
             ' Both arrays are cleared over the full EL range, which can be longer than Nd.
             ' Entries past Nd therefore stay zero for this stage.
             For i = 0 To MyW.RES.EL.GetUpperBound(0)
-                MyW.SvTR(i, MyN) = 0.0
-                MyW.SvR(i, MyN) = 0.0
+                MyW.AtRestU(i, MyN) = 0.0
+                MyW.ResultsRa(i, MyN) = 0.0
             Next
             ' ActivePush is replaced by 1 / ConvG before any use, so the 1000 default never
             ' reaches a result. Dividing a unit weight by it is the same as multiplying by
@@ -58,20 +58,20 @@ Partial Module MOD_DeepCalculator
             Dim WRight As Double
             WRight = MODwater.Y_water(MyN, MyST.WaterData, XRight, XRight)
 
-            MyW.SvTR(0, MyN) = 0.0
+            MyW.AtRestU(0, MyN) = 0.0
 
             ' Node 0 starts at zero. Only when the wall top lies below the right ground does
             ' it receive the overburden, from SVE, between the ground and the wall top.
             If EndCoordinate < YRight Then
                 'boring is deep than check coordinates
                 TotalStressC = ModMain.SVE(MyN, XRight, EndCoordinate, WRight, 0, MyST, MyB, True, UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
-                MyW.SvTR(0, MyN) += TotalStressC
+                MyW.AtRestU(0, MyN) += TotalStressC
             End If
 
             If MyB.Nlayers = 1 Then
                 LayerInd = 1
-                For i = 1 To MyW.Nd
-                    MyW.SvTR(i, MyN) = 0.0
+                For i = 1 To MyW.NodeCount
+                    MyW.AtRestU(i, MyN) = 0.0
                     ' Nodes at or below the right water level use the layer's gt, and nodes
                     ' above it use gd.
                     If MyW.RES.EL(i) <= WRight Then
@@ -85,13 +85,13 @@ Partial Module MOD_DeepCalculator
                         ' node index rises. Min(EL(i-1), YRight) counts only the soil below
                         ' the surface for the first node under it. With EL(i-1) = 10, YRight =
                         ' 9 and EL(i) = 8, the thickness used is 1, not 2.
-                        MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + ActiveStiffness * (Math.Min(MyW.RES.EL(i - 1), YRight) - MyW.RES.EL(i))
+                        MyW.AtRestU(i, MyN) = MyW.AtRestU(i - 1, MyN) + ActiveStiffness * (Math.Min(MyW.RES.EL(i - 1), YRight) - MyW.RES.EL(i))
                     End If
                 Next
             ElseIf MyB.Nlayers > 1 Then
                 LayerInd = 1
-                For i = 1 To MyW.Nd
-                    MyW.SvTR(i, MyN) = 0.0
+                For i = 1 To MyW.NodeCount
+                    MyW.AtRestU(i, MyN) = 0.0
                     ' The layer index only moves down, by at most one layer per node, once the
                     ' node lies below the EL of the next layer. Layers are numbered from 1.
                     If LayerInd + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(LayerInd + 1).EL Then LayerInd = LayerInd + 1
@@ -102,7 +102,7 @@ Partial Module MOD_DeepCalculator
                         ActiveStiffness = MySoils(MyB.Layers(LayerInd).SoilTypeIndex).UnitWeightDry / ActivePush
                     End If
                     If MyW.RES.EL(i) < YRight Then
-                        MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + ActiveStiffness * (Math.Min(MyW.RES.EL(i - 1), YRight) - MyW.RES.EL(i))
+                        MyW.AtRestU(i, MyN) = MyW.AtRestU(i - 1, MyN) + ActiveStiffness * (Math.Min(MyW.RES.EL(i - 1), YRight) - MyW.RES.EL(i))
                     End If
                 Next
             End If
@@ -114,16 +114,16 @@ Partial Module MOD_DeepCalculator
                 ' ground take WpresR as their total stress. Nodes below the ground get the
                 ' weight of the water column over the ground added. Exit For makes this pass
                 ' run once, and WpresR must already hold stage MyN values.
-                For i = 0 To MyW.Nd
+                For i = 0 To MyW.NodeCount
                     If MyW.RES.EL(i) <= WRight Then
                         ' Example: water 2.0 above the ground, g of 10 and ConvG of 1 give 2.0
                         ' * 10 / 1 = 20 added at every node below the ground.
                         TotalStressC = (WRight - YRight) * MyGWT.Height / ActivePush
-                        For Indx = i To MyW.Nd
+                        For Indx = i To MyW.NodeCount
                             If MyW.RES.EL(Indx) >= YRight Then
-                                MyW.SvTR(Indx, MyN) = MyW.WpresR(Indx, MyN)
+                                MyW.AtRestU(Indx, MyN) = MyW.WaterPressureP(Indx, MyN)
                             ElseIf MyW.RES.EL(Indx) < YRight Then
-                                MyW.SvTR(Indx, MyN) = MyW.SvTR(Indx, MyN) + TotalStressC
+                                MyW.AtRestU(Indx, MyN) = MyW.AtRestU(Indx, MyN) + TotalStressC
                             End If
                         Next
                         Exit For
@@ -145,38 +145,38 @@ Partial Module MOD_DeepCalculator
                     TotalStressC = Math.Max(TotalStressC, 0)
                     TotalStressC = TotalStressC * MyGWT.Height * MyI.ConvG
                     If TotalStressC > 0 Then
-                        For i = 0 To MyW.Nd
-                            If MyW.RES.EL(i) <= WRight And MyW.RES.EL(i) <= y0 Then MyW.SvTR(i, MyN) -= TotalStressC
+                        For i = 0 To MyW.NodeCount
+                            If MyW.RES.EL(i) <= WRight And MyW.RES.EL(i) <= y0 Then MyW.AtRestU(i, MyN) -= TotalStressC
                         Next
                     End If
                 End If
             End If
 
             i = 0
-            Dim MyIndx = MyW.SpRI(i).SoilIndex(MyN)
+            Dim MyIndx = MyW.PassiveSpringsA(i).SoilIndex(MyN)
             ' Effective stress is total stress less water pressure. A report sample is written
             ' at the first node of each new SpRJ soil index and at the last node, but not
             ' where the effective stress is exactly zero.
-            For i = 0 To MyW.Nd
-                MyW.SvR(i, MyN) = MyW.SvTR(i, MyN) - MyW.WpresR(i, MyN)
-                If MyW.SpRJ(i).SoilIndex(MyN) <> D Or i = MyW.Nd Then
+            For i = 0 To MyW.NodeCount
+                MyW.ResultsRa(i, MyN) = MyW.AtRestU(i, MyN) - MyW.WaterPressureP(i, MyN)
+                If MyW.PassiveSpringsB(i).SoilIndex(MyN) <> D Or i = MyW.NodeCount Then
                     'output right side
-                    If Not MyW.SvR(i, MyN) = 0.0 Then
+                    If Not MyW.ResultsRa(i, MyN) = 0.0 Then
                         MyXML.Add_SimpleText("Sample vertical effective stress calculation on right wall side at El. " & Math.Round(MyW.RES.EL(i), 3) & " " & DS.ProjectInfo.UnitL)
-                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & GeometryHelpers.GREEK_Sigma, "v.total.R", Math.Round(MyW.SvTR(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_SimpleEqual("Water pressure on right side at point u", "water.R", Math.Round(MyW.WpresR(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_TwoParameterSubtract(GeometryHelpers.GREEK_Sigma, "v.eff", GeometryHelpers.GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.SvR(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & GeometryHelpers.GREEK_Sigma, "v.total.R", Math.Round(MyW.AtRestU(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Water pressure on right side at point u", "water.R", Math.Round(MyW.WaterPressureP(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_TwoParameterSubtract(GeometryHelpers.GREEK_Sigma, "v.eff", GeometryHelpers.GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.ResultsRa(i, MyN), 3), DS.ProjectInfo.UnitS)
                     End If
                     ' D follows the soil index even when no sample was written, so a
                     ' zero-stress node does not shift the sample to the next node of the same
                     ' soil.
-                    D = MyW.SpRJ(i).SoilIndex(MyN)
+                    D = MyW.PassiveSpringsB(i).SoilIndex(MyN)
                 End If
             Next
 
         End Sub
 
-        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
+        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
             'called after all other springs are activated
 
             Dim I As Integer
@@ -202,54 +202,54 @@ Partial Module MOD_DeepCalculator
             For I = 0 To MyW.GetNd
 
                 If MyW.RES.EL(I) < YLeft Then
-                    MyW.SpLI(I).IsActive(MyN) = True
-                    MyW.SpLJ(I).IsActive(MyN) = True
+                    MyW.ActiveSpringsA(I).IsActive(MyN) = True
+                    MyW.ActiveSpringsB(I).IsActive(MyN) = True
                 ElseIf MyW.RES.EL(I) = YLeft Then
-                    MyW.SpLI(I).IsActive(MyN) = False
-                    MyW.SpLJ(I).IsActive(MyN) = True
+                    MyW.ActiveSpringsA(I).IsActive(MyN) = False
+                    MyW.ActiveSpringsB(I).IsActive(MyN) = True
                 Else
-                    MyW.SpLI(I).IsActive(MyN) = False
-                    MyW.SpLJ(I).IsActive(MyN) = False
+                    MyW.ActiveSpringsA(I).IsActive(MyN) = False
+                    MyW.ActiveSpringsB(I).IsActive(MyN) = False
                 End If
 
                 If MyW.RES.EL(I) < YRight Then
-                    MyW.SpRI(I).IsActive(MyN) = True
-                    MyW.SpRJ(I).IsActive(MyN) = True
+                    MyW.PassiveSpringsA(I).IsActive(MyN) = True
+                    MyW.PassiveSpringsB(I).IsActive(MyN) = True
                 ElseIf MyW.RES.EL(I) = YRight Then
-                    MyW.SpRI(I).IsActive(MyN) = False
-                    MyW.SpRJ(I).IsActive(MyN) = True
+                    MyW.PassiveSpringsA(I).IsActive(MyN) = False
+                    MyW.PassiveSpringsB(I).IsActive(MyN) = True
                 Else
-                    MyW.SpRI(I).IsActive(MyN) = False
-                    MyW.SpRJ(I).IsActive(MyN) = False
+                    MyW.PassiveSpringsA(I).IsActive(MyN) = False
+                    MyW.PassiveSpringsB(I).IsActive(MyN) = False
                 End If
 
 
-                MyW.SpLI(I).bA(MyN) = MyW.S
-                MyW.SpLI(I).b(MyN) = MyW.S
-                MyW.SpLI(I).bP(MyN) = MyW.S
+                MyW.ActiveSpringsA(I).bA(MyN) = MyW.Spacing
+                MyW.ActiveSpringsA(I).b(MyN) = MyW.Spacing
+                MyW.ActiveSpringsA(I).bP(MyN) = MyW.Spacing
 
-                MyW.SpLJ(I).bA(MyN) = MyW.S
-                MyW.SpLJ(I).b(MyN) = MyW.S
-                MyW.SpLJ(I).bP(MyN) = MyW.S
+                MyW.ActiveSpringsB(I).bA(MyN) = MyW.Spacing
+                MyW.ActiveSpringsB(I).b(MyN) = MyW.Spacing
+                MyW.ActiveSpringsB(I).bP(MyN) = MyW.Spacing
 
-                MyW.SpRJ(I).bA(MyN) = MyW.S
-                MyW.SpRJ(I).b(MyN) = MyW.S
-                MyW.SpRJ(I).bP(MyN) = MyW.S
+                MyW.PassiveSpringsB(I).bA(MyN) = MyW.Spacing
+                MyW.PassiveSpringsB(I).b(MyN) = MyW.Spacing
+                MyW.PassiveSpringsB(I).bP(MyN) = MyW.Spacing
 
-                MyW.SpRI(I).bA(MyN) = MyW.S
-                MyW.SpRI(I).b(MyN) = MyW.S
-                MyW.SpRI(I).bP(MyN) = MyW.S
+                MyW.PassiveSpringsA(I).bA(MyN) = MyW.Spacing
+                MyW.PassiveSpringsA(I).b(MyN) = MyW.Spacing
+                MyW.PassiveSpringsA(I).bP(MyN) = MyW.Spacing
 
                 If IsSingle Then
                     'single boring, so both sides must be turned offEVERYWHERE
                     If Math.Round(MyW.RES.EL(I), 8) < Math.Round(EndC, 8) Then
-                        MyW.SpLI(I).IsActive(MyN) = False
-                        MyW.SpLJ(I).IsActive(MyN) = False
-                        MyW.SpRI(I).IsActive(MyN) = False
-                        MyW.SpRJ(I).IsActive(MyN) = False
+                        MyW.ActiveSpringsA(I).IsActive(MyN) = False
+                        MyW.ActiveSpringsB(I).IsActive(MyN) = False
+                        MyW.PassiveSpringsA(I).IsActive(MyN) = False
+                        MyW.PassiveSpringsB(I).IsActive(MyN) = False
                     ElseIf Math.Round(MyW.RES.EL(I), 8) = Math.Round(EndC, 8) Then
-                        MyW.SpLJ(I).IsActive(MyN) = False
-                        MyW.SpRJ(I).IsActive(MyN) = False
+                        MyW.ActiveSpringsB(I).IsActive(MyN) = False
+                        MyW.PassiveSpringsB(I).IsActive(MyN) = False
                     End If
                 End If
             Next
@@ -259,14 +259,14 @@ Partial Module MOD_DeepCalculator
         ''' Copies stage MyN effective stresses into both springs at each node, so SvL and SvR
         ''' for MyN must be computed before this runs.
         ''' </summary>
-        Public Shared Sub SV_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults)
+        Public Shared Sub SV_Springs(ByVal MyN As Integer, ByRef MyW As WallAnalysis.WallSolver)
             Dim I As Integer
             For I = 0 To MyW.GetNd
                 'MyW.Sv = Vertical stress only on waLl side, stores values at current step
-                MyW.SpLI(I).Sv(MyN) = MyW.SvL(I, MyN)
-                MyW.SpLJ(I).Sv(MyN) = MyW.SvL(I, MyN)
-                MyW.SpRI(I).Sv(MyN) = MyW.SvR(I, MyN)
-                MyW.SpRJ(I).Sv(MyN) = MyW.SvR(I, MyN)
+                MyW.ActiveSpringsA(I).Sv(MyN) = MyW.AtRestV(I, MyN)
+                MyW.ActiveSpringsB(I).Sv(MyN) = MyW.AtRestV(I, MyN)
+                MyW.PassiveSpringsA(I).Sv(MyN) = MyW.ResultsRa(I, MyN)
+                MyW.PassiveSpringsB(I).Sv(MyN) = MyW.ResultsRa(I, MyN)
             Next
         End Sub
 
@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of SptAnalysis.BoringRecord), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByVal MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SPT_Records As List(Of SptAnalysis.BoringRecord), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As CountryLookup.ProjectModel)
 
 
             If UseCustomLineMode = False Then
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
         ''' against the ground is redone only when CheckActivationsB is True, while submergence
         ''' is always redone.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -356,59 +356,59 @@ Partial Module MOD_DeepCalculator
                 ' Activate_Springs instead reads the ground at each wall face.
                 y1w = ModMain.Y_SurfaceGeneral(i, MyW.RES.x, DS)
 
-                For INDY = 0 To MyW.Nd()
+                For INDY = 0 To MyW.NodeCount()
                     ' When CheckActivationsB is False, the activations left by the side spring
                     ' setup stand.
                     If CheckActivationsB = True Then
                         'use soil layer on stage rather than wall springs.. OK? Or not? we can allow springs over groundwater.
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = True
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = True
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                     End If
 
                     'passive springs acting on left wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpLI(INDY).IsSubmerged(i) = False
-                    MyW.SpLJ(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsB(INDY).IsSubmerged(i) = False
                     ' The comparison is strict, so a node exactly at the water level is not
                     ' submerged.
                     If MyW.RES.EL(INDY) < YUW Then
-                        MyW.SpLI(INDY).IsSubmerged(i) = True
-                        MyW.SpLJ(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                     'passive springs acting on right wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpRI(INDY).IsSubmerged(i) = False
-                    MyW.SpRJ(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsB(INDY).IsSubmerged(i) = False
                     If MyW.RES.EL(INDY) < YUWE Then
-                        MyW.SpRI(INDY).IsSubmerged(i) = True
-                        MyW.SpRJ(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                 Next
@@ -420,7 +420,7 @@ Partial Module MOD_DeepCalculator
         ''' Works on a copy so the caller's boring keeps its layers. The equivalent boring is
         ''' built once from the first layer line at the wall x and used for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
 
             'We are using dynamic layer creation here
             Dim myN As Integer
@@ -463,55 +463,55 @@ Partial Module MOD_DeepCalculator
 
                 y1w = ModMain.Y_SurfaceGeneral(i, MyW.RES.x, DS)
 
-                For INDY = 0 To MyW.Nd()
+                For INDY = 0 To MyW.NodeCount()
                     If CheckActivationsB = True Then
                         'use soil layer on stage rather than wall springs.. OK? Or not? we can allow springs over groundwater.
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = True
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = MyST(i).LeftSurface(IP).Y Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = True
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                     End If
 
                     'passive springs acting on left wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpLI(INDY).IsSubmerged(i) = False
-                    MyW.SpLJ(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsB(INDY).IsSubmerged(i) = False
                     If MyW.RES.EL(INDY) < YUW Then
-                        MyW.SpLI(INDY).IsSubmerged(i) = True
-                        MyW.SpLJ(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                     'passive springs acting on right wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpRI(INDY).IsSubmerged(i) = False
-                    MyW.SpRJ(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsB(INDY).IsSubmerged(i) = False
                     If MyW.RES.EL(INDY) < YUWE Then
-                        MyW.SpRI(INDY).IsSubmerged(i) = True
-                        MyW.SpRJ(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                 Next
@@ -522,7 +522,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds springs from a boring adjusted for the soil zones of each stage at the wall
         ''' x, then sets activation and submergence as in SetUp_SoilSpringStrengths_BASE.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -569,55 +569,55 @@ Partial Module MOD_DeepCalculator
                 y1w = ModMain.Y_SurfaceGeneral(i, MyW.RES.x, DS)
 
 
-                For INDY = 0 To MyW.Nd()
+                For INDY = 0 To MyW.NodeCount()
                     If CheckActivationsB = True Then
                         'use soil layer on stage rather than wall springs.. OK? Or not? we can allow springs over groundwater.
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = True
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = y1w Then
-                            MyW.SpLI(INDY).IsActive(i) = False
-                            MyW.SpLJ(INDY).IsActive(i) = True
+                            MyW.ActiveSpringsA(INDY).IsActive(i) = False
+                            MyW.ActiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) < y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = True
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                         If MyW.RES.EL(INDY) > y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = False
                         End If
 
                         If MyW.RES.EL(INDY) = y1w Then
-                            MyW.SpRI(INDY).IsActive(i) = False
-                            MyW.SpRJ(INDY).IsActive(i) = True
+                            MyW.PassiveSpringsA(INDY).IsActive(i) = False
+                            MyW.PassiveSpringsB(INDY).IsActive(i) = True
                         End If
 
                     End If
 
                     'passive springs acting on left wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpLI(INDY).IsSubmerged(i) = False
-                    MyW.SpLJ(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.ActiveSpringsB(INDY).IsSubmerged(i) = False
                     If MyW.RES.EL(INDY) < YUW Then
-                        MyW.SpLI(INDY).IsSubmerged(i) = True
-                        MyW.SpLJ(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.ActiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                     'passive springs acting on right wall side which are below groundwater are submerged, or dried up do to plugged exc side
-                    MyW.SpRI(INDY).IsSubmerged(i) = False
-                    MyW.SpRJ(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsA(INDY).IsSubmerged(i) = False
+                    MyW.PassiveSpringsB(INDY).IsSubmerged(i) = False
                     If MyW.RES.EL(INDY) < YUWE Then
-                        MyW.SpRI(INDY).IsSubmerged(i) = True
-                        MyW.SpRJ(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsA(INDY).IsSubmerged(i) = True
+                        MyW.PassiveSpringsB(INDY).IsSubmerged(i) = True
                     End If
 
                 Next

@@ -8,7 +8,7 @@ Partial Module MOD_DeepCalculator
         ''' sets the activation and submerged flags of each spring node for every stage.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
-       ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
+       ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
       ByRef DS As SummaryTableBuilder.DesignSection,
       ByRef CheckActivationsB As Boolean,
@@ -86,54 +86,54 @@ Partial Module MOD_DeepCalculator
                 ' Yl is the ground surface elevation at the wall x for stage j. It drives the
                 ' activation of the springs.
                 Dim Yl As Double = ModMain.Y_SurfaceGeneral(j, MyW.RES.x, DS)
-                For i As Integer = 0 To MyW.Nd
+                For i As Integer = 0 To MyW.NodeCount
                     ' Activation flags are changed only when CheckActivationsB is set. Otherwise
                     ' the existing IsActive values are kept.
                     If CheckActivationsB = True Then
 
                         ' Nodes below the surface are active and nodes above it are inactive.
                         If MyW.RES.EL(i) < Yl Then
-                            MyW.SpLI(i).IsActive(j) = True
-                            MyW.SpLJ(i).IsActive(j) = True
+                            MyW.ActiveSpringsA(i).IsActive(j) = True
+                            MyW.ActiveSpringsB(i).IsActive(j) = True
                         End If
                         If MyW.RES.EL(i) > Yl Then
-                            MyW.SpLI(i).IsActive(j) = False
-                            MyW.SpLJ(i).IsActive(j) = False
+                            MyW.ActiveSpringsA(i).IsActive(j) = False
+                            MyW.ActiveSpringsB(i).IsActive(j) = False
                         End If
                         If MyW.RES.EL(i) = MyST(j).LeftSurface(w).Y Then
-                            MyW.SpLI(i).IsActive(j) = False
-                            MyW.SpLJ(i).IsActive(j) = True
+                            MyW.ActiveSpringsA(i).IsActive(j) = False
+                            MyW.ActiveSpringsB(i).IsActive(j) = True
                         End If
                         If MyW.RES.EL(i) < Yl Then
-                            MyW.SpRI(i).IsActive(j) = True
-                            MyW.SpRJ(i).IsActive(j) = True
+                            MyW.PassiveSpringsA(i).IsActive(j) = True
+                            MyW.PassiveSpringsB(i).IsActive(j) = True
                         End If
                         If MyW.RES.EL(i) > Yl Then
-                            MyW.SpRI(i).IsActive(j) = False
-                            MyW.SpRJ(i).IsActive(j) = False
+                            MyW.PassiveSpringsA(i).IsActive(j) = False
+                            MyW.PassiveSpringsB(i).IsActive(j) = False
                         End If
                         If MyW.RES.EL(i) = Yl Then
-                            MyW.SpRI(i).IsActive(j) = False
-                            MyW.SpRJ(i).IsActive(j) = True
+                            MyW.PassiveSpringsA(i).IsActive(j) = False
+                            MyW.PassiveSpringsB(i).IsActive(j) = True
                         End If
                     End If
 
                     ' Flags are cleared first on every stage, so a node submerged in an earlier
                     ' stage becomes dry if the water drops. A node exactly at the water level is
                     ' not submerged.
-                    MyW.SpLI(i).IsSubmerged(j) = False
-                    MyW.SpLJ(i).IsSubmerged(j) = False
+                    MyW.ActiveSpringsA(i).IsSubmerged(j) = False
+                    MyW.ActiveSpringsB(i).IsSubmerged(j) = False
                     ' The left side uses Water.Z and the right side uses Water.Zexc, unless a
                     ' custom surface set both levels above.
                     If MyW.RES.EL(i) < x Then
-                        MyW.SpLI(i).IsSubmerged(j) = True
-                        MyW.SpLJ(i).IsSubmerged(j) = True
+                        MyW.ActiveSpringsA(i).IsSubmerged(j) = True
+                        MyW.ActiveSpringsB(i).IsSubmerged(j) = True
                     End If
-                    MyW.SpRI(i).IsSubmerged(j) = False
-                    MyW.SpRJ(i).IsSubmerged(j) = False
+                    MyW.PassiveSpringsA(i).IsSubmerged(j) = False
+                    MyW.PassiveSpringsB(i).IsSubmerged(j) = False
                     If MyW.RES.EL(i) < y Then
-                        MyW.SpRI(i).IsSubmerged(j) = True
-                        MyW.SpRJ(i).IsSubmerged(j) = True
+                        MyW.PassiveSpringsA(i).IsSubmerged(j) = True
+                        MyW.PassiveSpringsB(i).IsSubmerged(j) = True
                     End If
                 Next i
             Next j
@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean
@@ -174,19 +174,19 @@ Partial Module MOD_DeepCalculator
                     ' remaining nodes are left unset. The multi-layer case has no handler, so
                     ' exceptions pass to the caller.
                     Try
-                        For II As Integer = 0 To MyW.Nd
-                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                            MyW.SpLI(II).LayerIndex(MyN) = 1
-                            MyW.SpLJ(II).LayerIndex(MyN) = 1
+                        For II As Integer = 0 To MyW.NodeCount
+                            MyW.ActiveSpringsA(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                            MyW.ActiveSpringsB(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                            MyW.ActiveSpringsA(II).LayerIndex(MyN) = 1
+                            MyW.ActiveSpringsB(II).LayerIndex(MyN) = 1
                             ' Only SoilType 1 can start undrained. Every other type is forced to
                             ' drained.
                             If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpLI(II).InitialUndrained(MyN) = False
-                                MyW.SpLJ(II).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsA(II).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsB(II).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
-                                MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsA(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsB(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                             End If
                             Fc = 1
                             FSu = 1
@@ -216,8 +216,8 @@ Partial Module MOD_DeepCalculator
                             End If
 
                             If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
-                                MyW.SpLI(II).SoilType(MyN) = 1
-                                MyW.SpLJ(II).SoilType(MyN) = 1
+                                MyW.ActiveSpringsA(II).SoilType(MyN) = 1
+                                MyW.ActiveSpringsB(II).SoilType(MyN) = 1
                                 ' UndrainedAnalysis 0 keeps drained parameters with c / Fc. 1
                                 ' makes every SoilType 1 layer undrained with Phi = 0 and c = Su /
                                 ' FSu. 2 does the same only for soils flagged IsUndrained. 3 uses
@@ -250,56 +250,56 @@ Partial Module MOD_DeepCalculator
                                 If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                     'convert from Hoek-Brown to Mohr-Coulomb
                                     Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
-                                                    MyW.SvL(II, MyN), FSu, Phi, CC)
+                                                    MyW.AtRestV(II, MyN), FSu, Phi, CC)
                                 End If
                             End If
 
-                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                            MyW.SpLI(II).Fr(MyN) = Phi
-                            MyW.SpLI(II).c(MyN) = CC
-                            MyW.SpLJ(II).Fr(MyN) = Phi
-                            MyW.SpLJ(II).c(MyN) = CC
+                            MyW.ActiveSpringsA(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                            MyW.ActiveSpringsA(II).Fr(MyN) = Phi
+                            MyW.ActiveSpringsA(II).c(MyN) = CC
+                            MyW.ActiveSpringsB(II).Fr(MyN) = Phi
+                            MyW.ActiveSpringsB(II).c(MyN) = CC
 
-                            MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpLI(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
-                            MyW.SpLI(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
+                            MyW.ActiveSpringsB(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                            MyW.ActiveSpringsA(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                            MyW.ActiveSpringsA(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.ActiveSpringsA(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
-                            MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
+                            MyW.ActiveSpringsA(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
                             ' For example, with ConvC = 10 and ConvkH = 4, kReese = 50 becomes 50
                             ' / 10 * 4 = 20.
-                            MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
+                            MyW.ActiveSpringsA(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                             ' OCR is written at index 0 rather than at the stage index, so each
                             ' stage writes the same slot.
-                            MyW.SpLI(II).OCR(0) = MyB.Layers(i).OCR
-                            MyW.SpLI(II).Ko(MyN) = MyB.Layers(i).Ko
+                            MyW.ActiveSpringsA(II).OCR(0) = MyB.Layers(i).OCR
+                            MyW.ActiveSpringsA(II).Ko(MyN) = MyB.Layers(i).Ko
 
                             ' Su profiles are applied only when the section defines them and
                             ' undrained strength was used.
                             If HasSuProfiles Then
                                 If UndrainedAnalysisOn = True Then
-                                    Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                    Call ModMain.AdjustForSoilSpringSuProfiles(MyW.ActiveSpringsA(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                                 End If
                             End If
 
-                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                            MyW.SpLJ(II).gT = MyW.SpLI(II).gT
-                            MyW.SpLJ(II).gD = MyW.SpLI(II).gD
-                            MyW.SpLJ(II).e50 = MyW.SpLI(II).e50
-                            MyW.SpLJ(II).k = MyW.SpLI(II).k
-                            MyW.SpLJ(II).OCR(0) = MyB.Layers(i).OCR
-                            MyW.SpLJ(II).Ko = MyW.SpLI(II).Ko
+                            MyW.ActiveSpringsB(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                            MyW.ActiveSpringsB(II).gT = MyW.ActiveSpringsA(II).gT
+                            MyW.ActiveSpringsB(II).gD = MyW.ActiveSpringsA(II).gD
+                            MyW.ActiveSpringsB(II).e50 = MyW.ActiveSpringsA(II).e50
+                            MyW.ActiveSpringsB(II).k = MyW.ActiveSpringsA(II).k
+                            MyW.ActiveSpringsB(II).OCR(0) = MyB.Layers(i).OCR
+                            MyW.ActiveSpringsB(II).Ko = MyW.ActiveSpringsA(II).Ko
 
                             ' The Poisson ratio is stored per node, not per stage, so the last
                             ' stage processed sets it.
-                            MyW.nPoissonI(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
-                            MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsA(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsB(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
-                            MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                            MyW.ActiveSpringsA(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                            MyW.ActiveSpringsB(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
                         Next II
 
                     Catch ex As Exception
@@ -313,7 +313,7 @@ Partial Module MOD_DeepCalculator
                 ' the index.
                 Case Is > 1
                     i = 1
-                    For II As Integer = 0 To MyW.Nd
+                    For II As Integer = 0 To MyW.NodeCount
 
                         If (i + 1) <= NumLinesL Then
                             If MyW.RES.EL(II) < MyB.Layers(i).EL And MyW.RES.EL(II) > MyB.Layers(i + 1).EL Then i = i
@@ -325,10 +325,10 @@ Partial Module MOD_DeepCalculator
                         ' last layer.
                         i = Math.Min(i, NumLinesL)
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsB(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                         End If
-                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                        MyW.SpLJ(II).LayerIndex(MyN) = i
+                        MyW.ActiveSpringsB(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                        MyW.ActiveSpringsB(II).LayerIndex(MyN) = i
 
                         Fc = 1
                         FSu = 1
@@ -349,7 +349,7 @@ Partial Module MOD_DeepCalculator
                             CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpLJ(II).SoilType(MyN) = 1
+                            MyW.ActiveSpringsB(II).SoilType(MyN) = 1
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case 0
                                     CC = CC / Fc
@@ -379,38 +379,38 @@ Partial Module MOD_DeepCalculator
                             If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                 'convert from Hoek-Brown to Mohr-Coulomb
                                 Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
-                                            MyW.SvL(II, MyN), FSu, Phi, CC)
+                                            MyW.AtRestV(II, MyN), FSu, Phi, CC)
                             End If
                         End If
 
-                        MyW.SpLJ(II).Fr(MyN) = Phi
-                        MyW.SpLJ(II).c(MyN) = CC
+                        MyW.ActiveSpringsB(II).Fr(MyN) = Phi
+                        MyW.ActiveSpringsB(II).c(MyN) = CC
 
-                        MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                        MyW.ActiveSpringsB(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
 
-                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                        MyW.ActiveSpringsB(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLJ(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLJ(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLJ(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
-                        MyW.SpLJ(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
-                        MyW.SpLJ(II).OCR(0) = MyB.Layers(i).OCR
-                        MyW.SpLJ(II).Ko(MyN) = MyB.Layers(i).Ko
+                        MyW.ActiveSpringsB(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsB(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsB(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
+                        MyW.ActiveSpringsB(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
+                        MyW.ActiveSpringsB(II).OCR(0) = MyB.Layers(i).OCR
+                        MyW.ActiveSpringsB(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
-                        MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
-                        MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
+                        MyW.ActiveSpringsB(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsB(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PressureAv(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
 
                         If HasSuProfiles Then
                             If UsingSuProfile = True Then
-                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLJ(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.ActiveSpringsB(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 
                     Next II
 
                     i = 1
-                    For II As Integer = 0 To MyW.Nd
+                    For II As Integer = 0 To MyW.NodeCount
                         If (i + 1) <= NumLinesL Then
                             If MyW.RES.EL(II) < MyB.Layers(i).EL And MyW.RES.EL(II) >= MyB.Layers(i + 1).EL Then i = i
                             If MyW.RES.EL(II) < MyB.Layers(i + 1).EL Then i = i + 1
@@ -418,12 +418,12 @@ Partial Module MOD_DeepCalculator
 
                         i = Math.Min(i, NumLinesL)
 
-                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
-                        MyW.SpLI(II).LayerIndex(MyN) = i
+                        MyW.ActiveSpringsA(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                        MyW.ActiveSpringsA(II).LayerIndex(MyN) = i
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpLI(II).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsA(II).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsA(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                         End If
                         Fc = 1
                         FSu = 1
@@ -444,7 +444,7 @@ Partial Module MOD_DeepCalculator
                             CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpLI(II).SoilType(MyN) = 1
+                            MyW.ActiveSpringsA(II).SoilType(MyN) = 1
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case 0
                                     CC = CC / Fc
@@ -472,30 +472,30 @@ Partial Module MOD_DeepCalculator
                             If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                 'convert from Hoek-Brown to Mohr-Coulomb
                                 Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
-                                            MyW.SvL(II, MyN), FSu, Phi, CC)
+                                            MyW.AtRestV(II, MyN), FSu, Phi, CC)
                             End If
                         End If
 
-                        MyW.SpLI(II).Fr(MyN) = Phi
-                        MyW.SpLI(II).c(MyN) = CC
+                        MyW.ActiveSpringsA(II).Fr(MyN) = Phi
+                        MyW.ActiveSpringsA(II).c(MyN) = CC
 
-                        MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                        MyW.ActiveSpringsA(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
 
-                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                        MyW.ActiveSpringsA(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLI(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLI(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
-                        MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
-                        MyW.SpLI(II).OCR(0) = MyB.Layers(i).OCR
-                        MyW.SpLI(II).Ko(MyN) = MyB.Layers(i).Ko
+                        MyW.ActiveSpringsA(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsA(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsA(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
+                        MyW.ActiveSpringsA(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
+                        MyW.ActiveSpringsA(II).OCR(0) = MyB.Layers(i).OCR
+                        MyW.ActiveSpringsA(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
-                        MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                        MyW.ActiveSpringsA(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsA(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
 
                         If HasSuProfiles Then
                             If DeactivatedLayerLines = True Then
-                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.ActiveSpringsA(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 

@@ -5,7 +5,7 @@ Imports TriaxialDll.Soils_Engineering
 Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nLayers As Integer
             Dim KayRI As Integer
             Dim nn As Integer
@@ -29,21 +29,21 @@ Partial Module MOD_DeepCalculator
             Select Case nLayers
                 Case Is = 1
                     Try
-                        nn = MyW.Nd()
+                        nn = MyW.NodeCount()
                         ' Nd is the last node index, so the loop is inclusive.
                         For ii = 0 To nn
                             Dim IsUndrained As Boolean
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.SpRI(ii).LayerIndex(MyN) = 1
-                            MyW.SpRJ(ii).LayerIndex(MyN) = 1
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsA(ii).LayerIndex(MyN) = 1
+                            MyW.PassiveSpringsB(ii).LayerIndex(MyN) = 1
                             ' Soils that are not type 1 always start drained for this stage.
                             If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpRI(ii).InitialUndrained(MyN) = False
-                                MyW.SpRJ(ii).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
-                                MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                             End If
                             n1 = 1.0#
                             n2 = 1.0#
@@ -74,8 +74,8 @@ Partial Module MOD_DeepCalculator
                             ' choice. Every other type has its cohesion divided by n1 and keeps
                             ' its drained friction angle.
                             If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                                MyW.SpRI(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
-                                MyW.SpRJ(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.PassiveSpringsA(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.PassiveSpringsB(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                                 Select Case MyST(MyN).UndrainedAnalysis
                                     Case Is = 0 ' strength of soil or rock
                                         strLength /= n1
@@ -113,58 +113,58 @@ Partial Module MOD_DeepCalculator
                                     ' Runs after the code factors are set, so the rock conversion
                                     ' receives the factored n2, the current angle and strength,
                                     ' and this stage's vertical stress SvR(ii, MyN).
-                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                                 End If
                             End If
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.SpRJ(ii).Fr(MyN) = strAngle
-                            MyW.SpRJ(ii).c(MyN) = strLength
-                            MyW.SpRI(ii).Fr(MyN) = strAngle
-                            MyW.SpRI(ii).c(MyN) = strLength
-                            MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpRI(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                            MyW.SpRI(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsB(ii).Fr(MyN) = strAngle
+                            MyW.PassiveSpringsB(ii).c(MyN) = strLength
+                            MyW.PassiveSpringsA(ii).Fr(MyN) = strAngle
+                            MyW.PassiveSpringsA(ii).c(MyN) = strLength
+                            MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                            MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                            MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                            MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
-                            MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                            MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
                             ' The subgrade modulus takes the strength conversion and the square of
                             ' ConvLD. For example, ConvC = 2 and ConvLD = 3 scale kReese by 18.
-                            MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
+                            MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                             ' OCR is written to index 0, not to stage MyN, so each stage
                             ' overwrites the same slot.
-                            MyW.SpRI(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                            MyW.SpRI(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
+                            MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(KayRI).OCR
+                            MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
                             ' The Su profile adjustment is called with the spring, its soil and
                             ' layer, the node elevation and the Su factor n2, after the spring's
                             ' strength has been written.
                             If UseSuProfile = True Then
                                 If IsUndrained = True Then
-                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                                 End If
                             End If
-                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                             ' SpRJ copies these values from SpRI, so they must stay after the SpRI
                             ' assignments above.
-                            MyW.SpRJ(ii).gT(MyN) = MyW.SpRI(ii).gT(MyN)
-                            MyW.SpRJ(ii).gD(MyN) = MyW.SpRI(ii).gD(MyN)
-                            MyW.SpRJ(ii).e50(MyN) = MyW.SpRI(ii).e50(MyN)
-                            MyW.SpRJ(ii).k(MyN) = MyW.SpRI(ii).k(MyN)
-                            MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                            MyW.SpRJ(ii).Ko(MyN) = MyW.SpRI(ii).Ko(MyN)
-                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
-                            MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(ii).gT(MyN) = MyW.PassiveSpringsA(ii).gT(MyN)
+                            MyW.PassiveSpringsB(ii).gD(MyN) = MyW.PassiveSpringsA(ii).gD(MyN)
+                            MyW.PassiveSpringsB(ii).e50(MyN) = MyW.PassiveSpringsA(ii).e50(MyN)
+                            MyW.PassiveSpringsB(ii).k(MyN) = MyW.PassiveSpringsA(ii).k(MyN)
+                            MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(KayRI).OCR
+                            MyW.PassiveSpringsB(ii).Ko(MyN) = MyW.PassiveSpringsA(ii).Ko(MyN)
+                            MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PressureAu(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                            MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
                         Next
                     Catch ex As Exception
                         MsgBox(ex.ToString, , lstr(5281))
                     End Try
                 Case Is > 1
                     KayRI = 1
-                    nn = MyW.Nd()
+                    nn = MyW.NodeCount()
                     For ii = 0 To nn
                         Dim IsUndrained As Boolean
                         ' The J spring pass uses a strict upper bound, so a node lying exactly at
@@ -179,11 +179,11 @@ Partial Module MOD_DeepCalculator
                         ' at depths below the boring.
                         KayRI = Math.Min(KayRI, nLayers)
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                         End If
 
-                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRJ(ii).LayerIndex(MyN) = KayRI
+                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.PassiveSpringsB(ii).LayerIndex(MyN) = KayRI
                         n1 = 1.0#
                         n2 = 1.0#
                         Fac3 = 1.0#
@@ -208,7 +208,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRJ(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.PassiveSpringsB(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
@@ -233,30 +233,30 @@ Partial Module MOD_DeepCalculator
                         End If
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
                             If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
-                        MyW.SpRJ(ii).Fr(MyN) = strAngle
-                        MyW.SpRJ(ii).c(MyN) = strLength
-                        MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRJ(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                        MyW.SpRJ(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
-                        MyW.SpRJ(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
-                        MyW.SpRJ(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
-                        MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                        MyW.SpRJ(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                        MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsB(ii).Fr(MyN) = strAngle
+                        MyW.PassiveSpringsB(ii).c(MyN) = strLength
+                        MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.PassiveSpringsB(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.PassiveSpringsB(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
+                        MyW.PassiveSpringsB(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                        MyW.PassiveSpringsB(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
+                        MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(KayRI).OCR
+                        MyW.PassiveSpringsB(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
+                        MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PressureAv(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsB(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next
                     KayRI = 1
-                    nn = MyW.Nd()
+                    nn = MyW.NodeCount()
                     For ii = 0 To nn
                         Dim IsUndrained As Boolean
                         If KayRI + 1 <= nLayers Then
@@ -264,12 +264,12 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(ii) < MyB.Layers(KayRI + 1).EL Then KayRI = 1 + KayRI
                         End If
                         KayRI = Math.Min(KayRI, nLayers)
-                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRI(ii).LayerIndex(MyN) = KayRI
+                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.PassiveSpringsA(ii).LayerIndex(MyN) = KayRI
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpRI(ii).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                         End If
 
                         n1 = 1.0#
@@ -292,7 +292,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRI(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.PassiveSpringsA(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
@@ -317,26 +317,26 @@ Partial Module MOD_DeepCalculator
                         End If
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
                             If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
 
-                        MyW.SpRI(ii).Fr(MyN) = strAngle
-                        MyW.SpRI(ii).c(MyN) = strLength
-                        MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRI(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                        MyW.SpRI(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
-                        MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
-                        MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
-                        MyW.SpRI(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                        MyW.SpRI(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                        MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsA(ii).Fr(MyN) = strAngle
+                        MyW.PassiveSpringsA(ii).c(MyN) = strLength
+                        MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
+                        MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                        MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
+                        MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(KayRI).OCR
+                        MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
+                        MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PressureAu(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next
@@ -347,7 +347,7 @@ Partial Module MOD_DeepCalculator
         ''' silently when the list is missing or empty, the index is negative, or no soil equations
         ''' are given.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of SptAnalysis.BoringRecord))
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As WallAnalysis.WallSolver, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of SptAnalysis.BoringRecord))
             If MySPT Is Nothing Then Exit Sub
             If MySPT.Count = 0 Then Exit Sub
             If DS.SPTindex < 0 Then Exit Sub
@@ -363,7 +363,7 @@ Partial Module MOD_DeepCalculator
         ''' UserSoilCode1. Otherwise each stage loads its own temporary code into basecode1, and
         ''' that one object is refilled for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As SptAnalysis.BoringRecord)
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As WallAnalysis.WallSolver, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As SptAnalysis.BoringRecord)
 
             Dim Ncodes As Integer
             Dim Nstages As Integer
@@ -390,7 +390,7 @@ Partial Module MOD_DeepCalculator
         ''' soil equations, or CPT_AnalysisMode is 0. The index is clamped and stored back on DS,
         ''' and the whole log list is passed on.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As WallAnalysis.WallSolver, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
 
             If MyCPT Is Nothing Then Exit Sub
             If DS.CPTindex < 0 Then Exit Sub
@@ -406,7 +406,7 @@ Partial Module MOD_DeepCalculator
         ''' picks between the shared user code and a per-stage temporary code in a single reused
         ''' object. Each stage also passes its own Stage object.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As WallAnalysis.WallSolver, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
             Dim Ncodes As Integer
             Dim Nstages As Integer
             Dim MyN1 As Integer
@@ -427,7 +427,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT(ByRef MyW As MOD_WallResults.WallResults, ByRef MySPT As SptAnalysis.BoringRecord, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer)
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT(ByRef MyW As WallAnalysis.WallSolver, ByRef MySPT As SptAnalysis.BoringRecord, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer)
             Dim Upto As Integer
             Dim IE As Integer
             ' IE starts at -1 once, and the same variable is passed to every spring call for this
@@ -435,10 +435,10 @@ Partial Module MOD_DeepCalculator
             IE = -1
             Upto = MyW.RES.EL.GetUpperBound(0)
             For ii As Integer = 0 To Upto
-                If MyW.SpLI(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpLI(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvL(ii, 0), IsRad, MyI, MyW.SvL(ii, MyN), IE)
-                If MyW.SpLJ(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpLJ(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvL(ii, 0), IsRad, MyI, MyW.SvL(ii, MyN), IE)
-                If MyW.SpRI(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpRI(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvR(ii, 0), IsRad, MyI, MyW.SvR(ii, MyN), IE)
-                If MyW.SpRJ(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpRJ(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvR(ii, 0), IsRad, MyI, MyW.SvR(ii, MyN), IE)
+                If MyW.ActiveSpringsA(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.ActiveSpringsA(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.AtRestV(ii, 0), IsRad, MyI, MyW.AtRestV(ii, MyN), IE)
+                If MyW.ActiveSpringsB(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.ActiveSpringsB(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.AtRestV(ii, 0), IsRad, MyI, MyW.AtRestV(ii, MyN), IE)
+                If MyW.PassiveSpringsA(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.PassiveSpringsA(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.ResultsRa(ii, 0), IsRad, MyI, MyW.ResultsRa(ii, MyN), IE)
+                If MyW.PassiveSpringsB(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.PassiveSpringsB(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.ResultsRa(ii, 0), IsRad, MyI, MyW.ResultsRa(ii, MyN), IE)
             Next
 
         End Sub

@@ -72,7 +72,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
-        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection,
+        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallAnalysis.WallSolver, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection,
                                                        ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                        ByRef Borings As List(Of BoringHelpers.Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
@@ -88,23 +88,23 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallAnalysis.WallSolver, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
             ' stage. Only active springs are adjusted.
             For i As Integer = 0 To MyW.RES.EL.GetUpperBound(0)
-                If MyW.SpLI(i).IsActive(MyN) = True Then
-                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.SpLI(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.SvL(i, 0), IsRad, MyI, MyW.SvL(i, MyN), MySoils, MyST)
+                If MyW.ActiveSpringsA(i).IsActive(MyN) = True Then
+                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.ActiveSpringsA(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.AtRestV(i, 0), IsRad, MyI, MyW.AtRestV(i, MyN), MySoils, MyST)
                 End If
-                If MyW.SpLJ(i).IsActive(MyN) = True Then
-                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.SpLJ(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.SvL(i, 0), IsRad, MyI, MyW.SvL(i, MyN), MySoils, MyST)
+                If MyW.ActiveSpringsB(i).IsActive(MyN) = True Then
+                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.ActiveSpringsB(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.AtRestV(i, 0), IsRad, MyI, MyW.AtRestV(i, MyN), MySoils, MyST)
                 End If
-                If MyW.SpRI(i).IsActive(MyN) = True Then
-                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.SpRI(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.SvR(i, 0), IsRad, MyI, MyW.SvR(i, MyN), MySoils, MyST)
+                If MyW.PassiveSpringsA(i).IsActive(MyN) = True Then
+                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.PassiveSpringsA(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.ResultsRa(i, 0), IsRad, MyI, MyW.ResultsRa(i, MyN), MySoils, MyST)
                 End If
-                If MyW.SpRJ(i).IsActive(MyN) = True Then
-                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.SpRJ(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.SvR(i, 0), IsRad, MyI, MyW.SvR(i, MyN), MySoils, MyST)
+                If MyW.PassiveSpringsB(i).IsActive(MyN) = True Then
+                    Setup_SoilSpringStrengthCPT(YgroundInit, MyW.RES.EL(i), MyW.PassiveSpringsB(i), MyCPT, MyN, SL_EQ, tempUserCode, MyW.ResultsRa(i, 0), IsRad, MyI, MyW.ResultsRa(i, MyN), MySoils, MyST)
                 End If
             Next
         End Sub
@@ -163,55 +163,55 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 #End Region
-        Public Shared Sub SetUp_SoilSpringSoilTypes(ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer)
+        Public Shared Sub SetUp_SoilSpringSoilTypes(ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer)
             ' nST is the last stage index, not the count, because the loop includes it.
             For k As Integer = 0 To nST
-                For i As Integer = 0 To MyW.SpLI.GetUpperBound(0)
+                For i As Integer = 0 To MyW.ActiveSpringsA.GetUpperBound(0)
                     ' The soil type is copied onto each spring per stage, so later type checks
                     ' read the spring and not the soil list.
-                    MyW.SpLI(i).SoilType(k) = MySoils(MyW.SpLI(i).SoilIndex(k)).SoilType
-                    MyW.SpLJ(i).SoilType(k) = MySoils(MyW.SpLJ(i).SoilIndex(k)).SoilType
-                    MyW.SpRI(i).SoilType(k) = MySoils(MyW.SpRI(i).SoilIndex(k)).SoilType
-                    MyW.SpRJ(i).SoilType(k) = MySoils(MyW.SpRJ(i).SoilIndex(k)).SoilType
+                    MyW.ActiveSpringsA(i).SoilType(k) = MySoils(MyW.ActiveSpringsA(i).SoilIndex(k)).SoilType
+                    MyW.ActiveSpringsB(i).SoilType(k) = MySoils(MyW.ActiveSpringsB(i).SoilIndex(k)).SoilType
+                    MyW.PassiveSpringsA(i).SoilType(k) = MySoils(MyW.PassiveSpringsA(i).SoilIndex(k)).SoilType
+                    MyW.PassiveSpringsB(i).SoilType(k) = MySoils(MyW.PassiveSpringsB(i).SoilIndex(k)).SoilType
                 Next
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings))
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings))
             For MyN = 0 To MyST.Count - 1
                 RecheckSoilSpringAct(MyW, MyST(MyN), MyN)
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyN As Integer)
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyN As Integer)
             On Error Resume Next
             'This subroutine check's if the element has been slit in a new element. If so, the new element might be deactivated 
             Dim Y0 As Double = ModMain.Y_Surface(MyW.RES.x, MyST)
             Dim Y0R As Double = Y0
 
-            For i = 0 To MyW.SpLI.GetUpperBound(0)
+            For i = 0 To MyW.ActiveSpringsA.GetUpperBound(0)
                 ' Springs below the surface are switched on. None are switched off here, and a
                 ' spring exactly at the surface keeps its previous state.
                 If MyW.RES.EL(i) < Y0 Then
-                    MyW.SpLI(i).IsActive(MyN) = True
+                    MyW.ActiveSpringsA(i).IsActive(MyN) = True
                 End If
             Next
-            For i = 0 To MyW.SpLJ.GetUpperBound(0)
+            For i = 0 To MyW.ActiveSpringsB.GetUpperBound(0)
                 If MyW.RES.EL(i) < Y0 Then
-                    MyW.SpLJ(i).IsActive(MyN) = True
+                    MyW.ActiveSpringsB(i).IsActive(MyN) = True
                 End If
             Next
-            For i = 0 To MyW.SpRI.GetUpperBound(0)
+            For i = 0 To MyW.PassiveSpringsA.GetUpperBound(0)
                 If MyW.RES.EL(i) < Y0R Then
-                    MyW.SpRI(i).IsActive(MyN) = True
+                    MyW.PassiveSpringsA(i).IsActive(MyN) = True
                 End If
             Next
-            For i = 0 To MyW.SpRJ.GetUpperBound(0)
+            For i = 0 To MyW.PassiveSpringsB.GetUpperBound(0)
                 If MyW.RES.EL(i) < Y0R Then
-                    MyW.SpRJ(i).IsActive(MyN) = True
+                    MyW.PassiveSpringsB(i).IsActive(MyN) = True
                 End If
             Next
         End Sub
 
-        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings),
+        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings),
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Without OptUpdateSu, every stage takes its clay strength from the stresses in column
             ' MyNo. With it, each stage uses its own stress column. Stages with UndrainedAnalysis
@@ -230,7 +230,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim F_Su As Double
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
             End If
             SetUp_SuSVE_ClayStrengths(MyN, MyNo, MyW, MySoils, MyST, F_Su, MyI)
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As StageListHelpers.StageSettings,
                                                     ByRef LF_Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim ClaySoilsUsingClaySVE As Integer
@@ -268,14 +268,14 @@ Partial Module MOD_DeepCalculator
                     ReDim MyZ(MyW.RES.EL.GetUpperBound(0))
 
                     For i = 0 To MyW.RES.EL.GetUpperBound(0)
-                        SetUpClaySoilSpringC_ForSuSVE(MyW.SpLI(i), MyN, LF_Su, MyW.SvL(i, MyNo), MySoils, MyST, MyI) 'last variable SVE_0, is the vertical effective stress, multiplied with either the Clay SVE slope, or the Undrained SVE slope
-                        SetUpClaySoilSpringC_ForSuSVE(MyW.SpLJ(i), MyN, LF_Su, MyW.SvL(i, MyNo), MySoils, MyST, MyI)
-                        MySvE0(i) = MyW.SpLJ(i).c(MyN)
-                        MySvE1(i) = MyW.SvL(i, MyNo)
+                        SetUpClaySoilSpringC_ForSuSVE(MyW.ActiveSpringsA(i), MyN, LF_Su, MyW.AtRestV(i, MyNo), MySoils, MyST, MyI) 'last variable SVE_0, is the vertical effective stress, multiplied with either the Clay SVE slope, or the Undrained SVE slope
+                        SetUpClaySoilSpringC_ForSuSVE(MyW.ActiveSpringsB(i), MyN, LF_Su, MyW.AtRestV(i, MyNo), MySoils, MyST, MyI)
+                        MySvE0(i) = MyW.ActiveSpringsB(i).c(MyN)
+                        MySvE1(i) = MyW.AtRestV(i, MyNo)
                         MyZ(i) = MyW.RES.EL(i)
 
-                        SetUpClaySoilSpringC_ForSuSVE(MyW.SpRI(i), MyN, LF_Su, MyW.SvR(i, MyNo), MySoils, MyST, MyI)
-                        SetUpClaySoilSpringC_ForSuSVE(MyW.SpRJ(i), MyN, LF_Su, MyW.SvR(i, MyNo), MySoils, MyST, MyI)
+                        SetUpClaySoilSpringC_ForSuSVE(MyW.PassiveSpringsA(i), MyN, LF_Su, MyW.ResultsRa(i, MyNo), MySoils, MyST, MyI)
+                        SetUpClaySoilSpringC_ForSuSVE(MyW.PassiveSpringsB(i), MyN, LF_Su, MyW.ResultsRa(i, MyNo), MySoils, MyST, MyI)
                     Next
                 End If
             End If
@@ -316,7 +316,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
+        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                              ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
@@ -362,7 +362,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                       ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
@@ -402,57 +402,57 @@ Partial Module MOD_DeepCalculator
 
                 Dim Y0_G As Double = ModMain.Y_SurfaceGeneral(I01, MyW.RES.x, DS)
 
-                For ii = 0 To MyW.Nd
+                For ii = 0 To MyW.NodeCount
                     ' Activation is rewritten only when CheckActivationsB is set. Otherwise the
                     ' existing flags stay.
                     If CheckActivationsB Then
                         If MyW.RES.EL(ii) < Y0_G Then
-                            MyW.SpLI(ii).IsActive(I01) = True
-                            MyW.SpLJ(ii).IsActive(I01) = True
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = True
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = True
                         End If
                         If MyW.RES.EL(ii) > Y0_G Then
-                            MyW.SpLI(ii).IsActive(I01) = False
-                            MyW.SpLJ(ii).IsActive(I01) = False
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = False
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = False
                         End If
                         If MyW.RES.EL(ii) = Y0_G Then
-                            MyW.SpLI(ii).IsActive(I01) = False   'It will randomly go in one of the following if statements otherwise
-                            MyW.SpLJ(ii).IsActive(I01) = True       'It will randomly go in one of the following if statements otherwise
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = False   'It will randomly go in one of the following if statements otherwise
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = True       'It will randomly go in one of the following if statements otherwise
                         End If
                         If MyW.RES.EL(ii) < Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = True
-                            MyW.SpRJ(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = True
                         End If
                         If MyW.RES.EL(ii) > Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = False
-                            MyW.SpRJ(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = False
                         End If
                         ' The right side uses the same rule as the left at a node exactly at
                         ' ground level.
                         If MyW.RES.EL(ii) = Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = False
-                            MyW.SpRJ(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = True
                         End If
                     End If
                     'Checking if submerged
-                    MyW.SpLI(ii).IsSubmerged(I01) = False
-                    MyW.SpLJ(ii).IsSubmerged(I01) = False
+                    MyW.ActiveSpringsA(ii).IsSubmerged(I01) = False
+                    MyW.ActiveSpringsB(ii).IsSubmerged(I01) = False
                     If MyW.RES.EL(ii) < T1 Then
-                        MyW.SpLI(ii).IsSubmerged(I01) = True
-                        MyW.SpLJ(ii).IsSubmerged(I01) = True
+                        MyW.ActiveSpringsA(ii).IsSubmerged(I01) = True
+                        MyW.ActiveSpringsB(ii).IsSubmerged(I01) = True
                     End If
 
-                    MyW.SpRI(ii).IsSubmerged(I01) = False
-                    MyW.SpRJ(ii).IsSubmerged(I01) = False
+                    MyW.PassiveSpringsA(ii).IsSubmerged(I01) = False
+                    MyW.PassiveSpringsB(ii).IsSubmerged(I01) = False
                     If MyW.RES.EL(ii) < T2 Then
-                        MyW.SpRI(ii).IsSubmerged(I01) = True
-                        MyW.SpRJ(ii).IsSubmerged(I01) = True
+                        MyW.PassiveSpringsA(ii).IsSubmerged(I01) = True
+                        MyW.PassiveSpringsB(ii).IsSubmerged(I01) = True
                     End If
 
                 Next
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
                                                                        ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As CountryLookup.ProjectModel)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
@@ -501,46 +501,46 @@ Partial Module MOD_DeepCalculator
 
                 Dim Y0_G As Double = ModMain.Y_SurfaceGeneral(I01, MyW.RES.x, DS)
 
-                For ii = 0 To MyW.Nd
+                For ii = 0 To MyW.NodeCount
                     If CheckActivationsB Then
                         If MyW.RES.EL(ii) < Y0_G Then
-                            MyW.SpLI(ii).IsActive(I01) = True
-                            MyW.SpLJ(ii).IsActive(I01) = True
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = True
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = True
                         End If
                         If MyW.RES.EL(ii) > Y0_G Then
-                            MyW.SpLI(ii).IsActive(I01) = False
-                            MyW.SpLJ(ii).IsActive(I01) = False
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = False
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = False
                         End If
                         If MyW.RES.EL(ii) = MyST(I01).LeftSurface(I1).Y Then
-                            MyW.SpLI(ii).IsActive(I01) = False   'It will randomly go in one of the following if statements otherwise
-                            MyW.SpLJ(ii).IsActive(I01) = True       'It will randomly go in one of the following if statements otherwise
+                            MyW.ActiveSpringsA(ii).IsActive(I01) = False   'It will randomly go in one of the following if statements otherwise
+                            MyW.ActiveSpringsB(ii).IsActive(I01) = True       'It will randomly go in one of the following if statements otherwise
                         End If
                         If MyW.RES.EL(ii) < Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = True
-                            MyW.SpRJ(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = True
                         End If
                         If MyW.RES.EL(ii) > Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = False
-                            MyW.SpRJ(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = False
                         End If
                         If MyW.RES.EL(ii) = Y0_G Then
-                            MyW.SpRI(ii).IsActive(I01) = False
-                            MyW.SpRJ(ii).IsActive(I01) = True
+                            MyW.PassiveSpringsA(ii).IsActive(I01) = False
+                            MyW.PassiveSpringsB(ii).IsActive(I01) = True
                         End If
                     End If
                     'Checking if submerged
-                    MyW.SpLI(ii).IsSubmerged(I01) = False
-                    MyW.SpLJ(ii).IsSubmerged(I01) = False
+                    MyW.ActiveSpringsA(ii).IsSubmerged(I01) = False
+                    MyW.ActiveSpringsB(ii).IsSubmerged(I01) = False
                     If MyW.RES.EL(ii) < T1 Then
-                        MyW.SpLI(ii).IsSubmerged(I01) = True
-                        MyW.SpLJ(ii).IsSubmerged(I01) = True
+                        MyW.ActiveSpringsA(ii).IsSubmerged(I01) = True
+                        MyW.ActiveSpringsB(ii).IsSubmerged(I01) = True
                     End If
 
-                    MyW.SpRI(ii).IsSubmerged(I01) = False
-                    MyW.SpRJ(ii).IsSubmerged(I01) = False
+                    MyW.PassiveSpringsA(ii).IsSubmerged(I01) = False
+                    MyW.PassiveSpringsB(ii).IsSubmerged(I01) = False
                     If MyW.RES.EL(ii) < T2 Then
-                        MyW.SpRI(ii).IsSubmerged(I01) = True
-                        MyW.SpRJ(ii).IsSubmerged(I01) = True
+                        MyW.PassiveSpringsA(ii).IsSubmerged(I01) = True
+                        MyW.PassiveSpringsB(ii).IsSubmerged(I01) = True
                     End If
 
                 Next

@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
         ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
         ''' every per-stage array on the springs must hold that many entries.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef MyGWT As FlowBoundaryHelpers.FlowSettings, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim Myi, Myj As Integer
 
@@ -69,58 +69,58 @@ Partial Module MOD_DeepCalculator
                 ' The surface elevation at the wall X for this stage decides which springs are
                 ' active.
                 Dim ysurfaceL As Double = ModMain.Y_surfaceGeneral(Myi, MyW.RES.X, DS)
-                For MyJ = 0 To MyW.Nd
+                For MyJ = 0 To MyW.NodeCount
 
 
                     ' Activation flags are only written when CheckActivationsB is set. Otherwise
                     ' they keep whatever an earlier pass stored for this stage.
                     If CheckActivationsB Then
                         If MyW.RES.EL(MyJ) < ysurfaceL Then
-                            MyW.SpLI(MyJ).IsActive(Myi) = True
-                            MyW.SpLJ(MyJ).IsActive(Myi) = True
+                            MyW.ActiveSpringsA(MyJ).IsActive(Myi) = True
+                            MyW.ActiveSpringsB(MyJ).IsActive(Myi) = True
                         End If
                         If MyW.RES.EL(MyJ) > ysurfaceL Then
-                            MyW.SpLI(MyJ).IsActive(Myi) = False
-                            MyW.SpLJ(MyJ).IsActive(Myi) = False
+                            MyW.ActiveSpringsA(MyJ).IsActive(Myi) = False
+                            MyW.ActiveSpringsB(MyJ).IsActive(Myi) = False
                         End If
                         If MyW.RES.EL(MyJ) = ysurfaceL Then
-                            MyW.SpLI(MyJ).IsActive(Myi) = False
-                            MyW.SpLJ(MyJ).IsActive(Myi) = True
+                            MyW.ActiveSpringsA(MyJ).IsActive(Myi) = False
+                            MyW.ActiveSpringsB(MyJ).IsActive(Myi) = True
                         End If
 
                         ' The right-side springs use the same ysurfaceL as the left. Their
                         ' activation rule is identical: below the surface both are on, above it
                         ' both are off.
                         If MyW.RES.EL(MyJ) < ysurfaceL Then
-                            MyW.SpRI(MyJ).IsActive(Myi) = True
-                            MyW.SpRJ(MyJ).IsActive(Myi) = True
+                            MyW.PassiveSpringsA(MyJ).IsActive(Myi) = True
+                            MyW.PassiveSpringsB(MyJ).IsActive(Myi) = True
                         End If
                         If MyW.RES.EL(MyJ) > ysurfaceL Then
-                            MyW.SpRI(MyJ).IsActive(Myi) = False
-                            MyW.SpRJ(MyJ).IsActive(Myi) = False
+                            MyW.PassiveSpringsA(MyJ).IsActive(Myi) = False
+                            MyW.PassiveSpringsB(MyJ).IsActive(Myi) = False
                         End If
                         If MyW.RES.EL(MyJ) = ysurfaceL Then
-                            MyW.SpRI(MyJ).IsActive(Myi) = False
-                            MyW.SpRJ(MyJ).IsActive(Myi) = True
+                            MyW.PassiveSpringsA(MyJ).IsActive(Myi) = False
+                            MyW.PassiveSpringsB(MyJ).IsActive(Myi) = True
                         End If
                     End If
 
                     ' Submerged flags are cleared before each test, so a flag from an earlier call
                     ' never survives. The test is strict, so a node exactly at the water level
                     ' counts as dry.
-                    MyW.SpLI(MyJ).IsSubmerged(Myi) = False
-                    MyW.SpLJ(MyJ).IsSubmerged(Myi) = False
+                    MyW.ActiveSpringsA(MyJ).IsSubmerged(Myi) = False
+                    MyW.ActiveSpringsB(MyJ).IsSubmerged(Myi) = False
                     If MyW.RES.EL(MyJ) < AmtWater Then
-                        MyW.SpLI(MyJ).IsSubmerged(Myi) = True
-                        MyW.SpLJ(MyJ).IsSubmerged(Myi) = True
+                        MyW.ActiveSpringsA(MyJ).IsSubmerged(Myi) = True
+                        MyW.ActiveSpringsB(MyJ).IsSubmerged(Myi) = True
                     End If
-                    MyW.SpRI(MyJ).IsSubmerged(Myi) = False
-                    MyW.SpRJ(MyJ).IsSubmerged(Myi) = False
+                    MyW.PassiveSpringsA(MyJ).IsSubmerged(Myi) = False
+                    MyW.PassiveSpringsB(MyJ).IsSubmerged(Myi) = False
                     ' The right side is tested against Zexc, while the left side is tested against
                     ' Z. The two sides only share one level when a custom surface is used.
                     If MyW.RES.EL(MyJ) < AmtWaterExc Then
-                        MyW.SpRI(MyJ).IsSubmerged(Myi) = True
-                        MyW.SpRJ(MyJ).IsSubmerged(Myi) = True
+                        MyW.PassiveSpringsA(MyJ).IsSubmerged(Myi) = True
+                        MyW.PassiveSpringsB(MyJ).IsSubmerged(Myi) = True
                     End If
                 Next
             Next
@@ -131,7 +131,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets left-side soil properties for stage MyN from boring MyB. Layers are indexed from 1,
         ''' and nodes run from 0 to MyW.Nd.
         ''' </summary>
-        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
+        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Myi As Integer
             Dim MyLayers As Integer = MyB.Nlayers
             Dim CLayer As Integer = 1
@@ -150,65 +150,65 @@ Partial Module MOD_DeepCalculator
                 Case 1
                     'Main Loop
                     Try
-                        For Myi = 0 To MyW.Nd
+                        For Myi = 0 To MyW.NodeCount
                             'Left side begin
                             'Row I
-                            MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.ActiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.ActiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
-                            MyW.SpLI(Myi).LayerIndex(MyN) = 1
-                            MyW.SpLJ(Myi).LayerIndex(MyN) = 1
-                            MyW.SpLJ(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
-                            MyW.SpLJ(Myi).Cohesion(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Cohesion * ConvC
+                            MyW.ActiveSpringsA(Myi).LayerIndex(MyN) = 1
+                            MyW.ActiveSpringsB(Myi).LayerIndex(MyN) = 1
+                            MyW.ActiveSpringsB(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
+                            MyW.ActiveSpringsB(Myi).Cohesion(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Cohesion * ConvC
 
                             ' Only SoilType 1 can start undrained, and it takes IsUndrained from
                             ' the soil. Every other type is always stored as drained.
                             If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpLI(Myi).InitialUndrained(MyN) = False
-                                MyW.SpLJ(Myi).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsA(Myi).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsB(Myi).InitialUndrained(MyN) = False
 
                             Else
-                                MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
-                                MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsA(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsB(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                             End If
 
                             ' Unit weights are divided by ConvC, while cohesion and Su are
                             ' multiplied by it.
-                            MyW.SpLI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                            MyW.SpLI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                            MyW.ActiveSpringsA(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.ActiveSpringsA(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                             ' Divided by 100, so an entered e50 of 0.5 is stored as 0.005.
-                            MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                            MyW.ActiveSpringsA(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                             ' k = kReese / ConvC * ConvKR. For example, kReese = 100 with ConvC =
                             ' 1000 and ConvKR = 144 gives 14.4.
-                            MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                            MyW.SpLI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                            MyW.SpLI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                            MyW.SpLI(Myi).Fr(MyN) = MyW.SpLJ(Myi).Fr(MyN)
-                            MyW.SpLI(Myi).c(MyN) = MyW.SpLJ(Myi).c(MyN)
+                            MyW.ActiveSpringsA(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                            MyW.ActiveSpringsA(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                            MyW.ActiveSpringsA(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                            MyW.ActiveSpringsA(Myi).Fr(MyN) = MyW.ActiveSpringsB(Myi).Fr(MyN)
+                            MyW.ActiveSpringsA(Myi).c(MyN) = MyW.ActiveSpringsB(Myi).c(MyN)
 
 
                             'Row J
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                            MyW.SpLJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
-                            MyW.SpLJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
-                            MyW.SpLJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
-                            MyW.SpLJ(Myi).k(MyN) = MyW.SpLI(Myi).k(MyN)
-                            MyW.SpLJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                            MyW.SpLJ(Myi).Ko = MyW.SpLI(Myi).Ko
-                            MyW.SpLJ(Myi).Fr(MyN) = MyW.SpLI(Myi).Fr(MyN)
+                            MyW.ActiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.ActiveSpringsB(Myi).gT(MyN) = MyW.ActiveSpringsA(Myi).gT(MyN)
+                            MyW.ActiveSpringsB(Myi).gD(MyN) = MyW.ActiveSpringsA(Myi).gD(MyN)
+                            MyW.ActiveSpringsB(Myi).e50(MyN) = MyW.ActiveSpringsA(Myi).e50(MyN)
+                            MyW.ActiveSpringsB(Myi).k(MyN) = MyW.ActiveSpringsA(Myi).k(MyN)
+                            MyW.ActiveSpringsB(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                            MyW.ActiveSpringsB(Myi).Ko = MyW.ActiveSpringsA(Myi).Ko
+                            MyW.ActiveSpringsB(Myi).Fr(MyN) = MyW.ActiveSpringsA(Myi).Fr(MyN)
 
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
 
-                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
-                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsA(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsB(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
 
-                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
-                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.ActiveSpringsA(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.ActiveSpringsB(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                             ' For SoilType 1, an Undrained stage sets Fr to 0 and c to Su on every
                             ' node. Auto does this only on nodes flagged InitialUndrained. Drained
@@ -220,13 +220,13 @@ Partial Module MOD_DeepCalculator
                                     Case enumUndrainedAnalysis.Drained
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
-                                        MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
+                                        MyW.ActiveSpringsA(Myi).Fr(MyN) = 0.0
+                                        MyW.ActiveSpringsA(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
-                                        If MyW.SpLI(Myi).InitialUndrained(MyN) Then
-                                            MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
+                                        If MyW.ActiveSpringsA(Myi).InitialUndrained(MyN) Then
+                                            MyW.ActiveSpringsA(Myi).Fr(MyN) = 0.0
+                                            MyW.ActiveSpringsA(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
                                         End If
 
                                 End Select
@@ -240,13 +240,13 @@ Partial Module MOD_DeepCalculator
                                     Case enumUndrainedAnalysis.Drained
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
-                                        MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
+                                        MyW.ActiveSpringsB(Myi).Fr(MyN) = 0.0
+                                        MyW.ActiveSpringsB(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
-                                        If MyW.SpLJ(Myi).InitialUndrained(MyN) Then
-                                            MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
+                                        If MyW.ActiveSpringsB(Myi).InitialUndrained(MyN) Then
+                                            MyW.ActiveSpringsB(Myi).Fr(MyN) = 0.0
+                                            MyW.ActiveSpringsB(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
                                         End If
 
                                 End Select
@@ -268,7 +268,7 @@ Partial Module MOD_DeepCalculator
                     ' CLayer only moves forward, at most one layer per node, and is never reset
                     ' inside the loop. Nodes must run from top to bottom, meaning EL falls as Myi
                     ' rises.
-                    For Myi = 0 To MyW.Nd
+                    For Myi = 0 To MyW.NodeCount
 
                         If CLayer + 1 <= MyLayers Then
                             If MyW.RES.EL(Myi) < MyB.Layers(CLayer).EL And MyW.RES.EL(Myi) > MyB.Layers(CLayer + 1).EL Then
@@ -290,28 +290,28 @@ Partial Module MOD_DeepCalculator
                         ' In the multi-layer J walk, InitialUndrained is only written for SoilType
                         ' 1. For other types it keeps its previous value.
                         If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsB(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                         End If
-                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpLJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLJ(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
+                        MyW.ActiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.ActiveSpringsB(Myi).LayerIndex(MyN) = CLayer
+                        MyW.ActiveSpringsB(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
 
-                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.ActiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLJ(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLJ(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
-                        MyW.SpLJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                        MyW.SpLJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                        MyW.SpLJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsB(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsB(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsB(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.ActiveSpringsB(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                        MyW.ActiveSpringsB(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                        MyW.ActiveSpringsB(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                        MyW.ActiveSpringsB(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                        MyW.ActiveSpringsB(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                        MyW.PressureAv(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -319,7 +319,7 @@ Partial Module MOD_DeepCalculator
 
                     CLayer = 1
 
-                    For Myi = 0 To MyW.Nd
+                    For Myi = 0 To MyW.NodeCount
                         If CLayer + 1 <= MyLayers Then
                             If MyW.RES.EL(Myi) < MyB.Layers(CLayer).EL And MyW.RES.EL(Myi) >= MyB.Layers(CLayer + 1).EL Then
                                 CLayer = CLayer
@@ -332,31 +332,31 @@ Partial Module MOD_DeepCalculator
 
                         CLayer = Math.Min(CLayer, MyLayers)
 
-                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpLI(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLI(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
+                        MyW.ActiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.ActiveSpringsA(Myi).LayerIndex(MyN) = CLayer
+                        MyW.ActiveSpringsA(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
 
 
                         If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpLI(Myi).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsA(Myi).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsA(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
                         End If
 
-                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.ActiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpLI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
-                        MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                        MyW.SpLI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                        MyW.SpLI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsA(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.ActiveSpringsA(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.ActiveSpringsA(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.ActiveSpringsA(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                        MyW.ActiveSpringsA(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                        MyW.ActiveSpringsA(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                        MyW.ActiveSpringsA(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                        MyW.ActiveSpringsA(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                     Next
 
@@ -368,7 +368,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets right-side soil properties for stage MyN. The layer walks and the boundary rules
         ''' match the left side.
         ''' </summary>
-        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
+        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Myi As Integer
 
             Dim MyLayers As Integer = MyB.Nlayers
@@ -387,53 +387,53 @@ Partial Module MOD_DeepCalculator
                     'Main Loop
                     Try
 
-                        For Myi = 0 To MyW.Nd
+                        For Myi = 0 To MyW.NodeCount
                             'Right Side first
-                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                            MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.PassiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.PassiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
-                            MyW.SpRI(Myi).LayerIndex(MyN) = 1
-                            MyW.SpRJ(Myi).LayerIndex(MyN) = 1
+                            MyW.PassiveSpringsA(Myi).LayerIndex(MyN) = 1
+                            MyW.PassiveSpringsB(Myi).LayerIndex(MyN) = 1
 
 
                             'Row j
                             If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
-                                MyW.SpRI(Myi).InitialUndrained(MyN) = False
-                                MyW.SpRJ(Myi).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsA(Myi).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsB(Myi).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
-                                MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsA(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsB(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                             End If
 
-                            MyW.SpRI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                            MyW.SpRI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
-                            MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
-                            MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                            MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                            MyW.SpRI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                            MyW.PassiveSpringsA(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.PassiveSpringsA(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                            MyW.PassiveSpringsA(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                            MyW.PassiveSpringsA(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                            MyW.PassiveSpringsA(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                            MyW.PassiveSpringsA(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
 
 
                             'Row J
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                            MyW.SpRJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
-                            MyW.SpRJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
-                            MyW.SpRJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
-                            MyW.SpRJ(Myi).k(MyN) = MyW.SpLI(Myi).k(MyN)
-                            MyW.SpRJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                            MyW.SpRJ(Myi).Ko(MyN) = MyW.SpLI(Myi).Ko(MyN)
+                            MyW.ActiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.PassiveSpringsB(Myi).gT(MyN) = MyW.ActiveSpringsA(Myi).gT(MyN)
+                            MyW.PassiveSpringsB(Myi).gD(MyN) = MyW.ActiveSpringsA(Myi).gD(MyN)
+                            MyW.PassiveSpringsB(Myi).e50(MyN) = MyW.ActiveSpringsA(Myi).e50(MyN)
+                            MyW.PassiveSpringsB(Myi).k(MyN) = MyW.ActiveSpringsA(Myi).k(MyN)
+                            MyW.PassiveSpringsB(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                            MyW.PassiveSpringsB(Myi).Ko(MyN) = MyW.ActiveSpringsA(Myi).Ko(MyN)
 
 
-                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
-                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsA(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsB(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
-                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.PassiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
-                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsA(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
                         Next
 
@@ -447,7 +447,7 @@ Partial Module MOD_DeepCalculator
 
                     CLayer = 1
 
-                    For Myi = 0 To MyW.Nd
+                    For Myi = 0 To MyW.NodeCount
                         If CLayer + 1 <= MyLayers Then
                             ' Same boundary rule as the left side. A node on a boundary goes to
                             ' the lower layer for row J.
@@ -463,30 +463,30 @@ Partial Module MOD_DeepCalculator
                         CLayer = Math.Min(CLayer, MyLayers)
 
                         If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
-                            MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsB(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                         End If
-                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRJ(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpRJ(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpRJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
-                        MyW.SpRJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                        MyW.SpRJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                        MyW.SpRJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.PassiveSpringsB(Myi).LayerIndex(MyN) = CLayer
+                        MyW.PassiveSpringsB(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.PassiveSpringsB(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.PassiveSpringsB(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.PassiveSpringsB(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.PassiveSpringsB(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                        MyW.PassiveSpringsB(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                        MyW.PassiveSpringsB(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                        MyW.PassiveSpringsB(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PassiveSpringsB(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                        MyW.PressureAv(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
 
                     Next
 
 
                     CLayer = 1
-                    For Myi = 0 To MyW.Nd
+                    For Myi = 0 To MyW.NodeCount
                         If CLayer + 1 <= MyLayers Then
                             If MyW.RES.EL(Myi) < MyB.Layers(CLayer).EL And MyW.RES.EL(Myi) >= MyB.Layers(CLayer + 1).EL Then
                                 CLayer = CLayer
@@ -500,32 +500,32 @@ Partial Module MOD_DeepCalculator
 
                         CLayer = Math.Min(CLayer, MyLayers)
 
-                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRI(Myi).LayerIndex(MyN) = CLayer
+                        MyW.PassiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.PassiveSpringsA(Myi).LayerIndex(MyN) = CLayer
 
                         If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
-                            MyW.SpRI(Myi).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsA(Myi).InitialUndrained(MyN) = False
                         Else
 
-                            MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsA(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
                         End If
 
 
-                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
-                        MyW.SpRI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
-                        MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
-                        MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
-                        MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
-                        MyW.SpRI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsA(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.PassiveSpringsA(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.PassiveSpringsA(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
+                        MyW.PassiveSpringsA(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.PassiveSpringsA(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
+                        MyW.PassiveSpringsA(Myi).OCR(0) = MyB.Layers(CLayer).OCR
+                        MyW.PassiveSpringsA(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
+                        MyW.PassiveSpringsA(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PassiveSpringsA(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                         ' nPoissonI and nPoissonJ are shared by both sides. Whichever side runs
                         ' last for a stage sets the stored value, and the right side runs after
                         ' the left.
-                        MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                        MyW.PressureAu(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -536,7 +536,7 @@ Partial Module MOD_DeepCalculator
         ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
         ''' standard mode does not use it.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As CountryLookup.ProjectModel)
 
 
             If UseCustomLineMode = False Then

@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef MyN As Integer,
                                             ByRef MyB As BoringHelpers.Boring,
-                                            ByRef MyW As MOD_WallResults.WallResults,
+                                            ByRef MyW As WallAnalysis.WallSolver,
                                             ByRef MyST As StageListHelpers.StageSettings,
                                             ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions,
                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2),
@@ -49,7 +49,7 @@ Partial Module MOD_DeepCalculator
                         ' set in a single pass. An exception shows a message and leaves the
                         ' remaining nodes unset. The multi-layer branch has no such handler, so
                         ' its errors reach the caller.
-                        For iD = 0 To MyW.Nd
+                        For iD = 0 To MyW.NodeCount
                             'get spring location index, soil type
                             J = 1
 
@@ -83,22 +83,22 @@ Partial Module MOD_DeepCalculator
                             End If
 
                             If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
-                                MyW.SpLI(iD).InitialUndrained(MyN) = False
-                                MyW.SpRI(iD).InitialUndrained(MyN) = False
-                                MyW.SpLJ(iD).InitialUndrained(MyN) = False
-                                MyW.SpRJ(iD).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsA(iD).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsA(iD).InitialUndrained(MyN) = False
+                                MyW.ActiveSpringsB(iD).InitialUndrained(MyN) = False
+                                MyW.PassiveSpringsB(iD).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
-                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
-                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
-                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsA(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsA(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.ActiveSpringsB(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsB(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                             End If
 
                             If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
-                                MyW.SpLI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
-                                MyW.SpLJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
-                                MyW.SpRI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
-                                MyW.SpRJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.ActiveSpringsA(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.ActiveSpringsB(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.PassiveSpringsA(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.PassiveSpringsB(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
 
                                 ' Case 3 reduces the undrained angle FRu by SUcode, not by FRcode.
                                 ' Any other value leaves c and Fr as computed above.
@@ -129,65 +129,65 @@ Partial Module MOD_DeepCalculator
                             inew = 0 'inew is the index for initial conditions. There's only one set for each element
                             ' SpLI is filled from the soil. The other three springs then copy
                             ' SpLI's density, e50, k and Ko, so SpLI must be written first.
-                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                            MyW.ActiveSpringsA(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                             ' Fr and c are indexed by n, which still equals MyN at this point.
-                            MyW.SpLI(iD).Fr(n) = Fr
-                            MyW.SpLI(iD).c(n) = c
+                            MyW.ActiveSpringsA(iD).Fr(n) = Fr
+                            MyW.ActiveSpringsA(iD).c(n) = c
 
-                            MyW.SpLJ(iD).Fr(n) = Fr
-                            MyW.SpLJ(iD).c(n) = c
-                            MyW.SpRJ(iD).Fr(n) = Fr
-                            MyW.SpRJ(iD).c(n) = c
-                            MyW.SpRI(iD).Fr(n) = Fr
-                            MyW.SpRI(iD).c(n) = c
+                            MyW.ActiveSpringsB(iD).Fr(n) = Fr
+                            MyW.ActiveSpringsB(iD).c(n) = c
+                            MyW.PassiveSpringsB(iD).Fr(n) = Fr
+                            MyW.PassiveSpringsB(iD).c(n) = c
+                            MyW.PassiveSpringsA(iD).Fr(n) = Fr
+                            MyW.PassiveSpringsA(iD).c(n) = c
                             'densities
-                            MyW.SpLI(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
-                            MyW.SpLI(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
+                            MyW.ActiveSpringsA(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                            MyW.ActiveSpringsA(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
                             'other stuff
-                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
+                            MyW.ActiveSpringsA(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
                             ' With cF = 1000 and kF = 4, a kReese of 100 becomes 100 / 1000 * 4 =
                             ' 0.4.
-                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
+                            MyW.ActiveSpringsA(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
                             ' OCR always goes to slot 0, not to the stage slot MyN, so every stage
                             ' call overwrites the same value.
-                            MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
-                            MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
+                            MyW.ActiveSpringsA(iD).OCR(0) = MyB.Layers(J).OCR
+                            MyW.ActiveSpringsA(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                            MyW.SpLJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
-                            MyW.SpLJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
-                            MyW.SpLJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
-                            MyW.SpLJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
-                            MyW.SpLJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+                            MyW.ActiveSpringsB(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                            MyW.ActiveSpringsB(iD).gT(MyN) = MyW.ActiveSpringsA(iD).gT(MyN)
+                            MyW.ActiveSpringsB(iD).gD(MyN) = MyW.ActiveSpringsA(iD).gD(MyN)
+                            MyW.ActiveSpringsB(iD).e50(MyN) = MyW.ActiveSpringsA(iD).e50(MyN)
+                            MyW.ActiveSpringsB(iD).k(MyN) = MyW.ActiveSpringsA(iD).k(MyN)
+                            MyW.ActiveSpringsB(iD).OCR(0) = MyB.Layers(J).OCR
+                            MyW.ActiveSpringsB(iD).Ko(MyN) = MyW.ActiveSpringsA(iD).Ko(MyN)
 
-                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                            MyW.SpRJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
-                            MyW.SpRJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
-                            MyW.SpRJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
-                            MyW.SpRJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
-                            MyW.SpRJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+                            MyW.PassiveSpringsB(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                            MyW.PassiveSpringsB(iD).gT(MyN) = MyW.ActiveSpringsA(iD).gT(MyN)
+                            MyW.PassiveSpringsB(iD).gD(MyN) = MyW.ActiveSpringsA(iD).gD(MyN)
+                            MyW.PassiveSpringsB(iD).e50(MyN) = MyW.ActiveSpringsA(iD).e50(MyN)
+                            MyW.PassiveSpringsB(iD).k(MyN) = MyW.ActiveSpringsA(iD).k(MyN)
+                            MyW.PassiveSpringsB(iD).OCR(0) = MyB.Layers(J).OCR
+                            MyW.PassiveSpringsB(iD).Ko(MyN) = MyW.ActiveSpringsA(iD).Ko(MyN)
 
-                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                            MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
-                            MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
-                            MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
-                            MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
-                            MyW.SpRI(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+                            MyW.PassiveSpringsA(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                            MyW.PassiveSpringsA(iD).gT(MyN) = MyW.ActiveSpringsA(iD).gT(MyN)
+                            MyW.PassiveSpringsA(iD).gD(MyN) = MyW.ActiveSpringsA(iD).gD(MyN)
+                            MyW.PassiveSpringsA(iD).e50(MyN) = MyW.ActiveSpringsA(iD).e50(MyN)
+                            MyW.PassiveSpringsA(iD).k(MyN) = MyW.ActiveSpringsA(iD).k(MyN)
+                            MyW.PassiveSpringsA(iD).OCR(0) = MyB.Layers(J).OCR
+                            MyW.PassiveSpringsA(iD).Ko(MyN) = MyW.ActiveSpringsA(iD).Ko(MyN)
 
-                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
-                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAu(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsA(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsA(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.ActiveSpringsB(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
-                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                            MyW.ActiveSpringsA(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                            MyW.ActiveSpringsB(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                         Next iD
                     Catch ex As Exception
                         Dim mystr1 As String
@@ -197,7 +197,7 @@ Partial Module MOD_DeepCalculator
 
                 Case Is > 1
                     J = 1
-                    For iD = 0 To MyW.Nd
+                    For iD = 0 To MyW.NodeCount
                         'get spring location index, soil type
                         If (J + 1) <= nsoils Then
                             If MyW.RES.EL(iD) < MyB.Layers(J).EL And MyW.RES.EL(iD) > MyB.Layers(J + 1).EL Then
@@ -238,16 +238,16 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
-                            MyW.SpLJ(iD).InitialUndrained(MyN) = False
-                            MyW.SpRJ(iD).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsB(iD).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsB(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
-                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsB(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsB(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
-                            MyW.SpLJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
-                            MyW.SpRJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.ActiveSpringsB(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.PassiveSpringsB(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
 
                             Select Case MyST.UndrainedAnalysis
                                 Case 0 'drained
@@ -270,41 +270,41 @@ Partial Module MOD_DeepCalculator
 
                         inew = 0 'inew is the index for initial conditions. There's only one set for each element
 
-                        MyW.SpLJ(iD).Fr(n) = Fr
-                        MyW.SpLJ(iD).c(n) = c
-                        MyW.SpRJ(iD).Fr(n) = Fr
-                        MyW.SpRJ(iD).c(n) = c
+                        MyW.ActiveSpringsB(iD).Fr(n) = Fr
+                        MyW.ActiveSpringsB(iD).c(n) = c
+                        MyW.PassiveSpringsB(iD).Fr(n) = Fr
+                        MyW.PassiveSpringsB(iD).c(n) = c
 
-                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLJ(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
-                        MyW.SpLJ(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
+                        MyW.ActiveSpringsB(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.ActiveSpringsB(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                        MyW.ActiveSpringsB(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
                         ' e50 is stored divided by 100, so 0.7 becomes 0.007.
-                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
-                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
+                        MyW.ActiveSpringsB(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
+                        MyW.ActiveSpringsB(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
 
-                        MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
-                        MyW.SpLJ(iD).Ko(MyN) = MyB.Layers(J).Ko
+                        MyW.ActiveSpringsB(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.ActiveSpringsB(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                        MyW.ActiveSpringsB(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsB(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
 
-                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpRJ(iD).gT(MyN) = MyW.SpLJ(iD).gT(MyN)
-                        MyW.SpRJ(iD).gD(MyN) = MyW.SpLJ(iD).gD(MyN)
-                        MyW.SpRJ(iD).e50(MyN) = MyW.SpLJ(iD).e50(MyN)
-                        MyW.SpRJ(iD).k(MyN) = MyW.SpLJ(iD).k(MyN)
-                        MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
-                        MyW.SpRJ(iD).Ko(MyN) = MyB.Layers(J).Ko
+                        MyW.PassiveSpringsB(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.PassiveSpringsB(iD).gT(MyN) = MyW.ActiveSpringsB(iD).gT(MyN)
+                        MyW.PassiveSpringsB(iD).gD(MyN) = MyW.ActiveSpringsB(iD).gD(MyN)
+                        MyW.PassiveSpringsB(iD).e50(MyN) = MyW.ActiveSpringsB(iD).e50(MyN)
+                        MyW.PassiveSpringsB(iD).k(MyN) = MyW.ActiveSpringsB(iD).k(MyN)
+                        MyW.PassiveSpringsB(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.PassiveSpringsB(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
-                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                        MyW.PressureAv(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsB(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsB(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                     Next iD
                     '=======================
                     J = 1
                     'go through wall segments once
-                    For iD = 0 To MyW.Nd
+                    For iD = 0 To MyW.NodeCount
                         'get spring location index, soil type
                         If (J + 1) <= nsoils Then
                             If MyW.RES.EL(iD) < MyB.Layers(J).EL And MyW.RES.EL(iD) >= MyB.Layers(J + 1).EL Then
@@ -339,16 +339,16 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
-                            MyW.SpLI(iD).InitialUndrained(MyN) = False
-                            MyW.SpRI(iD).InitialUndrained(MyN) = False
+                            MyW.ActiveSpringsA(iD).InitialUndrained(MyN) = False
+                            MyW.PassiveSpringsA(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
-                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.ActiveSpringsA(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsA(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
-                            MyW.SpLI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
-                            MyW.SpRI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.ActiveSpringsA(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.PassiveSpringsA(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST.UndrainedAnalysis
                                 Case 0 'drained
                                     c = c / Scode
@@ -370,35 +370,35 @@ Partial Module MOD_DeepCalculator
 
                         inew = 0 'inew is the index for initial conditions. There's only one set for each element
 
-                        MyW.SpLI(iD).Fr(n) = Fr
-                        MyW.SpLI(iD).c(n) = c
-                        MyW.SpRI(iD).Fr(n) = Fr
-                        MyW.SpRI(iD).c(n) = c
+                        MyW.ActiveSpringsA(iD).Fr(n) = Fr
+                        MyW.ActiveSpringsA(iD).c(n) = c
+                        MyW.PassiveSpringsA(iD).Fr(n) = Fr
+                        MyW.PassiveSpringsA(iD).c(n) = c
 
-                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLI(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
-                        MyW.SpLI(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
+                        MyW.ActiveSpringsA(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.ActiveSpringsA(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                        MyW.ActiveSpringsA(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
-                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
-                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
+                        MyW.ActiveSpringsA(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
+                        MyW.ActiveSpringsA(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
 
-                        MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
-                        MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
+                        MyW.ActiveSpringsA(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.ActiveSpringsA(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                        MyW.ActiveSpringsA(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.ActiveSpringsA(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
 
-                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
-                        MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
-                        MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
-                        MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                        MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
-                        MyW.SpRI(iD).Ko(MyN) = MyB.Layers(J).Ko
-                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsA(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.PassiveSpringsA(iD).gT(MyN) = MyW.ActiveSpringsA(iD).gT(MyN)
+                        MyW.PassiveSpringsA(iD).gD(MyN) = MyW.ActiveSpringsA(iD).gD(MyN)
+                        MyW.PassiveSpringsA(iD).e50(MyN) = MyW.ActiveSpringsA(iD).e50(MyN)
+                        MyW.PassiveSpringsA(iD).k(MyN) = MyW.ActiveSpringsA(iD).k(MyN)
+                        MyW.PassiveSpringsA(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.PassiveSpringsA(iD).Ko(MyN) = MyB.Layers(J).Ko
+                        MyW.PressureAu(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
 
-                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
-                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                        MyW.PassiveSpringsA(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsA(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                     Next iD
 
             End Select
@@ -424,51 +424,51 @@ Partial Module MOD_DeepCalculator
             End If
             ' Both sides test against this same surface elevation, taken at the wall's x.
             SurchargeY = ModMain.Y_Surface(MyW.RES.x, MyST)
-            For iD = 0 To MyW.Nd
+            For iD = 0 To MyW.NodeCount
                 If MyW.RES.EL(iD) < SurchargeY Then
-                    MyW.SpLI(iD).IsActive(n) = True
-                    MyW.SpLJ(iD).IsActive(n) = True
+                    MyW.ActiveSpringsA(iD).IsActive(n) = True
+                    MyW.ActiveSpringsB(iD).IsActive(n) = True
                 End If
 
                 If MyW.RES.EL(iD) > SurchargeY Then
-                    MyW.SpLI(iD).IsActive(n) = False
-                    MyW.SpLJ(iD).IsActive(n) = False
+                    MyW.ActiveSpringsA(iD).IsActive(n) = False
+                    MyW.ActiveSpringsB(iD).IsActive(n) = False
                 End If
 
                 If MyW.RES.EL(iD) = SurchargeY Then
-                    MyW.SpLI(iD).IsActive(n) = False
-                    MyW.SpLJ(iD).IsActive(n) = True
+                    MyW.ActiveSpringsA(iD).IsActive(n) = False
+                    MyW.ActiveSpringsB(iD).IsActive(n) = True
                 End If
                 '-
                 If MyW.RES.EL(iD) < SurchargeY Then
-                    MyW.SpRI(iD).IsActive(n) = True
-                    MyW.SpRJ(iD).IsActive(n) = True
+                    MyW.PassiveSpringsA(iD).IsActive(n) = True
+                    MyW.PassiveSpringsB(iD).IsActive(n) = True
                 End If
 
                 If MyW.RES.EL(iD) > SurchargeY Then
-                    MyW.SpRI(iD).IsActive(n) = False
-                    MyW.SpRJ(iD).IsActive(n) = False
+                    MyW.PassiveSpringsA(iD).IsActive(n) = False
+                    MyW.PassiveSpringsB(iD).IsActive(n) = False
                 End If
 
                 If MyW.RES.EL(iD) = SurchargeY Then
-                    MyW.SpRI(iD).IsActive(n) = False
-                    MyW.SpRJ(iD).IsActive(n) = True
+                    MyW.PassiveSpringsA(iD).IsActive(n) = False
+                    MyW.PassiveSpringsB(iD).IsActive(n) = True
                 End If
                 '=======================
-                MyW.SpLI(iD).IsSubmerged(n) = False
-                MyW.SpLJ(iD).IsSubmerged(n) = False
+                MyW.ActiveSpringsA(iD).IsSubmerged(n) = False
+                MyW.ActiveSpringsB(iD).IsSubmerged(n) = False
 
                 If MyW.RES.EL(iD) < WaterY Then
-                    MyW.SpLI(iD).IsSubmerged(n) = True
-                    MyW.SpLJ(iD).IsSubmerged(n) = True
+                    MyW.ActiveSpringsA(iD).IsSubmerged(n) = True
+                    MyW.ActiveSpringsB(iD).IsSubmerged(n) = True
                 End If
                 '-
-                MyW.SpRI(iD).IsSubmerged(n) = False
-                MyW.SpRJ(iD).IsSubmerged(n) = False
+                MyW.PassiveSpringsA(iD).IsSubmerged(n) = False
+                MyW.PassiveSpringsB(iD).IsSubmerged(n) = False
 
                 If MyW.RES.EL(iD) < WaterYexc Then
-                    MyW.SpRI(iD).IsSubmerged(n) = True
-                    MyW.SpRJ(iD).IsSubmerged(n) = True
+                    MyW.PassiveSpringsA(iD).IsSubmerged(n) = True
+                    MyW.PassiveSpringsB(iD).IsSubmerged(n) = True
                 End If
 
             Next

@@ -59,11 +59,11 @@ Partial Module MOD_DeepCalculator
                 ' Each wall result gets a new Boring filled from the section's boring, so the
                 ' elevation setup works on its own instance rather than the project's.
                 For Each mys As FootingModule.FootingLink In F.FootingLinks
-                    For Each mys2 As MOD_WallResults.WallResults In mys.Res
+                    For Each mys2 As WallAnalysis.WallSolver In mys.Res
                         Dim myb As New BoringHelpers.Boring(False)
                         P3.Borings(DS.BoringIndex).CopyTo(myb, False, False)
 
-                        SetUpSideWallElevations(myb, DS, mys2.RES)
+                        SoilSpringSetup.MseCalculator.SetUpSideWallElevations(myb, DS, mys2.RES)
                     Next
                 Next
             End If
@@ -157,7 +157,7 @@ Partial Module MOD_DeepCalculator
         ''' Returns the first index with EL at or below it, or nd when it lies below the toe. Equal
         ''' surfaces use the right face.
         ''' </summary>
-        Public Shared Function Find_iExc(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings) As Integer
+        Public Shared Function Find_iExc(ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings) As Integer
             Dim iExc As Integer
             Dim i As Integer
             Dim iwall As Integer
@@ -169,11 +169,11 @@ Partial Module MOD_DeepCalculator
             ' When the lower surface is at or above the toe, EL(nd) itself meets the test, so this
             ' loop always returns.
             If ELsurface1 >= ELsur2ace2 Then
-                If ELsur2ace2 < MyW.RES.EL(MyW.nd) Then
-                    iExc = MyW.nd
+                If ELsur2ace2 < MyW.RES.EL(MyW.NodeCount) Then
+                    iExc = MyW.NodeCount
                     Return iExc
                 Else
-                    For i = 0 To MyW.nd
+                    For i = 0 To MyW.NodeCount
                         If MyW.RES.EL(i) <= ELsur2ace2 Then
                             iExc = i
                             Return iExc
@@ -182,10 +182,10 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
             If ELsurface1 < ELsur2ace2 Then
-                If ELsurface1 < MyW.RES.EL(MyW.nd) Then
-                    iExc = MyW.nd
+                If ELsurface1 < MyW.RES.EL(MyW.NodeCount) Then
+                    iExc = MyW.NodeCount
                 Else
-                    For i = 0 To MyW.nd
+                    For i = 0 To MyW.NodeCount
                         If MyW.RES.EL(i) <= ELsurface1 Then
                             iExc = i
                             Exit For
@@ -199,7 +199,7 @@ Partial Module MOD_DeepCalculator
         ''' Mirror of Find_iExc: the higher face surface is taken as the retained ground, with the
         ''' same nd fallback below the toe.
         ''' </summary>
-        Public Function Find_iSur(ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings) As Integer
+        Public Function Find_iSur(ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings) As Integer
             Dim iSur As Integer
             Dim i As Integer
             Dim iwall As Integer
@@ -210,11 +210,11 @@ Partial Module MOD_DeepCalculator
             ELsur2ace2 = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
 
             If ELsurface1 >= ELsur2ace2 Then
-                If ELsurface1 < MyW.RES.EL(MyW.nd) Then
-                    iSur = MyW.nd
+                If ELsurface1 < MyW.RES.EL(MyW.NodeCount) Then
+                    iSur = MyW.NodeCount
                     Return iSur
                 Else
-                    For i = 0 To MyW.nd
+                    For i = 0 To MyW.NodeCount
                         If MyW.RES.EL(i) <= ELsurface1 Then
                             iSur = i
                             Return iSur
@@ -223,10 +223,10 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
             If ELsurface1 < ELsur2ace2 Then
-                If ELsur2ace2 < MyW.RES.EL(MyW.nd) Then
-                    iSur = MyW.nd
+                If ELsur2ace2 < MyW.RES.EL(MyW.NodeCount) Then
+                    iSur = MyW.NodeCount
                 Else
-                    For i = 0 To MyW.nd
+                    For i = 0 To MyW.NodeCount
                         If MyW.RES.EL(i) <= ELsur2ace2 Then
                             iSur = i
                             Exit For
@@ -241,7 +241,7 @@ Partial Module MOD_DeepCalculator
         ''' Example: EL 5 and 0 with ELtemp 2.5 returns the index of 5. Returns -1 when EL is
         ''' Nothing or ELtemp is out of range.
         ''' </summary>
-        Public Shared Function Find_iAtEL(ByRef MyW As MOD_WallResults.WallResults, ByVal ELtemp As Double) As Integer
+        Public Shared Function Find_iAtEL(ByRef MyW As WallAnalysis.WallSolver, ByVal ELtemp As Double) As Integer
             Dim iAge As Integer = -1
             Dim i As Integer
             Dim Dbelow, dabove As Double
@@ -314,7 +314,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="MyScratch">result memo class</param>
         ''' <param name="P3">3D projects</param>
         Public Shared Sub CalculateLEM_WaterPressuresAndVerticalStresses(ByRef MyN As Integer,
-                                                                        ByRef MyW As MOD_WallResults.WallResults,
+                                                                        ByRef MyW As WallAnalysis.WallSolver,
                                                                             ByRef DS As SummaryTableBuilder.DesignSection,
                                                                             ByRef MyST As StageListHelpers.StageSettings,
                                                                             ByRef MyGWT As FlowBoundaryHelpers.FlowSettings,
@@ -338,7 +338,7 @@ Partial Module MOD_DeepCalculator
         ''' <summary>
         ''' Summary of all used water distribution models
         ''' </summary>
-        Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As StageListHelpers.StageSettings, _
+        Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, _
                                                    ByRef MyGWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyBR As BoringHelpers.Boring, _
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _

@@ -8,7 +8,7 @@ Module MOD_FloodLoads
         ''' MyN. It writes each step to the report and adds the factored pressures to either the
         ''' wave or the flow pressure arrays.
         ''' </summary>
-        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef tempCASE As SoilCodeCase,
+        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallAnalysis.WallSolver, ByRef tempCASE As SoilCodeCase,
                                                              ByVal Standardize As Boolean,
                                                              ByVal StandardFactor As Double,
                                                              ByVal AddToWavePressures As Boolean,
@@ -210,7 +210,7 @@ Module MOD_FloodLoads
                             ' Wave pressures are accumulated with +=, so wave loads already stored
                             ' for this stage are kept. The flow branch below overwrites with =
                             ' instead.
-                            Wres.uWaveL(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.WaveLoad(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
 
@@ -223,7 +223,7 @@ Module MOD_FloodLoads
 
                     For i As Integer = 0 To IndexTo
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
-                            Wres.uWaveR(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.LoadZ(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 End If
@@ -240,7 +240,7 @@ Module MOD_FloodLoads
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
                             ' This is an assignment, not a sum. Nodes inside the water column lose
                             ' any earlier flow load, and nodes outside it keep whatever was there.
-                            Wres.uFlowL(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.WaveAa(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 ElseIf SideToCheck = 1 Then
@@ -253,7 +253,7 @@ Module MOD_FloodLoads
 
                     For i As Integer = 0 To IndexTo
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
-                            Wres.uFlowR(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.SeismicAb(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 End If

@@ -1,8 +1,8 @@
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
-        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
+        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
             'calculates Richards Shi earthquake pressure
-            Dim h As Integer = MyW.Nd
+            Dim h As Integer = MyW.NodeCount
             Dim nSupL As Integer = MyW.RES.Nd
             Dim nSupR As Integer = nSupL
             Dim iAtELTOP As Integer = MyW.Find_iAtEL(ModMain.Y_Surface(MyW.RES.x, ST))
@@ -29,8 +29,8 @@ Partial Module MOD_Seismic
             Dim KeffweightR(nSeg) As Double
             Dim EQClip(nSeg) As Double
             Dim EQCrop(nSeg) As Double
-            Dim EQClipTop(MyW.Nd) As Double
-            Dim EQCropTop(MyW.Nd) As Double
+            Dim EQClipTop(MyW.NodeCount) As Double
+            Dim EQCropTop(MyW.NodeCount) As Double
             Dim kh As Double
             Dim kv As Double
             Dim Kefref As Double
@@ -60,12 +60,12 @@ Partial Module MOD_Seismic
                     sigPAE = (gwL - WSLeft) * GWT.Height * MyI.ConvG 'in kPA
                 End If
                 For i = 0 To h
-                    SVT = MyW.SvTL(i, MyN)
-                    cr = MyW.SpLI(i).c(MyN) * Kefwat
-                    Phir = MyW.SpLI(i).Fr(MyN) * PhiFifty
+                    SVT = MyW.AtRestT(i, MyN)
+                    cr = MyW.ActiveSpringsA(i).c(MyN) * Kefwat
+                    Phir = MyW.ActiveSpringsA(i).Fr(MyN) * PhiFifty
                     If SVT > 0 Then
                         Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey)
-                        If MyW.SpLI(i).SoilIndex(MyN) <> iSoilI Or i = h Then
+                        If MyW.ActiveSpringsA(i).SoilIndex(MyN) <> iSoilI Or i = h Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCr & vbLf
                             ' The silent call above already fills Area(i) at every node. This
                             ' repeat with the same inputs only writes a sample calculation to
@@ -75,7 +75,7 @@ Partial Module MOD_Seismic
                             EQClipTop(i) = SVT * Area(i) * (1.0# - kv)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= SVtotal x Keffective * (1-Az) = " & Math.Round(EQClipTop(i), 3) & " " & MyI.UnitS & vbCr & vbLf
                             tempECHO &= vbCr & vbLf
-                            iSoilI = MyW.SpLI(i).SoilIndex(MyN)
+                            iSoilI = MyW.ActiveSpringsA(i).SoilIndex(MyN)
                         End If
                     End If
                     ' This is recomputed for every node. Where SVT <= 0, Area(i) was never set and
@@ -100,16 +100,16 @@ Partial Module MOD_Seismic
                         ' stage.
                         GoTo EndSub
                     End If
-                    cr = MyW.SpLJ(i).c(MyN) * Kefwat
-                    Phir = MyW.SpLJ(i).Fr(MyN) * PhiFifty
+                    cr = MyW.ActiveSpringsB(i).c(MyN) * Kefwat
+                    Phir = MyW.ActiveSpringsB(i).Fr(MyN) * PhiFifty
                     If SVT > 0 Then
                         Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey)
-                        If MyW.SpLJ(i).SoilIndex(MyN) <> iSoilI Then
+                        If MyW.ActiveSpringsB(i).SoilIndex(MyN) <> iSoilI Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCr & vbLf
                             Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey, tempECHO, MySpaceS, MyI)
                             EQCropTop(i) = SVT * Area(i) * (1.0# - kv)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= SVtotal x Keffective * (1-Az) = " & Math.Round(EQCropTop(i), 3) & " " & MyI.UnitS & vbCr & vbLf & vbCr & vbLf
-                            iSoilI = MyW.SpLJ(i).SoilIndex(MyN)
+                            iSoilI = MyW.ActiveSpringsB(i).SoilIndex(MyN)
                         End If
                     End If
                     EQCropTop(i) = SVT * Area(i) * (1.0# - kv)
@@ -131,7 +131,7 @@ Partial Module MOD_Seismic
                 Next i
                 ' 17.0106
                 For i = 0 To h
-                    signWpL = Math.Abs(MyW.WpresL(i, MyN))
+                    signWpL = Math.Abs(MyW.WaterPressureO(i, MyN))
                     KeffweightL(i) = signWpL * KeffweightL(i)
                 Next i
             Else
@@ -146,17 +146,17 @@ Partial Module MOD_Seismic
                     ' is removed from the total vertical stress. Example: a water depth of 2 with
                     ' GWT.g × ConvG = 9.81 gives 19.62. It stays 0 when the surface is at or above
                     ' the water level.
-                    SVT = MyW.SvTR(i, MyN) - sigPAE
-                    cr = MyW.SpRI(i).c(MyN) * Kefwat
-                    Phir = MyW.SpRI(i).Fr(MyN) * PhiFifty
+                    SVT = MyW.AtRestU(i, MyN) - sigPAE
+                    cr = MyW.PassiveSpringsA(i).c(MyN) * Kefwat
+                    Phir = MyW.PassiveSpringsA(i).Fr(MyN) * PhiFifty
                     If SVT > 0 Then
                         Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey)
-                        If MyW.SpRI(i).SoilIndex(MyN) <> iSoilI Or i = h Then
+                        If MyW.PassiveSpringsA(i).SoilIndex(MyN) <> iSoilI Or i = h Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCr & vbLf
                             Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey, tempECHO, MySpaceS, MyI)
                             EQClipTop(i) = SVT * Area(i) * (1.0# - kv)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= SVtotal x Keffective * (1-Az) = " & Math.Round(EQClipTop(i), 3) & " " & MyI.UnitS & vbCr & vbLf & vbCr & vbLf
-                            iSoilI = MyW.SpRI(i).SoilIndex(MyN)
+                            iSoilI = MyW.PassiveSpringsA(i).SoilIndex(MyN)
                         End If
                     End If
                     EQClipTop(i) = SVT * Area(i) * (1.0# - kv)
@@ -173,16 +173,16 @@ Partial Module MOD_Seismic
                         MsgBox(str, MsgBoxStyle.OkOnly, MyProgName & ": SEISMIC PRESSURES ERROR")
                         GoTo EndSub
                     End If
-                    cr = MyW.SpRJ(i).c(MyN) * Kefwat
-                    Phir = MyW.SpRJ(i).Fr(MyN) * PhiFifty
+                    cr = MyW.PassiveSpringsB(i).c(MyN) * Kefwat
+                    Phir = MyW.PassiveSpringsB(i).Fr(MyN) * PhiFifty
                     If SVT > 0 Then
                         Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey)
-                        If MyW.SpRJ(i).SoilIndex(MyN) <> iSoilI Then
+                        If MyW.PassiveSpringsB(i).SoilIndex(MyN) <> iSoilI Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCr & vbLf
                             Area(i) = KEFF_R_SHI(Phir, cr, kh, kv, SVT, asseismic_ey, tempECHO, MySpaceS, MyI)
                             EQCropTop(i) = SVT * Area(i) * (1.0# - kv)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= SVtotal x Keffective * (1-Az) = " & Math.Round(EQCropTop(i), 3) & " " & MyI.UnitS & vbCr & vbLf
-                            iSoilI = MyW.SpRJ(i).SoilIndex(MyN)
+                            iSoilI = MyW.PassiveSpringsB(i).SoilIndex(MyN)
                         End If
                     End If
                     EQCropTop(i) = SVT * Area(i) * (1.0# - kv)
@@ -201,7 +201,7 @@ Partial Module MOD_Seismic
                     KeffweightR(i) = kh
                 Next i
                 For i = 0 To h
-                    signWpR = Math.Abs(MyW.WpresR(i, MyN))
+                    signWpR = Math.Abs(MyW.WaterPressureP(i, MyN))
                     KeffweightR(i) = signWpR * KeffweightR(i)
                 Next i
             End If
@@ -213,7 +213,7 @@ Partial Module MOD_Seismic
 
             If ST.EQ_Hexc = False Then
                 'calculate total earhquake above excavation surface:
-                YAE = MyW.RES.EL(nTOP) - MyW.RES.EL(MyW.Nd) 'vertical distance where earthquake is applied
+                YAE = MyW.RES.EL(nTOP) - MyW.RES.EL(MyW.NodeCount) 'vertical distance where earthquake is applied
                 ' UAE is reshaped into a trapezoid of the same area. It is 0.8·sigHAE at EL(nTOP)
                 ' and drops by dKAE per unit depth to 0.2·sigHAE at the base. Example: UAE = 100
                 ' and YAE = 10 give sigHAE = 20 and dKAE = 1.2, so the top is 16, the bottom is 4,
@@ -222,11 +222,11 @@ Partial Module MOD_Seismic
                 sigHAE = 2.0# * UAE / YAE
                 dKAE = 0.6 * sigHAE / YAE
                 'get a seismic force DIAGRAM (triangular)
-                For i = nTOP To MyW.Nd
+                For i = nTOP To MyW.NodeCount
                     EQClipTop(i) = 0.8 * sigHAE - dKAE * (MyW.RES.EL(nTOP) - MyW.RES.EL(i))
                     EQCropTop(i) = 0.8 * sigHAE - dKAE * (MyW.RES.EL(nTOP) - MyW.RES.EL(i))
                 Next
-                EQClipTop(nTOP) = 0.0# : EQCropTop(MyW.Nd) = 0.0#
+                EQClipTop(nTOP) = 0.0# : EQCropTop(MyW.NodeCount) = 0.0#
             Else 'max pressure applied only up to excavation level:
                 YAE = MyW.RES.EL(nTOP) - MyW.RES.EL(h) 'IF 17.0106
                 sigHAE = 2.0# * UAE / YAE
@@ -242,8 +242,8 @@ Partial Module MOD_Seismic
                         EQClipTop(i) = 0.0#
                         EQCropTop(i) = 0.0#
                     Next i
-                    EQClipTop(MyW.Nd) = 0.0#
-                    EQCropTop(MyW.Nd) = 0.0#
+                    EQClipTop(MyW.NodeCount) = 0.0#
+                    EQCropTop(MyW.NodeCount) = 0.0#
                 End If
             End If
             ' nTOP comes from CInt of a Boolean, which is 0 or -1, so the index is clamped at
@@ -262,27 +262,27 @@ EndSub:
                 ' value writes nothing.
                 Case -1
                     For a = 0 To h
-                        MyW.EQI(a, MyN) = EQClip(a)
-                        MyW.EQJ(a, MyN) = EQCrop(a)
+                        MyW.EarthquakeAc(a, MyN) = EQClip(a)
+                        MyW.EarthquakeAd(a, MyN) = EQCrop(a)
                     Next
                 Case 1
                     For a = 0 To h
-                        MyW.EQI(a, MyN) = -EQClip(a)
-                        MyW.EQJ(a, MyN) = -EQCrop(a)
+                        MyW.EarthquakeAc(a, MyN) = -EQClip(a)
+                        MyW.EarthquakeAd(a, MyN) = -EQCrop(a)
                     Next a
             End Select
             If ST.EQ_Hexc = True Then 'user selected to apply EQ pressure only down to excavation:
-                MyW.EQJ(h, MyN) = 0.0# 'to be on the safe side
-                For a = h + 1 To MyW.Nd
-                    If a <= MyW.Nd Then
-                        MyW.EQI(a, MyN) = 0.0#
-                        MyW.EQJ(a, MyN) = 0.0#
+                MyW.EarthquakeAd(h, MyN) = 0.0# 'to be on the safe side
+                For a = h + 1 To MyW.NodeCount
+                    If a <= MyW.NodeCount Then
+                        MyW.EarthquakeAc(a, MyN) = 0.0#
+                        MyW.EarthquakeAd(a, MyN) = 0.0#
                     End If
                 Next a
             End If
         End Sub
-        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
-            Dim h As Integer = MyW.Nd
+        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+            Dim h As Integer = MyW.NodeCount
             Dim i As Integer
             Dim Hei As Double
             Dim AxH As Double
@@ -292,10 +292,10 @@ EndSub:
 
             'preliminary calculations:
             Hei = MyW.RES.Top - MyW.RES.L
-            h = MyW.Nd
+            h = MyW.NodeCount
 
             If ST.EQ_Hexc = True Then
-                h = MyW.Nd
+                h = MyW.NodeCount
                 tempECHO &= MySpaceS & "* Seismic pressures are added only from top to excavation elevation" & vbCrLf
             Else
                 tempECHO &= MySpaceS & "* Seismic pressures are added from top to bottom of wall." & vbCrLf
@@ -322,25 +322,25 @@ EndSub:
             ' Any exception ends the method with MyW.EQI and EQJ partly written and nothing
             ' reported.
             Try
-                nTOP = MyW.RES.iSUR(MyN)
+                nTOP = MyW.RES.bc(MyN)
                 Select Case DR_SIDE
                     Case -1
-                        SVT = MyW.SvTL(h, MyN)
+                        SVT = MyW.AtRestT(h, MyN)
                         If WSRight > WSLeft Then 'no need to recalcualte pressures higher
                             ' When the right surface is higher, nTOP = h = MyW.Nd makes HexcSeism
                             ' 0 and SVT is then zeroed. The only node touched is the last one,
                             ' which is zeroed afterwards, so this side gets no seismic pressure.
-                            nTOP = MyW.Nd
-                            h = MyW.Nd
+                            nTOP = MyW.NodeCount
+                            h = MyW.NodeCount
                         End If
                         tempECHO &= MySpaceS & "* Surface elevation (left) ELtop = " & WSLeft & ", bottom (right) Elbot= " & WSRight & vbCrLf
                     Case 1
-                        SVT = MyW.SvTR(h, MyN)
+                        SVT = MyW.AtRestU(h, MyN)
                         If WSRight < WSLeft Then
                             ' When the right surface is lower, the rectangle starts at the node
                             ' found for the right surface elevation instead of iSUR.
                             nTOP = MyW.Find_iAtEL(WSRight)
-                            h = MyW.Nd
+                            h = MyW.NodeCount
                         End If
                         tempECHO &= MySpaceS & "* Surface elevation (left) ELtop = " & WSRight & ", bottom (right) Elbot= " & WSLeft & vbCrLf
                 End Select
@@ -378,24 +378,24 @@ EndSub:
                 For i = nTOP To h
                     ' -DR_SIDE makes left-side pressures (-1) positive and right-side pressures
                     ' (1) negative, the same convention the other methods use.
-                    MyW.EQI(i, MyN) = -DR_SIDE * VtotEX
-                    MyW.EQJ(i, MyN) = -DR_SIDE * VtotEX
+                    MyW.EarthquakeAc(i, MyN) = -DR_SIDE * VtotEX
+                    MyW.EarthquakeAd(i, MyN) = -DR_SIDE * VtotEX
                 Next i
-                If ST.EQ_Hexc = True AndAlso h < MyW.Nd Then
-                    MyW.EQJ(h, MyN) = 0.0# 'set to zero for explicit zero load for excavator
-                    For i = h + 1 To MyW.Nd
+                If ST.EQ_Hexc = True AndAlso h < MyW.NodeCount Then
+                    MyW.EarthquakeAd(h, MyN) = 0.0# 'set to zero for explicit zero load for excavator
+                    For i = h + 1 To MyW.NodeCount
 
-                        MyW.EQI(i, MyN) = 0.0#
-                        MyW.EQJ(i, MyN) = 0.0#
+                        MyW.EarthquakeAc(i, MyN) = 0.0#
+                        MyW.EarthquakeAd(i, MyN) = 0.0#
                     Next i
                 End If
 
                 'set to zero for top of wall
-                MyW.EQI(nTOP, MyN) = 0.0# : MyW.EQJ(h, MyN) = 0.0#
+                MyW.EarthquakeAc(nTOP, MyN) = 0.0# : MyW.EarthquakeAd(h, MyN) = 0.0#
 
                 'add seismic pressures for pressure
                 AxH = ST.EQ_ax
-                Dim EQClip(MyW.Nd), EQCrop(MyW.Nd) As Double
+                Dim EQClip(MyW.NodeCount), EQCrop(MyW.NodeCount) As Double
                 For i = 0 To h
                     EQClip(i) = Math.Max(EQClip(i), 0.0#)
                     EQCrop(i) = Math.Max(EQCrop(i), 0.0#)
@@ -404,24 +404,24 @@ EndSub:
 
                 Select Case DR_SIDE
                     Case -1
-                        For i = 0 To MyW.Nd
-                            MyW.EQI(i, MyN) += EQClip(i)
-                            MyW.EQJ(i, MyN) += EQCrop(i)
+                        For i = 0 To MyW.NodeCount
+                            MyW.EarthquakeAc(i, MyN) += EQClip(i)
+                            MyW.EarthquakeAd(i, MyN) += EQCrop(i)
                         Next i
 
                     Case 1
-                        For i = 0 To MyW.Nd
-                            MyW.EQI(i, MyN) += -EQClip(i)
-                            MyW.EQJ(i, MyN) += -EQCrop(i)
+                        For i = 0 To MyW.NodeCount
+                            MyW.EarthquakeAc(i, MyN) += -EQClip(i)
+                            MyW.EarthquakeAd(i, MyN) += -EQCrop(i)
                         Next i
                 End Select
             Catch ex As Exception
             End Try
         End Sub
-        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'calculates user input EQ pressure
             Dim i As Integer
-            Dim nn As Integer = MyW.Nd
+            Dim nn As Integer = MyW.NodeCount
             ' nn is clamped so EL is never indexed past its end, and EQI and EQJ are then indexed
             ' only up to nn as well.
             nn = Math.Min(nn, MyW.RES.EL.GetUpperBound(0))
@@ -448,34 +448,34 @@ EndSub:
                         If MyW.RES.EL(i) <= ST.EQ_Ztop And MyW.RES.EL(i) >= ST.EQ_Zbot Then 'within y-range are effected, if y-range is within elev range of wall
                             dy = (MyW.RES.EL(i) - ST.EQ_Ztop)  'get distance of current EL, from Y_top:
                             EQP = ST.EQ_Utop + EQSlope * dy 'get pressures from canstravined line
-                            MyW.EQI(i, MyN) = -DR_SIDE * EQP
-                            MyW.EQJ(i, MyN) = -DR_SIDE * EQP
+                            MyW.EarthquakeAc(i, MyN) = -DR_SIDE * EQP
+                            MyW.EarthquakeAd(i, MyN) = -DR_SIDE * EQP
                         End If
                     Next i
 
                     For i = 0 To nn
                         If MyW.RES.EL(i) <= ST.EQ_Ztop Then
-                            MyW.EQI(i, MyN) = 0.0#
+                            MyW.EarthquakeAc(i, MyN) = 0.0#
                             Exit For
                         End If
                     Next i
                     For i = 0 To nn
                         If MyW.RES.EL(i) <= ST.EQ_Zbot Then
-                            MyW.EQJ(i, MyN) = 0.0#
+                            MyW.EarthquakeAd(i, MyN) = 0.0#
                             Exit For
                         End If
                     Next i
-                    MyW.EQI(0, MyN) = 0.0#
-                    MyW.EQJ(nn, MyN) = 0.0#
+                    MyW.EarthquakeAc(0, MyN) = 0.0#
+                    MyW.EarthquakeAd(nn, MyN) = 0.0#
                 End If
             Catch ex As Exception
 
             End Try
         End Sub
-        Public Shared Sub Calc_EQ_Custom(ByRef MyN As Integer, ByRef DR_Side As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings)
+        Public Shared Sub Calc_EQ_Custom(ByRef MyN As Integer, ByRef DR_Side As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings)
             'calculates user custom EQ pressure:
             Dim i As Integer
-            Dim nn As Integer = MyW.Nd
+            Dim nn As Integer = MyW.NodeCount
             Dim k As Integer
             Dim NumH As Integer
             Dim j As Integer
@@ -496,7 +496,7 @@ EndSub:
                             Slope = (ST.PressureSettings.P(j + 1) - ST.PressureSettings.P(j)) / (ST.PressureSettings.Y(j + 1) - ST.PressureSettings.Y(j))
                         Catch ex As Exception
                         End Try
-                        For k = 0 To MyW.Nd
+                        For k = 0 To MyW.NodeCount
                             ' Example: Y 10 with P 0 and Y 5 with P 25 give a slope of -5, so a
                             ' node at EL 8 gets 10. A node sitting on a shared point is written
                             ' again by the next pair.
@@ -511,7 +511,7 @@ EndSub:
                         Next
                     ElseIf ST.PressureSettings.Y(j) = ST.PressureSettings.Y(j + 1) Then
                         'vertical line
-                        For k = 0 To MyW.Nd - 1
+                        For k = 0 To MyW.NodeCount - 1
                             If ST.PressureSettings.Y(j) <= MyW.RES.EL(k) And ST.PressureSettings.Y(j) > MyW.RES.EL(k + 1) Then 'within y-range are effected, if y-range is within elev range of wall
                                 EQI(k) = ST.PressureSettings.P(j)
                                 EQJ(k) = ST.PressureSettings.P(j + 1)
@@ -530,7 +530,7 @@ EndSub:
                 EQP = ST.PressureSettings.P(0)
                 ' With a single point, every node below Y(0) gets P(0), and a node exactly at Y(0)
                 ' starts the step with I = 0. With no points, all pressures stay zero.
-                For k = 0 To MyW.Nd
+                For k = 0 To MyW.NodeCount
                     If MyW.RES.EL(k) < ST.PressureSettings.Y(0) Then
                         EQI(k) = EQP
                         EQJ(k) = EQP
@@ -541,10 +541,10 @@ EndSub:
                     End If
                 Next
             End If
-            EQJ(MyW.Nd) = 0.0#
-            For i = 0 To MyW.Nd
-                MyW.EQI(i, MyN) = -DR_Side * EQI(i)
-                MyW.EQJ(i, MyN) = -DR_Side * EQJ(i)
+            EQJ(MyW.NodeCount) = 0.0#
+            For i = 0 To MyW.NodeCount
+                MyW.EarthquakeAc(i, MyN) = -DR_Side * EQI(i)
+                MyW.EarthquakeAd(i, MyN) = -DR_Side * EQJ(i)
             Next i
         End Sub
     End Class

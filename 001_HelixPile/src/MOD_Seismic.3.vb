@@ -207,7 +207,7 @@ Partial Module MOD_Seismic
         End Function
 
         Public Shared Sub CALC_EQ_Wood(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
-                                ByRef MyW As WallResults,
+                                ByRef MyW As WallAnalysis.WallSolver,
                                 ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                 ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As SummaryTableBuilder.DesignSection,
@@ -240,7 +240,7 @@ Partial Module MOD_Seismic
 
         End Sub
         Public Shared Sub CALC_EQ_Wood_Impervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
-                                 ByRef MyW As WallResults,
+                                 ByRef MyW As WallAnalysis.WallSolver,
                                  ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
@@ -251,7 +251,7 @@ Partial Module MOD_Seismic
             ' Therefore by assumption, KH = Ainertial
             Dim j As Integer
             ' By default the pressure runs down to the last wall node.
-            Dim iBot As Integer = MyW.Nd
+            Dim iBot As Integer = MyW.NodeCount
             Dim itip As Integer
             Dim iD As Integer
             Dim Zext As Double
@@ -283,11 +283,11 @@ Partial Module MOD_Seismic
             If DR_SIDE = -1 Then
                 Zext = MyW.RES.Top - MyW.RES.L
                 Zext_extra = Zext
-                iD = MyW.Nd
+                iD = MyW.NodeCount
             Else
                 Zext = MyW.RES.Top - MyW.RES.L
                 Zext_extra = Zext
-                iD = MyW.Nd
+                iD = MyW.NodeCount
             End If
             If ST.EQ_Hexc Then
                 'Apply the pressure only up to excavation
@@ -297,8 +297,8 @@ Partial Module MOD_Seismic
                     MyXML.Add_SimpleText(suT)
                 End If
             End If
-            ReDim SUL(MyW.Nd)
-            ReDim SUR(MyW.Nd)
+            ReDim SUL(MyW.NodeCount)
+            ReDim SUR(MyW.NodeCount)
             ' The sign of ax is dropped. Which way the pressure acts is set only by DR_SIDE when
             ' the values are stored on the wall.
             Kh = Math.Abs(ST.EQ_ax)
@@ -322,20 +322,20 @@ Partial Module MOD_Seismic
                 ' Total vertical stress is used here, so pore water counts in the seismic block;
                 ' the pervious routine uses effective stress instead. With 200 at the bottom, 20
                 ' at the surface, Kh 0.15 and Kv 0, PI = 180 × 0.15 × 1 = 27.
-                Ti = MyW.SvTL(iBot, MyN) - MyW.SvTL(itip, MyN)
+                Ti = MyW.AtRestT(iBot, MyN) - MyW.AtRestT(itip, MyN)
                 If OptRecordXML Then
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.SvTL(iBot, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & CStr(Math.Round(Zexc, 3)) & ")", Math.Round(MyW.SvTL(itip, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.AtRestT(iBot, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & CStr(Math.Round(Zexc, 3)) & ")", Math.Round(MyW.AtRestT(itip, MyN), 3), MyI.UnitS)
                 End If
                 PI = Ti * Kh * Rigid_wall
                 U2 = Couple_WaterL
             ElseIf DR_SIDE = 1 Then
                 Zexc = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 itip = MyW.Find_iAtEL(Zexc)
-                Ti = MyW.SvTR(iBot, MyN) - MyW.SvTR(itip, MyN)
+                Ti = MyW.AtRestU(iBot, MyN) - MyW.AtRestU(itip, MyN)
                 If OptRecordXML Then
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.SvTR(iBot, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & CStr(Math.Round(Zexc, 3)) & ")", Math.Round(MyW.SvTR(itip, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.AtRestU(iBot, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & CStr(Math.Round(Zexc, 3)) & ")", Math.Round(MyW.AtRestU(itip, MyN), 3), MyI.UnitS)
                 End If
                 PI = Ti * Kh * Rigid_wall
                 U2 = Couple_WaterR
@@ -374,9 +374,9 @@ Partial Module MOD_Seismic
             SUR(iBot) = 0.0#
             SUL(0) = 0.0#
 
-            If iBot < MyW.Nd Then
+            If iBot < MyW.NodeCount Then
                 Try
-                    For j = iBot + 1 To MyW.Nd
+                    For j = iBot + 1 To MyW.NodeCount
                         SUL(j) = 0.0#
                         SUR(j) = 0.0#
 
@@ -400,8 +400,8 @@ Partial Module MOD_Seismic
 
                 For j = 0 To iBot
 
-                    MyW.EQI(j, MyN) = -SUL(j)
-                    MyW.EQJ(j, MyN) = -SUR(j)
+                    MyW.EarthquakeAc(j, MyN) = -SUL(j)
+                    MyW.EarthquakeAd(j, MyN) = -SUR(j)
 
                 Next j
 
@@ -409,8 +409,8 @@ Partial Module MOD_Seismic
 
                 For j = 0 To iBot
 
-                    MyW.EQI(j, MyN) = SUL(j)
-                    MyW.EQJ(j, MyN) = SUR(j)
+                    MyW.EarthquakeAc(j, MyN) = SUL(j)
+                    MyW.EarthquakeAd(j, MyN) = SUR(j)
 
                 Next j
 
@@ -418,13 +418,13 @@ Partial Module MOD_Seismic
 #End Region
 #Region "Excavtion case"
             If ST.EQ_Hexc = True Then
-                MyW.EQJ(iBot, MyN) = 0.0#
-                For j = iBot + 1 To MyW.Nd
+                MyW.EarthquakeAd(iBot, MyN) = 0.0#
+                For j = iBot + 1 To MyW.NodeCount
 
-                    If j <= MyW.Nd Then
+                    If j <= MyW.NodeCount Then
 
-                        MyW.EQI(j, MyN) = 0.0#
-                        MyW.EQJ(j, MyN) = 0.0#
+                        MyW.EarthquakeAc(j, MyN) = 0.0#
+                        MyW.EarthquakeAd(j, MyN) = 0.0#
 
                     End If
 
@@ -438,7 +438,7 @@ Partial Module MOD_Seismic
                 ST.EQ_Utop = Math.Round(PI, 3)
                 ' EQ_Ubot is read from the stored, sign-adjusted wall value, while EQ_Utop is the
                 ' raw PI. For DR_SIDE = 1 the two therefore carry opposite signs.
-                ST.EQ_Ubot = Math.Round(MyW.EQI(iBot, MyN), 3)
+                ST.EQ_Ubot = Math.Round(MyW.EarthquakeAc(iBot, MyN), 3)
             Catch ex As Exception
 
             End Try
@@ -454,7 +454,7 @@ Partial Module MOD_Seismic
         End Sub
 
         Public Shared Sub CALC_EQ_Wood_Pervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
-                                 ByRef MyW As WallResults,
+                                 ByRef MyW As WallAnalysis.WallSolver,
                                  ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings,
                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
@@ -465,7 +465,7 @@ Partial Module MOD_Seismic
             ' Generally Vinertial is considered negligible
             ' Therefore by assumption, KH = Ainertial
             Dim j As Integer
-            Dim iBot As Integer = MyW.Nd
+            Dim iBot As Integer = MyW.NodeCount
             Dim itip As Integer
             Dim iD As Integer
             Dim Zext As Double
@@ -498,7 +498,7 @@ Partial Module MOD_Seismic
 
             Zext = MyW.ReturnBottom()
             Zext_extra = Zext
-            iD = MyW.Nd
+            iD = MyW.NodeCount
             If ST.EQ_Hexc Then
                 'Apply the pressure only up to excavation
                 iBot = iD
@@ -510,9 +510,9 @@ Partial Module MOD_Seismic
             End If
 
 
-            ReDim SUL(MyW.Nd)
-            ReDim SUR(MyW.Nd)
-            ReDim SVtil(MyW.Nd)
+            ReDim SUL(MyW.NodeCount)
+            ReDim SUR(MyW.NodeCount)
+            ReDim SVtil(MyW.NodeCount)
 
             Kh = Math.Abs(ST.EQ_ax)
             Kv = ST.EQ_az
@@ -525,17 +525,17 @@ Partial Module MOD_Seismic
 
                 ST.LeftSurface.GetUpperBound(0) 'unused
 
-                Ztop = ModMain.Y_Surface(MyW.x(), ST)
+                Ztop = ModMain.Y_Surface(MyW.XCoordinate(), ST)
                 itip = MyW.Find_iAtEL(Ztop)
 
                 itip = Math.Max(itip, 0)
                 ' Effective vertical stress is used, so pore water weight adds nothing to the
                 ' seismic block. With 120 at the bottom, 10 at the surface, Kh 0.2 and Kv 0.1,
                 ' PiVolT = 110 × 0.2 × 0.9 = 19.8.
-                Ti = MyW.SvL(iBot, MyN) - MyW.SvL(itip, MyN)
+                Ti = MyW.AtRestV(iBot, MyN) - MyW.AtRestV(itip, MyN)
                 If OptRecordXML Then
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.SvL(iBot, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & CStr(Math.Round(Ztop, 3)) & ")", Math.Round(MyW.SvL(itip, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.AtRestV(iBot, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & CStr(Math.Round(Ztop, 3)) & ")", Math.Round(MyW.AtRestV(itip, MyN), 3), MyI.UnitS)
                 End If
                 PiVolT = Ti * Kh * Rigid_wall 'Scale with rigid wall here
 
@@ -543,14 +543,14 @@ Partial Module MOD_Seismic
             ElseIf DR_SIDE = 1 Then
                 'Vertical effective stress of soil at toe of the wall
 
-                Ztop = ModMain.Y_Surface(MyW.x() + MyW.RES.W, ST)
+                Ztop = ModMain.Y_Surface(MyW.XCoordinate() + MyW.RES.W, ST)
                 itip = MyW.Find_iAtEL(Ztop)
 
                 itip = Math.Max(itip, 0)
-                Ti = MyW.SvR(iBot, MyN) - MyW.SvR(itip, MyN)
+                Ti = MyW.ResultsRa(iBot, MyN) - MyW.ResultsRa(itip, MyN)
                 If OptRecordXML Then
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.SvR(iBot, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & CStr(Math.Round(Ztop, 3)) & ")", Math.Round(MyW.SvR(itip, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.ResultsRa(iBot, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & CStr(Math.Round(Ztop, 3)) & ")", Math.Round(MyW.ResultsRa(itip, MyN), 3), MyI.UnitS)
                 End If
 
 
@@ -602,8 +602,8 @@ Partial Module MOD_Seismic
 
             Next j
 
-            If iBot < MyW.Nd Then
-                For j = iBot + 1 To MyW.Nd
+            If iBot < MyW.NodeCount Then
+                For j = iBot + 1 To MyW.NodeCount
                     SUL(j) = 0.0#
                     SUR(j) = 0.0#
                 Next j
@@ -615,8 +615,8 @@ Partial Module MOD_Seismic
 
                 For j = 0 To iBot
 
-                    MyW.EQI(j, MyN) = -SUL(j)
-                    MyW.EQJ(j, MyN) = -SUR(j)
+                    MyW.EarthquakeAc(j, MyN) = -SUL(j)
+                    MyW.EarthquakeAd(j, MyN) = -SUR(j)
 
                 Next j
 
@@ -624,8 +624,8 @@ Partial Module MOD_Seismic
 
                 For j = 0 To iBot
 
-                    MyW.EQI(j, MyN) = SUL(j)
-                    MyW.EQJ(j, MyN) = SUR(j)
+                    MyW.EarthquakeAc(j, MyN) = SUL(j)
+                    MyW.EarthquakeAd(j, MyN) = SUR(j)
 
                 Next j
 
@@ -636,13 +636,13 @@ Partial Module MOD_Seismic
 #Region "Excavtion case"
 
             If ST.EQ_Hexc = True Then
-                MyW.EQJ(iBot, MyN) = 0.0#
-                For j = iBot + 1 To MyW.Nd
+                MyW.EarthquakeAd(iBot, MyN) = 0.0#
+                For j = iBot + 1 To MyW.NodeCount
 
-                    If j <= MyW.Nd Then
+                    If j <= MyW.NodeCount Then
 
-                        MyW.EQI(j, MyN) = 0.0#
-                        MyW.EQJ(j, MyN) = 0.0#
+                        MyW.EarthquakeAc(j, MyN) = 0.0#
+                        MyW.EarthquakeAd(j, MyN) = 0.0#
 
                     End If
 
@@ -657,7 +657,7 @@ Partial Module MOD_Seismic
                 ST.EQ_Utop = Math.Round(PiVolT, 3)
                 ' EQ_Ubot is read from the stored, sign-adjusted wall value, while EQ_Utop is the
                 ' raw PiVolT. For DR_SIDE = 1 the two therefore carry opposite signs.
-                ST.EQ_Ubot = Math.Round(MyW.EQI(iBot, MyN), 3)
+                ST.EQ_Ubot = Math.Round(MyW.EarthquakeAc(iBot, MyN), 3)
             Catch ex As Exception
 
             End Try

@@ -8,7 +8,7 @@ Partial Module MOD_Seismic
         ''' anything else the right. tempECHO collects the report text, and XML records are written
         ''' only when OptRecordXML is True.
         ''' </summary>
-        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             Dim Find_iL As Integer
             Dim answer As String
             Dim NumId As Integer
@@ -44,7 +44,7 @@ Partial Module MOD_Seismic
             Dim tempSigma As Double
             ' The last node index. It also serves as the upper bound of every array and loop
             ' below, unless the top-of-rock search shortens it.
-            NumId = MyW.Nd
+            NumId = MyW.NodeCount
 
 
             answer = "Seismic pressures are applied to the wall bottom at EL= " & Math.Round(MyW.RES.EL(NumId), 3) & MyI.UnitL
@@ -64,7 +64,7 @@ Partial Module MOD_Seismic
                 answer = "Seismic pressures are applied to the excavation at EL= " & Math.Round(MyW.RES.EL(NumId), 3) & MyI.UnitL
             End If
             'this is just to print the ground surface EL
-            Find_iL = MyW.RES.iSUR(MyN)
+            Find_iL = MyW.RES.bc(MyN)
             Dim YsurfL As Double
             Dim YsurfR As Double
             ' Ground elevations at the left face (x) and the right face (x+W) of the wall.
@@ -91,14 +91,14 @@ Partial Module MOD_Seismic
                 Select Case DR_SIDE
                     Case -1
                         For i = Find_iL To NumId
-                            If MyW.SpLJ(i).SoilType(MyN) = 5 Then
+                            If MyW.ActiveSpringsB(i).SoilType(MyN) = 5 Then
                                 Jtop = i
                                 Exit For
                             End If
                         Next
                     Case 1
                         For i = Find_iL To NumId
-                            If MyW.SpRJ(i).SoilType(MyN) = 5 Then
+                            If MyW.PassiveSpringsB(i).SoilType(MyN) = 5 Then
                                 Jtop = i
                                 Exit For
                             End If
@@ -137,8 +137,8 @@ Partial Module MOD_Seismic
             ' These two arrays span every wall node, unlike the arrays above. Entries past a
             ' rock-truncated NumId stay zero when both arrays are handed to
             ' EQ_DistributeTrapezoid.
-            ReDim PeqLDomain(MyW.Nd)
-            ReDim PeqRDomain(MyW.Nd)
+            ReDim PeqLDomain(MyW.NodeCount)
+            ReDim PeqRDomain(MyW.NodeCount)
             IsMononobe = False
             ReDim qsL(NumId)
 
@@ -169,12 +169,12 @@ Partial Module MOD_Seismic
             ' sample block.
             ABand_v = -1
             If DR_SIDE <= 0 Then
-                TempY_Surf = ModMain.Y_Surface(MyW.x, ST)
+                TempY_Surf = ModMain.Y_Surface(MyW.XCoordinate, ST)
                 For i = 0 To NumId
                     ' A negative SvL marks a node above ground. Such nodes get a zero increment on
                     ' both sides.
-                    If MyW.SvL(i, MyN) >= 0 Then
-                        tempSigma = MyW.SvL(i, MyN)
+                    If MyW.AtRestV(i, MyN) >= 0 Then
+                        tempSigma = MyW.AtRestV(i, MyN)
                         tempDomain = "v.tot"
                         ' -1 lets the EC8 permeability test on Kx decide, 1 forces pervious and 0
                         ' forces impervious. Any other value leaves IMperR(i) as it already
@@ -182,17 +182,17 @@ Partial Module MOD_Seismic
                         ' second side.
                         Select Case MyPermeabilityCheck
                             Case -1
-                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.SpLI(i).Kx(MyN), MyI)
+                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.ActiveSpringsA(i).Kx(MyN), MyI)
                             Case 1
                                 IMperR(i) = True
                             Case 0
                                 IMperR(i) = False
                         End Select
                         If IMperR(i) = True Then
-                            tempSigma = MyW.SvL(i, MyN)
+                            tempSigma = MyW.AtRestV(i, MyN)
                             tempDomain = "v.eff"
                         End If
-                        FR0 = MyW.SpLI(i).Fr(MyN)
+                        FR0 = MyW.ActiveSpringsA(i).Fr(MyN)
                         dFR0 = 0
                         If ST.UseWallFRA = True Then
                             ' Without UseWallFRA the wall friction angle stays 0, so both K values
@@ -201,7 +201,7 @@ Partial Module MOD_Seismic
                         End If
                         ' Called with recording off to get the coefficient silently. ApplyMOEQ is
                         ' tested right after this call.
-                        KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpLI(i).IsSubmerged(MyN), MyW.SpLI(i).gT(MyN), MyW.SpLI(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
+                        KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.ActiveSpringsA(i).IsSubmerged(MyN), MyW.ActiveSpringsA(i).gT(MyN), MyW.ActiveSpringsA(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
                         KaMononobe(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True)
                         ' The prompt is shown at most once per call, shared by both sides of the
                         ' wall. A Yes sets IsMononobe, which silences every later check. A No
@@ -220,29 +220,29 @@ Partial Module MOD_Seismic
                         ' SvL*Ka. For example, sigma=100, KaE=0.45, Az=0.1 and Ka=0.30 give
                         ' 40.5-30 = 10.5. The result can be negative; negatives are clipped only
                         ' during integration and before passing to the wall.
-                        PeqLDomain(i) = tempSigma * KhoM(i) * (1 - Az) - MyW.SvL(i, MyN) * KaMononobe(i)
+                        PeqLDomain(i) = tempSigma * KhoM(i) * (1 - Az) - MyW.AtRestV(i, MyN) * KaMononobe(i)
                         ' A sample block is written at the first node, at each change of soil
                         ' index and at the last node. Starting ABand_v at -1 makes the first
                         ' loaded node always print.
-                        If MyW.SpLI(i).SoilIndex(MyN) <> ABand_v Or i = NumId Then
-                            ABand_v = MyW.SpLI(i).SoilIndex(MyN)
+                        If MyW.ActiveSpringsA(i).SoilIndex(MyN) <> ABand_v Or i = NumId Then
+                            ABand_v = MyW.ActiveSpringsA(i).SoilIndex(MyN)
                             tempECHO = tempECHO & MySpaceS & "* " & "Soil type " & ABand_v & ", sample calculation for Mononobe Okabe, Soil type: " & Soils(ABand_v).Name & ", at EL= " & MyW.RES.EL(i) & MyI.UnitL & vbNewLine
                             If IMperR(i) = True Then
                                 tempECHO = tempECHO & MySpaceS & "*     Soil is treated as pervious" & vbNewLine
                             Else
                                 tempECHO = tempECHO & MySpaceS & "*     Soil is treated as impervious" & vbNewLine
                             End If
-                            tempECHO = tempECHO & MySpaceS & "*      FR= " & Math.Round(FR0 * 180 / Math.PI, 3) & "deg, " & "Wall DFR= " & Math.Round(dFR0 * 180 / Math.PI, 3) & "deg, gT= " & Math.Round(MyW.SpLI(i).gT(MyN), 3) & ", gd= " & Math.Round(MyW.SpLI(i).gD(MyN), 3) & vbNewLine
+                            tempECHO = tempECHO & MySpaceS & "*      FR= " & Math.Round(FR0 * 180 / Math.PI, 3) & "deg, " & "Wall DFR= " & Math.Round(dFR0 * 180 / Math.PI, 3) & "deg, gT= " & Math.Round(MyW.ActiveSpringsA(i).gT(MyN), 3) & ", gd= " & Math.Round(MyW.ActiveSpringsA(i).gD(MyN), 3) & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "*      Mononobe-Okabe Ka.MO= " & Math.Round(KhoM(i), 3) & ", Coulomb Ka.coul= " & Math.Round(KaMononobe(i), 3) & vbNewLine
                             If IsMononobe = True Then
                                 tempECHO = tempECHO & MySpaceS & "      Mononobe-Okabe equation not truly applicable (high Ax relative to friction), user though forces value Ka.MO=1 (approximate)." & vbNewLine
                             End If
                             If OptRecordXML = True Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpLI(i).SoilIndex(MyN)).Name)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
                                 ' This repeats the call with recording on so the derivation is
                                 ' written to the XML record. Its return value is not stored on
                                 ' this side.
-                                Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpLI(i).IsSubmerged(MyN), MyW.SpLI(i).gT(MyN), MyW.SpLI(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
+                                Mononobe_Kae(Ax, Az, IMperR(i), MyW.ActiveSpringsA(i).IsSubmerged(MyN), MyW.ActiveSpringsA(i).gT(MyN), MyW.ActiveSpringsA(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
                                 MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True, MyXML)
                                 Dim sample(4) As String
                                 sample(0) = MyXML.Return_OneParameter(GREEK_Sigma, tempDomain, "")
@@ -258,28 +258,28 @@ Partial Module MOD_Seismic
                         End If
 
                         'now fo the other side of the wall
-                        tempSigma = MyW.SvL(i, MyN)
+                        tempSigma = MyW.AtRestV(i, MyN)
                         tempDomain = "v.tot"
                         Select Case MyPermeabilityCheck
                             Case -1
-                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.SpLJ(i).Kx(MyN), MyI)
+                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.ActiveSpringsB(i).Kx(MyN), MyI)
                             Case 1
                                 IMperR(i) = True
                             Case 0
                                 IMperR(i) = False
                         End Select
                         If IMperR(i) = True Then
-                            tempSigma = MyW.SvL(i, MyN)
+                            tempSigma = MyW.AtRestV(i, MyN)
                             tempDomain = "v.eff"
                         End If
                         ' Wall friction is recomputed from the J-spring friction angle, so the two
                         ' sides may use different wall friction angles.
-                        FR0 = MyW.SpLJ(i).Fr(MyN)
+                        FR0 = MyW.ActiveSpringsB(i).Fr(MyN)
                         dFR0 = 0
                         If ST.UseWallFRA = True Then
                             dFR0 = ST.Return_ActiveWallFrictionDeltaRAD(FR0)
                         End If
-                        KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpLJ(i).IsSubmerged(MyN), MyW.SpLJ(i).gT(MyN), MyW.SpLJ(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
+                        KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.ActiveSpringsB(i).IsSubmerged(MyN), MyW.ActiveSpringsB(i).gT(MyN), MyW.ActiveSpringsB(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
                         KhoWA(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True)
                         If ApplyMOEQ = False And IsMononobe = False Then
                             answer = "Mononobe equation is not applicable, in stage " & MyN
@@ -290,15 +290,15 @@ Partial Module MOD_Seismic
                                 IsMononobe = True
                             End If
                         End If
-                        PeqRDomain(i) = tempSigma * KhoWM(i) * (1 - Az) - MyW.SvL(i, MyN) * KhoWA(i)
+                        PeqRDomain(i) = tempSigma * KhoWM(i) * (1 - Az) - MyW.AtRestV(i, MyN) * KhoWA(i)
                         ' ABand_v is shared with the I-spring block just above. A J-side sample is
                         ' written only when the J soil differs from the last soil logged. This
                         ' block writes to the XML record only, not to tempECHO.
-                        If ABand_v <> MyW.SpLJ(i).SoilIndex(MyN) Then
-                            ABand_v = MyW.SpLJ(i).SoilIndex(MyN)
+                        If ABand_v <> MyW.ActiveSpringsB(i).SoilIndex(MyN) Then
+                            ABand_v = MyW.ActiveSpringsB(i).SoilIndex(MyN)
                             If OptRecordXML = True Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpLI(i).SoilIndex(MyN)).Name)
-                                KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpLJ(i).IsSubmerged(MyN), MyW.SpLJ(i).gT(MyN), MyW.SpLJ(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
+                                KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.ActiveSpringsB(i).IsSubmerged(MyN), MyW.ActiveSpringsB(i).gT(MyN), MyW.ActiveSpringsB(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
                                 KhoWA(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True, MyXML)
                                 Dim sample(4) As String
                                 sample(0) = MyXML.Return_OneParameter(GREEK_Sigma, tempDomain, "")
@@ -326,27 +326,27 @@ Partial Module MOD_Seismic
                 ' the J-spring results into PeqRDomain. The arrays therefore name spring sets, not
                 ' wall faces.
                 For i = 0 To NumId
-                    If MyW.SvR(i, MyN) >= 0 Then
-                        tempSigma = MyW.SvR(i, MyN)
+                    If MyW.ResultsRa(i, MyN) >= 0 Then
+                        tempSigma = MyW.ResultsRa(i, MyN)
                         tempDomain = "v.tot"
                         Select Case MyPermeabilityCheck
                             Case -1
-                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.SpRI(i).Kx(MyN), MyI)
+                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.PassiveSpringsA(i).Kx(MyN), MyI)
                             Case 1
                                 IMperR(i) = True
                             Case 0
                                 IMperR(i) = False
                         End Select
                         If IMperR(i) = True Then
-                            tempSigma = MyW.SvR(i, MyN)
+                            tempSigma = MyW.ResultsRa(i, MyN)
                             tempDomain = "v.eff"
                         End If
-                        FR0 = MyW.SpRI(i).Fr(MyN)
+                        FR0 = MyW.PassiveSpringsA(i).Fr(MyN)
                         dFR0 = 0
                         If ST.UseWallFRA = True Then
                             dFR0 = ST.Return_ActiveWallFrictionDeltaRAD(FR0)
                         End If
-                        KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpRI(i).IsSubmerged(MyN), MyW.SpRI(i).gT(MyN), MyW.SpRI(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
+                        KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.PassiveSpringsA(i).IsSubmerged(MyN), MyW.PassiveSpringsA(i).gT(MyN), MyW.PassiveSpringsA(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
                         KaMononobe(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True)
                         If ApplyMOEQ = False And IsMononobe = False Then
                             answer = "Mononobe equation is not applicable, in stage " & MyN
@@ -357,23 +357,23 @@ Partial Module MOD_Seismic
                                 IsMononobe = True
                             End If
                         End If
-                        PeqLDomain(i) = tempSigma * KhoM(i) * (1 - Az) - MyW.SvR(i, MyN) * KaMononobe(i)
-                        If MyW.SpRI(i).SoilIndex(MyN) <> ABand_v Then
-                            ABand_v = MyW.SpRI(i).SoilIndex(MyN)
+                        PeqLDomain(i) = tempSigma * KhoM(i) * (1 - Az) - MyW.ResultsRa(i, MyN) * KaMononobe(i)
+                        If MyW.PassiveSpringsA(i).SoilIndex(MyN) <> ABand_v Then
+                            ABand_v = MyW.PassiveSpringsA(i).SoilIndex(MyN)
                             tempECHO = tempECHO & MySpaceS & "* " & "Soil " & ABand_v & ", sample calculation for Mononobe Okabe, Soil type: " & Soils(ABand_v).Name & ", at EL= " & MyW.RES.EL(i) & MyI.UnitL & vbNewLine
                             If IMperR(i) = True Then
                                 tempECHO = tempECHO & MySpaceS & "*     Soil is treated as pervious" & vbNewLine
                             Else
                                 tempECHO = tempECHO & MySpaceS & "*     Soil is treated as impervious" & vbNewLine
                             End If
-                            tempECHO = tempECHO & MySpaceS & "*      FR= " & Math.Round(FR0 * 180 / Math.PI, 3) & "deg, " & "Wall DFR= " & Math.Round(dFR0 * 180 / Math.PI, 3) & "deg, " & " gT= " & Math.Round(MyW.SpRI(i).gT(MyN), 3) & ", gd= " & Math.Round(MyW.SpRI(i).gD(MyN), 3) & vbNewLine
+                            tempECHO = tempECHO & MySpaceS & "*      FR= " & Math.Round(FR0 * 180 / Math.PI, 3) & "deg, " & "Wall DFR= " & Math.Round(dFR0 * 180 / Math.PI, 3) & "deg, " & " gT= " & Math.Round(MyW.PassiveSpringsA(i).gT(MyN), 3) & ", gd= " & Math.Round(MyW.PassiveSpringsA(i).gD(MyN), 3) & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "*      Mononobe-Okabe Ka.MO= " & Math.Round(KhoM(i), 3) & ", Coulomb Ka.coul= " & Math.Round(KaMononobe(i), 3) & vbNewLine
                             If IsMononobe = True Then
                                 tempECHO = tempECHO & MySpaceS & "      Mononobe-Okabe equation not truly applicable (high Ax relative to friction), user though forces value Ka.MO=1 (approximate)." & vbNewLine
                             End If
                             If OptRecordXML = True Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpRI(i).SoilIndex(MyN)).Name)
-                                KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpRI(i).IsSubmerged(MyN), MyW.SpRI(i).gT(MyN), MyW.SpRI(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.PassiveSpringsA(i).SoilIndex(MyN)).Name)
+                                KhoM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.PassiveSpringsA(i).IsSubmerged(MyN), MyW.PassiveSpringsA(i).gT(MyN), MyW.PassiveSpringsA(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
                                 KaMononobe(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True, MyXML)
                                 Dim sample(4) As String
                                 sample(0) = MyXML.Return_OneParameter(GREEK_Sigma, tempDomain, "")
@@ -389,26 +389,26 @@ Partial Module MOD_Seismic
                         End If
 
                         'now fo the other side of the wall
-                        tempSigma = MyW.SvR(i, MyN)
+                        tempSigma = MyW.ResultsRa(i, MyN)
                         tempDomain = "v.tot"
                         Select Case MyPermeabilityCheck
                             Case -1
-                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.SpRJ(i).Kx(MyN), MyI)
+                                IMperR(i) = SoilIsDynamicallyPerviousEC8(MyW.PassiveSpringsB(i).Kx(MyN), MyI)
                             Case 1
                                 IMperR(i) = True
                             Case 0
                                 IMperR(i) = False
                         End Select
                         If IMperR(i) = True Then
-                            tempSigma = MyW.SvR(i, MyN)
+                            tempSigma = MyW.ResultsRa(i, MyN)
                             tempDomain = "v.eff"
                         End If
-                        FR0 = MyW.SpRJ(i).Fr(MyN)
+                        FR0 = MyW.PassiveSpringsB(i).Fr(MyN)
                         dFR0 = 0
                         If ST.UseWallFRA = True Then
                             dFR0 = ST.Return_ActiveWallFrictionDeltaRAD(FR0)
                         End If
-                        KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpRJ(i).IsSubmerged(MyN), MyW.SpRJ(i).gT(MyN), MyW.SpRJ(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
+                        KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.PassiveSpringsB(i).IsSubmerged(MyN), MyW.PassiveSpringsB(i).gT(MyN), MyW.PassiveSpringsB(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, False, MyXML)
                         KhoWA(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True)
                         If ApplyMOEQ = False And IsMononobe = False Then
                             answer = "Mononobe equation is not applicable, in stage " & MyN
@@ -419,12 +419,12 @@ Partial Module MOD_Seismic
                                 IsMononobe = True
                             End If
                         End If
-                        PeqRDomain(i) = tempSigma * KhoWM(i) * (1 - Az) - MyW.SvR(i, MyN) * KhoWA(i)
-                        If ABand_v <> MyW.SpRJ(i).SoilIndex(MyN) Then
-                            ABand_v = MyW.SpRJ(i).SoilIndex(MyN)
+                        PeqRDomain(i) = tempSigma * KhoWM(i) * (1 - Az) - MyW.ResultsRa(i, MyN) * KhoWA(i)
+                        If ABand_v <> MyW.PassiveSpringsB(i).SoilIndex(MyN) Then
+                            ABand_v = MyW.PassiveSpringsB(i).SoilIndex(MyN)
                             If OptRecordXML = True Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpRJ(i).SoilIndex(MyN)).Name)
-                                KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.SpRJ(i).IsSubmerged(MyN), MyW.SpRJ(i).gT(MyN), MyW.SpRJ(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.PassiveSpringsB(i).SoilIndex(MyN)).Name)
+                                KhoWM(i) = Mononobe_Kae(Ax, Az, IMperR(i), MyW.PassiveSpringsB(i).IsSubmerged(MyN), MyW.PassiveSpringsB(i).gT(MyN), MyW.PassiveSpringsB(i).gD(MyN), gw, Bet, FR0, dFR0, AlphaSurface, True, True, ApplyMOEQ, True, MyXML)
                                 KhoWA(i) = MODsoils.Coulomb_Ka(FR0, Bet, AlphaSurface, dFR0, True, True, MyXML)
                                 Dim sample(4) As String
                                 sample(0) = MyXML.Return_OneParameter(GREEK_Sigma, tempDomain, "")
@@ -471,18 +471,18 @@ Partial Module MOD_Seismic
             BETA_USE = 1
             If DR_SIDE = -1 Then
                 PenetrationPoint = ModMain.Y_Surface(MyW.RES.x, ST)
-                DummyDRside = MyW.Nd
+                DummyDRside = MyW.NodeCount
                 tmpRightGHlimit = Hw1
                 DelH = MyW.RES.Top - MyW.RES.L
                 tmpLeftGHlimit = DelH
             ElseIf DR_SIDE = 1 Then
                 PenetrationPoint = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
-                DummyDRside = MyW.Nd
+                DummyDRside = MyW.NodeCount
                 tmpRightGHlimit = Hw2
                 DelH = MyW.RES.Top - MyW.RES.L
                 tmpLeftGHlimit = DelH
             End If
-            LeftSeismicPressureMOanalysisStartsAt = MyW.Nd
+            LeftSeismicPressureMOanalysisStartsAt = MyW.NodeCount
             Dim GroundSurfaceMinusSoilSurcharge As Double
             Dim GroundSurfaceMinusSoilSurcharge1 As Double
             GroundSurfaceMinusSoilSurcharge = Math.Max(tmpRightGHlimit - PenetrationPoint, 0)

@@ -4,7 +4,7 @@ Imports System.Math
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
 
-        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeKraemer(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             'Mononobe Okabe seismic earth pressure analysis.
             'Mononobe-Okabe equation is used instead of Rankine
 
@@ -74,7 +74,7 @@ Partial Module MOD_Seismic
             Dim EQ_BottomC_End As Integer
             Dim v_adj As Double
 
-            num_EQ_Layers = MyW.Nd
+            num_EQ_Layers = MyW.NodeCount
 
             'seismic pressures can be applied bottom of wall
             MyMsg = "Seismic pressures are applied to the wall bottom at EL= " & Round(MyW.RES.EL(num_EQ_Layers), 3) & MyI.UnitL
@@ -82,10 +82,10 @@ Partial Module MOD_Seismic
             ' EQ_TopC_End is set here only for the right side. On the left side it keeps 0 until
             ' the block after the thrust total.
             If DR_SIDE <= 0 Then
-                EQ_BottomC_End = MyW.Nd
+                EQ_BottomC_End = MyW.NodeCount
             Else
                 EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
-                EQ_BottomC_End = MyW.Nd
+                EQ_BottomC_End = MyW.NodeCount
             End If
 
             ' EQ_BottomC_End is MyW.Nd in both branches above, so this keeps the full wall depth.
@@ -97,7 +97,7 @@ Partial Module MOD_Seismic
                 MyMsg = "Seismic pressures are applied to the excavation at EL= " & Round(MyW.RES.EL(num_EQ_Layers), 3) & MyI.UnitL
             End If
 
-            i_EQ_Surface = MyW.RES.iSUR(MyN)
+            i_EQ_Surface = MyW.RES.bc(MyN)
 
             ' Ground levels at the wall's left face (x) and right face (x + W).
             Dim my_Surface_L As Double = ModMain.Y_Surface(MyW.RES.X, ST)
@@ -109,12 +109,12 @@ Partial Module MOD_Seismic
                 Case -1
                     If my_Surface_R > my_Surface_L Then
                         i_EQ_Surface = MyW.Find_iAtEL(my_Surface_L)
-                        num_EQ_Layers = MyW.Nd
+                        num_EQ_Layers = MyW.NodeCount
                     End If
                 Case 1
                     If my_Surface_R < my_Surface_L Then
                         i_EQ_Surface = MyW.Find_iAtEL(my_Surface_R)
-                        num_EQ_Layers = MyW.Nd
+                        num_EQ_Layers = MyW.NodeCount
                     End If
             End Select
 
@@ -131,14 +131,14 @@ Partial Module MOD_Seismic
                 Select Case DR_SIDE
                     Case -1
                         For i = i_EQ_Surface To num_EQ_Layers
-                            If MyW.SPLJ(i).SoilType(MyN) = 5 Then
+                            If MyW.ActiveSpringsB(i).SoilType(MyN) = 5 Then
                                 topRockC = i
                                 GoTo gotTopRockC
                             End If
                         Next
                     Case 1
                         For i = i_EQ_Surface To num_EQ_Layers
-                            If MyW.SPRJ(i).SoilType(MyN) = 5 Then
+                            If MyW.PassiveSpringsB(i).SoilType(MyN) = 5 Then
                                 topRockC = i
                                 Exit For
                             End If
@@ -186,8 +186,8 @@ gotTopRockC:
             ReDim Pseismic_Kh_from_ax_for_ymax_in_SoilB_Based_On_SoilA_Sin(num_EQ_Layers)
             ' These two are sized to all MyW.Nd nodes, not to num_EQ_Layers. Entries below a rock
             ' cut-off are never written and stay zero.
-            ReDim Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(MyW.Nd)
-            ReDim Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(MyW.Nd)
+            ReDim Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(MyW.NodeCount)
+            ReDim Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(MyW.NodeCount)
             allowKaEError = False
             ReDim SvEQ_L(num_EQ_Layers)
             ' Unit weight of water in project units.
@@ -213,14 +213,14 @@ gotTopRockC:
 
             'pressures from the left side of the wall
             If DR_SIDE <= 0 Then
-                y_Surface_L = ModMain.Y_Surface(MyW.x, ST)
+                y_Surface_L = ModMain.Y_Surface(MyW.XCoordinate, ST)
                 local_iSUR_Left = A_adjusted
 
                 For i = 0 To num_EQ_Layers
                     ' A negative vertical stress marks a node with no soil on this side. Such a
                     ' node gets zero pressure at both ends.
-                    If MyW.SvL(i, MyN) >= 0 Then
-                        value_i = MyW.SvL(i, MyN)
+                    If MyW.AtRestV(i, MyN) >= 0 Then
+                        value_i = MyW.AtRestV(i, MyN)
                         SoilStressUnits = "v.tot"
 
                         ' A value other than -1, 1 or 0 leaves the flag unchanged. At the I-end
@@ -228,7 +228,7 @@ gotTopRockC:
                         ' keeps the I-end result.
                         Select Case MyPermeabilityCheck
                             Case -1 'based on soil permeability
-                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.SPLI(i).Kx(MyN), MyI)
+                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.ActiveSpringsA(i).Kx(MyN), MyI)
 
                             Case 1 'user: all soils are pervious
                                 SoilIsEffectivelyPervious(i) = True
@@ -243,11 +243,11 @@ gotTopRockC:
                         ' Both branches read the same SvL value. The pervious flag changes the
                         ' stress label in the report and is passed to the KaE call.
                         If SoilIsEffectivelyPervious(i) Then
-                            value_i = MyW.SvL(i, MyN)
+                            value_i = MyW.AtRestV(i, MyN)
                             SoilStressUnits = "v.eff"
                         End If
 
-                        FR_i = MyW.SPLI(i).Fr(MyN)
+                        FR_i = MyW.ActiveSpringsA(i).Fr(MyN)
 
                         DRatio_i = 0
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
@@ -256,7 +256,7 @@ gotTopRockC:
                         ' report. The sample block below repeats the call with True only to write
                         ' the derivation. PhiR_ok is read straight after this call as the
                         ' applicability result.
-                        KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLI(i).IsSubmerged(MyN), MyW.SPLI(i).gT(MyN), MyW.SPLI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
+                        KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.ActiveSpringsA(i).IsSubmerged(MyN), MyW.ActiveSpringsA(i).gT(MyN), MyW.ActiveSpringsA(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
                         KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         ' Only the first inapplicable node asks the user. Yes sets allowKaEError,
@@ -271,15 +271,15 @@ gotTopRockC:
                         End If
 
                         'calc total horizontal Pseismic earth pressures on wall (due to earthqake)
-                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(i) = value_i * KaEL(i) * (1 - Az) - MyW.SvL(i, MyN) * KaEL_coul(i)
+                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(i) = value_i * KaEL(i) * (1 - Az) - MyW.AtRestV(i, MyN) * KaEL_coul(i)
 
                         ' TestcID starts at -1, so the first node always prints a sample. After
                         ' that a sample prints on each soil index change and at the last node. The
                         ' J-end check below shares TestcID, so it compares against the I-end index
                         ' of the same node.
-                        If MyW.SPLI(i).SoilIndex(MyN) <> TestcID Or i = num_EQ_Layers Then
+                        If MyW.ActiveSpringsA(i).SoilIndex(MyN) <> TestcID Or i = num_EQ_Layers Then
                             'Display soil type coefficients in ECHO.Text
-                            TestcID = MyW.SPLI(i).SoilIndex(MyN)
+                            TestcID = MyW.ActiveSpringsA(i).SoilIndex(MyN)
 
                             tempECHO &= MySpaceS & "* Soil type " & TestcID & ", sample calculation for Mononobe Okabe, Soil type: " & Soils(TestcID).Name & ", at EL= " & MyW.RES.EL(i) & MyI.UnitL & vbCrLf
 
@@ -289,17 +289,17 @@ gotTopRockC:
                                 tempECHO &= MySpaceS & "*     Soil is treated as impervious" & vbCrLf
                             End If
 
-                            tempECHO &= MySpaceS & "*      FR= " & Round(FR_i * 180 / PI, 3) & "deg, Wall DFR= " & Round(DRatio_i * 180 / PI, 3) & "deg, gT= " & Round(MyW.SPLI(i).gT(MyN), 3) & ", gd= " & Round(MyW.SPLI(i).gD(MyN), 3) & vbCrLf
+                            tempECHO &= MySpaceS & "*      FR= " & Round(FR_i * 180 / PI, 3) & "deg, Wall DFR= " & Round(DRatio_i * 180 / PI, 3) & "deg, gT= " & Round(MyW.ActiveSpringsA(i).gT(MyN), 3) & ", gd= " & Round(MyW.ActiveSpringsA(i).gD(MyN), 3) & vbCrLf
                             tempECHO &= MySpaceS & "*      Mononobe-Okabe Ka.MO= " & Round(KaEL(i), 3) & ", Coulomb Ka.coul= " & Round(KaEL_coul(i), 3) & vbCrLf
                             If allowKaEError Then
                                 tempECHO &= MySpaceS & "      Mononobe-Okabe equation not truly applicable (high Ax relative to friction), user though forces value Ka.MO=1 (approximate)." & vbCrLf
                             End If
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
                                 ' The returned values are discarded. This repeat only writes the
                                 ' derivation into the XML report.
-                                Dim dummy As Double = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLI(i).IsSubmerged(MyN), MyW.SPLI(i).gT(MyN), MyW.SPLI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
+                                Dim dummy As Double = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.ActiveSpringsA(i).IsSubmerged(MyN), MyW.ActiveSpringsA(i).gT(MyN), MyW.ActiveSpringsA(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
                                 dummy = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
@@ -320,12 +320,12 @@ gotTopRockC:
 
                         ' This is the second evaluation at the same node, using the SPLJ soil, and
                         ' it feeds the Sin array.
-                        value_i = MyW.SvL(i, MyN)
+                        value_i = MyW.AtRestV(i, MyN)
                         SoilStressUnits = "v.tot"
 
                         Select Case MyPermeabilityCheck
                             Case -1 'based on soil permeability
-                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.SPLJ(i).Kx(MyN), MyI)
+                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.ActiveSpringsB(i).Kx(MyN), MyI)
 
                             Case 1 'user: all soils are pervious
                                 SoilIsEffectivelyPervious(i) = True
@@ -338,16 +338,16 @@ gotTopRockC:
                         End Select
 
                         If SoilIsEffectivelyPervious(i) Then
-                            value_i = MyW.SvL(i, MyN)
+                            value_i = MyW.AtRestV(i, MyN)
                             SoilStressUnits = "v.eff"
                         End If
 
-                        FR_i = MyW.SPLJ(i).Fr(MyN)
+                        FR_i = MyW.ActiveSpringsB(i).Fr(MyN)
 
                         DRatio_i = 0
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
-                        KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLJ(i).IsSubmerged(MyN), MyW.SPLJ(i).gT(MyN), MyW.SPLJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
+                        KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.ActiveSpringsB(i).IsSubmerged(MyN), MyW.ActiveSpringsB(i).gT(MyN), MyW.ActiveSpringsB(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
                         KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
@@ -357,15 +357,15 @@ gotTopRockC:
                             allowKaEError = True
                         End If
 
-                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(i) = value_i * KaER(i) * (1 - Az) - MyW.SvL(i, MyN) * KaER_coul(i)
+                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(i) = value_i * KaER(i) * (1 - Az) - MyW.AtRestV(i, MyN) * KaER_coul(i)
 
                         'print soil type info. once per change of soilindex.
-                        If TestcID <> MyW.SPLJ(i).SoilIndex(MyN) Then
-                            TestcID = MyW.SPLJ(i).SoilIndex(MyN)
+                        If TestcID <> MyW.ActiveSpringsB(i).SoilIndex(MyN) Then
+                            TestcID = MyW.ActiveSpringsB(i).SoilIndex(MyN)
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
-                                KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLJ(i).IsSubmerged(MyN), MyW.SPLJ(i).gT(MyN), MyW.SPLJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
+                                KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.ActiveSpringsB(i).IsSubmerged(MyN), MyW.ActiveSpringsB(i).gT(MyN), MyW.ActiveSpringsB(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
                                 KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
@@ -395,17 +395,17 @@ gotTopRockC:
             Else
                 ' On the right side the I-end results still go into KaEL and the J-end results
                 ' into KaER. Here L and R in those names mean node ends, not wall sides.
-                y_Surface_R = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
+                y_Surface_R = ModMain.Y_Surface(MyW.XCoordinate + MyW.RES.W, ST)
                 local_iSUR_Right = Ay_i
 
                 For i = 0 To num_EQ_Layers
-                    If MyW.SvR(i, MyN) >= 0 Then
-                        value_i = MyW.SvR(i, MyN)
+                    If MyW.ResultsRa(i, MyN) >= 0 Then
+                        value_i = MyW.ResultsRa(i, MyN)
                         SoilStressUnits = "v.tot"
 
                         Select Case MyPermeabilityCheck
                             Case -1 'based on soil permeability
-                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.SPRI(i).Kx(MyN), MyI)
+                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.PassiveSpringsA(i).Kx(MyN), MyI)
 
                             Case 1 'user: all soils are pervious
                                 SoilIsEffectivelyPervious(i) = True
@@ -418,16 +418,16 @@ gotTopRockC:
                         End Select
 
                         If SoilIsEffectivelyPervious(i) Then
-                            value_i = MyW.SvR(i, MyN)
+                            value_i = MyW.ResultsRa(i, MyN)
                             SoilStressUnits = "v.eff"
                         End If
 
-                        FR_i = MyW.SPRI(i).Fr(MyN)
+                        FR_i = MyW.PassiveSpringsA(i).Fr(MyN)
 
                         DRatio_i = 0
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
-                        KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRI(i).IsSubmerged(MyN), MyW.SPRI(i).gT(MyN), MyW.SPRI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
+                        KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.PassiveSpringsA(i).IsSubmerged(MyN), MyW.PassiveSpringsA(i).gT(MyN), MyW.PassiveSpringsA(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
                         KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
@@ -438,11 +438,11 @@ gotTopRockC:
                         End If
 
                         'calc total horizontal Pseismic earth pressures on wall (due to earthqake)
-                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(i) = value_i * KaEL(i) * (1 - Az) - MyW.SvR(i, MyN) * KaEL_coul(i)
+                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(i) = value_i * KaEL(i) * (1 - Az) - MyW.ResultsRa(i, MyN) * KaEL_coul(i)
 
                         'print soil type info. once per change of soilindex.
-                        If MyW.SPRI(i).SoilIndex(MyN) <> TestcID Then
-                            TestcID = MyW.SPRI(i).SoilIndex(MyN)
+                        If MyW.PassiveSpringsA(i).SoilIndex(MyN) <> TestcID Then
+                            TestcID = MyW.PassiveSpringsA(i).SoilIndex(MyN)
 
                             tempECHO &= MySpaceS & "* Soil " & TestcID & ", sample calculation for Mononobe Okabe, Soil type: " & Soils(TestcID).Name & ", at EL= " & MyW.RES.EL(i) & MyI.UnitL & vbCrLf
                             If SoilIsEffectivelyPervious(i) Then
@@ -451,15 +451,15 @@ gotTopRockC:
                                 tempECHO &= MySpaceS & "*     Soil is treated as impervious" & vbCrLf
                             End If
 
-                            tempECHO &= MySpaceS & "*      FR= " & Round(FR_i * 180 / PI, 3) & "deg, Wall DFR= " & Round(DRatio_i * 180 / PI, 3) & "deg,  gT= " & Round(MyW.SPRI(i).gT(MyN), 3) & ", gd= " & Round(MyW.SPRI(i).gD(MyN), 3) & vbCrLf
+                            tempECHO &= MySpaceS & "*      FR= " & Round(FR_i * 180 / PI, 3) & "deg, Wall DFR= " & Round(DRatio_i * 180 / PI, 3) & "deg,  gT= " & Round(MyW.PassiveSpringsA(i).gT(MyN), 3) & ", gd= " & Round(MyW.PassiveSpringsA(i).gD(MyN), 3) & vbCrLf
                             tempECHO &= MySpaceS & "*      Mononobe-Okabe Ka.MO= " & Round(KaEL(i), 3) & ", Coulomb Ka.coul= " & Round(KaEL_coul(i), 3) & vbCrLf
                             If allowKaEError Then
                                 tempECHO &= MySpaceS & "      Mononobe-Okabe equation not truly applicable (high Ax relative to friction), user though forces value Ka.MO=1 (approximate)." & vbCrLf
                             End If
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
-                                KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRI(i).IsSubmerged(MyN), MyW.SPRI(i).gT(MyN), MyW.SPRI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
+                                KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.PassiveSpringsA(i).IsSubmerged(MyN), MyW.PassiveSpringsA(i).gT(MyN), MyW.PassiveSpringsA(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
                                 KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
@@ -477,12 +477,12 @@ gotTopRockC:
                             End If
                         End If
 
-                        value_i = MyW.SvR(i, MyN)
+                        value_i = MyW.ResultsRa(i, MyN)
                         SoilStressUnits = "v.tot"
 
                         Select Case MyPermeabilityCheck
                             Case -1 'based on soil permeability
-                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.SPRJ(i).Kx(MyN), MyI)
+                                SoilIsEffectivelyPervious(i) = SoilIsDynamicallyPerviousEC8(MyW.PassiveSpringsB(i).Kx(MyN), MyI)
 
                             Case 1 'user: all soils are pervious
                                 SoilIsEffectivelyPervious(i) = True
@@ -493,16 +493,16 @@ gotTopRockC:
                         End Select
 
                         If SoilIsEffectivelyPervious(i) Then
-                            value_i = MyW.SvR(i, MyN)
+                            value_i = MyW.ResultsRa(i, MyN)
                             SoilStressUnits = "v.eff"
                         End If
 
-                        FR_i = MyW.SPRJ(i).Fr(MyN)
+                        FR_i = MyW.PassiveSpringsB(i).Fr(MyN)
 
                         DRatio_i = 0
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
-                        KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRJ(i).IsSubmerged(MyN), MyW.SPRJ(i).gT(MyN), MyW.SPRJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
+                        KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.PassiveSpringsB(i).IsSubmerged(MyN), MyW.PassiveSpringsB(i).gT(MyN), MyW.PassiveSpringsB(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
                         KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
@@ -512,15 +512,15 @@ gotTopRockC:
                             allowKaEError = True
                         End If
 
-                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(i) = value_i * KaER(i) * (1 - Az) - MyW.SvR(i, MyN) * KaER_coul(i)
+                        Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(i) = value_i * KaER(i) * (1 - Az) - MyW.ResultsRa(i, MyN) * KaER_coul(i)
 
                         'print soil type info. once per change of soilindex.
-                        If TestcID <> MyW.SPRJ(i).SoilIndex(MyN) Then
-                            TestcID = MyW.SPRJ(i).SoilIndex(MyN)
+                        If TestcID <> MyW.PassiveSpringsB(i).SoilIndex(MyN) Then
+                            TestcID = MyW.PassiveSpringsB(i).SoilIndex(MyN)
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
-                                KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRJ(i).IsSubmerged(MyN), MyW.SPRJ(i).gT(MyN), MyW.SPRJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.ActiveSpringsA(i).SoilIndex(MyN)).Name)
+                                KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.PassiveSpringsB(i).IsSubmerged(MyN), MyW.PassiveSpringsB(i).gT(MyN), MyW.PassiveSpringsB(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
                                 KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
@@ -569,14 +569,14 @@ gotTopRockC:
 
             If DR_SIDE <= 0 Then 'Left side
                 EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
-                bm = ModMain.Y_Surface(MyW.x, ST)
+                bm = ModMain.Y_Surface(MyW.XCoordinate, ST)
                 MyW.Find_iAtEL(bm)
                 bw = A_adjusted
                 by = Ay_i
-                bx = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
+                bx = ModMain.Y_Surface(MyW.XCoordinate + MyW.RES.W, ST)
             ElseIf DR_SIDE = 1 Then 'RIGHT SIDE
                 EQ_TopC_End = 0
-                bm = ModMain.Y_Surface(MyW.x, ST)
+                bm = ModMain.Y_Surface(MyW.XCoordinate, ST)
                 MyW.Find_iAtEL(bm)
                 EQ_TopC_End = ST.LeftSurface.GetUpperBound(0)
                 bx = ST.LeftSurface(EQ_TopC_End).Y
@@ -584,7 +584,7 @@ gotTopRockC:
                 by = A_adjusted
             End If
 
-            EQ_BottomC_End = MyW.Nd
+            EQ_BottomC_End = MyW.NodeCount
             dy_maxL = Max(bw - bm, 0.0#)
             dy_maxR = Max(by - bx, 0.0#)
 

@@ -22,7 +22,7 @@ Partial Module MOD_Seismic
         ''' in MyW.RES.EL fall as the index rises, so H is positive. H is ByRef and returns the
         ''' height used.
         ''' </summary>
-        Public Shared Sub EQ_DistributeTrapezoid(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As MOD_WallResults.WallResults, ByRef iSUR As Integer,
+        Public Shared Sub EQ_DistributeTrapezoid(ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef iSUR As Integer,
                         ByRef H As Double, ByRef FEQ As Double, ByRef nBase As Integer, ByRef nEXC As Integer, ByRef tempECHO As String, ByRef MySpaceS As String,
                         ByRef EQ_I() As Double, ByRef EQ_J() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim i As Integer
@@ -34,7 +34,7 @@ Partial Module MOD_Seismic
                     i = iSUR
                     ' H is zero when iSUR is the last node; Double division then gives Infinity or
                     ' NaN below rather than raising an error.
-                    H = (MyW.RES.EL(iSUR) - MyW.RES.EL(MyW.Nd()))
+                    H = (MyW.RES.EL(iSUR) - MyW.RES.EL(MyW.NodeCount()))
                     myak = 2.0# * FEQ / H
                     ' Default shape: 1.6 FEQ/H at the top, falling by 1.2 FEQ/H per unit height to
                     ' 0.4 FEQ/H at depth H. The area equals FEQ and the resultant sits 0.6 H above
@@ -54,7 +54,7 @@ Partial Module MOD_Seismic
                         EQ_J(i) = 0.8 * myak - myaki * (MyW.RES.EL(iSUR) - MyW.RES.EL(i))
                     Next i
                     EQ_I(iSUR) = 0.0#
-                    EQ_J(MyW.Nd()) = 0.0#
+                    EQ_J(MyW.NodeCount()) = 0.0#
                 Else
                     'The effect of exacavation level nEXC is it forces the application of seismic pressures to occur from surface down to excavation level nEXC
                     i = iSUR
@@ -85,8 +85,8 @@ Partial Module MOD_Seismic
                             EQ_I(i) = 0.0#
                             EQ_J(i) = 0.0#
                         Next i
-                        EQ_I(MyW.Nd()) = 0.0#
-                        EQ_J(MyW.Nd()) = 0.0#
+                        EQ_I(MyW.NodeCount()) = 0.0#
+                        EQ_J(MyW.NodeCount()) = 0.0#
                     End If
                 End If
             Else
@@ -97,7 +97,7 @@ Partial Module MOD_Seismic
                 If (ST.EQ_Hexc = False) Then
                     'calculate unit loads at surface top
                     i = iSUR
-                    H = (MyW.RES.EL(iSUR) - MyW.RES.EL(MyW.Nd()))
+                    H = (MyW.RES.EL(iSUR) - MyW.RES.EL(MyW.NodeCount()))
                     ' Custom shape with top percent p: top = 2 FEQ p/(100 H) and bottom = 2 FEQ/H
                     ' - top, so for p up to 100 the area stays FEQ. Example: FEQ=100, H=10, p=70
                     ' gives top 14, bottom 6, (14+6)/2 x 10 = 100. With p=50 the pressure is a
@@ -121,7 +121,7 @@ Partial Module MOD_Seismic
                         EQ_J(i) = myak - (myak - myaki) * (MyW.RES.EL(iSUR) - MyW.RES.EL(i)) / H
                     Next i
                     EQ_I(iSUR) = 0.0#
-                    EQ_J(MyW.Nd()) = 0.0#
+                    EQ_J(MyW.NodeCount()) = 0.0#
                 Else
                     'The effect of exacavation level nEXC is it forces the application of seismic pressures to occur from surface down to excavation level nEXC
                     'calculate unit loads at surface top
@@ -151,15 +151,15 @@ Partial Module MOD_Seismic
                             EQ_I(i) = 0.0#
                             EQ_J(i) = 0.0#
                         Next i
-                        EQ_I(MyW.Nd()) = 0.0#
-                        EQ_J(MyW.Nd()) = 0.0#
+                        EQ_I(MyW.NodeCount()) = 0.0#
+                        EQ_J(MyW.NodeCount()) = 0.0#
                     End If
                 End If
             End If
             '
-            If nBase < MyW.Nd() Then
+            If nBase < MyW.NodeCount() Then
                 'the depth of the wall is below excavation level, so there is no seismic pressure acting behind the wall below excavation level
-                For i = nBase + 1 To MyW.Nd()
+                For i = nBase + 1 To MyW.NodeCount()
                     EQ_I(i) = 0.0#
                     EQ_J(i) = 0.0#
                 Next i
@@ -168,7 +168,7 @@ Partial Module MOD_Seismic
         '
 #Region "CALC EQ_R Mononobe-Okabe Values-- Machairas Iskander    4 Nov 2015"
         '
-        Public Shared Sub EQ_PassToWall(ByRef MyW As MOD_WallResults.WallResults, ByRef MyN As Integer, ByRef DR_SIDE As Integer,
+        Public Shared Sub EQ_PassToWall(ByRef MyW As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                         ByRef EQI() As Double, ByRef EQJ() As Double, ByRef ST As StageListHelpers.StageSettings, ByRef n As Integer)
             '--------------------------------
             '/ ASSIGN SEISMIC PRESSURE TO WALL
@@ -177,36 +177,36 @@ Partial Module MOD_Seismic
                 ' -1, 0 or 1 leaves them untouched.
                 Case 0
                     For i As Integer = 0 To n                   '// DEEP SOIL
-                        MyW.EQI(i, MyN) = EQI(i)
-                        MyW.EQJ(i, MyN) = EQJ(i)
+                        MyW.EarthquakeAc(i, MyN) = EQI(i)
+                        MyW.EarthquakeAd(i, MyN) = EQJ(i)
                     Next i
                 Case -1
                     For i As Integer = 0 To n
-                        MyW.EQI(i, MyN) = EQI(i)
-                        MyW.EQJ(i, MyN) = EQJ(i)
+                        MyW.EarthquakeAc(i, MyN) = EQI(i)
+                        MyW.EarthquakeAd(i, MyN) = EQJ(i)
                     Next i
                 Case 1
                     For i As Integer = 0 To n
                         ' Soil retained on the right pushes in the opposite direction, so the sign
                         ' is reversed.
-                        MyW.EQI(i, MyN) = -EQI(i)
-                        MyW.EQJ(i, MyN) = -EQJ(i)
+                        MyW.EarthquakeAc(i, MyN) = -EQI(i)
+                        MyW.EarthquakeAd(i, MyN) = -EQJ(i)
                     Next i
             End Select
             '
             If (ST.EQ_Hexc = True) Then
-                MyW.EQJ(n, MyN) = 0.0# 'excavation at surface
+                MyW.EarthquakeAd(n, MyN) = 0.0# 'excavation at surface
                 ' Zeroes nodes n+1 to Nd()-1; the i < Nd() test leaves the last node as it was.
-                For i As Integer = n + 1 To MyW.Nd()
-                    If i < MyW.Nd() Then                        '// DEEP SOIL
-                        MyW.EQI(i, MyN) = 0
-                        MyW.EQJ(i, MyN) = 0
+                For i As Integer = n + 1 To MyW.NodeCount()
+                    If i < MyW.NodeCount() Then                        '// DEEP SOIL
+                        MyW.EarthquakeAc(i, MyN) = 0
+                        MyW.EarthquakeAd(i, MyN) = 0
                     End If
                 Next i
             End If
         End Sub
 
-        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
+        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim iSUR As Integer
             Dim iLR_ As Integer
 
@@ -216,27 +216,27 @@ Partial Module MOD_Seismic
 
             Dim FEQ_L As Double
 
-            iLR_ = MyW.Nd
+            iLR_ = MyW.NodeCount
             Dim nExc As Integer = iLR_
 
-            iSUR = MyW.RES.iSUR(MyN)
+            iSUR = MyW.RES.bc(MyN)
             Dim YsurL As Double = ModMain.Y_Surface(MyW.RES.x, ST)
             Dim YsurR As Double = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
 
-            iLR_ = MyW.Nd
+            iLR_ = MyW.NodeCount
             Select Case DR_SIDE
                 Case -1 'RETAIN ON LEFT OF SECTION
                     If (YsurR > YsurL) Then
                         'The wall retains on the right side
-                        iSUR = MyW.Nd()
-                        iLR_ = MyW.Nd()
+                        iSUR = MyW.NodeCount()
+                        iLR_ = MyW.NodeCount()
                     End If
                 Case 1 'RETAIN ON RIGHT OF SECTION
                     If (YsurR < YsurL) Then
                         ' When the right ground lies below the left, the thrust starts at the node
                         ' at the right surface elevation.
                         iSUR = MyW.Find_iAtEL(YsurR)
-                        iLR_ = MyW.Nd()
+                        iLR_ = MyW.NodeCount()
                     End If
             End Select
             '
@@ -246,7 +246,7 @@ Partial Module MOD_Seismic
             Dim EQ_IL_Temp(iLR_) As Double, EQ_IR_Temp(iLR_) As Double
             Dim K_EQ_R(iLR_) As Double, UWEQ_R(iLR_) As Double
             Dim EQ_JL_SoilResult(iLR_) As Double, EQ_JR_SoilResult(iLR_) As Double 'Net Effective (EQ Soil pressure) - EQ
-            Dim K_EQ_L(MyW.Nd) As Double, UWEQ_L(MyW.Nd) As Double  'total pressure
+            Dim K_EQ_L(MyW.NodeCount) As Double, UWEQ_L(MyW.NodeCount) As Double  'total pressure
             Dim EQ_JL_WaterResult(iLR_) As Double 'Seismic loads (FWL) - UWEQ
             '
             Dim H As Double
@@ -278,35 +278,35 @@ Partial Module MOD_Seismic
                 If (Ysur < alL) Then WL_EQ = (alL - Ysur) * GWT.Height * MyI.ConvG
 
                 For i As Integer = 0 To iLR_
-                    SV = MyW.SvL(i, MyN) 'Overburden pressures
-                    C = MyW.SpLI(i).c(MyN) * gamma_s
-                    F = MyW.SpLI(i).Fr(MyN) * gamma_Q
+                    SV = MyW.AtRestV(i, MyN) 'Overburden pressures
+                    C = MyW.ActiveSpringsA(i).c(MyN) * gamma_s
+                    F = MyW.ActiveSpringsA(i).Fr(MyN) * gamma_Q
                     ' Nodes with no positive overburden keep the zero coefficient of the freshly
                     ' sized arrays, so they add no pressure.
                     If (SV > 0) Then
-                        dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
+                        dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
                         ' A sample calculation is written only when the soil index changes, and
                         ' always at the last node. totKEAA holds the last index echoed.
-                        If MyW.SpLI(i).SoilIndex(MyN) <> totKEAA Or i = iLR_ Then
+                        If MyW.ActiveSpringsA(i).SoilIndex(MyN) <> totKEAA Or i = iLR_ Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCrLf
-                            dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
+                            dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
                             K_EQ_L(i) = SV * dKxEffL(i)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= Sv.eff x Keffective = " & Math.Round(K_EQ_L(i), 3) & " " & MyI.UnitS & vbCrLf & vbCrLf
-                            totKEAA = MyW.SpLI(i).SoilIndex(MyN)
+                            totKEAA = MyW.ActiveSpringsA(i).SoilIndex(MyN)
                         End If
                     End If
                     K_EQ_L(i) = SV * dKxEffL(i)
                     '
-                    C = MyW.SpLJ(i).c(MyN) * gamma_s
-                    F = MyW.SpLJ(i).Fr(MyN) * gamma_Q
+                    C = MyW.ActiveSpringsB(i).c(MyN) * gamma_s
+                    F = MyW.ActiveSpringsB(i).Fr(MyN) * gamma_Q
                     If (SV > 0) Then
-                        dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
-                        If MyW.SpLJ(i).SoilIndex(MyN) <> totKEAA Then
+                        dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
+                        If MyW.ActiveSpringsB(i).SoilIndex(MyN) <> totKEAA Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCrLf
-                            dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
+                            dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
                             UWEQ_L(i) = SV * dKxEffR(i)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= Sv.eff x Keffective = " & Math.Round(UWEQ_L(i), 3) & " " & MyI.UnitS & vbCrLf & vbCrLf
-                            totKEAA = MyW.SpLJ(i).SoilIndex(MyN)
+                            totKEAA = MyW.ActiveSpringsB(i).SoilIndex(MyN)
                         End If
                     End If
                     UWEQ_L(i) = SV * dKxEffR(i)
@@ -314,13 +314,13 @@ Partial Module MOD_Seismic
 
                 '== WATER PRESSURE
                 For i As Integer = 0 To iLR_ 'includes surface
-                    EQ_JL_WaterResult(i) = Math.Abs(MyW.WpresL(i, MyN)) * dKyEffL(i)
+                    EQ_JL_WaterResult(i) = Math.Abs(MyW.WaterPressureO(i, MyN)) * dKyEffL(i)
                 Next i
 #End Region
             Else
 #Region "RIGHT SOIL"
                 '/ FIND WATER FORCE FROM GROUND WATER TABLE- point of the EQ application
-                Ysur = ModMain.Y_Surface(MyW.x() + MyW.RES.W, ST)
+                Ysur = ModMain.Y_Surface(MyW.XCoordinate() + MyW.RES.W, ST)
                 If (Ysur < alR) Then WL_EQ = (alR - Ysur) * GWT.Height * MyI.ConvG
                 ' Starting at -1 makes any soil index of 0 or more differ at the first node.
                 totKEAA = -1
@@ -329,31 +329,31 @@ Partial Module MOD_Seismic
                     ' WL_EQ is free water standing above the right surface, (alR - Ysur) times the
                     ' water unit weight, taken off the total vertical stress. Example: 2 of water
                     ' head with g 9.81 and ConvG 1 gives 19.62.
-                    SV = MyW.SvTR(i, MyN) - WL_EQ 'Overburden pressures
-                    C = MyW.SpRI(i).c(MyN) * gamma_s
-                    F = MyW.SpRI(i).Fr(MyN) * gamma_Q
+                    SV = MyW.AtRestU(i, MyN) - WL_EQ 'Overburden pressures
+                    C = MyW.PassiveSpringsA(i).c(MyN) * gamma_s
+                    F = MyW.PassiveSpringsA(i).Fr(MyN) * gamma_Q
                     If (SV > 0) Then
-                        dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
-                        If MyW.SpRI(i).SoilIndex(MyN) <> totKEAA Or i = iLR_ Then
+                        dKxEffL(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
+                        If MyW.PassiveSpringsA(i).SoilIndex(MyN) <> totKEAA Or i = iLR_ Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCrLf
                             dKxEffL(i) = KEFF_R_SHI(F, C, aX, aY, SV, isVALID, tempECHO, MySpaceS, MyI)
                             K_EQ_L(i) = SV * dKxEffL(i)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= Sv.eff x Keffective = " & Math.Round(K_EQ_L(i), 3) & " " & MyI.UnitS & vbCrLf & vbCrLf
-                            totKEAA = MyW.SpRI(i).SoilIndex(MyN)
+                            totKEAA = MyW.PassiveSpringsA(i).SoilIndex(MyN)
                         End If
                     End If
                     K_EQ_L(i) = SV * dKxEffL(i)
                     '
-                    C = MyW.SpRJ(i).c(MyN) * gamma_s
-                    F = MyW.SpRJ(i).Fr(MyN) * gamma_Q
+                    C = MyW.PassiveSpringsB(i).c(MyN) * gamma_s
+                    F = MyW.PassiveSpringsB(i).Fr(MyN) * gamma_Q
                     If (SV > 0) Then
-                        dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
-                        If MyW.SpRJ(i).SoilIndex(MyN) <> totKEAA Then
+                        dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
+                        If MyW.PassiveSpringsB(i).SoilIndex(MyN) <> totKEAA Then
                             tempECHO &= MySpaceS & "* Sample calculation at EL: " & Math.Round(MyW.RES.EL(i), 3) & vbCrLf
-                            dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.BL(i))
+                            dKxEffR(i) = KEFF_R_Machairas_Iskander(F, C, aX, aY, SV, isVALID, aSUR, MyW.WaterLoadAw(i))
                             UWEQ_L(i) = SV * dKxEffR(i)
                             tempECHO &= MySpaceS & "*    Seismic pressure: EQ= Sv.eff x Keffective  = " & Math.Round(UWEQ_L(i), 3) & " " & MyI.UnitS & vbCrLf
-                            totKEAA = MyW.SpRJ(i).SoilIndex(MyN)
+                            totKEAA = MyW.PassiveSpringsB(i).SoilIndex(MyN)
                         End If
                     End If
                     UWEQ_L(i) = SV * dKxEffR(i)
@@ -362,7 +362,7 @@ Partial Module MOD_Seismic
                 '== WATER PRESSURE
                 For i As Integer = 0 To iLR_ 'includes surface
                     'CALCULAIONS of EQ_wL
-                    EQ_JL_WaterResult(i) = Math.Abs(MyW.WpresR(i, MyN)) * dKyEffL(i)
+                    EQ_JL_WaterResult(i) = Math.Abs(MyW.WaterPressureP(i, MyN)) * dKyEffL(i)
                 Next i
 #End Region
             End If
@@ -393,18 +393,18 @@ Partial Module MOD_Seismic
             Dim iLRsurcharge As Integer
             If DR_SIDE = -1 Then '//RETAIN ON LEFT OF SECTION
                 YsurSide = ModMain.Y_Surface(MyW.RES.x, ST)
-                iLRsurcharge = MyW.Nd()
+                iLRsurcharge = MyW.NodeCount()
                 YwaterSide = alL
                 yLsurcharge = MyW.RES.Top - MyW.RES.L
                 yRsurcharge = yLsurcharge
             ElseIf DR_SIDE = 1 Then
                 YsurSide = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
-                iLRsurcharge = MyW.Nd()
+                iLRsurcharge = MyW.NodeCount()
                 YwaterSide = alR
                 yLsurcharge = MyW.RES.Top - MyW.RES.L
                 yRsurcharge = yLsurcharge
             End If
-            nExc = MyW.Nd()
+            nExc = MyW.NodeCount()
 
             Dim YaboveL As Double = Math.Max((YwaterSide - YsurSide), 0)
             Dim YaboveR As Double = Math.Max((yRsurcharge - yLsurcharge), 0)

@@ -12,7 +12,7 @@ Partial Module MOD_Seismic
         ''' wall axis before the base calculation.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_Pres(ByRef MyN As Integer,
-                                                  ByRef MyW As WallResults,
+                                                  ByRef MyW As WallAnalysis.WallSolver,
                                                   ByVal ST As StageListHelpers.StageSettings,
                                                   ByRef MyB As BoringHelpers.Boring,
                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -73,7 +73,7 @@ Partial Module MOD_Seismic
         ''' soil and hydrodynamic thrusts are stored on the stage.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_PresBase(
-                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
+                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef MySpaceS As String,
@@ -119,9 +119,9 @@ Partial Module MOD_Seismic
                     ' Soil seismic values for this stage are zeroed at every node, so only the
                     ' hydrodynamic part added below remains in EQI and EQJ.
                     If IncludeOnlyHydrodynamicB Then
-                        For I = 0 To MyW.EQI.GetUpperBound(0)
-                            MyW.EQI(I, MyN) = 0
-                            MyW.EQJ(I, MyN) = 0
+                        For I = 0 To MyW.EarthquakeAc.GetUpperBound(0)
+                            MyW.EarthquakeAc(I, MyN) = 0
+                            MyW.EarthquakeAd(I, MyN) = 0
                         Next
 
                     Else
@@ -308,7 +308,7 @@ Partial Module MOD_Seismic
                             ' give 0.5 x 30 x 2 = 30, times tempFSeq. Abs is taken of the end sum,
                             ' not of each end.
                             sumCW = sumCW + Abs(PW(T1) + PS(T1 + 1)) * tempFSeq * 0.5 * (MyW.RES.EL(T1) - MyW.RES.EL(T1 + 1))
-                            sumCS = sumCS + Abs(MyW.EQJ(T1, MyN) + MyW.EQI(T1 + 1, MyN)) * tempFSeq * 0.5 * (MyW.RES.EL(T1) - MyW.RES.EL(T1 + 1))
+                            sumCS = sumCS + Abs(MyW.EarthquakeAd(T1, MyN) + MyW.EarthquakeAc(T1 + 1, MyN)) * tempFSeq * 0.5 * (MyW.RES.EL(T1) - MyW.RES.EL(T1 + 1))
                         Next
                         ST.EQ_Factor1 = sumCS
                         ST.EQ_Factor2 = sumCW
@@ -321,10 +321,10 @@ Partial Module MOD_Seismic
                     ' EQJ are added to, so running this twice for the same stage and wall adds the
                     ' hydrodynamic part twice.
                     For T1 = 0 To N
-                        MyW.EQIw(T1, MyN) = (PS(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
-                        MyW.EQJw(T1, MyN) = (PW(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
-                        MyW.EQI(T1, MyN) += (PS(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
-                        MyW.EQJ(T1, MyN) += (PW(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
+                        MyW.EarthquakeAe(T1, MyN) = (PS(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
+                        MyW.EarthquakeAf(T1, MyN) = (PW(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
+                        MyW.EarthquakeAc(T1, MyN) += (PS(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
+                        MyW.EarthquakeAd(T1, MyN) += (PW(T1)) * tempFSeq '''' SEISMIC ON SOIL + WATER
                     Next T1
                 Catch ex As Exception
                     ' Exceptions are swallowed. The node loop keeps whatever it wrote before the
@@ -336,8 +336,8 @@ Partial Module MOD_Seismic
         End Sub
 
         Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings,
-                                                 ByRef MyW As WallResults, ByVal DR_Side As Integer)
-            Dim TL As Double = Max(Abs(ModMain.Y_Surface(MyW.DXmax, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
+                                                 ByRef MyW As WallAnalysis.WallSolver, ByVal DR_Side As Integer)
+            Dim TL As Double = Max(Abs(ModMain.Y_Surface(MyW.ForceAg, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
             Dim MaximumHeight As Double = MyW.RES.Top
             Dim MaximumDepth As Double = MyW.RES.L
 
@@ -345,9 +345,9 @@ Partial Module MOD_Seismic
             Dim tempAOLoad As Double
             Dim ILAYER As Integer = MyW.RES.Nd
             If DR_Side <= 0 Then
-                tempAOLoad = MyW.SpLI(ILAYER).fr(MyN)
+                tempAOLoad = MyW.ActiveSpringsA(ILAYER).fr(MyN)
             Else
-                tempAOLoad = MyW.SpRI(ILAYER).fr(MyN)
+                tempAOLoad = MyW.PassiveSpringsA(ILAYER).fr(MyN)
             End If
             Dim TP As Double = tempAOLoad / 2
             Dim tempX As Double

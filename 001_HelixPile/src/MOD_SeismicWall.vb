@@ -9,7 +9,7 @@ Partial Module MOD_Seismic
         ''' to EQI/EQJ and the stage EQ_* fields, appended to tempECHO, and added to MyXML only when
         ''' OptRecordXML is set.
         ''' </summary>
-        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
 
             ' Set the boundary between pervious and impervious soils
             Dim MyIMPERVIOUS_Klimit As Double = 0.0005 ' [m/sec]
@@ -46,7 +46,7 @@ Partial Module MOD_Seismic
                 End If
             End If
 
-            Nd = MyW.Nd
+            Nd = MyW.NodeCount
             tempText1 = "Seismic pressures are applied to the wall bottom at EL= " & Math.Round(MyW.RES.EL(Nd), 3) & MyI.UnitL
 
             Ytop = MyW.RES.Top
@@ -55,7 +55,7 @@ Partial Module MOD_Seismic
             YwT = MODwater.Y_water(MyN, ST.WaterData, MyW.RES.x + MyW.RES.W)
             ELB = MyW.RES.Top - MyW.RES.L
             ELT = ELB
-            Nexc = MyW.Nd
+            Nexc = MyW.NodeCount
             tempText0 = "Ground surface at EL= " & Math.Round(MyW.RES.EL(NexcUpper), 3) & MyI.UnitL
 
             If ST.EQ_Hexc = True Then
@@ -73,11 +73,11 @@ Partial Module MOD_Seismic
             Call ModMain.Y_Surface(MyW.RES.x, ST)
             Call ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
 
-            Nd = MyW.Nd
+            Nd = MyW.NodeCount
             ' Both arrays run over nodes 0..MyW.Nd, with node Nd at the wall bottom. PEQ_A(j) is
             ' the value at node j for the segment above it, and PEQ_B(j) is the value for the
             ' segment below it. The integration in the averaging loop relies on this.
-            ReDim PEQ_A(MyW.Nd), PEQ_B(MyW.Nd)
+            ReDim PEQ_A(MyW.NodeCount), PEQ_B(MyW.NodeCount)
             ' Ax is taken as a magnitude, and the direction comes from the face sign applied when
             ' EQI/EQJ are written. Az keeps its sign. For example, Az = 0.08 gives a factor of
             ' 0.92, and Az = -0.08 gives 1.08.
@@ -88,7 +88,7 @@ Partial Module MOD_Seismic
             ACy_tildae = 1.0F
             ACy_tildae = 1.0F - PEQ_b_Max
             '-----------------------
-            tempECHO = tempECHO & MySpaceS & "* Automatic calculation of Wood seismic pressures for wall: " & MyW.x & " , with Ax= " & PEQ_a_Max & "g, " &
+            tempECHO = tempECHO & MySpaceS & "* Automatic calculation of Wood seismic pressures for wall: " & MyW.XCoordinate & " , with Ax= " & PEQ_a_Max & "g, " &
                 "Az= " & PEQ_b_Max & "g" & vbNewLine
 
             If DR_SIDE <= 0 Then
@@ -100,40 +100,40 @@ Partial Module MOD_Seismic
                 iEL0 = Math.Max(iEL0, 0)
                 ' Stress differences run from the ground-surface node to the bottom node, so
                 ' overburden above the surface node is excluded.
-                SV1 = MyW.SvL(Nd, MyN) - MyW.SvL(iEL0, MyN)
-                SvT1 = MyW.SvTL(Nd, MyN) - MyW.SvTL(iEL0, MyN)
+                SV1 = MyW.AtRestV(Nd, MyN) - MyW.AtRestV(iEL0, MyN)
+                SvT1 = MyW.AtRestT(Nd, MyN) - MyW.AtRestT(iEL0, MyN)
                 PosiveAUeq = SV1 * PEQ_a_Max
                 Ztop = YwB
                 tempECHO = tempECHO & MySpaceS & "* Vertical net effective stress SV1 = sv'.bottom - sv'surface = " &
-                   Math.Round(MyW.SvL(Nd, MyN), 3) & " - " & Math.Round(MyW.SvL(iEL0, MyN), 3) & " = " & Math.Round(SV1, 3) & vbNewLine
+                   Math.Round(MyW.AtRestV(Nd, MyN), 3) & " - " & Math.Round(MyW.AtRestV(iEL0, MyN), 3) & " = " & Math.Round(SV1, 3) & vbNewLine
                 tempECHO = tempECHO & MySpaceS & "* Vertical net total stress SVT1 = svt.bottom - svt.surface = " &
-                         Math.Round(MyW.SvTL(Nd, MyN), 3) & " - " & Math.Round(MyW.SvTL(iEL0, MyN), 3) & " = " & Math.Round(SvT1, 3) & vbNewLine
+                         Math.Round(MyW.AtRestT(Nd, MyN), 3) & " - " & Math.Round(MyW.AtRestT(iEL0, MyN), 3) & " = " & Math.Round(SvT1, 3) & vbNewLine
                 If OptRecordXML Then
                     ' Values are rounded only for display. The calculation uses the unrounded
                     ' stresses.
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.SvTL(Nd, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.SvTL(iEL0, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.SvL(Nd, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.SvL(iEL0, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.AtRestT(Nd, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.AtRestT(iEL0, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.AtRestV(Nd, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.AtRestV(iEL0, MyN), 3), MyI.UnitS)
                 End If
             ElseIf DR_SIDE = 1 Then
                 NexcUpper = 0
                 Ztop_Free = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 iEL0 = MyW.Find_iAtEL(Ztop_Free)
                 iEL0 = Math.Max(iEL0, 0)
-                SV1 = MyW.SvR(Nd, MyN) - MyW.SvR(iEL0, MyN)
-                SvT1 = MyW.SvTR(Nd, MyN) - MyW.SvTR(iEL0, MyN)
+                SV1 = MyW.ResultsRa(Nd, MyN) - MyW.ResultsRa(iEL0, MyN)
+                SvT1 = MyW.AtRestU(Nd, MyN) - MyW.AtRestU(iEL0, MyN)
                 PosiveAUeq = SV1 * PEQ_a_Max
                 Ztop = YwT
-                tempECHO = tempECHO & MySpaceS & "* Vertical net effective stress SV1 = sv'.bottom - sv'surface = " & Math.Round(MyW.SvR(Nd, MyN), 3) &
-                   " - " & Math.Round(MyW.SvR(iEL0, MyN), 3) & " = " & Math.Round(SV1, 3) & vbNewLine
-                tempECHO = tempECHO & MySpaceS & "* Vertical net total stress SV2 = svt.bottom - svt.surface = " & Math.Round(MyW.SvTR(Nd, MyN), 3) &
-                           " - " & Math.Round(MyW.SvTR(iEL0, MyN), 3) & " = " & Math.Round(SvT1, 3) & vbNewLine
+                tempECHO = tempECHO & MySpaceS & "* Vertical net effective stress SV1 = sv'.bottom - sv'surface = " & Math.Round(MyW.ResultsRa(Nd, MyN), 3) &
+                   " - " & Math.Round(MyW.ResultsRa(iEL0, MyN), 3) & " = " & Math.Round(SV1, 3) & vbNewLine
+                tempECHO = tempECHO & MySpaceS & "* Vertical net total stress SV2 = svt.bottom - svt.surface = " & Math.Round(MyW.AtRestU(Nd, MyN), 3) &
+                           " - " & Math.Round(MyW.AtRestU(iEL0, MyN), 3) & " = " & Math.Round(SvT1, 3) & vbNewLine
                 If OptRecordXML Then
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.SvTR(Nd, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.SvTR(iEL0, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.SvR(Nd, MyN), 3), MyI.UnitS)
-                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.SvR(iEL0, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.AtRestU(Nd, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.AtRestU(iEL0, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Bot", Math.Round(MyW.ResultsRa(Nd, MyN), 3), MyI.UnitS)
+                    MyXML.Add_SimpleEqual(GREEK_Sigma, "vEff.Top.(" & Math.Round(Ztop_Free, 3) & ")", Math.Round(MyW.ResultsRa(iEL0, MyN), 3), MyI.UnitS)
                 End If
             End If
 
@@ -196,8 +196,8 @@ Partial Module MOD_Seismic
                         ' The log is written only when the soil index changes, so a layer repeated
                         ' after a different one is logged again. Pressure is still assigned at
                         ' every node.
-                        If MyW.SpLI(j).SoilIndex(MyN) <> LastSoil Then
-                            LastSoil = MyW.SpLI(j).SoilIndex(MyN)
+                        If MyW.ActiveSpringsA(j).SoilIndex(MyN) <> LastSoil Then
+                            LastSoil = MyW.ActiveSpringsA(j).SoilIndex(MyN)
                             tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Sleeves(LastSoil).Name & vbNewLine
                             If MYK < MyIMPERVIOUS_Klimit Then
                                 tempECHO = tempECHO & MySpaceS & "* Permeability check Kx < Klimit (" & MYK & " " & DS.ProjectInfo.UnitL & "/sec" & " <" & MyIMPERVIOUS_Klimit & " " & DS.ProjectInfo.UnitL & "/sec" & ") . Soil is treated as impervious use DEQ2 = " & Math.Round(DEQ_S1, 3) & MyI.UnitS & vbNewLine
@@ -227,7 +227,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     If MyW.RES.EL(j) <= Ztop_Free Then
                         ' Soil is sampled on the right face at the node elevation.
-                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).ShearStiffnessX
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.XCoordinate + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).ShearStiffnessX
 
                         If MYK < MyIMPERVIOUS_Klimit Then
                             PosiveAUeq = DEQ_S1
@@ -235,8 +235,8 @@ Partial Module MOD_Seismic
                             PosiveAUeq = DEQ_a
                         End If
 
-                        If MyW.SpRI(j).SoilIndex(MyN) <> LastSoil Then
-                            LastSoil = MyW.SpRI(j).SoilIndex(MyN)
+                        If MyW.PassiveSpringsA(j).SoilIndex(MyN) <> LastSoil Then
+                            LastSoil = MyW.PassiveSpringsA(j).SoilIndex(MyN)
                             tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Sleeves(LastSoil).Name & vbNewLine
                             If MYK < MyIMPERVIOUS_Klimit Then
                                 tempECHO = tempECHO & MySpaceS & "* Permeability check Kx < Klimit (" & MYK & " " & DS.ProjectInfo.UnitL & "/sec" & " <" & MyIMPERVIOUS_Klimit & " " & DS.ProjectInfo.UnitL & "/sec" & ") . Soil is treated as impervious use DEQ2 = " & Math.Round(DEQ_S1, 3) & MyI.UnitS & vbNewLine
@@ -265,8 +265,8 @@ Partial Module MOD_Seismic
 
             End If  '  -> LEFT OR RIGHT
 
-            If Nd < MyW.Nd Then
-                For j = Nd + 1 To MyW.Nd
+            If Nd < MyW.NodeCount Then
+                For j = Nd + 1 To MyW.NodeCount
                     PEQ_A(j) = 0.0F
                     PEQ_B(j) = 0.0F
                 Next j
@@ -328,22 +328,22 @@ Partial Module MOD_Seismic
             ' wall.
             If DR_SIDE = 1 Then
                 For j = 0 To Nd
-                    MyW.EQI(j, MyN) = -PEQ_A(j)
-                    MyW.EQJ(j, MyN) = -PEQ_B(j)
+                    MyW.EarthquakeAc(j, MyN) = -PEQ_A(j)
+                    MyW.EarthquakeAd(j, MyN) = -PEQ_B(j)
                 Next j
             Else
                 For j = 0 To Nd
-                    MyW.EQI(j, MyN) = PEQ_A(j)
-                    MyW.EQJ(j, MyN) = PEQ_B(j)
+                    MyW.EarthquakeAc(j, MyN) = PEQ_A(j)
+                    MyW.EarthquakeAd(j, MyN) = PEQ_B(j)
                 Next j
             End If
 
             If ST.EQ_Hexc Then
-                MyW.EQJ(Nd, MyN) = 0.0F
-                For j = Nd + 1 To MyW.Nd
-                    If j <= MyW.Nd Then
-                        MyW.EQI(j, MyN) = 0.0F
-                        MyW.EQJ(j, MyN) = 0.0F
+                MyW.EarthquakeAd(Nd, MyN) = 0.0F
+                For j = Nd + 1 To MyW.NodeCount
+                    If j <= MyW.NodeCount Then
+                        MyW.EarthquakeAc(j, MyN) = 0.0F
+                        MyW.EarthquakeAd(j, MyN) = 0.0F
                     End If
                 Next j
             End If
@@ -356,7 +356,7 @@ Partial Module MOD_Seismic
                 ST.EQ_Ztop = Math.Round(Math.Max(Ztop_Free, Ztop), 3)
                 ST.EQ_Zbot = Math.Round(MyW.RES.EL(Nd), 3)
                 ST.EQ_Utop = Math.Round(PosiveAUeq, 3)
-                ST.EQ_Ubot = Math.Round(MyW.EQI(Nd, MyN), 3)
+                ST.EQ_Ubot = Math.Round(MyW.EarthquakeAc(Nd, MyN), 3)
             Catch ex As Exception
 
             End Try

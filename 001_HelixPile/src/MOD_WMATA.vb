@@ -18,8 +18,8 @@ Module MOD_WMATA
         ''' exposed height MaxH and the horizontal limit xLIM1 of the influence zone. DR_SIDE &lt;=
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
-        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
-            Dim Ysur As Double = ModMain.Y_Surface(MyW.x, ST)
+        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
+            Dim Ysur As Double = ModMain.Y_Surface(MyW.XCoordinate, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
             Dim zB = Math.Min(MyW.ReturnBottom, Ysur)
@@ -58,7 +58,7 @@ Module MOD_WMATA
                 If DR_SIDE <= 0 Then
                     iTemp = ST.LeftSurface.GetUpperBound(0)
 
-                    TEMPNODE.X = MyW.x
+                    TEMPNODE.X = MyW.XCoordinate
                     AngleVector1 = 135 * Math.PI / 180
                     InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, True)
 
@@ -68,7 +68,7 @@ Module MOD_WMATA
 
                 Else
                     xLIM1 = xLIM_1_5H
-                    TEMPNODE.X = MyW.x
+                    TEMPNODE.X = MyW.XCoordinate
                     AngleVector1 = 45 * Math.PI / 180
                     InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, False)
                     If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
@@ -104,8 +104,8 @@ Module MOD_WMATA
                 Dim iTemp As Integer
                 iTemp = ST.LeftSurface.GetUpperBound(0)
 
-                xLIM1 = MyW.x + xLIM_1_5H
-                TEMPNODE.X = MyW.x
+                xLIM1 = MyW.XCoordinate + xLIM_1_5H
+                TEMPNODE.X = MyW.XCoordinate
                 AngleVector1 = 45 * Math.PI / 180
                 InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.LeftSurface, False)
                 If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
@@ -126,7 +126,7 @@ Module MOD_WMATA
         ''' added when the wall has no exposed height, the load sits at or below the wall bottom,
         ''' the peak point falls at or below the bottom, or the coefficient clips to zero.
         ''' </summary>
-        Public Shared Sub SetWMATAsurcharge(ByRef MyN As Integer, ByRef Q As Double, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef LOAD_TYPE As Integer, ByRef LOAD_ELEV As Double, ByRef X_FROM_WALL As Double, Optional ByRef Bfooting As Double = -1, Optional ByRef Yfooting As Double = -1)
+        Public Shared Sub SetWMATAsurcharge(ByRef MyN As Integer, ByRef Q As Double, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef LOAD_TYPE As Integer, ByRef LOAD_ELEV As Double, ByRef X_FROM_WALL As Double, Optional ByRef Bfooting As Double = -1, Optional ByRef Yfooting As Double = -1)
             'go vertically to surface,
             'calculate H at location of surcharge
             'find the top of the influence area
@@ -135,7 +135,7 @@ Module MOD_WMATA
             Dim LLmin, LLmax As Double
             Dim LL As Double
 
-            Dim YSUR As Double = ModMain.Y_Surface(MyW.x, ST)
+            Dim YSUR As Double = ModMain.Y_Surface(MyW.XCoordinate, ST)
             Dim HP As Double = Math.Max(YSUR - MyW.ReturnBottom, 0.0)
             Dim ELSURP As Double
             Dim Z5, Z6 As Double ' end section
@@ -156,7 +156,7 @@ Module MOD_WMATA
 
             Dim i1 As Integer
             i1 = MyW.Find_iAtEL(LOAD_ELEV)
-            Dim ncap As Integer = MyW.Nd
+            Dim ncap As Integer = MyW.NodeCount
             ' A negative index from Find_iAtEL is clamped, so the diagram starts at the first
             ' node.
             i1 = Math.Max(i1, 0)
@@ -251,8 +251,8 @@ Module MOD_WMATA
             ' Rising leg: zero at the load node i1, full NonTruncatedQpH at the peak node i2.
             For i = i1 To i2 '
                 QpH_Is = (MyW.RES.EL(i1) - MyW.RES.EL(i)) * NonTruncatedQpH / (MyW.RES.EL(i1) - MyW.RES.EL(i2))
-                MyW.QpresI(i, MyN) += QpH_Is
-                MyW.QpresJ(i, MyN) += QpH_Is
+                MyW.SurchargeK(i, MyN) += QpH_Is
+                MyW.SurchargeL(i, MyN) += QpH_Is
             Next
 
 
@@ -260,21 +260,21 @@ Module MOD_WMATA
             ' node ncap.
             For i = (i2 + 1) To (ncap - 1)
                 QpH_Is = NonTruncatedQpH - (MyW.RES.EL(i2) - MyW.RES.EL(i)) * (NonTruncatedQpH - NonTruncatedQoH) / (MyW.RES.EL(i2) - ELSURP)
-                MyW.QpresI(i, MyN) += QpH_Is
-                MyW.QpresJ(i, MyN) += QpH_Is
+                MyW.SurchargeK(i, MyN) += QpH_Is
+                MyW.SurchargeL(i, MyN) += QpH_Is
 
             Next
 
 
             ' The last node receives only the bottom value, and only on the QpresI side.
-            MyW.QpresI(ncap, MyN) += NonTruncatedQoH
+            MyW.SurchargeK(ncap, MyN) += NonTruncatedQoH
 
 
         End Sub
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
@@ -284,14 +284,14 @@ Module MOD_WMATA
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
             ' Strips on the wall or flagged as field surcharges are left out.
             If S.IsOnWall OrElse S.IsFieldSurcharge Then Exit Sub
             ITOP = ST.LeftSurface.GetUpperBound(0)
-            Dim XX As Double = MyW.x
+            Dim XX As Double = MyW.XCoordinate
 
             ' DQy is the strip's vertical force inside the zone slice.
             Dim DQy As Double = inS.Qy_StripLoad(MyN, S, inS.Slices(0).LeftX, inS.Slices(0).BottomLeftY, inS.Slices(0).RightX, inS.Slices(0).BottomLevel, inS.Slices(0).Eta, inS.Slices(0).RightSurfaceY, DS, y3Dmin, y3Dmax, LF, P3)
@@ -322,7 +322,7 @@ Module MOD_WMATA
 
 
         'tested
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
@@ -331,12 +331,12 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim ITOP As Integer
             If S.IsOnWall Then Exit Sub
             ITOP = ST.LeftSurface.GetUpperBound(0)
-            Dim XX As Double = MyW.x
+            Dim XX As Double = MyW.XCoordinate
 
             Dim DQy As Double
             Dim A3 As New SlopeStability2.SlopeAnalysis
@@ -359,7 +359,7 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateFootingLoad(ByRef F As FootingModule.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
@@ -377,7 +377,7 @@ Module MOD_WMATA
 
             ITOP = ST.LeftSurface.GetUpperBound(0)
 
-            XX = MyW.x
+            XX = MyW.XCoordinate
             ' The load point is the footing edge rotated by THETA. For example, Bx = 4, By = 2,
             ' THETA = 0 places it 2 from F.X, on the side set by DR_SIDE.
             XfootBL = F.CenterX - DR_SIDE * (F.BaseWidthX / 2 * Math.Cos(ToRadians(F.THETA)) + F.BaseWidthY / 2 * Math.Sin(ToRadians(F.THETA)))
@@ -405,7 +405,7 @@ Module MOD_WMATA
         ''' base drops DelSlice below the surface at the wall. xmax is also returned through
         ''' XlimSearch.
         ''' </summary>
-        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XlimSearch As Double, ByRef P3 As CountryLookup.ProjectModel) As SlopeStability2.SlopeAnalysis
+        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef MyW As WallAnalysis.WallSolver, ByRef DR_SIDE As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XlimSearch As Double, ByRef P3 As CountryLookup.ProjectModel) As SlopeStability2.SlopeAnalysis
 
             Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim MaxH, xmax As Double
@@ -422,17 +422,17 @@ Module MOD_WMATA
                 A3.Slices(0).LeftX = xmax
                 A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, xmax, ST)
                 Dim ITOP As Integer = ST.LeftSurface.GetUpperBound(0)
-                A3.Slices(0).RightX = MyW.x
+                A3.Slices(0).RightX = MyW.XCoordinate
                 A3.Slices(0).Eta = A3.Slices(0).BottomLeftY
-                A3.Slices(0).RightSurfaceY = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).BottomLevel = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).RightSurfaceY = ModMain.Y_Surface(MyN, MyW.XCoordinate, ST)
+                A3.Slices(0).BottomLevel = ModMain.Y_Surface(MyN, MyW.XCoordinate, ST) - DelSlice
             Else
                 A3.Slices(0).RightX = xmax
                 A3.Slices(0).BottomLevel = ModMain.Y_Surface(MyN, xmax, ST)
                 A3.Slices(0).RightSurfaceY = A3.Slices(0).BottomLevel
-                A3.Slices(0).LeftX = MyW.x
-                A3.Slices(0).Eta = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).LeftX = MyW.XCoordinate
+                A3.Slices(0).Eta = ModMain.Y_Surface(MyN, MyW.XCoordinate, ST)
+                A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, MyW.XCoordinate, ST) - DelSlice
             End If
             XlimSearch = xmax
             Return A3

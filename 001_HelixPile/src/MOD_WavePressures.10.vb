@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
         ''' </summary>
         Public Function PROVERBS_METHOD(ByRef MyN As Integer,
                                           ByRef DS As SummaryTableBuilder.DesignSection,
-                                          ByRef Wres As WallResults,
+                                          ByRef Wres As WallAnalysis.WallSolver,
                                           ByRef ELW As Double, ByRef EL_SUR As Double,
                                           ByRef MyXML As FormulaFormatting.FractionBuilder,
                                           ByRef MySIDE As Integer, ByRef P3 As CountryLookup.ProjectModel) As Integer

@@ -95,7 +95,7 @@ Partial Module MOD_WavePressures
         ''' This overload takes the wall position from Wres.RES.x for both sides, not from footing
         ''' points. The right clamp comes from GetRightXLimit.
         ''' </summary>
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallAnalysis.WallSolver, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef P3 As CountryLookup.ProjectModel)
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
@@ -208,25 +208,25 @@ Partial Module MOD_WavePressures
 
         End Function
 
-        Public Sub AmplifyStageWavePressures(ByRef FactorLeft As Double, ByRef FactorRight As Double, ByRef Wres As WallResults, ByRef MyN As Integer)
+        Public Sub AmplifyStageWavePressures(ByRef FactorLeft As Double, ByRef FactorRight As Double, ByRef Wres As WallAnalysis.WallSolver, ByRef MyN As Integer)
             Dim Ns As Integer = Wres.GetNd
             Dim i As Integer
             ' The loop includes index Ns, so GetNd must return the last valid row index. Scaling
             ' is in place, so calling this twice compounds the factors.
             For i = 0 To Ns
-                Wres.uWaveL(i, MyN) *= FactorLeft
-                Wres.uWaveR(i, MyN) *= FactorRight
+                Wres.WaveLoad(i, MyN) *= FactorLeft
+                Wres.LoadZ(i, MyN) *= FactorRight
             Next
 
         End Sub
-        Public Sub AmplifyStageFlowPressures(ByRef FactorLeft As Double, ByRef FactorRight As Double, ByRef Wres As WallResults, ByRef MyN As Integer)
+        Public Sub AmplifyStageFlowPressures(ByRef FactorLeft As Double, ByRef FactorRight As Double, ByRef Wres As WallAnalysis.WallSolver, ByRef MyN As Integer)
             Dim Ns As Integer = Wres.GetNd
             Dim i As Integer
             ' Same in-place, compounding scaling as for wave pressures, applied to the flow
             ' arrays.
             For i = 0 To Ns
-                Wres.uFlowL(i, MyN) *= FactorLeft
-                Wres.uFlowR(i, MyN) *= FactorRight
+                Wres.WaveAa(i, MyN) *= FactorLeft
+                Wres.SeismicAb(i, MyN) *= FactorRight
             Next
 
         End Sub

@@ -16,7 +16,7 @@ Partial Module MOD_WavePressures
         ''' design wave factor.
         ''' </summary>
         Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
-                                                   ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallResults, ByRef P3 As CountryLookup.ProjectModel,
+                                                   ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallAnalysis.WallSolver, ByRef P3 As CountryLookup.ProjectModel,
                                                    AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 
             If Not EnableQuayModule Then Exit Sub
@@ -116,10 +116,10 @@ Partial Module MOD_WavePressures
 
                 ' Any failure inside the overtopping calculation is caught here, so the pressure
                 ' steps below still run. A stored -1 marks a failed rate, not a real flow.
-                Wres.q_overtop(MyN) = OvertopFlowRate(MyN, DS, Wres, zw_wave, zGmax_Wave, MyXML, sea_dark_right, Wres.overTopEQ(MyN), P3)
+                Wres.ValuesCe(MyN) = OvertopFlowRate(MyN, DS, Wres, zw_wave, zGmax_Wave, MyXML, sea_dark_right, Wres.IndexesCf(MyN), P3)
 
             Catch ex As Exception
-                Wres.q_overtop(MyN) = -1 'Something went wrong in the calculation
+                Wres.ValuesCe(MyN) = -1 'Something went wrong in the calculation
 
             End Try
 
@@ -163,7 +163,7 @@ Partial Module MOD_WavePressures
                         End If
 
                         ApplyWavePressuresLeft(MyN, Wres, Hmax, Hs, LambdaL, Ts, HsL)
-                        Wres.pu_wave_baseL(MyN) = HighWaveBaseL
+                        Wres.ValuesCc(MyN) = HighWaveBaseL
                     ElseIf SideMultiplier = -1 Then 'Low wave pressure. Wave is retreating
 
                         If Not MyXML Is Nothing Then
@@ -176,7 +176,7 @@ Partial Module MOD_WavePressures
                         ' Unless uplift is assumed, the retreating base pressure changes sign
                         ' before it is stored. For example, -12 becomes 12.
                         If Not LowWaveBaseAssumeUplift Then LowWaveBaseL *= -1
-                        Wres.pu_wave_baseL(MyN) = LowWaveBaseL
+                        Wres.ValuesCc(MyN) = LowWaveBaseL
                     End If
 
                 End If
@@ -219,7 +219,7 @@ Partial Module MOD_WavePressures
                         End If
 
                         ApplyWavePressuresLeft(MyN, Wres, Hmax, Hs, LambdaR, Ts, HsR)
-                        Wres.pu_wave_baseL(MyN) = HighWaveBaseR
+                        Wres.ValuesCc(MyN) = HighWaveBaseR
                     ElseIf SideMultiplier = -1 Then 'Low wave pressure. Wave is retreating
 
                         If Not MyXML Is Nothing Then
@@ -228,7 +228,7 @@ Partial Module MOD_WavePressures
 
                         ApplyWavePressuresLeft(MyN, Wres, zw_L, Hm, LambdaR, -Tm, -LambdaM)
                         If Not LowWaveBaseAssumeUplift Then LowWaveBaseR *= -1
-                        Wres.pu_wave_baseL(MyN) = LowWaveBaseR
+                        Wres.ValuesCc(MyN) = LowWaveBaseR
                     End If
 
 

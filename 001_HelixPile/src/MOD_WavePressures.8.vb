@@ -24,7 +24,7 @@ Partial Module MOD_WavePressures
         ''' Nothing no report lines are written. MyDesignMethod is ByVal, so the PROVERBS
         ''' substitution below never reaches the caller.
         ''' </summary>
-        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Wres As MOD_WallResults.WallResults, ByRef ELW As Double, ByRef EL_SUR As Double,
+        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Wres As WallAnalysis.WallSolver, ByRef ELW As Double, ByRef EL_SUR As Double,
                                               ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef SIDE As Integer,
                                               ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double,
                                               ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double,

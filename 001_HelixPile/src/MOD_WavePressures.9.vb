@@ -7,7 +7,7 @@ Partial Module MOD_WavePressures
         ''' finds a slope steeper than tan 0.1. Otherwise it returns the rate from the equation
         ''' reported in EQ_USED.
         ''' </summary>
-        Public Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Wres As WallResults,
+        Public Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Wres As WallAnalysis.WallSolver,
                                     ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                     ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
             ' Set first so that the early returns report 0 as the equation used.
@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleText("Calculate water overtopping flow rates:")
             Dim ST As StageListHelpers.StageSettings = DS.Stages(MyN)
             Dim EL_WALL_TOP As Double = Wres.RES.Top
-            Dim Y_TOP As Double = ModMain.Y_Surface(Wres.DXmax, ST)
+            Dim Y_TOP As Double = ModMain.Y_Surface(Wres.ForceAg, ST)
             ' Depth from the water level to the surface at the wall's maximum X. For example, ELW
             ' 3.0 with the surface at -1.5 gives 4.5.
             Dim HWall As Double = ELW - Y_TOP
@@ -184,16 +184,16 @@ Partial Module MOD_WavePressures
         ''' below ELBOT are not written, so earlier values remain. The bands assume ELBOT &lt;=
         ''' EL_MAX &lt;= EL_TOP.
         ''' </summary>
-        Public Sub ApplyWavePressuresLeft(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef pMax As Double, ByRef pBase As Double)
+        Public Sub ApplyWavePressuresLeft(ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef pMax As Double, ByRef pBase As Double)
             ' GetNd is an inclusive upper bound.
             For I As Integer = 0 To MyW.GetNd
                 If MyW.RES.EL(I) < EL_TOP And MyW.RES.EL(I) >= ELBOT Then
                     ' A node exactly at EL_MAX goes to the upper band.
                     If MyW.RES.EL(I) >= EL_MAX Then
-                        MyW.uWaveL(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), EL_MAX, pMax, EL_TOP, 0.0R)
+                        MyW.WaveLoad(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), EL_MAX, pMax, EL_TOP, 0.0R)
                         Continue For
                     End If
-                    MyW.uWaveL(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), ELBOT, pBase, EL_MAX, pMax)
+                    MyW.WaveLoad(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), ELBOT, pBase, EL_MAX, pMax)
                 End If
             Next
         End Sub
@@ -201,14 +201,14 @@ Partial Module MOD_WavePressures
         ''' <summary>
         ''' Mirror of ApplyWavePressuresLeft writing uWaveR. Both must keep the same band rules.
         ''' </summary>
-        Public Sub ApplyWavePressuresRight(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef pMax As Double, ByRef pBase As Double)
+        Public Sub ApplyWavePressuresRight(ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef pMax As Double, ByRef pBase As Double)
             For I As Integer = 0 To MyW.GetNd
                 If MyW.RES.EL(I) < EL_TOP And MyW.RES.EL(I) >= ELBOT Then
                     If MyW.RES.EL(I) >= EL_MAX Then
-                        MyW.uWaveR(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), EL_MAX, pMax, EL_TOP, 0.0R)
+                        MyW.LoadZ(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), EL_MAX, pMax, EL_TOP, 0.0R)
                         Continue For
                     End If
-                    MyW.uWaveR(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), ELBOT, pBase, EL_MAX, pMax)
+                    MyW.LoadZ(I, MyN) = Find_VALinBetweenX(MyW.RES.EL(I), ELBOT, pBase, EL_MAX, pMax)
                 End If
             Next
         End Sub

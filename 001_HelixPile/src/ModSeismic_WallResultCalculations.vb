@@ -7,7 +7,7 @@ Imports HelixPile.Mod_WallResults
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
 
-    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
+    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef P3 As CountryLookup.ProjectModel)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
@@ -24,7 +24,7 @@ Partial Public Class SeismicWallResultCalculator
                 'Left side (default )
                 DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, MySoils, P3)
             Else
-                DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.x + MyW.RES.W, DS, MyB, MySoils, P3)
+                DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.XCoordinate + MyW.RES.W, DS, MyB, MySoils, P3)
             End If
         End If
 
@@ -39,14 +39,14 @@ Partial Public Class SeismicWallResultCalculator
         End If
 
 
-        WresultsNDIR = MyW.Nd
+        WresultsNDIR = MyW.NodeCount
 
         'force a higher WpresL and WpresR calc if necessary 
         If ST.EQ_Hexc Then
-            WresultsNDIR = MyW.RES.iExc(MyN)
+            WresultsNDIR = MyW.RES.bb(MyN)
         End If
 
-        iZwallBot = MyW.Nd
+        iZwallBot = MyW.NodeCount
         If ST.EQ_Hexc = True Then
             WresultsNDIR = iZwallBot
             If WresultsNDIR < 0 Then Exit Sub
@@ -74,13 +74,13 @@ Partial Public Class SeismicWallResultCalculator
         kEQ = rMINW / (1.0 - AbsGW)
 
         If DR_SIDE <= 0 Then
-            ZSL = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
+            ZSL = ModMain.Y_Surface(MyW.XCoordinate + MyW.RES.W, ST)
             ZSR = MyW.ReturnBottom
-            iZwallBot = MyW.Nd
+            iZwallBot = MyW.NodeCount
         Else
             Dim tempID As Integer = ST.LeftSurface.GetUpperBound(0)
             iZwallBot = CInt(MyW.ReturnBottom)
-            ZSL = ModMain.Y_Surface(MyW.x, ST)
+            ZSL = ModMain.Y_Surface(MyW.XCoordinate, ST)
         End If
 
 
@@ -90,12 +90,12 @@ Partial Public Class SeismicWallResultCalculator
         If DR_SIDE <= 0 Then
             'Left side (default )   
             Dim tempID As Integer = ST.LeftSurface.GetUpperBound(0)
-            Z = ModMain.Y_Surface(MyW.x, ST)
+            Z = ModMain.Y_Surface(MyW.XCoordinate, ST)
             ELw = ST.WaterData.Z
             ZSL = Z
         Else
             'opposite side (DR_SIDE = 1)
-            Z = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
+            Z = ModMain.Y_Surface(MyW.XCoordinate + MyW.RES.W, ST)
             iLtopEL = MyW.Find_iAtEL(Z)
             ELw = ST.WaterData.PrimaryValue
             ZSR = Z
@@ -131,18 +131,18 @@ Partial Public Class SeismicWallResultCalculator
                 If ST.UseCenterWaterDrawdown AndAlso MyW.RES.EL(i) >= ZSL Then GoTo Continuation
                 'Hydrodynamic pressure, Westergaard
                 Wtype = DynamicWaterPressure(gw, kH, LeftActiveL, preZWL, MyW.RES.EL(i), ModelFromWaterPressureB,
-                                              MyW.WpresL(i, MyN))
+                                              MyW.WaterPressureO(i, MyN))
 
 
                 If OptRecordXML = True Then
                     'record  calculation for latest soil layer in XML file... 
-                    If (layerINDX <> MyW.SpLI(i).SoilIndex(MyN)) Or (i = WresultsNDIR) Or (i = iZwallBot) Then
+                    If (layerINDX <> MyW.ActiveSpringsA(i).SoilIndex(MyN)) Or (i = WresultsNDIR) Or (i = iZwallBot) Then
                         MyXML.Add_SimpleText("Sample hydrodynamic pressure calculation on left side at El. " & Math.Round(MyW.RES.EL(i), 3))
                         Wtype = _
             DynamicWaterPressure(gw, kH, LeftActiveL, preZWL, MyW.RES.EL(i), ModelFromWaterPressureB, _
-                                  MyW.WpresL(i, MyN), MyXML, MyI)
+                                  MyW.WaterPressureO(i, MyN), MyXML, MyI)
 
-                        layerINDX = MyW.SpLI(i).SoilIndex(MyN)
+                        layerINDX = MyW.ActiveSpringsA(i).SoilIndex(MyN)
                         firstOne = True
                     End If
                 End If
@@ -222,17 +222,17 @@ Continuation:
                 'Hydrodynamic pressure, Westergaard
                 Wtype = _
             DynamicWaterPressure(gw, kH, RightActiveL, preZWR, MyW.RES.EL(i), ModelFromWaterPressureB, _
-                                  MyW.WpresR(i, MyN))
+                                  MyW.WaterPressureP(i, MyN))
 
                 If OptRecordXML = True Then
                     'record  calculation for latest soil layer in XML file... 
-                    If (layerINDX <> MyW.SpRI(i).SoilIndex(MyN)) Or (i = WresultsNDIR) Or (i = iZwallBot) Then
+                    If (layerINDX <> MyW.PassiveSpringsA(i).SoilIndex(MyN)) Or (i = WresultsNDIR) Or (i = iZwallBot) Then
                         MyXML.Add_SimpleText("Sample hydrodynamic pressure calculation on right side at El. " & Math.Round(MyW.RES.EL(i), 3))
                         Wtype = _
             DynamicWaterPressure(gw, kH, RightActiveL, preZWR, MyW.RES.EL(i), ModelFromWaterPressureB, _
-                                  MyW.WpresR(i, MyN), MyXML, MyI)
+                                  MyW.WaterPressureP(i, MyN), MyXML, MyI)
 
-                        layerINDX = MyW.SpRI(i).SoilIndex(MyN)
+                        layerINDX = MyW.PassiveSpringsA(i).SoilIndex(MyN)
                         firstOne = True
                     End If
                 End If
@@ -359,7 +359,7 @@ Continuation2:
 
  
     'Return the soil factors calculated with user-defined building code options
-    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByRef nCode As Integer)
+    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByRef nCode As Integer)
 
         Try
 
@@ -387,7 +387,7 @@ Continuation2:
 
     End Sub
 
-    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallResults, ByRef MyST As StageListHelpers.StageSettings, ByRef MyU As Integer)
+    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallAnalysis.WallSolver, ByRef MyST As StageListHelpers.StageSettings, ByRef MyU As Integer)
         'A research article from DURAND E AND MEZOUAR C
         'Earthquake Design of Gravity Wall Including Soil-Structure Interaction: #Case Study in Marrakech, 2009
         'this modification is appropriate for Moroccan Construction practices
@@ -430,7 +430,7 @@ Continuation2:
         MyST.EQ_az = Math.Round(MyST.EQ_az, 3)
 
     End Sub
-    Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByVal SoilType As String) As Double
+    Public Shared Function DM08_EQ_a(ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef MyU As Integer, ByVal SoilType As String) As Double
         'use soil type and wall height to determine 'a' coefficient
         Dim Hwall As Double 
         DM08_EQ_a = 1.0
@@ -438,7 +438,7 @@ Continuation2:
         Try
             ' Wall height runs from the ground surface to the wall tip (Top - L), with a minimum
             ' of 1 unless the user supplies a custom height.
-            Hwall = ModMain.Y_Surface(MyW.x, ST) - (MyW.RES.Top - MyW.RES.L)
+            Hwall = ModMain.Y_Surface(MyW.XCoordinate, ST) - (MyW.RES.Top - MyW.RES.L)
             Hwall = Math.Max(Hwall, 1)
             'if user wants to custom-define Hwall...
             If ST.EQ_UseCustomHwall Then Hwall = ST.EQ_Hwall

@@ -51,7 +51,7 @@ Partial Module MOD_DeepCalculator
                 Dim AdditionalOffsetY As Double
 
                 For j As Integer = 0 To PW.RES.Count - 1
-                    Dim R As WallResults = PW.RES(j)
+                    Dim R As WallAnalysis.WallSolver = PW.RES(j)
                     ' The reverse of the wall axis angle, wrapped into 0..2π. Rounding to 4
                     ' decimals also wraps values a hair below 2π. Example: xAxisRAD = 1.5π gives
                     ' 2.5π, which wraps to 0.5π.
@@ -199,7 +199,7 @@ Partial Module MOD_DeepCalculator
             For Each PW As FootingModule.FootingLink In F.FootingLinks
                 i += 1
 
-                For Each R As WallResults In PW.RES
+                For Each R As WallAnalysis.WallSolver In PW.RES
 
                     Dim thX As Double = R.RES.xAxisRAD + Math.PI
                     If Math.Round(thX, 4) >= (2 * Math.PI) Then thX += -(2 * Math.PI)
@@ -513,31 +513,31 @@ Partial Module MOD_DeepCalculator
                 ' Only walls whose normal lies within about 87° of the flow direction (cos > 0.05)
                 ' get uplift. Walls nearly parallel to the flow are skipped.
                 If Math.Cos(dirFlowToStr - normAngle) > 0.05 Then
-                    For Each wr As WallResults In pw.RES
+                    For Each wr As WallAnalysis.WallSolver In pw.RES
 
                         Dim planNodes As New List(Of SlabReinforcement.SlabPoint)
                         ' The ray starts 0.01 along the flow from the result point, and any hit
                         ' matching the point is still removed below.
-                        Dim xs As Double = wr.x + (0.01) * Math.Cos(dirFlowToStr)
-                        Dim ys As Double = wr.y + (0.01) * Math.Sin(dirFlowToStr)
-                        Dim xr As Double = wr.x + (LineForDistribLoading) * Math.Cos(dirFlowToStr)
-                        Dim yr As Double = wr.y + (LineForDistribLoading) * Math.Sin(dirFlowToStr)
+                        Dim xs As Double = wr.XCoordinate + (0.01) * Math.Cos(dirFlowToStr)
+                        Dim ys As Double = wr.YCoordinate + (0.01) * Math.Sin(dirFlowToStr)
+                        Dim xr As Double = wr.XCoordinate + (LineForDistribLoading) * Math.Cos(dirFlowToStr)
+                        Dim yr As Double = wr.YCoordinate + (LineForDistribLoading) * Math.Sin(dirFlowToStr)
 
                         If Path_Segment_Intersect_List(s1, s2, xs, ys, xr, yr, planNodes) Then
 
-                            Dim tempNode As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
+                            Dim tempNode As New SlabReinforcement.SlabPoint With {.X = wr.XCoordinate, .Y = wr.YCoordinate}
                             Call NodeListRemoveMatchingPlanNodes(planNodes, tempNode)
 
                             If planNodes.Count > 0 Then
 
-                                tempNode = New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
+                                tempNode = New SlabReinforcement.SlabPoint With {.X = wr.XCoordinate, .Y = wr.YCoordinate}
                                 ' The uplift load runs from this result point to the nearest
                                 ' remaining crossing. The wall result closest to that crossing
                                 ' supplies the far-end value.
                                 Dim indexMIN As Integer = tempNode.FindClosestPlanNodeIndex(planNodes)
-                                Dim wrF As WallResults = ReturnClosestWallResultToNode3D(planNodes(indexMIN), F)
+                                Dim wrF As WallAnalysis.WallSolver = ReturnClosestWallResultToNode3D(planNodes(indexMIN), F)
                                 If wrF IsNot Nothing Then
-                                    Dim node3DFu As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
+                                    Dim node3DFu As New SlabReinforcement.SlabPoint With {.X = wr.XCoordinate, .Y = wr.YCoordinate}
                                     Dim wLL As LinearLoad = CType(GenerateUpliftLinearWaveLoad(wr, wrF, node3DFu, planNodes(indexMIN), F.IsActive), LinearLoad)
                                     If wLL IsNot Nothing Then upliftLoads.Add(wLL)
                                 End If
@@ -557,7 +557,7 @@ Partial Module MOD_DeepCalculator
         ''' Returns the wall result nearest in plan to n, or Nothing when there are no walls or
         ''' results. With `&lt;=`, a later result wins a tie.
         ''' </summary>
-        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As FootingModule.Footing) As WallResults
+        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As FootingModule.Footing) As WallAnalysis.WallSolver
             If F.FootingLinks Is Nothing Then Return Nothing
             If F.FootingLinks.Count = 0 Then Return Nothing
 
@@ -569,9 +569,9 @@ Partial Module MOD_DeepCalculator
             For Each pw As FootingModule.FootingLink In F.FootingLinks
                 indexOP += 1
                 indexOR = -1
-                For Each wr As WallResults In pw.RES
+                For Each wr As WallAnalysis.WallSolver In pw.RES
                     indexOR += 1
-                    Dim nn As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
+                    Dim nn As New SlabReinforcement.SlabPoint With {.X = wr.XCoordinate, .Y = wr.YCoordinate}
                     Dim DistR As Double = Node_DistancePlan(n, nn)
                     If DistR <= OptDist Then
                         IndexPointOP = indexOP
@@ -592,7 +592,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds one type 28 load between n1 and n2 with one entry per IsActive stage. Stages
         ''' without values keep default parameters. Returns Nothing if no stage has uplift.
         ''' </summary>
-        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallResults, ByRef w2 As WallResults, ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef IsActive() As Boolean) As Object
+        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallAnalysis.WallSolver, ByRef w2 As WallAnalysis.WallSolver, ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef IsActive() As Boolean) As Object
             Dim NewLL As New LinearLoad
 
             NewLL.ForceType = 0
@@ -603,7 +603,7 @@ Partial Module MOD_DeepCalculator
             NewLL.Type = 28
             NewLL.IsSameAllStages = False
             NewLL.Stages.Clear()
-            NewLL.Spacing = w1.S
+            NewLL.Spacing = w1.Spacing
 
             Dim hasLoad As Boolean
             For i As Integer = 0 To IsActive.GetUpperBound(0)
@@ -613,12 +613,12 @@ Partial Module MOD_DeepCalculator
                     Dim k1 As Integer = w1.GetNd()
                     Dim k2 As Integer = w2.GetNd()
 
-                    If w1.uWaveL(k1, i) <> 0 Or w2.uWaveL(k2, i) <> 0 Then
+                    If w1.WaveLoad(k1, i) <> 0 Or w2.WaveLoad(k2, i) <> 0 Then
                         ldPar.IsActive = IsActive(i)
                         ' Both ends are negated and scaled by w1's spacing. Example: uWaveL = 2, S
                         ' = 0.5 gives q = -1.
-                        ldPar.StartValue = -w1.uWaveL(k1, i) * (w1.S)
-                        ldPar.EndValue = -w2.uWaveL(k2, i) * (w1.S)
+                        ldPar.StartValue = -w1.WaveLoad(k1, i) * (w1.Spacing)
+                        ldPar.EndValue = -w2.WaveLoad(k2, i) * (w1.Spacing)
                         hasLoad = True
                     End If
 
@@ -648,7 +648,7 @@ Partial Module MOD_DeepCalculator
             For Each pw As FootingModule.FootingLink In F.FootingLinks
                 jW = -1
                 x += 1
-                For Each wr As WallResults In pw.RES
+                For Each wr As WallAnalysis.WallSolver In pw.RES
                     jW += 1
                     Dim sp As slabSpring = Global.HelixPile.MOD_DeepCalculator.DeepCalculatorSimple.GenerateSoilSlabSpringForWallresult(MyN, wr, 0, SL, nST)
                     If sp IsNot Nothing Then
