@@ -134,7 +134,7 @@ Partial Public Class FormMainNew
 
                                 relink = True
                             ElseIf ItemIndex = 1 Then
-                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.a = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.PrimaryValue = MouseY
                                 MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
 
                                 relink = True

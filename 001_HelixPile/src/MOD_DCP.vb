@@ -265,7 +265,7 @@ Module MOD_DCP
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-                                               ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
+                                               ByRef SPA As SptAnalysis.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
                                                ByRef UseCustomLineMode As Boolean,
@@ -324,13 +324,13 @@ Module MOD_DCP
                 ' 30000/2.6 ≈ 11538.
                 G = E / (2 * (1 + MySL.PoissonRatio))
                 EcumV += E : GmodCum += G
-                LamN10(i) = SPA.Lamda_Ave(MySL.SoilType)
+                LamN10(i) = SPA.ParameterA(MySL.SoilType)
                 ' Unit bearing per sample = soil-type factor × N10 × SPA.Lamda.
-                Ed(i) = LamN10(i) * N10(i) * SPA.Lamda
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), GeometryHelpers.GREEK_Lamda, "soil", "N", "SPT", GeometryHelpers.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Ed(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
+                Ed(i) = LamN10(i) * N10(i) * SPA.UnitFactor
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), GeometryHelpers.GREEK_Lamda, "soil", "N", "SPT", GeometryHelpers.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.UnitFactor, 4), Math.Round(Ed(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
                 ' The user's cap replaces the estimate only when it is lower.
-                If SPA.UseQmax(MySL.SoilType) = True Then
+                If SPA.CapQmaxFlag(MySL.SoilType) = True Then
                     If SPA.Qmax(MySL.SoilType) < Ed(i) Then
                         MyXL.Add_SimpleEqual("q", "depth.SOIL", Math.Round(SPA.Qmax(MySL.SoilType), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " limited by user settings")
                         Ed(i) = SPA.Qmax(MySL.SoilType)
@@ -366,7 +366,7 @@ Module MOD_DCP
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-                                               ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
+                                               ByRef SPA As SptAnalysis.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
                                                ByRef UseCustomLineMode As Boolean,

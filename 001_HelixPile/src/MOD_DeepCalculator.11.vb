@@ -27,7 +27,7 @@ Partial Module MOD_DeepCalculator
             If FoundB <= 0 Then Return Nothing
             Dim Kair As Double = B * FoundB / 24.0
             Dim Kwall As Double = B * FoundB * 0.6 / 3.0
-            Dim Rot As Double = w.RES.xAxisRAD
+            Dim Rot As Double = w.RES.Thickness
             Dim TX As New List(Of Double)
             Dim TY As New List(Of Double)
             Dim tKx As New List(Of Double)
@@ -186,7 +186,7 @@ Partial Module MOD_DeepCalculator
             Dim ELthrust As Double = w.TotalForceMomentCenter(MyN, False, 0)
             ' A thrust of 50 acting at 3.0 with ELbase 2.0 gives Mbase = 50.
             Dim Mbase As Double = pth * (ELthrust - ELbase)
-            Dim Rot As Double = w.RES.xAxisRAD
+            Dim Rot As Double = w.RES.Thickness
             Dim l As Double = Math.Cos(Rot)
             Dim m As Double = Math.Sin(Rot)
             Return New SlabPointLoad(pth * l,
@@ -219,7 +219,7 @@ Partial Module MOD_DeepCalculator
             Next
         End Sub
         Public Shared Sub PassWallResultPressuresFromSlabSpringReaction(ByRef MyN As Integer, ByRef w As WallAnalysis.WallSolver, ByRef v As slabSpring)
-            Dim Rot As Double = w.RES.xAxisRAD
+            Dim Rot As Double = w.RES.Thickness
             ' The curve was shifted by the at-rest thrust, so FKo is added back along the wall
             ' axis to get the total soil force.
             Dim Vx As Double = v.Rx(MyN) + (v.FKo(MyN) * Math.Cos(Rot))
@@ -307,11 +307,11 @@ Partial Module MOD_DeepCalculator
 
             Dim xx As Boolean = True
 
-            If Math.Cos(w.RES.xAxisRAD) < 0.0 Then xx = False
+            If Math.Cos(w.RES.Thickness) < 0.0 Then xx = False
             Dim SurfaceAngle As Double = ModMain.SurfaceAngle_AtX(MyN, DS.Stages(MyN), xx, w.RES.x)
             ' Slope counts in proportion to the axis x component: 0.2 rad on an axis at 60 degrees
             ' becomes 0.1, and an axis along y sees none.
-            SurfaceAngle *= Math.Abs(Math.Cos(w.RES.xAxisRAD))
+            SurfaceAngle *= Math.Abs(Math.Cos(w.RES.Thickness))
             For y As Integer = 0 To w.NodeCount()
                 ' Only the left springs are set here.
                 If w.ActiveSpringsA(y).IsActive(MyN) = True Then SetSoilSpringActiveAtRestPassive(MyN, SurfaceAngle, DS.Stages(MyN), w.ActiveSpringsA(y))

@@ -221,7 +221,7 @@ Partial Module MOD_DeepCalculator
                 ' Uses the axis of the first wall result when there is one. Otherwise it takes the
                 ' angle from N1 to N2 less 90 degrees.
                 If (PW.RES.Count > 0) Then
-                    BFANG = PW.RES(0).RES.xAxisRAD
+                    BFANG = PW.RES(0).RES.Thickness
                 Else
                     BFANG = FindAnglefromX(PW.N1, PW.N2) - Math.PI / 2.0#
                 End If

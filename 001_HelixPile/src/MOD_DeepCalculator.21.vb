@@ -222,7 +222,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallAnalysis.WallSolver) As Double
             Dim THETArad As Double  'Rotation in xAxis
-            THETArad = Wres.RES.xAxisRAD
+            THETArad = Wres.RES.Thickness
             Return Calculate_SZ3D_AtPoint(MyN, P3.FoundationElements, P3.Footings, DS.LineLoads, DS.Surcharges, x, y, z, v, DS.Stages(MyN), Wres, DS, tempUserCode, qPERMcalculated, IncludeFieldSurchargesB, P3, THETArad)
 
         End Function

@@ -29,7 +29,7 @@ Partial Module MOD_DeepCalculator
                     ' pass.
                     If FT(i).IsActive(MyN) Then
                         'factor     
-                        TempFactor = LoadFactor_Footing(MyN, FT(i), i, DS, ST, tempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, FT(i).ReturnTransformedCenterCoord(MyW.XCoordinate, MyW.YCoordinate, Deg(MyW.RES.xAxisRAD), MyN).X)
+                        TempFactor = LoadFactor_Footing(MyN, FT(i), i, DS, ST, tempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, FT(i).ReturnTransformedCenterCoord(MyW.XCoordinate, MyW.YCoordinate, Deg(MyW.RES.Thickness), MyN).X)
                         'horizontal stress
                         TempSXfooting = Calc_SX3D_Footing_AtPoint(MyN, FT(i), ST, x, y, z, IgnoreSide, THETArad, MyW, v, TempFactor, tempWarningMindlin, DS, P3)
                     End If

@@ -253,7 +253,7 @@ Partial Module MOD_DeepCalculator
             If F.AverageLoad(MyIndex) = False Then
                 'non-averaged load.
 
-                If MyW.RES.xAxisRAD = 0 Then
+                If MyW.RES.Thickness = 0 Then
                     If F.CenterX <= MyW.RES.X Then
                         sgn = 1
                         posH = MyW.RES.X
@@ -265,7 +265,7 @@ Partial Module MOD_DeepCalculator
                     Dim VV As New DeepExLink.Vertex
                     ' For a rotated wall, the footing's X is first transformed into the wall's
                     ' axis, with the angle passed in degrees.
-                    If F.GetTransformedCoordinates(MyW.RES.X, MyW.YCoordinate, DEG(MyW.RES.xAxisRAD)).X <= MyW.RES.X Then
+                    If F.GetTransformedCoordinates(MyW.RES.X, MyW.YCoordinate, DEG(MyW.RES.Thickness)).X <= MyW.RES.X Then
                         sgn = 1
                         posH = MyW.RES.X
                         WallDepthAtPileLocationY = MyW.RES.Y

@@ -50,7 +50,7 @@ Partial Module MOD_DesignSection
         MOD_3D_Project.DesignSections(0).WriteAllCPTrecordsToXML(x)
 
         MOD_3D_Project.DesignSections(0).WriteAllDCPrecordsToXML(x)
-        SPT_Analysis_Settings.WriteToXML(x, "All")
+        SptAnalysis.Analysis.WriteToXML(x, "All")
         Dim ps As New FailureCriteria.CriterionSettings
         ps.WritePileSettlementAcceptanceToXML(x, PileSettlementCriteria, "PileSettlementCriteria")
 
@@ -102,7 +102,7 @@ Partial Module MOD_DesignSection
         MOD_LoadTest.LoadTestRecords = Nothing
         CountryLookup.Project3D.GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
-        SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
+        SptAnalysis.Analysis = New SptAnalysis.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
         CodeTables.PileHandler = New CodeTables.FactorTable
         Dim pilesettlementcrit As New FailureCriteria.CriterionSettings
         Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
@@ -219,7 +219,7 @@ line22:
                     Case "SPT_Bearing_Analysis"
 
                         xL = xe.ChildNodes(i)
-                        SPT_Analysis_Settings.ReadFromXML(xL)
+                        SptAnalysis.Analysis.ReadFromXML(xL)
 
                     Case "PileSettlementCriteria"
 

@@ -18,7 +18,7 @@ Module MOD_FloodLoads
                                                              ByRef StructureWidth As Double,
                                                              ByRef ClearDistanceBetweenElements As Double, ByRef FlowDirectionRAD As Double, ByRef LongDirectionToFlow As Boolean)
 
-            Dim cosW As Double = Math.Cos(FlowDirectionRAD - Wres.RES.xAxisRAD)
+            Dim cosW As Double = Math.Cos(FlowDirectionRAD - Wres.RES.Thickness)
             ' Only faces whose x-axis lies within 90 degrees of the flow direction are loaded. A
             ' face turned away from the flow exits here with no report lines. At exactly 90
             ' degrees cosW is 0, the method carries on, and every velocity comes out 0.

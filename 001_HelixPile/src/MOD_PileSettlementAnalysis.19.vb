@@ -245,12 +245,12 @@ Partial Module MOD_PileSettlementAnalysis
                     MyXL.Add_SimpleText("Calculate plate bearing capacity with simplified SPT method")
                     ' DS1.SPTindex must point into SPT_Records. The Texas cone branch uses the
                     ' same record.
-                    Q = CalculatePlateCapGEO_ULT_SPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
+                    Q = CalculatePlateCapGEO_ULT_SPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), SptAnalysis.Analysis, QT, MyXL, MyDES, HA, P3)
 
 'Texas Cone
                 ElseIf HA.BearingCapEquation = 7 Then
                     MyXL.Add_SimpleText("Calculate plate bearing capacity with Texas DOT Cone method")
-                    Q = CalculatePlateCapGEO_ULT_TexasCone(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
+                    Q = CalculatePlateCapGEO_ULT_TexasCone(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), SptAnalysis.Analysis, QT, MyXL, MyDES, HA, P3)
                 End If
 
             End If
@@ -259,7 +259,7 @@ Partial Module MOD_PileSettlementAnalysis
             'DCP
             If HA.BearingCapEquation = 9 Then
                 If DS1.DCP_Index >= 0 AndAlso DS1.DCP_Index <= P3.DCP_Records.Count - 1 Then
-                    Q = CalculatePlateCapGEO_ULT_DCP(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.DCP_Records(DS1.DCP_Index), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
+                    Q = CalculatePlateCapGEO_ULT_DCP(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.DCP_Records(DS1.DCP_Index), SptAnalysis.Analysis, QT, MyXL, MyDES, HA, P3)
                 End If
             End If
 

@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' GEOTECHNICAL capacity ULTIMATE (line to line mode not implemented yet)
         ''' </summary>
-        Function CalculatePlateCapGEO_ULT_SPT(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SptAnalysis.BoringRecord, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As CountryLookup.ProjectModel) As Double
+        Function CalculatePlateCapGEO_ULT_SPT(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SptAnalysis.BoringRecord, ByRef SPTbearingAssume As SptAnalysis.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As CountryLookup.ProjectModel) As Double
             ' Q1T is cleared first so that the tension result never carries over a value from an
             ' earlier plate.
             Q1T = 0.0#
@@ -122,7 +122,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' GEOTECHNICAL capacity ULTIMATE (line to line mode not implemented yet)
         ''' </summary>
-        Function CalculatePlateCapGEO_ULT_TexasCone(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SptAnalysis.BoringRecord, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As CountryLookup.ProjectModel) As Double
+        Function CalculatePlateCapGEO_ULT_TexasCone(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.AnalysisOptions, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SptAnalysis.BoringRecord, ByRef SPTbearingAssume As SptAnalysis.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As CountryLookup.ProjectModel) As Double
             Q1T = 0.0#
             Dim MySl As New EarthPressure.SoilLayer2
             Dim c As Double

@@ -37,7 +37,7 @@ Partial Module MOD_Seismic
 
                 Dim ANGLE_NODE1 As Double = GeometryHelpers.FindAnglefromX(
                                             ST.EQ_ax, ST.EQ_ay, 0, 0)
-                Dim ANGLE_WALL As Double = MyW.RES.xAxisRAD
+                Dim ANGLE_WALL As Double = MyW.RES.Thickness
                 Rotate_Coordinates(ST.EQ_ax, ST.EQ_ay, 0, 0, ANGLE_WALL - ANGLE_NODE1)
 
 

@@ -53,7 +53,7 @@ Partial Module MOD_WavePressures
 
             ' The sign of Cos_a picks the side. For example, a 30° wave on a wall whose axis is 0
             ' rad gives Cos_a ≈ 0.866, which counts as the left side.
-            Dim Cos_a As Double = Math.Cos(angleLeft - Wres.RES.xAxisRAD)
+            Dim Cos_a As Double = Math.Cos(angleLeft - Wres.RES.Thickness)
 
             ' Rounded |Cos_a| of 0.1 or less means the wave is within about 6 degrees of
             ' perpendicular to the wall axis (acos 0.1 ≈ 84.3°). Such waves are treated as having

@@ -261,7 +261,7 @@ Partial Module ModMain
         ResetProjectInfo(MOD_3D_Project.GeneralInfo, MyU2 + 1)
 
         Try
-            SPT_Analysis_Settings.ModifyUnits(U)
+            SptAnalysis.Analysis.ModifyUnits(U)
         Catch ex As Exception
         End Try
         Try

@@ -4,7 +4,6 @@ Module WallAnalysis3
 
         Public X As Double
         Public Y As Double
-        Public xAxisRAD As Double
         Public W As Double
         Public Top As Double
         Public Bot As Double

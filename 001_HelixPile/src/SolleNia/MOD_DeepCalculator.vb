@@ -55,7 +55,7 @@ Partial Module MOD_DeepCalculator
                     ' The reverse of the wall axis angle, wrapped into 0..2π. Rounding to 4
                     ' decimals also wraps values a hair below 2π. Example: xAxisRAD = 1.5π gives
                     ' 2.5π, which wraps to 0.5π.
-                    Dim thX As Double = R.RES.xAxisRAD + Math.PI
+                    Dim thX As Double = R.RES.Thickness + Math.PI
                     If Math.Round(thX, 4) >= (2 * Math.PI) Then thX += -(2 * Math.PI)
 
                     Dim nodeColl As New List(Of SlabReinforcement.SlabPoint)
@@ -201,7 +201,7 @@ Partial Module MOD_DeepCalculator
 
                 For Each R As WallAnalysis.WallSolver In PW.RES
 
-                    Dim thX As Double = R.RES.xAxisRAD + Math.PI
+                    Dim thX As Double = R.RES.Thickness + Math.PI
                     If Math.Round(thX, 4) >= (2 * Math.PI) Then thX += -(2 * Math.PI)
 
                     Dim nodeColl As New List(Of SlabReinforcement.SlabPoint)
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
                     If F.IsActive(k) Then
 
                         'THE COS NEEDS TO BE APPLIED ON CONTROLLED LOADS IN ONE DIRECTION n>=-s
-                        Dim cosWallResult As Double = Math.Cos(F.SectionStations(k) - p.RES(i).RES.xAxisRAD)
+                        Dim cosWallResult As Double = Math.Cos(F.SectionStations(k) - p.RES(i).RES.Thickness)
                         Dim cosDir As Double = 1
                         If cosWallResult < 0 Then cosDir = -1
 
