@@ -8,7 +8,7 @@ Module MOD_FloodLoads
         ''' MyN. It writes each step to the report and adds the factored pressures to either the
         ''' wave or the flow pressure arrays.
         ''' </summary>
-        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef tempCASE As SoilCodeCase,
+        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallAnalysis.WallSolver, ByRef tempCASE As SoilCodeCase,
                                                              ByVal Standardize As Boolean,
                                                              ByVal StandardFactor As Double,
                                                              ByVal AddToWavePressures As Boolean,
@@ -18,7 +18,7 @@ Module MOD_FloodLoads
                                                              ByRef StructureWidth As Double,
                                                              ByRef ClearDistanceBetweenElements As Double, ByRef FlowDirectionRAD As Double, ByRef LongDirectionToFlow As Boolean)
 
-            Dim cosW As Double = Math.Cos(FlowDirectionRAD - Wres.RES.xAxisRAD)
+            Dim cosW As Double = Math.Cos(FlowDirectionRAD - Wres.RES.Thickness)
             ' Only faces whose x-axis lies within 90 degrees of the flow direction are loaded. A
             ' face turned away from the flow exits here with no report lines. At exactly 90
             ' degrees cosW is 0, the method carries on, and every velocity comes out 0.
@@ -210,7 +210,7 @@ Module MOD_FloodLoads
                             ' Wave pressures are accumulated with +=, so wave loads already stored
                             ' for this stage are kept. The flow branch below overwrites with =
                             ' instead.
-                            Wres.uWaveL(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.WaveLoad(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
 
@@ -223,7 +223,7 @@ Module MOD_FloodLoads
 
                     For i As Integer = 0 To IndexTo
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
-                            Wres.uWaveR(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.LoadZ(i, MyN) += FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 End If
@@ -240,7 +240,7 @@ Module MOD_FloodLoads
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
                             ' This is an assignment, not a sum. Nodes inside the water column lose
                             ' any earlier flow load, and nodes outside it keep whatever was there.
-                            Wres.uFlowL(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.WaveAa(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 ElseIf SideToCheck = 1 Then
@@ -253,7 +253,7 @@ Module MOD_FloodLoads
 
                     For i As Integer = 0 To IndexTo
                         If Wres.RES.EL(i) <= WaterDepth And Wres.RES.EL(i) >= GroundEL Then
-                            Wres.uFlowR(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
+                            Wres.SeismicAb(i, MyN) = FloodPressures(i) * FloodWallFactor + V2k(i) * FS2
                         End If
                     Next
                 End If
