@@ -666,4 +666,9 @@ Module BracingModel
 #End Region
     End Class
 #End Region
+
+    ' Support kinds that FindSupportTypeAtX returns. No file gives the number of the one used here.
+    Public Enum anchorNailType
+        Injected
+    End Enum
 End Module

@@ -665,7 +665,7 @@ Friend Class ConcreteOctaSec
         Dim convX As Double = MOD_3D_Project.GeneralInfo().ConvDX
         ' International units scale E by 1/ConvDX², while other systems use ConvE. The same factor
         ' converts strengths, since both are stresses.
-        If MOD_3D_Project.GeneralInfo().UnitSystem = UnitsType.International Then
+        If MOD_3D_Project.GeneralInfo().UnitSystem = eUnitSystem.International Then
             convE = 1 / (MOD_3D_Project.GeneralInfo().ConvDX) ^ 2
         Else
             convE = MOD_3D_Project.GeneralInfo().ConvE

@@ -761,4 +761,23 @@ line1:
 
     End Class
 
+
+    ' Section and weld codes the connection layout compares with. No file gives their numbers:
+    ' the members are numbered in the order the callers here use them.
+    Public Enum WalerSectionTypes
+        SHSmm
+    End Enum
+    Public Enum enSectionType
+        ImportFromSapDatabaseFile
+    End Enum
+    Public Enum WeldStrutIndexLocation
+        WaleToWale
+        WaleWebTop
+        WaleBearingPlate
+        WaleElevationLocation
+    End Enum
+    Public Enum SteelSectionType
+        hh
+        CHS
+    End Enum
 End Module

@@ -1015,9 +1015,9 @@ Partial Public Class DxLinkWrapperClass
             Dim txtHtTextConverted As Double = txtHt * conversionScaleT
             Dim unitText As String
             Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
-                Case UnitSystemType.Metric
+                Case eUnitSystem.Metric
                     unitText = "Zm"
-                Case UnitSystemType.Imperial
+                Case eUnitSystem.IMP
                     unitText = "Zf"
                 Case Else
                     unitText = "Z"

@@ -374,4 +374,15 @@ Partial Public Class FRM_Main
         HeadDesignLoad = AnalysisType.Push
         Combined = AnalysisType.Dynamic
     End Enum
+
+    ' The deep foundation analysis modes (DeepFNDanalysisMode) and model types (ModelType) that the
+    ' results ribbon tells apart. No file gives their numbers: numbered in the order used here.
+    Public Enum AnalysisModeFNDN
+        SSI_
+        StrFEMinterface
+    End Enum
+    Public Enum FEModel
+        SSI_FEM_Cmd
+        External_FEM
+    End Enum
 End Class

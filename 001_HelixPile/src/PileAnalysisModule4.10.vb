@@ -397,4 +397,9 @@ Partial Module PileAnalysisModule4
 
     End Class
 
+
+    ' Distributed load shapes. No file gives the number of the one used here.
+    Public Enum ES_DistributedLoadType
+        trapezoidal
+    End Enum
 End Module

@@ -515,4 +515,9 @@ Partial Friend Module PileAnalysisModule4
 
     End Class
 
+
+    ' Pile cross-section kinds. No file gives the number of the one used here.
+    Public Enum eCSType
+        Massive_Section
+    End Enum
 End Module

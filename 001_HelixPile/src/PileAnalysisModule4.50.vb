@@ -452,4 +452,15 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
     End Class
+
+    ' Footing pile group options. No file gives their numbers: numbered in the order used here.
+    Public Enum FootingVerticalGroupMode
+        LinearTransfer
+        SimpleNumerical
+        PoulosApproximate
+    End Enum
+    Public Enum Shapes3D_constants
+        Shape3D_ExternalCasing
+        Shape3D_Empty
+    End Enum
 End Module

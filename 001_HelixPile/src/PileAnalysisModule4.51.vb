@@ -498,4 +498,11 @@ Partial Module PileAnalysisModule4
 
     End Class
 
+
+    ' How a pile section is checked. No file gives the numbers: numbered in the order used here.
+    Public Enum enumSectionInterpreter
+        Steel
+        Concrete
+        BeamULS
+    End Enum
 End Module

@@ -337,4 +337,10 @@ Partial Module PileAnalysisModule4
 
     End Class
 
+
+    ' Kinds of model element. No file gives their numbers: numbered in the order used here.
+    Public Enum ElementTypes
+        SoilPlug
+        Footing
+    End Enum
 End Module

@@ -371,4 +371,17 @@ Partial Module PileAnalysisModule4
     End Class
 
 
+
+    ' SteelBeamSection.Type codes: the beam library read sets 0 for I sections and 3 for ROUND or
+    ' CIRCLE, and the section sketch draws type 2 as a four-cornered outline.
+    Public Enum BeamSectionTypes
+        WIDE_FLANGE_SECTION = 0
+        RECTANGULAR = 2
+        HSS_ROUND = 3
+    End Enum
+    ' Plug section kinds. No file gives their numbers: numbered in the order used here.
+    Public Enum SectionTypeConstants
+        SHSRS
+        PCPLUG
+    End Enum
 End Module

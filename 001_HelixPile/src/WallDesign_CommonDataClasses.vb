@@ -208,10 +208,10 @@ Partial Friend Module WallDesign
 
             If Version <= oIni.oProVer.ver285 Then
                 Select Case UnitSystem0.UnitSystem
-                    Case UnitSystems.SI_System
+                    Case eUnitSystem.SI
                         Wall.gConc = 25
                         Wall.gSteel = 78.5
-                    Case UnitSystems.English_System
+                    Case eUnitSystem.English
                         Wall.gConc = 3846
                         Wall.gSteel = 12100
                 End Select

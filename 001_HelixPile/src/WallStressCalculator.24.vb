@@ -357,4 +357,17 @@ Partial Module WallStressCalculator
             End If
         End If
     End Sub
+
+    ' Wall kinds and options the wall drawing and checks compare with. No file gives their
+    ' numbers: the members are numbered in the order the callers use them.
+    Public Enum WKT
+        Sheet_Pile_Wall
+        Retaining_Walls_Infill
+    End Enum
+    Public Enum WallNVLType
+        _mesh_based
+    End Enum
+    Public Enum WallShapeTypes
+        _With_BoundaryElement
+    End Enum
 End Module

@@ -694,4 +694,12 @@ NextB:
         Next NW
 
     End Sub
+
+    ' Zone and analysis kinds. No file gives their numbers: numbered in the order used.
+    Public Enum ZType
+        RiverTrainning
+    End Enum
+    Public Enum SoilAnalysisType
+        RetainingWall_Geo_Geo
+    End Enum
 End Module
