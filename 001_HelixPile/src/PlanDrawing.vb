@@ -348,6 +348,39 @@ KZouKZ:
 
 
 
+
+        ''' <summary>
+        ''' The largest support reaction of any stage that the plan's reaction diagrams draw: the start
+        ''' and end forces of the struts and the start force of the anchors (as the support reaction
+        ''' stack reads them). Zero when no support has a force.
+        ''' </summary>
+        Public Shared Function DrawPlan_MaxSupportReaction(ByRef struts As List(Of StrutHelpers.Strut), ByRef anchors As List(Of AnchorModule2.Anchor)) As Double
+            Dim maxReaction As Double = 0
+            If struts IsNot Nothing Then
+                For Each st As StrutHelpers.Strut In struts
+                    If st.MySupport Is Nothing Then Continue For
+                    If st.MySupport.FxST IsNot Nothing Then
+                        For Each f As Double In st.MySupport.FxST
+                            maxReaction = Math.Max(maxReaction, Math.Abs(f))
+                        Next
+                    End If
+                    If st.MySupport.FxEND IsNot Nothing Then
+                        For Each f As Double In st.MySupport.FxEND
+                            maxReaction = Math.Max(maxReaction, Math.Abs(f))
+                        Next
+                    End If
+                Next
+            End If
+            If anchors IsNot Nothing Then
+                For Each an As AnchorModule2.Anchor In anchors
+                    If an.MySupport Is Nothing OrElse an.MySupport.FxST Is Nothing Then Continue For
+                    For Each f As Double In an.MySupport.FxST
+                        maxReaction = Math.Max(maxReaction, Math.Abs(f))
+                    Next
+                Next
+            End If
+            Return maxReaction
+        End Function
     End Class
 
 

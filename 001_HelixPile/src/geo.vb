@@ -16,4 +16,20 @@ Public NotInheritable Class geo
         SiltSand = 4
     End Enum
 
+
+    ''' <summary>
+    ''' Pile type codes of the Nordlund routines (Norlund_DeltaByFriction_for_PileType): 0 closed-end
+    ''' pipe (steel) piles, 1 timber piles, 2 precast concrete piles. The wood and grooved-bottom
+    ''' precast names stand for the timber and precast codes.
+    ''' </summary>
+    Public Enum PileType As Integer
+        Steel_mat_sheet_d = 0
+        Timber_d = 1
+        Wood_d = 1
+        concrete_precast_d = 2
+        concrete_precast_grooveBottom_d = 2
+    End Enum
+
+    ''' <summary>DFRP and DFRC are percents of the friction angle (as the wall friction reads DFRP / 100).</summary>
+    Public Const FACTDR As Double = 100
 End Class
