@@ -489,7 +489,7 @@ Partial Public Class FRM_HelicalPileSupport
                 Me.PlateXmlLabel02.Text = Round(HelX.ImpactEnergy, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                 Me.TableNoteLabel.Text = Round(HelX.ToePenetration(anIndex), 2)
 
-                For i As Integer = 0 To HelX.HelixResults.GetUpperBound(0)
+                For i As Integer = 0 To HelX.MyPlates.GetUpperBound(0)
                     Me.PlateXmlGrid.Rows.Add()
                     Me.PlateXmlGrid.Rows(i).HeaderCell.Value = i + 1
                     Me.PlateXmlGrid.Item(0, i).Value = TextDecoder.Decode("", 62622) + CStr(i + 1)

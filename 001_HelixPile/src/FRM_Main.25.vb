@@ -20,7 +20,7 @@ Partial Public Class FRM_Main
         If CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic And CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
             If CountryLookup.Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.SSI_FEM_Cmd Then
                 If CountryLookup.Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.SSI_ Then
-                    copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).Results.PileProfiles(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).Results.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+                    copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).Results.StressPoints(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).Results.StressPoints(stageidx).PYpileRESDyn(DynamicTimestepComboBox.SelectedIndex))
                     Call refreshViews()
                 ElseIf CountryLookup.Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.StrFEMinterface Then
                     If DynamicTimestepComboBox.SelectedIndex > -1 Then

@@ -477,7 +477,7 @@ Partial Public Class FormMainNew
 
             'draw torque graph
             Try
-                If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
+                If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.TorqueIsCalculated Then
                     Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
                     CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
                 End If

@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.ShaftIsGrouted = True And HP.ShaftGroutLimitLength = True Then SinglePerimDref = True
             If H.HasExternalPipe = True Then SinglePerimDref = True
             If H.HasExternalRC = True Then SinglePerimDref = True
-            If HP.GeneralType = Helical_Pile.HelicalAnchorGeneralType.HelicalAnchor_SDA Then
+            If HP.GeneralType = MODGlobal.HPgeneralType.HelicalPile Then
                 If HP.MyFins IsNot Nothing Then
                     If HP.MyFins.Count > 0 Then
                         SinglePerimDref = True

@@ -161,7 +161,7 @@ Partial Module ReportModule
 
                             End If
 
-                            If designSection.Anchors3(k).Results.OriginalLateralLoading IsNot Nothing Then
+                            If designSection.Anchors3(k).Results.Zdepth IsNot Nothing Then
                                 designSection.Anchors3(k).Results.GenerateDepthCapacityTable(tableData, designSection.Anchors3(k).Pile)
                                 ReDim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1)))
                                 For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)

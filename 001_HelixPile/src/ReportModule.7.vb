@@ -209,7 +209,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                             End If
 
                             If sect.Stages(1).GeneralInfo.PerformDepthAnalysis AndAlso
-                               sect.Anchors3.Item(id).Results.DepthCapacityResults IsNot Nothing Then
+                               sect.Anchors3.Item(id).Results.Zdepth IsNot Nothing Then
 
                                 sect.Anchors3.Item(id).Results.GenerateDepthCapacityTable(outTable_z, sect.Anchors3.Item(id).Pile)
 

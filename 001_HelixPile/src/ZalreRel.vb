@@ -784,7 +784,7 @@ ERROR_eval:
 
             ' Soil layers come from the boring at the box's mid-x. Layer indices run from 1 to
             ' Nlayers, and each layer elevation becomes a flat surface.
-            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Soils)
+            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Sleeves)
             For k = 1 To bor.Nlayers
                 systematicFEMmodel.soilLayers.Add(systematicFEMmodel.createSurfacePlainStrainConstant(bor.EL(k)))
             Next
@@ -815,7 +815,7 @@ ERROR_eval:
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
 
-            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Soils)
+            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Sleeves)
             For k = 1 To bor.Nlayers
                 systematicFEMmodel.soilLayers.Add(systematicFEMmodel.createSurfacePlainStrainConstant(bor.EL(k)))
             Next
