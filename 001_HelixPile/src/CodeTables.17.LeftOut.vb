@@ -374,15 +374,6 @@ Partial Module CodeTables
                 Kaxial_ShaftNH = ((Kaxial_ShaftNH * CountryLookup.NonHelicalSections(pileIndolder).E) * u.Ratio) / (Ltot * u.Scale)
             End If
         End Function
-        Public Function Kaxial_NH(ByRef NHsp As Object, ByRef dsn As CountryLookup.ProjectModel, ByRef Ltot As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef pileIndolder As Integer, Optional ByVal isCapacity As Boolean = False, Optional ByVal FireLoad As Single = 1) As Double
-            Dim hj As New SectionModule.ConcreteSection(1)
-            If isCapacity Then
-                hj = NHsp.GetEA(True, FireLoad)
-            Else
-                hj = NHsp.GetEA()
-            End If
-            Return (hj.GetEA(GeneralInfo, pileIndolder, dsn) / (Ltot * GeneralInfo.Scale))
-        End Function
         Public Function calculateCost() As Double
             If Not IsHelical() Then
                 calculateCostNH()

@@ -119,8 +119,8 @@ Friend Module FootingPileAnalysis
 
             'Calculates effect of pile "a" on "B" in lateral direction of pile group, where alpha_sngrp is the angle of the pile group one positive X-axis
 
-            Dim ab As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), h, i.ExtraSettings, i.NonHelicalSections) * d
-            Dim bb As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), h, i.ExtraSettings, i.NonHelicalSections) * d
+            Dim ab As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), h) * d
+            Dim bb As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), h) * d
 
             Dim c1 As Double = GeometryHelpers.Area_InteresectionCircles(ab, bb, a.X, a.Y, b.X, b.Y)
             If c1 = BinaryResources.GetDouble(8) Then Return BinaryResources.GetDouble(8)
@@ -154,8 +154,8 @@ Friend Module FootingPileAnalysis
 
             'Calculates mutual effect of 1st pile "a" on 2nd piles "B" oriented along the local direction of the pile group, where alpha_sngrp is the angle of the pile group with positive X-axis
 
-            Dim j As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), i) * d * BinaryResources.GetDouble(11)
-            Dim k As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), i) * d * BinaryResources.GetDouble(11)
+            Dim j As Double = a.GetDiameterBasic(BinaryResources.GetInt(1), i.GeneralInfo) * d * BinaryResources.GetDouble(11)
+            Dim k As Double = b.GetDiameterBasic(BinaryResources.GetInt(1), i.GeneralInfo) * d * BinaryResources.GetDouble(11)
 
             Dim l As Double = Math.Sqrt((b.X - a.X) ^ BinaryResources.GetDouble(11) + (b.Y - a.Y) ^ BinaryResources.GetDouble(11)) 'Distance of 2nd pile center from 1st pile center
             If l < BinaryResources.GetDouble(17) * j Then Return BinaryResources.GetInt(1)

@@ -95,7 +95,7 @@ Partial Module PileAnalysisModule4
             cpts.PYpileRES(cp).VcapTOPYY = cpts.PYpileRES(cp).VcapBOTYY
 
             cpts.PYpileRES(cp).VcapTOP = cpts.PYpileRES(cp).VcapBOT
-            cpts.PYpileRES(cp).VcapTOP_XX = cpts.PYpileRES(cp).VcapTOPYY
+            cpts.PYpileRES(cp).VcapYY = cpts.PYpileRES(cp).VcapTOPYY
             If cpts.PYpileRES(cp).VcapXX <> 0 Then
                 cpts.PYpileRES(cp).StressCheckV = Abs(Points(0).ShearX) / cpts.PYpileRES(cp).VcapXX
             Else

@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
             For kk As Integer = 0 To LeadPile.Z.GetUpperBound(0)
                 'check axial
                 If LeadPile.FRADIAL(kk).P Is Nothing = False Then
-                    LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.FRADIAL(kk), LeadPile.PYpileRES(kk).Paxial)
+                    LeadPile.PYpileRES(kk).Fradial = ReturnYatP(LeadPile.FRADIAL(kk), LeadPile.PYpileRES(kk).Paxial)
 
                     Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.NHsectionID(kk))
                     Unity = CType(SC.GeosyntheticStrengthMode, Integer)
@@ -134,7 +134,7 @@ Partial Module PileAnalysisModule4
                         Dim PHIfs As Double = g.SoilLayerData.ReturnRfactor()
                         Dim Pult As Double = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC) '  kilonewtons
                         TultGEOSYNTHETIC *= PHIfs
-                        LeadPile.PYpileRES(kk).StressCheckP = LeadPile.PYpileRES(kk).Yaxial / TultGEOSYNTHETIC
+                        LeadPile.PYpileRES(kk).StressCheckP = LeadPile.PYpileRES(kk).Fradial / TultGEOSYNTHETIC
                         Dim Pcap = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC)
                         LeadPile.PYpileRES(kk).Pcap = Pcap
                         MinPcap = Math.Min(MinPcap, Pcap)

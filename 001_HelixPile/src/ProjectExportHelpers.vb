@@ -2288,7 +2288,7 @@ Module ProjectExportHelpers
             If fdHolo.Piles.Count > 0 Then
                 For vpoles As Integer = 0 To fdHolo.Piles.Count - 1
                     Dim polItem As New WallItemDx
-                    polItem.Dimension.x = fdHolo.Piles(vpoles).Element.Pile.GetDiameterBasic(0, CountryLookup.Project3D)
+                    polItem.Dimension.x = fdHolo.Piles(vpoles).Element.Pile.GetDiameterBasic(0, CountryLookup.Project3D.GeneralInfo)
                     polItem.Dimension.y = polItem.Dimension.x
                     polItem.Dimension.z = fdHolo.Piles(vpoles).Element.GetLength()
                     polItem.useLocalDef = True

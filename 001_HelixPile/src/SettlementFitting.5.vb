@@ -104,7 +104,7 @@ Partial Module SettlementFitting
 
                             fitnessValues(i) = CDbl(EvaluateFitness(GeoStudioMeshes, currentPopulation(i), GeosResult, Importer, ProjectInfo, GSTempFiles, SoilProfile, targetSize, restrictToSoilDepthLayerRange, GeoStudioMaterials, correctedDispResults(i), esiHasInitialPlungingFailure, Nothing, Nothing))
 
-                            correctedR2Results(i) = CalculateR2ForFailureZone(SoilProfile.LayerUpperDepths(targetSize), GeosResult, esiHasInitialPlungingFailure, BinaryResources.GetDouble(8), BinaryResources.GetInt(42))
+                            correctedR2Results(i) = CalculateR2ForFailureZone(SoilProfile.PYresponse(targetSize), GeosResult, esiHasInitialPlungingFailure, BinaryResources.GetDouble(8), BinaryResources.GetInt(42))
 
                             Dim distanceFromRatio As Double = Math.Abs(correctedDispResults(i) - BinaryResources.GetDouble(9))
                             If distanceFromRatio < lastOutputImprovementInRatio Then
