@@ -161,7 +161,7 @@ Partial Module ReportModule
 
                             End If
 
-                            If designSection.Anchors3(k).MyRes.OriginalLateralLoading IsNot Nothing Then
+                            If designSection.Anchors3(k).MyRes.Zdepth IsNot Nothing Then
                                 designSection.Anchors3(k).MyRes.GenerateDepthCapacityTable(tableData, designSection.Anchors3(k).MyPile)
                                 ReDim cwidth(tableData.GetUpperBound(BinaryResources.GetInt(1)))
                                 For i As Integer = BinaryResources.GetInt(1) To cwidth.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)

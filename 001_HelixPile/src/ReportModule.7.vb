@@ -209,7 +209,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                             End If
 
                             If sect.Stages(1).GeneralInfo.PerformDepthAnalysis AndAlso
-                               sect.Anchors3.Item(id).MyRes.DepthCapacityResults IsNot Nothing Then
+                               sect.Anchors3.Item(id).MyRes.Zdepth IsNot Nothing Then
 
                                 sect.Anchors3.Item(id).MyRes.GenerateDepthCapacityTable(outTable_z, sect.Anchors3.Item(id).MyPile)
 
