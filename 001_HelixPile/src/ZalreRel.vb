@@ -503,7 +503,7 @@ Partial Public Class DesignSection
             If Me.DeepFNDanalysisMode > 0 Then
                 'cycle through and set all stages to not perform depth analysis
                 For i = 0 To Me.Stages.Count - 1
-                    Me.Stages(i).HelicalSettings.PerformDepthAnalysis = False
+                    Me.Stages(i).GeneralInfo.PerformDepthAnalysis = False
                 Next
 
             End If
@@ -514,25 +514,25 @@ Partial Public Class DesignSection
 
             '****temp fix
             'FILL IN SOIL EQUATIONS //Temp fix only
-            If Me.Stages(0).HelicalSettings.SoilFrictionFromSPT > 0 Then
-                Me.Options.SoilFrictionSPT_Equation = Me.Stages(0).HelicalSettings.SoilFrictionFromSPT
+            If Me.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then
+                Me.Options.SoilFrictionSPT_Equation = Me.Stages(0).GeneralInfo.SoilFrictionFromSPT
             End If
-            If Me.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = True Then
                 Me.Options.EstimateE_FromSPT = True
             End If
 
-            If Me.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = True Then
                 Me.Options.EstimateSu_FromSPT = True
             End If
 
-            If Me.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT = True Then
+            If Me.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT = True Then
                 Me.Options.EstimateKoOCR_FromSPT = True
             End If
             '****temp fix
 
             For i As Integer = 0 To Me.GetNumberOfStages
                 Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
-                Me.Stages(i).HelicalSettings.CopyTo(ana_HS)
+                Me.Stages(i).GeneralInfo.CopyTo(ana_HS)
                 ana_HS.PerformTorqueAnalysis = Me.UseCpt
                 ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
 
@@ -611,9 +611,9 @@ Partial Public Class DesignSection
 
             If Me.DeepFNDanalysisMode = 0 Then
                 For Each HP In Me.Anchors3
-                    HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
-                    HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
-                    HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).HelicalSettings.LateralAssume)
+                    HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).GeneralInfo.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).GeneralInfo.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).GeneralInfo.LateralAssume)
                 Next
             End If
 
@@ -769,9 +769,9 @@ ERROR_eval:
             For stk = 0 To Stages.Count - 1
                 Dim xC As New List(Of Double)
                 Dim yC As New List(Of Double)
-                For stp = 0 To Stages(stk).SurfaceL.GetUpperBound(0)
-                    xC.Add(Stages(stk).SurfaceL(stp).X)
-                    yC.Add(Stages(stk).SurfaceL(stp).Y)
+                For stp = 0 To Stages(stk).LeftSurface.GetUpperBound(0)
+                    xC.Add(Stages(stk).LeftSurface(stp).X)
+                    yC.Add(Stages(stk).LeftSurface(stp).Y)
                 Next
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
@@ -808,9 +808,9 @@ ERROR_eval:
             For stk = 0 To Stages.Count - 1
                 Dim xC As New List(Of Double)
                 Dim yC As New List(Of Double)
-                For stp = 0 To Stages(stk).SurfaceL.GetUpperBound(0)
-                    xC.Add(Stages(stk).SurfaceL(stp).X)
-                    yC.Add(Stages(stk).SurfaceL(stp).Y)
+                For stp = 0 To Stages(stk).LeftSurface.GetUpperBound(0)
+                    xC.Add(Stages(stk).LeftSurface(stp).X)
+                    yC.Add(Stages(stk).LeftSurface(stp).Y)
                 Next
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
@@ -822,7 +822,7 @@ ERROR_eval:
 
             For p = 0 To Anchors3.Count - 1
                 ' Head rotation fixity comes from stage 0 only and is applied to every pile.
-                systematicFEMmodel.addPile(Anchors3(p), Stages(0).HelicalSettings.LateralAssume.HeadIsFixedForRotation)
+                systematicFEMmodel.addPile(Anchors3(p), Stages(0).GeneralInfo.LateralAssume.HeadIsFixedForRotation)
             Next
 
         End Sub
@@ -981,7 +981,7 @@ ERROR_eval:
             On Error GoTo L0
             Dim result As Boolean
             For i = 0 To Stages.Count - 1
-                If Stages(i).HelicalSettings.LateralAssume.AnalysisType = 1 Then result = True : Exit For
+                If Stages(i).GeneralInfo.LateralAssume.AnalysisType = 1 Then result = True : Exit For
             Next i
 L0:
             Return result
