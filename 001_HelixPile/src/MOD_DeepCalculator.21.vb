@@ -218,7 +218,7 @@ Partial Module MOD_DeepCalculator
 
         ''' <summary>
         ''' This takes the load lists from P3 and DS, the stage DS.Stages(MyN), and the rotation
-        ''' from Wres.RES.xAxisRAD.
+        ''' from Wres.RES.Thickness (the wall axis angle).
         ''' </summary>
         Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef Wres As WallAnalysis.WallSolver) As Double
             Dim THETArad As Double  'Rotation in xAxis
