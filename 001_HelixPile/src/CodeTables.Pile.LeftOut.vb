@@ -383,18 +383,6 @@ Partial Module CodeTables
             If IsPrestressed IsNot Nothing AndAlso FromStage <= IsPrestressed.GetUpperBound(0) AndAlso ToStage <= IsPrestressed.GetUpperBound(0) Then IsPrestressed(ToStage) = IsPrestressed(FromStage)
             If Prestress IsNot Nothing AndAlso FromStage <= Prestress.GetUpperBound(0) AndAlso ToStage <= Prestress.GetUpperBound(0) Then Prestress(ToStage) = Prestress(FromStage)
         End Sub
-        Public Sub GeneratePlatePositions(ByVal placeObj As Boolean, ByRef eS() As HelicalAnchor)
-            Dim I = Index
-            I = System.Math.Min(I, eS.GetUpperBound(0))
-            Dim Lf = eS(I).Return_MinFixedLength()
-            Lfix = System.Math.Max(Lfix, Lf)
-            Call GeneratePlatePositioned(eS(I), placeObj)
-            If GeneralType = 1 Then
-                Call GeneratePlatePositions(eS(I), placeObj)
-            End If
-
-        End Sub
-
         Public Sub GeneratePlatePositions(ByRef eS As HelicalAnchor, ByVal placeObj As Boolean)
 
             Dim Xj As Double, Zj As Double, X0 As Double, Z0 As Double

@@ -26,7 +26,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                    ByRef RES As HelicalPileResults, ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer,
                                                    ByRef HA As List(Of Helical_Analysis_Settings),
                                                    ByRef MyAxLoads As LoadGroup,
-                                                   ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As TrapLoadGroup, OptIncludeExternalRC As Boolean)
+                                                   ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, OptIncludeExternalRC As Boolean)
 
             RES.FdepthCOMP = Nothing
             RES.FdepthCOMP_ULT = Nothing

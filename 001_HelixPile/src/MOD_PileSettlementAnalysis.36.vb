@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub PerformLateralAnalysisOneStage(ByRef iST As Integer, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef MyLoadsTrap As TrapLoadGroup, ByRef FS_RES As Double, ByRef MyDownDragLoads As TrapLoadGroup, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef MyWaveTrapLoads As TrapLoadGroup, ByRef P3 As CountryLookup.ProjectModel, OptExamineFINS As Boolean)
+        Public Sub PerformLateralAnalysisOneStage(ByRef iST As Integer, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef MyLoadsTrap As SummaryTableBuilder.LoadCalculator, ByRef FS_RES As Double, ByRef MyDownDragLoads As SummaryTableBuilder.LoadCalculator, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef MyWaveTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef P3 As CountryLookup.ProjectModel, OptExamineFINS As Boolean)
 
             Dim X As Double = SP.X
             ' The boring is picked where the pile meets the ground surface in this stage, not at
@@ -76,14 +76,14 @@ Partial Module MOD_PileSettlementAnalysis
             DefaultLog.WriteMSG("g. Add trapezoidal loads")
             PY.addTrapezoidLoads(MyLoadsTrap, iST)
             If (Not MyDownDragLoads Is Nothing) Then
-                If (Not MyDownDragLoads.myLoads Is Nothing) Then
+                If (Not MyDownDragLoads.Segments Is Nothing) Then
                     DefaultLog.WriteMSG("g.1 Add downdrag trapezoidal loads")
                     PY.addTrapezoidLoads(MyDownDragLoads, iST)
                 End If
             End If
 
             If (Not MyWaveTrapLoads Is Nothing) Then
-                If (Not MyWaveTrapLoads.myLoads Is Nothing) Then
+                If (Not MyWaveTrapLoads.Segments Is Nothing) Then
                     DefaultLog.WriteMSG("g.2 Add wave trapezoidal loads")
                     PY.addTrapezoidLoads(MyWaveTrapLoads, iST)
                 End If
@@ -225,7 +225,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             Dim HAgrp As New List(Of Helical_Analysis_Settings)
-            Dim TTLgrp As New List(Of TrapLoadGroup)
+            Dim TTLgrp As New List(Of SummaryTableBuilder.LoadCalculator)
             Dim MyLoadGroup As New List(Of LoadGroup)
             Dim SPlist As New List(Of Helical_Pile)
 
@@ -256,7 +256,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MyLoadGroup(i).AddLoad(nStages)
                 MyLoadGroup(i).CalculateAllLoadsAllStages(DS)
 
-                TTLgrp.Add(New TrapLoadGroup())
+                TTLgrp.Add(New SummaryTableBuilder.LoadCalculator())
                 Dim SPcopy = New Helical_Pile
                 F.Piles(i).Element.MyPile.CopySupport(F.Piles(i).Element.MyPile, SPcopy, True, True)
                 ' The copy gets the footing elevation only when it has at least one segment.

@@ -105,7 +105,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'cycle all P versus Y states
             Dim H2 As New List(Of Helical_Analysis_Settings)
-            Dim TLG2 As New List(Of MOD_DesignSection.TrapLoadGroup)
+            Dim TLG2 As New List(Of SummaryTableBuilder.LoadCalculator)
             Dim LG As New List(Of Loads.LoadGroup)
             Dim OP As New List(Of Helical_Pile)
 
@@ -152,7 +152,7 @@ Partial Module MOD_PileSettlementAnalysis
                 LG(i).CalculateAllLoadsAllStages(DS)
 
                 'trapped args
-                TLG2.Add(New MOD_DesignSection.TrapLoadGroup)
+                TLG2.Add(New SummaryTableBuilder.LoadCalculator)
 
                 'create helical pile graph object
                 Dim p12 As New Helical_Pile
@@ -327,7 +327,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'cycle all P versus Y states
             Dim H2 As New List(Of Helical_Analysis_Settings)
-            Dim TLG2 As New List(Of MOD_DesignSection.TrapLoadGroup)
+            Dim TLG2 As New List(Of SummaryTableBuilder.LoadCalculator)
             Dim LG As New List(Of Loads.LoadGroup)
             Dim OP As New List(Of Helical_Pile)
 
@@ -370,7 +370,7 @@ Partial Module MOD_PileSettlementAnalysis
                 LG(i).CalculateAllLoadsAllStages(DS)
 
                 'trapped args
-                TLG2.Add(New MOD_DesignSection.TrapLoadGroup)
+                TLG2.Add(New SummaryTableBuilder.LoadCalculator)
 
                 'create helical pile graph object
                 Dim p12 As New Helical_Pile
@@ -480,17 +480,17 @@ Partial Module MOD_PileSettlementAnalysis
         ''' in F.Piles order. Because the loads are appended, calling this twice for the same stage
         ''' adds them twice.
         ''' </summary>
-        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As FootingModule.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup))
+        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As FootingModule.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of SummaryTableBuilder.LoadCalculator))
 
             If DS.Stages(stg).WaveSettings.DesignMethod > 0 Or DS.Stages(stg).FloodSettings.CalculationMode > 0 Then
 
                 For i As Integer = 0 To F.Piles.Count - 1
 
-                    Dim T1 As TrapLoadGroup
+                    Dim T1 As SummaryTableBuilder.LoadCalculator
                     T1 = GenerateWaveTrapLoadForLateralAnalysis(F.Piles(i).Element.MyRes.StressPoints(stg), F.Piles(i).Element.MyPile, DS, stg)
 
-                    LoadsTrap(i).myLoads.AddRange(T1.myLoads)
-                    LoadsTrap(i).Combinations.AddRange(T1.Combinations)
+                    LoadsTrap(i).Segments.AddRange(T1.Segments)
+                    LoadsTrap(i).StageSegments.AddRange(T1.StageSegments)
 
                 Next
 

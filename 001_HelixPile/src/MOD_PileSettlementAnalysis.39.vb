@@ -10,7 +10,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PerformFEMAnalysisPilegroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
                                                ByVal OptRecalcCap As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As List(Of FootingModule.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
-                                               ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, _
+                                               ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of SummaryTableBuilder.LoadCalculator), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, _
                                                ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer)
 

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' computes the geotechnical and structural ratios. It keeps the highest ratios with the
         ''' points where they occur and writes every step to that point's report.
         ''' </summary>
-        Public Sub CalculateRatiosAndPassLoads(ByRef MyL As LoadGroup, ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef DS As SummaryTableBuilder.DesignSection, OptConsiderExistingSTRcheck As Boolean, ByRef SP As Helical_Pile, ByRef RES As HelicalPileResults, ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyTrapLoads As TrapLoadGroup)
+        Public Sub CalculateRatiosAndPassLoads(ByRef MyL As LoadGroup, ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef DS As SummaryTableBuilder.DesignSection, OptConsiderExistingSTRcheck As Boolean, ByRef SP As Helical_Pile, ByRef RES As HelicalPileResults, ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)
 
             ' StressCheckMaxSTR is kept when OptConsiderExistingSTRcheck is set, because each
             ' point's STR ratio is then merged with the existing StressCheckSTR value, so the
@@ -54,7 +54,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' holds at least one load. The report then repeats the forces with those loads
                 ' included.
                 If MyTrapLoads IsNot Nothing Then
-                    If MyTrapLoads.myLoads.Count > 0 Then
+                    If MyTrapLoads.Segments.Count > 0 Then
 
                         AddTrapezoidalAxialLoadsToRequiredAxial(IP, DS, MyTrapLoads, RES.Fx(IP), RES.FxTension(IP))
 

@@ -25,7 +25,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As List(Of FootingModule.FootingPile),
                                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                                  ByRef MyAxLoads As List(Of Loads.LoadGroup),
-                                                 ByRef MyLoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup),
+                                                 ByRef MyLoadsTrap As List(Of SummaryTableBuilder.LoadCalculator),
                                                  ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries,
                                                  ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries,
                                                  ByRef PYraftC As MOD_HelicalPileResults.PYresponse,

@@ -42,7 +42,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Function
         '---------------------------------------------------------------
-        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, OptIncludeExternalRC As Boolean)
+        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, OptIncludeExternalRC As Boolean)
             'we run depth analysis: z=SP.lfree, z+DS, z+2*DS = Depthmax
             'final depth will be DepthMax to count for all plates (if DS>0)
             Dim imx As Integer
@@ -205,7 +205,7 @@ Partial Module MOD_PileSettlementAnalysis
         '-------------------------------------------------------------------------------------
         Sub CalculateInstallationTorqueDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByVal tempsoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile,
                                                      ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                                     ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+                                                     ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)
             Dim lastDepth As Double
             Dim torqueAtDepth As Double
             ' TorqueIsCalculated is cleared before anything can fail, so an error jumping to
@@ -243,7 +243,7 @@ Partial Module MOD_PileSettlementAnalysis
 errHandler:
         End Sub
         '-------------------------------------------------------------------------------------
-        Sub CalculateInstallationTorqueDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef SP1 As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+        Sub CalculateInstallationTorqueDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef SP1 As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)
             ' The sweep works on a single-stage copy, so SP1.Lfix and SP1's stage data are
             ' left untouched.
             Dim SP As New MOD_Helical.Helical_Pile

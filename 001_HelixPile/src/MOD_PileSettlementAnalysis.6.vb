@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         ''' <param name="DepthMax">This is the depth at which the calculation will be stopped by the program.</param>
         Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), _
-   ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+   ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)
 
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
@@ -443,7 +443,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' worst value over stages 0 to GetNumberOfStages inclusive; otherwise only that stage is
         ''' used. With no trapezoidal loads, the inputs are left unchanged.
         ''' </summary>
-        Public Sub AddTrapezoidalAxialLoadsToRequiredAxial(ByRef MyN1 As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, ByRef reqLOAD As Double, ByRef reqLoadTen As Double)
+        Public Sub AddTrapezoidalAxialLoadsToRequiredAxial(ByRef MyN1 As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef reqLOAD As Double, ByRef reqLoadTen As Double)
 
             ' Starting at 0 means trapezoidal loads can only raise compression demand or make
             ' tension more negative, never offset either one.

@@ -42,7 +42,7 @@ Partial Module MOD_PileSettlementAnalysis
                            ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                            ByRef MyB As BoringHelpers.Boring,
                            ByRef MyAxLoads As Loads.LoadGroup,
-                           ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                           ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator,
                            ByVal OptionLimitSVEtoTopOfPile As Boolean,
                            Optional ByVal Preduction As List(Of Double) = Nothing,
                            Optional ByVal Predxx As List(Of Double) = Nothing,
@@ -131,10 +131,10 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim selected_yned As Integer = -1
                     ' Stays Nothing when downdrag is off, and is passed on as Nothing to the
                     ' lateral runs.
-                    Dim DOWNDRAG_LoadCase As MOD_DesignSection.TrapLoadGroup
+                    Dim DOWNDRAG_LoadCase As SummaryTableBuilder.LoadCalculator
 
                     If HA(MyN).DownDragSettings.ANALYSIS_TYPE > 0 Then
-                        DOWNDRAG_LoadCase = New MOD_DesignSection.TrapLoadGroup
+                        DOWNDRAG_LoadCase = New SummaryTableBuilder.LoadCalculator
                         ' Shaft resistance is passed into the stage's stress points first, because
                         ' the downdrag loads are generated from those same stress points.
                         MOD_DownDrag.DownDragAnalysis.PassDownDragFromShaftResistance(RES.StressPoints(MyN))
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     ' Stays Nothing unless wave design or flood calculation is set for this stage.
-                    Dim Mywaveloads As TrapLoadGroup
+                    Dim Mywaveloads As SummaryTableBuilder.LoadCalculator
                     If DS.Stages(MyN).WaveSettings.DesignMethod > 0 Or DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
                         Mywaveloads = GenerateWaveTrapLoadForLateralAnalysis(RES.StressPoints(MyN), SP, DS, MyN)
                     End If
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMprerequisitesSingle(ByRef P3 As CountryLookup.ProjectModel, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
             Dim tempSoils As New List(Of EarthPressure.SoilLayer2)
@@ -336,10 +336,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                     'Downdrag HELPER (Downdrag.vb)
                     Dim selected_yned As Integer = -1
-                    Dim DOWNDRAG_LoadCase As MOD_DesignSection.TrapLoadGroup = Nothing
+                    Dim DOWNDRAG_LoadCase As SummaryTableBuilder.LoadCalculator = Nothing
 
                     If HA(MyN).DownDragSettings.ANALYSIS_TYPE > 0 Then
-                        DOWNDRAG_LoadCase = New MOD_DesignSection.TrapLoadGroup
+                        DOWNDRAG_LoadCase = New SummaryTableBuilder.LoadCalculator
                         MOD_DownDrag.DownDragAnalysis.PassDownDragFromShaftResistance(RES.StressPoints(MyN))
                         DOWNDRAG_LoadCase = MOD_DownDrag.DownDragAnalysis.GenerateDownDragLoads(HA(MyN).DownDragSettings,
                                                                                                 RES.StressPoints(MyN),
@@ -358,7 +358,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
 

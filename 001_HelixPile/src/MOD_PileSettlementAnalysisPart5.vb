@@ -367,9 +367,9 @@ Partial Module MOD_PileSettlementAnalysis
 
         '*********************************************************************************************************
         Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef SP As MOD_Helical.Helical_Pile,
-                                                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer) As MOD_DesignSection.TrapLoadGroup
+                                                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer) As SummaryTableBuilder.LoadCalculator
 
-            Dim Ftrap As New MOD_DesignSection.TrapLoadGroup
+            Dim Ftrap As New SummaryTableBuilder.LoadCalculator
             ' An inactive pile gets an empty load group.
             If SP.IsActive(MyN) = False Then Return Ftrap
 
@@ -395,13 +395,13 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim Lf As Double = DistanceBetweenStressNodes(0, ii, STRP)
                     ArraySetVal(myTLoad.Li, Li)
                     ArraySetVal(myTLoad.Lf, Lf)
-                    Ftrap.myLoads.Add(myTLoad)
+                    Ftrap.Segments.Add(myTLoad)
 
                 End If
             Next
 
             ' Combinations receives the same load objects that are held in myLoads.
-            If Not Ftrap.myLoads Is Nothing Then Ftrap.Combinations.AddRange(Ftrap.myLoads)
+            If Not Ftrap.Segments Is Nothing Then Ftrap.StageSegments.AddRange(Ftrap.Segments)
             Return Ftrap
 
         End Function

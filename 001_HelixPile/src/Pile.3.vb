@@ -6,7 +6,7 @@ Partial Module MOD_PileClass
         Public MyPile As New Helical_Pile
         Public MyRes As New HelicalPileResults
         Public MyLoads As New LoadGroup
-        Public myLoadsTrap As New TrapLoadGroup
+        Public myLoadsTrap As New SummaryTableBuilder.LoadCalculator
         Public myLoadsZel As New LoadGroup
 
 
@@ -507,13 +507,13 @@ Partial Module MOD_PileClass
             ' P2 gets a fresh LoadGroup, and its trap load and combination lists are rebuilt from
             ' copyme results. MyRes and myLoadsZel of P2 are left as they were.
             P2.MyLoads = New LoadGroup : MyLoads.CopyTo(P2.MyLoads)
-            P2.myLoadsTrap.myLoads.Clear()
-            P2.myLoadsTrap.Combinations.Clear()
-            For i = 0 To myLoadsTrap.myLoads.Count - 1
-                P2.myLoadsTrap.myLoads.Add(myLoadsTrap.myLoads(i).copyme)
+            P2.myLoadsTrap.Segments.Clear()
+            P2.myLoadsTrap.StageSegments.Clear()
+            For i = 0 To myLoadsTrap.Segments.Count - 1
+                P2.myLoadsTrap.Segments.Add(myLoadsTrap.Segments(i).copyme)
             Next
-            For i = 0 To myLoadsTrap.Combinations.Count - 1
-                P2.myLoadsTrap.Combinations.Add(myLoadsTrap.Combinations(i).copyme)
+            For i = 0 To myLoadsTrap.StageSegments.Count - 1
+                P2.myLoadsTrap.StageSegments.Add(myLoadsTrap.StageSegments(i).copyme)
             Next
 
 

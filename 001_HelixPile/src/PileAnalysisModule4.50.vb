@@ -330,7 +330,7 @@ Partial Friend Module PileAnalysisModule4
                     myFooting.Piles(i).Element.MyRes.DetermineCriticalStructuralCheck(jstage)
                 Next
 
-                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.MyRes.MyXML, modelMessaging, True, myFooting.Piles(i).Element.MyPile, myFooting.Piles(i).Element.MyRes, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.MyRes)
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.MyRes.MyXML, modelMessaging, True, myFooting.Piles(i).Element.MyPile, myFooting.Piles(i).Element.MyRes, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.myLoadsTrap)
                 msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.MyRes, MemberNodeLoads)
                 myFooting.Piles(i).Element.MyRes.DetermineCriticalLoadsAndStages()
             Next

@@ -66,21 +66,21 @@ Partial Module MOD_PyPile
 
 
         End Sub
-        Public Sub addTrapezoidLoads(ByRef loads As TrapLoadGroup, ByRef istage As Integer)
+        Public Sub addTrapezoidLoads(ByRef loads As SummaryTableBuilder.LoadCalculator, ByRef istage As Integer)
             If loads IsNot Nothing Then
-                For i = 0 To loads.myLoads.Count - 1
+                For i = 0 To loads.Segments.Count - 1
                     ' Loads that are the same in all stages are always read at index 0, whatever
                     ' istage is. Loads with zero length (Li equal to Lf) are skipped.
-                    If (loads.myLoads(i).IsSameAllStages = True) Then
-                        If loads.Combinations(i).Li(0) <> loads.Combinations(i).Lf(0) Then
-                            Me.TrapezoidalLoads.Add(New trapezoidload(loads.Combinations(i).Qxs(0), loads.Combinations(i).Qxf(0), loads.Combinations(i).Qzs(0), loads.Combinations(i).Qzf(0), loads.Combinations(i).Li(0), loads.Combinations(i).Lf(0), loads.Combinations(i).Qys(0), loads.Combinations(i).Qyf(0)))
+                    If (loads.Segments(i).IsSameAllStages = True) Then
+                        If loads.StageSegments(i).Li(0) <> loads.StageSegments(i).Lf(0) Then
+                            Me.TrapezoidalLoads.Add(New trapezoidload(loads.StageSegments(i).Qxs(0), loads.StageSegments(i).Qxf(0), loads.StageSegments(i).Qzs(0), loads.StageSegments(i).Qzf(0), loads.StageSegments(i).Li(0), loads.StageSegments(i).Lf(0), loads.StageSegments(i).Qys(0), loads.StageSegments(i).Qyf(0)))
                         End If
 
                     Else
                         ' Loads that are not active in this stage are skipped.
-                        If loads.myLoads(i).IsActive(istage) Then
-                            If loads.Combinations(i).Li(istage) <> loads.Combinations(i).Lf(istage) Then
-                                Me.TrapezoidalLoads.Add(New trapezoidload(loads.Combinations(i).Qxs(istage), loads.Combinations(i).Qxf(istage), loads.Combinations(i).Qzs(istage), loads.Combinations(i).Qzf(istage), loads.Combinations(i).Li(istage), loads.Combinations(i).Lf(istage), loads.Combinations(i).Qys(istage), loads.Combinations(i).Qyf(istage)))
+                        If loads.Segments(i).IsActive(istage) Then
+                            If loads.StageSegments(i).Li(istage) <> loads.StageSegments(i).Lf(istage) Then
+                                Me.TrapezoidalLoads.Add(New trapezoidload(loads.StageSegments(i).Qxs(istage), loads.StageSegments(i).Qxf(istage), loads.StageSegments(i).Qzs(istage), loads.StageSegments(i).Qzf(istage), loads.StageSegments(i).Li(istage), loads.StageSegments(i).Lf(istage), loads.StageSegments(i).Qys(istage), loads.StageSegments(i).Qyf(istage)))
                             End If
                         End If
                     End If

@@ -175,21 +175,21 @@ Partial Module Reports
                     Next
 
                     'Opterecenja  u stupovima - trapezasto rasporedjena opterecenja
-                    If DS.Anchors3(iH).myLoadsTrap.myLoads.Count > 0 Then
+                    If DS.Anchors3(iH).myLoadsTrap.Segments.Count > 0 Then
                         With myRep.addLine(SECTION_TITLE_LEFT, 600, "Summary of trapezoidal loads along the Pile ", SECTION_TITLE_FONT)
                             .Borders = BorderSide.Bottom : .BorderWidth = 2
                         End With
 
-                        For il = 0 To DS.Anchors3(iH).myLoadsTrap.myLoads.Count - 1
-                            myRep.addLine(0, "Load: " & DS.Anchors3(iH).myLoadsTrap.myLoads(il).name & ", type: " & LoadTypeHelpers.LoadTypeCatalog.QuickDescription(DS.Anchors3(iH).myLoadsTrap.myLoads(il).Type), SECTION_TEXT_FONT)
+                        For il = 0 To DS.Anchors3(iH).myLoadsTrap.Segments.Count - 1
+                            myRep.addLine(0, "Load: " & DS.Anchors3(iH).myLoadsTrap.Segments(il).name & ", type: " & LoadTypeHelpers.LoadTypeCatalog.QuickDescription(DS.Anchors3(iH).myLoadsTrap.Segments(il).Type), SECTION_TEXT_FONT)
                             Dim arrString(,) As String
-                            DS.Anchors3(iH).myLoadsTrap.myLoads(il).GenerateTable(arrString)
+                            DS.Anchors3(iH).myLoadsTrap.Segments(il).GenerateTable(arrString)
                             Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                             For i = 1 To myWidth.GetUpperBound(0)
                                 myWidth(i) = 80
                             Next
                             myWidth(0) = 80
-                            myRep.addTable(0, "Table: Load " & DS.Anchors3(iH).myLoadsTrap.myLoads(il).name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                            myRep.addTable(0, "Table: Load " & DS.Anchors3(iH).myLoadsTrap.Segments(il).name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                             myRep.addLine(0, "Note: Positive loads = compression, Negative loads= Tension", SECTION_TEXT_FONT)
                             myRep.addSpace(10)
 

@@ -301,7 +301,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.MyRes.StressPoints(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
 
             Case 1
                 Dim j As Integer
@@ -312,7 +312,7 @@ Partial Module SummaryTableBuilder
                 Else
                     myScale = 1.5
                 End If
-                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.MyRes.StressPoints(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
 
             Case 2 ' shear soil pressure
 
@@ -326,7 +326,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.MyRes.StressPoints(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
 
             Case 3 ' SOIL PRESSURE - FEA
 
@@ -339,7 +339,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.MyRes.PYcriteria(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.MyRes.StressPoints(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
 
         End Select
 
