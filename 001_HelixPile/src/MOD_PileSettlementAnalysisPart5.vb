@@ -400,7 +400,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             Next
 
-            ' Combinations receives the same load objects that are held in myLoads.
+            ' StageSegments receives the same load objects that are held in Segments.
             If Not Ftrap.Segments Is Nothing Then Ftrap.StageSegments.AddRange(Ftrap.Segments)
             Return Ftrap
 

@@ -517,8 +517,8 @@ Partial Module SummaryTableBuilder
                         For Each nd2 In nd1.ChildNodes
 
                             Select Case nd2.LocalName
-                                Case "Structure_Loads_Load"
-                                    index = nd2.Attributes("Index").InnerText
+                                Case "lCopyArray"
+                                    index = nd2.Attributes("ID").InnerText
                                     Me.Segments.Add(New Loads.StagedLoad)
                                     Segments(index).ReadFromXML(nd2)
 
