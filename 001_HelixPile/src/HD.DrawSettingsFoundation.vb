@@ -1707,4 +1707,490 @@ Partial Module LateralPileDrawing
         End Sub
     End Class
 
+    Partial Public Class DrawingSettings
+        ' The pile result diagrams DrawLateralAnalysisResults and DrawPileAndLateralResult draw, as the
+        ' twin pile class draws them (MOD_PileClass), over this program's StressPoint fields.
+
+        Public Shared Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the lateral soil reactions along the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).SoilReactionX
+                        VAL2(j) = W.PYpileRES(j).SoilReactionX
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).SoilReactionY
+                        VAL2(j) = W.PYpileRES(j).SoilReactionY
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        ' The resultant is never negative, so in combined mode the outline sits
+                        ' only on one side of the axis. With 3 and 4 the result is 5.
+                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).SoilReactionX ^ 2 + W.PYpileRES(j).SoilReactionY ^ 2))
+                        VAL2(j) = VAL1(j)
+                    Next
+            End Select
+
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_LateralWaveLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the lateral wave loads on the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.ap.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        ' uWaveY must have at least as many entries as uWaveX, which sets the
+                        ' count.
+                        VAL1(j) = W.ap(j)
+                        VAL2(j) = W.ap(j)
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.aq(j)
+                        VAL2(j) = W.aq(j)
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        ' The resultant is never negative, so the combined wave load is drawn on
+                        ' one side only.
+                        VAL1(j) = Math.Sqrt((W.ap(j) ^ 2 + W.aq(j) ^ 2))
+                        VAL2(j) = VAL1(j)
+                    Next
+            End Select
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_LateralFlowLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the lateral flow loads on the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.ap.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        ' The count is taken from uWaveX, so uFlowX and uFlowY need at least that
+                        ' many entries. A shorter one raises an error that ends the routine with
+                        ' nothing drawn.
+                        VAL1(j) = W.ar(j)
+                        VAL2(j) = W.ar(j)
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.[as](j)
+                        VAL2(j) = W.[as](j)
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        ' The resultant is never negative, so the combined flow load is drawn on
+                        ' one side only.
+                        VAL1(j) = Math.Sqrt((W.ar(j) ^ 2 + W.[as](j) ^ 2))
+                        VAL2(j) = VAL1(j)
+                    Next
+            End Select
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_Moments(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            ' Any runtime error jumps to L0 and ends the routine silently, so a failure means a
+            ' missing diagram rather than an exception.
+            On Error GoTo L0
+
+            Dim i As Integer, Pline() As Double, PlineBot() As Double
+
+
+            ' One slot per result entry. Pline holds the top-end values and PlineBot the
+            ' bottom-end values, so both arrays must stay the same length as PYpileRES.
+            ReDim Pline(W.PYpileRES.GetUpperBound(0))
+            ReDim PlineBot(W.PYpileRES.GetUpperBound(0))
+            Select Case OptAxisType
+                Case 0
+                    ' The global flag is shared drawing state read at draw time. It switches
+                    ' between the global-axis and local-axis component fields.
+                    If UseGlobalEnvelope Then
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).Result1
+
+                            PlineBot(i) = W.PYpileRES(i).Result2
+
+                        Next
+                    Else
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).MTOP_XX
+
+                            PlineBot(i) = W.PYpileRES(i).MomentBottom
+
+                        Next
+                    End If
+
+                Case 1
+                    If UseGlobalEnvelope Then
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).Result5
+
+                            PlineBot(i) = W.PYpileRES(i).Result6
+
+                        Next
+                    Else
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).MomentYYTop
+
+                            PlineBot(i) = W.PYpileRES(i).MomentYYBottom
+
+                        Next
+                    End If
+
+
+                Case 2
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = W.PYpileRES(i).MomentCombTop
+
+                        PlineBot(i) = W.PYpileRES(i).MomentCombBottom
+
+                    Next
+            End Select
+
+
+            ' Moments are formatted with the moment rounding and moment unit.
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, CountryLookup.GeneralInfo().RoundM, CountryLookup.GeneralInfo().UnitM, False, True)
+L0:
+        End Sub
+
+        Public Shared Sub Draw_PileCap_Moment(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            On Error GoTo L0
+            ' A red pen of width 2 sets the cap diagram apart from the black moment diagram.
+            Dim MyPen As New System.Drawing.Pen(Brushes.Red, 2)
+            Dim i As Integer, Pline() As Double, PlineBot() As Double
+
+
+            ReDim Pline(W.PYpileRES.GetUpperBound(0))
+            ReDim PlineBot(W.PYpileRES.GetUpperBound(0))
+            Select Case OptAxisType
+                Case 0
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = W.PYpileRES(i).McapXX
+
+                        PlineBot(i) = W.PYpileRES(i).McapXX
+
+                    Next
+
+                Case 1
+
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = W.PYpileRES(i).McapYY
+
+                        PlineBot(i) = W.PYpileRES(i).McapYY
+
+                    Next
+
+                Case 2
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        ' This is the resultant of the two cap components. McapXX = 30 and McapYY
+                        ' = 40 give 50.
+                        Pline(i) = Math.Sqrt((W.PYpileRES(i).McapXX ^ 2 + W.PYpileRES(i).McapYY ^ 2))
+
+                        PlineBot(i) = Pline(i)
+                    Next
+            End Select
+
+
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, CountryLookup.GeneralInfo().RoundM, CountryLookup.GeneralInfo().UnitM, False, True)
+            'Mi tocca fare questa forzatura per inversione...
+            Select Case OptAxisType
+                Case 0
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = -W.PYpileRES(i).McapXX
+
+                        PlineBot(i) = -W.PYpileRES(i).McapXX
+
+                    Next
+
+                Case 1
+
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = -W.PYpileRES(i).McapYY
+
+                        PlineBot(i) = -W.PYpileRES(i).McapYY
+
+                    Next
+
+                Case 2
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = -Math.Sqrt((W.PYpileRES(i).McapXX ^ 2 + W.PYpileRES(i).McapYY ^ 2))
+
+                        PlineBot(i) = Pline(i)
+                    Next
+            End Select
+
+
+            ' Unlike the first pass, this call passes two extra flags to Draw_Along_Points.
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, CountryLookup.GeneralInfo().RoundM, CountryLookup.GeneralInfo().UnitM, False, True, False)
+L0:
+        End Sub
+
+        Public Shared Sub Draw_Pile_Shears(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            On Error GoTo L0
+
+            Dim i As Integer, Pline() As Double, PlineBot() As Double
+
+
+            ReDim Pline(W.PYpileRES.GetUpperBound(0))
+            ReDim PlineBot(W.PYpileRES.GetUpperBound(0))
+            Select Case OptAxisType
+                Case 1
+                    If UseGlobalEnvelope Then
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).Result7
+
+                            PlineBot(i) = W.PYpileRES(i).Result8
+
+                        Next
+                    Else
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).ShearYYTop
+
+                            PlineBot(i) = W.PYpileRES(i).ShearYYBottom
+
+                        Next
+                    End If
+
+                Case 0
+                    If UseGlobalEnvelope Then
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).ShearTop
+
+                            PlineBot(i) = W.PYpileRES(i).ShearBottom
+
+                        Next
+                    Else
+                        For i = 0 To W.PYpileRES.GetUpperBound(0)
+                            Pline(i) = W.PYpileRES(i).Result3
+
+                            PlineBot(i) = W.PYpileRES(i).Result4
+
+                        Next
+                    End If
+
+                Case 2
+                    For i = 0 To W.PYpileRES.GetUpperBound(0)
+                        Pline(i) = W.PYpileRES(i).ShearCombTop
+
+                        PlineBot(i) = W.PYpileRES(i).ShearCombBottom
+
+                    Next
+            End Select
+
+
+            ' Shears are formatted with the force rounding and force unit, not the moment ones.
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+L0:
+        End Sub
+
+        Public Shared Sub Draw_Pile_LateralDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the lateral displacements of the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).DX
+                        VAL2(j) = W.PYpileRES(j).DX
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).DY
+                        VAL2(j) = W.PYpileRES(j).DY
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).ResultantS
+                        VAL2(j) = W.PYpileRES(j).ResultantS
+                    Next
+            End Select
+
+            ' The _Perp variant shifts displacements along screen X only, not at a right angle to
+            ' the pile.
+            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundDX, CountryLookup.GeneralInfo().UnitD, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_VerticalDisplacement(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the vertical displacements of the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+
+            For j = 0 To Max
+                VAL1(j) = W.PYpileRES(j).DZ
+                VAL2(j) = W.PYpileRES(j).DZ
+            Next
+
+
+            ' The settlement is laid off horizontally, like the lateral displacements, and uses
+            ' the same displacement rounding and unit.
+            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundDX, CountryLookup.GeneralInfo().UnitD, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_RotationDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the rotations of the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).Deflection
+                        VAL2(j) = W.PYpileRES(j).Deflection
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).DeflectionY
+                        VAL2(j) = W.PYpileRES(j).DeflectionY
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        ' Both arrays hold the same resultant, so the outline has no steps at the
+                        ' stations.
+                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).Deflection ^ 2 + W.PYpileRES(j).DeflectionY ^ 2))
+                        VAL2(j) = Math.Sqrt((W.PYpileRES(j).Deflection ^ 2 + W.PYpileRES(j).DeflectionY ^ 2))
+                    Next
+            End Select
+
+            ' Rotations always use 6 digits and the unit "rad", whatever the project unit settings
+            ' are.
+            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, 6, "rad", False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_AxialLoadDistribution(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptShowCap As Boolean)
+            '--------------------------------------------------------------------
+            'This subroutine plot the distribution of axial load
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim mypenCap As Pen
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            ' The cap outline is drawn first, with its own orange fill and red pen, so the axial
+            ' load outline lies on top of it.
+            If OptShowCap = True Then
+                For j = 0 To Max
+                    VAL1(j) = W.PYpileRES(j).Pcap
+                    VAL2(j) = W.PYpileRES(j).Pcap
+                Next
+                mypenCap = New Pen(Color.Red, 2)
+                Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, Brushes.Orange, mypenCap, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+            End If
+            For j = 0 To Max
+                ' The top and bottom values at each station let the outline step when they differ.
+                VAL1(j) = W.PYpileRES(j).Paxial
+                VAL2(j) = W.PYpileRES(j).AxialLoad
+            Next
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_SuOrC(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+            '--------------------------------------------------------------------
+            'This subroutine plot the Su or c values along the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.d.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+
+            For j = 0 To Max
+                ' The count is taken from tf_shaft, so W.c must have at least that many entries. A
+                ' shorter array raises an error, and the routine ends with nothing drawn.
+                VAL1(j) = W.c(j)
+                VAL2(j) = W.c(j)
+            Next
+
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, UnitConversions.GroundLayers(48).LinePen, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitS, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_SideShear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+            '--------------------------------------------------------------------
+            'This subroutine plot the shear force of the pile
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.d.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+
+            For j = 0 To Max
+                VAL1(j) = W.d(j)
+                VAL2(j) = W.d(j)
+            Next
+
+            ' The count comes from tf_shaft, and every station uses one value for both arrays.
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, UnitConversions.GroundLayers(44).LinePen, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitS, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+    End Class
+
 End Module
