@@ -123,9 +123,9 @@ Partial Module EarthPressure
             'Gt
             Soil.UnitWeightTotal = Math.Round(Soil.UnitWeightTotal, Me_CurrentUnitSystem.k)
             'Kx
-            If Soil.ShearStiffnessX > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessX = Math.Round(Soil.ShearStiffnessX, Me_CurrentUnitSystem.RoundSubgradeReaction)
+            If Soil.ShearStiffnessX > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessX = Math.Round(Soil.ShearStiffnessX, Me_CurrentUnitSystem.i)
             'Kz
-            If Soil.ShearStiffnessZ > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessZ = Math.Round(Soil.ShearStiffnessZ, Me_CurrentUnitSystem.RoundSubgradeReaction)
+            If Soil.ShearStiffnessZ > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessZ = Math.Round(Soil.ShearStiffnessZ, Me_CurrentUnitSystem.i)
             'Pa
             Soil.Pa = Math.Round(Soil.Pa, Me_CurrentUnitSystem.o)
             'Pref
