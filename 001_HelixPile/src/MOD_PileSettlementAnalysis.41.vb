@@ -268,7 +268,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' the cap slab of P, stage iST.
         ''' </summary>
         Public Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal P As Object, ByVal OptAddUpliftWave As Boolean)
-            Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
+            Dim LL As List(Of LinearLoadModule.LinearLoad) = SoilSpringSetup.MseCalculator.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
             For ii = 0 To LL.Count - 1
                 Dim iload As Integer = Math.Min(iST, LL(ii).Stages.Count - 1)
                 If iload < 0 OrElse Not LL(ii).Stages(iload).IsActive Then Continue For
@@ -305,7 +305,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim SPLIST1 As New List(Of slabSpring)
 
-            SPLIST1 = MOD_DeepCalculator.DeepCalculatorSimple.GenerateSoilSlabSpringForFootingSideWalls(IST, F, SL, nST)
+            SPLIST1 = SoilSpringSetup.MseCalculator.GenerateSoilSlabSpringForFootingSideWalls(IST, F, SL, nST)
             If SPLIST1 Is Nothing = True Then Return
             If SPLIST1.Count = 0 Then Return
 

@@ -178,7 +178,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Next
                             End If
 
-                            DeepCalculatorSimple.WaveCalculationsFootingSideWalls(i, F, DS, P3, MyCode, WaveActivelyBypassWallsReduction, GlobalUnitWeightFactor)
+                            SoilSpringSetup.MseCalculator.WaveCalculationsFootingSideWalls(i, F, DS, P3, MyCode, WaveActivelyBypassWallsReduction, GlobalUnitWeightFactor)
 
                         End If
 
