@@ -506,7 +506,7 @@ Module ProjectExportHelpers
             Dim tins As New List(Of List(Of ObbeNiaMark2.Dtm.sDtmVertexL))
             If model.GetStageByIndex(0) IsNot Nothing Then
                 Dim iniOutlineDTM As ObbeNiaMark2.Dtm.sDtmLite = Nothing
-                If CountryLookup.Project3D.generateLegacy3dSurfaces And dxPro.CurrentModel.PointCollections.Count > 0 Then
+                If CountryLookup.Project3D.OptionFlagA And dxPro.CurrentModel.PointCollections.Count > 0 Then
                     deepMain.TopoSurfaces(0).GetDtm()
                     Dim terrainPoints As List(Of ObbeNiaMark2.Entities.sTopoPoint) = dxPro.CurrentModel.ActivePoints.Points
                     Dim iniPPerimeter As ObbeNia.sPolylineType = Nothing
@@ -920,7 +920,7 @@ Module ProjectExportHelpers
 
         Public Shared Sub ExportBuildingsToModel(ByRef model As SiteModelDx, ByRef DxMain As ProjectModel)
             Dim nstages As Integer = model.StagesList.Count - 1
-            If CountryLookup.Project3D.AdjacentBuilding Then
+            If CountryLookup.Project3D.OptionFlagB Then
                 Dim sfBuilding As WallPerimeterDx = model.GetWallPerimeterByIndex(0)
                 Dim segcount As Integer = 0
                 For Each bTyp As BuildingModel.Building In DxMain.FoundationElements
