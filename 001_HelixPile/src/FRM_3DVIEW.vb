@@ -281,14 +281,14 @@ Public Class FRM_3DVIEW
     Friend Sub renderMNQpiles(ByRef pileFooting As FootingModule.Footing, ByRef currentds As Integer)
 
         For jpile = 0 To pileFooting.Piles.Count - 1
-            If pileFooting.Piles(jpile).Element.Results.Forces Is Nothing Then
+            If pileFooting.Piles(jpile).Element.Results.StressPoints Is Nothing Then
                 Exit For
             End If
 
             Try
                 Dim scalocal = 0.05 * pileFooting.Piles(jpile).Element.Pile.Li(pileFooting.Piles(jpile).Element.Pile.Li.Count - 1).Lf
 
-                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).Element.Results.Forces(currentStage).X, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Y, pileFooting.Piles(jpile).Element.Results.Forces(currentStage).Z, pileFooting.Piles(jpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
+                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).Element.Results.StressPoints(currentStage).X, pileFooting.Piles(jpile).Element.Results.StressPoints(currentStage).Y, pileFooting.Piles(jpile).Element.Results.StressPoints(currentStage).Z, pileFooting.Piles(jpile).Element.Results.StressPoints(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
             Catch ex As Exception
 
             End Try
@@ -389,14 +389,14 @@ Public Class FRM_3DVIEW
 
 
                         For Eachpile = 0 To currentfooting.Piles.Count - 1
-                            If currentfooting.Piles(Eachpile).Element.Results.Forces Is Nothing Then
+                            If currentfooting.Piles(Eachpile).Element.Results.StressPoints Is Nothing Then
                                 Exit For
                             End If
 
                             Try
                                 Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
 
-                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).X, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Y, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Z, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).X, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).Y, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).Z, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
@@ -405,14 +405,14 @@ Public Class FRM_3DVIEW
 
 
                         For Eachpile = 0 To currentfooting.Piles.Count - 1
-                            If currentfooting.Piles(Eachpile).Element.Results.Forces Is Nothing Then
+                            If currentfooting.Piles(Eachpile).Element.Results.StressPoints Is Nothing Then
                                 Exit For
                             End If
 
                             Try
                                 Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).Element.Pile.Li(currentfooting.Piles(Eachpile).Element.Pile.Li.Count - 1).Lf
 
-                                renderPlotMQdx(currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).Element.Results.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdx(currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).X3D, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).Y3D, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage).Z3D, currentfooting.Piles(Eachpile).Element.Results.StressPoints(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
