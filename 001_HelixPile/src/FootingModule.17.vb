@@ -45,7 +45,7 @@ Partial Module FootingModule
                         yy = FeSlabs(slabIndex).getM11slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM Model
-                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM11slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.getM11slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.CentroidZ)
                     End If
 
 
@@ -104,7 +104,7 @@ Partial Module FootingModule
                         yy = FeSlabs(slabIndex).getM22slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM Model
-                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM22slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.getM22slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -160,7 +160,7 @@ Partial Module FootingModule
                         yy = FeSlabs(slabIndex).getUzGslabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM based model
-                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getUzGslabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.getUzGslabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -217,7 +217,7 @@ Partial Module FootingModule
                     If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getQ1slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
-                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ1slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.getQ1slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -271,7 +271,7 @@ Partial Module FootingModule
                     If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getQ2slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
-                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ2slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.getQ2slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FemModel.Foundations(0).slab.CentroidZ)
                     End If
 
 
