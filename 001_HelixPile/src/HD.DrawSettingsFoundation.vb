@@ -1711,7 +1711,7 @@ Partial Module LateralPileDrawing
         ' The pile result diagrams DrawLateralAnalysisResults and DrawPileAndLateralResult draw, as the
         ' twin pile class draws them (MOD_PileClass), over this program's StressPoint fields.
 
-        Public Shared Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral soil reactions along the pile
             '--------------------------------------------------------------------
@@ -1725,19 +1725,19 @@ Partial Module LateralPileDrawing
 
                 Case 0
                     For j = 0 To Max
-                        VAL1(j) = W.PYpileRES(j).SoilReactionX
-                        VAL2(j) = W.PYpileRES(j).SoilReactionX
+                        VAL1(j) = W.PYpileRES(j).HReaction_XX
+                        VAL2(j) = W.PYpileRES(j).HReaction_XX
                     Next
                 Case 1
                     For j = 0 To Max
-                        VAL1(j) = W.PYpileRES(j).SoilReactionY
-                        VAL2(j) = W.PYpileRES(j).SoilReactionY
+                        VAL1(j) = W.PYpileRES(j).HReaction_YY
+                        VAL2(j) = W.PYpileRES(j).HReaction_YY
                     Next
                 Case 2
                     For j = 0 To Max
                         ' The resultant is never negative, so in combined mode the outline sits
                         ' only on one side of the axis. With 3 and 4 the result is 5.
-                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).SoilReactionX ^ 2 + W.PYpileRES(j).SoilReactionY ^ 2))
+                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).HReaction_XX ^ 2 + W.PYpileRES(j).HReaction_YY ^ 2))
                         VAL2(j) = VAL1(j)
                     Next
             End Select
@@ -1746,13 +1746,13 @@ Partial Module LateralPileDrawing
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_LateralWaveLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_LateralWaveLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral wave loads on the pile
             '--------------------------------------------------------------------
             On Error GoTo Err_
             '--------------------------------------------------------------------
-            Dim Max As Integer = W.ap.GetUpperBound(0)
+            Dim Max As Integer = W.uWaveX.GetUpperBound(0)
             Dim VAL1(Max) As Double
             Dim VAL2(Max) As Double
             Dim j As Integer
@@ -1762,19 +1762,19 @@ Err_:
                     For j = 0 To Max
                         ' uWaveY must have at least as many entries as uWaveX, which sets the
                         ' count.
-                        VAL1(j) = W.ap(j)
-                        VAL2(j) = W.ap(j)
+                        VAL1(j) = W.uWaveX(j)
+                        VAL2(j) = W.uWaveX(j)
                     Next
                 Case 1
                     For j = 0 To Max
-                        VAL1(j) = W.aq(j)
-                        VAL2(j) = W.aq(j)
+                        VAL1(j) = W.uWaveY(j)
+                        VAL2(j) = W.uWaveY(j)
                     Next
                 Case 2
                     For j = 0 To Max
                         ' The resultant is never negative, so the combined wave load is drawn on
                         ' one side only.
-                        VAL1(j) = Math.Sqrt((W.ap(j) ^ 2 + W.aq(j) ^ 2))
+                        VAL1(j) = Math.Sqrt((W.uWaveX(j) ^ 2 + W.uWaveY(j) ^ 2))
                         VAL2(j) = VAL1(j)
                     Next
             End Select
@@ -1783,13 +1783,13 @@ Err_:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_LateralFlowLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_LateralFlowLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral flow loads on the pile
             '--------------------------------------------------------------------
             On Error GoTo Err_
             '--------------------------------------------------------------------
-            Dim Max As Integer = W.ap.GetUpperBound(0)
+            Dim Max As Integer = W.uWaveX.GetUpperBound(0)
             Dim VAL1(Max) As Double
             Dim VAL2(Max) As Double
             Dim j As Integer
@@ -1800,8 +1800,8 @@ Err_:
                         ' The count is taken from uWaveX, so uFlowX and uFlowY need at least that
                         ' many entries. A shorter one raises an error that ends the routine with
                         ' nothing drawn.
-                        VAL1(j) = W.ar(j)
-                        VAL2(j) = W.ar(j)
+                        VAL1(j) = W.uFlowX(j)
+                        VAL2(j) = W.uFlowX(j)
                     Next
                 Case 1
                     For j = 0 To Max
@@ -1812,7 +1812,7 @@ Err_:
                     For j = 0 To Max
                         ' The resultant is never negative, so the combined flow load is drawn on
                         ' one side only.
-                        VAL1(j) = Math.Sqrt((W.ar(j) ^ 2 + W.[as](j) ^ 2))
+                        VAL1(j) = Math.Sqrt((W.uFlowX(j) ^ 2 + W.[as](j) ^ 2))
                         VAL2(j) = VAL1(j)
                     Next
             End Select
@@ -1821,7 +1821,7 @@ Err_:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_Moments(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_Moments(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             ' Any runtime error jumps to L0 and ends the routine silently, so a failure means a
             ' missing diagram rather than an exception.
             On Error GoTo L0
@@ -1839,16 +1839,16 @@ Err_:
                     ' between the global-axis and local-axis component fields.
                     If UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).Result1
+                            Pline(i) = W.PYpileRES(i).MTOP_XX_global
 
-                            PlineBot(i) = W.PYpileRES(i).Result2
+                            PlineBot(i) = W.PYpileRES(i).MBOT_XX_global
 
                         Next
                     Else
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
                             Pline(i) = W.PYpileRES(i).MTOP_XX
 
-                            PlineBot(i) = W.PYpileRES(i).MomentBottom
+                            PlineBot(i) = W.PYpileRES(i).MBOT_XX
 
                         Next
                     End If
@@ -1856,16 +1856,16 @@ Err_:
                 Case 1
                     If UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).Result5
+                            Pline(i) = W.PYpileRES(i).MTOP_YY_global
 
-                            PlineBot(i) = W.PYpileRES(i).Result6
+                            PlineBot(i) = W.PYpileRES(i).MBOT_YY_global
 
                         Next
                     Else
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).MomentYYTop
+                            Pline(i) = W.PYpileRES(i).MTOP_YY
 
-                            PlineBot(i) = W.PYpileRES(i).MomentYYBottom
+                            PlineBot(i) = W.PYpileRES(i).MBOT_YY
 
                         Next
                     End If
@@ -1873,9 +1873,9 @@ Err_:
 
                 Case 2
                     For i = 0 To W.PYpileRES.GetUpperBound(0)
-                        Pline(i) = W.PYpileRES(i).MomentCombTop
+                        Pline(i) = W.PYpileRES(i).MTOP_COMB
 
-                        PlineBot(i) = W.PYpileRES(i).MomentCombBottom
+                        PlineBot(i) = W.PYpileRES(i).MBOT_COMB
 
                     Next
             End Select
@@ -1886,7 +1886,7 @@ Err_:
 L0:
         End Sub
 
-        Public Shared Sub Draw_PileCap_Moment(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_PileCap_Moment(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             On Error GoTo L0
             ' A red pen of width 2 sets the cap diagram apart from the black moment diagram.
             Dim MyPen As New System.Drawing.Pen(Brushes.Red, 2)
@@ -1958,7 +1958,7 @@ L0:
 L0:
         End Sub
 
-        Public Shared Sub Draw_Pile_Shears(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_Shears(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             On Error GoTo L0
 
             Dim i As Integer, Pline() As Double, PlineBot() As Double
@@ -1970,16 +1970,16 @@ L0:
                 Case 1
                     If UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).Result7
+                            Pline(i) = W.PYpileRES(i).VTOP_YY_global
 
-                            PlineBot(i) = W.PYpileRES(i).Result8
+                            PlineBot(i) = W.PYpileRES(i).VBOT_YY_global
 
                         Next
                     Else
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).ShearYYTop
+                            Pline(i) = W.PYpileRES(i).VTOP_YY
 
-                            PlineBot(i) = W.PYpileRES(i).ShearYYBottom
+                            PlineBot(i) = W.PYpileRES(i).VBOT_YY
 
                         Next
                     End If
@@ -1987,25 +1987,25 @@ L0:
                 Case 0
                     If UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).ShearTop
+                            Pline(i) = W.PYpileRES(i).VTOP_XX
 
-                            PlineBot(i) = W.PYpileRES(i).ShearBottom
+                            PlineBot(i) = W.PYpileRES(i).VBOT_XX
 
                         Next
                     Else
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
-                            Pline(i) = W.PYpileRES(i).Result3
+                            Pline(i) = W.PYpileRES(i).VTOP_XX_global
 
-                            PlineBot(i) = W.PYpileRES(i).Result4
+                            PlineBot(i) = W.PYpileRES(i).VBOT_XX_global
 
                         Next
                     End If
 
                 Case 2
                     For i = 0 To W.PYpileRES.GetUpperBound(0)
-                        Pline(i) = W.PYpileRES(i).ShearCombTop
+                        Pline(i) = W.PYpileRES(i).VTOP_COMB
 
-                        PlineBot(i) = W.PYpileRES(i).ShearCombBottom
+                        PlineBot(i) = W.PYpileRES(i).VBOT_COMB
 
                     Next
             End Select
@@ -2016,7 +2016,7 @@ L0:
 L0:
         End Sub
 
-        Public Shared Sub Draw_Pile_LateralDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_LateralDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral displacements of the pile
             '--------------------------------------------------------------------
@@ -2041,8 +2041,8 @@ L0:
                     Next
                 Case 2
                     For j = 0 To Max
-                        VAL1(j) = W.PYpileRES(j).ResultantS
-                        VAL2(j) = W.PYpileRES(j).ResultantS
+                        VAL1(j) = W.PYpileRES(j).DxMax
+                        VAL2(j) = W.PYpileRES(j).DxMax
                     Next
             End Select
 
@@ -2053,7 +2053,7 @@ L0:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_VerticalDisplacement(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_VerticalDisplacement(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the vertical displacements of the pile
             '--------------------------------------------------------------------
@@ -2077,7 +2077,7 @@ Err_:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_RotationDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_RotationDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the rotations of the pile
             '--------------------------------------------------------------------
@@ -2092,20 +2092,20 @@ Err_:
 
                 Case 0
                     For j = 0 To Max
-                        VAL1(j) = W.PYpileRES(j).Deflection
-                        VAL2(j) = W.PYpileRES(j).Deflection
+                        VAL1(j) = W.PYpileRES(j).RX
+                        VAL2(j) = W.PYpileRES(j).RX
                     Next
                 Case 1
                     For j = 0 To Max
-                        VAL1(j) = W.PYpileRES(j).DeflectionY
-                        VAL2(j) = W.PYpileRES(j).DeflectionY
+                        VAL1(j) = W.PYpileRES(j).RY
+                        VAL2(j) = W.PYpileRES(j).RY
                     Next
                 Case 2
                     For j = 0 To Max
                         ' Both arrays hold the same resultant, so the outline has no steps at the
                         ' stations.
-                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).Deflection ^ 2 + W.PYpileRES(j).DeflectionY ^ 2))
-                        VAL2(j) = Math.Sqrt((W.PYpileRES(j).Deflection ^ 2 + W.PYpileRES(j).DeflectionY ^ 2))
+                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).RX ^ 2 + W.PYpileRES(j).RY ^ 2))
+                        VAL2(j) = Math.Sqrt((W.PYpileRES(j).RX ^ 2 + W.PYpileRES(j).RY ^ 2))
                     Next
             End Select
 
@@ -2116,7 +2116,7 @@ Err_:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_AxialLoadDistribution(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptShowCap As Boolean)
+        Public Shared Sub Draw_Pile_AxialLoadDistribution(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptShowCap As Boolean)
             '--------------------------------------------------------------------
             'This subroutine plot the distribution of axial load
             '--------------------------------------------------------------------
@@ -2140,20 +2140,20 @@ Err_:
             For j = 0 To Max
                 ' The top and bottom values at each station let the outline step when they differ.
                 VAL1(j) = W.PYpileRES(j).Paxial
-                VAL2(j) = W.PYpileRES(j).AxialLoad
+                VAL2(j) = W.PYpileRES(j).PaxialBot
             Next
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_SuOrC(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+        Public Shared Sub Draw_Pile_SuOrC(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
             '--------------------------------------------------------------------
             'This subroutine plot the Su or c values along the pile
             '--------------------------------------------------------------------
             On Error GoTo Err_
             '--------------------------------------------------------------------
-            Dim Max As Integer = W.d.GetUpperBound(0)
+            Dim Max As Integer = W.tf_shaft.GetUpperBound(0)
             Dim VAL1(Max) As Double
             Dim VAL2(Max) As Double
             Dim j As Integer
@@ -2170,20 +2170,20 @@ Err_:
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_SideShear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+        Public Shared Sub Draw_Pile_SideShear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
             '--------------------------------------------------------------------
             'This subroutine plot the shear force of the pile
             '--------------------------------------------------------------------
             On Error GoTo Err_
             '--------------------------------------------------------------------
-            Dim Max As Integer = W.d.GetUpperBound(0)
+            Dim Max As Integer = W.tf_shaft.GetUpperBound(0)
             Dim VAL1(Max) As Double
             Dim VAL2(Max) As Double
             Dim j As Integer
 
             For j = 0 To Max
-                VAL1(j) = W.d(j)
-                VAL2(j) = W.d(j)
+                VAL1(j) = W.tf_shaft(j)
+                VAL2(j) = W.tf_shaft(j)
             Next
 
             ' The count comes from tf_shaft, and every station uses one value for both arrays.

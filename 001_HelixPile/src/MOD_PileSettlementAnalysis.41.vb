@@ -212,7 +212,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' the whole cap, another on its perimeter turned by THETA and moved to the footing; then
         ''' the cap weight's excess over a factor of 1 when downward loading is positive.
         ''' </summary>
-        Public Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByVal POZ_DIRZ As Double)
+        Public Sub PassAreaLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByVal POZ_DIRZ As Double)
             For j = 0 To F.MyAreaLoads.Count - 1
                 Dim iload As Integer = Math.Min(iST, F.MyAreaLoads(j).Load.Count - 1)
                 If F.MyAreaLoads(j).Load(iload).IsActive Then
@@ -238,7 +238,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' coordinates and each force type signed by its direction (the moments by the axis paired
         ''' with them), as the FE pile group takes them.
         ''' </summary>
-        Public Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Double, ByVal POS_DIRY As Double, ByVal POS_DIRZ As Double)
+        Public Sub PassLineLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Double, ByVal POS_DIRY As Double, ByVal POS_DIRZ As Double)
             For ii = 0 To F.MyLinearLoads.Count - 1
                 Dim iload As Integer = Math.Min(iST, F.MyLinearLoads(ii).Stages.Count - 1)
                 If iload < 0 OrElse Not F.MyLinearLoads(ii).Stages(iload).IsActive Then Continue For
@@ -267,7 +267,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' The line loads the footing's perimeter walls give (with the wave uplift when asked) onto
         ''' the cap slab of P, stage iST.
         ''' </summary>
-        Public Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal P As Object, ByVal OptAddUpliftWave As Boolean)
+        Public Sub PassSideWallLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByVal P As Object, ByVal OptAddUpliftWave As Boolean)
             Dim LL As List(Of LinearLoadModule.LinearLoad) = SoilSpringSetup.MseCalculator.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
             For ii = 0 To LL.Count - 1
                 Dim iload As Integer = Math.Min(iST, LL(ii).Stages.Count - 1)

@@ -268,7 +268,7 @@ Friend Module PileAdhesionModule
 		''' <summary>
 		''' The bearing capacity coefficient alpha comes from the same fitted curves (by the pile's length over its diameter).
 		''' </summary>
-		Public Function getAcoefficient(ByVal frictionAngle As Double, ByRef pile As CodeTables.PileModel) As Double
+		Public Function getAcoefficient(ByVal frictionAngle As Double, ByRef pile As MOD_Helical.Helical_Pile) As Double
 			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getAcoefficient(frictionAngle, pile))
 		End Function
 	End Class

@@ -236,9 +236,9 @@ Partial Module PileAnalysisModule2
         ''' The sections of a pile that is not helical: nonlinear ones from nonlinearpilesNH, else one
         ''' elastic section per layer section, in the units StoneColumnProperties uses.
         ''' </summary>
-        Public Sub NonHelicalProperties(ByRef pile As CodeTables.PileModel)
-            _topDepth = pile.CoordZ
-            _layerSections = pile.Sections
+        Public Sub NonHelicalProperties(ByRef pile As MOD_Helical.Helical_Pile)
+            _topDepth = pile.Z
+            _layerSections = pile.Li
             If PrimaryResults.NonLinearPile Then
                 nonlinearpilesNH(pile)
             Else

@@ -162,16 +162,16 @@ Partial Module PileJsonExport
 
         ' The settlement (load-displacement) curve of a stage, point by point, as the lateral
         ' response is written.
-        Private Shared Function GeneratePYResponseJSON(curve As PileResultCopier.PYCurve, name As String) As Dictionary(Of String, Object)
+        Private Shared Function GeneratePYResponseJSON(curve As MOD_HelicalPileResults.PYresponse, name As String) As Dictionary(Of String, Object)
             Dim response As New Dictionary(Of String, Object)
             Try
                 response.Add("Name", name)
-                If curve.Pressure IsNot Nothing AndAlso curve.Displacement IsNot Nothing AndAlso curve.Pressure.Length > 0 Then
+                If curve.P IsNot Nothing AndAlso curve.y IsNot Nothing AndAlso curve.P.Length > 0 Then
                     Dim points As New List(Of Dictionary(Of String, Double))
-                    For i As Integer = 0 To Math.Min(curve.Pressure.GetUpperBound(0), curve.Displacement.GetUpperBound(0))
+                    For i As Integer = 0 To Math.Min(curve.P.GetUpperBound(0), curve.y.GetUpperBound(0))
                         Dim point As New Dictionary(Of String, Double)
-                        point.Add("P", curve.Pressure(i))
-                        point.Add("Y", curve.Displacement(i))
+                        point.Add("P", curve.P(i))
+                        point.Add("Y", curve.y(i))
                         points.Add(point)
                     Next
                     response.Add("PYresponse", points)

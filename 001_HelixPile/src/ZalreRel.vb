@@ -470,7 +470,7 @@ Partial Public Class DesignSection
         Return Mmax
     End Function
 
-        Public Sub CalculateDesignSection(ByRef MySoils As List(Of MODsoils.Soil), ByRef DSindex As Integer, ByRef P3 As Project3D_Deep)
+        Public Sub CalculateDesignSection(ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DSindex As Integer, ByRef P3 As CountryLookup.ProjectModel)
             ' Any runtime error jumps to the end and returns without a message. IsCalculated keeps
             ' its last value, which is True once the simple or FEM pile analysis has finished.
             On Error GoTo ERROR_eval
@@ -489,10 +489,10 @@ Partial Public Class DesignSection
             Dim notEnabled As Boolean
             Dim analysisCalculator As MOD_PileSettlementAnalysis.PileAnalysisCalculator
             'Set empty local Project information.
-            Dim TempSoils As New List(Of MODsoils.Soil)
+            Dim TempSoils As New List(Of EarthPressure.SoilLayer2)
             'Copy all global Project soils to empty temp project information object. Do not copy results
             For i As Integer = 0 To MySoils.Count - 1
-                TempSoils.Add(New MODsoils.Soil)
+                TempSoils.Add(New EarthPressure.SoilLayer2)
                 'copy original to temp
                 MySoils(i).CopyTo(TempSoils(i), False)
             Next
@@ -667,7 +667,7 @@ Partial Public Class DesignSection
 
                     'scan back into the model
                     For FN As Integer = 0 To P3.DesignSections(DSindex).Footings.Count - 1
-                        Dim PC As MOD_Footings.Footing = P3.DesignSections(DSindex).Footings(FN)
+                        Dim PC As FootingModule.Footing = P3.DesignSections(DSindex).Footings(FN)
 
                         ' The maxima are zeroed so the ratios reflect only this run.
                         PC.RAT_MAX_STR = 0
