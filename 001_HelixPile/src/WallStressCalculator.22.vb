@@ -403,7 +403,7 @@ Partial Module WallStressCalculator
         Dim i As Integer
         For i = BinaryResources.GetInt(1) To a.Reinforcements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
             If a.REB_Use(i) Then
-                sf = a.PileResults(i).X.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
+                sf = a.PileResults(i).XValues.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
                 n += sf
             End If
         Next
