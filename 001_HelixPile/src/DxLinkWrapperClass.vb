@@ -2164,4 +2164,13 @@ Partial Public Class DxLinkWrapperClass
 
 
     End Class
+
+    ' WallSectionDx.WallType holds Wall.WallType (WallDesign's wall type codes): 1 sheet pile,
+    ' 2 secant pile, 3 tangent pile walls; the flat panel is the diaphragm (slurry) panel wall, 4.
+    Public Enum PileType
+        SheetPile = 1
+        Secant = 2
+        Tangent = 3
+        FlatPanel = 4
+    End Enum
 End Class
