@@ -851,7 +851,7 @@ Partial Public Class DxLinkWrapperClass
                             .ScaleFactor = New ObbeNia.sVertexType(unitScale * round_txtHt, unitScale, 0)
                         }
                         insertedSteel.BlockName = dd
-                        a.Project.Owner.getProject().ogz.addBlockRef(insertedSteel)
+                        a.Project.Owner.getProject().Entities.addBlockRef(insertedSteel)
                     Else
                         Dim flangeOffset1 As ObbeNia.slineType = lineFlange1.calcOffset(aT1)
                         Dim webOffset As ObbeNia.slineType = lineWeb.calcOffset(aT1)

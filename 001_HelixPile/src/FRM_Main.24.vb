@@ -163,7 +163,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_EditBridgeModel_Click(sender As Object, e As EventArgs) Handles BridgeEditElementsButton.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
-        Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
+        Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.Model)
         d.ShowDialog()
         refreshViews()
     End Sub
@@ -171,7 +171,7 @@ Partial Public Class FRM_Main
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles ActionButtonD.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
-        Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
+        Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.Model)
         d.ShowDialog()
         refreshViews()
     End Sub

@@ -735,7 +735,7 @@ Partial Public Class DesignSection
                     ' runs once.
                     Me.Bridge.PerformStaticAnalysis(i, Me, DSindex, TempSoils, ModMain.OpenSeesDIR.Substring(0, ModMain.OpenSeesDIR.Length - 1))
                 Next
-                Me.Bridge.Bridgemodel.design(Me, analysisCalculator)
+                Me.Bridge.Model.design(Me, analysisCalculator)
 
             End If
 
