@@ -101,7 +101,7 @@ Partial Friend Module SoilSpringSetup
                 CalculateNonHelicalPileEnvelopes(section, project)
             End If
 
-            CalculationModule.WallBuilder.Apply_AASHTO17_GSBTW2_WallFriction(section, GetInt(0) <> 0)
+            CalculationModule.DefaultHandler.Apply_AASHTO17_GSBTW2_WallFriction(section, GetInt(0) <> 0)
 
             fmFound = Defaults.CheckFM(section)
             abtFound = Defaults.CheckABT(section)
