@@ -95,7 +95,7 @@ Partial Module BoreholeImport
                         End If
                         helicalndx = helicalndx + 1
                         ReDim Preserve ee.ExtraSettings(helicalndx)
-                        ee.ExtraSettings(helicalndx) = New CodeTables.HelicalAnchor
+                        ee.ExtraSettings(helicalndx) = New MOD_Helical.Helical_Anchor
                         nhsect.Copy(nhsect, ee.ExtraSettings(helicalndx))
 
 

@@ -69,7 +69,7 @@ Partial Module CodeTables
             PI.IsActive(i) = True
         Next
     End Sub
-    Public Sub ImportPeltaNia_HelicalAnchors(ByRef A() As HelicalAnchor, ByVal ImportUnitSystem As Int32)
+    Public Sub ImportPeltaNia_HelicalAnchors(ByRef A() As MOD_Helical.Helical_Anchor, ByVal ImportUnitSystem As Int32)
         Dim i As Int32
         Dim InitialValue As Int32 = -1
         If A Is Nothing Then
@@ -79,137 +79,137 @@ Partial Module CodeTables
         End If
         i = InitialValue + 1
         ReDim Preserve A(i)
-        A(i) = New HelicalAnchor
+        A(i) = New MOD_Helical.Helical_Anchor
         A(i).Name = "RJ-PSTA-300 (with 36"" pile)"
-        A(i).Manufacturer = "PELTANIA"
+        A(i).MAN = "PELTANIA"
         A(i).WEB = "peltania.example"
-        A(i).Telephone = "1-800-555-0100"
-        A(i).PipeDiameter = 12 * in2ft
-        A(i).PipeThickness = 0.75 * in2ft
-        A(i).CrossSectionArea = 4.372 * in2ft ^ 2
-        A(i).YieldStrength = 80 * ksi2Mpa
-        A(i).UltimateStrength = 100 * ksi2Mpa * 1.33
-        A(i).MomentOfInertia = 78.9 * in2ft ^ 4
-        A(i).SectionModulusX = 13.1 * in2ft ^ 3
-        A(i).PlasticModulusX = 19.3 * in2ft ^ 3
-        A(i).RadiusOfGyration = BinaryResources.GetDouble(4073)
-        A(i).TorsionalConstant = 157.8 * in2ft ^ 4
-        A(i).YieldTorque = 262000 * ft2in ^ 3
+        A(i).TEL = "1-800-555-0100"
+        A(i).Dp = 12 * in2ft
+        A(i).Tp = 0.75 * in2ft
+        A(i).A = 4.372 * in2ft ^ 2
+        A(i).Fy = 80 * ksi2Mpa
+        A(i).Fu = 100 * ksi2Mpa * 1.33
+        A(i).I = 78.9 * in2ft ^ 4
+        A(i).Sxx = 13.1 * in2ft ^ 3
+        A(i).Zxx = 19.3 * in2ft ^ 3
+        A(i).r = BinaryResources.GetDouble(4073)
+        A(i).J = 157.8 * in2ft ^ 4
+        A(i).Ty = 262000 * ft2in ^ 3
         A(i).Tplastic = 27900 * ft2in ^ 3
-        A(i).ShaftCapacity = BinaryResources.GetDouble(4077)
-        ReDim A(i).Helices(0)
-        A(i).Helices(0) = New HelixPlate
+        A(i).Qshaft = BinaryResources.GetDouble(4077)
+        ReDim A(i).MyPlates(0)
+        A(i).MyPlates(0) = New MOD_Helical.Helical_Plate
         A(i).UseDifferentPlates = False
-        A(i).Helices(0).HelixDiameter = BinaryResources.GetDouble(95)
-        A(i).Helices(0).HelixThickness = 130 * in2ft
-        A(i).Helices(0).AhelixEffective = BinaryResources.GetDouble(4073)
-        A(i).Helices(0).ShaftResistance = 2.8 * SF
-        A(i).Helices(0).QsAll = BinaryResources.GetDouble(4077)
-        A(i).Helices(0).Spacing = 18 * in2ft * A(i).Helices(0).HelixDiameter / BinaryResources.GetDouble(95)
-        A(i).TipStiffness = BinaryResources.GetDouble(85)
+        A(i).MyPlates(0).Dh = BinaryResources.GetDouble(95)
+        A(i).MyPlates(0).Th = 130 * in2ft
+        A(i).MyPlates(0).AhelixEffective = BinaryResources.GetDouble(4073)
+        A(i).MyPlates(0).Qs = 2.8 * SF
+        A(i).MyPlates(0).QsAll = BinaryResources.GetDouble(4077)
+        A(i).MyPlates(0).S = 18 * in2ft * A(i).MyPlates(0).Dh / BinaryResources.GetDouble(95)
+        A(i).kT = BinaryResources.GetDouble(85)
         A(i).TorqueRating = BinaryResources.GetDouble(15)
 
         i = i + 1
         ReDim Preserve A(i)
-        A(i) = New HelicalAnchor
+        A(i) = New MOD_Helical.Helical_Anchor
         A(i).Name = "RJ-SS 10 (with 10-inch pile)"
-        A(i).Manufacturer = "PELTANIA"
+        A(i).MAN = "PELTANIA"
         A(i).WEB = "peltania.example"
-        A(i).Telephone = "1-800-555-0100"
-        A(i).PipeDiameter = 2.375 * in2ft
-        A(i).PipeThickness = 0.203 * in2ft
-        A(i).CrossSectionArea = 1.309 * in2ft ^ 2
-        A(i).YieldStrength = 80 * ksi2Mpa
-        A(i).UltimateStrength = 100 * ksi2Mpa * 1.33
-        A(i).MomentOfInertia = 0.975 * in2ft ^ 4
-        A(i).SectionModulusX = 0.822 * in2ft ^ 3
-        A(i).PlasticModulusX = 1.08 * in2ft ^ 3
-        A(i).RadiusOfGyration = 0.862 * in2ft
-        A(i).TorsionalConstant = 1.95 * in2ft ^ 4
-        A(i).YieldTorque = 15800 * ft2in ^ 3
+        A(i).TEL = "1-800-555-0100"
+        A(i).Dp = 2.375 * in2ft
+        A(i).Tp = 0.203 * in2ft
+        A(i).A = 1.309 * in2ft ^ 2
+        A(i).Fy = 80 * ksi2Mpa
+        A(i).Fu = 100 * ksi2Mpa * 1.33
+        A(i).I = 0.975 * in2ft ^ 4
+        A(i).Sxx = 0.822 * in2ft ^ 3
+        A(i).Zxx = 1.08 * in2ft ^ 3
+        A(i).r = 0.862 * in2ft
+        A(i).J = 1.95 * in2ft ^ 4
+        A(i).Ty = 15800 * ft2in ^ 3
         A(i).Tplastic = 867 * ft2in ^ 3
-        A(i).ShaftCapacity = BinaryResources.GetDouble(4077)
-        ReDim A(i).Helices(0)
-        A(i).Helices(0) = New HelixPlate
+        A(i).Qshaft = BinaryResources.GetDouble(4077)
+        ReDim A(i).MyPlates(0)
+        A(i).MyPlates(0) = New MOD_Helical.Helical_Plate
         A(i).UseDifferentPlates = False
-        A(i).Helices(0).HelixDiameter = BinaryResources.GetDouble(95)
-        A(i).Helices(0).HelixThickness = BinaryResources.GetDouble(17)
-        A(i).Helices(0).AhelixEffective = 95.8 * in2ft ^ 2
-        A(i).Helices(0).ShaftResistance = 13.6 * SF
-        A(i).Helices(0).QsAll = 13.6 * SF
-        A(i).Helices(0).Spacing = 18 * in2ft * A(i).Helices(0).HelixDiameter / BinaryResources.GetDouble(95)
-        A(i).TipStiffness = 26.7 * rad2deg2nd / ft2in
+        A(i).MyPlates(0).Dh = BinaryResources.GetDouble(95)
+        A(i).MyPlates(0).Th = BinaryResources.GetDouble(17)
+        A(i).MyPlates(0).AhelixEffective = 95.8 * in2ft ^ 2
+        A(i).MyPlates(0).Qs = 13.6 * SF
+        A(i).MyPlates(0).QsAll = 13.6 * SF
+        A(i).MyPlates(0).S = 18 * in2ft * A(i).MyPlates(0).Dh / BinaryResources.GetDouble(95)
+        A(i).kT = 26.7 * rad2deg2nd / ft2in
         A(i).TorqueRating = BinaryResources.GetDouble(15)
         i = i + 1
         ReDim Preserve A(i)
-        A(i) = New HelicalAnchor
+        A(i) = New MOD_Helical.Helical_Anchor
         A(i).Name = "RJ-SS 150 (with 3.5-inch pile)"
-        A(i).Manufacturer = "PELTANIA"
+        A(i).MAN = "PELTANIA"
         A(i).WEB = "peltania.example"
-        A(i).Telephone = "1-800-555-0100"
-        A(i).PipeDiameter = 12.4 * mm2ft
-        A(i).PipeThickness = 0.67 * mm2ft
-        A(i).CrossSectionArea = 24.1 * cm2ft2
-        A(i).YieldStrength = 80 * ksi2Mpa
-        A(i).UltimateStrength = 100 * ksi2Mpa * 1.33
-        A(i).MomentOfInertia = 18.3 * cm2ft4
-        A(i).SectionModulusX = 24.5 * cm2ft3
-        A(i).PlasticModulusX = 46.3 * cm2ft3
-        A(i).RadiusOfGyration = 2.2 * mm2ft
-        A(i).TorsionalConstant = 40.8 * cm2ft4
-        A(i).YieldTorque = 901150 * cm2ft3
+        A(i).TEL = "1-800-555-0100"
+        A(i).Dp = 12.4 * mm2ft
+        A(i).Tp = 0.67 * mm2ft
+        A(i).A = 24.1 * cm2ft2
+        A(i).Fy = 80 * ksi2Mpa
+        A(i).Fu = 100 * ksi2Mpa * 1.33
+        A(i).I = 18.3 * cm2ft4
+        A(i).Sxx = 24.5 * cm2ft3
+        A(i).Zxx = 46.3 * cm2ft3
+        A(i).r = 2.2 * mm2ft
+        A(i).J = 40.8 * cm2ft4
+        A(i).Ty = 901150 * cm2ft3
         A(i).Tplastic = 99700 * cm2ft3
-        A(i).ShaftCapacity = BinaryResources.GetDouble(4077)
-        ReDim A(i).Helices(0)
-        A(i).Helices(0) = New HelixPlate
+        A(i).Qshaft = BinaryResources.GetDouble(4077)
+        ReDim A(i).MyPlates(0)
+        A(i).MyPlates(0) = New MOD_Helical.Helical_Plate
         A(i).UseDifferentPlates = False
-        A(i).Helices(0).HelixDiameter = BinaryResources.GetDouble(95)
-        A(i).Helices(0).HelixThickness = BinaryResources.GetDouble(17)
-        A(i).Helices(0).AhelixEffective = 50.6 * in2ft ^ 2
-        A(i).Helices(0).ShaftResistance = 19 * SF
-        A(i).Helices(0).QsAll = 147 * SF
-        A(i).Helices(0).Spacing = 18 * in2ft * A(i).Helices(0).HelixDiameter / BinaryResources.GetDouble(95)
-        A(i).TipStiffness = BinaryResources.GetDouble(93)
+        A(i).MyPlates(0).Dh = BinaryResources.GetDouble(95)
+        A(i).MyPlates(0).Th = BinaryResources.GetDouble(17)
+        A(i).MyPlates(0).AhelixEffective = 50.6 * in2ft ^ 2
+        A(i).MyPlates(0).Qs = 19 * SF
+        A(i).MyPlates(0).QsAll = 147 * SF
+        A(i).MyPlates(0).S = 18 * in2ft * A(i).MyPlates(0).Dh / BinaryResources.GetDouble(95)
+        A(i).kT = BinaryResources.GetDouble(93)
         A(i).TorqueRating = BinaryResources.GetDouble(95)
         i = i + 1
         ReDim Preserve A(i)
-        A(i) = New HelicalAnchor
+        A(i) = New MOD_Helical.Helical_Anchor
         A(i).Name = TextDecoder.Decode("", 61151)
-        A(i).Manufacturer = "PELTANIA"
+        A(i).MAN = "PELTANIA"
         A(i).WEB = "peltania.example"
-        A(i).Telephone = "1-800-555-0100"
-        A(i).PipeDiameter = BinaryResources.GetDouble(503)
-        A(i).PipeThickness = BinaryResources.GetDouble(4094)
-        A(i).CrossSectionArea = BinaryResources.GetDouble(4095)
-        A(i).YieldStrength = 80 * ksi2Mpa
-        A(i).UltimateStrength = 100 * ksi2Mpa * 1.33
-        A(i).MomentOfInertia = BinaryResources.GetDouble(4096)
-        A(i).SectionModulusX = BinaryResources.GetDouble(4097)
-        A(i).PlasticModulusX = BinaryResources.GetDouble(4098)
-        A(i).RadiusOfGyration = BinaryResources.GetDouble(4099)
-        A(i).TorsionalConstant = BinaryResources.GetDouble(4100)
-        A(i).YieldTorque = BinaryResources.GetDouble(113)
+        A(i).TEL = "1-800-555-0100"
+        A(i).Dp = BinaryResources.GetDouble(503)
+        A(i).Tp = BinaryResources.GetDouble(4094)
+        A(i).A = BinaryResources.GetDouble(4095)
+        A(i).Fy = 80 * ksi2Mpa
+        A(i).Fu = 100 * ksi2Mpa * 1.33
+        A(i).I = BinaryResources.GetDouble(4096)
+        A(i).Sxx = BinaryResources.GetDouble(4097)
+        A(i).Zxx = BinaryResources.GetDouble(4098)
+        A(i).r = BinaryResources.GetDouble(4099)
+        A(i).J = BinaryResources.GetDouble(4100)
+        A(i).Ty = BinaryResources.GetDouble(113)
         A(i).Tplastic = BinaryResources.GetDouble(4101)
-        ReDim A(i).Helices(0)
-        A(i).Helices(0) = New HelixPlate
+        ReDim A(i).MyPlates(0)
+        A(i).MyPlates(0) = New MOD_Helical.Helical_Plate
         A(i).UseDifferentPlates = False
-        A(i).ShaftCapacity = BinaryResources.GetDouble(4077)
-        A(i).Helices(0).HelixDiameter = BinaryResources.GetDouble(95)
-        A(i).Helices(0).HelixThickness = BinaryResources.GetDouble(17)
-        A(i).Helices(0).AhelixEffective = BinaryResources.GetDouble(4102)
-        A(i).Helices(0).ShaftResistance = BinaryResources.GetDouble(4103)
-        A(i).Helices(0).QsAll = BinaryResources.GetDouble(4104)
-        A(i).Helices(0).Spacing = 18 * in2ft * A(i).Helices(0).HelixDiameter / BinaryResources.GetDouble(95)
-        A(i).TipStiffness = BinaryResources.GetDouble(93)
+        A(i).Qshaft = BinaryResources.GetDouble(4077)
+        A(i).MyPlates(0).Dh = BinaryResources.GetDouble(95)
+        A(i).MyPlates(0).Th = BinaryResources.GetDouble(17)
+        A(i).MyPlates(0).AhelixEffective = BinaryResources.GetDouble(4102)
+        A(i).MyPlates(0).Qs = BinaryResources.GetDouble(4103)
+        A(i).MyPlates(0).QsAll = BinaryResources.GetDouble(4104)
+        A(i).MyPlates(0).S = 18 * in2ft * A(i).MyPlates(0).Dh / BinaryResources.GetDouble(95)
+        A(i).kT = BinaryResources.GetDouble(93)
         A(i).TorqueRating = BinaryResources.GetDouble(326)
         Dim j As Int32
         For j = InitialValue + 1 To i
-            A(j).TipCapacity = A(j).CrossSectionArea * A(j).UltimateStrength
-            A(j).ShaftCapacity = A(j).CrossSectionArea * A(j).YieldStrength
+            A(j).QuT = A(j).A * A(j).Fu
+            A(j).Qshaft = A(j).A * A(j).Fy
             A(j).Nhelix = 1
-            A(j).Helices(0).Pitch = 18 * in2ft
+            A(j).MyPlates(0).Pitch = 18 * in2ft
             A(j).InitialOffset = BinaryResources.GetDouble(17)
-            A(j).ElasticModulus = 70 * ksi2Mpa
+            A(j).E = 70 * ksi2Mpa
         Next
         If ImportUnitSystem = 1 Then Return
         Dim UC As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(0), UnitConversions.MaterialTable(ImportUnitSystem - 1))
@@ -217,12 +217,12 @@ Partial Module CodeTables
             A(j).ModifyUnits(UC, False)
         Next
     End Sub
-    Public Sub SetOnlyPeltania(ByRef a() As HelicalAnchor)
+    Public Sub SetOnlyPeltania(ByRef a() As MOD_Helical.Helical_Anchor)
         Dim UnitSystem As Int32 = CountryLookup.GeneralInfo.UnitSystem
         a = Nothing
         ImportPeltaNia_HelicalAnchors(a, UnitSystem)
     End Sub
-    Public Sub SetOnlyMagnum(ByRef a() As HelicalAnchor)
+    Public Sub SetOnlyMagnum(ByRef a() As MOD_Helical.Helical_Anchor)
         Dim UnitSystem As Int32 = CountryLookup.GeneralInfo.UnitSystem
         a = Nothing
         Import_Magnum(a, UnitSystem)
@@ -279,112 +279,4 @@ Partial Module CodeTables
         End Select
     End Function
 
-    Public Class HelixPlate
-        Public Spacing As Double
-        Public HelixDiameter As Double
-        Public HelixThickness As Double
-        Public ShaftResistance As Double
-        Public QsAll As Double
-        Public AhelixEffective As Double
-        Public Pitch As Double
-        Public IsConcrete As Boolean
-        Public Shape As Int32
-        Public Const ShapeRectangular As Int32 = 0
-        Public Const ShapeCircular As Int32 = 1
-        Public Const ShapeSquare As Int32 = 2
-        Public Const ShapeComposite As Int32 = 3
-        Public Height As Double
-        Public Width As Double
-        Public Bext As Double
-        Public Sub New()
-            HelixDiameter = BinaryResources.GetDouble(93)
-            Spacing = 18 * in2ft * HelixDiameter
-            HelixThickness = BinaryResources.GetDouble(17)
-            ShaftResistance = 100 * ksi2Mpa * 1.33
-            QsAll = 2000
-            AhelixEffective = 9
-            Pitch = 18 * in2ft
-            Shape = ShapeRectangular
-        End Sub
-        Public Function IsRectangular() As Boolean
-            If Shape = ShapeRectangular Then
-                Return False
-            Else
-                Return True
-            End If
-        End Function
-        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-            Spacing *= U.L
-            HelixDiameter *= U.Dx
-            HelixThickness *= U.Dx
-            Pitch *= U.Dx
-            AhelixEffective *= U.L ^ 2
-            ShaftResistance *= U.PoissonRatio
-            QsAll *= U.PoissonRatio
-            Height *= U.D
-            Width *= U.D
-            Bext *= U.D
-            If DoRound Then
-                Spacing = Math.Round(Spacing, U.h)
-                HelixDiameter = Math.Round(HelixDiameter, U.j)
-                HelixThickness = Math.Round(HelixThickness, U.j)
-                AhelixEffective = Math.Round(AhelixEffective, U.h * 3)
-                Pitch = Math.Round(Pitch, U.j)
-                ShaftResistance = Math.Round(ShaftResistance, U.rF)
-                QsAll = Math.Round(QsAll, U.rF)
-                Height = Math.Round(Height, U.i)
-                Width = Math.Round(Width, U.i)
-                Bext = Math.Round(Bext, U.i)
-            End If
-        End Sub
-        Public Overloads Function ToString(ByRef s2 As String, ByRef Version As Double) As String
-            Dim S As String
-            S += HelixDiameter & s2
-            S += Me.Spacing & s2
-            S += HelixThickness & s2
-            S += Me.ShaftResistance & s2
-            S += Me.QsAll & s2
-            S += Me.AhelixEffective & s2
-            If Version >= 214 Then
-                S += IsRectangular() & s2
-                S += IsConcrete & s2
-            End If
-            S += Pitch & vbNewLine
-            Return S
-        End Function
-
-        Public Overloads Function FromString(ByRef s As String, ByRef c As Int32, ByRef STR As String, ByRef Version As Double) As Object
-            HelixDiameter = UnitConversions.GetTextToCharNew(s, c, STR)
-            Spacing = UnitConversions.GetTextToCharNew(s, c, STR)
-            HelixThickness = UnitConversions.GetTextToCharNew(s, c, STR)
-            Me.ShaftResistance = UnitConversions.GetTextToCharNew(s, c, STR)
-            Me.QsAll = UnitConversions.GetTextToCharNew(s, c, STR)
-            Me.AhelixEffective = UnitConversions.GetTextToCharNew(s, c, STR)
-            Shape = ShapeRectangular
-            If Version >= 214 Then
-                Me.IsConcrete = UnitConversions.GetTextToCharNew(s, c, STR)
-            Else
-                IsConcrete = False
-            End If
-            Pitch = UnitConversions.GetTextToCharNew(s, c, vbNewLine)
-        End Function
-        Public Overloads Sub WriteToXML(ByRef x As System.Xml.XmlWriter, ByRef ID As String)
-            x.WriteStartElement("HelicalAnchor")
-            x.WriteAttributeString("ID", ID)
-            x.WriteElementString("S", Spacing)
-            x.WriteElementString("Dh", HelixDiameter)
-            x.WriteElementString("Th", HelixThickness)
-            x.WriteElementString("Qs", ShaftResistance)
-            x.WriteElementString("QsAll", QsAll)
-            x.WriteElementString("AhelixEffective", AhelixEffective)
-            x.WriteElementString("Pitch", Pitch)
-            x.WriteElementString("IsConcrete", IsConcrete)
-            x.WriteElementString("Shape", Shape)
-            x.WriteElementString("H", Height)
-            x.WriteElementString("B", Width)
-            x.WriteElementString("Bext", Bext)
-            x.WriteEndElement()
-        End Sub
-
-    End Class
 End Module

@@ -467,7 +467,7 @@ Partial Friend Module CountryLookup
             Next
 
 
-            Call CodeTables.HelicalAnchor.Copy(Me.ExtraSettings, NewSource.ExtraSettings)
+            Call MOD_Helical.Helical_Anchor.Copy(Me.ExtraSettings, NewSource.ExtraSettings)
 
             For Each NLSection As Object In Me.NonHelicalSections
                 NewSource.NonHelicalSections.Add(CallByName(NLSection, TextDecoder.Decode("", 59943), CallType.Get))

@@ -104,7 +104,7 @@ Partial Friend Module CountryLookup
         Public Stiffeners As New List(Of TimberSectionLibrary.TimberSection)
         Public Bearings As New List(Of TimberSectionLibrary.TimberSection)
         Public PileFinConfigs As New List(Of PileFinModule.PileFinConfiguration)
-        Public ExtraSettings() As CodeTables.HelicalAnchor
+        Public ExtraSettings() As MOD_Helical.Helical_Anchor
         Friend NonHelicalSections As New List(Of Object)
         Public GeneralInfo As New ProjectInfoHelper.ProjectInfo2
         Public CostInputs As CostReports.CostInputs() = New CostReports.CostInputs(BinaryResources.GetInt(0) - 1) {}

@@ -35,10 +35,10 @@ Partial Module CountryLookup
         Return Project3D.DesignSections
     End Function
 
-    Public Function HelicalAnchors(ByRef Index As Integer) As CodeTables.HelicalAnchor
+    Public Function HelicalAnchors(ByRef Index As Integer) As MOD_Helical.Helical_Anchor
         Return Project3D.ExtraSettings(Index)
     End Function
-    Public Function HelicalAnchors() As CodeTables.HelicalAnchor()
+    Public Function HelicalAnchors() As MOD_Helical.Helical_Anchor()
         Return Project3D.ExtraSettings
     End Function
 

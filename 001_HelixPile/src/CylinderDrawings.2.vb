@@ -2,7 +2,7 @@ Partial Friend Module CylinderDrawings
 
     Partial Public Class PileRenderer
 
-        Public Sub DrawShaftCapNoteGEO(ByRef g2D As Graphics, i As Integer, midX As Integer, midY As Integer, ByRef oDER As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef f2 As Font, ByRef muESt As Double, ww As Integer, ByRef shpSingle As Boolean, ByRef pp As CodeTables.HelicalAnchor, ByVal TypeEST1 As Boolean)
+        Public Sub DrawShaftCapNoteGEO(ByRef g2D As Graphics, i As Integer, midX As Integer, midY As Integer, ByRef oDER As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef f2 As Font, ByRef muESt As Double, ww As Integer, ByRef shpSingle As Boolean, ByRef pp As MOD_Helical.Helical_Anchor, ByVal TypeEST1 As Boolean)
 
             Dim esValue As Double = If(TypeEST1, Results.FXshaftCylinderGEO(i), Results.FXshaftGEO(i))
             If shpSingle Then
@@ -27,14 +27,14 @@ Partial Friend Module CylinderDrawings
             fi = CInt(Xpix2 + (Xpix1)) / BinaryResources.GetDouble(11)
             B3 = CInt(Ypix2 + (Ypix1)) / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(60)
 
-            Dim ws As Integer = Math.Max(pp.PipeDiameter * ul.Span * k1, BinaryResources.GetDouble(11))
+            Dim ws As Integer = Math.Max(pp.Dp * ul.Span * k1, BinaryResources.GetDouble(11))
             Dim dd As Integer = Pile.ShaftGroutDiameter * ul.Span * k1
             fi += Math.Max(ws, dd) / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(85)
             tmp = TextDecoder.Decode("", 61005) & Math.Round(esValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().b : B0 = fi
             g2D.DrawString(tmp, f2, Brushes.Black, B0, B3)
         End Sub
 
-        Public Sub DrawCorrosion(ByRef g2D As Graphics, ByVal pp As CodeTables.HelicalAnchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef oDER As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef Omega As Integer, ByRef f2 As Font)
+        Public Sub DrawCorrosion(ByRef g2D As Graphics, ByVal pp As MOD_Helical.Helical_Anchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef oDER As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef Omega As Integer, ByRef f2 As Font)
 
             If Not Pile.IsActive(i) OrElse Not Results.ResultsExist(i) OrElse Results.TlossSteel(i) <= BinaryResources.GetDouble(8) Then Return
             Dim wP As New Pen(Color.DimGray) : Dim sP As New SolidBrush(Color.Black)
@@ -46,7 +46,7 @@ Partial Friend Module CylinderDrawings
             Dim ww As Integer = midX + (Pile.X - xM) * xS * k1, z As Integer = midY + (Pile.Z - yM) * yS * k2
             Dim dix As Integer = midX + (Pile.X - Pile.Lfree * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - xM) * xS * k1, h As Integer = midY + (Pile.Z - Pile.Lfree * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - yM) * yS * k2
             Dim i1 As Integer = midX + (Pile.X - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - xM) * xS * k1, h1 As Integer = midY + (Pile.Z - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - yM) * yS * k2
-            Dim ss As Integer = Math.Max(pp.PipeDiameter * ul.Span * k1, BinaryResources.GetDouble(11))
+            Dim ss As Integer = Math.Max(pp.Dp * ul.Span * k1, BinaryResources.GetDouble(11))
             Dim sst As Integer = Pile.ShaftGroutDiameter * ul.Span * k1
             Dim gPath As New Drawing2D.GraphicsPath : Dim i00 As PointF, i0U As PointF, i0A As PointF, i0M As PointF, iUM As PointF, iMM As PointF
             wP.DashStyle = CType(BinaryResources.GetInt(2), Drawing2D.DashStyle)
@@ -63,7 +63,7 @@ Partial Friend Module CylinderDrawings
             gPath.AddLine(iMM, iUM) : gPath.AddLine(iUM, i0M) : gPath.AddLine(i0M, i0A) : gPath.CloseFigure() : g2D.DrawPath(wP, gPath)
         End Sub
 
-        Public Sub ControlResultDrawingsCylinderNH(ByRef g2D As Graphics, ByVal codes As CodeTables.HelicalAnchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM1 As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
+        Public Sub ControlResultDrawingsCylinderNH(ByRef g2D As Graphics, ByVal codes As MOD_Helical.Helical_Anchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM1 As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
             If Results.ResultsExist Is Nothing Then Return
             Dim allTypesK = allTypes, dr1 = CBool(BinaryResources.GetInt(0)) : Dim drawSh As Boolean
             If Not cout.IsCalculated OrElse Results.ResultsExist.GetUpperBound(BinaryResources.GetInt(1)) < i Then Return
@@ -74,7 +74,7 @@ Partial Friend Module CylinderDrawings
             End If
         End Sub
 
-        Public Sub ControlResultDrawingsCylinder(ByRef g2D As Graphics, ByVal codes As CodeTables.HelicalAnchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM1 As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
+        Public Sub ControlResultDrawingsCylinder(ByRef g2D As Graphics, ByVal codes As MOD_Helical.Helical_Anchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM1 As GraphDrawing2.GraphSettings, ul As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
             If Results.ResultsExist Is Nothing Then Return
             Dim allTypesK = allTypes, redPile = CBool(BinaryResources.GetInt(0)), elSlen As Boolean, elSMlen As Boolean
             If Not cout.IsCalculated OrElse Results.ResultsExist.GetUpperBound(BinaryResources.GetInt(1)) < i Then Return
@@ -133,7 +133,7 @@ Partial Friend Module CylinderDrawings
             End If
         End Sub
 
-        Public Sub ControlResultDrawingsPlatesNH(ByRef g2D As Graphics, ByVal codes As CodeTables.HelicalAnchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM As GraphDrawing2.GraphSettings, ef As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
+        Public Sub ControlResultDrawingsPlatesNH(ByRef g2D As Graphics, ByVal codes As MOD_Helical.Helical_Anchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM As GraphDrawing2.GraphSettings, ef As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
             Dim alltypesp = allTypes, allTypesI = CBool(BinaryResources.GetInt(0)) : Dim alltypesk As Boolean
             If Not cout.IsCalculated OrElse Results.ResultsExist.GetUpperBound(BinaryResources.GetInt(1)) < i Then Return
             If cout.IsCalculated And Results.ResultsExist(i) AndAlso CodeTables.IsPileVisible Then
@@ -147,7 +147,7 @@ Partial Friend Module CylinderDrawings
             End If
         End Sub
 
-        Public Sub ControlResultDrawingsPlates(ByRef g2D As Graphics, ByVal codes As CodeTables.HelicalAnchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM As GraphDrawing2.GraphSettings, ef As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
+        Public Sub ControlResultDrawingsPlates(ByRef g2D As Graphics, ByVal codes As MOD_Helical.Helical_Anchor, ByVal i As Integer, ByVal midX As Integer, ByVal midY As Integer, ByRef sM As GraphDrawing2.GraphSettings, ef As ProjectInfoHelper.ProjectInfo2, ByRef bIsColored As Boolean, ByRef gr As Integer, ByRef FolStatus As Boolean, ByRef f2 As Font, ByRef muESt As Double, ByRef cout As SummaryTableBuilder.DesignSection, ByRef allTypes As Boolean, ByRef dr As Boolean, ByRef off As Boolean)
             Dim allTypesK = allTypes, elSlen As Boolean, elSMlen As Boolean
             Dim allTypesI As Boolean, allTypesh As Integer, allTypesp As Integer, radK = CBool(BinaryResources.GetInt(0))
             If Not cout.IsCalculated OrElse Results.ResultsExist.GetUpperBound(BinaryResources.GetInt(1)) < i Then Return

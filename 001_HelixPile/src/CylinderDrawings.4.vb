@@ -270,17 +270,17 @@ Partial Module CylinderDrawings
         ''' </summary>
         Public Sub update3Dhelical(ByVal x As Object, ByVal y As Object, ByVal z As Object, ByVal angle As Object)
             Dim ji As Integer = Me.Pile.Index
-            Dim k As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(ji)
+            Dim k As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors(ji)
             z += Me.Pile.Z
             Select Case k.SectionType
                 Case 0
-                    _cachedObjects.Add(FunDrawPipe(k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z, 0,
+                    _cachedObjects.Add(FunDrawPipe(k.Dp * CountryLookup.GeneralInfo().x, k.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z, 0,
                                       Lfree() + Lfix(), angle))
                 Case 2
-                    _cachedObjects.Add(FunDrawRec(k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z, 0,
+                    _cachedObjects.Add(FunDrawRec(k.Dp * CountryLookup.GeneralInfo().x, k.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z, 0,
                                      Lfree() + Lfix(), angle))
                 Case 1
-                    _cachedObjects.Add(FunDrawRec(k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeDiameter * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(2735), Drawing.Color.Gray, x, y, z,
+                    _cachedObjects.Add(FunDrawRec(k.Dp * CountryLookup.GeneralInfo().x, k.Dp * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(2735), Drawing.Color.Gray, x, y, z,
                                      0, Lfree() + Lfix(), angle))
             End Select
 
@@ -299,13 +299,13 @@ Partial Module CylinderDrawings
             ' the shaft.
             If k.HasExternalPipe = True Then
                 L = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipe(k.ExternalPipe.OuterDiameter * CountryLookup.GeneralInfo().x, k.ExternalPipe.WallThickness * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, 0,
+                _cachedObjects.Add(FunDrawPipe(k.ExternalPipe.Dp * CountryLookup.GeneralInfo().x, k.ExternalPipe.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, 0,
                                   L, angle))
             End If
             Dim sl As Double
             If k.HasExternalRC = True Then
                 sl = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipe(k.ConcreteSection.Height * CountryLookup.GeneralInfo().x, k.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x, y,
+                _cachedObjects.Add(FunDrawPipe(k.RC.Height * CountryLookup.GeneralInfo().x, k.RC.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x, y,
                                   z, 0, sl, angle))
             End If
 
@@ -314,17 +314,17 @@ Partial Module CylinderDrawings
             ' Helices are placed back from the shaft end. The first sits InitialOffset from the
             ' end, and each later one a further Spacing. For example, with a shaft length of 10,
             ' InitialOffset 0.5 and spacings of 1, the helices start at 9.5, 8.5 and 7.5.
-            For jj = 0 To k.Helices.Count - 1
+            For jj = 0 To k.MyPlates.Count - 1
                 ' jv, the helix ring width, is derived from the difference between the helix and
                 ' pipe diameters and is passed as the wall thickness.
-                jv = (k.Helices(jj).HelixDiameter - k.PipeDiameter) / BinaryResources.GetDouble(11)
+                jv = (k.MyPlates(jj).Dh - k.Dp) / BinaryResources.GetDouble(11)
                 If jj = 0 Then
                     kin = k.InitialOffset
                 Else
-                    kin += k.Helices(jj).Spacing
+                    kin += k.MyPlates(jj).S
                 End If
-                _cachedObjects.Add(FunDrawPipe(k.Helices(jj).HelixDiameter * CountryLookup.GeneralInfo().x, jv * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, Lfree() + Lfix() - kin,
-                                  Lfree() + Lfix() - kin + k.Helices(jj).HelixThickness * CountryLookup.GeneralInfo().x, angle))
+                _cachedObjects.Add(FunDrawPipe(k.MyPlates(jj).Dh * CountryLookup.GeneralInfo().x, jv * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, Lfree() + Lfix() - kin,
+                                  Lfree() + Lfix() - kin + k.MyPlates(jj).Th * CountryLookup.GeneralInfo().x, angle))
             Next
         End Sub
 
@@ -336,16 +336,16 @@ Partial Module CylinderDrawings
                                            ByVal deformedShape As Object)
             Dim jk As Double = BinaryResources.GetDouble(8)
             Dim ji As Integer = Me.Pile.Index
-            Dim k As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(ji)
+            Dim k As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors(ji)
             z += Me.Pile.Z
             If k.SectionType = 0 Then
-                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z,
+                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.Dp * CountryLookup.GeneralInfo().x, k.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z,
                                              0, Lfree() + Lfix(), jk))
             ElseIf k.SectionType = BinaryResources.GetInt(3) Then
-                _cachedObjects.Add(FunDrawRecDeformed(deformedShape, deformation, k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeThickness * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z,
+                _cachedObjects.Add(FunDrawRecDeformed(deformedShape, deformation, k.Dp * CountryLookup.GeneralInfo().x, k.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.Gray, x, y, z,
                                             0, Lfree() + Lfix(), jk))
             ElseIf k.SectionType = 1 Then
-                _cachedObjects.Add(FunDrawRecDeformed(deformedShape, deformation, k.PipeDiameter * CountryLookup.GeneralInfo().x, k.PipeDiameter * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(2735), Drawing.Color.Gray,
+                _cachedObjects.Add(FunDrawRecDeformed(deformedShape, deformation, k.Dp * CountryLookup.GeneralInfo().x, k.Dp * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(2735), Drawing.Color.Gray,
                                             x, y, z, 0, Lfree() + Lfix(), jk))
             End If
 
@@ -361,29 +361,29 @@ Partial Module CylinderDrawings
             Dim L As Double
             If k.HasExternalPipe = True Then
                 L = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ExternalPipe.OuterDiameter * CountryLookup.GeneralInfo().x, k.ExternalPipe.WallThickness * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x,
+                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ExternalPipe.Dp * CountryLookup.GeneralInfo().x, k.ExternalPipe.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x,
                                              y, z, 0, L, jk))
             End If
             Dim sl As Double
             If k.HasExternalRC = True Then
                 sl = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ConcreteSection.Height * CountryLookup.GeneralInfo().x, k.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x,
+                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.RC.Height * CountryLookup.GeneralInfo().x, k.RC.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x,
                                              y, z, 0, sl, jk))
             End If
 
             Dim jj As Integer
             Dim jv, kin As Double
-            For jj = 0 To k.Helices.Count - 1
-                jv = (k.Helices(jj).HelixDiameter - k.PipeDiameter) / BinaryResources.GetDouble(11)
+            For jj = 0 To k.MyPlates.Count - 1
+                jv = (k.MyPlates(jj).Dh - k.Dp) / BinaryResources.GetDouble(11)
                 If jj = 0 Then
                     kin = k.InitialOffset
                 Else
-                    kin += k.Helices(jj).Spacing
+                    kin += k.MyPlates(jj).S
                 End If
                 ' Helices use the undeformed pipe builder, so they keep their straight position
                 ' while the shaft bends.
-                _cachedObjects.Add(FunDrawPipe(k.Helices(jj).HelixDiameter * CountryLookup.GeneralInfo().x, jv * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z,
-                                     Lfree() + Lfix() - kin, Lfree() + Lfix() - kin + k.Helices(jj).HelixThickness * CountryLookup.GeneralInfo().x, jk))
+                _cachedObjects.Add(FunDrawPipe(k.MyPlates(jj).Dh * CountryLookup.GeneralInfo().x, jv * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z,
+                                     Lfree() + Lfix() - kin, Lfree() + Lfix() - kin + k.MyPlates(jj).Th * CountryLookup.GeneralInfo().x, jk))
             Next
         End Sub
 

@@ -6,20 +6,20 @@ Partial Module CylinderDrawings
 
             Dim j3 As Integer = Pile.Index
 
-            Dim anchor As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(j3)
+            Dim anchor As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors(j3)
 
             ' Only section types 0, 1 and the GetInt(3) value get a shaft. Any other value skips
             ' the shaft, but grout, casing, jacket and helices are still drawn. The shaft runs
             ' down from z for the free plus fixed length.
             If anchor.SectionType = 0 Then
                 ' Drawing anchor helical section
-                drawPipe(anchor.PipeDiameter * CountryLookup.GeneralInfo.x, anchor.PipeThickness * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
+                drawPipe(anchor.Dp * CountryLookup.GeneralInfo.x, anchor.Tp * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
 
             ElseIf anchor.SectionType = BinaryResources.GetInt(3) Then
-                drawPipe(anchor.PipeDiameter * CountryLookup.GeneralInfo.x, anchor.PipeThickness * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
+                drawPipe(anchor.Dp * CountryLookup.GeneralInfo.x, anchor.Tp * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
 
             ElseIf anchor.SectionType = 1 Then
-                drawPipe(anchor.PipeDiameter * CountryLookup.GeneralInfo.x, anchor.PipeThickness * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
+                drawPipe(anchor.Dp * CountryLookup.GeneralInfo.x, anchor.Tp * CountryLookup.GeneralInfo.x, Color.Gray, x, y, z, Lfree() + Lfix(), view)
             End If
 
 
@@ -30,7 +30,7 @@ Partial Module CylinderDrawings
                 ' - 2 = 5 - 1 = 4.
                 Dim lL_freef As Double = Lfree()
                 Dim lL_freetot As Double = Lfree() + Lfix() - Pile.ShaftGrout_Offset
-                drawPipe(Pile.ShaftGroutDiameter * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.WallThickness * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z + lL_freef, lL_freetot - lL_freef, view)
+                drawPipe(Pile.ShaftGroutDiameter * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.Tp * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z + lL_freef, lL_freetot - lL_freef, view)
             End If
 
             ' Drawing the  EXTERNAL PIPE
@@ -40,7 +40,7 @@ Partial Module CylinderDrawings
                 ' drawn over the other when both are present.
                 Dim outerlength As Double = Pile.Lexternal
 
-                drawPipe(anchor.ExternalPipe.OuterDiameter * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.WallThickness * CountryLookup.GeneralInfo.x, Color.DarkGray, x, y, z, outerlength, view)
+                drawPipe(anchor.ExternalPipe.Dp * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.Tp * CountryLookup.GeneralInfo.x, Color.DarkGray, x, y, z, outerlength, view)
 
             End If
 
@@ -50,7 +50,7 @@ Partial Module CylinderDrawings
                 Dim lL_rc As Double = Pile.Lexternal
 
 
-                drawPipe(anchor.ConcreteSection.Height * CountryLookup.GeneralInfo.x, anchor.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z, lL_rc, view)
+                drawPipe(anchor.RC.Height * CountryLookup.GeneralInfo.x, anchor.RC.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z, lL_rc, view)
 
             End If
 
@@ -58,11 +58,11 @@ Partial Module CylinderDrawings
             ' Drawing Extension
             ' loop over anchor helical elements
 
-            For i = 0 To anchor.Helices.Count - 1
+            For i = 0 To anchor.MyPlates.Count - 1
 
                 ' A helix is drawn as a short wide pipe. Its wall spans from the shaft out to the
                 ' helix rim, and its length is the plate thickness.
-                Dim Thickness As Double = (anchor.Helices(i).HelixDiameter - anchor.PipeDiameter) / BinaryResources.GetDouble(11)
+                Dim Thickness As Double = (anchor.MyPlates(i).Dh - anchor.Dp) / BinaryResources.GetDouble(11)
 
                 ' This has no initializer on purpose. A VB.NET local declared inside a loop keeps
                 ' its value between passes, which lets Offset accumulate. Adding "= 0" would put
@@ -74,11 +74,11 @@ Partial Module CylinderDrawings
                     ' with spacings 0.9 and 0.9 places the helices at 0.3, 1.2 and 2.1.
                     Offset = anchor.InitialOffset
                 Else
-                    Offset = Offset + anchor.Helices(i).Spacing
+                    Offset = Offset + anchor.MyPlates(i).S
                 End If
 
                 ' z - Lfree - Lfix is the tip, the same bottom the shaft reaches.
-                drawPipe(anchor.Helices(i).HelixDiameter * CountryLookup.GeneralInfo.x, Thickness * CountryLookup.GeneralInfo.x, Color.DarkGray, x, y, z - Lfree() - Lfix() + Offset, anchor.Helices(i).HelixThickness * CountryLookup.GeneralInfo.x, view)
+                drawPipe(anchor.MyPlates(i).Dh * CountryLookup.GeneralInfo.x, Thickness * CountryLookup.GeneralInfo.x, Color.DarkGray, x, y, z - Lfree() - Lfix() + Offset, anchor.MyPlates(i).Th * CountryLookup.GeneralInfo.x, view)
 
 
             Next

@@ -40,7 +40,7 @@ Partial Module CylinderDrawings
             GetLength = Pile.GetLength()
         End Function
 
-        Sub Draw(ByRef gr As Graphics, ByVal anchor As CodeTables.HelicalAnchor, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings,
+        Sub Draw(ByRef gr As Graphics, ByVal anchor As MOD_Helical.Helical_Anchor, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings,
                  info As ProjectInfoHelper.ProjectInfo2, ByRef useAlpha As Boolean, ByRef alpha As Integer, ByRef showStress As Boolean, ByRef colorMode As Integer, ByRef textFont As Font,
                 Optional ByRef drawHeader As Boolean = False, Optional ByRef headerOffset As Double = 0, Optional ByRef headerWidth As Double = 0, Optional ByRef headerThickness As Double = 0)
             'helix pile drawing subroutine
@@ -93,7 +93,7 @@ Partial Module CylinderDrawings
             Dim gb As LinearGradientBrush
             Dim tl, kl, ul, jl, rl, sl As PointF
 
-            Dim fl As Integer = Math.Max(anchor.PipeDiameter * info.Span * nk, BinaryResources.GetDouble(11))
+            Dim fl As Integer = Math.Max(anchor.Dp * info.Span * nk, BinaryResources.GetDouble(11))
             Dim gl As Integer = Pile.ShaftGroutDiameter * info.Span * nk
             Dim hl As New GraphicsPath
 
@@ -167,9 +167,9 @@ Partial Module CylinderDrawings
                 If (anchor.HasExternalPipe = True) Or (anchor.HasExternalRC = True) Then
                     'external pile section
                     If anchor.HasExternalPipe Then
-                        fl = Math.Max(anchor.ExternalPipe.OuterDiameter * info.Span * nk, BinaryResources.GetDouble(11))
+                        fl = Math.Max(anchor.ExternalPipe.Dp * info.Span * nk, BinaryResources.GetDouble(11))
                     Else
-                        fl = Math.Max(anchor.ConcreteSection.Height * info.Span * nk, BinaryResources.GetDouble(11))
+                        fl = Math.Max(anchor.RC.Height * info.Span * nk, BinaryResources.GetDouble(11))
                     End If
 
                     extX = originX + (Pile.X - Pile.Lexternal * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
@@ -201,7 +201,7 @@ Partial Module CylinderDrawings
                 'fins
                 If anchor.HasFins Then
                     'get again the fins
-                    finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.ConfigTag)
+                    finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                     If finIndex >= BinaryResources.GetInt(1) Then
                         wl = CountryLookup.Project3D.PileFinConfigs(finIndex)
                         xl = New Pen(kk.Color)
@@ -209,7 +209,7 @@ Partial Module CylinderDrawings
 
 
                         yl = BinaryResources.GetDouble(397) / (wl.NPLATES) ' "IncRad"
-                        zl = BinaryResources.GetDouble(397) + yl + GeometryHelpers.ToRadians(anchor.CoatingModel.THETA_DEG) 'start with the first fin from the top
+                        zl = BinaryResources.GetDouble(397) + yl + GeometryHelpers.ToRadians(anchor.MyFin.THETA_DEG) 'start with the first fin from the top
 
                         am = BinaryResources.GetDouble(8)
                         bm = BinaryResources.GetDouble(8)
@@ -217,8 +217,8 @@ Partial Module CylinderDrawings
                             am = Pile.Lexternal
                         End If
 
-                        If (anchor.HasExternalPipe) Then bm = anchor.ExternalPipe.OuterDiameter
-                        If (anchor.HasExternalRC) Then bm = anchor.ConcreteSection.Height
+                        If (anchor.HasExternalPipe) Then bm = anchor.ExternalPipe.Dp
+                        If (anchor.HasExternalRC) Then bm = anchor.RC.Height
                         cm = New SolidBrush(Color.DarkSlateGray)
                         If useAlpha Then cm.Color = Color.FromArgb(alpha, Color.DarkSlateGray)
                         dm = GeometryHelpers.ToRadians(Angle())
@@ -235,7 +235,7 @@ Partial Module CylinderDrawings
                             If Math.Round(zl, BinaryResources.GetInt(2)) < BinaryResources.GetDouble(10) Then
                                 Exit For
                             End If
-                            im = wl.GenerateDrawNodePositionsHelicalFull(am, bm, info, dm, ZCoordinate(), XCoordinate(), anchor.CoatingModel.Pitch, anchor.PipeDiameter, zl, GeometryHelpers.ToRadians(AnglePlan()))
+                            im = wl.GenerateDrawNodePositionsHelicalFull(am, bm, info, dm, ZCoordinate(), XCoordinate(), anchor.MyFin.Pitch, anchor.Dp, zl, GeometryHelpers.ToRadians(AnglePlan()))
                             If (im.Count > BinaryResources.GetInt(0)) Then
                                 lm = GenerateGraphicsPathFromNode3D(im, originX, originY, settings)
                                 gr.FillPath(cm, lm)
@@ -273,7 +273,7 @@ Partial Module CylinderDrawings
 
 
 
-            kk.Width = Math.Max(BinaryResources.GetDouble(11), anchor.PipeDiameter * info.Span * nk) : kk.Color = Color.DimGray
+            kk.Width = Math.Max(BinaryResources.GetDouble(11), anchor.Dp * info.Span * nk) : kk.Color = Color.DimGray
             If Pile.IsActive(stage) Then
                 kk.Color = Color.DarkGray
             End If
@@ -340,26 +340,26 @@ Partial Module CylinderDrawings
 
         End Sub
 
-        Function GetDrawDiameterHelicalAtLength(ByRef length As Double, ByRef anchor As CodeTables.HelicalAnchor) As Double
+        Function GetDrawDiameterHelicalAtLength(ByRef length As Double, ByRef anchor As MOD_Helical.Helical_Anchor) As Double
             'this is important for drawing a helical pile properly
             Dim c As Double = BinaryResources.GetDouble(8), Dp2 As Double = BinaryResources.GetDouble(8)
             If anchor.HasExternalPipe Then
                 c = Pile.Lexternal
-                Dp2 = anchor.ExternalPipe.OuterDiameter
+                Dp2 = anchor.ExternalPipe.Dp
             End If
             If anchor.HasExternalRC Then
                 c = Pile.Lexternal
-                Dp2 = anchor.ConcreteSection.Height
+                Dp2 = anchor.RC.Height
             End If
 
             If c = BinaryResources.GetDouble(8) Then
-                GetDrawDiameterHelicalAtLength = anchor.PipeDiameter
+                GetDrawDiameterHelicalAtLength = anchor.Dp
             Else
                 If length <= c Then
                     'values lower than L1 correspond to the outer diameter ( the lower diameter)
                     GetDrawDiameterHelicalAtLength = Dp2
                 Else
-                    GetDrawDiameterHelicalAtLength = anchor.PipeDiameter
+                    GetDrawDiameterHelicalAtLength = anchor.Dp
                 End If
             End If
         End Function
@@ -468,9 +468,9 @@ Partial Module CylinderDrawings
 
             If Pile.IsHelical Then
                 If CountryLookup.HelicalAnchors(Pile.Index).HasExternalRC Then
-                    nPlates = CountryLookup.HelicalAnchors(Pile.Index).Helices.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
+                    nPlates = CountryLookup.HelicalAnchors(Pile.Index).MyPlates.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0)
                 Else
-                    nPlates = CountryLookup.HelicalAnchors(Pile.Index).Helices.GetUpperBound(BinaryResources.GetInt(1))
+                    nPlates = CountryLookup.HelicalAnchors(Pile.Index).MyPlates.GetUpperBound(BinaryResources.GetInt(1))
                 End If
             Else
                 nPlates = -1
@@ -482,7 +482,7 @@ Partial Module CylinderDrawings
 
         End Sub
 
-        Sub DrawShaftCapNoteGEOnh(ByRef gr As Graphics, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings, info As ProjectInfoHelper.ProjectInfo2, ByRef textFont As Font, ByRef h As Double, ByVal i As Integer, ByRef j As Boolean, ByRef anchor As CodeTables.HelicalAnchor, l As Boolean)
+        Sub DrawShaftCapNoteGEOnh(ByRef gr As Graphics, ByVal stage As Integer, ByVal originX As Integer, ByVal originY As Integer, ByRef settings As GraphDrawing2.GraphSettings, info As ProjectInfoHelper.ProjectInfo2, ByRef textFont As Font, ByRef h As Double, ByVal i As Integer, ByRef j As Boolean, ByRef anchor As MOD_Helical.Helical_Anchor, l As Boolean)
             'Draw only the State Quantity GeoNH note type for the bar index
             Dim n As Double = Me.Results.StageInclination(stage)
             If j Then n = Me.Results.StageInclination(stage)

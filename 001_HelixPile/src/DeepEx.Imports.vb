@@ -2,8 +2,8 @@ Imports System.Text.RegularExpressions
 
 Partial Module BoreholeImport
     Partial Public Class BoreholeRowExtractor
-        Public Shared Function ImportHelicalSection(ByRef helixBasicData As BoreholeImport.PileRecord, ByRef helixBar As CylinderDrawings.PileRenderer, ByRef soilLayers As BoringHelpers.Boring, ByRef DefaultSteelTypeID As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As CodeTables.HelicalAnchor
-            Dim anchor As New CodeTables.HelicalAnchor
+        Public Shared Function ImportHelicalSection(ByRef helixBasicData As BoreholeImport.PileRecord, ByRef helixBar As CylinderDrawings.PileRenderer, ByRef soilLayers As BoringHelpers.Boring, ByRef DefaultSteelTypeID As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As MOD_Helical.Helical_Anchor
+            Dim anchor As New MOD_Helical.Helical_Anchor
             helixBar.Pile.Name = helixBasicData.Id
             helixBar.Pile.GeneralType = BinaryResources.GetInt(0)
             Dim steelPipe = New SteelBeamXml.SteelBeamSection()
@@ -44,31 +44,31 @@ Partial Module BoreholeImport
 
             Dim Diameter As Double = BinaryResources.GetDouble(5)
             Dim ZnarowaY As Double = BinaryResources.GetDouble(83)
-            Dim helix As New CodeTables.HelixPlate
+            Dim helix As New MOD_Helical.Helical_Plate
             If Not (helixBasicData.Weight Is Nothing) Then
                 Double.TryParse(helixBasicData.Weight, Diameter)
             End If
-            helix.Spacing = Diameter * BinaryResources.GetDouble(43) 'We don't have pitch out of our model import
+            helix.S = Diameter * BinaryResources.GetDouble(43) 'We don't have pitch out of our model import
             Diameter = Diameter * BinaryResources.GetDouble(88)
-            helix.HelixDiameter = Diameter
-            helix.HelixThickness = ZnarowaY
+            helix.Dh = Diameter
+            helix.Th = ZnarowaY
             helix.AhelixEffective = helix.RecalculateArea(steelPipe.D, projectInfo, BinaryResources.GetDouble(3))
-            helix.ShaftResistance = BinaryResources.GetDouble(871)
+            helix.Qs = BinaryResources.GetDouble(871)
             helix.QsAll = BinaryResources.GetDouble(871)
 
             anchor.Name = steelPipe.Name
-            anchor.PipeDiameter = steelPipe.D
-            anchor.PipeThickness = steelPipe.tP
-            anchor.CrossSectionArea = steelPipe.A
-            anchor.PlasticModulusX = steelPipe.Zxx
-            anchor.SectionModulusX = steelPipe.Sxx
+            anchor.Dp = steelPipe.D
+            anchor.Tp = steelPipe.tP
+            anchor.A = steelPipe.A
+            anchor.Zxx = steelPipe.Zxx
+            anchor.Sxx = steelPipe.Sxx
             anchor.SectionType = BinaryResources.GetInt(1)
-            anchor.YieldStrength = CountryLookup.Steel(BinaryResources.GetInt(1)).Fb * BinaryResources.GetDouble(83)
-            anchor.UltimateStrength = CountryLookup.Steel(BinaryResources.GetInt(1)).Fut(BinaryResources.GetInt(1)) - CountryLookup.Steel(BinaryResources.GetInt(1)).Fb
-            anchor.ElasticModulus = CountryLookup.Steel(BinaryResources.GetInt(1)).E
-            anchor.TorsionalConstant = steelPipe.J
-            anchor.RadiusOfGyration = steelPipe.rT
-            anchor.TipStiffness = BinaryResources.GetDouble(93)
+            anchor.Fy = CountryLookup.Steel(BinaryResources.GetInt(1)).Fb * BinaryResources.GetDouble(83)
+            anchor.Fu = CountryLookup.Steel(BinaryResources.GetInt(1)).Fut(BinaryResources.GetInt(1)) - CountryLookup.Steel(BinaryResources.GetInt(1)).Fb
+            anchor.E = CountryLookup.Steel(BinaryResources.GetInt(1)).E
+            anchor.J = steelPipe.J
+            anchor.r = steelPipe.rT
+            anchor.kT = BinaryResources.GetDouble(93)
             anchor.InitialOffset = BinaryResources.GetDouble(286)
 
             Dim NoOfHelixes As Integer = BinaryResources.GetInt(0)
@@ -77,10 +77,10 @@ Partial Module BoreholeImport
                 If helixBasicData.Remarks.Contains("2") Then NoOfHelixes = BinaryResources.GetInt(2)
                 If helixBasicData.Remarks.Contains("UniV15x15a2") Then NoOfHelixes = BinaryResources.GetInt(15)
             End If
-            ReDim anchor.Helices(NoOfHelixes - BinaryResources.GetInt(0))
+            ReDim anchor.MyPlates(NoOfHelixes - BinaryResources.GetInt(0))
             For iHelix As Integer = BinaryResources.GetInt(1) To NoOfHelixes - BinaryResources.GetInt(0)
-                anchor.Helices(iHelix) = New CodeTables.HelixPlate
-                helix.CopyTo(anchor.Helices(iHelix))
+                anchor.MyPlates(iHelix) = New MOD_Helical.Helical_Plate
+                helix.CopyTo(anchor.MyPlates(iHelix))
             Next
             anchor.RecalculateBasicProperties()
             anchor.RecalcTorsionParameters(CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)))

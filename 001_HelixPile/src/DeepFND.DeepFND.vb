@@ -961,7 +961,7 @@ Module PathDetection
             Path.AddLines(PTS)
             Path.CloseFigure()
         End Sub
-        Sub GenerateFromHelical(ByRef Support As MOD_Helical.Helical_Pile, ByRef HSupport As CodeTables.HelicalAnchor, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
+        Sub GenerateFromHelical(ByRef Support As MOD_Helical.Helical_Pile, ByRef HSupport As MOD_Helical.Helical_Anchor, ByVal sn As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef DPath As PathShape, ByRef SecNum As Integer, ByRef PY As Integer)
 
             Dim xs As Integer
             Dim YS As Integer
@@ -998,9 +998,9 @@ Module PathDetection
 
             Dim fcvwidth As Double
             Dim SCvWidth As Double
-            fcvwidth = HSupport.PipeDiameter * tr.Span * auftx / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(11)
+            fcvwidth = HSupport.Dp * tr.Span * auftx / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(11)
             If Support.ShaftIsGrouted Then
-                SCvWidth = Math.Max(Math.Max(z.Width, Support.ShaftGroutDiameter * tr.Span * auftx), HSupport.PipeDiameter * tr.Span * auftx + BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(11)
+                SCvWidth = Math.Max(Math.Max(z.Width, Support.ShaftGroutDiameter * tr.Span * auftx), HSupport.Dp * tr.Span * auftx + BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(11)
             Else
                 SCvWidth = fcvwidth
             End If
@@ -1691,10 +1691,10 @@ Module PathDetection
 
                 Case 1
                     hmaxz = BinaryResources.GetFloat(20)
-                    hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).PipeDiameter)
+                    hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).Dp)
                     If Wal.ShaftIsGrouted Then hmaxz = Math.Max(hmaxz, Wal.ShaftGroutDiameter)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.OuterDiameter)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ConcreteSection.Height)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.Dp)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).RC.Height)
 
                 Case 0
                     hmaxz = BinaryResources.GetFloat(20)

@@ -137,18 +137,18 @@ Partial Public Class FRM_HelicalWizard
         End If
     End Sub
 
-    Private Sub SetInitialHelicals(ByRef a() As CodeTables.HelicalAnchor)
-        Dim Hel() As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors()
-        CodeTables.HelicalAnchor.Copy(Hel, a)
+    Private Sub SetInitialHelicals(ByRef a() As MOD_Helical.Helical_Anchor)
+        Dim Hel() As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors()
+        MOD_Helical.Helical_Anchor.Copy(Hel, a)
         ReDim Preserve _items(0)
         _items(0).Name = _items(0).Return_HelixStringSummary(True)
-        _items(0).Manufacturer = DeepEx.HCCatalog.txt.TXT13
+        _items(0).MAN = DeepEx.HCCatalog.txt.TXT13
         _items(0).WEB = DeepEx.HCCatalog.txt.TXT14
-        _items(0).Telephone = DeepEx.HCCatalog.txt.TXT15
+        _items(0).TEL = DeepEx.HCCatalog.txt.TXT15
         If _items(0).SectionType = SteelSectionTypes.Pipe_Single_Helix Or _items(0).SectionType = SteelSectionTypes.Pipe_Single_Helix_Tapered Then TypeSquareShaftRadio.Checked = True
     End Sub
 
-    Private Sub UpdateHelicalList(ByRef a As ComboBox, ByRef b() As CodeTables.HelicalAnchor)
+    Private Sub UpdateHelicalList(ByRef a As ComboBox, ByRef b() As MOD_Helical.Helical_Anchor)
         a.Items.Clear()
         For i = 0 To b.GetUpperBound(0)
             a.Items.Add(b(i).Name)
@@ -169,8 +169,8 @@ Partial Public Class FRM_HelicalWizard
         FirstPictureBox.Image = _previewImage
     End Sub
 
-    Private Sub UpdateHelicalSectionData(ByRef a As CodeTables.HelicalAnchor)
-        InputTextBox.Text = Math.Round(a.ShaftCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+    Private Sub UpdateHelicalSectionData(ByRef a As MOD_Helical.Helical_Anchor)
+        InputTextBox.Text = Math.Round(a.Qshaft, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
     End Sub
 
     Private Sub UpdateMyUnits(ByRef a As ProjectInfoHelper.ProjectInfo2)
@@ -272,8 +272,8 @@ Partial Public Class FRM_HelicalWizard
             'check for external pile
             If PipeSquareGroutedRadio.Checked Then
                 _items(nSEC).HasExternalPipe = True
-                _items(nSEC).ExternalPipe.OuterDiameter = LengthTextBox.Text
-                _items(nSEC).ExternalPipe.WallThickness = DiameterTextBox.Text
+                _items(nSEC).ExternalPipe.Dp = LengthTextBox.Text
+                _items(nSEC).ExternalPipe.Tp = DiameterTextBox.Text
                 _settingsSource.Pile.Lexternal = DescriptionTextBox.Text
             Else
                 _items(nSEC).HasExternalPipe = False

@@ -13,8 +13,8 @@ Partial Public Class FRM_Helical
         ReDim _sections(0)
         Try
             For ni = 0 To nSPile
-                _sections(ni) = New CodeTables.HelicalAnchor
-                _sections(ni).Copy(CType(H, CodeTables.HelicalAnchor), _sections(ni))
+                _sections(ni) = New MOD_Helical.Helical_Anchor
+                _sections(ni).Copy(CType(H, MOD_Helical.Helical_Anchor), _sections(ni))
             Next
         Catch ex As Exception
         End Try
@@ -52,41 +52,41 @@ Partial Public Class FRM_Helical
         FormLocalizer.InitFormLocale(Me)
     End Sub
 
-    Private Sub UpdateHelicalForm(ByRef anchor As CodeTables.HelicalAnchor, ByRef helixIndex As Integer)
+    Private Sub UpdateHelicalForm(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef helixIndex As Integer)
         NameBox.Text = anchor.Name
-        ManShortBox.Text = anchor.Manufacturer
+        ManShortBox.Text = anchor.MAN
         ManBox.Text = anchor.WEB
-        TelBox.Text = anchor.Telephone
-        FamilyComboBox.Text = anchor.YieldStrength
-        FuComboBox.Text = anchor.UltimateStrength
-        TubeNameBox.Text = anchor.ElasticModulus
-        DpBox.Text = anchor.PipeDiameter
-        TpBox.Text = anchor.PipeThickness
-        PipeNameBox.Text = anchor.CrossSectionArea
-        ValueBox.Text = anchor.MomentOfInertia
-        SxBox.Text = anchor.SectionModulusX
-        ZxBox.Text = anchor.PlasticModulusX
-        JBox.Text = anchor.TorsionalConstant
-        RBox.Text = anchor.RadiusOfGyration
-        TelasticBox.Text = anchor.YieldTorque
+        TelBox.Text = anchor.TEL
+        FamilyComboBox.Text = anchor.Fy
+        FuComboBox.Text = anchor.Fu
+        TubeNameBox.Text = anchor.E
+        DpBox.Text = anchor.Dp
+        TpBox.Text = anchor.Tp
+        PipeNameBox.Text = anchor.A
+        ValueBox.Text = anchor.I
+        SxBox.Text = anchor.Sxx
+        ZxBox.Text = anchor.Zxx
+        JBox.Text = anchor.J
+        RBox.Text = anchor.r
+        TelasticBox.Text = anchor.Ty
         TplasticBox.Text = anchor.Tplastic
-        QtensionBox.Text = anchor.ShaftCapacity
+        QtensionBox.Text = anchor.Qshaft
         EndOffsetBox.Text = anchor.InitialOffset
-        HelixNameBox.Text = anchor.Helices(helixIndex).HelixDiameter
-        QshaftBox.Text = anchor.Helices(helixIndex).HelixThickness
-        PitchBox.Text = anchor.Helices(helixIndex).Pitch
-        SBox.Text = anchor.Helices(helixIndex).Spacing
-        EffectiveHelixBox.Text = anchor.Helices(helixIndex).AhelixEffective
-        QsBox.Text = anchor.Helices(helixIndex).ShaftResistance
-        ShaftBox.Text = anchor.TipCapacity
+        HelixNameBox.Text = anchor.MyPlates(helixIndex).Dh
+        QshaftBox.Text = anchor.MyPlates(helixIndex).Th
+        PitchBox.Text = anchor.MyPlates(helixIndex).Pitch
+        SBox.Text = anchor.MyPlates(helixIndex).S
+        EffectiveHelixBox.Text = anchor.MyPlates(helixIndex).AhelixEffective
+        QsBox.Text = anchor.MyPlates(helixIndex).Qs
+        ShaftBox.Text = anchor.QuT
         NHelixBox.Text = anchor.Nhelix
 
-        TubeNameBox.Text = anchor.ElasticModulus
+        TubeNameBox.Text = anchor.E
         SectionTypeBox.SelectedIndex = anchor.SectionType
-        ECTextBox.Text = anchor.ConcreteModulus
-        FcComboBox.Text = anchor.ConcreteStrength
+        ECTextBox.Text = anchor.Ec
+        FcComboBox.Text = anchor.Fc
         TorqueRatingBox.Text = anchor.TorqueRating
-        KtBox.Text = anchor.TipStiffness
+        KtBox.Text = anchor.kT
         PlateShapeComboBox.SelectedIndex = anchor.PlateShape
         UpdateDGV(anchor)
         UseDifferentPlatesCheck.Checked = anchor.UseDifferentPlates
@@ -99,32 +99,32 @@ Partial Public Class FRM_Helical
         ShaftTextBox.Text = anchor.QyMechanical
         MechanicalConnectionCheck.Checked = anchor.HasMechanicalConnection
         PerTextBox.Text = anchor.PerimeterUser
-        IxxTextBox.Text = anchor.ElasticModulusXY
+        IxxTextBox.Text = anchor.Sxy
         ExternalPipeCheck.Checked = anchor.HasExternalPipe
         UpdateHelicalPipeProperties(anchor.ExternalPipe)
         UpdatePlateConfigList(anchor)
         UseRcCheckBox.Checked = anchor.HasExternalRC
         UseFinsCheckBox.Checked = anchor.HasFins
 
-        FinStartTextBox.Text = anchor.CoatingModel.Offset
-        FinThetaTextBox.Text = anchor.CoatingModel.THETA_DEG
+        FinStartTextBox.Text = anchor.MyFin.Offset
+        FinThetaTextBox.Text = anchor.MyFin.THETA_DEG
 
-        Dim J As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.ConfigTag)
+        Dim J As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
         J += 1
         PileFinComboBox.SelectedIndex = J
 
 
         EnableItems(anchor)
     End Sub
-    Private Sub UpdateHelicalPipeProperties(ByRef pipe As CodeTables.SectionProperties)
-        ApPipeTextBox.Text = pipe.Area
-        DpPipeTextBox.Text = pipe.OuterDiameter
-        PipeIxxTextBox.Text = pipe.MomentOfInertia
-        PipeSxxTextBox.Text = pipe.SectionModulusXX
-        PipeZxxTextBox.Text = pipe.PlasticModulusXX
-        PipeRTextBox.Text = pipe.RadiusOfGyration
-        TopPipeTextBox.Text = pipe.WallThickness
-        JPipeTextBox.Text = pipe.TorsionalConstant
+    Private Sub UpdateHelicalPipeProperties(ByRef pipe As MOD_Helical.Pipe_Properties)
+        ApPipeTextBox.Text = pipe.A
+        DpPipeTextBox.Text = pipe.Dp
+        PipeIxxTextBox.Text = pipe.I
+        PipeSxxTextBox.Text = pipe.Sxx
+        PipeZxxTextBox.Text = pipe.Zxx
+        PipeRTextBox.Text = pipe.r
+        TopPipeTextBox.Text = pipe.Tp
+        JPipeTextBox.Text = pipe.J
     End Sub
     Private Sub UpdateMyUnits(ByVal units As ProjectInfoHelper.ProjectInfo2)
         FooterLabel.Text = units.Solvent
@@ -165,7 +165,7 @@ Partial Public Class FRM_Helical
         LoadLabel.Text = TextDecoder.Decode("", 61859) & units.Material
         TorqueUnitLabel.Text = units.Packaging
     End Sub
-    Private Sub EnableItems(ByRef anchor As CodeTables.HelicalAnchor)
+    Private Sub EnableItems(ByRef anchor As MOD_Helical.Helical_Anchor)
 
     End Sub
 
@@ -180,7 +180,7 @@ Partial Public Class FRM_Helical
     End Sub
 #Region " pageLists "
 
-    Private Sub UpdateDGV(ByRef anchor As CodeTables.HelicalAnchor)
+    Private Sub UpdateDGV(ByRef anchor As MOD_Helical.Helical_Anchor)
         'dgv
         _isInitialized = True
         Try
@@ -194,29 +194,29 @@ Partial Public Class FRM_Helical
             Dim c6 As Integer = PlatesGrid.Columns.IndexOf(BottomPanColumn)
             Dim c7 As Integer = PlatesGrid.Columns.IndexOf(WidthColumn)
 
-            For ni = 0 To anchor.Helices.GetUpperBound(0)
+            For ni = 0 To anchor.MyPlates.GetUpperBound(0)
                 PlatesGrid.Rows.Add()
                 PlatesGrid.Rows(ni).HeaderCell.Value = (ni + 1).ToString
                 If c1 >= 0 Then
-                    PlatesGrid.Item(c1, ni).Value = anchor.Helices(ni).HelixDiameter
+                    PlatesGrid.Item(c1, ni).Value = anchor.MyPlates(ni).Dh
                 End If
                 If c2 >= 0 Then
-                    PlatesGrid.Item(c2, ni).Value = anchor.Helices(ni).Width
+                    PlatesGrid.Item(c2, ni).Value = anchor.MyPlates(ni).B
                 End If
                 If c3 >= 0 Then
-                    PlatesGrid.Item(c3, ni).Value = anchor.Helices(ni).Bext
+                    PlatesGrid.Item(c3, ni).Value = anchor.MyPlates(ni).Bext
                 End If
                 If c4 >= 0 Then
-                    PlatesGrid.Item(c4, ni).Value = anchor.Helices(ni).Spacing
+                    PlatesGrid.Item(c4, ni).Value = anchor.MyPlates(ni).S
                 End If
                 If c5 >= 0 Then
-                    PlatesGrid.Item(c5, ni).Value = anchor.Helices(ni).HelixThickness
+                    PlatesGrid.Item(c5, ni).Value = anchor.MyPlates(ni).Th
                 End If
                 If c6 >= 0 Then
-                    PlatesGrid.Item(c6, ni).Value = anchor.Helices(ni).AhelixEffective
+                    PlatesGrid.Item(c6, ni).Value = anchor.MyPlates(ni).AhelixEffective
                 End If
                 If c7 >= 0 Then
-                    PlatesGrid.Item(c7, ni).Value = anchor.Helices(ni).ShaftResistance
+                    PlatesGrid.Item(c7, ni).Value = anchor.MyPlates(ni).Qs
                 End If
             Next
         Catch ex As Exception
@@ -225,12 +225,12 @@ Partial Public Class FRM_Helical
         _isInitialized = False
     End Sub
 
-    Private Sub UpdatePlateConfigList(ByRef anchor As CodeTables.HelicalAnchor)
+    Private Sub UpdatePlateConfigList(ByRef anchor As MOD_Helical.Helical_Anchor)
         PileTypeComboBox.Items.Clear()
         PileTypeComboBox.Items.Add(TextDecoder.Decode("", 62882))
-        If anchor.Attachments.Count > 0 Then
-            For ni As Integer = 0 To anchor.Attachments.Count - 1
-                PileTypeComboBox.Items.Add(CStr(ni + 1) & TextDecoder.Decode("", 59549) & anchor.Attachments(ni).Name)
+        If anchor.HelicalPlateConfigs.Count > 0 Then
+            For ni As Integer = 0 To anchor.HelicalPlateConfigs.Count - 1
+                PileTypeComboBox.Items.Add(CStr(ni + 1) & TextDecoder.Decode("", 59549) & anchor.HelicalPlateConfigs(ni).Name)
             Next
         End If
         PileTypeComboBox.SelectedIndex = 0
@@ -291,7 +291,7 @@ Partial Public Class FRM_Helical
         ni = SectionList.SelectedIndex
         Try
             If B = "" Then B = TextDecoder.Decode("", 57586)
-            _sections(ni).Manufacturer = B
+            _sections(ni).MAN = B
         Catch ex As Exception
             ValidationErrors.SetError(sender, ex.Message)
         Finally
@@ -321,7 +321,7 @@ Partial Public Class FRM_Helical
         ni = SectionList.SelectedIndex
         Try
             If B = "" Then B = TextDecoder.Decode("", 58881)
-            _sections(ni).Telephone = B
+            _sections(ni).TEL = B
         Catch ex As Exception
             ValidationErrors.SetError(sender, ex.Message)
         Finally
@@ -351,9 +351,9 @@ Partial Public Class FRM_Helical
 
         Dim B As String = sender.Text
         Dim ni As Integer = SectionList.SelectedIndex
-        Dim v0 As Double = _sections(ni).YieldStrength
-        _sections(ni).YieldStrength = sender.Text
-        If v0 <> _sections(ni).YieldStrength Then
+        Dim v0 As Double = _sections(ni).Fy
+        _sections(ni).Fy = sender.Text
+        If v0 <> _sections(ni).Fy Then
             If MsgBox(TextDecoder.Decode("", 62353), MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, TextDecoder.Decode("", 60268)) = MsgBoxResult.Yes Then
                 RecalcAndUpdateBasicProperties(_sections(ni), False)
             End If
@@ -365,14 +365,14 @@ Partial Public Class FRM_Helical
 
         Dim B As String = sender.Text
         Dim ni As Integer = SectionList.SelectedIndex
-        Dim v0 As Double = _sections(ni).UltimateStrength
-        _sections(ni).UltimateStrength = sender.Text
-        If v0 <> _sections(ni).UltimateStrength Then
+        Dim v0 As Double = _sections(ni).Fu
+        _sections(ni).Fu = sender.Text
+        If v0 <> _sections(ni).Fu Then
             If MsgBox(TextDecoder.Decode("", 61116), MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, TextDecoder.Decode("", 58472)) = MsgBoxResult.Yes Then
-                _sections(ni).TipCapacity = _sections(ni).CrossSectionArea * _sections(ni).UltimateStrength * CountryLookup.GeneralInfo().Ratio
-                _sections(ni).TipCapacity = Math.Round(_sections(ni).TipCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                _sections(ni).QuT = _sections(ni).A * _sections(ni).Fu * CountryLookup.GeneralInfo().Ratio
+                _sections(ni).QuT = Math.Round(_sections(ni).QuT, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 _sections(ni).RecalcTorsionParameters(True, False, False)
-                ShaftBox.Text = _sections(ni).TipCapacity
+                ShaftBox.Text = _sections(ni).QuT
                 TplasticBox.Text = _sections(ni).Tplastic
             End If
         End If
@@ -383,8 +383,8 @@ Partial Public Class FRM_Helical
 
         Dim B As String = sender.Text
         Dim ni As Integer = SectionList.SelectedIndex
-        Dim v0 As Double = _sections(ni).ConcreteStrength
-        _sections(ni).ConcreteStrength = sender.Text
+        Dim v0 As Double = _sections(ni).Fc
+        _sections(ni).Fc = sender.Text
     End Sub
 
 #End Region ' Lists
@@ -404,28 +404,28 @@ Partial Public Class FRM_Helical
 #End Region ' EditBoxes Validation
 
 #Region " Recalc "
-    Private Sub RecalcAndUpdateBasicProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef updateGrid As Boolean)
+    Private Sub RecalcAndUpdateBasicProperties(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef updateGrid As Boolean)
         anchor.RecalculateBasicProperties()
-        PipeNameBox.Text = anchor.CrossSectionArea
-        TpBox.Text = anchor.PipeThickness
-        ValueBox.Text = anchor.MomentOfInertia
-        RBox.Text = anchor.RadiusOfGyration
-        SxBox.Text = anchor.SectionModulusX
-        ZxBox.Text = anchor.PlasticModulusX
-        QtensionBox.Text = anchor.ShaftCapacity
-        ShaftBox.Text = anchor.TipCapacity
-        EffectiveHelixBox.Text = anchor.Helices(0).AhelixEffective
-        JBox.Text = anchor.TorsionalConstant
-        TelasticBox.Text = anchor.YieldTorque
+        PipeNameBox.Text = anchor.A
+        TpBox.Text = anchor.Tp
+        ValueBox.Text = anchor.I
+        RBox.Text = anchor.r
+        SxBox.Text = anchor.Sxx
+        ZxBox.Text = anchor.Zxx
+        QtensionBox.Text = anchor.Qshaft
+        ShaftBox.Text = anchor.QuT
+        EffectiveHelixBox.Text = anchor.MyPlates(0).AhelixEffective
+        JBox.Text = anchor.J
+        TelasticBox.Text = anchor.Ty
         TplasticBox.Text = anchor.Tplastic
         PerTextBox.Text = anchor.PerimeterUser
-        IxxTextBox.Text = anchor.ElasticModulusXY
+        IxxTextBox.Text = anchor.Sxy
 
         If updateGrid Then
             UpdateDGV(anchor)
         End If
     End Sub
-    Private Sub RecalcAndUpdateExternalCasingProperties(ByRef anchor As CodeTables.HelicalAnchor)
+    Private Sub RecalcAndUpdateExternalCasingProperties(ByRef anchor As MOD_Helical.Helical_Anchor)
         anchor.RecalculateExternalPipeBasicProperties()
         UpdateHelicalPipeProperties(anchor.ExternalPipe)
     End Sub

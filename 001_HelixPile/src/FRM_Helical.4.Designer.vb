@@ -56,7 +56,7 @@ Partial Class FRM_Helical
 
     Public GetValues As Boolean = BinaryResources.GetInt(1) <> 0
     Private _currentAnchorIndex As Integer
-    Private _sections As CodeTables.HelicalAnchor()
+    Private _sections As MOD_Helical.Helical_Anchor()
     Private _rowCount As Integer
     Private _pointIndex As Integer
 
@@ -76,7 +76,7 @@ Partial Class FRM_Helical
         ReDim _sections(upper + BinaryResources.GetInt(0) - 1)
         Try
             For i = BinaryResources.GetInt(1) To upper Step BinaryResources.GetInt(0)
-                _sections(i) = New CodeTables.HelicalAnchor()
+                _sections(i) = New MOD_Helical.Helical_Anchor()
                 _sections(i).Copy(CountryLookup.HelicalAnchors(i), _sections(i))
             Next
         Catch ex As Exception

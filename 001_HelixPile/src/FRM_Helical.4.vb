@@ -14,7 +14,7 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim ix As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).CrossSectionArea = CDbl(sender.Text)
+        _sections(pix).A = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_A_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeNameBox.Validating, PerTextBox.Validating
@@ -30,12 +30,12 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).PipeDiameter
-        _sections(pix).PipeDiameter = CDbl(sender.Text)
-        Dim tp As Double = _sections(pix).PipeDiameter / 11.0
-        tp = Math.Min(tp, _sections(pix).PipeThickness)
-        _sections(pix).PipeThickness = tp
-        If ol <> _sections(pix).PipeDiameter Then
+        Dim ol As Double = _sections(pix).Dp
+        _sections(pix).Dp = CDbl(sender.Text)
+        Dim tp As Double = _sections(pix).Dp / 11.0
+        tp = Math.Min(tp, _sections(pix).Tp)
+        _sections(pix).Tp = tp
+        If ol <> _sections(pix).Dp Then
             Dim res As MsgBoxResult = MsgBox("WARNING: Parameters Dp and tp (if applicable) will be revised to conform with a specific diameter profile." & vbCrLf & "" & vbCrLf &
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
             If res = MsgBoxResult.Yes Then
@@ -64,9 +64,9 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).PipeThickness
-        _sections(pix).PipeThickness = CDbl(sender.Text)
-        If ol <> _sections(pix).PipeThickness Then
+        Dim ol As Double = _sections(pix).Tp
+        _sections(pix).Tp = CDbl(sender.Text)
+        If ol <> _sections(pix).Tp Then
             Dim res As MsgBoxResult = MsgBox("WARNING: Th thickness of the hollow section is going to be revised to match the assigned value." & vbCrLf & "" & vbCrLf &
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
             If res = MsgBoxResult.Yes Then
@@ -77,7 +77,7 @@ Partial Public Class FRM_Helical
     Private Sub TXT_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TpBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            UnitConversions.ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).PipeDiameter, MOD_3D_Project.GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).Dp, MOD_3D_Project.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -88,9 +88,9 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).CrossSectionArea
-        _sections(pix).CrossSectionArea = CDbl(sender.Text)
-        If ol <> _sections(pix).CrossSectionArea Then
+        Dim ol As Double = _sections(pix).A
+        _sections(pix).A = CDbl(sender.Text)
+        If ol <> _sections(pix).A Then
             Dim res As MsgBoxResult = MsgBox("WARNING: Other MOIs must vary with the change for consistency." & vbCrLf & "" & vbCrLf &
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
@@ -109,9 +109,9 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).MomentOfInertia
-        _sections(pix).MomentOfInertia = CDbl(sender.Text)
-        If ol <> _sections(pix).MomentOfInertia Then
+        Dim ol As Double = _sections(pix).I
+        _sections(pix).I = CDbl(sender.Text)
+        If ol <> _sections(pix).I Then
             Dim res As MsgBoxResult = MsgBox("WARNING: The other MOIs will be recalculated to match the specificed value for I32." & vbCrLf & "" & vbCrLf &
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
@@ -130,42 +130,42 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).SectionModulusX = CDbl(sender.Text)
+        _sections(pix).Sxx = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Sxy_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles IxxTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).ElasticModulusXY = CDbl(sender.Text)
+        _sections(pix).Sxy = CDbl(sender.Text)
     End Sub
     Private Sub TXT_eFREE_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TubeNameBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).ElasticModulus = CDbl(sender.Text)
+        _sections(pix).E = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_eC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ECTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).ConcreteModulus = CDbl(sender.Text)
+        _sections(pix).Ec = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZxBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).PlasticModulusX = CDbl(sender.Text)
+        _sections(pix).Zxx = CDbl(sender.Text)
     End Sub
     Private Sub TXT_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles JBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).TorsionalConstant
-        _sections(pix).TorsionalConstant = CDbl(sender.Text)
-        If ol <> _sections(pix).TorsionalConstant Then
+        Dim ol As Double = _sections(pix).J
+        _sections(pix).J = CDbl(sender.Text)
+        If ol <> _sections(pix).J Then
             Dim res As MsgBoxResult = MsgBox("WARNING: J dimensions will be recalculated." & vbCrLf & "" & vbCrLf &
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
@@ -174,15 +174,15 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).RadiusOfGyration = CDbl(sender.Text)
+        _sections(pix).r = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Telastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TelasticBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).YieldTorque
-        _sections(pix).YieldTorque = CDbl(sender.Text)
+        Dim ol As Double = _sections(pix).Ty
+        _sections(pix).Ty = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Ty_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TelasticBox.Validating, TplasticBox.Validating
@@ -206,8 +206,8 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).ShaftCapacity
-        _sections(pix).ShaftCapacity = CDbl(sender.Text)
+        Dim ol As Double = _sections(pix).Qshaft
+        _sections(pix).Qshaft = CDbl(sender.Text)
     End Sub
     Private Sub TXT_Qshaft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles QtensionBox.Validating, QsBox.Validating, ShaftBox.Validating, ShaftTextBox.Validating
         Try
@@ -223,15 +223,15 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).Helices(_pointIndex).ShaftResistance = CDbl(sender.Text)
+        _sections(pix).MyPlates(_pointIndex).Qs = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Qut_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        Dim ol As Double = _sections(pix).TipCapacity
-        _sections(pix).TipCapacity = CDbl(sender.Text)
+        Dim ol As Double = _sections(pix).QuT
+        _sections(pix).QuT = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_QyMechanical_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftTextBox.Validated

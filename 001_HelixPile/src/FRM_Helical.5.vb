@@ -6,23 +6,23 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).Helices(_pointIndex).HelixDiameter
-        _sections(id).Helices(_pointIndex).HelixDiameter = sender.Text
+        Dim oldvalue = _sections(id).MyPlates(_pointIndex).Dh
+        _sections(id).MyPlates(_pointIndex).Dh = sender.Text
 
-        If oldvalue <> _sections(id).Helices(_pointIndex).HelixDiameter Then
+        If oldvalue <> _sections(id).MyPlates(_pointIndex).Dh Then
             Dim response As MsgBoxResult = MsgBox("Helix Diameter (Dh) has been changed." & vbNewLine & "The area of the helix should be recalculated", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
 
             If response = MsgBoxResult.Yes Then
-                _sections(id).Helices(_pointIndex).AhelixEffective = Math.PI * ((MOD_3D_Project.GeneralInfo.Abar ^ 2) * ((_sections(id).Helices(_pointIndex).HelixDiameter ^ 2) - (_sections(id).PipeDiameter ^ 2)))
+                _sections(id).MyPlates(_pointIndex).AhelixEffective = Math.PI * ((MOD_3D_Project.GeneralInfo.Abar ^ 2) * ((_sections(id).MyPlates(_pointIndex).Dh ^ 2) - (_sections(id).Dp ^ 2)))
 
                 Dim _nd As Integer = MOD_3D_Project.GeneralInfo.ndec + 1
                 If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                     _nd = _nd + 2
                 End If
 
-                _sections(id).Helices(_pointIndex).AhelixEffective = Math.Round(_sections(id).Helices(_pointIndex).AhelixEffective, _nd)
+                _sections(id).MyPlates(_pointIndex).AhelixEffective = Math.Round(_sections(id).MyPlates(_pointIndex).AhelixEffective, _nd)
 
-                EffectiveHelixBox.Text = _sections(id).Helices(_pointIndex).AhelixEffective
+                EffectiveHelixBox.Text = _sections(id).MyPlates(_pointIndex).AhelixEffective
             End If
         End If
     End Sub
@@ -32,8 +32,8 @@ Partial Public Class FRM_Helical
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
             'Set bounds
-            Dim lb As Double = 1.25 * _sections(id).PipeDiameter
-            Dim ub As Double = 6.0 * _sections(id).PipeDiameter
+            Dim lb As Double = 1.25 * _sections(id).Dp
+            Dim ub As Double = 6.0 * _sections(id).Dp
 
             'Validating input value
             UnitConversions.ValidateNumber(sender, lb, ub, MOD_3D_Project.Project3D.GeneralInfo.d)
@@ -49,8 +49,8 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).Helices(_pointIndex).Pitch
-        _sections(id).Helices(_pointIndex).Pitch = sender.Text
+        Dim oldvalue = _sections(id).MyPlates(_pointIndex).Pitch
+        _sections(id).MyPlates(_pointIndex).Pitch = sender.Text
     End Sub
 
     Private Sub TXT_pitch_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles PitchBox.Validating
@@ -59,7 +59,7 @@ Partial Public Class FRM_Helical
             'Validate the input value=============================================================
             'Set bounds
             Dim lb As Double = 0.2
-            Dim ub As Double = 2 * _sections(id).Helices(_pointIndex).HelixDiameter
+            Dim ub As Double = 2 * _sections(id).MyPlates(_pointIndex).Dh
 
             'Validating input value
             UnitConversions.ValidateNumber(sender, lb, ub, MOD_3D_Project.Project3D.GeneralInfo.d)
@@ -74,8 +74,8 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).Helices(_pointIndex).Spacing
-        _sections(id).Helices(_pointIndex).Spacing = sender.Text
+        Dim oldvalue = _sections(id).MyPlates(_pointIndex).S
+        _sections(id).MyPlates(_pointIndex).S = sender.Text
     End Sub
 
     Private Sub TXT_s_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SBox.Validating
@@ -119,7 +119,7 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        _sections(id).Helices(_pointIndex).AhelixEffective = sender.Text
+        _sections(id).MyPlates(_pointIndex).AhelixEffective = sender.Text
     End Sub
 
     Private Sub TXT_Ahelix_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles EffectiveHelixBox.Validating
@@ -246,7 +246,7 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).TipStiffness
-        _sections(id).TipStiffness = sender.Text
+        Dim oldvalue = _sections(id).kT
+        _sections(id).kT = sender.Text
     End Sub
 End Class

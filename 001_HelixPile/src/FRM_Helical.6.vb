@@ -22,8 +22,8 @@ Partial Public Class FRM_Helical
             ReDim Preserve Me._sections(N)
 
 
-            Me._sections(N) = New CodeTables.HelicalAnchor
-            Dim DesignSectionHelical As New CodeTables.HelicalAnchor
+            Me._sections(N) = New MOD_Helical.Helical_Anchor
+            Dim DesignSectionHelical As New MOD_Helical.Helical_Anchor
             DesignSectionHelical.Copy(Me._sections(N - 1), Me._sections(N))
             Me._sections(N).Name = "" & N + 1
             SectionList.Items.Add(Me._sections(N).Name)
@@ -100,9 +100,9 @@ Partial Public Class FRM_Helical
         ReDim Preserve CountryLookup.Project3D.ExtraSettings(N)
         Dim i As Integer
         For i = 0 To N
-            CountryLookup.Project3D.ExtraSettings(i) = New CodeTables.HelicalAnchor
+            CountryLookup.Project3D.ExtraSettings(i) = New MOD_Helical.Helical_Anchor
             If Me._sections(i).UseDifferentPlates = True Then
-                Me._sections(i).Nhelix = Me._sections(i).Helices.GetUpperBound(0) + 1
+                Me._sections(i).Nhelix = Me._sections(i).MyPlates.GetUpperBound(0) + 1
             End If
             Me._sections(i).Copy(Me._sections(i), CountryLookup.HelicalAnchors(i))
 
@@ -160,24 +160,24 @@ Partial Public Class FRM_Helical
             nHe = nHe - 1
             Me._sections(Nhz).UseDifferentPlates = UseDifferentPlatesCheck.Checked
             If UseDifferentPlatesCheck.Checked = True Then
-                temi = Me._sections(Nhz).Helices.GetUpperBound(0)
+                temi = Me._sections(Nhz).MyPlates.GetUpperBound(0)
 
-                If nHe > Me._sections(Nhz).Helices.GetUpperBound(0) Then
-                    ReDim Preserve Me._sections(Nhz).Helices(nHe)
+                If nHe > Me._sections(Nhz).MyPlates.GetUpperBound(0) Then
+                    ReDim Preserve Me._sections(Nhz).MyPlates(nHe)
                     For i = temi + 1 To nHe
-                        Me._sections(Nhz).Helices(i) = New CodeTables.HelixPlate
-                        Me._sections(Nhz).Helices(i) = Me._sections(Nhz).Helices(temi)
+                        Me._sections(Nhz).MyPlates(i) = New MOD_Helical.Helical_Plate
+                        Me._sections(Nhz).MyPlates(i) = Me._sections(Nhz).MyPlates(temi)
                     Next i
 
 
                 ElseIf nHe < temi Then
 
-                    ReDim Preserve Me._sections(Nhz).Helices(nHe)
+                    ReDim Preserve Me._sections(Nhz).MyPlates(nHe)
 
 
                 End If
             Else
-                ReDim Preserve Me._sections(Nhz).Helices(0)
+                ReDim Preserve Me._sections(Nhz).MyPlates(0)
             End If
         Catch ex As Exception
 
@@ -220,49 +220,49 @@ Partial Public Class FRM_Helical
             Select Case iH
                 Case DhC
                     UnitConversions.ValidatePositiveNumber(s)
-                    Dim Old As Double = Me._sections(j).Helices(i).HelixDiameter
-                    Me._sections(j).Helices(i).HelixDiameter = CDbl(s)
+                    Dim Old As Double = Me._sections(j).MyPlates(i).Dh
+                    Me._sections(j).MyPlates(i).Dh = CDbl(s)
                     If CDbl(s) <> Old Then
                         If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
-                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
-                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
+                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).MyPlates(i))
+                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).MyPlates(i).AhelixEffective
                         End If
 
                     End If
                 Case BC
-                    Dim Old As Double = Me._sections(j).Helices(i).Width
+                    Dim Old As Double = Me._sections(j).MyPlates(i).B
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).Width = CDbl(s)
+                    Me._sections(j).MyPlates(i).B = CDbl(s)
                     If CDbl(s) <> Old Then
                         If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
-                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
-                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
+                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).MyPlates(i))
+                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).MyPlates(i).AhelixEffective
 
                         End If
                     End If
                 Case BextC
-                    Dim Old As Double = Me._sections(j).Helices(i).Bext
+                    Dim Old As Double = Me._sections(j).MyPlates(i).Bext
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).Bext = CDbl(s)
+                    Me._sections(j).MyPlates(i).Bext = CDbl(s)
                     If CDbl(s) <> Old Then
                         If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
-                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
-                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
+                            RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).MyPlates(i))
+                            PlatesGrid.Item(AheffC, i).Value = Me._sections(j).MyPlates(i).AhelixEffective
 
                         End If
                     End If
                 Case SC
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).Spacing = CDbl(s)
+                    Me._sections(j).MyPlates(i).S = CDbl(s)
                 Case ThC
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).HelixThickness = CDbl(s)
+                    Me._sections(j).MyPlates(i).Th = CDbl(s)
                 Case AheffC
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).AhelixEffective = CDbl(s)
+                    Me._sections(j).MyPlates(i).AhelixEffective = CDbl(s)
                 Case QsC
                     UnitConversions.ValidatePositiveNumber(s)
-                    Me._sections(j).Helices(i).ShaftResistance = CDbl(s)
+                    Me._sections(j).MyPlates(i).Qs = CDbl(s)
             End Select
         Catch ex As Exception
 
@@ -271,11 +271,11 @@ Partial Public Class FRM_Helical
     Private Sub DGR_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles PlatesGrid.DataError
 
     End Sub
-    Private Sub RecalculatePlateEffectiveArea(ByRef anchor As CodeTables.HelicalAnchor, ByRef plate As CodeTables.HelixPlate)
+    Private Sub RecalculatePlateEffectiveArea(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef plate As MOD_Helical.Helical_Plate)
         Dim Ashaft As Double = anchor.ReturnFullShaftArea
 
 
-        plate.AhelixEffective = plate.RecalculateArea(anchor.PipeDiameter, CountryLookup.Project3D.GeneralInfo, Ashaft)
+        plate.AhelixEffective = plate.RecalculateArea(anchor.Dp, CountryLookup.Project3D.GeneralInfo, Ashaft)
     End Sub
     Private Sub DGR_MultiR_Validated(sender As Object, e As System.EventArgs) Handles PlatesGrid.Validated
         _currentAnchorIndex = SectionList.SelectedIndex
@@ -286,7 +286,7 @@ Partial Public Class FRM_Helical
 
             Me._sections(_currentAnchorIndex).Nhelix = N
             NHelixBox.Text = CStr(N)
-            ReDim Me._sections(_currentAnchorIndex).Helices(N - 1)
+            ReDim Me._sections(_currentAnchorIndex).MyPlates(N - 1)
             Dim i As Integer
             Dim DhC As Integer, BC As Integer, BextC As Integer, SC As Integer, ThC As Integer, AheffC As Integer, QsC As Integer
             DhC = PlatesGrid.Columns.IndexOf(TopDepthColumn)
@@ -297,15 +297,15 @@ Partial Public Class FRM_Helical
             AheffC = PlatesGrid.Columns.IndexOf(BottomPanColumn)
             QsC = PlatesGrid.Columns.IndexOf(WidthColumn)
             For i = 0 To N - 1
-                Me._sections(_currentAnchorIndex).Helices(i) = New CodeTables.HelixPlate
-                Me._sections(_currentAnchorIndex).Helices(i).Shape = Math.Max(PlateShapeComboBox.SelectedIndex, 0)
-                If DhC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).HelixDiameter = CDbl(PlatesGrid.Item(DhC, i).Value)
-                If BC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).Width = CDbl(PlatesGrid.Item(BC, i).Value)
-                If BextC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).Bext = CDbl(PlatesGrid.Item(BextC, i).Value)
-                If SC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).Spacing = CDbl(PlatesGrid.Item(SC, i).Value)
-                If ThC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).HelixThickness = CDbl(PlatesGrid.Item(ThC, i).Value)
-                If AheffC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).AhelixEffective = CDbl(PlatesGrid.Item(AheffC, i).Value)
-                If QsC >= 0 Then Me._sections(_currentAnchorIndex).Helices(i).ShaftResistance = CDbl(PlatesGrid.Item(QsC, i).Value)
+                Me._sections(_currentAnchorIndex).MyPlates(i) = New MOD_Helical.Helical_Plate
+                Me._sections(_currentAnchorIndex).MyPlates(i).Shape = Math.Max(PlateShapeComboBox.SelectedIndex, 0)
+                If DhC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).Dh = CDbl(PlatesGrid.Item(DhC, i).Value)
+                If BC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).B = CDbl(PlatesGrid.Item(BC, i).Value)
+                If BextC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).Bext = CDbl(PlatesGrid.Item(BextC, i).Value)
+                If SC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).S = CDbl(PlatesGrid.Item(SC, i).Value)
+                If ThC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).Th = CDbl(PlatesGrid.Item(ThC, i).Value)
+                If AheffC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).AhelixEffective = CDbl(PlatesGrid.Item(AheffC, i).Value)
+                If QsC >= 0 Then Me._sections(_currentAnchorIndex).MyPlates(i).Qs = CDbl(PlatesGrid.Item(QsC, i).Value)
             Next i
 
         Catch ex As Exception
@@ -321,15 +321,15 @@ Partial Public Class FRM_Helical
         _currentAnchorIndex = SectionList.SelectedIndex
         Try
             Dim n As Integer
-            n = Me._sections(_currentAnchorIndex).Helices.GetUpperBound(0)
+            n = Me._sections(_currentAnchorIndex).MyPlates.GetUpperBound(0)
 
             Dim i As Integer
             i = n
             n += 1
 
-            ReDim Preserve Me._sections(_currentAnchorIndex).Helices(n)
-            Me._sections(_currentAnchorIndex).Helices(n) = New CodeTables.HelixPlate
-            Me._sections(_currentAnchorIndex).Helices(n) = Me._sections(_currentAnchorIndex).Helices(i)
+            ReDim Preserve Me._sections(_currentAnchorIndex).MyPlates(n)
+            Me._sections(_currentAnchorIndex).MyPlates(n) = New MOD_Helical.Helical_Plate
+            Me._sections(_currentAnchorIndex).MyPlates(n) = Me._sections(_currentAnchorIndex).MyPlates(i)
 
 
             Me._sections(_currentAnchorIndex).Nhelix = n + 1
@@ -344,13 +344,13 @@ Partial Public Class FRM_Helical
             Dim i As Integer
             Dim n As Integer
 
-            n = Me._sections(_currentAnchorIndex).Helices.GetUpperBound(0)
+            n = Me._sections(_currentAnchorIndex).MyPlates.GetUpperBound(0)
             If n = 0 Then Throw New Exception
 
             For i = K To n - 1
-                Me._sections(_currentAnchorIndex).Helices(i) = Me._sections(_currentAnchorIndex).Helices(i + 1)
+                Me._sections(_currentAnchorIndex).MyPlates(i) = Me._sections(_currentAnchorIndex).MyPlates(i + 1)
             Next i
-            ReDim Preserve Me._sections(_currentAnchorIndex).Helices(n - 1)
+            ReDim Preserve Me._sections(_currentAnchorIndex).MyPlates(n - 1)
 
             Me._sections(_currentAnchorIndex).Nhelix = n
         Catch ex As Exception
@@ -385,8 +385,8 @@ Partial Public Class FRM_Helical
 
 
             End If
-            Me._sections(_currentAnchorIndex).TipStiffness = Math.Round(Kt, NumericConstants.GetInt(2))
-            KtBox.Text = CStr(Me._sections(_currentAnchorIndex).TipStiffness)
+            Me._sections(_currentAnchorIndex).kT = Math.Round(Kt, NumericConstants.GetInt(2))
+            KtBox.Text = CStr(Me._sections(_currentAnchorIndex).kT)
         Catch ex As Exception
 
         End Try

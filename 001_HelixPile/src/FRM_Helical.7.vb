@@ -47,7 +47,7 @@ Partial Public Class FRM_Helical
         OpenFileDialog1.InitialDirectory = ProgramDBDirectory
         OpenFileDialog1.RestoreDirectory = True
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            Dim tmp As New CodeTables.HelicalAnchor
+            Dim tmp As New MOD_Helical.Helical_Anchor
             If tmp.OpenFromXML(OpenFileDialog1.FileName) Then
                 Dim message As String = "Δημιουργία νέου στοιχείου?"
                 Dim answer As MsgBoxResult
@@ -56,7 +56,7 @@ Partial Public Class FRM_Helical
                     If answer = vbYes Then
                         ind = _sections.GetUpperBound(0) + 1
                         ReDim Preserve _sections(ind)
-                        _sections(ind) = New CodeTables.HelicalAnchor
+                        _sections(ind) = New MOD_Helical.Helical_Anchor
                         Me.SectionList.Items.Add(tmp.Name)
                     Else
                         Me.SectionList.Items.Item(ind) = tmp.Name
@@ -174,7 +174,7 @@ Partial Public Class FRM_Helical
         OpenFileDialog1.InitialDirectory = ProgramDBDirectory
         OpenFileDialog1.RestoreDirectory = True
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            Dim tmp As New CodeTables.HelicalAnchor
+            Dim tmp As New MOD_Helical.Helical_Anchor
             If tmp.OpenFromXML(OpenFileDialog1.FileName) = True Then
 
                 Dim message As String = "Δημιουργία νέου στοιχείου?"
@@ -183,7 +183,7 @@ Partial Public Class FRM_Helical
                 If answer = vbYes Then
                     ind = _sections.GetUpperBound(0) + 1
                     ReDim Preserve _sections(ind)
-                    _sections(ind) = New CodeTables.HelicalAnchor
+                    _sections(ind) = New MOD_Helical.Helical_Anchor
                     Me.SectionList.Items.Add("Νέο στοιχείο")
                 End If
 
@@ -241,13 +241,13 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim Dp As Double = _sections(ind).ExternalPipe.OuterDiameter
-        _sections(ind).ExternalPipe.OuterDiameter = sender.Text
-        Dim Factor As Double = _sections(ind).ExternalPipe.OuterDiameter / NumericConstants.GetDouble(11)
-        Dim tp As Double = Math.Min(Factor, _sections(ind).ExternalPipe.WallThickness)
-        _sections(ind).ExternalPipe.WallThickness = tp
+        Dim Dp As Double = _sections(ind).ExternalPipe.Dp
+        _sections(ind).ExternalPipe.Dp = sender.Text
+        Dim Factor As Double = _sections(ind).ExternalPipe.Dp / NumericConstants.GetDouble(11)
+        Dim tp As Double = Math.Min(Factor, _sections(ind).ExternalPipe.Tp)
+        _sections(ind).ExternalPipe.Tp = tp
 
-        If Dp <> _sections(ind).ExternalPipe.OuterDiameter Then
+        If Dp <> _sections(ind).ExternalPipe.Dp Then
             Dim message As String = "Επανυπολογισμός Χαρακτηριστικών Εξωτερικού Σωλήνα?"
             Dim answer As MsgBoxResult
             answer = MsgBox(message, vbYesNo, " : Παρατήρηση")
@@ -262,10 +262,10 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim tp As Double = _sections(ind).ExternalPipe.WallThickness
-        _sections(ind).ExternalPipe.WallThickness = sender.Text
+        Dim tp As Double = _sections(ind).ExternalPipe.Tp
+        _sections(ind).ExternalPipe.Tp = sender.Text
 
-        If tp <> _sections(ind).ExternalPipe.WallThickness Then
+        If tp <> _sections(ind).ExternalPipe.Tp Then
             Dim message As String = "Επανυπολογισμός Χαρακτηριστικών Εξωτερικού Σωλήνα?"
             Dim answer As MsgBoxResult
             answer = MsgBox(message, vbYesNo, " : Παρατήρηση")
@@ -280,7 +280,7 @@ Partial Public Class FRM_Helical
         Dim Value As Double
         Try
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.OuterDiameter, CountryLookup.Project3D.GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.Dp, CountryLookup.Project3D.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -292,8 +292,8 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim Ap As Double = _sections(ind).ExternalPipe.Area
-        _sections(ind).ExternalPipe.Area = sender.Text
+        Dim Ap As Double = _sections(ind).ExternalPipe.A
+        _sections(ind).ExternalPipe.A = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_Ap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ApPipeTextBox.Validating
@@ -313,7 +313,7 @@ Partial Public Class FRM_Helical
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        _sections(ind).ExternalPipe.MomentOfInertia = sender.Text
+        _sections(ind).ExternalPipe.I = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeIxxTextBox.Validating
@@ -334,7 +334,7 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        _sections(ind).ExternalPipe.SectionModulusXX = sender.Text
+        _sections(ind).ExternalPipe.Sxx = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeZxxTextBox.Validated
@@ -342,7 +342,7 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        _sections(ind).ExternalPipe.PlasticModulusXX = sender.Text
+        _sections(ind).ExternalPipe.Zxx = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles JPipeTextBox.Validated
@@ -350,8 +350,8 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim J As Double = _sections(ind).ExternalPipe.TorsionalConstant
-        _sections(ind).ExternalPipe.TorsionalConstant = sender.Text
+        Dim J As Double = _sections(ind).ExternalPipe.J
+        _sections(ind).ExternalPipe.J = sender.Text
 
     End Sub
 

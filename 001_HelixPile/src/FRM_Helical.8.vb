@@ -5,7 +5,7 @@ Partial Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim text As String = CStr(CallByName(sender, StringResources.Decode("", 62763), CallType.Get))
         Dim index As Integer = SectionList.SelectedIndex
-        _sections(index).ExternalPipe.RadiusOfGyration = CDbl(CallByName(sender, StringResources.Decode("", 61764), CallType.Get))
+        _sections(index).ExternalPipe.r = CDbl(CallByName(sender, StringResources.Decode("", 61764), CallType.Get))
     End Sub
 
     Private Sub TXT_Dp_TextChanged(sender As Object, e As System.EventArgs) Handles DpBox.TextChanged
@@ -15,23 +15,23 @@ Partial Class FRM_Helical
         If PileTypeComboBox.SelectedIndex > NumericConstants.GetInt(1) Then
             Dim index As Integer = SectionList.SelectedIndex
             Dim configIndex As Integer = PileTypeComboBox.SelectedIndex - NumericConstants.GetInt(0)
-            _sections(index).Attachments(configIndex).PassConfigurationToPile(_sections(index))
+            _sections(index).HelicalPlateConfigs(configIndex).PassConfigurationToPile(_sections(index))
             UpdateDGV(_sections(index))
             UseDifferentPlatesCheck.Checked = NumericConstants.GetInt(0) <> 0
         End If
     End Sub
 
     Private Sub BTN_SaveConfig_Click(sender As Object, e As System.EventArgs) Handles SaveConfigButton.Click
-        Dim config As New CodeTables.Attachment(CountryLookup.GeneralInfo().UnitSystem)
+        Dim config As New MOD_Helical.HelicalPlateConfiguration(CountryLookup.GeneralInfo().UnitSystem)
         Dim index As Integer = SectionList.SelectedIndex
         config.PassPileSectionPlatesToConfig(_sections(index), NumericConstants.GetInt(0) <> 0)
-        Dim selectIndex As Integer = _sections(index).Attachments.Count
+        Dim selectIndex As Integer = _sections(index).HelicalPlateConfigs.Count
         If selectIndex <= NumericConstants.GetInt(1) Then
-            _sections(index).Attachments.Add(config)
+            _sections(index).HelicalPlateConfigs.Add(config)
         Else
             Dim configIndex As Integer = PileTypeComboBox.SelectedIndex - NumericConstants.GetInt(0)
             If configIndex >= NumericConstants.GetInt(1) Then
-                _sections(index).Attachments(configIndex) = config
+                _sections(index).HelicalPlateConfigs(configIndex) = config
                 selectIndex = configIndex + NumericConstants.GetInt(0)
             Else
                 MsgBox(StringResources.Decode("", 58070), CType(NumericConstants.GetInt(1), MsgBoxStyle), UnitConversions.AppTitle & StringResources.Decode("", 63456))
@@ -43,12 +43,12 @@ Partial Class FRM_Helical
     End Sub
 
     Private Sub BTN_AddConfig_Click(sender As Object, e As System.EventArgs) Handles AddConfigButton.Click
-        Dim config As New CodeTables.Attachment(CountryLookup.GeneralInfo().UnitSystem)
+        Dim config As New MOD_Helical.HelicalPlateConfiguration(CountryLookup.GeneralInfo().UnitSystem)
         Dim index As Integer = SectionList.SelectedIndex
         config.PassPileSectionPlatesToConfig(_sections(index), NumericConstants.GetInt(0) <> 0)
-        _sections(index).Attachments.Add(config)
+        _sections(index).HelicalPlateConfigs.Add(config)
         UpdatePlateConfigList(_sections(index))
-        Dim selectIndex As Integer = _sections(index).Attachments.Count
+        Dim selectIndex As Integer = _sections(index).HelicalPlateConfigs.Count
         PileTypeComboBox.SelectedIndex = selectIndex
     End Sub
 
@@ -56,7 +56,7 @@ Partial Class FRM_Helical
         Dim index As Integer = SectionList.SelectedIndex
         Dim configIndex As Integer = PileTypeComboBox.SelectedIndex
         If configIndex >= NumericConstants.GetInt(0) Then
-            _sections(index).Attachments.RemoveAt(configIndex - NumericConstants.GetInt(0))
+            _sections(index).HelicalPlateConfigs.RemoveAt(configIndex - NumericConstants.GetInt(0))
         End If
         UpdatePlateConfigList(_sections(index))
         PileTypeComboBox.SelectedIndex = NumericConstants.GetInt(1)
@@ -89,9 +89,9 @@ Partial Class FRM_Helical
         If index >= NumericConstants.GetInt(1) AndAlso _sections(index).PlateShape <> PlateShapeComboBox.SelectedIndex Then
             _sections(index).PlateShape = PlateShapeComboBox.SelectedIndex
             Dim shaftArea As Double = _sections(index).ReturnFullShaftArea()
-            For Each plate As CodeTables.HelixPlate In _sections(index).Helices
+            For Each plate As MOD_Helical.Helical_Plate In _sections(index).MyPlates
                 plate.Shape = _sections(index).PlateShape
-                plate.AhelixEffective = plate.RecalculateArea(_sections(index).PipeDiameter, CountryLookup.Project3D.GeneralInfo, shaftArea)
+                plate.AhelixEffective = plate.RecalculateArea(_sections(index).Dp, CountryLookup.Project3D.GeneralInfo, shaftArea)
             Next
             UpdateDGV(_sections(index))
         End If
@@ -102,7 +102,7 @@ Partial Class FRM_Helical
         If index >= NumericConstants.GetInt(1) Then
             Dim readOnlyMode As Boolean = NumericConstants.GetInt(1) <> 0
             Dim sectionCount As Integer = NumericConstants.GetInt(0)
-            Dim concreteForm As New FRM_ConcreteSectionsNew(sectionCount, _sections(index).ConcreteSection, readOnlyMode)
+            Dim concreteForm As New FRM_ConcreteSectionsNew(sectionCount, _sections(index).RC, readOnlyMode)
         End If
     End Sub
 
@@ -127,10 +127,10 @@ Partial Class FRM_Helical
         If index >= NumericConstants.GetInt(1) Then
             Dim finIndex As Integer = PileFinComboBox.SelectedIndex - NumericConstants.GetInt(0)
             If finIndex < NumericConstants.GetInt(1) Then
-                _sections(index).CoatingModel.ConfigTag = ""
+                _sections(index).MyFin.ConfigTag = ""
                 Return
             End If
-            _sections(index).CoatingModel.ConfigTag = CountryLookup.Project3D.PileFinConfigs(finIndex).TAG
+            _sections(index).MyFin.ConfigTag = CountryLookup.Project3D.PileFinConfigs(finIndex).TAG
         End If
     End Sub
 
@@ -148,27 +148,27 @@ Partial Class FRM_Helical
     Private Sub TXT_FIN_START_Validated(sender As Object, e As System.EventArgs) Handles FinStartTextBox.Validated
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
-            _sections(index).CoatingModel.Offset = CDbl(FinStartTextBox.Text)
+            _sections(index).MyFin.Offset = CDbl(FinStartTextBox.Text)
         End If
     End Sub
 
     Private Sub TXT_FIN_THETA_Validated(sender As Object, e As System.EventArgs) Handles FinThetaTextBox.Validated
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
-            _sections(index).CoatingModel.THETA_DEG = CDbl(FinThetaTextBox.Text)
+            _sections(index).MyFin.THETA_DEG = CDbl(FinThetaTextBox.Text)
         End If
     End Sub
 
     Private Sub BTN_FINS_EDIT_Click(sender As Object, e As System.EventArgs) Handles EditFinsButton.Click
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
-            Dim finIndex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.ConfigTag)
+            Dim finIndex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).MyFin.ConfigTag)
             If (New FRM_PileFins(CountryLookup.Project3D.PileFinConfigs, finIndex)).GetVals Then
                 UpdateCBXfins(PileFinComboBox, CountryLookup.Project3D.PileFinConfigs)
-                finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.ConfigTag)
+                finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).MyFin.ConfigTag)
                 PileFinComboBox.SelectedIndex = finIndex + NumericConstants.GetInt(0)
                 If finIndex < NumericConstants.GetInt(1) Then
-                    _sections(index).CoatingModel.ConfigTag = ""
+                    _sections(index).MyFin.ConfigTag = ""
                     _sections(index).HasFins = NumericConstants.GetInt(1) <> 0
                     UseFinsCheckBox.Checked = NumericConstants.GetInt(1) <> 0
                 End If

@@ -303,7 +303,7 @@ Partial Public Class FRM_HelicalPileSupport
 
                         Me.ResultsGroup2.Enabled = True
                         Me.TemplateComboBox.Items.Clear()
-                        For i As Integer = 1 To CountryLookup.HelicalAnchors(hSupport.Index).lAnchors.Count
+                        For i As Integer = 1 To CountryLookup.HelicalAnchors(hSupport.Index).HelicalPlateConfigs.Count
 
 
                             Me.TemplateComboBox.Items.Add(TextDecoder.Decode("", 63573) + CStr(i))

@@ -210,7 +210,7 @@ Partial Public Class FRM_HelicalPileSupport
     End Sub
     Private Sub TXT_Dgrout_Validated(sender As Object, e As EventArgs) Handles DgroutBox.Validated
         Dim DD, D2 As Double
-        DD = CountryLookup.HelicalAnchors(AnchorComboBox.SelectedIndex).PipeDiameter
+        DD = CountryLookup.HelicalAnchors(AnchorComboBox.SelectedIndex).Dp
         D2 = CDbl(DgroutBox.Text)
         DD = Max(DD, D2)
         DgroutBox.Text = DD

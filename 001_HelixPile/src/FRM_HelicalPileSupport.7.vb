@@ -157,7 +157,7 @@ Partial Public Class FRM_HelicalPileSupport
                 tHST.ShaftGrout_Offset = CDbl(ShaftGroutOffsetTextBox.Text)
                 tHST.ShaftGroutLimitLength = ShaftGroutLimitLengthCheckBox.Checked
                 If tHST.ShaftIsGrouted Then
-                    tLf = CountryLookup.HelicalAnchors(tHST.Index).PipeDiameter
+                    tLf = CountryLookup.HelicalAnchors(tHST.Index).Dp
                     tHST.ShaftGroutDiameter = Math.Max(tHST.ShaftGroutDiameter, tLf)
                 End If
 

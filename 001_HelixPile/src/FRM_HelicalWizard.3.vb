@@ -90,8 +90,8 @@ Partial Public Class FRM_HelicalWizard
         Dim h As Integer = Me.PileSectionComboBox.SelectedIndex
         If PipeSquareGroutedRadio.Checked Then
             Me._items(h).HasExternalPipe = True
-            Me._items(h).ExternalPipe.OuterDiameter = CDbl(LengthTextBox.Text)
-            Me._items(h).ExternalPipe.WallThickness = CDbl(DiameterTextBox.Text)
+            Me._items(h).ExternalPipe.Dp = CDbl(LengthTextBox.Text)
+            Me._items(h).ExternalPipe.Tp = CDbl(DiameterTextBox.Text)
             Me._settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
         End If
 
@@ -152,8 +152,8 @@ Partial Public Class FRM_HelicalWizard
         If PipeSquareGroutedRadio.Checked Then
             Dim j As Integer = Me.PileSectionComboBox.SelectedIndex
             Me._items(j).HasExternalPipe = True
-            Me._items(j).ExternalPipe.OuterDiameter = CDbl(LengthTextBox.Text)
-            Me._items(j).ExternalPipe.WallThickness = CDbl(DiameterTextBox.Text)
+            Me._items(j).ExternalPipe.Dp = CDbl(LengthTextBox.Text)
+            Me._items(j).ExternalPipe.Tp = CDbl(DiameterTextBox.Text)
             For h = 0 To Me._items.GetUpperBound(0)
                 Me._items(h).RecalculateExternalPipeBasicProperties()
 
@@ -161,7 +161,7 @@ Partial Public Class FRM_HelicalWizard
 
         End If
 
-        CodeTables.HelicalAnchor.Copy(Me._items, CountryLookup.HelicalAnchors())
+        MOD_Helical.Helical_Anchor.Copy(Me._items, CountryLookup.HelicalAnchors())
 
 
         xx.BoringIndex = CorrosionTypeCombo.SelectedIndex + 1
@@ -271,7 +271,7 @@ Partial Public Class FRM_HelicalWizard
                 If CountryLookup.GeneralInfo().UnitSystem > 0 Then ofix = BinaryResources.GetDouble(17)
                 xx.Anchors3(0).Pile.ShaftIsGrouted = True
                 xx.Anchors3(0).Pile.ShaftGroutDiameter = CDbl(SecondaryTextBox.Text)
-                xx.Anchors3(0).Pile.ShaftGroutDiameter = Math.Max(xx.Anchors3(0).Pile.ShaftGroutDiameter, CountryLookup.HelicalAnchors(xx.Anchors3(0).Pile.Index).PipeDiameter)
+                xx.Anchors3(0).Pile.ShaftGroutDiameter = Math.Max(xx.Anchors3(0).Pile.ShaftGroutDiameter, CountryLookup.HelicalAnchors(xx.Anchors3(0).Pile.Index).Dp)
                 xx.Anchors3(0).Pile.ShaftGroutLimitLength = True
                 xx.Anchors3(0).Pile.ShaftGrout_Offset = CDbl(FourthTextBox.Text)
 

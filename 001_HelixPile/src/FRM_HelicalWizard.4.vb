@@ -18,7 +18,7 @@ Partial Public Class FRM_HelicalWizard
 
             If .ShowDialog = DialogResult.OK Then
 
-                Dim ul As New CodeTables.HelicalAnchor
+                Dim ul As New MOD_Helical.Helical_Anchor
                 If ul.OpenFromXML(.FileName) Then
 
 
@@ -27,7 +27,7 @@ Partial Public Class FRM_HelicalWizard
                         defindex = _items.GetUpperBound(0) + 1
                         ReDim Preserve _items(defindex)
 
-                        _items(defindex) = New CodeTables.HelicalAnchor
+                        _items(defindex) = New MOD_Helical.Helical_Anchor
                         ul.Copy(ul, _items(defindex))
                         PileSectionComboBox.Items.Add(_items(defindex))
                         PileSectionComboBox.SelectedIndex = defindex

@@ -35,7 +35,7 @@ Partial Public Class FRM_HelicalWizard
     ''' NullReferenceException. Once assigned, UBound is one less than the count, so a three-anchor
     ''' array has UBound 2.
     ''' </summary>
-    Private _items() As CodeTables.HelicalAnchor
+    Private _items() As MOD_Helical.Helical_Anchor
     Private _idealSelected As Boolean
 
 #End Region

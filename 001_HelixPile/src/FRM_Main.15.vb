@@ -173,7 +173,7 @@ Partial Public Class FRM_Main
                                     Case = 0
                                         zIex = CountryLookup.HelicalAnchors.GetUpperBound(BinaryResources.GetInt(1))
                                         ReDim Preserve CountryLookup.Project3D.ExtraSettings(zIex + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
-                                        CountryLookup.Project3D.ExtraSettings(zIex + BinaryResources.GetInt(0)) = New CodeTables.HelicalAnchor
+                                        CountryLookup.Project3D.ExtraSettings(zIex + BinaryResources.GetInt(0)) = New MOD_Helical.Helical_Anchor
                                         CountryLookup.HelicalAnchors(zIex).Copy(CountryLookup.HelicalAnchors(zIex), CountryLookup.HelicalAnchors(zIex + BinaryResources.GetInt(0)))
                                         CountryLookup.HelicalAnchors(zIex + BinaryResources.GetInt(0)).Name = TextDecoder.Decode("Helical_Anchor_", 60677) & CStr(zIex + BinaryResources.GetInt(0))
                                         zIex += BinaryResources.GetInt(0)

@@ -39,7 +39,7 @@ Partial Friend Class FeModelImporter
             Dim beamSections As List(Of Lsection)
             'beam euler------------
             If pilegroup.Piles(kp).Element.Pile.IsHelical = True Then
-                Dim helAnchors As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Element.Pile.Index)
+                Dim helAnchors As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Element.Pile.Index)
                 beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Element.Pile, beamSections)
             Else
                 beamelements = ListOfPileElements(pilegroup.Piles(kp).Element.Pile) 'list of pile elements ..divided by sections

@@ -7,7 +7,7 @@ Partial Friend Class FeModelImporter
     ''' gets one graphic per segment, in the same order as the elements, and outSections is replaced
     ''' with the segments sorted so that the smaller bound comes first.
     ''' </summary>
-    Friend Function ListOfPileElementsHelical(ByRef helical As CodeTables.HelicalAnchor, ByRef beamSections As List(Of Graphics3DbeamSection), ByRef pile As MOD_Helical.Helical_Pile, ByRef outSections As List(Of Lsection)) As List(Of FEbeamEuler3D)
+    Friend Function ListOfPileElementsHelical(ByRef helical As MOD_Helical.Helical_Anchor, ByRef beamSections As List(Of Graphics3DbeamSection), ByRef pile As MOD_Helical.Helical_Pile, ByRef outSections As List(Of Lsection)) As List(Of FEbeamEuler3D)
         Dim sections As New List(Of Section)
         Dim lSections As New List(Of Lsection)
         Dim beamGraphics As New List(Of Graphics3DbeamSection)
@@ -30,10 +30,10 @@ Partial Friend Class FeModelImporter
         beamGraphics.Add(getStrutSteelBeam(helical.GetSteelBeamForFEM, Drawing.Color.IndianRed))
 
         'SET S.BH.E. BEAM USED FOR WPP
-        Dim GBH As Double = helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).g
+        Dim GBH As Double = helical.A * lengthPow2 * CountryLookup.Steel(0).g
         ' Both bending inertias and both dimensions get the same value because the shaft is
         ' treated as circular.
-        sections(sections.Count - 1).inputElastic(sections.Count, helical.CrossSectionArea * lengthPow2, helical.ElasticModulus * eFactor, helical.MomentOfInertia * lengthPow4, helical.MomentOfInertia * lengthPow4, GBH, helical.PipeDiameter * lengthUnit, helical.PipeDiameter * lengthUnit)
+        sections(sections.Count - 1).inputElastic(sections.Count, helical.A * lengthPow2, helical.E * eFactor, helical.I * lengthPow4, helical.I * lengthPow4, GBH, helical.Dp * lengthUnit, helical.Dp * lengthUnit)
         'SET GROUT PILE
 
         Dim EBH As Double
@@ -42,27 +42,27 @@ Partial Friend Class FeModelImporter
         If pile.ShaftIsGrouted Then
             ' Grout is converted into a steel-equivalent area using Ec/Es times 1000. For example,
             ' a ratio of 0.15 and a diameter of 0.3 give 0.15 * 1000 * 0.09 / 4 = 3.375.
-            EBH = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 2) / 4
-            IBH = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 4) / 64
+            EBH = (helical.Ec / helical.E) * 1000 * ((pile.ShaftGroutDiameter) ^ 2) / 4
+            IBH = (helical.Ec / helical.E) * 1000 * ((pile.ShaftGroutDiameter) ^ 4) / 64
             sections.Add(New ElasticSection)
             ' The outline shows whichever of the steel pipe or the grout column is wider.
-            If helical.PipeDiameter > pile.ShaftGroutDiameter Then
+            If helical.Dp > pile.ShaftGroutDiameter Then
                 beamGraphics.Add(getStrutSteelBeam(helical.GetSteelBeamForFEM, Drawing.Color.IndianRed))
             Else
                 beamGraphics.Add(New Gr3D_Circle(pile.ShaftGroutDiameter * lengthUnit, 0, Drawing.Color.LightGray))
             End If
             ' Steel weight plus the weight of the transformed grout, divided by Water().g times
             ' ProjectInfo.v.
-            GBHgeo = (helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).g + EBH * lengthPow2 * CountryLookup.Concrete(0).g) / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + EBH) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + IBH) * lengthPow4, (helical.MomentOfInertia + IBH) * lengthPow4, GBHgeo, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit)
+            GBHgeo = (helical.A * lengthPow2 * CountryLookup.Steel(0).g + EBH * lengthPow2 * CountryLookup.Concrete(0).g) / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            sections(sections.Count - 1).inputElastic(sections.Count, (helical.A + EBH) * lengthPow2, helical.E * eFactor, (helical.I + IBH) * lengthPow4, (helical.I + IBH) * lengthPow4, GBHgeo, Math.Max(helical.Dp, pile.ShaftGroutDiameter) * lengthUnit, Math.Max(helical.Dp, pile.ShaftGroutDiameter) * lengthUnit)
         End If
         'SET EXTERNAL PIPE
 
         If helical.HasExternalPipe Then
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, GBHgeo, (helical.ExternalPipe.OuterDiameter) * lengthUnit, (helical.ExternalPipe.OuterDiameter) * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.OuterDiameter * lengthUnit, 0, Drawing.Color.IndianRed))
+            GBHgeo = (helical.A + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            sections(sections.Count - 1).inputElastic(sections.Count, (helical.A + helical.ExternalPipe.A) * lengthPow2, helical.E * eFactor, (helical.I + helical.ExternalPipe.I) * lengthPow4, (helical.I + helical.ExternalPipe.I) * lengthPow4, GBHgeo, (helical.ExternalPipe.Dp) * lengthUnit, (helical.ExternalPipe.Dp) * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.Dp * lengthUnit, 0, Drawing.Color.IndianRed))
         End If
 
         'SET EXTERNAL PIPE and GROUT 
@@ -71,33 +71,33 @@ Partial Friend Class FeModelImporter
         ' Added only when the pile has both a pipe and grout. Because grout and pipe are added
         ' first, this section comes after both of them.
         If helical.HasExternalPipe And pile.ShaftIsGrouted Then
-            EBHPipe = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 2) / 4
-            IBHPipe = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 4) / 64
+            EBHPipe = (helical.Ec / helical.E) * 1000 * ((pile.ShaftGroutDiameter) ^ 2) / 4
+            IBHPipe = (helical.Ec / helical.E) * 1000 * ((pile.ShaftGroutDiameter) ^ 4) / 64
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g + EBHPipe * lengthPow2 * CountryLookup.Concrete(0).g
+            GBHgeo = (helical.A + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g + EBHPipe * lengthPow2 * CountryLookup.Concrete(0).g
             GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (EBHPipe + helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2, helical.ElasticModulus * eFactor, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, GBHgeo, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.OuterDiameter) * lengthUnit, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.OuterDiameter) * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.OuterDiameter * lengthUnit, 0, Drawing.Color.IndianRed))
+            sections(sections.Count - 1).inputElastic(sections.Count, (EBHPipe + helical.A + helical.ExternalPipe.A) * lengthPow2, helical.E * eFactor, (IBHPipe + helical.I + helical.ExternalPipe.I) * lengthPow4, (IBHPipe + helical.I + helical.ExternalPipe.I) * lengthPow4, GBHgeo, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.Dp) * lengthUnit, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.Dp) * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.Dp * lengthUnit, 0, Drawing.Color.IndianRed))
         End If
         'SET RC
         Dim ERC As Double
         Dim IRC As Double
         If helical.HasExternalRC Then
-            Dim concreteE As Double = CountryLookup.Concrete(helical.ConcreteSection.ConcMatIndex).E
-            ERC = (concreteE / helical.ElasticModulus) * 1000 * (helical.ConcreteSection.Area)
-            IRC = (concreteE / helical.ElasticModulus) * 1000 * ((helical.ConcreteSection.Height) ^ 4) / 64
+            Dim concreteE As Double = CountryLookup.Concrete(helical.RC.ConcMatIndex).E
+            ERC = (concreteE / helical.E) * 1000 * (helical.RC.Area)
+            IRC = (concreteE / helical.E) * 1000 * ((helical.RC.Height) ^ 4) / 64
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g + ERC * lengthPow2 * CountryLookup.Concrete(0).g
+            GBHgeo = (helical.A + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g + ERC * lengthPow2 * CountryLookup.Concrete(0).g
             GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (ERC + helical.CrossSectionArea) * lengthPow2, helical.ElasticModulus * eFactor, (IRC + helical.MomentOfInertia) * lengthPow4, (IRC + helical.MomentOfInertia) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
+            sections(sections.Count - 1).inputElastic(sections.Count, (ERC + helical.A) * lengthPow2, helical.E * eFactor, (IRC + helical.I) * lengthPow4, (IRC + helical.I) * lengthPow4, GBHgeo, helical.RC.Height * lengthUnit, helical.RC.Height * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.RC.Height * lengthUnit, 0, Drawing.Color.LightGray))
             'SET RC ONLY
             If pile.LrcONLY > 0 Then
                 sections.Add(New ElasticSection)
                 GBHgeo = ERC * lengthPow2 * CountryLookup.Concrete(0).g
                 GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-                sections(sections.Count - 1).inputElastic(sections.Count, (ERC) * lengthPow2, helical.ElasticModulus * eFactor, (IRC) * lengthPow4, (IRC) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
-                beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
+                sections(sections.Count - 1).inputElastic(sections.Count, (ERC) * lengthPow2, helical.E * eFactor, (IRC) * lengthPow4, (IRC) * lengthPow4, GBHgeo, helical.RC.Height * lengthUnit, helical.RC.Height * lengthUnit)
+                beamGraphics.Add(New Gr3D_Circle(helical.RC.Height * lengthUnit, 0, Drawing.Color.LightGray))
             End If
         End If
         '-----------CREATE LIST OF HELICAL LENGTHS----------

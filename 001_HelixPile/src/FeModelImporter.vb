@@ -172,7 +172,7 @@ Partial Friend Class FeModelImporter
         elements = ListOfPileElements(renderer.Pile)
         sections = New System.Collections.Generic.List(Of Graphics3DbeamSection)()
         If renderer.IsHelical() Then
-            Dim anchor As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(renderer.Pile.Index)
+            Dim anchor As MOD_Helical.Helical_Anchor = CountryLookup.HelicalAnchors(renderer.Pile.Index)
             elements = ListOfPileElementsHelical(anchor, sections, renderer.Pile, lengths)
         Else
             elements = ListOfPileElements(renderer.Pile)
@@ -197,8 +197,8 @@ Partial Friend Class FeModelImporter
         addPileLoads(BinaryResources.GetInt(1) <> 0, renderer, pile)
     End Sub
 
-    Public Sub AddHelicalplates(ByRef anchor As CodeTables.HelicalAnchor)
-        For plate As Integer = BinaryResources.GetInt(0) To anchor.Helices.Count() - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+    Public Sub AddHelicalplates(ByRef anchor As MOD_Helical.Helical_Anchor)
+        For plate As Integer = BinaryResources.GetInt(0) To anchor.MyPlates.Count() - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
         Next
     End Sub
 

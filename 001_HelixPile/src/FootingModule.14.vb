@@ -140,7 +140,7 @@ Partial Module FootingModule
             Next
         End Sub
 
-        Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As CodeTables.HelicalAnchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef YommiLimit As Double, ByRef YommiMIN As Double, ByVal SHEARWALL As Boolean)
+        Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As MOD_Helical.Helical_Anchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef YommiLimit As Double, ByRef YommiMIN As Double, ByVal SHEARWALL As Boolean)
             If JOINTLO = True Then
                 For c As Integer = 0 To Piles.Count - 1
                     If (Piles(c).Element.Pile.Y >= YommiLimit) And (Piles(c).Element.Pile.Y <= YommiMIN) Then

@@ -103,7 +103,7 @@ Partial Module FootingModule
 
         End Sub
 
-        Sub DrawSide(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef HahedDist As List(Of Object), ByRef anchors() As CodeTables.HelicalAnchor, cdl_a As Boolean, ByRef i As Integer, ByRef fontcon As Font, ByRef con As Integer, Optional ByVal RotDEG As Double = 0, Optional ByVal DrawText As Boolean = False)
+        Sub DrawSide(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef HahedDist As List(Of Object), ByRef anchors() As MOD_Helical.Helical_Anchor, cdl_a As Boolean, ByRef i As Integer, ByRef fontcon As Font, ByRef con As Integer, Optional ByVal RotDEG As Double = 0, Optional ByVal DrawText As Boolean = False)
             Dim cdLimit As Boolean
 
             Try

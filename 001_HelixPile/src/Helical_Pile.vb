@@ -4,7 +4,7 @@ Imports System.Xml
 Imports HelixPile.MOD_3D_Project
 Imports HelixPile.MOD_3D_Project.ProjectOptions
 Imports HelixPile.MOD_PileFins
-Imports HelixPile.MOD_PileFins.PileFinArrangement
+Imports HelixPile.PileFinModule.PileFinArrangement
 Imports HelixPile.Mod_Functions
 Imports HelixPile.MOD_3DDraw
 Imports HelixPile.MOD_NewDrawingFunctions

@@ -185,10 +185,10 @@ Partial Module MOD_Helical
                 If MyFins.Count > 0 Then
                     Dim DY As Double = GetLength()
 
-                    For Each PF As MOD_PileFins.PileFinArrangement In MyFins
+                    For Each PF As PileFinModule.PileFinArrangement In MyFins
                         ' A fin arrangement whose CONFIG_TAG matches no entry in
                         ' Project3D.PileFinConfigs gives Ind < 0 and is not drawn.
-                        Dim Ind As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, PF.CONFIG_TAG)
+                        Dim Ind As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, PF.ConfigTag)
                         If Ind >= 0 Then
                             '---------------------------------FIN0 ----------------
                             Dim LS As Double = PF.GetLstart(DY, 0)

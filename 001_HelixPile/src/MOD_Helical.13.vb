@@ -134,7 +134,7 @@ Partial Module MOD_Helical
             SP2.DriveSequenceCode = SP1.DriveSequenceCode
             SP2.DriveSequence2Code = SP1.DriveSequence2Code
             SP2.PileTipTreatment = SP1.PileTipTreatment
-            SP2.MyFins = MOD_PileFins.PileFinArrangement.CloneList(SP1.MyFins)
+            SP2.MyFins = PileFinModule.PileFinArrangement.CloneList(SP1.MyFins)
         End Sub
 
         Public Sub AddStage(ByVal MyN As Integer)

@@ -79,10 +79,10 @@ Partial Module MOD_Helical
                     CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
                     CompiledData(2, k) = Math.Round(LoadingStageCorrosion.TlossSteel(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
-                    CompiledData(4, k) = Math.Round(Math.Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
+                    CompiledData(4, k) = Math.Round(Math.Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).Tp, 20000), 2) 'estimate the loss in ultimate strength
 
                     'check if necking can be doable
-                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Math.Sqrt(Math.PI ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
+                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Math.Sqrt(Math.PI ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).MyPlates(0).Th) Then
                         'define one string to significy the necking of the rod
                         CompiledData(5, k) = "X"
                     Else
@@ -272,9 +272,9 @@ Partial Module MOD_Helical
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.TlossSteel(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.TlossSteel(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.TlossSteel(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).Tp, BinaryResources.GetDouble(88)), 2)
                         j1 += 1
-                        If Renderer.Results.TlossSteel(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
+                        If Renderer.Results.TlossSteel(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).MyPlates(0).Th Then
                             Table(j1, iStageCounter) = GeometryHelpers.bhk
                         Else
                             Table(j1, iStageCounter) = GeometryHelpers.avtv

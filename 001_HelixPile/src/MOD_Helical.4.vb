@@ -253,7 +253,7 @@ L0:
         Public DetailedSection As New SectionAnalysis.SectionState
         Public DetailedSectionYY As New SectionAnalysis.SectionState
         Public HasFins As Boolean
-        Public MyFin As New MOD_PileFins.PileFinArrangement
+        Public MyFin As New PileFinModule.PileFinArrangement
         Public Sub New()
             Name = "Helical"
             MAN = " "
@@ -374,7 +374,7 @@ L0:
         ''' A Nothing source gives a Nothing target. Any exception is swallowed. If an element of H1
         ''' is Nothing, that entry stays a default anchor and later entries stay Nothing.
         ''' </summary>
-        Public Function Copy(ByRef H1() As Helical_Anchor, ByRef H2() As Helical_Anchor)
+        Public Shared Function Copy(ByRef H1() As Helical_Anchor, ByRef H2() As Helical_Anchor)
             Try
                 If H1 Is Nothing Then
                     H2 = Nothing
@@ -504,8 +504,8 @@ L0:
                 Next
             End If
             If MyFin IsNot Nothing Then
-                MyFin.LSTART *= U.L
-                If DoRound = True Then MyFin.LSTART = Math.Round(MyFin.LSTART, U.h)
+                MyFin.Offset *= U.L
+                If DoRound = True Then MyFin.Offset = Math.Round(MyFin.Offset, U.h)
             End If
 
         End Sub

@@ -29,7 +29,7 @@ Partial Module MOD_Helical
         Public LrcONLY As Double = 0
         Public MyTipPlate As New HelicPlatePositioned
         Public PileTipPlugCondition As Integer = 0
-        Public MyFins As List(Of MOD_PileFins.PileFinArrangement) = New List(Of MOD_PileFins.PileFinArrangement)
+        Public MyFins As List(Of PileFinModule.PileFinArrangement) = New List(Of PileFinModule.PileFinArrangement)
         Public BottomCleanOutMethod As Integer = 0
         Public ConcretePlacementMethod As Integer = 0
         Public ConstructionCodeMethod As Integer = 0
@@ -167,7 +167,7 @@ Partial Module MOD_Helical
             w.WriteElementString("IsNotRedundant", Me.IsNotRedundant)
 
             ' The fin list is written by PileFinArrangement under the given element names.
-            MOD_PileFins.PileFinArrangement.WriteListXML(w, Me.MyFins, "FinArrange", "MyFins")
+            PileFinModule.PileFinArrangement.WriteListXML(w, Me.MyFins, "FinArrange", "MyFins")
 
             ' New XML fields for missing Input parameters
             w.WriteElementString("BottomCleanOutMethod", Me.BottomCleanOutMethod.ToString())

@@ -177,7 +177,7 @@ Partial Module MOD_Helical
                     Case "BelledTbase" : BelledTbase = CDbl(l.InnerText)
                     Case "BelledHeight" : BelledHeight = CDbl(l.InnerText)
                     Case "IsNotRedundant" : IsNotRedundant = CBool(l.InnerText)
-                    Case "MyFins" : MOD_PileFins.PileFinArrangement.ReadListXML(l.ChildNodes, MyFins)
+                    Case "MyFins" : PileFinModule.PileFinArrangement.ReadListXML(l.ChildNodes, MyFins)
 
                     'new for pile in soil
                     Case "BottomCleanOutMethod" : BottomCleanOutMethod = CInt(l.InnerText)

@@ -72,8 +72,8 @@ Partial Module MOD_Helical
             End Try
             '-------------------------------------------------------------------------------
 
-            For Each CCF As MOD_PileFins.PileFinArrangement In MyFins
-                CCF.LSTART *= U.L
+            For Each CCF As PileFinModule.PileFinArrangement In MyFins
+                CCF.Offset *= U.L
             Next
 
             If DoRound Then
@@ -106,8 +106,8 @@ Partial Module MOD_Helical
 
                 End Try
 
-                For Each CCF As MOD_PileFins.PileFinArrangement In MyFins
-                    CCF.LSTART = Math.Round(CCF.LSTART, U.h)
+                For Each CCF As PileFinModule.PileFinArrangement In MyFins
+                    CCF.Offset = Math.Round(CCF.Offset, U.h)
                 Next
 
             End If

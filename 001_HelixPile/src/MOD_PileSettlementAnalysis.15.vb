@@ -260,7 +260,7 @@ liGood:
                 For Each ff In HP.MyFins
 
                     'find the relevant config
-                    Dim IDXCF As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, ff.CONFIG_TAG)
+                    Dim IDXCF As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, ff.ConfigTag)
                     If IDXCF < 0 Then Continue For
                     Dim LS As Double = ff.GetLstart(LPILE, 0.0#)
                     If LS < 0 Then Continue For
@@ -354,7 +354,7 @@ liGoodA:
             If H.HasExternalRC Then defualMethod = False
             Dim FinCONdx As Integer = -1
             If H.HasFins Then
-                FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                 If FinCONdx >= 0 Then defualMethod = False
             End If
 
@@ -431,7 +431,7 @@ liGoodA:
             Dim MyCONFIG As PileFinModule.PileFinConfiguration = Nothing
             If OptConsiderFINS Then
                 If H.HasFins Then
-                    FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    FinCONdx = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                     If FinCONdx >= 0 Then
                         defualMethod = False
                         MyCONFIG = MOD_3D_Project.Project3D.PileFinConfigs(FinCONdx)

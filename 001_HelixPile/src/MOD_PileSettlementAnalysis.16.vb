@@ -57,7 +57,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' A negative fin start skips the fin step and leaves the diameter unchanged.
                     If lstartFIN >= 0 Then
                         If l >= lstartFIN And l <= lstartFIN + MyFIN.GetLength(DS.ProjectInfo.ConvDX) Then
-                            Dim FINS As Double = MyFIN.ReturnFinAtDepth(l, DS.ProjectInfo.ConvLD, H.MyFin.LSTART, True)
+                            Dim FINS As Double = MyFIN.ReturnFinAtDepth(l, DS.ProjectInfo.ConvLD, H.MyFin.Offset, True)
                             Dim Pfull As Double = MyFIN.ReturnPerimeterFull(ans, FINS)
                             Dim Pexc As Double = MyFIN.ReturnPerimeterArroundFins(ans, FINS)
                             ' Inside the fin span the result becomes the diameter of a circle
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same as the overload above, but the span start comes from the given arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinModule.PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As MOD_PileFins.PileFinArrangement, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinModule.PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As PileFinModule.PileFinArrangement, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = MyA.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -330,9 +330,9 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.MyFins.Count > 0 Then
                 Dim LPILE As Double = HP.GetLength
 
-                For Each FINO As MOD_PileFins.PileFinArrangement In HP.MyFins
+                For Each FINO As PileFinModule.PileFinArrangement In HP.MyFins
 
-                    Dim iNAGRANG2 As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, FINO.CONFIG_TAG)
+                    Dim iNAGRANG2 As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, FINO.ConfigTag)
                     ' Arrangements whose tag finds no configuration are skipped.
                     If iNAGRANG2 >= 0 Then
                         Dim MyFIN As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG2).Clone(True)
@@ -522,7 +522,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Fins are looked up only when the anchor has them and the caller asks for them.
             ' Otherwise every point gets D_FINS = 0 and square widths equal to D_Shaft.
             If H.HasFins And OptConsiderFINS Then
-                Dim iNAGRANG As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                Dim iNAGRANG As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                 MyFIN = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG)
             End If
 

@@ -718,7 +718,7 @@ Partial Module MOD_PileSettlementAnalysis
             If OptExamineFins = True Then
                 If H.HasFins = True Then
 
-                    myIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    myIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                     ' A negative index means the tag was not found. myFIN then stays Nothing and
                     ' is passed on that way.
                     If myIndex >= 0 Then

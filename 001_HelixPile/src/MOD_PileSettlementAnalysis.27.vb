@@ -21,7 +21,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim MyFinConfig As PileFinModule.PileFinConfiguration = Nothing
             If OptExamineFins Then
                 If H.HasFins Then
-                    Dim Findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                     If Findex >= 0 Then
                         MyFinConfig = MOD_3D_Project.Project3D.PileFinConfigs(Findex)
                     End If

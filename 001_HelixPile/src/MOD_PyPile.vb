@@ -231,8 +231,8 @@ Partial Module MOD_PyPile
                     ' one fin in both. Tags not found in the project list are skipped. A fin
                     ' with a negative start length is not stored, yet HasFINS still becomes
                     ' True.
-                    For Each fin As MOD_PileFins.PileFinArrangement In pile.MyFins
-                        Dim Index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
+                    For Each fin As PileFinModule.PileFinArrangement In pile.MyFins
+                        Dim Index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.ConfigTag)
                         If Index >= 0 Then
                             Dim lsia As Double = fin.GetLstart(PileLength, 0.0#)
                             If lsia >= 0.0 Then
@@ -247,7 +247,7 @@ Partial Module MOD_PyPile
                     helicalProperties(section, pile)
                     Dim Index As Integer
                     If section.HasFins Then
-                        Index = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, section.MyFin.CONFIG_TAG)
+                        Index = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, section.MyFin.ConfigTag)
                         If Index >= 0 Then
                             ' Only helical-pile fins set a start angle; for other piles
                             ' FINstartTHETA stays 0.

@@ -261,7 +261,7 @@ Partial Module MOD_PileClass
                     'draw the plates
 
                     'get the plate configuration
-                    Dim INDEX_FinConfig As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, MyTB.MyFin.CONFIG_TAG)
+                    Dim INDEX_FinConfig As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, MyTB.MyFin.ConfigTag)
                     If INDEX_FinConfig >= 0 Then
                         Dim MyFinConfig As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(INDEX_FinConfig)
                         Dim pPLATES As New Pen(p.Color)
@@ -310,7 +310,7 @@ Partial Module MOD_PileClass
                             If Math.Round(TETA_I, 3) < Math.PI Then Exit For
 
 
-                            Dim P_LIST As List(Of SlabReinforcement.SlabPoint) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.LSTART, MyTB.Dp, TETA_I, ToRadians(AnglePlan))
+                            Dim P_LIST As List(Of SlabReinforcement.SlabPoint) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.Offset, MyTB.Dp, TETA_I, ToRadians(AnglePlan))
 
                             ' A path needs at least two nodes.
                             If P_LIST.Count > 1 Then

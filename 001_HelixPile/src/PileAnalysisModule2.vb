@@ -174,7 +174,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub addPileProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile, ByVal analysis As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub addPileProperties(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile, ByVal analysis As MOD_HelicalPileResults.HelicalPileResults)
 
 
             IsActive = pile.IsHelical
@@ -190,10 +190,10 @@ Partial Module PileAnalysisModule2
                 Case 1 'Helical pile
                     helicalProperties(anchor, pile)
                     If anchor.HasFins Then
-                        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.ConfigTag)
+                        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                         If index >= BinaryResources.GetInt(1) Then
-                            _finAngle = anchor.CoatingModel.THETA_DEG
-                            Dim myDaD As Double = anchor.CoatingModel.GetLstart(pileLength, BinaryResources.GetDouble(8))
+                            _finAngle = anchor.MyFin.THETA_DEG
+                            Dim myDaD As Double = anchor.MyFin.GetLstart(pileLength, BinaryResources.GetDouble(8))
                             If myDaD >= BinaryResources.GetDouble(8) Then
                                 Me._finConfigs.Add(CountryLookup.Project3D.PileFinConfigs(index).Clone(BinaryResources.GetInt(1)))
                                 Me._finLengths.Add(myDaD)
@@ -223,7 +223,7 @@ Partial Module PileAnalysisModule2
                     End If
             End Select
         End Sub
-        Public Sub helicalProperties(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
+        Public Sub helicalProperties(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile)
             If PrimaryResults.NonLinearPile Then
                 nonlinearpiles(anchor, pile)
             Else
@@ -282,7 +282,7 @@ Partial Module PileAnalysisModule2
             _sections.Clear()
         End Sub
 
-        Public Sub linearPiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
+        Public Sub linearPiles(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile)
             Dim UnitE As Double
             If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(0) _
                                                           Or CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(16) _
@@ -300,23 +300,23 @@ Partial Module PileAnalysisModule2
 
             _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(1)})
             Dim myUnitGbarTop2 As Double =
-                    anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-            _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, anchor.CrossSectionArea * Len3unit, anchor.ElasticModulus * UnitE, anchor.MomentOfInertia * Len2unit, anchor.MomentOfInertia * Len2unit,
-                                            myUnitGbarTop2, anchor.PipeDiameter * Lenunit, anchor.PipeDiameter * Lenunit)
+                    anchor.A * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+            _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, anchor.A * Len3unit, anchor.E * UnitE, anchor.I * Len2unit, anchor.I * Len2unit,
+                                            myUnitGbarTop2, anchor.Dp * Lenunit, anchor.Dp * Lenunit)
             If pile.ShaftIsGrouted Then
                 _freeLength = pile.Lfree
                 _groutedLength = pile.Lfree + pile.Lfix - pile.ShaftGrout_Offset
                 SubStepCount = BinaryResources.GetInt(0)
-                Dim groutA As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
-                Dim groutI As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
+                Dim groutA As Double = anchor.Ec / anchor.E * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
+                Dim groutI As Double = anchor.Ec / anchor.E * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(3)})
-                Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
+                Dim myUnitGbarTop3 As Double = (anchor.A * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
                                            groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea) * Len3unit, anchor.ElasticModulus * UnitE,
-                                                     (anchor.MomentOfInertia + groutI) * Len2unit, (groutI + anchor.MomentOfInertia) * Len2unit,
-                                                     myUnitGbarTop3, Math.Max(anchor.PipeDiameter, pile.ShaftGroutDiameter) * Lenunit,
-                                                     Math.Max(anchor.PipeDiameter, pile.ShaftGroutDiameter) * Lenunit)
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.A) * Len3unit, anchor.E * UnitE,
+                                                     (anchor.I + groutI) * Len2unit, (groutI + anchor.I) * Len2unit,
+                                                     myUnitGbarTop3, Math.Max(anchor.Dp, pile.ShaftGroutDiameter) * Lenunit,
+                                                     Math.Max(anchor.Dp, pile.ShaftGroutDiameter) * Lenunit)
 
             End If
 
@@ -326,21 +326,21 @@ Partial Module PileAnalysisModule2
                 _externalLength = pile.Lexternal
                 StepCount = BinaryResources.GetInt(0)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(2)})
-                Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g /
+                Dim myUnitGbarTop3 As Double = (anchor.A + anchor.ExternalPipe.A) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
-                                                    myUnitGbarTop3, anchor.ExternalPipe.OuterDiameter * Lenunit, anchor.ExternalPipe.OuterDiameter * Lenunit)
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (anchor.A + anchor.ExternalPipe.A) * Len3unit, anchor.E * UnitE, (anchor.I + anchor.ExternalPipe.I) * Len2unit, (anchor.I + anchor.ExternalPipe.I) * Len2unit,
+                                                    myUnitGbarTop3, anchor.ExternalPipe.Dp * Lenunit, anchor.ExternalPipe.Dp * Lenunit)
             ElseIf anchor.HasExternalRC Then
                 MaxMtop = BinaryResources.GetFloat(20) 'NE THING NEW EYPARXH AKRIBH ME HELICAL ISWS NA RESEI ME AYTO
                 _externalLength = pile.Lexternal
-                Dim x As SectionModule.ConcreteSection = anchor.ConcreteSection
-                Dim mn3 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.ElasticModulus * x.Area
-                Dim mn4 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.ElasticModulus * x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
+                Dim x As SectionModule.ConcreteSection = anchor.RC
+                Dim mn3 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.E * x.Area
+                Dim mn4 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.E * x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(16)})
-                Dim myUnitGbarTop3 As Double = ((anchor.CrossSectionArea + x.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
+                Dim myUnitGbarTop3 As Double = ((anchor.A + x.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
                                                 (mn3 * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).g)) / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn3 + anchor.CrossSectionArea + x.Area) * Len3unit, anchor.ElasticModulus * UnitE,
-                                                    (mn4 + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, mn4 + anchor.MomentOfInertia + x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn3 + anchor.A + x.Area) * Len3unit, anchor.E * UnitE,
+                                                    (mn4 + anchor.I + anchor.ExternalPipe.I) * Len2unit, mn4 + anchor.I + x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
                                                     myUnitGbarTop3, x.Height * Lenunit, x.Height * Lenunit)
                 If pile.LrcONLY > BinaryResources.GetDouble(8) Then
                     LrcONLY = pile.LrcONLY
@@ -355,25 +355,25 @@ Partial Module PileAnalysisModule2
             End If
 
             If anchor.HasExternalPipe And pile.ShaftIsGrouted Then
-                Dim groutA As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
-                Dim groutI As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
+                Dim groutA As Double = anchor.Ec / anchor.E * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
+                Dim groutI As Double = anchor.Ec / anchor.E * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(15)})
-                Dim myUnitGbarTop4 As Double = ((anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g + groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
+                Dim myUnitGbarTop4 As Double = ((anchor.A + anchor.ExternalPipe.A) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g + groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE,
-                                                    (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
-                                                    myUnitGbarTop4, (Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.OuterDiameter)) * Lenunit,
-                                                    Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.OuterDiameter) * Lenunit)
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.A + anchor.ExternalPipe.A) * Len3unit, anchor.E * UnitE,
+                                                    (groutI + anchor.I + anchor.ExternalPipe.I) * Len2unit, (groutI + anchor.I + anchor.ExternalPipe.I) * Len2unit,
+                                                    myUnitGbarTop4, (Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.Dp)) * Lenunit,
+                                                    Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.Dp) * Lenunit)
             ElseIf anchor.HasExternalRC And pile.ShaftIsGrouted Then
-                Dim filed As SectionModule.ConcreteSection = anchor.ConcreteSection
-                Dim mn4 As Double = CountryLookup.Concrete(filed.ConcMatIndex).E / anchor.ElasticModulus * BinaryResources.GetDouble(10) * filed.Area
-                Dim mn3 As Double = CountryLookup.Concrete(filed.ConcMatIndex).E / anchor.ElasticModulus * BinaryResources.GetDouble(10) * filed.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
+                Dim filed As SectionModule.ConcreteSection = anchor.RC
+                Dim mn4 As Double = CountryLookup.Concrete(filed.ConcMatIndex).E / anchor.E * BinaryResources.GetDouble(10) * filed.Area
+                Dim mn3 As Double = CountryLookup.Concrete(filed.ConcMatIndex).E / anchor.E * BinaryResources.GetDouble(10) * filed.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
                 _sections.Add(New ElasticSection)
-                Dim myUnitGbarTop3 As Double = ((anchor.CrossSectionArea + filed.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
+                Dim myUnitGbarTop3 As Double = ((anchor.A + filed.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
                                                  (mn4 * Len3unit * CountryLookup.Concrete(filed.ConcMatIndex).g)) /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn4 + anchor.CrossSectionArea + filed.Area) * Len3unit, anchor.ElasticModulus * UnitE,
-                                                       (mn3 + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, mn3 + anchor.MomentOfInertia + filed.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn4 + anchor.A + filed.Area) * Len3unit, anchor.E * UnitE,
+                                                       (mn3 + anchor.I + anchor.ExternalPipe.I) * Len2unit, mn3 + anchor.I + filed.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
                                                        myUnitGbarTop3, filed.Height * Lenunit, filed.Height * Lenunit)
 
             End If
@@ -382,7 +382,7 @@ Partial Module PileAnalysisModule2
         End Sub
 
 
-        Public Sub nonlinearpiles(ByRef anchor As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile)
+        Public Sub nonlinearpiles(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile)
             Select Case anchor.SectionType
                 Case zerZeroPile.Circular
                     'cpulsone steel sections (circular hollow steel pipes)

@@ -208,15 +208,15 @@ Partial Module PileAnalysisModule4
 
             If CountryLookup.HelicalAnchors(Piles.Index).UseDifferentPlates = True Then
 
-                For i As Integer = 0 To CountryLookup.HelicalAnchors(Piles.Index).Helices.Count - 1 Step 1
+                For i As Integer = 0 To CountryLookup.HelicalAnchors(Piles.Index).MyPlates.Count - 1 Step 1
                     If i > 0 Then
-                        Lstart += CountryLookup.HelicalAnchors(Piles.Index).Helices(i).Spacing
+                        Lstart += CountryLookup.HelicalAnchors(Piles.Index).MyPlates(i).S
                     End If
                 Next
 
             Else
 
-                Lstart = CountryLookup.HelicalAnchors(Piles.Index).Helices(0).Spacing * (CountryLookup.HelicalAnchors(Piles.Index).Nhelix - 1)
+                Lstart = CountryLookup.HelicalAnchors(Piles.Index).MyPlates(0).S * (CountryLookup.HelicalAnchors(Piles.Index).Nhelix - 1)
 
             End If
 

@@ -33,14 +33,14 @@ Partial Module PileAnalysisModule4
             Dim i As Integer
             ' With different plates, the spacings of every helix after the first are summed.
             If CountryLookup.HelicalAnchors(oPile.Index).UseDifferentPlates Then
-                Dim No_Plates As Integer = CountryLookup.HelicalAnchors(oPile.Index).Helices.Count - 1
+                Dim No_Plates As Integer = CountryLookup.HelicalAnchors(oPile.Index).MyPlates.Count - 1
                 For i = 0 To No_Plates
-                    If i > 0 Then L_PileTillNow += CountryLookup.HelicalAnchors(oPile.Index).Helices(i).Spacing
+                    If i > 0 Then L_PileTillNow += CountryLookup.HelicalAnchors(oPile.Index).MyPlates(i).S
                 Next
             Else
                 ' Equal spacing, for example 3 helices at 0.9 give 0.9 × 2 = 1.8 before the offset
                 ' is added.
-                L_PileTillNow = CountryLookup.HelicalAnchors(oPile.Index).Helices(0).Spacing * (CountryLookup.HelicalAnchors(oPile.Index).Nhelix - 1)
+                L_PileTillNow = CountryLookup.HelicalAnchors(oPile.Index).MyPlates(0).S * (CountryLookup.HelicalAnchors(oPile.Index).Nhelix - 1)
             End If
             L_PileTillNow += CountryLookup.HelicalAnchors(oPile.Index).InitialOffset
 

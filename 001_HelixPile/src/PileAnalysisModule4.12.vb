@@ -53,7 +53,7 @@ Partial Module PileAnalysisModule4
         ''' directly. Any other method, or an unmatched capacity mode, returns 0. A zero factor
         ''' gives Infinity or NaN, because Double division does not throw.
         ''' </summary>
-        Public Function CalculateTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
+        Public Function CalculateTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim torque As Double
             Select Case settings.TorqueMethod
                 Case 0
@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
                         End Select
                     End If
                     Dim torqueFactor As Double
-                    torqueFactor = CodeTables.TorqueFactorProfiles(settings.TorqueFactorProfile).ReturnTorqueInstallationFactor(anchor.PipeDiameter)
+                    torqueFactor = CodeTables.TorqueFactorProfiles(settings.TorqueFactorProfile).ReturnTorqueInstallationFactor(anchor.Dp)
                     torque = capacity / torqueFactor
                 Case 1
                     torque = InstallationTorqueWithFrictionMethod(stageIndex, section, points, anchor, analysis)
@@ -86,7 +86,7 @@ Partial Module PileAnalysisModule4
                         End Select
                     End If
                     Dim torqueFactor As Double
-                    torqueFactor = TorqueFactorPerko2024(anchor.PipeDiameter, section.ProjectInfo)
+                    torqueFactor = TorqueFactorPerko2024(anchor.Dp, section.ProjectInfo)
                     torque = capacity / torqueFactor
             End Select
             Return torque
@@ -96,7 +96,7 @@ Partial Module PileAnalysisModule4
         ''' Resets bt, bu and bq on the shared analysis object before computing. With no As clause,
         ''' the result comes back as Object and callers convert it to Double.
         ''' </summary>
-        Public Function CapacityForTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef pile As MOD_Helical.Helical_Pile, ByVal capacityMode As Integer)
+        Public Function CapacityForTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef pile As MOD_Helical.Helical_Pile, ByVal capacityMode As Integer)
             analysis.TorqueIsCalculated = CBool(BinaryResources.GetInt(1))
             analysis.Ztorque = Nothing
             analysis.Zdepth = Nothing
@@ -142,8 +142,8 @@ Partial Module PileAnalysisModule4
             TorqueFactorPerko2024 = factor
         End Function
 
-        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint) As Double 'THIS WILL INCLUDE ONLY THE SHAFT SECTION LENGTHS (NOT INCLUDING THE END PLATES)
-            Dim diameter As Double = anchor.PipeDiameter * section.ProjectInfo.Span 'IMPERIAL OR SI UNITS
+        Public Function Return_ShaftForTorqueGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint) As Double 'THIS WILL INCLUDE ONLY THE SHAFT SECTION LENGTHS (NOT INCLUDING THE END PLATES)
+            Dim diameter As Double = anchor.Dp * section.ProjectInfo.Span 'IMPERIAL OR SI UNITS
 
             Dim segment, total As Double
             For node = BinaryResources.GetInt(0) To points.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -158,9 +158,9 @@ Partial Module PileAnalysisModule4
         ''' <summary>
         ''' Stops at the first node farther than depth from the reference node.
         ''' </summary>
-        Public Function Return_ShaftForTorqueGEO(ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef depth As Double, ByRef pile As MOD_Helical.Helical_Pile) As Double
+        Public Function Return_ShaftForTorqueGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef depth As Double, ByRef pile As MOD_Helical.Helical_Pile) As Double
             Dim result As Double
-            Dim diameter As Double = anchor.PipeDiameter * section.ProjectInfo.Span
+            Dim diameter As Double = anchor.Dp * section.ProjectInfo.Span
             ' The width is applied once to the total only when the shaft is grouted and its grout
             ' length is limited. Otherwise each segment uses the average of its two widths.
             Dim groutLimited As Boolean = CBool(BinaryResources.GetInt(0))
@@ -198,7 +198,7 @@ Partial Module PileAnalysisModule4
         ''' Total torque is built from the shaft shear, the shaft tip, the cohesion and friction of
         ''' every helix, and the bearing of the first helix plate.
         ''' </summary>
-        Public Function InstallationTorqueWithFrictionMethod(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef anchor As CodeTables.HelicalAnchor, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
+        Public Function InstallationTorqueWithFrictionMethod(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim shaftTorque As Double
             Dim integration, multiplier As Double
             Dim scale As Double = section.ProjectInfo.Span
@@ -217,7 +217,7 @@ Partial Module PileAnalysisModule4
             ' Every cohesion term in this method is scaled by Offset, so a new cohesion term needs
             ' the same scaling to stay in consistent units.
             Dim cohesion As Double = analysis.MyTipPlate.MySL(stageIndex).Cohesion * section.ProjectInfo.Offset
-            Dim shaftDiameter As Double = anchor.PipeDiameter * scale
+            Dim shaftDiameter As Double = anchor.Dp * scale
 
             Dim endArea As Double = BinaryResources.GetDouble(12) * shaftDiameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
             Dim tipFriction As Double = analysis.MyTipPlate.CAPGEOULT(stageIndex) * (shaftDiameter / BinaryResources.GetDouble(92)) * Math.Tan(frictionAngle)

@@ -125,7 +125,7 @@ Partial Friend Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassSectionTypeToStressPoints(ByRef HPILE As MOD_HelicalPileResults.StressPoint, ByRef profileIndex As Integer, ByRef SLE As CodeTables.HelicalAnchor, ByRef material As MOD_Helical.Helical_Pile)
+        Public Sub PassSectionTypeToStressPoints(ByRef HPILE As MOD_HelicalPileResults.StressPoint, ByRef profileIndex As Integer, ByRef SLE As MOD_Helical.Helical_Anchor, ByRef material As MOD_Helical.Helical_Pile)
 
             Dim lastIndex As Integer = HPILE.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
 
@@ -134,7 +134,7 @@ Partial Friend Module PileAnalysisModule4
 
             If (SLE.SectionType = BinaryResources.GetInt(1) Or SLE.SectionType = BinaryResources.GetInt(3)) AndAlso material.ShaftIsGrouted Then
                 Pysection_type_for_Shaft_in_GroutZone = BinaryResources.GetInt(0)
-                If material.ShaftGroutDiameter > SLE.PipeDiameter Then
+                If material.ShaftGroutDiameter > SLE.Dp Then
                     'SHAFT GROUTED AND PILE IS GROUTED, USE LATERAL ASSESSMENT FOR GROUT
                     Pysection_type_for_Shaft_in_GroutZone = BinaryResources.GetInt(3)
                 End If

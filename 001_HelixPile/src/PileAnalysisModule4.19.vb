@@ -1,6 +1,6 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
-        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef InitBoreholes As MOD_HelicalPileResults.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StepKeeper As String, ByRef Anchor As CodeTables.HelicalAnchor, ByRef ResultsDS As FormulaFormatting.FractionBuilder, ByRef Dpile As MOD_Helical.Helical_Pile)
+        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef InitBoreholes As MOD_HelicalPileResults.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StepKeeper As String, ByRef Anchor As MOD_Helical.Helical_Anchor, ByRef ResultsDS As FormulaFormatting.FractionBuilder, ByRef Dpile As MOD_Helical.Helical_Pile)
             Dim DFRMultiplier, FrictionFactor, InitialZets As Double
             Dim CovA, CovB, TanDFr, TanDFrTanWFr, OneDimStressPtDistancefromStart, SurfaceY As Double
             Dim IsSteel As Boolean

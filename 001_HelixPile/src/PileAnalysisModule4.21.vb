@@ -13,7 +13,7 @@ Partial Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Public Sub SetStressPointDesignShearTexasCone(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As CodeTables.HelicalAnchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
+        Public Sub SetStressPointDesignShearTexasCone(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
             Dim YRef As Double = SurfaceCalculations.Y_SurfaceNoWalls(stage, pile.X, design.Stages(stage))
             report.Add_SimpleText(TextDecoder.Decode("", 62794))
             report.Add_SimpleText(TextDecoder.Decode("", 63358))
@@ -47,7 +47,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
         End Sub
-        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As CodeTables.HelicalAnchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
+        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
             Dim YRef As Double = SurfaceCalculations.Y_SurfaceNoWalls(stage, pile.X, design.Stages(stage))
             report.Add_SimpleText(TextDecoder.Decode("", 60633))
             report.Add_SimpleText(TextDecoder.Decode("", 62925))
@@ -85,7 +85,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
         End Sub
-        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As CodeTables.HelicalAnchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
+        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef design As SummaryTableBuilder.DesignSection, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef caseName As String, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef boring As SptAnalysis.BoringRecord)
             Dim YRef As Double = SurfaceCalculations.Y_SurfaceNoWalls(stage, pile.X, design.Stages(stage))
             report.Add_SimpleText(TextDecoder.Decode("", 63030))
             report.Add_SimpleText(TextDecoder.Decode("", 61716))

@@ -29,12 +29,12 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
+        Public Function Return_ShaftGEO(ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
             Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
             If lunit.SectionType <> 0 Then
@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
             'CHECK FOR FINS AT TOP OF PILE
             Dim CheckPfin As Integer = -1
             If lunit.HasFins Then
-                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
                 End If
@@ -112,12 +112,12 @@ Partial Module PileAnalysisModule4
         ''' <param name="FinningCalculationsOn"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
+        Public Function Return_ShaftGEO(ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
             Dim Stotal As Double = 0
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
             Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
             If lunit.SectionType <> 0 Then
@@ -136,7 +136,7 @@ Partial Module PileAnalysisModule4
             'CHECK FOR FINS AT TOP OF PILE
             Dim finconfig As PileFinModule.PileFinConfiguration = Nothing
             If FinningCalculationsOn AndAlso lunit.HasFins Then
-                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
                     finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
@@ -205,25 +205,25 @@ Partial Module PileAnalysisModule4
         ''' <returns></returns>
         ''' <remarks>
         ''' </remarks>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled
+            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled
             Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
 
             If ExtRC = True Then
                 If lunit.HasExternalRC = True Then
                     If soz <= uSHAFT.Lexternal Then
-                        dps = Math.Max(dps, lunit.ConcreteSection.Height * uPROJECT.ProjectInfo.Span)
+                        dps = Math.Max(dps, lunit.RC.Height * uPROJECT.ProjectInfo.Span)
                     End If
                 End If
             End If
 
             If lunit.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = Math.Max(dps, lunit.ExternalPipe.OuterDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 
@@ -243,10 +243,10 @@ Partial Module PileAnalysisModule4
             If lunit.HasFins Then
                 If FinConfig IsNot Nothing Then
                     Dim L = uSHAFT.GetLength
-                    Dim pinStart As Double = lunit.CoatingModel.GetLstart(L, BinaryResources.GetInt(8))
+                    Dim pinStart As Double = lunit.MyFin.GetLstart(L, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
                         If soz >= pinStart And soz <= pinStart + FinConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
-                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, lunit.CoatingModel.Offset, False)
+                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, lunit.MyFin.Offset, False)
                             Dim PEXT As Double = FinConfig.ReturnPerimeterFull(dps, pwe)
                             Dim Pfins As Double = FinConfig.ReturnPerimeterArroundFins(dps, pwe)
 
@@ -261,10 +261,10 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
             Dim dif As Double = 0
             Dim L = GeoLenths
-            Dim pinStart As Double = lunit.CoatingModel.GetLstart(L, BinaryResources.GetInt(8))
+            Dim pinStart As Double = lunit.MyFin.GetLstart(L, BinaryResources.GetInt(8))
             If pinStart >= BinaryResources.GetInt(8) Then
                 If soz >= pinStart And soz <= pinStart + pFin.GetLength(uPROJECT.Span) Then
                     Dim pwe As Double = pFin.ReturnFinAtDepth(soz, uPROJECT.Scale, pinStart, True)
@@ -299,13 +299,13 @@ Partial Module PileAnalysisModule4
             Return dif
 
         End Function
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
-            Dim Af_top As Double = lunit.PipeDiameter * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = lunit.Dp * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
             If lunit.SectionType <> 0 Then
                 Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
             End If
@@ -314,7 +314,7 @@ Partial Module PileAnalysisModule4
                 If uSHAFT.ShaftGroutLimitLength = False Then
                     dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
                     If lunit.SectionType <> 0 Then
-                        If lunit.PipeDiameter >= uSHAFT.ShaftGroutDiameter Then
+                        If lunit.Dp >= uSHAFT.ShaftGroutDiameter Then
                             Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
                         End If
                     Else
@@ -327,7 +327,7 @@ Partial Module PileAnalysisModule4
                     If soz <= LimitL Then
                         dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
                         If lunit.SectionType <> 0 Then
-                            If lunit.PipeDiameter >= uSHAFT.ShaftGroutDiameter Then
+                            If lunit.Dp >= uSHAFT.ShaftGroutDiameter Then
                                 Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
                             Else
                                 Af_top = dps * BinaryResources.GetDouble(10)
@@ -341,15 +341,15 @@ Partial Module PileAnalysisModule4
 
             If lunit.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = lunit.ExternalPipe.OuterDiameter
-                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.OuterDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = lunit.ExternalPipe.Dp
+                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 
             If lunit.HasExternalRC = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = lunit.ConcreteSection.Height
-                    Af_top = lunit.ConcreteSection.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
+                    dps = lunit.RC.Height
+                    Af_top = lunit.RC.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
                 End If
             End If
 
@@ -361,7 +361,7 @@ Partial Module PileAnalysisModule4
 
 
                     Dim LshaftGeo = uSHAFT.GetLength
-                    Dim pinStart As Double = lunit.CoatingModel.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
+                    Dim pinStart As Double = lunit.MyFin.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
                         If soz >= pinStart And soz <= pinStart + finConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
                             Dim pwe As Double = finConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, pinStart, False)
@@ -664,12 +664,12 @@ Partial Module PileAnalysisModule4
         ''' <param name="uSHAFT"></param>
         ''' <param name="uPROJECT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
+        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
             Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
             If lunit.HasFins And FinningCalculationsOn Then
-                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
                 Finconfig = CountryLookup.Project3D.PileFinConfigs(iFinConfig)
             End If
 
@@ -682,7 +682,7 @@ Partial Module PileAnalysisModule4
                 Next
             Else
                 Dim ShaftLength = uSHAFT.GetLength
-                Dim pinStart As Double = lunit.CoatingModel.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
+                Dim pinStart As Double = lunit.MyFin.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
                 Dim pinEN As Double = pinStart + Finconfig.GetLength(uPROJECT.ProjectInfo.Span)
                 If pinStart >= BinaryResources.GetDouble(8) Then
 
@@ -704,12 +704,12 @@ Partial Module PileAnalysisModule4
                             Pz.D_FINS(i) = I_V * uPROJECT.ProjectInfo.Scale
                             If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
                                 Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.D_Shaft(i)
-                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(lunit.CoatingModel.THETA_DEG)))
-                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(lunit.CoatingModel.THETA_DEG)))
+                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(lunit.MyFin.THETA_DEG)))
+                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(lunit.MyFin.THETA_DEG)))
                                 Pz.xWidth(i) = Math.Max(Pz.xWidth(i), fy_x)
                                 Pz.yWidth(i) = Math.Max(Pz.yWidth(i), fx_y)
                             Else
-                                Dim Ostart As Double = ToRadians(lunit.CoatingModel.THETA_DEG)
+                                Dim Ostart As Double = ToRadians(lunit.MyFin.THETA_DEG)
                                 Dim angleStep As Double = BinaryResources.GetDouble(397) / Finconfig.NPLATES
                                 Dim M_X As Double = 0.0
                                 Dim M_Y As Double = 0.0

@@ -22,7 +22,7 @@ Partial Module PileAnalysisModule4
         ''' <returns></returns>
         ''' <remarks>Although PileResults parameter logically should NOT be "Ref", 
         ''' I am forced to use it because calculation time over float is too long</remarks>
-        Public Function Return_CylinderGEO(ByRef ModelPileInfo As CodeTables.HelicalAnchor,
+        Public Function Return_CylinderGEO(ByRef ModelPileInfo As MOD_Helical.Helical_Anchor,
                                                ByRef ProjectGeneralInfo As SummaryTableBuilder.DesignSection,
                                                ByRef PileResults As MOD_HelicalPileResults.StressPoint,
                                                ByRef pileModel As MOD_Helical.Helical_Pile) As Double
@@ -59,17 +59,17 @@ Partial Module PileAnalysisModule4
                 ReDim L(n)
                 ReDim De(n)
 
-                DBase = ModelPileInfo.PipeDiameter * ProjectGeneralInfo.ProjectInfo.x
+                DBase = ModelPileInfo.Dp * ProjectGeneralInfo.ProjectInfo.x
                 Dgrout = 0
                 DexternalPipe = 0
                 If ModelPileInfo.HasExternalPipe Then
-                    DexternalPipe = ModelPileInfo.ExternalPipe.OuterDiameter * ProjectGeneralInfo.ProjectInfo.x
+                    DexternalPipe = ModelPileInfo.ExternalPipe.Dp * ProjectGeneralInfo.ProjectInfo.x
                 End If
                 If pileModel.ShaftIsGrouted Then
                     Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * ProjectGeneralInfo.ProjectInfo.x)
                 End If
                 If ModelPileInfo.HasExternalRC Then
-                    Dgrout = ModelPileInfo.ConcreteSection.Height * ProjectGeneralInfo.ProjectInfo.x
+                    Dgrout = ModelPileInfo.RC.Height * ProjectGeneralInfo.ProjectInfo.x
                 End If
 
                 For kkk = n To 0 Step -1

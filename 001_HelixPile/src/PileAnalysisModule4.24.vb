@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Function SetPlate_Strengths(ByVal a As Integer, ByRef b As StageListHelpers.StageSettings, ByRef c As CodeTables.HelicalAnchor, ByRef d As Calculations.Tieback, ByRef e As MOD_Helical.Helical_Pile, ByRef f As BoringHelpers.Boring, ByRef g As FlowBoundaryHelpers.AnalysisOptions, ByVal h As Integer, ByRef i As List(Of EarthPressure.SoilLayer2), ByRef j As SoilCodeDefaults.SoilCodeSet, ByRef k As SummaryTableBuilder.DesignSection, ByRef l As Double, ByRef m As Double, ByRef n As Double, ByRef o As Boolean, ByRef p As Boolean, ByRef q As MOD_Helical.Helical_Pile, ByRef r As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef s As MOD_HelicalPileResults.HelicalPileResults, ByRef t As CountryLookup.ProjectModel, ByVal u As Boolean) As Double
+        Public Function SetPlate_Strengths(ByVal a As Integer, ByRef b As StageListHelpers.StageSettings, ByRef c As MOD_Helical.Helical_Anchor, ByRef d As Calculations.Tieback, ByRef e As MOD_Helical.Helical_Pile, ByRef f As BoringHelpers.Boring, ByRef g As FlowBoundaryHelpers.AnalysisOptions, ByVal h As Integer, ByRef i As List(Of EarthPressure.SoilLayer2), ByRef j As SoilCodeDefaults.SoilCodeSet, ByRef k As SummaryTableBuilder.DesignSection, ByRef l As Double, ByRef m As Double, ByRef n As Double, ByRef o As Boolean, ByRef p As Boolean, ByRef q As MOD_Helical.Helical_Pile, ByRef r As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef s As MOD_HelicalPileResults.HelicalPileResults, ByRef t As CountryLookup.ProjectModel, ByVal u As Boolean) As Double
             Dim AccumDepth As Double = 0.0
             Dim pl As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             e.IncludeShaftFriction = r.IncludeShaftFriction
@@ -16,14 +16,14 @@ Partial Module PileAnalysisModule4
             If r.UseTorqueRatingMethod = True And e.IsHelical() = True Then
                 str2nd = "Helical Capacity Based On Shaft Axial Capacity or Vessel Torque Rating"
 
-                pp = c.TipStiffness * c.TorqueRating
+                pp = c.kT * c.TorqueRating
                 Dim strdis2tip As Double
 
                 If c.UseDifferentPlates = False Then
-                    strdis2tip = c.Helices(BinaryResources.GetInt(1)).ShaftResistance * c.Nhelix
+                    strdis2tip = c.MyPlates(BinaryResources.GetInt(1)).Qs * c.Nhelix
                 Else
-                    For Jason = BinaryResources.GetInt(1) To c.Helices.Count - BinaryResources.GetInt(0)
-                        strdis2tip += c.Helices(Jason).ShaftResistance
+                    For Jason = BinaryResources.GetInt(1) To c.MyPlates.Count - BinaryResources.GetInt(0)
+                        strdis2tip += c.MyPlates(Jason).Qs
                     Next
                 End If
 
@@ -42,8 +42,8 @@ Partial Module PileAnalysisModule4
                 s.MyTipPlate.Y = pty
 
                 If e.IsHelical() = True Then
-                    s.MyTipPlate.Ah = BinaryResources.GetDouble(231) * (c.PipeDiameter * CountryLookup.GeneralInfo().x) ^ BinaryResources.GetDouble(11)
-                    s.MyTipPlate.D = c.PipeDiameter
+                    s.MyTipPlate.Ah = BinaryResources.GetDouble(231) * (c.Dp * CountryLookup.GeneralInfo().x) ^ BinaryResources.GetDouble(11)
+                    s.MyTipPlate.D = c.Dp
                 Else
                     If q.UseBelledCaisson = True Then
                         s.MyTipPlate.Ah = Math.Max(BinaryResources.GetDouble(10) * q.BelledDiam ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15), CDbl(CountryLookup.NonHelicalSections(e.Li(e.Li.Count - BinaryResources.GetInt(0)).NonHelicalIndex).PileAlphaMethod(e.PileTipIsPlugged()) * (CountryLookup.GeneralInfo().x ^ BinaryResources.GetDouble(11))))
@@ -109,12 +109,12 @@ Partial Module PileAnalysisModule4
                             If vb <= c.Nhelix Then
                                 If c.UseDifferentPlates = True Then
                                     vbInital = vb - BinaryResources.GetInt(0)
-                                    str = c.Helices(vbInital).Spacing
+                                    str = c.MyPlates(vbInital).S
                                     xrun += str * Math.Cos(bd) * Math.Cos(bg)
                                     yrun += str * Math.Sin(bd)
                                     zrun += str * Math.Cos(bd) * Math.Sin(bg)
                                 Else
-                                    str = c.Helices(BinaryResources.GetInt(1)).Spacing
+                                    str = c.MyPlates(BinaryResources.GetInt(1)).S
                                     xrun = ptx + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Cos(bd) * Math.Cos(bg)
                                     yrun = ptz + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Sin(bd)
                                     zrun = pty + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Cos(bd) * Math.Sin(bg)
@@ -138,13 +138,13 @@ Partial Module PileAnalysisModule4
                         s.MyPlates(vbIndex).Y = zrun
 
                         If IsRC = True Then
-                            AhelixEffective = c.ConcreteSection.Area * CountryLookup.Project3D.GeneralInfo.x ^ BinaryResources.GetDouble(11)
+                            AhelixEffective = c.RC.Area * CountryLookup.Project3D.GeneralInfo.x ^ BinaryResources.GetDouble(11)
                         Else
-                            AhelixEffective = c.Helices(vbInital).AhelixEffective
+                            AhelixEffective = c.MyPlates(vbInital).AhelixEffective
                         End If
                         Adesnity = AhelixEffective
                         ii = e.AreaLossDueToShaftGrout(c, s.MyPlates(vbIndex), BinaryResources.GetDouble(8))
-                        Dim Ilittle As Double = e.AreaLossDueToShaftGrout(c, s.MyPlates(vbIndex), -c.Helices(vbInital).HelixDiameter * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(17))
+                        Dim Ilittle As Double = e.AreaLossDueToShaftGrout(c, s.MyPlates(vbIndex), -c.MyPlates(vbInital).Dh * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(17))
 
                         s.MyPlates(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), Math.Round(AhelixEffective, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Initial Area")
 
@@ -161,12 +161,12 @@ Partial Module PileAnalysisModule4
                             s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterSubtract(TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), "Reachs for the second capacity", "Helix No." & vbIndex + BinaryResources.GetInt(0), TextDecoder.Decode("", 62961), "Section Not Suitable for Local Corrosion or Grout Requirement. Area (ft^2)", Math.Round(Adesnity, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Deduct Total Effective Area into second Helix Capacity")
                         End If
                         If IsRC = False Then
-                            e.MyPlates(vbIndex).T = c.Helices(vbInital).HelixThickness
-                            e.MyPlates(vbIndex).D = c.Helices(vbInital).HelixDiameter
-                            e.MyPlates(vbIndex).Pitch = c.Helices(vbInital).Pitch
+                            e.MyPlates(vbIndex).T = c.MyPlates(vbInital).Th
+                            e.MyPlates(vbIndex).D = c.MyPlates(vbInital).Dh
+                            e.MyPlates(vbIndex).Pitch = c.MyPlates(vbInital).Pitch
                         Else
                             e.MyPlates(vbIndex).T = BinaryResources.GetDouble(241)
-                            e.MyPlates(vbIndex).D = c.ConcreteSection.Height
+                            e.MyPlates(vbIndex).D = c.RC.Height
                             e.MyPlates(vbIndex).Pitch = BinaryResources.GetDouble(8)
                         End If
                         e.MyPlates(vbIndex).Ah = AhelixEffective
@@ -228,15 +228,15 @@ Partial Module PileAnalysisModule4
                             qTens = qTensAlt * distTens
                         End If
 
-                        s.MyPlates(vbIndex).CAPSTR(a) = c.Helices(vbInital).ShaftResistance
+                        s.MyPlates(vbIndex).CAPSTR(a) = c.MyPlates(vbInital).Qs
                         s.MyPlates(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), Math.Round(s.MyPlates(vbIndex).CAPSTR(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 62201))
-                        Dim corrFactor As Double = AdjustPlateSTR_ForCorrosionLoss(a, s, c.Helices(vbInital))
+                        Dim corrFactor As Double = AdjustPlateSTR_ForCorrosionLoss(a, s, c.MyPlates(vbInital))
                         If corrFactor <> BinaryResources.GetDouble(9) Then
                             s.MyPlates(vbIndex).MyXML(a).Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 62453), Math.Round(corrFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58962))
                             s.MyPlates(vbIndex).CAPSTR(a) *= corrFactor
                             s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterMultiply(TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 62453), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), Math.Round(s.MyPlates(vbIndex).CAPSTR(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 62201))
                         End If
-                        qComp = Math.Min(qComp, c.Helices(vbInital).ShaftResistance)
+                        qComp = Math.Min(qComp, c.MyPlates(vbInital).Qs)
                         s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterMinComma(TextDecoder.Decode("", 60615), TextDecoder.Decode("", 59330), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & TextDecoder.Decode("", 59872), Math.Round(qComp, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
 
                         If r.UpliftConeMethod >= BinaryResources.GetInt(1) AndAlso vbInital = c.Nhelix - BinaryResources.GetInt(0) Then
@@ -256,7 +256,7 @@ Partial Module PileAnalysisModule4
                             s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterMinComma("Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qtf", Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "MIN (Qtf, Qcfs) kips")
                         End If
 
-                        qTens = Math.Min(qTens, c.Helices(vbInital).ShaftResistance)
+                        qTens = Math.Min(qTens, c.MyPlates(vbInital).Qs)
                         s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterMinComma("np", TextDecoder.Decode("", 59330), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
 
                         If j.IsActive6 = True Then

@@ -190,7 +190,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Function Return_InstallationTorque(ByRef helix As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef point As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile) As Double
+        Public Function Return_InstallationTorque(ByRef helix As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef point As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile) As Double
 
             'Installation Torque
             Dim lastPlate As Integer = pile.MyPlates.GetUpperBound(BinaryResources.GetInt(1))
@@ -200,7 +200,7 @@ Partial Module PileAnalysisModule4
                 Dim index As Integer
                 Dim plateDistance(lastPlate) As Double, plateDiameter(lastPlate) As Double
                 Dim plateIndex As Integer
-                Dim minDiameter As Double = helix.PipeDiameter * section.ProjectInfo.Span
+                Dim minDiameter As Double = helix.Dp * section.ProjectInfo.Span
                 For index = lastPlate To BinaryResources.GetInt(1) Step -1
                     plateIndex = lastPlate - index
                     plateDistance(plateIndex) = Math.Sqrt((point.X(BinaryResources.GetInt(1)) - pile.MyPlates(index).X) ^ BinaryResources.GetDouble(11) + (point.Z(BinaryResources.GetInt(1)) - pile.MyPlates(index).Z) ^ BinaryResources.GetDouble(11) + (point.Y(BinaryResources.GetInt(1)) - pile.MyPlates(index).Y) ^ BinaryResources.GetDouble(11))

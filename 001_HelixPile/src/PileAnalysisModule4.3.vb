@@ -173,7 +173,7 @@ Partial Module PileAnalysisModule4
 
 
             If AnchorElement.IsHelical() Then
-                JJr20 = CountryLookup.HelicalAnchors(AnchorElement.Index).Helices.GetUpperBound(0)
+                JJr20 = CountryLookup.HelicalAnchors(AnchorElement.Index).MyPlates.GetUpperBound(0)
                 If CountryLookup.HelicalAnchors(AnchorElement.Index).HasExternalPipe Then
                     JJr20 += 1
                 End If
@@ -214,7 +214,7 @@ Partial Module PileAnalysisModule4
             Dim T20 As Integer = -1
 
             If CurMultiSupport.IsHelical() Then
-                T20 = CountryLookup.HelicalAnchors(CurMultiSupport.Index).Helices.GetUpperBound(0)
+                T20 = CountryLookup.HelicalAnchors(CurMultiSupport.Index).MyPlates.GetUpperBound(0)
                 If CountryLookup.HelicalAnchors(CurMultiSupport.Index).HasExternalPipe Then
                     T20 += 1
                 End If

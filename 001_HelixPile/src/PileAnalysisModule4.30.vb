@@ -92,7 +92,7 @@ Partial Module PileAnalysisModule4
         ''' MyL becomes the smaller of the two lengths compared (bg and bc, or be and ba). Which one
         ''' is smaller also picks the analysis path.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByVal Cylinder_Detailed_Mode As Boolean,
+        Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByVal Cylinder_Detailed_Mode As Boolean,
                                            ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
             Dim MyL As Double
             If Cylinder_Detailed_Mode Then
@@ -158,7 +158,7 @@ Partial Module PileAnalysisModule4
         ''' Builds p-y curves for the plates and for each shaft segment, then iterates them into one
         ''' settlement curve in bh.br(i).
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByRef L As MOD_Helical.Helical_Pile,
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByRef L As MOD_Helical.Helical_Pile,
                                            ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Tens As Boolean)
             ' XXt, YXt and ZXt form a reference point offset from the pile coordinates by
             ' Lfree+Lfix along the axis given by Angle and AnglePlan. Every POS below is a
@@ -187,7 +187,7 @@ Partial Module PileAnalysisModule4
                 Next
             End If
             'Develve Side Shear distribution
-            Dim Dia As Double = Au.PipeDiameter
+            Dim Dia As Double = Au.Dp
             If L.ShaftIsGrouted Then Dia = L.ShaftGroutDiameter
             Dim Perimeter = BinaryResources.GetDouble(10) * Dia * AL.ProjectInfo.Span
             ' A grouted shaft whose SectionType is above the threshold uses the user perimeter

@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As CodeTables.HelicalAnchor, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pyGrouting As MOD_HelicalPileResults.HelicalPileResults, ByVal OveralName As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pyGrouting As MOD_HelicalPileResults.HelicalPileResults, ByVal OveralName As Boolean)
             Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
             Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
@@ -39,7 +39,7 @@ Partial Module PileAnalysisModule4
             For i = 0 To lastElementFEM
                 PileResponses(i).POS = Math.Sqrt((pile.MyPlates(i).X - PP_Point) ^ 2 + (pile.MyPlates(i).Z - QQ_BASE) ^ 2 + (pile.MyPlates(i).Y - RR_BASE) ^ 2)
             Next i
-            CalcDiameter = myProPile.PipeDiameter
+            CalcDiameter = myProPile.Dp
             If pile.ShaftIsGrouted = True Then CalcDiameter = pile.ShaftGroutDiameter
 
 

@@ -51,7 +51,7 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef anl As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As CodeTables.HelicalAnchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
+        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef anl As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As MOD_Helical.Helical_Anchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
 
             Dim Zpoint_Shaft = pier.Z - (pier.Lfree + pier.Lfix) * System.Math.Sin(pier.Angle * Math.PI / 180)
             Dim Xpoint_Shaft = pier.X - (pier.Lfree + pier.Lfix) * System.Math.Cos(pier.Angle * Math.PI / 180)
@@ -128,7 +128,7 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             'Get pile (shaft) dimensions
-            Dim Dp As Double = pile.PipeDiameter
+            Dim Dp As Double = pile.Dp
             If pier.ShaftIsGrouted Then Dp = pier.ShaftGroutDiameter
 
             Dim CircumferenceAppliedToShaftFriction = Math.PI * Dp * project.ProjectInfo.Span

@@ -352,7 +352,7 @@ Partial Module PileAnalysisModule4
 
         'Segmented Pile shaft springs formulation
         'Defines vertical springs applied at each node
-        Public Sub SetPYshaftSpringNH(ByRef stage As Integer, ByRef topNode As Integer, ByRef bottomNode As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef steps As Integer, ByRef curve As MOD_HelicalPileResults.PYresponse, ByRef twoWay As Boolean, ByRef cylinder As Boolean, ByRef multiplier As Integer, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPYshaftSpringNH(ByRef stage As Integer, ByRef topNode As Integer, ByRef bottomNode As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef steps As Integer, ByRef curve As MOD_HelicalPileResults.PYresponse, ByRef twoWay As Boolean, ByRef cylinder As Boolean, ByRef multiplier As Integer, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
             Dim ultimate As Double, perimeterTop As Double, perimeterBottom As Double, segmentLength As Double, perimeter As Double, shearModulus As Double, diameterRatio As Double
             Dim exponent As Double = settings.Settlement_Shaft_EXP
             Dim influenceRadius As Double = settings.Settlement_Shaft_RM
@@ -416,7 +416,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub SetPYshaftSpring(ByRef stage As Integer, ByRef topNode As Integer, ByRef bottomNode As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef steps As Integer, ByRef curve As MOD_HelicalPileResults.PYresponse, ByRef twoWay As Boolean, ByRef cylinder As Boolean, ByRef multiplier As Integer, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults, ByVal finConfiguration As PileFinModule.PileFinConfiguration)
+        Public Sub SetPYshaftSpring(ByRef stage As Integer, ByRef topNode As Integer, ByRef bottomNode As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef steps As Integer, ByRef curve As MOD_HelicalPileResults.PYresponse, ByRef twoWay As Boolean, ByRef cylinder As Boolean, ByRef multiplier As Integer, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef analysis As MOD_HelicalPileResults.HelicalPileResults, ByVal finConfiguration As PileFinModule.PileFinConfiguration)
             Dim ultimate As Double, perimeterTop As Double, perimeterBottom As Double, segmentLength As Double, perimeter As Double, shearModulus As Double, diameterRatio As Double
             Dim exponent As Double = settings.Settlement_Shaft_EXP
             Dim influenceRadius As Double = settings.Settlement_Shaft_RM

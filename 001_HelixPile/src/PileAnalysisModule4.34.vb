@@ -3,7 +3,7 @@ Imports System.Math
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             ' Spring j spans nodes j - 1 and j, so entry 0 is not filled here. The scaling loop
             ' below still runs from 0 and skips a curve with no Displacement array.
             For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
@@ -15,7 +15,7 @@ Partial Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
             Dim isFirstZone As Boolean
             If rebarMeshes.FXcylinderMethod_ULT(i) < rebarMeshes.FXindividualPlate_ULT(i) Then
                 isFirstZone = True
@@ -23,7 +23,7 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.ConfigTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.MyFin.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
@@ -70,7 +70,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
 
             ' The tension path always passes -1 in the slot where the compression path passes
             ' countSection.
@@ -82,7 +82,7 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.ConfigTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.MyFin.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
@@ -122,7 +122,7 @@ Partial Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
             Dim Tshaft As Double = -1
             For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
                 SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)

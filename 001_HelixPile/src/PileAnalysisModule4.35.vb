@@ -119,34 +119,34 @@ Partial Friend Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Shared Function Kaxial_Shaft(ByRef PileAxialIndex As Integer, ByRef SectionProp As CodeTables.HelicalAnchor, ByRef HelixDiameter As Double, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GeneralProperty As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double, ByRef HSGeometry As MOD_Helical.Helical_Pile, ByRef LoadLifeResults As MOD_HelicalPileResults.HelicalPileResults) As Double
-            Dim s As Double = SectionProp.CrossSectionArea
+        Public Shared Function Kaxial_Shaft(ByRef PileAxialIndex As Integer, ByRef SectionProp As MOD_Helical.Helical_Anchor, ByRef HelixDiameter As Double, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GeneralProperty As ProjectInfoHelper.ProjectInfo2, ByRef DL As Boolean, ByRef CheckAEffect As Boolean, ByRef HelixLeadDepth As Double, ByRef HSGeometry As MOD_Helical.Helical_Pile, ByRef LoadLifeResults As MOD_HelicalPileResults.HelicalPileResults) As Double
+            Dim s As Double = SectionProp.A
             Dim TDi, TT As Double
-            Dim Aeffect As Double = SectionProp.CrossSectionArea
+            Dim Aeffect As Double = SectionProp.A
             If HelixDiameter <= BinaryResources.GetDouble(8) Then
                 Aeffect = BinaryResources.GetDouble(8)
             Else
                 If SectionProp.HasExternalPipe AndAlso HelixLeadDepth <= HSGeometry.Lexternal Then
                     'Fully External Pipe
-                    Aeffect = SectionProp.ExternalPipe.Area + SectionProp.CrossSectionArea
-                    Dim ARebarAdj As Double = BinaryResources.GetDouble(231) * (SectionProp.ExternalPipe.OuterDiameter - SectionProp.ExternalPipe.WallThickness) ^ BinaryResources.GetDouble(11) - SectionProp.CrossSectionArea
-                    ARebarAdj *= SectionProp.ConcreteModulus / SectionProp.ElasticModulus
+                    Aeffect = SectionProp.ExternalPipe.A + SectionProp.A
+                    Dim ARebarAdj As Double = BinaryResources.GetDouble(231) * (SectionProp.ExternalPipe.Dp - SectionProp.ExternalPipe.Tp) ^ BinaryResources.GetDouble(11) - SectionProp.A
+                    ARebarAdj *= SectionProp.Ec / SectionProp.E
                     Aeffect += ARebarAdj
                     If CheckAEffect Then
                         Aeffect *= Math.Max(ProjectDesignCases.Settlement_Aeffect / BinaryResources.GetDouble(88), BinaryResources.GetDouble(240))
                     End If
                 ElseIf SectionProp.HasExternalRC AndAlso HelixLeadDepth <= HSGeometry.Lexternal Then
-                    Dim ConcArea As Double = SectionProp.ConcreteSection.Area
-                    Dim RebarAreaTotal As Double = SectionProp.ConcreteSection.ReturnTotalLongBarArea
+                    Dim ConcArea As Double = SectionProp.RC.Area
+                    Dim RebarAreaTotal As Double = SectionProp.RC.ReturnTotalLongBarArea
                     ConcArea -= RebarAreaTotal
-                    Dim AEq As Double = ConcArea * CountryLookup.Concrete(SectionProp.ConcreteSection.ConcMatIndex).E + RebarAreaTotal & CountryLookup.RebarSteel(SectionProp.ConcreteSection.RebarMatIndex).E
-                    Dim ConcEFactor As Double = BinaryResources.GetDouble(9) / SectionProp.ElasticModulus
+                    Dim AEq As Double = ConcArea * CountryLookup.Concrete(SectionProp.RC.ConcMatIndex).E + RebarAreaTotal & CountryLookup.RebarSteel(SectionProp.RC.RebarMatIndex).E
+                    Dim ConcEFactor As Double = BinaryResources.GetDouble(9) / SectionProp.E
                     Aeffect += ConcArea
                     If CheckAEffect Then
                         Aeffect *= Math.Max(ProjectDesignCases.Settlement_Aeffect / BinaryResources.GetDouble(88), BinaryResources.GetDouble(240))
                     End If
                 ElseIf SectionProp.SectionType = 0 Then
-                    TDi = SectionProp.PipeDiameter : TT = SectionProp.PipeThickness
+                    TDi = SectionProp.Dp : TT = SectionProp.Tp
                     If ProjectDesignCases.ExamineDesignLife And DL Then
                         TDi -= LoadLifeResults.TlossSteel(PileAxialIndex) * BinaryResources.GetDouble(17)
                         TT -= LoadLifeResults.TlossSteel(PileAxialIndex)
@@ -154,8 +154,8 @@ Partial Friend Module PileAnalysisModule4
                             Aeffect = BinaryResources.GetDouble(8)
                         Else
                             Dim Awasted As Double = StrutFunctions.PipeA(TDi, TT, BinaryResources.GetInt(17))
-                            Dim AEffectOriginal As Double = StrutFunctions.PipeA(SectionProp.PipeDiameter, SectionProp.PipeThickness, BinaryResources.GetInt(17))
-                            Aeffect = SectionProp.CrossSectionArea * Awasted / AEffectOriginal
+                            Dim AEffectOriginal As Double = StrutFunctions.PipeA(SectionProp.Dp, SectionProp.Tp, BinaryResources.GetInt(17))
+                            Aeffect = SectionProp.A * Awasted / AEffectOriginal
                         End If
                     End If
                     If CheckAEffect Then
@@ -163,36 +163,36 @@ Partial Friend Module PileAnalysisModule4
                     End If
                     If HSGeometry.ShaftIsGrouted Then
                         'Grouted Shaft
-                        Dim AGrout As Double = BinaryResources.GetDouble(231) * (SectionProp.PipeDiameter - SectionProp.PipeThickness) ^ BinaryResources.GetDouble(11)
-                        AGrout *= SectionProp.ConcreteModulus / SectionProp.ElasticModulus
+                        Dim AGrout As Double = BinaryResources.GetDouble(231) * (SectionProp.Dp - SectionProp.Tp) ^ BinaryResources.GetDouble(11)
+                        AGrout *= SectionProp.Ec / SectionProp.E
                         Aeffect += AGrout
                     End If
                 ElseIf SectionProp.SectionType = 1 Then
                     If ProjectDesignCases.ExamineDesignLife And DL Then
                         'For open Ended pipes: A = pi/4 * (D^2 - (DI)^2) = pi/4 * (2*D*T - T^2)
                         'where: D = outside diameter; T = wall thickness; DI = inside diameter  = (D-2*T) = D - 2*K*KCsteel
-                        TDi = SectionProp.PipeDiameter - BinaryResources.GetDouble(11) * LoadLifeResults.TlossSteel(PileAxialIndex)
+                        TDi = SectionProp.Dp - BinaryResources.GetDouble(11) * LoadLifeResults.TlossSteel(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
                         Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11)
-                        Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11)
-                        Aeffect = SectionProp.CrossSectionArea * Ahelix / AEffectOriginal
+                        Dim AEffectOriginal As Double = SectionProp.Dp ^ BinaryResources.GetDouble(11)
+                        Aeffect = SectionProp.A * Ahelix / AEffectOriginal
                     End If
                     If CheckAEffect Then
                         Aeffect *= Math.Max(ProjectDesignCases.Settlement_Aeffect / BinaryResources.GetDouble(88), BinaryResources.GetDouble(240))
                     End If
                 ElseIf SectionProp.SectionType = BinaryResources.GetInt(3) Then
                     If ProjectDesignCases.ExamineDesignLife And DL Then
-                        TDi = SectionProp.PipeDiameter - LoadLifeResults.TlossSteel(PileAxialIndex)
+                        TDi = SectionProp.Dp - LoadLifeResults.TlossSteel(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
-                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness + LoadLifeResults.TlossSteel(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
-                        Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness) ^ BinaryResources.GetDouble(11)
-                        Aeffect = SectionProp.CrossSectionArea * Math.Max(Ahelix / AEffectOriginal, BinaryResources.GetDouble(8))
+                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.Dp - SectionProp.Tp + LoadLifeResults.TlossSteel(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
+                        Dim AEffectOriginal As Double = SectionProp.Dp ^ BinaryResources.GetDouble(11) - (SectionProp.Dp - SectionProp.Tp) ^ BinaryResources.GetDouble(11)
+                        Aeffect = SectionProp.A * Math.Max(Ahelix / AEffectOriginal, BinaryResources.GetDouble(8))
                     End If
                     If CheckAEffect Then
                         Aeffect *= Math.Max(ProjectDesignCases.Settlement_Aeffect / BinaryResources.GetDouble(88), BinaryResources.GetDouble(240))
                     End If
                 End If
-                Aeffect = Aeffect * SectionProp.ElasticModulus * GeneralProperty.Ratio / (HelixDiameter * GeneralProperty.Scale)
+                Aeffect = Aeffect * SectionProp.E * GeneralProperty.Ratio / (HelixDiameter * GeneralProperty.Scale)
             End If
             Kaxial_Shaft = Aeffect
         End Function
@@ -239,7 +239,7 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Sub
 
-        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As CodeTables.HelicalAnchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByVal MultiplePYmethods As Boolean)
+        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As MOD_Helical.Helical_Anchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByVal MultiplePYmethods As Boolean)
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
             LoadResults.PYcriteria(StagesIndex).PY = New MOD_HelicalPileResults.PYresponse(CriteriaCount) {}
             Dim FSj As Double

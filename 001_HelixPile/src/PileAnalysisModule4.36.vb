@@ -31,7 +31,7 @@ Partial Module PileAnalysisModule4
             Return myCurrentPile_Weight
         End Function
 
-        Public Sub CalculateStructuralCapAllStages(ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadGroups As Loads.LoadGroup, ByRef SettingsList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
+        Public Sub CalculateStructuralCapAllStages(ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As MOD_Helical.Helical_Anchor(), ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadGroups As Loads.LoadGroup, ByRef SettingsList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
             For Stage = 0 To MyPile.IsActive.GetUpperBound(0)
                 If MyPile.IsHelical() AndAlso MyPile.IsActive(Stage) Then
                     Dim SettingsIndex As Integer = Math.Min(Stage, SettingsList.Count - 1)
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub CalculateStructuralCapacityWithCodes(ByRef Stage As Integer, ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As CodeTables.HelicalAnchor(), ByRef Report As FormulaFormatting.FractionBuilder, ByRef LoadGroups As Loads.LoadGroup, ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub CalculateStructuralCapacityWithCodes(ByRef Stage As Integer, ByRef MyPile As MOD_Helical.Helical_Pile, ByRef MySection As SummaryTableBuilder.DesignSection, ByRef Anchors As MOD_Helical.Helical_Anchor(), ByRef Report As FormulaFormatting.FractionBuilder, ByRef LoadGroups As Loads.LoadGroup, ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyBeamLoad As BeamLoadFunctions.BeamLoad
             Dim BeamCheck As SteelBeamXml.BeamCheckData
             Dim BeamSection As SteelBeamXml.SteelBeamSection

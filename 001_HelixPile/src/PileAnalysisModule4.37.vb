@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef loadIndex As Integer,
                                                                     ByRef pile As MOD_Helical.Helical_Pile,
                                                                     ByRef project As SummaryTableBuilder.DesignSection,
-                                                                    ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                    ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                     ByRef pileResults As MOD_HelicalPileResults.StressPoint,
                                                                     ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                                     ByRef analysis As MOD_HelicalPileResults.HelicalPileResults,
@@ -74,7 +74,7 @@ Partial Module PileAnalysisModule4
                     If recalculate And EnableAdvancedChecks = False Then
                         For extraIndex = 0 To model.ExtraSettings.GetUpperBound(0)
                             If model.ExtraSettings(extraIndex).HasExternalRC = True Then
-                                model.ExtraSettings(extraIndex).ParametrizationConcreteDetailedSection(project.ConcCodeIndex, model)
+                                model.ExtraSettings(extraIndex).ParametrizationConcreteDetailedSection(project.ConcCodeIndex)
                             End If
                         Next
                     End If
@@ -110,7 +110,7 @@ Partial Module PileAnalysisModule4
         Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef loadIndex As Integer,
                                                                    ByRef pile As MOD_Helical.Helical_Pile,
                                                                    ByRef project As SummaryTableBuilder.DesignSection,
-                                                                   ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                   ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                    ByRef report As FormulaFormatting.FractionBuilder,
                                                                    ByRef pileResults As MOD_HelicalPileResults.StressPoint,
                                                                    ByRef pointIndex As Integer,
@@ -230,14 +230,14 @@ Partial Module PileAnalysisModule4
 
             Dim NASTR As Double = BinaryResources.GetDouble(8)
             Dim NASTRshear As Double = BinaryResources.GetDouble(8)
-            CheckStressPointForConcreteSection(loadIndex, beamLoad, pileResults, pointIndex, project, report, anchors(pile.Index).ConcreteSection, anchors(pile.Index).PrimaryEnvelope, anchors(pile.Index).SecondaryEnvelope, NASTR, NASTRshear, analysis)
+            CheckStressPointForConcreteSection(loadIndex, beamLoad, pileResults, pointIndex, project, report, anchors(pile.Index).RC, anchors(pile.Index).DetailedSection, anchors(pile.Index).DetailedSectionYY, NASTR, NASTRshear, analysis)
 
         End Sub
 
         Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef loadIndex As Integer,
                                                                             ByRef pile As MOD_Helical.Helical_Pile,
                                                                             ByRef project As SummaryTableBuilder.DesignSection,
-                                                                            ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                            ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                             ByRef reports() As FormulaFormatting.FractionBuilder,
                                                                             ByRef pileResults As MOD_HelicalPileResults.StressPoint,
                                                                             ByVal useMobilized As Boolean,

@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
 #Region "Classes: Stress check NH piles"
-        Public Sub CalculateStructuralCapacityWithCodesStressPointNH(ByRef StageIndex As Integer, ByRef Pile As MOD_Helical.Helical_Pile, ByRef Design As SummaryTableBuilder.DesignSection, ByRef PileData As CodeTables.HelicalAnchor(), ByRef myXML As FormulaFormatting.FractionBuilder, ByRef PointResults As MOD_HelicalPileResults.StressPoint, ByRef StressPointIndex As Integer, ByVal CheckForBoundaryStresses As Boolean, ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadComb As Loads.LoadGroup, ByRef GetCapOnly As Boolean, ByRef AXresult As Double(), ByRef MomentResult As Double(), ByRef Model As CountryLookup.ProjectModel)
+        Public Sub CalculateStructuralCapacityWithCodesStressPointNH(ByRef StageIndex As Integer, ByRef Pile As MOD_Helical.Helical_Pile, ByRef Design As SummaryTableBuilder.DesignSection, ByRef PileData As MOD_Helical.Helical_Anchor(), ByRef myXML As FormulaFormatting.FractionBuilder, ByRef PointResults As MOD_HelicalPileResults.StressPoint, ByRef StressPointIndex As Integer, ByVal CheckForBoundaryStresses As Boolean, ByRef Analysis As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadComb As Loads.LoadGroup, ByRef GetCapOnly As Boolean, ByRef AXresult As Double(), ByRef MomentResult As Double(), ByRef Model As CountryLookup.ProjectModel)
 
             Dim StressPointLocation As Double = StressPointDistanceFromStart(StressPointIndex, Analysis.StressPoints(StageIndex))
             Dim SectionIndex As Integer

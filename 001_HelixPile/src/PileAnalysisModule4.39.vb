@@ -150,33 +150,33 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults, ByRef CorrosionCheckResults As MOD_Helical.Helical_Pile)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults, ByRef CorrosionCheckResults As MOD_Helical.Helical_Pile)
 
 
             Beam.Type = 1
-            Beam.D = SteelPipeProperties.PipeDiameter
+            Beam.D = SteelPipeProperties.Dp
             Beam.E = 210000
 
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
                 Beam.E *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).E
             End If
 
-            Beam.tP = SteelPipeProperties.PipeThickness
-            Beam.A = SteelPipeProperties.CrossSectionArea
+            Beam.tP = SteelPipeProperties.Tp
+            Beam.A = SteelPipeProperties.A
 
-            Beam.Ixx = SteelPipeProperties.MomentOfInertia
+            Beam.Ixx = SteelPipeProperties.I
             Beam.Iyy = Beam.Ixx
 
-            Beam.J = SteelPipeProperties.TorsionalConstant
+            Beam.J = SteelPipeProperties.J
 
-            Beam.Sxx = SteelPipeProperties.SectionModulusX
+            Beam.Sxx = SteelPipeProperties.Sxx
             Beam.Syy = Beam.Sxx
 
-            Beam.Zxx = SteelPipeProperties.PlasticModulusX
-            Beam.Zyy = SteelPipeProperties.PlasticModulusX
+            Beam.Zxx = SteelPipeProperties.Zxx
+            Beam.Zyy = SteelPipeProperties.Zxx
 
-            Beam.Fy = SteelPipeProperties.YieldStrength
-            Beam.rT = SteelPipeProperties.RadiusOfGyration
+            Beam.Fy = SteelPipeProperties.Fy
+            Beam.rT = SteelPipeProperties.r
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
@@ -198,10 +198,10 @@ Partial Module PileAnalysisModule4
             End Select
 
             If SteelPipeProperties.HasExternalPipe And CorrosionCheckResults.Lexternal > 0 Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
-                Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
+                Dim Aext As Double = SteelPipeProperties.ExternalPipe.A
+                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.Dp
+                Dim tPext As Double = SteelPipeProperties.ExternalPipe.Tp
+                Dim Iext As Double = SteelPipeProperties.ExternalPipe.I
                 If AxialForces.TlossSteel(sectionIndex) > 0 Then
                     tPext -= AxialForces.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
@@ -210,17 +210,17 @@ Partial Module PileAnalysisModule4
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
                 End If
-                Beam.A = SteelPipeProperties.CrossSectionArea + Aext
+                Beam.A = SteelPipeProperties.A + Aext
 
-                If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.CrossSectionArea) * SteelPipeProperties.ConcreteModulus / Beam.E
+                If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
 
-                Beam.Ixx = Iext + SteelPipeProperties.MomentOfInertia
+                Beam.Ixx = Iext + SteelPipeProperties.I
                 Beam.Iyy = Beam.Ixx
                 Beam.J = Sqrt(Beam.Ixx ^ 2 + Beam.Iyy ^ 2)
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusXX)
+                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.Zxx)
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
                 Beam.rY = Beam.rX
@@ -238,7 +238,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
             Dim UseExternalPipe, IncreaseRadius As Boolean
             Select Case FoundationType
                 Case 2
@@ -257,33 +257,33 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As CodeTables.HelicalAnchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
 
 
             Beam.Type = 1
-            Beam.D = SteelPipeProperties.PipeDiameter
+            Beam.D = SteelPipeProperties.Dp
             Beam.E = 210000
 
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
                 Beam.E *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).E
             End If
 
-            Beam.tP = SteelPipeProperties.PipeThickness
-            Beam.A = SteelPipeProperties.CrossSectionArea
+            Beam.tP = SteelPipeProperties.Tp
+            Beam.A = SteelPipeProperties.A
 
-            Beam.Ixx = SteelPipeProperties.MomentOfInertia
+            Beam.Ixx = SteelPipeProperties.I
             Beam.Iyy = Beam.Ixx
 
-            Beam.J = SteelPipeProperties.TorsionalConstant
+            Beam.J = SteelPipeProperties.J
 
-            Beam.Sxx = SteelPipeProperties.SectionModulusX
+            Beam.Sxx = SteelPipeProperties.Sxx
             Beam.Syy = Beam.Sxx
 
-            Beam.Zxx = SteelPipeProperties.PlasticModulusX
-            Beam.Zyy = SteelPipeProperties.PlasticModulusX
+            Beam.Zxx = SteelPipeProperties.Zxx
+            Beam.Zyy = SteelPipeProperties.Zxx
 
-            Beam.Fy = SteelPipeProperties.YieldStrength
-            Beam.rT = SteelPipeProperties.RadiusOfGyration
+            Beam.Fy = SteelPipeProperties.Fy
+            Beam.rT = SteelPipeProperties.r
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
@@ -305,10 +305,10 @@ Partial Module PileAnalysisModule4
             End Select
 
             If UseExternalPipe Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
-                Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
+                Dim Aext As Double = SteelPipeProperties.ExternalPipe.A
+                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.Dp
+                Dim tPext As Double = SteelPipeProperties.ExternalPipe.Tp
+                Dim Iext As Double = SteelPipeProperties.ExternalPipe.I
                 If AxialForces.TlossSteel(sectionIndex) > 0 Then
                     tPext -= AxialForces.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
@@ -318,9 +318,9 @@ Partial Module PileAnalysisModule4
                     If tPext = 0 Then DpExt = Beam.D
                 End If
                 If IncreaseRadius And tPext > 0 Then
-                    Beam.A = SteelPipeProperties.CrossSectionArea + Aext
-                    Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.CrossSectionArea) * SteelPipeProperties.ConcreteModulus / Beam.E
-                    Beam.Ixx = Iext + SteelPipeProperties.MomentOfInertia
+                    Beam.A = SteelPipeProperties.A + Aext
+                    Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
+                    Beam.Ixx = Iext + SteelPipeProperties.I
                 Else
                     Beam.A = Aext
                     Beam.Ixx = Iext
@@ -330,7 +330,7 @@ Partial Module PileAnalysisModule4
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusXX)
+                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.Zxx)
                 Beam.Zyy = Beam.Zxx
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
@@ -351,8 +351,8 @@ Partial Module PileAnalysisModule4
 
             If SteelPipeProperties.SectionType = 0 Then
                 If IncreaseRadius Then
-                    Dim Ai As Double = PI / 4 * (SteelPipeProperties.PipeDiameter - SteelPipeProperties.PipeThickness * 2) ^ 2
-                    Beam.A = SteelPipeProperties.CrossSectionArea + Ai / BinaryResources.GetDouble(93)
+                    Dim Ai As Double = PI / 4 * (SteelPipeProperties.Dp - SteelPipeProperties.Tp * 2) ^ 2
+                    Beam.A = SteelPipeProperties.A + Ai / BinaryResources.GetDouble(93)
                 End If
 
             End If

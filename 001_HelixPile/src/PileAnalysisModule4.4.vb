@@ -6,7 +6,7 @@ Partial Module PileAnalysisModule4
         ''' pile.GeneralType, and each stage gets its own correlation builder.
         ''' </summary>
         Public Sub CalculateCapacitiesBase(ByRef seismicity As CountryLookup.ProjectModel,
-                                  ByRef geotech As SummaryTableBuilder.DesignSection, ByRef corrosion() As CodeTables.HelicalAnchor,
+                                  ByRef geotech As SummaryTableBuilder.DesignSection, ByRef corrosion() As MOD_Helical.Helical_Anchor,
                                   ByRef stratigraphy As BoringHelpers.Boring, ByRef soilParams As List(Of EarthPressure.SoilLayer2),
                                   ByRef correlations() As FormulaFormatting.FractionBuilder,
                                   ByRef pile As MOD_Helical.Helical_Pile, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByRef nHor As Integer,
@@ -99,7 +99,7 @@ Partial Module PileAnalysisModule4
         ''' </summary>
         Public Sub CalculateCapacitiesForTorque(ByRef seismicity As CountryLookup.ProjectModel,
                                                 ByRef Index As Integer, ByRef geotech As SummaryTableBuilder.DesignSection,
-                                                ByRef corrosion() As CodeTables.HelicalAnchor,
+                                                ByRef corrosion() As MOD_Helical.Helical_Anchor,
                                                 ByRef stratigraphy As BoringHelpers.Boring,
                                                 ByRef soilParameters As List(Of EarthPressure.SoilLayer2),
                                                 ByRef pile As MOD_Helical.Helical_Pile, ByRef nspt As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByVal applyStepLoad As Boolean)

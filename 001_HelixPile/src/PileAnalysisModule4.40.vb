@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.CompilerServices
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CheckMechanicalStrength(ByRef pile As MOD_Helical.Helical_Pile, ByRef sup As CodeTables.HelicalAnchor, ByRef i As Integer, ByRef geotechparam As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As MOD_HelicalPileResults.HelicalPileResults, ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub CheckMechanicalStrength(ByRef pile As MOD_Helical.Helical_Pile, ByRef sup As MOD_Helical.Helical_Anchor, ByRef i As Integer, ByRef geotechparam As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As MOD_HelicalPileResults.HelicalPileResults, ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Shear load due  to the mechanical connection of central pile
             Dim PeakForceX As Double, QmechSTR As Double, PmechSTR As Double
             If Not (G.Fx(i) >= BinaryResources.GetDouble(8)) AndAlso sup.HasMechanicalConnection Then

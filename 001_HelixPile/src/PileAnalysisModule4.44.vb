@@ -81,7 +81,7 @@ Partial Friend Module PileAnalysisModule4
         End Sub
 #End Region
 
-        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As CodeTables.HelicalAnchor, ByRef CLateralDesignStandard As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CAnchor As MOD_Helical.Helical_Pile, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As MOD_Helical.Helical_Anchor, ByRef CLateralDesignStandard As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CAnchor As MOD_Helical.Helical_Pile, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim TGalvonized As Double = CAnchor.Tgalvanize
 
@@ -149,20 +149,20 @@ Partial Friend Module PileAnalysisModule4
             LaterCalcAnchor.TlossProtect(CalculatedPhase) = ThLoss
         End Sub
 
-        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As CodeTables.HelicalAnchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As MOD_Helical.Helical_Anchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
-            Dim DsbL As Double = CAnchor.PipeThickness 'Not corroded section
-            Dim DL As Double = CAnchor.PipeDiameter 'Not corroded section
+            Dim DsbL As Double = CAnchor.Tp 'Not corroded section
+            Dim DL As Double = CAnchor.Dp 'Not corroded section
             a_CSectionProcess.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
             DL -= LaterCalcAnchor.TlossSteel(CalculatedPhase) * BinaryResources.GetDouble(17)
-            a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeDiameter, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+            a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Dp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
             a_CSectionProcess.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
 
             If CAnchor.SectionType = 1 Then
                 DsbL = DL / BinaryResources.GetDouble(11)
             Else
                 DsbL -= LaterCalcAnchor.TlossSteel(CalculatedPhase)
-                a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeThickness, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+                a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Tp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
                 a_CSectionProcess.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
             End If
 
@@ -175,15 +175,15 @@ Partial Friend Module PileAnalysisModule4
             Dim WorkStructureReductionFactor As Double
             Select Case CAnchor.SectionType
                 Case 1
-                    WorkStructureReductionFactor = (DL / CAnchor.PipeDiameter) ^ BinaryResources.GetDouble(11)
+                    WorkStructureReductionFactor = (DL / CAnchor.Dp) ^ BinaryResources.GetDouble(11)
                     a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", "Tp,current", "Tp,current-2*AnchorCorrosionLoss", "- 1.0mm", "Tp,current", "Dp-CorrosionLoss*2)", "- 1.0mm", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
                 Case 0
-                    WorkStructureReductionFactor = Math.Max(StrutFunctions.PipeA(DL, DsbL, BinaryResources.GetInt(17)), BinaryResources.GetDouble(8)) / CAnchor.CrossSectionArea
+                    WorkStructureReductionFactor = Math.Max(StrutFunctions.PipeA(DL, DsbL, BinaryResources.GetInt(17)), BinaryResources.GetDouble(8)) / CAnchor.A
                     a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
                 Case 2
-                    WorkStructureReductionFactor = Math.Max(DL ^ BinaryResources.GetDouble(11) - (DL - BinaryResources.GetDouble(11) * DsbL) ^ BinaryResources.GetDouble(11), BinaryResources.GetDouble(8)) / CAnchor.CrossSectionArea
+                    WorkStructureReductionFactor = Math.Max(DL ^ BinaryResources.GetDouble(11) - (DL - BinaryResources.GetDouble(11) * DsbL) ^ BinaryResources.GetDouble(11), BinaryResources.GetDouble(8)) / CAnchor.A
                     a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
             End Select
@@ -308,10 +308,10 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults, ByRef CAnchor As CodeTables.HelixPlate) As Double
+        Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults, ByRef CAnchor As MOD_Helical.Helical_Plate) As Double
             Dim AnchorPlateSTR_reducedFactor As Double = BinaryResources.GetDouble(9)
             If LaterCalcAnchor.TlossSteel(idcount) > BinaryResources.GetDouble(8) Then
-                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.TlossSteel(idcount)) / CAnchor.HelixThickness
+                AnchorPlateSTR_reducedFactor = (CAnchor.Th - LaterCalcAnchor.TlossSteel(idcount)) / CAnchor.Th
             End If
             AnchorPlateSTR_reducedFactor = Math.Max(AnchorPlateSTR_reducedFactor, BinaryResources.GetDouble(8))
             Return AnchorPlateSTR_reducedFactor

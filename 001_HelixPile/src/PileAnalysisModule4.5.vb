@@ -1,7 +1,7 @@
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CalculateCapacities_Helical(ByRef proj As ProjectModel, ByRef pro As SummaryTableBuilder.DesignSection, ByRef Sim As MOD_Helical.Helical_Pile, ByRef calcOptions As Helical_Analysis_Settings, ByRef Stage As Integer, ByRef Nodes() As HelicalAnchor, ByRef bore As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef lg As FractionBuilder, ByRef SoilCalcs As HelicalPileResults, ByVal CalcCritSurf As Boolean, Optional ByVal PrintFactors As Boolean = False, Optional ByRef zmin As Double = 1, Optional ByRef zmax As Double = 1)
+        Public Sub CalculateCapacities_Helical(ByRef proj As ProjectModel, ByRef pro As SummaryTableBuilder.DesignSection, ByRef Sim As MOD_Helical.Helical_Pile, ByRef calcOptions As Helical_Analysis_Settings, ByRef Stage As Integer, ByRef Nodes() As MOD_Helical.Helical_Anchor, ByRef bore As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef lg As FractionBuilder, ByRef SoilCalcs As HelicalPileResults, ByVal CalcCritSurf As Boolean, Optional ByVal PrintFactors As Boolean = False, Optional ByRef zmin As Double = 1, Optional ByRef zmax As Double = 1)
             Dim tiebackItem As Calculations.Tieback
             Dim LoadsList1 As New SoilCodeSet
             With LoadsList1
@@ -68,18 +68,18 @@ Partial Friend Module PileAnalysisModule4
                 Dim EffectiveFS_A As Double
                 If Not calcOptions.PileSTRcode < BinaryResources.GetInt(1) Then
                     lg.Add_SimpleText(TextDecoder.Decode("", 60489) & BuildingCodeTables.Standards(calcOptions.PileSTRcode).CodeName)
-                    EffectiveFS_A = BuildingCodeTables.Standards(calcOptions.PileSTRcode).ReturnDesignAlpha(BinaryResources.GetInt(0), pro.ProjectInfo, Nodes(Sim.Index).YieldStrength, Sim, Nodes(Sim.Index).PipeDiameter, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 60689), TextDecoder.Decode("", 63410), lg)
+                    EffectiveFS_A = BuildingCodeTables.Standards(calcOptions.PileSTRcode).ReturnDesignAlpha(BinaryResources.GetInt(0), pro.ProjectInfo, Nodes(Sim.Index).Fy, Sim, Nodes(Sim.Index).Dp, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 60689), TextDecoder.Decode("", 63410), lg)
                 Else
                     EffectiveFS_A = calcOptions.MyTB.AllSTR
                     If pro.Stages(Stage).Use_UserTiebackSTRFS Then EffectiveFS_A = pro.Stages(Stage).FS_TiebackSTR
                 End If
                 lg.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(EffectiveFS_A, BinaryResources.GetInt(2))), "for structural capacity")
-                lg.Add_SimpleEqual(TextDecoder.Decode("", 62002), TextDecoder.Decode("", 60348), CStr(Math.Round(Nodes(Sim.Index).ShaftCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 62020))
-                lg.Add_SimpleEqual(TextDecoder.Decode("", 62002), TextDecoder.Decode("", 59904), CStr(Math.Round(Nodes(Sim.Index).TipCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 61600))
-                SoilCalcs.PultSTR(Stage) = Nodes(Sim.Index).ShaftCapacity
-                SoilCalcs.PallSTR(Stage) = Math.Min(Nodes(Sim.Index).ShaftCapacity * EffectiveFS_A, Nodes(Sim.Index).TipCapacity * EffectiveFS_A * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111))
-                lg.Add_TwoParameterMultiply(TextDecoder.Decode("", 61375), TextDecoder.Decode("", 61892), TextDecoder.Decode("", 62002), TextDecoder.Decode("", 60348), GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(Nodes(Sim.Index).ShaftCapacity * EffectiveFS_A, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF)
-                lg.Add_TwoParameterMultiply(TextDecoder.Decode("", 61375), TextDecoder.Decode("", 62886), TextDecoder.Decode("", 62002), TextDecoder.Decode("", 59904), TextDecoder.Decode("", 57639) & GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(Nodes(Sim.Index).TipCapacity * EffectiveFS_A * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 61153))
+                lg.Add_SimpleEqual(TextDecoder.Decode("", 62002), TextDecoder.Decode("", 60348), CStr(Math.Round(Nodes(Sim.Index).Qshaft, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 62020))
+                lg.Add_SimpleEqual(TextDecoder.Decode("", 62002), TextDecoder.Decode("", 59904), CStr(Math.Round(Nodes(Sim.Index).QuT, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 61600))
+                SoilCalcs.PultSTR(Stage) = Nodes(Sim.Index).Qshaft
+                SoilCalcs.PallSTR(Stage) = Math.Min(Nodes(Sim.Index).Qshaft * EffectiveFS_A, Nodes(Sim.Index).QuT * EffectiveFS_A * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111))
+                lg.Add_TwoParameterMultiply(TextDecoder.Decode("", 61375), TextDecoder.Decode("", 61892), TextDecoder.Decode("", 62002), TextDecoder.Decode("", 60348), GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(Nodes(Sim.Index).Qshaft * EffectiveFS_A, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF)
+                lg.Add_TwoParameterMultiply(TextDecoder.Decode("", 61375), TextDecoder.Decode("", 62886), TextDecoder.Decode("", 62002), TextDecoder.Decode("", 59904), TextDecoder.Decode("", 57639) & GeometryHelpers.ConfigTextSeven, "=", CStr(Math.Round(Nodes(Sim.Index).QuT * EffectiveFS_A * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF & TextDecoder.Decode("", 61153))
                 lg.Add_TwoParameterMinComma(TextDecoder.Decode("", 61375), TextDecoder.Decode("", 58299), TextDecoder.Decode("", 61375), TextDecoder.Decode("", 61892), TextDecoder.Decode("", 61375), TextDecoder.Decode("", 62886), CStr(Math.Round(SoilCalcs.PallSTR(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.UnitF)
 
 

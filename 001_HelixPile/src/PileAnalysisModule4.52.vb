@@ -167,7 +167,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StrType As String, ByRef critsoil As CodeTables.HelicalAnchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As MOD_Helical.Helical_Pile, ByRef nlbNcor As MOD_DCP.DCP_Record)
+        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StrType As String, ByRef critsoil As MOD_Helical.Helical_Anchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As MOD_Helical.Helical_Pile, ByRef nlbNcor As MOD_DCP.DCP_Record)
 
             'grab the assumed depth of the bottom of the DIP
             'For further scour, the group contribution is probably the worst case because it is possible that the last few piles are at the elevation of the cap with no DIP... the scour increases the likelihood

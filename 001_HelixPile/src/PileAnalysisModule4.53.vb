@@ -327,14 +327,14 @@ Partial Module PileAnalysisModule4
             Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsKu)
         End Function
 
-        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As MOD_Helical.Helical_Pile, ByRef stp As MOD_HelicalPileResults.HelicalPileResults, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef np As Integer, ByRef j As CodeTables.HelicalAnchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
+        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As MOD_Helical.Helical_Pile, ByRef stp As MOD_HelicalPileResults.HelicalPileResults, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef np As Integer, ByRef j As MOD_Helical.Helical_Anchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
 
             If ((p0.IsHelical() AndAlso settingsFDN0.BearingCapEquation = SOIL_SPRINGS_METHODS.COYLE_CASTELLO2.AZARI_GADDESHAH_1994_COMBINED) AndAlso Not (b And j.HasExternalRC)) Then
 
                 Dim a0 = p0.MyPlates.GetUpperBound(0)
-                Dim ib = j.Helices.GetUpperBound(0)
+                Dim ib = j.MyPlates.GetUpperBound(0)
 
-                Dim hpnx = j.Helices(ib)
+                Dim hpnx = j.MyPlates(ib)
 
                 'Length from Tip to Down-most Helical
                 Dim L As Double = Math.Sqrt(((p0.X - p0.MyPlates(a0).X) ^ 2) + ((p0.MyPlates(a0).Y - p0.Y) ^ 2) + ((p0.MyPlates(a0).Z - p0.Z) ^ 2))

@@ -1,9 +1,9 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Shared Function UpliftResistanceMeyerhoffAdams(ByRef Inout1 As MOD_Helical.Helical_Pile, ByRef DEEP As MOD_HelicalPileResults.StressPoint, ByRef StressPointNumber As Integer, ByRef NP As Integer, ByRef AnchorType As CodeTables.HelixPlate, ByRef SectionDisplayUnits As ProjectInfoHelper.ProjectInfo2, ByRef MyReport As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function UpliftResistanceMeyerhoffAdams(ByRef Inout1 As MOD_Helical.Helical_Pile, ByRef DEEP As MOD_HelicalPileResults.StressPoint, ByRef StressPointNumber As Integer, ByRef NP As Integer, ByRef AnchorType As MOD_Helical.Helical_Plate, ByRef SectionDisplayUnits As ProjectInfoHelper.ProjectInfo2, ByRef MyReport As FormulaFormatting.FractionBuilder) As Double
             'Anchor Properties
-            Dim AnchorHoleD As Double = AnchorType.HelixDiameter * SectionDisplayUnits.Span
+            Dim AnchorHoleD As Double = AnchorType.Dh * SectionDisplayUnits.Span
             Dim AnchorPerimeter As Double = AnchorType.ReturnPerimeter(SectionDisplayUnits)
 
             Dim PU_Cone_Area As Double = BinaryResources.GetDouble(10) * AnchorHoleD ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)

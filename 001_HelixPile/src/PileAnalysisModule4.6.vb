@@ -3,7 +3,7 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         Public Sub CalculateCapacities_NH(ByRef U As CountryLookup.ProjectModel, ByRef d As SummaryTableBuilder.DesignSection,
-                              ByRef StageIndex As Integer, ByRef verts() As CodeTables.HelicalAnchor,
+                              ByRef StageIndex As Integer, ByRef verts() As MOD_Helical.Helical_Anchor,
                               ByRef SoilBoring As BoringHelpers.Boring, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2),
                               ByRef Report As FormulaFormatting.FractionBuilder, ByRef AnalysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                               ByRef Pile As MOD_Helical.Helical_Pile, ByRef Results As MOD_HelicalPileResults.HelicalPileResults,

@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CalculateCapacities_StoneColumn(ByRef p_Project As CountryLookup.ProjectModel, ByRef projSt As SummaryTableBuilder.DesignSection, ByRef i As Integer, ByRef XAremv() As CodeTables.HelicalAnchor, ByRef p_Boring As BoringHelpers.Boring,
+        Public Sub CalculateCapacities_StoneColumn(ByRef p_Project As CountryLookup.ProjectModel, ByRef projSt As SummaryTableBuilder.DesignSection, ByRef i As Integer, ByRef XAremv() As MOD_Helical.Helical_Anchor, ByRef p_Boring As BoringHelpers.Boring,
                                                    ByRef ListOfSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Output As FormulaFormatting.FractionBuilder, ByRef LREFDpileInfo As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                    ByRef p_Pile As MOD_Helical.Helical_Pile, ByRef LREFDPileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Reduction As Boolean,
                                                    Optional ByRef FSreduce As Double = 1, Optional ByRef Multi_VieAdwin As Double = 1)

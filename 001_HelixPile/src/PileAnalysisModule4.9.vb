@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetAxialStructuralCapacity(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
+        Public Sub SetAxialStructuralCapacity(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As MOD_Helical.Helical_Anchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
             If pile.IsHelical() Then
                 SetAxialStructuralCapacity_Helical(section, pile, settings, stage, anchors, report, results)
                 Return
@@ -47,12 +47,12 @@ Partial Module PileAnalysisModule4
             results.PallSTRtension(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
         End Sub
 
-        Public Sub SetAxialStructuralCapacity_Helical(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetAxialStructuralCapacity_Helical(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef stage As Integer, ByRef anchors As MOD_Helical.Helical_Anchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As MOD_HelicalPileResults.HelicalPileResults)
             Dim strFactor As Double
             If settings.PileSTRcode >= BinaryResources.GetInt(1) Then
                 report.Add_SimpleText(TextDecoder.Decode("", 59509) & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
                 Dim codeSet As BuildingCodeTables.CodeSet = BuildingCodeTables.Standards(settings.PileSTRcode)
-                strFactor = codeSet.ReturnDesignAlpha(BinaryResources.GetInt(0), section.ProjectInfo, anchors(pile.Index).YieldStrength, pile, anchors(pile.Index).PipeDiameter, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63079), TextDecoder.Decode("", 62953), report)
+                strFactor = codeSet.ReturnDesignAlpha(BinaryResources.GetInt(0), section.ProjectInfo, anchors(pile.Index).Fy, pile, anchors(pile.Index).Dp, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63079), TextDecoder.Decode("", 62953), report)
             Else
                 strFactor = settings.MyTB.AllSTR
                 If section.Stages(stage).Use_UserTiebackSTRFS Then
@@ -61,14 +61,14 @@ Partial Module PileAnalysisModule4
             End If
 
             report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61815), CStr(Math.Round(strFactor, BinaryResources.GetInt(2))), TextDecoder.Decode("", 57651))
-            report.Add_SimpleEqual(TextDecoder.Decode("", 58479), TextDecoder.Decode("", 63044), CStr(Math.Round(anchors(pile.Index).ShaftCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 59242))
-            report.Add_SimpleEqual(TextDecoder.Decode("", 58479), TextDecoder.Decode("", 57772), CStr(Math.Round(anchors(pile.Index).TipCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 59238))
+            report.Add_SimpleEqual(TextDecoder.Decode("", 58479), TextDecoder.Decode("", 63044), CStr(Math.Round(anchors(pile.Index).Qshaft, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 59242))
+            report.Add_SimpleEqual(TextDecoder.Decode("", 58479), TextDecoder.Decode("", 57772), CStr(Math.Round(anchors(pile.Index).QuT, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 59238))
 
-            results.PultSTR(stage) = anchors(pile.Index).ShaftCapacity
-            results.PallSTR(stage) = Math.Min(anchors(pile.Index).ShaftCapacity * strFactor, anchors(pile.Index).TipCapacity * strFactor * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111))
+            results.PultSTR(stage) = anchors(pile.Index).Qshaft
+            results.PallSTR(stage) = Math.Min(anchors(pile.Index).Qshaft * strFactor, anchors(pile.Index).QuT * strFactor * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111))
 
-            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59678), TextDecoder.Decode("", 63309), TextDecoder.Decode("", 58479), TextDecoder.Decode("", 63044), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61815), CStr(Math.Round(anchors(pile.Index).ShaftCapacity * strFactor, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit)
-            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59678), TextDecoder.Decode("", 60542), TextDecoder.Decode("", 58479), TextDecoder.Decode("", 57772), TextDecoder.Decode("", 57893) & GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61815), CStr(Math.Round(anchors(pile.Index).TipCapacity * strFactor * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 60679))
+            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59678), TextDecoder.Decode("", 63309), TextDecoder.Decode("", 58479), TextDecoder.Decode("", 63044), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61815), CStr(Math.Round(anchors(pile.Index).Qshaft * strFactor, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit)
+            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59678), TextDecoder.Decode("", 60542), TextDecoder.Decode("", 58479), TextDecoder.Decode("", 57772), TextDecoder.Decode("", 57893) & GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61815), CStr(Math.Round(anchors(pile.Index).QuT * strFactor * BinaryResources.GetDouble(17) / BinaryResources.GetDouble(111), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit & TextDecoder.Decode("", 60679))
             report.Add_TwoParameterMinComma(TextDecoder.Decode("", 59678), TextDecoder.Decode("", 63563), TextDecoder.Decode("", 59678), TextDecoder.Decode("", 63309), TextDecoder.Decode("", 59678), TextDecoder.Decode("", 60542), CStr(Math.Round(results.PallSTR(stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.ForceUnit)
 
             If settings.ExamineDesignLife Then

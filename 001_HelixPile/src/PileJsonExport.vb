@@ -476,93 +476,93 @@ Partial Module PileJsonExport
             Return pileConfig
         End Function
 
-        Private Shared Function GenerateHelicalAnchorJSON(pile As MOD_Helical.Helical_Pile, anchors As CodeTables.HelicalAnchor()) As Dictionary(Of String, Object)
+        Private Shared Function GenerateHelicalAnchorJSON(pile As MOD_Helical.Helical_Pile, anchors As MOD_Helical.Helical_Anchor()) As Dictionary(Of String, Object)
             Dim helicalData As New Dictionary(Of String, Object) 'for helical pile:
             Try
                 Dim anchor = anchors(pile.Index)
                 helicalData.Add("Name", anchor.Name)
-                helicalData.Add("Manufacturer", anchor.Manufacturer)
-                If Not String.IsNullOrEmpty(anchor.Telephone) Then helicalData.Add("Phone", anchor.Telephone)
+                helicalData.Add("Manufacturer", anchor.MAN)
+                If Not String.IsNullOrEmpty(anchor.TEL) Then helicalData.Add("Phone", anchor.TEL)
                 If Not String.IsNullOrEmpty(anchor.WEB) Then helicalData.Add("Website", anchor.WEB)
 
                 helicalData.Add("SectionType", anchor.SectionType)
                 If anchor.SectionType = 0 Then '--circular tube:
                     helicalData.Add("Shape", "Circular tube")
-                    helicalData.Add("Dp", anchor.PipeDiameter)
-                    helicalData.Add("Tp", anchor.PipeThickness)
+                    helicalData.Add("Dp", anchor.Dp)
+                    helicalData.Add("Tp", anchor.Tp)
                 ElseIf anchor.SectionType = 1 Then '--ccon-rect filled tube:
                     helicalData.Add("Shape", "Concrete-filled square tube")
-                    helicalData.Add("Dp", anchor.PipeDiameter)
+                    helicalData.Add("Dp", anchor.Dp)
                 ElseIf anchor.SectionType = 2 Then '--steel wide flange:
                     helicalData.Add("Shape", "Wide Flange")
-                    helicalData.Add("d", anchor.PipeDiameter)
-                    helicalData.Add("t", anchor.PipeThickness)
+                    helicalData.Add("d", anchor.Dp)
+                    helicalData.Add("t", anchor.Tp)
                 End If
 
                 ' Section properties
                 Dim sectionProperties As New Dictionary(Of String, Double)
-                sectionProperties.Add("A", anchor.CrossSectionArea)
-                sectionProperties.Add("I", anchor.MomentOfInertia)
-                sectionProperties.Add("Sxx", anchor.SectionModulusX)
-                sectionProperties.Add("Zxx", anchor.PlasticModulusX)
-                sectionProperties.Add("Sxy", anchor.ElasticModulusXY)
-                sectionProperties.Add("r", anchor.RadiusOfGyration)
-                sectionProperties.Add("J", anchor.TorsionalConstant)
+                sectionProperties.Add("A", anchor.A)
+                sectionProperties.Add("I", anchor.I)
+                sectionProperties.Add("Sxx", anchor.Sxx)
+                sectionProperties.Add("Zxx", anchor.Zxx)
+                sectionProperties.Add("Sxy", anchor.Sxy)
+                sectionProperties.Add("r", anchor.r)
+                sectionProperties.Add("J", anchor.J)
                 helicalData.Add("Section", sectionProperties)
 
                 ' Material properties
                 Dim materialProperties As New Dictionary(Of String, Double)
-                materialProperties.Add("Fy", anchor.YieldStrength)
-                materialProperties.Add("Fu", anchor.UltimateStrength)
-                materialProperties.Add("E", anchor.ElasticModulus)
+                materialProperties.Add("Fy", anchor.Fy)
+                materialProperties.Add("Fu", anchor.Fu)
+                materialProperties.Add("E", anchor.E)
                 If anchor.SectionType = 0 AndAlso anchor.HasExternalRC Then
-                    materialProperties.Add("Fc", anchor.ConcreteStrength)
-                    materialProperties.Add("Ec", anchor.ConcreteModulus)
+                    materialProperties.Add("Fc", anchor.Fc)
+                    materialProperties.Add("Ec", anchor.Ec)
                 End If
                 helicalData.Add("Material", materialProperties)
 
                 ' Capacity properties
                 Dim capacities As New Dictionary(Of String, Double)
-                capacities.Add("Qshaft", anchor.ShaftCapacity)
-                capacities.Add("QuT", anchor.TipCapacity)
-                capacities.Add("Ty", anchor.YieldTorque)
+                capacities.Add("Qshaft", anchor.Qshaft)
+                capacities.Add("QuT", anchor.QuT)
+                capacities.Add("Ty", anchor.Ty)
                 capacities.Add("Tplastic", anchor.Tplastic)
                 If anchor.HasMechanicalConnection Then capacities.Add("QyMechanical", anchor.QyMechanical)
-                capacities.Add("kT", anchor.TipStiffness)
+                capacities.Add("kT", anchor.kT)
                 capacities.Add("TorqueRating", anchor.TorqueRating)
                 helicalData.Add("Capacities", capacities)
 
                 ' Different shape plates if applicable
                 If anchor.UseDifferentPlates Then
                     Dim blades As New List(Of Dictionary(Of String, Object))
-                    If anchor.Helices IsNot Nothing Then 'dimensions of helix blades:
-                        For j As Integer = 0 To anchor.Helices.Length - 1
-                            Dim plate As CodeTables.HelixPlate = anchor.Helices(j)
+                    If anchor.MyPlates IsNot Nothing Then 'dimensions of helix blades:
+                        For j As Integer = 0 To anchor.MyPlates.Length - 1
+                            Dim plate As MOD_Helical.Helical_Plate = anchor.MyPlates(j)
                             Dim bladeData As New Dictionary(Of String, Object)
                             bladeData.Add("BladeNumber", j + 1)
-                            bladeData.Add("Dh", plate.HelixDiameter)
-                            bladeData.Add("Th", plate.HelixThickness)
-                            bladeData.Add(TextDecoder.Decode("", 62320), plate.Spacing)
+                            bladeData.Add("Dh", plate.Dh)
+                            bladeData.Add("Th", plate.Th)
+                            bladeData.Add(TextDecoder.Decode("", 62320), plate.S)
                             bladeData.Add("Pitch", plate.Pitch)
                             bladeData.Add("Shape", plate.Shape)
                             If plate.Shape = 1 Then
                                 bladeData.Add("ShapeDeep", TextDecoder.Decode("", 60733))
-                                bladeData.Add(TextDecoder.Decode("", 60498), plate.Height)
+                                bladeData.Add(TextDecoder.Decode("", 60498), plate.H)
                             ElseIf plate.Shape = 2 Then
                                 bladeData.Add("ShapeDeep", "Section type: wide flange")
-                                bladeData.Add("B", plate.Width)
-                                bladeData.Add("H", plate.Height)
+                                bladeData.Add("B", plate.B)
+                                bladeData.Add("H", plate.H)
                             ElseIf plate.Shape = BinaryResources.GetInt(2) Then
                                 bladeData.Add("ShapeDeep", "Section type: rect. tube")
-                                bladeData.Add("B", plate.Width)
-                                bladeData.Add("H", plate.Height)
+                                bladeData.Add("B", plate.B)
+                                bladeData.Add("H", plate.H)
                                 bladeData.Add("Bext", plate.Bext)
                             Else
                                 bladeData.Add("ShapeDeep", "Section type: Circular")
                             End If
 
                             bladeData.Add("IsConcrete", plate.IsConcrete)
-                            bladeData.Add("Qs", plate.ShaftResistance)
+                            bladeData.Add("Qs", plate.Qs)
                             bladeData.Add("QsAll", plate.QsAll)
                             bladeData.Add("Area", plate.AhelixEffective)
 
@@ -580,11 +580,11 @@ Partial Module PileJsonExport
                 '==shaft (external pipe):
                 If anchor.HasExternalPipe Then
                     Dim externalPipe As New Dictionary(Of String, Object)
-                    externalPipe.Add("Dp", anchor.ExternalPipe.OuterDiameter)
-                    externalPipe.Add("Tp", anchor.ExternalPipe.WallThickness)
-                    externalPipe.Add("A", anchor.ExternalPipe.Area)
-                    externalPipe.Add("I", anchor.ExternalPipe.MomentOfInertia)
-                    externalPipe.Add("Sxx", anchor.ExternalPipe.SectionModulusXX)
+                    externalPipe.Add("Dp", anchor.ExternalPipe.Dp)
+                    externalPipe.Add("Tp", anchor.ExternalPipe.Tp)
+                    externalPipe.Add("A", anchor.ExternalPipe.A)
+                    externalPipe.Add("I", anchor.ExternalPipe.I)
+                    externalPipe.Add("Sxx", anchor.ExternalPipe.Sxx)
                     externalPipe.Add("AhelixNet=A-Ashaft", pile.Lexternal)
 
                     helicalData.Add("ExternalPipe", externalPipe)
@@ -593,7 +593,7 @@ Partial Module PileJsonExport
                 '==External concrete:
                 If anchor.HasExternalRC Then
                     Dim externalConcrete As New Dictionary(Of String, Object)
-                    externalConcrete.Add("Diameter", anchor.ConcreteSection.ReturnQuickDescribeShape())
+                    externalConcrete.Add("Diameter", anchor.RC.ReturnQuickDescribeShape())
                     externalConcrete.Add("LengthFresh", pile.Lexternal)
                     If pile.LrcONLY > BinaryResources.GetDouble(8) Then externalConcrete.Add("LengthAllConcreteUsed", pile.LrcONLY)
                     helicalData.Add("ExternalConcrete", externalConcrete)
@@ -603,7 +603,7 @@ Partial Module PileJsonExport
                 If pile.ShaftIsGrouted Then
                     Dim grouting As New Dictionary(Of String, Object)
                     grouting.Add("Diameter", pile.ShaftGroutDiameter)
-                    If anchor.SectionType <> 1 Then grouting.Add("Ec", anchor.ConcreteModulus)
+                    If anchor.SectionType <> 1 Then grouting.Add("Ec", anchor.Ec)
                     If pile.ShaftGroutLimitLength = True Then
                         grouting.Add("PartialGroutLimitLength", True)
                         grouting.Add("ShaftGroutOffset", pile.ShaftGrout_Offset)
@@ -634,9 +634,9 @@ Partial Module PileJsonExport
                 End If
 
                 '=================multiple shapes of helix
-                If anchor.Attachments.Count > 0 Then
+                If anchor.HelicalPlateConfigs.Count > 0 Then
                     Dim helixShapes As New List(Of Object)
-                    For Each attachment In anchor.Attachments
+                    For Each attachment In anchor.HelicalPlateConfigs
                         Dim shapeData As New Dictionary(Of String, Object)
 
 

@@ -2,7 +2,7 @@ Partial Friend Module CylinderDrawings
     Partial Public Class PileRenderer
 
         Sub DrawCapacity(ByRef G As Graphics,
-                    HelixAnchor As CodeTables.HelicalAnchor,
+                    HelixAnchor As MOD_Helical.Helical_Anchor,
                     ByVal i As Integer,
                     ByVal LeftCorner As Integer,
                     ByVal UpCorner As Integer,

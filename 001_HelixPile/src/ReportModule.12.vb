@@ -88,23 +88,23 @@ Partial Module ReportModule
                 table(BinaryResources.GetInt(26), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62646)
                 For anchorNo As Integer = BinaryResources.GetInt(1) To anchorCount
                     table(BinaryResources.GetInt(1), anchorNo + BinaryResources.GetInt(3)) = usedIndices(anchorNo) & TextDecoder.Decode("", 62906) & CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Name
-                    table(BinaryResources.GetInt(0), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).YieldStrength, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(3), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).UltimateStrength, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(2), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).PipeDiameter, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(15), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).PipeThickness, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(0), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Fy, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(3), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Fu, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(2), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Dp, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(15), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Tp, BinaryResources.GetInt(3)).ToString
                     If CountryLookup.HelicalAnchors(usedIndices(anchorNo)).SectionType = BinaryResources.GetInt(0) Then table(BinaryResources.GetInt(15), anchorNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59432)
-                    table(BinaryResources.GetInt(16), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).CrossSectionArea, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(17), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MomentOfInertia, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(18), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).SectionModulusX, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(19), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).PlasticModulusX, BinaryResources.GetInt(0)).ToString
-                    table(BinaryResources.GetInt(RowHeight), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).TorsionalConstant, BinaryResources.GetInt(0)).ToString
-                    table(BinaryResources.GetInt(21), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).RadiusOfGyration, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(22), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).YieldTorque, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(16), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).A, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(17), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).I, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(18), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Sxx, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(19), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Zxx, BinaryResources.GetInt(0)).ToString
+                    table(BinaryResources.GetInt(RowHeight), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).J, BinaryResources.GetInt(0)).ToString
+                    table(BinaryResources.GetInt(21), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).r, BinaryResources.GetInt(3)).ToString
+                    table(BinaryResources.GetInt(22), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Ty, BinaryResources.GetInt(3)).ToString
                     table(BinaryResources.GetInt(23), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Tplastic, BinaryResources.GetInt(3)).ToString
-                    table(BinaryResources.GetInt(HeaderRowHeight), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).ShaftCapacity, BinaryResources.GetInt(0)).ToString
-                    table(BinaryResources.GetInt(25), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).TipCapacity, BinaryResources.GetInt(0)).ToString
+                    table(BinaryResources.GetInt(HeaderRowHeight), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Qshaft, BinaryResources.GetInt(0)).ToString
+                    table(BinaryResources.GetInt(25), anchorNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).QuT, BinaryResources.GetInt(0)).ToString
                     If CountryLookup.HelicalAnchors(usedIndices(anchorNo)).HasMechanicalConnection Then _
-                        table(BinaryResources.GetInt(25), anchorNo + BinaryResources.GetInt(3)) = Math.Round(Math.Min(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).TipCapacity,
+                        table(BinaryResources.GetInt(25), anchorNo + BinaryResources.GetInt(3)) = Math.Round(Math.Min(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).QuT,
                         CountryLookup.HelicalAnchors(usedIndices(anchorNo)).QyMechanical), BinaryResources.GetInt(0)).ToString
                     table(BinaryResources.GetInt(26), anchorNo + BinaryResources.GetInt(3)) = Math.Round(
                     CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Nhelix, BinaryResources.GetInt(0)).ToString
@@ -127,7 +127,7 @@ Partial Module ReportModule
                         report.addLine(BinaryResources.GetInt(1), TextDecoder.Decode("", 59831) & CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Name & TextDecoder.Decode("", 60582), BodyFont)
 
 
-                        plateCount = CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices.GetUpperBound(BinaryResources.GetInt(1))
+                        plateCount = CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates.GetUpperBound(BinaryResources.GetInt(1))
                     Else
                         plateCount = BinaryResources.GetInt(1)
                         report.addLine(BinaryResources.GetInt(1), TextDecoder.Decode("", 59831) &
@@ -154,25 +154,25 @@ Partial Module ReportModule
 
                     For plateNo As Integer = BinaryResources.GetInt(1) To plateCount
                         table(BinaryResources.GetInt(1), plateNo + BinaryResources.GetInt(3)) = CStr(plateNo + BinaryResources.GetInt(0))
-                        table(BinaryResources.GetInt(3), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Spacing, BinaryResources.GetInt(3)).ToString
-                        table(BinaryResources.GetInt(2), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).AhelixEffective, BinaryResources.GetInt(2)).ToString
-                        table(BinaryResources.GetInt(15), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).ShaftResistance, BinaryResources.GetInt(0)).ToString
+                        table(BinaryResources.GetInt(3), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).S, BinaryResources.GetInt(3)).ToString
+                        table(BinaryResources.GetInt(2), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).AhelixEffective, BinaryResources.GetInt(2)).ToString
+                        table(BinaryResources.GetInt(15), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).Qs, BinaryResources.GetInt(0)).ToString
                         table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                         table(BinaryResources.GetInt(17), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                         Select Case CountryLookup.HelicalAnchors(usedIndices(anchorNo)).PlateShape
                             Case 0, 1
-                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).HelixDiameter, BinaryResources.GetInt(3)).ToString
+                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).Dh, BinaryResources.GetInt(3)).ToString
                             Case 2
-                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).HelixDiameter, BinaryResources.GetInt(3)).ToString
+                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).Dh, BinaryResources.GetInt(3)).ToString
                                 table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) =
-                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
+                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).B, BinaryResources.GetInt(3)).ToString
 
                             Case 3
                                 table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                                 table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) =
-                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
+                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).B, BinaryResources.GetInt(3)).ToString
                                 table(BinaryResources.GetInt(17), plateNo + BinaryResources.GetInt(3)) =
-                            Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
+                            Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).MyPlates(plateNo).B, BinaryResources.GetInt(3)).ToString
                             Case Else
 
                         End Select

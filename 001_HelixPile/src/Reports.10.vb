@@ -200,13 +200,13 @@ Partial Module Reports
                 My_XtraReportBuilder.addLines(0, ReportContent.getBlock("Helical", "legend"), SECTION_TEXT_FONT)
 
                 If H.HasFins Then
-                    Dim MyFinArangementList As New List(Of MOD_PileFins.PileFinArrangement) From {}
-                    My_XtraReportBuilder.addText(0, "Fins start at depth = " & Math.Round(H.MyFin.LSTART, 3) & MOD_3D_Project.Project3D.GeneralInfo.UnitL, SECTION_TEXT_FONT)
+                    Dim MyFinArangementList As New List(Of PileFinModule.PileFinArrangement) From {}
+                    My_XtraReportBuilder.addText(0, "Fins start at depth = " & Math.Round(H.MyFin.Offset, 3) & MOD_3D_Project.Project3D.GeneralInfo.UnitL, SECTION_TEXT_FONT)
                     My_XtraReportBuilder.addText(0, "Start orientation from x = " & Math.Round(H.MyFin.THETA_DEG, 3) & " deg", SECTION_TEXT_FONT)
 
                     ' A negative index is treated as not found. The report then prints a note
                     ' instead of failing.
-                    Dim Indx As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Indx As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
                     If (Indx >= 0) Then
                         Dim MyFinConf As PileFinModule.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(Indx)
                         My_XtraReportBuilder.addSubreport(0, GenerateFinConfgig(MyFinConf, MOD_3D_Project.Project3D.GeneralInfo))

@@ -165,7 +165,7 @@ Partial Module Reports
                 Next
                 ' Fin tables appear only for cylindrical piles with at least one fin.
                 If SP.GeneralType = PileGeneralType.Cylindrical AndAlso SP.MyFins.Count > 0 Then
-                    Dim tableFin(,) As String = MOD_PileFins.PileFinArrangement.GenerateTable(SP.MyFins, MOD_3D_Project.Project3D.GeneralInfo)
+                    Dim tableFin(,) As String = PileFinModule.PileFinArrangement.GenerateTable(SP.MyFins, MOD_3D_Project.Project3D.GeneralInfo)
                     If (tableFin Is Nothing) = False Then
                         ' There is one width per table column, taken from the first dimension of
                         ' tableFin, and each is 80.
@@ -174,7 +174,7 @@ Partial Module Reports
                         Call REP1.addTable(0, widths, tableFin, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, MyFontMedium, 1, True)
                         ' Each configuration returned for the fins gets its own subreport after
                         ' the arrangement table.
-                        Dim Flist As List(Of PileFinModule.PileFinConfiguration) = MOD_PileFins.PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
+                        Dim Flist As List(Of PileFinModule.PileFinConfiguration) = PileFinModule.PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
                         If (Flist Is Nothing) = False AndAlso Flist.Count > 0 Then
                             For Each configFin As PileFinModule.PileFinConfiguration In Flist
                                 Call REP1.addSubreport(0, GenerateFinConfgig(configFin, MOD_3D_Project.Project3D.GeneralInfo))

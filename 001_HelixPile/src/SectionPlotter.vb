@@ -15,11 +15,11 @@ Friend Class SectionPlotter
     Dim DH As Single = 0
 
 
-    Public Sub DrawSectionPlot(ByRef obj As CodeTables.HelicalAnchor, ByRef pictureBox1 As PictureBox, ByRef g As Graphics, ByVal showExtensions As Boolean, ByVal ShowGroutWhEMbdH As Boolean, ByVal GroutD As Single, ByVal EmbdH As Single, ByVal tTemp As Single, ByVal LE As Double)
+    Public Sub DrawSectionPlot(ByRef obj As MOD_Helical.Helical_Anchor, ByRef pictureBox1 As PictureBox, ByRef g As Graphics, ByVal showExtensions As Boolean, ByVal ShowGroutWhEMbdH As Boolean, ByVal GroutD As Single, ByVal EmbdH As Single, ByVal tTemp As Single, ByVal LE As Double)
         Dim Du As Double = CountryLookup.GeneralInfo().x
-        Dim DpInner As Single = obj.PipeDiameter
+        Dim DpInner As Single = obj.Dp
         If showExtensions Then
-            DpInner = Math.Max(GroutD, obj.PipeDiameter)
+            DpInner = Math.Max(GroutD, obj.Dp)
             If ShowGroutWhEMbdH Then
                 If sectionDepth > Me.Lembed Or sectionDepth < EmbdH Then
                     GroutD = 0
@@ -33,17 +33,17 @@ Friend Class SectionPlotter
 
         Dim s As Single = 1
         Dim Rc As Single = 1
-        Dim epsilon1 As Double = obj.ExternalPipe.OuterDiameter
-        Dim epsilon2 As Double = obj.PipeDiameter
+        Dim epsilon1 As Double = obj.ExternalPipe.Dp
+        Dim epsilon2 As Double = obj.Dp
         If obj.HasExternalPipe Then
             Rc = 0
-            DpInner = Math.Max(DpInner, obj.ExternalPipe.OuterDiameter)
+            DpInner = Math.Max(DpInner, obj.ExternalPipe.Dp)
             If sectionDepth < Lfree + Me.Lembed - tTemp Then
                 s = 0
             End If
         ElseIf obj.HasExternalRC Then
             s = 0
-            DpInner = Math.Max(DpInner, obj.ConcreteSection.Height)
+            DpInner = Math.Max(DpInner, obj.RC.Height)
             If sectionDepth < Lfree + Me.Lembed - tTemp Then
                 Rc = 0
             End If
@@ -62,41 +62,41 @@ Friend Class SectionPlotter
             Case 0
                 Dim pipe As New GraphicsHelicalPipe
                 pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
+                pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.Tp * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
+                    pipe.inputDrawdata_RC(Rc * obj.RC.Height * Du, Rc * obj.RC.RStop(0).CentreCoord * Du, obj.RC.RStop(0).Position2, Rc * obj.RC.RStop(0).Bar.Diameter * Du)
                 End If
                 pipe.rendering(g)
             Case 1
                 Dim solidsquare As New GraphicsHelicalSolidSquare
                 solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
+                solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
+                    solidsquare.inputDrawdata_RC(Rc * obj.RC.Height * Du, Rc * obj.RC.RStop(0).CentreCoord * Du, obj.RC.RStop(0).Position2, Rc * obj.RC.RStop(0).Bar.Diameter * Du)
                 End If
                 solidsquare.rendering(g)
             Case 2
                 Dim HollowSquare As New GraphicsHelicalHollowSquare
                 HollowSquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
+                HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.Tp * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
+                    HollowSquare.inputDrawdata_RC(Rc * obj.RC.Height * Du, Rc * obj.RC.RStop(0).CentreCoord * Du, obj.RC.RStop(0).Position2, Rc * obj.RC.RStop(0).Bar.Diameter * Du)
                 End If
                 HollowSquare.rendering(g)
         End Select
 
 
     End Sub
-    Public Sub DrawSidePlot(ByRef obj As CodeTables.HelicalAnchor, ByRef pictureBox1 As PictureBox, ByRef g As Graphics, ByVal showExtensions As Boolean, ByVal ShowGroutWhEMbdH As Boolean, ByVal GroutD As Single, ByVal EmbdH As Single, ByVal tTemp As Single, ByVal showallScale As Boolean)
+    Public Sub DrawSidePlot(ByRef obj As MOD_Helical.Helical_Anchor, ByRef pictureBox1 As PictureBox, ByRef g As Graphics, ByVal showExtensions As Boolean, ByVal ShowGroutWhEMbdH As Boolean, ByVal GroutD As Single, ByVal EmbdH As Single, ByVal tTemp As Single, ByVal showallScale As Boolean)
         Dim Du As Double = CountryLookup.GeneralInfo().x
-        Dim DpInner As Single = obj.PipeDiameter
+        Dim DpInner As Single = obj.Dp
         For i = 1 To obj.Nhelix
-            If UBound(obj.Helices) > 1 Then DpInner = Math.Max(DpInner, BinaryResources.GetDouble(111) * obj.Helices(i - 1).HelixDiameter) Else DpInner = Math.Max(DpInner, BinaryResources.GetDouble(111) * obj.Helices(0).HelixDiameter)
+            If UBound(obj.MyPlates) > 1 Then DpInner = Math.Max(DpInner, BinaryResources.GetDouble(111) * obj.MyPlates(i - 1).Dh) Else DpInner = Math.Max(DpInner, BinaryResources.GetDouble(111) * obj.MyPlates(0).Dh)
         Next
         If showExtensions = False Then
             GroutD = 0
         Else
-            DpInner = Math.Max(DpInner, Math.Max(GroutD, obj.PipeDiameter))
+            DpInner = Math.Max(DpInner, Math.Max(GroutD, obj.Dp))
         End If
         Dim s As Single = 1
         Dim Rc As Single = 1
@@ -104,12 +104,12 @@ Friend Class SectionPlotter
         If obj.HasExternalPipe = False Then
             s = 0
         Else
-            DpInner = Math.Max(DpInner, obj.ExternalPipe.OuterDiameter)
+            DpInner = Math.Max(DpInner, obj.ExternalPipe.Dp)
         End If
         If obj.HasExternalRC = False Then
             Rc = 0
         Else
-            DpInner = Math.Max(DpInner, obj.ConcreteSection.Height)
+            DpInner = Math.Max(DpInner, obj.RC.Height)
         End If
         If ShowGroutWhEMbdH = False Then
             EmbdH = 0
@@ -126,18 +126,18 @@ Friend Class SectionPlotter
         If obj.SectionType = 2 Then
             Dim solidsquare As New GraphicsHelicalHollowSquareSide
             solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            solidsquare.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            solidsquare.inputDrawdata(obj.Dp * Du, Lfree, Lembed, sectionRatio, obj.Tp * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.RC.Height * Du, scaleD, scale, obj.InitialOffset, obj.MyPlates, obj.Nhelix)
             solidsquare.rendering(g)
         ElseIf obj.SectionType = 1 Then
             Dim pipe As New GraphicsHelicalSolidSquareSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.Dp * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.RC.Height * Du, scaleD, scale, obj.InitialOffset, obj.MyPlates, obj.Nhelix)
             pipe.rendering(g)
         ElseIf obj.SectionType = 0 Then
             'pipe cross section
             Dim pipe As New GraphicsHelicalPipeSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.Dp * Du, Lfree, Lembed, sectionRatio, obj.Tp * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.RC.Height * Du, scaleD, scale, obj.InitialOffset, obj.MyPlates, obj.Nhelix)
             pipe.rendering(g)
         End If
 

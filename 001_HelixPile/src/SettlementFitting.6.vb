@@ -293,7 +293,7 @@ Partial Module SettlementFitting
 
             Dim ZSecond As Integer = -1
             If MyLoadCase.IsHelical Then
-                ZSecond = PileGroup.ExtraSettings(MyLoadCase.Index).Helices.GetUpperBound(0)
+                ZSecond = PileGroup.ExtraSettings(MyLoadCase.Index).MyPlates.GetUpperBound(0)
 
                 If PileGroup.ExtraSettings(MyLoadCase.Index).HasExternalPipe Then ZSecond += 1
 

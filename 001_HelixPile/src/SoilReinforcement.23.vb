@@ -182,7 +182,7 @@ Partial Module SoilReinforcement
                             Combo_TAG_INFO_Main &= Combo_TAG_Main & "Sliding FS = " & Math.Round(IS1, 3) & "  |  Bearing FS = " & Math.Round(PsoilSTR, 3) & vbCrLf
                         End If
 
-                        SliceI.PultSTR(k) = iTbk.ExtraSettings(uBND).ShaftCapacity
+                        SliceI.PultSTR(k) = iTbk.ExtraSettings(uBND).Qshaft
 
                         If SliceI.PallGEO(k) > -999999999 Then
                             SliceI.FS_GEO(k) = SliceI.PultGEO(k) / SliceI.PallGEO(k)

@@ -229,7 +229,7 @@ Partial Module SummaryTableBuilder
 
                 If iFND IsNot Nothing Then
                     If DS(i).Anchors3(0).IsHelical = True Then     'HELICALs ONES
-                        Table(9, j) = Math.Round(CountryLookup.HelicalAnchors(iFND.Pile.Index).PipeDiameter, DS(i).ProjectInfo.LengthDigits)
+                        Table(9, j) = Math.Round(CountryLookup.HelicalAnchors(iFND.Pile.Index).Dp, DS(i).ProjectInfo.LengthDigits)
                         Table(10, j) = CountryLookup.HelicalAnchors(iFND.Pile.Index).Return_HelixStringSummary
                     Else
                         Table(9, j) = Math.Round(iFND.Results.GetNHpileDmax, DS(i).ProjectInfo.LengthDigits)

@@ -89,7 +89,7 @@ Partial Module SummaryTableBuilder
         Next
     End Sub
 
-    Sub WriteHelicalsectionsToXML(ByRef a As Xml.XmlWriter, ByVal b() As CodeTables.HelicalAnchor, ByRef nodeName As String)
+    Sub WriteHelicalsectionsToXML(ByRef a As Xml.XmlWriter, ByVal b() As MOD_Helical.Helical_Anchor, ByRef nodeName As String)
         a.WriteStartElement(nodeName)
         a.WriteAttributeString("Name", nodeName)
 
@@ -109,7 +109,7 @@ Partial Module SummaryTableBuilder
         a.WriteEndElement()
     End Sub
 
-    Sub ReadHelicalSectionsFromXML(ByRef a As Xml.XmlNode, ByRef b() As CodeTables.HelicalAnchor)
+    Sub ReadHelicalSectionsFromXML(ByRef a As Xml.XmlNode, ByRef b() As MOD_Helical.Helical_Anchor)
         b = Nothing
         Dim e As Integer
         For Each d As Xml.XmlNode In a.ChildNodes
@@ -119,7 +119,7 @@ Partial Module SummaryTableBuilder
                     ReDim b(NSections)
                 Case "Section"
                     Dim index As Integer = CInt(d.Attributes.ItemOf("Index").InnerText)
-                    b(index) = New CodeTables.HelicalAnchor
+                    b(index) = New MOD_Helical.Helical_Anchor
                     Call b(index).ReadFromXML(d, e)
             End Select
         Next

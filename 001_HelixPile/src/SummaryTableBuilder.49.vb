@@ -163,7 +163,7 @@ Partial Friend Module SummaryTableBuilder
                         If Not Stages(st).GeneralInfo.UseSoilBonds Then
                             TextTable(18, stn) = "soil-to-helix surrogate"
                         Else
-                            If Anchors3(0).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Anchors3(0).Pile.Index).PipeDiameter Then
+                            If Anchors3(0).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Anchors3(0).Pile.Index).Dp Then
                                 TextTable(18, stn) = "grout-to-soil"
                             Else
                                 TextTable(18, stn) = "soil-to-helix surrogate"

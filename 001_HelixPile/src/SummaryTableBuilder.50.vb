@@ -561,8 +561,8 @@ SVEnoLT:
             End If
             hst = Db
             If oPile.IsHelical Then
-                For i As Integer = 0 To CountryLookup.HelicalAnchors(oPile.Index).Helices.GetUpperBound(0)
-                    hst = Math.Max(hst, CountryLookup.HelicalAnchors(oPile.Index).Helices(i).HelixDiameter * ProjectInfo.Span)
+                For i As Integer = 0 To CountryLookup.HelicalAnchors(oPile.Index).MyPlates.GetUpperBound(0)
+                    hst = Math.Max(hst, CountryLookup.HelicalAnchors(oPile.Index).MyPlates(i).Dh * ProjectInfo.Span)
                 Next
             End If
             hs = Math.Round(spacing * hst, 3)

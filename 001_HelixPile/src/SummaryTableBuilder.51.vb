@@ -32,15 +32,15 @@ Partial Module SummaryTableBuilder
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
-                    diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
+                    diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
                     diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter
             If pile.IsHelical() Then
-                For k As Integer = 0 To CountryLookup.HelicalAnchors(pile.Index).Helices.GetUpperBound(0)
-                    maxDiameter = Math.Max(maxDiameter, CountryLookup.HelicalAnchors(pile.Index).Helices(k).HelixDiameter * ProjectInfo.Span)
+                For k As Integer = 0 To CountryLookup.HelicalAnchors(pile.Index).MyPlates.GetUpperBound(0)
+                    maxDiameter = Math.Max(maxDiameter, CountryLookup.HelicalAnchors(pile.Index).MyPlates(k).Dh * ProjectInfo.Span)
                 Next
             End If
 
@@ -111,7 +111,7 @@ Partial Module SummaryTableBuilder
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
-                    diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
+                    diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
                     diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
@@ -172,15 +172,15 @@ Partial Module SummaryTableBuilder
                     End If
                     diameter = CDbl(sectionValue * ProjectInfo.Span)
                 Case 1
-                    diameter = CountryLookup.HelicalAnchors(pile.Index).PipeDiameter * ProjectInfo.Span
+                    diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
                     diameter = CountryLookup.Project3D.StoneColumnSections(pile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter
             If pile.IsHelical() Then
-                For k As Integer = 0 To CountryLookup.HelicalAnchors(pile.Index).Helices.GetUpperBound(0)
-                    maxDiameter = Math.Max(maxDiameter, CountryLookup.HelicalAnchors(pile.Index).Helices(k).HelixDiameter * ProjectInfo.Span)
+                For k As Integer = 0 To CountryLookup.HelicalAnchors(pile.Index).MyPlates.GetUpperBound(0)
+                    maxDiameter = Math.Max(maxDiameter, CountryLookup.HelicalAnchors(pile.Index).MyPlates(k).Dh * ProjectInfo.Span)
                 Next
             End If
 

@@ -191,18 +191,18 @@ Partial Module SummaryTableBuilder
             Dim maxLoad As Single
 
             If pile.IsHelical() Then
-                diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).PipeDiameter)
+                diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).Dp)
 
                 If pile.ShaftIsGrouted Then
                     diameter = Math.Max(diameter, pile.ShaftGroutDiameter)
                 End If
 
                 If CountryLookup.HelicalAnchors(pile.Index).HasExternalPipe = True Then
-                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ExternalPipe.OuterDiameter)
+                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ExternalPipe.Dp)
                 End If
 
                 If CountryLookup.HelicalAnchors(pile.Index).HasExternalRC = True Then
-                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ConcreteSection.Height)
+                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).RC.Height)
                 End If
 
             Else

@@ -214,7 +214,7 @@ Partial Module SurfaceLineModule
 
         Dim allh(Nlayers + BinaryResources.GetInt(0) - 1) As Integer
         Dim DrawBond As Boolean = False
-        If Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftIsGrouted AndAlso (Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Settings.Anchors3(BinaryResources.GetInt(1)).Pile.Index).PipeDiameter) AndAlso Settings.Stages(StgI).GeneralInfo.UseSoilBonds Then DrawBond = True
+        If Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftIsGrouted AndAlso (Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Settings.Anchors3(BinaryResources.GetInt(1)).Pile.Index).Dp) AndAlso Settings.Stages(StgI).GeneralInfo.UseSoilBonds Then DrawBond = True
 
         If Info.DrawCurve = True Then
 

@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 
 Partial Module WallStressCalculator
-    Public Sub Draw_RetainingWall(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showReinforcement As Boolean, res As Integer, ByRef options As ProjectInfoHelper.ProjectInfo2, ByRef isActive As Boolean, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef anchors As CodeTables.HelicalAnchor(), ByRef drawItems As List(Of Object), Optional stageIndex As Integer = 0, Optional project As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0, Optional GetThisWalllevelMaxInfill As Double = 0)
+    Public Sub Draw_RetainingWall(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showReinforcement As Boolean, res As Integer, ByRef options As ProjectInfoHelper.ProjectInfo2, ByRef isActive As Boolean, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef anchors As MOD_Helical.Helical_Anchor(), ByRef drawItems As List(Of Object), Optional stageIndex As Integer = 0, Optional project As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0, Optional GetThisWalllevelMaxInfill As Double = 0)
         Dim bu As Integer, nextIdx As Integer, Point1X As Integer, Point1Y As Integer
         Dim Point2X As Integer, Point2Y As Integer
         Dim p1 As New Pen(Color.Black)

@@ -91,7 +91,7 @@ Partial Module WallStressCalculator
 #End Region
 
 #Region "Gen Piles"
-        Public Sub UpdatePlatePositions(ByRef MyNodes() As CodeTables.HelicalAnchor)
+        Public Sub UpdatePlatePositions(ByRef MyNodes() As MOD_Helical.Helical_Anchor)
 
             For Each pile In Me.FootingPiles
                 If pile.Element.IsHelical Then
@@ -156,7 +156,7 @@ Partial Module WallStressCalculator
 #End Region
 #Region "DrawPile"
         Public Sub DrawSideViewPiles(ByRef g As Graphics, ByRef MyView As GraphDrawing2.GraphSettings, ByVal FirstIndex As Integer, ByVal XO As Double, ByVal YO As Double,
-                        ByRef MyScale As ProjectInfoHelper.ProjectInfo2, ByRef MyStoreys As List(Of Object), ByRef MyNodes() As CodeTables.HelicalAnchor, ByVal DisplayMid As Boolean, ByRef JS As Integer, ByRef MyFont As Font,
+                        ByRef MyScale As ProjectInfoHelper.ProjectInfo2, ByRef MyStoreys As List(Of Object), ByRef MyNodes() As MOD_Helical.Helical_Anchor, ByVal DisplayMid As Boolean, ByRef JS As Integer, ByRef MyFont As Font,
                                             ByRef Dimmension As Integer, ByRef min As Double, ByRef max As Double)
 
 
@@ -247,7 +247,7 @@ Partial Module WallStressCalculator
 
 
         End Sub
-        Public Function GeneratePileSummaryTableAllStages(ByRef StageID As Integer, ByRef MyNodes() As CodeTables.HelicalAnchor, ByRef MyStoreys As List(Of Object), ByRef Msolve As ProjectInfoHelper.ProjectInfo2) As String(,)
+        Public Function GeneratePileSummaryTableAllStages(ByRef StageID As Integer, ByRef MyNodes() As MOD_Helical.Helical_Anchor, ByRef MyStoreys As List(Of Object), ByRef Msolve As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             Dim ii As Integer = -1
             Dim MaxSF As Double

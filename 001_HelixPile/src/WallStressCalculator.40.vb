@@ -3,7 +3,7 @@ Partial Module WallStressCalculator
 
         Public Const DefaultIndex As Integer = 0
 
-        Public Function GeneratePileSummaryTable(ByRef ikh As Integer, ByRef Seis() As CodeTables.HelicalAnchor, ByRef GH As List(Of Object), ByRef PR As ProjectInfoHelper.ProjectInfo2) As String(,)
+        Public Function GeneratePileSummaryTable(ByRef ikh As Integer, ByRef Seis() As MOD_Helical.Helical_Anchor, ByRef GH As List(Of Object), ByRef PR As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim NoP As Integer = FootingPiles.Count - 1
             Dim M(13, NoP + 2) As String
             M(0, 0) = lbl.Pile & " " & lbl.Name
@@ -63,7 +63,7 @@ Partial Module WallStressCalculator
 
             Return M
         End Function
-        Public Function GeneratePileInput(ByRef Seis() As CodeTables.HelicalAnchor, ByRef GH As List(Of Object), ByRef PR As ProjectInfoHelper.ProjectInfo2) As String(,)
+        Public Function GeneratePileInput(ByRef Seis() As MOD_Helical.Helical_Anchor, ByRef GH As List(Of Object), ByRef PR As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim NoP As Integer = FootingPiles.Count - 1
             Dim M(7, NoP + 2) As String
             M(0, 0) = lbl.Pile & " " & lbl.Name

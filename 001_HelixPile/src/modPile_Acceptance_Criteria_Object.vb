@@ -334,7 +334,7 @@ Public Class CriterionSettings
     End Function
 
 
-    Public Sub SetPYgraphPYresponse(ByRef AxialRes As MOD_HelicalPileResults.PYresponse, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
+    Public Sub SetPYgraphPYresponse(ByRef AxialRes As MOD_HelicalPileResults.PYresponse, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As MOD_Helical.Helical_Anchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
         ' with (0,0) as the first point (for Settlement calculations)
         Call Me.SetPYgraph(AxialRes.y, AxialRes.P, per_D, GeneralInfo, Derived_Pile, Anchor, AxialCapacity, Sect, SplineMyPileSections)
     End Sub
@@ -344,14 +344,14 @@ Public Class CriterionSettings
         Call Me.SetPYgraphNH(AxialRes.y, AxialRes.P, per_D, GeneralInfo, Derived_Pile, AxialCapacity, Sect, ProP, SplineMyPileSections, Project)
     End Sub
 
-    Public Sub SetPYgraph(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As CodeTables.HelicalAnchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
+    Public Sub SetPYgraph(ByRef PDA() As Double, ByRef PDL() As Double, ByRef per_D As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Derived_Pile As MOD_Helical.Helical_Pile, ByRef Anchor As MOD_Helical.Helical_Anchor, ByRef AxialCapacity As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Sect As Integer, ByRef SplineMyPileSections As MOD_HelicalPileResults.HelicalPileResults)
         Dim Lfix As Double
         Dim D As Double
         Dim Dplate As Double
         Dim i As Integer
         PDA = Nothing
         PDL = Nothing
-        D = Anchor.PipeDiameter
+        D = Anchor.Dp
         If Derived_Pile.ShaftIsGrouted Then D = Derived_Pile.ShaftGroutDiameter
 
         Lfix = Derived_Pile.Kaxial_Shaft(Sect, Anchor, Derived_Pile.Lfix + Derived_Pile.Lfree, AxialCapacity, GeneralInfo, AxialCapacity.Settlement_IncludeCorrosion, False, Derived_Pile.Lexternal + 100, SplineMyPileSections)
