@@ -330,7 +330,7 @@ Partial Friend Module PileAnalysisModule4
                     myFooting.Piles(i).Element.Results.DetermineCriticalStructuralCheck(jstage)
                 Next
 
-                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Results.MyXML, modelMessaging, True, myFooting.Piles(i).Element.Pile, myFooting.Piles(i).Element.Results, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.Results)
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Results.MyXML, modelMessaging, True, myFooting.Piles(i).Element.Pile, myFooting.Piles(i).Element.Results, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.Calculation)
                 msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.Results, MemberNodeLoads)
                 myFooting.Piles(i).Element.Results.DetermineCriticalLoadsAndStages()
             Next
