@@ -1154,14 +1154,14 @@ Partial Module HeelBlockModule
                 If section.Supports2(i).Type = 2 And section.Supports2(i).IsConnectedToHeelBlock AndAlso
                         section.Supports2(i).HeelBlockConnectionIndex = blockIndex Then
                     For j As Integer = 0 To StageCount
-                        If section.Supports2(i).IsActive(j) = True Then Me.IsActive(j) = False
+                        If section.Supports2(i).IsActive(j) = True Then Me.IsActive(j) = True
                     Next
                 End If
                 If section.Supports2(i).Type = 0 And section.Supports2(i).IsConnectedToHeelBlock AndAlso
                         section.Supports2(i).WaleBeamIndexEnd < 0 AndAlso
                         section.Supports2(i).HeelBlockConnectionIndex = blockIndex Then
                     For j As Integer = 0 To StageCount
-                        If section.Supports2(i).IsActive(j) = True Then Me.IsActive(j) = False
+                        If section.Supports2(i).IsActive(j) = True Then Me.IsActive(j) = True
                     Next
                 End If
             Next
@@ -1174,8 +1174,8 @@ Partial Module HeelBlockModule
                 Dim SetVal As Boolean
                 For j As Integer = 0 To section.Supports2.Count - 1
                     SetVal = False
-                    If section.Supports2(j).Type = 2 And section.Supports2(j).IsConnectedToHeelBlock Then SetVal = False
-                    If section.Supports2(j).Type = 0 And section.Supports2(j).IsConnectedToHeelBlock Then SetVal = False
+                    If section.Supports2(j).Type = 2 And section.Supports2(j).IsConnectedToHeelBlock Then SetVal = True
+                    If section.Supports2(j).Type = 0 And section.Supports2(j).IsConnectedToHeelBlock Then SetVal = True
                     If SetVal = False Then GoTo 5019
                     If section.Supports2(j).HeelBlockConnectionIndex <> blockIndex Then GoTo 5019
                     section.Supports2(j).SubgradeReactions(stage) = StageResults(stage).DemandRatio
