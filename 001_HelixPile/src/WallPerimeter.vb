@@ -453,8 +453,8 @@ Partial Friend Module WallModel
             End If
 
             If FileVersion >= 9.01 Then
-                Me.Tag = UnitConversions.GetTextToCharNew(S, IND0, Chr(16))
-                Me.CounterNextSegmentIndex = CInt(UnitConversions.GetTextToCharNew(S, IND0, Chr(16)))
+                IND2 = S.IndexOf(SSEP, IND0) : Me.Tag = S.Substring(IND0, IND2 - IND0) : IND0 = IND2 + 2
+                IND2 = S.IndexOf(SSEP, IND0) : Me.CounterNextSegmentIndex = CInt(S.Substring(IND0, IND2 - IND0)) : IND0 = IND2 + 2
             End If
 
             If Tag = "0" Then
