@@ -235,7 +235,7 @@ Partial Module CylinderDrawings
                             If Math.Round(zl, BinaryResources.GetInt(2)) < BinaryResources.GetDouble(10) Then
                                 Exit For
                             End If
-                            im = wl.GenerateDrawNodePositionsHelicalFull(am, bm, info, dm, ZCoordinate(), XCoordinate(), anchor.MyFin.Pitch, anchor.Dp, zl, GeometryHelpers.ToRadians(AnglePlan()))
+                            im = wl.GenerateDrawNodePositionsHelicalFull(am, bm, info, dm, ZCoordinate(), XCoordinate(), anchor.MyFin.Offset, anchor.Dp, zl, GeometryHelpers.ToRadians(AnglePlan()))
                             If (im.Count > BinaryResources.GetInt(0)) Then
                                 lm = GenerateGraphicsPathFromNode3D(im, originX, originY, settings)
                                 gr.FillPath(cm, lm)

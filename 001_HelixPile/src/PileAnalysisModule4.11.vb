@@ -510,3 +510,94 @@ Partial Module PileAnalysisModule4
         End Sub
     End Class
 End Module
+Partial Friend Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+        ' The installation torque over the settings' depth range, as PileAnalysisCalculator holds it (issue 7)
+        Sub CalculateInstallationTorqueDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByVal tempsoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile,
+                                                     ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                                     ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)
+            Dim lastDepth As Double
+            Dim torqueAtDepth As Double
+            ' TorqueIsCalculated is cleared before anything can fail, so an error jumping to
+            ' errHandler leaves it False.
+            On Error GoTo errHandler
+            RES.TorqueIsCalculated = False
+            Dim DSTEP As Double = HA.DeltaDepth
+            Dim depMAX As Double
+            If HA.PerformDepthAnalysis Then
+                depMAX = HA.MaxDepth
+            Else
+                ' Without depth analysis, the torque sweep only runs to the current pile
+                ' bottom.
+                depMAX = SP.Lfix + SP.Lfree
+            End If
+            Call CalculateInstallationTorqueDepthAnalysis(DS, tempsoils, SP, depMAX, DSTEP, HA, RES, OptionLimitSVEtoTopOfPile, P3, MyTrapLoads)
+            RES.TorqueRequired = 0
+            If HA.PerformDepthAnalysis Then
+                lastDepth = SP.Lfree + SP.Lfix
+                ' Torque is read from the curve at the current pile bottom. If the lookup
+                ' fails, TorqueRequired stays 0 and the flag is dropped below.
+                If Find_VALatX(RES.Ztorque, RES.TtorqueCalc, lastDepth, torqueAtDepth, 0) Then
+                    RES.TorqueRequired = torqueAtDepth
+                End If
+            Else
+                Dim imx As Integer
+                imx = RES.TtorqueCalc.GetUpperBound(0)
+                ' Without depth analysis, the deepest computed torque is used.
+                RES.TorqueRequired = RES.TtorqueCalc(imx)
+            End If
+            RES.TorqueIsCalculated = True
+            ' A zero or negative torque is reported as not calculated.
+            If RES.TorqueRequired <= 0 Then RES.TorqueIsCalculated = False
+            Exit Sub
+errHandler:
+        End Sub
+
+        ' As PileAnalysisCalculator holds it (issue 7)
+        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+
+            Dim DistanceToSurface As Double
+            Dim sLine As Double
+            Dim Analyze As Boolean
+
+            Dim s1() As Double, S2() As Double
+            'so left or right side whichever works
+            Dim INTERSECTX As Double
+            Dim INTERSECTY As Double
+            ' Any error below jumps to L0 with DistanceToSurface still 0, as does finding no
+            ' intersection. The stored value is then only the custom length times kUnbraced.
+            On Error GoTo L0
+            DS.SetGroundSurfaceArray(MyN, s1, S2, True)
+
+
+            ' Tan has a period of 180 degrees, so this is the slope of the pile axis itself. For a
+            ' vertical axis, Math.Tan returns a very large finite value rather than infinity.
+            sLine = Math.Tan((SP.Angle + 180) * Math.PI / 180)
+            Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, True)
+            ' The surface is searched with the True flag first, then with False, and the first hit
+            ' is used.
+            If Not Analyze Then
+                Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, False)
+            End If
+            'to make the calculations simpler - round the intersection values to 8 decimals
+            INTERSECTX = Math.Round(INTERSECTX, 8)
+            INTERSECTY = Math.Round(INTERSECTY, 8)
+            If Analyze Then
+                DistanceToSurface = Math.Sqrt((SP.X - INTERSECTX) ^ 2 + (SP.Z - INTERSECTY) ^ 2)
+                ' When SP.Z is below the intersection's Y, no length above the surface is counted.
+                If SP.Z < INTERSECTY Then
+                    DistanceToSurface = 0
+                    'when pile intersects with installed surface - just make the distance =0
+                End If
+            End If
+L0:
+            If SP.UseCustomUnbraced Then DistanceToSurface += SP.LuV
+
+            ' For example, a distance of 2.5 with LuV 0.5 and kUnbraced 2 stores 6.
+            DistanceToSurface *= SP.kUnbraced
+
+            RES.Lunbraced(MyN) = DistanceToSurface
+
+        End Sub
+    End Class
+End Module
