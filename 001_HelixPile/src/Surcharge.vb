@@ -130,7 +130,7 @@ Module SurchargeCalculations
                     End If
                 Case 1
                     If newStage < 0 Then
-                        GetZ = Z1
+                        GetZ = Z2
                     Else
                         Return Stages(newStage).Z2
                     End If
