@@ -214,18 +214,6 @@ Partial Module MOD_Helical
             End If
         End Sub
 
-        Public Sub GeneratePlatePositions(ByVal placeObj As Boolean, ByRef eS() As Helical_Anchor)
-            Dim I = Index
-            I = System.Math.Min(I, eS.GetUpperBound(0))
-            Dim Lf = eS(I).Return_MinFixedLength()
-            Lfix = System.Math.Max(Lfix, Lf)
-            Call GeneratePlatePositioned(eS(I), placeObj)
-            If GeneralType = 1 Then
-                Call GeneratePlatePositions(eS(I), placeObj)
-            End If
-
-        End Sub
-
         Public Sub GeneratePlatePositions(ByRef H As Helical_Anchor, ByVal OptIncludeExternalRC As Boolean)
             '3.6 1/14/2016
             Dim X0 As Double, Z0 As Double, X1 As Double, Z1 As Double, XT As Double, ZT As Double, m As Double
