@@ -1104,6 +1104,20 @@ Partial Module BoringReassignment
             Return result
         End Function
 
+        ' The valid result with the highest fitness above minFitness, as TestMethod_CPT picks its best
+        ' stage; Nothing when none rises above it.
+        Private Shared Function SelectBestMethod(ByVal results As List(Of FitnessResult), ByVal minFitness As Double) As FitnessResult
+            Dim best As FitnessResult = Nothing
+            Dim bestFitness As Double = minFitness
+            For Each r As FitnessResult In results
+                If r.IsValid AndAlso r.Fitness > bestFitness Then
+                    best = r
+                    bestFitness = r.Fitness
+                End If
+            Next
+            Return best
+        End Function
+
         Private Shared Function CalculateStageLoadTestFitness(ByVal u As SummaryTableBuilder.DesignSection, ByVal i As Integer) As Double
             CalculateStageLoadTestFitness = 8
 

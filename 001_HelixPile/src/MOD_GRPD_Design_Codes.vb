@@ -416,7 +416,7 @@ Module MOD_GRPD_Design_Codes
                     ' A816 TABLE 5 pg 9-136
                     If c.IsSpiral = True Then
                         Min30 = 6.0#
-                        OTHER = c.RStop(0).Bar / 2					'if spiral r/2
+                        OTHER = c.RStop(0).Bar.Diameter / 2					'if spiral r/2
                     End If
             End Select
 

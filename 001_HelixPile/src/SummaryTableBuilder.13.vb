@@ -52,7 +52,7 @@ Partial Module SummaryTableBuilder
 
         Dim UnitConverterOneDec As Integer
 
-        If myproject.GeneralInfo.UnitSystem = eUNITS.SI Then
+        If myproject.GeneralInfo.UnitSystem = eUnitSystem.SI Then
             UnitConverterOneDec = 3
         End If
 

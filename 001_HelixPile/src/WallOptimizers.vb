@@ -99,7 +99,7 @@ Module WallOptimizers
             rod3.CopeSlideMin = BinaryResources.GetDouble(88)
             rod3.CopeBearingMin = BinaryResources.GetDouble(88)
             rod3.PassBlockResultsFromDS(cc1, nux)
-            Dim nst As Integer = cc1.Walls(nux).Settings
+            Dim nst As Integer = cc1.Walls(nux).Settings.StageCount
             For j As Integer = 0 To cc1.GetNumberOfStages
                 If cc1.Walls(nux).Stages(j).fa Then
                     If Not cc1.Walls(nux).Stages(j).EQ_Use Then
