@@ -1065,10 +1065,10 @@ Partial Module SummaryTableBuilder
                 str_list = New String(GetInt(22) - 1) {}
                 str_list(GetInt(1)) = str
                 str_list(GetInt(0)) = Decode("", 60910)
-                str_list(GetInt(3)) = Wall.MyBoxSheet.Profile.Designation
+                str_list(GetInt(3)) = Wall.MyBoxSheet.Primary.Designation
                 str_list(GetInt(2)) = Decode("", 61415)
                 str_list(GetInt(15)) = XC_str
-                str_list(GetInt(16)) = CStr(Math.Round(Wall.MyBoxSheet.Profile.Sxx, GetInt(3)))
+                str_list(GetInt(16)) = CStr(Math.Round(Wall.MyBoxSheet.Primary.Sxx, GetInt(3)))
                 str_list(GetInt(17)) = Decode("", 62815)
                 str_list(GetInt(18)) = cal_str
                 str_list(GetInt(19)) = Decode("", 57866)

@@ -4,6 +4,12 @@ Imports CBIOS4NET.BaseStructures
 
 Partial Module SummaryTableBuilder
 
+    ' SupportElement.Type of the elements whose pile results (Results.STRmax) are checked: the
+    ' pile element, as SupportGroup.GetMaxPileSTR reads them.
+    Private Enum enuFineElement2DsupportConditionType
+        Spring = SupportElements.SupportElement.TypePile
+    End Enum
+
     Public PrimaryLabel As String
     Public PrimaryFlag As Boolean
 
