@@ -14,6 +14,15 @@ Partial Module SummaryTableBuilder
         SheetPile = 1
         TimberSheetPile = 10
     End Enum
+    ' SteelBeamSection.Type codes as the steel beam lists load them: 0 the I (W) shapes, 2 the
+    ' channel rows (C and T); 1 the pipe (the code RescaleSteelPipe takes). Color is the channel
+    ' code too: its branch doubles the forces of a double channel.
+    Private Enum EnumSteelSectionType
+        W = 0
+        Pipe = 1
+        Channel = 2
+        Color = 2
+    End Enum
     Public Sub RedesignWallNew(ByRef i As Integer, ByRef j As Integer, ByRef DoNotReDesign_Center As Boolean, ByRef vn As Integer, ByRef vI() As DesignSection, ByRef DoNotFixToCriteria As Boolean, ByRef MainOutput As String, ByRef ExgenInfo As CountryLookup.ProjectModel, ByRef UseMultiThreadOptimize As Boolean, Optional ByVal numOfThreads As Integer = -1)
         ' p: this routine's table of the program's hidden strings (stubs/HiddenStrings).
         Dim p As New HiddenStringTable("p")

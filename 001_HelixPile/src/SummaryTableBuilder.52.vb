@@ -2,6 +2,16 @@ Imports System.Math
 
 Partial Friend Module SummaryTableBuilder
 
+    ' Support.StrutSectionType codes: 0 the steel sections (Corners), 1 the Hangers, 2 the timber
+    ' sections (Stiffeners, the TimberSection list that DrawStrut and DrawRaker take).
+    Private Enum GeneralTypes
+        Timber = 2
+    End Enum
+    ' Wall.WallType of the timber sheet pile wall (10, as the wall design module numbers it).
+    Private Enum SheetPileWallType
+        GU_Wall = 10
+    End Enum
+
     Partial Public Class DesignSection
 
 
