@@ -1,6 +1,19 @@
 Partial Friend Class BeamElement
     Inherits HelixPile.ParentSection
 
+    ' SteelBeamSection.Type codes as the beam library loads them: 0 the I shapes (HEA, IPE), 2 a
+    ' channel or tee (U), 1 the pipe (NA: no orientation, the D and tP of RescaleSteelPipe).
+    Private Enum SteelBeamType
+        HEA = 0
+        IPE = 0
+        U = 2
+        NA = 1
+    End Enum
+    ' ConcreteSection.Type 4: the circular section (FlangeWidth = Height, area and inertia of a disc).
+    Private Enum SectionConcreteTypes
+        Circular = 4
+    End Enum
+
 
     Public Overrides Function getDside(Optional scale As Single = 1, Optional sectionIndex As Integer = 0, Optional interpolate As Boolean = False) As Object
 

@@ -186,10 +186,9 @@ Partial Friend Class BeamElement
         Dim cElSec As New ElasticSection
 
         If RadialDisplacement Then
-            cElSec.inputElastic(Neigh, Density * getA(True, Q, g, True), Diameter * getD(Q, g, True), ElasticityEffectiveness * getE, SSIEffect * getI(Q, g, True), SSIEffect * getIz(Q, g, True), Density * getMass, Diameter * getD(Q, g, True), Diameter * getDside(Q, g, True))
+            cElSec.inputElastic(Neigh, Density * getA(True, Q, g, True), ElasticityEffectiveness * getE, SSIEffect * getI(Q, g, True), SSIEffect * getIz(Q, g, True), Density * getMass, Diameter * getD(Q, g, True), Diameter * getDside(Q, g, True))
         Else
             cElSec.inputElastic(Neigh, Density * getA(, 0),
-                                Diameter * getD(, 0),
                                 ElasticityEffectiveness * getE, SSIEffect * getI(0, 0),
                                 SSIEffect * getIz(0, 0),
                                 Density * getMass,

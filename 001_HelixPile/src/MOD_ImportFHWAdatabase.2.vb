@@ -137,7 +137,7 @@ Partial Module MOD_ImportFHWAdatabase
                         ' back to the soil's OCR.
                         If fhwaLayer.OCRInterpreted IsNot Nothing Then
                             If fhwaLayer.OCRInterpreted > 0 Then
-                                layer.OCR = Math.Max(1, fhwaLayer.OCRInterpreted)
+                                layer.OCR = Math.Max(1, fhwaLayer.OCRInterpreted.Value)
                             Else
                                 layer.OCR = Math.Max(1, P3.Sleeves(currentSoilIndx).OCR)
                                 ' KoNC = 1 - sin(FR), with FR in degrees. Example: FR = 30 gives

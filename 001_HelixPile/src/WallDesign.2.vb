@@ -34,6 +34,7 @@ Partial Module WallDesign
         Diaphragm_Wall = enumWallType.Slurry_MSE_wall
         PileRakers = 7
         Timber_Sheet_Pile = enumWallType.Timber_Sheet_Pile_wall
+        Contiguous_Pile = enumWallType.SPTC_wall
     End Enum
 
     ' Beam.Type codes of the wall's steel section as the steel beam list loads them (0 the
@@ -414,7 +415,7 @@ Partial Module WallDesign
             S = NA.Width / NA.Spacing
         End If
 
-        Dim y As Double = MyWall.MyBoxSheet.nsz.Ixx * MyWall.Esteel * solver.Spacing * S
+        Dim y As Double = MyWall.MyBoxSheet.Primary.Ixx * MyWall.Esteel * solver.Spacing * S
         SetOrAddToEI(solver, y, wpb, _ym1, _ym_2, _IsAdditive)
     End Sub
 

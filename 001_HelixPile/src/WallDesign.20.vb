@@ -11,6 +11,22 @@ Partial Module WallDesign
     ' which the corrugated search starts from, and gravity for the metric hoop load.
     Private Const maxFoSHoopSymmetry As Double = 100.0
     Private Const g_acceleration As Double = 9.81
+    ' The zero-level tolerance in mm (the 3.0 the SI default sets, converted for other unit
+    ' systems), the thin ring's moment of inertia per unit thickness and radius cubed (pi), and
+    ' the Euler factor (pi squared) of the hoop buckling load.
+    Private Const ToleranceOfZerolevel_mm As Double = 3.0
+    Private Const linear_to_angular_moment_of_inertia As Double = PI_Number
+    Private Const stability_factor As Double = PI_Number * PI_Number
+    ' No file gives these two values: the spacing a wall without section (PileRakers) takes when
+    ' its spacings are all equal, and the allowed hoop force variation in the bracing (kN/m),
+    ' both taken as 1.
+    Private Const minimum_value_of_S_for_NullWalls As Double = 1.0
+    Private Const allowable_ForceVariation_inBracing_kN_m As Double = 1.0
+    ' Design section shape codes (ShapeType 3: the section with springs whose hoop results the
+    ' summary table reads, as SummaryTableBuilder.14 and FRM_ModSupport test it).
+    Private Enum shapes
+        DesignSection = 3
+    End Enum
     ''' <summary>
     ''' Convert a user defined beam to string
     ''' </summary>
@@ -269,7 +285,7 @@ Partial Module WallDesign
         ToleranceResults.SoilIndex = 0
         ToleranceResults.Pressure = 3.0
         ToleranceResults.Elevation = maxFoSHoopSymmetry
-        If UnitsNew.UnitSystem > UnitSystems.si Then ToleranceResults.Pressure = ToleranceOfZerolevel_mm * UnitConversions.MaterialTable(UnitSystems.si).Dx / UnitConversions.MaterialTable(UnitsNew.UnitSystem - 1).Dx
+        If UnitsNew.UnitSystem > SegmentalJointTools.eUnitSystem.si Then ToleranceResults.Pressure = ToleranceOfZerolevel_mm * UnitConversions.MaterialTable(SegmentalJointTools.eUnitSystem.si).Dx / UnitConversions.MaterialTable(UnitsNew.UnitSystem - 1).Dx
     End Sub
     Public Sub ModifyUnits_ToleranceLimits(ByRef ToleranceResults As UnitConversions.ProfilePoint, ByRef UnitsNew As UnitConversions.UnitConversion, ByRef Rounding As Boolean)
         ToleranceResults.Pressure *= UnitsNew.Dx
@@ -277,7 +293,7 @@ Partial Module WallDesign
     End Sub
     Public Function HOOP_Buckling_Load(ByVal Q As Double, ByVal R As Double, ByVal Lo As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
         Dim J As Double = linear_to_angular_moment_of_inertia * R ^ 3
-        If GeneralInfo.UnitSystem = UnitSystems.si Then
+        If GeneralInfo.UnitSystem = SegmentalJointTools.eUnitSystem.si Then
             Q *= g_acceleration
         Else
             Q *= GeneralInfo.Width
@@ -334,7 +350,7 @@ Partial Module WallDesign
                 Hoop.fs = FoS
                 Hoop.fr = True
                 Dim MaxLimit_Allowed_Force As Double = allowable_ForceVariation_inBracing_kN_m
-                If GeneralInfo.GeneralInfo.UnitSystem = UnitSystems.si Then
+                If GeneralInfo.GeneralInfo.UnitSystem = SegmentalJointTools.eUnitSystem.si Then
                     MaxLimit_Allowed_Force = allowable_ForceVariation_inBracing_kN_m / GeneralInfo.GeneralInfo.Scale ^ 2
                 Else
                     MaxLimit_Allowed_Force = allowable_ForceVariation_inBracing_kN_m / GeneralInfo.GeneralInfo.Width
@@ -367,7 +383,7 @@ Partial Module WallDesign
                 Hoop.fs = FoS
                 Hoop.fr = True
                 Dim MaxLimit_Allowed_Force As Double = allowable_ForceVariation_inBracing_kN_m
-                If GeneralInfo.GeneralInfo.UnitSystem = UnitSystems.si Then
+                If GeneralInfo.GeneralInfo.UnitSystem = SegmentalJointTools.eUnitSystem.si Then
                     MaxLimit_Allowed_Force = allowable_ForceVariation_inBracing_kN_m / GeneralInfo.GeneralInfo.Scale ^ 2
                 Else
                     MaxLimit_Allowed_Force = allowable_ForceVariation_inBracing_kN_m / GeneralInfo.GeneralInfo.Width

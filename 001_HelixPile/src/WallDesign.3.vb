@@ -173,7 +173,7 @@ Partial Module WallDesign
                     If Not UseWallAxial OrElse SteelCodes.CodeRecords(p.MySteelCode).IsService OrElse WallAxial = BinaryResources.GetDouble(9) Then GoTo L0
                     Mcap_DIVIDE(j, TotalLoadCases, WallAxial, BinaryResources.GetInt(0) <> 0, p2)
                 Case ProjectInfo.ChineseSheetWall
-                    MyWall.Sheet = MyWall.MyBoxSheet.nsz
+                    MyWall.Sheet = MyWall.MyBoxSheet.Primary
                     SHEETWALL_Mcapacity(j, TotalLoadCases, RptXmlArray, PA, p, WallAxial, MyWall, ts.Cases(BinaryResources.GetInt(1)), MyMoment, b)
                     If Not UseWallAxial OrElse SteelCodes.CodeRecords(p.MySteelCode).IsService OrElse WallAxial = BinaryResources.GetDouble(9) Then GoTo L0
                     Mcap_DIVIDE(j, TotalLoadCases, WallAxial, BinaryResources.GetInt(0) <> 0, p2)

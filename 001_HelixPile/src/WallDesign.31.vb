@@ -373,7 +373,7 @@ Partial Friend Module WallDesign
 
                     area = (section.CombinedSheet.Area * section.S) / scaleSquared
                 Case 9
-                    area = (section.MyBoxSheet.nsz.A * section.S) / scaleSquared
+                    area = (section.MyBoxSheet.Primary.Area * section.S) / scaleSquared
 
 
                 Case 10
