@@ -158,7 +158,7 @@ Partial Module MOD_Helical
             End If
             ' EA comes from the concrete section and depends on LoadType. It is divided by the
             ' length in converted units.
-            Return tempCS.GetEA(MyI, LoadType) / (tempL * MyI.ConvLD)
+            Return tempCS.GetEA(MyI, LoadType, CountryLookup.Project3D) / (tempL * MyI.ConvLD)
         End Function
 
         Public Function calculateCost() As Double

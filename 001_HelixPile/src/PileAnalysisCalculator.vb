@@ -104,7 +104,7 @@ Partial Module MOD_PileSettlementAnalysis
             If (HA.Soil_EstimateOCR_FromSPT And DS1.SPTindex >= 0) AndAlso (s.SoilType = 0 Or s.SoilType = 2 Or s.SoilType = 3) Then
                 If P3.SptRecords(DS1.SPTindex).Points IsNot Nothing Then
                     Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
-                    s.OCR = P3.SptRecords(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate) 'passing average n-spt at plate.
+                    s.OCR = P3.SptRecords(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate, DS1.ProjectInfo) 'passing average n-spt at plate.
                 End If
 
             End If
@@ -129,7 +129,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     If is_Clay_drained = True Then
                         Dim el_at = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
-                        s.Cohesion = P3.SptRecords(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
+                        s.Cohesion = P3.SptRecords(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL, DS1.ProjectInfo)
                         s.Cohesion *= convF
                         ' Tells the report section below to skip printing c, since the SPT routine
                         ' has already reported it.
