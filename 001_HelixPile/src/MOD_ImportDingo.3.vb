@@ -5,6 +5,15 @@ Partial Module MOD_ImportDingo
 
     Partial Public Class DingoImporter
 
+        ' Pile.PrecastTypeDriven codes: 1 the precast driven pile, as the twin borehole import sets it.
+        Private Enum PrecastPileSeriesType
+            Square = 1
+        End Enum
+        ' BoringRecord.HammerType codes. No file gives their numbers: the automatic (motorized)
+        ' hammer is 0, HammerType's default and the first of the hammer types the older SPT copy lists.
+        Private Enum SptHammerTypeEnum
+            Motorized = 0
+        End Enum
 
         ''' <summary>
         ''' Builds the sections for one non-helical pile and returns them as a list. iCONC is the
