@@ -903,6 +903,70 @@ Module AnalysisFileIO
         Return rezullst
     End Function
     ''' <summary>
+    ''' This sub retreives the stress of a single pile in 3d at a step of the dynamic analysis (the Mass file of the step, as getPYstress3dsingleDyna reads DyApp_pre).
+    ''' </summary>
+    Public Function getPileStress3dsingledyna(ByVal folderPath As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint)
+        Dim rezullst As Object
+        Dim s As String = folderPath & "\DyMass" & CStr(stepIndex) & ".txt"
+        Dim parts() As String
+        If Not My.Computer.FileSystem.FileExists(s) Then
+            rezullst = Nothing
+        Else
+            Dim reader As StreamReader = New StreamReader(s)
+            Dim display As Integer = 0
+            While Not reader.EndOfStream
+                Dim line As String = reader.ReadLine()
+                parts = line.Split(New String() {"              ", " "}, StringSplitOptions.RemoveEmptyEntries)
+                result.PYpileRESDyn(stepIndex)(display).Paxial = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).PaxialBot = -CDbl(parts(6))
+                result.PYpileRESDyn(stepIndex)(display).MBOT_XX = Math.Round(CDbl(parts(5)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).MTOP_XX = Math.Round(-CDbl(parts(11)), 8)
+                result.PYpileRESDyn(stepIndex)(display).MBOT_YY = Math.Round(CDbl(parts(4)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).MTOP_YY = Math.Round(-CDbl(parts(10)), 8)
+                result.PYpileRESDyn(stepIndex)(display).VBOT_XX = Math.Round(CDbl(parts(1)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).VTOP_XX = Math.Round(-CDbl(parts(7)), 8)
+                result.PYpileRESDyn(stepIndex)(display).VBOT_YY = Math.Round(CDbl(parts(2)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).VTOP_YY = Math.Round(-CDbl(parts(8)), 8)
+
+                display += 1
+            End While
+            reader.Dispose()
+        End If
+        Return rezullst
+    End Function
+    ''' <summary>
+    ''' This sub retreives the stress of a pilegroup at a step of the dynamic analysis (the Mass file of the step, as getPYstressGroupDyna reads AppPressDyna).
+    ''' </summary>
+    Public Function getPileStressGroupdyna(ByVal folderPath As String, ByRef prefix As String, ByRef stepIndex As Integer, ByRef result As MOD_HelicalPileResults.StressPoint)
+        Dim rezullst As Object
+        Dim s As String = folderPath & "\" & prefix & "MassDyna" & CStr(stepIndex) & ".txt"
+        Dim parts() As String
+        If Not My.Computer.FileSystem.FileExists(s) Then
+            rezullst = Nothing
+        Else
+            Dim reader As StreamReader = New StreamReader(s)
+            Dim display As Integer = 0
+            While Not reader.EndOfStream
+                Dim line As String = reader.ReadLine()
+                parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
+                result.PYpileRESDyn(stepIndex)(display).Paxial = CDbl(parts(0))
+                result.PYpileRESDyn(stepIndex)(display).PaxialBot = -CDbl(parts(6))
+                result.PYpileRESDyn(stepIndex)(display).MBOT_XX = Math.Round(CDbl(parts(5)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).MTOP_XX = Math.Round(-CDbl(parts(11)), 8)
+                result.PYpileRESDyn(stepIndex)(display).MBOT_YY = Math.Round(CDbl(parts(4)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).MTOP_YY = Math.Round(-CDbl(parts(10)), 8)
+                result.PYpileRESDyn(stepIndex)(display).VBOT_XX = Math.Round(CDbl(parts(1)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).VTOP_XX = Math.Round(-CDbl(parts(7)), 8)
+                result.PYpileRESDyn(stepIndex)(display).VBOT_YY = Math.Round(CDbl(parts(2)), 8)
+                result.PYpileRESDyn(stepIndex)(display + 1).VTOP_YY = Math.Round(-CDbl(parts(8)), 8)
+
+                display += 1
+            End While
+            reader.Dispose()
+        End If
+        Return rezullst
+    End Function
+    ''' <summary>
     ''' This sub read exitcode returned by TCL after completion of analysis
     ''' </summary>
     ''' <param name="path"> Path of working directory</param>

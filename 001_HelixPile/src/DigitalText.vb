@@ -100,7 +100,7 @@ Public Class font3D
         Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ
         Dim path As String = ""
         If (AppState.IsPadEnabled) Then
-            path = AppState.at & "\14.pfnt"
+            path = UnitConversions.ProjectFolder & "\14.pfnt"
         Else
             path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ & "\14.pfnt"
         End If
@@ -127,7 +127,7 @@ Public Class font3D
         Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ
         Dim path As String = ""
         If (AppState.IsPadEnabled) Then
-            path = AppState.at & "\20.pfnt"
+            path = UnitConversions.ProjectFolder & "\20.pfnt"
         Else
             path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ & "\20.pfnt"
         End If

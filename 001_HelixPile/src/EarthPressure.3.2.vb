@@ -7,9 +7,33 @@ Partial Friend Module EarthPressure
 
 #Region "Constantes del objeto"
         ''' <summary>
+        ''' GW
+        ''' </summary>
+        Public Const CodeOne As Integer = 1
+        ''' <summary>
+        ''' GP
+        ''' </summary>
+        Public Const CodeTwo As Integer = 2
+        ''' <summary>
+        ''' GM
+        ''' </summary>
+        Public Const CodeThree As Integer = 3
+        ''' <summary>
+        ''' GC
+        ''' </summary>
+        Public Const CodeFour As Integer = 4
+        ''' <summary>
         ''' SW (Arena limosa bien graduada)
         ''' </summary>
         Public Const Group5 As Integer = 5
+        ''' <summary>
+        ''' SP
+        ''' </summary>
+        Public Const CodeSix As Integer = 6
+        ''' <summary>
+        ''' SM
+        ''' </summary>
+        Public Const CodeSeven As Integer = 7
         ''' <summary>
         ''' SC (Arena arcillosa)
         ''' </summary>

@@ -330,4 +330,18 @@ Friend Class ElementRecord
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the beam element of this record (nodes LocalY and LocalZ) with the section's own element line.
+    ''' </summary>
+    Public Sub recordElement(ByRef sec As Section)
+        sec.elementRecorder(id, LocalY, LocalZ)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the 3D beam element of this record (nodes LocalY and LocalZ) with the section's own element line and geometric transformation geotrid.
+    ''' </summary>
+    Public Sub recordElement3D(ByRef sec As Section, ByVal geotrid As Object)
+        sec.elementRecorder3D(id, LocalY, LocalZ, geotrid)
+    End Sub
+
 End Class

@@ -196,7 +196,7 @@ Partial Module FlowBoundaryHelpers
         End Try
     End Sub
 
-    Sub CalculateWaterFlows(ByRef t1 As Integer, ByRef pgb(,) As FlowNode, ByRef W As AnalysisOptions, ByRef ConA() As Integer, ByRef rwa As Integer, ByRef iwa As Integer, ByRef lwa As Integer, ByRef ilwa As Integer, ByRef TmpLn As Integer, ByRef TmpCn As Integer, ByRef DGS As SummaryTableBuilder.DesignSection)
+    Sub CalculateWaterFlows(ByRef t1 As Integer, ByRef pgb(,) As FlowNode, ByRef W As AnalysisOptions, ByRef ConA() As Integer, ByRef rwa As Integer, ByRef iwa As Integer, ByRef lwa As Integer, Optional ByRef ilwa As Integer = 0, Optional ByRef TmpLn As Integer = 0, Optional ByRef TmpCn As Integer = 0, Optional ByRef DGS As SummaryTableBuilder.DesignSection = Nothing)
         'Each one has a function that calculates flows for addition in every direction and flows for deduction in every direction
         Dim flq1, flq2, flq3, flql1, flql2 As Double
         Dim roma As Double

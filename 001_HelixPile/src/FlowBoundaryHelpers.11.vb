@@ -1,4 +1,8 @@
 Partial Module FlowBoundaryHelpers
+    ' Support.Type code of a slab (3, as SummaryTableBuilder's St.Slab and SoilReinforcement's WallEnum.SLAB): a slab is taken as a plug where TreatSlabAsPlug is set.
+    Private Enum view_type
+        plug = 3
+    End Enum
 
 
     ''' <summary>

@@ -146,10 +146,10 @@ Partial Module PileAnalysisModule2
             Next
 
             For pbi = 2 To Nodes.Count()
-                If SoilElements(pbi - 1).f Then SoilElements(pbi - 1).recordZeroElement(SoilElements(pbi - 1).matId, 3, theta, Me._rotationAngle)
+                If SoilElements(pbi - 1).IsRigid Then SoilElements(pbi - 1).recordZeroElement(SoilElements(pbi - 1).matId, 3, theta, Me._rotationAngle)
             Next
             For iter = 1 To BeamElements.Count()
-                If BeamElements(iter - 1).f Then BeamElements(iter - 1).recordZeroElement(BeamElements(iter - 1).matId, 3, theta, Me._rotationAngle)
+                If BeamElements(iter - 1).IsRigid Then BeamElements(iter - 1).recordZeroElement(BeamElements(iter - 1).matId, 3, theta, Me._rotationAngle)
             Next
 
             '

@@ -489,7 +489,7 @@ Friend Class PilegroupSlab
         End If
         'create a finite domain
         'then correct for pilegroup
-        Dim mymesh As New meshGMSH(xdimmin - 0.5 * (xdimmax - xdimmin), ydimmin - 0.5 * (ydimmax - ydimmin), xdimmax + 0.5 * (xdimmax - xdimmin), ydimmax + 0.5 * (ydimmax - ydimmin), elemSize, elemSize, Perimeter)
+        Dim mymesh As New meshGMSH(xdimmin - 0.5 * (xdimmax - xdimmin), ydimmin - 0.5 * (ydimmax - ydimmin), xdimmax + 0.5 * (xdimmax - xdimmin), ydimmax + 0.5 * (ydimmax - ydimmin), elemSize, elemSize, Perimeter.ConvertAll(Function(pn) New MeshNode(pn.id, pn.x, pn.y, pn.meshD)))
 
         Using sw As New StreamWriter(fileName)
             'add nodes for pile points
