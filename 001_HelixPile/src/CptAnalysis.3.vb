@@ -630,6 +630,97 @@ Partial Module CptAnalysis
 
         End Sub
 
+        ''' <summary>
+        ''' Draws the SBTn zone of each log point as a bar (zones 1 to 9 across the graph width), beside the section at XOffset.
+        ''' </summary>
+        Public Sub DrawSBTNgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XOffset As Integer)
+            On Error GoTo L0
+            Dim MyGSS As GraphDrawing2.GraphSettings = CPTGraphSettings(MyInfo, SCLy, Ymax, Xo, Yo, MyGS, DS, XOffset, 9, 0, "SBTn")
+            DrawXAxis(g, MyGSS.CustomPosition.X, MyGSS.CustomPosition.Y - 40, MyGSS, MyFontTitle, MyFont)
+            For i = 0 To LogPoints.GetUpperBound(0)
+                If LogPoints(i).SBTn > 0 Then DrawCPTpoint_SBTn(LogPoints(i), g, MyGSS, 0, Yo, MyInfo, SCLy, Ymax)
+            Next
+L0:
+        End Sub
+
+        ''' <summary>
+        ''' Draws the cone resistance qt of the log points against depth.
+        ''' </summary>
+        Public Sub Draw_qtgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XOffset As Integer)
+            Dim SX(LogPoints.GetUpperBound(0)) As Double
+            For i = 0 To LogPoints.GetUpperBound(0)
+                SX(i) = LogPoints(i).Correlations.Qt
+            Next
+            DrawCPTvalueGraph(g, MyInfo, SCLy, Ymax, Xo, Yo, MyFontTitle, MyFont, MyGS, DS, XOffset, SX, ReturnMaxqt(), 0, "qt")
+        End Sub
+
+        ''' <summary>
+        ''' Draws the sleeve friction fs of the log points against depth.
+        ''' </summary>
+        Public Sub Draw_fsgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XOffset As Integer)
+            Dim SX(LogPoints.GetUpperBound(0)) As Double
+            For i = 0 To LogPoints.GetUpperBound(0)
+                SX(i) = LogPoints(i).Correlations.SleeveFriction
+            Next
+            DrawCPTvalueGraph(g, MyInfo, SCLy, Ymax, Xo, Yo, MyFontTitle, MyFont, MyGS, DS, XOffset, SX, ReturnMaxfs(), 0, "fs")
+        End Sub
+
+        ''' <summary>
+        ''' Draws the pore pressure u2 of the log points against depth (negative values included).
+        ''' </summary>
+        Public Sub Draw_u2graph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XOffset As Integer)
+            Dim SX(LogPoints.GetUpperBound(0)) As Double
+            For i = 0 To LogPoints.GetUpperBound(0)
+                SX(i) = LogPoints(i).Correlations.PoreWaterPressure
+            Next
+            DrawCPTvalueGraph(g, MyInfo, SCLy, Ymax, Xo, Yo, MyFontTitle, MyFont, MyGS, DS, XOffset, SX, ReturnMaxu(), ReturnMinu(), "u2")
+        End Sub
+
+        ' Axis settings of one CPT graph, placed as the SPT graph is and moved right by XOffset (the caller steps it 290 + 44 per graph).
+        Private Function CPTGraphSettings(ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByVal XOffset As Integer, ByVal Xmax As Double, ByVal Xmin As Double, ByVal XLabel As String) As GraphDrawing2.GraphSettings
+            Dim MyGSS As GraphDrawing2.GraphSettings
+            MyGSS.Xmax = Xmax
+            MyGSS.Xmin = Xmin
+            MyGSS.FramePen = New Pen(System.Drawing.Color.Black)
+            MyGSS.MinorGridPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.ZeroLinePen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.MajorGridPen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.TickPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.ShowLegend = True
+            MyGSS.ShowPoints = True
+            MyGSS.Enabled = True
+            MyGSS.ShowFill = True
+            MyGSS.ShowBorder = True
+            MyGSS.AbsoluteLabels = True
+            MyGSS.DrawCurve = True
+            MyGSS.XLabel = XLabel
+            MyGSS.YScale = SCLy
+            MyGSS.Ymax = MyGS.Ymax
+            MyGSS.Ymin = MyGS.Ymin
+            MyGSS.HasCustomPosition = True
+            MyGSS.CustomPosition.X = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100 + XOffset
+            MyGSS.CustomPosition.Y = Yo + (MyInfo.Top - Ymax) * SCLy
+            MyGSS.XScale = 290 / (MyGSS.Xmax - MyGSS.Xmin)
+            Return MyGSS
+        End Function
+
+        ' One CPT value against depth (the depth of a log point is its EndDepth), drawn as DrawSPTgraph draws the SPT values.
+        Private Sub DrawCPTvalueGraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByVal XOffset As Integer, ByRef SX() As Double, ByVal Xmax As Double, ByVal Xmin As Double, ByVal XLabel As String)
+            On Error GoTo L0
+            ' The axis ends at the next multiple of 10 above the largest value, as the SPT graph does.
+            Xmax = Int(Xmax / 10) * 10 + 10
+            If Xmin < 0 Then Xmin = -(Int(-Xmin / 10) * 10 + 10)
+            Dim MyGSS As GraphDrawing2.GraphSettings = CPTGraphSettings(MyInfo, SCLy, Ymax, Xo, Yo, MyGS, DS, XOffset, Xmax, Xmin, XLabel)
+            Dim Xtemp As Integer = MyGSS.CustomPosition.X
+            DrawXAxis(g, Xtemp, MyGSS.CustomPosition.Y - 40, MyGSS, MyFontTitle, MyFont)
+            Dim SY(SX.GetUpperBound(0)) As Double
+            For i = 0 To SX.GetUpperBound(0)
+                SY(i) = Ymax - LogPoints(i).EndDepth
+            Next
+            Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, DrawResultsSettings(35), MyGSS.XScale, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
+L0:
+        End Sub
+
         Public Function FindIndexAtDepth(ByRef depth As Double) As Integer
 
             Dim returnVal As Integer = -1
