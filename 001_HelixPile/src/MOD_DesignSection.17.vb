@@ -63,8 +63,8 @@ Partial Module MOD_DesignSection
         End If
 
         'write design sections --> borings--> LOAD Test Records 
-        Call MOD_3D_Project.DesignSections(0).WriteAllLoadTestrecordsToXML(x)
-        Call MOD_3D_Project.DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x)
+        Call MOD_3D_Project.DesignSections(0).WriteAllLoadTestrecordsToXML(x, MOD_3D_Project.Project3D)
+        Call MOD_3D_Project.DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x, MOD_3D_Project.Project3D)
         Dim tfp As New MOD_Helical.TorqueFactorProfile
         Call tfp.WriteInstallationFactorsToXML(x, TorqueInstallationProfiles, "TorqueInstallationFactors")
         Call CodeTables.PileHandler.WriteToXML(x, "PlateInstallationDisturbance")
@@ -240,12 +240,12 @@ line22:
                     Case "LoadTestRecords"
 
                         xL = xe.ChildNodes(i)
-                        MOD_3D_Project.DesignSections(0).ReadAllLoadTestRecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllLoadTestRecords(xL, MOD_3D_Project.Project3D)
 
                     Case "LateralLoadTestRecords"
 
                         xL = xe.ChildNodes(i)
-                        MOD_3D_Project.DesignSections(0).ReadAllLateralLoadTestRecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllLateralLoadTestRecords(xL, MOD_3D_Project.Project3D)
 
                     Case "TorqueInstallationFactors"
 

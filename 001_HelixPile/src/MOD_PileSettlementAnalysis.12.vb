@@ -295,6 +295,20 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function setSoilDisplacedVolumeV(ByRef STRP, ByRef index, isPlugged, ByRef ProjectInfo)
             Return Nothing
         End Function
+        Public Function setSoilDisplacedVolumeVNH(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, isPlugged As Boolean, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
+            Dim y As Double = StressPointDistanceFromStart(i, SP)
+            Dim j As Integer
+            Dim iL1 As Integer
+
+            For iL1 = 1 To HP.Li.Count
+                If HP.Li(iL1 - 1).isWithIn(y) Then
+                    j = iL1 - 1
+                    Exit For
+                End If
+            Next
+
+            Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getVolume(isPlugged)
+        End Function
 
 
         Public Function setOmegaNH(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)

@@ -6,6 +6,16 @@ Imports HelixPile.MOD_PileFins
 Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
+        ' Helical_Pile.PileInstallMethod codes of the grouted and concreted installs the O'Neill-Reese
+        ' side curve serves: the drilled pile (1) and the augered CFA pile (5), as
+        ' GetPileTypeDescription names them.
+        Private NotInheritable Class MOD_Structure
+            Public Enum PileInstallationMethods As Integer
+                Drilled_Grout = PileInstallMethodType.Drilled
+                Auger_Grout = PileInstallType.Augered_grout
+                Auger_Concrete = PileInstallMethodType.Cast_in_place_pile_using_hollow_stem_auger
+            End Enum
+        End Class
         Public Sub SetPYshaftSpringsTension(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef nDIV As Integer, ByRef OptConvertUnits As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptExamineFins As Boolean)
 
             Dim PreviousPlateTraverseDist As Double = -1

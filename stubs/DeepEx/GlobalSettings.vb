@@ -5,7 +5,8 @@
 '   separator (and, as its Boolean argument, "leave the separator out"), PrN after a line break, the
 '   role WallBeta.DELIMITER_Length (2, vbCrLf) plays in the reader's repeat in WallDesign.18.vb.
 ' - oIni.oProVer / oIni.oPreProVer are the file versions the readers test, each the number its name
-'   carries, as the same repeat writes them out (If Version >= 280 ...).
+'   carries, as the same repeat writes them out (If Version >= 280 ...). oIni.ConcreteEffectIDefault is
+'   the value a wall read from a file older than version 298 takes (24.0, as that repeat sets it).
 ' - N0, N1, N2, N3, N16, N100 and N180 are the numbers their names say; qNAN is the quiet
 '   not-a-number (Double.NaN) a result that an element does not have is given.
 
@@ -16,6 +17,7 @@ Namespace Global.DeepEx
         Public Const PrN As Integer = 2
 
         Public Class oIni
+            Public Const ConcreteEffectIDefault As Double = 24.0
             Public Class oProVer
                 Public Const ver15 As Double = 15
                 Public Const ver212 As Double = 212
