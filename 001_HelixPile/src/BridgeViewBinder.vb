@@ -15,7 +15,7 @@ Module BridgeViewBinder
 
 
         FRM_5.LengthBox.Text = Deck.Deck.DeckPlanGeometry.Length
-        FRM_5.CurvatureBox.Text = Math.Round(180 / (Deck.Deck.DeckPlanGeometry.RadiusCurv + melnolin.pi), 5)
+        FRM_5.CurvatureBox.Text = Math.Round(180 / (Deck.Deck.DeckPlanGeometry.RadiusCurv + DeepEx.DeepEx_Global.pi), 5)
         If Deck.Deck.DeckPlanGeometry.RadiusCurv = 0 Then
             FRM_5.CurvatureBox.Text = 0
         End If
@@ -74,7 +74,7 @@ Module BridgeViewBinder
 
         Next
 
-        Deck.addDeckPropertiesAdjustExisting(FRM_5.LengthBox.Text, 180 / (FRM_5.CurvatureBox.Text + melnolin.pi), FRM_5.ElevationBox.Text / 180, spanLengths, True) 'save updates
+        Deck.addDeckPropertiesAdjustExisting(FRM_5.LengthBox.Text, 180 / (FRM_5.CurvatureBox.Text + DeepEx.DeepEx_Global.pi), FRM_5.ElevationBox.Text / 180, spanLengths, True) 'save updates
 
         Deck.adjustPiers(spanLengths)
 

@@ -427,7 +427,7 @@ Module CodeSettings
 
                     If Rc.IsSpiral Then
                         r2 = BinaryResources.GetDouble(92)
-                        Dim s As Double = Rc.RStop(1).Bar
+                        Dim s As Double = Rc.RStop(1).Bar.Diameter
 
                     End If
 

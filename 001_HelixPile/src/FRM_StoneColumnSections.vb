@@ -64,7 +64,7 @@ Public Class FRM_StoneColumnSections
         If k < 0 Then Exit Sub
 
         Dim Ts As Integer = GeosyntheticComboBox.SelectedIndex
-        Dim Form = New FRM_Geotextiles(Ts, AppState.doNotDeleteItem, AppState.doNotDeleteItem)
+        Dim Form = New FRM_Geotextiles(Ts, UnitConversions.SelectedLoadCase, UnitConversions.SelectedLoadCase)
         If Form.GetValues = True Then
             UpdateGTlist(CountryLookup.Project3D.GeoTextiles, GeosyntheticComboBox)
             Dim I As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(L.Item(k).GeosyntheticTag, CountryLookup.Project3D.GeoTextiles)

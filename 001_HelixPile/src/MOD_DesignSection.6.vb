@@ -185,10 +185,10 @@ Partial Module MOD_DesignSection
                 ' left as is.
                 If OptionPassPileCap = True And DS(i).DeepFNDanalysisMode > 0 Then
                     If (DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0) Then
-                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.FreactionCompMax, 1)
-                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.Cap_RDES_COMP, 1)
-                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.FreactionTensMax, 1)
-                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.Cap_RDES_TENS, 1)
+                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.MaxCapacity, 1)
+                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.MaxSlabStress, 1)
+                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.MinCapacity, 1)
+                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.MinSlabStress, 1)
                     End If
                 End If
                 s(8, ii) = Math.Round(MyPile.Lfix + MyPile.Lfree, 3)

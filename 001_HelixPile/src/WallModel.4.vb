@@ -351,7 +351,7 @@ Partial Friend Module WallModel
                         LagThick = T_secDX.TimberLaggings(WallData.LagIndex_Timber).Thickness * T_secDX.GeneralInfo.x
                     ElseIf WallData.LagType = 1 Then
                         LagThick = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).Section.Height * T_secDX.GeneralInfo.x
-                        LagConcN = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).ntc
+                        LagConcN = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).Depth
                     End If
                     XX1 = xs + netTL * Math.Cos(AngleRad) + (WallData.Beam.D - WallData.Beam.tf) * ModelScale / PlotScale
                     Lc = WallData.S - WallData.Beam.tw * 2 * ModelScale / PlotScale
