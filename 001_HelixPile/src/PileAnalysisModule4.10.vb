@@ -144,7 +144,7 @@ Partial Module PileAnalysisModule4
 
             Dim ClearDistance, ClearDistanceDefault, PerpendicularDistance As Double
             Dim CalcAttackingFlow As Boolean
-            ClearDistanceDefault = Piles.GetDiameterBasic(0, _project, ds.ExtraSettings, ds.NonHelicalSections)
+            ClearDistanceDefault = Piles.GetDiameterBasic(0, _project)
             ClearDistance = 999
             CalcAttackingFlow = False
 

@@ -107,9 +107,9 @@ Partial Module PileAnalysisModule4
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
                         L_i = Piles(k).Element.MyPile.Lfree + Piles(k).Element.MyPile.Lfix
-                        s = L_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        s = L_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef)
                         Dim r_i = Math.Sqrt((RefPile.X - Piles(k).Element.MyPile.X) ^ 2 + (RefPile.Y - Piles(k).Element.MyPile.Y) ^ 2)
-                        sfig = r_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        sfig = r_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef)
                         Lj = Math.Max(RefPile.Z - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
 
                         dj = RefPile.X
@@ -176,8 +176,8 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                        ByRef oP As CountryLookup.ProjectModel) As Double
             Dim Ai, An, x, du, dn As Double
-            Ai = PileThis.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
-            An = PileThat.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            Ai = PileThis.GetDiameterBasic(0, SoilDef) * 4.0
+            An = PileThat.GetDiameterBasic(0, SoilDef) * 4.0
             x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.X, PileThis.Y, PileThat.X, PileThat.Y)
 
             If x = 0.0 Then
@@ -194,14 +194,14 @@ Partial Module PileAnalysisModule4
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
             If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.MyPile.Li.Count - 1
-            Dim Ai = PileThis.Element.MyPile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            Dim Ai = PileThis.Element.MyPile.GetDiameterBasic(i_, SoilDef) * 4.0
             If Not PileThis.Element.IsHelical Then
                 If PileThis.Element.MyPile.UseBelledCaisson Then
                     Ai = PileThis.Element.MyPile.BelledDiam
                 End If
             End If
             If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.MyPile.Li.Count - 1
-            Dim An = PileThat.Element.MyPile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            Dim An = PileThat.Element.MyPile.GetDiameterBasic(i_, SoilDef) * 4.0
             If Not PileThat.Element.IsHelical Then
                 If PileThat.Element.MyPile.UseBelledCaisson Then
                     An = PileThat.Element.MyPile.BelledDiam
@@ -463,7 +463,7 @@ Partial Module PileAnalysisModule4
             SoilCodeDefaults.Reset_SoilCode(oilopro)
             Dim il As Integer = -1
             For Each Pile In ActiveFooting.Piles
-                d1 = Pile.Element.MyPile.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
+                d1 = Pile.Element.MyPile.GetDiameterBasic(0, Dates.GeneralInfo) * 0.2
                 boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
                 il += 1
                 arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))

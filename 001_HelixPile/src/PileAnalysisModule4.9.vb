@@ -146,7 +146,7 @@ Partial Module PileAnalysisModule4
                     Dim ys(BinaryResources.GetInt(15) - 1) As Double
                     Dim other As MOD_Helical.Helical_Pile = piles(i).Element.MyPile
                     Dim diameter, zoneLength As Double
-                    diameter = other.GetDiameterBasic(BinaryResources.GetInt(1), info, project.ExtraSettings, project.NonHelicalSections)
+                    diameter = other.GetDiameterBasic(BinaryResources.GetInt(1), info)
                     zoneLength = BinaryResources.GetDouble(195)
                     xs(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
                     xs(BinaryResources.GetInt(0)) = zoneLength * diameter
