@@ -280,5 +280,11 @@ Partial Module PileAnalysisModule4
 
             Return totalTorque
         End Function
+
+        ' The pile's unbraced length above the ground surface at a stage, as PileAnalysisCalculator computes it
+        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+            Dim calculator As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            calculator.DetermineIntersectionpointOfPileWithSurface(DS, MyN, SP, RES)
+        End Sub
     End Class
 End Module

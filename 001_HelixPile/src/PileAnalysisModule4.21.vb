@@ -2,8 +2,8 @@ Partial Module PileAnalysisModule4
     Partial Class PileAnalyzer
 
         Public Sub AdjustDesignShearForNonRedundantPiles(ByRef stage As Integer, ByRef points As MOD_HelicalPileResults.StressPoint, ByRef pile As MOD_Helical.Helical_Pile, ByRef codes As SoilCodeDefaults.SoilCodeSet, ByRef report As FormulaFormatting.FractionBuilder)
-            If pile.IsNotRedundant AndAlso codes.Cases(BinaryResources.GetInt(1)).class_NotForRedundantPiles Then
-                Dim FactorGEOstatic_d_FBDs As Double = codes.Cases(BinaryResources.GetInt(1)).FactorGEOstatic_d_FBDs
+            If pile.IsNotRedundant AndAlso codes.Cases(BinaryResources.GetInt(1)).HasAdditionalPHIforNonRedundantPiles Then
+                Dim FactorGEOstatic_d_FBDs As Double = codes.Cases(BinaryResources.GetInt(1)).PHI_NON_REDUNDANT_PILES
                 With report
                     .Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60738), Math.Round(FactorGEOstatic_d_FBDs, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60670))
                 End With

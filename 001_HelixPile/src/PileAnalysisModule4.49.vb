@@ -309,7 +309,7 @@ Partial Module PileAnalysisModule4
 
             'Creation of the pile tcl model for the current stage
 
-            Dim TclFilePile As String = UnitConversions.TclFilePath
+            Dim TclFilePile As String = ModMain.OpenSeesDIR
 
 
             Dim filename As String = OpenSeesModelName

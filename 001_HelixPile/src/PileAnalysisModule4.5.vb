@@ -46,7 +46,7 @@ Partial Friend Module PileAnalysisModule4
                 Call pro.Return_TempUserCode(Stage, UserCodeIndex, LoadsList1) 'add user defined load combination
 
                 If Sim.IsNotRedundant Then
-                    If LoadsList1.Cases(BinaryResources.GetInt(1)).Enabled Then
+                    If LoadsList1.Cases(BinaryResources.GetInt(1)).HasAdditionalPHIforNonRedundantPiles Then
                         lg.Add_SimpleText("Case B:")
                         lg.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, "Resistance Factor", CStr(Math.Round(LoadsList1.Cases(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(2))), "for shaft capacity")
 

@@ -249,11 +249,11 @@ Partial Module PileAnalysisModule4
             For i = 0 To countXI
                 Dim Interaction As Double = 1.0
                 Select Case ActiveFooting.VerticalGroupMode
-                    Case FootingProperties.enumGroupMode.Lines_ConsiderPileBearing
+                    Case MOD_PileSettlementAnalysis.FootingGroupMode.Group_using_Z
                         Interaction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ActiveFooting, i, ActiveBId, SoilDef, oP)
-                    Case FootingProperties.enumGroupMode.NoConsideration
-                        Interaction = ActiveFooting.Piles(i).PyGroup.GroupFactor
-                    Case FootingProperties.enumGroupMode.Lines_ConsiderPilePOULOS
+                    Case MOD_PileSettlementAnalysis.FootingGroupMode.User_defined_py_pz
+                        Interaction = ActiveFooting.Piles(i).PyGroup.ThirdFactor
+                    Case MOD_PileSettlementAnalysis.FootingGroupMode.Poulos_elastic_theory
                         Interaction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ActiveFooting, i, ActiveBId, SoilDef, Boring, Layers, oP)
                 End Select
                 R.Add(Interaction)
