@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
 
                 Dim Hr = ht
 
-                If Pp.ProjectInfo.UnitSystem = UNITS_SI Then
+                If Pp.ProjectInfo.UnitSystem = SegmentalJointTools.eUnitSystem.SI Then
                     Hr *= INC_2_CM
                     bft *= INC_2_CM
                     df *= INC_2_CM
@@ -195,7 +195,7 @@ Partial Module PileAnalysisModule4
 
             Dim L = c.D_Shaft(0) * INC_2_MM * f.Span
 
-            If B.GeneralInfo.PlugDepthMode = PileAnalysisModule3.PileAnalysisSettings.PlugDepthOption1 Then
+            If B.GeneralInfo.PlugDepthMode = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.PlugDepthMode_User Then
                 L = B.GeneralInfo.PlugDepthUser
             End If
 
