@@ -475,12 +475,12 @@ Partial Public Class DesignSection
             ' its last value, which is True once the simple or FEM pile analysis has finished.
             On Error GoTo ERROR_eval
             IsCalculated = False
-            Me.PassFromLinkedDesignSection(DSindex)
+            Me.PassFromLinkedDesignSection(DSindex, P3)
 
             ' -1 marks that no SPT records exist; otherwise the stored index is kept.
-            If P3.SPT_Records Is Nothing Then
+            If P3.SptRecords Is Nothing Then
                 Me.SPTindex = -1
-            ElseIf P3.SPT_Records.Count <= 0 Then
+            ElseIf P3.SptRecords.Count <= 0 Then
                 Me.SPTindex = -1
             End If
 
@@ -652,7 +652,7 @@ Partial Public Class DesignSection
 
                     'set piles to helicals
                     For i = 0 To Me.Footings(0).Piles.Count - 1
-                        Dim temp As Boolean = Me.Footings(0).Piles(i).MyPile.IsHelical
+                        Dim temp As Boolean = Me.Footings(0).Piles(i).Element.IsHelical
                     Next
 
 
@@ -680,7 +680,7 @@ Partial Public Class DesignSection
                         analysisCalculator.Set3DgraphCapResults(PC)
                         analysisCalculator.SummarizeCriticalLateralPileResultsFooting(PC)
 
-                        analysisCalculator.SetCriticalSummaryResults(PC.RES.Axial, PC.CapMeshResults)
+                        analysisCalculator.SetCriticalSummaryResults(PC.RES.Axial, PC.PileSprings)
 
 
                     Next
@@ -712,8 +712,8 @@ Partial Public Class DesignSection
                         Me.SetFootingStripGlobal(DSindex, P3)
                         For Each PC In Me.Footings
                             ' These are cleared so repeated runs do not append stage results.
-                            PC.PunchingResults.TopResults.Clear()
-                            PC.PunchingResults.BottomResults.Clear()
+                            PC.PunchingShearData.TopResults.Clear()
+                            PC.PunchingShearData.BottomResults.Clear()
                             MOD_SlabStripGenerator.SlabStripGenerator.CalculatePunchingZones(PC, Me)
                         Next
                         ' Punching zones are computed for all footings before any capacities are
@@ -735,7 +735,7 @@ Partial Public Class DesignSection
                     ' runs once.
                     Me.Bridge.PerformStaticAnalysis(i, Me, DSindex, TempSoils, ModMain.OpenSeesDIR.Substring(0, ModMain.OpenSeesDIR.Length - 1))
                 Next
-                Me.Bridge.Model.design(Me, analysisCalculator)
+                Me.Bridge.Model.design(Me, New PileAnalysisModule4.PileAnalyzer)
 
             End If
 
@@ -760,8 +760,8 @@ ERROR_eval:
             systematicFEMmodel = New systematicFEMmodel3D
             ' The box's y extent is centred on the first footing and is as wide as the x extent,
             ' so the plan is square. For example, Left 0, Right 20 and y 5 give y from -5 to 15.
-            Dim y1 As Double = Footings(0).y - (ProjectInfo.Right - ProjectInfo.Left) / 2
-            Dim y2 As Double = Footings(0).y + (ProjectInfo.Right - ProjectInfo.Left) / 2
+            Dim y1 As Double = Footings(0).CenterY - (ProjectInfo.Right - ProjectInfo.Left) / 2
+            Dim y2 As Double = Footings(0).CenterY + (ProjectInfo.Right - ProjectInfo.Left) / 2
 
             systematicFEMmodel.addBoxDimensions(ProjectInfo.Left, y1, ProjectInfo.Bottom, ProjectInfo.Right, y2)
             systematicFEMmodel.DS = Me
