@@ -123,7 +123,7 @@ Partial Friend Module ReportModule
                             Dim owner As String = InfoRectangles.infoRectOwner()
                             Dim version As String = InfoRectangles.infoRectVersion()
                             Dim dateText As String = Date.Now.ToShortDateString()
-                            r.addImage(BinaryResources.GetInt(1), InfoRectangles.insertInfoRectangle(bBit, title, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, owner, version, header, dateText))
+                            r.addImage(BinaryResources.GetInt(1), Reports.Utils.insertInfoRectangle(bBit, title, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, owner, version, header, dateText))
                         Else
                             r.addImage(BinaryResources.GetInt(1), bBit)
                         End If

@@ -134,7 +134,7 @@ Partial Module ReportModule
                         UnitConversions.HasWater = prevArrowsDraw
 
                         If ReportModule.FirstStartupFlag Then
-                            RepBuilder.addImage(BinaryResources.GetInt(1), InfoRectangles.insertInfoRectangle(bp, TextDecoder.Decode("", 57530) & cur_sect & TextDecoder.Decode("", 63685) & CountryLookup.DesignSections(cur_sect).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), TowerName, System.DateTime.Now.ToShortDateString, TextBlocks.getImage(TextDecoder.Decode("", 62053), TextDecoder.Decode("", 63467))))
+                            RepBuilder.addImage(BinaryResources.GetInt(1), Reports.Utils.insertInfoRectangle(bp, TextDecoder.Decode("", 57530) & cur_sect & TextDecoder.Decode("", 63685) & CountryLookup.DesignSections(cur_sect).Stages(k).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, InfoRectangles.infoRectOwner(), InfoRectangles.infoRectVersion(), TowerName, System.DateTime.Now.ToShortDateString, TextBlocks.getImage(TextDecoder.Decode("", 62053), TextDecoder.Decode("", 63467))))
                         Else
                             RepBuilder.addImage(BinaryResources.GetInt(1), bp)
                         End If

@@ -227,7 +227,7 @@ Partial Module SteelBeamXml
                 increasingIndex = increasingIndex + 1
                 line = LineInput(fileNum)
                 If increasingIndex >= 3 Then
-                    Call UnitConversions.Smart_DecimalStringReplace(line)
+                    Call UnitConversions.Smart_DecimalStringReplace(line, ",")
                     lineParsed = line.Split(vbTab)
                     If lineParsed.GetUpperBound(0) > 15 Then
 

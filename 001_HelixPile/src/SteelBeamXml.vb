@@ -17,6 +17,11 @@ Partial Friend Module SteelBeamXml
     Public Const ZERO_TOLERANCE As Double = 0.0000001
 
     Public IsFileBusy As Boolean
+    ' The steel beam database files (in ProjectFolder) that UpdateBeamListFromDataBase reads: the
+    ' standard one, and for standard 1 in transient (seismic) mode the seismic one, as the array
+    ' reader above picks them.
+    Public Const DernierAxcelFichrierCréé As String = "NonSeismicSteelBeamDatabase.STDX"
+    Public Const DernierAxcelFichrierCréé_TRANSIENT As String = "SeismicSteelBeamDatabase.STDX"
 
     Sub UpdateBeamListFromDataBase_ARRAY_WithBeamCheckAndKLR(ByRef BeamDES() As String, ByRef dblBeamD() As Double, ByRef dblBeamW() As Double, ByRef dblBeamSxx() As Double,
                                             ByRef BeamStandard() As Integer, ByRef TargetStandard As Integer,
