@@ -195,7 +195,7 @@ Partial Module SteelBeamXml
         End Select
 
         '  Additional section properties
-        n.Add_SimpleEqual(TextDecoder.Decode("", 61091), TextDecoder.Decode("", 62080), Math.Round(m.Area2, e.Alignment), e.Panel)
+        n.Add_SimpleEqual(TextDecoder.Decode("", 61091), TextDecoder.Decode("", 62080), Math.Round(m.A, e.Alignment), e.Panel)
 
         If m_CR Then
             n.Add_SimpleEqual(TextDecoder.Decode("", 58365), TextDecoder.Decode("", 60781), Math.Round(m.Sxx, e.Decimals), e.Pattern)
