@@ -268,7 +268,7 @@ Partial Friend Module FemPileAnalysis
             If RESULT.Points.Count > BinaryResources.GetInt(3) Then
                 Dim E_MEASURE As Double = CountryLookup.Project3D.Steel(BinaryResources.GetInt(1)).E
 
-                Dim CONCG = PageCache.Entry.ReturnFromTag(PR.Pipes, Interval.UtilitySectionTag)
+                Dim CONCG = PageCache.Entry.ReturnFromTag(PR.PageEntries, Interval.UtilitySectionTag)
                 Dim secttype = BinaryResources.GetInt(1)
                 If Not CONCG Is Nothing Then
                     E_MEASURE = CONCG.Section.E

@@ -377,7 +377,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' emitted only when node ii carries a wave or flow value.
             For ii As Integer = 1 To STRP.uWaveX.GetUpperBound(0)
                 Dim myTLoad As New Loads.StagedLoad
-                myTLoad.Type = MOD_ReviewTrials.LoadTypes.Wave
+                myTLoad.Type = PileAnalysisModule4.ES_DistributedLoadType.trapezoidal
                 ' The stages are reset before stage MyN is set. With IsSameAllStages False, only
                 ' MyN carries these intensities.
                 myTLoad.ResetStages(DS.GetNumberOfStages)
