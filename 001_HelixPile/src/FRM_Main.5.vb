@@ -93,6 +93,27 @@ Partial Public Class FRM_Main
 
     End Sub
 
+    Private Sub Update_DesignSectionElegantResults(ByRef ListView As System.Windows.Forms.ListView, ByRef DesignSections() As SummaryTableBuilder.DesignSection)
+        'the result columns of the rows Update_DesignSectionElegant wrote, refreshed in place
+        For i As Integer = 0 To Math.Min(DesignSections.GetUpperBound(0), ListView.Items.Count - 1)
+            Dim LVitem As ListViewItem = ListView.Items(i)
+            If LVitem.SubItems.Count < 17 Then Continue For
+            If DesignSections(i).IsCalculated Then
+                LVitem.SubItems(1).Text = Round(DesignSections(i).BaseLevel, 1)
+                LVitem.SubItems(3).Text = Round(DesignSections(i).CriticalPullGeo, 1)
+                LVitem.SubItems(2).Text = Round(DesignSections(i).CriticalOverhang, 1)
+                LVitem.SubItems(15).Text = Round(DesignSections(i).CriticalUplift, 1)
+                LVitem.SubItems(16).Text = Round(DesignSections(i).MaxDemand, 2)
+            Else
+                LVitem.SubItems(1).Text = "---"
+                LVitem.SubItems(3).Text = "---"
+                LVitem.SubItems(2).Text = "---"
+                LVitem.SubItems(15).Text = "---"
+                LVitem.SubItems(16).Text = "---"
+            End If
+        Next
+    End Sub
+
 
     Private Sub refreshViews()
         DesignSectionTabs.Update()

@@ -6,29 +6,29 @@ Partial Module SeismicCalculations
         Public Shared Function CALC_EQ_FX_FromAutoSearch(ByRef DesignSectionIndex As Integer, ByRef ByActiveOrPassive As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef sgv As StageListHelpers.StageSettings, ByRef SectionLinePassiveName As String, ByRef SectionLineActiveName As String, _
                                                     ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef CALCS As Boolean, ByRef sw As FormulaFormatting.FractionBuilder) As Boolean
             CALC_EQ_FX_FromAutoSearch = False
-            If sgv.FactorSettingsLeft.nsq Is Nothing Then Exit Function
+            If sgv.FactorSettingsLeft.Candidates Is Nothing Then Exit Function
             With sgv
                 sw.Add_SimpleText(TextDecoder.Decode("", 61173))
                 Dim Max_Plength As Double
                 Dim lastdz As Integer
                 If .EQ_Hexc Then
                     Dim InitialElev As Double = .ReturnSideElev(-ByActiveOrPassive)
-                    For i As Integer = 0 To .FactorSettingsLeft.nsq.GetUpperBound(0)
-                        If .FactorSettingsLeft.nsq(i).nsh.Y <= InitialElev Then
+                    For i As Integer = 0 To .FactorSettingsLeft.Candidates.GetUpperBound(0)
+                        If .FactorSettingsLeft.Candidates(i).ReferencePoint.Y <= InitialElev Then
                             lastdz = i
                             Exit For
                         End If
                     Next
                     If lastdz = 0 Then
                         Dim ViewElev = .ReturnSideElev(ByActiveOrPassive)
-                        Max_Plength = .FactorSettingsLeft.nsq(lastdz).k * (ViewElev - InitialElev) / (ViewElev - .FactorSettingsLeft.nsq(lastdz).nsh.Y)
+                        Max_Plength = .FactorSettingsLeft.Candidates(lastdz).BestForce * (ViewElev - InitialElev) / (ViewElev - .FactorSettingsLeft.Candidates(lastdz).ReferencePoint.Y)
                     Else
-                        Max_Plength = GeometryHelpers.Find_VALinBetweenX(InitialElev, .FactorSettingsLeft.nsq(lastdz).nsh.Y, .FactorSettingsLeft.nsq(lastdz).k, .FactorSettingsLeft.nsq(lastdz - 1).nsh.Y, .FactorSettingsLeft.nsq(lastdz - 1).k)
+                        Max_Plength = GeometryHelpers.Find_VALinBetweenX(InitialElev, .FactorSettingsLeft.Candidates(lastdz).ReferencePoint.Y, .FactorSettingsLeft.Candidates(lastdz).BestForce, .FactorSettingsLeft.Candidates(lastdz - 1).ReferencePoint.Y, .FactorSettingsLeft.Candidates(lastdz - 1).BestForce)
                     End If
 
                 Else
-                    For i As Integer = 0 To .FactorSettingsLeft.nsq.GetUpperBound(0)
-                        Max_Plength = Max(Max_Plength, .FactorSettingsLeft.nsq(i).k)
+                    For i As Integer = 0 To .FactorSettingsLeft.Candidates.GetUpperBound(0)
+                        Max_Plength = Max(Max_Plength, .FactorSettingsLeft.Candidates(i).BestForce)
                     Next
                 End If
                 Dim BI As Integer = WallDesign.Find_iAtEL(Uw, .WallBottomActive)

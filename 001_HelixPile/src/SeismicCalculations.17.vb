@@ -255,7 +255,7 @@ Partial Module SeismicCalculations
                     DeadWeight_Wall = Wall.CombinedSheet.Area * SteelDensity * Wall.S / Area12
                 Case enuWallType.MyBoxSheetWall
 
-                    DeadWeight_Wall = Wall.MyBoxSheet.nsz.A * SteelDensity * Wall.S / Area12
+                    DeadWeight_Wall = Wall.MyBoxSheet.Primary.Area * SteelDensity * Wall.S / Area12
                 Case enuWallType.Timber_Palanqui
                     DeadWeight_Wall = Wall.Width * Wall.S * TimberDensity
                 Case enuWallType.Screw_and_Bladed_Pile

@@ -68,7 +68,7 @@ Partial Module SeismicCalculations
             Dim IsNotCons As Boolean
             For SE = 0 To LastN
                 If Col.sve(SE, cLSNo) >= 0.0# Then
-                    B = Col.Unit_W(SE)
+                    B = Col.an(SE)
                     VSigma = Col.sve(SE, cLSNo)
                     Select Case CurStage
                         Case -1

@@ -321,8 +321,8 @@ Partial Module SlopeStability
         ElseIf wa.WallType = 9 Then
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 63464)
             Emat1 = Math.Round(wa.Esteel, BinaryResources.GetInt(2)) & strE
-            Emat2 = Math.Round(wa.MyBoxSheet.Section.Ixx, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Primer & TextDecoder.Decode("", 62569) & r.Panel & TextDecoder.Decode("", 61406) & wa.S & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 61736) & Math.Round(wa.MyBoxSheet.Section.Ixx * wa.S, BinaryResources.GetInt(2)) & strI
-            Es = wa.MyBoxSheet.Section.Ixx * wa.Esteel * wa.S * h2
+            Emat2 = Math.Round(wa.MyBoxSheet.Primary.Ixx, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Primer & TextDecoder.Decode("", 62569) & r.Panel & TextDecoder.Decode("", 61406) & wa.S & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 61736) & Math.Round(wa.MyBoxSheet.Primary.Ixx * wa.S, BinaryResources.GetInt(2)) & strI
+            Es = wa.MyBoxSheet.Primary.Ixx * wa.Esteel * wa.S * h2
         ElseIf wa.WallType = 10 Then
             If wa.WallTypeClassIndex = BinaryResources.GetInt(174) Then
                 Emat1 = Math.Round(gi.Steel(wa.SteelMatIndex).E, BinaryResources.GetInt(2)) & strE

@@ -77,6 +77,25 @@ RecheckWall:
         Return ReturnValue
     End Function
 
+    Public Function InsertSurface_PointsPT(ByRef XUniverse() As Double, ByRef YUniverse() As Double,
+                                           ByRef ZUniverse() As Double, ByRef MyMesh As SlopeSearchSettings,
+                                           ByVal XtSoilProfile As Double, ByVal YtSoilProfile As Double,
+                                           ByVal Angle As Double, ByVal ln As Integer, ByRef XSection As SummaryTableBuilder.DesignSection,
+                                           ByVal analysis_2D As Boolean, ByRef Truss As Boolean,
+                                           ByRef AddpointsForCustomSoilLayers As Boolean, ByRef wc_X As Double,
+                                           ByRef wc_Y As Double, ByRef SurfacePoints() As GraphDrawing2.DataPoint,
+                                           ByVal IsRightSide As Boolean, ByVal IsInverted As Boolean) As Boolean
+        'To insert the crossings of a wall surface (a polyline of points) into the universe, segment by segment
+        Dim i As Integer, ReturnValue As Boolean
+        If SurfacePoints Is Nothing Then Return False
+        If SurfacePoints.GetUpperBound(0) < 1 Then Return False
+        For i = 0 To SurfacePoints.GetUpperBound(0) - 1
+            If InsertPointsForLine(XUniverse, YUniverse, SurfacePoints(i), SurfacePoints(i + 1)) Then ReturnValue = True
+        Next i
+        ReDim Preserve ZUniverse(XUniverse.GetUpperBound(0))
+        Return ReturnValue
+    End Function
+
     Public Function InsertPointsForSoilZonesCustomLinesEtc(ByRef XUniverse() As Double, ByRef YUniverse() As Double,
                                                            ByRef ZUniverse() As Double, ByRef xsect As SummaryTableBuilder.DesignSection,
                                                            ByRef PhaseNo As Integer, ByVal analysis_2D As Boolean,
