@@ -2,6 +2,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
     Partial Public Class Helical_Analysis_Settings
         ' Whether IntegrityTestSoilForPY warns about linear elastic soil models; the user can turn it off.
         Public AskElasticityNL As Boolean = True
+        ' Set once IntegrityTestSoilForPY has asked the question above.
+        Public AskElasticityAsked As Boolean
 
 #Region "settlement info for non-helical foundations"
         ''' <summary>

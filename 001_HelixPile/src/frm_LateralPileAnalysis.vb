@@ -1,5 +1,7 @@
 Public Class FRM_LateralPileAnalysis
     Public GetValues As Boolean
+    ' The "apply as global option" check of the head iteration; kept for the session, shown again on the next opening.
+    Private Shared UseIterationMethoForHead As Boolean
 
     Public Sub New(ByRef nDES As Integer, ByRef iST As Integer)
 

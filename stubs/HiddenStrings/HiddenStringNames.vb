@@ -284,6 +284,14 @@ Public Class ReportNotes
     Public Shared ReadOnly Property TubeSlender As String = "TubeSlender"
 End Class
 
+' The column marks between the same report lines' values (SteelDesignChecks.4), read the same way.
+Public Class ReportColumns
+    Public Shared ReadOnly Property ColumnBBOZ As String = "ColumnBBOZ"
+    Public Shared ReadOnly Property ColumnBOZ As String = "ColumnBOZ"
+    Public Shared ReadOnly Property ColumnK As String = "ColumnK"
+    Public Shared ReadOnly Property ColumnTw As String = "ColumnTw"
+End Class
+
 ' The same role under the program's own namespace: HelixPile.StringResources (which some windows
 ' name in full) reaches TextDecoder, and the report lines My.ResourcesString.* read as their names.
 Namespace HelixPile
