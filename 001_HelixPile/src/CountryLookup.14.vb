@@ -437,7 +437,7 @@ Partial Friend Module CountryLookup
             End If
 
             If StationPlanning.StationSettings.UseDefaults Then
-                Candidate3DvisibleIndexes = GenerateListOfVisibleCandidateStations(zoomedLimits, CandidatesManager)
+                Candidate3DvisibleIndexes = GenerateListOfVisibleCandidateStations(zoomedLimits, StationSettings)
             End If
         End Sub
         Public Function GenerateSettlementPTSvisible(ByRef FEM_STAGE As Integer,

@@ -148,7 +148,7 @@ Partial Public Class FormMainNew
             _support.Pile.Angle = Ang
             _support.Pile.Lfix = dL2
             _support.Pile.Lfree = dL1
-            SummaryTableBuilder.DrawSupport(g, _support, XY, proj.Geometry, off2X, off2Y, k,
+            MOD_DesignSection.DrawSupport(g, _support, XY, proj.Geometry, off2X, off2Y, k,
                            iSt, False, 0, False, 0, UnitConversions.LabelFont, proj)
         End If
     End Sub

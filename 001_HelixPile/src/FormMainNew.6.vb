@@ -8,7 +8,7 @@ Partial Public Class FormMainNew
 
     Public Sub Me_MouseEnter(sender As Object, e As EventArgs) Handles Me.MouseEnter
         SummaryTableBuilder.PrimaryLabel = TextDecoder.Decode("", 61017)
-        If DeepCommandManager.IsActive(CommandString.select_Tool) Then
+        If DeepCommandManager.IsActive(DeepCommandManager.PUSH_SELECT) Then
             Cursor.Current = Cursors.IBeam
             Cursor.Show()
             Cursor.Current = Cursors.IBeam
@@ -27,7 +27,7 @@ Partial Public Class FormMainNew
         Dim iDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, iDS)
         SummaryTableBuilder.PrimaryLabel = TextDecoder.Decode("", 63269)
         Dim relink As Boolean
-        If DeepCommandManager.IsActive(CommandString.select_Tool) Then
+        If DeepCommandManager.IsActive(DeepCommandManager.PUSH_SELECT) Then
             Try
                 str = "Find nearest point " & vbCr & vbCr
                 str = str & "OK for change, Cancel for undo"
