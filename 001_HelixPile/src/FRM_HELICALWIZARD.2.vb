@@ -400,4 +400,11 @@ Partial Public Class FRM_HelicalWizard
         LaunchHelicalEdit()
     End Sub
 
+    ' The shaft codes for which the square shaft option is shown: the two square codes of
+    ' Helical_Anchor.SectionType that the square shaft and pipe buttons set and clear.
+    Private Enum SteelSectionTypes
+        Pipe_Single_Helix = MOD_Helical.Helical_Anchor.SectionType_SS
+        Pipe_Single_Helix_Tapered = MOD_Helical.Helical_Anchor.SectionType_HollowSquare
+    End Enum
+
 End Class

@@ -133,4 +133,20 @@ Partial Public Class FRM_HelicalAnalysisSettings
         ForceUnitLabel.Text = info.Panel
         DiameterUnitLabel.Text = info.Finish
     End Sub
+    ' One row per pile acceptance criterion: its name, then the terms the criteria editor
+    ' (FRM_PileCriteria) shows in the same order: A, Bp, Bs, El and whether it is active.
+    Private Sub Update_PileAcceptanceCriteria(ByRef a As ListView, ByRef b() As FailureCriteria.CriterionSettings)
+        a.Items.Clear()
+        If b Is Nothing Then Exit Sub
+        For i As Integer = 0 To b.GetUpperBound(0)
+            Dim item As New ListViewItem(b(i).Name)
+            item.SubItems.Add(CStr(b(i).InterceptTerm))
+            item.SubItems.Add(CStr(b(i).FirstCoefficient))
+            item.SubItems.Add(CStr(b(i).SecondCoefficient))
+            item.SubItems.Add(CStr(b(i).Modulus))
+            item.SubItems.Add(CStr(b(i).IsActive))
+            a.Items.Add(item)
+        Next
+    End Sub
+
 End Class

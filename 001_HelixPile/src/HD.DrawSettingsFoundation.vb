@@ -1805,14 +1805,14 @@ Err_:
                     Next
                 Case 1
                     For j = 0 To Max
-                        VAL1(j) = W.[as](j)
-                        VAL2(j) = W.[as](j)
+                        VAL1(j) = W.uFlowY(j)
+                        VAL2(j) = W.uFlowY(j)
                     Next
                 Case 2
                     For j = 0 To Max
                         ' The resultant is never negative, so the combined flow load is drawn on
                         ' one side only.
-                        VAL1(j) = Math.Sqrt((W.uFlowX(j) ^ 2 + W.[as](j) ^ 2))
+                        VAL1(j) = Math.Sqrt((W.uFlowX(j) ^ 2 + W.uFlowY(j) ^ 2))
                         VAL2(j) = VAL1(j)
                     Next
             End Select
