@@ -247,7 +247,7 @@ Public DeepCommandCenter As New DeepCommandCenters
             Next
 
             'Adjust the surface surcharge points
-            Call MOD_DesignSection.AdjustSurfaceSurcharge(MySUR(i), DS.Stages, DS)
+            Call SummaryTableBuilder.AdjustSurfaceSurcharge(MySUR(i), DS.Stages, DS)
 
             ' Runs after the points are adjusted and after all stages have been cleared to
             ' inactive.

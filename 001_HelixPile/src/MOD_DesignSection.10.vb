@@ -420,7 +420,7 @@ Partial Module MOD_DesignSection
             ' stage.
             If DS.Stages(MyN).UseReferenceFactors And MyDrawMyResults(14) Then  'Draw Seepage
                 Try
-                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).ReferenceFactors, MyG, DS.Geometry, Xo, Zo)
+                    FlowBoundaryHelpers.DrawGroundWaterGrid(g, DS.Stages(MyN).ReferenceFactors, MyG, DS.Geometry, Xo, Zo)
                 Catch ex As Exception
 
                 End Try
@@ -434,7 +434,7 @@ Partial Module MOD_DesignSection
         End Try
 
         Try
-            DrawSurcharges(g, DS.Surcharges, DS.Stages, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale_Base, DS, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
+            SummaryTableBuilder.DrawSurcharges(g, DS.Surcharges, DS.Stages, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale_Base, DS, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
         Catch ex As Exception
 
         End Try

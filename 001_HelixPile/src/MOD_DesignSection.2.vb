@@ -113,11 +113,12 @@ Partial Module MOD_DesignSection
                     Next
                 End If
 
-                ReDim Preserve DS2.Stages(NStages)
+                If DS2.Walls(0).Stages.Count > NStages + 1 Then DS2.Walls(0).Stages.RemoveRange(NStages + 1, DS2.Walls(0).Stages.Count - NStages - 1)
+                If DS2.Walls(0).Stages.Count < NStages + 1 Then DS2.Walls(0).Stages.AddRange(New StageListHelpers.StageSettings(NStages - DS2.Walls(0).Stages.Count) {})
                 If n2b >= 0 Then
                     n1 = Math.Min(n2b, NStages)
                     For i = 0 To n1
-                        If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New StageListHelpers.StageSettings
+                        If DS2.Stages(i) Is Nothing Then DS2.Walls(0).Stages(i) = New StageListHelpers.StageSettings
                         DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
                         DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
                         DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
@@ -136,12 +137,13 @@ Partial Module MOD_DesignSection
             Else
                 ' When soil code options are copied, every existing target stage is discarded and
                 ' rebuilt from the source below.
-                ReDim DS2.Stages(NStages)
+                DS2.Walls(0).Stages.Clear()
+                DS2.Walls(0).Stages.AddRange(New StageListHelpers.StageSettings(NStages) {})
                 ' delete ALL existing stages
             End If
 
             For i = 0 To NStages
-                If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New StageListHelpers.StageSettings
+                If DS2.Stages(i) Is Nothing Then DS2.Walls(0).Stages(i) = New StageListHelpers.StageSettings
                 Try
                     DS2.Stages(i).Name = DS1.Stages(i).Name
                 Catch ex As Exception
@@ -271,7 +273,7 @@ Partial Module MOD_DesignSection
         ' Surcharges on the wall are not drawn here.
         For i = 0 To MySUR.Count - 1
             Try
-            If MySUR(i).IsSurface Then DrawSurfaceSurcharge(g, MySUR(i), DS.Stages, MyStage, Xo, Yo, MyG, MyI, SCLLOAD, ShowTransparentB, TranLevel, MyFont)
+            If MySUR(i).IsSurface Then SummaryTableBuilder.DrawSurfaceSurcharge(g, MySUR(i), DS.Stages, MyStage, Xo, Yo, MyG, MyI, SCLLOAD, ShowTransparentB, TranLevel, MyFont)
             If MySUR(i).IsSurface = False And MySUR(i).IsOnWall = False Then DrawSurcharge(g, MySUR(i), MyStage, Xo, Yo, MyG, MyI, SCLLOAD, ShowTransparentB, TranLevel, MyFont, Color.Red)
 
             Catch Ex As Exception

@@ -148,9 +148,9 @@ Partial Module MOD_DesignSection
                 MyL(inew).PxLoads(idot) = MyQx
                 MyL(inew).PzLoads(idot) = MyQz
                 MyL(inew).IsActive(idot) = False
-                AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
+                SummaryTableBuilder.AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
             Next idot
-            If MyL(inew).IsSurface = True Then AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
+            If MyL(inew).IsSurface = True Then SummaryTableBuilder.AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
             ' The new load is active from the current stage through the last one. Earlier stages
             ' stay inactive.
             ActivateLineLoad(MyL(inew), True, StageCur, nStages1)
@@ -199,7 +199,7 @@ Partial Module MOD_DesignSection
                 QQ.qZ2 = MyQz
                 QQ.IsActive = False
 
-            AdjustSurfaceSurcharge(NS, MOD_3D_Project.DesignSections(nSectionCur).Stages, MOD_3D_Project.DesignSections(nSectionCur))
+            SummaryTableBuilder.AdjustSurfaceSurcharge(NS, MOD_3D_Project.DesignSections(nSectionCur).Stages, MOD_3D_Project.DesignSections(nSectionCur))
         Next idot
             ' Active from the current stage through the last one. The surcharge is added to the
             ' list only after it is set up.
@@ -340,7 +340,7 @@ Partial Module MOD_DesignSection
         Try
             For j = 0 To DS.Surcharges.Count - 1
                 If DS.Surcharges(j).IsSurface Then
-                    AdjustSurfaceSurcharge(DS.Surcharges(j), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceSurcharge(DS.Surcharges(j), DS.Stages, DS)
                 End If
             Next j
         Catch ex As Exception
@@ -348,7 +348,7 @@ Partial Module MOD_DesignSection
         Try
             For iL = 0 To DS.LineLoads.Count - 1
                 If DS.LineLoads(iL).IsSurface Then
-                    AdjustSurfaceLineLoad(DS.LineLoads(iL), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceLineLoad(DS.LineLoads(iL), DS.Stages, DS)
                 End If
             Next iL
         Catch ex As Exception

@@ -127,4 +127,14 @@ Partial Module PileAnalysisModule4
         End Sub
 
     End Class
+    ' Helical_Pile.GeneralType codes under the names CalculateCapacitiesBase uses; values as the
+    ' twin capacity loop in MOD_PileSettlementAnalysis branches on them: 0 non-helical,
+    ' 1 helical, 2 stone column.
+    Public Class enums
+        Public Enum GeneralPileType
+            RemovablePile = 0
+            BasePipe = 1
+            DS = 2
+        End Enum
+    End Class
 End Module

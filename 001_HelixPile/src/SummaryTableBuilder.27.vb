@@ -448,4 +448,8 @@ Partial Module SummaryTableBuilder
 
     End Sub
 
+    ' The standard library's soil thumbnail folder, set where the start examines its folders.
+    Public Class StandardSoilThumbnail
+        Public Shared StandardSoilThumbNailDirectory As String
+    End Class
 End Module

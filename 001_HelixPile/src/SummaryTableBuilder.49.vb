@@ -309,4 +309,10 @@ Partial Friend Module SummaryTableBuilder
 #End Region
 
     End Class
+    ' Stage corrosion approach codes as this table names them; no file gives their values, so
+    ' they are numbered in the order the table lists them.
+    Public Enum CorrosionRateApproach
+        High = 0
+        Median = 1
+    End Enum
 End Module
