@@ -3,6 +3,11 @@ Partial Public Class Gr3D_Circle
     Dim D As Double
     Dim ns As Integer = 27
     Dim theta As Double
+    ' Rendering style of the extruded circle: closed, drawn as triangles (the end fans and the
+    ' side triangles that calcSection3D indexes).
+    Private Enum TypeExtrude
+        closed = GraphicsObjectInt.Trianglerendering
+    End Enum
 
     Sub New(ByRef D As Double, ByRef angle As Double, ByRef colorS As Color)
         Me.D = D

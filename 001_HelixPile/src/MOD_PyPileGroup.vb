@@ -652,7 +652,7 @@ Module MOD_PyPileGroup
             For i = 0 To slab.slabnodes.Count - 1
                 ' Plot node ids are 1-based and follow slabnodes order, which is why element node
                 ' numbers are reduced by 1 when indexing. All plot nodes lie at z = 0.
-                F.PileSprings(iST).Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                F.PileSprings(iST).Nodes.Add(New MeshNode(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
             Next
             'now we assign the perimeter
             For i = 0 To Perimeter.Count - 1
@@ -688,7 +688,7 @@ Module MOD_PyPileGroup
                 F.PileSpringGroups(iST).Add(New DeformationPlotHelpers.DeformationPlot)
                 F.PileSpringGroups(iST).Last.Nodes.Clear()
                 For i = 0 To slab.slabnodes.Count - 1
-                    F.PileSpringGroups(iST).Last.Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                    F.PileSpringGroups(iST).Last.Nodes.Add(New MeshNode(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
                 Next
                 'now we assign the perimeter
                 For i = 0 To Perimeter.Count - 1
