@@ -114,4 +114,7 @@ Public Class ConcreteRec
     ' Field separator of the element lines that the recorders print; the sister sections (ConcreteOct,
     ' ConcreteCirHollow, ElasticSection) separate the same fields with a comma.
     Private Const ConcatSep As String = ","
+    ' Geometric transformation tag of the 2D element line: the sister sections (ConcreteOct,
+    ' ConcreteCirHollow) name transformation 3 in the same place.
+    Private Const TransfTag As Integer = 3
 End Class

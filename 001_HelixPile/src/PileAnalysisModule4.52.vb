@@ -79,7 +79,7 @@ Partial Module PileAnalysisModule4
                         Dim MinFlowDepth As Double = 0.5
                         Dim Floodway As Boolean = False
                         If p.Stages(Stage).WaveSettings.Side = 2 Then q = 0.9
-                        If p.Stages(Stage).GeneralInfo.CapSettings.IsAverageGroupCap = False Then
+                        If p.Stages(Stage).GeneralInfo.LateralAssume.IgnoreWaveLoads = False Then
                             If WaveFlowPressures.MyXML Is Nothing Then
                                 WaveFlowPressures.Reset(p.GetNumberOfStages())
                             ElseIf WaveFlowPressures.MyXML.Count = 0 Then

@@ -82,7 +82,7 @@ Partial Module PileAnalysisModule4
         Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As MOD_Helical.Helical_Pile, ByRef results As MOD_HelicalPileResults.HelicalPileResults)
             For st As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
                 If pile.IsActive(st) Then
-                    If section.Stages(st).WaveSettings.DesignMethod > BinaryResources.GetInt(1) AndAlso Not section.Stages(st).WaterData.WaveData.IgnoreWaves Then
+                    If section.Stages(st).WaveSettings.DesignMethod > BinaryResources.GetInt(1) AndAlso Not section.Stages(st).GeneralInfo.LateralAssume.IgnoreWaveLoads Then
                         Dim waveResult As New DeformationPlotHelpers.PileRecord()
                         Dim tempCode As New SoilCodeDefaults.SoilCodeSet()
                         section.Return_TempUserCode(st, tempCode)

@@ -88,7 +88,7 @@ Partial Module SettlementFitting
             Dim result As List(Of EarthPressure.SoilLayer2)
             Dim useCpt As Boolean = False
             Dim useSpt As Boolean = False
-            section.Stages(stageIndex).GeneralInfo.cw = BinaryResources.GetDouble(9)
+            section.Stages(stageIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT = BinaryResources.GetDouble(9)
             If section.CPTindex >= 0 AndAlso section.Stages(stageIndex).GeneralInfo.CPT_fsSideMethod > 0 Then
                 useCpt = True
                 If section.Stages(stageIndex).GeneralInfo.IgnoreCPTsoilStrengths Then
