@@ -74,7 +74,7 @@ Partial Module PlanDrawing
             'horizontal projection of CipBeam end on the plan view
 
             lineEndPixel = (linePixel)
-            If section.BeamData.Type = enumSectionType.W Then
+            If section.BeamData.Type = PileAnalysisModule4.BeamSectionTypes.WIDE_FLANGE_SECTION Then
                 If section.BeamData.IsFlat = True Then
                     outerSize = section.BeamData.D
                     innerSize = section.BeamData.D - BinaryResources.GetDouble(11) * section.BeamData.tf
