@@ -204,6 +204,7 @@ Partial Module WallDesign
 
         Dim SUB_DATA As New WallAnalysis.WallSolver, cWall As New Wall, oldRSSW As New ProjectInfoHelper.ProjectInfo2, sGTXT As String,
         newCr As Boolean = False
+        Dim k As String = HiddenNames.k
 
         oldRSSW = RSSW
 

@@ -70,11 +70,14 @@ Namespace HelixPile
 End Namespace
 
 ' The hidden numbers that SegmentalJointTools.8 reads under names instead of by id (a start value
-' and a factor of its ring checks). They are stored in Doubles as a start value and factors of
+' and a factor of its ring checks), and DPVH3/DPVH7, the values WarningChecks.4 reports with two of
+' its warnings. They are stored in Doubles as a start value and factors of
 ' safety, not font sizes: they read 1, the neutral value, as the whole-number and double reads do.
 Public Module HiddenNumberNames
     Public ReadOnly Property singleIni As Single = 1
     Public ReadOnly Property single3 As Single = 1
+    Public ReadOnly Property DPVH3 As Double = 1
+    Public ReadOnly Property DPVH7 As Double = 1
 End Module
 
 ' Hidden numbers read by id under other names: PW and mm2gf (GeotacImporter's triaxial graph

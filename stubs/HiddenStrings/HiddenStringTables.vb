@@ -8,7 +8,7 @@
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
 ' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
-' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes), fb
+' Language (FRM_ModSupport), Ν, Μ and k (WallDesign), dk (its two callers' classes), fb
 ' (SlopeStability), phi (SoilSpringSetup.45's two methods).
 Public Module HiddenStringTables
 
@@ -858,4 +858,22 @@ Public Class HiddenNames
     Public Shared ReadOnly Property Ν As String = "Ν"
     Public Shared ReadOnly Property Μ As String = "Μ"
     Public Shared ReadOnly Property fb As String = "fb"
+    Public Shared ReadOnly Property k As String = "k"
+End Class
+
+' Named command names that FRM_MultipleSelect and FormMainNew.6 test with DeepCommandManager.IsActive,
+' and the table ascii that FEbuilding3D writes ahead of its element tags: each reads as its own name
+' (the table's entries as the table's name and the id), as the other named entries here do.
+Public Class Command_List
+    Public Shared ReadOnly Property Forces As String = "Forces"
+End Class
+
+Public Class CommandString
+    Public Shared ReadOnly Property select_Tool As String = "select_Tool"
+End Class
+
+Public Class ascii
+    Public Shared ReadOnly Property _181 As String = "ascii181"
+    Public Shared ReadOnly Property _207 As String = "ascii207"
+    Public Shared ReadOnly Property _224 As String = "ascii224"
 End Class
