@@ -721,6 +721,70 @@ L0:
 L0:
         End Sub
 
+        ''' <summary>
+        ''' Writes the sounding (its header values, then the number of log points and each log point) for FromString to read back.
+        ''' </summary>
+        Public Overloads Function ToString(ByRef Separator As String, ByRef Version As Double) As String
+            ToString = Name & Separator
+            ToString = ToString & Number_of_Samples & Separator
+            ToString = ToString & Units & Separator
+            ToString = ToString & alpha & Separator
+            ToString = ToString & CoordinateX & Separator
+            ToString = ToString & CoordinateY & Separator
+            ToString = ToString & CoordinateZ & Separator
+            ToString = ToString & Latitude & Separator
+            ToString = ToString & Longitude & Separator
+            ToString = ToString & ExplorationTypeCPT & Separator
+            ToString = ToString & Test_Depth & Separator
+            ToString = ToString & WaterDepth & Separator
+            ToString = ToString & BearingCapacityFactor & Separator
+            ToString = ToString & MaxConeResistance & Separator
+            ToString = ToString & Maxfs & Separator
+            ToString = ToString & MaxU & Separator
+            ToString = ToString & MinU & Separator
+            ToString = ToString & HasGeoReference & Separator
+            Dim n As Integer = -1
+            If LogPoints IsNot Nothing Then n = LogPoints.GetUpperBound(0)
+            ToString = ToString & n & Separator
+            For i = 0 To n
+                ToString = ToString & LogPoints(i).ToString(Separator, Version)
+            Next
+        End Function
+
+        ''' <summary>
+        ''' Reads a sounding as ToString writes it.
+        ''' </summary>
+        Public Sub FromString(ByRef Text As String, ByRef Position As Integer, ByRef Separator As String, ByRef Version As Double)
+            Name = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Number_of_Samples = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Units = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            alpha = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            CoordinateX = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            CoordinateY = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            CoordinateZ = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Latitude = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Longitude = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            ExplorationTypeCPT = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Test_Depth = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            WaterDepth = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            BearingCapacityFactor = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            MaxConeResistance = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Maxfs = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            MaxU = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            MinU = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            HasGeoReference = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            Dim n As Integer = UnitConversions.GetTextToCharNew(Text, Position, Separator)
+            If n < 0 Then
+                LogPoints = Nothing
+                Exit Sub
+            End If
+            ReDim LogPoints(n)
+            For i = 0 To n
+                LogPoints(i) = New SoilLayer2
+                LogPoints(i).FromString(Text, Position, Separator, Version)
+            Next
+        End Sub
+
         Public Function FindIndexAtDepth(ByRef depth As Double) As Integer
 
             Dim returnVal As Integer = -1
