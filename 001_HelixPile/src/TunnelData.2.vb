@@ -114,7 +114,7 @@ Partial Module TunnelData
                     Demand(0).ShearX = Math.Max(Math.Abs(st.Qi(z, i)), Math.Abs(st.Qj(z, i))) * (ConcreteSection.FlangeWidth * MC.GeneralInfo.x)
                     Demand(0).ShearY = 0
 
-                    DesForce = GetChecks(Demand, fDouble, BendingCalcAtMaterial)
+                    DesForce = BendingCalcAtMaterial.GetChecks(Demand, fDouble)
 
                     st.McapL(z, i) = Math.Abs(DesForce(0).Eccentricity) / (ConcreteSection.FlangeWidth * MC.GeneralInfo.x)
                     st.McapR(z, i) = Math.Abs(DesForce(0).SlendernessRatio) / (ConcreteSection.FlangeWidth * MC.GeneralInfo.x)

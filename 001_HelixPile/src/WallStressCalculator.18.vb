@@ -82,7 +82,7 @@ Partial Module WallStressCalculator
                                     Lenght = Supports(k).LuV / BinaryResources.GetDouble(11)
                                 End If
                                 Vslice = Lenght * SlabDesign.W_Slab(Project.Slabs(Supports(k).Index), SlabCase, ProjectInfo, Project.Concrete(Project.Slabs(Supports(k).Index).ConcMatIndex).g) / Supports(k).Spacing
-                                WxP = Lenght * Supports(k).wL(Stage) / Supports(k).Spacing
+                                WxP = Lenght * Supports(k).LiveLoads(Stage) / Supports(k).Spacing
                                 FxSupport = Supports(k).PultSTR(Stage)
                                 FxSupportP = Supports(k).PallSTR(Stage)
                                 kapparad = BinaryResources.GetDouble(466)

@@ -229,7 +229,7 @@ Public MustInherit Class baseclassDrawingUI
 
     Friend Sub toggleLayerPanel()
         If IsNothing(LayerPanel) Then
-            LayerPanel = New Global.LayerPanel(Canvas, Project.Entities.layers, 0, 0, 255, Canvas.ClientSize.Height)
+            LayerPanel = New Global.HelixPile.LayerPanel(Canvas, Project.Entities.layers, 0, 0, 255, Canvas.ClientSize.Height)
         Else
             LayerPanel.Dispose()
             LayerPanel = Nothing
