@@ -337,7 +337,7 @@ Partial Module MOD_PileSettlementAnalysis
             For s = 0 To nStages
                 F.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
                 F.PileSpringGroups.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
-                F.DeformModels.Add(New SoilmeshResults())
+                F.DeformModels.Add(New DeformationPlotHelpers.PileGraphicsData())
                 ' Inactive stages keep empty result entries and are not analyzed.
                 If F.IsActive(s) Then
                     Dim FmyAssume = New List(Of Helical_Analysis_Settings)

@@ -504,7 +504,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                                      RED_SIDE,
                                                                      RED_FRONT,
                                                                      RED_BACK,
-                                                                     MyI)
+                                                                     MyI, CountryLookup.Project3D)
 
 
         End Function

@@ -214,16 +214,16 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PassAreaLoadsToPileCapGroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByVal P As Object, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByVal POZ_DIRZ As Double)
             For j = 0 To F.MyAreaLoads.Count - 1
-                Dim iload As Integer = Math.Min(iST, F.MyAreaLoads(j).Load.Count - 1)
-                If F.MyAreaLoads(j).Load(iload).IsActive Then
+                Dim iload As Integer = Math.Min(iST, F.MyAreaLoads(j).Stages.Count - 1)
+                If F.MyAreaLoads(j).Stages(iload).IsActive Then
                     Dim Load As Double = F.MyAreaLoads(j).ReturnDesignPressure(iload, tempUserCode, POZ_DIRZ)
                     If F.MyAreaLoads(j).IsFullAreaLoad Then
                         P.slab.addSAreaLoad(Load, True)
                     Else
                         Dim AreaPerim As New SurfaceLineModule.SurfaceLine
-                        F.MyAreaLoads(j).Perim.Copy(AreaPerim)
+                        F.MyAreaLoads(j).Surface.Copy(AreaPerim)
                         If F.THETA <> 0 Then GeometryHelpers.Rotate_CoordinatesMult(AreaPerim.Points, 0, 0, GeometryHelpers.ToRadians(F.THETA))
-                        GeometryHelpers.Move_Coordinates(AreaPerim.Points, F.x + F.xg, F.y + F.yg)
+                        GeometryHelpers.Move_Coordinates(AreaPerim.Points, F.CenterX + F.Width, F.CenterY + F.Depth)
                         P.slab.addSAreaLoad(Load, False, AreaPerim)
                     End If
                 End If
@@ -370,7 +370,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage only decides whether the pile is active. Every active stage gets the same
             ' factor.
-            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).Element.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI, CountryLookup.Project3D)
 
             Return PyRed
         End Function
