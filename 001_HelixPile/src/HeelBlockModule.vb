@@ -1190,6 +1190,27 @@ Partial Module HeelBlockModule
                 Next
             End If
         End Sub
+        ''' <summary>
+        ''' The subgrade reaction of the soil along the line: its segments act as springs in series,
+        ''' so 1/k is the sum of each segment's length over its reloading modulus. A segment takes the
+        ''' modulus PassRTlineProperties set at its first point (EurI, else EurJ at a change of
+        ''' layer), and keeps the previous segment's where neither is set. No modulus gives 0.
+        ''' </summary>
+        Private Function IntegrateReloadingModulusToSubgradeReaction(ByRef line As SectionGeometry.RtLine) As Double
+            Dim flexibility As Double = 0
+            Dim Eur As Double = 0
+            For i As Integer = 0 To line.np - 1
+                If line.EurI(i) > 0 Then
+                    Eur = line.EurI(i)
+                ElseIf line.EurJ(i) > 0 Then
+                    Eur = line.EurJ(i)
+                End If
+                Dim dl As Double = Math.Sqrt((line.xp(i + 1) - line.xp(i)) ^ 2 + (line.yp(i + 1) - line.yp(i)) ^ 2)
+                If Eur > 0 Then flexibility += dl / Eur
+            Next
+            If flexibility <= 0 Then Return 0
+            Return 1 / flexibility
+        End Function
         Public Function EquivalentPassiveSoilStiffness(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByVal boring As BoringHelpers.Boring, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef code As SoilCodeDefaults.SoilCodeSet,
                                                ByRef fitted As Boolean, ByRef project As CountryLookup.ProjectModel)
             Dim tU As Double

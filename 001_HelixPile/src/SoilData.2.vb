@@ -235,16 +235,16 @@ Partial Public Class SoilData
             End Try
 
             UpdateClassificationOptions()
-            _layerCount2 = CountryLookup.Project3D.Materials.Count - 1
-            Global.HelixPile.EarthPressure.LayerCount = CountryLookup.Project3D.Materials.Count - 1
+            _layerCount2 = CountryLookup.Project3D.Sleeves.Count - 1
+            Global.HelixPile.EarthPressure.LayerCount = CountryLookup.Project3D.Sleeves.Count - 1
 
             For i = 1 To _layerCount2
 
-                If CountryLookup.Project3D.Materials(i) Is Nothing Then
-                    CountryLookup.Project3D.Materials(i) = New EarthPressure.SoilLayer2(True)
+                If CountryLookup.Project3D.Sleeves(i) Is Nothing Then
+                    CountryLookup.Project3D.Sleeves(i) = New EarthPressure.SoilLayer2(True)
                 End If
                 _indexList.Add(i)
-                _layers.Add(CountryLookup.Project3D.Materials(i).Clone(True, True)) 'make a copy en-masse'
+                _layers.Add(CountryLookup.Project3D.Sleeves(i).Clone(True, True)) 'make a copy en-masse'
             Next
 
 
