@@ -147,8 +147,8 @@ Partial Module BasalFootingCalculator
         Dim RF As Double = BinaryResources.GetDouble(863)
         '
         For i As Integer = 0 To di_Housing_Stage.SoilLayerList.Count - 1
-            di_Housing_Stage.SoilLayerList(i).b = Calculate_BasalFSIndex(ai_HousingUnit, bi_Group, ci_Param_GroundMovementParameters, di_Housing_Stage, ei_Housing_Nodes, fi_Housing, gi_Settings, hi_SoilLayers, ii_GroundMotionDefinition, ji_Param_GenParams, ki_T, li_bPrintValues_All, mi_Logging, ni_Logging_Charset, oi_Calculations_Show, pi_Calculations, qi_Result_BasalFSIndex_Math_Length, di_Housing_Stage.SoilLayerList(i).nvh, ri_Housing_Wall_Parameters, si_Standards)
-            RF = Math.Min(RF, di_Housing_Stage.SoilLayerList(i).b)
+            di_Housing_Stage.SoilLayerList(i).EquationValue = Calculate_BasalFSIndex(ai_HousingUnit, bi_Group, ci_Param_GroundMovementParameters, di_Housing_Stage, ei_Housing_Nodes, fi_Housing, gi_Settings, hi_SoilLayers, ii_GroundMotionDefinition, ji_Param_GenParams, ki_T, li_bPrintValues_All, mi_Logging, ni_Logging_Charset, oi_Calculations_Show, pi_Calculations, qi_Result_BasalFSIndex_Math_Length, di_Housing_Stage.SoilLayerList(i).EquationType, ri_Housing_Wall_Parameters, si_Standards)
+            RF = Math.Min(RF, di_Housing_Stage.SoilLayerList(i).EquationValue)
         Next
         Return RF
     End Function
