@@ -251,6 +251,36 @@ Partial Public Class FRM_SteelBeam
 
 
 #Region "Static Class---------"
+    ' The Save As and Load buttons keep the section on the form in a file, through the steel beam
+    ' XML writer and reader the walls and connections use.
+    Private Sub tplSaveAs_Click(sender As Object, e As EventArgs)
+        Dim sfd As New SaveFileDialog
+        sfd.Filter = "XML (*.xml)|*.xml"
+        sfd.FilterIndex = 1
+        If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        GetStrutFromForm(StrutProperties)
+        Dim w As Xml.XmlWriter = Xml.XmlWriter.Create(sfd.FileName, New Xml.XmlWriterSettings With {.Indent = True})
+        Try
+            w.WriteStartDocument()
+            SteelBeamXml.WriteSteelBeamToXML(StrutProperties, w, StrutProperties.Name)
+            w.WriteEndDocument()
+        Finally
+            w.Close()
+        End Try
+    End Sub
+
+    Private Sub tplLoad_Click(sender As Object, e As EventArgs)
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "XML (*.xml)|*.xml"
+        ofd.FilterIndex = 1
+        If ofd.ShowDialog() <> DialogResult.OK OrElse Not IO.File.Exists(ofd.FileName) Then Exit Sub
+        Dim doc As New Xml.XmlDocument
+        doc.Load(ofd.FileName)
+        If doc.DocumentElement Is Nothing Then Exit Sub
+        SteelBeamXml.ReadSteelBeamFromXML(StrutProperties, doc.DocumentElement)
+        UpdateStrutForm(StrutProperties)
+    End Sub
+
     Private Sub RB_IsBeam_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles BeamRadioButton.Click
         BeamRadioButton.Checked = True
         If BeamRadioButton.Checked = True Then
