@@ -118,6 +118,7 @@ Partial Module PileAnalysisModule4
             Dim MinPult As Double = noValue
             Dim ValidCheck As Boolean = False
             Dim StressCheckMax As Double = 0
+            Dim MinUnityPlastic As Double
 
             'calculate pcap and compare with max simulation external force
             For kk As Integer = 0 To LeadPile.Z.GetUpperBound(0)
