@@ -1318,7 +1318,23 @@ Partial Public Class DxLinkWrapperClass
         End Class
 
         Partial Public Class Beams
-
+            ' Side view of a steel section running along +Y from y to y + length, centred on x, as wide
+            ' as the section's height (its flange width when it lies flat), its two ends cut at the
+            ' callers' angles: 180 is a square cut, as the straight members pass (180, 180).
+            Public Shared Function renderWithCutsLegacy(ByVal bs As DeepExLink.BeamSectionDx, ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal length As Double, ByVal rotation As Double, ByVal layerName As String, ByVal isRotated As Boolean, ByVal tailAngle As Double, ByVal headAngle As Double) As ObbeNia.sSimpleBlock
+                Dim block As New ObbeNia.sSimpleBlock(layerName)
+                If bs Is Nothing Then Return block
+                Dim halfW As Double = If(isRotated, bs.Bf, bs.H) / 2
+                Dim tailShift As Double = halfW * Math.Tan((tailAngle - 180) * Math.PI / 180)
+                Dim headShift As Double = halfW * Math.Tan((headAngle - 180) * Math.PI / 180)
+                Dim yHead As Double = y + length
+                block.addEntity(New ObbeNia.slineType(x - halfW, y - tailShift, x + halfW, y + tailShift, layerName), True)
+                block.addEntity(New ObbeNia.slineType(x + halfW, y + tailShift, x + halfW, yHead + headShift, layerName), True)
+                block.addEntity(New ObbeNia.slineType(x + halfW, yHead + headShift, x - halfW, yHead - headShift, layerName), True)
+                block.addEntity(New ObbeNia.slineType(x - halfW, yHead - headShift, x - halfW, y - tailShift, layerName), True)
+                If rotation <> 0 Then block.rotateAll(rotation)
+                Return block
+            End Function
         End Class
 
         Public Class Supports
