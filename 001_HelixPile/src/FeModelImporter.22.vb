@@ -17,7 +17,7 @@ Friend Partial Class FeModelImporter
                     Dim px As Double, py As Double, pz As Double
                     TetraElements(ii).GetGaussPointCoordinates(s, px, py, pz)
                     Dim wt = WaterSurfaces(i).SurfaceElevationAtHorPoint(px, py, pz)
-                    pw(s) = Math.Max(0, (wt - pz) * Project.DesignSections(0).s(0).geot.g * Project.GeneralInfo.unitWg)
+                    pw(s) = Math.Max(0, (wt - pz) * Project.DesignSections(0).Walls(0).GroundWater.Height * Project.GeneralInfo.v)
                     s += 1
                 Loop Until s > 3
 

@@ -197,7 +197,7 @@ Partial Class FeModelImporter
                     'note: this works only if there is only one station
                     TetraElements(i).GetGaussPointCoordinates(ii, x, y, z)
                     Dim head As Double = WaterSurfaces(filec).SurfaceElevationAtHorPoint(x, y, z)
-                    pw(ii) = Math.Max(0.1, (head - z) * Project.DesignSections(0).Walls(0).c.g * Project.GeneralInfo.v) 'Math.max is to taper to 0.1kPa...positive pressure
+                    pw(ii) = Math.Max(0.1, (head - z) * Project.DesignSections(0).Walls(0).GroundWater.Height * Project.GeneralInfo.v) 'Math.max is to taper to 0.1kPa...positive pressure
                     TetraElements(i).Psteady(ii) = pw(ii)
 
                     TetraElements(i).Head(ii) = pw(ii) / _pendingValue + z

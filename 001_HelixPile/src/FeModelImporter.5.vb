@@ -96,7 +96,7 @@ Partial Friend Class FeModelImporter
             'Import Stage Surface
             Surfaces.Add(addStageSurface(sCurrentStage))
         Next
-        BaseScale = Project.DesignSections(0).Walls(0).c.g * Project.GeneralInfo.v
+        BaseScale = Project.DesignSections(0).Walls(0).GroundWater.Height * Project.GeneralInfo.v
         CheckIfDryAnalysis()
         If _isTransient = False Then
             For sCurrentStage = 0 To Project.MaxNumberOfStages
@@ -156,7 +156,7 @@ Partial Friend Class FeModelImporter
                 Surfaces.Add(addStageSurface(sCurrentStage))
             Next
         End If
-        BaseScale = Project.DesignSections(0).Walls(0).c.g * Project.GeneralInfo.v
+        BaseScale = Project.DesignSections(0).Walls(0).GroundWater.Height * Project.GeneralInfo.v
         CheckIfDryAnalysis()
         If _isTransient = False Then
             If prevWaterSurfaces.Count - 1 = Project.MaxNumberOfStages Then

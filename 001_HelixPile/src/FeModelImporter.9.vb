@@ -95,7 +95,7 @@ Partial Friend Class FeModelImporter
         End If
 
         For i = 0 To Me.Nstages
-            Nx(i) = lf * ll.Stages(i).Mag
+            Nx(i) = lf * ll.Stages(i).StartValue
         Next
 
 

@@ -137,7 +137,7 @@ Module PileAnalysisModule
             Dim L As Double
             bh1 = wall.BoringAtX(section.Footing.Element.X(), 0, BH, pr.Borings, pr, False)
             Dim series As New LoadAnalysis.LoadSeries
-            L = section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            L = section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo)
             series.Values.Add(BinaryResources.GetDouble(9))
             Dim dwall As Double = section.Footing.Element.Z() - LoadHeightAboveGround
             Dim LengthOfpile As Double = dwall / System.Math.Sin(GeometryHelpers.ToRadians(section.Footing.Element.Angle()))
@@ -209,7 +209,7 @@ Module PileAnalysisModule
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             NHbar.SupportElements = section.FemResults
-            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo)
             Dim cult As New LoadAnalysis.LoadSeries
             cult.Values.Add(BinaryResources.GetDouble(9))
 
@@ -276,7 +276,7 @@ Module PileAnalysisModule
             AP.Options.LateralAssume.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
-            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
+            section.Footing.Element.MyPile.GetDiameterBasic(0, wall.ProjectInfo)
             Dim cult As New LoadAnalysis.LoadSeries
             cult.Values.Add(BinaryResources.GetDouble(9))
 
@@ -356,8 +356,8 @@ Module PileAnalysisModule
                 Dim ds As Double = pr.GetSurfaceElevation(lc.StartNode.X, lc.StartNode.Y, st)
                 Dim Ds1 As Double = pr.GetWaterElevation(lc.StartNode.X, lc.StartNode.Y, st, wall)
                 wall.SetLevelSurface(ds, 0, 0, st, st, pr)
-                wall.Walls(0).Stages(st).c.Z = Ds1
-                wall.Walls(0).Stages(st).c.a = Ds1
+                wall.Walls(0).Stages(st).WaterData.Z = Ds1
+                wall.Walls(0).Stages(st).WaterData.PrimaryValue = Ds1
 
             Next
 
