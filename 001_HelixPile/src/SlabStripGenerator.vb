@@ -34,7 +34,7 @@ Module MOD_SlabStripGenerator
     ' Footing.Shape: the rectangle (one plain polygon, Shape_Rect) first; the outlines after it
     ' (circle, triangle, hexagon, octagon, user) are not their bounding box.
     Private Enum eShape
-        MonoPolygon = MOD_Footings.Footing.Shape_Rect
+        MonoPolygon = FootingModule.Footing.Shape_Rect
     End Enum
     ' Helical_Anchor.SectionType codes.
     Private Enum eHel_Pile_Section_type
