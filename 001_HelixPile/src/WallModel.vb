@@ -4,6 +4,11 @@ Partial Module WallModel
     ''' </summary>
     ''' <remarks></remarks>
     Partial Public Class WallPerimeter
+        ' The hidden strings read by id under the name strINGS (item names); the strings stand-in's
+        ' MSG, so case-blind VB no longer takes the report module's strings node for it.
+        Private Shared Function strINGS(id As Integer) As String
+            Return HiddenStringNames.MSG(id)
+        End Function
         ''' <summary>
         ''' The name of the Wall Perimeter
         ''' </summary>
