@@ -24,7 +24,7 @@ Partial Friend Module MOD_ImportDingo
                 GW_in_int_factor = 4.0
             End If
             Dim mypressure As Double
-            Dim envelopes As New List(Of CustomPressureEnvelope)
+            Dim envelopes As New List(Of UnitConversions.PressureProfile)
             mypressure = 0.0
             If d.ProjectInfo IsNot Nothing Then
                 ' ProjectInfo.Reference serves both as the pressure reference here and as a
@@ -231,10 +231,10 @@ Partial Friend Module MOD_ImportDingo
                         End If
                         Dim sitepressIdx As Integer = -1
                         Dim elementID As Integer = -1
-                        .Stages(0).UPRESSL = New CustomPressureEnvelope
+                        .Stages(0).UPRESSL = New UnitConversions.PressureProfile
                         If Not envelopes Is Nothing Then
-                            sitepressIdx = CustomPressureEnvelope.ReturnIndexFromName(envelopes, "SITE")
-                            elementID = CustomPressureEnvelope.ReturnIndexFromName(envelopes, MyPile.Id)
+                            sitepressIdx = UnitConversions.PressureProfile.ReturnIndexFromName(envelopes, "SITE")
+                            elementID = UnitConversions.PressureProfile.ReturnIndexFromName(envelopes, MyPile.Id)
                             ' An envelope named after the pile takes precedence over the
                             ' "SITE" envelope. Water mode 4 is set only when one of them is
                             ' found.

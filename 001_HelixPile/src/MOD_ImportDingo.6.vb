@@ -390,9 +390,9 @@ Partial Public Class DingoImporter
     End Sub
 
 
-    Public Function GeneratePressureEnvelopes(piezometricData As List(Of DingoPiezometricHead), groundElevation As Double, Optional gw As Double = 10) As List(Of CustomPressureEnvelope)
+    Public Function GeneratePressureEnvelopes(piezometricData As List(Of DingoPiezometricHead), groundElevation As Double, Optional gw As Double = 10) As List(Of UnitConversions.PressureProfile)
 
-        Dim pressureEnvelopes As New Dictionary(Of String, CustomPressureEnvelope)
+        Dim pressureEnvelopes As New Dictionary(Of String, UnitConversions.PressureProfile)
 
         ' Rows with no LocationId, depth or head are dropped. Grouping uses default string
         ' equality, so location ids differing only by case form separate envelopes.
@@ -403,7 +403,7 @@ Partial Public Class DingoImporter
         For Each pzgroup In groupedData
 
             Dim locationId As String = pzgroup.Key
-            Dim envelope As New CustomPressureEnvelope()
+            Dim envelope As New UnitConversions.PressureProfile()
             envelope.Name = locationId
 
             ' Sort the data for this location ID and iterate over it
@@ -418,7 +418,7 @@ Partial Public Class DingoImporter
                 ' negative pressure.
                 Dim uW As Double = (pph - depth) * gw
 
-                envelope.PT.Add(New GraphDrawing2.DataPoint With {.X = uW, .Y = ground + groundElevation})
+                envelope.Points.Add(New GraphDrawing2.DataPoint With {.X = uW, .Y = ground + groundElevation})
 
             Next
 

@@ -488,7 +488,7 @@ EndSub:
 
             ' Points are read from top to bottom. A pair whose Y rises is skipped, a falling pair
             ' is interpolated, and an equal pair is treated as a step.
-            NumH = ST.PressureSettings.PT.Count - 1
+            NumH = ST.PressureSettings.Points.Count - 1
             If NumH > 0 Then
                 For j = 0 To NumH - 1
                     If ST.PressureSettings.Y(j + 1) < ST.PressureSettings.Y(j) Then

@@ -1008,7 +1008,7 @@ Module MODwater
         ' The user-mode test reads the stage's settings in DS, not GWT, so GWT should be that
         ' stage's water data.
         If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
-            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
+            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.Points.Count > 1 Then
                 U = (DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z))
 
             End If
@@ -1120,7 +1120,7 @@ Module MODwater
 
         End Try
         If GWT.Mode = GroundWaterStageData.Mode_User Then
-            If MyST.UPRESSL IsNot Nothing AndAlso MyST.UPRESSL.PT.Count > 1 Then
+            If MyST.UPRESSL IsNot Nothing AndAlso MyST.UPRESSL.Points.Count > 1 Then
                 U = (MyST.UPRESSL.ReturnPressureAtElevation(Y))
 
             End If
@@ -1157,7 +1157,7 @@ Module MODwater
 
         End Try
         If DS.Stages(MyN).WaterData.Mode = GroundWaterStageData.Mode_User Then
-            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.PT.Count > 1 Then
+            If DS.Stages(MyN).UPRESSL IsNot Nothing AndAlso DS.Stages(MyN).UPRESSL.Points.Count > 1 Then
                 U = DS.Stages(MyN).UPRESSL.ReturnPressureAtElevation(Z)
 
             End If

@@ -405,7 +405,7 @@ Partial Module ModMain
                     S.FloodSettings.ReadXML(xLine.ChildNodes)
 
                 Case "UPRESSL"
-                    S.UPRESSL = New CustomPressureEnvelope
+                    S.UPRESSL = New UnitConversions.PressureProfile
                     S.UPRESSL.ReadFromXML(xLine.ChildNodes)
 
             End Select
