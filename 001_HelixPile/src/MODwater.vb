@@ -1359,7 +1359,7 @@ Module MODwater
             If ST.FloodSettings.WaterElevationMode <> 0 Then
                 'make sure the water is not within the datum...
                 If ST.FloodSettings.SWEL100 > ST.FloodSettings.Zdatum Then
-                    Dim SWEL As Double = MOD_FloodLoads.FloodLoadCalculatorASCE7.SWELmri(ST.FloodSettings)
+                    Dim SWEL As Double = DebrisLoadModule.Context.SWELmri(ST.FloodSettings)
                     Select Case ST.FloodSettings.WaterElevationMode
                         Case 1
                             'assign it to GWL as well and move on

@@ -401,7 +401,7 @@ Partial Module ModMain
                     S.WaterData.IsTidal = xLine.InnerText
 
                 Case "FloodSettings"
-                    S.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
+                    S.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
                     S.FloodSettings.ReadXML(xLine.ChildNodes)
 
                 Case "UPRESSL"

@@ -459,11 +459,11 @@ Partial Module ModMain
         ' settings below replace ST2's objects with clones of ST1's.
         ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
 
-        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
+        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
 
         ST2.WaveSettings = ST1.WaveSettings.Clone
 
-        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
+        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New DebrisLoadModule.FloodAnalysisSettings
 
         ST2.FloodSettings = ST1.FloodSettings.Clone
 
