@@ -246,3 +246,8 @@ Partial Module SegmentalJointTools
     End Class
 
 End Module
+
+' Names of the XML items the segmental joint writers share: the ID attribute, as the other writers of this module name it.
+Module XML_Expressions_ReadWrite
+    Public Const ID_ATT As String = "ID"
+End Module

@@ -329,7 +329,7 @@ Partial Module SettlementFitting
                 'Analizar en la resistencia de punta de prueba calculada
                 'en la profundidad asignada
                 analyzer.InitializeResultsetc(pile, analysis, section)
-                analyzer.CalculateSupportCapacities(section, pile, layersCopy, analysis.MyXML, analysis, boring, stageCount, stageSettings, True, Nothing, Nothing, project)
+                analyzer.CalculateSupportCapacities(section, pile, layersCopy, analysis.MyXML, analysis, boring, stageCount, stageSettings, True, Nothing, Nothing, project, True)
 
                 'Analizar asentamientos
                 analyzer.PerformSettlementAnalysis(layersCopy, pile, section, stageSettings, analysis, False, project)
