@@ -202,12 +202,12 @@ Partial Module SlopeStability2
                     Next
                 Next
 
-                ' After all trials, r holds the largest envelope value along each support. A
+                ' After all trials, MaxForce holds the largest envelope value along each support. A
                 ' support without data for this stage is skipped.
                 For Each supportIndex As Integer In supportList
                     Dim support As SoilReinforcement.Support = section.Supports2(supportIndex)
                     Try
-                        support.ChildSupports(stage).r = GeometryHelpers.Array_FindMax(support.ChildSupports(stage).q)
+                        support.ChildSupports(stage).MaxForce = GeometryHelpers.Array_FindMax(support.ChildSupports(stage).MAPE)
                     Catch ex As Exception
                     End Try
                 Next
@@ -324,7 +324,7 @@ Partial Module SlopeStability2
                         ' threshold, take part in the sharing.
                         If Not pointIndex < BinaryResources.GetInt(1) And tension > BinaryResources.GetDouble(8) Then
                             activeSupports.Add(supportList(supportPos))
-                            Dim startPoint As Integer = GeometryHelpers.Find_StartPointInX(section.Supports2(supportList(supportPos)).ChildSupports(stage).i, tensionX)
+                            Dim startPoint As Integer = GeometryHelpers.Find_StartPointInX(section.Supports2(supportList(supportPos)).ChildSupports(stage).XValues, tensionX)
                             startPoints.Add(startPoint)
                             tensionPoints.Add(New GraphDrawing2.DataPoint With {.X = tensionX, .Y = tensionY})
                             ' Capacity is stored per unit of spacing and per unit of load
@@ -475,11 +475,11 @@ Partial Module SlopeStability2
                         For pos As Integer = BinaryResources.GetInt(1) To activeSupports.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                             Dim supportIndex As Integer = activeSupports(pos)
                             ' The start index is clamped from below so that a low result from
-                            ' Find_StartPointInX is never used directly as a q index.
+                            ' Find_StartPointInX is never used directly as a MAPE index.
                             Dim pointPos As Integer = Math.Max(startPoints(pos), BinaryResources.GetInt(0))
-                            ' q keeps the largest value over all trial surfaces, so it is an
-                            ' envelope. With q at 12 and this trial giving 9, it stays 12.
-                            section.Supports2(supportIndex).ChildSupports(stage).q(pointPos) = Math.Max(section.Supports2(supportIndex).ChildSupports(stage).q(pointPos), mobilized(pos) * section.Supports2(supportIndex).Spacing)
+                            ' MAPE keeps the largest value over all trial surfaces, so it is an
+                            ' envelope. With MAPE at 12 and this trial giving 9, it stays 12.
+                            section.Supports2(supportIndex).ChildSupports(stage).MAPE(pointPos) = Math.Max(section.Supports2(supportIndex).ChildSupports(stage).MAPE(pointPos), mobilized(pos) * section.Supports2(supportIndex).Spacing)
                         Next
                     End If
                 End If
