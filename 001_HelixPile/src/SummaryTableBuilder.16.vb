@@ -1,6 +1,23 @@
 Imports DeepExCloud.DXC
 Imports System.Text.Json
 Partial Friend Module SummaryTableBuilder
+    ' Indices of the NeedUpdate flags that ResultsAreShown reads (no file sets them by name:
+    ' numbered in the order it checks them).
+    Private Const NeedUpdate_Colors As Integer = 0
+    Private Const NeedUpdate_Materials As Integer = 1
+    Private Const NeedUpdate_FS As Integer = 2
+    Private Const NeedUpdate_alphaS As Integer = 3
+    Private Const NeedUpdate_Porewater As Integer = 4
+    Private Const NeedUpdate_SoilModels As Integer = 5
+    Private Const NeedUpdate_Phases As Integer = 6
+    Private Const NeedUpdate_Displacements As Integer = 7
+    Private Const NeedUpdate_Velocities As Integer = 8
+    Private Const NeedUpdate_ExcessPorePressure As Integer = 9
+    Private Const NeedUpdate_PowerFactor As Integer = 10
+    Private Const NeedUpdate_EBSProgress As Integer = 11
+    Private Const NeedUpdate_EBSColors As Integer = 12
+    Private Const NeedUpdate_EBSVelocity As Integer = 13
+
 
     Public Sub AdjustSurfaceLoads(ByRef sp As DesignSection)
         Dim i As Integer

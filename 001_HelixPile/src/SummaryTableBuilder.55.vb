@@ -204,8 +204,8 @@ Partial Module SummaryTableBuilder
             Rmax = 0
             Dim i As Integer
             For w As Integer = 0 To GetNumberOfWalls()
-                Mmax = Math.Max(Mmax, Math.Abs(Me.Walls(w).Settings.RES.MaxMoment / Me.Walls(w).MyWall.WallSpacing()))
-                Mmax = Math.Max(Mmax, Math.Abs(Me.Walls(w).Settings.RES.MinMoment / Me.Walls(w).MyWall.WallSpacing()))
+                Mmax = Math.Max(Mmax, Math.Abs(Me.Walls(w).Settings.RES.MaxNegativeMoment / Me.Walls(w).MyWall.WallSpacing()))
+                Mmax = Math.Max(Mmax, Math.Abs(Me.Walls(w).Settings.RES.MaxPositiveMoment / Me.Walls(w).MyWall.WallSpacing()))
             Next
             Try
                 If Me.Anchors.Count > 0 Then

@@ -1,4 +1,13 @@
 Partial Module SummaryTableBuilder
+    ' WaterData.Mode of a stage whose water levels are given as two points (Z on one side,
+    ' PrimaryValue on the other), the mode the embankment routine sets with both levels.
+    Private Enum enuWATER
+        POINTS = 3
+    End Enum
+    ' Water pressure of a node that the ground water plane leaves dry (no pressure).
+    Private Enum KernelWaterType
+        PLANE_GW = 0
+    End Enum
     Partial Public Class DesignSection
 
 #Region "Warning Generator"
