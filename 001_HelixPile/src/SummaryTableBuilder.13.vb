@@ -147,11 +147,11 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    tmpValue = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.SD_z_MinBot))
+                    tmpValue = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.ForceAg), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.ForceAh))
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.SD_z_MinBot))
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.ForceAg), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.ForceAh))
                             tmpValue = Math.Max(tmpValue, ResultsTemp)
                         Next
                     End If

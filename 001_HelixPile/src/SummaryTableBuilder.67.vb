@@ -1,5 +1,10 @@
 Partial Module SummaryTableBuilder
 
+    ' US section grid defaults: the values CountryLookup.ProjectModel gives a section's ground
+    ' profile grid when its units change to US.
+    Private ReadOnly SECTION_DEFAULT_ZOOM_US As Double = BinaryResources.GetDouble(11)
+    Private ReadOnly SECTION_NIVELETA_HIGHT_US As Double = BinaryResources.GetDouble(9)
+
     Partial Public Class DesignSection
 
         '-------Wall analysis settings
