@@ -6,6 +6,14 @@ Partial Module SummaryTableBuilder
     Private Enum UnitsSystem
         SI = 1
     End Enum
+    ' Section type codes as the section lists number them: 0 the rectangle and 2 the channel (C/U)
+    ' in both the concrete and the steel lists, 10 timber (the concrete section list's code; the
+    ' steel beam list gives timber none, so the wall's beam takes the same one).
+    Private Enum BeamType
+        RC_Rectangular = 0
+        Channel = 2
+        Timber = 10
+    End Enum
 
     ''' <summary>
     ''' Determines the unbraced length in a retaining structure
