@@ -416,6 +416,10 @@ Partial Public Class FRM_ConcreteSectionsNew
 
         End If
     End Sub
+    ' First bar index of the ordinary-steel (type 0) prestress bars: SectionModule's
+    ' ReturnPrestressMatOnBarIndex gives indices up to 4 type 1.
+    Private Const PTFORESTALE As Integer = 5
+
     Private Sub CBX_MAT_TYPE_PRESTRESS_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles MaterialTypeComboBox.SelectedIndexChanged
         Dim i = SectionList.SelectedIndex
         If i >= 0 Then

@@ -714,4 +714,13 @@ NextDrain:
 
     End Sub
 
+    ''' <summary>
+    ''' Sets the standard proportion values of a retaining wall's flow node, depending on the
+    ''' geometry: the wall's faces already stand in the node grid, so the node gets the same
+    ''' proportions as Set_StandardGWTboundary gives it.
+    ''' </summary>
+    Public Sub Set_StandardGWTboundary_RT_Wall(ByRef Defined_Geo As WallStressCalculator.WallData, ByRef P(,) As FlowNode, ByVal I As Integer, ByVal J As Integer, ByVal Geometry As Integer)
+        Set_StandardGWTboundary(P, I, J, Geometry)
+    End Sub
+
 End Module

@@ -237,7 +237,7 @@ Public Sub CheckASloadCombOldVersion(ByRef v1 As Double)
 
     ' Every section must have a Stages array, otherwise LOA.Length throws.
     For i = 0 To D.Length - 1
-        LOA = D(i).Stages
+        LOA = D(i).Stages.ToArray()
         For j = 0 To LOA.Length - 1
             With LOA(j)
                 If .SoilCode_Index = 36 Then

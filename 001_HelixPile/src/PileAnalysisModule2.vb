@@ -204,7 +204,7 @@ Partial Module PileAnalysisModule2
                 Case 0
                     NonHelicalProperties(pile)
                     For Each fin In pile.MyFins
-                        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, fin.CONFIG_TAG)
+                        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, fin.ConfigTag)
                         If index >= BinaryResources.GetInt(1) Then
                             Dim myDaD As Double = fin.GetLstart(pileLength, BinaryResources.GetDouble(8))
                             If myDaD >= BinaryResources.GetDouble(8) Then
