@@ -126,7 +126,7 @@ Partial Module PileAnalysisModule2
             For i = 0 To Listofelems.Count - 1
                 Dim mynode1 = pile.getNodeAtL(ListofLanlysis(i).LowerBound)
                 Dim mynode2 = pile.getNodeAtL(ListofLanlysis(i).UpperBound)
-                Dim label As String = Voc.Pile & i
+                Dim label As String = lbl.Pile & i
                 Dim OtherProperties As Integer = 0
                 Dim xs = Math.Round(mynode1.x, nPrecision)
                 Dim yw = Math.Round(mynode1.y, nPrecision)
@@ -144,7 +144,7 @@ Partial Module PileAnalysisModule2
                 End If
                 myelements.Add(myelem)
             Next
-            Dim mypile As FEpile3D = New FEpile3D(Voc.pile, PileFixityPYsin, myelements)
+            Dim mypile As FEpile3D = New FEpile3D(lbl.Pile, PileFixityPYsin, myelements)
             mypile.ConnectSegment()
             np.Piles.Add(mypile)
 
@@ -173,7 +173,7 @@ Partial Module PileAnalysisModule2
 
                 Case MOD_HelicalPileResults.StressPoint.Analysistype.DYNAMIC
 
-                    np.StageProperties(0).AnalysisType = FEMmodelbase.TypeOfStage.DYNAMIC
+                    np.StageProperties(0).AnalysisType = FEM3D_Stage_properties.Analysistype_Dynamic
                     np.StageProperties(0).dynaDt = Me.PrimaryResults.DYN_dt
                     np.StageProperties(0).dynaN = Me.PrimaryResults.DYN_N
                     For i = 0 To Me.PointLoads.Count - 1
