@@ -166,11 +166,11 @@ Partial Module AlignmentModule
                         staionBeforeDoAny = False
                         newpoints2.Add(st1(no22).Segments(0).PointOfRef)
 
-                        error2 = getnextpoint(b.RoadProject.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
+                        error2 = getnextpoint(b.RoadProject.OutputRoads, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
                         Dim dlj As Integer = 0
                         While error2
                             dlj = dlj + 1
-                            error2 = getnextpoint(b.RoadProject.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
+                            error2 = getnextpoint(b.RoadProject.OutputRoads, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
                             If dlj >= BinaryResources.GetInt(41) Then error2 = False
 
                         End While

@@ -65,7 +65,7 @@ Partial Module AlignmentModule
 
                 ' Both lists are emptied so that builders from an earlier run are not mixed with
                 ' the new set.
-                project.RoadProject.c.Clear()
+                project.RoadProject.SelectedRoads.Clear()
                 project.AlignmentBuilders.Clear()
                 For i = 0 To candidates.Count - 1
                     For i2 = 0 To candidates.Count - 1

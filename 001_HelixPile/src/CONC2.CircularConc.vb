@@ -18,6 +18,10 @@ Friend Class ConcreteOctaSec
         Pipe = 1
         RHS = 2
     End Enum
+    ' ConcreteSection.Type code of the octagon, as ReinforcedConcreteSection2 (the octagon pile section) sets it.
+    Private Enum ConcSecType
+        Octagon = 8
+    End Enum
 
     Public SectionType As Integer = 2
 
@@ -762,7 +766,7 @@ Friend Class ConcreteOctaSec
             output.WireSideIndices = WireSideIndices(vertexId)
         End If
 
-        output.renderingstyle = renderingstyle.allfaces
+        output.renderingstyle = GraphicsObjectInt.Trianglerendering
         Return output
 
     End Function

@@ -207,7 +207,7 @@ Partial Module MOD_FitSettlementAnalysis
                 For i = 0 To NSTAGES
                     ' Create NEW settings object for each stage (expensive)
                     Dim stageSettings As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(i).GeneralInfo.CopyTo(stageSettings, CountryLookup.GeneralInfo())
+                    DS.Stages(i).GeneralInfo.CopyTo(stageSettings)
 
                     ' **CRITICAL FIX**: Disable torque and depth analysis for GA runs
                     ' The GA only needs PY curve generation for settlement analysis, not torque/depth analysis

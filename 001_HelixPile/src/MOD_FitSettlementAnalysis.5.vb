@@ -149,7 +149,7 @@ Partial Module MOD_FitSettlementAnalysis
                 ' gets this candidate's tip parameters.
                 For i = 0 To n
                     Dim mySET As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(i).GeneralInfo.CopyTo(mySET, CountryLookup.GeneralInfo())
+                    DS.Stages(i).GeneralInfo.CopyTo(mySET)
                     mySET.PerformTorqueAnalysis = False
                     mySET.TorqueFactorProfile = 0
                     mySET.PerformDepthAnalysis = False
@@ -259,7 +259,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings
-            DS.Stages(MyN).GeneralInfo.CopyTo(MyST, CountryLookup.GeneralInfo())
+            DS.Stages(MyN).GeneralInfo.CopyTo(MyST)
             MyST.PerformSettlementAnalysis = True
             ' The limit comes from the largest measured settlement, so each load test sets its own
             ' limit.
@@ -330,7 +330,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings
-            DS.Stages(MyN).GeneralInfo.CopyTo(MyST, CountryLookup.GeneralInfo())
+            DS.Stages(MyN).GeneralInfo.CopyTo(MyST)
             MyST.PerformSettlementAnalysis = True
             MyST.Settlement_Ymax = Array_FindMax(PYsettlement.y)
 

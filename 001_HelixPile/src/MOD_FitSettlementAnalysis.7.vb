@@ -57,7 +57,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' was.
             For i As Integer = 0 To NumStages
                 Dim tempStage = New Helical_Analysis_Settings(DS.ProjectInfo)
-                DS.Stages(i).GeneralInfo.CopyTo(tempStage, CountryLookup.GeneralInfo())
+                DS.Stages(i).GeneralInfo.CopyTo(tempStage)
                 tempStage.PerformTorqueAnalysis = False
                 tempStage.TorqueFactorProfile = 0
                 tempStage.PerformDepthAnalysis = False

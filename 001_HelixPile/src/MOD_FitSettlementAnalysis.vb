@@ -162,7 +162,7 @@ Partial Module MOD_FitSettlementAnalysis
             Dim Mycalc As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
             Dim myST As New Helical_Analysis_Settings
             ' The fit works on myST and leaves the stage's own settings object as the source.
-            DS.Stages(MyN).GeneralInfo.CopyTo(myST, CountryLookup.GeneralInfo())
+            DS.Stages(MyN).GeneralInfo.CopyTo(myST)
             myST.PerformSettlementAnalysis = True
             ' The analysis settlement limit is the largest measured displacement, so predictions
             ' cover the same range as the test curve.

@@ -134,7 +134,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     ' Only stage 0 settings seed the fallback profile. The per-stage settings
                     ' passed to Analyze come from SetPileGroupHelicalAssumptionsListForFTpile.
-                    DS.Stages(0).GeneralInfo.CopyTo(f2PRO.H, CountryLookup.GeneralInfo())
+                    DS.Stages(0).GeneralInfo.CopyTo(f2PRO.H)
 
                 End If
 
@@ -352,7 +352,7 @@ Partial Module MOD_PileSettlementAnalysis
                     f2PRO.H = New Helical_Analysis_Settings(DS.ProjectInfo)
                     f2PRO.PileInstallMethods.Add(F.Piles(i).Element.MyPile.PileInstallMethod)
 
-                    DS.Stages(0).GeneralInfo.CopyTo(f2PRO.H, CountryLookup.GeneralInfo())
+                    DS.Stages(0).GeneralInfo.CopyTo(f2PRO.H)
 
                 End If
 
@@ -527,7 +527,7 @@ Partial Module MOD_PileSettlementAnalysis
                 For j As Integer = 0 To DS.GetNumberOfStages()
 
                     Dim s1 As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(j).GeneralInfo.CopyTo(s1, CountryLookup.GeneralInfo())
+                    DS.Stages(j).GeneralInfo.CopyTo(s1)
 
                     s1.LateralAssume.AnalysisType = 0      'user defined group
                     s1.LateralAssume.HeadIsFixedForRotation = FT.PilesAreFixed
@@ -557,7 +557,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     'trapped args PA2 is a local copy of the H in the 
                     Dim s1 As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(j).GeneralInfo.CopyTo(s1, CountryLookup.GeneralInfo())
+                    DS.Stages(j).GeneralInfo.CopyTo(s1)
 
                     'create FOUNTATION analysis Method - same for every pile???
                     s1.LateralAssume.AnalysisType = 0      'user defined group
