@@ -1,6 +1,13 @@
 Friend Class ConcreteCirHoSec
     Inherits ParentSection
     Public SectionType As Integer = 8
+    ' ConcreteSection.Type and render style as the twin ReinforcedConcreteSection sets them (7, 0).
+    Private Enum ConcreteSectionType
+        CirCularHollow = 7
+    End Enum
+    Private Enum GraphicsRendeing
+        Flat = 0
+    End Enum
     Public D, D0, hc, hcClear As Single  'Thickness us D0: Internal Diameter (D0=0 is a circular solid section)
     Public ClearanceType As Integer
     Public Nlong, Along, Nbundle As Single 'Number of long. rebar and area of each long. rebar

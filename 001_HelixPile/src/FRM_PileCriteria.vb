@@ -326,6 +326,13 @@ Public Class FRM_PileCriteria
         Dim i As Integer = PileListBox.SelectedIndex
         ps(i).HasMaxNetSettlement = HasMaxNetCheckBox.Checked
     End Sub
+
+    Private Sub BTN_SetElastic_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        If ps Is Nothing OrElse i < 0 OrElse i > ps.GetUpperBound(0) Then Exit Sub
+        ps(i).SetCriteria(CInt(CType(a, Button).Tag), CountryLookup.Project3D.GeneralInfo.UnitSystem)
+        UpdatePS(ps(i))
+    End Sub
 #End Region
 
 #Region "Slope Criterion"

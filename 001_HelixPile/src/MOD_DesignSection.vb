@@ -398,7 +398,7 @@ Partial Module MOD_DesignSection
         DS.Nstages = nst
         Try
             DS.IsCalculated = False
-            ResetCalculated(DS.Stages, 0, True)
+            SummaryTableBuilder.ResetCalculated(DS.Stages, 0, True)
         Catch ex As Exception
         End Try
         ' This is a separate Try, so a failure while resetting stages still clears support
