@@ -861,15 +861,11 @@ Public Class HiddenNames
     Public Shared ReadOnly Property k As String = "k"
 End Class
 
-' Named command names that FRM_MultipleSelect and FormMainNew.6 test with DeepCommandManager.IsActive,
+' The named command name that FRM_MultipleSelect tests with DeepCommandManager.IsActive,
 ' and the table ascii that FEbuilding3D writes ahead of its element tags: each reads as its own name
 ' (the table's entries as the table's name and the id), as the other named entries here do.
 Public Class Command_List
     Public Shared ReadOnly Property Forces As String = "Forces"
-End Class
-
-Public Class CommandString
-    Public Shared ReadOnly Property select_Tool As String = "select_Tool"
 End Class
 
 Public Class ascii
