@@ -569,7 +569,7 @@ Module MOD_ExternalLoadImporter
                                 If o.ImportToSingleMat = True AndAlso MinXY Is Nothing Then
                                     nd = MinMaxDifference.Clone
                                 End If
-                                PileCap.SetDefault(nd.X, nd.Z, 0, 0, DS.Stages, DS.ProjectInfo.UnitSystem, NumStage)
+                                PileCap.SetDefault(nd.X, nd.Z, 0, 0, DS.Walls(0), DS.ProjectInfo.UnitSystem, NumStage)
                                 ' Set only in single-mat mode, where the padded box was computed.
                                 ' Otherwise the size from SetDefault stays.
                                 If pcAreaX > 0.0 And pcAreaY > 0.0 Then
