@@ -184,7 +184,7 @@ Partial Public Class FRM_Main
 
         End Select
     End Sub
-    Private Sub UpdateForRiskSettings(ByRef rating As PileRiskModule.PileRiskRating)
+    Private Sub UpdateForRiskSettings(ByRef rating As MOD_RiskRatingClass.PileRiskRating)
         RiskMethodComboBox.SelectedIndex = rating.RiskMethod
         Select Case rating.RiskMethod
             Case eRiskMethod.NotConsidered
