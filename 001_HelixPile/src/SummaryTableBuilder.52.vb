@@ -2,6 +2,12 @@ Imports System.Math
 
 Partial Friend Module SummaryTableBuilder
 
+    ' WallData.Type of the segmental block retaining wall (25: the type whose weight
+    ' Calc_RT_Wall_SelfW takes from its Blocks).
+    Private Enum RTwall
+        PointLoad = 25
+    End Enum
+
     ' Support.StrutSectionType codes: 0 the steel sections (Corners), 1 the Hangers, 2 the timber
     ' sections (Stiffeners, the TimberSection list that DrawStrut and DrawRaker take).
     Private Enum GeneralTypes

@@ -1,5 +1,11 @@
 Partial Friend Module SummaryTableBuilder
 
+' WallData.Type of the segmental block retaining wall (25, as Calc_RT_Wall_SelfW reads it): a
+' wall of blocks, without the stem and base slab that the stem moment adjustment works on.
+Private Enum Numvirtuallevels
+    Type_SlabSuspBeam = 25
+End Enum
+
 Partial Public Class DesignSection
 
     ' Support.Type codes met in this file (Slab 3 and the grid 1 as SoilReinforcement's
