@@ -16,6 +16,20 @@ Public Class ReportTemplate
 
     Public OptionIncludeWallElementsB As Boolean = True
 
+    ' The sections a new template lists; no file gives their codes, so they are numbered in the order New adds them.
+    Public Enum ReportSection
+        TitlePage
+        TableOfContents
+        ModelDescription
+        ModelForHelixPiles
+        ModelBuilding
+        LoadCases
+        Stages
+        IdealResults
+        DetailedResultsMainText
+        InstalationTorque
+    End Enum
+
     Public Sub New()
         sections = New SectionList
         sections.addSection(ReportSection.TitlePage)

@@ -204,6 +204,8 @@ Partial Module WallDesign
 
         Dim SUB_DATA As New WallAnalysis.WallSolver, cWall As New Wall, oldRSSW As New ProjectInfoHelper.ProjectInfo2, sGTXT As String,
         newCr As Boolean = False
+        ' k: a letter of the message below that stubs/HiddenStrings doesn't hold; it reads as its own name, as the stand-in's entries do.
+        Dim k As String = NameOf(k)
 
         oldRSSW = RSSW
 
@@ -215,7 +217,7 @@ Partial Module WallDesign
                 If InclPTopDefultFos = True Then
                     For ISU = 0 To SUB_bh.Count - 1
 
-                        If SUB_bh(ISU).StrutData.i = True Then
+                        If SUB_bh(ISU).StrutData.Failed = True Then
                             sGTXT = Ζ & Α & Ρ & Ν & Ι & Ν & Γ & Ζ
                             sGTXT = sGTXT & Ζ & γ & ο & υ & λ & σ & Ω & Ρ & Ε & ω & Ρ & Ο & σ & Τ & Ρ & Ι & Ε & φ & ν & Ε & Ι & γ & Μ & Ε & Ν & Γ & Ζ
                             If SuppressMessages = False Then MsgBox(sGTXT, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & Ρ & Ε & ω & Ρ & Ο & σ & Τ & Ρ & Ι & Ε & φ & Γ & Ι & Ν & Α & Ρ & Ι & Σ & Μ & Α)
