@@ -1019,6 +1019,29 @@ Friend Class SupportDrawer
 
     '*********************************************************************************************************************
     '*********************************************************************************************************************
+    ''' <summary>
+    ''' Draws one strut transition into the block: a taper Length long along +Y from the given
+    ''' point, centred on its X, Dstart wide at the transition's start and Dend wide at its end.
+    ''' Left transitions run from the strut's start, so their start is at the bottom; right
+    ''' ones are listed from the strut's end, so their start is at the top.
+    ''' </summary>
+    Friend Sub renderTransition(ByRef block As sSimpleBlock, ByRef renderer As SectionRenderer, ByVal basePoint As sVertexType, ByVal transition As StrutModel.StrutTransition, ByVal isRight As Boolean, ByVal layerName As String)
+        Dim Dbottom As Double = renderer.convDXtoBig(transition.Dstart)
+        Dim Dtop As Double = renderer.convDXtoBig(transition.Dend)
+        If isRight Then
+            Dbottom = renderer.convDXtoBig(transition.Dend)
+            Dtop = renderer.convDXtoBig(transition.Dstart)
+        End If
+        Dim yTop As Double = basePoint.Y + transition.Length
+        Dim outline As New sPolylineType(layerName)
+        outline.addVertex(New sVertexType(basePoint.X - Dbottom / 2, basePoint.Y))
+        outline.addVertex(New sVertexType(basePoint.X + Dbottom / 2, basePoint.Y))
+        outline.addVertex(New sVertexType(basePoint.X + Dtop / 2, yTop))
+        outline.addVertex(New sVertexType(basePoint.X - Dtop / 2, yTop))
+        outline.closed = True
+        block.addEntity(outline)
+    End Sub
+
     Friend Function renderConnectorBlock(ByRef position As sVertexType, ByRef renderer As SectionRenderer, ByRef connector As StrutModel.StrutConnector2, ByRef plate As StrutModel.StrutPlate,
                                          ByVal connectionLength As Double, ByVal isStart As Boolean, rotate As Boolean, ByVal layerName As String) As sSimpleBlock
         Dim offsetAtTOP As Double = 0
