@@ -530,6 +530,9 @@ Partial Module FlowBoundaryHelpers
     Public Sub SVE_SectionPoints(ByRef SoilI As Integer, ByRef myPitModel As SummaryTableBuilder.DesignSection, ByRef X1 As Double, ByRef dx As Double, ByRef ZMINUSDZ() As Double, ByRef FlowQuantiy() As Double, ByRef FEMMODEL As CountryLookup.ProjectModel)
         Dim Ytop As Double = SurfaceCalculations.Y_SurfaceGeneral(SoilI, X1, myPitModel, FEMMODEL)
         Dim Ybottom As Double = myPitModel.ProjectInfo.Bottom
+        ' One inch in the project's length unit: feet, or metres when UnitSystem > 1.
+        Dim MyOneInch As Double = 1.0# / 12.0#
+        If myPitModel.ProjectInfo.UnitSystem > 1 Then MyOneInch = 0.0254
         Dim number As Integer
         ' Assigning the Double to an Integer rounds, so the real spacing is (Ytop - Ybottom) /
         ' number, not dx: a range of 20 with dx 3 gives 6.67, rounded to 7, spacing about 2.86. A
