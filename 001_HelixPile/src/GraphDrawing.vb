@@ -124,7 +124,7 @@ Friend Module GraphDrawing
                 currentPos += BinaryResources.GetInt(42)
                 Dim topEl As Integer = currentPos
                 SPTshapes.Item(SPTgraphID).DrawSPTgraph(g_g, lo_PROJ.ProjectInfo, MYDS.YScale, SPTshapes.Item(SPTgraphID).TopEL, boringIndex,
-                    StartEL, UnitConversions.ValueFont, UnitConversions.ValueFont, sptWidth, MYDS, lo_PROJ, ModificationFactor, topEl)
+                    StartEL, UnitConversions.ValueFont, UnitConversions.ValueFont, sptWidth, MYDS, lo_PROJ, topEl)
                 currentPos += sptWidth + BinaryResources.GetInt(80)
             End If
 

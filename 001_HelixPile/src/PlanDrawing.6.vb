@@ -192,5 +192,16 @@ CheckPrestress:
                 IsWithinGraphLimits = BinaryResources.GetInt(0)
             End If
         End Function
+        ''' <summary>
+        ''' Flange braces between the two members of a double strut (first member First1→First2,
+        ''' second Second1→Second2), drawn as the 3D strut plan draws them when the section's
+        ''' flanges are braced.
+        ''' </summary>
+        Public Shared Sub DrawPlan_StrutFlangeBracesDoubleStrut(ByRef canvas As Graphics, ByRef section As StrutFunctions.StrutSection, ByVal originX As Integer, ByVal originY As Integer, ByRef graph As GraphDrawing2.GraphSettings, ByRef zoom As Double, ByRef scaledSpan As Double, ByRef First1 As NodeTools.Node, ByRef First2 As NodeTools.Node, ByRef Second1 As NodeTools.Node, ByRef Second2 As NodeTools.Node)
+            If Not section.FlangeIsBraced Then Exit Sub
+            ' DrawPlan_FlangeBraces reads no field of the strut it is called on.
+            Dim braceDrawer As New StrutHelpers.Strut()
+            braceDrawer.DrawPlan_FlangeBraces(canvas, First1, Second1, First2, Second2, graph, section, zoom, originX, originY, CountryLookup.GeneralInfo())
+        End Sub
     End Class
 End Module

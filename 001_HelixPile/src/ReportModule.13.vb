@@ -195,6 +195,14 @@ Partial Module ReportModule
                 Return Nothing
             End Try
         End Function
+        ' Helical_Anchor.SectionType codes: the three that Helical_Anchor names, then Tap (tapered),
+        ' which no file numbers: it takes the next number, in the order the callers use it.
+        Private Enum eSectionType
+            Pipe = MOD_Helical.Helical_Anchor.SectionType_PIPE
+            SolidSquare = MOD_Helical.Helical_Anchor.SectionType_SS
+            HollowSquare = MOD_Helical.Helical_Anchor.SectionType_HollowSquare
+            Tap
+        End Enum
 
     End Class
 
