@@ -40,7 +40,7 @@ Partial Public Class FRM_ModSupport
         Me.AdjustStiffnessCheck.Visible = True
 
         If _sectionIndex >= 0 Then
-            UpdateSharedSupList(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports, Me.ExtraComboBox)
+            UpdateSharedSupList(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2, Me.ExtraComboBox)
         End If
         Me.IndexLabel.Visible = False
 

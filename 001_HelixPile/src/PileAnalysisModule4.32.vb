@@ -60,8 +60,8 @@ Partial Friend Module PileAnalysisModule4
 
             Dim k = R.MyPlates.GetUpperBound(0)
 
-            Dim Tip_U_Spring As Double = R.MyPlates(0).CAPGEOULT(i) + R.BHRel.u0(i)
-            Dim Tip_Disp As Double = R.BHRel.InitialDisplacement + pier.MyPlates(0).peu
+            Dim Tip_U_Spring As Double = R.MyPlates(0).CAPGEOULT(i) + R.MyTipPlate.CAPGEOULT(i)
+            Dim Tip_Disp As Double = R.MyTipPlate.Ah + pier.MyPlates(0).peu
             Dim posUP As Double = Settings.Settlement_Shaft_EXP
             Dim GmaxFACTOR As Double = Settings.Settlement_Shaft_RM
 
@@ -92,7 +92,7 @@ Partial Friend Module PileAnalysisModule4
                 Tip_Disp = pier.MyPlates(0).peu
             Else
                 VoLow = True
-                Checkvalue = System.Math.Max(R.BHRel.TipSoil(i).OCR - BinaryResources.GetDouble(9), 0) * R.BHRel.Gamma(i) * Tip_Disp
+                Checkvalue = System.Math.Max(R.MyTipPlate.MySL(i).OCR - BinaryResources.GetDouble(9), 0) * R.MyTipPlate.V_SVE(i) * Tip_Disp
             End If
             PassPtoPYresponse(Fed(0), Tip_U_Spring, nStep, BinaryResources.GetDouble(478), VoLow, Checkvalue, BinaryResources.GetDouble(9))
 

@@ -1341,8 +1341,8 @@ Friend Module SlurryModule
                     Analysis.Qy_Slice(MyStageLocal, MYSB.Y - MYSB.Ls / BinaryResources.GetDouble(11), MYSB.Y + MYSB.Ls / BinaryResources.GetDouble(11), Analysis, SearchSettings, Bor, SUclass, -1, BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), CBool(BinaryResources.GetInt(1)), Pivot, project)
 
                     For s = BinaryResources.GetInt(1) To Analysis.Slices.GetUpperBound(BinaryResources.GetInt(1))
-                        Analysis.Slices(s).be += Analysis.Slices(s).DeltaX * Q
-                        Analysis.Slices(s).ct = BinaryResources.GetDouble(8)
+                        Analysis.Slices(s).ExternalLoad += Analysis.Slices(s).DeltaX * Q
+                        Analysis.Slices(s).ForceInclination = BinaryResources.GetDouble(8)
                         Analysis.Slices(s).SetSumFy()
                     Next
 
@@ -1356,8 +1356,8 @@ Friend Module SlurryModule
                     BaseCohesion = Analysis.IntegrateBaseCohesion(Ls)
 
                     For s = BinaryResources.GetInt(1) To Analysis.Slices.GetUpperBound(BinaryResources.GetInt(1))
-                        Analysis.Slices(s).bi = BinaryResources.GetDouble(8)
-                        Analysis.Slices(s).bj = Analysis.Slices(s).FluidForceAtBase(SlurryTop, SlurryWeight, Lslice)
+                        Analysis.Slices(s).BottomWaterForce = BinaryResources.GetDouble(8)
+                        Analysis.Slices(s).BaseShearForce = Analysis.Slices(s).FluidForceAtBase(SlurryTop, SlurryWeight, Lslice)
                     Next
 
                     NormalSum = Analysis.IntergrateAndCalculateNormalReactions(Ls)
