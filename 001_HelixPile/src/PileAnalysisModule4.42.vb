@@ -135,6 +135,52 @@ Partial Friend Module PileAnalysisModule4
 
         End Function
 
+        ' Steel type of a concrete-filled box section (as the twin PileAnalysisCalculator reads it).
+        Private Const SteelTypeConcreteBox As Integer = 4
+
+        ''' <summary>
+        ''' Ultimate structural capacity of one non-helical section (NH is late-bound): SectionType 3 is
+        ''' steel, 4 is timber, any other goes through the concrete code. Twin of
+        ''' PileAnalysisCalculator.AxialCapacityUltStructuralCodes, reading materials from the project.
+        ''' </summary>
+        Public Function AxialCapacityUltStructuralCodes(ByRef pile As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef project As CountryLookup.ProjectModel, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As SteelCodes.SteelCode, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TD As TimberDesignModule.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
+            Dim Pst As Double
+            If NH.SectionType = 3 Then 'STEEL
+                Dim ST As SteelBeamXml.SteelBeamSection = NH.getSteelSection()
+                Pst = ST.A * ST.Fy * S.Thickness * MyI.ConvFY
+                If ST.Type = SteelTypeConcreteBox And LoadType >= 0 Then
+                    Dim CS As SectionModule.ConcreteSection = NH.getConcreteSection()
+                    If CS.SteelSecHasConc Then
+                        Dim Fcd As Double, Fyd As Double
+                        Dim Atot As Double = CS.SteelSection_ExternalConcreteArea() + CS.SteelSection_InternalConcreteArea()
+                        C.ReturnDesignFyFc(CS.ConcreteStrength, Fcd, CS.SteelYieldStrength, Fyd, False, 6, False)
+                        Pst += (Atot * Fcd) * MyI.ConvFY
+                    End If
+                End If
+                If OptUseFS = True Then
+                    If S.IsService = False Then Pst *= (1 / FS)
+                End If
+            ElseIf NH.SectionType = 4 Then 'TIMBER
+                Dim BML As BeamLoadFunctions.BeamLoad
+                Dim BMC As SteelBeamXml.BeamCheckData
+                Dim fa As Double = NH.getD(percentage, previoussectionid, isnonprismatic)
+                Dim fb As Double = NH.getAbearing(pile.PileTipIsPlugged(), percentage, previoussectionid, isnonprismatic)
+                Dim TimberID As Integer = NH.TimberId
+                Dim min_pit As Double = 0
+                Dim analyzer As New TimberDesignModule.DesignCalculator
+                analyzer.Analyze(New FormulaFormatting.FractionBuilder, fa, fb, min_pit, BML, BMC, MyI, project.StructuralMaterials(TimberID), TD, fa, 0, min_pit, True, False)
+                Pst = BMC.Pa
+                If OptUseFS = True Then
+                    If TD.IsService = False Then Pst *= (1 / FS)
+                End If
+            Else 'concrete codes
+                Dim CS2 As SectionModule.ConcreteSection = NH.getConcreteSection()
+                Pst = AxialCapacityUltCSECWithPileSTRcode(pile, LoadType, C, S, MyI, CS2, project)
+                If OptUseFS = True Then Pst *= (1 / FS)
+            End If
+            Return Pst
+        End Function
+
         Public Shared Function ReturnReinforcementPercent(ByRef Novel As Object) As Double
             Dim ratio As Double
             If Novel.ConcreteType = BinaryResources.GetInt(2) Then
