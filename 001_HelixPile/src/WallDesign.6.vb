@@ -114,5 +114,23 @@ Partial Module WallDesign
 
     End Function
 
+    Public Function FindMaxTotalLateralStress(ByRef [type] As WallAnalysis.WallSolver, ByVal stage As Integer, ByVal limitToElevation As Boolean, ByVal elevation As Double) As Double
+        ' The largest lateral pressure on the wall at one stage; with limitToElevation only the
+        ' nodes at or above the elevation (the excavation level or active wall bottom) count.
+        Dim maxTotSigma As Double
+        Dim found As Boolean = False
+
+        For j As Integer = 0 To [type].RES.EL.GetUpperBound(0)
+            If limitToElevation AndAlso [type].RES.EL(j) < elevation Then Continue For
+            If Not found OrElse [type].RES.Pressure(j, stage) > maxTotSigma Then
+                maxTotSigma = [type].RES.Pressure(j, stage)
+                found = True
+            End If
+        Next
+
+        Return maxTotSigma
+
+    End Function
+
 
 End Module
