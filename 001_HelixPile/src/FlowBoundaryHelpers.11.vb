@@ -633,6 +633,9 @@ Partial Module FlowBoundaryHelpers
             Dim LeftC As Integer
             Dim FirstNode() As Integer
             Dim FieldDeepWallIndex As Integer
+            ' Grid resolutions handed to Set_GroundWaterGrid; left at 0 the grid keeps its own step.
+            Dim MinimumThicknessButtom As Double
+            Dim MinimumThicknessTop As Double
             Select Case RibPoint.WallIsInclined
                 Case Is = False
                     ' The grid step fills FirstNode, LeftP, RightP and LeftC, which every later
