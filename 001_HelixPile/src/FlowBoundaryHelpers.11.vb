@@ -135,6 +135,19 @@ Partial Module FlowBoundaryHelpers
     End Sub
 
 
+    ''' <summary>
+    ''' Passes the stage's lining choice (WaterData.UseLining) onto the faces of every wall of the
+    ''' model: the left (fm) and right (fn) face flags that the lining checks and the flow net read.
+    ''' </summary>
+    Public Sub Pass_LiningBooleansOnModel(ByRef myOpenPit As SummaryTableBuilder.DesignSection, ByVal iStage As Integer)
+        For j As Integer = 0 To myOpenPit.GetNumberOfWalls
+            With myOpenPit.Walls(j).Stages(iStage)
+                .fm = .WaterData.UseLining
+                .fn = .WaterData.UseLining
+            End With
+        Next
+    End Sub
+
 #Region "LinerCheckAndRecommend"
 
     ''' <summary>
