@@ -51,7 +51,7 @@ Partial Module SummaryTableBuilder
                     Case "SizeStandard" : SizeStandard = RDXML.InnerText
                     Case "CopyParatieDirectory" : CopyParatieDirectory = RDXML.InnerText
                     Case "StackDiagramsTypeL" : StackDiagramsTypeL = RDXML.InnerText
-                    Case "StackDiagramsTypeV" : StackDiagramsTypeL = RDXML.InnerText
+                    Case "StackDiagramsTypeV" : StackDiagramsTypeR = RDXML.InnerText
                     Case "LinkToDesignSection" : LinkToDesignSection = RDXML.InnerText
                     Case "LinkIndex" : LinkIndex = RDXML.InnerText
                     Case "IncludeInReport" : IncludeInReport = RDXML.InnerText

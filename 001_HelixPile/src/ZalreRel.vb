@@ -843,10 +843,10 @@ ERROR_eval:
             ' Numbers and Booleans are converted to text implicitly, because Option Strict is off.
             ' Booleans are written as True or False.
             X.WriteElementString("AngleFromY", AngleFromY)
-            X.WriteElementString("Nstages", Nstages)
+            X.WriteElementString("nStages", Nstages)
 
-            ProjectInfoToXML(X, ProjectInfo, "Info")
-            X.WriteElementString("UseRightWall", UseRightWall)
+            ProjectInfoToXML(X, ProjectInfo, "Info", "Project")
+            X.WriteElementString("WideWalls", UseRightWall)
 
             WriteAllWaterToXML(X)
 
@@ -854,26 +854,26 @@ ERROR_eval:
 
             WriteAllLoadGroupsToXML(X)
 
-            X.WriteElementString("MySteelCode", MySteelCode)
+            X.WriteElementString("STEEL_CODE", MySteelCode)
             X.WriteElementString("MySupportSteelCodeALL", MySupportSteelCodeALL)
             X.WriteElementString("MySupportSteelCodeULT", MySupportSteelCodeULT)
-            X.WriteElementString("UseServiceConcreteCodeIfApplicable", UseServiceConcreteCodeIfApplicable)
+            X.WriteElementString("Service_Conc_IfApp", UseServiceConcreteCodeIfApplicable)
             ' The element name differs from the field name. A reader must look for
             ' TimberDesignCode.
-            X.WriteElementString("TimberDesignCode", ConcCodeUlt)
-            X.WriteElementString("SteelCodeIndex", SteelCodeIndex)
-            X.WriteElementString("ConcCodeIndex", ConcCodeIndex)
-            X.WriteElementString("MySupportConcCodeALL", MySupportConcCodeALL)
-            X.WriteElementString("MySupportConcCodeULT", MySupportConcCodeULT)
+            X.WriteElementString("Support_CodeIndex", ConcCodeUlt)
+            X.WriteElementString("STEEL_CODE_Index", SteelCodeIndex)
+            X.WriteElementString("CONCglobalIndex", ConcCodeIndex)
+            X.WriteElementString("SUPd_SupportConcCodeALL", MySupportConcCodeALL)
+            X.WriteElementString("SUPd_SupportConcCodeULT", MySupportConcCodeULT)
 
             X.WriteElementString("BoringIndex", BoringIndex)
-            X.WriteElementString("SPTIndex", SPTindex)
+            X.WriteElementString("SPTindex", SPTindex)
             X.WriteElementString("DCP_Index", DCP_Index)
 
-            X.WriteElementString("Auto_Redesign_Supports", Auto_Redesign_Supports)
-            X.WriteElementString("Auto_SoilKp", Auto_SoilKp)
-            X.WriteElementString("Auto_SoilKp_Caquot", Auto_SoilKp_Caquot)
-            X.WriteElementString("Auto_SoikKo_Paratie", Auto_SoikKo_Paratie)
+            X.WriteElementString("Diaph_Auto_Redesign_Supports", Auto_Redesign_Supports)
+            X.WriteElementString("Diaph_autoSoil_Kp", Auto_SoilKp)
+            X.WriteElementString("Diaph_autoSoil_Kp_Caquot", Auto_SoilKp_Caquot)
+            X.WriteElementString("Diaph_autoSoil_Ko_Paratie", Auto_SoikKo_Paratie)
             X.WriteElementString("STAT_nITER", STAT_nITER)
             X.WriteElementString("STAT_Confidence", STAT_Confidence)
             X.WriteElementString("STAT_Use", STAT_Use)
@@ -883,7 +883,7 @@ ERROR_eval:
             X.WriteElementString("SizeStandard", SizeStandard)
             X.WriteElementString("CopyParatieDirectory", CopyParatieDirectory)
             X.WriteElementString("StackDiagramsTypeL", StackDiagramsTypeL)
-            X.WriteElementString("StackDiagramsTypeR", StackDiagramsTypeR)
+            X.WriteElementString("StackDiagramsTypeV", StackDiagramsTypeR)
             X.WriteElementString("LinkToDesignSection", LinkToDesignSection)
             X.WriteElementString("LinkIndex", LinkIndex)
             X.WriteElementString("IncludeInReport", IncludeInReport)
@@ -905,7 +905,7 @@ ERROR_eval:
 
             X.WriteElementString("UserDrivingSide", UserDrivingSide)
             X.WriteElementString("ProblemType", ProblemType)
-            X.WriteElementString("OptionNoTension", OptionNoTension)
+            X.WriteElementString("Tension", OptionNoTension)
             X.WriteElementString("UpdateSuAtEveryStage", UpdateSuAtEveryStage)
             X.WriteElementString("CustomSoilLineTablePosition", CustomSoilLineTablePosition)
             X.WriteElementString("UseCustomResultAxisElevation", UseCustomResultAxisElevation)
@@ -913,21 +913,21 @@ ERROR_eval:
             X.WriteElementString("IncludeInReport", IncludeInReport)
             X.WriteElementString("TorqueFactorProfile", TorqueFactorProfile)
             ' The element name differs from the field name. A reader must look for PerformTorque.
-            X.WriteElementString("PerformTorque", UseCpt)
+            X.WriteElementString("AutoDrainageCell", UseCpt)
 
 
             X.WriteElementString("CPTindex", CPTindex)
-            X.WriteElementString("DeepFNDanalysisMode", DeepFNDanalysisMode)
-            X.WriteElementString("ViewY", ViewY)
+            X.WriteElementString("deepfnd_Analysis", DeepFNDanalysisMode)
+            X.WriteElementString("View_Y", ViewY)
             X.WriteElementString("ViewWidth", ViewWidth)
 
             X.WriteElementString("meshrefinement", meshrefinement)
             X.WriteElementString("userMesh", userMesh)
 
-            X.WriteElementString("meshNpilePY", meshNpilePY)
+            X.WriteElementString("meshNpile", meshNpilePY)
             X.WriteElementString("meshNpileFEM", meshNpileFEM)
-            X.WriteElementString("meshSoilFEM", meshSoilFEM)
-            X.WriteElementString("meshraftFEM", meshraftFEM)
+            X.WriteElementString("meshSoil", meshSoilFEM)
+            X.WriteElementString("meshraft", meshraftFEM)
 
             MOD_DesignSection.WriteStringListToXML(X, "SuProfileTags", SuProfileTags, "list")
 
