@@ -148,8 +148,8 @@ Partial Module SummaryTableBuilder
                 Case "NumberOfSections"
                     Dim NSections As Integer = CInt(d.InnerText)
                     ReDim b(NSections)
-                Case "Section"
-                    e = CInt(d.Attributes.ItemOf("Index").InnerText)
+                Case "DesignSection"
+                    e = CInt(d.Attributes.ItemOf("ID").InnerText)
                     b(e) = New DesignSection
                     Call b(e).ReadFromXML(d)
                     Try
