@@ -1711,6 +1711,92 @@ Partial Module LateralPileDrawing
         ' The pile result diagrams DrawLateralAnalysisResults and DrawPileAndLateralResult draw, as the
         ' twin pile class draws them (MOD_PileClass), over this program's StressPoint fields.
 
+        Public Shared Sub Draw_PileCap_Shear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the shaers at top and bottom of pile cap
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+
+            Dim MyPen As New Pen(Brushes.Crimson, 2)
+            ' If PYpileRES is Nothing or any step below fails, On Error jumps to Err_. The routine
+            ' then ends silently, and an outline already drawn stays on screen.
+            Dim Max As Integer = W.PYpileRES.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+            ' OptAxisType 0 is X, 1 is Y and 2 is the combined value. Any other value leaves both
+            ' arrays at zero, so a flat outline lies on the axis.
+            Select Case OptAxisType
+
+                Case 0
+                    For j = 0 To Max
+                        VAL1(j) = -W.PYpileRES(j).VcapTOP
+                        VAL2(j) = -W.PYpileRES(j).VcapBOT
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = -W.PYpileRES(j).Result13
+                        VAL2(j) = -W.PYpileRES(j).Result14
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        VAL1(j) = -Math.Sqrt((W.PYpileRES(j).McapXX ^ 2 + W.PYpileRES(j).McapYY ^ 2))
+                        VAL2(j) = VAL1(j)
+                    Next
+            End Select
+
+            ' This first pass gets the negated values, so it lands on the side opposite the second
+            ' pass.
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True, False)
+
+            Select Case OptAxisType
+                Case 0
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).VcapTOP
+                        VAL2(j) = W.PYpileRES(j).VcapBOT
+                    Next
+                Case 1
+                    For j = 0 To Max
+                        VAL1(j) = W.PYpileRES(j).Result13
+                        VAL2(j) = W.PYpileRES(j).Result14
+                    Next
+                Case 2
+                    For j = 0 To Max
+                        ' The resultant is never negative. With VcapTOP = 3 and VcapTOPYY = 4, ' VAL1 is 5.
+                        VAL1(j) = Math.Sqrt((W.PYpileRES(j).VcapTOP ^ 2 + W.PYpileRES(j).Result13 ^ 2))
+                        VAL2(j) = Math.Sqrt((W.PYpileRES(j).VcapBOT ^ 2 + W.PYpileRES(j).Result14 ^ 2))
+                    Next
+            End Select
+
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True, False)
+
+Err_:
+        End Sub
+
+        Public Shared Sub Draw_Pile_WatePressures(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+            '--------------------------------------------------------------------
+            'This subroutine plot the Pore Pressures of the groundwater level
+            '--------------------------------------------------------------------
+            On Error GoTo Err_
+            '--------------------------------------------------------------------
+            Dim Max As Integer = W.PorePressure.GetUpperBound(0)
+            Dim VAL1(Max) As Double
+            Dim VAL2(Max) As Double
+            Dim j As Integer
+
+            For j = 0 To Max
+                ' The count comes from U itself, and the pen is fixed blue, so no pen setting
+                ' affects this diagram.
+                VAL1(j) = W.PorePressure(j)
+                VAL2(j) = W.PorePressure(j)
+            Next
+
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Blue, Offset, VAL1, VAL2, CountryLookup.GeneralInfo().RoundF, CountryLookup.GeneralInfo().UnitF, False, True)
+            '--------------------------------------------------------------------
+Err_:
+        End Sub
+
         Public Shared Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral soil reactions along the pile
