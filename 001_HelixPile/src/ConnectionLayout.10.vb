@@ -197,7 +197,7 @@ Partial Friend Module ConnectionLayout
                         Try
                             Dim w As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(M.Walers, Connections(i).WALER_TAG)
                             If w.IsActiveGeneral(LEVEL) Then
-                                If GeometryHelpers.VAL_IsWithinTolerance(Connections(i).Z, highLevelZ, 0.05) Then
+                                If GeometryHelpers.VAL_IsWithinTolerance(Connections(i).SectionModulus, highLevelZ, 0.05) Then
                                     If Connections(i).Catalog.IsDetectedOnlyGraphicsPath(ClickX, ClickY) Then
                                         Detected_CON_indexList.Add(i)
                                         Connections(i).Catalog.IsEnabled = True

@@ -32,6 +32,11 @@ Friend Module StrutModel
     End Class
 
     Public Structure StrutTransition
+        ' ShapeType: 1 the box (rectangular hollow, with its width B), 0 the plate girder, as the transition table lists them
+        Public Enum enumShape
+            PlateGirder = 0
+            RectangularHSS = 1
+        End Enum
         Public ID As String
         Public ShapeType As Integer
         Public Length As Double
