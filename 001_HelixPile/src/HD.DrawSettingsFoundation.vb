@@ -1711,7 +1711,7 @@ Partial Module LateralPileDrawing
         ' The pile result diagrams DrawLateralAnalysisResults and DrawPileAndLateralResult draw, as the
         ' twin pile class draws them (MOD_PileClass), over this program's StressPoint fields.
 
-        Public Shared Sub Draw_PileCap_Shear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_PileCap_Shear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the shaers at top and bottom of pile cap
             '--------------------------------------------------------------------
@@ -1774,7 +1774,7 @@ Partial Module LateralPileDrawing
 Err_:
         End Sub
 
-        Public Shared Sub Draw_Pile_WatePressures(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As PileResultCopier.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Public Shared Sub Draw_Pile_WatePressures(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the Pore Pressures of the groundwater level
             '--------------------------------------------------------------------

@@ -629,13 +629,4 @@ Partial Module StrutModel
 
         End Sub
     End Class
-    Partial Public Structure StrutTransition
-        ' ShapeType codes, as the plate of the same strut end numbers them: General1 HSSRound2, HSSSquare3, HSSRect4
-        Public Enum enumShape As Integer
-            General = 1
-            RoundHSS = 2
-            SquareHSS = 3
-            RectangularHSS = 4
-        End Enum
-    End Structure
 End Module
