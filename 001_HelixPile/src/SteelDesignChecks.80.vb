@@ -8,7 +8,7 @@ Partial Module SteelDesignChecks
             Dim E As Double = BinaryResources.GetDouble(1045)
             HK2021_Classify_WebClass = BinaryResources.GetInt(0)
             If Fy_type <> BinaryResources.GetInt(3) Then
-                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Factor / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).Factor
+                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).d
             End If
 
             Dim rt_E As Double = Math.Sqrt(E / Fy2)
@@ -50,7 +50,7 @@ Partial Module SteelDesignChecks
             Dim E As Double = BinaryResources.GetDouble(1045)
             HK2021_Classify_FlangeClass = BinaryResources.GetInt(0)
             If Fy_type <> BinaryResources.GetInt(3) Then
-                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Factor / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).Factor
+                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).d
             End If
 
             Dim rt_E As Double = Math.Sqrt(E / Fy2)
@@ -103,7 +103,7 @@ Partial Module SteelDesignChecks
             Dim E As Double = BinaryResources.GetDouble(1045)
             HK2021_Classify_ChannelClass = BinaryResources.GetInt(0)
             If Fy_type <> BinaryResources.GetInt(3) Then
-                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Factor / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).Factor
+                E *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Fy_type - BinaryResources.GetInt(0)).d
             End If
 
             Dim rt_E As Double = Math.Sqrt(E / Fy2)

@@ -37,7 +37,7 @@ Partial Module SteelDesignChecks
                     .Add_TwoParameterMaxComma(TextDecoder.Decode("", 63571), TextDecoder.Decode("", 58382), TextDecoder.Decode("", 63571), TextDecoder.Decode("", 58382), TextDecoder.Decode("", 58768), "", Math.Round(perryFactor, BinaryResources.GetInt(2)), "")
                 End If
                 Dim phi As Double = (designStrength + (perryFactor + BinaryResources.GetDouble(9)) * eulerStress) / BinaryResources.GetDouble(11)
-                .Add_FractionTwoByOne(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 58382), TextDecoder.Decode("", 57938), TextDecoder.Decode("", 61745), "", TextDecoder.Decode("", 60519), TextDecoder.Decode("", 61495), "", TextDecoder.Decode("", 63332), "", "", "", Math.Round(phi, project.Style + BinaryResources.GetInt(0)), project.Solvent & TextDecoder.Decode("", 62552))
+                .Add_FractionTwoByOne(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 58382), TextDecoder.Decode("", 57938), TextDecoder.Decode("", 61745), "", TextDecoder.Decode("", 60519), TextDecoder.Decode("", 61495), "", TextDecoder.Decode("", 63332), "", "", Math.Round(phi, project.Style + BinaryResources.GetInt(0)), project.Solvent & TextDecoder.Decode("", 62552))
                 Dim bendingStrength As Double = eulerStress * designStrength / (phi + Math.Sqrt(phi ^ BinaryResources.GetDouble(11) - eulerStress * designStrength))
                 .Add_FractionTwoByOne(TextDecoder.Decode("", 58577), TextDecoder.Decode("", 60768), TextDecoder.Decode("", 58577), TextDecoder.Decode("", 61495), "", TextDecoder.Decode("", 57938), TextDecoder.Decode("", 61745), "", GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 60377) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62959), "", "", Math.Round(bendingStrength, project.Style + BinaryResources.GetInt(0)), project.Solvent & TextDecoder.Decode("", 63383))
                 Return bendingStrength
@@ -92,7 +92,7 @@ Partial Module SteelDesignChecks
             Else
                 criticalShear = (BinaryResources.GetDouble(9) + BinaryResources.GetDouble(234) / panelRatio ^ BinaryResources.GetDouble(11)) * (BinaryResources.GetDouble(86) / (section.D / section.tw)) ^ BinaryResources.GetDouble(11)
             End If
-            If Not project.UnitSystem = BinaryResources.GetInt(3) Then criticalShear *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Factor / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Factor
+            If Not project.UnitSystem = BinaryResources.GetInt(3) Then criticalShear *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).d
             Dim bucklingStrength, webSlenderness As Double : webSlenderness = Math.Sqrt(shearStrength / criticalShear)
             If section.IsWelded Then
                 If webSlenderness <= BinaryResources.GetDouble(155) Then
