@@ -66,7 +66,7 @@ Partial Module BeamDrawing
                     Side = mydata.Walls(1).Stages(BoundingIndex).DR_Side
             End Select
             Dim dz As Double = 0.02
-            If mydata.ProjectInfo.UnitSystem = mdEnums.UnitSystemType.SI Then
+            If mydata.ProjectInfo.UnitSystem = UnitConversions.UnitConversion.enumUnitSystem.SI Then
                 dz = 0.05
             End If
 
@@ -118,7 +118,7 @@ Partial Module BeamDrawing
             PmityDmin = 0.02
             Dd = XPosition + (plateWall.Width / 2) - guess_coordinates.LeftSurface(0).X
             Leff = Math.Max(Leff, 0.0)
-            If d4.GeneralInfo.UnitSystem = mdEnums.UnitSystemType.SI Then
+            If d4.GeneralInfo.UnitSystem = UnitConversions.UnitConversion.enumUnitSystem.SI Then
                 PmityDmin = 0.02 / (d4.GeneralInfo.Scale ^ 2)
             Else
                 PmityDmin = 0.02 / (d4.GeneralInfo.Width)

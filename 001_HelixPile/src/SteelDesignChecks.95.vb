@@ -164,7 +164,7 @@ Partial Module SteelDesignChecks
                     Dim MntRky As Double
                     Dim NtbRk As Double
 
-                    ol.StressCheck = IS800_Combined_Check_Class_1_2(ms, Axially_Loaded_Beam, Nt_RkByGammaM0, Math.Abs(SimpleShearY), MdySimpleShear_Local_Buckling, Math.Abs(SimpleShearZ), MdzSimpleShear_Local_Buckling, Report, oh, Ltb_Mnt_Rk, MntRky)
+                    ol.StressCheck = EC7_Combined_Check_Class_1_2(ms, Axially_Loaded_Beam, Nt_RkByGammaM0, Math.Abs(SimpleShearY), MdySimpleShear_Local_Buckling, Math.Abs(SimpleShearZ), MdzSimpleShear_Local_Buckling, Report, oh, Ltb_Mnt_Rk, MntRky)
                     Dim StressCheck1 As Double
 
                     ol.Pa = Pt
@@ -275,7 +275,7 @@ Partial Module SteelDesignChecks
 
                     Report.Add_TwoParameterMinComma(TextDecoder.Decode("", 58006), TextDecoder.Decode("", 62654), TextDecoder.Decode("", 58006), TextDecoder.Decode("", 62654), TextDecoder.Decode("", 58006), TextDecoder.Decode("", 58379), Math.Round(w1Min, oh.Style), oh.Material)
 
-                    ol.StressCheck = IS800_Combined_Check_Class_1_2(ms, Axially_Loaded_Beam, w1Min, Math.Abs(SimpleShearY), MdySimpleShear_Local_Buckling, Math.Abs(SimpleShearZ), MdzSimpleShear_Local_Buckling, Report, oh, Ltb_Mnt_Rk, MntRky)
+                    ol.StressCheck = EC7_Combined_Check_Class_1_2(ms, Axially_Loaded_Beam, w1Min, Math.Abs(SimpleShearY), MdySimpleShear_Local_Buckling, Math.Abs(SimpleShearZ), MdzSimpleShear_Local_Buckling, Report, oh, Ltb_Mnt_Rk, MntRky)
                     ol.Pa = Pt
                     ol.SlendernessRatio = Ltb_Mnt_Rk
                     ol.TorsionalDemand = MntRky
