@@ -213,7 +213,7 @@ Public Class GeotextileStoneCol
         If istappered Then
             Dim temp As SectionModule.ConcreteSection = New SectionModule.ConcreteSection(0)
             SectionConcreteSection.Copy(temp)
-            Return temp.RescaleSection(rescale)
+            Return temp.RescaleSection(rescale, False)
         End If
 
         Return SectionConcreteSection

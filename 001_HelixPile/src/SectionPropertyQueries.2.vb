@@ -77,6 +77,9 @@ Partial Module SectionPropertyQueries
         Return Color.FromArgb(255, red, green, blue)
     End Function
 
+    ' Default boring top elevation when the project gives none (the same 0.0 that CreateBoringsFromFHWA starts from).
+    Private Const defBoringTopElevation As Double = 0.0
+
     Public Sub ImportBoringDataFromFHWAEnhanced(pExplorationData As FhwaProject, ByRef pBoringData As CountryLookup.ProjectModel)
 
         If pExplorationData Is Nothing Then
