@@ -200,8 +200,8 @@ Public Class systematicFEMmodel3D
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
             ' entries, stage 5 uses index 2.
-            Dim iload As Integer = Math.Min(iST1, F.MyAreaLoads(j).Load.Count - 1)
-            If F.MyAreaLoads(j).Load(iload).IsActive Then
+            Dim iload As Integer = Math.Min(iST1, F.MyAreaLoads(j).Stages.Count - 1)
+            If F.MyAreaLoads(j).Stages(iload).IsActive Then
                 Dim Load As Double = F.MyAreaLoads(j).ReturnDesignPressure(iload, tempUserCode, POZ_DIRZ)
                 ' The two addSAreaLoad calls take the flag and the pressure in different argument
                 ' positions.
@@ -211,7 +211,7 @@ Public Class systematicFEMmodel3D
                     Dim AreaPerim As New SurfaceLine
                     ' The perimeter is copied so that rotating and moving it leaves the stored
                     ' footing load unchanged.
-                    F.MyAreaLoads(j).Perim.Copy(AreaPerim)
+                    F.MyAreaLoads(j).Surface.Copy(AreaPerim)
 
                     ' The perimeter is rotated about the local origin by THETA, then shifted to
                     ' the footing position.
