@@ -526,6 +526,12 @@ Partial Module SummaryTableBuilder
 
 
 
+        ' Fill types of a cut-and-replace ground treatment; no other file holds them, so the two
+        ' members the warning tests are numbered in the order it names them.
+        Private Enum CuttingAndReplacingFillType
+            Unspecified = 0
+            Both = 1
+        End Enum
         Function LEM_WallAnalysisWarning(ByRef message As String, ByRef fillType As Integer) As Boolean
 
             If fillType = CuttingAndReplacingFillType.Unspecified Or fillType = CuttingAndReplacingFillType.Both Then
