@@ -15,6 +15,11 @@ Partial Public Class FRM_Main
         Return New String(chars).Trim()
     End Function
 
+    ' Every project the database at the connection string holds, as the FHWA project browser lists them.
+    Private Shared Function GetAllProjectKeysFromDatabase(ByVal connectionString As String) As List(Of SectionPropertyQueries.ProjectInfo2)
+        Return New SectionPropertyQueries.ProjectRepository(connectionString).GetAvailableProjects()
+    End Function
+
     ''' <summary>
     ''' Batch import a range of FHWA projects from the database, saving each one as a project file.
     ''' </summary>
