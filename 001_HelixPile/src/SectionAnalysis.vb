@@ -10,6 +10,10 @@ Partial Module SectionAnalysis
         Return GeometryHelpers.FindProjectionPointToLine(Node.y, Node.x, Distance, LineStart.x, LineStart.y, LineEnd.x, LineEnd.y)
     End Function
 
+    Public Function Snode_IsLeftFromLine(ByRef LinePoint As HelixPile.sNodeCl, ByRef LineAngle As Double, ByRef Node As HelixPile.sNodeCl) As Boolean
+        Return GeometryHelpers.PointIsLeft(New NodeTools.Node(False) With {.X = LinePoint.x, .Y = LinePoint.y}, LineAngle, New NodeTools.Node(False) With {.X = Node.x, .Y = Node.y})
+    End Function
+
     Public Sub ModifyUnits_LongBar(ByRef Bar As BarGeometry, ByRef Units As UnitConversions.UnitConversion, ByRef RoundValues As Boolean)
         SlabDesign.ModifyUnits_Rebar(Bar.Material, Units, RoundValues)
         Bar.Diameter *= Units.L
