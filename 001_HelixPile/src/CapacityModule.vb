@@ -398,7 +398,7 @@ Module CapacityModule
                     If s IsNot Nothing Then
                         For Each s2 As SegmentResult In s.RES
                             If s2 IsNot Nothing Then
-                                Tlist.Add(Task.Run(Sub() CalculateCapacitiesForWallSegmentResults(s2, Project3D, s.WallIndex, icap)))
+                                Tlist.Add(Task.Run(Sub() CalculateCapacitiesForWallSegmentResults(s2, CountryLookup.Project3D, s.WallIndex, icap)))
                             End If
                         Next
                     End If
