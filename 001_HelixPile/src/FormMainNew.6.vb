@@ -37,7 +37,7 @@ Partial Public Class FormMainNew
                             ActionCode = -1 : RedrawPending = False : Exit Sub
                         Else
                             Dim nspectemp = MOD_3D_Project.Project3D.DesignSections(iDS).Stages
-                            MOD_DesignSection.ResetCalculated(nspectemp, ProjectCScurrentSection, True)
+                            SummaryTableBuilder.ResetCalculated(nspectemp, ProjectCScurrentSection, True)
                         End If
                     End If
                     Select Case ActionCode

@@ -95,7 +95,7 @@ Partial Module ModMain
         Dim UB2 As Integer = DS.GetUpperBound(0)
         I = 0
         Do While I <= UB2
-            ModifyUnits_Stage(DS(I).Stages, U, DoRound)
+            StageArrayUtils.ModifyUnits_Stage(DS(I).Stages, U, DoRound)
 
 
             'Update footings 
@@ -183,7 +183,7 @@ Partial Module ModMain
             For II = 0 To DS(I).Stages.Count - 1
                 If DS(I).Stages(II).UseReferenceFactors And DS(I).Stages(II).IsCalculated Then
                     Try
-                        ModifyUnits_FlowNet(DS(I).Stages(II).ReferenceFactors, U, DoRound)
+                        UnitConversions.ModifyUnits_FlowNet(DS(I).Stages(II).ReferenceFactors, U, DoRound)
                     Catch ex As Exception
 
                     End Try

@@ -144,7 +144,7 @@ Partial Module ModMain
         Dim i As Integer
         ' Stage surfaces are trimmed first because the later load checks take their X bounds from
         ' stage 0's surface.
-        Recheck_StageCoord(DS.Stages, MyI, DS)
+        UnitConversions.Recheck_StageCoord(DS.Stages, MyI, DS)
         ' Each step has its own Try, so a failure in one step does not skip the steps after it.
         Try
             Recheck_SurchargeXY(DS.Surcharges, MyI, DS.Stages(0), DS)
@@ -153,7 +153,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.Surcharges.Count - 1
                 If DS.Surcharges(i).IsSurface Then
-                    MOD_DesignSection.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -173,7 +173,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.LineLoads.Count - 1
                 If DS.LineLoads(i).IsSurface Then
-                    MOD_DesignSection.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -299,7 +299,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.LineLoads.Count - 1
                 If DS.LineLoads(i).IsSurface Then
-                    MOD_DesignSection.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -307,7 +307,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.Surcharges.Count - 1
                 If DS.Surcharges(i).IsSurface Then
-                    MOD_DesignSection.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
+                    SummaryTableBuilder.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
