@@ -49,7 +49,7 @@ Partial Module SoilSpringSetup
 
                     ' Both walls' cases for this stage are filled in one call, driven by the
                     ' InputMotion of wall CHECKER.
-                    FlowBoundaryHelpers.Calculate_WaterPressures_2WALLS(Stage, DS.Walls(CHECKER).InputMotion, DS.Walls(BinaryResources.GetInt(1)).Stages(Stage), DS.Walls(BinaryResources.GetInt(0)).Stages(Stage), DS.Water(BinaryResources.GetInt(1), Stage), DS.Water(BinaryResources.GetInt(0), Stage), SoilData, CHECKER, DS.ProjectInfo, LEM_Controls, SoilStrengths, DS, RunLEM, CBool(BinaryResources.GetInt(0)), XMLPROPERTIES, Project)
+                    FlowBoundaryHelpers.Calculate_WaterPressures_2WALLS(Stage, DS.Walls(CHECKER).Settings, DS.Walls(BinaryResources.GetInt(1)).Stages(Stage), DS.Walls(BinaryResources.GetInt(0)).Stages(Stage), DS.Water(BinaryResources.GetInt(1), Stage), DS.Water(BinaryResources.GetInt(0), Stage), SoilData, CHECKER, DS.ProjectInfo, LEM_Controls, SoilStrengths, DS, RunLEM, CBool(BinaryResources.GetInt(0)), XMLPROPERTIES, Project)
 
                     ' The current wall takes its partial earth-pressure coefficient from the other
                     ' wall's case, so both stay in step.
