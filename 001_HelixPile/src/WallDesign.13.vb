@@ -216,7 +216,7 @@ Partial Module WallDesign
                 If InclPTopDefultFos = True Then
                     For ISU = 0 To SUB_bh.Count - 1
 
-                        If SUB_bh(ISU).StrutData.i = True Then
+                        If SUB_bh(ISU).StrutData.Failed = True Then
                             sGTXT = Ζ & Α & Ρ & Ν & Ι & Ν & Γ & Ζ
                             sGTXT = sGTXT & Ζ & γ & ο & υ & λ & σ & Ω & Ρ & Ε & ω & Ρ & Ο & σ & Τ & Ρ & Ι & Ε & φ & ν & Ε & Ι & γ & Μ & Ε & Ν & Γ & Ζ
                             If SuppressMessages = False Then MsgBox(sGTXT, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & Ρ & Ε & ω & Ρ & Ο & σ & Τ & Ρ & Ι & Ε & φ & Γ & Ι & Ν & Α & Ρ & Ι & Σ & Μ & Α)
