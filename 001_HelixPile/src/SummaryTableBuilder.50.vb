@@ -19,7 +19,7 @@ Partial Module SummaryTableBuilder
                     Fp0 = BinaryResources.GetDouble(3)
                 End If
 
-                LateralPileDrawing.DrawingSettings.Draw_Pile_LateralSoilReactions(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(0).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_LateralSoilReactions(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(0).FillBrush, DrawT, DirInd)
                 PileResultDrawing.SharedPlots.SetFromHreaction(i, o, pr2, Fp0, ix, iy, DrawT)
                 DrawT += -Math.Abs(i0) * Fp0 / pr2.XScale + pp0
             End If
@@ -38,7 +38,7 @@ Partial Module SummaryTableBuilder
                     i0 = minPwave
                 End If
 
-                LateralPileDrawing.DrawingSettings.Draw_Pile_LateralWaveLoads(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_LateralWaveLoads(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).FillBrush, DrawT, DirInd)
 
                 PileResultDrawing.SharedPlots.SetFromUwave(i, o, pr2, Fp0, ix, iy, DrawT)
                 DrawT += -Math.Abs(i0) * Fp0 / pr2.XScale + pp0
@@ -58,7 +58,7 @@ Partial Module SummaryTableBuilder
                     i0 = minPFl
                 End If
 
-                LateralPileDrawing.DrawingSettings.Draw_Pile_LateralFlowLoads(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(306)).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_LateralFlowLoads(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(306)).FillBrush, DrawT, DirInd)
                 PileResultDrawing.SharedPlots.SetFromUFlow(i, o, pr2, Fp0, ix, iy, DrawT)
                 DrawT += -Math.Abs(i0) * Fp0 / pr2.XScale + pp0
             End If
@@ -68,7 +68,7 @@ Partial Module SummaryTableBuilder
                 Dim maxU As Double = Array_FindMax(Sw2.StressPoints(i).U)
                 If maxU > BinaryResources.GetDouble(8) Then
                     Fwave = DrawR / maxU
-                    LateralPileDrawing.DrawingSettings.Draw_Pile_WatePressures(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(17)).FillBrush, DrawT, 0)
+                    o.Draw_Pile_WatePressures(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(17)).FillBrush, DrawT, 0)
                     DrawT += -Math.Abs(maxU) * Fwave / pr2.XScale + pp0
                 End If
             End If
@@ -86,8 +86,8 @@ Partial Module SummaryTableBuilder
 
                 If TLayerToBeDrawn(0) Then DrawT += Math.Abs(mMax * Fp0 / pr2.XScale)
 
-                LateralPileDrawing.DrawingSettings.Draw_Pile_Moments(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, DrawT, DirInd)
-                If UnitConversions.ForceRecalc Then LateralPileDrawing.DrawingSettings.Draw_PileCap_Moment(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, Brushes.Red, DrawT, DirInd)
+                o.Draw_Pile_Moments(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, DrawT, DirInd)
+                If UnitConversions.ForceRecalc Then o.Draw_PileCap_Moment(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, Brushes.Red, DrawT, DirInd)
                 PileResultDrawing.SharedPlots.SetFromMoment(i, o, pr2, Fp0, ix, iy, DrawT)
                 DrawT += mMin * Fp0 / pr2.XScale
             End If
@@ -104,8 +104,8 @@ Partial Module SummaryTableBuilder
                 End If
 
                 DrawT += -Math.Abs(vMax) * Fp0 / pr2.XScale + pp0
-                LateralPileDrawing.DrawingSettings.Draw_Pile_Shears(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, DrawT, DirInd)
-                If UnitConversions.UseLiveUpdate Then LateralPileDrawing.DrawingSettings.Draw_PileCap_Shear(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, Brushes.Brown, DrawT, DirInd)
+                o.Draw_Pile_Shears(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, DrawT, DirInd)
+                If UnitConversions.UseLiveUpdate Then o.Draw_PileCap_Shear(G, i, Sw2.StressPoints(i), pr2, Fp0, ix, iy, Brushes.Brown, DrawT, DirInd)
                 PileResultDrawing.SharedPlots.SetFromShear(i, o, pr2, Fp0, ix, iy, DrawT)
                 DrawT += vMin * Fp0 / pr2.XScale
             End If
@@ -130,7 +130,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 DrawT += -Math.Abs(dMax) * Fwave / pr2.XScale + pp0
-                LateralPileDrawing.DrawingSettings.Draw_Pile_LateralDisplacements(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_LateralDisplacements(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, DrawT, DirInd)
                 DrawT += dMin * Fwave / pr2.XScale
             End If
 
@@ -146,7 +146,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 DrawT += -Math.Abs(zMax) * Fwave / pr2.XScale + pp0
-                LateralPileDrawing.DrawingSettings.Draw_Pile_VerticalDisplacement(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_VerticalDisplacement(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).FillBrush, DrawT, DirInd)
                 DrawT += zMin * Fwave / pr2.XScale
             End If
 
@@ -173,7 +173,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 DrawT += -Math.Abs(rMax) * Fwave / pr2.XScale + pp0
-                LateralPileDrawing.DrawingSettings.Draw_Pile_RotationDisplacements(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).FillBrush, DrawT, DirInd)
+                o.Draw_Pile_LateralRotations(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).FillBrush, DrawT, DirInd)
                 DrawT += rMin * Fwave / pr2.XScale
             End If
 
@@ -189,7 +189,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 DrawT += -Math.Abs(pMax) * Fwave / pr2.XScale + pp0
-                LateralPileDrawing.DrawingSettings.Draw_Pile_AxialLoadDistribution(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).FillBrush, DrawT, TLayerToBeDrawn(BinaryResources.GetInt(82)))
+                o.Draw_Pile_AxialLoadDistribution(G, i, Sw2.StressPoints(i), pr2, Fwave, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).FillBrush, DrawT, TLayerToBeDrawn(BinaryResources.GetInt(82)))
             End If
 
             'side shear p(z) vs su/c
@@ -222,10 +222,10 @@ Partial Module SummaryTableBuilder
 
                 'draw side shear vs su/c graph
                 If TLayerToBeDrawn(BinaryResources.GetInt(174)) Then
-                    LateralPileDrawing.DrawingSettings.Draw_Pile_SuOrC(G, i, Sw2.StressPoints(i), pr2, qsf, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).FillBrush, DrawT)
+                    o.Draw_Pile_SuOrC(G, i, Sw2.StressPoints(i), pr2, qsf, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).FillBrush, DrawT)
                 End If
                 If TLayerToBeDrawn(BinaryResources.GetInt(259)) Then
-                    LateralPileDrawing.DrawingSettings.Draw_Pile_SideShear(G, i, Sw2.StressPoints(i), pr2, qsf, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).FillBrush, DrawT)
+                    o.Draw_Pile_SideShear(G, i, Sw2.StressPoints(i), pr2, qsf, ix, iy, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).FillBrush, DrawT)
                     PileResultDrawing.SharedPlots.SetFromSideShear(i, o, pr2, qsf, ix, iy, DrawT)
                 End If
                 DrawT += Math.Abs(qxs1 - qxs0) * qsf / pr2.XScale
