@@ -19,6 +19,7 @@ Partial Class FRM_SeismicNew
     Friend WithEvents SecondValueLabel As Elegant.Ui.Label
     Friend WithEvents CancelButton As Elegant.Ui.Button
     Friend WithEvents OkButton As Elegant.Ui.Button
+    Friend WithEvents BTN_ok As Elegant.Ui.Button
     Friend WithEvents UnitLabelOne As Elegant.Ui.Label
     Friend WithEvents UnitLabelTwo As Elegant.Ui.Label
     Friend WithEvents UnitLabelThree As Elegant.Ui.Label
