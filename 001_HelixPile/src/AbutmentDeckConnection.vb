@@ -289,6 +289,31 @@ Public Class AbutmentDeckConnection
         read.Close()
 
     End Sub
+    ' The seat's bearings at (xo, yo, zo): their nodes, one element a bearing, then the ties and gaps
+    ' to the deck (InterfaceDeck); as the pier's deck connection exports its bearings.
+    Public Sub export(ByVal xo As Double, ByVal yo As Double, ByVal zo As Double, ByRef nodeid As Integer, ByRef elementid As Integer, ByRef materialid As Integer, ByRef sectionid As Integer,
+                      DeckNodesBW As Object, DeckNodesTable As Object, AbutBackWall As Object, AbutTableNode As Object)
+        generateNodes(nodeid, xo, yo, zo)
+        exportNodes()
+        elements.Clear()
+        For i As Integer = 0 To bearings.Count - 1
+            AppState.bearingList.bearings(bearings(i)).recordMaterial(materialid)
+            elements.Add(AppState.bearingList.bearings(bearings(i)).generateElement(elementid, BottomNodes(i).id, TopNodes(i).id))
+            elementid += 1
+            elements(i).record()
+        Next
+        InterfaceDeck(elementid, DeckNodesBW, DeckNodesTable, AbutBackWall, AbutTableNode, materialid)
+    End Sub
+    ' The bearings drawn between their displaced bottom and top nodes, displacements times scale.
+    Public Sub drawDeformed(ByVal xp As Double, ByVal yp As Double, ByVal zp As Double, ByVal scale As Double, ByVal camera As Object)
+        For i As Integer = 0 To bearings.Count - 1
+            Dim h As Double = AppState.bearingList.bearings(bearings(i)).h
+            Dim db As Displacement = BottomDisps(i), dt As Displacement = TopDisps(i)
+            AppState.bearingList.bearings(bearings(i)).draw(xp + bearLocation(i).X + scale * db.TranslationX, yp + bearLocation(i).Y + scale * db.TranslationY, zp + scale * db.TranslationZ,
+                xp + bearLocation(i).X + scale * dt.TranslationX, yp + bearLocation(i).Y + scale * dt.TranslationY, zp + h + scale * dt.TranslationZ,
+                scale * db.RotationX, scale * db.RotationY, scale * db.RotationZ, scale * dt.RotationX, scale * dt.RotationY, scale * dt.RotationZ, camera)
+        Next
+    End Sub
     Function MaxBearingValue()
         Dim h#
         Dim i%

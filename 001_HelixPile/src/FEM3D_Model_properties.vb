@@ -95,6 +95,12 @@ Public Class FEM3D_Model_properties
         End Select
     End Sub
 
+    ' the length the largest internal force diagram is drawn at: 5% of the model's larger plan span,
+    ' as the 3D models scale their deformed shape
+    Public Function getLmnq() As Double
+        Return 0.05 * Math.Max(Math.Abs(Xmax - Xmin), Math.Abs(Ymax - Ymin))
+    End Function
+
     Public Function GetUnitSystemCode()
         If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = 1 Then
             GetUnitSystemCode = 20
@@ -190,3 +196,12 @@ Public Class FEM3D_Model_properties
     End Sub
 
 End Class
+
+' GeneralInfo.UnitSystem of the unit systems whose moduli the FE import divides by the square of the
+' length factor. CGS is 1, the unit system the other importers divide for (FeModelImporter.9,
+' systematicFEMmodel3D); no file gives the others' numbers, they follow it in the order the import names them.
+Public Enum eAnalysisUnitSystem
+    CGS = 1
+    FPS = 2
+    MKS = 3
+End Enum

@@ -301,3 +301,9 @@ Public Class FEM3D_Stage_properties
 #End Region
 
 End Class
+
+' FEM3D_Stage_properties.AnalysisType of a stage that starts a new hydrological regime; the four
+' declared analysis types take 0 to 3, so it takes the next number.
+Public Enum FEanalysisTypeEnumn
+    Disconnected = 4
+End Enum

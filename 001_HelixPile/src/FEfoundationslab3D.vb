@@ -543,7 +543,7 @@ Public Class FEfoundationslab3D
             ' Import output from push over pile groups (as a result of the piles constructed and initiated reactions) 'list of list    first list (pile groups) second point of few lists containing the unbalanced forces for each pile and for each pushover step
             ModMain.WaitFileToOpen(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
             ModMain.WaitIfFileExists(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
-            AnalysisFileIO.getPushoverFYpilegroup(tclsaveDir, PileCapResults, 0)
+            OpenSeesOperator.getPushoverFYpilegroup(tclsaveDir, PileCapResults, 0)
         End If
     End Sub
     Public Sub updateGraphics(ByRef ShowResults As Boolean, ByRef stg As Integer)

@@ -114,6 +114,28 @@ Public Class FElinearTriangle3D
         w3 = 1 - w1 - w2
         Return w1 >= -epslon And w2 >= -epslon And w3 >= -epslon
     End Function
+    ' the forces read at the four points are in the element's local axes (axis 1 from Node1 to
+    ' Node2, in plan): turn them to the global x, y axes that the slab results are smoothed in
+    Public Sub allocateStressesandRotate()
+        Dim L As Double = Math.Sqrt((Node2.x - Node1.x) ^ 2 + (Node2.y - Node1.y) ^ 2)
+        If L = 0 Then Exit Sub
+        Dim c As Double = (Node2.x - Node1.x) / L
+        Dim s As Double = (Node2.y - Node1.y) / L
+        For k As Integer = 0 To 3
+            RotateTensor(Stiffness11(k), Stiffness22(k), Stiffness12(k), c, s)
+            RotateTensor(Membrane11(k), Membrane22(k), Membrane12(k), c, s)
+            Dim q1 As Double = ShearForce1(k)
+            Dim q2 As Double = ShearForce2(k)
+            ShearForce1(k) = c * q1 - s * q2
+            ShearForce2(k) = s * q1 + c * q2
+        Next
+    End Sub
+    Private Shared Sub RotateTensor(ByRef t11 As Double, ByRef t22 As Double, ByRef t12 As Double, ByVal c As Double, ByVal s As Double)
+        Dim a11 As Double = t11, a22 As Double = t22, a12 As Double = t12
+        t11 = c * c * a11 + s * s * a22 - 2 * c * s * a12
+        t22 = s * s * a11 + c * c * a22 + 2 * c * s * a12
+        t12 = c * s * (a11 - a22) + (c * c - s * s) * a12
+    End Sub
     Public Sub normal(ByRef nx, ByRef ny, ByRef nz)
         nx = (Node2.y - Node1.y) * (Node3.z - Node1.z) - (Node3.y - Node1.y) * (Node2.z - Node1.z)
         ny = (Node2.z - Node1.z) * (Node3.x - Node1.x) - (Node3.z - Node1.z) * (Node2.x - Node1.x)

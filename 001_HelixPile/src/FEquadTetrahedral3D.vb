@@ -840,7 +840,7 @@ Partial Public Class FEquadTetrahedral3D
         _gbrgNodeCounter(Node10.id - 1) += 1
 
     End Sub
-    Public Function renderObject(ByRef color As Color, ByRef ShowDeform As Boolean, ByRef deformscale As Double)
+    Public Function renderObject(ByRef color As Color, ByRef ShowDeform As Boolean, Optional ByRef deformscale As Double = 1.0)
         Dim g As New GraphicsObjectInt
         Dim ux As Double = 0
         If ShowDeform Then ux = 1

@@ -355,7 +355,7 @@ Public Class FRM_3DVIEW
             GL.EnableClientState(ArrayCap.VertexArray)
             GL.EnableClientState(ArrayCap.ColorArray)
 
-            CountryLookup.Project3D.DesignSections(currentds).Bridge.ofr.RenderBridge(tarPos, currentds, currentStage)
+            CountryLookup.Project3D.DesignSections(currentds).Bridge.Model.RenderBridge(tarPos, currentds, currentStage)
 
             GL.DisableClientState(ArrayCap.VertexArray)
             GL.DisableClientState(ArrayCap.ColorArray)
@@ -597,7 +597,7 @@ Public Class FRM_3DVIEW
         Dim currentds As Integer = SelectedLoadCase
         Dim stageLocal As Integer = currentStage
 
-        CountryLookup.Project3D.DesignSections(currentds).Bridge.ofr.update3Dgraphics(currentds, stageLocal)
+        CountryLookup.Project3D.DesignSections(currentds).Bridge.Model.update3Dgraphics(currentds, stageLocal)
 
     End Sub
     Sub renderSoilLayers()

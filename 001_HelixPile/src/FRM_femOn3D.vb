@@ -118,6 +118,20 @@ Public Class FRM_femOn3D
 
     End Sub
 
+    ' the FE model of the selected stage, as the form's view stands: its input, its mesh or its results
+    Sub renderCube()
+        Dim stg As Integer = StageCombo.SelectedIndex
+        Select Case PostProcesstype
+            Case PostProcesstype_preprocess
+                CountryLookup.Project3D.FeModel.update3DFEMpreprocessing(stg)
+                CountryLookup.Project3D.FeModel.render3DFEMpreprocessing(stg)
+            Case PostProcesstype_Mesh
+                CountryLookup.Project3D.FeModel.render3DFEMmesh(stg)
+            Case PostProcesstype_Results
+                CountryLookup.Project3D.FeModel.render3DFEMpost(stg)
+        End Select
+    End Sub
+
     Sub drawbackground()
         GL.Clear(ClearBufferMask.ColorBufferBit)
         GL.Clear(ClearBufferMask.DepthBufferBit)

@@ -383,6 +383,16 @@ Partial Friend Class FeModelImporter
         Return result
     End Function
 
+    ' the pressure of the stages on one lining slab, normal to it (its local axis 3), over its perimeter
+    Public Function AddRadialSoilPressureAtSlab(ByRef slab As FEslab3D, ByRef pressure As Double, ByRef activeStages As Boolean()) As FEplaneloadSoil3D
+        Dim nodes As New List(Of FEnode3D)
+        For k As Integer = 0 To slab.PerimeterX.GetUpperBound(0)
+            nodes.Add(New FEnode3D(0, slab.PerimeterX(k), slab.PerimeterY(k), slab.PerimeterZ(k), 0))
+        Next
+        Dim direction As New SlabReinforcement.SlabPoint() With {.X = slab.LocalAxis3(0), .Y = slab.LocalAxis3(1), .Z = slab.LocalAxis3(2)}
+        Return AddSurchargeForOnPerimeter(nodes, direction, pressure, activeStages, slab.tag, slab.MeshRefinement)
+    End Function
+
     Public Function AddSurchargeForOnPerimeter(ByRef nodes As List(Of FEnode3D), ByRef direction As SlabReinforcement.SlabPoint, ByRef pressure As Double, ByRef activeStages As Boolean(), ByRef tag As String, ByRef surchargeFactor As Double) As FEplaneloadSoil3D
         Dim loadName As String = TextDecoder.Decode("", 60991) & tag
         Dim upper As Integer = activeStages.GetUpperBound(BinaryResources.GetInt(1))

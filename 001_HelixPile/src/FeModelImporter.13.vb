@@ -174,7 +174,7 @@ Partial Friend Class FeModelImporter
         Dim beam_d As Double, beam_b As Double
         Select Case Wall.WallType
             Case 0
-                If WallTypeCatalog.WallTypeClasses(Wall.WallTypeClassIndex).r Then
+                If WallTypeCatalog.WallTypeClasses(Wall.WallTypeClassIndex).HasCover Then
                     Select Case Wall.Beam.Type
                         Case 0, 2, 6
                             beam_d = Wall.Beam.D

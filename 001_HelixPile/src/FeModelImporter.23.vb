@@ -12,7 +12,7 @@ Partial Friend Class FeModelImporter
 
         Using sw As New StreamWriter(filePath)
             For i As Integer = 1 To Nstages
-                sw.WriteLine("stage " & i & ", nTimeStep = " & Project.FEnodes(1).Active.Length & ", FEmethod = 1, errortype = 0, TimeIncrementMethod=2" &
+                sw.WriteLine("stage " & i & ", nTimeStep = " & Nodes2(1).Active.Length & ", FEmethod = 1, errortype = 0, TimeIncrementMethod=2" &
                              " ErrorTolerance=" & Me.StageProperties(i).FE_SubStepRelativeTolerance & " Max_Intervals=15, Initial_Increment=" & Me.StageProperties(i).FE_InitialSubStepIncrement _
                              & " , Algorithm=" & Me.StageProperties(i).Algorithm & ", combineAlgos=" & Me.StageProperties(i).combineAlgos & ", substepMethod=" & Me.StageProperties(i).substepMethod _
                              & " , max_iterations=" & Me.StageProperties(i).max_iterations & " , un_desired=" & Me.StageProperties(i).desired_min_it & ", desired_max_it=" & Me.StageProperties(i).desired_max_it _

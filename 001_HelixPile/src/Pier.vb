@@ -733,7 +733,7 @@ Friend Class Pier
             With Bentfoundations(index)
 
                 .renderLoadGraphics()
-                .renderSlabGraphics(currentDS)
+                .renderSlabGraphics(currentDS, currentstg)
                 .renderpilegraphics()
 
                 ' Result plots need cap results and a calculated design section.
@@ -811,7 +811,7 @@ Friend Class Pier
                     End If
                     ' Layer elevations are shifted by the footing's zg, and box height is top
                     ' minus bottom elevation.
-                    GraphicsSubroutines.renderBox(xB + .Width, yB + .Depth, height_i + .Length2, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Sleeves(Boring.Layers(index1).SoilTypeIndex).Color)
+                    PlotRenderer.renderBox(xB + .Width, yB + .Depth, height_i + .Length2, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Sleeves(Boring.Layers(index1).SoilTypeIndex).Color)
                 Next
             End With
         Next

@@ -1,4 +1,14 @@
 Partial Module SectionModule
+    ' ConcreteSection.Type as the slab design reads it: 0 rectangle, 1 T, 2 C/U, 3 I (the codes the shear
+    ' routines and ReturnDescribeShape give); no file gives the reversed L a code, it takes 5, the first
+    ' number no shape uses.
+    Public Enum SectionShape
+        Rect = 0
+        T_beam = 1
+        CEE = 2
+        I_beam = 3
+        L_reverse = 5
+    End Enum
     Partial Public Class ConcreteSection
 
 

@@ -281,7 +281,7 @@ Module MOD_SlabStripGenerator
                 Case ePileCapStripMode.UseBaseWidth
                     GetPileStripWidth = F.Thickness
                 Case ePileCapStripMode.UseUserSelected
-                    GetPileStripWidth = F.SlabDesignData.PileCapWidthUser
+                    GetPileStripWidth = F.SlabDesignData.MaxSpacing
             End Select
         End Function
         Public Shared Function GenerateStripAtX(ByRef xmin As Double, ByRef xMax As Double,
