@@ -1,5 +1,5 @@
 Imports DeepEx
-Public Class FEpile3D
+Partial Public Class FEpile3D
     Public tag As String
     Public isActive As Boolean()
     Public pileSegments As New List(Of FEgenericBeam3D)
@@ -146,7 +146,7 @@ Public Class FEpile3D
     End Sub
 
 End Class
-Public Class FEpilegroup3D
+Partial Public Class FEpilegroup3D
     ' Element sizes (m) along a pile for the refinement options; a segment is refined only where
     ' its size is below the soil mesh size, so none never refines.
     Private NotInheritable Class EMeshRefinement

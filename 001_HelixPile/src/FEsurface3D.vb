@@ -56,6 +56,30 @@ Public Class FEsurface3D
         zlow = ConformingPolySurface.CalcZmin
         zhigh = ConformingPolySurface.CalcZmax
     End Sub
+    ''' <summary>
+    ''' A plane-strain surface: the section's profile (x, z) carried along y from yi to yf, one quad a
+    ''' profile segment (meshQuads, which the mesh takes as planar surfaces), each quad two triangles
+    ''' for the above/below tests.
+    ''' </summary>
+    Public meshQuads As New List(Of surfaceQuad)
+    Sub addPlainStrainSurface(ByVal x As List(Of Double), ByVal z As List(Of Double), ByVal yi As Double, ByVal yf As Double)
+        type = type_ComformingPolys
+        meshQuads.Clear()
+        meshTriangles.Clear()
+        xmin = x.Min : xmax = x.Max
+        ymin = Math.Min(yi, yf) : ymax = Math.Max(yi, yf)
+        zmin = z.Min : zmax = z.Max
+        zlow = zmin : zhigh = zmax
+        For i = 0 To x.Count - 2
+            Dim p1 As New surfacePoint(0, x(i), yi, z(i))
+            Dim p2 As New surfacePoint(0, x(i + 1), yi, z(i + 1))
+            Dim p3 As New surfacePoint(0, x(i + 1), yf, z(i + 1))
+            Dim p4 As New surfacePoint(0, x(i), yf, z(i))
+            meshQuads.Add(New surfaceQuad(meshQuads.Count, p1, p2, p3, p4))
+            meshTriangles.Add(New surfaceTriangle(meshTriangles.Count, p1, p2, p3))
+            meshTriangles.Add(New surfaceTriangle(meshTriangles.Count, p1, p3, p4))
+        Next
+    End Sub
     Sub addExcSurface(ByRef ExcPerimeter As FEextrudedPerimeter3D)
         Me.ExcavationsBackfills.Add(ExcPerimeter)
     End Sub

@@ -89,6 +89,16 @@ Public Class Gmsh3D
         End If
     End Sub
 
+    ''' <summary>
+    ''' The soil box of one design section's model: its soil mesh size is the section's own
+    ''' (meshSoilFEM) where the user sets it, else as the project model's.
+    ''' </summary>
+    Friend Sub New(ByRef xi As Double, yi As Double, zi As Double,
+                   xf As Double, yf As Double, zf As Double, DS As SummaryTableBuilder.DesignSection)
+        Me.New(xi, yi, zi, xf, yf, zf, CountryLookup.Project3D)
+        If DS.userMesh Then Me.lsoil = DS.meshSoilFEM
+    End Sub
+
     Public xi As Double
     Public yi As Double
     Public zi As Double

@@ -261,6 +261,29 @@ Public Class soilMediumResults3D
         Next
 
     End Sub
+    ''' <summary>
+    ''' The linear tetrahedra of the 3D soil-pile model (one stress point each, node ids from 1 in list
+    ''' order): each element's stresses go to its four corners, averaged over the elements sharing a node.
+    ''' </summary>
+    Public Sub SmoothingStresses(ByRef soilnodes As List(Of FEnode3D), ByRef soilElements As List(Of FElinearTetrahedral3D))
+        clearStress(soilnodes.Count)
+        Dim Nneighbours(soilnodes.Count - 1) As Integer
+        For Each e In soilElements
+            For Each n In {e.Node1, e.Node2, e.Node3, e.Node4}
+                Dim i As Integer = n.id - 1
+                If i < 0 Or i >= soilnodes.Count Then Continue For
+                sxx(i) += e.StressXX(0) : syy(i) += e.StressYY(0) : szz(i) += e.StressZZ(0)
+                txy(i) += e.StressXY(0) : tyz(i) += e.StressYZ(0) : txz(i) += e.StressZX(0)
+                Nneighbours(i) += 1
+            Next
+        Next
+        For i As Integer = 0 To soilnodes.Count - 1
+            If Nneighbours(i) > 1 Then
+                sxx(i) /= Nneighbours(i) : syy(i) /= Nneighbours(i) : szz(i) /= Nneighbours(i)
+                txy(i) /= Nneighbours(i) : tyz(i) /= Nneighbours(i) : txz(i) /= Nneighbours(i)
+            End If
+        Next
+    End Sub
     Public Sub SmoothingStresses(ByRef soilnodes As List(Of FEnode3D), ByRef soilElements As List(Of FEquadTetrahedral3D), ByRef stg As Integer, ByRef updateSteadyWater As Boolean)
 
         'Nneighbours
