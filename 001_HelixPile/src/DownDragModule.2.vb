@@ -187,8 +187,8 @@ Partial Module DownDragModule
 
                     WORK1 = uliti.StressPoints(Node_).PYpileRES(IAT).DZ - uliti.StressPoints(Node_).PYpileRES(uppbnd).DZ
                     WORK2 = ShaftDisps(IAT) + WORK1
-                    S1 = uliti.StressPoints(Node_).PYpileRES(uppbnd - 1).Settlement
-                    If Find_VALatX(uliti.SS.Curves(Node_).Displacement, uliti.SS.Curves(Node_).Pressure, WORK2, DIFFAT2, 0) Then
+                    S1 = uliti.StressPoints(Node_).PYpileRES(uppbnd - 1).PaxialBot
+                    If Find_VALatX(uliti.MyTipPlate.MyPY(Node_).y, uliti.MyTipPlate.MyPY(Node_).P, WORK2, DIFFAT2, 0) Then
                         If VAL_IsWithinTolerance(DIFFAT2, S1, S1 * RATIO) = True Then
                             For J = 0 To uppbnd
                                 PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).AxialSpring(J))

@@ -48,7 +48,7 @@ Public Class FRM_CPT2
         Else
             EnableCPTforms(False)
         End If
-        ValueTextBox.Text = MOD_3D_Project.DesignSections(myds).Stages(0).nqu(0).Y
+        ValueTextBox.Text = MOD_3D_Project.DesignSections(myds).Stages(0).LeftSurface(0).Y
 
         Me.ShowDialog()
 

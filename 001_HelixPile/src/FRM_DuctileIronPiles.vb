@@ -60,20 +60,20 @@ Public Class FRM_DuctileIronPiles
 
                         If PipeUnit <> GenDATA.UnitSystem Then
 
-                            Dim ConVals As AppState.UnitConverterStruct
-                            ConVals = New AppState.UnitConverterStruct
+                            Dim ConVals As UnitConversions.UnitConversion
+                            ConVals = New UnitConversions.UnitConversion
 
                             ConVals = UnitConversions.DetermineUnitConvertor(2, GenDATA.UnitSystem)
 
-                            OD = OD * ConVals.FOR_Length_DIV
-                            THK = THK * ConVals.FOR_Length_DIV
-                            Fy = Fy * ConVals.FOR_Pressure_MULT
-                            E = E * ConVals.FOR_Pressure_MULT
+                            OD = OD * ConVals.Dx
+                            THK = THK * ConVals.Dx
+                            Fy = Fy * ConVals.DensityFactor
+                            E = E * ConVals.DensityFactor
 
-                            OD = Math.Round(OD, ConVals.FOR_Length_RoundDig)
-                            THK = Math.Round(THK, ConVals.FOR_Length_RoundDig)
-                            E = Math.Round(E, ConVals.FOR_Pressure_RoundDig)
-                            Fy = Math.Round(Fy, ConVals.FOR_Pressure_RoundDig)
+                            OD = Math.Round(OD, ConVals.j)
+                            THK = Math.Round(THK, ConVals.j)
+                            E = Math.Round(E, ConVals.ModulusDigits)
+                            Fy = Math.Round(Fy, ConVals.ModulusDigits)
 
                         End If
 

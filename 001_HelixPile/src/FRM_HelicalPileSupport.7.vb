@@ -417,7 +417,7 @@ Partial Public Class FRM_HelicalPileSupport
 
                     SectionSetting.addL(CSng(FreeLengthTextBox2.Text), CSng(FixedLengthTextBox.Text), CSng(ScaleSlider.Value / ScaleSlider.Maximum))
 
-                    Dim tempLrc As Double = BalaBack.ConcBackFillCo
+                    Dim tempLrc As Double = HelixStart.LrcONLY
                     With CountryLookup.HelicalAnchors(AnchorComboBox.SelectedIndex)
                         If .HasExternalRC Then
                             tempLrc = CDbl(FinishTextBox.Text)

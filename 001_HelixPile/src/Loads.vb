@@ -1,4 +1,8 @@
 Module Loads
+    ' Load type codes of StagedLoad.Type (5 is the downdrag load, 'DD' in CalculateStageLoad, as MOD_DownDrag sets it)
+    Public Enum enLoadType
+        LateralStrain_SoilMaterial = 5
+    End Enum
     Public Class LoadGroup
         Public DetectPath As PathDetection.PathShape 'selection outline, built by the drawing routines
         Sub New()

@@ -232,7 +232,7 @@ Partial Module MOD_Helical
                                         g.DrawPath(FinPen, GP1)
                                         'add profile of NODE HEADER
 
-                                        If PFconfig.SECTION_TYPE = ENUM_SECTION_TYPES.T_FLANGE Then
+                                        If PFconfig.SECTION_TYPE = PileFinModule.PileFinConfiguration.SectionTypeFlanged Then
                                             ' The flange is generated at a quarter turn from its
                                             ' fin plate. It is drawn only when more than three
                                             ' nodes come back.

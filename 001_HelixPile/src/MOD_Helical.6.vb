@@ -406,8 +406,8 @@ err1:
             End If
 
             ' RC receives the XX envelope, so this must follow GenerateEnvelope above.
-            Array_Copy(DetailedSection.Strains, RC.Menv)
-            Array_Copy(DetailedSection.Capacities, RC.Nenv)
+            Array_Copy(DetailedSection.Strains, RC.AxialLoads)
+            Array_Copy(DetailedSection.Capacities, RC.BarDiametersY)
         End Sub
 
     End Class

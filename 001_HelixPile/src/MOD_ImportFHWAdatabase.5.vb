@@ -239,8 +239,8 @@ Partial Module MOD_ImportFHWAdatabase
             ' Early exit if no load tests
             Dim fndLoadTests As List(Of FHWALoadTest) = loadTests?.Where(Function(test) test.PileKey = foundation.PileDesignation OrElse
                                (test.Easting IsNot Nothing AndAlso
-                               Math.Abs(test.Easting - foundation.Easting) < 0.001 AndAlso
-                               Math.Abs(test.Northing - foundation.Northing) < 0.001)).ToList()
+                               Math.Abs(CDbl(test.Easting - foundation.Easting)) < 0.001 AndAlso
+                               Math.Abs(CDbl(test.Northing - foundation.Northing)) < 0.001)).ToList()
 
             If fndLoadTests?.Count > 0 Then
                 Console.WriteLine($"Found {fndLoadTests.Count} load tests for foundation {foundation.PileDesignation}")

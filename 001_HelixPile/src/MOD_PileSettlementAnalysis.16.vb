@@ -271,7 +271,7 @@ Partial Module MOD_PileSettlementAnalysis
                             'BMS
                             Select Case CS.SteelBeams(0).SteelSection.Type
                                 ' These two types are taken as D by D in plan.
-                                Case pilebmSTANDARD.HEA2D, pilebmSTANDARD.HEB2D
+                                Case DeepEx.BiMaterialSectionType.Circular, DeepEx.BiMaterialSectionType.CircularHollow
                                     Hs.Add(CS.SteelBeams(0).SteelSection.D * MyI.ConvDX)
                                     Bs.Add(CS.SteelBeams(0).SteelSection.D * MyI.ConvDX)
                                 Case Else

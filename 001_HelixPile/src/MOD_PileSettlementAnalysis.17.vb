@@ -72,7 +72,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Under the AASHTO pile-design method, Gammaf becomes the reciprocal of the tip
                 ' resistance factor for the tip soil. Example: 0.5 gives Gammaf = 2. Otherwise it
                 ' stays GammaBearing.
-                If tempUserCode.IsActive6 = True And tempUserCode.Cases(0).RiskBasedMethodForPileCapacity = MOD_SoilCodes.Soil_Code_Method.Pile_design Then
+                If tempUserCode.IsActive6 = True And tempUserCode.Cases(0).RiskBasedMethodForPileCapacity = SoilCodeDefaults.Soil_Code_Method.Pile_design Then
                     Dim iCONFIG As Integer = DS1.Return_SoilCodePileType(MyN, DS1, SP.PileInstallMethod)
                     Gammaf = 1 / (tempUserCode.Reinforcements(iCONFIG).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, iCONFIG))
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)

@@ -37,7 +37,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim noPoints As Integer = 10
             Dim noPointsSS As Integer = 10
             Dim NTYPE As Integer
-            Dim yInput(GeometryHelpers.Maxy_c2) As Double
+            Dim yInput() As Double
 
             '----Define the Tip Plates Nonlinear Response
             Dim numb As Integer = 0 'Take the Tip Pile Section as the Average section.

@@ -457,6 +457,13 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
+        ' SoilFrictionFromSPT choices (the analysis settings' SPT friction list, by index): 0 takes no
+        ' friction from the SPT record; DATA_ONLY = 1 is the first that does (the PileAnalyzer twin
+        ' tests the same guard as < 1).
+        Private Enum enumSPTLayer As Integer
+            DATA_ONLY = 1
+        End Enum
+
     End Class
 
 End Module

@@ -186,7 +186,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Ptype 2 covers an external casing or a driven steel pipe without concrete
                     ' fill; every other section uses 0.
                     If MyCSect.HasExternalCasing = True Then Ptype = 2
-                    If MyCSect.Type = concreteSection.ENUM_PILE_SECTION_TYPE.Steel_Pipe_Driven Then
+                    If MyCSect.Type = BinaryResources.GetInt(20) Then
                         If MyCSect.SteelSecHasConc = False Then Ptype = 2
                     End If
                     ' The larger of the shaft and fin diameters is passed as the pile diameter.

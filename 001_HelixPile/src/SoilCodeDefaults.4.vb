@@ -14,6 +14,14 @@ Partial Module SoilCodeDefaults
         _24_AASHTO_CASE_LRFD_8TH = 24
         _25_AASHTO_CASE_LRFD_8TH_EXTENDED = 25
     End Enum
+    ''' <summary>
+    ''' Pile capacity methods of a soil code case (RiskBasedMethodForPileCapacity): 0 is the plain
+    ''' pile design, no risk-based method (FRM_Main's eRiskMethod.NotConsidered; the PileAnalyzer
+    ''' twin tests the same case with 0).
+    ''' </summary>
+    Public Enum Soil_Code_Method As Integer
+        Pile_design = 0
+    End Enum
 
 
     Public Sub Set_AASHTO_LRFD8(ByRef s As SoilCodeSet, Optional name As String = "", Optional ByVal UseExtendedAASHTOdefinitions As Boolean = False)
