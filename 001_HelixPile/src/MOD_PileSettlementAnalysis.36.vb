@@ -242,7 +242,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)
                     PA.H = New Helical_Analysis_Settings(DS.ProjectInfo)
                     PA.PileInstallMethods.Add(F.Piles(i).Element.MyPile.PileInstallMethod)
-                    DS.Stages(0).GeneralInfo.CopyTo(PA.H, CountryLookup.GeneralInfo())
+                    DS.Stages(0).GeneralInfo.CopyTo(PA.H)
                 End If
                 ' These overrides apply whichever way the profile was obtained.
                 PA.H.LateralAssume.AnalysisType = 0

@@ -38,7 +38,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim hpBase = DS.Stages(MyN).GeneralInfo
                     ' Each pile gets its own settings object, seeded from the stage settings,
                     ' then overridden for the group run.
-                    hpBase.CopyTo(hp, CountryLookup.GeneralInfo())
+                    hpBase.CopyTo(hp)
                     ' The group run switches off the separate lateral analysis and depth
                     ' analysis and switches on settlement. Only the pile head fixity comes
                     ' from the footing.
@@ -63,7 +63,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
                     Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    DS.Stages(MyN).GeneralInfo.CopyTo(hp, CountryLookup.GeneralInfo())
+                    DS.Stages(MyN).GeneralInfo.CopyTo(hp)
                     hp.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
                     hp.PerformSettlementAnalysis = True
@@ -428,6 +428,13 @@ Partial Module MOD_PileSettlementAnalysis
             Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)
         End Sub
 
+        ' The unit systems whose moduli scale by 1/ConvDX² (1, 5 and 3, in the order MOD_PyPile's
+        ' section routines test them).
+        Private Enum UnitsEnum As Integer
+            SI = 1
+            MKS = 5
+            METRIC_DX = 3
+        End Enum
 
     End Class
 

@@ -464,5 +464,19 @@ myerror:
             Next
 
         End Sub
+
+        ' ConcreteSection(SectionType) for a new reinforced concrete section: 0, the rectangular
+        ' defaults (the PileAnalyzer twin builds the same section with 0).
+        Private Enum GENum As Integer
+            NewRC = 0
+        End Enum
+
+        ' PrestressParameters.PrestressType codes: 0 the internally post-tensioned section (the
+        ' PileAnalyzer twin and the wall design test the same guard, no external casing, with 0).
+        Private Class Cls_Prestress_Section
+            Public Enum type As Integer
+                post_tension_internal = 0
+            End Enum
+        End Class
     End Class
 End Module

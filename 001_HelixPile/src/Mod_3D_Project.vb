@@ -56,4 +56,17 @@ Module MOD_3D_Project
 
 
 
+    ''' <summary>
+    ''' The project unit systems (GeneralInfo.UnitSystem) whose stresses and moduli scale by
+    ''' 1/ConvDX² rather than by ConvE: 1, 5 and 3, as MOD_PyPile's section routines test them. The
+    ''' pile calculator names them in two ways; each name takes the code at its place in that test.
+    ''' </summary>
+    Public Enum Units As Integer
+        English_inkips = 1
+        English_inlbs = 5
+        English_ftkips = 3
+        SI = 1
+        SItm = 5
+        SIcm = 3
+    End Enum
 End Module

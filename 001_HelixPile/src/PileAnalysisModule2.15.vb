@@ -84,7 +84,7 @@ Partial Module PileAnalysisModule2
             End Select
             Dim PileFixityPYsin(mynmeshPile) As Boolean
             PileFixityPYsin = Enumerable.Repeat(True, mynmeshPile + 1).ToArray
-            Dim myEA = CountryLookup.Project3D.DesignSections(0).Walls(0).c.g * CountryLookup.Project3D.GeneralInfo.v
+            Dim myEA = CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.v
             Dim np = New FeModelImporter(myEA, mynmeshPile)
             np.DSindex = "default"
             np.IgnoreSoil = True

@@ -744,4 +744,15 @@ Partial Module PileAnalysisModule4
 
     End Class
 
+    ' Concrete section types (SectionModule.ConcreteSection.Type) that Set_XYwidthsStressPointsNH
+    ' sizes apart, as the calculator twin sizes them: 8 the octagon (its SQUARE), 4 the circle
+    ' (its CIRCULAR) and 9 the steel member section (its BMS).
+    Friend Class geo_LibCPP
+        Friend Enum shapeTypes
+            ArbitraryFromFile = 8
+            RectangleHollow = 4
+            HSectionExtruded = 9
+        End Enum
+    End Class
+
 End Module

@@ -286,8 +286,8 @@ Partial Module PileAnalysisModule4
                 PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SL(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SL(k).PoissonRatio)
 
                 If PP > 0.0# Then
-                    Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
-                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
+                    Dim qz As Double = pyGrouting.StressPoints(UID).D_Shaft(k)
+                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).D_FINS(k))
                     Dim grPerRatio As Double = qz
                     Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                         pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
@@ -395,8 +395,8 @@ Partial Module PileAnalysisModule4
                 PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SL(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SL(k).PoissonRatio)
 
                 If PP > 0.0# Then
-                    Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
-                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
+                    Dim qz As Double = pyGrouting.StressPoints(UID).D_Shaft(k)
+                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).D_FINS(k))
                     Dim grPerRatio As Double = qz
                     Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                         pyGrouting.StressPoints(UID).SL(k).Model, pyGrouting.StressPoints(UID).SL(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)

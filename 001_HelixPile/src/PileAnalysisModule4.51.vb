@@ -500,6 +500,13 @@ Partial Module PileAnalysisModule4
 
 
     ' How a pile section is checked. No file gives the numbers: numbered in the order used here.
+    ' The unit systems whose moduli scale by 1/Span² (1, 5 and 3, in the order the MOD_PyPile
+    ' section routines test them).
+    Friend Enum General_Geometry_Soil_TBM_Parameters As Integer
+        KN_M = 1
+        N_MM = 5
+        KN_CM = 3
+    End Enum
     Public Enum enumSectionInterpreter
         Steel
         Concrete

@@ -339,9 +339,19 @@ Partial Module PileAnalysisModule4
     End Class
 
 
-    ' Kinds of model element. No file gives their numbers: numbered in the order used here.
+    ' Concrete section types of the pile's bottom section that can plug: 9 (a steel member section)
+    ' and 7 (the hollow circle), as the calculator twin PileCanBePlugged tests them.
     Public Enum ElementTypes
-        SoilPlug
-        Footing
+        SoilPlug = 9
+        Footing = 7
     End Enum
+    ' Steel member types of such a section that can plug: the pipe (1), the box (2) and type 9, as
+    ' the calculator twin PileCanBePlugged tests them, under the names PileAnalyzer gives them.
+    Public Class SoilPlug
+        Public Enum availablePlugTypes
+            mstation = 1
+            TableInput = 2
+            Tashan76 = 9
+        End Enum
+    End Class
 End Module

@@ -458,6 +458,100 @@ Partial Module PileDesignMethods
             _Str1.alpha = BinaryResources.GetDouble(2721)
             ResistanceModels.Add(_Str1)
         End Sub
+        ' One curve of a method table: its name, the pile and soil types it applies to, and one
+        ' resistance model (unit value = alpha times the pressure) in the unit system given.
+        Private Sub SetCurve(ByVal curveName As String, ByVal pileTypes() As Integer, ByVal soilCodes() As Integer, ByVal curveUnitSystem As Integer, ByVal curveAlpha As Double)
+            Name = curveName
+            PileType.AddRange(pileTypes)
+            SoilTypes.AddRange(soilCodes)
+            Dim _Str1 As ResistanceModel = New ResistanceModel
+            _Str1.SoilCodes = New List(Of Integer)
+            _Str1.SoilCodes.Add(BinaryResources.GetInt(1))
+            _Str1.UnitSystem = curveUnitSystem
+            _Str1.alpha = curveAlpha
+            ResistanceModels.Add(_Str1)
+        End Sub
+        Public Sub SetSideFrom_LPCL_ClaySilts_Curve1()
+            SetCurve("1. Clays, Silts - Curve 1", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(0), BinaryResources.GetInt(3)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(111))
+        End Sub
+        Public Sub SetSideFrom_LPCL_ClaySilts_Curve2()
+            SetCurve("2. Clays, Silts - Curve 2", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(0), BinaryResources.GetInt(3)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(111))
+        End Sub
+        Public Sub SetSideFrom_LPCL_ClaySilts_Curve3()
+            SetCurve("3. Clays, Silts - Curve 3", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(0), BinaryResources.GetInt(3)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(111))
+        End Sub
+        Public Sub SetSideFrom_LPCL_SandGravel_Curve1()
+            SetCurve("1. Sands, Gravels - Curve 1", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(491))
+        End Sub
+        Public Sub SetSideFrom_LPCL_SandGravel_Curve2()
+            SetCurve("2. Sands, Gravels - Curve 2", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(491))
+        End Sub
+        Public Sub SetSideFrom_LPCL_SandGravel_Curve3()
+            SetCurve("3. Sands, Gravels - Curve 3", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(491))
+        End Sub
+        Public Sub SetSideFrom_LPCL_SandGravel_Curve4()
+            SetCurve("4. Sands, Gravels - Curve 4", {BinaryResources.GetInt(1)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(0), BinaryResources.GetDouble(491))
+        End Sub
+        Public Sub SetTipFrom_LCPC_Clays_GroupI()
+            SetCurve("1. Group I - Clays", {BinaryResources.GetInt(0), BinaryResources.GetInt(2)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_Silt_GroupI()
+            SetCurve("1. Group I - Silt", {BinaryResources.GetInt(0), BinaryResources.GetInt(2)}, {BinaryResources.GetInt(3)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_SandGravel_GroupI()
+            SetCurve("1. Group I - Sand, Gravel", {BinaryResources.GetInt(0), BinaryResources.GetInt(2)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_Clays_GroupII()
+            SetCurve("2. Group II - Clays", {BinaryResources.GetInt(3), BinaryResources.GetInt(16), BinaryResources.GetInt(17)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_Silt_GroupII()
+            SetCurve("2. Group II - Silt", {BinaryResources.GetInt(3), BinaryResources.GetInt(16), BinaryResources.GetInt(17)}, {BinaryResources.GetInt(3)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_SandGravel_GroupII()
+            SetCurve("2. Group II - Sand, Gravel", {BinaryResources.GetInt(3), BinaryResources.GetInt(16), BinaryResources.GetInt(17)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetTipFrom_LCPC_Chalk_GroupII()
+            SetCurve("2. Group II - Chalk", {BinaryResources.GetInt(3), BinaryResources.GetInt(16), BinaryResources.GetInt(17)}, {BinaryResources.GetInt(15)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(82))
+        End Sub
+        Public Sub SetSideFrom_LCPC_Clays_GroupIA()
+            SetCurve("1. Group IA - Clays", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_Clays_GroupIB()
+            SetCurve("2. Group IB - Clays", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_Clays_GroupIIA()
+            SetCurve("3. Group IIA - Clays", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_Clays_GroupIIB()
+            SetCurve("4. Group IIB - Clays", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(0)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2721))
+        End Sub
+        Public Sub SetSideFrom_LCPC_SILT_GroupIB()
+            SetCurve("2. Group IB - Silt", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(3)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_SandGravel_GroupIA()
+            SetCurve("1. Group IA - Sand, Gravel", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_SandGravel_GroupIB()
+            SetCurve("2. Group IB - Sand, Gravel", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_SandGravel_GroupIIA()
+            SetCurve("3. Group IIA - Sand, Gravel", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_SandGravel_GroupIIB()
+            SetCurve("4. Group IIB - Sand, Gravel", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(1), BinaryResources.GetInt(2)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2721))
+        End Sub
+        Public Sub SetSideFrom_LCPC_CHALK_GroupIA()
+            SetCurve("1. Group IA - Chalk", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(15)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_CHALK_GroupIB()
+            SetCurve("2. Group IB - Chalk", {BinaryResources.GetInt(0), BinaryResources.GetInt(16)}, {BinaryResources.GetInt(15)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_CHALK_GroupIIA()
+            SetCurve("3. Group IIA - Chalk", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(15)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2720))
+        End Sub
+        Public Sub SetSideFrom_LCPC_CHALK_GroupIIB()
+            SetCurve("4. Group IIB - Chalk", {BinaryResources.GetInt(3)}, {BinaryResources.GetInt(15)}, BinaryResources.GetInt(3), BinaryResources.GetDouble(2721))
+        End Sub
     End Class
 
     Public Class ResistanceModel
