@@ -2,6 +2,9 @@ Partial Module EarthPressure
 
     Partial Public Class SoilLayer2
 
+        ' One "label = value" pair of a <soil> text: group 1 the label, group 4 the value.
+        Private Const ksPattern As String = "([A-Za-z_][A-Za-z0-9_]*)(\s*)(=)\s*([^;,<>\s]+)"
+
         Public Shared Function SetSoilProperties(ByRef soil As SoilLayer2, ByVal strToSplit As String) As Boolean
             If Not strToSplit.ToLower.StartsWith("<soil>") Then Return False
 

@@ -1,4 +1,9 @@
 Partial Module MODsoils
+    ' Soil types whose peak friction angle is reduced apart from the constant-volume one (FRpeak):
+    ' the clays (SoilType 1), whose FRpeak the soil descriptions derive from the constant-volume angle.
+    Public Enum enumSoilType
+        REDUCED_PEAK = SoilDescriptionModule.ClassificationType.Clay
+    End Enum
 #Region "General Methods"
 
 

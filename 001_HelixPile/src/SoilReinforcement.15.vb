@@ -44,12 +44,12 @@ Partial Module SoilReinforcement
             End If
             If design.Walls(wallNumber).Stages(stage).SoilCode_Use = True Then
                 fsGeo = soilCode.Cases(BinaryResources.GetInt(1)).F_Qskin
-                If design.Supports(BinaryResources.GetInt(1)).f = True Then
+                If design.Supports(BinaryResources.GetInt(1)).UseCustomSoilCode = True Then
                     fsGeo = soilCode.Cases(BinaryResources.GetInt(1)).F_Qskin
                 End If
                 If isNail = True Then
                     fsGeo = SoilCodeDefaults.Columns(design.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(design.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_QskinNails
-                    If design.Supports(BinaryResources.GetInt(1)).f = True Then
+                    If design.Supports(BinaryResources.GetInt(1)).UseCustomSoilCode = True Then
                         fsGeo = SoilCodeDefaults.Columns(design.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(design.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_QskinNailsTests
                     End If
                 End If

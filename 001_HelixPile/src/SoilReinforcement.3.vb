@@ -9,6 +9,11 @@ Partial Module SoilReinforcement
         Horizontal_Soil_Nail = 9
         Inclined_SoilNail_Wall = 10
     End Enum
+    ' Support.Type of the slab support (3, the only type whose TreatSlabAsPlug flag the support
+    ' form sets), which is the wall base cantilevering as a plug when that flag is on.
+    Private Enum Support_Types
+        Cantilever_wall = 3
+    End Enum
     ' Project unit systems (0 British, 1 SI as ModifyUnitsNew counts them).
     Private Enum LENGTH_FORCE_UNITS
         US_kip = 0

@@ -1,6 +1,9 @@
 Imports DeepEx.GlobalVariables
 
 Partial Module SoilReinforcement
+    ' The value a support's optional number takes while the user has set none (and the behaviour
+    ' text of a support type that has none).
+    Public Const PROGRAM_NONAME As Integer = 0
     Partial Public Class Support
         Public Type As Integer
         Public Const KindNone As Integer = 0

@@ -1,4 +1,7 @@
 Partial Module UnitConversions
+    ' The unit system whose stresses are in kPa (SI, 3), that the soil descriptions convert to
+    ' (DetermineUnitConvertorStress(project system, AtmosphericPressure)).
+    Public Const AtmosphericPressure As Integer = 3
 
     ''' <summary>
     ''' Resizes units, then writes conversion factors and integer display settings such as Decimals
