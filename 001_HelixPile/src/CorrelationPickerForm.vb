@@ -204,6 +204,23 @@ Public Class CorrelationPickerForm
 
     End Sub
 
+    Private Sub UpdateSelector(ByVal unitSystem As Integer, ByVal n60Value As Double)
+
+        'Curve of the relative density of sands from N60 (EarthPressure.Soil_EST_DR_Sand_Nspt), over N60 up
+        'to twice the given value (50 at least); N60 has no units, so the unit system changes nothing
+        Dim np As Integer = CInt(Math.Max(50.0R, 2.0R * n60Value))
+        Dim xValue(np) As Double
+        Dim yValue(np) As Double
+        For ni As Integer = 0 To np
+            xValue(ni) = ni
+            yValue(ni) = EarthPressure.Soil_EST_DR_Sand_Nspt(xValue(ni))
+        Next
+
+        CurvePicker.addCurve(New correlationControl.GraphCurve("Dr - N60", System.Drawing.Color.Red, xValue, yValue))
+        CurvePicker.Invalidate()
+
+    End Sub
+
     Private Sub InitFormLocale()
 
         'translate

@@ -1878,6 +1878,15 @@ Module SoilCalculations
 
 
         End Sub
+        ''' <summary>
+        ''' Relative density of a granular soil from its N60 (the sand correlation Soil_EST_DR_Sand_Nspt);
+        ''' a clay (SoilType 1) has none. N60 has no units, so the unit system changes nothing.
+        ''' </summary>
+        Private Function EST_RelativeDensity_DeepEX(ByVal UnitSystem As Integer, ByVal N60 As Double, ByVal SoilType As Integer, ByVal SandCharacter As Integer) As Double
+            If SoilType = SoilDescriptionModule.ClassificationType.Clay Then Return 0
+            Return EarthPressure.Soil_EST_DR_Sand_Nspt(N60)
+        End Function
+
         Public Function GenerateRelativeDensitySPT(ByRef record As SptAnalysis.BoringRecord, ByRef boring As BoringHelpers.Boring, ByRef pinfo As ProjectInfoHelper.ProjectInfo2, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Bib As Integer, ByRef BoringIndex As Integer, ByRef WZnow As Double, ByRef ofboring As SummaryTableBuilder.DesignSection, Optional LayerIndex As Integer = -1, Optional surchargeloadcategory As Integer = -1) As List(Of SeriesTools.DataPoint)
 
             'LayerIndex is an index designating the layer of interest if anly the specific layer is to be calculated.

@@ -231,7 +231,7 @@ Partial Friend Module SoilSpringSetup
                 If Not section.CheckAxisymWallProp(suppress, project) OrElse section.UseLimitState Then
 
                     If If(section.LoadCase < GetInt(1), 1, 0) = GetInt(1) And If(section.LinkToDesignSection, 1, 0) = GetInt(1) Then
-                        section.AutoSizeTiebackSupports(project.SupplementaryMaterials, project.Borings(section.BoringIndex), section.LoadCase, section.UseCustomLineMode, project)
+                        section.AutoSizeTiebackSupports(project.Sleeves, project.Borings(section.BoringIndex), section.LoadCase, section.UseCustomLineMode, project)
                     End If
 
                     section.PassUserCodeSelectionsToAllStages()
@@ -249,7 +249,7 @@ Partial Friend Module SoilSpringSetup
                     End If
 
                     If section.UseSprings Then
-                        PARATIE_CLAY_FcvFpeakLimit(project.Borings(section.BoringIndex), project.SupplementaryMaterials)
+                        PARATIE_CLAY_FcvFpeakLimit(project.Borings(section.BoringIndex), project.Sleeves)
                     End If
 
                     codeCount = WallAnalysis2.ExamineVersionLimitations(section, detailsBox, project)
@@ -365,7 +365,7 @@ Jump1941:
                                 End Try
 
                                 If section.STAT_Use And If(firstPass, 1, 0) = GetInt(1) Then
-                                    EarthPressure.SOIL_AllSoilsStatistical(project.SupplementaryMaterials, soilLayers, GetInt(1))
+                                    EarthPressure.SOIL_AllSoilsStatistical(project.Sleeves, soilLayers, GetInt(1))
                                 End If
 
                                 If firstPass Then
@@ -468,7 +468,7 @@ FEM_GroundFLow:
 
                                 'CALCULATE SOIL ELEMENTS' SPRING STIFFNESS AND STRENGTHS
 
-                                SetUp_SoilSpringStrengthsDeepEX(project.Borings(section.BoringIndex), section.Walls(GetInt(1)).Settings, section.Walls(GetInt(1)).Stages, section.Walls(GetInt(1)).GroundWater, soilLayers, soilCode, section, GetInt(0) <> 0, GetInt(1), section.UseCustomLineMode, GetInt(0) <> 0, section.Walls(GetInt(1)).MyWall, logFile, project.Borings, project.SupplementaryMaterials, project.SptRecords, project.CptRecords, project)
+                                SetUp_SoilSpringStrengthsDeepEX(project.Borings(section.BoringIndex), section.Walls(GetInt(1)).Settings, section.Walls(GetInt(1)).Stages, section.Walls(GetInt(1)).GroundWater, soilLayers, soilCode, section, GetInt(0) <> 0, GetInt(1), section.UseCustomLineMode, GetInt(0) <> 0, section.Walls(GetInt(1)).MyWall, logFile, project.Borings, project.Sleeves, project.SptRecords, project.CptRecords, project)
 
                                 If section.Walls(GetInt(1)).MyWall.UseRT_Wall Then
                                     For stageNo As Integer = GetInt(1) To section.GetNumberOfStages()
@@ -492,7 +492,7 @@ FEM_GroundFLow:
                                         End If
 
                                         MODIFY_WALLsprings_Change(GetInt(1), section.Walls(GetInt(1)).Settings, section.SoilChanges,
-                                                     section.Walls(GetInt(1)).Stages, section.ProjectInfo.UnitSystem, soilLayers, section.ProjectInfo, project.SupplementaryMaterials)
+                                                     section.Walls(GetInt(1)).Stages, section.ProjectInfo.UnitSystem, soilLayers, section.ProjectInfo, project.Sleeves)
 
                                     End If
 

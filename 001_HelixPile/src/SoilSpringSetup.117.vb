@@ -1,4 +1,9 @@
 Partial Module SoilSpringSetup
+    ' RetainingWall.DFrictionType as the wall friction check reads it: the kinds WallAnalysis.DFrictionTypes
+    ' names (0 to 2), and a displacement-based friction numbered on after them (no file gives its number).
+    Private Enum DFriction
+        Displacement = 3
+    End Enum
     Partial Public Class MseCalculator
         Public Shared Sub CalculateStage(s As Integer, ByRef Pile As WallAnalysis.WallSolver, ByRef wall As StageListHelpers.StageSettings, ByRef BD As List(Of SoilReinforcement.Support), ByRef W As FlowBoundaryHelpers.AnalysisOptions, ByRef d As BoringHelpers.Boring, ByRef P As ProjectInfoHelper.ProjectInfo2, H As Integer, ByRef Anchor As List(Of EarthPressure.SoilLayer2), SoilLoc As SoilCodeDefaults.SoilCodeSet, ByRef B As SummaryTableBuilder.DesignSection, ByRef TextBox As TextBox, ByRef WallRowHeight As Integer, ByRef WallGridPattern As Integer, ByRef tbStage As TextBox, ByRef ProgressBar As ProgressBar, ByRef WallNo As Integer, ByRef waveapp As Boolean, ByRef V As HelixPile.FormMainNew, ByRef NoGUI As Boolean, ByRef E As Integer, ByRef RetWall As WallAnalysis.RetainingWall, ByRef NewWall As WallDesign.Wall, ByRef xmlSpecial As FileUtilities.LogFile, ByRef Wall_XML As CountryLookup.ProjectModel)
 
