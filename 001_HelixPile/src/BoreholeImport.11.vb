@@ -185,6 +185,8 @@ Partial Friend Module BoreholeImport
         Public Property Plasticity As String
         Public Property Organic As String
         Public Property Remarks As String
+        ' The borehole a parameter row is given for; the parameter tables give rows by soil layer only.
+        Public Property Location As String
 
         Public Function TryGetMinValue(text As String) As Double?
             If String.IsNullOrEmpty(text) Then

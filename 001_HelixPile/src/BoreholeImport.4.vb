@@ -1352,14 +1352,14 @@ ApplyRockState:
             If sgm IsNot Nothing AndAlso sgm.ValueRanges IsNot Nothing AndAlso sgm.ValueRanges.Count > 1 Then
                 If Not String.IsNullOrEmpty(_GeologyName) Then
 
-                    Dim withT = sgm.ValueRanges.Where(Function(_new) _new.t = code).FirstOrDefault()
+                    Dim withT = sgm.ValueRanges.Where(Function(_new) _new.Test = code).FirstOrDefault()
 
                     If withT IsNot Nothing Then
                         ApplyParametersToSoil(sl, withT, sgm.StrengthPoints, sgm)
                     End If
                 End If
                 If Not String.IsNullOrEmpty(code) Then
-                    Dim withG = sgm.ValueRanges.Where(Function(_new) _new.Concat Is Nothing And _new.u = code).FirstOrDefault()
+                    Dim withG = sgm.ValueRanges.Where(Function(_new) _new.Location Is Nothing And _new.Test = code).FirstOrDefault()
                     If withG IsNot Nothing Then
                         ApplyParametersToSoil(sl, withG, sgm.StrengthPoints, sgm)
                     End If

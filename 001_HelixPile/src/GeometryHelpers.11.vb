@@ -1,6 +1,16 @@
 Partial Module GeometryHelpers
 
     ''' <summary>
+    ''' Area of the triangle that a ground line at angle (radians) above the horizontal closes over a
+    ''' horizontal length B on a unit height, over the area with a horizontal ground: 1 + B tan(angle)
+    ''' (1 for a horizontal ground). The earth pressure routines take it as the coefficient where no
+    ''' friction angle and no wall friction act.
+    ''' </summary>
+    Public Function TriangleAreaRatioWithBhorizontal(ByVal B As Double, ByVal Angle As Double) As Double
+        Return 1.0 + B * Math.Tan(Angle)
+    End Function
+
+    ''' <summary>
     ''' Value at x on the straight line through (x1, y1) and (x2, y2). Equal x1 and x2 give y1.
     ''' </summary>
     Public Function Find_VALinBetweenX(ByVal x As Double, ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double

@@ -1,4 +1,8 @@
 Partial Friend Module SoilSpringSetup
+    ' Mesh sizes of a slurry trench search, as SlurryCombination.ResetSlurryCombination sets them for the
+    ' first unit system (SoilMeshDensity) and for the metric ones (SoilMeshDensity2).
+    Private ReadOnly SoilMeshDensity As Double = BinaryResources.GetDouble(11)
+    Private ReadOnly SoilMeshDensity2 As Double = BinaryResources.GetDouble(17)
 
     Public Sub PerformAutoDesignLEM(ByRef FD As SummaryTableBuilder.DesignSection, ByRef StatusTXT As TextBox, ByRef AutoSettings As RedesignHelpers.RedesignSettings, ByRef DesignIndex As Integer, ByRef MyTXT As TextBox, ByRef MyMSG As FileUtilities.LogFile, ByRef DP As CountryLookup.ProjectModel)
         Dim WallCopy As WallDesign.Wall = Nothing

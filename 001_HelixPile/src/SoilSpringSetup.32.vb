@@ -103,7 +103,7 @@ Partial Module SoilSpringSetup
                     Dim Upper As Integer = solver.RES.EL.GetUpperBound(BinaryResources.GetInt(1))
                     Dim ContribFirst(Upper + BinaryResources.GetInt(0) - 1) As Double
                     Dim ContribSecond(Upper + BinaryResources.GetInt(0) - 1) As Double
-                    Drive_AdaptiveApparent_SetContributionFactors(solver, Side, stageSettings, wallIndex, TopNode, BottomNode, design, ContribFirst, ContribSecond, BottomStressX, ExcavHeight, model.Sleeves)
+                    Drive_AdaptiveApparent_SetContributionFactors(solver, Side, stageSettings, wallIndex, TopNode, BottomNode, design, ContribFirst, ContribSecond, BottomStressX, ExcavHeight, 1.0, model.Sleeves)
                     Dim MaxFirst(Upper + BinaryResources.GetInt(0) - 1) As Double
                     Dim MaxSecond(Upper + BinaryResources.GetInt(0) - 1) As Double
                     Drive_Adaptive_SetMaxVals(ApparentPressure, MaxFirst, MaxSecond, TopNode, BottomNode, ContribFirst, ContribSecond)
