@@ -16,6 +16,7 @@ Partial Module SlopeStability
     Public FifthLabel As String
     Public SixthLabel As String
     Public TertiaryLabel As String = ""
+    Public AlternateFolder As String = ""
     Public EnableSpringCheck As Boolean = True
     Public ApplyDrivingSideRule As Boolean = False
     Public ApplyWaterRule As Boolean = False

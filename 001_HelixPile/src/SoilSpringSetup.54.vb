@@ -1,4 +1,10 @@
 Partial Module SoilSpringSetup
+    ' Defaults of the wedge search as the twin routine (SoilSpringSetup.51) takes them: the start and end
+    ' factors that WedgeSettings.MaxDepth and MaxDepthFactor default to, and the limit ratio of a wedge
+    ' pressure to the at-rest (or passive) pressure (its LimitWaterPressure).
+    Private ReadOnly LB_SLOPE_KSAI0 As Double = BinaryResources.GetDouble(234)
+    Private ReadOnly UB_SLOPE_KSAI0 As Double = BinaryResources.GetDouble(50)
+    Private ReadOnly DEFAULT_MIN_RATIO_JSOIL As Double = BinaryResources.GetDouble(43)
     Public Sub Calculate_ActiveP_Slope_Wall_WithActiveCFS(ByVal SDn As Integer, ByVal Direction As Integer, ByRef DS As WallAnalysis.WallSolver, ByRef ActiveP As FlowBoundaryHelpers.AnalysisOptions, ByRef RankineActiveWedgeState As StageListHelpers.StageSettings, ByRef RankineActiveRegionState As StageListHelpers.StageSettings, ByRef SOFTWARE_Analysis_Used As BoringHelpers.Boring, ByVal ConsiderWallBase As Boolean, ByRef RANKINE_Ka As Double(), ByRef Calculate_ActivePressure As Integer, ByRef WALLS As List(Of EarthPressure.SoilLayer2), ByRef LoadDirectionReverse As SoilCodeDefaults.SoilCodeSet, ByRef ModelReverseCoordinate As SummaryTableBuilder.DesignSection, ByRef Is_AutoDetection_Ka As Boolean, ByRef TextBox_CurrentProcess As TextBox, ByRef IsLevelSurface As Boolean, ByRef ActivePressureZone As WallAnalysis.RetainingWall, ByRef DockingControl_ErrorMessage As FileUtilities.LogFile, ByRef LoadingState As CountryLookup.ProjectModel, ByRef iWarning As Integer, ByRef iError As Integer, Optional ByVal Is_Analysis_Active_Through_MergeError_Iterations As Boolean = False, Optional ByVal Is_Update_StateWarning_FoundMergeError As Boolean = False)
 
         Dim BestX_Kdi As Double
@@ -489,7 +495,7 @@ Partial Module SoilSpringSetup
             End If
 
             Dim JSA_Spring_o As Boolean = RankineActiveWedgeState.WedgeSettingsData.m
-            Dim Min_Nra_v As Double = DEFAULT_MIN_RATIO_JSOIL.v
+            Dim Min_Nra_v As Double = DEFAULT_MIN_RATIO_JSOIL
             If (JSA_Spring_o = False) Then
                 If (RankineActiveWedgeState.WedgeSettingsData.UseWedgeOptimization = True) Then
 

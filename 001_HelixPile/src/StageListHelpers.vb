@@ -743,6 +743,12 @@ Module StageListHelpers
         Public From_Right_Kh As Double
         Public From_Right_Kpw As Double
         Public WallCapacityMode As Integer
+        ' The stage checks the wall's capacity when a toe capacity is given (FS_Toe_Adjust_ForWallCapacityMode).
+        Public ReadOnly Property UsesWallCapacity As Boolean
+            Get
+                Return ToeCapacity > 0
+            End Get
+        End Property
         Public ToeRotationLimit As Double
         Public ToeRotationFSWithST As Double
         Public GoverningFS As Double
@@ -838,6 +844,8 @@ Module StageListHelpers
         Public cr As SlopeStability2.SlopeAnalysis
         Public UseInitialSearch As Boolean
         Public hx As Boolean
+        Public hf As Double
+        Public ConstantPatialCoefficientEarthPressures As Double
         Public ia As Integer
         Public hz As Boolean
         Public user_surf_input As Boolean
