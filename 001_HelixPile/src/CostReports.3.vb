@@ -476,6 +476,9 @@ out:
     ' read back up to its carriage return (Open_DeepCostOptions), which GetTextToCharNew passes with its line feed.
     Private Const PrintLineUsedObjects As String = vbCrLf
     Private Const charA As Char = ChrW(13)
+    ' The default general cost file under the program's folder (ProjectFolder holds no trailing separator),
+    ' read by Default_GeneralCost_To_String: no file names it, so its value is its own name.
+    Private Const DeepCostsFile As String = "\DeepCostsFile"
     Public Sub Save_DeepCostOptions(ByRef C_RM As CostInputs, FileName As String, ByRef C_RMC As Currency, ByRef APO As String, ByRef Data As CountryLookup.ProjectModel)
         Dim fi As Integer = 1199
         Dim lin As String

@@ -309,7 +309,7 @@ Partial Public Class FRM_Reports
             sfd.Filter = templateExtension
             sfd.FilterIndex = 1
             sfd.AddExtension = False
-            sfd.FileName = currentDataFile
+            sfd.FileName = SummaryTableBuilder.ProjectFilePath
             sfd.InitialDirectory = Application.StartupPath
             If sfd.InitialDirectory.EndsWith("bin") Then
                 sfd.InitialDirectory = sfd.InitialDirectory.Substring(0, sfd.InitialDirectory.Length - 4)
@@ -401,4 +401,18 @@ Partial Public Class FRM_Reports
     ' The code names no folder for it, and it is XML, so it is the project's name with the .xml extension beside the program.
     Private Const REPORT_XML_DIR As String = ""
     Private Const REPORT_XML_FILE_NAME As String = ".xml"
+    ' The project whose name the report strings file bears: the program's own (its assembly).
+    Private ReadOnly Property CURRENT_PROJECT As System.Reflection.AssemblyName
+        Get
+            Return Me.GetType.Assembly.GetName()
+        End Get
+    End Property
+    ' The demo version reads the report strings file from the program's folder (ProjectFolder holds no trailing separator).
+    Private ReadOnly Property PROJECT_DIR As String
+        Get
+            Return UnitConversions.ProjectFolder & "\"
+        End Get
+    End Property
+    ' The report strings file names its section strings like its result and curve strings (resultID1, curveID1 …).
+    Private Const strSection As String = "sectionID"
 End Class

@@ -471,7 +471,7 @@ Partial Public Class FRM_Reports
     Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(CURRENT_DESIGN_SECTION, CountryLookup.DesignSections(CURRENT_DESIGN_SECTION).results)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).results)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)

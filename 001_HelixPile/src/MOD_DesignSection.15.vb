@@ -678,7 +678,7 @@ Partial Module MOD_DesignSection
                     ' Heads H and Ho shift by DZ together with Y, so they stay consistent with the
                     ' moved grid points.
                     S.ReferenceFactors(I, J).H = S.ReferenceFactors(I, J).H + DZ
-                    S.ReferenceFactors(I, J).Ho = S.ReferenceFactors(I, J).Ho + DZ
+                    S.ReferenceFactors(I, J).Cohesion = S.ReferenceFactors(I, J).Cohesion + DZ
                 Next
             Next
         End If
