@@ -471,7 +471,7 @@ Partial Public Class FRM_Reports
     Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).results)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)

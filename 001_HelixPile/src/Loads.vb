@@ -97,6 +97,12 @@ Module Loads
         Public X, Y, Z As Double
         Public MyLoads As New List(Of BasicLoad)
         Public AxialPrimary, AxialSecondary, HorizontalXPrimary, HorizontalXSecondary, HorizontalYPrimary, HorizontalYSecondary, MomentResults, ExtraResultsH, ExtraResultsI As Double()
+        ' Per stage, the pile's imposed displacements (horizontal, vertical): the stage report draws the
+        ' displacement graphs of the stages where either is not zero.
+        Public DD_Pile_SH, DD_Pile_SV As Double()
+        ' Per stage, the surface option and the input option of the group's loads (the quick summary reads them).
+        Public surfaceRadiobutton1 As Double()
+        Public InputOption As Integer()
 
         Public Foundation As PathDetection.PathShape
         Public Function CalculateLoadVerticalCompression(ByRef Stage As Integer, ByRef SoilCase As SoilCodeDefaults.SoilCodeCase)
@@ -296,6 +302,10 @@ Module Loads
             ReDim HorizontalYSecondary(NumOfStages)
             ReDim ExtraResultsH(NumOfStages)
             ReDim ExtraResultsI(NumOfStages)
+            ReDim Preserve DD_Pile_SH(NumOfStages)
+            ReDim Preserve DD_Pile_SV(NumOfStages)
+            ReDim Preserve surfaceRadiobutton1(NumOfStages)
+            ReDim Preserve InputOption(NumOfStages)
 
         End Sub
 

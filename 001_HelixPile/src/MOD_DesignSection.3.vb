@@ -382,7 +382,7 @@ Partial Module MOD_DesignSection
         ' This runs outside the Try blocks, so an exception here, such as a boring with no layer
         ' 1, reaches the caller.
         If Show_Soil_CF = True Then
-            MOD_DrawWallResults.DrawDeepEX2D.DrawSuGraphs(g, MyI, MyG.YScale, MyB(DS.BoringIndex).Layers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
+            SupportDrawingModule.BoringSectionRenderer.DrawSuGraphs(g, MyI, MyG.YScale, MyB(DS.BoringIndex).Layers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
         End If
         ' The caller receives the local flag, which starts False and is handed only to the
         ' table-format call.

@@ -14,6 +14,13 @@ Imports HelixPile.NewMod3D
 
 Partial Module Reports
 
+    ' Report section codes under the names an older list gave them: the codes of FRM_Reports that
+    ' their names tell (the stage lateral results, the helical piles' section).
+    Public Enum ReportSectionEnum As Integer
+        lateralResults = FRM_Reports.SECN_STAGE_LATERALRESULTS
+        HelixGeometry = FRM_Reports.SECN_HELICAL
+    End Enum
+
     ''' <summary>
     '''  create Report From a Template
     ''' </summary>

@@ -164,7 +164,7 @@ Partial Module Reports
                     End If
                 Next
                 ' Fin tables appear only for cylindrical piles with at least one fin.
-                If SP.GeneralType = PileGeneralType.Cylindrical AndAlso SP.MyFins.Count > 0 Then
+                If SP.GeneralType = Helical_Pile.GeneralType_PILE AndAlso SP.MyFins.Count > 0 Then
                     Dim tableFin(,) As String = PileFinModule.PileFinArrangement.GenerateTable(SP.MyFins, MOD_3D_Project.Project3D.GeneralInfo)
                     If (tableFin Is Nothing) = False Then
                         ' There is one width per table column, taken from the first dimension of

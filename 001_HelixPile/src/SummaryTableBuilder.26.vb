@@ -239,4 +239,30 @@ Partial Module SummaryTableBuilder
         text.WriteEndElement()
 
     End Sub
+
+    ''' <summary>
+    ''' After a project is read, each structural material list that the file left empty gets one blank
+    ''' material (MaterialRoutines.ResetMat), so that the sections and walls that take the first material
+    ''' of a kind find one; its values are set in the materials window (no file holds default values).
+    ''' The unit system is that of the project read.
+    ''' </summary>
+    Public Sub ResetDefaultMaterialsIfRequired(ByVal unitSystem As Integer)
+        ResetMaterialListIfRequired(ModMain.Concrete)
+        ResetMaterialListIfRequired(ModMain.Steel)
+        ResetMaterialListIfRequired(ModMain.RebarSteel)
+        ResetMaterialListIfRequired(ModMain.Timber)
+    End Sub
+
+    Public Sub ResetDefaultMaterialsIfRequired(ByVal unitSystem As Integer, ByRef project As ProjectModel)
+        ResetMaterialListIfRequired(project.Concrete)
+        ResetMaterialListIfRequired(project.Steel)
+        ResetMaterialListIfRequired(project.RebarSteel)
+        ResetMaterialListIfRequired(project.StructuralMaterials)
+    End Sub
+
+    Private Sub ResetMaterialListIfRequired(ByRef materials() As MaterialRoutines.Material)
+        If materials IsNot Nothing AndAlso materials.Length > 0 Then Exit Sub
+        ReDim materials(0)
+        MaterialRoutines.ResetMat(materials(0))
+    End Sub
 End Module

@@ -462,5 +462,15 @@ Partial Module SummaryTableBuilder
             Next
 
         End Sub
+
+        ''' <summary>
+        ''' The section's soil layer lines from its boring (or from the boring given), level, holding each
+        ''' layer's soil in every stage (SurfaceLine.GenerateFromDSAndBorings).
+        ''' </summary>
+        Public Sub GenerateSurfaceLines(ByVal stage As Integer, ByRef project As CountryLookup.ProjectModel, Optional ByVal boring As BoringHelpers.Boring = Nothing)
+            If boring Is Nothing Then boring = project.Borings(Me.BoringIndex)
+            Dim generator As New SurfaceLineModule.SurfaceLine
+            generator.GenerateFromDSAndBorings(boring, Me, stage, 0, True, project.Sleeves)
+        End Sub
     End Class
 End Module

@@ -182,6 +182,52 @@ Partial Friend Module SupportDrawingModule
                 End If
             Next
         End Sub
+
+        ''' <summary>
+        ''' The undrained shear strength (Su) of the soils of the section's boring, drawn as a bar graph beside
+        ''' the section: one bar a layer, from the layer's top to the next layer's top (the last to the bottom of
+        ''' the drawing), its length the layer's Su over the largest Su of the boring times the graph width.
+        ''' Elevations are drawn as the boring is: y0 + (Ymax - EL) * yScale; the graph starts at topEL and at
+        ''' x0 + xOffset.
+        ''' </summary>
+        Public Shared Sub DrawSuGraphs(ByRef g As Graphics, ByRef info As ProjectInfoHelper.ProjectInfo2, ByVal yScale As Double, ByVal topEL As Double,
+                                       ByVal x0 As Integer, ByVal y0 As Integer, ByRef titleFont As Font, ByRef valueFont As Font, ByVal graphWidth As Integer,
+                                       ByRef settings As GraphDrawing2.GraphSettings, ByRef section As SummaryTableBuilder.DesignSection, ByVal xOffset As Integer,
+                                       ByRef project As CountryLookup.ProjectModel)
+            If section.BoringIndex < 0 OrElse section.BoringIndex >= project.Borings.Count Then Exit Sub
+            Dim boring As BoringHelpers.Boring = project.Borings(section.BoringIndex)
+            Dim n As Integer = boring.Nlayers()
+            If n < 1 Then Exit Sub
+
+            Dim maxSu As Double = 0
+            For i As Integer = 1 To n
+                maxSu = Math.Max(maxSu, project.Sleeves(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength)
+            Next
+            If maxSu <= 0 Then Exit Sub
+
+            Dim xg As Integer = x0 + xOffset
+            Dim yTop As Integer = CInt(y0 + (settings.Ymax - topEL) * yScale)
+            Dim yBottom As Integer = CInt(y0 + (settings.Ymax - settings.Ymin) * yScale)
+            Dim axisPen As New Pen(Color.Black)
+            Dim barPen As New Pen(Color.DarkBlue)
+            Dim barBrush As New SolidBrush(Color.FromArgb(80, Color.SteelBlue))
+            Dim textBrush As New SolidBrush(Color.Black)
+
+            g.DrawString("Su", titleFont, textBrush, xg, yTop - titleFont.Height)
+            g.DrawLine(axisPen, xg, yTop, xg, yBottom)
+            For i As Integer = 1 To n
+                If boring.Layers(i).EL < settings.Ymin Then Exit For
+                Dim su As Double = project.Sleeves(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength
+                Dim y1 As Integer = CInt(y0 + (settings.Ymax - boring.Layers(i).EL) * yScale)
+                Dim y2 As Integer = yBottom
+                If i < n Then y2 = CInt(y0 + (settings.Ymax - Math.Max(boring.Layers(i + 1).EL, settings.Ymin)) * yScale)
+                Dim w As Integer = CInt(su / maxSu * graphWidth)
+                If w <= 0 Or y2 <= y1 Then Continue For
+                g.FillRectangle(barBrush, xg, y1, w, y2 - y1)
+                g.DrawRectangle(barPen, xg, y1, w, y2 - y1)
+                g.DrawString(CStr(Math.Round(su, 1)), valueFont, textBrush, xg + w + 2, CSng((y1 + y2) / 2 - valueFont.Height / 2))
+            Next
+        End Sub
     End Class
 
 End Module

@@ -397,6 +397,38 @@ Partial Module SurfaceLineModule
             Next
         End Sub
 
+        ''' <summary>
+        ''' Replaces the section's soil layer lines (DS.SurfaceLines) with those of a boring: one line a layer
+        ''' (Layers(0) is the boring's placeholder), at the layer's top elevation, across the section from
+        ''' ProjectInfo.Left to ProjectInfo.Right and turned by angle (degrees) about the boring's X. Each line
+        ''' takes the layer's soil (Index, an index into soils) and OCR; with allStages the soil stands for the
+        ''' stages from 0 to stage and on (StageIndexes, as ReturnMyIndex reads them).
+        ''' </summary>
+        Public Sub GenerateFromDSAndBorings(ByRef boring As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByVal stage As Integer,
+                                            ByVal angle As Double, ByVal allStages As Boolean, ByRef soils As List(Of EarthPressure.SoilLayer2))
+            Dim xLeft As Double = DS.ProjectInfo.Left
+            Dim xRight As Double = DS.ProjectInfo.Right
+            Dim slope As Double = Math.Tan(angle * Math.PI / 180.0)
+            DS.SurfaceLines.Clear()
+            For i As Integer = 1 To boring.Nlayers()
+                Dim layer As BoringHelpers.SoilLayer = boring.Layers(i)
+                If layer.SoilTypeIndex < 0 Or layer.SoilTypeIndex >= soils.Count Then Continue For
+                Dim line As New SurfaceLine
+                ReDim line.Points(1)
+                line.Points(0).X = xLeft
+                line.Points(0).Y = layer.EL + slope * (xLeft - boring.X)
+                line.Points(1).X = xRight
+                line.Points(1).Y = layer.EL + slope * (xRight - boring.X)
+                line.Index = layer.SoilTypeIndex
+                line.OCR = layer.OCR
+                line.UseAllStages = allStages
+                ReDim line.StageIndexes(Math.Max(stage, 0))
+                For s As Integer = 0 To line.StageIndexes.GetUpperBound(0)
+                    line.StageIndexes(s) = layer.SoilTypeIndex
+                Next
+                DS.SurfaceLines.Add(line)
+            Next
+        End Sub
 
     End Class
 End Module
