@@ -294,15 +294,6 @@ Public Class SheetPile
         End If
     End Sub
 
-    'Сечение коробки: как в расчёте EI и веса, свойства коробчатого шпунта берутся из основного шпунта (Primary)
-    Public ReadOnly Property BoxSection As SteelBeamXml.SteelBeamSection
-        Get
-            Dim box As New SteelBeamXml.SteelBeamSection
-            box.A = Me.Primary.Area
-            Return box
-        End Get
-    End Property
-
     Public Sub Copy(ByRef C As SheetPile)
         C = New SheetPile
         C.Secondary = Me.Secondary

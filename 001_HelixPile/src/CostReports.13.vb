@@ -290,7 +290,7 @@ Partial Module CostReports
             s = MyWall.CombinedSheet.Area * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
         End If
         If MyWall.WallType = BinaryResources.GetInt(20) Then
-            s = MyWall.MyBoxSheet.BoxSection.A * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
+            s = MyWall.MyBoxSheet.Primary.Area * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
         End If
 
         MyUnitCosts.Factor21 = s

@@ -1486,6 +1486,34 @@ Partial Module MOD_ImportDingo
 
             Return newSoil
         End Function
+
+        ''' <summary>
+        ''' Applies a formation parameter row to a soil through the borehole import's twin routine
+        ''' (BoreholeImport.BoreholeRowExtractor.ApplyParametersToSoil): its records are filled from the
+        ''' Dingo ones member by member, in the order both classes hold them.
+        ''' </summary>
+        Public Shared Sub ApplyParametersToSoil(ByRef soilLayer As EarthPressure.SoilLayer2, ByRef paramLayer As DingoParameter, ByRef parameters As List(Of GeologyLayer), ByRef d As DingoFile)
+            If paramLayer Is Nothing Then Return
+            Dim row As New BoreholeImport.BoreholeData With {
+                .Test = paramLayer.GeologyCode, .Batch = paramLayer.GeologyDescription, .[Operator] = paramLayer.BulkDensity,
+                .Machine = paramLayer.Undrained, .Sieve = paramLayer.CriticalState, .Moisture = paramLayer.EffectiveAngle,
+                .Density = paramLayer.Consolidation, .Porosity = paramLayer.SPTValue, .Saturation = paramLayer.MoistureContent,
+                .VoidRatio = paramLayer.LiquidLimit, .Plasticity = paramLayer.PlasticityIndex, .Organic = paramLayer.UnconfinedCompression,
+                .Remarks = paramLayer.Remarks}
+            Dim records As New List(Of BoreholeImport.GeologyRecord)
+            If parameters IsNot Nothing Then
+                For Each g As GeologyLayer In parameters
+                    records.Add(New BoreholeImport.GeologyRecord With {.Label = g.LocationId, .Stress = g.TopDepth, .Strain = g.BaseDepth,
+                                                                      .Method = g.LegendCode, .Notes = g.GeologyCode, .Description = g.Description})
+                Next
+            End If
+            Dim setting As New BoreholeImport.ProjectData2
+            setting.ProjectInfo.Elevation = d.ProjectInfo.GroundWaterLevel
+            For Each pile As DingoPile In d.Piles
+                setting.ShearBoxTests.Add(New BoreholeImport.PileRecord With {.Id = pile.Id, .Length = pile.Length})
+            Next
+            BoreholeImport.BoreholeRowExtractor.ApplyParametersToSoil(soilLayer, row, records, setting)
+        End Sub
     End Class
 
 

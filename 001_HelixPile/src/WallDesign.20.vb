@@ -24,7 +24,7 @@ Partial Module WallDesign
     Private Const allowable_ForceVariation_inBracing_kN_m As Double = 1.0
     ' Design section shape codes (ShapeType 3: the section with springs whose hoop results the
     ' summary table reads, as SummaryTableBuilder.14 and FRM_ModSupport test it).
-    Private Enum shapes
+    Private Enum ShapeCodes
         DesignSection = 3
     End Enum
     ''' <summary>
@@ -230,7 +230,7 @@ Partial Module WallDesign
         Next
     End Sub
     Public Sub CalculateBucklingHoop_DesignSection(ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef MessageLog As FileUtilities.LogFile, ByRef StageConstruction As CountryLookup.ProjectModel)
-        If GeneralInfo.ShapeType = shapes.DesignSection And GeneralInfo.UseSprings Then
+        If GeneralInfo.ShapeType = ShapeCodes.DesignSection And GeneralInfo.UseSprings Then
             For i = 0 To GeneralInfo.GetNumberOfStages
                 GeneralInfo.Walls(0).Stages(i).fr = False
                 GeneralInfo.Walls(0).Settings.RES.z(i) = zero
