@@ -432,4 +432,14 @@ Public Class ReportTemplate
         End If
     End Sub
 
+    ' The titles of the default stage graphs (Res.RSG_*): no resource file of the program holds them, so
+    ' each reads as its own name (as the program's other resource strings without a file do). Nested here
+    ' so that the name Res, a local in many files, means this class only in the template.
+    Private NotInheritable Class Res
+        Public Const RSG_General_Load_Diagram As String = "RSG_General_Load_Diagram"
+        Public Const RSG_Longitudinal_Force As String = "RSG_Longitudinal_Force"
+        Public Const RSG_Bending_Moment_and_Shear As String = "RSG_Bending_Moment_and_Shear"
+        Public Const RSG_Momenty As String = "RSG_Momenty"
+    End Class
+
 End Class

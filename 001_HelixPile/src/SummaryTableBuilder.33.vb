@@ -14,6 +14,16 @@ Partial Module SummaryTableBuilder
         Channel = 2
         Timber = 10
     End Enum
+    ' Retaining structure types of Wall.WallType as the unbraced-length and shear checks below name them.
+    ' No file gives their codes: numbered in the order the checks name them.
+    Private Enum WallTypes
+        Cantilever = 0
+        AnchoredWall = 1
+        MSEW = 2
+        ConfinedRetainedWall = 3
+        SupportedEmbeddedWall = 4
+        TwoTierWall = 5
+    End Enum
 
     ''' <summary>
     ''' Determines the unbraced length in a retaining structure

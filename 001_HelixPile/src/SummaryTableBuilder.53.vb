@@ -418,7 +418,7 @@ nextw:
             ' The loop runs backwards so removals do not shift unvisited items. Element 0 is never
             ' removed, and a list with one element is left as it is.
             For i = Surcharges2.Count - 1 To 1 Step -1
-                If Surcharges2(i).ConnectionTypeStart = CTP.Beam Then
+                If Surcharges2(i).ConnectionTypeStart = SupportElements.ConnectionType.Beam Then
                     If Surcharges2(i).ConnectStartItemTag = tunnelinstancetag Then
                         Surcharges2.RemoveAt(i)
                     End If

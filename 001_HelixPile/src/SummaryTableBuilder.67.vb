@@ -4,6 +4,19 @@ Partial Module SummaryTableBuilder
     ' profile grid when its units change to US.
     Private ReadOnly SECTION_DEFAULT_ZOOM_US As Double = BinaryResources.GetDouble(11)
     Private ReadOnly SECTION_NIVELETA_HIGHT_US As Double = BinaryResources.GetDouble(9)
+    ' The section line drawn on the plan (DrawSectionOnPlan): its end arrows are twice this length in model
+    ' units (1 m; 3 ft in US units), their head width this fraction of it, and they are drawn only when
+    ' longer than this many pixels. No file gives these sizes: plain drawing sizes chosen.
+    Private Const SECTION_DISTANCE_BETWEEN_HORIZONTAL_AND_VERTICAL_TEXT As Double = 1.0
+    Private Const SECTION_DISTANCE_BETWEEN_HORIZONTAL_AND_VERTICAL_TEXT_US As Double = 3.0
+    Private Const SECTION_WIDTH_OF_LINKING_LINE As Double = 0.5
+    Private Const MIN_PIXEL_DISPLAY_DISTANCE_CC As Integer = 4
+    ' The wall friction set from the wall type's interface ratio (ApplyWallFrictionBasedOnAnalysisAndWAll):
+    ' the factor on the ratio, the cap of the first analysis kind and the active to passive friction ratio.
+    ' No file gives them: each leaves the ratio as it is (factor 1, no cap, equal active friction).
+    Private Const DDelta As Double = 1.0
+    Private Const dfcap As Double = Double.MaxValue
+    Private Const ODAK As Double = 1.0
 
     Partial Public Class DesignSection
 

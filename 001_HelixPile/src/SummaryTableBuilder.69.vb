@@ -10,6 +10,12 @@ Partial Friend Module SummaryTableBuilder
             Return UseRightWall AndAlso UseConventional
         End Function
 
+        ' A box (bin) excavation: the excavation of a given width between its walls, ShapeType 2 (as
+        ' ReturnExcavationShapeDecribe names the shapes: 0 rectangular, 1 circular, 2 width, 3 tiered).
+        Public Function IsBinType() As Boolean
+            Return ShapeType = 2
+        End Function
+
         Public Function GenerateDescription(ByRef myRetainingWalls As CountryLookup.ProjectModel) As List(Of String)
             Dim sout As New List(Of String)
             Dim numWall As Integer = GetNumberOfWalls()

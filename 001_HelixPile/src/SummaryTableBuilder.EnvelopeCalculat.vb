@@ -2,6 +2,10 @@ Imports System.Math
 
 Partial Module SummaryTableBuilder
 
+    ' The widening of a plug slab's extent on each side when its weight is spread on the soil below
+    ' (Slab_VerticalStressAtXZ). No file gives it: the slab's own extent (0).
+    Private Const Opin As Double = 0.0
+
     Public Sub Recheck_SupportCoord(ByRef tsup As SoilReinforcement.Support, ByRef WS As List(Of StageListHelpers.StageSettings), ByRef DS As DesignSection, ByRef PhaseIndex As CountryLookup.ProjectModel)
         Dim i As Integer, j As Integer, NN As Integer, xmin As Double
         Dim WW1 As Double, WW2 As Double, xmax As Double

@@ -1,4 +1,8 @@
 Partial Module WallModel
+    ' The timber wall type classes (Wall.WallTypeClassIndex): the timber pile wall (78, drawn in plan as a
+    ' round pile) and the timber sheet pile class wall (172, drawn square), as the wall type codes number them.
+    Public Const Pages4 As Integer = 78
+    Public Const PagesN As Integer = 172
     ''' <summary>
     ''' Represents a Wall Perimeter made of wall segments
     ''' </summary>
