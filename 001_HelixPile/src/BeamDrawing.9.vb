@@ -185,6 +185,27 @@ Partial Module BeamDrawing
             End If
         End Sub
 
+        ''' <summary>
+        ''' Gives every stage the same wall section; an index outside the project's wall sections
+        ''' falls back to the first, as the integrity check resets it.
+        ''' </summary>
+        Public Sub PassSameWallSectionIndex(ByVal WallSectionIndex As Integer, ByRef Walls() As WallDesign.Wall)
+            If WallProperty Is Nothing Then Exit Sub
+            If Walls Is Nothing OrElse WallSectionIndex > Walls.GetUpperBound(0) OrElse WallSectionIndex < 0 Then WallSectionIndex = 0
+            For i = 0 To WallProperty.GetUpperBound(0)
+                WallProperty(i) = WallSectionIndex
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The position option of an element placed at x (see ExaminePosition): 0 when x is the
+        ''' wall's own X, else 3, the element keeps the X it was placed at.
+        ''' </summary>
+        Public Function DeterminePositionIndex(ByVal x As Double, ByRef section As SummaryTableBuilder.DesignSection, ByVal sideIndex As Integer) As Integer
+            If Math.Round(x, 3) = Math.Round(section.Walls(sideIndex).MyWall.X, 3) Then Return 0
+            Return 3
+        End Function
+
         Public Sub PassSameWallSectionIndex(ByRef WS As CountryLookup.ProjectModel)
             If UseDifferentWallSections = False Then
                 Dim wsi As Integer = WallProperty(0)

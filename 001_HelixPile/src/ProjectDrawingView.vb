@@ -6,6 +6,13 @@ Friend Class ProjectDrawingView
     Inherits baseclassDrawingUI
 
     Friend ProjectName As String
+
+    ''' <summary>The folder of the project this view draws, as its drawing project gives it.</summary>
+    Friend ReadOnly Property t As String
+        Get
+            Return CType(Project, DrawingProject).getParentDirectory()
+        End Get
+    End Property
     Friend StatusLabel As ToolStripStatusLabel
 
     Public Sub New()

@@ -275,7 +275,36 @@ Partial Friend Module SteelBeamXml
             I = 0
             box = 2
         End Enum
+        ''' <summary>
+        ''' Values of Type that the railway (AREMA) checks select on: the I section 0, the channel 2
+        ''' and the angle 3, as SteelDesignChecks' SteelProfileType numbers them.
+        ''' </summary>
+        Public Enum enuType As Integer
+            Steel = 0
+            Channel = 2
+            Angle = 3
+        End Enum
     End Structure
+
+    ''' <summary>
+    ''' Values of SteelBeamSection.Type that the BS 5950 classification selects on. I/H 0, CHS 1,
+    ''' RHS 2 and channel 3 are the numbers the same code's effective moduli (GetEffectiveZxx) and
+    ''' the section drawings use; no file numbers the others, which follow in the order the
+    ''' classification names them.
+    ''' </summary>
+    Public Enum SectionType As Integer
+        I_Section = 0
+        H_Section = 0
+        CHS = 1
+        RHS = 2
+        Channel = 3
+        Rectangular_plate_section = 5
+        Solid_Square_bar = 6
+        I_Section_Welded = 7
+        H_Section_Welded = 8
+        Plate_Girder = 9
+        Channel_Welded = 10
+    End Enum
 
     Public Structure BeamCheckData
         Public Section8 As StrutFunctions.StrutSection

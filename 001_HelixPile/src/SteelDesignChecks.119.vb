@@ -39,9 +39,9 @@ Partial Friend Module SteelDesignChecks
                 Next
             End If
             If assumedEffectiveLength < BinaryResources.GetDouble(8) Then
-                Call SteelBeamXml.UpdateBeamListFromDataBase_ARRAY(ArrSteelPropName, ArrSteelPropWidth, ArrSteelPropWeight, ArrSteelPropArea, ArrSteelPropSubType, trueLayer, UnitConversions.IsDesignMode, searchFactor, County, AddressOf UnitConversions.ReadCanadianSteelMemberDatabase, searchList)
+                Call SteelBeamXml.UpdateBeamListFromDataBase_ARRAY(ArrSteelPropName, ArrSteelPropWidth, ArrSteelPropWeight, ArrSteelPropArea, ArrSteelPropSubType, trueLayer, UnitConversions.IsDesignMode, searchFactor, County, UnitConversions.ReadCanadianSteelMemberDatabase, searchList)
             Else
-                Call SteelBeamXml.UpdateBeamListFromDataBase_ARRAY_WithBeamCheckAndKLR(ArrSteelPropName, ArrSteelPropWidth, ArrSteelPropWeight, ArrSteelPropArea, ArrSteelPropSubType, trueLayer, UnitConversions.IsDesignMode, searchFactor, County, AddressOf UnitConversions.ReadCanadianSteelMemberDatabase, Ls, assumedEffectiveLength, searchList)
+                Call SteelBeamXml.UpdateBeamListFromDataBase_ARRAY_WithBeamCheckAndKLR(ArrSteelPropName, ArrSteelPropWidth, ArrSteelPropWeight, ArrSteelPropArea, ArrSteelPropSubType, trueLayer, UnitConversions.IsDesignMode, searchFactor, County, UnitConversions.ReadCanadianSteelMemberDatabase, Ls, assumedEffectiveLength, searchList)
             End If
             Dim nRows As Int32 = ArrSteelPropName.GetUpperBound(0)
             If ArrSteelPropName(0) = "" Then

@@ -9,7 +9,7 @@ Partial Friend Module SteelDesignChecks
             Dim FlangeClass As Integer = BinaryResources.GetInt(0)
             Res.Add_SimpleText("")
             If Method <> BinaryResources.GetInt(3) Then
-                BaseValue *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Two / UnitConversions.MaterialTable(Method - BinaryResources.GetInt(0)).Two
+                BaseValue *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Method - BinaryResources.GetInt(0)).d
             End If
             Esi = Math.Sqrt(BaseValue / ϵ)
             Dim Qv1 As Double = BinaryResources.GetDouble(690) * Esi

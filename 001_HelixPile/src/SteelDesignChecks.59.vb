@@ -6,7 +6,7 @@ Partial Friend Module SteelDesignChecks
             Dim AS4100_Slenderness_Lamda_base As Double = BinaryResources.GetDouble(619)
             Par.Add_SimpleText(TextDecoder.Decode("", 57883))
             If Unit_Metric.UnitSystem <> BinaryResources.GetInt(3) Then
-                AS4100_Slenderness_Lamda_base *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).mm / UnitConversions.MaterialTable(Unit_Metric.UnitSystem - BinaryResources.GetInt(0)).mm
+                AS4100_Slenderness_Lamda_base *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Unit_Metric.UnitSystem - BinaryResources.GetInt(0)).d
             End If
             Dim AS4100_Slenderness_Lamda_value As Double = Width / Thickness * (Fy / AS4100_Slenderness_Lamda_base)
             Par.Add_FractionTwoByTwo(GeometryHelpers.ConfigTextOne, TextDecoder.Decode("", 59238), TextDecoder.Decode("", 61718), TextDecoder.Decode("", 63674), "", TextDecoder.Decode("", 58903), TextDecoder.Decode("", 62504), "", TextDecoder.Decode("", 59640), "", "", TextDecoder.Decode("", 59903), "", "", CStr(Math.Round(AS4100_Slenderness_Lamda_value, BinaryResources.GetInt(2))), "")
@@ -20,7 +20,7 @@ Partial Friend Module SteelDesignChecks
                 Par.Add_SimpleText(TextDecoder.Decode("", 63515))
             End If
             If Unit_Metric.UnitSystem <> BinaryResources.GetInt(3) Then
-                AS4100_Slenderness_Lamda_base *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).mm / UnitConversions.MaterialTable(Unit_Metric.UnitSystem - BinaryResources.GetInt(0)).mm
+                AS4100_Slenderness_Lamda_base *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(Unit_Metric.UnitSystem - BinaryResources.GetInt(0)).d
             End If
             Dim AS4100_Slenderness_Lamda_value As Double = Width / Thickness * Math.Sqrt(Fy / AS4100_Slenderness_Lamda_base)
             Par.Add_OneParameterMergeTwoParameterFraction(GeometryHelpers.ConfigTextOne, TextDecoder.Decode("", 63250), TextDecoder.Decode("", 58235), "", "", TextDecoder.Decode("", 61691), TextDecoder.Decode("", 58606), TextDecoder.Decode("", 58592), "", CStr(Math.Round(AS4100_Slenderness_Lamda_value, BinaryResources.GetInt(2))), "", BinaryResources.GetInt(0))

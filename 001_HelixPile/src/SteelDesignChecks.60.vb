@@ -458,5 +458,20 @@ Partial Friend Module SteelDesignChecks
 
     End Class
 
+    ''' <summary>
+    ''' Cross-section kinds that the AS 4100 effective area and form factor select on, as values of
+    ''' SteelBeamSection.Type: I 0, pipe 1 and rectangular (box) 2 as the section drawings number
+    ''' them; the welded I and H sections 5 and 6, the pair that the IS 800 weak-axis moment
+    ''' selects together apart from the rolled I section.
+    ''' </summary>
+    Friend NotInheritable Class ProSteel
+        Friend Enum eCrossSectType As Integer
+            I = 0
+            PIPE = 1
+            Rectangular = 2
+            WELD_I = 5
+            WELD_H = 6
+        End Enum
+    End Class
 
 End Module

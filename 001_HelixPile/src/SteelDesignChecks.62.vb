@@ -265,6 +265,14 @@ Partial Module SteelDesignChecks
             Return web_class
         End Function
 #End Region
+
+        ''' <summary>
+        ''' What the member carries, compared with the axial force: the classification takes the
+        ''' compression branch for Axial_Compression. No file numbers it; it is the first value.
+        ''' </summary>
+        Private Enum BSI_ActionType
+            Axial_Compression
+        End Enum
     End Class
 
 End Module

@@ -121,7 +121,7 @@ Partial Module SteelDesignChecks
 
             Dim LamdaLT = Lamda
             If iBucklingCurve <> BinaryResources.GetInt(3) Then
-                LamdaLT *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Alpha / UnitConversions.MaterialTable(iBucklingCurve - BinaryResources.GetInt(0)).Alpha
+                LamdaLT *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(iBucklingCurve - BinaryResources.GetInt(0)).d
             End If
             Dim lamda_LT = LamdaLT
             BS5950_LamdaL0 = BinaryResources.GetDouble(1050) * (lamda_LT ^ BinaryResources.GetDouble(60)) + BinaryResources.GetDouble(1051) * (lamda_LT ^ BinaryResources.GetDouble(15)) - BinaryResources.GetDouble(1052) * (lamda_LT ^ BinaryResources.GetDouble(43)) + BinaryResources.GetDouble(1053) * (lamda_LT ^ BinaryResources.GetDouble(11)) - BinaryResources.GetDouble(1054) * lamda_LT + BinaryResources.GetDouble(1055)
