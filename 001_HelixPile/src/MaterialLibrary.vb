@@ -33,6 +33,25 @@ Module MaterialLibrary
                 Next
             End If
         End Sub
+        ''' <summary>
+        ''' A standard GFRP bar of ASTM D7957: E 44,800 MPa and, for each bar diameter (mm), the
+        ''' guaranteed tensile strength (MPa) that the standard's minimum tensile load gives over the
+        ''' bar's nominal area, from No. 2 to No. 10; in the unit system given.
+        ''' </summary>
+        Public Sub SetStandardASTM_D7957(ByVal i_Units As Integer)
+            Dim Diameters() As Double = {6.35, 9.53, 12.7, 15.9, 19.1, 22.2, 25.4, 28.7, 32.3}
+            Dim Strengths() As Double = {841, 827, 745, 648, 641, 600, 586, 565, 531}
+            Name = "ASTM D7957"
+            Type = TypeStandard
+            ElasticModulus = 44800
+            Plies.Clear()
+            For i = 0 To Diameters.GetUpperBound(0)
+                Plies.Add(New Ply With {.Thickness = Diameters(i), .Angle = Strengths(i)})
+            Next
+            Dim SI As Integer = UnitConversions.UnitConversion.enumUnitSystem.SI
+            If i_Units > 0 AndAlso i_Units <> SI Then ModifyUnits(UnitConversions.DetermineUnitConvertor(i_Units, SI), False)
+            ResetDfys()
+        End Sub
         Public Shared Sub SetStandardMaterials(ByRef L As List(Of Laminate), ByRef i_Units As Integer)
             L.Clear()
             Dim M As New Laminate

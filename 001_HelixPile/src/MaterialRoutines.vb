@@ -332,4 +332,143 @@ Module MaterialRoutines
             M.Strains(i) = CDbl(v(12 + 2 * i))
         Next
     End Sub
+
+    ''' <summary>
+    ''' Stress of concrete at a compressive (negative) strain, as a positive value. CalculationType 0
+    ''' is the parabola-rectangle law: Alpha * f'c * (1 - (1 - e / e0)^2) up to the strain at peak
+    ''' stress e0 (0.002 where the material gives none), Alpha * f'c beyond it. Any other type is the
+    ''' rectangular block: Alpha * f'c where the strain is at least (1 - Beta) times the extreme
+    ''' fibre strain ExtremeStrain, none elsewhere. No stress beyond the ultimate strain where the
+    ''' material gives one, and none in tension.
+    ''' </summary>
+    Public Function Concrete_SigmaC(ByVal Strain As Double, ByVal CalculationType As Integer, ByRef Concrete As Material, ByVal Beta As Double, ByVal Alpha As Double, ByVal ExtremeStrain As Double) As Double
+        Dim e As Double = -Strain
+        If e <= 0 Then Return 0
+        If Concrete.UltimateStrain > 0 AndAlso e > Concrete.UltimateStrain * 1.000001 Then Return 0
+        Dim fc As Double = Alpha * Concrete.CompressiveStrength
+        If CalculationType = 0 Then
+            Dim e0 As Double = If(Concrete.StrainAtPeakStress > 0, Concrete.StrainAtPeakStress, 0.002)
+            If e >= e0 Then Return fc
+            Return fc * (1 - (1 - e / e0) ^ 2)
+        End If
+        If e >= (1 - Beta) * Math.Abs(ExtremeStrain) Then Return fc
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The material database in the program's folder (MaterialsDB.txt, shipped in ProgramData): one
+    ''' material a line, tab separated: kind (Concrete, Rebar, Steel, Timber), standard (the place of
+    ''' the standard in the materials window's list), name, the unit system of the values, E, v, unit
+    ''' weight, f'c, the base strength (yield, or bending for timber), the second strength (ultimate,
+    ''' or tension for timber), the shear strength and the ultimate strain. Lines that begin with '
+    ''' are notes. The steel database files that the window names are read in the same layout.
+    ''' </summary>
+    Public Const MaterialsDataBaseFile As String = "MaterialsDB.txt"
+
+    ''' <summary>Material types as UpdateMaterialListFrom4Types lists them.</summary>
+    Private Function MaterialTypeOfKind(ByVal Kind As String) As Integer
+        Select Case Kind.ToLower()
+            Case "steel" : Return 0
+            Case "concrete" : Return 1
+            Case "rebar" : Return 2
+            Case Else : Return 3
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The materials of one kind (of one standard, unless Standard is below 0) of a database file, in
+    ''' the unit system UnitSystem (0 leaves them as the file gives them).
+    ''' </summary>
+    Public Function ReadMaterialsDataBase(ByVal FilePath As String, ByVal Kind As String, ByVal Standard As Integer, ByVal UnitSystem As Integer) As List(Of Material)
+        Dim Result As New List(Of Material)
+        If Not IO.File.Exists(FilePath) Then Return Result
+        For Each Line As String In IO.File.ReadAllLines(FilePath)
+            If Line.Trim() = "" OrElse Line.StartsWith("'") Then Continue For
+            Dim v() As String = Line.Split(ControlChars.Tab)
+            If v.Length < 12 Then Continue For
+            If v(0).Trim().ToLower() <> Kind.ToLower() Then Continue For
+            If Standard >= 0 AndAlso CInt(v(1)) <> Standard Then Continue For
+            Dim Num As Func(Of Integer, Double) = Function(k As Integer) Double.Parse(v(k), Globalization.CultureInfo.InvariantCulture)
+            Dim M As New Material
+            M.Name = v(2).Trim()
+            M.Type = MaterialTypeOfKind(v(0).Trim())
+            M.ElasticModulus = Num(4)
+            M.PoissonRatio = Num(5)
+            M.UnitWeight = Num(6)
+            M.CompressiveStrength = Num(7)
+            M.BaseStrength = Num(8)
+            M.Stresses = {If(M.Type = 3, Num(9), Num(8))}
+            M.UltimateStresses = {Num(9)}
+            M.ShearStrength = Num(10)
+            M.UltimateStrain = Num(11)
+            M.StrainAtYield = If(M.ElasticModulus > 0, M.BaseStrength / M.ElasticModulus, 0)
+            Dim RowUnits As Integer = CInt(v(3))
+            If UnitSystem > 0 AndAlso RowUnits <> UnitSystem Then
+                Dim One() As Material = {M}
+                ModifyUnits_Materials(One, UnitConversions.DetermineUnitConvertor(UnitSystem, RowUnits), False)
+                M = One(0)
+            End If
+            Result.Add(M)
+        Next
+        Return Result
+    End Function
+
+    Private Function MaterialsDataBasePath() As String
+        Return IO.Path.Combine(UnitConversions.ProjectFolder, MaterialsDataBaseFile)
+    End Function
+
+    ''' <summary>Lists the names of one standard's materials of one kind in a list or combo box.</summary>
+    Private Sub ReadDataBaseList(ByRef a As Object, ByVal Kind As String, ByVal Standard As Integer)
+        a.Items.Clear()
+        For Each M As Material In ReadMaterialsDataBase(MaterialsDataBasePath(), Kind, Standard, 0)
+            a.Items.Add(M.Name)
+        Next
+    End Sub
+
+    ''' <summary>Finds a material by name; Target is left as it was when none is found.</summary>
+    Private Function GetFromDataBase(ByVal Name As String, ByVal Kind As String, ByVal Standard As Integer, ByVal UnitSystem As Integer, ByVal FilePath As String, ByRef Target As Material) As Boolean
+        For Each M As Material In ReadMaterialsDataBase(FilePath, Kind, Standard, UnitSystem)
+            If M.Name.ToUpper() = Name.Trim().ToUpper() Then
+                Copy_Material(M, Target)
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    Public Sub ConcreteMaterials_ReadDataBaseList(ByRef a As Object, ByVal Standard As Integer)
+        ReadDataBaseList(a, "Concrete", Standard)
+    End Sub
+
+    Public Sub ReinforcementMaterials_ReadDataBaseList(ByRef a As Object, ByVal Standard As Integer)
+        ReadDataBaseList(a, "Rebar", Standard)
+    End Sub
+
+    Public Function ConcreteMaterials_GetFromDataBase(ByVal Name As String, ByVal Standard As Integer, ByRef Info As ProjectInfoHelper.ProjectInfo2, ByRef Target As Material) As Boolean
+        Return GetFromDataBase(Name, "Concrete", Standard, Info.UnitSystem, MaterialsDataBasePath(), Target)
+    End Function
+
+    Public Function ReinforcementMaterials_GetFromDataBase(ByVal Name As String, ByVal Standard As Integer, ByRef Info As ProjectInfoHelper.ProjectInfo2, ByRef Target As Material) As Boolean
+        Return GetFromDataBase(Name, "Rebar", Standard, Info.UnitSystem, MaterialsDataBasePath(), Target)
+    End Function
+
+    ''' <summary>The structural steels of the US standard (the first steel standard of the list).</summary>
+    Public Sub StandardUsSteelMaterials(ByRef Materials() As Material, ByVal UnitSystem As Integer)
+        Materials = ReadMaterialsDataBase(MaterialsDataBasePath(), "Steel", 0, UnitSystem).ToArray()
+    End Sub
+
+    ''' <summary>The timbers of the first timber standard, in place of the list.</summary>
+    Public Sub DefaultTimberMaterials(ByRef Materials() As Material, ByVal UnitSystem As Integer)
+        Materials = ReadMaterialsDataBase(MaterialsDataBasePath(), "Timber", 0, UnitSystem).ToArray()
+    End Sub
+
+    ''' <summary>The names of the steels in a steel database file.</summary>
+    Public Sub Material_ReadNamesfromSteelWDatabase(ByRef Names() As String, ByVal FilePath As String)
+        Names = ReadMaterialsDataBase(FilePath, "Steel", -1, 0).Select(Function(M) M.Name).ToArray()
+    End Sub
+
+    ''' <summary>Reads the steel of that name from a steel database file into Target.</summary>
+    Public Function Material_fromSteelWDatabase(ByVal Name As String, ByVal FilePath As String, ByRef Target As Material, ByVal UnitSystem As Integer) As Boolean
+        Return GetFromDataBase(Name, "Steel", -1, UnitSystem, FilePath, Target)
+    End Function
 End Module

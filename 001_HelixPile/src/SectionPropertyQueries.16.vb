@@ -837,6 +837,9 @@ Partial Module SectionPropertyQueries
             End Set
         End Property
 
+        ''' <summary>The key of the pile the test was made on, as PileRecord.PileGroup gives it.</summary>
+        Public Property ShaftUniqueDiameterID As String
+
         Public Property Weather() As String
             Get
                 Return _weather

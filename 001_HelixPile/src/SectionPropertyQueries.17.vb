@@ -146,6 +146,14 @@ Partial Module SectionPropertyQueries
         Public Property ElementCode As String
         Public Property ElementIndex As Integer
         Public Property ElementLength As Double
+        ''' <summary>Depth of the layer's top: the bottom of the layer above it (0 for the first).</summary>
+        Public Property DepthTop As Double
+        ''' <summary>Depth of the layer's bottom, which ElementLength holds.</summary>
+        Public ReadOnly Property DepthBottom As Double
+            Get
+                Return ElementLength
+            End Get
+        End Property
         Public Property ElementType As String
         Public Property ElementMaterial As String
         Public Property ElementGrade As String

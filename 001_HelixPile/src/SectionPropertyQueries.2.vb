@@ -295,7 +295,7 @@ Partial Module SectionPropertyQueries
         ' Create a boring for each boring ID
         For Each boringGroup In layersByBoring
             Try
-                Dim pExpBoring As BoringLog = pExplorationData.Borings.FirstOrDefault(Function(b) b.Exploration_ID = boringGroup.Key)
+                Dim pExpBoring As BoringLog = pExplorationData.Borings.FirstOrDefault(Function(b) b.Operator = boringGroup.Key)
 
                 ' Create boring
                 Dim pBoring As New BoringHelpers.Boring(False, False)
@@ -339,7 +339,10 @@ Partial Module SectionPropertyQueries
                 Dim sortedLayers = boringGroup.OrderBy(Function(l) l.ElementLength).ToList()
 
                 ' Add soil layers to boring
+                Dim layerTop As Double = 0
                 For Each layer In sortedLayers
+                    layer.DepthTop = layerTop
+                    layerTop = layer.ElementLength
 
                     ' Find or create soil type
                     Dim soilKey As String = CreateSoilKeyFromExplorationLayer(layer)

@@ -164,7 +164,7 @@ Partial Module SectionPropertyQueries
                                 p.ProjectNumber = SafeGetInt32(reader, "Number", 0)
                                 p.Client = SafeGetString(reader, "Name", "")
                                 p.Location = SafeGetString(reader, "County", "") & ", " & SafeGetString(reader, "State", "")  ' Combined location string
-                                p.Engineer = deep.EditableParameters.Engineer  ' Default from settings
+                                p.Engineer = CountryLookup.GeneralInfo.Engineer  ' Default from settings
                                 p.UnitSystem = 0  ' Default to Imperial
                                 projects.Add(p)
                             End While

@@ -1165,4 +1165,33 @@ Partial Class SectionRenderer
         Return thisSection.ProjectInfo.UnitSystem
     End Function
 #End Region
+    ''' <summary>
+    ''' Draws the pressure diagram of a wall at a stage beside the section: from a vertical base
+    ''' line at the origin's X, the pressure at each node of the wall's result, at the node's
+    ''' elevation, as a distance away from the wall (to the left for the left wall) scaled so that
+    ''' the largest pressure is ten text heights. Returns that width (0 where the wall has no result).
+    ''' </summary>
+    Friend Function renderPressures(ByRef theCollection As DrawingProject, ByRef theWall As WallRenderer, ByVal theOrigin As HelixPile.ObbeNia.sVertexType, ByVal theCutoffDimension As Double, ByVal theStage As Integer, ByVal theSide As Integer) As Double
+        Dim solver As WallAnalysis.WallSolver = thisSection.WallResult(theSide)
+        If solver Is Nothing OrElse solver.RES Is Nothing OrElse solver.RES.EL Is Nothing OrElse solver.RES.Pressure Is Nothing Then Return 0
+        If theStage > solver.RES.Pressure.GetUpperBound(1) Then Return 0
+        Dim last As Integer = Math.Min(solver.RES.EL.GetUpperBound(0), solver.RES.Pressure.GetUpperBound(0))
+        If last < 0 Then Return 0
+        Dim maxPressure As Double = 0
+        For u = 0 To last
+            maxPressure = Math.Max(maxPressure, Math.Abs(solver.RES.Pressure(u, theStage)))
+        Next
+        If maxPressure = 0 Then Return 0
+        Dim width As Double = 10 * theCollection.Settings.baseTxtHt
+        Dim direction As Double = If(theSide = BinaryResources.GetInt(1), -1, 1)
+        Dim diagram As New HelixPile.ObbeNia.sPolylineType(_dimensionLayer)
+        diagram.addVertex(theOrigin.X, solver.RES.EL(0))
+        For u = 0 To last
+            diagram.addVertex(theOrigin.X + direction * width * Math.Abs(solver.RES.Pressure(u, theStage)) / maxPressure, solver.RES.EL(u))
+        Next
+        diagram.addVertex(theOrigin.X, solver.RES.EL(last))
+        diagram.addVertex(theOrigin.X, solver.RES.EL(0))
+        theCollection.Entities.addPolyline(diagram)
+        Return width
+    End Function
 End Class

@@ -415,6 +415,43 @@ CloseFile:
         End If
         Return MemberFound
     End Function
+    ''' <summary>
+    ''' Lists the hollow structural sections (the shapes whose name begins with HSS) of the steel
+    ''' shapes file that GetSteelBeamFromDataBaseNew reads, of the size standard given (0: all), as
+    ''' UpdatePipeListFromDB selects its pipes.
+    ''' </summary>
+    Sub UpdateHSSsecitonListFromDB(ByRef Mydata As Object, ByVal System_units As Integer, ByVal SizeStandard As Integer)
+        Dim filetoopen As String = UnitConversions.ProjectFolder + "SHAPESv15.0.csv"
+        If UnitConversions.ReadCanadianSteelMemberDatabase = True Then
+            filetoopen = UnitConversions.ProjectFolder + "SHAPES_CANADAv11.csv"
+        End If
+        Try
+            Mydata.Items.Clear()
+            Dim Last As Integer = -1
+            For Each stringofMember As String In IO.File.ReadAllLines(filetoopen)
+                Last += 1
+                If Last < 2 Then Continue For
+                UnitConversions.Smart_DecimalStringReplace(stringofMember, ",")
+                Dim csvarray() As String = stringofMember.Split(Chr(9))
+                If csvarray.GetUpperBound(0) > 4 AndAlso csvarray(0).ToUpper.StartsWith("HSS") Then
+                    If SizeStandard = 0 OrElse CInt(csvarray(2)) = SizeStandard Then Mydata.Items.Add(csvarray(0))
+                End If
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Reads a hollow structural section from the steel shapes file, in the unit system given; E
+    ''' and Fy stay as the caller set them. A round one keeps the pipe type the reader gives it, a
+    ''' rectangular one is a box (type 2).
+    ''' </summary>
+    Function HSS_Beam_FromDataBase(ByVal Section As String, ByRef A As SteelBeamSection, ByVal SizeStandard As Integer, ByVal UnitSystem As Integer) As Boolean
+        Dim RoundValues As Boolean = False
+        If Not GetSteelBeamFromDataBaseNew(Section, A, False, UnitSystem, RoundValues) Then Return False
+        If A.Type = 0 Then A.Type = 2
+        Return True
+    End Function
     Function GetSteelBeamDuctileDatabaseFile(ByVal Section As String, ByRef A As SteelBeamSection, ByRef L As ProjectInfoHelper.ProjectInfo2) As Boolean
 
         Dim FileFromData As String = UnitConversions.ProjectFolder + "DuctileStudy.csv"

@@ -158,7 +158,7 @@ Partial Module SteelDesignChecks
 
             Dim Buckling As Double = fy
             If Lamda > LamdaLO Then
-                Buckling = BS5950_Return_Buckling_Fy(Lamda, fy, unit)
+                Buckling = BS5950_Return_Fy_from_Lamda(fy, Lamda)
             End If
 
             Dim Final_fc As Double = pffx1 * Buckling * unit.Ratio * unit.Span
