@@ -6,5 +6,11 @@ Partial Module BoltCatalog
                 Return BinaryResources.GetDouble(155)
             End Get
         End Property
+        ''' <summary> Yield strength of an eye bolt, a hidden number read under its name (stubs/HiddenNumbers). </summary>
+        Public ReadOnly Property EYEBOLT_Fy As Double
+            Get
+                Return SteelNumberNames.EYEBOLT_Fy
+            End Get
+        End Property
     End Class
 End Module

@@ -2,14 +2,11 @@
 ' checks) and that no file held. They are the program's hidden strings under other names; their
 ' text is absent on purpose and nothing is decoded: under the hidden-strings stand-in
 ' (stubs/HiddenStrings) each reads as its own name (MaterialData.LoadCase reads "LoadCase").
-' As, Eq, Point and Tb (BeamDesignHelpers.14) stand here too: no file uses them bare in a place
-' where a module member would be taken instead (a local, a member of the class or a type comes
-' first), so they capture nothing. Not held here: Stage and mm, names that other modules hold, so
-' that a bare use of them in other files would become ambiguous.
+' Not held here, because a module member would capture the loops or the module members of the
+' same name in other files: As, Eq, mm, Point, Stage and Tb.
 Partial Module MaterialData
 
     Public ReadOnly Property ApPreload As String = "ApPreload"
-    Public ReadOnly Property [As] As String = "As"
     Public ReadOnly Property AsPreload As String = "AsPreload"
     Public ReadOnly Property Ba As String = "Ba"
     Public ReadOnly Property Braces As String = "Braces"
@@ -18,7 +15,6 @@ Partial Module MaterialData
     Public ReadOnly Property DbSection As String = "DbSection"
     Public ReadOnly Property Ea As String = "Ea"
     Public ReadOnly Property Ec As String = "Ec"
-    Public ReadOnly Property Eq As String = "Eq"
     Public ReadOnly Property Eu As String = "Eu"
     Public ReadOnly Property GammaConc As String = "GammaConc"
     Public ReadOnly Property Iteration As String = "Iteration"
@@ -26,9 +22,7 @@ Partial Module MaterialData
     Public ReadOnly Property LoadsOn1m As String = "LoadsOn1m"
     Public ReadOnly Property Mx As String = "Mx"
     Public ReadOnly Property Nx As String = "Nx"
-    Public ReadOnly Property Point As String = "Point"
     Public ReadOnly Property SupportReaction As String = "SupportReaction"
-    Public ReadOnly Property Tb As String = "Tb"
     Public ReadOnly Property TotalPreLoad As String = "TotalPreLoad"
     Public ReadOnly Property Usage As String = "Usage"
     Public ReadOnly Property WalerNumber As String = "WalerNumber"
