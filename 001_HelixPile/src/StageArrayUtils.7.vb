@@ -11,6 +11,11 @@ Partial Friend Module StageArrayUtils
         Sp = 1
         Raker = 2
     End Enum
+    ' WallData.Type of the retaining wall whose supports are set at the wall's gradient depth below
+    ' their elevation (no other file names its code: numbered 1, as the support types here start).
+    Private Enum soilType
+        RockLayer = 1
+    End Enum
 
 
     Public Sub Recheck_SupportLengths(ByRef Supports As List(Of SoilReinforcement.Support), ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef MyLog As ProjectInfoHelper.ProjectInfo2, ByRef mProject As SummaryTableBuilder.DesignSection, ByRef ProjectParameters As CountryLookup.ProjectModel)
@@ -69,10 +74,10 @@ Partial Friend Module StageArrayUtils
                                     WallIndex = Supports(SupportCounter).WallIndex
                                     Dim X1, X2 As Double
                                     Dim Y As Double = Supports(SupportCounter).Elevation
-                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.Type = soilType.RockLayer) Then
                                         Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
                                     End If
-                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y)) Then
+                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).TieRods.NodeX, mProject.Walls(WallIndex).TieRods.NodeY, X1, X2, Y)) Then
                                         If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
                                             Supports(SupportCounter).BaseOffset = X1
                                         Else
@@ -124,10 +129,10 @@ Partial Friend Module StageArrayUtils
                                     WallIndex = Supports(SupportCounter).WallIndex
                                     Dim X1, X2 As Double
                                     Dim Y As Double = Supports(SupportCounter).Elevation
-                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.Type = soilType.RockLayer) Then
                                         Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
                                     End If
-                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) = True) Then
+                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).TieRods.NodeX, mProject.Walls(WallIndex).TieRods.NodeY, X1, X2, Y) = True) Then
                                         If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
                                             Supports(SupportCounter).BaseOffset = X1
                                         Else
@@ -171,10 +176,10 @@ Partial Friend Module StageArrayUtils
                                 WallIndex = Supports(SupportCounter).WallIndex
                                 Dim X1, X2 As Double
                                 Dim Y As Double = Supports(SupportCounter).Elevation
-                                If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                If (mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.Type = soilType.RockLayer) Then
                                     Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
                                 End If
-                                If GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) Then
+                                If GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).TieRods.NodeX, mProject.Walls(WallIndex).TieRods.NodeY, X1, X2, Y) Then
                                     If (Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999) Then
                                         Supports(SupportCounter).BaseOffset = X1
                                     Else
@@ -185,10 +190,10 @@ Partial Friend Module StageArrayUtils
                         Case 0, 2 ' Nese eshte i anazhvesuar dhe inclined
                             If mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True And mProject.Walls(Supports(SupportCounter).WallIndexEnd).MyWall.UseRT_Wall = True Then
                                 Dim IsopachElevations() As Double
-                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.y, mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.x, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.NodeY, mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.NodeX, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
                                     Supports(SupportCounter).BaseOffset = GeometryHelpers.Array_FindMax(IsopachElevations)
                                 End If
-                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.y, mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.x, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).TieRods.NodeY, mProject.Walls(Supports(SupportCounter).WallIndexEnd).TieRods.NodeX, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
                                     Supports(SupportCounter).Lfree = GeometryHelpers.Array_FindMin(IsopachElevations) - Supports(SupportCounter).BaseOffset
                                 End If
                             End If
@@ -236,10 +241,10 @@ Partial Friend Module StageArrayUtils
                                     If (mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True) Then
                                         Dim X1, X2 As Double
                                         Dim Y As Double = Supports(SupportCounter).Elevation
-                                        If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                        If (mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.Type = soilType.RockLayer) Then
                                             Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
                                         End If
-                                        If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) = True) Then
+                                        If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).TieRods.NodeX, mProject.Walls(WallIndex).TieRods.NodeY, X1, X2, Y) = True) Then
                                             If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
                                                 Supports(SupportCounter).BaseOffset = X1
                                             Else
@@ -314,10 +319,10 @@ Partial Friend Module StageArrayUtils
                                     Supports.Item(SupportCounter).Lfree = mProject.Walls(WallIndexEnd).MyWall.X - mProject.Walls(WallIndex).MyWall.X - WallRightBermWidth - WallRightSTPB
                                     If mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True And mProject.Walls(Supports(SupportCounter).WallIndexEnd).MyWall.UseRT_Wall = True Then
                                         Dim IsopachElevations() As Double
-                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.x, mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.y, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.NodeX, mProject.Walls(Supports(SupportCounter).WallIndex).TieRods.NodeY, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
                                             Supports(SupportCounter).BaseOffset = GeometryHelpers.Array_FindMax(IsopachElevations)
                                         End If
-                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.x, mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.y, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).TieRods.NodeX, mProject.Walls(Supports(SupportCounter).WallIndexEnd).TieRods.NodeY, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
                                             Supports(SupportCounter).Lfree = GeometryHelpers.Array_FindMin(IsopachElevations) - Supports(SupportCounter).BaseOffset
                                         End If
                                     End If
