@@ -186,6 +186,27 @@ Partial Module AnchorModule2
             ReDim Me.MySupport.FxST(NStages)
         End Sub
 
+        ''' <summary>
+        ''' Tendon check of each active stage, as the 2D tieback check rates it: the allowable load of
+        ''' the anchor's tieback section (Slots(TB_Index).TiebackFmax at the stage's FS_TiebackSTR)
+        ''' against the stage's axial force (SoilReinforcement.Perform_SupportStressChecks).
+        ''' </summary>
+        Public Sub PerformStructuralChecks(ByRef AnchorIndex As Integer, ByRef Project As CountryLookup.ProjectModel)
+            If Project Is Nothing OrElse Project.Slots Is Nothing OrElse TB_Index < 0 OrElse TB_Index > Project.Slots.GetUpperBound(0) Then Exit Sub
+            If Project.DesignSections Is Nothing OrElse Project.DesignSections.Length = 0 Then Exit Sub
+            Dim ds As SummaryTableBuilder.DesignSection = Project.DesignSections(0)
+            Dim n As Integer = Me.IsActive.GetUpperBound(0)
+            If MySupport.Pall Is Nothing OrElse MySupport.Pall.GetUpperBound(0) < n Then ResetResults(n, Project)
+            Pass_Fx_AndMaxMinVals()
+            For k As Integer = 0 To n
+                If Not Me.IsActive(k) Then Continue For
+                Dim st As Integer = Math.Min(k, ds.GetNumberOfStages())
+                MySupport.PallSTR(k) = Project.Slots(TB_Index).TiebackFmax(ds.ProjectInfo, ds.Walls(0).Stages(st).FS_TiebackSTR)
+                MySupport.Pall(k) = MySupport.PallSTR(k)
+                SoilReinforcement.Perform_SupportStressChecks(MySupport, k, False, True)
+            Next
+        End Sub
+
         ''' <summary>The axial force of each stage is the larger of the forces at the two ends.</summary>
         Public Sub Pass_Fx_AndMaxMinVals(Optional setalsominmax As Boolean = False)
             For i As Integer = 0 To Me.IsActive.GetUpperBound(0)

@@ -143,5 +143,15 @@ Partial Module WallDesign
         End Sub
 #End Region
 
+        ' The custom pipe's corrugated section, as its own element of the wall's XML.
+        Public CustomPipeOD As clsCorrugatedSheetPileSection
+    End Class
+
+    ' A corrugated sheet section (SectionLibrary.SheetSection) read from its own XML element.
+    Public Class clsCorrugatedSheetPileSection
+        Inherits SectionLibrary.SheetSection
+        Public Overloads Sub ReadXML(ByRef node As Xml.XmlNode)
+            ReadXML(node.ChildNodes)
+        End Sub
     End Class
 End Module

@@ -48,7 +48,7 @@ Module WallAnalysis
         Public Function WallWidth() As Double
             Dim Result As Double
             Try
-                Result = CountryLookup.Project3D.Walls(MyWallIndex).W
+                Result = CountryLookup.Project3D.Walls(MyWallIndex).Width
             Catch ex As Exception
                 Result = 0.5
             End Try

@@ -153,6 +153,8 @@ Module WallAnalysis3
         Public cf, STAGECRITICAL, at, au As Integer
         Public bi, bj, bo, bq As Boolean
         Public cn(), co(), cp(), cq(), cr(), cs(), ct(), cu(), u(), v(), z(), o(), q(), s(), t(), br(), bs(), bt(), bu(), cw(), cx(), cy(), cz() As Double
+        ' Per stage, the hoop force variation ratio beside z (named apart from the width W, which VB reads as the same name).
+        Public wHoop() As Double
         Public pw4(), pw4d(), pw4Eff(), VConcrete(), VConcreteLim(), VConcreteComp(), UR(), UR_Arch(), VDirector(), FSb(), FSt(), BMS(), BVS() As Double
         Public h(), af(), ag(), DepthValues(), ElevationValues() As Double
         Public WaterIndexO(), WaterIndexP(), DivisionCount(), high_RES_idx(), low_RES_idx() As Integer
@@ -303,7 +305,7 @@ Module WallAnalysis3
             ReDim Me.WorkingMomentA(0 To W, 0 To C)
             ReDim Me.WorkingMomentB(0 To W, 0 To C)
             ReDim Me.LevelSlabCount(0 To C)
-            ReDim Me.cn(0 To C), Me.co(0 To C), Me.cp(0 To C), Me.cq(0 To C), Me.cr(0 To C), Me.cs(0 To C), Me.ct(0 To C), Me.cu(0 To C), Me.u(0 To C), Me.v(0 To C), Me.z(0 To C), Me.o(0 To C), Me.q(0 To C), Me.s(0 To C), Me.t(0 To C)
+            ReDim Me.cn(0 To C), Me.co(0 To C), Me.cp(0 To C), Me.cq(0 To C), Me.cr(0 To C), Me.cs(0 To C), Me.ct(0 To C), Me.cu(0 To C), Me.u(0 To C), Me.v(0 To C), Me.z(0 To C), Me.wHoop(0 To C), Me.o(0 To C), Me.q(0 To C), Me.s(0 To C), Me.t(0 To C)
             ReDim Me.br(0 To C), Me.bs(0 To C), Me.bt(0 To C), Me.bu(0 To C), Me.cw(0 To C), Me.cx(0 To C), Me.cy(0 To C), Me.cz(0 To C), Me.WaterIndexO(0 To C), Me.WaterIndexP(0 To C), Me.DivisionCount(0 To C), Me.high_RES_idx(0 To C), Me.low_RES_idx(0 To C)
             ReDim Me.pw4(0 To C), Me.pw4d(0 To C), Me.pw4Eff(0 To C), Me.VConcrete(0 To C), Me.VConcreteLim(0 To C), Me.VConcreteComp(0 To C), Me.UR(0 To C), Me.UR_Arch(0 To C), Me.VDirector(0 To C), Me.FSb(0 To C), Me.FSt(0 To C)
             ReDim Me.h(0 To W), Me.af(0 To W), Me.ag(0 To W)

@@ -234,7 +234,7 @@ Partial Module WallDesign
             For i = 0 To GeneralInfo.GetNumberOfStages
                 GeneralInfo.Walls(0).Stages(i).fr = False
                 GeneralInfo.Walls(0).Settings.RES.z(i) = zero
-                GeneralInfo.Walls(0).Settings.RES.w(i) = zero
+                GeneralInfo.Walls(0).Settings.RES.wHoop(i) = zero
                 GeneralInfo.Walls(0).Stages(i).fs = 100.0
                 GeneralInfo.Walls(0).Settings.RES.aa = zero
                 GeneralInfo.Walls(0).Settings.RES.ab = zero
@@ -245,7 +245,7 @@ Partial Module WallDesign
                         Call Calculate_MinFShoop(CType(GeneralInfo.GetWallSection(0, StageConstruction), Wall), MessageLog, i, GeneralInfo.Walls(0).Stages(i), GeneralInfo.Walls(0).Settings.RES.u(i), GeneralInfo.Walls(0).Settings.RES.v(i), GeneralInfo.Walls(0).Settings.RES.L, GeneralInfo.Walls(0).Settings, GeneralInfo.Walls(0).MyWall, StageConstruction)
                         GeneralInfo.Walls(0).Settings.RES.aa = System.Math.Max(GeneralInfo.Walls(0).Settings.RES.aa, GeneralInfo.Walls(0).Settings.RES.u(i))
                         GeneralInfo.Walls(0).Settings.RES.ab = System.Math.Min(GeneralInfo.Walls(0).Settings.RES.ab, GeneralInfo.Walls(0).Settings.RES.v(i))
-                        GeneralInfo.Walls(0).Settings.RES.ac = System.Math.Max(GeneralInfo.Walls(0).Settings.RES.ac, GeneralInfo.Walls(0).Settings.RES.w(i))
+                        GeneralInfo.Walls(0).Settings.RES.ac = System.Math.Max(GeneralInfo.Walls(0).Settings.RES.ac, GeneralInfo.Walls(0).Settings.RES.wHoop(i))
                         GeneralInfo.Walls(0).Settings.RES.ad = System.Math.Min(GeneralInfo.Walls(0).Settings.RES.ad, GeneralInfo.Walls(0).Settings.RES.z(i))
                     End If
                     If GeneralInfo.Anchors.Count <> 0 Then
@@ -277,7 +277,7 @@ Partial Module WallDesign
                 GeneralInfo.Walls(0).Stages(i).fr = False
                 GeneralInfo.Walls(0).Stages(i).fs = 100.0
                 GeneralInfo.Walls(0).Settings.RES.z(i) = zero
-                GeneralInfo.Walls(0).Settings.RES.w(i) = zero
+                GeneralInfo.Walls(0).Settings.RES.wHoop(i) = zero
             Next
         End If
     End Sub
@@ -357,7 +357,7 @@ Partial Module WallDesign
                 End If
                 'compute additional results
                 If L > zero Then
-                    RES.RES.w(Stage_Number) = MaxLimit_Allowed_Force * MaxLdc / L
+                    RES.RES.wHoop(Stage_Number) = MaxLimit_Allowed_Force * MaxLdc / L
                     RES.RES.z(Stage_Number) = MaxLimit_Allowed_Force * MinLdc / L
                 End If
             Else
@@ -390,7 +390,7 @@ Partial Module WallDesign
                 End If
                 'compute additional results
                 If L > zero Then
-                    RES.RES.w(Stage_Number) = MaxLimit_Allowed_Force * MaxLdc / L
+                    RES.RES.wHoop(Stage_Number) = MaxLimit_Allowed_Force * MaxLdc / L
                     RES.RES.z(Stage_Number) = MaxLimit_Allowed_Force * MinLdc / L
                 End If
             Else
