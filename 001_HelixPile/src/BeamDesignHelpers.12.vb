@@ -2,6 +2,10 @@ Partial Module BeamDesignHelpers
 
     Partial Public Class WalerSupport
 
+        ' Waler beam optimization is disabled (its callers, the support redesign, report so): the
+        ' waler support is left as it is.
+        Public Sub OptimizeWalerSupport(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef ActiveDS As Integer, ByRef SupportID As Integer, ByRef Project As CountryLookup.ProjectModel)
+        End Sub
 
         Public Function ReturnEquivalentLateralSpringStiffness(ByRef dc As ProjectInfoHelper.ProjectInfo2, ByRef dmws As List(Of WaleSectionModule.WaleSection), ByRef Hyd_Sections As List(Of BeamJackModule.JackBeam), ByRef outstr As String, ByRef MatProp As CountryLookup.ProjectModel) As Double
             If UseHydraulicWalers = True Then

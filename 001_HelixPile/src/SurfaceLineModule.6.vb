@@ -5,6 +5,38 @@ Partial Module SurfaceLineModule
 
     Partial Public Class SurfaceLine
 
+        ''' <summary>
+        ''' A planar wedge surface: the straight line leaving (X0, Y0) at Angle (radians from the +X
+        ''' axis, counter-clockwise) up to its first crossing of the ground profile (GroundX, GroundY),
+        ''' stored in Target with its points in X order. Without a crossing Target keeps its points
+        ''' and False is returned.
+        ''' </summary>
+        Public Function Generate_SurfaceFromAngleAndPoint(ByRef Target As SurfaceLine, ByVal Angle As Double, ByVal X0 As Double, ByVal Y0 As Double, ByRef GroundX() As Double, ByRef GroundY() As Double) As Boolean
+            If GroundX Is Nothing OrElse GroundY Is Nothing Then Return False
+            Dim dx As Double = Math.Cos(Angle), dy As Double = Math.Sin(Angle)
+            Dim bestT As Double = Double.MaxValue
+            For i As Integer = 0 To Math.Min(GroundX.GetUpperBound(0), GroundY.GetUpperBound(0)) - 1
+                Dim ex As Double = GroundX(i + 1) - GroundX(i), ey As Double = GroundY(i + 1) - GroundY(i)
+                Dim den As Double = dx * ey - dy * ex
+                If Math.Abs(den) < 0.000000000001 Then Continue For
+                Dim qx As Double = GroundX(i) - X0, qy As Double = GroundY(i) - Y0
+                Dim t As Double = (qx * ey - qy * ex) / den
+                Dim u As Double = (qx * dy - qy * dx) / den
+                If t > 0.000000001 AndAlso u >= 0 AndAlso u <= 1 AndAlso t < bestT Then bestT = t
+            Next
+            If bestT = Double.MaxValue Then Return False
+            Dim pts(1) As GraphDrawing2.DataPoint
+            Dim x1 As Double = X0 + bestT * dx, y1 As Double = Y0 + bestT * dy
+            If x1 >= X0 Then
+                pts(0).X = X0 : pts(0).Y = Y0 : pts(1).X = x1 : pts(1).Y = y1
+            Else
+                pts(0).X = x1 : pts(0).Y = y1 : pts(1).X = X0 : pts(1).Y = Y0
+            End If
+            If Target Is Nothing Then Target = New SurfaceLine
+            Target.Points = pts
+            Return True
+        End Function
+
         Public Function RemoveConsecutiveIdenticalPoints() As Integer
             If Points Is Nothing Then Return 0
             If Points.GetUpperBound(0) = 0 Then Return 0 'safety catch

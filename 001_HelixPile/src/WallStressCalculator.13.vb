@@ -946,6 +946,35 @@ Partial Friend Module WallStressCalculator
 
     End Sub
 
+    ''' <summary>
+    ''' Applies the surcharge pressures of the buildings' footings on the wall, each footing as
+    ''' Calc_RT_WallFootingsSur applies the project's footings.
+    ''' </summary>
+    Public Sub Calc_RT_Wall_BuildingsSur(ByRef CASEID As Integer, ByRef Buildings As List(Of BuildingModel.Building),
+                                         ByRef WallPh As WallData,
+                                         ByRef SoilSubCase As WallAnalysis.WallSolver,
+                                         ByRef RES_X As Double,
+                                         ByRef RES_Y As Double,
+                                         ByRef STG As StageListHelpers.StageSettings,
+                                         ByRef WTs As FlowBoundaryHelpers.AnalysisOptions,
+                                         ByRef RaiseEx As BoringHelpers.Boring,
+                                         ByRef CUR_SubSoilCase As Integer,
+                                         ByRef SUBS As List(Of EarthPressure.SoilLayer2),
+                                         ByRef SLD_Print As SummaryTableBuilder.DesignSection,
+                                         ByRef SoilCodes As SoilCodeDefaults.SoilCodeSet,
+                                         ByRef cSubSoilCase As WallAnalysis.RetainingWall,
+                                         ByRef PQ_Stages As CountryLookup.ProjectModel)
+        If Buildings Is Nothing Then Exit Sub
+        For Each B As BuildingModel.Building In Buildings
+            If B.Foot Is Nothing Then Continue For
+            Dim FootingCol As New List(Of FootingModule.Footing)
+            For Each F As FootingModule.Footing In B.Foot
+                If F IsNot Nothing Then FootingCol.Add(F)
+            Next
+            Calc_RT_WallFootingsSur(CASEID, WallPh, FootingCol, SoilSubCase, RES_X, RES_Y, STG, WTs, RaiseEx, CUR_SubSoilCase, SUBS, SLD_Print, SoilCodes, cSubSoilCase, PQ_Stages)
+        Next
+    End Sub
+
     Public Sub Calc_RT_Wall_FootingSur(ByRef CASEID As Integer, ByRef WallPH As WallData, ByRef Fting As FootingModule.Footing,
                                         ByRef SoilSubCase As WallAnalysis.WallSolver,
                                         ByRef RES_X As Double, ByRef RES_Y As Double,

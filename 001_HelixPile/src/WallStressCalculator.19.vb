@@ -1,4 +1,6 @@
 Partial Friend Module WallStressCalculator
+    ' WallData.Type of the segmental block wall (25, as Calc_RT_Wall_SelfW and the heel/toe check read it).
+    Private Const vbTopBlockWall As Integer = 25
     Private Const d0 As Double = 0.0 ' zero (the double-precision 0.0d0 the wedge routines compare and clamp with)
 
     Public Function GenerateEquivalentKa_wedge(ByRef islice As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef XYC As Double, ByRef Ka() As Double, ByRef wedgeArea() As Double, ByRef ypos() As Double, ByRef YYC As Double, ByRef Ydatum As Double, ByRef selectedslice As Integer, ByVal LEM As BoringHelpers.Boring, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef allXYC As SoilCodeDefaults.SoilCodeSet, ByVal NoOfVertLines As Integer, ByRef dxok As Double, ByRef NoOfSearches As Integer, ByRef showsearchcircles As Boolean, ByRef areaCriteria As Double, ByRef Hsl As Boolean, ByRef Xleftlim As Double, ByRef Xrightlim As Double, ByRef showFailSurfacesOnBase As Boolean, ByRef searchmsg As String, ByRef toptext As String, ByRef Fcr As CountryLookup.ProjectModel) As Double

@@ -1,4 +1,12 @@
 Partial Module WallStressCalculator
+    ' Diaphragm (ConcreteSection) Type codes read here. No file names the elastic frame mesh code:
+    ' numbered 1, the one code other than 0 (plain section) and the pipe fills 15/18 that the wall
+    ' catalog sets.
+    Private Class Diaphragm
+        Public Enum TypeOfDiaphragm
+            ElasticFrameMesh = 1
+        End Enum
+    End Class
     Public Sub RT_Wall_PlaceHorizontalTractionSurchargeTriangleApproach(ByRef j As Integer, ByRef w As WallData, ByRef i As StageListHelpers.StageSettings, ByRef a As SurchargeCalculations.Surcharge, ByRef loadcom As Integer, ByRef s As Double, ByRef wall As WallAnalysis.RetainingWall)
         Dim Region As Integer = -1
         Dim x0, y0, y1 As Double
