@@ -8,7 +8,7 @@ Module ColorMath
         Dim c As New System.Drawing.Color
         c = System.Drawing.Color.Black
         Dim Div As Double = vmax - vmin
-        If Div = 0 Then Div = 100 * mt.ep
+        If Div = 0 Then Div = 100 * GeometryHelpers.Epsilon
 
         Dim p As Object = (v - vmin) * colors / Div
 

@@ -56,6 +56,17 @@ Public Class FRM_DrawPlanNew
     Dim perimeterCompleted As Boolean = False
     Dim tempPile As New FootingModule.FootingPile
 
+    'Plan commands, each by its own name
+    Private Const cmdADDsupport As String = "cmdADDsupport"
+    Private Const cmdADDpilesinPath As String = "cmdADDpilesinPath"
+    Private Const cmdERASEFOOTING As String = "cmdERASEFOOTING"
+    Private Const cmdPROJECTXYZ As String = "cmdPROJECTXYZ"
+    Private Const cmdPLANELEV As String = "cmdPLANELEV"
+    Private Const cmdMOVEFOOTING As String = "cmdMOVEFOOTING"
+    Private Const Cmd_ENTEREXTLINE As String = "Cmd_ENTEREXTLINE"
+    Private Const cmdEXCAVATEREGION As String = "cmdEXCAVATEREGION"
+    Private Const Cmd_ExtLineFootid As String = "Cmd_ExtLineFootid"
+
 #End Region
 
     Sub New(ByVal nSectionCur1 As Integer, ByVal IsProjectPlan1 As Boolean)
@@ -1271,6 +1282,17 @@ Public Class FRM_DrawPlanNew
 
         UpdateDrawing()
         Refresh()
+    End Sub
+    'Shows the active plan command in the message panel
+    Private Sub UpdateCurrentCommand()
+        Dim S As String = ""
+        For Each name As String In New String() {cmdMOVEFOOTING, Cmd_ENTEREXTLINE, Cmd_ExtLineFootid, cmdADDsupport, cmdADDpilesinPath, cmdERASEFOOTING, cmdPROJECTXYZ, cmdPLANELEV, cmdEXCAVATEREGION}
+            If DeepCommandManager.IsActive(name) Then
+                S = name
+                Exit For
+            End If
+        Next
+        CoordinateStatusBar.Panels(4).Text = S
     End Sub
     Sub UpdateDrawing()
         DrawRoutines123()

@@ -234,4 +234,28 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Lists the static load tests of a Pilot database (the view the import reads a test from), one record a test
+    ''' </summary>
+    Private Function GetUsableStaticTests(ByVal dbPath As String) As List(Of FRM_pilotprojectbrowser.TestRecord)
+        Dim tests As New List(Of FRM_pilotprojectbrowser.TestRecord)
+        Using conn As System.Data.OleDb.OleDbConnection = LoadTestHelpers.CreatePILOTConnection(dbPath)
+            conn.Open()
+            Using cmd As New System.Data.OleDb.OleDbCommand("SELECT DISTINCT ID, TestNumber, TestModifier, ProjectNumber FROM StaticLoadTestView ORDER BY ID", conn)
+                Using reader As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader()
+                    While reader.Read()
+                        If reader.IsDBNull(0) Then Continue While
+                        Dim t As New FRM_pilotprojectbrowser.TestRecord
+                        t.ID = CInt(reader(0))
+                        t.TestFolder = If(reader.IsDBNull(1), "", CStr(reader(1)))
+                        t.LabNumber = If(reader.IsDBNull(2), "", CStr(reader(2)))
+                        t.ProjectNumber = If(reader.IsDBNull(3), "", CStr(reader(3)))
+                        tests.Add(t)
+                    End While
+                End Using
+            End Using
+        End Using
+        Return tests
+    End Function
+
 End Class
