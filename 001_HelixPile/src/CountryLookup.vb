@@ -399,9 +399,9 @@ Partial Module CountryLookup
         p.Y *= uo.L
         p.Z *= uo.L
         If ResolveAsDouble Then
-            p.X = Math.Round(p.X, uo.RoundingDigits)
-            p.Y = Math.Round(p.Y, uo.RoundingDigits)
-            p.Z = Math.Round(p.Z, uo.RoundingDigits)
+            p.X = Math.Round(p.X, uo.h)
+            p.Y = Math.Round(p.Y, uo.h)
+            p.Z = Math.Round(p.Z, uo.h)
         End If
     End Sub
     Public Sub NodeVAR_ModifyUnits(ByRef p As GeometryHelpers.NodeWithLayers, ByRef uo As UnitConversions.UnitConversion, ByRef ResolveAsDouble As Boolean)
@@ -416,12 +416,12 @@ Partial Module CountryLookup
             Next
         End If
         If ResolveAsDouble Then
-            p.X = Math.Round(p.X, uo.RoundingDigits)
-            p.Y = Math.Round(p.Y, uo.RoundingDigits)
+            p.X = Math.Round(p.X, uo.h)
+            p.Y = Math.Round(p.Y, uo.h)
             If p.Z IsNot Nothing Then
                 Imax = p.Z.GetUpperBound(0)
                 For i = 0 To Imax
-                    p.Z(i) = Math.Round(p.Z(i), uo.RoundingDigits)
+                    p.Z(i) = Math.Round(p.Z(i), uo.h)
                 Next
             End If
         End If

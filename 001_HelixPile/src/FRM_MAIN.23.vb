@@ -217,7 +217,7 @@ Partial Public Class FRM_Main
             Dim ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
             Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim theselect = HelicalDisturbanceComboBox.SelectedIndex - 1
-            If Not MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).StructuralProperties.NSD_type = theselect Then
+            If Not MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).GeneralInfo.DistrubanceMethodHelical_Clays = theselect Then
                 Dim i0 As Integer = l
                 Dim sc = i0
                 Dim ec = i0
@@ -226,7 +226,7 @@ Partial Public Class FRM_Main
                     ec = MOD_3D_Project.Project3D.DesignSections(ds).Stages.Count - 1
                 End If
                 For sc = sc To ec
-                    MOD_3D_Project.Project3D.DesignSections(ds).Stages(sc).StructuralProperties.NSD_type = HelicalDisturbanceComboBox.SelectedIndex - 1
+                    MOD_3D_Project.Project3D.DesignSections(ds).Stages(sc).GeneralInfo.DistrubanceMethodHelical_Clays = HelicalDisturbanceComboBox.SelectedIndex - 1
                 Next
                 Dim a0 = CStr(HelicalDisturbanceComboBox.Items(theselect + 1))
                 HelicalDisturbanceComboBox.SelectedItem = a0
@@ -363,4 +363,7 @@ Partial Public Class FRM_Main
     ' Captions of the plan tab and of the 3D frame tab (a tab with the caption is focused, not added again).
     Private Const _ThisCap_Plan As String = "Plan"
     Private Const _ThisCap_Frame3D As String = "3D Frame"
+    ' Range of the vertical seismic coefficient az: the loads are factored by (1 - az), so az stays within 0 to 1.
+    Private Const _maxultimateDecByEq As Double = 1.0
+    Private Const _minbyUserf As Double = 0.0
 End Class

@@ -194,7 +194,7 @@ Partial Public Class FRM_Main
                     If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).Cases(section.Stages(i).SoilCode_Case).AllowFSgeoUSER = 0 Then
                         FsGeoGroup.Enabled = 0
                     End If
-                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).b Then
+                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).IsActive6 Then
                         FsGeoGroup.Enabled = 0
                     End If
 
@@ -293,7 +293,7 @@ Partial Public Class FRM_Main
         RotationToggle.Pressed = section.UseModelCheck
         UsePileAnalysisProfilesCheck.Checked = section.UseDeepFoundation
 
-        HelicalDisturbanceComboBox.SelectedIndex = section.Stages(i).GeneralInfo.ce + 1
+        HelicalDisturbanceComboBox.SelectedIndex = section.Stages(i).GeneralInfo.DistrubanceMethodHelical_Clays + 1
         DepthOptionCheck.Checked = section.Stages(i).GeneralInfo.IgnoreStemResistance
 
         'ADDITIONAL LOADING PAGE
