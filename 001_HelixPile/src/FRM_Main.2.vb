@@ -363,4 +363,10 @@ Partial Public Class FRM_Main
 
     End Sub
 
+    ' A new project without a file: the country chosen in the start settings window sets its units and codes (the window applies them on OK)
+    Private Sub AdjustForCountrySettings()
+        Dim optModifyUnits As Boolean = False
+        Dim startSettings As New FRM_StartSettings(optModifyUnits)
+    End Sub
+
 End Class

@@ -140,6 +140,9 @@ Partial Public Class FRM_Main
         Me.Invalidate()
     End Sub
 
+    ' The knowledge base: the maker's site the program's other links name
+    Private Const helixinternetwiki As String = "https://www.foundationsoft.example/"
+
     Private Sub BTN_KnowledgeBase_Click(ByVal a As Object, ByVal b As EventArgs) Handles KnowledgeBaseButton.Click
         Process.Start(helixinternetwiki)
     End Sub

@@ -60,6 +60,15 @@ Partial Module ModMain
         ' largest |Pz| of 50 give 4 drawing units per load unit.
         DetermineLoadDrawingScaleForQuickSketch = Height / Max(MaxPz, MaxPz)
     End Function
+    ' Indexes of the result flags (DrawMyResults) that ResultAxesDisplayed reads, as its twin UnitConversions.ResultAxesDisplayed reads them by number (0-15, 17-21, 74, 75)
+    Public Enum eResults
+        Sig_X = 0
+        tau_xz = 15
+        Sig_p_bearing_K = 17
+        Q_cone_sideFriction = 21
+        p_wetP = 74
+        Displacement = 75
+    End Enum
     Public Function ResultAxesDisplayed(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef DrawRes() As Boolean) As Boolean
         Dim i As Integer
         ResultAxesDisplayed = False
@@ -140,7 +149,7 @@ Partial Module ModMain
         End Try
     End Function
 #End Region
-    Public Sub Recheck_Stages(ByRef S() As StageListHelpers.StageSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection)
+    Public Sub Recheck_Stages(ByRef S As List(Of StageListHelpers.StageSettings), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         ' Stage surfaces are trimmed first because the later load checks take their X bounds from
         ' stage 0's surface.
@@ -313,8 +322,8 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of SurchargeCalculations.Surcharge), ByRef MyST() As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection)
-        Dim MyU As Integer = MyST.GetUpperBound(0)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of SurchargeCalculations.Surcharge), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef DS As SummaryTableBuilder.DesignSection)
+        Dim MyU As Integer = MyST.Count - 1
         Dim index As Integer
         ' The flags all start False.
         Dim RemoveS(MyS.Count - 1) As Boolean

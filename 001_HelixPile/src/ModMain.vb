@@ -457,7 +457,7 @@ Partial Module ModMain
 
         ' The helical settings are copied into ST2's own instance, while the wave and flood
         ' settings below replace ST2's objects with clones of ST1's.
-        ST1.GeneralInfo.CopyTo(ST2.GeneralInfo, CountryLookup.GeneralInfo())
+        ST1.GeneralInfo.CopyTo(ST2.GeneralInfo)
 
         If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
 

@@ -2,6 +2,8 @@ Friend Module PlanImages
     Public PlanImageList As New List(Of PlanImage)
 
     Public Class PlanImage
+        ' Indentation of the saved image list (one tab a level, as the program's other XML writers)
+        Private Const ofcPrjHdl As String = vbTab
         Public Name As String
         Public RefX As Double
         Public RefY As Double
