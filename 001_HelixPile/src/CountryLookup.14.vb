@@ -427,7 +427,7 @@ Partial Friend Module CountryLookup
                        GenerateSubwayLinesNetworkVisibleItems(FEM_STAGE, zoomedLimits, DamageProfiles)
 
             SubwayLinesPart2_3DvisibleIndexes =
-                GenerateSubwayLinesNetworkVisibleItems(FEM_STAGE, zoomedLimits, SubwayLines_Part2)
+                GenerateSubwayLinesNetworkVisibleItems(FEM_STAGE, zoomedLimits, Alignments)
 
 
             Boring3DvisibleIndexes = GenerateBoringsVisible(zoomedLimits, Borings)

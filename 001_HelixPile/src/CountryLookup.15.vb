@@ -271,6 +271,7 @@ Partial Friend Module CountryLookup
         Public Function GenerateListOfStruts3DwithinViewLimits(ByRef a As Integer, ByRef b As GraphDrawing2.GraphSettings, ByRef c As Double) As List(Of Integer)
             Dim _Tolerance As Double = Me.BaseElevation
             Dim _return As New List(Of Integer)
+            Dim CStruts As Double ' the end directions SetStartAndEndNodes hands back
             For i As Integer = 0 To Me.Struts.Count - 1
                 Dim _STRUT As StrutHelpers.Strut = Me.Struts(i)
                 If _STRUT.IsWithinElevation(Me.Walers, c, _Tolerance, Me.Struts) Then

@@ -5,6 +5,9 @@ Module FileUtilities
     Public subProjectAllwayInFolder As String = "\"
 
     Public Class LogFile
+        ' The editors the batch comparison logs are opened in (guess: Notepad, and WordPad for the word editor)
+        Private Const ShellEditorString As String = "notepad.exe"
+        Private Const EditorWord As String = "write.exe"
         Public FileNumber As Integer
         Public BasePath As String
         Public Shared RootPath As String

@@ -81,7 +81,7 @@ Partial Public Class FormMainNew
                                 nTemp = PathDetection.DetectLoadGroupPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3, AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                                 Select Case nTemp
                                     Case Is >= 0
-                                        strMouseOverObject = TextDecoder.Decode("E1598", 61439) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads.Values(nSection), 2) & TextDecoder.Decode("E1599", 58491) & CountryLookup.GeneralInfo().UnitLoad
+                                        strMouseOverObject = TextDecoder.Decode("E1598", 61439) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads.ReturnCriticalLoadAxial(nSection), 2) & TextDecoder.Decode("E1599", 58491) & CountryLookup.GeneralInfo().UnitLoad
                                         If HelicalPending And HelicalEnabled Then
                                             Dim sss As New FRM_LoadGroup(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads, nSection)
                                             UnitConversions.ShowNews = True
