@@ -29,6 +29,9 @@ Partial Module BuildingCodeTables
     Public Const Driven = 9
     Public Const Bored = 9
 
+    ' Item type of the walers in ProjectModel.ItemDelete (its Case 5), which the waler clean-up hands it
+    Public Const ab As Integer = 5
+
 
     Public LookupStrings() As String =
             {

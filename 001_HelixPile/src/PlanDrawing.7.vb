@@ -325,7 +325,7 @@ Partial Module PlanDrawing
                 Case 6
                     ' Custom sections are always drawn in light coral, even in black-and-white
                     ' mode.
-                    Draw_CustomSection(g, PileSingle, PosAngle, X, Y, SectorPosAngle, System.Drawing.Color.LightCoral, DxP.GeneralInfo)
+                    PlanRenderer.PlanDrawer.Draw_CustomSection(g, PileSingle, PosAngle, X, Y, SectorPosAngle, System.Drawing.Color.LightCoral, DxP.GeneralInfo)
                 Case 8
                     Dim MaxBWallSize As Double
                     Dim z1L As Double
@@ -462,20 +462,23 @@ Partial Module PlanDrawing
             End Select
         End Sub
 
-        ' A custom wall section in plan: a square of the wall width centred on (X, Y), turned by PosAngle (degrees), filled in the given colour
-        Public Shared Sub Draw_CustomSection(ByRef g As Graphics, ByRef PileSingle As WallDesign.Wall, ByVal PosAngle As Double, ByVal X As Integer, ByVal Y As Integer,
-                                             ByVal SectorPosAngle As Double, ByVal FillColor As Color, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2)
-            Dim half As Single = CSng(PileSingle.Width * 0.5 * SectorPosAngle)
-            If half <= 0 Then Exit Sub
-            Dim state As Drawing2D.GraphicsState = g.Save()
-            g.TranslateTransform(X, Y)
-            g.RotateTransform(CSng(-PosAngle))
-            Using fillBrush As New SolidBrush(FillColor)
-                g.FillRectangle(fillBrush, -half, -half, 2 * half, 2 * half)
-            End Using
-            g.DrawRectangle(Pens.Black, -half, -half, 2 * half, 2 * half)
-            g.Restore(state)
-        End Sub
+        ' Plan drawings of single wall items
+        Partial Public Class PlanDrawer
+            ' A custom wall section in plan: a square of the wall width centred on (X, Y), turned by PosAngle (degrees), filled in the given colour
+            Public Shared Sub Draw_CustomSection(ByRef g As Graphics, ByRef PileSingle As WallDesign.Wall, ByVal PosAngle As Double, ByVal X As Integer, ByVal Y As Integer,
+                                                 ByVal SectorPosAngle As Double, ByVal FillColor As Color, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2)
+                Dim half As Single = CSng(PileSingle.Width * 0.5 * SectorPosAngle)
+                If half <= 0 Then Exit Sub
+                Dim state As Drawing2D.GraphicsState = g.Save()
+                g.TranslateTransform(X, Y)
+                g.RotateTransform(CSng(-PosAngle))
+                Using fillBrush As New SolidBrush(FillColor)
+                    g.FillRectangle(fillBrush, -half, -half, 2 * half, 2 * half)
+                End Using
+                g.DrawRectangle(Pens.Black, -half, -half, 2 * half, 2 * half)
+                g.Restore(state)
+            End Sub
+        End Class
 
     End Class
 
