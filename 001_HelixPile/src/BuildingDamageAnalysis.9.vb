@@ -10,6 +10,7 @@ Imports DeepEx.ArrayTools
 Partial Module BuildingDamageAnalysis
     Private Const cFT2M As Double = 0.3048 ' feet to metres
     Private Const small_tol As Double = 0.000001 ' below this a length or cost counts as zero
+    Private Const cDIST2FOOT_THICK As Double = 0.25 ' footing thickness as a share of its width
     Private Const cDIV2 As Double = 0.5 ' half, for midpoints
     Private Const cRAD2DEG As Double = 180 / Math.PI
     Private Const cDEG2RAD As Double = Math.PI / 180

@@ -18,6 +18,9 @@ Partial Module CalculationModule
         Private Const ELmFiXITY2 As Integer = 5
         Private Const LINKSUPPORT2 As Integer = 0
         Private Const TIDEStart As Integer = 33
+        ' item codes of a tunnel instance's tie-rock and pile-strut links, numbered after the support codes
+        Private Const ELMTieRock As Integer = 6
+        Private Const ELmpilestrut As Integer = 7
         Sub AddNewRaker(ByRef pr As CountryLookup.ProjectModel, ByRef su_syz_s As List(Of SoilReinforcement.Support), ByVal l As Double, _
                         ByVal h As Double, ByVal l0 As Double, ByVal h0 As Double, ByVal s As Double, _
                         ByVal su As StrutFunctions.StrutSection, ByVal stageIndex As Integer, _

@@ -264,7 +264,7 @@ Partial Module Calculations
             Try
                 If (Tiebacks(MBC(iBarC)).WallIndex < 0) = False And Tiebacks(MBC(iBarC)).WallIndexEnd < 0 Then
                     If Math.Abs(maxF) > 0.001 Then
-                        Tieback_GEO_Redesign(Tiebacks(iBarC), iBarC, TiebackCalcs(Tiebacks(iBarC).Index), mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).Stages, myBoring, ExDepth, myunits, True, SLD, myCodes, mySection, myFlag, mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).BrckData, myProject)
+                        Tieback_GEO_Redesign(Tiebacks(iBarC), iBarC, TiebackCalcs(Tiebacks(iBarC).Index), mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).Stages, myBoring, ExDepth, myunits, True, SLD, myCodes, mySection, myFlag, mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).Settings, myProject)
                         For k = 0 To lastStage
                             For i = 0 To MBC.GetUpperBound(0)
                                 If Tiebacks(MBC(i)).IsActive(k) Then

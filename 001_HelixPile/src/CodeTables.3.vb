@@ -7,6 +7,8 @@ Partial Module CodeTables
     Public Const cm2ft3 As Double = 1 / 30.48 ^ 3
     Public Const cm2ft4 As Double = 1 / 30.48 ^ 4
     Public Const ksi2Mpa As Double = 6.894757
+    Public Const rad2deg2nd As Double = 180 / Math.PI ' torsional stiffness per degree to per radian
+    Public Const SF As Double = 2 ' safety factor between the tables' allowable and ultimate plate capacities
 
     ''' <summary>
     ''' Determines the color for the support stress forces

@@ -134,7 +134,7 @@ Public Class ESTform_TiebackBond
             Dim CurveName As String
             Dim FF As Double = 1
 
-            If i <> 2 Then FF = UnitSystems(1).Factor / UnitSystems(i - 1).Factor
+            If i <> 2 Then FF = UnitConversions.MaterialTable(1).D / UnitConversions.MaterialTable(i - 1).D
 
 
             For MyIndex = 0 To freq
@@ -170,7 +170,7 @@ Public Class ESTform_TiebackBond
             ReDim X(38)
 
             For MyIndex = 0 To 38
-                X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitSystems(i - 1).Decimals)
+                X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitConversions.MaterialTable(i - 1).m)
                 y15(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 6)
             Next
 
@@ -181,7 +181,7 @@ Public Class ESTform_TiebackBond
             ReDim X(42)
             ReDim y02(42)
             For MyIndex = 0 To 42
-                X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitSystems(i - 1).Decimals)
+                X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitConversions.MaterialTable(i - 1).m)
                 y02(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 7)
             Next
 
@@ -216,7 +216,7 @@ Public Class ESTform_TiebackBond
             Dim CurveName As String
             Dim FF As Double = 1
 
-            If i <> 2 Then FF = UnitSystems(1).Factor / UnitSystems(i - 1).Factor
+            If i <> 2 Then FF = UnitConversions.MaterialTable(1).D / UnitConversions.MaterialTable(i - 1).D
 
 
             For MyIndex = 0 To freq
@@ -310,7 +310,7 @@ Public Class ESTform_TiebackBond
             Dim CurveName As String
             Dim FF As Double = 1
 
-            If i <> 2 Then FF = UnitSystems(1).Factor / UnitSystems(i - 1).Factor
+            If i <> 2 Then FF = UnitConversions.MaterialTable(1).D / UnitConversions.MaterialTable(i - 1).D
 
 
             For MyIndex = 0 To freq
@@ -334,7 +334,7 @@ Public Class ESTform_TiebackBond
             ReDim X(81)
 
             For MyIndex = 0 To 81
-                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
+                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitConversions.MaterialTable(i - 1).m)
                 y0(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 1)
             Next
 
@@ -348,7 +348,7 @@ Public Class ESTform_TiebackBond
             ReDim X(38)
 
             For MyIndex = 0 To 38
-                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
+                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitConversions.MaterialTable(i - 1).m)
                 c(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 3)
                 f(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 6)
 
@@ -362,7 +362,7 @@ Public Class ESTform_TiebackBond
             ReDim X(75)
 
             For MyIndex = 0 To 75
-                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
+                X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitConversions.MaterialTable(i - 1).m)
                 X1(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 4)
                 y1(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 5)
             Next

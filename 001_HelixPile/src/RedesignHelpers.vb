@@ -1066,7 +1066,7 @@ Module RedesignHelpers
         Next u
     End Sub
 
-    Public Sub Redesign_All_Supports(ByRef s As SummaryTableBuilder.DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
+    Public Sub Redesign_DesignSection_All(ByRef s As SummaryTableBuilder.DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
         Dim rStageIndex(), rDesignSectionIndex() As Integer
         Dim rMessage As String = ""
 
