@@ -3,6 +3,12 @@ Option Explicit On
 
 Partial Public Class FRM_Tiebacks
     Inherits System.Windows.Forms.Form
+    ' the density the grout multipliers are told against (the form's density labels read "Water Density")
+    Private ReadOnly mc As String = "water"
+    ' pile type of a tieback pull-out element, numbered after Helical_Pile's general types (0 pile, 1 helical, 2 stone column)
+    Private Enum eObjType As Integer
+        TBPull = 3
+    End Enum
 
 #Region "Check and set"
 

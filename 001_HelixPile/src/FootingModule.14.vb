@@ -1,5 +1,9 @@
 Partial Module FootingModule
     Partial Public Class Footing
+        ' half length of the line drawn both ways through a pile head to find whether it crosses the cap's plan (longer than any cap)
+        Private NotInheritable Class RES3
+            Public Const NULL_SINGLE As Single = 99999
+        End Class
 
 
 

@@ -184,7 +184,7 @@ Partial Friend Module FootingModule
         Public Function TotalPileArea(ByRef GF1 As CountryLookup.ProjectModel) As Double
             Dim fd3 As FootingPile
             For Each fd3 In Piles
-                TotalPileArea += fd3.Element.MyPile.GetDiameterBasic(0, GF1.GeneralInfo, GF1.ExtraSettings, GF1.NonHelicalSections) * Math.PI / 4
+                TotalPileArea += fd3.Element.MyPile.GetDiameterBasic(0, GF1.GeneralInfo) * Math.PI / 4
             Next
         End Function
         ' retruns hte global coordinate of a node on the footing plan point is either a load group or anything else

@@ -121,7 +121,7 @@ Partial Module FootingModule
                         Element.MyPile.drawStoneColumn(gr, CountryLookup.Project3D.StoneColumnSections, stage, x0, y0, graph, info, cdl_a, i, cdLimit, con, fontcon, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                 End Select
 
-                If DrawText Then gr.DrawString(Element.MyPile.Name, UnitConversions.DefaultStyle, Brushes.Black, CInt(x0 + (Element.MyPile.X - Element.MyPile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.Z() - Element.MyPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
+                If DrawText Then gr.DrawString(Element.MyPile.Name, UnitConversions.LabelFont, Brushes.Black, CInt(x0 + (Element.MyPile.X - Element.MyPile.GetLength() * Math.Cos(GeometryHelpers.ToRadians(Element.Angle())) - graph.Xmin) * graph.XScale), CInt(y0 + (graph.Ymax - (Element.Z() - Element.MyPile.GetLength() * Math.Sin(GeometryHelpers.ToRadians(Element.Angle())))) * graph.YScale) + BinaryResources.GetInt(26))
             Catch ex As Exception
 
             End Try

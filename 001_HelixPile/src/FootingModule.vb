@@ -255,7 +255,7 @@ Partial Module FootingModule
             Dim FootingNew As Footing
             Dim tmpList As New List(Of Integer)
             Try
-                Performed = MOD_SlabStripGenerator.SlabStripGenerator.Redesign_FootingReinforcement(Sections(i).Footings(sil), eg, Sections(i), TriReturnValues)
+                Performed = MOD_SlabStripGenerator.SlabStripGenerator.Redesign_FootingReinforcement(Sections(i).Footings(sil), eg, Sections(i))
                 tmpList = Sections(i).GetListOfLinkedDesignSections(i, Sections)
                 For Each dI In tmpList
                     If dI = i Then Continue For

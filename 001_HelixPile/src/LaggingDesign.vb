@@ -1035,6 +1035,32 @@ Else
 End If
 
 End Sub
+Public Function OptimizeSteelPlateLaggingThicknessGen(ByRef a As WallDesign.Wall, ByRef b As ProjectInfoHelper.ProjectInfo2, ByRef c As Boolean, ByRef d As WallAnalysis.WallSolver) As Double
+' Least steel plate thickness for the lagging's design moments (RES.cr) and shears (RES.cs) of all
+' stages, from the capacities of the current plate as Lagging_Design checks it: the moment capacity
+' grows with the thickness squared, the shear capacity with the thickness.
+c = False
+Dim t0 As Double = a.Lag_SteelT
+If t0 <= 0 Then t0 = 1
+If d Is Nothing OrElse d.RES Is Nothing OrElse d.RES.cr Is Nothing OrElse d.RES.cs Is Nothing Then Return t0
+Dim MaxM, MaxV As Double
+Dim k As Integer
+For k = 0 To d.RES.cr.GetUpperBound(0)
+    MaxM = Math.Max(MaxM, Math.Abs(d.RES.cr(k)))
+Next
+For k = 0 To d.RES.cs.GetUpperBound(0)
+    MaxV = Math.Max(MaxV, Math.Abs(d.RES.cs(k)))
+Next
+If MaxM <= 0 And MaxV <= 0 Then Return t0
+Dim SteelLaggingSection As TimberLagging = New TimberLagging("", 0, 0)
+SteelLaggingSection.Thickness = t0
+SteelLaggingSection.Sxx = SteelLaggingSection.CalcSxx(b)
+Dim Mcap As Double = SteelLaggingSection.MomentCapacity(SteelLaggingSection, a.Lag_SteelFy, b) * BinaryResources.GetDouble(247)
+Dim Vcap As Double = SteelLaggingSection.ShearCap(SteelLaggingSection, a.Lag_SteelFy * BinaryResources.GetDouble(111), b) * BinaryResources.GetDouble(247)
+If Mcap <= 0 Or Vcap <= 0 Then Return t0
+c = True
+Return Math.Max(t0 * Math.Sqrt(MaxM / Mcap), t0 * MaxV / Vcap)
+End Function
 Public Sub ConcreteLagging_CheckAsMinAsMax(ByRef a As ConcLagging.LaggingLimits, ByRef b As SectionModule.ConcreteSection, ByRef c As FormulaFormatting.FractionBuilder, ByRef d As ProjectInfoHelper.ProjectInfo2)
 Dim AsBPercent, MaxP, MinP As Double
 a.LaggingEnabled = True

@@ -2,6 +2,10 @@ Imports System.Drawing.Drawing2D
 
 Friend Class LiningRectangularSection
     Inherits HelixPile.LiningSection
+    ' SteelBeamSection.Type of a solid rectangle, numbered after the codes the section readers use (0 I, 1 pipe, 2 box, 3 round bar, 4 SHS, 5 RHS)
+    Private Enum eShape
+        Rectangular = 6
+    End Enum
 
     Public SteelIndex As Integer
     Public Depth As Double

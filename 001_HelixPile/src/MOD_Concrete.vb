@@ -78,7 +78,7 @@ Module MOD_Concrete
         Call SetUpUsWires(R, MyU)
         Call SetUpChineseRebars(R, MyU)
         Call SS.SetDefaultStrands(MOD_Strands.SteelStrands, MyU)
-        Call MOD_PrestressedReinforcement.PrestressedReinforcement.SetDefault(MyU)
+        Call RebarUnits.UnitEntry.SetDefault(MyU)
     End Sub
     Public Sub SetUpUSrebars(ByRef R() As Rebar, ByRef MyU As Integer)
         Dim i As Integer

@@ -22,6 +22,19 @@ Module RebarUnits
                 Next
             End If
         End Sub
+        ' The default prestress bars of the module's own list (UnitEntries), which the section
+        ' analysis reads by PrestressBarIndex, in the units of unit system UnitCoeff.
+        Public Overloads Shared Sub SetDefault(ByRef UnitCoeff As Integer)
+            UnitEntries.Clear()
+            SetDefaultUSunits(UnitEntries)
+            If UnitCoeff > BinaryResources.GetInt(0) Then
+                Dim uu As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(
+                    BinaryResources.GetInt(0), UnitCoeff)
+                For Each entry As UnitEntry In UnitEntries
+                    entry.ModifyUnits(uu, BinaryResources.GetInt(1) <> 0)
+                Next
+            End If
+        End Sub
         Public Overloads Shared Sub SetDefaultUSunits(ByRef at As List(Of UnitEntry))
             Dim a26 As UnitEntry = New UnitEntry()
             a26.Section.Name = TextDecoder.Decode("", 61422)
