@@ -96,7 +96,7 @@ Module MOD_FootingSettlements
             Dim WaterEL As Double = MODwater.Water_EL(MyN, F.CenterX, DS, -1)
             Dim uF As Double = MODwater.Water_UatXYZ(MyN, DS, x, F.BaseElevation, y, DS.ProjectInfo)
 
-            Dim qult As Double = FootingCalculator.qULT(0, F, F.CenterX, F.CenterY, 0, B, tempUserCode, DS, TensDir, MySoils,
+            Dim qult As Double = FootingPileAnalysis.PileGroupLoadCalculator.CalculateUltimateBearingCapacity(0, F, F.CenterX, F.CenterY, 0, B, tempUserCode, DS, TensDir, MySoils,
                                                         ModMain.SVE_BASE(MyN, x, F.BaseElevation, WaterEL, uF, DS.Stages(MyN), B, False, DS.ProjectInfo.UnitSystem, MySoils, DS, False),
                                                         MOD_3D_Project.Project3D) 'use FS=1 to find Qult
             'now if the load method is point load, generate the list, adjust the loads

@@ -412,7 +412,7 @@ Module MOD_WMATA
 
             FindMaxElevationWithinInfluenceLine(MyN, ST, MyW, DR_SIDE, DS.ProjectInfo, MaxH, xmax, P3)
             ReDim A3.Slices(0)
-            A3.Slices(0) = New SlopeSlice(0)
+            A3.Slices(0) = New SlopeStability2.Slice(0)
             Dim DelSlice As Double = 2
             If DS.ProjectInfo.UnitSystem > 1 Then
                 DelSlice = Math.Round(2 * 0.3048, 2) ' 2 ft'

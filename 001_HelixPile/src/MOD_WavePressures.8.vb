@@ -33,7 +33,7 @@ Partial Module MOD_WavePressures
 
             ' Returns before any ByRef output is assigned, so the caller's EL and pressure values
             ' pass through unchanged for this method.
-            If MyDesignMethod = DesignMethod.DesignPressures.USACE_EM_11104141 Then
+            If MyDesignMethod = DesignMethod_USACE_EM_11104141 Then
                 Exit Sub
             End If
 

@@ -30,6 +30,8 @@ Partial Module MOD_WavePressures
         Public Const DesignMethod_ASCE_7_22 As Integer = 12
         Public Const DesignMethod_Blackmore As Integer = 13
         Public Const DesignMethod_Camfield As Integer = 14
+        ' the USACE EM 1110-4-141 pressures, numbered after the methods above
+        Public Const DesignMethod_USACE_EM_11104141 As Integer = 15
 
         ' SEAWARD DESIGN METHODS FOR HOW TO HANDLE THE DEFAULT STRUCTURE 
         Public DesignMethod_Seaward As Integer = DesignMethod_SainFlou '  for now the Way to compute the structue is by Sainflou 

@@ -6,6 +6,10 @@ Imports HelixPile.Mod_WallResults
 
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
+    ' Stage.EQ_Method code of the Seed-Whitman method with EC8 factors (Bray et al.): 15, the method for which the seismic form forces R to 1
+    Private Enum EQmethod As Integer
+        SeedWhitmanWithEC8_as_Bray_etal = 15
+    End Enum
 
     Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef GWT As FlowBoundaryHelpers.FlowSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As FormulaFormatting.FractionBuilder,
@@ -562,7 +566,7 @@ Continuation2:
         Dim i As Integer
         If DS.UseSprings Then
             For i = 1 To MyB.Nlayers
-                If SL(MyB.Layers(i).SoilTypeIndex).SoilType = MODsoils.eSoilType.CMtype Then
+                If SL(MyB.Layers(i).SoilTypeIndex).SoilType = MODsoils.SoilType.SAND Then
                     DrainagePresent = True
                     Exit For
                 End If

@@ -315,7 +315,7 @@ Module PlotHelpers
             Dim myXmlTextWriter As New XmlTextWriter(path, System.Text.Encoding.UTF8)
             myXmlTextWriter.WriteStartDocument(True)
             myXmlTextWriter.WriteStartElement("ObserverPickers")
-            myXmlTextWriter.WriteAttributeString("Version", About.StrVers)
+            myXmlTextWriter.WriteAttributeString("Version", CStr(UnitConversions.MyVersion))
 
             Dim i As Integer
             For i = 0 To Sectors.GetUpperBound(0)
@@ -728,6 +728,10 @@ Finished:
                 Next
             End If
         End Sub
+        ' True when the point lies on one of the two axes through the centre point (Xcp, Ycp), within a pixel.
+        Public Function PointFallsInAxis(ByRef Pnt As Point) As Boolean
+            Return Math.Abs(Pnt.X - Xcp) <= 1 Or Math.Abs(Pnt.Y - Ycp) <= 1
+        End Function
         Public Function ColorIsBlackRange(ByRef c As Color, ByRef chk As Integer) As Boolean
             If c.R = c.G And c.R = c.B And c.R <= chk Then
                 ColorIsBlackRange = True

@@ -5,7 +5,7 @@ Module ReferenceData
         Public Shared RangeCode As Integer = 3 'd60
         Public Shared SecondCode As Integer = 2 'd50
 
-        Public Shared ImageFolder As String = GeometryHelpers.c & "Images\"
+        Public Shared ImageFolder As String = UnitConversions.ProjectFolder & "\Images\"
 
 
         Public Const ModeOne = 1 'Should be applied to all Ui ONLY

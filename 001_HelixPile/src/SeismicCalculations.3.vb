@@ -63,7 +63,7 @@ Partial Module SeismicCalculations
                                     End If
                                     Select Case [Case].MononobeFormulation
                                         Case 0
-                                            Call CALC_EQ_R_MononobeEC8(ii, Case_Type, LSet, [Case], DataLnk, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, ibg, AsyncReports.Sleeves)
+                                            Call CALC_EQ_R_MononobeEC8(ii, Case_Type, LSet, [Case], DataLnk, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, AsyncReports.Sleeves)
                                         Case 1
                                             Call CALC_EQ_R_MononobeKraemer(ii, Case_Type, LSet, [Case], DataLnk, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, ibg, AsyncReports.Sleeves)
                                     End Select
