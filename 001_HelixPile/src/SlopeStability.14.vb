@@ -239,4 +239,9 @@ Partial Module SlopeStability
         Diaphragm = 2
         Rebar = 3
     End Enum
+    ' Support.Type codes as the support form lists them (0 tieback, 5 spring)
+    Private Enum SupportType
+        TieBack = 0
+        Spring = 5
+    End Enum
 End Module

@@ -5,6 +5,8 @@ Partial Friend Module SlopeStability
         ' Unset value of a stiffness, prestress or limit; a right angle in radians (P0 / 90 turns degrees into radians).
         Const oNaN As Double = 0
         Const P0 As Double = Math.PI / 2
+        ' unit factor of the default unit weight 20 of the first unit system (the others set Gammap0 below)
+        Const lNaN As Double = 1
         Dim curDistribution As Double
         Dim Gammap0 As Double = 20 * lNaN
         Dim fPrestress As Double = Math.Round(rfSection.Prestress(indexMAT) / rfSection.Spacing, 4)

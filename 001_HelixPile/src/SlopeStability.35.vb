@@ -257,13 +257,13 @@ Partial Module SlopeStability
             txt = txt & "; " & vbCrLf
         End If
         If beam1D = True And (currentWall.WallType = 1) = False And (currentWall.WallType = 12) = False Then
-            Dim Residual_Rigidity As Double = L * bStage.Anchorage.b / 100
-            Residual_Rigidity = Max(Residual_Rigidity, bStage.Anchorage.pal * clsTXT.Span)
+            Dim Residual_Rigidity As Double = L * bStage.Anchorage.Elevation / 100
+            Residual_Rigidity = Max(Residual_Rigidity, bStage.Anchorage.Pressure * clsTXT.Span)
             txt = txt & "Note: For Walltype : Sheet Pile & Corrugated Sheet-Pile, the effective width not only depends on the steel web Properties(Tw,Tf)," & vbCrLf &
                 "but also a conventional Rigidity is taken into account for check uniqueness of the local equilibrium." & vbCrLf &
                 "A 1-D beam is, in actual fact, not comparable neither in the horizontal nor the vertical direction with the global equilibrium along the remaining part of the retained domain." & vbCrLf &
-                "(in this case a 2D modified empirical formula has been used to calculate the reduced thick) for: " & bStage.Anchorage.pal & clsTXT.Finish &
-                "." & vbCrLf & "Residual Rigidity input (% of BEAM's PLAN MAJOR Section Modulus in axisimmetric condition): " & Round(bStage.Anchorage.b, 5) & " " & Round(L, 3) & clsTXT.Panel & "; " & vbCrLf
+                "(in this case a 2D modified empirical formula has been used to calculate the reduced thick) for: " & bStage.Anchorage.Pressure & clsTXT.Finish &
+                "." & vbCrLf & "Residual Rigidity input (% of BEAM's PLAN MAJOR Section Modulus in axisimmetric condition): " & Round(bStage.Anchorage.Elevation, 5) & " " & Round(L, 3) & clsTXT.Panel & "; " & vbCrLf
             ReturnEffectiveWallAxisymThick -= Residual_Rigidity
         End If
     End Function

@@ -180,6 +180,33 @@ Partial Module SlopeStability2
 
         End Sub
 
+        ' Load of one building footing on the slices (as Qy_footings loads the section's footings):
+        ' the part of the footing load within each slice and between the out-of-plane limits SB_Y1
+        ' and SB_Y2, times the load factor, per unit width of that band when PerUnitWidth is set.
+        Public Sub Qy_Buildingfootings(ByRef e1 As Integer,
+                                       ByRef NewSlice As SlopeAnalysis,
+                                       ByRef Bw As SummaryTableBuilder.DesignSection,
+                                       ByRef Foot As FootingModule.Footing,
+                                       ByRef SB_Y1 As Double,
+                                       ByRef SB_Y2 As Double,
+                                       ByVal PerUnitWidth As Boolean,
+                                       ByRef Load_Factor As Double,
+                                       ByRef Lst As CountryLookup.ProjectModel)
+            If Foot Is Nothing Then Return
+            Dim i1 As Integer
+            Dim e9 As Integer = NewSlice.Slices.GetUpperBound(0)
+            Dim Width As Double = Math.Abs(SB_Y2 - SB_Y1)
+            For i1 = 0 To e9
+                Try
+                    Dim P As Double = Load_Factor * FootingModule.P_FootingWithinSlice(Foot, e1, SB_Y1, SB_Y2, NewSlice.Slices(i1).LeftX, NewSlice.Slices(i1).RightX, Bw, NewSlice.Slices(i1).BottomLeftY, NewSlice.Slices(i1).BottomLevel, Lst)
+                    If PerUnitWidth AndAlso Width > 0 Then P /= Width
+                    NewSlice.Slices(i1).BottomWaterForce += P
+                Catch ex As Exception
+
+                End Try
+            Next
+        End Sub
+
 
         Public Function MQX_Loads(ByRef NewFEM As SummaryTableBuilder.DesignSection,
                                           ByRef e1 As Integer,

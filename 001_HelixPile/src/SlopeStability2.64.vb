@@ -328,6 +328,19 @@ Partial Friend Module SlopeStability2
             End If
         End Sub
         '
+        ' True when the slice base, from (LeftX, BottomLeftY) to (RightX, BottomLevel), runs through the
+        ' real-time wall's outline (its NodeX/NodeY polygon): one of its ends or its middle lies inside.
+        Private Function InterectsWithRTwall(ByRef wall As WallStressCalculator.WallData) As Boolean
+            If wall Is Nothing OrElse wall.NodeX Is Nothing OrElse wall.NodeY Is Nothing Then Return False
+            If wall.NodeX.Length < 3 Then Return False
+            For k As Integer = 0 To 2
+                Dim x As Double = LeftX + (RightX - LeftX) * k / 2
+                Dim y As Double = BottomLeftY + (BottomLevel - BottomLeftY) * k / 2
+                If GeometryHelpers.PointInPolygon(wall.NodeX, wall.NodeY, x, y) Then Return True
+            Next
+            Return False
+        End Function
+        '
         Public Function GetHoekBrownStrengthBase_SHEARONLY(ByRef combinedStrength As Double, ByRef normalForce As Double, ByRef leftStrength As Double, ByRef rightStrength As Double) As Double
             Dim result As Double
             '

@@ -362,7 +362,7 @@ RecheckWall:
         SPen = New Pen(System.Drawing.Color.Red)
         SPen.Width = BinaryResources.GetFloat(2)
         Ng = CriticalSlipArc.Abscissas.GetUpperBound(0)
-        SFont = New Font(GlobalParameters.FontName, BinaryResources.GetFloat(5), FontStyle.Regular)
+        SFont = New Font(AppState.CommonFont.FontFamily.Name, BinaryResources.GetFloat(5), FontStyle.Regular)
         sBrush = New SolidBrush(System.Drawing.Color.Black)
         sBrush = New SolidBrush(System.Drawing.Color.Black)
 

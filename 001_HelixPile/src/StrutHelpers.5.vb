@@ -400,6 +400,33 @@ Partial Module StrutHelpers
             End Select
             Return (LfreeN * W_w)
         End Function
+
+        ' Name of the strut's section in its section list (by StrutSectionType, as Return_Weight_ForceUnits
+        ' reads it); a double steel member is written 2x.
+        Public Function ReturnQuickDescription(ByRef GF As CountryLookup.ProjectModel) As String
+            Try
+                Select Case StrutSectionType
+                    Case 0
+                        Return GF.Corners(Me.SP_Index).name
+                    Case 1
+                        Return GF.Hangers(Me.SP_Index).Name
+                    Case 2
+                        Return GF.Stiffeners(Me.SP_Index).Name
+                    Case 3
+                        Return GF.Slabs(Me.SP_Index).Name
+                End Select
+            Catch ex As Exception
+            End Try
+            Return ""
+        End Function
+        Public Function ReturnDescription(ByRef GF As CountryLookup.ProjectModel) As String
+            Dim s As String = ReturnQuickDescription(GF)
+            Try
+                If StrutSectionType = 0 AndAlso GF.Corners(Me.SP_Index).IsDoubleMember Then s = "2x " & s
+            Catch ex As Exception
+            End Try
+            Return s
+        End Function
         Public Function Return_Weight_perunitlength_ForceUnits(ByRef GF As CountryLookup.ProjectModel) As Double
             Dim W_w As Double 'W_w is weight in g-units forces
 

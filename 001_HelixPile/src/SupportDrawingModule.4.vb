@@ -176,6 +176,39 @@ Partial Module SupportDrawingModule
             g.FillEllipse(myBrush, tr1, tr4, BASE, BASE)
             g.DrawEllipse(myPen, tr1, tr4, BASE, BASE)
         End Sub
+        ' A wale support (Support.Type 6) in the section: the wale beam drawn as a square at the
+        ' support's offset and elevation (placed as DrawFixedSupport places its symbol), grey while
+        ' inactive, with its stress check written beside it when stresses are shown.
+        Public Shared Sub DrawWaleSupport(ByRef g As Graphics, ByRef AnalysisSA2D As SoilReinforcement.Support, ByVal i As Integer, ByVal x_tr As Integer, ByVal y_tr As Integer, ByRef DrawingArea As GraphDrawing2.GraphSettings, Usys As ProjectInfoHelper.ProjectInfo2, ByRef semitrasparent As Boolean, ByRef semiLevel As Integer,
+                                          ByRef section As SummaryTableBuilder.DesignSection, ByRef showStress As Boolean, ByVal isMetric As Boolean, ByVal isSolving As Boolean, ByRef highlight As Boolean, ByRef project As CountryLookup.ProjectModel)
+            Dim BASE As Integer = 8
+            Dim myPen As Pen = New Pen(Color.DarkBlue)
+            Dim myBrush As SolidBrush = New SolidBrush(Color.DarkOrange)
+            Dim Xori As Double, Yori As Double, Xscdir As Integer, Yscdir As Integer
+            If DrawingArea.ReverseXAxis = False Then
+                Xscdir = 1
+                Xori = DrawingArea.Xmin
+            Else
+                Xscdir = -1
+                Xori = DrawingArea.Xmax
+            End If
+            If DrawingArea.DrawCurve = False Then Yscdir = 1 : Yori = DrawingArea.Ymin Else Yscdir = -1 : Yori = DrawingArea.Ymax
+            Dim tr1 As Integer = CInt(x_tr + (AnalysisSA2D.BaseOffset - Xori) * Xscdir * DrawingArea.XScale)
+            Dim tr4 As Integer = CInt(y_tr + (AnalysisSA2D.Elevation - Yori) * Yscdir * DrawingArea.YScale)
+            Dim active As Boolean = True
+            If AnalysisSA2D.IsActive IsNot Nothing AndAlso i >= 0 AndAlso i <= AnalysisSA2D.IsActive.GetUpperBound(0) Then active = AnalysisSA2D.IsActive(i)
+            If Not active Then myPen.Color = Color.DimGray : myBrush.Color = Color.DimGray
+            If highlight Then myPen.Width = 2
+            If semitrasparent = True Then
+                myPen.Color = Color.FromArgb(semiLevel, myPen.Color.R, myPen.Color.G, myPen.Color.B)
+                myBrush.Color = Color.FromArgb(semiLevel, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
+            End If
+            g.FillRectangle(myBrush, tr1 - BASE \ 2, tr4 - BASE \ 2, BASE, BASE)
+            g.DrawRectangle(myPen, tr1 - BASE \ 2, tr4 - BASE \ 2, BASE, BASE)
+            If showStress AndAlso active AndAlso AnalysisSA2D.StressCheck IsNot Nothing AndAlso i <= AnalysisSA2D.StressCheck.GetUpperBound(0) Then
+                g.DrawString(CStr(Math.Round(AnalysisSA2D.StressCheck(i), 2)), UnitConversions.LabelFont, Brushes.Black, tr1 + BASE, tr4 - BASE)
+            End If
+        End Sub
         Public Shared Sub DrawSpringSupport(ByRef g As Graphics, AnalysisSA2D As SoilReinforcement.Support, ByVal i As Integer, ByVal x_tr As Integer, ByVal y_tr As Integer, ByRef DrawingArea As GraphDrawing2.GraphSettings, Usys As ProjectInfoHelper.ProjectInfo2, ByRef semitrasparent As Boolean, ByRef semiLevel As Integer)
             Dim BASE As Integer = BinaryResources.GetInt(19)
             Dim LR As Integer = 4

@@ -4,6 +4,12 @@ Imports System.Xml
 Partial Module TunnelData
 
     Partial Public Class TunnelModelRegion
+        ' points per quadrant of a filled circular region (SetCircular's 60 points over four quadrants)
+        Private NotInheritable Class dU
+            Public NotInheritable Class T3DInputs
+                Public Const nPolyPointsperQuadrant As Integer = 15
+            End Class
+        End Class
 
         Public Sub ReadFromXML(ByRef wl As XmlNodeList)
 

@@ -2,6 +2,9 @@ Imports System.Math
 
 Partial Module TunnelData
     Partial Public Class TunnelModel
+        ' inflow of m3/s per m of tunnel in l/s per m, and in US gallons per minute per 100 ft
+        Private Const INFLOW_m3_sec_m As Double = 1000
+        Private Const INFLOW_m3_sec_MM As Double = 15850.32 * 30.48
         ' start value of the minimum searches below: negative until the first loaded segment sets it
         Private Const dV As Double = -1
 
@@ -69,10 +72,10 @@ Partial Module TunnelData
                 D(0, 0) = ""
                 Dim pc As Integer = 0
                 Dim nd As Integer = 2
-                Dim fact As Double = SummaryTableBuilder.ProjectInfo.INFLOW_m3_sec_m
+                Dim fact As Double = INFLOW_m3_sec_m
                 D(1, 0) = "Inflow [l/sec/m]"
                 If PROJ.ProjectInfo.UnitSystem > 1 Then
-                    fact = SummaryTableBuilder.ProjectInfo.INFLOW_m3_sec_MM
+                    fact = INFLOW_m3_sec_MM
                     D(1, 0) = "Inflow [as,r/min/100m]"
                 End If
                 Dim mx As Double
