@@ -180,30 +180,33 @@ Partial Module SlopeStability2
 
         End Sub
 
-        ' Load of one building footing on the slices (as Qy_footings loads the section's footings):
-        ' the part of the footing load within each slice and between the out-of-plane limits SB_Y1
-        ' and SB_Y2, times the load factor, per unit width of that band when PerUnitWidth is set.
+        ' Load of a building's footings (its grid of column footings) on the slices, as Qy_footings
+        ' loads the section's footings: each footing's load within each slice at SB_X1, SB_X2 times
+        ' the load factor, divided by |SB_X2 - SB_X1| when IsThereSeismic is set, as there.
         Public Sub Qy_Buildingfootings(ByRef e1 As Integer,
                                        ByRef NewSlice As SlopeAnalysis,
                                        ByRef Bw As SummaryTableBuilder.DesignSection,
-                                       ByRef Foot As FootingModule.Footing,
-                                       ByRef SB_Y1 As Double,
-                                       ByRef SB_Y2 As Double,
-                                       ByVal PerUnitWidth As Boolean,
+                                       ByRef Feet(,) As FootingModule.Footing,
+                                       ByRef SB_X1 As Double,
+                                       ByRef SB_X2 As Double,
+                                       ByVal IsThereSeismic As Boolean,
                                        ByRef Load_Factor As Double,
                                        ByRef Lst As CountryLookup.ProjectModel)
-            If Foot Is Nothing Then Return
+            If Feet Is Nothing Then Return
             Dim i1 As Integer
             Dim e9 As Integer = NewSlice.Slices.GetUpperBound(0)
-            Dim Width As Double = Math.Abs(SB_Y2 - SB_Y1)
-            For i1 = 0 To e9
-                Try
-                    Dim P As Double = Load_Factor * FootingModule.P_FootingWithinSlice(Foot, e1, SB_Y1, SB_Y2, NewSlice.Slices(i1).LeftX, NewSlice.Slices(i1).RightX, Bw, NewSlice.Slices(i1).BottomLeftY, NewSlice.Slices(i1).BottomLevel, Lst)
-                    If PerUnitWidth AndAlso Width > 0 Then P /= Width
-                    NewSlice.Slices(i1).BottomWaterForce += P
-                Catch ex As Exception
+            Dim Width As Double = Math.Abs(SB_X2 - SB_X1)
+            For Each Foot As FootingModule.Footing In Feet
+                If Foot Is Nothing Then Continue For
+                For i1 = 0 To e9
+                    Try
+                        Dim P As Double = Load_Factor * FootingModule.P_FootingWithinSlice(Foot, e1, SB_X1, SB_X2, NewSlice.Slices(i1).LeftX, NewSlice.Slices(i1).RightX, Bw, NewSlice.Slices(i1).BottomLeftY, NewSlice.Slices(i1).BottomLevel, Lst)
+                        If IsThereSeismic AndAlso Width > 0 Then P /= Width
+                        NewSlice.Slices(i1).BottomWaterForce += P
+                    Catch ex As Exception
 
-                End Try
+                    End Try
+                Next
             Next
         End Sub
 
