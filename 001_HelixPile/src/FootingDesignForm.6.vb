@@ -25,6 +25,14 @@ Partial Friend Class FootingDesignForm
         grid.Item(0, index).Value = load.Name            'name of linear load
         grid.Item(1, index).Value = DesignLoad3DPic() 'linear load visualization
     End Sub
+    ' Caption of the grid button that opens a linear load group's editor (FRM_LinearLoading).
+    Private Function DesignLoad3DPic() As String
+        Return "Edit..."
+    End Function
+    ' Caption of the grid button that opens a slab spring's editor.
+    Private Function DesignLoad3DPic_slabspring() As String
+        Return "Edit..."
+    End Function
     Private Sub DGV_LinearLoads_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles LinearLoadsGrid.CellContentClick
         Dim rowIndex As Integer = e.RowIndex
         Dim columnIndex As Integer = e.ColumnIndex

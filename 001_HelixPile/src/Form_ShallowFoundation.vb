@@ -39,7 +39,7 @@ Public Class Form_ShallowFoundation
         TXT_GW.Text = currentFoundation.groundWaterDepth
 
         For j = 1 To currentFoundation.equivalentSoilBori.layers.Count - 1
-            Dim layer As Layer = currentFoundation.equivalentSoilBori.layers(j)
+            Dim layer As Object = currentFoundation.equivalentSoilBori.layers(j)
             Dim soilName As String = layer.soil.name
             Dim layerNumber As String = layer.layernumber
             Dim thickness As Double = layer.length

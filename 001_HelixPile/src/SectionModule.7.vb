@@ -225,6 +225,21 @@ Partial Module SectionModule
             Return closestBar
 
         End Function
+        ' Replaces each bar of the section (the four faces, the shear bar, the user layers) by the
+        ' closest bar of standard unitsCode in barLib, as ReturnClosestBar picks it.
+        Public Sub PassClosestUSbars(ByRef barLib() As SlabDesign.Rebar, ByRef unitsCode As Integer)
+            If barLib Is Nothing Then Exit Sub
+            For Each face() As RebarGroup In New RebarGroup()() {RStop, RSbot, RSleft, RSright}
+                If face Is Nothing Then Continue For
+                For Each grp As RebarGroup In face
+                    If grp IsNot Nothing Then grp.Bar = ReturnClosestBar(grp.Bar, barLib, unitsCode)
+                Next
+            Next
+            ShearRebar = ReturnClosestBar(ShearRebar, barLib, unitsCode)
+            For Each layer As ReinforcementLayer In UserRebars
+                layer.Bar = ReturnClosestBar(layer.Bar, barLib, unitsCode)
+            Next
+        End Sub
         Public Sub RoundSectionToZeroDecimals()
             Me.FlangeThickness = Math.Round(FlangeThickness, BinaryResources.GetInt(1))
             Me.WebThickness = Math.Round(WebThickness, BinaryResources.GetInt(1))

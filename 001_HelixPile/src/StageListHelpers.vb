@@ -718,6 +718,7 @@ Module StageListHelpers
         Public Is3D As Boolean
         Public HasShapeLimits As Boolean
         Public AnalysisMethod As Integer
+        Public VariableWallAnalysisLEM As Integer ' SummaryTableBuilder.Library.VariableAnalysisType set by the wall analysis LEM command
         Public LateralPressureMode As Integer
         Public cb As Double
         Public bw As Double

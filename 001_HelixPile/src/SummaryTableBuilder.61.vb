@@ -1,5 +1,17 @@
 Partial Module SummaryTableBuilder
 
+    ' Limit equilibrium methods a stage's wall analysis can be set to (numbered in the order the
+    ' voice command handler lists them; Undefined leaves the analysis to the stage's own method).
+    Public Class Library
+        Public Enum VariableAnalysisType As Integer
+            LEM_Bishop = 0
+            LEM_Spencer = 1
+            LEM_UBE_Global = 2
+            LEM_Von_Janbu = 3
+            Undefined = 4
+        End Enum
+    End Class
+
     Partial Public Class DesignSection
 
         ''' <summary>
