@@ -117,22 +117,6 @@ Module FileUtilities
             End If
         End Sub
         ''' <summary>
-        ''' Writes the factors of one case of a code set as a table: a line with the set and case
-        ''' names, then one row for each factor, its name and its value.
-        ''' </summary>
-        Public Sub WriteSoilCodeCaseTable(ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByVal CaseIndex As Integer)
-            If Me.IsMuted OrElse Codes Is Nothing OrElse CaseIndex < 0 OrElse CaseIndex >= Codes.Cases.Count Then Exit Sub
-            Dim Code As SoilCodeDefaults.SoilCodeCase = Codes.Cases(CaseIndex)
-            WriteMSG(Codes.Name & " : " & Code.Name)
-            Dim Fields() As Reflection.FieldInfo = GetType(SoilCodeDefaults.SoilCodeCase).GetFields()
-            Dim TableData(1, Fields.Length - 1) As String
-            For i = 0 To Fields.Length - 1
-                TableData(0, i) = Fields(i).Name
-                TableData(1, i) = CStr(Fields(i).GetValue(Code))
-            Next
-            WriteTableDataString(TableData, vbTab)
-        End Sub
-        ''' <summary>
         ''' Heads the lines that follow in the log with the stage they belong to.
         ''' </summary>
         Public Sub WriteStageNumber(ByVal stage As Integer, ByRef project As CountryLookup.ProjectModel)

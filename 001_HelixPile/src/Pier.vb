@@ -811,7 +811,7 @@ Friend Class Pier
                     End If
                     ' Layer elevations are shifted by the footing's zg, and box height is top
                     ' minus bottom elevation.
-                    PlotRenderer.renderBox(xB + .Width, yB + .Depth, height_i + .Length2, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Sleeves(Boring.Layers(index1).SoilTypeIndex).Color)
+                    GraphicsSubroutines.renderBox(xB + .Width, yB + .Depth, height_i + .Length2, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Sleeves(Boring.Layers(index1).SoilTypeIndex).Color)
                 Next
             End With
         Next
