@@ -574,16 +574,16 @@ Partial Module SectionAnalysis
             Dim rebarAngle As Double = angle + BinaryResources.GetDouble(12)
             Dim strain0 As Double = strainA, strain1 As Double = strainB
             Dim lineA As sNodeCl = nodeA, lineB As sNodeCl = nodeB
-            SetRebarResults(Rebars, steel, code, Function(bar As RebarPoint) ReturnStrainAtRebar(bar, lineA, rebarAngle, lineB, strain0, strain1))
-            SetRebarResults(SecondaryRebars, steel, code, Function(bar As RebarPoint) ReturnStrainAtRebar(bar, lineA, rebarAngle, lineB, strain0, strain1))
+            SetRebarResults(Rebars, steel, code, Function(bar As RebarPoint) ReturnStrainAtRebar(bar, lineA, rebarAngle, lineB, strain0, strain1), False)
+            SetRebarResults(SecondaryRebars, steel, code, Function(bar As RebarPoint) ReturnStrainAtRebar(bar, lineA, rebarAngle, lineB, strain0, strain1), True)
         End Sub
 
         Sub CalculateAllRebarStressesAndStrainsPlastic(ByRef sMat As MaterialRoutines.Material, ByRef cMat As MaterialRoutines.Material, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef e0 As Double, ByRef es As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef angle As Double, ByRef blockBeta As Double, ByRef blockAlpha As Double, ByRef calculationType As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef PlasticOriginPoint As sNodeCl)
             Dim rebarAngle As Double = angle + BinaryResources.GetDouble(12)
             Dim strain0 As Double = e0, strain1 As Double = es
             Dim origin As sNodeCl = PlasticOriginPoint, lineA As sNodeCl = aLineP, lineB As sNodeCl = bLineP
-            SetRebarResults(Rebars, sMat, code, Function(bar As RebarPoint) ReturnStrainAtRebarPlastic(bar, lineB, rebarAngle, lineA, strain0, strain1, origin))
-            SetRebarResults(SecondaryRebars, sMat, code, Function(bar As RebarPoint) ReturnStrainAtRebarPlastic(bar, lineB, rebarAngle, lineA, strain0, strain1, origin))
+            SetRebarResults(Rebars, sMat, code, Function(bar As RebarPoint) ReturnStrainAtRebarPlastic(bar, lineB, rebarAngle, lineA, strain0, strain1, origin), False)
+            SetRebarResults(SecondaryRebars, sMat, code, Function(bar As RebarPoint) ReturnStrainAtRebarPlastic(bar, lineB, rebarAngle, lineA, strain0, strain1, origin), True)
         End Sub
 
         ''' <summary>
@@ -620,16 +620,22 @@ Partial Module SectionAnalysis
             pSlice.Style.Force = pSlice.area * pSlice.Style.Stress * CountryLookup.GeneralInfo().ac
         End Sub
 
-        Private Sub SetRebarResults(ByRef bars() As RebarPoint, ByRef steel As MaterialRoutines.Material, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal strainAt As Func(Of RebarPoint, Double))
+        ''' <summary>
+        ''' Tendons (the secondary bars) add to the section's strain their own prestrain, which the
+        ''' prestress set-up leaves in Area, and carry the tendon area that their set-up leaves in
+        ''' Weight.
+        ''' </summary>
+        Private Sub SetRebarResults(ByRef bars() As RebarPoint, ByRef steel As MaterialRoutines.Material, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal strainAt As Func(Of RebarPoint, Double), ByVal areTendons As Boolean)
             If bars Is Nothing Then Exit Sub
             Dim gGamma As Double = CountryLookup.GeneralInfo().ac
             Dim ratio As Double = SteelHardeningRatio(steel)
             For i = 0 To bars.GetUpperBound(0)
                 Dim strain As Double = strainAt(bars(i))
+                If areTendons Then strain += bars(i).Area
                 bars(i).Shift = strain
                 bars(i).Width = steel.BaseStrength
                 bars(i).Elongation = Return_SteelStressAtStrain(strain, code.gSteel, steel, ratio)
-                bars(i).Height = bars(i).NodeMaterial.SteelArea * bars(i).Elongation * gGamma
+                bars(i).Height = If(areTendons, bars(i).Weight, bars(i).NodeMaterial.SteelArea) * bars(i).Elongation * gGamma
             Next
         End Sub
 
