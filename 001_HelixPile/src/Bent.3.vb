@@ -92,6 +92,32 @@ Partial Public Class Bent
         PerformanceSection(0).ImportPerformanceRecorders(url, analysisID, Me.id, PerformanceElement(0).eletag, timestep, PierTopStrain)
         PerformanceSection(1).ImportPerformanceRecorders(url, analysisID, Me.id, PerformanceElement(1).eletag, timestep, PierBottomStrain)
     End Sub
+    ' The section at the monitored location ("0" top, "1" foot) drawn with the strains of the step last
+    ' imported (ImportPerformanceRecorders); it returns the section's damage state.
+    Public Function drawPerformanceComponent(illustration As PictureBox, graphics As Drawing.Graphics, PerformanceLocation As Object)
+        Dim k As Integer = CInt(PerformanceLocation)
+        If k = 0 Then Return PerformanceSection(0).Draw2DSection(illustration, graphics, PierTopStrain)
+        Return PerformanceSection(1).Draw2DSection(illustration, graphics, PierBottomStrain)
+    End Function
+    ' The fragilities of the pier top and foot: for every sampled analysis (ids 0 to samplepoints - 1)
+    ' the section's peak steel and concrete strains against the record's PGA, fitted by the log-linear
+    ' demand model of Fragility.RegressionApproach.
+    Public Sub importFragility(url, samplepoints, PgaData)
+        Dim pga As New List(Of Double)
+        Dim topSteel As New List(Of Double), topCon As New List(Of Double)
+        Dim botSteel As New List(Of Double), botCon As New List(Of Double)
+        For id As Integer = 0 To CInt(samplepoints) - 1
+            Dim top = PerformanceSection(0).ImportFragility(url, id, Me.id, PerformanceElement(0).eletag)
+            Dim bot = PerformanceSection(1).ImportFragility(url, id, Me.id, PerformanceElement(1).eletag)
+            pga.Add(CDbl(PgaData(id)))
+            topCon.Add(Math.Abs(CDbl(top(0)))) : topSteel.Add(Math.Abs(CDbl(top(1))))
+            botCon.Add(Math.Abs(CDbl(bot(0)))) : botSteel.Add(Math.Abs(CDbl(bot(1))))
+        Next
+        PierTopSteelFragily.RegressionApproach(pga, topSteel)
+        PierTopConFragily.RegressionApproach(pga, topCon)
+        PierBottomSteelFragily.RegressionApproach(pga, botSteel)
+        PierBottomConFragily.RegressionApproach(pga, botCon)
+    End Sub
     Public Sub ChartTHperformance(Chart2, PerformanceLocation, url, analysisid, dt)
         Dim k As Integer = CInt(PerformanceLocation)
         PerformanceSection(k).chartTHperformance(Chart2, PerformanceLocation, url, analysisid, Me.id, PerformanceElement(k).eletag, dt)
@@ -267,6 +293,13 @@ Partial Public Class Bent
         End While
         'Finally close the reader
         Reader.Close()
+    End Sub
+
+    ' The displacements of the last step recorded in an analysis's displacement file.
+    Public Sub importDisplacementsBent(url, analysisID)
+        Dim filepath As String = url + "\Bent_" & analysisID & "_DispsFor_" & Me.id & ".txt"
+        Dim steps As Integer = IO.File.ReadAllLines(filepath).Length
+        If steps > 0 Then ImportDisplacementRecorders(url, analysisID, steps - 1)
     End Sub
 
     Public Sub exportModalRecorders(modeid)

@@ -114,6 +114,134 @@ Partial Module BuildingModel
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The loads of the building at a stage, from the top down: each floor panel's weight (dead and live,
+        ''' CALC_BuildingFloorWeight) shared equally by the columns whose tops stand at its corners (a panel at
+        ''' the base goes to the footings under its corners), each beam's weight and each wall's shared by its
+        ''' two ends, and each column carrying its top load and its own weight down to the column or footing
+        ''' under it. Foot.Pressures holds the resulting force on each footing.
+        ''' </summary>
+        Public Sub CALC_BuildingLoads(ByVal Stage As Integer, ByVal IsFirstStage As Boolean, ByRef Info As ProjectInfoHelper.ProjectInfo2, ByRef LS As CountryLookup.ProjectModel)
+            Reset_BuildingLoads(Stage)
+            If Floors IsNot Nothing Then
+                For Each flr As Floor In Floors
+                    If flr Is Nothing OrElse flr.XCoords Is Nothing Then Continue For
+                    Dim DL, LL As Double
+                    Dim W As Double = CALC_BuildingFloorWeight(Stage, flr, DL, LL, StageActive(flr.IsActive, Stage))
+                    If W = 0 Then Continue For
+                    Dim n As Integer = flr.XCoords.GetUpperBound(0) + 1
+                    If n > 1 AndAlso flr.XCoords(n - 1) = flr.XCoords(0) AndAlso flr.YCoords(n - 1) = flr.YCoords(0) Then n -= 1
+                    For c As Integer = 0 To n - 1
+                        AddLoadAt(Stage, flr.XCoords(c), flr.YCoords(c), flr.Elevation, W / n)
+                    Next
+                Next
+            End If
+            If Beams IsNot Nothing Then
+                For Each bm As Beam2 In Beams
+                    If bm Is Nothing Then Continue For
+                    Dim W As Double = CALC_BuildingBeamWeight(Stage, bm, StageActive(bm.IsActive, Stage))
+                    If W = 0 Then Continue For
+                    bm.StartRestraints(Stage) = W / 2
+                    bm.EndRestraints(Stage) = W / 2
+                    AddLoadAt(Stage, bm.StartX, bm.StartY, bm.StartZ, W / 2)
+                    AddLoadAt(Stage, bm.EndX, bm.EndY, bm.EndZ, W / 2)
+                Next
+            End If
+            If Walls IsNot Nothing Then
+                For Each wl As Wall2 In Walls
+                    If wl Is Nothing Then Continue For
+                    Dim W As Double = CALC_BuildingWallWeight(Stage, wl, StageActive(wl.IsActive, Stage))
+                    If W = 0 Then Continue For
+                    AddLoadToFooting(Stage, wl.StartX, wl.StartY, W / 2)
+                    AddLoadToFooting(Stage, wl.EndX, wl.EndY, W / 2)
+                Next
+            End If
+            If Columns Is Nothing Then Exit Sub
+            For K As Integer = Columns.GetUpperBound(2) To 0 Step -1
+                For I As Integer = 0 To Columns.GetUpperBound(0)
+                    For J As Integer = 0 To Columns.GetUpperBound(1)
+                        Dim col As Column = Columns(I, J, K)
+                        If col Is Nothing Then Continue For
+                        col.BottomPoints(Stage) = col.TopPoints(Stage) + CALC_BuildingColumnWeight(Stage, col, StageActive(col.IsActive, Stage))
+                        If col.Bot_ColIndexK < 0 OrElse StageActive(col.IsSupportedOnFooting, Stage) Then
+                            Dim ft As FootingModule.Footing = Foot(Math.Min(col.Bot_ColIndexI, Foot.GetUpperBound(0)), Math.Min(col.Bot_ColIndexJ, Foot.GetUpperBound(1)))
+                            If ft IsNot Nothing Then ft.Pressures(Math.Min(Stage, ft.Pressures.GetUpperBound(0))) += col.BottomPoints(Stage)
+                        Else
+                            Dim below As Column = Columns(col.Bot_ColIndexI, col.Bot_ColIndexJ, col.Bot_ColIndexK)
+                            If below IsNot Nothing Then below.TopPoints(Stage) += col.BottomPoints(Stage)
+                        End If
+                    Next
+                Next
+            Next
+        End Sub
+        Private Shared Function StageActive(ByRef flags() As Boolean, ByVal Stage As Integer) As Boolean
+            If flags Is Nothing OrElse flags.Length = 0 Then Return True
+            Return flags(Math.Min(Stage, flags.GetUpperBound(0)))
+        End Function
+        ' A load at (x, y, z): to the column whose top stands there (the nearest in height, within half its
+        ' length), else to the footing under that point.
+        Private Sub AddLoadAt(ByVal Stage As Integer, ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal load As Double)
+            Const tol As Double = 0.01
+            Dim best As Column = Nothing
+            Dim bestD As Double = Double.MaxValue
+            If Columns IsNot Nothing Then
+                For Each col As Column In Columns
+                    If col Is Nothing Then Continue For
+                    If Math.Abs(col.TopX - x) > tol Or Math.Abs(col.TopY - y) > tol Then Continue For
+                    Dim d As Double = Math.Abs(col.TopZ - z)
+                    If d < bestD And d <= 0.5 * Math.Abs(col.TopZ - col.BottomZ) Then
+                        bestD = d
+                        best = col
+                    End If
+                Next
+            End If
+            If best IsNot Nothing Then
+                best.TopPoints(Stage) += load
+            Else
+                AddLoadToFooting(Stage, x, y, load)
+            End If
+        End Sub
+        ' A load to the footing nearest to (x, y) in plan.
+        Private Sub AddLoadToFooting(ByVal Stage As Integer, ByVal x As Double, ByVal y As Double, ByVal load As Double)
+            If Foot Is Nothing Then Exit Sub
+            Dim best As FootingModule.Footing = Nothing
+            Dim bestD As Double = Double.MaxValue
+            For Each ft As FootingModule.Footing In Foot
+                If ft Is Nothing Then Continue For
+                Dim d As Double = (ft.CenterX - x) ^ 2 + (ft.CenterY - y) ^ 2
+                If d < bestD Then
+                    bestD = d
+                    best = ft
+                End If
+            Next
+            If best IsNot Nothing Then best.Pressures(Math.Min(Stage, best.Pressures.GetUpperBound(0))) += load
+        End Sub
+        ''' <summary>
+        ''' The building's base as one uniform surcharge over its footprint (x from X0 - Xwidth to X0, y from
+        ''' Y0 to Y0 + Ywidth, as the footings are laid out) at the base of the basement: at every stage the
+        ''' total of the footing loads over the footprint area.
+        ''' </summary>
+        Public Sub GenerateBuildingMat(ByVal IsPerm As Boolean, ByRef LS As CountryLookup.ProjectModel)
+            Dim n As Integer = 0
+            If IsActive IsNot Nothing Then n = IsActive.GetUpperBound(0)
+            Dim zBase As Double = GradeEL - BasementHeight
+            BaseArea = New UniformSurchargeTools.UniformSurcharge(0, n, X0 - Xwidth / 2, Y0 + Ywidth / 2, zBase, 0, 0, Name)
+            BaseArea.X = {X0, X0, X0 - Xwidth, X0 - Xwidth}
+            BaseArea.Y = {Y0, Y0 + Ywidth, Y0 + Ywidth, Y0}
+            BaseArea.IsPerm = IsPerm
+            Dim area As Double = Xwidth * Ywidth
+            For s As Integer = 0 To n
+                BaseArea.IsActive(s) = StageActive(IsActive, s)
+                Dim total As Double = 0
+                If Foot IsNot Nothing Then
+                    For Each ft As FootingModule.Footing In Foot
+                        If ft IsNot Nothing AndAlso ft.Pressures IsNot Nothing Then total += ft.Pressures(Math.Min(s, ft.Pressures.GetUpperBound(0)))
+                    Next
+                End If
+                If area > 0 Then BaseArea.LoadValues(s) = total / area
+            Next
+        End Sub
+
         Public Sub CALC_BuildingReliefLoad(ByRef Stage As Integer, ByRef Wall As WallAnalysis.RetainingWall, ByRef Stages As StageListHelpers.StageSettings, ByRef Borehole As BoringHelpers.Boring, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Method As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Design As SummaryTableBuilder.DesignSection, ByRef Solver As WallAnalysis.WallSolver, ByRef Log As FileUtilities.LogFile, ByRef LS As CountryLookup.ProjectModel)
             Dim BaseZ As Double
             If nBasement > 0 Then

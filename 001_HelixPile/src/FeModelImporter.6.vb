@@ -420,6 +420,7 @@ Partial Friend Class FeModelImporter
             KrWall = Rwall.ReturnKrWallConnections(Project.GeneralInfo)
         End If
 
+        Dim objConnectionMultiplier As Double
         Dim VirtualConnectionKrMainWall As Double = KrWall * objConnectionMultiplier
 
         For Each tindx As Integer In ListOfconnectingWallsST
