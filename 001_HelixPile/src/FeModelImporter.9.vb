@@ -167,6 +167,45 @@ Partial Friend Class FeModelImporter
         Next
         slab.AddPointLoad(New FEpointload3D(l.X, l.Y, slabcoordinate, Fx, Fy, Fz, Mx, My, Mz, isActive))
     End Sub
+    ''' <summary>
+    ''' The project's slabs (DesignSectionLinks) as FE shells: each slab's perimeter at its top elevation,
+    ''' its section's thickness (Height times Span, as the export takes it) and concrete, meshed with the
+    ''' model's slab refinement, then its openings and its area, line and point loads; fenodenumber
+    ''' numbers the perimeter nodes on, as for the basement walls.
+    ''' </summary>
+    Sub ImportSlabs(ByRef Nstages As Integer, ByRef fenodenumber As Integer, ByRef loadunit As SoilCodeDefaults.SoilCodeSet)
+        If Project.Slabs Is Nothing Then Exit Sub
+        For Each s As SlabHelpers.Slab In Project.DesignSectionLinks
+            If s.SL_Index < 0 OrElse s.SL_Index > Project.Slabs.GetUpperBound(0) Then Continue For
+            If s.PER_Index < 0 OrElse s.PER_Index >= Project.Perimeters.Count Then Continue For
+            Dim section As SectionModule.ConcreteSection = Project.Slabs(s.SL_Index)
+            Dim z As Double = s.GetTopElevation(Project.TopoSurfaces, Project.DesignSections, Project)
+            Dim feNodeList As New List(Of FEnode3D)
+            For Each v As DeepExLink.Vertex In ProjectExportHelpers.ModelExporter.PerimeterToVertexList(Project.Perimeters(s.PER_Index), Project)
+                fenodenumber += 1
+                feNodeList.Add(New FEnode3D(fenodenumber, v.x, v.y, z, 0))
+            Next
+            If feNodeList.Count < 3 Then Continue For
+            Dim isActive(Nstages) As Boolean
+            For st = 0 To Nstages
+                isActive(st) = s.IsActive Is Nothing OrElse s.IsActive(Math.Min(st, s.IsActive.GetUpperBound(0)))
+            Next
+            Dim h As Double = section.Height * Project.GeneralInfo.Span
+            Dim PW As WallDesign.UserPlate = WallDesign.PlateGenerator.GeneratePlateFromThicknessAndMaterial(h, Project.Concrete(section.ConcMatIndex), Project.GeneralInfo)
+            Dim slab As New FEslab3D(s.Tag, feNodeList, h, PW, Project.ModelProperties.cref_Slab, isActive, False, New Double() {1, 0, 0}, New Double() {0, 1, 0})
+            importHolesonSlab(s, slab, z)
+            For Each al In s.MyAreaLoads
+                AddFEslabAreaLoad3D(slab, al, z, fenodenumber, loadunit, Nstages, s)
+            Next
+            For Each ll In s.MyLinearLoads
+                AddFEslabLinearLoad3D(slab, ll, z, fenodenumber, loadunit, Nstages, s)
+            Next
+            For Each lg In s.MyLoadGroups
+                AddFEslabPointLoad3D(slab, lg, z, fenodenumber, loadunit, Nstages, s)
+            Next
+            Slabs.Add(slab)
+        Next
+    End Sub
     Sub ImportBasementWallConnectedToSlabs(ByRef bw As BasementWallModule.BasementWall, ByRef Nstages As Integer, ByRef fenodenumber As Integer)
         Dim fenodes As List(Of SlabReinforcement.SlabPoint) = bw.GetFEMnodes(Me.Project)
         Dim feNodeList As New List(Of FEnode3D)
