@@ -219,6 +219,29 @@ Partial Module CodeTables
             A(j).ModifyUnits(UC, False)
         Next
     End Sub
+    ' Appends the Magnum catalogue anchors, read from the manufacturer's section files in the
+    ' program's Helicals\Magnum folder (as the helical form opens a manufacturer's section), and
+    ' converts them from the catalogue's US units as ImportPeltaNia_HelicalAnchors does.
+    Public Sub Import_Magnum(ByRef A() As MOD_Helical.Helical_Anchor, ByVal ImportUnitSystem As Int32)
+        Dim folder As String = UnitConversions.ProjectFolder & "\Helicals\Magnum"
+        If Not IO.Directory.Exists(folder) Then Return
+        Dim InitialValue As Int32 = -1
+        If A IsNot Nothing Then InitialValue = A.GetUpperBound(0)
+        Dim i As Int32 = InitialValue
+        For Each fileName As String In IO.Directory.GetFiles(folder, "*.xml")
+            Dim anchor As New MOD_Helical.Helical_Anchor
+            If anchor.OpenFromXML(fileName) Then
+                i += 1
+                ReDim Preserve A(i)
+                A(i) = anchor
+            End If
+        Next
+        If ImportUnitSystem = 1 Or i = InitialValue Then Return
+        Dim UC As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(0), UnitConversions.MaterialTable(ImportUnitSystem - 1))
+        For j As Int32 = InitialValue + 1 To i
+            A(j).ModifyUnits(UC, False)
+        Next
+    End Sub
     Public Sub SetOnlyPeltania(ByRef a() As MOD_Helical.Helical_Anchor)
         Dim UnitSystem As Int32 = CountryLookup.GeneralInfo.UnitSystem
         a = Nothing
