@@ -463,7 +463,7 @@ Partial Public Class SlopeAnalysis
                         Case 0
                             ' Only steel code 0 on an unreinforced wall of type 0, 2 or 3 changes
                             ' the factor, to the ratio of the two codes' Rv values.
-                            FS_WallCapacity_Used = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Rv / SteelCodes.CodeRecords(FDC.MySteelCode).Rv
+                            FS_WallCapacity_Used = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Strength / SteelCodes.CodeRecords(FDC.MySteelCode).Strength
                             Return FS_WallCapacity_Used
                         Case Else
                             Return FS_WallCapacity_Used
@@ -484,7 +484,7 @@ Partial Public Class SlopeAnalysis
                     Case 5
 
                     Case 0
-                        Dim Rv As Double = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Rv / SteelCodes.CodeRecords(FDC.MySteelCode).Rv
+                        Dim Rv As Double = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Strength / SteelCodes.CodeRecords(FDC.MySteelCode).Strength
 
                     Case Else
                         Return FS_WallCapacity_Used
@@ -506,7 +506,7 @@ Partial Public Class SlopeAnalysis
                     Case Else
                         Return FS_WallCapacity_Used
                 End Select
-                Dim Rv As Double = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Rv / SteelCodes.CodeRecords(FDC.MySteelCode).Rv
+                Dim Rv As Double = SteelCodes.CodeRecords(BinaryResources.GetInt(0)).Strength / SteelCodes.CodeRecords(FDC.MySteelCode).Strength
 
             Case 6
             Case 7
