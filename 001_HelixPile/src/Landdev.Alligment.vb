@@ -146,7 +146,7 @@ Partial Friend Module AlignmentModule
             ' Arguments are passed in this order: vertIn2 as the end-index store, vertIN and
             ' NODEPREVIOUSTAATION as exclusion lists, nodesout as lineout. The project's first
             ' alignment is used, and the same value serves as both maxdist and mindistance.
-            getnextpoint(aa.MSettings.RoadMiddles, lastpoint, newStart, vertIn2, vertIN, NODEPREVIOUSTAATION, nodesout, Nothing, aa.Alignments(0), mustcontinue, OPENINGNEEDSFIXING, BinaryResources.GetDouble(88), BinaryResources.GetDouble(88), True)
+            getnextpoint(aa.RoadProject.Roads, lastpoint, newStart, vertIn2, vertIN, NODEPREVIOUSTAATION, nodesout, Nothing, aa.Alignments(0), mustcontinue, OPENINGNEEDSFIXING, BinaryResources.GetDouble(88), BinaryResources.GetDouble(88), True)
             Dim pointsifneedstobecreated As New List(Of Boolean)
             For I As Integer = 0 To lastpoint.Count - 1 Step 1
                 pointsifneedstobecreated.Add(CBool(True))
