@@ -63,7 +63,7 @@ Partial Module BeamDesignHelpers
                 InputVariables(k).FlexuralCapacity = 1.0#
                 InputVariables(k).ShearCapacity = 1.0#
 
-                Points(k).DES = MaterialData.Point & k
+                Points(k).DES = MaterialData.Texts.Point & k
                 Points(k).Name = Points(0).DES
                 Points(k).Section = Points(0).Name
                 InputVariables(k).Ltotal = Length
@@ -264,7 +264,7 @@ Partial Module BeamDesignHelpers
 
 
             'MyXML
-            MyStage.MyXML(j).Add_SimpleText(MaterialData.LoadsOn1m & Math.Round(MyStage.Elevation, 3) & MaterialData.Stage & j)
+            MyStage.MyXML(j).Add_SimpleText(MaterialData.LoadsOn1m & Math.Round(MyStage.Elevation, 3) & MaterialData.Texts.Stage & j)
             MyStage.MyXML(j).Add_SimpleEqual(MaterialData.SupportReaction, MaterialData.ApPreload, CStr(Math.Round(MyStage.MomentsPrimary(j), 3)), MyGeneralInput.Packaging)
             MyStage.MyXML(j).Add_SimpleEqual(MaterialData.SupportReaction, MaterialData.AsPreload, CStr(Math.Round(MyStage.Anchors(j), 3)), MyGeneralInput.Material)
 
@@ -347,7 +347,7 @@ Partial Module BeamDesignHelpers
             If XmlCheckInput IsNot Nothing Then
 
                 With XmlCheckInput
-                    .Add_FractionOneByTwo(MaterialData.Tb, MaterialData.Eq, MaterialData.Eu, MaterialData.Ea, "", MaterialData.GammaConc, "", MaterialData.Ba, MaterialData.DbSection, "", "", CStr(Math.Round(Pcap, ConcParam.Style)), MaterialData.Ec)
+                    .Add_FractionOneByTwo(MaterialData.Texts.Tb, MaterialData.Texts.Eq, MaterialData.Eu, MaterialData.Ea, "", MaterialData.GammaConc, "", MaterialData.Ba, MaterialData.DbSection, "", "", CStr(Math.Round(Pcap, ConcParam.Style)), MaterialData.Ec)
                 End With
             End If
 

@@ -2,8 +2,9 @@
 ' checks) and that no file held. They are the program's hidden strings under other names; their
 ' text is absent on purpose and nothing is decoded: under the hidden-strings stand-in
 ' (stubs/HiddenStrings) each reads as its own name (MaterialData.LoadCase reads "LoadCase").
-' Not held here, because a module member would capture the loops or the module members of the
-' same name in other files: As, Eq, mm, Point, Stage and Tb.
+' As, Eq, Point, Stage and Tb stand in the nested class Texts (MaterialData.Texts.Stage), because
+' a module member would capture the loops or the module members of the same name in other files;
+' mm is not held.
 Partial Module MaterialData
 
     Public ReadOnly Property ApPreload As String = "ApPreload"
@@ -27,5 +28,13 @@ Partial Module MaterialData
     Public ReadOnly Property Usage As String = "Usage"
     Public ReadOnly Property WalerNumber As String = "WalerNumber"
     Public ReadOnly Property fr As String = "fr"
+
+    Public NotInheritable Class Texts
+        Public Shared ReadOnly Property [As] As String = "As"
+        Public Shared ReadOnly Property Eq As String = "Eq"
+        Public Shared ReadOnly Property Point As String = "Point"
+        Public Shared ReadOnly Property Stage As String = "Stage"
+        Public Shared ReadOnly Property Tb As String = "Tb"
+    End Class
 
 End Module
