@@ -300,7 +300,7 @@ Partial Module BeamDesignHelpers
                 End If
 
 
-                MyStage.MyXML(j).Add_SimpleText(MaterialData.Combination & k & MaterialData.CapacityCheck & Math.Round(InputVariables(k).Pcap, 3) & MyGeneralInput.Material & MaterialData.Iteration & Math.Round(InputVariables(k).SlendernessRatio, 3) & MyGeneralInput.Packaging & MaterialData.Usage & Math.Round(InputVariables(k).Eccentricity, 3) & MyGeneralInput.Packaging & MaterialData.[As] & Math.Round(InputVariables(k).StressCheck, 3))
+                MyStage.MyXML(j).Add_SimpleText(MaterialData.Combination & k & MaterialData.CapacityCheck & Math.Round(InputVariables(k).Pcap, 3) & MyGeneralInput.Material & MaterialData.Iteration & Math.Round(InputVariables(k).SlendernessRatio, 3) & MyGeneralInput.Packaging & MaterialData.Usage & Math.Round(InputVariables(k).Eccentricity, 3) & MyGeneralInput.Packaging & MaterialData.Texts.[As] & Math.Round(InputVariables(k).StressCheck, 3))
             Next
 
             MyStage.StressCheck(j) = InputVariables(CriticalSection).StressCheck

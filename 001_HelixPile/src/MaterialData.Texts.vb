@@ -2,9 +2,9 @@
 ' checks) and that no file held. They are the program's hidden strings under other names; their
 ' text is absent on purpose and nothing is decoded: under the hidden-strings stand-in
 ' (stubs/HiddenStrings) each reads as its own name (MaterialData.LoadCase reads "LoadCase").
-' As, Eq, Point, Stage and Tb stand in the nested class Texts (MaterialData.Texts.Stage), because
-' a module member would capture the loops or the module members of the same name in other files;
-' mm is not held.
+' As, Eq, mm, Point, Stage and Tb stand in the nested class Texts (MaterialData.Texts.Stage),
+' because a module member would capture the loops or the module members of the same name in other
+' files.
 Partial Module MaterialData
 
     Public ReadOnly Property ApPreload As String = "ApPreload"
@@ -32,6 +32,7 @@ Partial Module MaterialData
     Public NotInheritable Class Texts
         Public Shared ReadOnly Property [As] As String = "As"
         Public Shared ReadOnly Property Eq As String = "Eq"
+        Public Shared ReadOnly Property mm As String = "mm"
         Public Shared ReadOnly Property Point As String = "Point"
         Public Shared ReadOnly Property Stage As String = "Stage"
         Public Shared ReadOnly Property Tb As String = "Tb"

@@ -648,7 +648,7 @@ Module WallAnalysis3
                                 If (Me.StressCheckM(C, LC) > Me.StressCheck(C, LC)) Then
                                     If pr_output Then
                                         With Me.MyXML(C, LC)
-                                            Call .Add_SimpleEqual("Δi", "l", CStr(Math.Round(Me.StressCheck(C, LC), 3)), MaterialData.mm)
+                                            Call .Add_SimpleEqual("Δi", "l", CStr(Math.Round(Me.StressCheck(C, LC), 3)), MaterialData.Texts.mm)
                                             Call .Add_SimpleEqual("Δi(De)", "l", CStr(Math.Round(Me.StressCheckM(C, LC), 3)), MaterialData.fr)
                                         End With
                                     End If
