@@ -98,6 +98,59 @@ Module CapacityModule
             Next
         End Sub
 
+        ''' <summary>
+        ''' Converts the wall results to new units, with the factors the 2D wall results take
+        ''' (ModifyUnits_WallResults): elevations by L, displacements by Dx, moments by Moment,
+        ''' shears by PoissonRatio (force) and pressures by SectionModulus; ratios stay. Results are
+        ''' not rounded, so DoRound is not used.
+        ''' </summary>
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
+            For Each s As SegmentResult In Me.RES
+                For Each w As WallAnalysis3.WallSection In s.RES
+                    ScaleValues(w.EL, U.L)
+                    ScaleValues(w.Displacement, U.Dx)
+                    ScaleValues(w.Moment, U.Moment)
+                    ScaleValues(w.CapacityPositive, U.Moment)
+                    ScaleValues(w.CapacityNegative, U.Moment)
+                    ScaleValues(w.ShearI, U.PoissonRatio)
+                    ScaleValues(w.ShearJ, U.PoissonRatio)
+                    ScaleValues(w.Pressure, U.SectionModulus)
+                    ScaleValues(w.MaxNegativeMomentPerLevel, U.Moment)
+                    ScaleValues(w.MaxPositiveMomentPerLevel, U.Moment)
+                    ScaleValues(w.MaxShearPerLevel, U.PoissonRatio)
+                    ScaleValues(w.MinShearPerLevel, U.PoissonRatio)
+                    ScaleValues(w.MaxShearDisplayPerLevel, U.PoissonRatio)
+                    ScaleValues(w.MinShearDisplayPerLevel, U.PoissonRatio)
+                    ScaleValues(w.MaxDisplacementPerLevel, U.Dx)
+                    ScaleValues(w.MinDisplacementPerLevel, U.Dx)
+                    ScaleValues(w.MaxPressure, U.SectionModulus)
+                    w.MaxNegativeMoment *= U.Moment
+                    w.MaxPositiveMoment *= U.Moment
+                    w.MaxShearEnvelope *= U.PoissonRatio
+                    w.MinShearEnvelope *= U.PoissonRatio
+                    w.Pmax *= U.SectionModulus
+                    w.MaxDisplacement *= U.Dx
+                    w.MinDisplacement *= U.Dx
+                Next
+            Next
+        End Sub
+
+        Private Shared Sub ScaleValues(ByRef values() As Double, ByVal factor As Double)
+            If values Is Nothing Then Exit Sub
+            For i As Integer = 0 To values.GetUpperBound(0)
+                values(i) *= factor
+            Next
+        End Sub
+
+        Private Shared Sub ScaleValues(ByRef values(,) As Double, ByVal factor As Double)
+            If values Is Nothing Then Exit Sub
+            For i As Integer = 0 To values.GetUpperBound(0)
+                For j As Integer = 0 To values.GetUpperBound(1)
+                    values(i, j) *= factor
+                Next
+            Next
+        End Sub
+
 
         Public Shared Sub SetMaxMinResults(ByRef r As Integer, ByRef proj As ProjectInfoHelper.ProjectInfo2, ByRef fromRES As List(Of WallResult))
 
