@@ -590,8 +590,8 @@ Partial Public Class FRM_Main
                                         Case 4
 
                                             Dim isShell As Boolean
-                                            Dim TempFrm As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.f_BottomCoating,
-                                                                                         CountryLookup.Project3D.DesignSections(Path(1)).CurrentStage, isShell, Path(1), CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.g_FootingSupport)
+                                            Dim TempFrm As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).Piles(Path(4)).Element.MyPile,
+                                                                                         CountryLookup.Project3D.DesignSections(Path(1)).CurrentStage, isShell, Path(1), CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).Piles(Path(4)).Element.MyRes)
 
                                             If TempFrm.GetValues Then
                                                 Try
