@@ -138,6 +138,23 @@ Partial Module CptAnalysis
             End If
             Return ShearLine
         End Function
+        ' Zones 8 and 9 of the chart (very stiff sand to clayey sand, and very stiff fine-grained
+        ' soil; overconsolidated or cemented): above the boundary line of Robertson (2009),
+        ' Q = 1 / (0.005 (Fr - 1) - 0.0003 (Fr - 1)^2 - 0.002), zone 8 for friction ratios of 1.5
+        ' to 4.5 %, zone 9 from 4.5 % up.
+        Public Function BelongsToClass8Soil(ByRef qt_MPa As Double, ByRef Fr_percent As Double) As Boolean
+            If Fr_percent <= 1.5 OrElse Fr_percent >= 4.5 Then Return False
+            Return qt_MPa > VeryStiffSoilBoundary(Fr_percent)
+        End Function
+        Public Function BelongsToClass9Soil(ByRef qt_MPa As Double, ByRef Fr_percent As Double) As Boolean
+            If Fr_percent < 4.5 Then Return False
+            Return qt_MPa > VeryStiffSoilBoundary(Fr_percent)
+        End Function
+        Private Function VeryStiffSoilBoundary(ByVal Fr_percent As Double) As Double
+            Dim d As Double = 0.005 * (Fr_percent - 1.0) - 0.0003 * (Fr_percent - 1.0) ^ 2 - 0.002
+            If d <= 0 Then Return Double.MaxValue
+            Return 1.0 / d
+        End Function
         Public Function ReturnGeneralSoilType(ByRef sbt As Integer) As Integer
             Dim res As Integer = 0
             Select Case sbt

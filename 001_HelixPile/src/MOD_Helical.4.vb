@@ -568,5 +568,10 @@ L0:
     Public Enum SectionTypes
         None = Helical_Anchor.SectionType_PIPE
     End Enum
+    ' Helical_Pile.GeneralType under the name the installation torque sweep gives it: 1, the type the
+    ' PileAnalyzer twin of that sweep sets on its copy of the pile.
+    Public Enum HelicalPileType As Integer
+        Micropile_CasingInTension = 1
+    End Enum
 
 End Module

@@ -260,6 +260,12 @@ Partial Module SettlementFitting
         Private Function GetMutationFactor(rnd As Random, mutationpower As Double) As Double
             Return GetDouble(9) + (GetDouble(11) * rnd.NextDouble - GetDouble(9)) * mutationpower
         End Function
+        ' The scaling that Mutate draws a parameter's change from: the mutation factor at that power
+        ' (the twin fitter's adaptive factor: the variance flag does not change the draw).
+        Private Delegate Function MutationScaler(Of TRandom, TPower, TFlag, TResult)(rnd As TRandom, mutationpower As TPower, reduceVariance As TFlag) As TResult
+        Private Function GetMutationChange(rnd As Random, mutationpower As Double, reduceVariance As Boolean) As Double
+            Return GetMutationFactor(rnd, mutationpower)
+        End Function
         ''' <summary>
         ''' Generates a random number with a Gaussian distribution.
         ''' </summary>
