@@ -7,14 +7,14 @@ Partial Module PileAnalysisModule2
         ''' soil node; beam elements between consecutive pile nodes on the section of their segment
         ''' (Lid); at every node a lateral p-y element and an axial t-z element (the point's
         ''' AxialSpring in compression and AxialSpringTension in tension); a bearing element at the toe
-        ''' (TipPlate) and, unless the helices act as one cylinder (UseCylinderModeB), one at the node
-        ''' nearest each helix; the stress-point soils for the p-y materials; and the pile's point and
+        ''' (TipPlate) and, when the helices bear one by one (helicalToe, as the slab model's callers set
+        ''' it: True unless the cylinder capacity governs), one at the node nearest each helix; the stress-point soils for the p-y materials; and the pile's point and
         ''' distributed loads on its nodes and elements. Ids follow nodeid and elemid, which are
         ''' advanced past this pile; material ids follow the layout ModelTclPilegroup reserves after
         ''' matid (two p-y materials per node, then one t-z material per node, then the bearing
         ''' elements), and section ids follow sectionid; both are advanced by ModelTclPilegroup.
         ''' </summary>
-        Public Sub ParseMeshPilegroup(ByRef nodeid As Integer, ByRef matid As Integer, ByRef elemid As Integer, ByRef sectionid As Integer, ByRef Mesh As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As MOD_Helical.HelicPlateResults, ByRef Plates() As MOD_Helical.HelicPlateResults, ByRef UseCylinderModeB As Boolean)
+        Public Sub ParseMeshPilegroup(ByRef nodeid As Integer, ByRef matid As Integer, ByRef elemid As Integer, ByRef sectionid As Integer, ByRef Mesh As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As MOD_Helical.HelicPlateResults, ByRef Plates() As MOD_Helical.HelicPlateResults, ByRef helicalToe As Boolean)
             clearMesh()
             SoilElements.Clear()
             BeamElements.Clear()
@@ -77,7 +77,7 @@ Partial Module PileAnalysisModule2
 
             ' bearing at the toe and, when the helices bear one by one, at each helix
             AddBearingElement(TipPlate, n, ist, nodeid, matid, elemid, n)
-            If Not UseCylinderModeB AndAlso Plates IsNot Nothing Then
+            If helicalToe AndAlso Plates IsNot Nothing Then
                 For Each plate As MOD_Helical.HelicPlateResults In Plates
                     If plate Is Nothing Then Continue For
                     AddBearingElement(plate, NearestPileNode(plate.X, plate.Y, plate.Z), ist, nodeid, matid, elemid, n)
@@ -149,6 +149,76 @@ Partial Module PileAnalysisModule2
             Next
             Return best
         End Function
+
+        ''' <summary>
+        ''' Hands this pile's soil springs (from ParseMeshPilegroup) to the DeepFEM model: at every pile node
+        ''' below the ground, a fixed six-way spring on the pile segment through the node, whose two lateral
+        ''' materials are the node's p-y curves (its stress-point soil, else the soil layer at its depth, over
+        ''' the node's width and tributary length) and whose axial material is its t-z curve; each curve
+        ''' becomes a multilinear elastic material of the model, and the rotations take material 1 (the
+        ''' model's unit elastic material). Node coordinates are rounded to digits, as the segments are;
+        ''' a node within tolerance of a segment's line counts as on it.
+        ''' </summary>
+        Public Sub recordUniaxialMatsDeepFEM(ByRef model As FeModelImporter, ByRef pile3D As FEpile3D, ByRef pile As MOD_Helical.Helical_Pile, ByVal digits As Integer, ByVal tolerance As Double)
+            Dim nextMat As Integer = 1
+            For Each m As FEuniaxialmaterial In model.UniaxialMaterials
+                nextMat = Math.Max(nextMat, m.MatID + 1)
+            Next
+            For i As Integer = 0 To Nodes.Count - 1
+                If Nodes(i).z > GroundLevel Then Continue For
+                Dim x As Double = Math.Round(Nodes(i).x, digits), y As Double = Math.Round(Nodes(i).y, digits), z As Double = Math.Round(Nodes(i).z, digits)
+                Dim segment As FEgenericBeam3D = Nothing
+                For Each seg As FEgenericBeam3D In pile3D.pileSegments
+                    Dim along As Double = Math.Sqrt((x - seg.xs) ^ 2 + (y - seg.ys) ^ 2 + (z - seg.zs) ^ 2) + Math.Sqrt((x - seg.xf) ^ 2 + (y - seg.yf) ^ 2 + (z - seg.zf) ^ 2)
+                    Dim length As Double = Math.Sqrt((seg.xf - seg.xs) ^ 2 + (seg.yf - seg.ys) ^ 2 + (seg.zf - seg.zs) ^ 2)
+                    If along - length <= Math.Max(tolerance, 10 ^ -digits) Then
+                        segment = seg
+                        Exit For
+                    End If
+                Next
+                If segment Is Nothing Then Continue For
+
+                Dim soil As Layer = Nothing
+                If i < NodeLayers.Count Then soil = NodeLayers(i)
+                If soil Is Nothing Then
+                    For Each l As Layer In _layers
+                        If l.StartDepth >= Nodes(i).z And Nodes(i).z > l.EndDepth Then
+                            soil = l
+                            Exit For
+                        End If
+                    Next
+                End If
+
+                Dim mats() As Integer = {1, 1, 1, 1, 1, 1}
+                If soil IsNot Nothing Then
+                    Dim widths() As Double = {Nodes(i).DeflectionX, Nodes(i).DeflectionY}
+                    For d As Integer = 0 To 1
+                        Dim pFem() As Object = Nothing, uFem() As Object = Nothing
+                        soil.MaterialRecorderDeepFEM(pFem, uFem, nextMat, Nodes(i).z, widths(d), Nodes(i).ProjectionLength, theta)
+                        If pFem Is Nothing OrElse uFem Is Nothing Then Continue For
+                        Dim stress(pFem.GetUpperBound(0)) As Double, strain(uFem.GetUpperBound(0)) As Double
+                        For k As Integer = 0 To stress.GetUpperBound(0)
+                            stress(k) = CDbl(pFem(k))
+                        Next
+                        For k As Integer = 0 To strain.GetUpperBound(0)
+                            strain(k) = CDbl(uFem(k))
+                        Next
+                        model.UniaxialMaterials.Add(New FEUniaxialMultiLinearElastic(nextMat, strain, stress))
+                        mats(d) = nextMat
+                        nextMat += 1
+                    Next
+                End If
+                If i < SoilElements.Count AndAlso SoilElements(i).Profile.P IsNot Nothing AndAlso SoilElements(i).Counterpart.P IsNot Nothing Then
+                    Dim force() As Double = Nothing, disp() As Double = Nothing
+                    If SoilElements(i).recordUniaxialMaterialsDeepFEM(force, disp) Then
+                        model.UniaxialMaterials.Add(New FEUniaxialMultiLinearElastic(nextMat, disp, force))
+                        mats(2) = nextMat
+                        nextMat += 1
+                    End If
+                End If
+                segment.addBeamToFixedSpringConnection(x, y, z, pile3D.isActive, mats)
+            Next
+        End Sub
 
     End Class
 End Module
