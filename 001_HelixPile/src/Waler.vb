@@ -51,6 +51,15 @@ Partial Module WalerAnalysis
         ''' </summary>
         Private Const XZ As Double = 1.0
         ''' <summary>
+        ''' The steel beam check's resistance factor before the Beta reduction: the hidden number that
+        ''' OptimizeWaler's twin check reads for it (BinaryResources.GetDouble(198)).
+        ''' </summary>
+        Private Shared ReadOnly Property DoF As Double
+            Get
+                Return BinaryResources.GetDouble(198)
+            End Get
+        End Property
+        ''' <summary>
         ''' Zero: the lower bound of a position along the waler and of a capacity that can be divided by.
         ''' </summary>
         Private Const XW As Double = 0.0

@@ -6,6 +6,17 @@ Imports MathNet.Numerics
 
 Partial Module WalerAnalysis
 
+    ' The label texts the waler tables and section names read from gg.lb, which no file held. They
+    ' are the program's texts under other names; their text is absent on purpose and nothing is
+    ' decoded: each reads as its own name (as MaterialData.Texts does).
+    Private Class gg
+        Public Class lb
+            Public Shared ReadOnly Property symbol_Name As String = "symbol_Name"
+            Public Shared ReadOnly Property incrWale As String = "incrWale"
+            Public Shared ReadOnly Property incrWaleElevation As String = "incrWaleElevation"
+        End Class
+    End Class
+
     Partial Public Class Waler
 
         Public Z As Double
