@@ -382,6 +382,30 @@ Partial Module AnchorModule2
             Return out
         End Function
 
+        ''' <summary>
+        ''' The anchors of a wall segment's tributary strip in a stage (as the walers and slabs of the
+        ''' segment are found): active in the stage, of the given start connection kind (and wall item
+        ''' tag, unless Tag is empty), with the head projecting between End1 and End2 in plan and lying
+        ''' within the strip's width of that line. Their head elevations go to zCol (once each with
+        ''' CheckIsUnique).
+        ''' </summary>
+        Public Shared Function ReturnListMatchingOnWallSegment(ByRef Anchors As List(Of Anchor), ByVal ConnectionKind As Integer, ByVal Tag As String, ByRef Stage As Integer, ByRef Segment As WallModel.WallSegment, ByRef End1 As NodeTools.Node, ByRef End2 As NodeTools.Node, ByRef Project As CountryLookup.ProjectModel, ByVal CheckIsUnique As Boolean, ByRef zCol As List(Of Double)) As List(Of Anchor)
+            Dim OUT As New List(Of Anchor)
+            If Anchors Is Nothing Then Return OUT
+            Dim width As Double = GeometryHelpers.Node_DistancePlan(End1, End2)
+            For Each a As Anchor In Anchors
+                If Not a.IsActive(Math.Min(Stage, a.IsActive.GetUpperBound(0))) Then Continue For
+                If a.StartConnectionKind <> ConnectionKind Then Continue For
+                If Tag <> "" AndAlso a.AttachToWallItemTag <> Tag Then Continue For
+                Dim proj As New NodeTools.Node(False)
+                If Not GeometryHelpers.FindProjectionPointToLineSegment(End1, End2, a.X_START, proj) Then Continue For
+                If GeometryHelpers.Node_DistancePlan(a.X_START, proj) > width Then Continue For
+                OUT.Add(a)
+                If zCol IsNot Nothing AndAlso Not (CheckIsUnique AndAlso zCol.Contains(a.X_START.Z)) Then zCol.Add(a.X_START.Z)
+            Next
+            Return OUT
+        End Function
+
         Public Shared Function ReturnFromTag(ByRef T As List(Of Anchor), ByRef Tag As String) As Anchor
             Dim i As Integer = ReturnIndexFromTag(T, Tag)
             If i < 0 Then Return Nothing

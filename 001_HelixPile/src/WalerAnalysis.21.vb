@@ -430,6 +430,15 @@ StartAnchors:
                 Next
             End With
         End Sub
+        ' After a stage's checks only the reports of its governing points (moment and shear, as
+        ' SetMaximumStressChecks marks them) are kept; the other points' reports are cleared, so the
+        ' results the project saves hold the governing checks.
+        Private Sub ClearXMLresults(ByRef R As WalerBeamStageResults)
+            If R.MyXML Is Nothing Then Exit Sub
+            For k As Integer = 0 To R.MyXML.GetUpperBound(0)
+                If k <> R.iSTRmaxM AndAlso k <> R.iSTRmaxV Then R.MyXML(k) = New FormulaFormatting.FractionBuilder
+            Next
+        End Sub
         Private Sub SetMaximumStressChecks()
             Results.StressCheckMax = 0 : Results.StressCheckMaxM = 0 : Results.StressCheckMaxV = 0
             If Results.RES Is Nothing Then Exit Sub
