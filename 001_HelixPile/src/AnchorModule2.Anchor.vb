@@ -207,6 +207,28 @@ Partial Module AnchorModule2
             Next
         End Sub
 
+        ''' <summary>
+        ''' The axial force of an anchor on a bracing line in a stage: the line's horizontal load
+        ''' (BracingLine.IntegrateLoad) over the anchor's tributary part of the line, from half-way to
+        ''' the previous braced position (or the line's start) to half-way to the next (or the line's
+        ''' end), resolved along the anchor's inclination.
+        ''' </summary>
+        Public Function AnchorsLoadOnBracingLine(ByRef Stage As Integer, ByRef Anchors As List(Of Anchor), ByRef BracingLine As BracingModel.BracingLine, ByRef Nodes As List(Of NodeTools.Node), ByRef WallPerimeters As List(Of WallModel.WallPerimeter), ByRef Walers As List(Of WalerAnalysis.Waler), ByRef Struts As List(Of StrutHelpers.Strut), ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef Project As CountryLookup.ProjectModel) As Double
+            If BracingLine Is Nothing OrElse BracingLine.Nodes.Count = 0 Then Return 0
+            Dim x As Double = X_START.X
+            Dim lineStart As Double = BracingLine.Nodes(0).X
+            Dim lineEnd As Double = BracingLine.Nodes(BracingLine.Nodes.Count - 1).X
+            Dim prevPos, nextPos As Double
+            ShoringSupportModule.WalerSupportCalculations.BracedLinePositioning.BraceLineFindPreviousBracedPositionOnLine(Stage, BracingLine.Tag, x, Walers, Anchors, Struts, prevPos, lineStart, True)
+            ShoringSupportModule.WalerSupportCalculations.BracedLinePositioning.BraceLineFindNextBracedPositionOnLine(Stage, BracingLine.Tag, lineEnd, x, Walers, Anchors, Struts, nextPos, True)
+            Dim xl As Double = If(prevPos < x, 0.5 * (prevPos + x), lineStart)
+            Dim xr As Double = If(nextPos > x, 0.5 * (x + nextPos), lineEnd)
+            Dim H As Double = BracingLine.IntegrateLoad(DesignSections, Stage, xl, xr)
+            Dim c As Double = Math.Cos(angleZ * Math.PI / 180)
+            If Math.Abs(c) < 0.000001 Then Return H
+            Return H / c
+        End Function
+
         ''' <summary>The axial force of each stage is the larger of the forces at the two ends.</summary>
         Public Sub Pass_Fx_AndMaxMinVals(Optional setalsominmax As Boolean = False)
             For i As Integer = 0 To Me.IsActive.GetUpperBound(0)
