@@ -614,3 +614,139 @@ StartAnchors:
     End Class
 
 End Module
+
+Partial Module WalerAnalysis
+    Partial Public Class Waler
+
+        ''' <summary>
+        ''' Unbraced lengths of the waler at each result point (Results.SpanLength, the station along
+        ''' the waler) in a stage. The waler is braced where the struts, anchors and extended walers of
+        ''' the stage meet it (their stations in XBAS, with NSTR, SEQUENZA and ELSTR as
+        ''' PositionAllAStrutAnchorWalerExtendedArrays fills them); ORDER lists them by station and
+        ''' BraceCount counts them. A point's unbraced length runs between the braces (or waler ends)
+        ''' on either side of it; with FullLength the whole waler length is taken. The braces hold the
+        ''' waler in both axes, so Lb, Lx and Ly are the same length; no load is applied across the
+        ''' weak axis in the plan analysis, so its moment is 0.
+        ''' </summary>
+        Public Sub GenerateUnbracedLengthsAndIndexes(ByRef XBAS() As Double, ByRef NSTR() As Integer, ByRef SEQUENZA() As Integer, ByRef ELSTR() As Integer, ByRef ORDER() As Integer,
+                                                     ByRef BraceCount As Integer, ByRef DesignStage As Integer, ByRef WalerIndex As Integer,
+                                                     ByRef Lb() As Double, ByRef Lx() As Double, ByRef Project As CountryLookup.ProjectModel, ByVal FullLength As Boolean,
+                                                     ByRef Ly() As Double, ByRef MinorMoment() As Double)
+            XBAS = Nothing : NSTR = Nothing : SEQUENZA = Nothing : ELSTR = Nothing
+            Dim L As Double = ReturnLength(Project.Nodes, Project.Connectors, Project.WallPerimeters, Project.Walers, True)
+            PositionAllAStrutAnchorWalerExtendedArrays(Project, DesignStage, XBAS, NSTR, SEQUENZA, WalerIndex, ELSTR, Project.Nodes, Project.Connectors, Project.WallPerimeters, Project.Walers, True, L)
+
+            BraceCount = If(XBAS Is Nothing, 0, XBAS.Length)
+            ReDim ORDER(BraceCount - 1)
+            For i As Integer = 0 To BraceCount - 1
+                ORDER(i) = i
+            Next
+            If BraceCount > 1 Then
+                Dim keys() As Double = CType(XBAS.Clone(), Double())
+                Array.Sort(keys, ORDER)
+            End If
+
+            Dim n As Integer = -1
+            If Results.SpanLength IsNot Nothing Then n = Results.SpanLength.GetUpperBound(0)
+            If n >= 0 Then L = Math.Max(L, Results.SpanLength(n))
+            ReDim Lb(n), Lx(n), Ly(n), MinorMoment(n)
+            For k As Integer = 0 To n
+                Dim x As Double = Results.SpanLength(k)
+                Dim before As Double = 0
+                Dim after As Double = L
+                If Not FullLength Then
+                    For j As Integer = 0 To BraceCount - 1
+                        Dim p As Double = XBAS(j)
+                        If p <= x AndAlso p > before Then before = p
+                        If p >= x AndAlso p < after Then after = p
+                    Next
+                    ' a point at a brace takes the longer of the two spans beside it
+                    If after - before < 0.000001 Then
+                        Dim prevB As Double = 0, nextB As Double = L
+                        For j As Integer = 0 To BraceCount - 1
+                            If XBAS(j) < x AndAlso XBAS(j) > prevB Then prevB = XBAS(j)
+                            If XBAS(j) > x AndAlso XBAS(j) < nextB Then nextB = XBAS(j)
+                        Next
+                        before = x - Math.Max(x - prevB, nextB - x)
+                        after = x
+                    End If
+                End If
+                Lb(k) = after - before
+                Lx(k) = Lb(k)
+                Ly(k) = Lb(k)
+                MinorMoment(k) = 0
+            Next
+        End Sub
+    End Class
+End Module
+
+Partial Module WalerAnalysis
+    Partial Public Class Waler
+
+        ''' <summary>
+        ''' Capacity checks of a timber waler at each result point of stage MywalerIndex, as the steel
+        ''' waler's PerformCapacityChecks does them: the unbraced lengths at the point, the moment and
+        ''' axial force (times the structural factor of safety) checked by the timber post analysis
+        ''' of the design section's timber code (as the timber struts are checked).
+        ''' </summary>
+        Public Sub PerformCapacityChecksTimber(ByRef waleind As Integer, ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef timber As TimberSectionLibrary.TimberSection, ByRef MywalerIndex As Integer, ByRef Project As CountryLookup.ProjectModel, ByVal FullBeamView As Boolean)
+            Dim LB() As Double, Lb2() As Integer, LbJ() As Integer, LbNum() As Integer, LbMin() As Integer
+            Dim UnbracedIndex As Integer = -1
+            Dim UNBrace() As Double, SLength() As Double, YBrace() As Double, XBrace() As Double
+            GenerateUnbracedLengthsAndIndexes(LB, Lb2, LbJ, LbNum, LbMin, UnbracedIndex, MywalerIndex, waleind, UNBrace, SLength, Project, FullBeamView, YBrace, XBrace)
+
+            Dim FS As Double = GetFS_Structural(MywalerIndex, GeneralInfo)
+            Dim code As TimberDesignModule.TimberDesignCode = TimberDesignModule.TimberDesignCodes(GeneralInfo.ConcCodeUlt)
+            If code.IsService Then FS = XZ
+            Dim calculator As New TimberDesignModule.DesignCalculator
+            With Results.RES(MywalerIndex)
+                For k As Integer = 0 To Results.CoordX.GetUpperBound(0)
+                    Dim check As New SteelBeamXml.BeamCheckData
+                    check.Kx = XZ : check.Ky = XZ
+                    check.FlexuralCapacity = XZ : check.ShearCapacity = XZ : check.Eccentricity = XZ
+                    check.Lb = UNBrace(k) : check.Lx = SLength(k) : check.Ly = YBrace(k)
+                    .Lux(k) = check.Lx : .Luy(k) = check.Ly : .Lub(k) = check.Lb : .FS(k) = FS
+                    .MyXML(k).Add_SimpleText("Waler: " & Name)
+                    Dim load As BeamLoadFunctions.BeamLoad
+                    load.MomentX = Math.Max(Math.Abs(.MI(k)), Math.Abs(.MJ(k))) * FS
+                    load.AxialForce = Math.Max(Math.Abs(.PI(k)), Math.Abs(.PJ(k))) * FS
+                    load.ShearX = Math.Max(Math.Abs(.VI(k)), Math.Abs(.VJ(k))) * FS
+                    load.MomentY = XBrace(k)
+                    calculator.AnalyzePost(timber, load, check, GeneralInfo.ProjectInfo, Project.StructuralMaterials(timber.TimbMatIndex), code, False, False, .MyXML(k))
+                    .StressCheck(k) = check.StressCheck
+                    .StressCheckM(k) = check.StressCheck
+                    .StressCheckV(k) = check.StressCheckV
+                Next
+            End With
+        End Sub
+
+        ''' <summary>
+        ''' Capacity checks of a concrete waler (its slab section SL, with the section's concrete and
+        ''' rebar) at each result point of stage smi: the rectangular section's moment capacity under
+        ''' the point's axial force and the slab shear capacity, against the demand times FS.
+        ''' </summary>
+        Public Sub PerformCapacityCheckConcrete(ByRef smi As Integer, ByRef msec As WaleSectionModule.WaleSection, ByRef Concretes() As MaterialRoutines.Material, ByRef Rebars() As MaterialRoutines.Material, ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef Code As ConcreteCodeDefaults.ConcreteCode, ByRef FS As Double)
+            If msec.SL Is Nothing Then Exit Sub
+            msec.SL.ConcreteDesignStrength = Concretes(msec.ConcMatIndex).Fc
+            msec.SL.DesignSteelYield = Rebars(msec.RebarMatIndex).Fb
+            Dim units As Integer = GeneralInfo.ProjectInfo.UnitSystem
+            With Results.RES(smi)
+                For k As Integer = 0 To Results.CoordX.GetUpperBound(0)
+                    Dim M As Double = If(Math.Abs(.MI(k)) >= Math.Abs(.MJ(k)), .MI(k), .MJ(k))
+                    Dim P As Double = Math.Max(Math.Abs(.PI(k)), Math.Abs(.PJ(k)))
+                    Dim V As Double = Math.Max(Math.Abs(.VI(k)), Math.Abs(.VJ(k)))
+                    Dim Mcap As Double = SlabDesign.Mu_RectConc(msec.SL, P * FS, M >= 0, units, Code.AllowBending)
+                    Dim Mu As Double = Math.Abs(M) * FS
+                    Dim Vcap As Double = SlabDesign.Vconc_Cap_Slab(msec.SL, Mu, GeneralInfo.ProjectInfo)
+                    .FS(k) = FS
+                    .McapL(k) = Mcap / FS : .McapR(k) = Mcap / FS
+                    .VcapL(k) = Vcap / FS : .VcapR(k) = Vcap / FS
+                    .StressCheckM(k) = If(Mcap > XW, Mu / Mcap, XW)
+                    .StressCheckV(k) = If(Vcap > XW, V * FS / Vcap, XW)
+                    .StressCheck(k) = Math.Max(.StressCheckM(k), .StressCheckV(k))
+                    .MyXML(k).Add_SimpleText("Waler: " & Name & "  Mu = " & Math.Round(Mu, 2) & "  Mcap = " & Math.Round(Mcap, 2) & "  Vcap = " & Math.Round(Vcap, 2))
+                Next
+            End With
+        End Sub
+    End Class
+End Module
