@@ -195,6 +195,8 @@ Partial Module BeamDesignHelpers
         Public StressCheck() As Double
         Public StressCheckM() As Double
         Public StressCheckV() As Double
+        ' The beam's check result that the section status check reads (SummaryTableBuilder), typed from its read.
+        Public y As Double
         Public Bending As Double
         Public MaxStressMoment As Double
         Public AxialForce2 As Double
