@@ -1,7 +1,9 @@
 ''' <summary>
-''' The excavation quantities and costs of a tunnel station (TunnelCostLibrary.AddExcavationVolumes).
+''' The cost statics of the program; here the excavation quantities and costs of a tunnel station
+''' (TunnelCostLibrary.AddExcavationVolumes). Partial: the plan drawing reads its current costs from the
+''' same class (CostStatics.Current).
 ''' </summary>
-Module CostStatics
+Partial Public Class CostStatics
 
     Public Class CostCalculator
 
@@ -40,4 +42,4 @@ Module CostStatics
 
     End Class
 
-End Module
+End Class
