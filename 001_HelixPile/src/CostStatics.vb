@@ -3,9 +3,9 @@
 ''' (TunnelCostLibrary.AddExcavationVolumes). Partial: the plan drawing reads its current costs from the
 ''' same class (CostStatics.Current).
 ''' </summary>
-Partial Public Class CostStatics
+Partial Class CostStatics
 
-    Public Class CostCalculator
+    Friend Class CostCalculator
 
         ''' <summary>
         ''' The thickness of rock that an excavation from topEL down to bottomEL passes through in the
