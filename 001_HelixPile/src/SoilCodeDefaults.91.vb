@@ -28,11 +28,12 @@ Partial Module SoilCodeDefaults
         CALTRANS_2012_MODIFIED = 0
     End Enum
 
-    ' The AREMA ASD load cases 1 to 15 that Set_AREMA_2020_Combs_ASD loops over and hands to
-    ' SetAREMAcombonSet; no file gives their numbers: numbered from 0 in the order of their names.
+    ' The first and last AREMA ASD load cases that Set_AREMA_2020_Combs_ASD loops over and hands to
+    ' SetAREMAcombonSet (whose SetAREMALRFDLOADS fills a case by its SoilCodeCase.enView code): the
+    ' AREMA ASD codes there run from Group I normal to the last construction case.
     Private Enum PublicDefaultValues
-        LoadCase_1_And_40Per_IMP_Or_Braking = 0
-        LoadCase_15 = 14
+        LoadCase_1_And_40Per_IMP_Or_Braking = SoilCodeCase.enView.AREMA_2024_ASD_GroupI_Normal
+        LoadCase_15 = SoilCodeCase.enView.AREMA_2024_ASD_Construction_Other
     End Enum
 
 End Module
