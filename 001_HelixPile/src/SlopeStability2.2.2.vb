@@ -158,6 +158,8 @@ Partial Module SlopeStability2
         Public X, Y As Double
         Public Weight, Offset As Double
         Public IsFixed, IsSelected As Boolean
+        Public IsCreepInProgress As Boolean
+        Public FS_TOTAL As Double
     End Structure
 
     Public Structure SlopeSurfaceData
