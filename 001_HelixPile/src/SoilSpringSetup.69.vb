@@ -615,6 +615,18 @@ Partial Module SoilSpringSetup
 #End Region
 
 
+    ''' <summary>SoilData2.SoilType of a spring whose soil an undrained analysis concerns: the clay (1), as
+    ''' the spring routines number the soil types (0 sand, 1 clay)</summary>
+    Private Enum SoilTypes
+        Soil_Spring = 1
+    End Enum
+    ''' <summary>Support.Type codes as the support form lists them (0 tieback, 2 raker, the angled support);
+    ''' the unloading support has no code there: numbered on after the form's last (6), a guess</summary>
+    Private Enum SectionType
+        Tieback = 0
+        Angel = 2
+        Unloading = 7
+    End Enum
     ''' <summary>Stage.UndrainedAnalysis: 0 drained, 3 undrained total stress (as the stage checks read it)</summary>
     Private Enum UndrainedMethod
         UndrainedEffectiveStress = 1

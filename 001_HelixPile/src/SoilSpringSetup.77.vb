@@ -1,4 +1,11 @@
 Partial Module SoilSpringSetup
+    ' Support.Type of a strut from one wall face to another (WallIndexEnd beyond WallIndex): the strut (1)
+    ' and the horizontal strut (2) of the support list (RedesignHelpers' SupportEnum), taken for the single
+    ' and the back-to-back walls in this order (a guess).
+    Private Enum HorizontoalWallType
+        eSingle = 1
+        eBackToBack = 2
+    End Enum
 
     Public Sub Anch_Conventional(iStage As Integer, ByRef Model As WallAnalysis.WallSolver, ByRef Face As SoilReinforcement.Support, ByRef Wall As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef BoringData As BoringHelpers.Boring, ByVal WallStartProgress As Integer, EndProgress As Integer, ByRef TotalFEM_Completed As Integer, TotalFEM_Needed As Integer, ByRef Anch As SummaryTableBuilder.DesignSection, ByRef SelSoilCodes As SoilCodeDefaults.SoilCodeSet, ByRef iCase As Integer, ByRef InsertedSupport As Boolean, ByRef FS As Double, ByRef SoilCode As String, ByRef ProjectCode As String, ByRef CreateReport As Boolean, ByRef Report As FormulaFormatting.FractionBuilder, MultiStageTotalSlope_DY1 As Double, ByRef TWS As WallAnalysis.RetainingWall, ByRef Project As CountryLookup.ProjectModel)
 
