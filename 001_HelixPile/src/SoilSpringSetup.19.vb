@@ -1,6 +1,9 @@
 Imports System.Math
 
 Partial Module SoilSpringSetup
+    ' The divisor that turns the wall adhesion (adhesionPerSu) into a ratio of the cohesion, as its other
+    ' readers take it (SoilSpringSetup.4: adhesionPerSu / the same number).
+    Private ReadOnly ONE_THIRD_RAD As Double = BinaryResources.GetDouble(88)
     Sub Resist_ReCALC_WallFriction_SoilSpring(ByRef Node As SoilMath.SoilData2, ByRef SI_p As Integer, ByRef WallSoil As StageListHelpers.StageSettings, ByRef Wall As WallAnalysis.WallSolver, ByRef PrevInc_WallSoil As Integer, ByRef PrevSect_WallSoil As Integer, ByRef PrevSect_Nd_PrevSoil As String, ByRef PrevSect_ExcessData_PrevSoil As String, ByRef FS As Double, ByRef ULS_FS_Resist As Double, ByRef FileOpen As Boolean, ByRef WorkSheet As FormulaFormatting.FractionBuilder, ByRef NodeVarName As String, ByRef vOfEdge_Node As Double, ByRef Inc_Node As Integer, ByRef WallSoil_SoilMechVars As WallAnalysis.RetainingWall, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef PrintReport As ProjectInfoHelper.ProjectInfo2)
 
         Dim Phi As Double = Node.VoidRatio(SI_p)
