@@ -64,6 +64,73 @@ Partial Friend Module BasalFootingCalculator
     End Sub
 
 
+    ''' <summary>
+    ''' Settlement behind the wall by the diaphragm method: the settlement trough holds the volume
+    ''' of the wall's lateral deflection in the stage (DisplacementDx over RES.EL), spread as a
+    ''' triangle from the wall to twice the excavation depth on the retained side (the higher
+    ''' ground). The trough points go to WallPoints (X, ground Y) and the settlements, downward
+    ''' negative, to WallXValues, as Combine_SETTLEMENTS and the 3D settlement segments read them.
+    ''' </summary>
+    Public Sub STORER_SETTLEMENTS(ByVal istage As Integer, ByRef myWall As WallAnalysis.WallSolver, ByRef Stage As StageListHelpers.StageSettings, ByRef Supports As List(Of SoilReinforcement.Support),
+                                  ByRef myBoring As BoringHelpers.Boring, ByVal iExc As Integer, ByRef iWall As Integer,
+                                  ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SoilParam As SoilCodeDefaults.SoilCodeSet, ByRef X_Matrix As SummaryTableBuilder.DesignSection,
+                                  ByRef CalculatedExcavation As Boolean, ByRef HydrostaticLevel As String, ByRef SoilLog As String, ByRef CalculatingIntegration As Boolean,
+                                  ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef IntegrationPoint As WallAnalysis.RetainingWall, ByRef WaterIndex As Integer, ByRef enGraphing As CountryLookup.ProjectModel)
+        Stage.SettMethodCalculated = False
+        If myWall Is Nothing OrElse myWall.DisplacementDx Is Nothing OrElse myWall.RES.EL Is Nothing Then Exit Sub
+        Dim z As Integer = Stage.LeftSurface.GetUpperBound(0)
+        Dim leftY As Double = Stage.LeftSurface(z).Y
+        Dim rightY As Double = Stage.RightSurface(0).Y
+        Dim bottom As Double = Math.Min(leftY, rightY)
+        Dim H As Double = Stage.WallTopActive - bottom
+        If H <= 0 Then Exit Sub
+        ' Deflection volume between the wall top and its toe (trapezoids over the nodes).
+        Dim n As Integer = Math.Min(myWall.RES.EL.GetUpperBound(0), myWall.DisplacementDx.GetUpperBound(0))
+        If istage > myWall.DisplacementDx.GetUpperBound(1) Then Exit Sub
+        Dim Vw As Double = 0
+        For k As Integer = 1 To n
+            Vw += 0.5 * (Math.Abs(myWall.DisplacementDx(k - 1, istage)) + Math.Abs(myWall.DisplacementDx(k, istage))) * Math.Abs(myWall.RES.EL(k - 1) - myWall.RES.EL(k))
+        Next
+        Dim D As Double = 2 * H
+        Dim dMax As Double = 2 * Vw / D
+        ' Retained side: right of the wall when the left ground is the excavation, else left.
+        Dim x0 As Double, dir As Double, groundY As Double
+        If leftY < rightY Then
+            x0 = Stage.RightSurface(0).X : dir = 1 : groundY = rightY
+        Else
+            x0 = Stage.LeftSurface(z).X : dir = -1 : groundY = leftY
+        End If
+        Const nPts As Integer = 10
+        ReDim Stage.WallPoints(nPts)
+        ReDim Stage.WallXValues(nPts)
+        For i As Integer = 0 To nPts
+            Stage.WallPoints(i).X = x0 + dir * D * i / nPts
+            Stage.WallPoints(i).Y = groundY
+            Stage.WallXValues(i) = -dMax * (1 - i / nPts)
+        Next
+        If dir < 0 Then
+            Array.Reverse(Stage.WallPoints)
+            Array.Reverse(Stage.WallXValues)
+        End If
+        Stage.SettMethodCalculated = True
+        If MyXML IsNot Nothing Then
+            MyXML.Add_SimpleText("Settlement behind the wall (diaphragm method), stage " & istage & ": max " & Math.Round(dMax, 4) & " to " & Math.Round(D, 2) & " from the wall")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The same trough from the wall deflections of the finite element analysis, which fills the
+    ''' wall solver's DisplacementDx as the spring analysis does (guess: no file keeps a separate
+    ''' FE surface settlement).
+    ''' </summary>
+    Public Sub STORER_SETTLEMENTSFEM(ByVal istage As Integer, ByRef myWall As WallAnalysis.WallSolver, ByRef Stage As StageListHelpers.StageSettings, ByRef Supports As List(Of SoilReinforcement.Support),
+                                  ByRef myBoring As BoringHelpers.Boring, ByVal iExc As Integer, ByRef iWall As Integer,
+                                  ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SoilParam As SoilCodeDefaults.SoilCodeSet, ByRef X_Matrix As SummaryTableBuilder.DesignSection,
+                                  ByRef CalculatedExcavation As Boolean, ByRef HydrostaticLevel As String, ByRef SoilLog As String, ByRef CalculatingIntegration As Boolean,
+                                  ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef IntegrationPoint As WallAnalysis.RetainingWall, ByRef WaterIndex As Integer, ByRef enGraphing As CountryLookup.ProjectModel)
+        STORER_SETTLEMENTS(istage, myWall, Stage, Supports, myBoring, iExc, iWall, Layers, SoilParam, X_Matrix, CalculatedExcavation, HydrostaticLevel, SoilLog, CalculatingIntegration, MyXML, IntegrationPoint, WaterIndex, enGraphing)
+    End Sub
+
     Public Sub Combine_SETTLEMENTS(ByRef myWall_SETTLEMENTS1 As StageListHelpers.StageSettings, ByRef myWall_SETTLEMENTS2 As StageListHelpers.StageSettings,
                                    ByRef WallsAreParallel As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef enProjectInfo As ProjectInfoHelper.ProjectInfo2)
         If myWall_SETTLEMENTS1.SettMethodCalculated = True And myWall_SETTLEMENTS2.SettMethodCalculated = True Then

@@ -1045,7 +1045,7 @@ Module BoringHelpers
             ElseIf tagText = "" Then
                 Return Nothing
             Else
-                For Each ab In borings
+                For Each ab As Boring In borings
                     If ab.TAG = tagText Then Return ab
                 Next
             End If
@@ -1127,7 +1127,7 @@ Module BoringHelpers
             End If
 
             index = -1
-            For Each ab In Me.AdaptableNotes
+            For Each ab As NoteModule.AdaptableNote In Me.AdaptableNotes
                 index = index + 1
                 ab.WriteToXML(w, index)
             Next

@@ -20,6 +20,31 @@ Partial Module CalculationModule
                 HandleAddLinkedDesignSection(r, ds, i_no, k, pd)
             End If
         End Sub
+        ''' <summary>
+        ''' Voice command "create a layer of (soil type)": a soil of the spoken general type is added
+        ''' to the project's soils, and the boring takes a layer of it at the spoken elevation (the
+        ''' first number), else below its last layer.
+        ''' </summary>
+        Public Sub HandleCreateSoilLayer(ByRef r As VoiceCommands.ReasonData, ByRef ds As SummaryTableBuilder.DesignSection, ByRef boring As BoringHelpers.Boring, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef slabs() As SectionModule.ConcreteSection, ByRef pd As CountryLookup.ProjectModel)
+            Dim soil As New EarthPressure.SoilLayer2
+            soil.SoilType = r.ReturnGeneralSoilType()
+            soil.Name = "Soil " & (soils.Count + 1)
+            soils.Add(soil)
+            Dim soilIndex As Integer = soils.Count - 1
+            Dim n As Integer = boring.Nlayers()
+            Dim elevation As Double
+            If r.HasValidNumber() Then
+                elevation = r.ReturnFirstValidNumber()
+            ElseIf n >= 1 Then
+                elevation = boring.Layers(n).EL - (boring.Layers(1).EL - boring.Layers(n).EL) / n
+            End If
+            Dim layerIndex As Integer = n + 1
+            For i As Integer = 1 To n
+                If elevation >= boring.Layers(i).EL Then layerIndex = i : Exit For
+            Next
+            boring.BoringInsertLayer(layerIndex, elevation, soilIndex)
+            SummaryTableBuilder.ResetCalculatedDesignSection(ds, False)
+        End Sub
         Public Sub HandleAddLinkedDesignSection(ByRef r As VoiceCommands.ReasonData, ByRef ds As SummaryTableBuilder.DesignSection(), ByRef i_no As Integer, ByRef k As Integer, ByRef pd As CountryLookup.ProjectModel)
             Dim current_analysis_type As Integer = BinaryResources.GetInt(1)
             current_analysis_type = ds(i_no).GeneneralAnalysisTypeIndex

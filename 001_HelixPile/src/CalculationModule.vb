@@ -382,6 +382,46 @@ Partial Module CalculationModule
             End If
         End Sub
 
+        ''' <summary>
+        ''' Opens the wall editor: name, top, X and bottom (Y) of the design section's wall. OK writes
+        ''' them back and resets the section's results. The last two numbers are not read (guess:
+        ''' the editor's page and option).
+        ''' </summary>
+        Public Sub LaunchEditWallForm(ByRef project As CountryLookup.ProjectModel, ByRef sectionIndex As Integer, ByRef sections() As SummaryTableBuilder.DesignSection, ByVal wallIndex As Integer, ByVal side As Integer, ByVal stageIndex As Integer, ByVal page As Integer)
+            If sections Is Nothing OrElse sectionIndex < 0 OrElse sectionIndex > sections.GetUpperBound(0) Then Exit Sub
+            wallIndex = Math.Max(0, Math.Min(wallIndex, sections(sectionIndex).Walls.Count - 1))
+            If wallIndex < 0 Then Exit Sub
+            Dim wall As WallAnalysis.RetainingWall = sections(sectionIndex).Walls(wallIndex).MyWall
+            Dim frm As New System.Windows.Forms.Form With {.Text = wall.Name, .FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog, .StartPosition = System.Windows.Forms.FormStartPosition.CenterParent, .AutoSize = True, .MaximizeBox = False, .MinimizeBox = False}
+            Dim grid As New System.Windows.Forms.TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = System.Windows.Forms.DockStyle.Fill}
+            Dim txtName As New System.Windows.Forms.TextBox With {.Text = wall.Name, .Width = 160}
+            Dim boxes(2) As System.Windows.Forms.NumericUpDown
+            Dim values() As Double = {wall.Top, wall.X, wall.Y}
+            Dim labels() As String = {"Top", "X", "Y"}
+            grid.Controls.Add(New System.Windows.Forms.Label With {.Text = "Name", .AutoSize = True})
+            grid.Controls.Add(txtName)
+            For i As Integer = 0 To 2
+                boxes(i) = New System.Windows.Forms.NumericUpDown With {.Minimum = -100000D, .Maximum = 100000D, .DecimalPlaces = 3, .Width = 160, .Value = CDec(values(i))}
+                grid.Controls.Add(New System.Windows.Forms.Label With {.Text = labels(i), .AutoSize = True})
+                grid.Controls.Add(boxes(i))
+            Next
+            Dim ok As New System.Windows.Forms.Button With {.Text = "OK", .DialogResult = System.Windows.Forms.DialogResult.OK}
+            Dim cancel As New System.Windows.Forms.Button With {.Text = "Cancel", .DialogResult = System.Windows.Forms.DialogResult.Cancel}
+            grid.Controls.Add(ok)
+            grid.Controls.Add(cancel)
+            frm.Controls.Add(grid)
+            frm.AcceptButton = ok
+            frm.CancelButton = cancel
+            If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                wall.Name = txtName.Text
+                wall.Top = CDbl(boxes(0).Value)
+                wall.X = CDbl(boxes(1).Value)
+                wall.Y = CDbl(boxes(2).Value)
+                SummaryTableBuilder.ResetCalculatedDesignSection(sections)
+            End If
+            frm.Dispose()
+        End Sub
+
 
         Public Sub ADD_RIGHTWALL(ByRef section As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel)
             section.AddRightWall(project)

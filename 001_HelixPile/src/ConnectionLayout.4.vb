@@ -177,7 +177,7 @@ Partial Module ConnectionLayout
         Public Function HasStubConnection(ByRef A As StrutHelpers.Strut, ByRef AA As CountryLookup.ProjectModel) As Boolean
             ' Do We Have a Stub Connection?
             Select Case AA.Corners(A.SP_Index).BeamData.Type
-                Case bm.a.GT_WalingStub, bm.a.GT_NONE
+                Case SteelBeamXml.SteelBeamSection.GeneralType.GT_WalingStub, SteelBeamXml.SteelBeamSection.GeneralType.GT_NONE
                     Return True
                 Case Else
                     Select Case ConnectionBeamType

@@ -230,6 +230,44 @@ Partial Module FlowBoundaryHelpers
         FlowStartCol_ = AfterCOLS
     End Sub
     ''' <summary>
+    ''' Puts the RT wall outline (Stage.NodeX/NodeY) into the flow net: a column at each outline X
+    ''' and a row at each outline elevation that falls between grid lines (at the column of that
+    ''' outline point), so the wall faces and base lie on grid lines. ExcRows (the row at the wall
+    ''' toe) moves down with the rows inserted above it.
+    ''' </summary>
+    Public Sub Insert_RT_Wall_InFlowNet(ByVal CC As Integer, ByRef Stage As WallStressCalculator.WallData, ByRef St As WallAnalysis.WallSolver, ByRef Stage1 As StageListHelpers.StageSettings, ByRef FDM(,) As FlowNode, ByRef Results As AnalysisOptions, ByRef CalcSect As GraphDrawing2.GraphSettings, ByRef FlowRowNoPOS() As Integer, ByRef LastRowFlow_ As Integer, ByRef FlowStartCol_ As Integer, ByRef ExcRows As Integer)
+        If Stage.NodeX Is Nothing OrElse Stage.NodeY Is Nothing Then Exit Sub
+        Dim nP As Integer = Math.Min(Stage.NodeX.GetUpperBound(0), Stage.NodeY.GetUpperBound(0))
+        Dim k, C, D As Integer
+        For k = 0 To nP
+            Dim xk As Double = Stage.NodeX(k)
+            For C = 1 To FDM.GetUpperBound(0)
+                If FDM(C - 1, 0).X = xk OrElse FDM(C, 0).X = xk Then Exit For
+                If FDM(C - 1, 0).X < xk AndAlso xk < FDM(C, 0).X Then
+                    Dim iC As Integer = C
+                    Insert_Column_InGWParray(FDM, iC, xk)
+                    Exit For
+                End If
+            Next
+        Next
+        For k = 0 To nP
+            Dim yk As Double = Stage.NodeY(k)
+            Dim pivot As Integer = 0
+            For C = 1 To FDM.GetUpperBound(0)
+                If Math.Abs(FDM(C, 0).X - Stage.NodeX(k)) < Math.Abs(FDM(pivot, 0).X - Stage.NodeX(k)) Then pivot = C
+            Next
+            For D = 1 To FDM.GetUpperBound(1)
+                If FDM(pivot, D - 1).Y = yk OrElse FDM(pivot, D).Y = yk Then Exit For
+                If FDM(pivot, D - 1).Y > yk AndAlso yk > FDM(pivot, D).Y Then
+                    Dim iD As Integer = D
+                    Insert_Row_InGWParray(FDM, iD, pivot, yk)
+                    If D <= ExcRows Then ExcRows += 1
+                    Exit For
+                End If
+            Next
+        Next
+    End Sub
+    ''' <summary>
     ''' Inserts a column at COl_no with X = SR. Each node's Y is interpolated linearly between its
     ''' left and right neighbours, so COl_no must lie between 1 and the old upper bound. Only X and
     ''' Y are set on the new nodes. For example, neighbours (2, 10) and (4, 6) with SR = 3 give Y =

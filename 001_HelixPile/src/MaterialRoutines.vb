@@ -462,6 +462,21 @@ Module MaterialRoutines
         Materials = ReadMaterialsDataBase(MaterialsDataBasePath(), "Timber", 0, UnitSystem).ToArray()
     End Sub
 
+    ''' <summary>
+    ''' The default materials of a project in the unit system given: the concrete, rebar, structural
+    ''' steel and timber of the first standard of the materials database, and the plastics list
+    ''' (MaterialData.Material.SetDefaultMaterials). A list the database leaves empty keeps one blank
+    ''' material (ResetDefaultMaterialsIfRequired).
+    ''' </summary>
+    Public Sub SetDefaultMaterials(ByVal UnitSystem As Integer, ByRef Project As CountryLookup.ProjectModel)
+        Project.Concrete = ReadMaterialsDataBase(MaterialsDataBasePath(), "Concrete", 0, UnitSystem).ToArray()
+        Project.RebarSteel = ReadMaterialsDataBase(MaterialsDataBasePath(), "Rebar", 0, UnitSystem).ToArray()
+        StandardUsSteelMaterials(Project.Steel, UnitSystem)
+        DefaultTimberMaterials(Project.StructuralMaterials, UnitSystem)
+        Project.Materials = MaterialData.Material.SetDefaultMaterials(Project.GeneralInfo)
+        SummaryTableBuilder.ResetDefaultMaterialsIfRequired(UnitSystem, Project)
+    End Sub
+
     ''' <summary>The names of the steels in a steel database file.</summary>
     Public Sub Material_ReadNamesfromSteelWDatabase(ByRef Names() As String, ByVal FilePath As String)
         Names = ReadMaterialsDataBase(FilePath, "Steel", -1, 0).Select(Function(M) M.Name).ToArray()

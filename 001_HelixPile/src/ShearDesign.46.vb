@@ -15,8 +15,8 @@ Partial Module ShearDesign
             If units.UnitSystem > BinaryResources.GetInt(0) Then
                 d_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
                 s_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
-                Av_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LargerLengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LargerLengthUnit
-                Aw_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LargerLengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LargerLengthUnit
+                Av_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Dx
+                Aw_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Dx
             End If
             Dim output_solution As FormulaFormatting.FractionBuilder = solution
 
@@ -38,7 +38,7 @@ Partial Module ShearDesign
                 Vmin = Math.Max(Vmin, Avmin_pt5rho)
             End If
             If units.UnitSystem > BinaryResources.GetInt(0) Then
-                Vmin *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LargerAreaUnit / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LargerAreaUnit
+                Vmin *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).CrossSectionArea / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea
 
                 output_solution.Add_SimpleEqual("", "", CStr(Math.Round(Vmin, units.Precision + BinaryResources.GetInt(0))), units.Texture)
             End If

@@ -1,6 +1,11 @@
 Imports DeepEx
 
 Partial Module SlopeStability
+    ' Divisors the cohesion and Su change commands write their values with: fk as given, AY over
+    ' the project's Offset factor for the later codes. No file sets them: guess 1, values in the
+    ' project's units.
+    Private fk As Double = 1
+    Private AY As Double = 1
 
 
     Public Function PAR_CHANGEcommand_FR(ByRef RefMember As Boolean(), ByRef elem As BoringHelpers.Boring, ByVal nAsta As Integer, ByRef cmd As SoilChangeFunctions.SoilChange,

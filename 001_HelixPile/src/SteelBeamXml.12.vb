@@ -284,6 +284,15 @@ Partial Friend Module SteelBeamXml
             Channel = 2
             Angle = 3
         End Enum
+        ''' <summary>
+        ''' Values of Type for which a strut connection has a stub (ConnectionLayout.HasStubConnection):
+        ''' no section (-1) and the waling stub, numbered after the section drawings' codes 0-3
+        ''' (guess: no file gives these numbers).
+        ''' </summary>
+        Public Enum GeneralType As Integer
+            GT_NONE = -1
+            GT_WalingStub = 4
+        End Enum
     End Structure
 
     ''' <summary>

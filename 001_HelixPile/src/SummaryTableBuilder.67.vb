@@ -46,6 +46,30 @@ Partial Module SummaryTableBuilder
             Next
 
         End Sub
+        ''' <summary>
+        ''' Re-places the items that stand on wall wallIndex after its X was set (oldX is the X it
+        ''' had): the surcharges on the wall follow its face, the surface surcharges of its stages move
+        ''' with it by the shift, the supports' and wall elements' lengths are rechecked
+        ''' (checkWallTypes as ExamineSupportAndWallElementLengths takes it) and, when recheckStages,
+        ''' the stage surfaces and items; the section's links last (sectionIndex of the project).
+        ''' </summary>
+        Public Sub ExamineWallItems(ByRef wall As WallAnalysis.RetainingWall, ByVal wallIndex As Integer, ByVal oldX As Double, ByVal checkWallTypes As Boolean, ByVal recheckStages As Boolean, ByRef project As CountryLookup.ProjectModel, ByVal sectionIndex As Integer)
+            Dim shift As Double = wall.X - oldX
+            For Each sur As SurchargeCalculations.Surcharge In Surcharges
+                If sur.WallIndex <> wallIndex Then Continue For
+                If sur.IsOnWall Then
+                    ExamineWallSurchargeLocations(sur, project)
+                ElseIf shift <> 0 Then
+                    sur.X1 += shift
+                    sur.X2 += shift
+                End If
+            Next
+            ExamineSupportAndWallElementLengths(checkWallTypes, project)
+            If recheckStages Then RecheckSurfacesAndItems(project)
+            If project IsNot Nothing AndAlso project.DesignSections IsNot Nothing AndAlso sectionIndex >= 0 AndAlso sectionIndex <= project.DesignSections.GetUpperBound(0) Then
+                SummaryTableBuilder.ExamineAllLinks(sectionIndex, project.DesignSections)
+            End If
+        End Sub
         Public Function ListOfWallSections() As List(Of Integer)
             Dim wsections As New List(Of Integer)
             For j = 0 To GetNumberOfWalls()

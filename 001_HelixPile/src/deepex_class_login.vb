@@ -6,6 +6,12 @@ Public Class WallModel
     Public Settings As New WallAnalysis.WallSolver
     Public GroundWater As FlowBoundaryHelpers.FlowSettings
     Public LoadTestIndex As Integer = -1
+    ' Wall parameters the voice commands scale their default surcharges by (CalculationModule.6).
+    ' No file sets ReferenceValue: it stays 0 until a caller gives it.
+    Public Parameters As New WallParameters
+    Public Class WallParameters
+        Public ReferenceValue As Double
+    End Class
     Sub AddStage()
         Dim n As Integer
         n = Stages.Count - 1
