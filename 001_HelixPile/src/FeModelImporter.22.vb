@@ -5,6 +5,9 @@ Imports Newtonsoft.Json
 'FEA methods SUPPORT
 Friend Partial Class FeModelImporter
 
+    ' File suffix and solver limits recordStages writes with the stages.
+    Friend mindex As New FEM3D_Solver_settings
+
     Public Sub recordflowstageHydrostatic(ByRef findex As String, ByRef i As Integer, ByRef fff As System.IO.StreamWriter)
 
         'since no flow node in the system, only flagging elements that are below water table as having to wait for hydrostatic pressure computation
@@ -270,4 +273,14 @@ Friend Partial Class FeModelImporter
 
     End Sub
 
+End Class
+
+' File suffix and solver limits of the stage file that FeModelImporter.recordStages writes; the values are those its twin
+' recordStagesNOGF_local writes (stages.sgs, Max_Intervals=15, 76 consolidation substeps) and the stage defaults.
+Friend Class FEM3D_Solver_settings
+    Public flowConstraints As String = "stages.sgs"
+    Public MaxFEMiteration As Integer = 15
+    Public subSteppingStressRelAccuracy As Double = BinaryResources.GetDouble(134)
+    Public InitialSubstepIncrement As Double = BinaryResources.GetDouble(82)
+    Public consolidationSteps As Integer = 76
 End Class

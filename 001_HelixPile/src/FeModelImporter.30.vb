@@ -299,3 +299,9 @@ Partial Friend Class FeModelImporter
     End Sub
 
 End Class
+
+' Drained settings of the bounding-surface soil model that HandleBoundingSurfaceModel gives drained layers.
+Friend Module DDSP
+    ' Least unloading-reloading shear modulus; no file sets it, so it stays the type's default (0).
+    Public MinGur As Double
+End Module

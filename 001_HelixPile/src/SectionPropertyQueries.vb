@@ -125,7 +125,7 @@ Partial Module SectionPropertyQueries
                 Dim MinEL = BinaryResources.GetDouble(202)
 
                 'first pass to capture elements
-                For Each aB In TestProjObj.Piles
+                For Each aB As PileRecord In TestProjObj.Piles
                     If aB.WallThickness IsNot Nothing Then
                         Dim zz = FieldConverter.ConvertFHWAFieldToDeepFND(aB.WallThickness, "ft", "US")
                         If zz IsNot Nothing Then

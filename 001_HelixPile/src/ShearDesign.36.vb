@@ -43,12 +43,12 @@ Partial Module ShearDesign
         End Sub
 
 
-        Public Sub Calculate_Frame_EC8(ByRef calculate_second_layer As Boolean, ByRef calculate_shear_links As Boolean, ByRef pr As FormulaFormatting.FractionBuilder, ByRef Beam_Moment_resisting_frames As MaterialRoutines.Material(), ByRef Column_Moment_resisting_frames As MaterialRoutines.Material(), ByRef Bars_Data As ProjectInfoHelper.ProjectInfo2, ByRef rtf As CountryLookup.ProjectModel)
+        Public Sub Calculate_Frame_EC8(ByRef calculate_second_layer As Boolean, ByRef calculate_shear_links As Boolean, ByRef pr As FormulaFormatting.FractionBuilder, ByRef Beam_Moment_resisting_frames As MaterialRoutines.Material(), ByRef Column_Moment_resisting_frames As MaterialRoutines.Material(), ByRef Bars_Data As ProjectInfoHelper.ProjectInfo2, ByRef rtf As CountryLookup.ProjectModel, Optional ByVal code As ConcreteCodeDefaults.ConcreteCode = Nothing)
 
             Dim ly, ix, kz, p As Integer
             Dim c As New ConcreteCodeDefaults.ConcreteCode
 
-            c = SlabDesign.MaterialCodes(Me.BarCount3)
+            c = If(code, SlabDesign.MaterialCodes(Me.BarCount3))
             Dim frame_Bars_Data As ProjectInfoHelper.ProjectInfo2
             Dim reinf_text As String
             Dim reinf_flag As Boolean

@@ -2335,8 +2335,8 @@ Module MOD_SlabStripGenerator
 
                     Case Else
                         'generate a path from the concrete composite region
-                        For i = 1 To Rdetail.MyPoly.polygons(1).vertex.Count - 1
-                            Outerpoly.Add(New SlabReinforcement.SlabPoint With {.X = Rdetail.MyPoly.polygons(1).vertex(i).x, .Y = Rdetail.MyPoly.polygons(1).vertex(i).y})
+                        For i = 1 To Rdetail.Slice.Contours(1).Nodes.Count - 1
+                            Outerpoly.Add(New SlabReinforcement.SlabPoint With {.X = Rdetail.Slice.Contours(1).Nodes(i).x, .Y = Rdetail.Slice.Contours(1).Nodes(i).y})
 
                         Next
 

@@ -92,6 +92,8 @@ Partial Module EarthPressure
         Public pPRES_DRY As Double
         Public pPRES_WET As Double
         Public ShearModulusG0 As Double
+        ' Unloading-reloading shear modulus of the bounding-surface model (FEMmodel 8); drained layers get DDSP.MinGur when the FE stages are written.
+        Public Gur As Double
         Public Gamma70 As Double
         Public ClassCode As Integer
 
