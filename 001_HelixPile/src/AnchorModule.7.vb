@@ -126,6 +126,7 @@ Partial Module AnchorModule
       Public Rup As Double         'reaction at the max mobilized point
       Public MaxForce As Double    'max force over the stage
       Public Depths As Double      'axial stiffness of the support
+      Public PileAngle As Double   'angle of the pile support in the stage, shown with its FEM results (no file sets it: stays 0)
       Public Sub Resize(ByRef count As Integer)
          ReDim Me.Depth(count)
          ReDim Forces(count)

@@ -19,6 +19,9 @@ Module AppState
     Public AutoUpdate As Boolean
     ''' <summary>The axis of the force shown in the status bar: 1 the Y axis, else the Z axis.</summary>
     Public ForceAxis As Integer
+    ''' <summary>The kind of the seismic form's editing: 0 gives its title one caption, else the other.
+    ''' Nothing in this program sets it, so it stays 0.</summary>
+    Public nType As Integer
 
     ' Edition, sale-region and protection flags. Nothing in this program sets them: they keep the
     ' answer of a program without a licence (the branch each caller takes when the flag is not set).

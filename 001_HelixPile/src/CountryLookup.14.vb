@@ -8,6 +8,18 @@ Partial Friend Module CountryLookup
         Public VisibleBorings As New List(Of Integer)
         ' Indexes of the 3D anchors inside the plan view's limits (GenerateListOfAnchors3DwithinViewLimits), drawn by DrawPlan_3DAnchors.
         Public VisibleAnchors As New List(Of Integer)
+        ' Item lists that ItemDelete removes from (its item types 14, 15 and 16). No file fills them or
+        ' names their items' class beyond the bridge model, so the structural items stay untyped.
+        Friend Bridges As New List(Of BridgeModel)
+        Public StructuralItems3D As New List(Of Object)
+        Public StructuralItems2D As New List(Of Object)
+        ' Masonry sections (the support form's section type 8); no masonry section class stands in any file,
+        ' and nothing fills the list: its items are read for their Name.
+        Public MasonrySectionList As New List(Of Object)
+        ' Metric range (MPa) of a concrete strength that CheckPileSectionsForStrengthConsistencyMetric accepts,
+        ' as it accepts steel at 200000 / 400 MPa. Guess: the names read as 3.50 and 70 MPa.
+        Private Const DefaultConcreteStrength_Fc_350 As Double = 3.5
+        Private Const label_9_9_1_Fc_70 As Double = 70.0
 
         Public Shared Sub SetTopoElevationsOnAlignmentNodeList(ByRef nodeItems As List(Of AlignmentModule.AlignmentPoint), ByRef X As ProjectModel)
             If X.TopoSurfaces IsNot Nothing Then

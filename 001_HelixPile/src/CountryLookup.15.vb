@@ -197,6 +197,10 @@ Partial Friend Module CountryLookup
             Return Me.GenerateListOfAnchors3DwithinViewLimits(a, b, _ELEV)
         End Function
 
+        ' Start connection kind of an anchor set in the ground rather than on a waler or node: the kind
+        ' the tunnel's rock bolts take (ItemLineModel sets 4). No file names it: guess.
+        Private Const geoAnchorage As Integer = 4
+
         ''' <summary>
         ''' This provides the Anchor items which are visible within the limits of the view 
         ''' </summary>

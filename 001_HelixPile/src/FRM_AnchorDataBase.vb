@@ -2,6 +2,12 @@ Imports System.IO
 Public Class FRM_AnchorDataBase
     ' a pipe's wall thickness is half the difference of its outer and inner diameters
     Private Const CPipeT As Double = 2.0
+    ' the database's lengths are in centimetres (the grid's metric headings), the unit of the program's
+    ' reference unit set (set 1, whose Dx is 1 in ModMain.SetNewUnitConversions): cm to that unit
+    Private Const CM1 As Double = 1.0
+    ' grout (fixed length) diameter of a hollow bar taken from the database, per unit of the bar's outer
+    ' diameter (no file gives it: guess, twice the bar)
+    Private Const CInch As Double = 2.0
 
     Public Di As Double
     Public Dout As Double

@@ -14,6 +14,12 @@ Imports System.Xml.Serialization
 Partial Public Class FRM_Main
     Inherits Form
 
+    ' Number of points along a pile that its 3D results are interpolated at (PileModel.InterpolateStresspointfor3D):
+    ' the pile group's own calls pass 37 (PileAnalysisModule2.14); no file declares the name.
+    Private Enum SATYPE
+        paxial = 37
+    End Enum
+
     Private Sub CBX_dynamicTimestepView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DynamicTimestepComboBox.SelectedIndexChanged
         Dim dsInd As Integer = SelectedLoadCase
         Dim stageidx As Integer = Math.Max(0, Math.Min(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
@@ -24,14 +30,14 @@ Partial Public Class FRM_Main
                     Call refreshViews()
                 ElseIf CountryLookup.Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.StrFEMinterface Then
                     If DynamicTimestepComboBox.SelectedIndex > -1 Then
-                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResults(stageidx) = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResultHistory(stageidx)(DynamicTimestepComboBox.SelectedIndex)
-                        For jj As Integer = 0 To CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress.Count - 1
-                            copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).PileSprings(stageidx) = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).PileSpringGroups(stageidx)(DynamicTimestepComboBox.SelectedIndex)
+                        For jj As Integer = 0 To CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).Piles.Count - 1
+                            copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).Piles(jj).Element.MyRes.StressPoints(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).Piles(jj).Element.MyRes.StressPoints(stageidx).PYpileRESDyn(DynamicTimestepComboBox.SelectedIndex))
 
                             Dim int0nii As New PileAnalysisModule2.PileModel
                             With int0nii
-                                .InterpolateStresspointfor3D(SATYPE.paxial, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx), 0, 0, 0)
-                                Call int0nii.SetMaxMinStressPointVals(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx))
+                                .InterpolateStresspointfor3D(SATYPE.paxial, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).Piles(jj).Element.MyRes.StressPoints(stageidx), 0, 0, 0)
+                                Call int0nii.SetMaxMinStressPointVals(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).Piles(jj).Element.MyRes.StressPoints(stageidx))
                             End With
                         Next
                     End If

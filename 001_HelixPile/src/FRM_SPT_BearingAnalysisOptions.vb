@@ -2,6 +2,18 @@ Public Class FRM_SPT_BearingAnalysisOptions
 
 
     Public GetValues As Boolean
+
+    ''' <summary>
+    ''' The pressure factor of unit system n (numbered as GeneralInfo.UnitSystem, from 1): the FHWA buttons
+    ''' give their Qmax in system 1 and scale it by the ratio, as SPT_Bearing_Analysis.ModifyUnits scales
+    ''' Qmax by the unit set's SectionModulus.
+    ''' </summary>
+    Private Function LengthUnit(ByVal n As Integer) As UnitFactor
+        Return New UnitFactor With {.Factor = UnitConversions.MaterialTable(n - 1).SectionModulus}
+    End Function
+    Private Structure UnitFactor
+        Public Factor As Double
+    End Structure
     Sub New()
 
         ' This call is required by the designer.

@@ -243,7 +243,7 @@ Partial Public Class FormMainNew
     Public Sub DetectMultipleSupports(ByRef LST_SP() As Integer)
         Dim nSupports As Integer
         Dim idx As Integer = -1
-        nSupports = CountryLookup.Project3D.DesignSections(nSectionCur).Supports.Count - 1
+        nSupports = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3.Count - 1
         If nSupports <> 0 Then
             Dim i As Integer
             Dim angle, slope, length, x1, z1, x2, z2, zLine As Double
@@ -255,25 +255,25 @@ Partial Public Class FormMainNew
             Dim scaleY As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale
 
             For i = 0 To nSupports
-                angle = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-                length = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).Lfix() + CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).Lfree()
-                x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).X()
-                z2 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).Z()
+                angle = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+                length = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).Lfix() + CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).Lfree()
+                x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).X()
+                z2 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).Z()
                 x1 = x2 - length * Math.Cos(angle)
                 z1 = z2 - length * Math.Sin(angle)
                 tolerance = BinaryResources.GetDouble(17)
 
-                Dim supportType As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).oen.Type
+                Dim supportType As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).MyPile.Type
                 Select Case supportType - BinaryResources.GetInt(2)
                     Case 0
                         tolerance = BinaryResources.GetDouble(15) / scaleY
                     Case 1
-                        x1 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).X() - BinaryResources.GetDouble(245) / scaleX
-                        x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).X() + BinaryResources.GetDouble(245) / scaleX
+                        x1 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).X() - BinaryResources.GetDouble(245) / scaleX
+                        x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).X() + BinaryResources.GetDouble(245) / scaleX
                         tolerance = BinaryResources.GetDouble(245) / scaleY
                     Case 2
-                        x1 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).X() - BinaryResources.GetDouble(15) / scaleX
-                        x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).X() + BinaryResources.GetDouble(245) / scaleX
+                        x1 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).X() - BinaryResources.GetDouble(15) / scaleX
+                        x2 = CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(i).X() + BinaryResources.GetDouble(245) / scaleX
                         tolerance = BinaryResources.GetDouble(245) / scaleY
                 End Select
 

@@ -57,3 +57,13 @@ Partial Friend Module PlanDrawing
 
     End Class
 End Module
+
+''' <summary>
+''' The cost statics' current state: the stage costs the plan drawing shows (PlanDrawing.DrawTotalCost3D),
+''' one per stage. No file works them out into it, so it stays empty and the drawing shows nothing. The
+''' other part of the class (CostStatics.vb) holds the tunnel station's cost calculator.
+''' </summary>
+Partial Friend Class CostStatics
+    Public Shared Current As New CostStatics
+    Public nrw() As CostReports.CostResult
+End Class

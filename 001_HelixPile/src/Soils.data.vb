@@ -165,6 +165,39 @@ Partial Module SoilCodeDefaults
         End If
     End Sub
 
+    ''' <summary>
+    ''' Fills the array of built-in soil code sets (SoilCodeDefaults.Columns): at 0 and 1 the basic set that
+    ''' Reset_SoilCode makes (stages with no code read set 0), then one set per standard that the
+    ''' Set_ routines of this module write, in the order their files stand.
+    ''' </summary>
+    Public Sub Set_DefaultSoilCodes(ByRef a() As SoilCodeSet)
+        Dim L As New List(Of SoilCodeSet)
+        For i As Integer = 0 To 1
+            Dim basic As SoilCodeSet = Nothing
+            Reset_SoilCode(basic)
+            L.Add(basic)
+        Next
+        Dim setters As New List(Of Action(Of SoilCodeSet)) From {
+            Sub(c) Set_AASHTO_LRFD6(c), Sub(c) Set_AASHTO_LRFD8(c), Sub(c) Set_AASHTO_LRFD9_WITH_WIND_SEPARATE(c),
+            Sub(c) Set_Default_PENDOT_AASHTO(c), Sub(c) Set_Default_CALTRANS_2012(c), Sub(c) Set_Default_CALTRANS_2012_MODIFIED(c),
+            Sub(c) Set_CALTRANS_2019_SEPARATE_WIND(c), Sub(c) Set_CALTRANS_2019_ABUTMENTS(c),
+            Sub(c) Set_Default_CHINA_Combs_Level1(c), Sub(c) Set_Default_CHINA_Combs_Level2(c), Sub(c) Set_Default_CHINA_Combs_Level3(c),
+            Sub(c) Set_Default_AASHTO_GSBWT2_LRFD(c), Sub(c) Set_Default_BS6349_Combs(c),
+            Sub(c) Set_Canadian_2018_WithoutCranes(c), Sub(c) Set_Canadian_2018_WitCranes(c),
+            Sub(c) Set_Canadian_CSA_S6_19(c, 0), Sub(c) Set_Canadian_CSA_S6_19(c, 1), Sub(c) Set_Canadian_CSA_S6_19(c, 2),
+            Sub(c) Set_BS_EC7_Standard(c), Sub(c) Set_BS_EC7_Accidental(c),
+            Sub(c) Set_BS_EC7_Standard_UpdatedGroundAnchors(c), Sub(c) Set_BS_EC7_Standard_AndAccidental(c),
+            Sub(c) Set_PAS8810_2016_Standard(c), Sub(c) Set_AREMA_2020_Combs(c), Sub(c) Set_AREMA_2020_Combs_ASD(c),
+            Sub(c) Set_ASCE7_22_FACTOREDCOMBS(c), Sub(c) Set_ASCE7_22_SLSCOMBS(c),
+            Sub(c) Set_Default_HK2020_GFM_Combs(c), Sub(c) Set_Default_HK2020_PFM_Combs(c),
+            Sub(c) Set_AS_Standard(c), Sub(c) Set_Default_AASHTO_GFRP_17_2(c)}
+        For Each setter As Action(Of SoilCodeSet) In setters
+            Dim codeSet As New SoilCodeSet
+            setter(codeSet)
+            L.Add(codeSet)
+        Next
+        a = L.ToArray()
+    End Sub
 #End Region
 
 

@@ -20,6 +20,20 @@ Partial Module SurfaceLineModule
         Public OCR As Double
         Public DetectPath As PathDetection.PathShape
 
+        ''' <summary>
+        ''' A section that leaves its custom layers is drawn from its boring again: the boring it names must
+        ''' stand in the project (else the first boring, 1; borings are numbered from 1), and each layer's soil
+        ''' in the soil list (else soil 1, as UpdateBoringsforNewSoils resets a soil that is gone).
+        ''' </summary>
+        Public Sub CheckBoringWhenCustomLayerIsDeselected(ByRef section As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel, ByRef soils As List(Of EarthPressure.SoilLayer2))
+            If project.Borings.Count < 2 Then Exit Sub
+            If section.BoringIndex < 1 OrElse section.BoringIndex > project.Borings.Count - 1 Then section.BoringIndex = 1
+            Dim layers As List(Of BoringHelpers.SoilLayer) = project.Borings(section.BoringIndex).Layers
+            For j As Integer = 1 To layers.Count - 1
+                If layers(j).SoilTypeIndex < 1 OrElse layers(j).SoilTypeIndex > soils.Count - 1 Then layers(j).SoilTypeIndex = 1
+            Next
+        End Sub
+
         Public Sub DrawSoilPropertyTable(ByRef g As Drawing.Graphics, ByRef prj As SummaryTableBuilder.DesignSection, ByRef Stageindex As Integer, x As Integer, y As Integer, ByRef NP As ProjectInfoHelper.ProjectInfo2, ByRef TP As GraphDrawing2.GraphSettings, ByRef Fnt As System.Drawing.Font, ByRef cl As Drawing.Color, ByRef SoilCollection As List(Of EarthPressure.SoilLayer2))
             Dim c As String
             Dim m(,) As String

@@ -1,6 +1,14 @@
 Module WallAnalysisHelpers
     Public Class WallAnalyzer
         Private Const mm2m As Double = 0.001 ' millimetres to metres
+        ' Pressure multiplier handed to MODIFY_WALLsprings_ChangeKa: every other caller of it passes this
+        ' hidden number in that place (SoilSpringSetup.26, .30, .32, .68).
+        Private ReadOnly ApproachingDistance05h As Double = BinaryResources.GetDouble(9)
+        ' Spring multipliers from the surface to a quarter of the excavation depth and from there to the
+        ' excavation level. Guess from the callers' comment (multiply springs by 1/0.51 but only between
+        ' Surface and iFirstSpring): the upper part by 1/0.51, the lower part unchanged.
+        Private Const UpperREstimator As Double = 1 / 0.51
+        Private Const QuarterToLowerREstimator As Double = 1.0
 
         Sub Analyze(ByRef d1 As WallAnalysis.WallSolver,
                     ByRef iMat As Integer,

@@ -1,6 +1,9 @@
 Namespace ObbeNia
 Public MustInherit Class baseclassDrawingUI
     Friend Const MaxDrawingSize As Long = 400
+    ' Drawing units an arrow key pans the view by (times the zoom); no file gives it: the step the plan
+    ' drawing's arrow keys pan by (FRM_DrawPlanNew, 5).
+    Friend Const conFontsize As Double = 5.0
 
     Friend name As String
     Friend Project As baseClassProject

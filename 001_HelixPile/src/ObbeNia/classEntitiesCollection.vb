@@ -28,6 +28,10 @@ Public Class classEntitiesCollection
 
     'Collection
     Friend layers As Collection = New Collection
+    ' Alpha that a viewport's filled background and its name take from getBrushFromColor (sViewport.Draw);
+    ' no file gives them: the opaque value that getBrushFromColor itself defaults to.
+    Friend layerIndex_backGround As Integer = 255
+    Friend layerIndex_sheets As Integer = 255
 
     'flags
     Friend _showBoundBoxes As Boolean = False

@@ -15,6 +15,14 @@ Public Class sViewport
     Public Property displayName As Boolean = True
 #End Region
 
+    ' Lettering heights of a viewport's name (the font, and its lift above the frame) in paper units. No file
+    ' sets them: they take the size the drawing templates give their labels (templateSettings, 5).
+    Private Class LetteringSettings
+        Public Property LetteringTextHeightLargeDWG As Double = 5
+        Public Property LetteringTextHeightSmallDWG As Double = 5
+    End Class
+    Private Shared ReadOnly tp As New LetteringSettings
+
 #Region "public Constructors"
     Public Sub New(vPortName As String)
         MyBase.New(SGCmain.lng_viewport, SGCmain.lng_viewportName)
