@@ -59,6 +59,9 @@ Partial Public Class FRM_HelicalPileSupport
 
         End Select
         Dim tlen As Single = Convert.ToSingle(FreeLengthTextBox3.Text) + Convert.ToSingle(FixedLengthTextBox2.Text)
+        ' The entered lengths as a proportion (total and fixed length per unit of free length), so
+        ' both follow the sections' length in the proportion the user gave them.
+        Dim secOA = New With {.AREA = tlen / Convert.ToSingle(FreeLengthTextBox3.Text), .Acorr = Convert.ToSingle(FixedLengthTextBox2.Text) / Convert.ToSingle(FreeLengthTextBox3.Text)}
         Dim ilast As Single = HelixEnd.Li.Item(HelixEnd.Li.Count - 1).UpperBound
         Select Case SectionComboBox.SelectedIndex
             Case PileType.TOWER

@@ -3,8 +3,9 @@
 ' their text is absent on purpose and nothing is decoded: under the hidden-strings stand-in
 ' (stubs/HiddenStrings) each reads as its own name (GeometryHelpers.avtv reads "avtv",
 ' GeometryHelpers.DumText.y reads "y"). PrefixText and SuffixText are the values that ShearDesign
-' sets on SlabReinforcement under the same names. Not held here, because a module member would
-' capture the loops of the same name in other files: gal, it and p.
+' sets on SlabReinforcement under the same names. gal and it stand in the nested class Texts
+' (GeometryHelpers.Texts.gal), because a module member would capture the loops of the same name in
+' other files; p is not held.
 Partial Module GeometryHelpers
 
     Public ReadOnly Property PlateNumberCol As String = "PlateNumberCol"
@@ -66,6 +67,11 @@ Partial Module GeometryHelpers
             Return SlabReinforcement.SuffixText
         End Get
     End Property
+
+    Public NotInheritable Class Texts
+        Public Shared ReadOnly Property gal As String = "gal"
+        Public Shared ReadOnly Property it As String = "it"
+    End Class
 
     Public Class DumText
         Public Shared ReadOnly Property y As String = "y"

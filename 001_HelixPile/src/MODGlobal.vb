@@ -1,10 +1,13 @@
 ' Codes that the settlement analysis names through the module names of its older version.
 
 Module MODGlobal
-    ''' Helical_Pile.GeneralType: 1 is a helical pile (as reading an isHelical file sets it).
+    ''' Helical_Pile.GeneralType: 1 is a helical pile (as reading an isHelical file sets it); the
+    ''' auger-built column without tension capacity is type 2, the stone column whose shaft tension
+    ''' the settlement analysis sets to zero (HelicalPileGeometryType.X_StoneColumn).
     Public Enum HPgeneralType As Integer
         HelicalPile = 1
         HPL_HELICAL = 1
+        HPL_AUGER = 2
     End Enum
 End Module
 

@@ -167,7 +167,7 @@ Partial Module MOD_Helical
             If CountryLookup.GeneralInfo().UnitSystem = 1 Then
                 Table(j1, 0) = Table(j1, 0) & GeometryHelpers.blah
             Else
-                Table(j1, 0) = Table(j1, 0) & GeometryHelpers.gal
+                Table(j1, 0) = Table(j1, 0) & GeometryHelpers.Texts.gal
             End If
 
             j1 = 16 + ExtraRows
@@ -192,7 +192,7 @@ Partial Module MOD_Helical
             Table(j1, 0) = GeometryHelpers.wsdf & CountryLookup.GeneralInfo().UnitRotation & GeometryHelpers.DumText.y
 
             j1 = 23 + ExtraRows
-            Table(j1, 0) = GeometryHelpers.it & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
+            Table(j1, 0) = GeometryHelpers.Texts.it & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
 
             j1 = 24 + ExtraRows
             Table(j1, 0) = GeometryHelpers.ougla & CountryLookup.GeneralInfo().UnitRotation & GeometryHelpers.DumText.y

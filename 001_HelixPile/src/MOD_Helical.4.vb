@@ -573,5 +573,11 @@ L0:
     Public Enum HelicalPileType As Integer
         Micropile_CasingInTension = 1
     End Enum
+    ' Helical_Pile.Type: 0 a bearing pile (the heel block pile, the helicals UsedHelicals lists),
+    ' 1 an anchor (the inclined pile support the wall's support command adds).
+    Public Enum Helical_Type As Integer
+        Pile = 0
+        Anchor = 1
+    End Enum
 
 End Module

@@ -795,6 +795,9 @@ Partial Module MOD_PileSettlementAnalysis
             SQUARE = 8
             BMS = 9
             STEELBEAM = BMS
+            ' The section drawn from its slices' contours (SectionState.SetDrawScale's type 20, the
+            ' type SetFromConcreteSection copies from the concrete section).
+            DetailedSection = 20
         End Enum
     End Class
 

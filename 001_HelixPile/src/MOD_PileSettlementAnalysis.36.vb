@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
                 DownDragAnalysis.AdjustShaftSpringsForDownDrag(RES.StressPoints(iST), iNeutralZone)
             End If
 
-            Dim PY As New PyPile
+            Dim PY As New PileAnalysisModule2.PileModel
             Dim iWater As Integer
             Dim ELwater As Double
 
@@ -45,7 +45,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ELwater = MODwater.Water_EL(iST, X, DS, iWater)
             DefaultLog.WriteMSG("c. Add water table")
-            PY.addWaterTable(ELwater, DS.Water.Height)
+            PY.addWaterTable(ELwater, DS.Water.Height, DS.ProjectInfo)
 
             DefaultLog.WriteMSG("d. Add soil layers")
             Dim nS As Integer = B.Nlayers
@@ -114,7 +114,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' AnalysisType 1 runs a second pass in the other lateral direction and stores it
                 ' in LateralPY_YY.
-                If PY.lateralinfo.AnalysisType = 1 Then
+                If PY.PrimaryResults.AnalysisType = 1 Then
                     DefaultLog.WriteMSG("i. Directory for lateral file: " & ModDIR7)
                     DefaultLog.WriteMSG("i. File: " & ModDIR7 & "analysis.tcl")
                     PY.ModelTclsingle3D(ModDIR7, "analysis", SP, FS_RES, 1)
@@ -124,19 +124,19 @@ Partial Module MOD_PileSettlementAnalysis
 
                 RES.PYlateralSprings = PY.getLateralPYsprings(SP, FS_RES)
             ElseIf DS.ModelType = 1 Then
-                PY.Xinit = DS.Anchors3(0).MyPile.X
-                PY.Yinit = DS.Anchors3(0).MyPile.Y
-                PY.Zinit = DS.Anchors3(0).MyPile.Z
-                PY.Xf = DS.Anchors3(0).MyPile.X
-                PY.Yf = DS.Anchors3(0).MyPile.Y
+                PY.CenterX = DS.Anchors3(0).MyPile.X
+                PY.BaselineValue = DS.Anchors3(0).MyPile.Y
+                PY.DepthY = DS.Anchors3(0).MyPile.Z
+                PY.DeckHeight = DS.Anchors3(0).MyPile.X
+                PY.Thickness = DS.Anchors3(0).MyPile.Y
                 ' The pile is modelled as vertical: X and Y stay fixed, and the tip lies Lf of the
                 ' last segment below the head.
-                PY.Zf = DS.Anchors3(0).MyPile.Z - DS.Anchors3(0).MyPile.Li.Last.Lf
+                PY.FinalDepth = DS.Anchors3(0).MyPile.Z - DS.Anchors3(0).MyPile.Li.Last.Lf
 
                 Dim P2 As New PileSlabAnalysis.SlabPileModel
                 Dim ModDIR3 As String = GMSHdirectory
                 P2.DefineSinglePile(PY)
-                P2.defineSoilMediumSinglePile(DS.BoringAtX(PY.Xinit, iST, P3.Sleeves), DS.ProjectInfo, P3.Sleeves)
+                P2.defineSoilMediumSinglePile(DS.BoringAtX(PY.CenterX, iST, P3.Sleeves), DS.ProjectInfo, P3.Sleeves)
                 P2.GenerateMeshSingle(ModDIR3)
                 P2.AddSoilPostProcessing(RES.soilMeshResults, iST)
 

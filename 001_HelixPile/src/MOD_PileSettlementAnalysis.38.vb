@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Sub PerformPYAnalysisPilegroup(ByRef F As FootingModule.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As List(Of FootingModule.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of SummaryTableBuilder.LoadCalculator), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As CountryLookup.ProjectModel)
 
-            Dim Pile As New List(Of PyPile)
+            Dim Pile As New List(Of PileAnalysisModule2.PileModel)
 
             Dim Eqx_temp, Eqy_temp, EQZ_temp As Double
             Dim MyCode1 As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
@@ -174,7 +174,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
 
                 'FOR BATTER PILES
-                Dim MyP As New PyPile
+                Dim MyP As New PileAnalysisModule2.PileModel
                 ' Two copies, one per plan direction, so the per-direction factors do not
                 ' change HA(i).LateralAssume.
                 Dim LAN1 As New LateralPileAnalysisAssumptions, LAN2 As New LateralPileAnalysisAssumptions
@@ -236,7 +236,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim INDWAt As Integer
                 wt = MODwater.Water_EL(iST, x, DS, INDWAt)
 
-                MyP.addWaterTable(wt, DS.Water.Height)
+                MyP.addWaterTable(wt, DS.Water.Height, DS.ProjectInfo)
 
                 ' Layers are numbered from 1. Each layer spans from its top elevation to the
                 ' next layer's top. The last layer extends down to elevation -100000.
@@ -292,7 +292,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Next
 
-            Dim pg As New MOD_PyPileGroup.Pilegroup
+            Dim pg As New PileSlabAnalysis.SlabPileModel
 
             Dim xv As New List(Of Single), xy As New List(Of Single)
 
@@ -357,11 +357,11 @@ Partial Module MOD_PileSettlementAnalysis
             'call GeneratePathPTS Always, to remove the corners.
             Dim PTSX() As Double, PTSY() As Double
             F.GeneratePathPTS(PTSX, PTSY, True, False)
-            Dim MND As New List(Of MeshNodeGMSH)
+            Dim MND As New List(Of MeshNode)
             ' Nodes are added last point first, which reverses the direction of the path
             ' returned above.
             For i = 0 To PTSX.GetUpperBound(0)
-                MND.Add(New MeshNodeGMSH(0, PTSX(PTSX.GetUpperBound(0) - i), PTSY(PTSX.GetUpperBound(0) - i), 0))
+                MND.Add(New MeshNode(0, PTSX(PTSX.GetUpperBound(0) - i), PTSY(PTSX.GetUpperBound(0) - i), 0))
             Next
 
             ' Restraint springs go onto the slab here and are also included in ALLSPRINGS for

@@ -15,7 +15,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer)
 
             'Calculate Pile resistance and displacement for given load
-            Dim siViewLateral As New List(Of PyPile)
+            Dim siViewLateral As New List(Of PileAnalysisModule2.PileModel)
             Dim RSI As Double
             Dim Tlft As Double
             Dim PLFT As Double
@@ -89,7 +89,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Call AdjustPYresponseByFactors(SP(I2).Element.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
                 End If
 
-                Dim Pycv As New PyPile
+                Dim Pycv As New PileAnalysisModule2.PileModel
                 Dim AnlgX As New LateralPileAnalysisAssumptions
                 Dim AnlgY As New LateralPileAnalysisAssumptions
                 HA(I2).LateralAssume.Copy(AnlgX)
@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 End If
                 Dim WT As Double = MODwater.Water_EL(iST, PCX, DS, 0)
-                Pycv.addWaterTable(WT, DS.Water.Height)
+                Pycv.addWaterTable(WT, DS.Water.Height, DS.ProjectInfo)
                 Dim I4 As Integer
                 ' Boring layers are 1-based. The last layer is given a bottom of -100000 so soil
                 ' continues below any pile tip.
@@ -164,14 +164,14 @@ Partial Module MOD_PileSettlementAnalysis
                 Pycv.addPrestress(F.Piles(I2).Element.MyPile.IsPrestressed(iST), F.Piles(I2).Element.MyPile.Prestress(iST), F.Piles(I2).Element.MyPile.Lfree)
                 Pycv.addTrapezoidLoads(MyLoadsTrap(I2), iST)
 
-                Pycv.Xinit = SP(I2).Element.MyPile.X
-                Pycv.Yinit = SP(I2).Element.MyPile.Y
-                Pycv.Zinit = SP(I2).Element.MyPile.Z
-                Pycv.Xf = SP(I2).Element.MyPile.X
-                Pycv.Yf = SP(I2).Element.MyPile.Y
+                Pycv.CenterX = SP(I2).Element.MyPile.X
+                Pycv.BaselineValue = SP(I2).Element.MyPile.Y
+                Pycv.DepthY = SP(I2).Element.MyPile.Z
+                Pycv.DeckHeight = SP(I2).Element.MyPile.X
+                Pycv.Thickness = SP(I2).Element.MyPile.Y
                 ' X and Y are unchanged, so the pile is modelled vertical. The tip lies the last
                 ' Li entry's Lf below the head.
-                Pycv.Zf = SP(I2).Element.MyPile.Z - SP(I2).Element.MyPile.Li(SP(I2).Element.MyPile.Li.Count - 1).Lf
+                Pycv.FinalDepth = SP(I2).Element.MyPile.Z - SP(I2).Element.MyPile.Li(SP(I2).Element.MyPile.Li.Count - 1).Lf
                 siViewLateral.Add(Pycv)
             Next
 
@@ -236,12 +236,12 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PTSX() As Double
             Dim PTSY() As Double
             Call F.GeneratePathPTS(PTSX, PTSY, True, False)
-            Dim popPathX As New List(Of MeshNodeGMSH)
+            Dim popPathX As New List(Of MeshNode)
             Dim I6 As Integer
             ' The outline points are stored in reverse order. The same list feeds both
             ' DefineSlabandPiles and AddSlabPostProcessing, so both see the same ordering.
             For I6 = 0 To PTSX.GetUpperBound(0)
-                popPathX.Add(New MeshNodeGMSH(0, PTSX(PTSX.GetUpperBound(0) - I6), PTSY(PTSX.GetUpperBound(0) - I6), 0))
+                popPathX.Add(New MeshNode(0, PTSX(PTSX.GetUpperBound(0) - I6), PTSY(PTSX.GetUpperBound(0) - I6), 0))
             Next
 
             Dim GMSHdir As String = GMSHdirectory

@@ -37,7 +37,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef materialIndex As Integer,
                                                  ByRef P3 As CountryLookup.ProjectModel)
 
-            Dim Mypiles As New List(Of MOD_PyPile.PyPile)
+            Dim Mypiles As New List(Of PileAnalysisModule2.PileModel)
 
             ' The flag is set only when there are two or more piles. A single pile keeps whatever
             ' value it already had.
@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
                     AdjustPYresponseByFactors(SP(i).Element.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1, 0)
                 End If
 
-                Dim myPyPile As New MOD_PyPile.PyPile
+                Dim myPyPile As New PileAnalysisModule2.PileModel
 
                 Dim MyLatAnalysisOptionsPX As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
                 Dim MyLatAnalysisOptionsPY As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
@@ -201,7 +201,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim WT As Double
                 Dim sw As Integer
                 WT = MODwater.Water_EL(iST, XL, DS, sw)
-                myPyPile.addWaterTable(WT, DS.Water.Height)
+                myPyPile.addWaterTable(WT, DS.Water.Height, DS.ProjectInfo)
                 For n As Integer = 1 To MyBoring.Nlayers
 
                     Dim myELz As Single = MyBoring.EL(n)
@@ -251,7 +251,7 @@ Partial Module MOD_PileSettlementAnalysis
             'PASS INFO TO PILEGROUP
 
 
-            F.SoilProfile = New MOD_PyPileGroup.Pilegroup
+            F.SoilProfile = New PileSlabAnalysis.SlabPileModel
 
             Dim LocalX As New List(Of Single)
             Dim LocalY As New List(Of Single)
@@ -337,13 +337,13 @@ Partial Module MOD_PileSettlementAnalysis
             'find array of points defining cap
             F.GeneratePathPTS(RX, RY, True, False)
 
-            Dim gmshPTS As New List(Of MeshNodeGMSH)
+            Dim gmshPTS As New List(Of MeshNode)
 
             For iP As Integer = 0 To RX.GetUpperBound(0)
 
                 ' Points are added last to first, which reverses the order returned by
                 ' GeneratePathPTS.
-                gmshPTS.Add(New MeshNodeGMSH(0, RX(RX.GetUpperBound(0) - iP), RY(RX.GetUpperBound(0) - iP), 0))
+                gmshPTS.Add(New MeshNode(0, RX(RX.GetUpperBound(0) - iP), RY(RX.GetUpperBound(0) - iP), 0))
 
 
             Next

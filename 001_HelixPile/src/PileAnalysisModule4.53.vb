@@ -379,6 +379,14 @@ Partial Module PileAnalysisModule4
         RECTANGULAR = 2
         HSS_ROUND = 3
     End Enum
+    ' Helical_Analysis_Settings.BearingCapEquation of the combined uplift check of the helicals: 11,
+    ' the one code the newer settings copy holds (BearingEquationOption11) beyond the older list's
+    ' last (BearingEQ_IS2911, 10).
+    Public Class SOIL_SPRINGS_METHODS
+        Public Enum COYLE_CASTELLO2 As Integer
+            AZARI_GADDESHAH_1994_COMBINED = 11
+        End Enum
+    End Class
     ' Plug section kinds. No file gives their numbers: numbered in the order used here.
     Public Enum SectionTypeConstants
         SHSRS

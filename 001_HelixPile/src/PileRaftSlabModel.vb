@@ -195,6 +195,59 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
         Next
     End Sub
 
+    ' The raft springs from the older footing settlement calculator, as its callers hand it.
+    Public Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As MOD_FootingSettlements.FootingSettlementCalculator, ByRef F As FootingModule.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+        RaftEnabled = True
+        ''correct slab if to form raft properties
+        RaftNodes.Clear()
+        For ii = 0 To Nodes.Count - 1
+            RaftNodes.Add(Nodes(ii).Clone())
+            RaftNodes(ii).id = ii + Nodes.Count + 1
+        Next
+
+        Dim Area As List(Of Double) = calculateAreas()
+
+        RaftElements.Clear()
+
+        Dim Algorithm As Integer = 5
+
+        For ii = 0 To Nodes.Count - 1
+
+            ' Each node gets its own curve from the soil at its own x and y, not one shared curve.
+            Dim newPY As MOD_HelicalPileResults.PYresponse = tempFTC.SetPQresponse(F, MyN, Nodes(ii).x, Nodes(ii).y, MySoils, Qfinal, 0.2, DS, True, LoadMethod, qExpCorrectionMethod, Algorithm)
+
+            RaftElements.Add(New ElementRecord)
+            RaftElements(ii).id = ShellElements.Count + 1 + ii
+            RaftElements(ii).LocalY = ii + 1
+            RaftElements(ii).LocalZ = ii + Nodes.Count + 1
+            RaftElements(ii).matId = ii + 1
+
+            Dim PYnew As New PYresponse
+            Dim PYnewnegative As New PYresponse
+
+            PYnew.P = New Double(newPY.P.GetUpperBound(0)) {}
+            PYnew.y = New Double(newPY.y.GetUpperBound(0)) {}
+
+            PYnewnegative.P = New Double(newPY.P.GetUpperBound(0)) {}
+            PYnewnegative.y = New Double(newPY.y.GetUpperBound(0)) {}
+
+            For z = 0 To newPY.P.GetUpperBound(0)
+                PYnew.P(z) = newPY.P(z) * Area(ii)
+                PYnew.y(z) = newPY.y(z)
+
+            Next
+            For z = 0 To newPY.P.GetUpperBound(0)
+                PYnewnegative.P(z) = -0.0001 * newPY.P(z) * Area(ii)
+                PYnewnegative.y(z) = -0.0001 * newPY.y(z)
+            Next
+
+            MOD_HelicalPileResults.CopyPYresponseAndMultY(PYnew, RaftElements(ii).Profile, MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
+            MOD_HelicalPileResults.CopyPYresponseAndMultY(PYnewnegative, RaftElements(ii).Counterpart, MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
+        Next
+
+
+    End Sub
+
     Public Function calculateAreas()
         Dim ni As Integer = Nodes(0).id - 1
         Dim a1, b1, c1, d1, a2, b2, c2, d2, my_Area As Double

@@ -556,6 +556,10 @@ Module PileSlabAnalysis
             slab.addraftpropertiesFullPYanalysis(calculator, footing, layers, firstValue, secondValue, section, flag, stageIndex, pointIndex, loadCase)
         End Sub
 
+        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As MOD_FootingSettlements.FootingSettlementCalculator, ByRef F As FootingModule.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+
+            slab.addraftpropertiesFullPYanalysis(tempFTC, F, MySoils, Qfinal, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, MyN)
+        End Sub
         Public Sub recordDynamicANalysis(ByRef useTolerance As Boolean, ByRef tolerancePercent As Double, ByVal timeStep As Double, ByVal stepCount As Integer)
             Dim doa As String = "DoubleNotDefined"
 

@@ -14,7 +14,7 @@ Friend Class PilegroupSlab
     End Class
     Public lx As Double
     Public ly As Double
-    Public Perimeter As New List(Of MeshNodeGMSH)
+    Public Perimeter As New List(Of MeshNode)
     ''center of the slab
     Public x As Double
     Public y As Double

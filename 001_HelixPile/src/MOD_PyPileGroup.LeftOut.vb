@@ -720,10 +720,6 @@ Module MOD_PyPileGroup
             slab.addraftproperties(pyraftC, F, Klat)
 
         End Sub
-        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As FootingModule.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
-
-            slab.addraftpropertiesFullPYanalysis(tempFTC, F, MySoils, Qfinal, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, MyN)
-        End Sub
         Public Sub recordDynamicANalysis(ByRef UseCustomTol As Boolean, ByRef CustomTol As Double, ByVal dt As Double, ByVal dtnumber As Integer)
             Dim tol As String = "1.e-3"
 
