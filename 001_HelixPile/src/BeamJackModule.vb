@@ -56,6 +56,10 @@ Module BeamJackModule
     Public IsHidden As Boolean
     Public AuxiliaryOffsetA As Double
     Public AuxiliaryOffsetB As Double
+    ' Read by the waler routines (v: compared to decide on the joints of the nonlinear springs;
+    ' x: the station the module's joints are counted from); no file sets them, so they stay 0.
+    Public v As Double
+    Public x As Double
 
     Public TAG As String
     Public Shared TagCounter As Integer = -1

@@ -2,6 +2,9 @@ Partial Module CodeTables
     Partial Public Class WorkHandler
 
         Public Const a As Integer = 0
+        ' Acceleration of gravity (m/s2), as the other modules' Gravity constants; the retaining wall's
+        ' neutral vertical stress divides it by the project's ProjectInfo.v in metric runs.
+        Public Const g As Double = 9.81
 
         Public Shared Function BottomCleanOutCode(ByVal index As Integer) As String
 

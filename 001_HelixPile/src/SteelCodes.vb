@@ -62,6 +62,8 @@ Module SteelCodes
         Dim IsFlagged As Boolean
         Dim Profile As AlphaProfiles.Profile
         Dim IsLegacy As Boolean
+        ' Read by the filled combined wall's moment capacity (WallDesign.3); no code record sets it: stays False.
+        Dim HasRCSolver As Boolean
     End Structure
     Public CodeRecords(BinaryResources.GetInt(256) - 1) As SteelCode
     Public Sub Set_SteelDesign_Codes(ByRef list() As SteelCode)

@@ -1,4 +1,7 @@
 Partial Module SurfaceCalculations
+    ' Unit weight of water handed to the 3D surcharge stress at a point (WallStressCalculator.19);
+    ' no file sets it: stays 0.
+    Public gamma_w As Double
     '
     ' ── Vertical stress (SVE) ─────────────────────────────────────────────
     '

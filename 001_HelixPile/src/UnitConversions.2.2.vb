@@ -156,6 +156,8 @@ tstart:
         Dim SoilIndex As Integer
         Dim Elevation As Double
         Dim Pressure As Double
+        ' Unit weight read by the retaining wall's neutral vertical stress (SVE_RTneutral); no file sets it: stays 0.
+        Dim g As Double
     End Structure
 
     Public Structure NamedSeries

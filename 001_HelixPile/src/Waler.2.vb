@@ -12,6 +12,9 @@ Partial Module WalerAnalysis
         Public Const CheckShear As Integer = 2
         Public Const ConnectionFull As Integer = 3
         Public Const DefaultScale As Integer = 1
+        ' Snap distance to a hydraulic module joint in the waler checks (feet); metric projects take 0.05 m
+        ' (PerformCapacityHYDwaleChecks), so this is the same 0.05 m in feet.
+        Public Const Toler As Double = 0.05 / 0.3048
 
 
 #End Region

@@ -124,6 +124,25 @@ Partial Module WalerAnalysis
                 End If
             End If
         End Sub
+        ' Marks on the waler's load diagram the stretch from station x1 to x2 whose load is taken
+        ' from design section DScase (loading pattern PatternIndex, -1 none): a dimension line at
+        ' row RR with the section's name, drawn as DrawAxisNoteVertical places its notes.
+        Private Sub DrawHorizontalLoadAssume(ByRef pl As Graphics, ByRef RR As Double, ByRef stage As Integer, ByRef DScase As Integer, ByRef PatternIndex As Integer, ByRef myDSs() As SummaryTableBuilder.DesignSection, ByRef bX As Integer, ByRef bY As Integer, ByRef GB As GraphDrawing2.GraphSettings, ByVal x1 As Double, ByVal x2 As Double, ByRef accurr As ProjectInfoHelper.ProjectInfo2)
+            If myDSs Is Nothing OrElse DScase < 0 OrElse DScase > myDSs.GetUpperBound(0) Then Exit Sub
+            If myDSs(DScase) Is Nothing Then Exit Sub
+            Dim xa As Single = CSng(bX + (Math.Min(x1, x2) - GB.Xmin) * GB.XScale)
+            Dim xb As Single = CSng(bX + (Math.Max(x1, x2) - GB.Xmin) * GB.XScale)
+            Dim y As Single = CSng(bY + (GB.Ymax - RR) * GB.XScale)
+            Dim tick As Single = UnitConversions.ValueFont.Height / 2.0F
+            pl.DrawLine(Pens.Blue, xa, y, xb, y)
+            pl.DrawLine(Pens.Blue, xa, y - tick, xa, y + tick)
+            pl.DrawLine(Pens.Blue, xb, y - tick, xb, y + tick)
+            Dim label As String = myDSs(DScase).Name
+            If PatternIndex >= 0 Then label &= " (" & PatternIndex + 1 & ")"
+            label &= ": " & Math.Round(Math.Abs(x2 - x1), accurr.ai) & accurr.pan
+            Dim w As Single = pl.MeasureString(label, UnitConversions.ValueFont).Width
+            pl.DrawString(label, UnitConversions.ValueFont, Brushes.Blue, (xa + xb - w) / 2.0F, y - tick - UnitConversions.ValueFont.Height)
+        End Sub
         Function HasForceMomentResult(ByRef Stage As Integer) As Boolean
             HasForceMomentResult = False
             Dim bTest As Integer

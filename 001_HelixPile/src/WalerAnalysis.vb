@@ -2,6 +2,10 @@ Imports System.Xml
 
 Partial Module WalerAnalysis
 
+    ' Angle tolerance (rad) within which connected walers count as one straight run
+    ' (ListOfConnectedWalesFrom); 0.05 rad as that routine's own example gives.
+    Public Const avc As Double = 0.05
+
     Public Sub copyHYDwaleSeg(ByRef source As HydSegment, ByRef target As HydSegment)
         If target Is Nothing Then
             target = New HydSegment()

@@ -6,6 +6,12 @@ Public Class WallModel
     Public Settings As New WallAnalysis.WallSolver
     Public GroundWater As FlowBoundaryHelpers.FlowSettings
     Public LoadTestIndex As Integer = -1
+    ' The wall's anchorage (tolerance) record, held by its retaining wall.
+    Public ReadOnly Property Anchorage As UnitConversions.ProfilePoint
+        Get
+            Return MyWall.Anchorage
+        End Get
+    End Property
     Sub AddStage()
         Dim n As Integer
         n = Stages.Count - 1
