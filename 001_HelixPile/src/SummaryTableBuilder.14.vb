@@ -499,7 +499,7 @@ Partial Module SummaryTableBuilder
                         nDS += 1
                         MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.u(i), ME_GV.GeneralInfo.ai)
                         nDS += 1
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.w(i), ME_GV.GeneralInfo.ai + 3)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.wHoop(i), ME_GV.GeneralInfo.ai + 3)
                     Else
                         nDS += 1
                         MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.v(i), ME_GV.GeneralInfo.ai)
