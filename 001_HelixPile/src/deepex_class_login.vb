@@ -12,6 +12,12 @@ Public Class WallModel
     Public Class WallParameters
         Public ReferenceValue As Double
     End Class
+    ' The wall's anchorage (tolerance) record, held by its retaining wall.
+    Public ReadOnly Property Anchorage As UnitConversions.ProfilePoint
+        Get
+            Return MyWall.Anchorage
+        End Get
+    End Property
     Sub AddStage()
         Dim n As Integer
         n = Stages.Count - 1
