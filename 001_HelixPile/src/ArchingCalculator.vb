@@ -496,6 +496,35 @@ Partial Module ArchingCalculator
             MaxArch = MaxArch * AlfaValue
             Return MaxArch
         End Function
+        Private Function AdjustAdditionalSoftClayPress(ByRef TopArchingY As Double) As Double
+            'added pressure factor of soft clay above the top arching level
+            Dim KbyKt As Double = TopArchingY
+            Dim AddFactor As Double = BinaryResources.GetDouble(42) * KbyKt ^ BinaryResources.GetDouble(43) + BinaryResources.GetDouble(44) * KbyKt ^ BinaryResources.GetDouble(11) + BinaryResources.GetDouble(45) * KbyKt - BinaryResources.GetDouble(46)
+            Return AddFactor
+        End Function
+        Private Function ArchMultReduceLastSpan(ByRef xs As Double) As Double
+            'multiplier of the last span's reduction from the lower span's x
+            Dim ArchMult As Double = BinaryResources.GetDouble(66) * xs ^ BinaryResources.GetDouble(67)
+            ArchMult = Math.Min(ArchMult, BinaryResources.GetDouble(9))
+            Return ArchMult
+        End Function
+        Private Function ReduceArchPressSoftClay_1stSpanEquation(ByRef y As Double, ByRef TopY As Double, ByRef BottY As Double) As Double
+            'between top support and support 1
+            Dim PressReduction As Double
+            Dim KbyLAlfa As Double
+            KbyLAlfa = (y - TopY) / (BottY - TopY)
+            PressReduction = BinaryResources.GetDouble(59) * KbyLAlfa ^ BinaryResources.GetDouble(60) +
+                    BinaryResources.GetDouble(61) * KbyLAlfa ^ BinaryResources.GetDouble(15) - BinaryResources.GetDouble(62) * KbyLAlfa ^ BinaryResources.GetDouble(43) +
+                    BinaryResources.GetDouble(63) * KbyLAlfa ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(64) * KbyLAlfa + BinaryResources.GetDouble(65)
+            PressReduction = Math.Min(BinaryResources.GetDouble(8), PressReduction)
+            Return PressReduction
+        End Function
+        Private Function AdjustArchingRatioY3forSingleSup(ByRef KaDissRatio As Double) As Double
+            'third arching limit of a wall with one active support, from the support's depth ratio in the active zone
+            Dim hc As Double = KaDissRatio
+            Dim Y3 As Double = Math.Max(BinaryResources.GetDouble(79) * hc ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(80) * hc + BinaryResources.GetDouble(81), BinaryResources.GetDouble(82))
+            Return Y3
+        End Function
         Private Function KaAdjustSoftClay(ByRef FSlim As Double) As Double
             Dim hc As Double = FSlim
             Dim TopArchingY As Double = Math.Max(BinaryResources.GetDouble(79) * hc ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(80) * hc + BinaryResources.GetDouble(81), BinaryResources.GetDouble(82))

@@ -259,6 +259,10 @@ Partial Module EarthPressure
         Public Const DescriptorEight As Integer = 8
         Public Const Limit As Integer = 9
         Public Const DescriptorTen As Integer = 10
+        ' Id of the number look-up that gives the default void and OCR ratios (InitialVoidRatio,
+        ' NormalisedOcr); its number is part of the hidden data, which the project lacks, so it
+        ' stays the type's default (the stand-in reads any id alike).
+        Public Shared ReadOnly RatioParamIndex As Integer
         Public Const ParamIndex0 As Integer = 0
         Public Const ParamIndex1 As Integer = 1
         Public Const ParamIndex2 As Integer = 2

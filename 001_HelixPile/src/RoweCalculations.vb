@@ -135,6 +135,25 @@ Module RoweCalculations
         ''' bound. Between the chart's moment-ratio values the two neighbouring curves are blended.
         ''' Above the last ratio value the third curve is used.
         ''' </summary>
+        ''' <summary>
+        ''' Sand charts: the flexibility number in, the moment reduction out. Up to the stiff-wall
+        ''' bound of the clay charts no reduction applies; past it the curve is read in log space
+        ''' and never exceeds the no-reduction value.
+        ''' </summary>
+        Private Function ROWE_Reduction_MediumCompactSand(ByRef zh As Double) As Double
+            Dim logRho As Double = Math.Log10(zh)
+            If Not logRho > BinaryResources.GetDouble(189) Then Return BinaryResources.GetDouble(9)
+            Dim Reduction As Double = BinaryResources.GetDouble(157) * (logRho ^ BinaryResources.GetDouble(43)) + BinaryResources.GetDouble(158) * (logRho ^ BinaryResources.GetDouble(11)) - BinaryResources.GetDouble(159) * logRho + BinaryResources.GetDouble(160)
+            Return Math.Min(Reduction, BinaryResources.GetDouble(9))
+        End Function
+
+        Private Function ROWE_Reduction_VeryCompactSand(ByRef zh As Double) As Double
+            Dim logRho As Double = Math.Log10(zh)
+            If Not logRho > BinaryResources.GetDouble(189) Then Return BinaryResources.GetDouble(9)
+            Dim Reduction As Double = BinaryResources.GetDouble(148) * (logRho ^ BinaryResources.GetDouble(92)) - BinaryResources.GetDouble(149) * (logRho ^ BinaryResources.GetDouble(60)) + BinaryResources.GetDouble(150) * (logRho ^ BinaryResources.GetDouble(15)) - BinaryResources.GetDouble(151) * (logRho ^ BinaryResources.GetDouble(43)) + BinaryResources.GetDouble(152) * (logRho ^ BinaryResources.GetDouble(11)) - BinaryResources.GetDouble(153) * logRho + BinaryResources.GetDouble(154)
+            Return Math.Min(Reduction, BinaryResources.GetDouble(9))
+        End Function
+
         Private Function ROWE_Reduction_StiffWallsClay(ByRef stability As Double, ByRef moment_ratio As Double) As Double
             If moment_ratio <= BinaryResources.GetDouble(111) Then
                 If stability < BinaryResources.GetDouble(68) Then

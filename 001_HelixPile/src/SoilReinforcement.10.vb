@@ -101,6 +101,15 @@ Partial Public Class Support
         Next
     End Sub
 
+    ' Per stage: S0, the factor of the reinforcement's length floor (MSE_OptimizeReinfLength
+    ' takes S0 * Lfix), and the spring that stands for the support, whose least reaction the
+    ' forces below the excavation side take. No file sets them: they keep the type's default.
+    Public S0() As Double
+    Public SpringAtStage() As StageSpring
+    Public Class StageSpring
+        Public MinReaction As Double
+    End Class
+
     Public Sub ResizeStageInput(ByRef Stages As Integer)
 
         ReDim Preserve AutoLength(Stages)
@@ -134,6 +143,11 @@ Partial Public Class Support
 
         ReDim Preserve AuxValue13(Stages)
         ReDim Preserve AuxValue12(Stages)
+        ReDim Preserve S0(Stages)
+        ReDim Preserve SpringAtStage(Stages)
+        For iSpring As Integer = 0 To Stages
+            If SpringAtStage(iSpring) Is Nothing Then SpringAtStage(iSpring) = New StageSpring
+        Next
 
         If SoilReinfStageParam.Count = 0 Then
             For kk = 0 To Stages

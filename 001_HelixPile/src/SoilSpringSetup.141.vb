@@ -2,6 +2,12 @@ Partial Module SoilSpringSetup
 
     Partial Public Class MseCalculator
 
+        ' Load factors of the strip surcharge on the vertical-stress routes: the permanent load
+        ' factor (1.0, the default FootingLoadFactors gives the same name) and the multiplier of
+        ' the dynamic increment (1.0: no increment). No file sets either: they keep these values.
+        Public Shared LF_Permanent As Double = 1.0
+        Public Shared Surcharge_CoefOfdynamicIncrMaker As Double = 1.0
+
         Public Shared Function SH_LineLoad_ChinaDB33_T1008_2014(ByVal a As Double,
                                                    ByVal b As Double,
                                                    ByVal c As Double,

@@ -213,7 +213,7 @@ Partial Friend Module SoilSpringSetup
         Dim SoilBottom As Integer = pProj.RES.EL.GetUpperBound(0)
         Dim pWater As Double
 
-        Dim CSLAR As Double = pGlobal.Walls(0).GroundWater.PRES * pGlobal.ProjectInfo.GroundwaterLevel
+        Dim CSLAR As Double = pGlobal.Walls(0).GroundWater.Height * pGlobal.ProjectInfo.GroundwaterLevel
 
         ' Both arrays are reallocated for every node, so entries outside StartIndex..EndPoint stay
         ' 0.

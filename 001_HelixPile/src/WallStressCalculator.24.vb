@@ -367,6 +367,10 @@ Partial Module WallStressCalculator
     Public Enum WallNVLType
         _mesh_based
     End Enum
+    ' WallData.Type of the RT wall (25, the type Calc_RT_Wall_SelfW reads as the RT wall's).
+    Public Enum SoilNailType
+        RT_Wall = 25
+    End Enum
     Public Enum WallShapeTypes
         _With_BoundaryElement
     End Enum

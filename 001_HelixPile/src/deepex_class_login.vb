@@ -6,6 +6,12 @@ Public Class WallModel
     Public Settings As New WallAnalysis.WallSolver
     Public GroundWater As FlowBoundaryHelpers.FlowSettings
     Public LoadTestIndex As Integer = -1
+    ' The wall's own fill (the slurry of the trench check reads its unit weight). No file sets
+    ' it: Gamma keeps the type's default until one does.
+    Public Soil As New WallSoil
+    Public Class WallSoil
+        Public Gamma As Double
+    End Class
     Sub AddStage()
         Dim n As Integer
         n = Stages.Count - 1
