@@ -2,6 +2,14 @@ Partial Friend Module SoilSpringSetup
 
     Partial Public Class MseCalculator
 
+        ''' <summary>
+        ''' Hands the project's concrete materials to the program-wide list (ModMain.Concrete) that
+        ''' the section and code checks read by material index.
+        ''' </summary>
+        Private Shared Sub PassAllConcreteMaterialParameters(ByRef Concrete() As MaterialRoutines.Material, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2)
+            ModMain.Concrete = MaterialRoutines.CopyMaterialArray(Concrete)
+        End Sub
+
         Public Shared Sub CalculateALLnew(ByRef project As CountryLookup.ProjectModel, ByRef logFile As FileUtilities.LogFile, ByRef section As SummaryTableBuilder.DesignSection, ByRef statusBox As System.Windows.Forms.TextBox, ByRef detailsBox As System.Windows.Forms.TextBox, ByRef sectionIndex As Integer, ByRef progressBar As System.Windows.Forms.ProgressBar, ByRef progressOffset As Integer, ByRef mainForm As HelixPile.FormMainNew, ByVal calculatePileEnvelopes As Boolean, Optional ByVal showMessages As Boolean = True, Optional ByVal reserved As Boolean = False)
 
             Dim waterMessage, zeroStageMessage, statusText As String
@@ -802,7 +810,7 @@ FEM_GroundFLow:
                                     useFeResults = GetInt(0) <> 0
                                     If section.UseFE() And UnitConversions.AutoSave Then
                                         useFeResults = GetInt(1) <> 0
-                                        section.PerformFEM(sectionIndex, section, soilLayers, logFile)
+                                        section.loadFEM(sectionIndex, section, soilLayers, logFile)
 
                                         Dim add = New SoilReinforcement.StrutChecker
                                         add.PassThermalLoadsToSupportsAllStages(section.Supports2, GetInt(0) <> 0, project)

@@ -184,6 +184,25 @@ Partial Module SummaryTableBuilder
                 End If
             End If
         End Sub
+        ''' <summary>
+        ''' The section's model must reach below the lowest bottom of every wall: where a wall goes
+        ''' deeper than the model bottom, the bottom (ProjectInfo and Geometry) is moved below it by
+        ''' the buffer the CPT depth check of the main window uses.
+        ''' </summary>
+        Public Sub ExamineWallBottomAndModelDimensions(ByRef project As CountryLookup.ProjectModel)
+            Dim lowestBottom As Double = ProjectInfo.Bottom
+            For wallIndex As Integer = 0 To GetNumberOfWalls()
+                lowestBottom = Math.Min(lowestBottom, ReturnActiveWallBottom(wallIndex))
+            Next
+            If lowestBottom < ProjectInfo.Bottom Then
+                Dim AutoBuffer As Double = ToMétric(8)
+                If project.GeneralInfo.UnitSystem > 1 Then
+                    AutoBuffer = ToMétric(2)
+                End If
+                ProjectInfo.Bottom = Math.Round(lowestBottom - AutoBuffer, 0)
+                Geometry.Bottom = ProjectInfo.Bottom
+            End If
+        End Sub
         Public Sub ExamineSupportAndWallElementLengths(ByVal checkWallTypes As Boolean, ByRef project As CountryLookup.ProjectModel)
             Dim index As Integer
             If checkWallTypes Then

@@ -198,6 +198,15 @@ Partial Friend Module SummaryTableBuilder
 
         End Sub
 
+        ''' <summary>
+        ''' The FE run for the ground flow alone, of a section analysed otherwise by limit
+        ''' equilibrium: the model is set up and exported as for the full FE run (loadFEM), and the
+        ''' flow solution then reads its heads from the results folder.
+        ''' </summary>
+        Sub PerformFEMonlygroundflow(ByRef Stage As Integer, ByRef MyWaterTable As DesignSection, ByRef MyWells As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef MyTempWaterTable As FileUtilities.LogFile)
+            loadFEM(Stage, MyWaterTable, MyWells, MyTempWaterTable)
+        End Sub
+
         Sub PrepareForFEM_parallel(ByRef Stage As Integer, ByRef UserWallForMapping As Integer, ByRef MyWaterTable As DesignSection, ByRef MyWells As System.Collections.Generic.List(Of EarthPressure.SoilLayer2))
 
             Dim tempFolder, tempFolder00 As String

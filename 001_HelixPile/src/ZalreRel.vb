@@ -232,6 +232,24 @@ Partial Public Class DesignSection
 
     End Sub
 
+    ''' <summary>
+    ''' A stage that takes its water from the custom surface needs a line of points to read it
+    ''' from; a stage whose custom surface holds none takes the water level instead, and the
+    ''' change is added to the warnings.
+    ''' </summary>
+    Public Sub ExamineCustomSurfaceWaterSettings(ByRef strWarnings As String)
+        For iWall As Integer = 0 To GetNumberOfWalls()
+            For iStage As Integer = 0 To Walls(iWall).Stages.Count - 1
+                With Walls(iWall).Stages(iStage).WaterData
+                    If .UseWaterLine AndAlso (.CustomSurface Is Nothing OrElse .CustomSurface.Points Is Nothing) Then
+                        .UseWaterLine = False
+                        strWarnings = strWarnings & vbCrLf & "Wall " & iWall & vbTab & "Stage " & iStage & vbTab & "Custom water surface has no points: the water level is used"
+                    End If
+                End With
+            Next
+        Next
+    End Sub
+
     Public Function HasSurchargesForTunnel(ByRef mySection As CountryLookup.ProjectModel) As Boolean
 
         If mySection.ExtrudedStructures.Count > 0 Then Return True
