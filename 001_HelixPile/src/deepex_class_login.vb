@@ -18,6 +18,12 @@ Public Class WallModel
             Return MyWall.Anchorage
         End Get
     End Property
+    ' The wall's own fill (the slurry of the trench check reads its unit weight). No file sets
+    ' it: Gamma keeps the type's default until one does.
+    Public Soil As New WallSoil
+    Public Class WallSoil
+        Public Gamma As Double
+    End Class
     Sub AddStage()
         Dim n As Integer
         n = Stages.Count - 1
