@@ -41,7 +41,7 @@ Partial Module SummaryTableBuilder
                     nDS += 1
                     StringMinFS = "Nay"
                     Dim surfacePressureMax As Double = 0.0F
-                    If MySoil.Walls(CurrentWallIndex).Stages.Item(i).df And MySoil.Walls(CurrentWallIndex).Stages.Item(i).dx Then
+                    If MySoil.Walls(CurrentWallIndex).Stages.Item(i).df And MySoil.Walls(CurrentWallIndex).Stages.Item(i).HasSettlementResult Then
                         surfacePressureMax = Math.Max(surfacePressureMax, MySoil.Walls(CurrentWallIndex).Stages.Item(i).dy)
                     End If
                     surfacePressureMax = Math.Round(surfacePressureMax, 3)

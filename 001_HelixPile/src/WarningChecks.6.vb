@@ -211,5 +211,24 @@ Partial Module WarningChecks
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Limits the ground water flow warnings start from and compare with.
+    ''' </summary>
+    Public Class GlobalParameters
+        ' Start of the search for the smallest active FS of a stage: above any FS an analysis gives, so
+        ' a stage with no active factor keeps it (the 1000000 the summary tables start their smallest-FS
+        ' searches from).
+        Public Const FS_GW_max_Rec As Double = 1000000
+        ' A factor at or below it counts as not computed (the geometry tolerance).
+        Public Const eps As Double = GeometryHelpers.Epsilon
+    End Class
+
+    ''' <summary>
+    ''' Stage water modes (WaterData.Mode) of the seismic water pressures. No file gives its code: it
+    ''' takes the one after the water modes the stage options name (ModeNone 0 ... ModeExtended 4).
+    ''' </summary>
+    Public Enum SeismicModes As Integer
+        PseudoStaticNonPermanentPWPEqDistr = 5
+    End Enum
 
 End Module

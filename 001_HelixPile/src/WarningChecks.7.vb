@@ -92,6 +92,26 @@ Partial Module WarningChecks
         End If
 
     End Sub
+    ''' <summary>
+    ''' Slope stability of each active stage that runs it: its smallest FS (the value the summary
+    ''' tables report) checked against the standard warning the caller names.
+    ''' </summary>
+    Public Sub Warnings_SlopeStability(ByRef a As SummaryTableBuilder.DesignSection, ByRef b As Integer, ByVal g As Integer, ByRef c As List(Of WarningItem), ByRef d As List(Of WarningItem))
+        Try
+            Dim h As Integer, l As Double
+            Dim Maxstage As Integer = a.GetNumberOfStages
+            For h = 0 To Maxstage
+                If a.Walls(0).Stages(h).UseSlopeStability And a.Walls(0).Stages(h).IsActive = True Then
+                    l = a.Walls(0).Stages(h).SlopeStability.MinFS
+                    If d(g).CompareToValue(d(g), l) Then
+                        d(g).AddFromStandardWarning(c, d(g), b, -1, h, h, "", l, "")
+                    End If
+                End If
+            Next
+        Catch ex As Exception
+
+        End Try
+    End Sub
 #End Region
     Public Function WarningNumbers(ByRef a As SummaryTableBuilder.DesignSection()) As Integer
         Dim slittn As Integer, MAXSLIP As Integer, slip As Integer
