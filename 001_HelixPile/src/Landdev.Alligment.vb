@@ -390,7 +390,7 @@ Partial Friend Module AlignmentModule
             OutPutPath.Add(pointrightmid)
         End Sub
         Public Function calculatecosts(ByRef aa As CountryLookup.ProjectModel, ByRef lineout As List(Of List(Of Integer)), ByRef _alligmentFrom As Alignment) As Object
-            aa.Layout.Clone()
+            aa.StationSettings.Clone()
             For Each line In lineout
             Next
             Return Nothing

@@ -1,4 +1,12 @@
 Module SheetPileDesign
+    ''' <summary>
+    ''' How a stage's wave pressures load the slope slices (WaveSettings.DesignMethod,
+    ''' SlopeStability2.58): as a pressure distributed over the slice surfaces. Guess 1, the first
+    ''' wave method (Sainflou), whose pressures are a distributed profile; no file gives the number.
+    ''' </summary>
+    Public Enum GeneralAppliedPressureType
+        DistributedPressure = 1
+    End Enum
     Public Class CorrosionParameters
 
         Public ExamineCorrosion As Boolean 'True if you want to analyze the strength of the members now and in the future (due to corrosion loss) or just the present day.

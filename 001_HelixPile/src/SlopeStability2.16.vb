@@ -424,6 +424,39 @@ Partial Friend Module SlopeStability2
 
         End Sub
 
+        ''' <summary>
+        ''' Base stresses of the slices of the critical surface: Dn the normal stress (the base
+        ''' normal force Area over the base Length) and Dp the mobilized shear stress, (c + Dn
+        ''' tan phi) / FS. Guess: Dn and Dp are the two base stress fields of a slice that nothing
+        ''' else fills.
+        ''' </summary>
+        Public Sub GenerateSliceBaseStresses(ByRef Slices() As Slice, ByVal FS As Double)
+            If Slices Is Nothing Then Exit Sub
+            For Each sl As Slice In Slices
+                If sl Is Nothing OrElse sl.Length <= 0 Then Continue For
+                sl.Dn = sl.Area / sl.Length
+                If FS > 0 Then sl.Dp = (sl.Cohesion2 + sl.Dn * Math.Tan(sl.FrictionAngle)) / FS
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Elevations where the interslice forces act (the moment arms MP_CalculateMXslice takes):
+        ''' a third of each side's height above the base, the left side from BottomLeftY to LeftHead,
+        ''' the right side shared with the next slice's left, the last from BottomLevel to RightHead.
+        ''' The side of the driving wedge is not needed (it is kept for the callers' form).
+        ''' </summary>
+        Public Sub GenerateIntersliceLocations(ByRef Slices() As Slice, ByVal DrivingSide As Integer)
+            If Slices Is Nothing Then Exit Sub
+            Dim n As Integer = Slices.GetUpperBound(0)
+            For k As Integer = 0 To n
+                Slices(k).CentroidLeftX = Slices(k).BottomLeftY + (Math.Max(Slices(k).LeftHead, Slices(k).BottomLeftY) - Slices(k).BottomLeftY) / 3
+            Next
+            For k As Integer = 0 To n - 1
+                Slices(k).CentroidRightX = Slices(k + 1).CentroidLeftX
+            Next
+            If n >= 0 Then Slices(n).CentroidRightX = Slices(n).BottomLevel + (Math.Max(Slices(n).RightHead, Slices(n).BottomLevel) - Slices(n).BottomLevel) / 3
+        End Sub
+
         Sub AnalyzeSlopeAutoMethodFromSelection(ByRef ai As Integer, ByRef aSPS As SummaryTableBuilder.DesignSection, ByRef aConc As SoilCodeDefaults.SoilCodeSet, ByRef IsSegExists As Integer, ByRef aGW As BoringHelpers.Boring, ByRef aSoil As List(Of EarthPressure.SoilLayer2), ByRef aSettings As SlopeSearchSettings, ByRef ST As Integer, ByRef AsTbl(,) As SlipPoint, ByRef SS As SlopeAnalysis, ByRef GUI_Result As TextBox, ByRef GUI_showgrapics As Integer, ByRef ShowTable As Boolean, ByRef SlopsBaseX() As Double, ByRef SlopsBaseY() As Double, ByRef SlopeIsUsed As Boolean, ByRef SlopeMaxX As Double, ByRef SlopeMinY As Double, ByRef aMainForm As HelixPile.FormMainNew, ByRef oCrack As FileUtilities.LogFile, ByRef replace_slicebaseCrack As Boolean, ByRef oWall As CountryLookup.ProjectModel, ByRef searchMet As Integer)
 
             Select Case searchMet

@@ -274,7 +274,7 @@ Partial Module SlopeStability2
                                         '0=PTension 1=PallStr 2=PUltStr
                                         Case 0
                                             SupportAxial = support.AxialForces(stage)
-                                            Ktension = Mresist_Nails1 / support.ChildSupports(stage).KindFive(0)
+                                            Ktension = Mresist_Nails1 / support.ChildSupports(stage).f(0)
                                         Case 1
                                             SupportAxial = support.PallSTR(stage)
                                             ' The allowable structural load is capped by pullout

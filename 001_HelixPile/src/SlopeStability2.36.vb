@@ -27,10 +27,10 @@ Partial Module SlopeStability2
 
             Try
                 For i As Integer = BinaryResources.GetInt(1) To soil.ControlPoints.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    soil.ControlPoints(i).Fx(index) = slices.ExtraXs(i)
-                    soil.ControlPoints(i).k(index) = slices.ExtraYs(i)
-                    soil.ControlPoints(i).l(index) = slices.EarthquakeHorizontalForces(i)
-                    soil.ControlPoints(i).m(index) = slices.EarthquakeVerticalForces(i)
+                    soil.ControlPoints(i).HorizontalForces(index) = slices.ExtraXs(i)
+                    soil.ControlPoints(i).DisplacedXs(index) = slices.ExtraYs(i)
+                    soil.ControlPoints(i).DisplacedZs(index) = slices.EarthquakeHorizontalForces(i)
+                    soil.ControlPoints(i).Deflections(index) = slices.EarthquakeVerticalForces(i)
                 Next
             Catch
 

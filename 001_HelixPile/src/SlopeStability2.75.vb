@@ -272,6 +272,73 @@ Partial Module SlopeStability2
             End If
         End Sub
 
+        ''' <summary>The facing's shear resistance in a stage (l, per unit width).</summary>
+        Public Structure StageShear
+            Public l As Double
+        End Structure
+
+        ''' <summary>
+        ''' The shear the facing resists where a slip surface crosses it in the stage: the capacity
+        ''' of its shear envelope check (guess: no file keeps a per-stage value).
+        ''' </summary>
+        Public Function s(ByVal stage As Integer) As StageShear
+            Return New StageShear With {.l = ShearEnvelopeCheck.Capacity}
+        End Function
+
+        ''' <summary>
+        ''' The points where the facing (its base line) crosses the slip surface of the analysis (the
+        ''' slices' bases, left to right). points is Nothing when it does not cross it.
+        ''' </summary>
+        Public Sub IncludeInSlidingSurface(ByRef analysis As SlopeAnalysis, ByVal stage As Integer, ByRef points() As GraphDrawing2.DataPoint)
+            points = Nothing
+            If analysis Is Nothing OrElse analysis.Slices Is Nothing OrElse BaseLine Is Nothing OrElse BaseLine.Points Is Nothing Then Exit Sub
+            Dim n As Integer = analysis.Slices.GetUpperBound(0)
+            If n < 0 Then Exit Sub
+            Dim sx(n + 1), sy(n + 1) As Double
+            For k As Integer = 0 To n
+                sx(k) = analysis.Slices(k).LeftX : sy(k) = analysis.Slices(k).BottomLeftY
+            Next
+            sx(n + 1) = analysis.Slices(n).RightX : sy(n + 1) = analysis.Slices(n).BottomLevel
+            Dim found As New List(Of GraphDrawing2.DataPoint)
+            Dim f() As GraphDrawing2.DataPoint = BaseLine.Points
+            For a As Integer = 0 To f.GetUpperBound(0) - 1
+                For b As Integer = 0 To n
+                    Dim d1x As Double = f(a + 1).X - f(a).X, d1y As Double = f(a + 1).Y - f(a).Y
+                    Dim d2x As Double = sx(b + 1) - sx(b), d2y As Double = sy(b + 1) - sy(b)
+                    Dim den As Double = d1x * d2y - d1y * d2x
+                    If den = 0 Then Continue For
+                    Dim t As Double = ((sx(b) - f(a).X) * d2y - (sy(b) - f(a).Y) * d2x) / den
+                    Dim u As Double = ((sx(b) - f(a).X) * d1y - (sy(b) - f(a).Y) * d1x) / den
+                    If t >= 0 AndAlso t <= 1 AndAlso u >= 0 AndAlso u <= 1 Then
+                        Dim p As New GraphDrawing2.DataPoint
+                        p.X = f(a).X + t * d1x
+                        p.Y = f(a).Y + t * d1y
+                        found.Add(p)
+                    End If
+                Next
+            Next
+            If found.Count > 0 Then points = found.ToArray()
+        End Sub
+
+        ''' <summary>
+        ''' Resisting moment of the facing about the slip circle centre F (Bishop): the facing's shear
+        ''' resistance in the stage at each point where it crosses the slip surface, times its
+        ''' distance from the centre. Zero when the facing is inactive or not counted in the shear
+        ''' capacity in the stage.
+        ''' </summary>
+        Public Function Mbishop_ResShear(ByRef analysis As SlopeAnalysis, ByVal stage As Integer, ByRef F As SlipPoint) As Double
+            If IsActive Is Nothing OrElse stage > IsActive.GetUpperBound(0) OrElse Not IsActive(stage) Then Return 0
+            If IncludeInShearCap Is Nothing OrElse stage > IncludeInShearCap.GetUpperBound(0) OrElse Not IncludeInShearCap(stage) Then Return 0
+            Dim points() As GraphDrawing2.DataPoint = Nothing
+            IncludeInSlidingSurface(analysis, stage, points)
+            If points Is Nothing Then Return 0
+            Dim m As Double = 0
+            For Each p As GraphDrawing2.DataPoint In points
+                m += s(stage).l * Math.Sqrt((p.X - F.X) ^ 2 + (p.Y - F.Y) ^ 2)
+            Next
+            Return m
+        End Function
+
     End Class
 
 End Module

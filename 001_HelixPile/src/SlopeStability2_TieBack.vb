@@ -365,6 +365,34 @@ Partial Module SlopeStability2
             Return bearing
         End Function
 
+        ''' <summary>
+        ''' Axial force along the nail in the stage (AxialMatrix(node, stage), as the envelope graph and
+        ''' the drawing read it): the stage's tension AxialForce(stage) acts from the head to the node
+        ''' nearest the slip surface crossing (Diameters/DisplacedY of the stage), and beyond it the
+        ''' force falls off as the bond resistance left to the tip allows (CumulativeForce).
+        ''' </summary>
+        Public Sub DistributeNailForcesAlongNail(ByRef stage As Integer)
+            If AxialMatrix Is Nothing OrElse LoadVector Is Nothing OrElse NodeYs Is Nothing OrElse AxialForce Is Nothing Then Exit Sub
+            If stage > AxialForce.GetUpperBound(0) OrElse stage > AxialMatrix.GetUpperBound(1) Then Exit Sub
+            Dim lastNode As Integer = Math.Min(AxialMatrix.GetUpperBound(0), Math.Min(LoadVector.GetUpperBound(0), NodeYs.GetUpperBound(0)))
+            Dim tension As Double = AxialForce(stage)
+            Dim crossing As Integer = 0
+            If Diameters IsNot Nothing AndAlso DisplacedY IsNot Nothing AndAlso stage <= Diameters.GetUpperBound(0) AndAlso stage <= DisplacedY.GetUpperBound(0) Then
+                Dim best As Double = Double.MaxValue
+                For i As Integer = 0 To lastNode
+                    Dim d As Double = (LoadVector(i) - Diameters(stage)) ^ 2 + (NodeYs(i) - DisplacedY(stage)) ^ 2
+                    If d < best Then best = d : crossing = i
+                Next
+            End If
+            For i As Integer = 0 To lastNode
+                Dim force As Double = tension
+                If i > crossing AndAlso CumulativeForce IsNot Nothing AndAlso i <= CumulativeForce.GetUpperBound(0) AndAlso stage <= CumulativeForce.GetUpperBound(1) Then
+                    force = Math.Min(tension, CumulativeForce(i, stage))
+                End If
+                AxialMatrix(i, stage) = force
+            Next
+        End Sub
+
         Public Sub DistributeNailForcesAlongAllNails(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection)
             If section.SoilNails.Count <> 0 Then
                 Try

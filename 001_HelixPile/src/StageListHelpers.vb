@@ -79,6 +79,9 @@ Module StageListHelpers
         Public UseConventional As Boolean
         Public UseSprings As Boolean
         Public UseFE As Boolean
+        ' With the finite element analysis, the nails' forces of the stage are the FE beams' (the
+        ' nail stress checks skip their own): no file sets it, False.
+        Public UseBeamMethod As Boolean
         Public SpringIsCalculated As Boolean
 
         'RIGID BLOCK-HELIX SOLUTION

@@ -62,6 +62,9 @@ Module SteelCodes
         Dim IsFlagged As Boolean
         Dim Profile As AlphaProfiles.Profile
         Dim IsLegacy As Boolean
+        ' The steel twin of ConcreteCode.g: a wall of this code takes FS_WallCapacity_Used before
+        ' the wall-type rules (SlopeAnalysis.2). No code record sets it: False.
+        Dim m As Boolean
     End Structure
     Public CodeRecords(BinaryResources.GetInt(256) - 1) As SteelCode
     Public Sub Set_SteelDesign_Codes(ByRef list() As SteelCode)
