@@ -64,6 +64,9 @@ Module SteelCodes
         Dim IsLegacy As Boolean
         ' Read by the filled combined wall's moment capacity (WallDesign.3); no code record sets it: stays False.
         Dim HasRCSolver As Boolean
+        ' The steel twin of ConcreteCode.g: a wall of this code takes FS_WallCapacity_Used before
+        ' the wall-type rules (SlopeAnalysis.2). No code record sets it: False.
+        Dim m As Boolean
     End Structure
     Public CodeRecords(BinaryResources.GetInt(256) - 1) As SteelCode
     Public Sub Set_SteelDesign_Codes(ByRef list() As SteelCode)
