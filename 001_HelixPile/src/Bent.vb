@@ -6,6 +6,62 @@ Partial Public Class Bent
         Call InitializeElement(DeepEx, LayerThickness, NumberOfLayers)
         Call InitializeMaterialsStates(DeepEx)
     End Sub
+
+    ' The soil under the pier's surface foundation (PierSurfaceFoundationElastic): a column of NumberOfLayers elastic
+    ' quads of LayerThickness each below the pier's foot, their materials read from the boring's layers (DeepEx).
+    Public SoilMaterials As New List(Of ndElastic)
+    Public SoilNodes As New List(Of NodeLORNETIA)
+    Public SoilElements As New List(Of QuadElement)
+
+    ' One elastic material for each of the boring's first NumberOfLayers layers.
+    Public Sub InitializeMaterials(DeepEx As SoilBoring, NumberOfLayers As Integer)
+        SoilMaterials.Clear()
+        For i = 0 To Math.Min(NumberOfLayers, DeepEx.Layers.Count) - 1
+            With DeepEx.Layers(i)
+                SoilMaterials.Add(New ndElastic(i + 1, .ElasticModulus, .PoissonRatio, .Density))
+            End With
+        Next
+    End Sub
+
+    ' Two nodes per level, one LayerThickness apart sideways, from the pier's foot down NumberOfLayers levels;
+    ' their ids follow the pier's nodes.
+    Public Sub InitializeNodes(DeepEx As SoilBoring, LayerThickness As Double, NumberOfLayers As Integer)
+        SoilNodes.Clear()
+        Dim nodeid As Integer = If(Nodes.Count > 0, Nodes(Nodes.Count - 1).id + 1, 1)
+        Dim zfoot As Double = startpoint.Z - Length
+        For j = 0 To NumberOfLayers
+            SoilNodes.Add(New NodeLORNETIA(nodeid, startpoint.X - LayerThickness / 2, startpoint.Y, zfoot - j * LayerThickness))
+            SoilNodes.Add(New NodeLORNETIA(nodeid + 1, startpoint.X + LayerThickness / 2, startpoint.Y, zfoot - j * LayerThickness))
+            nodeid += 2
+        Next
+    End Sub
+
+    ' One quad per level (nodes counter-clockwise), with the material of the boring layer that holds its mid-depth
+    ' (Zf, the depth of a layer's bottom); below the last layer the last one's.
+    Public Sub InitializeElement(DeepEx As SoilBoring, LayerThickness As Double, NumberOfLayers As Integer)
+        SoilElements.Clear()
+        If SoilMaterials.Count = 0 Then Exit Sub
+        Dim eleid As Integer = Elements.Count + 1
+        For j = 0 To NumberOfLayers - 1
+            Dim depth As Double = (j + 0.5) * LayerThickness
+            Dim k As Integer = 0
+            Do While k < SoilMaterials.Count - 1 AndAlso Math.Abs(DeepEx.Layers(k).Zf) < depth
+                k += 1
+            Loop
+            SoilElements.Add(New QuadElement(eleid + j, SoilNodes(2 * j + 2).id, SoilNodes(2 * j + 3).id, SoilNodes(2 * j + 1).id, SoilNodes(2 * j).id, SoilMaterials(k).id))
+        Next
+    End Sub
+
+    ' Clears the states read back from an analysis (stresses and strains at the pier's top and foot, their history
+    ' and statistics) before a new one.
+    Public Sub InitializeMaterialsStates(DeepEx As SoilBoring)
+        ReDim TopStresses(2)
+        ReDim TopStrains(2)
+        ReDim BottomStresses(2)
+        ReDim BottomStrains(2)
+        StrainHistory.Clear()
+        _Initializeoutputs()
+    End Sub
     Public Overridable Sub loadResults(url, analysisID)
         _Initializeoutputs()
         Call ImportDisplacementsPierElastic(url, analysisID)

@@ -175,7 +175,7 @@ Partial Friend Class FeModelImporter
         'record the confined solutions for each flow stage
         Using writer As New StreamWriter(name)
 
-            writer.WriteLine("CustomRidgidBase " & CStr(Project.DesignSections(0).sections(0).terrain.LevelSoilSlab * Project.GeneralInfo.zelevation))
+            writer.WriteLine("CustomRidgidBase " & CStr(Project.DesignSections(0).Walls(0).GroundWater.Height * Project.GeneralInfo.v))
             'for the first stage which is the initial water level you do not have any hydraulic gates which are open see subroutine for more details
             writer.WriteLine("# Utility Stage " & CStr(0))
             recordflowstage(a, 0, writer)

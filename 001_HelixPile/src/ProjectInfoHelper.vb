@@ -228,7 +228,6 @@ Module ProjectInfoHelper
         Dim Decimals_delta As Integer
         Dim Cx As String
         Dim ProjectTitle As String
-        Dim zelevation As Double
         Dim unitWg As Double
         Dim settlementunits As String
         Dim baseunits As String

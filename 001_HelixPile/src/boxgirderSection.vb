@@ -266,6 +266,98 @@ Partial Public Class boxgirderSection
         plgs.verticesBasic = vert
     End Sub
 
+    ' The section's face for the 3D view: its outline less its void, each corner the vertex of verticesBasic
+    ' (SectionVertices) at its place, cut into triangles (ear clipping, the void joined to the outline at their
+    ' nearest corners) stored as quads with the last corner repeated, as the side faces are quads.
+    ' A void whose corners are not all vertices (the cells past the first of a multi-cell girder) is left out.
+    Public Sub SectionIndices()
+        Dim plgs = girders(BinaryResources.GetInt(1))
+        Dim vert = plgs.verticesBasic
+        Dim outline As New List(Of Integer)
+        Dim voids As New List(Of List(Of Integer))
+        For Each plg In plgs.polygonals(BinaryResources.GetInt(1)).polygons
+            Dim ring As New List(Of Integer)
+            Dim complete As Boolean = True
+            For Each p In plg.points2d
+                Dim k As Integer = FaceVertexAt(vert, p.x, p.y)
+                If k < 0 Then complete = False
+                If k >= 0 AndAlso Not ring.Contains(k) Then ring.Add(k)
+            Next
+            If Not complete Or ring.Count < 3 Then Continue For
+            If plg.InOut = -1 Then voids.Add(ring) Else outline = ring
+        Next
+        Dim faces As New List(Of Integer)
+        If outline.Count >= 3 Then
+            If FaceArea(vert, outline) < 0 Then outline.Reverse()
+            For Each ring In voids
+                If FaceArea(vert, ring) > 0 Then ring.Reverse()
+                Dim bo As Integer = 0, bh As Integer = 0
+                Dim best As Double = Double.MaxValue
+                For i = 0 To outline.Count - 1
+                    For j = 0 To ring.Count - 1
+                        Dim d As Double = (vert(3 * outline(i)) - vert(3 * ring(j))) ^ 2 + (vert(3 * outline(i) + 1) - vert(3 * ring(j) + 1)) ^ 2
+                        If d < best Then best = d : bo = i : bh = j
+                    Next
+                Next
+                Dim joined As New List(Of Integer)(outline.GetRange(0, bo + 1))
+                For j = 0 To ring.Count
+                    joined.Add(ring((bh + j) Mod ring.Count))
+                Next
+                joined.AddRange(outline.GetRange(bo, outline.Count - bo))
+                outline = joined
+            Next
+            Dim left As New List(Of Integer)(outline)
+            Dim tries As Integer = 0
+            Do While left.Count > 3 And tries < left.Count
+                Dim n As Integer = left.Count
+                Dim i0 As Integer = (tries + n - 1) Mod n, i2 As Integer = (tries + 1) Mod n
+                If FaceIsEar(vert, left, i0, tries, i2) Then
+                    faces.AddRange({left(i0), left(tries), left(i2), left(i2)})
+                    left.RemoveAt(tries)
+                    tries = 0
+                Else
+                    tries += 1
+                End If
+            Loop
+            If left.Count = 3 Then faces.AddRange({left(0), left(1), left(2), left(2)})
+        End If
+        plgs.indices = faces.ToArray
+    End Sub
+
+    Private Shared Function FaceVertexAt(ByRef vert() As Single, ByVal x As Double, ByVal y As Double) As Integer
+        For j = 0 To vert.Length \ 3 - 1
+            If Math.Abs(vert(3 * j) - x) < 0.000001 + 0.0001 * Math.Abs(x) AndAlso Math.Abs(vert(3 * j + 1) - y) < 0.000001 + 0.0001 * Math.Abs(y) Then Return j
+        Next
+        Return -1
+    End Function
+
+    Private Shared Function FaceArea(ByRef vert() As Single, ByRef ring As List(Of Integer)) As Double
+        Dim a As Double = 0
+        For i = 0 To ring.Count - 1
+            Dim j As Integer = (i + 1) Mod ring.Count
+            a += vert(3 * ring(i)) * vert(3 * ring(j) + 1) - vert(3 * ring(j)) * vert(3 * ring(i) + 1)
+        Next
+        Return a / 2
+    End Function
+
+    ' A convex corner (counter-clockwise ring) whose triangle holds no other corner of the ring.
+    Private Shared Function FaceIsEar(ByRef vert() As Single, ByRef ring As List(Of Integer), ByVal i0 As Integer, ByVal i1 As Integer, ByVal i2 As Integer) As Boolean
+        Dim ax As Double = vert(3 * ring(i0)), ay As Double = vert(3 * ring(i0) + 1)
+        Dim bx As Double = vert(3 * ring(i1)), by As Double = vert(3 * ring(i1) + 1)
+        Dim cx As Double = vert(3 * ring(i2)), cy As Double = vert(3 * ring(i2) + 1)
+        If (bx - ax) * (cy - ay) - (by - ay) * (cx - ax) <= 0 Then Return False
+        For k = 0 To ring.Count - 1
+            Dim v As Integer = ring(k)
+            If v = ring(i0) Or v = ring(i1) Or v = ring(i2) Then Continue For
+            Dim px As Double = vert(3 * v), py As Double = vert(3 * v + 1)
+            Dim d1 As Double = (bx - ax) * (py - ay) - (by - ay) * (px - ax)
+            Dim d2 As Double = (cx - bx) * (py - by) - (cy - by) * (px - bx)
+            Dim d3 As Double = (ax - cx) * (py - cy) - (ay - cy) * (px - cx)
+            If d1 >= 0 And d2 >= 0 And d3 >= 0 Then Return False
+        Next
+        Return True
+    End Function
+
     Public Sub SectionColors()
         girders(BinaryResources.GetInt(1)).colors = New Single(BinaryResources.GetInt(81) - 1) {}
         For i = BinaryResources.GetInt(0) To BinaryResources.GetInt(23) Step BinaryResources.GetInt(0)
