@@ -736,6 +736,147 @@ Module PileSlabAnalysis
                 Return -5
             End If
         End Function
+
+        ' The soil-medium (3D finite element) analysis of the piles defined above, as the older
+        ' pile-cap calculator runs it: the slab and piles stand in the project's soil block, from
+        ' the model box's base up to the top of the boring under the footing or pile, and
+        ' FeModelImporter meshes, writes and runs the model as it does the design section's FE model.
+        Private SoilBoring As BoringHelpers.Boring
+        Private SoilFooting As FootingModule.Footing
+        Private SoilModel As FeModelImporter
+
+        ''' <summary>
+        ''' The slab and piles of the soil-medium model, in the order its callers give them (the
+        ''' slab origin after the pile list); the piles tie to slab nodes, not to a rigid perimeter.
+        ''' </summary>
+        Public Sub DefineSlabandPiles(ByVal meshdir As String, ByVal perimeter As List(Of HelixPile.MeshNode), ByVal h As Double, ByVal E As Double, ByVal v As Double, ByVal g As Double, ByVal piles As List(Of PileAnalysisModule2.PileModel), ByVal xc As List(Of Single), ByVal yc As List(Of Single), ByVal IgnorePileCapWeight As Boolean, ByVal xslab As Double, ByVal yslab As Double, ByVal zslab As Double, Optional ByVal slabAngle As Double = 0)
+            DefineSlabandPiles(meshdir, perimeter, h, xslab, yslab, zslab, E, v, g, piles, xc, yc, IgnorePileCapWeight, False, slabAngle)
+        End Sub
+
+        Public Sub DefineSinglePile(ByVal pile As PileAnalysisModule2.PileModel)
+            PileGroups.Add(pile)
+            PileX.Add(CSng(pile.CenterX))
+            PileY.Add(CSng(pile.BaselineValue))
+        End Sub
+
+        Public Sub defineSoilMedium(ByVal boring As BoringHelpers.Boring, ByVal info As ProjectInfoHelper.ProjectInfo2, ByVal soils As List(Of EarthPressure.SoilLayer2), ByVal footing As FootingModule.Footing)
+            SoilBoring = boring
+            SoilFooting = footing
+        End Sub
+
+        Public Sub defineSoilMediumSinglePile(ByVal boring As BoringHelpers.Boring, ByVal info As ProjectInfoHelper.ProjectInfo2, ByVal soils As List(Of EarthPressure.SoilLayer2))
+            defineSoilMedium(boring, info, soils, Nothing)
+        End Sub
+
+        ''' <summary>
+        ''' The design section of the model: the one holding the footing, or for a single pile the
+        ''' one whose first pile stands where the pile was defined; else the first.
+        ''' </summary>
+        Private Function SoilSection() As SummaryTableBuilder.DesignSection
+            For Each section As SummaryTableBuilder.DesignSection In CountryLookup.Project3D.DesignSections
+                If SoilFooting IsNot Nothing Then
+                    If section.Footings.Contains(SoilFooting) Then Return section
+                ElseIf section.Anchors3.Count > 0 AndAlso PileX.Count > 0 Then
+                    If section.Anchors3(0).MyPile.X = PileX(0) AndAlso section.Anchors3(0).MyPile.Y = PileY(0) Then Return section
+                End If
+            Next
+            Return CountryLookup.Project3D.DesignSections(0)
+        End Function
+
+        ''' <summary>
+        ''' Builds the soil block (the project's model box, from its base up to the top of the
+        ''' boring, water as at the section's first stage, the stage the FE pile model takes) with
+        ''' the footing's slab and piles, and meshes it.
+        ''' </summary>
+        Public Sub GenerateMesh(ByVal meshdir As String)
+            Dim section As SummaryTableBuilder.DesignSection = SoilSection()
+            StartSoilModel(section)
+            SoilModel.addPilegroup(section, SoilFooting)
+            SoilModel.GenerateMesh()
+        End Sub
+
+        Public Sub GenerateMeshSingle(ByVal meshdir As String)
+            Dim section As SummaryTableBuilder.DesignSection = SoilSection()
+            StartSoilModel(section)
+            SoilModel.addPile(section, section.Anchors3(0))
+            SoilModel.GenerateMesh()
+        End Sub
+
+        Private Sub StartSoilModel(ByRef section As SummaryTableBuilder.DesignSection)
+            Dim stages As Integer = 0
+            Dim depth As Double = section.Walls(0).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.v
+            SoilModel = New FeModelImporter(depth, stages)
+            SoilModel.DSindex = "Stage_0"
+            SoilModel.Project = CountryLookup.Project3D
+            SoilModel.IgnoreSoil = False
+            SoilModel.IsEnabled = True
+            With CountryLookup.Project3D.ModelProperties
+                SoilModel.addBoxDimensions(.Xmin, .Ymin, .Zmin, .Xmax, .Ymax)
+                Dim top As New HelixPile.FEsurface3D
+                top.addHorizontalBaseSurface(.Xmin, .Xmax, .Ymin, .Ymax, .Zmin, SoilBoring.EL(1))
+                SoilModel.Surfaces.Add(top)
+                Dim WL_ As Integer
+                Dim waterEL As Double = FlowBoundaryHelpers.Water_EL(stages, (.Xmin + .Xmax) / 2, section, WL_)
+                Dim water As New HelixPile.FEsurface3D
+                water.addHorizontalBaseSurface(.Xmin, .Xmax, .Ymin, .Ymax, .Zmin, waterEL)
+                SoilModel.WaterSurfaces.Add(water)
+            End With
+        End Sub
+
+        ''' <summary>
+        ''' The stage's soil mesh plot, its nodes those of the soil-medium model.
+        ''' </summary>
+        Friend Sub AddSoilPostProcessing(ByRef soilPlots As List(Of DeformationPlotHelpers.PileGraphicsData), ByVal iST As Integer)
+            While soilPlots.Count <= iST
+                soilPlots.Add(New DeformationPlotHelpers.PileGraphicsData)
+            End While
+            soilPlots(iST) = New DeformationPlotHelpers.PileGraphicsData
+            For Each node As HelixPile.FEnode3D In SoilModel.Nodes
+                soilPlots(iST).Nodes.Add(New HelixPile.NodeLORNETIA(node.id, node.x, node.y, node.z))
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Writes and runs the soil-medium model (its static stage; the model is written where the
+        ''' project's FE model runs, so the folder and name are not used, and the p-y resistance
+        ''' factor and lateral options have no springs to act on), then hands the pile forces and
+        ''' displacements to each pile's stress points, the slab results to the footing and the soil
+        ''' displacements to the soil plot.
+        ''' </summary>
+        Friend Sub recordTclModel(ByVal path As String, ByVal modelName As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef iST As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef soilPlot As DeformationPlotHelpers.PileGraphicsData, ByRef readReactions As Boolean, ByRef FS_RES As Double, ByRef settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions)
+            If RunSoilModel(soilPlot) Then
+                For n As Integer = 0 To piles.Count - 1
+                    SoilModel.ParsePilePropertiesToStressPoint(piles(n).Element.MyRes.StressPoints(iST), SoilModel.Foundations(0).piles(n))
+                Next
+                SoilFooting.FeSlabs.Add(SoilModel.Foundations(0).slab)
+                SoilFooting.ShellCoordinators.Add(SoilModel.ShellResults)
+            End If
+        End Sub
+
+        Friend Sub recordTclModelSingle(ByVal path As String, ByVal modelName As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef iST As Integer, ByRef soilPlot As DeformationPlotHelpers.PileGraphicsData, ByRef FS_RES As Double, ByRef settings As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef analysisType As Integer)
+            If RunSoilModel(soilPlot) Then
+                SoilModel.ParsePilePropertiesToStressPoint(piles(0).Element.MyRes.StressPoints(iST), SoilModel.Piles(0))
+            End If
+        End Sub
+
+        Private Function RunSoilModel(ByRef soilPlot As DeformationPlotHelpers.PileGraphicsData) As Boolean
+            Dim stage As Integer = 0
+            SoilModel.ConstructModel()
+            SoilModel.RecordModel()
+            SoilModel.RunAnalysis(False, False, False)
+            If Not SoilModel.IsCalculated(stage) Then Return False
+            SoilModel.readResults(stage)
+            soilPlot.DisplacementX.Clear()
+            soilPlot.DisplacementY.Clear()
+            soilPlot.DisplacementZ.Clear()
+            For Each node As HelixPile.FEnode3D In SoilModel.Nodes
+                soilPlot.DisplacementX.Add(node.ux)
+                soilPlot.DisplacementY.Add(node.uy)
+                soilPlot.DisplacementZ.Add(node.uz)
+            Next
+            soilPlot.getDuMinMax()
+            Return True
+        End Function
     End Class
 
 End Module
