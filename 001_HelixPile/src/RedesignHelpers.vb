@@ -1195,6 +1195,49 @@ L0:
         Next uu
 
     End Sub
+    ' The walls whose shear reinforcement a redesign of wall StepIndex of section SectionIndex
+    ' looks at: this wall (c1c, c1s; its shear factor of safety rM1 = capacity RES.bk over the
+    ' shear RES.bl), and, when the redesign goes by the critical wall, every wall of every
+    ' section that uses the same wall section (rBL section, rST wall, rOK: its factor of safety
+    ' is at least 1), the one of lowest factor being c0sll, c0ssl (rM0). c0u counts them; c1sl
+    ' is this wall's place in that list; cup0/cup1 say whether those walls' concrete is plain.
+    ' cq, the critical stage of the results, is not needed: the factors are the walls' envelopes.
+    Public Sub DetermineCriticalWallOrWallementShear(ByRef StepIndex As Integer, ByRef SectionIndex As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef cq As Integer, ByRef s() As SummaryTableBuilder.DesignSection, ByRef rBL() As Integer, ByRef rST() As Integer, ByRef rOK() As Boolean, ByRef rM1 As Double, ByRef c0sll As Integer, ByRef c0ssl As Integer, ByRef cup0 As Boolean, ByRef c0u As Integer, ByRef rM0 As Double, ByRef c1c As Integer, ByRef c1s As Integer, ByRef cup1 As Boolean, ByRef c1sl As Integer)
+        c1c = SectionIndex : c1s = StepIndex
+        rM1 = WallShearFS(s(c1c).Walls(c1s).Settings)
+        c0sll = c1c : c0ssl = c1s : rM0 = rM1 : c1sl = 0
+        Dim rLm As Double
+        WallUsesRConcrete(CType(s(c1c).GetWallSection(c1s, CountryLookup.Project3D), [Wall]), cup1, rLm, s(c1c).ProjectInfo)
+        cup0 = cup1
+        Dim sectionOf As Integer = s(c1c).Walls(c1s).MyWall.MyWallIndex
+        Dim bl As New List(Of Integer), st As New List(Of Integer), ok As New List(Of Boolean)
+        For i As Integer = 0 To s.GetUpperBound(0)
+            If s(i) Is Nothing Then Continue For
+            For j As Integer = 0 To s(i).Walls.Count - 1
+                Dim isThis As Boolean = (i = c1c AndAlso j = c1s)
+                If Not isThis Then
+                    If Not DoRedesignBasedOnCriticalM OrElse s(i).Walls(j).MyWall.MyWallIndex <> sectionOf Then Continue For
+                End If
+                Dim fs As Double = WallShearFS(s(i).Walls(j).Settings)
+                If isThis Then c1sl = bl.Count
+                bl.Add(i) : st.Add(j) : ok.Add(fs >= 1.0)
+                If fs < rM0 Then
+                    rM0 = fs : c0sll = i : c0ssl = j
+                    WallUsesRConcrete(CType(s(i).GetWallSection(j, CountryLookup.Project3D), [Wall]), cup0, rLm, s(i).ProjectInfo)
+                End If
+            Next
+        Next
+        rBL = bl.ToArray : rST = st.ToArray : rOK = ok.ToArray
+        c0u = bl.Count
+    End Sub
+
+    ' Shear factor of safety of a wall: the shear capacity over the largest shear (Double.MaxValue
+    ' when there is no shear).
+    Private Function WallShearFS(ByRef wL As WallSolver) As Double
+        If wL Is Nothing OrElse Math.Abs(wL.RES.bl) <= 0 Then Return Double.MaxValue
+        Return Math.Abs(wL.RES.bk / wL.RES.bl)
+    End Function
+
     Public Sub Redesign_WallShearReinforcement(ByRef s() As SummaryTableBuilder.DesignSection, ByVal SectionIndex As Integer, ByRef StepIndex As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef RedesignMessage As String, ByRef AllProjectInfo As ProjectModel)
         Dim rBL(), rST() As Integer
         Dim rOK() As Boolean

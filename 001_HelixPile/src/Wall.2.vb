@@ -466,6 +466,60 @@ Partial Module WallDesign
 
         End Sub
 
+        ' A combined wall from the section databases: king piles (Designation1) read from the steel
+        ' shapes file as the steel beam forms read a section, the intermediate sheet pile
+        ' (Designation2) from the sheet pile file. CombinedSheet holds the system per unit length of
+        ' wall as a sheet does (section units per wall length unit, Scale between them): Count king
+        ' piles plus one sheet over the system width n bf + sheet width, which becomes S.
+        Private Shared Function CombinedSheetPile_OpenFromDataBase(ByRef Designation1 As String, ByRef wA As Wall, ByRef Designation2 As String, ByVal Count As Integer, ByRef uc As ProjectInfoHelper.ProjectInfo2) As Boolean
+            Dim king As SteelBeamXml.SteelBeamSection = wA.Beam
+            If Not SteelBeamXml.GetSteelBeamFromDataBaseNew(Designation1, king, UnitConversions.IsDesignMode, uc.UnitSystem, True) Then Return False
+            wA.Beam = king
+            Dim sheet As New SheetPileTools.SheetPileSection
+            Dim sheetArea, sheetI, sheetMass, sheetWidth, sheetHeight As Double
+            If Designation2 <> "" Then
+                SheetPileTools.GetSheetPileFromDatabase(Designation2, sheet, uc.UnitSystem, True)
+                If sheet.Designation Is Nothing OrElse sheet.Designation.ToUpper() <> Designation2.ToUpper() Then Return False
+                wA.Sheet = sheet
+                sheetWidth = sheet.FlangeWidth : sheetHeight = sheet.Height
+                sheetArea = sheet.Area * sheetWidth / uc.Scale
+                sheetI = sheet.Ixx * sheetWidth / uc.Scale
+                sheetMass = sheet.Mass * sheetWidth / uc.Scale
+            End If
+            Dim systemWidth As Double = Count * king.bf + sheetWidth
+            If Designation2 = "" AndAlso wA.S > 0 Then systemWidth = Math.Max(wA.S * uc.Scale, king.bf)
+            If systemWidth <= 0 Then Return False
+            wA.S = systemWidth / uc.Scale
+            Dim c As New SheetPileTools.SheetPileSection
+            c.Designation = Designation1 & If(Designation2 <> "", " + " & Designation2, "")
+            c.Manufacturer = sheet.Manufacturer : c.Country = sheet.Country : c.Shape = sheet.Shape : c.Interlock = sheet.Interlock : c.HotRolled = sheet.HotRolled
+            c.Height = Math.Max(king.D, sheetHeight)
+            c.FlangeWidth = systemWidth
+            c.Tf = king.tf : c.Tw = king.tw
+            c.Area = (Count * king.A + sheetArea) / wA.S
+            c.Ixx = (Count * king.Ixx + sheetI) / wA.S
+            c.Sxx = c.Ixx / (c.Height / 2.0)
+            c.Zxx = Count * king.Zxx / wA.S + If(sheetHeight > 0, sheetI / (sheetHeight / 2.0) / wA.S, 0)
+            c.Mass = (Count * king.W + sheetMass) / wA.S
+            c.Alpha = sheet.Alpha
+            wA.CombinedSheet = c
+            wA.CombinedSheetData.SystemWidth = systemWidth
+            Return True
+        End Function
+
+        Public Shared Function CombinedSheetPile_DoublePile_OpenFromDataBase(ByRef Designation1 As String, ByRef wA As Wall, ByRef Designation2 As String, ByRef uc As ProjectInfoHelper.ProjectInfo2) As Boolean
+            Return CombinedSheetPile_OpenFromDataBase(Designation1, wA, Designation2, 2, uc)
+        End Function
+
+        Public Shared Function CombinedSheetPile_SinglePile_OpenFromDataBase(ByRef Designation1 As String, ByRef wA As Wall, ByRef Designation2 As String, ByRef uc As ProjectInfoHelper.ProjectInfo2) As Boolean
+            Return CombinedSheetPile_OpenFromDataBase(Designation1, wA, Designation2, 1, uc)
+        End Function
+
+        ' Pipe piles alone (their caller names no sheet): one pipe per the wall's spacing S.
+        Public Shared Function CombinedSheetPile_PipePile_OpenFromDataBase(ByRef Designation1 As String, ByRef wA As Wall, ByRef uc As ProjectInfoHelper.ProjectInfo2) As Boolean
+            Return CombinedSheetPile_OpenFromDataBase(Designation1, wA, "", 1, uc)
+        End Function
+
         Public Shared Function LoadCombinationWallFromDesignation(ByRef Designation1 As String, ByRef Designation2 As String, ByRef wA As Wall, ByRef uc As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Success As Boolean
             Select Case wA.WallTypeClassIndex

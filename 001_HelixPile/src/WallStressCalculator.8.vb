@@ -309,6 +309,54 @@ Partial Module WallStressCalculator
         Return gh
     End Function
 #Region "AllBlocks"
+    ' Stability factors of the retaining wall (or of the part from a block up) in a stage, from
+    ' the forces Calc_RT_Wall_M_F_Over sums about the toe (ToeX, at the base elevation BaseY, the
+    ' lowest node when 0 is given): sliding (base shear resistance and passive thrust over the
+    ' driving thrust) in slideFSmin, bearing (the base soil's strip bearing capacity,
+    ' c Nc + q Nq + 0.5 gamma B' Ngamma with Vesic's factors and the effective width B' = 2 x of
+    ' the resultant, over the base's largest pressure) in BearingFSmin. The other arguments are
+    ' those of the wall stress run; they take no part in these factors.
+    Public Sub Calc_RT_Wall_Factors(ByRef stageIndex As Integer, ByRef wall As WallData, ByRef retWall As WallAnalysis.RetainingWall, ByRef ToeX As Double, ByRef TopY As Double, ByRef stage As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef boring As BoringHelpers.Boring, ByRef calcMode As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef segmentStart As Integer, ByRef loopCount As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef caseIndex As Integer, ByRef isFinalStage As Boolean, ByRef scaleFactor As Double, ByRef concreteCode As ConcreteCodeDefaults.ConcreteCode, ByRef keyFlag As Boolean, ByRef stepIndex As Integer, ByRef solver As WallAnalysis.WallSolver, ByVal flagA As Boolean, ByRef log As FileUtilities.LogFile, ByVal flagB As Boolean, ByVal BaseY As Double, ByRef project As CountryLookup.ProjectModel, ByRef waterSupports As List(Of SoilReinforcement.Support), ByVal flagC As Boolean, ByVal blockIndex As Integer, ByRef xml As FormulaFormatting.FractionBuilder)
+        Dim Mover, Mres, Ha, Hp, Vnet, ha_a As Double
+        Dim Fp As Double = ToeX
+        Dim hw_a As Double = BaseY
+        If hw_a = 0 AndAlso wall.NodeY IsNot Nothing Then hw_a = GeometryHelpers.Array_FindMin(wall.NodeY)
+        Dim Ws, Uw, Qv_Pos, Qv_Neg, Ws_M, Uw_M, Qv_Pos_M, Qv_Neg_M, Hp_Soil_M, Hp_Water_M, Hp_Load_M, Ha_Load_M, Ha_Water_M As Double
+        Dim Hp_Soil, Ha_Soil, Hp_Water, Ha_Water, Hp_Load, Ha_Load, Uw_Base, Fw, Fw_M, Ha_Soil_M, Uw_Base_M As Double
+        Dim Wave_Pos, Wave_Pos_M, Wave_Neg, Wave_Neg_M, Ha_Wave, Hp_Wave, Ha_Wave_M, Hp_Wave_M, Ha_Flow, Hp_Flow, Ha_Flow_M, Hp_Flow_M As Double
+        Calc_RT_Wall_M_F_Over(stageIndex, wall, stage, stage.DR_Side, Mover, Mres, Ha, Hp, Vnet, ha_a, Fp, hw_a, retWall, Ws, Uw, Qv_Pos, Qv_Neg, Ws_M, Uw_M,
+                              Qv_Pos_M, Qv_Neg_M, Hp_Soil_M, Hp_Water_M, Hp_Load_M, Ha_Load_M, Ha_Water_M, Hp_Soil, Ha_Soil, Hp_Water, Ha_Water, Hp_Load, Ha_Load,
+                              Uw_Base, Fw, Fw_M, Ha_Soil_M, Uw_Base_M, Wave_Pos, Wave_Pos_M, Wave_Neg, Wave_Neg_M, Ha_Wave, Hp_Wave, Ha_Wave_M, Hp_Wave_M,
+                              Ha_Flow, Hp_Flow, Ha_Flow_M, Hp_Flow_M)
+
+        ' sliding
+        Dim resist As Double = Calc_RT_Wall_BaseShear(stage.DR_Side, wall, stage, True, retWall) + Math.Abs(Hp)
+        stage.slideFSmin = If(Math.Abs(Ha) > 0, resist / Math.Abs(Ha), 0)
+
+        ' bearing: resultant at xr from the toe, base pressure over B' = 2 xr (Meyerhof)
+        stage.BearingFSmin = 0
+        Dim B As Double = wall.BaseWidth
+        If Vnet > 0 AndAlso B > 0 AndAlso boring IsNot Nothing AndAlso boring.Layers.Count > 1 Then
+            Dim xr As Double = Math.Min(Math.Max((Mres - Mover) / Vnet, 0), B / 2.0)
+            Dim Beff As Double = 2.0 * xr
+            If Beff > 0 Then
+                Dim qmax As Double = Vnet / Beff
+                Dim soil As EarthPressure.SoilLayer2 = soilLayers(boring.Layers(boring.LayerIndexAtEL(hw_a)).SoilTypeIndex)
+                Dim phi As Double = soil.FrictionAngle * Math.PI / 180.0
+                Dim Nq As Double = Math.Exp(Math.PI * Math.Tan(phi)) * Math.Tan(Math.PI / 4.0 + phi / 2.0) ^ 2
+                Dim Nc As Double = If(phi > 0, (Nq - 1.0) / Math.Tan(phi), 5.14)
+                Dim Ng As Double = 2.0 * (Nq + 1.0) * Math.Tan(phi)
+                Dim q As Double = soil.UnitWeightTotal * Math.Max(retWall.ELpass - hw_a, 0)
+                Dim qult As Double = soil.Cohesion * Nc + q * Nq + 0.5 * soil.UnitWeightTotal * Beff * Ng
+                stage.BearingFSmin = qult / qmax
+            End If
+        End If
+
+        If xml IsNot Nothing Then
+            xml.Add_SimpleText("FS sliding = " & Math.Round(stage.slideFSmin, 2) & ", FS bearing = " & Math.Round(stage.BearingFSmin, 2))
+        End If
+    End Sub
+
     Public Sub Calc_RT_Wall_AllBlocks(ByRef i As Integer, ByRef cBl As WallData, ByRef cBr As WallAnalysis.RetainingWall, ByRef w1 As Double, ByRef w4 As Double, ByRef bb As StageListHelpers.StageSettings, ByRef co As FlowBoundaryHelpers.AnalysisOptions, ByRef A As BoringHelpers.Boring, ByRef j As Integer, ByRef e As List(Of EarthPressure.SoilLayer2), ByRef ob As SummaryTableBuilder.DesignSection, ByRef Pile_NaturalPP_Blocks As Integer, ByRef Pile_Edge_Block As Integer, ByRef stc As SoilCodeDefaults.SoilCodeSet, ByRef Slice1 As Integer, ByRef AlsoRedDragForce As Boolean, ByRef Unsupported_Pile_Height As Double, ByRef nn As ConcreteCodeDefaults.ConcreteCode,
                                       ByRef Calc_PileKa_Kp_EarthPressure As Boolean, ByRef stage As Integer, ByRef Piles As WallAnalysis.WallSolver, ByRef epp As FileUtilities.LogFile, ByRef lf As CountryLookup.ProjectModel)
         For k = 1 To cBl.Blocks.Count - 1
