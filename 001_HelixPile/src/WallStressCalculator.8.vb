@@ -330,7 +330,7 @@ Partial Module WallStressCalculator
                               Ha_Flow, Hp_Flow, Ha_Flow_M, Hp_Flow_M)
 
         ' sliding
-        Dim resist As Double = Calc_RT_Wall_BaseShear(stage.DR_Side, wall, stage, True, retWall) + Math.Abs(Hp)
+        Dim resist As Double = Calc_RT_Wall_BaseShear(stageIndex, wall, stage, True, retWall) + Math.Abs(Hp)
         stage.slideFSmin = If(Math.Abs(Ha) > 0, resist / Math.Abs(Ha), 0)
 
         ' bearing: resultant at xr from the toe, base pressure over B' = 2 xr (Meyerhof)
