@@ -244,3 +244,53 @@ Partial Module BoreholeChartHelpers
 
 
 End Module
+
+Module BoreholeDrawing
+
+    ''' <summary>
+    ''' The text of a borehole log's data cell: a column type (the kind of test) and a sub type
+    ''' (the quantity the test records) pick the values of one boring between two depths.
+    ''' </summary>
+    Public Class BoreholeRenderer
+
+        ''' <summary>
+        ''' The values of type SubType recorded by the tests of kind ColType of boring BoringIndex
+        ''' between TopDepth and BottomDepth (both included): the record handed in first, then the
+        ''' project's other tests; joined with commas, empty where none is found.
+        ''' </summary>
+        Public Shared Function ReturnBoringDataAtDepth(ByRef Boring As BoringHelpers.Boring, ByVal BoringIndex As Integer, ByVal TopDepth As Double, ByVal BottomDepth As Double,
+                                                       ByVal ColType As Integer, ByVal SubType As Integer, ByRef Tests As TestDataHolder.ProjectTests, ByRef Record As TestDataModule.TestRecord2) As String
+            Dim Records As New List(Of TestDataModule.TestRecord2)
+            If Record IsNot Nothing Then Records.Add(Record)
+            If Tests IsNot Nothing Then
+                For Each TestList As List(Of TestDataModule.TestRecord2) In New List(Of TestDataModule.TestRecord2)() {Tests.PrimaryTests, Tests.FieldVaneTests, Tests.TertiaryTests, Tests.TriaxialTests, Tests.UU_Tests, Tests.DirectShear, Tests.SieveTests, Tests.OCRprofiles, Tests.DensityTests}
+                    For Each rec As TestDataModule.TestRecord2 In TestList
+                        If Not Records.Contains(rec) Then Records.Add(rec)
+                    Next
+                Next
+            End If
+            Dim Values As New List(Of String)
+            For Each rec As TestDataModule.TestRecord2 In Records
+                If rec.BoringIndex = BoringIndex AndAlso rec.TestType = ColType AndAlso rec.Position.Depth >= TopDepth AndAlso rec.Position.Depth <= BottomDepth Then
+                    Dim Value As Object = rec.GetValByType(SubType, Nothing)
+                    If Value IsNot Nothing Then Values.Add(Math.Round(CDbl(Value), 3).ToString)
+                End If
+            Next
+            Return String.Join(", ", Values)
+        End Function
+
+        ''' <summary>
+        ''' The names of the sub types a data column can show, in sub-type order (the borehole
+        ''' column's sub-type descriptions).
+        ''' </summary>
+        Public Shared Function ReturnColSubTypeList(ByRef ColType As Integer) As List(Of String)
+            Dim Lst As New List(Of String)
+            For SubType As Integer = 0 To BoreholeChartHelpers.BoreholeColumn.SubItemLast
+                Lst.Add(BoreholeChartHelpers.BoreholeColumn.ReturnSubTypeDescription(SubType))
+            Next
+            Return Lst
+        End Function
+
+    End Class
+
+End Module

@@ -439,6 +439,34 @@ Partial Module WallAnalysis2
         End Sub
 
 
+        ''' <summary>
+        ''' The Ka route of the active side (in place of the wedge search): at every node the
+        ''' vertical stress under the stage's ground surface, as the slope solvers take it, gives the
+        ''' springs their Rankine pressure (SetSpringKaRankine). A cw of 0 or less is the active
+        ''' springs' side, any other the passive springs'.
+        ''' </summary>
+        Public Sub CheckSlopeActive_VerticalStressKaApproach(ByVal iStage As Integer, ByVal cw As Integer, ByRef aoStage As WallAnalysis.WallSolver, ByRef WaterOptions As FlowBoundaryHelpers.AnalysisOptions,
+                                                             ByRef aWall As StageListHelpers.StageSettings, ByRef aBoring As BoringHelpers.Boring,
+                                                             ByRef aSoils As List(Of EarthPressure.SoilLayer2), ByRef aCodes As SoilCodeDefaults.SoilCodeSet,
+                                                             ByVal SearchCase As Integer, ByRef aoln As SummaryTableBuilder.DesignSection,
+                                                             ByRef aRetainingWall As WallAnalysis.RetainingWall, ByRef aProject As CountryLookup.ProjectModel)
+            Dim WaterLeft, WaterRight As Double
+            aWall.GetLeftRightWaterElev(WaterLeft, WaterRight, aoStage.RES.x)
+            Dim WaterEl As Double = WaterLeft
+            If cw > 0 Then WaterEl = WaterRight
+            For i As Integer = 0 To aoStage.RES.EL.GetUpperBound(0)
+                Dim VerticalStress As Double = SurfaceCalculations.SVE(aProject.Slabs, iStage, aoStage.RES.x, aoStage.RES.EL(i), WaterEl, aoStage.WaterPressureO(i, iStage),
+                                                                       aWall, aBoring, aRetainingWall, True, SearchCase, aSoils, aoln, True, False, aCodes, True, aProject)
+                If cw <= 0 Then
+                    SetSpringKaRankine(aoStage.ActiveSpringsA(i), iStage, VerticalStress)
+                    SetSpringKaRankine(aoStage.ActiveSpringsB(i), iStage, VerticalStress)
+                Else
+                    SetSpringKaRankine(aoStage.PassiveSpringsA(i), iStage, VerticalStress)
+                    SetSpringKaRankine(aoStage.PassiveSpringsB(i), iStage, VerticalStress)
+                End If
+            Next
+        End Sub
+
         Private Sub SetSpringKaRankine(ByRef akl As SoilMath.SoilData2, ByRef i As Integer, ByRef v As Double)
             Dim ka As Double
 
