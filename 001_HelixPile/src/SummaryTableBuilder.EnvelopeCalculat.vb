@@ -107,6 +107,35 @@ Partial Module SummaryTableBuilder
         Next i
 
     End Sub
+    ''' <summary>
+    ''' One section takes the program's thrust options (the UnitConversions values ThrustOptionsToString
+    ''' saves) with the caller's flag and index.
+    ''' </summary>
+    Public Sub ThrustMode_ApplySettingsToDS(ByRef DS As DesignSection, ByVal ShowOrientation As Boolean, ByVal ZoomLevel As Integer, ByVal PageWidth As Integer, ByVal PageHeight As Integer, ByVal Flag As Boolean, ByVal Index As Integer)
+        If DS Is Nothing Then Exit Sub
+        If DS.ThrustOptions Is Nothing Then DS.ThrustOptions = New ThrustModeSettings
+        DS.ThrustOptions.ShowOrientation = ShowOrientation
+        DS.ThrustOptions.ZoomLevel = ZoomLevel
+        DS.ThrustOptions.PageWidth = PageWidth
+        DS.ThrustOptions.PageHeight = PageHeight
+        DS.ThrustOptions.Flag = Flag
+        DS.ThrustOptions.Index = Index
+    End Sub
+    ''' <summary>
+    ''' The thrust options a design section holds (ThrustMode_ApplySettingsToDS sets them). No file
+    ''' reads them from the section yet: they stay as set.
+    ''' </summary>
+    Public Class ThrustModeSettings
+        Public ShowOrientation As Boolean
+        Public ZoomLevel As Integer
+        Public PageWidth As Integer
+        Public PageHeight As Integer
+        Public Flag As Boolean
+        Public Index As Integer
+    End Class
+    Partial Public Class DesignSection
+        Public ThrustOptions As New ThrustModeSettings
+    End Class
 
     Public Function Slab_VerticalStressAtXZ(ByRef pIndex As Integer, ByRef X As Double, ByRef Z As Double, ByRef DS As DesignSection, ByRef en As SoilCodeDefaults.SoilCodeSet, ByRef w() As SectionModule.ConcreteSection) As Double
         Dim i As Integer, Xb As Double, Xa As Double, ZG As Double, Cosa As Double, wGSTAB As Double
