@@ -231,6 +231,13 @@ Partial Module SummaryTableBuilder
         End If
         ssdatabase = ssdatabase & spaces & "**************************************************************"
     End Function
+    ' The wall envelopes of a dynamic FE stage (Stages(stage).ga = 2). Its results per time step are
+    ' written by the outside FE program (files "stg<stage>dyn<step>") and no file of the program reads
+    ' them back per step: the wall results are kept per stage, and CalculateEnvelopes has already
+    ' folded this stage's into each wall's envelope through Calculate_Menvelope. Nothing more to fold.
+    Public Sub CalculateDynamicAnalysisWallEnvelopes(ByRef DS As DesignSection, ByRef peq As Integer, ByVal stageIndex As Integer)
+    End Sub
+
     Public Sub CalculateEnvelopes(ByRef DS As DesignSection, ByRef peq As Integer, ByRef CalcEnergy As Boolean, ByRef InRecover As Boolean, ByRef ss As FileUtilities.LogFile, ByRef PhaseIndex As CountryLookup.ProjectModel)
         Dim i As Integer, mm As Integer
         For i = 0 To DS.GetNumberOfWalls
