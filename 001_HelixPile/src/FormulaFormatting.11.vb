@@ -1,4 +1,7 @@
 Partial Module FormulaFormatting
+    ' Factor the ACI branch of the shear wall longitudinal steel (ShearDesign.2) multiplies the
+    ' required area by; guess 1: ACI takes the area as computed, no file gives another value.
+    Public Const AciAsFactor As Double = 1.0
     Partial Public Class FractionBuilder
 
         ' thiết lập chuổi ký tự đọc được của công thức gồm 2 + mẫu số

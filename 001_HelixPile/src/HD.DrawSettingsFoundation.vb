@@ -2207,3 +2207,64 @@ Err_:
     End Class
 
 End Module
+
+''' <summary>
+''' Result diagrams drawn in the foundations' section views.
+''' </summary>
+Module DiagramsModule
+
+    Public Class ResultDiagrams
+
+        ''' <summary>
+        ''' Draws the side walls of a footing in the section view of its piles (graph gs): each side
+        ''' wall point whose plan Y lies in the cut (as the piles are chosen, between diaz and diax)
+        ''' as its height from the wall top down, and, when showValues, its total horizontal load in
+        ''' the load case as an arrow scaled to the largest one, with its value. The option flags,
+        ''' their index, the drawing height and the selection are not read (guess: they choose what
+        ''' the caller's other diagrams show).
+        ''' </summary>
+        Public Shared Sub Draw_MyResults(ByVal loadcase As Integer, ByRef g As Graphics, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal height As Double,
+                                         ByRef section As SummaryTableBuilder.DesignSection, ByVal showValues As Boolean, ByRef labelFont As Font, ByRef titleFont As Font,
+                                         ByRef options() As Boolean, ByVal optionIndex As Integer, ByVal diax As Double, ByVal diaz As Double,
+                                         ByRef fnd As FootingModule.Footing, ByRef gs As GraphDrawing2.GraphSettings, ByVal selected As Integer)
+            If fnd Is Nothing OrElse fnd.FootingLinks Is Nothing Then Exit Sub
+            Dim points As New List(Of WallAnalysis.WallSolver)
+            Dim forces As New List(Of Double)
+            Dim maxForce As Double = 0
+            For Each link As FootingModule.FootingLink In fnd.FootingLinks
+                For Each w As WallAnalysis.WallSolver In link.RES
+                    If Not (w.RES.y >= diax) AndAlso Not (w.RES.y <= diaz) Then
+                        Dim f As Double = 0
+                        Try
+                            f = w.CalculateTotalForceXY(loadcase, 0).X
+                        Catch ex As Exception
+                        End Try
+                        points.Add(w)
+                        forces.Add(f)
+                        maxForce = Math.Max(maxForce, Math.Abs(f))
+                    End If
+                Next
+            Next
+            Dim wallPen As New Pen(Color.SaddleBrown, 3)
+            Dim loadPen As New Pen(Color.Blue, 1)
+            Const arrowPixels As Double = 40
+            For i As Integer = 0 To points.Count - 1
+                Dim w As WallAnalysis.WallSolver = points(i)
+                Dim x As Single = CSng(leftadj + (w.RES.x - gs.Xmin) * gs.XScale)
+                Dim yTop As Single = CSng(topadj + (gs.Ymax - w.RES.Top) * gs.YScale)
+                Dim yBot As Single = CSng(topadj + (gs.Ymax - (w.RES.Top - w.RES.L)) * gs.YScale)
+                g.DrawLine(wallPen, x, yTop, x, yBot)
+                If showValues AndAlso maxForce > 0 AndAlso forces(i) <> 0 Then
+                    Dim yMid As Single = 0.5F * (yTop + yBot)
+                    Dim dx As Single = CSng(arrowPixels * forces(i) / maxForce)
+                    g.DrawLine(loadPen, x - dx, yMid, x, yMid)
+                    g.DrawString(Math.Round(forces(i), 2).ToString(), labelFont, Brushes.Blue, x - dx, yMid)
+                End If
+            Next
+            wallPen.Dispose()
+            loadPen.Dispose()
+        End Sub
+
+    End Class
+
+End Module

@@ -170,6 +170,9 @@ Partial Module SectionModule
 
         Public AxialLoads() As Double, BarDiametersY() As Double
         Public AxialLoad As Double, AxialOffset As Double
+        ' The shear below which the section needs no shear reinforcement (the share of phi Vc that
+        ' the ACI shear design tests Vu against); the critical lengths of a beam are read from it.
+        Public StirrupFreeShear As Double
 
         Public UserRebars As New List(Of ReinforcementLayer)
 

@@ -132,6 +132,7 @@ Partial Module ShearDesign
             ' write eq
 
             Is_Shear_reinf_needed(vu_used, BinaryResources.GetDouble(ShearDesign.ShearCalculator.IndexSeventeen) * Theta, t, shear_Reinforcement_is_Needed, BinaryResources.GetInt(0), f)
+            b.StirrupFreeShear = BinaryResources.GetDouble(ShearDesign.ShearCalculator.IndexSeventeen) * Theta
 
             Dim Vs = ACI_Shear_Required_SteelResistance_PHI_Vs(code.AllowShear, Theta, vu_used, f, p)
             Dim Vs_max = ACI_MaxShearReinforcementStrength(Theta, code.AllowShear, f, p)

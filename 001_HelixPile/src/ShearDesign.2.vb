@@ -238,7 +238,7 @@ Partial Module ShearDesign
 
                 If CurrentSpecs.IsACI Then
 
-                    As_calc = As_calc * FormulaFormatting.d
+                    As_calc = As_calc * FormulaFormatting.AciAsFactor
 
                 ElseIf CurrentSpecs.IsEC2 Then
 

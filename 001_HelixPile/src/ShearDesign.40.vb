@@ -81,7 +81,7 @@ Partial Friend Module ShearDesign
             V2 = Return_VE2(BE, BinaryResources.GetInt(1))
             V3 = Return_VE2(BE, BinaryResources.GetInt(3))
             V1 = Return_VE2(BE, BinaryResources.GetInt(0))
-            Dim L0 As Double = BE.ConcreteSections(BinaryResources.GetInt(0)).g
+            Dim L0 As Double = BE.ConcreteSections(BinaryResources.GetInt(0)).StirrupFreeShear
 
 
             Dim sign As Integer = BinaryResources.GetInt(0)

@@ -13,6 +13,37 @@ Partial Module ShearDesign
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Designs the project's concrete elements (SectionModule.BarSizesMetric) with the code
+        ''' given: the strengths of the concrete and rebar materials pass to the beam and column
+        ''' sections (PrimarySections, SecondarySections) and to each element's sections; RunShear
+        ''' designs each element's shear reinforcement (a column, whose first section is of Type 4,
+        ''' by the column routine, the others by the beam routine); RunComplete also designs the
+        ''' columns' longitudinal reinforcement. The report goes to OutSec.
+        ''' </summary>
+        Public Sub AnalyzeConcreteElementsForAllItems(ByRef RunShear As Boolean, ByRef RunComplete As Boolean, ByRef OutSec As FormulaFormatting.FractionBuilder, ByRef Code As ConcreteCodeDefaults.ConcreteCode, ByRef ConcMat As MaterialRoutines.Material(), ByRef RebarMat As MaterialRoutines.Material(), ByRef Units As ProjectInfoHelper.ProjectInfo2, ByRef Model As CountryLookup.ProjectModel)
+            If ConcMat Is Nothing OrElse RebarMat Is Nothing OrElse ConcMat.Length = 0 OrElse RebarMat.Length = 0 Then Exit Sub
+            If SectionModule.PrimarySections IsNot Nothing Then PassMaterialPropertiesToSections(SectionModule.PrimarySections, ConcMat, RebarMat)
+            If SectionModule.SecondarySections IsNot Nothing Then PassMaterialPropertiesToSections(SectionModule.SecondarySections, ConcMat, RebarMat)
+            If SectionModule.BarSizesMetric Is Nothing Then Exit Sub
+            For Each element As SectionXmlHelper.ConcreteElement In SectionModule.BarSizesMetric
+                If element Is Nothing OrElse element.ConcreteSections Is Nothing OrElse element.ConcreteSections.Length = 0 Then Continue For
+                PassMaterialPropertiesToSections(element.ConcreteSections, ConcMat, RebarMat)
+                Dim isColumn As Boolean = element.ConcreteSections(0).Type = 4
+                If RunShear Then
+                    If isColumn Then
+                        Calculate_Shear_Reinforcement_for_Column(element, OutSec, Code, Units)
+                    Else
+                        Calculate_Shear_Reinforcement_for_Beam(element, OutSec, Code, Units)
+                    End If
+                End If
+                If RunComplete AndAlso isColumn Then
+                    Dim success As Boolean
+                    Calculate_Column_longitudinal_As_req(element, success, OutSec, Code, Units)
+                End If
+            Next
+        End Sub
+
         Private Sub PassMaterialPropertiesToItems(ByRef RebarMaterial As SectionModule.ConcreteSection(), ByRef ConcreteMaterial As SectionModule.ConcreteSection(), ByRef SlabMaterial As SlabReinforcement.Slab(), ByRef ConcreteMat As MaterialRoutines.Material(), ByRef RebarMat As MaterialRoutines.Material())
 
             PassMaterialPropertiesToSections(RebarMaterial, ConcreteMat, RebarMat)
