@@ -401,7 +401,7 @@ Partial Module CalculationModule
             grid.Controls.Add(New System.Windows.Forms.Label With {.Text = "Name", .AutoSize = True})
             grid.Controls.Add(txtName)
             For i As Integer = 0 To 2
-                boxes(i) = New System.Windows.Forms.NumericUpDown With {.Minimum = -100000D, .Maximum = 100000D, .DecimalPlaces = 3, .Width = 160, .Value = CDec(values(i))}
+                boxes(i) = New System.Windows.Forms.NumericUpDown With {.Minimum = -100000D, .Maximum = 100000D, .DecimalPlaces = 3, .Width = 160, .Value = CDec(Math.Max(-100000, Math.Min(100000, values(i))))}
                 grid.Controls.Add(New System.Windows.Forms.Label With {.Text = labels(i), .AutoSize = True})
                 grid.Controls.Add(boxes(i))
             Next
