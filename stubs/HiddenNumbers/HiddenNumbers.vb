@@ -15,6 +15,12 @@
 ' because the same reads give the font sizes of text and the AutoScaleDimensions of forms that
 ' scale by font: with 1, text is too small to read and such forms grow to 7 by 14 times their
 ' size; with 8 both stay usable. Pens whose width is read here are drawn 8 wide.
+' Seen once the program built whole: no single value serves the start. FemPileAnalysis.CalculationInputs
+' (built with CountryLookup's default project) sizes an array New Double(GetInt(17) - 1) and sets its
+' items GetInt(0), GetInt(2), GetInt(3), GetInt(15) and GetInt(16): with one value v for every id the
+' array ends at v - 1 and the first item past it throws. Returning the id instead fails sooner
+' (GeometryHelpers builds characters Chr(GetInt(n)) out of range), and id-based values would turn the
+' docking and window-state casts invalid. The reads stay 1 until a rule is chosen.
 Public Class BinaryResources
 
     Public Shared Function GetInt(id As Integer) As Integer
