@@ -427,7 +427,7 @@ Partial Module ArchingCalculator
             Dim Max1 As Double = ReduceArchFactorSoftClayMax(TopY)
             Dim Max2 As Double = ReduceArchFactorSoftClayMax(BottY)
             Dim m14 As Double = GeometryHelpers.Find_VALinBetweenX(y, TopY, Max1, BottY, Max2)
-            Dim m9 As Double = ReduceArchPressSoftClay_1stSpanEquation(y, TopY, BottY)
+            Dim m9 As Double = ReduceArchPressSoftClay_MidSpanEquation(y, TopY, BottY)
             Return m14 * m9
         End Function
         Private Function ReduceArchFactorSoftClay_MidSpan(ByRef y As Double, ByRef TopY As Double, ByRef BottY As Double) As Double
@@ -508,23 +508,6 @@ Partial Module ArchingCalculator
             ArchMult = Math.Min(ArchMult, BinaryResources.GetDouble(9))
             Return ArchMult
         End Function
-        Private Function ReduceArchPressSoftClay_1stSpanEquation(ByRef y As Double, ByRef TopY As Double, ByRef BottY As Double) As Double
-            'between top support and support 1
-            Dim PressReduction As Double
-            Dim KbyLAlfa As Double
-            KbyLAlfa = (y - TopY) / (BottY - TopY)
-            PressReduction = BinaryResources.GetDouble(59) * KbyLAlfa ^ BinaryResources.GetDouble(60) +
-                    BinaryResources.GetDouble(61) * KbyLAlfa ^ BinaryResources.GetDouble(15) - BinaryResources.GetDouble(62) * KbyLAlfa ^ BinaryResources.GetDouble(43) +
-                    BinaryResources.GetDouble(63) * KbyLAlfa ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(64) * KbyLAlfa + BinaryResources.GetDouble(65)
-            PressReduction = Math.Min(BinaryResources.GetDouble(8), PressReduction)
-            Return PressReduction
-        End Function
-        Private Function AdjustArchingRatioY3forSingleSup(ByRef KaDissRatio As Double) As Double
-            'third arching limit of a wall with one active support, from the support's depth ratio in the active zone
-            Dim hc As Double = KaDissRatio
-            Dim Y3 As Double = Math.Max(BinaryResources.GetDouble(79) * hc ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(80) * hc + BinaryResources.GetDouble(81), BinaryResources.GetDouble(82))
-            Return Y3
-        End Function
         Private Function KaAdjustSoftClay(ByRef FSlim As Double) As Double
             Dim hc As Double = FSlim
             Dim TopArchingY As Double = Math.Max(BinaryResources.GetDouble(79) * hc ^ BinaryResources.GetDouble(11) - BinaryResources.GetDouble(80) * hc + BinaryResources.GetDouble(81), BinaryResources.GetDouble(82))
@@ -590,7 +573,7 @@ Partial Module ArchingCalculator
                     Dim ActiveZone As Double = YMax - YMin
                     Dim KaDissRatio As Double = BinaryResources.GetDouble(8)
                     If ActiveZone > BinaryResources.GetDouble(8) Then KaDissRatio = ZDistfromMaxActiveEl / ActiveZone
-                    YTop = AdjustArchingRatioY3forSingleSup(KaDissRatio)
+                    YTop = KaAdjustSoftClay(KaDissRatio)
                 End If
             End If
             iTopArchingY = WallDesign.Find_iAtEL(r, YMin)

@@ -130,12 +130,6 @@ Module RoweCalculations
         End Function
 
         ''' <summary>
-        ''' Stiff-wall clay chart. Each curve is a polynomial in the stability number, clamped to
-        ''' the default below a per-curve cut-off and to a fixed plateau above the common upper
-        ''' bound. Between the chart's moment-ratio values the two neighbouring curves are blended.
-        ''' Above the last ratio value the third curve is used.
-        ''' </summary>
-        ''' <summary>
         ''' Sand charts: the flexibility number in, the moment reduction out. Up to the stiff-wall
         ''' bound of the clay charts no reduction applies; past it the curve is read in log space
         ''' and never exceeds the no-reduction value.
@@ -154,6 +148,12 @@ Module RoweCalculations
             Return Math.Min(Reduction, BinaryResources.GetDouble(9))
         End Function
 
+        ''' <summary>
+        ''' Stiff-wall clay chart. Each curve is a polynomial in the stability number, clamped to
+        ''' the default below a per-curve cut-off and to a fixed plateau above the common upper
+        ''' bound. Between the chart's moment-ratio values the two neighbouring curves are blended.
+        ''' Above the last ratio value the third curve is used.
+        ''' </summary>
         Private Function ROWE_Reduction_StiffWallsClay(ByRef stability As Double, ByRef moment_ratio As Double) As Double
             If moment_ratio <= BinaryResources.GetDouble(111) Then
                 If stability < BinaryResources.GetDouble(68) Then
