@@ -90,8 +90,7 @@ Partial Module AnchorModule2
                                  ByVal Repeat As Integer, ByRef Walers As List(Of WalerAnalysis.Waler), ByVal Stage As Integer,
                                  ByVal X0 As Integer, ByVal Y0 As Integer, ByRef Graph As GraphDrawing2.GraphSettings, ByRef Info As ProjectInfoHelper.ProjectInfo2,
                                  ByVal WidthFactor As Double, ByRef Perimeters As List(Of WallModel.WallPerimeter), ByRef Project As CountryLookup.ProjectModel)
-            If MySupport Is Nothing OrElse MySupport.FxST Is Nothing OrElse MySupport.FxST.Length = 0 Then Exit Sub
-            Dim f As Double = MySupport.FxST(Math.Max(0, Math.Min(Stage, MySupport.FxST.GetUpperBound(0))))
+            Dim f As Double = MySupport.FxST(Stage)
             Dim p1 As PointF = PlanPixel(X_START.X, X_START.Y, Graph, X0, Y0)
             Dim p2 As PointF = PlanPixel(X_END.X, X_END.Y, Graph, X0, Y0)
             Using reactionPen As New Pen(Color.FromArgb(128, Color.Blue), CSng(Math.Max(1.0, Math.Abs(f) * WidthFactor)))

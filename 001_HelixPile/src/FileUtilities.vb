@@ -126,7 +126,7 @@ Module FileUtilities
         ''' Writes the factors of one case of a soil code set, a line each.
         ''' </summary>
         Public Sub WriteSoilCodeCaseTable(ByRef Code As SoilCodeDefaults.SoilCodeSet, ByVal CaseIndex As Integer)
-            If Me.IsMuted = True OrElse Code Is Nothing Then Exit Sub
+            If Me.IsMuted = True Then Exit Sub
             WriteMSG("Soil code: " & Code.Name & ", case " & CaseIndex)
             For Each Factor As KeyValuePair(Of String, Double) In SoilCodeDefaults.SoilCodeCaseFactors(Code.Cases(CaseIndex))
                 WriteMSG(Factor.Key & " = " & Factor.Value)

@@ -17,8 +17,7 @@ Partial Module ShearDesign
         ' (longitudinal and shear reinforcement, detailed sections) by the code given.
         Public Sub AnalyzeConcreteElementsForAllItems(ByRef RunShear As Boolean, ByRef RunComplete As Boolean, ByRef OutSec As FormulaFormatting.FractionBuilder, ByRef Code As ConcreteCodeDefaults.ConcreteCode, ByRef ConcMat As MaterialRoutines.Material(), ByRef RebarMat As MaterialRoutines.Material(), ByRef In2ExcelUnitsClass As ProjectInfoHelper.ProjectInfo2, ByRef SimpleStirrups As CountryLookup.ProjectModel)
             PassMaterialPropertiesToItems(If(SectionModule.PrimarySections, New SectionModule.ConcreteSection() {}), If(SectionModule.SecondarySections, New SectionModule.ConcreteSection() {}), If(SlabReinforcement.Slabs, New SlabReinforcement.Slab() {}), ConcMat, RebarMat)
-            ' The frame is designed when it has beams: Calculate_Frame_EC8's beam shear step reads the first one.
-            If SectionModule.BarSizes IsNot Nothing Then Calculate_Frame_EC8(RunShear, RunComplete, OutSec, ConcMat, RebarMat, In2ExcelUnitsClass, SimpleStirrups, Code)
+            Calculate_Frame_EC8(RunShear, RunComplete, OutSec, ConcMat, RebarMat, In2ExcelUnitsClass, SimpleStirrups, Code)
         End Sub
 
         Private Sub PassMaterialPropertiesToItems(ByRef RebarMaterial As SectionModule.ConcreteSection(), ByRef ConcreteMaterial As SectionModule.ConcreteSection(), ByRef SlabMaterial As SlabReinforcement.Slab(), ByRef ConcreteMat As MaterialRoutines.Material(), ByRef RebarMat As MaterialRoutines.Material())

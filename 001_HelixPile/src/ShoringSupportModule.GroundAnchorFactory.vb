@@ -10,7 +10,6 @@ Partial Module ShoringSupportModule
             ''' item's position; the anchor keeps its elevation, direction and lengths.
             ''' </summary>
             Public Shared Sub RepositionAnchorsAttachedToWallItems(ByRef Anchors As List(Of AnchorModule2.Anchor), ByRef WallPerimeters As List(Of WallModel.WallPerimeter), ByRef Project As CountryLookup.ProjectModel)
-                If Anchors Is Nothing OrElse WallPerimeters Is Nothing Then Exit Sub
                 For Each anchor As AnchorModule2.Anchor In Anchors
                     If anchor.AttachToWallItemTag = "" Then Continue For
                     For Each perimeter As WallModel.WallPerimeter In WallPerimeters
@@ -38,7 +37,6 @@ Partial Module ShoringSupportModule
             ''' point moves with it, so the inclination and lengths stay.
             ''' </summary>
             Public Shared Sub ResetAllElevations(ByRef Anchors As List(Of AnchorModule2.Anchor), ByRef Project As CountryLookup.ProjectModel)
-                If Anchors Is Nothing OrElse Project Is Nothing OrElse Project.Walers Is Nothing Then Exit Sub
                 For Each anchor As AnchorModule2.Anchor In Anchors
                     If Not anchor.UseWale1() OrElse anchor.WS_Index1 >= Project.Walers.Count Then Continue For
                     Dim dz As Double = Project.Walers(anchor.WS_Index1).Elevation - anchor.X_START.Z

@@ -112,8 +112,6 @@ Partial Module SummaryTableBuilder
     ''' saves) with the caller's flag and index.
     ''' </summary>
     Public Sub ThrustMode_ApplySettingsToDS(ByRef DS As DesignSection, ByVal ShowOrientation As Boolean, ByVal ZoomLevel As Integer, ByVal PageWidth As Integer, ByVal PageHeight As Integer, ByVal Flag As Boolean, ByVal Index As Integer)
-        If DS Is Nothing Then Exit Sub
-        If DS.ThrustOptions Is Nothing Then DS.ThrustOptions = New ThrustModeSettings
         DS.ThrustOptions.ShowOrientation = ShowOrientation
         DS.ThrustOptions.ZoomLevel = ZoomLevel
         DS.ThrustOptions.PageWidth = PageWidth

@@ -194,10 +194,8 @@ Partial Friend Module SupportDrawingModule
                                        ByVal x0 As Integer, ByVal y0 As Integer, ByRef titleFont As Font, ByRef valueFont As Font, ByVal graphWidth As Integer,
                                        ByRef settings As GraphDrawing2.GraphSettings, ByRef section As SummaryTableBuilder.DesignSection, ByVal xOffset As Integer,
                                        ByRef project As CountryLookup.ProjectModel)
-            If section.BoringIndex < 0 OrElse section.BoringIndex >= project.Borings.Count Then Exit Sub
             Dim boring As BoringHelpers.Boring = project.Borings(section.BoringIndex)
             Dim n As Integer = boring.Nlayers()
-            If n < 1 Then Exit Sub
 
             Dim maxSu As Double = 0
             For i As Integer = 1 To n

@@ -128,11 +128,9 @@ Partial Module WalerAnalysis
         ' from design section DScase (loading pattern PatternIndex, -1 none): a dimension line at
         ' row RR with the section's name, drawn as DrawAxisNoteVertical places its notes.
         Private Sub DrawHorizontalLoadAssume(ByRef pl As Graphics, ByRef RR As Double, ByRef stage As Integer, ByRef DScase As Integer, ByRef PatternIndex As Integer, ByRef myDSs() As SummaryTableBuilder.DesignSection, ByRef bX As Integer, ByRef bY As Integer, ByRef GB As GraphDrawing2.GraphSettings, ByVal x1 As Double, ByVal x2 As Double, ByRef accurr As ProjectInfoHelper.ProjectInfo2)
-            If myDSs Is Nothing OrElse DScase < 0 OrElse DScase > myDSs.GetUpperBound(0) Then Exit Sub
-            If myDSs(DScase) Is Nothing Then Exit Sub
             Dim xa As Single = CSng(bX + (Math.Min(x1, x2) - GB.Xmin) * GB.XScale)
             Dim xb As Single = CSng(bX + (Math.Max(x1, x2) - GB.Xmin) * GB.XScale)
-            Dim y As Single = CSng(bY + (GB.Ymax - RR) * GB.XScale)
+            Dim y As Single = CSng(bY + (GB.Ymax - RR) * GB.YScale)
             Dim tick As Single = UnitConversions.ValueFont.Height / 2.0F
             pl.DrawLine(Pens.Blue, xa, y, xb, y)
             pl.DrawLine(Pens.Blue, xa, y - tick, xa, y + tick)

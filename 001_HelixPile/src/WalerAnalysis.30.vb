@@ -778,7 +778,7 @@ Partial Module ShoringSupportModule
             ''' waler does in SetElevationFromBracingLine); one outside the line keeps its own.
             ''' </summary>
             Public Shared Sub BraceLineAdjustSupportElevationOnLine(ByRef BracingLine As BracingModel.BracingLine, ByRef Anchors As List(Of AnchorModule2.Anchor), ByRef Struts As List(Of StrutHelpers.Strut))
-                If BracingLine Is Nothing OrElse BracingLine.Nodes.Count = 0 OrElse Anchors Is Nothing Then Exit Sub
+                If BracingLine.Nodes.Count = 0 Then Exit Sub
                 For Each a As AnchorModule2.Anchor In Anchors
                     If Not (a.ConnectToBracingLineStart AndAlso a.ConnectBracingLineTagStart = BracingLine.Tag) Then Continue For
                     Dim isWithin As Boolean
