@@ -227,7 +227,7 @@ Partial Public Class FEpile3D
         Dim cuts As New List(Of Double)
         If Mypile.IsHelical AndAlso Mypile.MyPlates IsNot Nothing Then
             For Each p In Mypile.MyPlates
-                If p Is Nothing OrElse p.IsVirtualPlate Then Continue For
+                If p.IsVirtualPlate Then Continue For
                 Dim lp As Double = Math.Sqrt((p.X - Mypile.X) ^ 2 + (p.Z - Mypile.Z) ^ 2)
                 If lp > 0 AndAlso lp < L Then
                     cuts.Add(lp)
