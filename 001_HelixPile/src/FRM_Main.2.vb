@@ -92,6 +92,7 @@ Partial Public Class FRM_Main
         My.Application.ChangeCulture(TextDecoder.Decode("", 62707))
 
         UnitConversions.SetNewUnitConversions(UnitConversions.MaterialTable)
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
 
         SetCodeModesTemp()
 
