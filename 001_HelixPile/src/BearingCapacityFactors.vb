@@ -98,7 +98,7 @@ Module MOD_BearingCapacityFactors
         End Function
 
         Public Shared Function Meyerhoff_Ng(ByRef PHIrad As Double, ByRef Nq As Double) As Double
-            ' At phi 30, (10.62 - 1) * tan 42 = 8.7.
+            ' At phi 30, (18.40 - 1) * tan 42 = 15.67.
             Return (Nq - 1) * Math.Tan(1.4 * PHIrad)
         End Function
 
@@ -188,13 +188,13 @@ Module MOD_BearingCapacityFactors
         Public Shared Function Hansen_Ng(ByRef PHIrad As Double) As Double
             Dim Nq As Double
             Nq = Hansen_Nq(PHIrad)
-            ' At phi 30, 1.8 * 11.62 * 0.577 = 12.1.
+            ' At phi 30, 1.8 * 19.40 * 0.577 = 20.2.
             Hansen_Ng = 1.8 * (Nq + 1) * Math.Tan(PHIrad)
         End Function
 
         Public Shared Function Vesic_Nq(ByRef PHIrad As Double) As Double
-            ' At phi 30, e^(pi * 0.577) * tan 60 = 6.13 * 1.732 = 10.62; at phi 0 it is 1.
-            Vesic_Nq = Math.E ^ (Math.PI * Math.Tan(PHIrad)) * Math.Tan(Math.PI / 4 + PHIrad / 2)
+            ' At phi 30, e^(pi * 0.577) * tan^2 60 = 6.13 * 3 = 18.40; at phi 0 it is 1.
+            Vesic_Nq = Math.E ^ (Math.PI * Math.Tan(PHIrad)) * Math.Tan(Math.PI / 4 + PHIrad / 2) ^ 2
         End Function
         Public Shared Function Vesic_Nc(ByRef PHIrad As Double) As Double
             ' Phi exactly zero returns 9 before the formula reaches 0/0.
@@ -203,7 +203,7 @@ Module MOD_BearingCapacityFactors
         End Function
 
         Public Shared Function Vesic_Ng(ByRef PHIrad As Double) As Double
-            ' At phi 30, 2 * 11.62 * 0.577 = 13.4.
+            ' At phi 30, 2 * 19.40 * 0.577 = 22.4.
             Vesic_Ng = 2 * (Vesic_Nq(PHIrad) + 1) * Math.Tan(PHIrad)
         End Function
 
@@ -217,7 +217,7 @@ Module MOD_BearingCapacityFactors
             L2 = Math.Max(B1, L1)
             Select Case SHAPE
                 Case Shape_Rect
-                    ' Rectangle, B/L = 0.5, phi 30: 1 + 0.5 * 10.62 / 16.67 = 1.32. Shapes other
+                    ' Rectangle, B/L = 0.5, phi 30: 1 + 0.5 * 18.40 / 30.14 = 1.31. Shapes other
                     ' than Rect and Circ stay at 1.
                     Vesic_Sc = 1 + (B2 / L2) * (Nq / Nc)
                 Case Shape_CIRC
