@@ -1,9 +1,11 @@
 Namespace HelixPile.Tests
-    ' The pile tip and rock-socket resistance rules (MOD_Pile_DRILLED.vb, MOD_Pile_CFA.vb) that the pile capacity job
-    ' (PileAnalysisCalculator) calls for drilled, CFA and driven shafts, the Vesic Nq factor of the
-    ' helical pile installation torque (BearingCapacityFactors.vb), and the ACI stress-block factor of
-    ' the concrete section capacity (SectionAnalysis.12.vb), called as the program calls them. Unit
-    ' system 1 is the US set (ksf, ksi); system 2 is the one the drilled-shaft Nc takes Pa = 100 in.
+    ' Rules the pile, footing and section jobs rest on, called as the program calls them: the tip
+    ' resistance of drilled and CFA shafts in the pile capacity job (PileAnalysisCalculator) and the
+    ' rock-socket side resistance of the pile settlement analysis (MOD_Pile_DRILLED.vb,
+    ' MOD_Pile_CFA.vb), the Vesic Nq of the helical installation torque (BearingCapacityFactors.vb),
+    ' a soil element's footing settlement (MOD_FootingSettlements.vb) and the ACI stress-block factor
+    ' of the concrete section capacity (SectionAnalysis.12.vb). Unit system 1 is the US set (ksf,
+    ' ksi); in system 2 the drilled-shaft rules take Pa = 100.
     Public Class PileSectionRuleTests
         Private Shared Function Project(unitSystem As Integer) As Global.HelixPile.ProjectInfoHelper.ProjectInfo2
             Dim p As New Global.HelixPile.ProjectInfoHelper.ProjectInfo2
@@ -59,6 +61,21 @@ Namespace HelixPile.Tests
             ' z/D = 1: Nc* = 7.2; Su = 0.4 ksf takes 0.67: 1.9296; Su = 20 gives 144, capped at 80.
             Assert.Equal(1.9296, drilled.CALTRANS8_Qu_Clays(0.4, 1.0, 1.0, us, report), 9)
             Assert.Equal(80.0, drilled.CALTRANS8_Qu_Clays(20.0, 1.0, 1.0, us, report), 9)
+        End Sub
+
+        <Fact>
+        Public Sub FootingSoilElementSettlesNothingInTensionAndOnTheCalibratedEurWithinItsPastStress()
+            Dim calc As New Global.HelixPile.MOD_FootingSettlements.FootingSettlementCalculator(0.1)
+            Dim us = Project(1)
+            us.ConvLD = 1
+            Dim el As New Global.HelixPile.MOD_FootingSettlements.SimpleSoilCol
+            el.sv = 100 : el.svPast = 200 : el.Eur = 10000 : el.DL = 0.5 : el.v = 0.3
+            Dim noLimit As Boolean = False
+            ' 100 + 50 stays below the past 200: 50 * 0.5 / 10000 = 0.0025, times the Poisson
+            ' calibration at v = 0.3 (-74.691 v^4 + 99.759 v^3 - 49.744 v^2 + 9.0537 v + 0.5954 = 0.92305).
+            Assert.Equal(0.00230761, calc.ElementSettlement(el, 50.0, us, Nothing, noLimit, 0, 0.0, Nothing), 8)
+            ' An unloading that leaves the element in tension settles nothing.
+            Assert.Equal(0.0, calc.ElementSettlement(el, -150.0, us, Nothing, noLimit, 0, 0.0, Nothing))
         End Sub
 
         <Fact>
