@@ -192,8 +192,7 @@ Partial Module AnchorModule2
         ''' against the stage's axial force (SoilReinforcement.Perform_SupportStressChecks).
         ''' </summary>
         Public Sub PerformStructuralChecks(ByRef AnchorIndex As Integer, ByRef Project As CountryLookup.ProjectModel)
-            If Project Is Nothing OrElse Project.Slots Is Nothing OrElse TB_Index < 0 OrElse TB_Index > Project.Slots.GetUpperBound(0) Then Exit Sub
-            If Project.DesignSections Is Nothing OrElse Project.DesignSections.Length = 0 Then Exit Sub
+            If TB_Index < 0 Then Exit Sub
             Dim ds As SummaryTableBuilder.DesignSection = Project.DesignSections(0)
             Dim n As Integer = Me.IsActive.GetUpperBound(0)
             If MySupport.Pall Is Nothing OrElse MySupport.Pall.GetUpperBound(0) < n Then ResetResults(n, Project)
@@ -214,7 +213,7 @@ Partial Module AnchorModule2
         ''' end), resolved along the anchor's inclination.
         ''' </summary>
         Public Function AnchorsLoadOnBracingLine(ByRef Stage As Integer, ByRef Anchors As List(Of Anchor), ByRef BracingLine As BracingModel.BracingLine, ByRef Nodes As List(Of NodeTools.Node), ByRef WallPerimeters As List(Of WallModel.WallPerimeter), ByRef Walers As List(Of WalerAnalysis.Waler), ByRef Struts As List(Of StrutHelpers.Strut), ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef Project As CountryLookup.ProjectModel) As Double
-            If BracingLine Is Nothing OrElse BracingLine.Nodes.Count = 0 Then Return 0
+            If BracingLine.Nodes.Count = 0 Then Return 0
             Dim x As Double = X_START.X
             Dim lineStart As Double = BracingLine.Nodes(0).X
             Dim lineEnd As Double = BracingLine.Nodes(BracingLine.Nodes.Count - 1).X
@@ -413,7 +412,6 @@ Partial Module AnchorModule2
         ''' </summary>
         Public Shared Function ReturnListMatchingOnWallSegment(ByRef Anchors As List(Of Anchor), ByVal ConnectionKind As Integer, ByVal Tag As String, ByRef Stage As Integer, ByRef Segment As WallModel.WallSegment, ByRef End1 As NodeTools.Node, ByRef End2 As NodeTools.Node, ByRef Project As CountryLookup.ProjectModel, ByVal CheckIsUnique As Boolean, ByRef zCol As List(Of Double)) As List(Of Anchor)
             Dim OUT As New List(Of Anchor)
-            If Anchors Is Nothing Then Return OUT
             Dim width As Double = GeometryHelpers.Node_DistancePlan(End1, End2)
             For Each a As Anchor In Anchors
                 If Not a.IsActive(Math.Min(Stage, a.IsActive.GetUpperBound(0))) Then Continue For

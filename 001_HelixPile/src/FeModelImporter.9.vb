@@ -174,7 +174,6 @@ Partial Friend Class FeModelImporter
     ''' numbers the perimeter nodes on, as for the basement walls.
     ''' </summary>
     Sub ImportSlabs(ByRef Nstages As Integer, ByRef fenodenumber As Integer, ByRef loadunit As SoilCodeDefaults.SoilCodeSet)
-        If Project.Slabs Is Nothing Then Exit Sub
         For Each s As SlabHelpers.Slab In Project.DesignSectionLinks
             If s.SL_Index < 0 OrElse s.SL_Index > Project.Slabs.GetUpperBound(0) Then Continue For
             If s.PER_Index < 0 OrElse s.PER_Index >= Project.Perimeters.Count Then Continue For

@@ -196,7 +196,6 @@ Partial Module GroundWaterSolver
         ' Vy = -ky dH/dy, central differences between the active neighbours of a node (one-sided
         ' where a neighbour is missing or inactive). Nodes(column, row).
         Public Shared Sub CalculateVelocityField(ByRef Nodes(,) As FlowBoundaryHelpers.FlowNode)
-            If Nodes Is Nothing Then Exit Sub
             Dim nC As Integer = Nodes.GetUpperBound(0)
             Dim nR As Integer = Nodes.GetUpperBound(1)
             For c As Integer = 0 To nC
@@ -255,7 +254,6 @@ Partial Module GroundWaterSolver
         ''' stage is given, the nodes are kept as its ReferenceFactors.
         ''' </summary>
         Public Shared Sub Calculate_GWT_SoilStresses_MultWALLS(ByRef nn(,) As FlowBoundaryHelpers.FlowNode, ByVal nw As Integer, ByRef nb As BoringHelpers.Boring, ByVal nx As Integer, ByRef nd As List(Of EarthPressure.SoilLayer2), ByRef oe As SummaryTableBuilder.DesignSection, ByRef og As SoilCodeDefaults.SoilCodeSet, ByRef nj As CountryLookup.ProjectModel, ByRef stage As StageListHelpers.StageSettings)
-            If nn Is Nothing Then Exit Sub
             Dim lastWall As Integer = oe.GetNumberOfWalls()
             Dim n As FlowBoundaryHelpers.AnalysisOptions = oe.Walls(0).Stages(nw).WaterData
             Dim nsx, nsy, nSu As Double

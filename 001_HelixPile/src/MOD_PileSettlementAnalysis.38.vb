@@ -307,7 +307,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim EX As Double
             ' Metric systems scale the modulus by the inverse square of the length conversion,
             ' because modulus is force per area. For example, ConvDX 2 gives EX 0.25.
-            If MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.MKS Or MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.METRIC_DX Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem = Units.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SItm Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SIcm Then
                 EX = 1.0 / (MOD_3D_Project.GeneralInfo.ConvDX() ^ 2)
             Else
                 EX = MOD_3D_Project.GeneralInfo.ConvE()
@@ -428,13 +428,6 @@ Partial Module MOD_PileSettlementAnalysis
             Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)
         End Sub
 
-        ' The unit systems whose moduli scale by 1/ConvDX² (1, 5 and 3, in the order MOD_PyPile's
-        ' section routines test them).
-        Private Enum UnitsEnum As Integer
-            SI = 1
-            MKS = 5
-            METRIC_DX = 3
-        End Enum
 
     End Class
 

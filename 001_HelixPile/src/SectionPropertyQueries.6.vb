@@ -655,7 +655,6 @@ Partial Module SectionPropertyQueries
     End Sub
 
     Private Sub AddSections(ByRef sections As List(Of Object), ByVal list As List(Of SectionModule.ConcreteSection))
-        If list Is Nothing Then Exit Sub
         For Each s In list
             AddSection(sections, s)
         Next
@@ -664,7 +663,6 @@ Partial Module SectionPropertyQueries
     ''' <summary>The mean of the values given.</summary>
     Private NotInheritable Class DeepExMathFunctions
         Public Shared Function GetMean(ParamArray Values() As Double) As Double
-            If Values Is Nothing OrElse Values.Length = 0 Then Return 0
             Return Values.Average()
         End Function
     End Class

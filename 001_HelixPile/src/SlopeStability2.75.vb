@@ -291,7 +291,6 @@ Partial Module SlopeStability2
         ''' </summary>
         Public Sub IncludeInSlidingSurface(ByRef analysis As SlopeAnalysis, ByVal stage As Integer, ByRef points() As GraphDrawing2.DataPoint)
             points = Nothing
-            If analysis Is Nothing OrElse analysis.Slices Is Nothing OrElse BaseLine Is Nothing OrElse BaseLine.Points Is Nothing Then Exit Sub
             Dim n As Integer = analysis.Slices.GetUpperBound(0)
             If n < 0 Then Exit Sub
             Dim sx(n + 1), sy(n + 1) As Double
@@ -327,8 +326,8 @@ Partial Module SlopeStability2
         ''' capacity in the stage.
         ''' </summary>
         Public Function Mbishop_ResShear(ByRef analysis As SlopeAnalysis, ByVal stage As Integer, ByRef F As SlipPoint) As Double
-            If IsActive Is Nothing OrElse stage > IsActive.GetUpperBound(0) OrElse Not IsActive(stage) Then Return 0
-            If IncludeInShearCap Is Nothing OrElse stage > IncludeInShearCap.GetUpperBound(0) OrElse Not IncludeInShearCap(stage) Then Return 0
+            If Not IsActive(stage) Then Return 0
+            If Not IncludeInShearCap(stage) Then Return 0
             Dim points() As GraphDrawing2.DataPoint = Nothing
             IncludeInSlidingSurface(analysis, stage, points)
             If points Is Nothing Then Return 0

@@ -362,10 +362,9 @@ Partial Module SoilReinforcement
             Dim BweightArray As Double = Bweight
             Try
                 For Each Bld As BuildingModel.Building In LB
-                    If Bld.IsActive Is Nothing OrElse StageNum > Bld.IsActive.GetUpperBound(0) OrElse Not Bld.IsActive(StageNum) Then Continue For
-                    If Bld.Foot Is Nothing Then Continue For
+                    If Not Bld.IsActive(StageNum) Then Continue For
                     For Each Ft As FootingModule.Footing In Bld.Foot
-                        If Ft IsNot Nothing AndAlso Ft.IsActive(StageNum) Then
+                        If Ft.IsActive(StageNum) Then
                             SoilReinf_Line_FootingSur(StageNum, Arrays, Ft, Solver, EF, Solver.RES.y, Stage, UnitIndex, Section, Code, Bweight, BweightArray, Wall, Project, OmitLiveLoads)
                         End If
                     Next

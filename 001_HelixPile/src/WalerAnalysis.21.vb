@@ -434,7 +434,6 @@ StartAnchors:
         ' SetMaximumStressChecks marks them) are kept; the other points' reports are cleared, so the
         ' results the project saves hold the governing checks.
         Private Sub ClearXMLresults(ByRef R As WalerBeamStageResults)
-            If R.MyXML Is Nothing Then Exit Sub
             For k As Integer = 0 To R.MyXML.GetUpperBound(0)
                 If k <> R.iSTRmaxM AndAlso k <> R.iSTRmaxV Then R.MyXML(k) = New FormulaFormatting.FractionBuilder
             Next
@@ -726,7 +725,6 @@ Partial Module WalerAnalysis
         ''' the point's axial force and the slab shear capacity, against the demand times FS.
         ''' </summary>
         Public Sub PerformCapacityCheckConcrete(ByRef smi As Integer, ByRef msec As WaleSectionModule.WaleSection, ByRef Concretes() As MaterialRoutines.Material, ByRef Rebars() As MaterialRoutines.Material, ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef Code As ConcreteCodeDefaults.ConcreteCode, ByRef FS As Double)
-            If msec.SL Is Nothing Then Exit Sub
             msec.SL.ConcreteDesignStrength = Concretes(msec.ConcMatIndex).Fc
             msec.SL.DesignSteelYield = Rebars(msec.RebarMatIndex).Fb
             Dim units As Integer = GeneralInfo.ProjectInfo.UnitSystem

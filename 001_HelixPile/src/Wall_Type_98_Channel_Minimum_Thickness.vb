@@ -158,7 +158,6 @@ End Function
     ' lagging design moment of the stages (RES.cr); YESNO is False where no moment was found.
     Public Function OptimizeLaggingThickness(ByRef U As ProjectInfoHelper.ProjectInfo2, ByRef YESNO As Boolean, ByRef V As WallAnalysis.WallSolver, ByRef Cs() As MaterialRoutines.Material) As Double
         YESNO = False
-        If V Is Nothing OrElse V.RES Is Nothing OrElse V.RES.cr Is Nothing OrElse Cs Is Nothing OrElse Kind < 0 OrElse Kind > Cs.GetUpperBound(0) Then Return Thickness
         Dim Mreq As Double = GeometryHelpers.Array_FindMax(V.RES.cr)
         Dim McapPerT2 As Double = BinaryResources.GetDouble(710) * U.Scale * Cs(Kind).Stresses(0) * U.Height * U.Span * U.Width * BinaryResources.GetDouble(251)
         If Mreq <= 0 OrElse McapPerT2 <= 0 Then Return Thickness
@@ -167,7 +166,7 @@ End Function
     End Function
     Public Function OptimizeLaggingThickness(ByRef Me_Wall As WallDesign.Wall, ByRef U As ProjectInfoHelper.ProjectInfo2, ByRef YESNO As Boolean, ByRef V As WallAnalysis.WallSolver, ByRef Cs() As MaterialRoutines.Material, ByRef Lagging() As TimberLagging) As Double
         YESNO = False
-        If Me_Wall Is Nothing OrElse Me_Wall.LagType <> 0 Then Return Thickness
+        If Me_Wall.LagType <> 0 Then Return Thickness
         Return OptimizeLaggingThickness(U, YESNO, V, Cs)
     End Function
     Public Sub OptimizeThickness(ByRef Me_Wall As WallDesign.Wall, ByRef U As ProjectInfoHelper.ProjectInfo2, ByRef ShowMsg As Boolean, ByRef V As WallAnalysis.WallSolver, ByRef Cs() As MaterialRoutines.Material, ByRef Lagging() As TimberLagging)
