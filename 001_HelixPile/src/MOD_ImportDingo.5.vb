@@ -1493,7 +1493,6 @@ Partial Module MOD_ImportDingo
         ''' Dingo ones member by member, in the order both classes hold them.
         ''' </summary>
         Public Shared Sub ApplyParametersToSoil(ByRef soilLayer As EarthPressure.SoilLayer2, ByRef paramLayer As DingoParameter, ByRef parameters As List(Of GeologyLayer), ByRef d As DingoFile)
-            If paramLayer Is Nothing Then Return
             Dim row As New BoreholeImport.BoreholeData With {
                 .Test = paramLayer.GeologyCode, .Batch = paramLayer.GeologyDescription, .[Operator] = paramLayer.BulkDensity,
                 .Machine = paramLayer.Undrained, .Sieve = paramLayer.CriticalState, .Moisture = paramLayer.EffectiveAngle,
@@ -1501,12 +1500,10 @@ Partial Module MOD_ImportDingo
                 .VoidRatio = paramLayer.LiquidLimit, .Plasticity = paramLayer.PlasticityIndex, .Organic = paramLayer.UnconfinedCompression,
                 .Remarks = paramLayer.Remarks}
             Dim records As New List(Of BoreholeImport.GeologyRecord)
-            If parameters IsNot Nothing Then
-                For Each g As GeologyLayer In parameters
-                    records.Add(New BoreholeImport.GeologyRecord With {.Label = g.LocationId, .Stress = g.TopDepth, .Strain = g.BaseDepth,
-                                                                      .Method = g.LegendCode, .Notes = g.GeologyCode, .Description = g.Description})
-                Next
-            End If
+            For Each g As GeologyLayer In parameters
+                records.Add(New BoreholeImport.GeologyRecord With {.Label = g.LocationId, .Stress = g.TopDepth, .Strain = g.BaseDepth,
+                                                                  .Method = g.LegendCode, .Notes = g.GeologyCode, .Description = g.Description})
+            Next
             Dim setting As New BoreholeImport.ProjectData2
             setting.ProjectInfo.Elevation = d.ProjectInfo.GroundWaterLevel
             For Each pile As DingoPile In d.Piles

@@ -66,7 +66,7 @@ Partial Module SummaryTableBuilder
             Next
             ExamineSupportAndWallElementLengths(checkWallTypes, project)
             If recheckStages Then RecheckSurfacesAndItems(project)
-            If project IsNot Nothing AndAlso project.DesignSections IsNot Nothing AndAlso sectionIndex >= 0 AndAlso sectionIndex <= project.DesignSections.GetUpperBound(0) Then
+            If sectionIndex >= 0 Then
                 SummaryTableBuilder.ExamineAllLinks(sectionIndex, project.DesignSections)
             End If
         End Sub

@@ -343,9 +343,9 @@ Partial Module WallStressCalculator
                 Dim qmax As Double = Vnet / Beff
                 Dim soil As EarthPressure.SoilLayer2 = soilLayers(boring.Layers(boring.LayerIndexAtEL(hw_a)).SoilTypeIndex)
                 Dim phi As Double = soil.FrictionAngle * Math.PI / 180.0
-                Dim Nq As Double = Math.Exp(Math.PI * Math.Tan(phi)) * Math.Tan(Math.PI / 4.0 + phi / 2.0) ^ 2
-                Dim Nc As Double = If(phi > 0, (Nq - 1.0) / Math.Tan(phi), 5.14)
-                Dim Ng As Double = 2.0 * (Nq + 1.0) * Math.Tan(phi)
+                Dim Nq As Double = BearingCapacityFactors.Vesic_Nq(phi)
+                Dim Nc As Double = BearingCapacityFactors.Vesic_Nc(phi)
+                Dim Ng As Double = BearingCapacityFactors.Vesic_Ng(phi)
                 Dim q As Double = soil.UnitWeightTotal * Math.Max(retWall.ELpass - hw_a, 0)
                 Dim qult As Double = soil.Cohesion * Nc + q * Nq + 0.5 * soil.UnitWeightTotal * Beff * Ng
                 stage.BearingFSmin = qult / qmax
