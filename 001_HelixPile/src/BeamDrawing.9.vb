@@ -190,7 +190,6 @@ Partial Module BeamDrawing
         ''' falls back to the first, as the integrity check resets it.
         ''' </summary>
         Public Sub PassSameWallSectionIndex(ByVal WallSectionIndex As Integer, ByRef Walls() As WallDesign.Wall)
-            If WallProperty Is Nothing Then Exit Sub
             If Walls Is Nothing OrElse WallSectionIndex > Walls.GetUpperBound(0) OrElse WallSectionIndex < 0 Then WallSectionIndex = 0
             For i = 0 To WallProperty.GetUpperBound(0)
                 WallProperty(i) = WallSectionIndex

@@ -388,9 +388,7 @@ Partial Module CalculationModule
         ''' the editor's page and option).
         ''' </summary>
         Public Sub LaunchEditWallForm(ByRef project As CountryLookup.ProjectModel, ByRef sectionIndex As Integer, ByRef sections() As SummaryTableBuilder.DesignSection, ByVal wallIndex As Integer, ByVal side As Integer, ByVal stageIndex As Integer, ByVal page As Integer)
-            If sections Is Nothing OrElse sectionIndex < 0 OrElse sectionIndex > sections.GetUpperBound(0) Then Exit Sub
             wallIndex = Math.Max(0, Math.Min(wallIndex, sections(sectionIndex).Walls.Count - 1))
-            If wallIndex < 0 Then Exit Sub
             Dim wall As WallAnalysis.RetainingWall = sections(sectionIndex).Walls(wallIndex).MyWall
             Dim frm As New System.Windows.Forms.Form With {.Text = wall.Name, .FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog, .StartPosition = System.Windows.Forms.FormStartPosition.CenterParent, .AutoSize = True, .MaximizeBox = False, .MinimizeBox = False}
             Dim grid As New System.Windows.Forms.TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = System.Windows.Forms.DockStyle.Fill}

@@ -107,23 +107,23 @@ Module CapacityModule
         Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             For Each s As SegmentResult In Me.RES
                 For Each w As WallAnalysis3.WallSection In s.RES
-                    ScaleValues(w.EL, U.L)
-                    ScaleValues(w.Displacement, U.Dx)
-                    ScaleValues(w.Moment, U.Moment)
-                    ScaleValues(w.CapacityPositive, U.Moment)
-                    ScaleValues(w.CapacityNegative, U.Moment)
-                    ScaleValues(w.ShearI, U.PoissonRatio)
-                    ScaleValues(w.ShearJ, U.PoissonRatio)
-                    ScaleValues(w.Pressure, U.SectionModulus)
-                    ScaleValues(w.MaxNegativeMomentPerLevel, U.Moment)
-                    ScaleValues(w.MaxPositiveMomentPerLevel, U.Moment)
-                    ScaleValues(w.MaxShearPerLevel, U.PoissonRatio)
-                    ScaleValues(w.MinShearPerLevel, U.PoissonRatio)
-                    ScaleValues(w.MaxShearDisplayPerLevel, U.PoissonRatio)
-                    ScaleValues(w.MinShearDisplayPerLevel, U.PoissonRatio)
-                    ScaleValues(w.MaxDisplacementPerLevel, U.Dx)
-                    ScaleValues(w.MinDisplacementPerLevel, U.Dx)
-                    ScaleValues(w.MaxPressure, U.SectionModulus)
+                    GeometryHelpers.Array_Multiply(w.EL, U.L)
+                    GeometryHelpers.ArrayDouble_Multiply(w.Displacement, U.Dx)
+                    GeometryHelpers.ArrayDouble_Multiply(w.Moment, U.Moment)
+                    GeometryHelpers.ArrayDouble_Multiply(w.CapacityPositive, U.Moment)
+                    GeometryHelpers.ArrayDouble_Multiply(w.CapacityNegative, U.Moment)
+                    GeometryHelpers.ArrayDouble_Multiply(w.ShearI, U.PoissonRatio)
+                    GeometryHelpers.ArrayDouble_Multiply(w.ShearJ, U.PoissonRatio)
+                    GeometryHelpers.ArrayDouble_Multiply(w.Pressure, U.SectionModulus)
+                    GeometryHelpers.Array_Multiply(w.MaxNegativeMomentPerLevel, U.Moment)
+                    GeometryHelpers.Array_Multiply(w.MaxPositiveMomentPerLevel, U.Moment)
+                    GeometryHelpers.Array_Multiply(w.MaxShearPerLevel, U.PoissonRatio)
+                    GeometryHelpers.Array_Multiply(w.MinShearPerLevel, U.PoissonRatio)
+                    GeometryHelpers.Array_Multiply(w.MaxShearDisplayPerLevel, U.PoissonRatio)
+                    GeometryHelpers.Array_Multiply(w.MinShearDisplayPerLevel, U.PoissonRatio)
+                    GeometryHelpers.Array_Multiply(w.MaxDisplacementPerLevel, U.Dx)
+                    GeometryHelpers.Array_Multiply(w.MinDisplacementPerLevel, U.Dx)
+                    GeometryHelpers.Array_Multiply(w.MaxPressure, U.SectionModulus)
                     w.MaxNegativeMoment *= U.Moment
                     w.MaxPositiveMoment *= U.Moment
                     w.MaxShearEnvelope *= U.PoissonRatio
@@ -134,23 +134,6 @@ Module CapacityModule
                 Next
             Next
         End Sub
-
-        Private Shared Sub ScaleValues(ByRef values() As Double, ByVal factor As Double)
-            If values Is Nothing Then Exit Sub
-            For i As Integer = 0 To values.GetUpperBound(0)
-                values(i) *= factor
-            Next
-        End Sub
-
-        Private Shared Sub ScaleValues(ByRef values(,) As Double, ByVal factor As Double)
-            If values Is Nothing Then Exit Sub
-            For i As Integer = 0 To values.GetUpperBound(0)
-                For j As Integer = 0 To values.GetUpperBound(1)
-                    values(i, j) *= factor
-                Next
-            Next
-        End Sub
-
 
         Public Shared Sub SetMaxMinResults(ByRef r As Integer, ByRef proj As ProjectInfoHelper.ProjectInfo2, ByRef fromRES As List(Of WallResult))
 

@@ -1641,13 +1641,11 @@ Partial Module LateralPileDrawing
         ' Draws the bending moments of a slab strip result along the strip, as the pile cap
         ' diagrams do with Draw_Along_Points.
         Public Shared Sub Draw_SlabStripResultsMoment(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
-            If a Is Nothing OrElse a.Moments Is Nothing Then Exit Sub
             Draw_Along_Points(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, a.Moments, a.Moments, cd, Lstr, negative_orientation, drawvalues)
         End Sub
 
         ' Draws the shear forces of a slab strip result along the strip.
         Public Shared Sub Draw_SlabStripResultsShear(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
-            If a Is Nothing OrElse a.Shears Is Nothing Then Exit Sub
             Draw_Along_Points(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, a.Shears, a.Shears, cd, Lstr, negative_orientation, drawvalues)
         End Sub
         Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
@@ -2227,7 +2225,6 @@ Module DiagramsModule
                                          ByRef section As SummaryTableBuilder.DesignSection, ByVal showValues As Boolean, ByRef labelFont As Font, ByRef titleFont As Font,
                                          ByRef options() As Boolean, ByVal optionIndex As Integer, ByVal diax As Double, ByVal diaz As Double,
                                          ByRef fnd As FootingModule.Footing, ByRef gs As GraphDrawing2.GraphSettings, ByVal selected As Integer)
-            If fnd Is Nothing OrElse fnd.FootingLinks Is Nothing Then Exit Sub
             Dim points As New List(Of WallAnalysis.WallSolver)
             Dim forces As New List(Of Double)
             Dim maxForce As Double = 0

@@ -64,13 +64,12 @@ Module PileAnalysis
         ' largest axial force of the stage (RES.MaxPressure, set by SetMaxMinAxialForces) over it.
         Public Sub WallAxialGeotechCapacityCalcs(ByVal Stage As Integer, ByRef Section As SummaryTableBuilder.DesignSection, ByVal WallIndex As Integer, ByVal DR_Side As Integer, ByRef Settings As PileSettings, ByRef Boring As BoringHelpers.Boring, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByVal Bonds As Boolean, ByRef Log As FileUtilities.LogFile, ByRef Project As CountryLookup.ProjectModel)
             Dim solver As WallAnalysis.WallSolver = Section.Walls(WallIndex).Settings
-            If solver Is Nothing OrElse solver.ValuesBq Is Nothing OrElse Stage > solver.ValuesBq.GetUpperBound(0) Then Exit Sub
             Dim st As StageListHelpers.StageSettings = Section.Walls(WallIndex).Stages(Stage)
             Dim fs As Double = Settings.FSallow
             If st.EQ_Use AndAlso Settings.FSeq > 0 Then fs = Settings.FSeq
             Dim qall As Double = Settings.WallAxialUltimate(Stage, Section, WallIndex, Boring, Soils, Bonds, Project) / fs
             solver.ValuesBr(Stage) = qall
-            If solver.RES.MaxPressure IsNot Nothing AndAlso Stage <= solver.RES.MaxPressure.GetUpperBound(0) AndAlso qall > 0 Then
+            If qall > 0 Then
                 solver.ValuesBq(Stage) = Math.Abs(solver.RES.MaxPressure(Stage)) / qall
             Else
                 solver.ValuesBq(Stage) = 0
@@ -82,7 +81,6 @@ Module PileAnalysis
         Public Sub WallAxial_SetLocalRatEnvelopes(ByRef Section As SummaryTableBuilder.DesignSection)
             For Each wm As StageHelpers.WallModel In Section.Walls
                 Dim solver As WallAnalysis.WallSolver = wm.Settings
-                If solver Is Nothing OrElse solver.ValuesBq Is Nothing OrElse solver.RES.Pressure Is Nothing Then Continue For
                 For i As Integer = 0 To Math.Min(solver.ValuesBq.GetUpperBound(0), solver.RES.Pressure.GetUpperBound(1))
                     Dim pmax As Double = 0
                     For k As Integer = 0 To solver.RES.Pressure.GetUpperBound(0)
@@ -193,7 +191,6 @@ Module PileAnalysis
     ' top, bottom). Layers are indexed from 1; EL is the top of a layer.
     Private Function LayerSegments(ByRef Boring As BoringHelpers.Boring, ByVal yTop As Double, ByVal yBot As Double) As List(Of Double())
         Dim res As New List(Of Double())
-        If Boring Is Nothing Then Return res
         For i As Integer = 1 To Boring.Layers.Count - 1
             Dim t As Double = Math.Min(Boring.Layers(i).EL, yTop)
             Dim bt As Double = If(i < Boring.Layers.Count - 1, Boring.Layers(i + 1).EL, Double.NegativeInfinity)
@@ -254,7 +251,7 @@ Module PileAnalysis
     ' Unit tip resistance at yTip: 9 Su in undrained soil, else sv' Nq + c Nc with
     ' Nq = e^(pi tan phi) tan^2(45 + phi/2) and Nc = (Nq - 1) cot phi.
     Private Function TipResistance(ByRef Boring As BoringHelpers.Boring, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Stage As StageListHelpers.StageSettings, ByVal yGround As Double, ByVal yTip As Double, ByVal Limit As Boolean, ByVal D As Double) As Double
-        If Boring Is Nothing OrElse Boring.Layers.Count < 2 Then Return 0
+        If Boring.Layers.Count < 2 Then Return 0
         Dim soil As EarthPressure.SoilLayer2 = Soils(Boring.Layers(Boring.LayerIndexAtEL(yTip)).SoilTypeIndex)
         If soil.IsUndrained AndAlso soil.UndrainedShearStrength > 0 Then Return 9.0 * soil.UndrainedShearStrength
         Dim phi As Double = soil.FrictionAngle * Math.PI / 180.0

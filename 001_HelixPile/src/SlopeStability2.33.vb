@@ -192,12 +192,10 @@ Partial Module SlopeStability2
                                        ByVal IsThereSeismic As Boolean,
                                        ByRef Load_Factor As Double,
                                        ByRef Lst As CountryLookup.ProjectModel)
-            If Feet Is Nothing Then Return
             Dim i1 As Integer
             Dim e9 As Integer = NewSlice.Slices.GetUpperBound(0)
             Dim Width As Double = Math.Abs(SB_X2 - SB_X1)
             For Each Foot As FootingModule.Footing In Feet
-                If Foot Is Nothing Then Continue For
                 For i1 = 0 To e9
                     Try
                         Dim P As Double = Load_Factor * FootingModule.P_FootingWithinSlice(Foot, e1, SB_X1, SB_X2, NewSlice.Slices(i1).LeftX, NewSlice.Slices(i1).RightX, Bw, NewSlice.Slices(i1).BottomLeftY, NewSlice.Slices(i1).BottomLevel, Lst)

@@ -331,7 +331,6 @@ Partial Friend Module SlopeStability2
         ' True when the slice base, from (LeftX, BottomLeftY) to (RightX, BottomLevel), runs through the
         ' real-time wall's outline (its NodeX/NodeY polygon): one of its ends or its middle lies inside.
         Private Function InterectsWithRTwall(ByRef wall As WallStressCalculator.WallData) As Boolean
-            If wall Is Nothing OrElse wall.NodeX Is Nothing OrElse wall.NodeY Is Nothing Then Return False
             If wall.NodeX.Length < 3 Then Return False
             For k As Integer = 0 To 2
                 Dim x As Double = LeftX + (RightX - LeftX) * k / 2

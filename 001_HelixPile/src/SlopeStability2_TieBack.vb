@@ -372,8 +372,6 @@ Partial Module SlopeStability2
         ''' force falls off as the bond resistance left to the tip allows (CumulativeForce).
         ''' </summary>
         Public Sub DistributeNailForcesAlongNail(ByRef stage As Integer)
-            If AxialMatrix Is Nothing OrElse LoadVector Is Nothing OrElse NodeYs Is Nothing OrElse AxialForce Is Nothing Then Exit Sub
-            If stage > AxialForce.GetUpperBound(0) OrElse stage > AxialMatrix.GetUpperBound(1) Then Exit Sub
             Dim lastNode As Integer = Math.Min(AxialMatrix.GetUpperBound(0), Math.Min(LoadVector.GetUpperBound(0), NodeYs.GetUpperBound(0)))
             Dim tension As Double = AxialForce(stage)
             Dim crossing As Integer = 0
