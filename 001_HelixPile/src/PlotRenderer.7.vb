@@ -117,31 +117,10 @@ Partial Friend Module PlotRenderer
     ''' <summary>
     ''' Draws a soil block in the 3D view: a box centred at (x, y) in plan, from elevation ztop down by
     ''' height, sizeX by sizeY wide, its faces filled in the soil's colour at the given opacity and
-    ''' pushed back by depthOffset (so the piles and caps drawn at the same place stay in front),
-    ''' its edges in black.
+    ''' pushed back by depthOffset (so the piles and caps drawn at the same place stay in front).
     ''' </summary>
     Public Sub renderBox(ByVal x As Double, ByVal y As Double, ByVal ztop As Double, ByVal sizeX As Double, ByVal sizeY As Double, ByVal height As Double, ByVal opacity As Double, ByVal depthOffset As Double, ByVal boxColor As System.Drawing.Color)
-        Dim x0 As Double = x - sizeX / 2.0, x1 As Double = x + sizeX / 2.0
-        Dim y0 As Double = y - sizeY / 2.0, y1 As Double = y + sizeY / 2.0
-        Dim z1 As Double = ztop - depthOffset, z0 As Double = ztop - height - depthOffset
-        Dim corners(,) As Double = {{x0, y0, z0}, {x1, y0, z0}, {x1, y1, z0}, {x0, y1, z0}, {x0, y0, z1}, {x1, y0, z1}, {x1, y1, z1}, {x0, y1, z1}}
-        Dim faces(,) As Integer = {{0, 1, 2, 3}, {4, 5, 6, 7}, {0, 1, 5, 4}, {1, 2, 6, 5}, {2, 3, 7, 6}, {3, 0, 4, 7}}
-        OpenTK.Graphics.OpenGL.GL.Color4(boxColor.R / 255.0, boxColor.G / 255.0, boxColor.B / 255.0, opacity)
-        OpenTK.Graphics.OpenGL.GL.Begin(OpenTK.Graphics.OpenGL.BeginMode.Quads)
-        For f As Integer = 0 To 5
-            For k As Integer = 0 To 3
-                OpenTK.Graphics.OpenGL.GL.Vertex3(corners(faces(f, k), 0), corners(faces(f, k), 1), corners(faces(f, k), 2))
-            Next
-        Next
-        OpenTK.Graphics.OpenGL.GL.End()
-        OpenTK.Graphics.OpenGL.GL.Color4(0.0, 0.0, 0.0, 1.0)
-        For f As Integer = 0 To 5
-            OpenTK.Graphics.OpenGL.GL.Begin(OpenTK.Graphics.OpenGL.BeginMode.LineLoop)
-            For k As Integer = 0 To 3
-                OpenTK.Graphics.OpenGL.GL.Vertex3(corners(faces(f, k), 0), corners(faces(f, k), 1), corners(faces(f, k), 2))
-            Next
-            OpenTK.Graphics.OpenGL.GL.End()
-        Next
+        GraphicsSubroutines.renderBox(x, y, ztop - depthOffset, sizeX, sizeY, height, opacity, 0, boxColor)
     End Sub
 
 End Module
