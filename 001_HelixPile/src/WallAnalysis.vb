@@ -1413,9 +1413,9 @@ Module WallAnalysis
             For j = 0 To RES.ElementLengths.GetUpperBound(0) - 1
                 bpr = WaveLoad(j, jj) + WaveAa(j, jj)
                 Dim BadB As Double = WaveLoad(j + 1, jj) + WaveAa(j + 1, jj)
-                Force += (bpr + BadB) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1))
+                Force += 0.5 * (bpr + BadB) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1))
                 Dim lu As Double = bpr * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) * (0.5 * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) + RES.ElementLengths(j + 1) - ELbot)
-                Dim ForceMomentB As Double = 0.5 * (BadB - bpr) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) * ((2 * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) / 3.0) + RES.ElementLengths(j + 1) - ELbot)
+                Dim ForceMomentB As Double = 0.5 * (BadB - bpr) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) * (((RES.ElementLengths(j) - RES.ElementLengths(j + 1)) / 3.0) + RES.ElementLengths(j + 1) - ELbot)
                 ForceMoment += lu + ForceMomentB
             Next
             If Force <> 0 And ForceMoment <> 0 Then
@@ -1441,7 +1441,7 @@ Module WallAnalysis
                         result += ActiveSpringsA(j).Porosity(jx)
                 End Select
             Else
-                result += (EarthquakeAd(j + 1, jx) + EarthquakeAf(j, jx) + SurchargeL(j, jx))
+                result += (EarthquakeAd(j, jx) + EarthquakeAf(j, jx) + SurchargeL(j, jx))
                 Select Case Index
                     Case -1
                     Case 1
@@ -1464,7 +1464,7 @@ Module WallAnalysis
             For j = 1 To RES.ElementLengths.GetUpperBound(0) - 1
                 bpr = TotalStressAtNode(j, jx, True, OptIncludeEQ, Index) ' left side
                 Dim BadB As Double = TotalStressAtNode(j + 1, jx, False, OptIncludeEQ, Index) ' right side
-                Force += (bpr + BadB) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1))
+                Force += 0.5 * (bpr + BadB) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1))
                 Dim lu As Double = bpr * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) * (0.5 * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) + RES.ElementLengths(j + 1) - ELbot)
                 Dim ForceMomentB As Double = 0.5 * (BadB - bpr) * (RES.ElementLengths(j) - RES.ElementLengths(j + 1)) * (((RES.ElementLengths(j) - RES.ElementLengths(j + 1)) / 3.0) + RES.ElementLengths(j + 1) - ELbot)
                 ForceMoment += lu + ForceMomentB
