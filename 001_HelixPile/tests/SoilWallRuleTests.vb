@@ -2,6 +2,7 @@ Namespace HelixPile.Tests
     ' The rules that the wall, slope and soil jobs rest on, called as the program calls them: the
     ' resultant of a pressure diagram on a wall (its force and the elevation it acts at, which the
     ' slope job puts on the slices and the pile and footing jobs take as the thrust's lever arm),
+    ' the wall's moment and shear envelopes, the strength band a slice base's direction falls in,
     ' and the slip surface's base under a point (the anchors' bond length starts there). Elevations
     ' run down the wall, node 0 at the top.
     Public Class SoilWallRuleTests
@@ -56,6 +57,43 @@ Namespace HelixPile.Tests
             w.WaterPressureO(2, 0) = 10 : w.WaterPressureO(3, 0) = 20
             Dim stage As Integer = 0, soilPressureLeftOut As Integer = -1
             Assert.Equal(6 + 4 / 3.0, w.TotalForceMomentCenter(stage, False, soilPressureLeftOut), 9)
+        End Sub
+
+        <Fact>
+        Public Sub MomentAndShearEnvelopesTakeTheStagesExtremesPerUnitWidth()
+            ' Two stages on EL 10, 8, 6, items 2 apart. The envelope starts at 0 and takes -M (the
+            ' program's sign) and |V| at either element end, divided by the spacing.
+            Dim w = Wall({10, 8, 6}, 2)
+            w.Spacing = 2
+            w.RES.Moment(1, 0) = -30 : w.RES.Moment(2, 0) = 10
+            w.RES.Moment(1, 1) = 20 : w.RES.Moment(2, 1) = -40
+            w.RES.ShearI(1, 0) = -6 : w.RES.ShearJ(1, 1) = 4
+            Dim allStages As Integer = -1, perWidth As Boolean = True, noFactor As Boolean = False
+            Dim minM() As Double = Nothing, maxM() As Double = Nothing, maxV() As Double = Nothing
+            w.SetEnvelopeMoments(allStages, allStages, minM, maxM, perWidth, noFactor, Nothing)
+            Assert.Equal({0.0, 15.0, 20.0}, maxM)
+            Assert.Equal({0.0, -10.0, -5.0}, minM)
+            w.SetEnvelopeShears(allStages, allStages, maxV, perWidth, noFactor, Nothing)
+            Assert.Equal({0.0, 3.0, 0.0}, maxV)
+            ' The second stage alone, per item.
+            Dim second As Integer = 1, perItem As Boolean = False
+            w.SetEnvelopeMoments(second, second, minM, maxM, perItem, noFactor, Nothing)
+            Assert.Equal({0.0, 0.0, 40.0}, maxM)
+            Assert.Equal({0.0, -20.0, 0.0}, minM)
+        End Sub
+
+        <Fact>
+        Public Sub StrengthBandAppliesToItsDirectionsAndWithTheFlagToTheOppositeOnes()
+            ' A band of 0 to 45 degrees (a slice base's inclination picks the soil's strength).
+            Dim band As New Global.HelixPile.EarthPressure.AngleBand(0, 45, 50, 30, 20)
+            Assert.True(band.AppliesToAngle(30))
+            ' -330 is 30 once brought into 0 to 360.
+            Assert.True(band.AppliesToAngle(-330))
+            Assert.False(band.AppliesToAngle(100))
+            ' 200 is the opposite of 20: in the band while the flag is set (its default), not after.
+            Assert.True(band.AppliesToAngle(200))
+            band.IsEnabled = False
+            Assert.False(band.AppliesToAngle(200))
         End Sub
 
         <Fact>
