@@ -447,26 +447,7 @@ Partial Module MOD_Helical
         ut = MOD_3D_Project.GeneralInfo.UnitSystem
         ' The caller's array is discarded, so Import_Magnum receives Nothing.
         H = Nothing
-        Import_Magnum(H, ut)
-    End Sub
-
-    ''' <summary>
-    ''' Appends to H the Magnum helical sections of the program's manufacturer library: the XML
-    ''' files of the folder that the helical wizard's Magnum button opens, each read (OpenFromXML)
-    ''' in the project's unit system.
-    ''' </summary>
-    Public Sub Import_Magnum(ByRef H() As Helical_Anchor, ByVal UnitSystem As Integer)
-        Dim folder As String = UnitConversions.ProjectFolder & TextDecoder.Decode("", 58659) & "\Config\Standard_Manufacturers\HELICAL\Round\Plate_Type"
-        If Not IO.Directory.Exists(folder) Then Exit Sub
-        For Each file As String In IO.Directory.GetFiles(folder)
-            If Not IO.Path.GetExtension(file).Equals(".xml", StringComparison.OrdinalIgnoreCase) Then Continue For
-            Dim section As New Helical_Anchor
-            If section.OpenFromXML(file) Then
-                Dim i As Integer = If(H Is Nothing, 0, H.GetUpperBound(0) + 1)
-                ReDim Preserve H(i)
-                H(i) = section
-            End If
-        Next
+        CodeTables.Import_Magnum(H, ut)
     End Sub
 
     Public Sub CheckAllHelicalPileIndexes(ByRef DS() As SummaryTableBuilder.DesignSection)

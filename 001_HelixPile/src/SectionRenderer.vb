@@ -1308,7 +1308,7 @@ Friend Class WallRenderer
     End Sub
 
     Private Function SectionThickness() As Double
-        If WallData.WallType = 0 AndAlso WallData.Sheet.Height > 0 Then Return WallData.Sheet.Height
+        If WallData.WallType = BinaryResources.GetInt(0) AndAlso WallData.Sheet.Height > 0 Then Return WallData.Sheet.Height
         Return If(WallData.S > 0, WallData.S, WallData.Width)
     End Function
 

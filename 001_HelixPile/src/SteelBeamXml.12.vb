@@ -276,15 +276,6 @@ Partial Friend Module SteelBeamXml
             box = 2
         End Enum
         ''' <summary>
-        ''' Values of Type that the railway (AREMA) checks select on: the I section 0, the channel 2
-        ''' and the angle 3, as SteelDesignChecks' SteelProfileType numbers them.
-        ''' </summary>
-        Public Enum enuType As Integer
-            Steel = 0
-            Channel = 2
-            Angle = 3
-        End Enum
-        ''' <summary>
         ''' Values of Type for which a strut connection has a stub (ConnectionLayout.HasStubConnection):
         ''' no section (-1) and the waling stub, numbered after the section drawings' codes 0-3
         ''' (guess: no file gives these numbers).

@@ -7,7 +7,7 @@ Partial Friend Module SteelDesignChecks
             Dim Fa As Double = 0.55 * X.Fy
             Dim h As Double = 26.2
             Select Case X.Type
-                Case SteelBeamXml.SteelBeamSection.enuType.Angle
+                Case SteelProfileType.Angle
 
                     If Not Major Then
                         Z.Add_SimpleText("For minor axis bending of single angle, special theories may be used, otherwise follow provisions applicable to pure compression")
@@ -31,7 +31,7 @@ Partial Friend Module SteelDesignChecks
                         Z.Add_TwoParameterMultiply("Fa", Section, "", "", "Fa", "", Math.Round(FaY, Y.Style), Y.Solvent)
                         Fa = Math.Min(Fa, FaY)
                     End If
-                Case SteelBeamXml.SteelBeamSection.enuType.Channel
+                Case SteelProfileType.Channel
 
 
                     Z.Add_SimpleText("l /")
@@ -46,7 +46,7 @@ Partial Friend Module SteelDesignChecks
                     Fa = Math.Min(Fa, FaY)
                     Z.Add_TwoParameterMinComma("Fa", Section, "Fa", Section, "Fa", Section, Math.Round(Fa, Y.Style) & Y.Solvent, "")
 
-                Case SteelBeamXml.SteelBeamSection.enuType.Steel
+                Case SteelProfileType.I_H_Shaped
                     Z.Add_SimpleText("fa")
                     Dim Cfa As Double = 0.55 * X.Fy - 0.55 * X.Fy ^ 2 / (1800 * X.E) * L
                     Z.Add_SimpleEqual("Fa", Section, "L" & GeometryHelpers.SecondaryLabel & "r", Math.Round(Cfa, Y.Style) & Y.Solvent)

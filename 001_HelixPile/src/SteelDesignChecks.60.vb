@@ -124,7 +124,7 @@ Partial Friend Module SteelDesignChecks
 
             Dim EffectiveSectionArea As Double = BinaryResources.GetDouble(8)
 
-            If SteelItem.Type = ProSteel.eCrossSectType.I Then
+            If SteelItem.Type = SteelBeamXml.SectionType.I_Section Then
 
                 Dim beffective As Double
                 Dim deffective As Double
@@ -351,7 +351,7 @@ Partial Friend Module SteelDesignChecks
 
                 Select Case SteelItem.Type
 
-                    Case ProSteel.eCrossSectType.WELD_H
+                    Case SteelBeamXml.SectionType.H_Section_Welded
                         If (SteelItem.IsWelded) Then
 
                             If fykPa >= BinaryResources.GetDouble(874) Then
@@ -369,14 +369,14 @@ Partial Friend Module SteelDesignChecks
 
 
                         End If
-                    Case ProSteel.eCrossSectType.WELD_I
+                    Case SteelBeamXml.SectionType.I_Section_Welded
                         If Not SteelItem.IsColdFormed Then
                             Return BinaryResources.GetDouble(3)
                         Else
                             Return BinaryResources.GetDouble(392)
 
                         End If
-                    Case ProSteel.eCrossSectType.I
+                    Case SteelBeamXml.SectionType.I_Section
                         If (SteelItem.IsWelded) Then
 
 
@@ -399,10 +399,10 @@ Partial Friend Module SteelDesignChecks
                         End If
 
 
-                    Case ProSteel.eCrossSectType.Rectangular
+                    Case SteelBeamXml.SectionType.RHS
                         Return BinaryResources.GetDouble(17)
 
-                    Case ProSteel.eCrossSectType.PIPE
+                    Case SteelBeamXml.SectionType.CHS
 
                         Return BinaryResources.GetDouble(8)
 
@@ -416,16 +416,16 @@ Partial Friend Module SteelDesignChecks
             Else
 
                 Select Case SteelItem.Type
-                    Case ProSteel.eCrossSectType.WELD_I
+                    Case SteelBeamXml.SectionType.I_Section_Welded
                         Return BinaryResources.GetDouble(392)
-                    Case ProSteel.eCrossSectType.WELD_H
+                    Case SteelBeamXml.SectionType.H_Section_Welded
                         If SteelItem.IsWelded Then
                             Return BinaryResources.GetDouble(8)
                         Else
                             Return BinaryResources.GetDouble(392)
 
                         End If
-                    Case ProSteel.eCrossSectType.I
+                    Case SteelBeamXml.SectionType.I_Section
                         If SteelItem.IsWelded Then
                             If SteelItem.tf <= threedotfiveA31_10 Then
                                 Return BinaryResources.GetDouble(17)
@@ -458,20 +458,5 @@ Partial Friend Module SteelDesignChecks
 
     End Class
 
-    ''' <summary>
-    ''' Cross-section kinds that the AS 4100 effective area and form factor select on, as values of
-    ''' SteelBeamSection.Type: I 0, pipe 1 and rectangular (box) 2 as the section drawings number
-    ''' them; the welded I and H sections 5 and 6, the pair that the IS 800 weak-axis moment
-    ''' selects together apart from the rolled I section.
-    ''' </summary>
-    Friend NotInheritable Class ProSteel
-        Friend Enum eCrossSectType As Integer
-            I = 0
-            PIPE = 1
-            Rectangular = 2
-            WELD_I = 5
-            WELD_H = 6
-        End Enum
-    End Class
 
 End Module
