@@ -1205,8 +1205,6 @@ End Class
 ''' the layer names of the DXF export.
 ''' </summary>
 Friend Class WallRenderer
-    Friend Const WallLayer As String = "WALL"
-    Friend Const ElementLayer As String = "WALL_ITEM"
 
     Friend WallData As WallDesign.Wall
     Friend Project As ProjectData2
@@ -1251,7 +1249,7 @@ Friend Class WallRenderer
 
     ''' <summary>The outline of the wall (or element), a closed polyline on its layer.</summary>
     Private Function Outline() As ObbeNia.sPolylineType
-        Dim p As New ObbeNia.sPolylineType(If(Element Is Nothing, WallLayer, ElementLayer))
+        Dim p As New ObbeNia.sPolylineType(If(Element Is Nothing, DxLinkWrapperClass.RenderDxf.LayerNames.LayerWallSegment, DxLinkWrapperClass.RenderDxf.LayerNames.LayerWallItem))
         Dim x As Double = AlternateProfile.X, top As Double = AlternateProfile.Top
         Dim bottom As Double = top - AlternateProfile.L, w As Double = WallData.Width
         p.addVertex(x, top)
@@ -1281,7 +1279,7 @@ Friend Class WallRenderer
     ''' <summary>Writes the wall's name at the position given, in the text height given.</summary>
     Friend Sub renderNameProkat(ByVal collection As DrawingProject, ByVal renderer As SectionRenderer, ByVal txtHt As Double, ByVal alignment As Integer,
                                 ByVal position As ObbeNia.sVertexType, ByVal rotation As Integer, ByVal side As Integer, ByRef model As CountryLookup.ProjectModel)
-        Dim label As New ObbeNia.sTextType(If(WallData.Name, ""), position.X, position.Y, CSng(txtHt), rotation, WallLayer)
+        Dim label As New ObbeNia.sTextType(If(WallData.Name, ""), position.X, position.Y, CSng(txtHt), rotation, DxLinkWrapperClass.RenderDxf.LayerNames.LayerWallSegment)
         label.Alignment = alignment
         collection.Entities.addLabel(label)
     End Sub
@@ -1293,8 +1291,8 @@ Friend Class WallRenderer
     Friend Sub renderSection(ByVal entities As ObbeNia.classEntitiesCollection, ByVal renderer As SectionRenderer, ByVal position As ObbeNia.sVertexType,
                              ByVal showName As Boolean, ByVal showDims As Boolean, ByVal scale As Double)
         Dim w As Double = WallData.Width, t As Double = SectionThickness()
-        entities.addRectangle(position.X - w / 2, position.Y - t / 2, w, t, WallLayer)
-        If showName Then entities.addLabel(New ObbeNia.sTextType(If(WallData.Name, ""), position.X + w / 2 + t, position.Y, CSng(Math.Max(t, 0.1)), 0, WallLayer))
+        entities.addRectangle(position.X - w / 2, position.Y - t / 2, w, t, DxLinkWrapperClass.RenderDxf.LayerNames.LayerWallSegment)
+        If showName Then entities.addLabel(New ObbeNia.sTextType(If(WallData.Name, ""), position.X + w / 2 + t, position.Y, CSng(Math.Max(t, 0.1)), 0, DxLinkWrapperClass.RenderDxf.LayerNames.LayerWallSegment))
     End Sub
 
     ''' <summary>The width of the plan section, dimensioned beneath it when asked.</summary>
