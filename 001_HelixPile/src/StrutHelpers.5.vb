@@ -404,27 +404,21 @@ Partial Module StrutHelpers
         ' Name of the strut's section in its section list (by StrutSectionType, as Return_Weight_ForceUnits
         ' reads it); a double steel member is written 2x.
         Public Function ReturnQuickDescription(ByRef GF As CountryLookup.ProjectModel) As String
-            Try
-                Select Case StrutSectionType
-                    Case 0
-                        Return GF.Corners(Me.SP_Index).name
-                    Case 1
-                        Return GF.Hangers(Me.SP_Index).Name
-                    Case 2
-                        Return GF.Stiffeners(Me.SP_Index).Name
-                    Case 3
-                        Return GF.Slabs(Me.SP_Index).Name
-                End Select
-            Catch ex As Exception
-            End Try
+            Select Case StrutSectionType
+                Case 0
+                    Return GF.Corners(Me.SP_Index).name
+                Case 1
+                    Return GF.Hangers(Me.SP_Index).Name
+                Case 2
+                    Return GF.Stiffeners(Me.SP_Index).Name
+                Case 3
+                    Return GF.Slabs(Me.SP_Index).Name
+            End Select
             Return ""
         End Function
         Public Function ReturnDescription(ByRef GF As CountryLookup.ProjectModel) As String
             Dim s As String = ReturnQuickDescription(GF)
-            Try
-                If StrutSectionType = 0 AndAlso GF.Corners(Me.SP_Index).IsDoubleMember Then s = "2x " & s
-            Catch ex As Exception
-            End Try
+            If StrutSectionType = 0 AndAlso GF.Corners(Me.SP_Index).IsDoubleMember Then s = "2x " & s
             Return s
         End Function
         Public Function Return_Weight_perunitlength_ForceUnits(ByRef GF As CountryLookup.ProjectModel) As Double
