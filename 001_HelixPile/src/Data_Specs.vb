@@ -1,8 +1,8 @@
 ' The design parameters a redesign list of sections is ranked by.
 Module Data_Specs
-    ' Members numbered in the order of their callers (no file gives their values):
-    ' uTonsSteel, the steel weight, for the waler redesign list (WalerAnalysis.31).
-    Public Enum sgDesignParameterName As Integer
-        uTonsSteel = 0
-    End Enum
+    ' uTonsSteel, the steel weight, for the waler redesign list (WalerAnalysis.31): the hidden number the
+    ' other weight-sorted redesign lists hand SortListRedesignList in that place (SteelBeamXml.5, StrutHelpers.7).
+    Public NotInheritable Class sgDesignParameterName
+        Public Shared ReadOnly uTonsSteel As Integer = BinaryResources.GetInt(21)
+    End Class
 End Module
