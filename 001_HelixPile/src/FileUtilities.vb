@@ -128,8 +128,10 @@ Module FileUtilities
         Public Sub WriteSoilCodeCaseTable(ByRef Code As SoilCodeDefaults.SoilCodeSet, ByVal CaseIndex As Integer)
             If Me.IsMuted = True OrElse Code Is Nothing Then Exit Sub
             WriteMSG("Soil code: " & Code.Name & ", case " & CaseIndex)
-            For Each Factor As KeyValuePair(Of String, Double) In SoilCodeDefaults.SoilCodeCaseFactors(Code.Cases(CaseIndex))
-                WriteMSG(Factor.Key & " = " & Factor.Value)
+            Dim Table(,) As String = Nothing
+            SoilCodeDefaults.GenerateSoilCodeCaseTableVertical(Table, Code.Cases(CaseIndex), False, Code.Name, False, False, False, False, False, False, False)
+            For j As Integer = 0 To Table.GetUpperBound(1)
+                If Table(0, j) IsNot Nothing Then WriteMSG(Table(0, j) & " = " & Table(1, j))
             Next
         End Sub
         Public Sub WriteTableDataString(ByRef TableData(,) As String)

@@ -408,47 +408,18 @@ End Module
 Partial Module SoilCodeDefaults
 
     ''' <summary>
-    ''' The load and resistance factors of a soil code case, by name, in the order the case holds them.
-    ''' </summary>
-    Public Function SoilCodeCaseFactors(ByRef C As SoilCodeCase) As List(Of KeyValuePair(Of String, Double))
-        Dim L As New List(Of KeyValuePair(Of String, Double))
-        L.Add(New KeyValuePair(Of String, Double)("F_Fr", C.F_Fr))
-        L.Add(New KeyValuePair(Of String, Double)("F_C", C.F_C))
-        L.Add(New KeyValuePair(Of String, Double)("F_Su", C.F_Su))
-        L.Add(New KeyValuePair(Of String, Double)("F_LV", C.F_LV))
-        L.Add(New KeyValuePair(Of String, Double)("F_LP", C.F_LP))
-        L.Add(New KeyValuePair(Of String, Double)("F_LVfavor", C.F_LVfavor))
-        L.Add(New KeyValuePair(Of String, Double)("F_LPfavor", C.F_LPfavor))
-        L.Add(New KeyValuePair(Of String, Double)("F_EQ", C.F_EQ))
-        L.Add(New KeyValuePair(Of String, Double)("F_Wall", C.F_Wall))
-        L.Add(New KeyValuePair(Of String, Double)("F_gSTAB", C.F_gSTAB))
-        L.Add(New KeyValuePair(Of String, Double)("F_gDSTAB", C.F_gDSTAB))
-        L.Add(New KeyValuePair(Of String, Double)("F_RES", C.F_RES))
-        L.Add(New KeyValuePair(Of String, Double)("F_WaterDR", C.F_WaterDR))
-        L.Add(New KeyValuePair(Of String, Double)("F_WaterRES", C.F_WaterRES))
-        L.Add(New KeyValuePair(Of String, Double)("F_HYDgSTAB", C.F_HYDgSTAB))
-        L.Add(New KeyValuePair(Of String, Double)("F_HYDgDST", C.F_HYDgDST))
-        L.Add(New KeyValuePair(Of String, Double)("F_DriveEarth", C.F_DriveEarth))
-        Return L
-    End Function
-
-    ''' <summary>
-    ''' Adds the factors of one case of the code set to a wall's calculation report; the soil
-    ''' reinforcement factors too when the section has soil reinforcements (or such supports).
+    ''' Adds the factors of one case of the code set to a wall's calculation report, as the code's factor
+    ''' table gives them (GenerateSoilCodeCaseTableVertical); the soil reinforcement factors too when the
+    ''' section has soil reinforcements (or such supports).
     ''' </summary>
     Public Sub GenerateSoilCode_toXML(ByRef Code As SoilCodeSet, ByVal CaseIndex As Integer, ByRef Report As FormulaFormatting.FractionBuilder,
                                       ByVal HasSoilReinforcements As Boolean, ByVal HasSoilReinforcementSupports As Boolean)
         If Code Is Nothing OrElse Report Is Nothing Then Exit Sub
-        Dim C As SoilCodeCase = Code.Cases(CaseIndex)
-        Report.Add_SimpleText("Soil code: " & Code.Name)
-        For Each Factor As KeyValuePair(Of String, Double) In SoilCodeCaseFactors(C)
-            Report.Add_SimpleEqual(Factor.Key, "=", CStr(Factor.Value), "")
+        Dim Table(,) As String = Nothing
+        GenerateSoilCodeCaseTableVertical(Table, Code.Cases(CaseIndex), True, Code.Name, False, False, False, False, False, HasSoilReinforcements Or HasSoilReinforcementSupports, False)
+        For j As Integer = 0 To Table.GetUpperBound(1)
+            If Table(0, j) IsNot Nothing Then Report.Add_SimpleEqual(Table(0, j), "=", Table(1, j), "")
         Next
-        If HasSoilReinforcements Or HasSoilReinforcementSupports Then
-            Report.Add_SimpleEqual("F_Qskin", "=", CStr(C.F_Qskin), "")
-            Report.Add_SimpleEqual("F_QskinNails", "=", CStr(C.F_QskinNails), "")
-            Report.Add_SimpleEqual("F_QskinNailsTests", "=", CStr(C.F_QskinNailsTests), "")
-        End If
     End Sub
 
 End Module
