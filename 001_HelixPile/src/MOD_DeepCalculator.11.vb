@@ -356,7 +356,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Sleeves)
-            MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
+            SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
 
 
         End Sub

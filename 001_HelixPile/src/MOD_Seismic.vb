@@ -231,7 +231,7 @@ Partial Module MOD_Seismic
                                                               "sur", Math.Round(Kae * 180 / PI, 3), " deg")
                                     End If
                                 End If
-                                CALC_EQ_R_Machairas_Iskander(MyN, DR_SIDE, MyW, ST, GWT, MyI, tempECHO, MySpaceS, Kae, OptRecordXML, MyXML)
+                                SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(MyN, DR_SIDE, MyW, ST, GWT, MyI, tempECHO, MySpaceS, Kae, OptRecordXML, MyXML)
                         End Select
                     End If
                 Else

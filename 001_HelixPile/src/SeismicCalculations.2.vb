@@ -157,7 +157,7 @@ Partial Module SeismicCalculations
                     End If
                 End If
 
-                MOD_Seismic.SeismicWallResultCalculator.CALC_EQ_R_Machairas_Iskander(i_Input1, i_Input2, c, d_Wall, f, ic, s_MSG, s_MSG_AddSpace, d_KaPr, b_CollectDeltas, e)
+                SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(i_Input1, i_Input2, c, d_Wall, f, ic, s_MSG, s_MSG_AddSpace, d_KaPr, b_CollectDeltas, e)
 52:
                 If b_CollectDeltas = True Then e.Add_SimpleText("")
 

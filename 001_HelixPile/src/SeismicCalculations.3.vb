@@ -88,7 +88,7 @@ Partial Module SeismicCalculations
                                     ky = CDbl(Seismic_ReturnAverageKaAngle(ii, [Case], LSet, Case_Type, ibg, AsyncReports))
                                     If LogWrite Then ST.Add_SimpleEqual(TextDecoder.Decode("", 58452) & GeometryHelpers.ConfigTextSeven, "δ<SUB>EQ,R</SUB>", CStr(Math.Round(ky * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), 3)), "°")
                                 End If
-                                Call MOD_Seismic.SeismicWallResultCalculator.CALC_EQ_R_Machairas_Iskander(ii, Case_Type, LSet, [Case], DataLnk, Input, errmssg, BridgeStr, ky, LogWrite, ST)
+                                Call SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(ii, Case_Type, LSet, [Case], DataLnk, Input, errmssg, BridgeStr, ky, LogWrite, ST)
                             Case 0
                                 errmssg = errmssg & BridgeStr & "Estimating Magnitude of Earthquake Force based on Wood's Theorem."
                                 If LogWrite Then ST.Add_SimpleText("Estimating Magnitude of Earthquake Force based on Wood's Theorem.")
