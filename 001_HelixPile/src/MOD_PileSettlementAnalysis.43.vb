@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If F.IsActive(i) Then
                     Dim WaveAxialAngleRAD As Double = 0
                     'determine flow direction RAD
-                    F.SectionStations(i) = MOD_WavePressures.WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
+                    F.SectionStations(i) = WaveAnalysisModule.WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
 
                     If DS.Stages(i).WaveSettings.DesignMethod > 0 Then
 
