@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim PILEx As Double = 0.0#
                         ' No neighbouring piles are considered here, so PILEx stays 0. The soil
                         ' passed in is the first layer of the stage's temporary user code.
-                        FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, myUS.Cases(0),
+                        DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, myUS.Cases(0),
                                         FlowActive, MyCloadQ, False, False, RES.MyXML(MyN),
                                        Vflow, myFlowANG, PILEx, BinaryResources.GetDouble(8))
                     End If
@@ -212,7 +212,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PILEx = ClearDistanceBetweenPilesForWaterFlow(SP, iSP, F.Piles, DS.ProjectInfo, FlowAngleRAD)
                 End If
 
-                FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, TempUserCode.Cases(0),
+                DebrisLoadModule.Context.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, TempUserCode.Cases(0),
                                                                     isFLOWcheckingThrust, myCLQload, False, False, RES.MyXML(MyN),
                                                                     Vflow, myFlowANG, PILEx, BinaryResources.GetDouble(8))
             End If

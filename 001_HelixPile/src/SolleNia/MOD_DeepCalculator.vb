@@ -223,7 +223,7 @@ Partial Module MOD_DeepCalculator
                             Dim xRESULT As New FormulaFormatting.FractionBuilder
                             Try
 
-                                MOD_FloodLoads.FloodLoadCalculatorASCE7.CalculateFloodPressuresOnWallResults(DS, MyN, R, tempUserCode.Cases(0), UseStandardFactor, StandardFactor, False, True, xRESULT, Shape, Bs, Lp, dirAlpha, LinearWaveLoadOptimizationMode)
+                                DebrisLoadModule.Context.CalculateFloodPressuresOnWallResults(DS, MyN, R, tempUserCode.Cases(0), UseStandardFactor, StandardFactor, False, True, xRESULT, Shape, Bs, Lp, dirAlpha, LinearWaveLoadOptimizationMode)
                             Catch ex As Exception
                                 Dim exx As Exception = ex
                                 i = i
