@@ -17,7 +17,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub Set3DgraphCapResults(ByRef F As FootingModule.Footing)
             For Each P In F.Piles
                 For j As Integer = 0 To P.Element.MyRes.StressPoints.GetUpperBound(0)
-                    PyPile.InterpolateStresspointfor3Dcapacities(40, P.Element.MyRes.StressPoints(j))
+                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(40, P.Element.MyRes.StressPoints(j))
                 Next
             Next
 

@@ -27,7 +27,7 @@ Friend Class PilegroupSlab
     'also coordinates where pile tpe is located
     Public xpile As New List(Of Double)
     Public ypile As New List(Of Double)
-    Public Pypiles As New List(Of PyPile)
+    Public Pypiles As New List(Of PileAnalysisModule2.PileModel)
     Public slabnodes As New List(Of meshNodePY)
     Public slabElements As New List(Of ShellMit)
     Public meshlessLoads As Boolean = False
