@@ -178,7 +178,7 @@ Partial Module PileAnalysisModule2
             Dim segments As New List(Of meshNodePY)
             Dim radius As Double = CountryLookup.NonHelicalSections(_layerSections(0).NonHelicalIndex).DiaTop * CountryLookup.GeneralInfo().x / 2
             For i = 0 To 24
-                segments.Add(New meshNodePY(0, Me.CenterX + radius * Math.Cos(i / 180 * 2 * Math.PI), Me.BaselineValue + radius * Math.Sin(i / 180 * 2 * Math.PI), 0))
+                segments.Add(New meshNodePY(0, Me.CenterX + radius * Math.Cos(i / 24 * 2 * Math.PI), Me.BaselineValue + radius * Math.Sin(i / 24 * 2 * Math.PI), 0))
             Next
             Return segments
         End Function
