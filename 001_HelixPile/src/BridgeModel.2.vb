@@ -623,7 +623,7 @@ Friend Class BridgeModel
         Next
         Exit Sub
     End Sub
-    Public Sub design(ByRef ds As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As PileAnalysisCalculator)
+    Public Sub design(ByRef ds As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As PileAnalysisModule4.PileAnalyzer)
         For i = 0 To pierComponents.Count - 1
             pierComponents(i).Design(ds, pileanalyzer, False)
         Next

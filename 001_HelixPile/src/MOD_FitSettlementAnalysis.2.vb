@@ -20,7 +20,7 @@ Partial Module MOD_FitSettlementAnalysis
         Private Function FitCPTParametersToSettlementCurve(
         pileBaseElevation As Double,
         PYsettlement As PYresponse,
-        ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
+        ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
         ByRef P3 As CountryLookup.ProjectModel,
         MyB As BoringHelpers.Boring,
         DS As SummaryTableBuilder.DesignSection,
@@ -497,7 +497,7 @@ Partial Module MOD_FitSettlementAnalysis
         End Function
 
 
-        Private Function GetInitialCPTRatio(DS As SummaryTableBuilder.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As CountryLookup.ProjectModel, MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of EarthPressure.SoilLayer2)) As Double
+        Private Function GetInitialCPTRatio(DS As SummaryTableBuilder.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As CountryLookup.ProjectModel, MyCalc As PileAnalysisModule4.PileAnalyzer, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of EarthPressure.SoilLayer2)) As Double
             Try
                 Dim testParams = New CPTOptimizationParameters(DS.GetNumberOfStages())
                 ' === RESET TO NEUTRAL DEFAULTS ===

@@ -11,7 +11,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Enhanced CPT parameter fitting focusing primarily on CPT_fs_PercentToUpper and secondarily on PHI_SIDE
         ''' </summary>
         Private Function FitCPTParametersToSettlementCurve_OLD(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse,
-                                ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As SummaryTableBuilder.DesignSection,
+                                ByRef MyCalc As PileAnalysisModule4.PileAnalyzer, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As SummaryTableBuilder.DesignSection,
             SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of EarthPressure.SoilLayer2), RES As HelicalPileResults,
             stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
@@ -177,7 +177,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Evaluate CPT fitness - designed to be called from main genetic function
         ''' </summary>
-        Private Function EvaluateCPTFitness(ByRef P3 As CountryLookup.ProjectModel, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisCalculator, originalSoils As List(Of EarthPressure.SoilLayer2), ByRef currentRatio As Double) As Double
+        Private Function EvaluateCPTFitness(ByRef P3 As CountryLookup.ProjectModel, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisModule4.PileAnalyzer, originalSoils As List(Of EarthPressure.SoilLayer2), ByRef currentRatio As Double) As Double
             ' Side effects: writes the candidate CPT values into DS.Stages(stageNum) and
             ' overwrites RES. A failure returns Double.MaxValue with currentRatio = -1 instead of
             ' throwing.
@@ -234,7 +234,7 @@ Partial Module MOD_FitSettlementAnalysis
                 myCalc.CalculateSupportCapacities(DS, SP, MySoils, RES.MyXML, RES, myB, NSTAGES, MySettings, False, PHI_SIDE_LOADTESTFIT_TEMP, PHI_SIDE_LOADTESTFIT_TEMP, P3, True)
 
                 ' **MAJOR BOTTLENECK**: Perform settlement analysis (expensive 3D analysis)
-                myCalc.PerformSettlementAnalysis(MySoils, SP, DS, MySettings, RES, True)
+                myCalc.PerformSettlementAnalysis(MySoils, SP, DS, MySettings, RES, True, P3)
 
                 ' **MODERATE BOTTLENECK**: Compare with target curve
                 ' Calculate fitness comparing to load test data
@@ -317,7 +317,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' 2. mTipBaseResistance (25% of impact, requires re-meshing, no re-integration)
         ''' 3. mTipElasticResponse (15% of impact, requires re-meshing + re-integration)
         ''' </summary>
-        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As SummaryTableBuilder.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of EarthPressure.SoilLayer2), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
+        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As SummaryTableBuilder.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of EarthPressure.SoilLayer2), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
             ' The stages run in a fixed order. A later stage runs only when the earlier one missed
             ' the tolerance, and the method returns after the first stage that lands inside it.
             Console.WriteLine("Cascaded SPT Parameter Optimization: Direct Search Method")
@@ -465,7 +465,7 @@ Partial Module MOD_FitSettlementAnalysis
         Private Function OptimizeSPTPHISide(ByRef baseParams As SPTOptimizationParameters, targetRatio As Double, tolerance As Double, maxEvals As Integer,
                                            ByRef P3 As CountryLookup.ProjectModel, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, MyST As Helical_Analysis_Settings,
-                                           RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
+                                           RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
                                            MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As SPTOptimizationResults
 
             ' evalCount is ByRef and holds the running total across stages. The result records the
@@ -564,7 +564,7 @@ Partial Module MOD_FitSettlementAnalysis
         Private Function OptimizeSPTTipBase(ByRef baseParams As SPTOptimizationParameters, targetRatio As Double, tolerance As Double, maxEvals As Integer,
                                            ByRef P3 As CountryLookup.ProjectModel, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, MyST As Helical_Analysis_Settings,
-                                           RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
+                                           RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
                                            MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As SPTOptimizationResults
 
             ' Same search pattern as the PHI_SIDE stage, with mTipBaseResistance as the only value

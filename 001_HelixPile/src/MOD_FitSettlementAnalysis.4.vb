@@ -35,7 +35,7 @@ Partial Module MOD_FitSettlementAnalysis
                                           MyST As Helical_Analysis_Settings,
                                           RES As HelicalPileResults,
                                           stageNum As Integer,
-                                          ByRef MyCalc As PileAnalysisCalculator,
+                                          ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
                                           MySoils As List(Of EarthPressure.SoilLayer2),
                                           ByRef evalCount As Integer) As SPTOptimizationResults
 
@@ -157,7 +157,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <returns></returns>
         Private Function FitSPTParametersToSettlementCurve(ByVal pileBaseElevation As Double,
                                                           ByVal PYsettlement As PYresponse,
-                                                          ByRef MyCalc As PileAnalysisCalculator,
+                                                          ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
                                                           ByRef P3 As CountryLookup.ProjectModel,
                                                           ByVal MyB As BoringHelpers.Boring,
                                                           ByVal DS As SummaryTableBuilder.DesignSection,
@@ -807,7 +807,7 @@ Partial Module MOD_FitSettlementAnalysis
                                        PYsettlement As PYresponse,
                                        stageNum As Integer,
                                        P3 As CountryLookup.ProjectModel,
-                                       MyCalc As PileAnalysisCalculator,
+                                       MyCalc As PileAnalysisModule4.PileAnalyzer,
                                        SP As Helical_Pile,
                                        MyST As Helical_Analysis_Settings,
                                        RES As HelicalPileResults,

@@ -123,7 +123,7 @@ Partial Module MOD_FitSettlementAnalysis
                       MyST As Helical_Analysis_Settings,
                       RES As HelicalPileResults,
                       stageNum As Integer,
-                      ByRef myCalc As PileAnalysisCalculator,
+                      ByRef myCalc As PileAnalysisModule4.PileAnalyzer,
                       originalSoils As List(Of EarthPressure.SoilLayer2),
                                          ByRef currentRatio As Double) As Double
 
@@ -169,7 +169,7 @@ Partial Module MOD_FitSettlementAnalysis
                 myCalc.CalculateSupportCapacities(DS, SP, modifiedSoils, RES.MyXML, RES, boringClass, n, myST_array,
                                                   False, Nothing, Nothing, P3, True) 'MUST DO TORQUE TO GET TORQUE FACTOR COEFFICIENTS
 
-                myCalc.PerformSettlementAnalysis(modifiedSoils, SP, DS, myST_array, RES, True)
+                myCalc.PerformSettlementAnalysis(modifiedSoils, SP, DS, myST_array, RES, True, P3)
 
                 ' The 0.95 threshold is the same acceptance limit that the selection step prefers.
                 Return CalculateSettlementFitnessError(RES.PYresponse(stageNum), PYsettlement, stageNum,
@@ -255,7 +255,7 @@ Partial Module MOD_FitSettlementAnalysis
                     Return Nothing
             End Select
 
-            Dim myCalc As New PileAnalysisCalculator
+            Dim myCalc As New PileAnalysisModule4.PileAnalyzer
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings
@@ -326,7 +326,7 @@ Partial Module MOD_FitSettlementAnalysis
             End Select
 
             'CREATE SETTLEMENT ANALYSIS varIABLES
-            Dim MyCalc As New PileAnalysisCalculator
+            Dim MyCalc As New PileAnalysisModule4.PileAnalyzer
 
             'CREATE SETTINGS
             Dim MyST As New Helical_Analysis_Settings

@@ -3,7 +3,7 @@ Partial Module MOD_FitSettlementAnalysis
 
         Public Function FitSoilsToSettlementCurve(ByVal pileBaseElevation As Double,
         ByVal PYsettlement As MOD_HelicalPileResults.PYresponse,
-        ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef P3 As CountryLookup.ProjectModel,
+        ByRef MyCalc As PileAnalysisModule4.PileAnalyzer, ByRef P3 As CountryLookup.ProjectModel,
         ByVal MyB As BoringHelpers.Boring, ByVal DS As SummaryTableBuilder.DesignSection,
         ByVal SP As MOD_Helical.Helical_Pile, ByVal MyST As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
         ByVal MySoilsInit As List(Of EarthPressure.SoilLayer2), ByVal RES As MOD_HelicalPileResults.HelicalPileResults,

@@ -11,7 +11,7 @@ Partial Module MOD_FitSettlementAnalysis
                                        ByVal SP As Helical_Pile, ByVal DS As SummaryTableBuilder.DesignSection,
                                        MyST As Helical_Analysis_Settings, RES As HelicalPileResults,
                                        ByVal stageNum As Integer, ByVal OptIncludeExternalRC As Boolean,
-                                       ByRef myCalc As PileAnalysisCalculator,
+                                       ByRef myCalc As PileAnalysisModule4.PileAnalyzer,
                                        ByRef currentRatio As Double,
                                        Optional ByVal finalCapacityImportance As Double = 0.95) As Double
 
@@ -76,7 +76,7 @@ Partial Module MOD_FitSettlementAnalysis
                 myCalc.InitializeResultsetc(SP, RES, DS)
                 myCalc.CalculateSupportCapacities(DS, SP, threadSafeSoils, RES.MyXML, RES, threadSafeBor, NumStages, threadSafeStageSettings, False, Nothing, Nothing, P3, OptIncludeExternalRC)
                 ' SOLVE THE SETTLEMENT
-                myCalc.PerformSettlementAnalysis(threadSafeSoils, SP, DS, threadSafeStageSettings, RES, OptIncludeExternalRC)
+                myCalc.PerformSettlementAnalysis(threadSafeSoils, SP, DS, threadSafeStageSettings, RES, OptIncludeExternalRC, P3)
             Catch ex As Exception
                 ' Handle any errors in the analysis
                 Console.WriteLine("Analysis failed: " & ex.Message)

@@ -46,7 +46,7 @@ Partial Module MOD_FitSettlementAnalysis
 
     Public Class GeneticParametersSettlementAnalysis
 
-        Public tempC As MOD_PileSettlementAnalysis.PileAnalysisCalculator
+        Public tempC As PileAnalysisModule4.PileAnalyzer
         Public Property PopulationSize As Integer = 30
         Public Property NumGenerations As Integer = 50
         Public Property MutationRate As Double = 0.2
@@ -159,7 +159,7 @@ Partial Module MOD_FitSettlementAnalysis
             End Select
 
             ' Set up project and calculator objects for fitting
-            Dim Mycalc As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            Dim Mycalc As New PileAnalysisModule4.PileAnalyzer
             Dim myST As New Helical_Analysis_Settings
             ' The fit works on myST and leaves the stage's own settings object as the source.
             DS.Stages(MyN).GeneralInfo.CopyTo(myST)
@@ -199,7 +199,7 @@ Partial Module MOD_FitSettlementAnalysis
         Private Function FitCPTParametersCascaded(
         ByVal pileBaseElevation As Double,
         ByVal PYsettlement As PYresponse,
-        ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
+        ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
         ByRef P3 As CountryLookup.ProjectModel,
         ByVal MyB As BoringHelpers.Boring,
         ByVal DS As SummaryTableBuilder.DesignSection,
@@ -345,7 +345,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
         ByVal PYsettlement As PYresponse,
         ByVal SP As Helical_Pile,
         ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
-            ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
+            ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
             ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As CPTOptimizationResults
 
             Dim result As New CPTOptimizationResults()
@@ -455,7 +455,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByVal SP As Helical_Pile,
     ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
         ByVal RES As HelicalPileResults,
-        ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
+        ByVal stageNum As Integer, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
         ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As CPTOptimizationResults
 
 
@@ -555,7 +555,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByVal PYsettlement As PYresponse,
     ByVal SP As Helical_Pile,
     ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
-        ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
+        ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As PileAnalysisModule4.PileAnalyzer,
             ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer, ByVal maxEvals As Integer) As CPTOptimizationResults
 
             Dim result As CPTOptimizationResults = currentBest

@@ -395,7 +395,7 @@ Module MOD_StoneColumnAnalyzer
                 Y = SIList(ii)
                 Dim ISSTR As Double = CalculateSigmoidY(Y, PBULT, dsPassive)
                 ISSTR = Math.Min(ISSTR, PBULT)
-                ISSTR = PileAnalysisCalculator.ReturnPatY(PYPassive, Y)
+                ISSTR = PileAnalysisModule4.PileAnalyzer.ReturnPatY(PYPassive, Y)
                 Dim f_rGEO As Double = FgeoH(J, Y, rGEO)
                 If SwitchAPBC = 1 Then
                     f_rGEO = CDbl(PolyThirdOrderValue(Y / rGEO, J0_10a, J0_10b, J0_10c, 0))
@@ -445,13 +445,13 @@ Module MOD_StoneColumnAnalyzer
             Dim deltaMAXStrain As Double = SigmaUltimate + Sho
             Dim ExponentialRecompressionStrain As Double = 1
             With PY
-                PileAnalysisCalculator.PassPtoPYresponse(PY, SigmaUltimate, 20, 0.99, False, 1.0)
+                PileAnalysisModule4.PileAnalyzer.PassPtoPYresponse(PY, SigmaUltimate, 20, 0.99, False, 1.0)
                 Dim MaxIndex As Integer = .P.GetUpperBound(0)
                 .P(0) = 0
                 .y(0) = 0
                 For i = 1 To MaxIndex - 1
                     Dim deltaY = .P(i) + Sho - Sho
-                    Dim tempY = PileAnalysisCalculator.ExponentialModel_Strain(E50, RFlimited, deltaY, 0, deltaMAXStrain, ExponentialRecompressionStrain)
+                    Dim tempY = PileAnalysisModule4.PileAnalyzer.ExponentialModel_Strain(E50, RFlimited, deltaY, 0, deltaMAXStrain, ExponentialRecompressionStrain)
                     .y(i) = tempY * Lelement
                 Next i
                 ' The last point keeps the ultimate load and stretches the displacement by

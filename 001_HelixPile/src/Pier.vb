@@ -416,7 +416,7 @@ Friend Class Pier
         ' Only separate bent footings are written here; a common foundation produces no file in
         ' this method.
         If hasCommonFoundation = False Then
-            Dim pileanalysechecker As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            Dim pileanalysechecker As New PileAnalysisModule4.PileAnalyzer
 
             For k = 0 To Bents.Count - 1
                 ' This name must match the file names sourced in exportFoundation (plus .tcl) and
@@ -601,13 +601,13 @@ Friend Class Pier
     ''' Runs the checks on every bent footing whatever hasCommonFoundation says; commonfoundation is
     ''' not designed here.
     ''' </summary>
-    Public Sub Design(ByRef DS As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef OptUsePileProfileSettings As Boolean)
+    Public Sub Design(ByRef DS As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As PileAnalysisModule4.PileAnalyzer, ByRef OptUsePileProfileSettings As Boolean)
         For index As Integer = 0 To Bentfoundations.Count - 1
             Dim footing As FootingModule.Footing = Bentfoundations(index)
             With footing
                 pileanalyzer.SetPileCombinedDXallStages(.Piles)
                 pileanalyzer.SetCombinedMomentsAllStages(.Piles)
-                pileanalyzer.CalculatePileCapsAndChecksAllStages(footing, DS, OptUsePileProfileSettings, True)
+                pileanalyzer.CalculatePileCapsAndChecksAllStages(footing, DS, OptUsePileProfileSettings, True, CountryLookup.Project3D)
                 pileanalyzer.Set3DgraphCapResults(footing)
                 pileanalyzer.SummarizeCriticalLateralPileResultsFooting(footing)
                 pileanalyzer.SetCriticalSummaryResults(.RES.Axial, .PileSprings)

@@ -281,10 +281,51 @@ Partial Module PileAnalysisModule4
             Return totalTorque
         End Function
 
-        ' The pile's unbraced length above the ground surface at a stage, as PileAnalysisCalculator computes it
+        ' The pile's unbraced length above the ground surface at a stage (moved from the twin PileAnalysisCalculator, issue 7)
         Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
-            Dim calculator As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
-            calculator.DetermineIntersectionpointOfPileWithSurface(DS, MyN, SP, RES)
+
+            Dim DistanceToSurface As Double
+            Dim sLine As Double
+            Dim Analyze As Boolean
+
+            Dim s1() As Double, S2() As Double
+            'so left or right side whichever works
+            Dim INTERSECTX As Double
+            Dim INTERSECTY As Double
+            ' Any error below jumps to L0 with DistanceToSurface still 0, as does finding no
+            ' intersection. The stored value is then only the custom length times kUnbraced.
+            On Error GoTo L0
+            DS.SetGroundSurfaceArray(MyN, s1, S2, True)
+
+
+            ' Tan has a period of 180 degrees, so this is the slope of the pile axis itself. For a
+            ' vertical axis, Math.Tan returns a very large finite value rather than infinity.
+            sLine = Math.Tan((SP.Angle + 180) * Math.PI / 180)
+            Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, True)
+            ' The surface is searched with the True flag first, then with False, and the first hit
+            ' is used.
+            If Not Analyze Then
+                Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, False)
+            End If
+            'to make the calculations simpler - round the intersection values to 8 decimals
+            INTERSECTX = Math.Round(INTERSECTX, 8)
+            INTERSECTY = Math.Round(INTERSECTY, 8)
+            If Analyze Then
+                DistanceToSurface = Math.Sqrt((SP.X - INTERSECTX) ^ 2 + (SP.Z - INTERSECTY) ^ 2)
+                ' When SP.Z is below the intersection's Y, no length above the surface is counted.
+                If SP.Z < INTERSECTY Then
+                    DistanceToSurface = 0
+                    'when pile intersects with installed surface - just make the distance =0
+                End If
+            End If
+L0:
+            If SP.UseCustomUnbraced Then DistanceToSurface += SP.LuV
+
+            ' For example, a distance of 2.5 with LuV 0.5 and kUnbraced 2 stores 6.
+            DistanceToSurface *= SP.kUnbraced
+
+            RES.Lunbraced(MyN) = DistanceToSurface
+
         End Sub
     End Class
 End Module

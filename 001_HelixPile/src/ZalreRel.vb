@@ -505,7 +505,7 @@ Partial Public Class DesignSection
             'analyze each helical pile in Me.HelicalPiles
             'Local declarations
             Dim notEnabled As Boolean
-            Dim analysisCalculator As MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            Dim analysisCalculator As PileAnalysisModule4.PileAnalyzer
             'Set empty local Project information.
             Dim TempSoils As New List(Of EarthPressure.SoilLayer2)
             'Copy all global Project soils to empty temp project information object. Do not copy results
@@ -526,7 +526,7 @@ Partial Public Class DesignSection
 
             End If
 
-            analysisCalculator = New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            analysisCalculator = New PileAnalysisModule4.PileAnalyzer
 
             Dim TempHA_Settings As New List(Of Helical_Analysis_Settings)
 
@@ -581,7 +581,7 @@ Partial Public Class DesignSection
 
                         'analyze post analysis
                         For Each HP In Me.Anchors3
-                            analysisCalculator.FEMpostanalysisDesignSingle(TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+                            analysisCalculator.FEMpostanalysisDesignSingle(P3, TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
                         Next
                         Me.DetermineCriticalLoadsAndStages()
 
@@ -665,7 +665,7 @@ Partial Public Class DesignSection
                         ' pressures fill them.
                         PC.RES.Reset(P3.DesignSections(DSindex).GetNumberOfStages)
                         MOD_DeepCalculator.DeepCalculatorSimple.SetSideWallResultsForFooting(P3.DesignSections(DSindex), PC, P3)
-                        Call New MOD_PileSettlementAnalysis.PileAnalysisCalculator().CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P3.DesignSections(DSindex), PC, PC.RES, P3, True)
+                        Call New PileAnalysisModule4.PileAnalyzer().CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P3.DesignSections(DSindex), PC, PC.RES, P3, True)
                     Next
 
                     'set piles to helicals
@@ -694,7 +694,7 @@ Partial Public Class DesignSection
 
                         analysisCalculator.SetPileCombinedDXallStages(PC.Piles)
                         analysisCalculator.SetCombinedMomentsAllStages(PC.Piles)
-                        analysisCalculator.CalculatePileCapsAndChecksAllStages(PC, P3.DesignSections(DSindex), False, True)
+                        analysisCalculator.CalculatePileCapsAndChecksAllStages(PC, P3.DesignSections(DSindex), False, True, P3)
                         analysisCalculator.Set3DgraphCapResults(PC)
                         analysisCalculator.SummarizeCriticalLateralPileResultsFooting(PC)
 
@@ -714,7 +714,7 @@ Partial Public Class DesignSection
                         For fn = 0 To Me.Footings.Count - 1
                             ' FEM cap results must be passed before the critical loads are
                             ' determined from them.
-                            MOD_PileSettlementAnalysis.PileAnalysisCalculator.PassCapResultsFrom3DFEM(Me.Footings(fn), Me, fn)
+                            PileAnalysisModule4.PileAnalyzer.PassCapResultsFrom3DFEM(Me.Footings(fn), Me, fn)
                         Next
                     End If
                     DetermineCriticalLoadsAndStagesFootings(True)
