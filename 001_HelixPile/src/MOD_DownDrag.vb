@@ -45,7 +45,7 @@ Module MOD_DownDrag
         ''' Returns an empty group when downdrag is ignored, or when no point lies at or below
         ''' DA.NeutralZoneElevation. In those cases iNeutralZone is left unchanged.
         ''' </summary>
-        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel) As SummaryTableBuilder.LoadCalculator
+        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisModule4.PileAnalyzer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel) As SummaryTableBuilder.LoadCalculator
             Dim TrapLoadsDD As New SummaryTableBuilder.LoadCalculator
             Dim L_UseStartDownDrag As Double
             Dim iNeutral As Integer = -1
@@ -171,7 +171,7 @@ Module MOD_DownDrag
         ''' with the axial force at the tip. Returns the point index, or -1 if the tip curve lookup
         ''' fails or no match is found within the iteration limit.
         ''' </summary>
-        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisCalculator, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel) As Integer
+        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisModule4.PileAnalyzer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel) As Integer
             Dim firstTryDepth As Double = Depth0
             ' The first trial depth is never shallower than SP.Lfree + 1.
             firstTryDepth = Math.Max(firstTryDepth, SP.Lfree + 1) ' lfree is measured upwards, so below pulez30 no st pt should exist 
