@@ -104,12 +104,39 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Shared Sub PassCapResultsFrom3DFEM(ByRef C As FootingModule.Footing, ByRef p As SummaryTableBuilder.DesignSection, ByRef iStage As Integer)
+        ' Pile cap results of the 3D FE pile group Indx, per stage (the body of the twin PileAnalysisCalculator, whose
+        ' only caller, ZalreRel, now calls here; issue 7)
+        Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As FootingModule.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Indx As Integer)
+            F.PileSprings.Clear()
+            Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
+            For i As Integer = 0 To DS.GetNumberOfStages
+                Dim c As New DeformationPlotHelpers.DeformationPlot
+                c.AoMax = P.slab.PileCapResults.m11max
+                c.AoMin = P.slab.PileCapResults.m11min
+                c.ApMax = P.slab.PileCapResults.m22max
+                c.ApMin = P.slab.PileCapResults.m22min
+                c.ArMax = P.slab.PileCapResults.q1max
+                c.ArMin = P.slab.PileCapResults.q1min
+                c.AsMax = P.slab.PileCapResults.q2max
+                c.AsMin = P.slab.PileCapResults.q2min
+                c.Dxmax = P.slab.PileCapResults.Dxmax
+                c.Dxmin = P.slab.PileCapResults.Dxmin
+                c.Dymax = P.slab.PileCapResults.Dymax
+                c.Dymin = P.slab.PileCapResults.Dymin
+                c.AgMax = P.slab.PileCapResults.Dzmax
+                c.AgMin = P.slab.PileCapResults.Dzmin
 
-            C.PileSprings.Clear()
-            For jStage = 0 To p.GetNumberOfStages
-                C.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
+
+                c.MaxMomentX = P.slab.PileCapResults.m11max
+                c.MinMomentX = P.slab.PileCapResults.m11min
+                c.MaxMomentY = P.slab.PileCapResults.m22max
+                c.MinMomentY = P.slab.PileCapResults.m22min
+                c.MaxStress = P.slab.PileCapResults.Recmax
+                c.MinStress = P.slab.PileCapResults.Recmin
+
+                F.PileSprings.Add(c)
             Next
+
         End Sub
 
         Public Sub SetStoneColumnChecks(ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef cm As CountryLookup.ProjectModel, ByRef g As StageListHelpers.StageSettings, ByRef iStage As Integer, ByRef PR As MOD_HelicalPileResults.HelicalPileResults)
