@@ -124,7 +124,7 @@ Partial Friend Module PileAnalysisModule4
                         waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.StressPoints(j), api_layers, soilParams, j)
                     End If
 
-                    If LateralAnalysisEnabled Then
+                    If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                         FileUtilities.DefaultLog.WriteMSG("Run Lateral Analysis Stage------------------------------------------------------------------------------------------------------------------" & j)
                         Dim enm_MethodType As Integer = pileInfo(j).LateralAssume.AnalysisType
                         FileUtilities.DefaultLog.WriteMSG("For FEM analysis, running stages with setting: PYdefinitionType = ")
@@ -153,7 +153,7 @@ Partial Friend Module PileAnalysisModule4
                 CalculateStoneColumnStressChecks(api_layers, soilParams, CalculationResults)
             End If
 
-            If LateralAnalysisEnabled Then
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 Dim lstStages As Integer = numberOfStages
                 For i = 0 To lstStages
                     CalculationResults.DetermineCriticalStructuralCheck(i)
@@ -265,7 +265,7 @@ Partial Friend Module PileAnalysisModule4
                         Dim DD_load As SummaryTableBuilder.LoadCalculator
                         Dim waveTrapLoad As SummaryTableBuilder.LoadCalculator
 
-                        If LateralAnalysisEnabled Then
+                        If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                             Dim firstAltFloodStageRan As Integer = -1
                             'OLD FORMAT FROM WHEN WE DID IT IN A BACKWARDS ORDER
                             Dim pileInfoListREF As Integer = Math.Min(i, pileInfoList.Count - 1)
@@ -314,7 +314,7 @@ Partial Friend Module PileAnalysisModule4
                 Next
             End If
 
-            If LateralAnalysisEnabled Then
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 Dim lstStages As Integer = numberOfStages
                 For i = 0 To lstStages
                     CalculationResults.DetermineCriticalStructuralCheck(i)

@@ -65,7 +65,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
 
-            If LateralAnalysisEnabled Then
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 For i4 = 0 To Nstages
                     Results.DetermineCriticalStructuralCheck(i4)
                 Next
@@ -140,7 +140,7 @@ Partial Module PileAnalysisModule4
                     Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(SoilC1)
                     MyStages.Return_TempUserCode(i4, MyStages.Return_UserCodeIndex(), SoilC1)
-                    If LateralAnalysisEnabled Then
+                    If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                         Dim LatCalcs1 As Integer
                         LatCalcs1 = UserInput.LateralAssume.AnalysisType
                         AdjustPYfactorsForLatAnalysis(mm, UserInput, i4, CurMultiSupport.GetLength())
@@ -153,7 +153,7 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            If LateralAnalysisEnabled Then
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 Results.DetermineCriticalStructuralCheck(i4)
                 CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, True, CurMultiSupport, Results, Cvkd, Ftbl)
 
@@ -297,7 +297,7 @@ Partial Module PileAnalysisModule4
                 CalculateStructuralCapacityWithCodesStressPoints(IA, CurMultiSupport, MyStages, CountryLookup.HelicalAnchors(), Results.StressPoints(IA), StageDividers(IA), Results, EachLoad, True, True, STR2DFEM)
             Next
 
-            If LateralAnalysisEnabled Then
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 For IA = 0 To Nstages
                     Results.DetermineCriticalStructuralCheck(IA)
                 Next

@@ -213,7 +213,7 @@ Partial Module PileAnalysisModule4
                 Capi.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
             Next
             Dim bo1 As New PileAnalyzer
-            LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
+            MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(1) <> 0
             If Capi.Piles.Count > BinaryResources.GetInt(0) Then
                 For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Capi.Piles(i).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
@@ -246,7 +246,7 @@ Partial Module PileAnalysisModule4
                 Next
 
             Next
-            LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
+            MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(0) <> 0
             Capi.PileSprings.Clear()
             Capi.PileSpringGroups.Clear()
             Capi.DeformModels.Clear()

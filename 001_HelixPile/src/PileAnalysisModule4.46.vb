@@ -110,7 +110,7 @@ Partial Friend Module PileAnalysisModule4
                 Dim analyzer As New PileAnalyzer
                 ' Module-level flag that brackets the per-pile analysis loop. Other code reading
                 ' it sees the set value only while this loop runs.
-                PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
+                MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(1) <> 0
                 If footingData.Piles.Count > BinaryResources.GetInt(0) Then
                     For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         footingData.Piles(pileIndex).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
@@ -146,7 +146,7 @@ Partial Friend Module PileAnalysisModule4
                         footingData.Piles(pileIndex).Element.MyRes.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.MyRes.LateralPY_YY(stageIndex), stageAssumptions(stageIndex))
                     Next
                 Next
-                PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
+                MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(0) <> 0
             End If
         End Sub
 
@@ -242,7 +242,7 @@ Partial Friend Module PileAnalysisModule4
                     End If
                 Next
                 Dim analyzer As New PileAnalyzer
-                PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
+                MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(1) <> 0
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim plateCount As Integer = footingData.Piles(pileIndex).Element.nPlates()
                     If stage = 0 Then
@@ -269,7 +269,7 @@ Partial Friend Module PileAnalysisModule4
                         End If
                     Next
                 Next
-                PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
+                MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(0) <> 0
                 ' PileSprings is cleared and given exactly one DeformationPlot only at stage 0.
                 ' Later stages find that single entry already present.
                 If stage = 0 Then

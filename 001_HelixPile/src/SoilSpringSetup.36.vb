@@ -161,7 +161,7 @@ Partial Module SoilSpringSetup
                 Loop While jj <= BinaryResources.GetInt(0)
             Else
                 RunInitdialogOrGetZero = BinaryResources.GetInt(0) <> 0
-                PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
+                MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(0) <> 0
                 UnitConversions.IsCalculationRunning = BinaryResources.GetInt(0) <> 0
                 UnitConversions.ShowAxes = BinaryResources.GetInt(0) <> 0
                 UnitConversions.IsAutoSave = BinaryResources.GetInt(0) <> 0
