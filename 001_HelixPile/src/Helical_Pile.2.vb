@@ -360,7 +360,7 @@ Partial Module MOD_Helical
             On Error GoTo Whoa
             ReturnPYmultiliers.P = 1 : ReturnPYmultiliers.Y = 1
             Dim zDist As Double
-            zDist = MOD_PileSettlementAnalysis.StressPointDistanceFromPileStart(Me, pst, iP)
+            zDist = PileAnalysisModule4.StressPointDistanceFromPileStart(Me, pst, iP)
             ReturnPYmultiliers = DS.Stages(MyN).GeneralInfo.LateralAssume.ReturnPYmultsAtDepth(zDist)
 Whoa:
         End Function
@@ -394,7 +394,7 @@ Whoa:
             Dim i, ils As Integer
 
             If IsHelical() Then
-                L = MOD_PileSettlementAnalysis.StressPointDistanceFromStart(isp, SP)
+                L = PileAnalysisModule4.StressPointDistanceFromStart(isp, SP)
                 ' If no section contains L, ils stays 0 and the first section is used.
                 For i = 1 To Me.Li.Count
                     If Me.Li(i - 1).isWithIn(L) Then
