@@ -269,13 +269,7 @@ Public Class soilMediumResults3D
         clearStress(soilnodes.Count)
         Dim Nneighbours(soilnodes.Count - 1) As Integer
         For Each e In soilElements
-            For Each n In {e.Node1, e.Node2, e.Node3, e.Node4}
-                Dim i As Integer = n.id - 1
-                If i < 0 Or i >= soilnodes.Count Then Continue For
-                sxx(i) += e.StressXX(0) : syy(i) += e.StressYY(0) : szz(i) += e.StressZZ(0)
-                txy(i) += e.StressXY(0) : tyz(i) += e.StressYZ(0) : txz(i) += e.StressZX(0)
-                Nneighbours(i) += 1
-            Next
+            e.UpdateStresses(Me, Nneighbours)
         Next
         For i As Integer = 0 To soilnodes.Count - 1
             If Nneighbours(i) > 1 Then
