@@ -1363,7 +1363,7 @@ Public Class FRM_DrawPlanNew
                 Dim fok As FootingModule.Footing = CountryLookup.DesignSections(sectionIndex).Footings(footingIds(0))
                 Dim foMn As FootingModule.FootingPile = fok.Piles(pileIds(0))
                 Dim nIopid As MsgBoxResult
-                nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.MyPile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...MyPile")
+                nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.MyPile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...Pile")
 
                 If nIopid = MsgBoxResult.Yes Then
                     fok.Piles.RemoveAt(pileIds(0))
