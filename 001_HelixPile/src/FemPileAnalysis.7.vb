@@ -207,14 +207,9 @@ Partial Module FemPileAnalysis
             Return SpanglerInterpolate(SpanglerKzValues, beddingAngle)
         End Function
         Private Shared Function SpanglerInterpolate(ByVal values As Double(), ByVal angle As Double) As Double
-            If angle <= SpanglerAngles(0) Then Return values(0)
-            For i As Integer = 1 To SpanglerAngles.Length - 1
-                If angle <= SpanglerAngles(i) Then
-                    Dim t As Double = (angle - SpanglerAngles(i - 1)) / (SpanglerAngles(i) - SpanglerAngles(i - 1))
-                    Return values(i - 1) + t * (values(i) - values(i - 1))
-                End If
-            Next
-            Return values(values.Length - 1)
+            Dim y As Double = values(values.Length - 1)
+            GeometryHelpers.Find_VALatX(SpanglerAngles, values, Math.Max(angle, SpanglerAngles(0)), y)
+            Return y
         End Function
 
         Public Function shoop_CEPA(ByRef Kb As Double, ByRef BigKz As Double, ByRef P_inst As Double, ByRef tBI As Double, ByRef DBI As Double,
