@@ -359,24 +359,14 @@ KZouKZ:
             If struts IsNot Nothing Then
                 For Each st As StrutHelpers.Strut In struts
                     If st.MySupport Is Nothing Then Continue For
-                    If st.MySupport.FxST IsNot Nothing Then
-                        For Each f As Double In st.MySupport.FxST
-                            maxReaction = Math.Max(maxReaction, Math.Abs(f))
-                        Next
-                    End If
-                    If st.MySupport.FxEND IsNot Nothing Then
-                        For Each f As Double In st.MySupport.FxEND
-                            maxReaction = Math.Max(maxReaction, Math.Abs(f))
-                        Next
-                    End If
+                    maxReaction = Math.Max(maxReaction, GeometryHelpers.Array_FindMaxABS(st.MySupport.FxST))
+                    maxReaction = Math.Max(maxReaction, GeometryHelpers.Array_FindMaxABS(st.MySupport.FxEND))
                 Next
             End If
             If anchors IsNot Nothing Then
                 For Each an As AnchorModule2.Anchor In anchors
-                    If an.MySupport Is Nothing OrElse an.MySupport.FxST Is Nothing Then Continue For
-                    For Each f As Double In an.MySupport.FxST
-                        maxReaction = Math.Max(maxReaction, Math.Abs(f))
-                    Next
+                    If an.MySupport Is Nothing Then Continue For
+                    maxReaction = Math.Max(maxReaction, GeometryHelpers.Array_FindMaxABS(an.MySupport.FxST))
                 Next
             End If
             Return maxReaction
