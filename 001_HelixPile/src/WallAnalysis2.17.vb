@@ -135,14 +135,10 @@ Partial Module WallAnalysis2
                 Return t * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             End If
         End Function
-        ' The static active pressure of the strength bands: the largest over the bands, as the seismic routine above
-        ' takes the static part it subtracts
+        ' The static active pressure of the strength bands: the largest over the bands, the seismic routine above
+        ' with no seismic coefficients (kh = kv = 0) and nothing subtracted
         Public Shared Function ActiveSoilPressureWedgeDiscreteStrengthProfs(ByRef bands As List(Of EarthPressure.AngleBand), ByRef side As Integer, ByRef wallFrictionAngle As Double, ByRef wallFrictionRatio As Double, ByRef wallFrictionType As Integer, ByRef slopeAngle As Double, ByRef verticalStress As Double, ByRef waterPressure As Double, ByRef slabFactor As Double, ByRef isUndrained As Boolean, ByRef cohesionFactor As Double, ByRef undrainedFactor As Double, ByRef frictionFactor As Double, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
-            Dim result As Double = BinaryResources.GetDouble(8) 'settozero
-            For Each band In bands
-                result = Math.Max(ActiveSoilPressureWedgeDiscreteStrengthProf(band, side, isUndrained, wallFrictionAngle, wallFrictionRatio, wallFrictionType, slopeAngle, verticalStress, waterPressure, slabFactor, cohesionFactor, undrainedFactor, frictionFactor, info), result)
-            Next
-            Return result
+            Return SeismicActiveSoilPressureWedgeDiscreteStrengthProfs(bands, side, wallFrictionAngle, wallFrictionRatio, wallFrictionType, slopeAngle, verticalStress, waterPressure, slabFactor, isUndrained, cohesionFactor, undrainedFactor, frictionFactor, info, 0.0, 0.0, False)
         End Function
         ' One band's static active pressure: the band's seismic wedge with no seismic coefficients (kh = kv = 0)
         Public Shared Function ActiveSoilPressureWedgeDiscreteStrengthProf(ByRef band As EarthPressure.AngleBand, ByRef side As Integer, ByRef isUndrained As Boolean, ByRef wallFrictionAngle As Double, ByRef wallFrictionRatio As Double, ByRef wallFrictionType As Integer, ByRef slopeAngle As Double, ByRef verticalStress As Double, ByRef waterPressure As Double, ByRef slabFactor As Double, ByRef cohesionFactor As Double, ByRef undrainedFactor As Double, ByRef frictionFactor As Double, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
