@@ -56,17 +56,8 @@ Partial Module MOD_HelicalPileResults
             Return maxValue
         End Function
         Public Function GetMaxAbsShearXX(ByRef stage As Integer) As Double
-            Dim result As Double, maxValue As Double = 0
-            If StressPoints(stage).PYpileRES Is Nothing Then
-                result = 0
-            Else
-                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VTOP_XX))
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VBOT_XX))
-                Next
-                result = maxValue
-            End If
-            Return result
+            If StressPoints(stage).PYpileRES Is Nothing Then Return 0
+            Return GetMaxAbsShear(stage)
         End Function
         Public Function GetMaxAbsShearXY() As Double
             Dim maxValue As Double = 0
