@@ -56,17 +56,8 @@ Partial Module MOD_HelicalPileResults
             Return maxValue
         End Function
         Public Function GetMaxAbsShearXX(ByRef stage As Integer) As Double
-            Dim result As Double, maxValue As Double = 0
-            If StressPoints(stage).PYpileRES Is Nothing Then
-                result = 0
-            Else
-                For i As Integer = 0 To StressPoints(stage).PYpileRES.GetUpperBound(0)
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VTOP_XX))
-                    maxValue = Math.Max(maxValue, Math.Abs(StressPoints(stage).PYpileRES(i).VBOT_XX))
-                Next
-                result = maxValue
-            End If
-            Return result
+            If StressPoints(stage).PYpileRES Is Nothing Then Return 0
+            Return GetMaxAbsShear(stage)
         End Function
         Public Function GetMaxAbsShearXY() As Double
             Dim maxValue As Double = 0
@@ -327,7 +318,6 @@ Partial Module MOD_HelicalPileResults
             ReDim point.X(pointCount)
             ReDim point.Y(pointCount)
             ReDim point.Z(pointCount)
-            ReDim point.z(pointCount)
             ReDim point.Omega(pointCount)
             ReDim point.NHsectionID(pointCount)
             ReDim point.percentageL(pointCount)
@@ -354,7 +344,6 @@ Partial Module MOD_HelicalPileResults
             ReDim point.KaLat(pointCount)
             ReDim point.KhLat(pointCount)
             ReDim point.KpLat(pointCount)
-            ReDim point.N60(pointCount)
             ReDim point.N60(pointCount)
             ReDim point.N60_NotDepthCorrected(pointCount)
             ReDim point.Nspt(pointCount)
