@@ -476,9 +476,7 @@ Partial Public Class FEpile3D
         End Using
         Dim stg As Integer = 0
         Integer.TryParse(stgId, stg)
-        For Each s In pileSegments
-            s.Import(stresses, stg)
-        Next
+        Import(stresses, stg)
     End Sub
 
     Public Sub rendergraphics()
