@@ -255,7 +255,7 @@ Module PileAnalysis
         Dim soil As EarthPressure.SoilLayer2 = Soils(Boring.Layers(Boring.LayerIndexAtEL(yTip)).SoilTypeIndex)
         If soil.IsUndrained AndAlso soil.UndrainedShearStrength > 0 Then Return 9.0 * soil.UndrainedShearStrength
         Dim phi As Double = soil.FrictionAngle * Math.PI / 180.0
-        Dim nq As Double = Math.Exp(Math.PI * Math.Tan(phi)) * Math.Tan(Math.PI / 4.0 + phi / 2.0) ^ 2
+        Dim nq As Double = BearingCapacityFactors.Vesic_Nq(phi)
         Dim nc As Double = If(phi > 0, (nq - 1.0) / Math.Tan(phi), 5.14)
         Return EffectiveStress(Boring, Soils, Stage, yGround, yTip, Limit, D) * nq + soil.Cohesion * nc
     End Function
