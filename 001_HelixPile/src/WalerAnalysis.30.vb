@@ -755,7 +755,6 @@ Partial Module ShoringSupportModule
                     If p > X OrElse (Strict AndAlso p = X) Then Continue For
                     If Not found OrElse p > PreviousPosition Then PreviousPosition = p : found = True
                 Next
-                If Not found Then PreviousPosition = X
             End Sub
 
             ''' <summary>
@@ -770,7 +769,6 @@ Partial Module ShoringSupportModule
                     If p < X OrElse (Strict AndAlso p = X) Then Continue For
                     If Not found OrElse p < NextPosition Then NextPosition = p : found = True
                 Next
-                If Not found Then NextPosition = X
             End Sub
 
             ''' <summary>
