@@ -191,13 +191,12 @@ Partial Module SoilCodeDefaults
             Sub(c) Set_ASCE7_22_FACTOREDCOMBS(c), Sub(c) Set_ASCE7_22_SLSCOMBS(c),
             Sub(c) Set_Default_HK2020_GFM_Combs(c), Sub(c) Set_Default_HK2020_PFM_Combs(c),
             Sub(c) Set_AS_Standard(c), Sub(c) Set_Default_AASHTO_GFRP_17_2(c)}
-        a = L.ToArray()
         For Each setter As Action(Of SoilCodeSet) In setters
             Dim codeSet As New SoilCodeSet
             setter(codeSet)
-            ReDim Preserve a(a.Length)
-            a(a.Length - 1) = codeSet
+            L.Add(codeSet)
         Next
+        a = L.ToArray()
     End Sub
 #End Region
 
