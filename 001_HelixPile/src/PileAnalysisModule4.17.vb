@@ -287,16 +287,8 @@ Partial Module PileAnalysisModule4
         ' The soil area the non-helical section displaces at a stress point (its getVolume, plugged or
         ' not), in project units, found by section as setPerimeterNH finds the perimeter.
         Public Function setSoilDisplacedVolumeVNH(ByRef Stratigraphy As MOD_HelicalPileResults.StressPoint, ByRef ij As Integer, ByVal isPlugged As Boolean, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As MOD_Helical.Helical_Pile)
-            Dim distance As Double = StressPointDistanceFromStart(ij, Stratigraphy)
-            Dim sectionID As Integer
-            For i = 1 To ThisPile.Li.Count
-                If ThisPile.Li(i - 1).isWithIn(distance) Then
-                    sectionID = i - 1
-                    Exit For
-                End If
-            Next
-            Dim ratio As Single
-            ratio = (distance - ThisPile.Li(sectionID).LowerBound) / ThisPile.Li(sectionID).Increment
+            Dim sectionID As Integer = setLid(Stratigraphy, ij, False, nhSectionIDS, ThisPile)
+            Dim ratio As Single = setPercentagesL(Stratigraphy, ij, nhSectionIDS, ThisPile)
 
             Dim nhSection As Object = CountryLookup.NonHelicalSections((ThisPile.Li(sectionID).NonHelicalIndex))
             If ThisPile.Li(sectionID).IsTampered Then
