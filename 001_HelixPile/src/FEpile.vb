@@ -565,8 +565,12 @@ Partial Public Class FEpilegroup3D
             p.recordElementsOpensees(nodeCi, transfTag)
             Dim nodes As List(Of FEnode3D) = p.pilenodes
             If nodes.Count = 0 Then Continue For
-            Dim headid As Integer = slab.getNode(nodes(0).x, nodes(0).y)
-            If headid > -1 Then PrintLine(1, "equalDOF " & headid & " " & nodes(0).id & dofs)
+            For Each s In slab.slabnodes
+                If Math.Round(s.x, 4) = Math.Round(nodes(0).x, 4) And Math.Round(s.y, 4) = Math.Round(nodes(0).y, 4) Then
+                    PrintLine(1, "equalDOF " & s.id & " " & nodes(0).id & dofs)
+                    Exit For
+                End If
+            Next
         Next
     End Sub
     Public Sub recordLoadsOPENSEES(ByRef stg As Integer)
