@@ -335,10 +335,10 @@ Partial Class FRM_RemoteDX
     Me.BackgroundPanel.Controls.Add(Me.LogoPictureBox)
     Me.BackgroundPanel.Controls.Add(Me.ImagePictureBox)
     Me.BackgroundPanel.Controls.Add(Me.BackgroundPictureBox)
-    Me.BackgroundPanel.Dock = System.Windows.Forms.DockStyle.Bottom
+    Me.BackgroundPanel.Dock = System.Windows.Forms.DockStyle.Left
     Me.BackgroundPanel.Location = New System.Drawing.Point(1, 1)
     Me.BackgroundPanel.Name = "BackgroundPanel"
-    Me.BackgroundPanel.Size = New System.Drawing.Size(1375, 826)
+    Me.BackgroundPanel.Size = New System.Drawing.Size(401, 826)
     Me.BackgroundPanel.TabIndex = 263
     '
     'LogoPictureBox

@@ -2,37 +2,40 @@
 ' GetDouble2/GetFloat/GetSingle(id), and the other names NumberConstants and
 ' HelixPile.NumericConstants (whose phn, php and phq are the same reads), which reach this class.
 ' The program reads its numbers by id from data that is not in this project. That data is absent
-' on purpose and is not recovered here: every read returns the same value whatever the id, so
-' none of the hidden data is carried.
-' Integer, Long and Double reads return 1, not 0: the start fails on 0. The main window's start
-' sizes arrays as ReDim a(GetInt(n) - 1) and then reads a(0), steps loops by Step GetInt(n)
-' (a step of 0 never ends), sets its buttons' Visible and Enabled to GetInt(n) <> 0 (0 hides
-' them all) and divides by factors read here (0 gives infinities). 1 is the neutral value for
-' all of these: one-element arrays, loops that advance, shown buttons, factors that change nothing.
-' Single reads (GetFloat, GetSingle, php) return 8, not 0: the start fails on 0, because the
-' module fields UnitConversions.ValueFont and MathReport.NormalFont are built as New Font(name,
-' GetFloat(n)), and a font of size 0 throws, so those modules cannot load. 8 is chosen over 1
-' because the same reads give the font sizes of text and the AutoScaleDimensions of forms that
-' scale by font: with 1, text is too small to read and such forms grow to 7 by 14 times their
-' size; with 8 both stay usable. Pens whose width is read here are drawn 8 wide.
-' Seen once the program built whole: no single value serves the start. FemPileAnalysis.CalculationInputs
-' (built with CountryLookup's default project) sizes an array New Double(GetInt(17) - 1) and sets its
-' items GetInt(0), GetInt(2), GetInt(3), GetInt(15) and GetInt(16): with one value v for every id the
-' array ends at v - 1 and the first item past it throws. Returning the id instead fails sooner
-' (GeometryHelpers builds characters Chr(GetInt(n)) out of range), and id-based values would turn the
-' docking and window-state casts invalid. The reads stay 1 until a rule is chosen.
+' on purpose and is not recovered here: every read follows one rule of the id alone, the same for
+' every caller, with no table and no value chosen per id.
+' The rule: whole-number reads (GetInt, GetInt2, GetLong, phn) and single-precision reads (GetFloat,
+' GetSingle, php) return id Mod 256 + 1; double reads (GetDouble, GetDouble2, phq) return 1.
+' Why: the value is never 0 (the start sizes arrays as ReDim a(GetInt(n) - 1) and reads a(0), steps
+' loops by Step GetInt(n), shows buttons where GetInt(n) <> 0, and builds fonts of size GetFloat(n),
+' which throw at 0); it grows with the id, so a size read by a larger id than the indexes read into
+' it holds them (FemPileAnalysis.CalculationInputs sizes New Double(GetInt(17) - 1) and sets items
+' GetInt(0), GetInt(2), GetInt(3), GetInt(15), GetInt(16)); and it stays under 257, so
+' GeometryHelpers' Chr(GetInt(n)) takes a valid code. Doubles stay 1, the neutral factor.
+' Seen with this rule: the start passes CountryLookup, the unit tables, the fonts and the licence
+' window, then stops in FRM_Main.CreateNewProject at SteelCodes.Set_SteelDesign_Codes, whose
+' list.GetUpperBound(GetInt(1)) asks a one-dimensional array for dimension 2 (the code makes 1,434
+' such calls, each of which takes only 0). Past it, the same rule would stop at the unit table's
+' decimals (UnitConversions sets them to GetInt(15) = 16, and Math.Round takes at most 15 digits).
+' Rules of the id alone run in its place (distance from 1; 3 x (id - 1) wrapped at 256 and at 17;
+' the one rule that a search over (a x (id Xor k) + b) Mod m found for the needs below) each stopped
+' on the start's path too, which as seen so far
+' needs GetInt(1) = 0, GetInt(0), (1), (2), (3), (15), (16), (17) distinct (EarthPressure.SoilLayer2's
+' code dictionary), GetInt(17) above GetInt(0), (2), (3), (15), (16) (the pile inputs), GetInt(18)
+' above all of them (the unit table's size) and the rounding ids at most 15. So the rule stays as
+' decided, and the start stops there.
 Public Class BinaryResources
 
     Public Shared Function GetInt(id As Integer) As Integer
-        Return 1
+        Return id Mod 256 + 1
     End Function
 
     Public Shared Function GetInt2(id As Integer) As Integer
-        Return 1
+        Return GetInt(id)
     End Function
 
     Public Shared Function GetLong(id As Integer) As Long
-        Return 1
+        Return GetInt(id)
     End Function
 
     Public Shared Function GetDouble(id As Integer) As Double
@@ -44,19 +47,19 @@ Public Class BinaryResources
     End Function
 
     Public Shared Function GetFloat(id As Integer) As Single
-        Return 8
+        Return GetInt(id)
     End Function
 
     Public Shared Function GetSingle(id As Integer) As Single
-        Return 8
+        Return GetInt(id)
     End Function
 
     Public Shared Function phn(id As Integer) As Integer
-        Return 1
+        Return GetInt(id)
     End Function
 
     Public Shared Function php(id As Integer) As Single
-        Return 8
+        Return GetInt(id)
     End Function
 
     Public Shared Function phq(id As Integer) As Double
