@@ -81,7 +81,7 @@ End Namespace
 ' The hidden numbers that SegmentalJointTools.8 reads under names instead of by id (a start value
 ' and a factor of its ring checks), and DPVH3/DPVH7, the values WarningChecks.4 reports with two of
 ' its warnings. They are stored in Doubles as a start value and factors of
-' safety, not font sizes: they read 1, the neutral value, as the whole-number and double reads do.
+' safety, not font sizes: they have no id, so they read 1, the neutral value, as the double reads do.
 Public Module HiddenNumberNames
     Public ReadOnly Property singleIni As Single = 1
     Public ReadOnly Property single3 As Single = 1
