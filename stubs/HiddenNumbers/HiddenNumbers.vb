@@ -43,7 +43,7 @@ Public Class BinaryResources
     End Function
 
     Public Shared Function GetDouble2(id As Integer) As Double
-        Return 1
+        Return GetDouble(id)
     End Function
 
     Public Shared Function GetFloat(id As Integer) As Single
@@ -63,7 +63,7 @@ Public Class BinaryResources
     End Function
 
     Public Shared Function phq(id As Integer) As Double
-        Return 1
+        Return GetDouble(id)
     End Function
 
 End Class
