@@ -19,7 +19,7 @@
 ' decimals (UnitConversions sets them to GetInt(15) = 16, and Math.Round takes at most 15 digits).
 ' Rules of the id alone run in its place (distance from 1; 3 x (id - 1) wrapped at 256 and at 17;
 ' the one rule that a search over (a x (id Xor k) + b) Mod m found for the needs below) each stopped
-' on the start's path too, which as seen so far
+' on the start's path too. As seen so far, that path
 ' needs GetInt(1) = 0, GetInt(0), (1), (2), (3), (15), (16), (17) distinct (EarthPressure.SoilLayer2's
 ' code dictionary), GetInt(17) above GetInt(0), (2), (3), (15), (16) (the pile inputs), GetInt(18)
 ' above all of them (the unit table's size) and the rounding ids at most 15. So the rule stays as
