@@ -241,10 +241,10 @@ Partial Module AlignmentModule
             Dim aIndex As Integer = -1
             Dim ProjNode As SlabReinforcement.SlabPoint = GeometryHelpers.ProjectionPointAtPath(PathPointList, aNode.X, aNode.Y, aIndex)
             ' Station is the path length up to vertex aIndex plus the plan distance from that
-            ' vertex to aNode. The fallback value is returned when the node gets no projection
+            ' vertex to the projection of aNode. The fallback value is returned when the node gets no projection
             ' onto the path.
             If (ProjNode Is Nothing = False) AndAlso aIndex >= 0 Then
-                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), aNode)
+                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), ProjNode)
             Else
                 Return BinaryResources.GetDouble(3)
 
@@ -256,7 +256,7 @@ Partial Module AlignmentModule
             Dim aIndex As Integer = -1
             Dim ProjNode As SlabReinforcement.SlabPoint = GeometryHelpers.ProjectionPointAtPath(PathPointList, aNode.X, aNode.Y, aIndex)
             If (ProjNode Is Nothing = False) AndAlso aIndex >= 0 Then
-                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), aNode)
+                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), ProjNode)
             Else
                 Return BinaryResources.GetDouble(3)
 
@@ -276,7 +276,7 @@ Partial Module AlignmentModule
                 ProjNode = PathPointList(PathPointList.Count - 1).Clone()
             End If
             If (ProjNode Is Nothing = False) AndAlso aIndex >= 0 Then
-                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), aNode)
+                Return GeometryHelpers.PathDistanceToNode(PathPointList, aIndex) + GeometryHelpers.Node_DistancePlan(PathPointList(aIndex), ProjNode)
             Else
                 Return BinaryResources.GetDouble(3)
 
