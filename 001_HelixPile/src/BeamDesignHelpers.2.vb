@@ -99,10 +99,10 @@ Partial Module BeamDesignHelpers
                 UnitConversions.GetTextToCharNew(S, i, " "c)
                 UnitConversions.ReadFileLineAndResetN(S, nline, i)
 
-                S = S & R.LunbracedY = UnitConversions.GetTextToCharNew(S, i, k)
-                S = S & R.Bending = UnitConversions.GetTextToCharNew(S, i, k)
-                S = S & R.MaxStressMoment = UnitConversions.GetTextToCharNew(S, i, k)
-                S = S & R.AxialForce2 = UnitConversions.GetTextToCharNew(S, i, k)
+                R.LunbracedY = UnitConversions.GetTextToCharNew(S, i, k)
+                R.Bending = UnitConversions.GetTextToCharNew(S, i, k)
+                R.MaxStressMoment = UnitConversions.GetTextToCharNew(S, i, k)
+                R.AxialForce2 = UnitConversions.GetTextToCharNew(S, i, k)
 
             End If
 
