@@ -143,7 +143,7 @@ Partial Friend Class BeamElement
         Dim indicesVert As Integer = BinaryResources.GetInt(23)
 
         ' count must be at least indicesVert, or the references below become negative.
-        Dim sideIndices As Integer() = New Integer(BinaryResources.GetInt(70) - 1) {}
+        Dim sideIndices As Integer() = New Integer(BinaryResources.GetInt(77) - 1) {}
         sideIndices(BinaryResources.GetInt(1)) = count
         sideIndices(BinaryResources.GetInt(0)) = count + BinaryResources.GetInt(0)
         sideIndices(BinaryResources.GetInt(3)) = count + BinaryResources.GetInt(0) - indicesVert
@@ -168,6 +168,14 @@ Partial Friend Class BeamElement
         sideIndices(BinaryResources.GetInt(67)) = count + BinaryResources.GetInt(19)
         sideIndices(BinaryResources.GetInt(68)) = count + BinaryResources.GetInt(19) - indicesVert
         sideIndices(BinaryResources.GetInt(69)) = count + BinaryResources.GetInt(18) - indicesVert
+        sideIndices(BinaryResources.GetInt(70)) = count + BinaryResources.GetInt(2)
+        sideIndices(BinaryResources.GetInt(71)) = count + BinaryResources.GetInt(18)
+        sideIndices(BinaryResources.GetInt(72)) = count + BinaryResources.GetInt(18) - indicesVert
+        sideIndices(BinaryResources.GetInt(73)) = count + BinaryResources.GetInt(2) - indicesVert
+        sideIndices(BinaryResources.GetInt(74)) = count + BinaryResources.GetInt(15)
+        sideIndices(BinaryResources.GetInt(75)) = count + BinaryResources.GetInt(19)
+        sideIndices(BinaryResources.GetInt(76)) = count + BinaryResources.GetInt(19) - indicesVert
+        sideIndices(BinaryResources.GetInt(43)) = count + BinaryResources.GetInt(15) - indicesVert
 
         Return sideIndices
 
