@@ -80,6 +80,7 @@ Class BridgeAnalysis
             '    For each case 
             For i = 0 To GroundMotionSelection.GMbuckets(j).GMlist.Count - 1
                 GetGMs(databaseUrl, GroundMotionSelection.GMbuckets(j).GMlist(i).getName, GroundMotionSelection.GMbuckets(j).GMlist(i).id, analysisPath)
+                editGM(GroundMotionSelection.GMbuckets(j).GMlist(i).id, analysisPath, 0, False)
                 TclEarthquakeAnalysis(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i), GroundMotionSelection.GMbuckets(j).GMlist(i).N, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
                 RunOpenSeesAnalysis(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
             Next i
@@ -93,7 +94,7 @@ Class BridgeAnalysis
         For j = 0 To GroundMotionSelection.GMbuckets.Count - 1
             '    For each case 
             For i = 0 To GroundMotionSelection.GMbuckets(j).GMlist.Count - 1
-                Bridgemodel.TclModelCreationParallel(analysisPath, analysisId, False)
+                Bridgemodel.TclModelCreationParallel(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i).id, False)
             Next i
         Next j
 
@@ -101,8 +102,9 @@ Class BridgeAnalysis
             '    For each case 
             For i = 0 To GroundMotionSelection.GMbuckets(j).GMlist.Count - 1
                 GetGMs(databaseUrl, GroundMotionSelection.GMbuckets(j).GMlist(i).getName, GroundMotionSelection.GMbuckets(j).GMlist(i).id, analysisPath)
-                TclEarthquakeAnalysis(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i), GroundMotionSelection.GMbuckets(j).GMlist(i).N, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
-                RunOpenSeesAnalysis(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
+                editGM(GroundMotionSelection.GMbuckets(j).GMlist(i).id, analysisPath, 0, False)
+                TclEarthquakeAnalysisParallel(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i), GroundMotionSelection.GMbuckets(j).GMlist(i).N, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
+                RunOpenSeesAnalysisParallel(analysisPath, GroundMotionSelection.GMbuckets(j).GMlist(i).id)
             Next i
         Next j
     End Sub
@@ -126,7 +128,7 @@ Class BridgeAnalysis
                 ' to 29. The id names that run's model, script and motion files.
                 Bridgemodel.TclModelCreationParallel(analysisPath, i * N + j, False)
                 GetGMs(databaseurl, GroundMotionSelection.GMbuckets(i).GMlist(eqs(j)).getName, i * N + j, analysisPath)
-                Dim dt = editGM(i * N + j, analysisPath, lhs(j), True)
+                Dim dt = editGM(i * N + j, analysisPath, lhs(j) * 180 / Math.PI, True)
                 TclEarthquakeAnalysisParallel(analysisPath, GroundMotionSelection.GMbuckets(i).GMlist(eqs(j)), dt, i * N + j, False, True)
             Next
         Next i
@@ -176,7 +178,7 @@ Class BridgeAnalysis
             Bridgemodel.TclModelCreation(analysisPath, False)
             For j = 0 To N - 1
                 GetGMs(databaseurl, GroundMotionSelection.GMbuckets(i).GMlist(eqs(j)).getName, i * N + j, analysisPath)
-                Dim dt = editGM(i * N + j, analysisPath, lhs(j), True)
+                Dim dt = editGM(i * N + j, analysisPath, lhs(j) * 180 / Math.PI, True)
                 ' All samples share bridgemodel.tcl and Analysis.tcl. Each run must therefore exit
                 ' before the next sample's script is written, which the blocking run call ensures.
                 TclEarthquakeAnalysis(analysisPath, GroundMotionSelection.GMbuckets(i).GMlist(eqs(j)), dt, i * N + j, False, True)
@@ -383,9 +385,11 @@ Class BridgeAnalysis
         ' The working directory must be the analysis folder because the script uses relative
         ' paths. The call blocks until the solver exits. A non-zero exit code only shows a
         ' message, and the caller carries on.
-        Dim proc As Process = Process.Start(New ProcessStartInfo With {.FileName = url + "\OpenSees.exe", .Arguments = "Analysis.tcl", .WorkingDirectory = url, .WindowStyle = ProcessWindowStyle.Hidden})
+        Dim nError As Integer
+        Using proc As Process = Process.Start(New ProcessStartInfo With {.FileName = url + "\OpenSees.exe", .Arguments = "Analysis.tcl", .WorkingDirectory = url, .WindowStyle = ProcessWindowStyle.Hidden})
         proc.WaitForExit()
-        Dim nError As Integer = proc.ExitCode
+        nError = proc.ExitCode
+        End Using
         If nError <> 0 Then
             MsgBox("Analysis - error code: " & nError)
         End If
@@ -395,9 +399,11 @@ Class BridgeAnalysis
 
         ' Runs on pool threads, so a message box here stalls that worker's remaining runs until it
         ' is dismissed.
-        Dim proc As Process = Process.Start(New ProcessStartInfo With {.FileName = url + "\OpenSees.exe", .Arguments = "Analysis" & i & ".tcl", .WorkingDirectory = url, .WindowStyle = ProcessWindowStyle.Minimized})
+        Dim nError As Integer
+        Using proc As Process = Process.Start(New ProcessStartInfo With {.FileName = url + "\OpenSees.exe", .Arguments = "Analysis" & i & ".tcl", .WorkingDirectory = url, .WindowStyle = ProcessWindowStyle.Minimized})
         proc.WaitForExit()
-        Dim nError As Integer = proc.ExitCode
+        nError = proc.ExitCode
+        End Using
         If nError <> 0 Then
             MsgBox("Analysis - error code: " & nError)
         End If
@@ -484,6 +490,7 @@ Class BridgeAnalysis
         Dim x As New List(Of Double)
         Dim sr As New System.IO.StreamReader(path)
         Dim line As String
+        Try
         Do While (sr.EndOfStream <> True)
             line = sr.ReadLine()
             ' Every space- or tab-separated token becomes a value and no header line is skipped.
@@ -495,7 +502,9 @@ Class BridgeAnalysis
             Next
 
         Loop
-        sr.Dispose()
+        Finally
+            sr.Dispose()
+        End Try
         Return x
     End Function
 
