@@ -384,7 +384,7 @@ Friend Class BridgeModel
     Public Sub copyFromExisting(ByVal modelFrom As BridgeModel)
         'us it only for undoing
         If Not IsNothing(Me.Deck) Then
-            Me.Deck = modelFrom.Deck
+            Me.Deck = CType(modelFrom.Deck.copyMe(), Deck)
         End If
 
         pierComponents.Clear()
@@ -429,7 +429,7 @@ Friend Class BridgeModel
             pierComponents(i).export(counter, pdeltaCounter, materialCounter, sectionCounter)
             ' Pier i sits between span i and span i + 1, so Deck.spans needs at least one more
             ' entry than pierComponents.
-            pierComponents(i).InterfaceConstruction(Deck.spans(i).InterfaceEnd(), Deck.spans(i + 1).InterfaceStart, Deck.spans(i + 1).contineousEnd)
+            pierComponents(i).InterfaceConstruction(Deck.spans(i).InterfaceEnd(), Deck.spans(i + 1).InterfaceStart, Deck.spans(i).contineousEnd)
         Next
         If IsNothing(abutmentA) Then
             ' With no abutment, the end deck node is restrained in the third degree of freedom
@@ -634,7 +634,7 @@ Friend Class BridgeModel
         Dim xyzDeck = Me.Deck.getxyFromLi(Me.Deck.DeckPlanGeometry.decklength() / 2)
         target = New pointLornetia(xyzDeck.x + Me.Xm, xyzDeck.y + Me.Ym, xyzDeck.z + Me.Zm, 0)
         Dim margin = 0.3 * System.Math.Max(System.Math.Max(System.Math.Abs(xyzDeck.x), System.Math.Abs(xyzDeck.y)), System.Math.Abs(xyzDeck.z))
-        camera = New pointLornetia(xyzDeck.x + Me.Xm + margin, Me.Ym - xyzDeck.y - margin, Me.Zm + xyzDeck.z + margin, 0)
+        camera = New pointLornetia(xyzDeck.x + Me.Xm + margin, Me.Ym + xyzDeck.y - margin, Me.Zm + xyzDeck.z + margin, 0)
 
     End Sub
 
