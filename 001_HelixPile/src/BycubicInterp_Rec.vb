@@ -156,7 +156,7 @@ Public Class BycubicInterp_Rec
         Dim StepNum As Double = (Max - Min) / NumberOfSquares
         Dim a As List(Of Double) = New List(Of Double)
         For i = NumericConstants.GetInt(1) To CInt(NumberOfSquares) Step NumericConstants.GetInt(0)
-            a.Add(Min + StepNum * i)
+            a.Add(If(i = CInt(NumberOfSquares), Max, Min + StepNum * i))
         Next
         GenerateGrid = a
     End Function
