@@ -64,7 +64,7 @@ Partial Module Calculations
                 ' A layer index below the threshold means the point lies in no layer; fixed
                 ' fallback values are used instead of layer properties.
                 If ln >= BinaryResources.GetInt(1) Then
-                    qcx(BinaryResources.GetInt(1)) = ComputeSectionResistance(BNo, qxe(BinaryResources.GetInt(1)), qxr(BinaryResources.GetInt(1)), theta, qxc(BinaryResources.GetInt(1)), Bnd, PC, PF, h, SP, PL, DS, BinaryResources.GetInt(1) <> 0, isSaveProjectFileOutput3D, BD)
+                    qcx(BinaryResources.GetInt(1)) = ComputeSectionResistance(BNo, qxe(BinaryResources.GetInt(1)), qxr(BinaryResources.GetInt(1)), TB.Angle, qxc(BinaryResources.GetInt(1)), Bnd, PC, PF, h, SP, PL, DS, BinaryResources.GetInt(1) <> 0, isSaveProjectFileOutput3D, BD)
                     fratx(BinaryResources.GetInt(1)) = SP(PF.MyLayerIndex(ln)).ElasticModulus / (BinaryResources.GetDouble(Code11) * (BinaryResources.GetDouble(9) + SP(PF.MyLayerIndex(ln)).PoissonRatio))
                     dratx(BinaryResources.GetInt(1)) = SP(PF.MyLayerIndex(ln)).ModulusExponent
                     eratx(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(9) / BinaryResources.GetDouble(Code11) ^ dratx(BinaryResources.GetInt(1))
@@ -82,10 +82,10 @@ Partial Module Calculations
                     UnitConversions.SoilAt_XYZ(BNo, qxe(l), qxr(l), Bnd, PF, SP, PL, BinaryResources.GetInt(1) <> 0, DS, BinaryResources.GetInt(1) <> 0, isSaveProjectFileOutput3D, BinaryResources.GetInt(1) <> 0)
                     ln = UnitConversions.LayerAt_XYZ(BNo, qxe(l), qxr(l), Bnd, PF, DS, BinaryResources.GetInt(1) <> 0)
                     If ln >= BinaryResources.GetInt(1) Then
-                        qcx(l) = ComputeSectionResistance(BNo, qxe(l), qxr(l), theta, BD.Slots(TB.Index).Dfix, Bnd, PC, PF, h, SP, PL, DS, BinaryResources.GetInt(1) <> 0, isSaveProjectFileOutput3D, CountryLookup.Project3D)
+                        qcx(l) = ComputeSectionResistance(BNo, qxe(l), qxr(l), TB.Angle, BD.Slots(TB.Index).Dfix, Bnd, PC, PF, h, SP, PL, DS, BinaryResources.GetInt(1) <> 0, isSaveProjectFileOutput3D, CountryLookup.Project3D)
                         fratx(l) = SP(PF.MyLayerIndex(ln)).ElasticModulus / (BinaryResources.GetDouble(Code11) * (BinaryResources.GetDouble(9) + SP(PF.MyLayerIndex(ln)).PoissonRatio))
                         dratx(l) = SP(PF.MyLayerIndex(ln)).ModulusExponent
-                        eratx(l) = BinaryResources.GetDouble(9) / BinaryResources.GetDouble(Code11) ^ dratx(BinaryResources.GetInt(1))
+                        eratx(l) = BinaryResources.GetDouble(9) / BinaryResources.GetDouble(Code11) ^ dratx(l)
                     Else
                         qcx(l) = BinaryResources.GetDouble(8) : eratx(l) = BinaryResources.GetDouble(8) : dratx(l) = BinaryResources.GetDouble(9)
                     End If
@@ -146,7 +146,7 @@ Partial Module Calculations
                                 Exit For
                             Case Is < BinaryResources.GetDouble(8)
                                 Try
-                                    ft(l - BinaryResources.GetInt(0)) = ft(l - BinaryResources.GetInt(0)) * (ftx(l - BinaryResources.GetInt(0)) - Math.Abs(ftx(l)) / ftx(l - BinaryResources.GetInt(0)))
+                                    ft(l - BinaryResources.GetInt(0)) = ft(l - BinaryResources.GetInt(0)) * ((ftx(l - BinaryResources.GetInt(0)) - Math.Abs(ftx(l))) / ftx(l - BinaryResources.GetInt(0)))
                                 Catch ex As Exception
                                     ft(l - BinaryResources.GetInt(0)) = ft(l - BinaryResources.GetInt(0))
                                 End Try
