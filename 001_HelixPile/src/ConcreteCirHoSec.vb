@@ -217,6 +217,7 @@ Friend Class ConcreteCirHoSec
         End If
         ' Rebuilds the derived concrete section from the copied values, replacing the one the
         ' constructor built from defaults.
+        PRS.Copy(newSection.PRS)
         newSection.ParametrizationConcreteSection()
         Return newSection
     End Function
