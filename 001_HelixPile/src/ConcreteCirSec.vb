@@ -305,6 +305,8 @@ Friend Class ConcreteCirSec
         CloneSection.Nbundle = Nbundle
         CloneSection.Atrans = Atrans
         CloneSection.Strans = Strans
+        CloneSection.ShearSpace = ShearSpace
+        CloneSection.sh = sh
         CloneSection.nameLong = nameLong
         CloneSection.nameTrans = nameTrans
         CloneSection.ConcreteId = ConcreteId
