@@ -13,7 +13,7 @@ Partial Module ConstructionTeamXml
         ' 3.
         If StageNo < c Then
             For i = StageNo To c - 1
-                Copy_StageForCrews(ConTeamProgress, i, i + 1)
+                Copy_StageForCrews(ConTeamProgress, i + 1, i)
             Next
         End If
         Dim uu As Integer = ConTeamProgress.Crews.GetUpperBound(0)
@@ -352,9 +352,9 @@ Partial Module ConstructionTeamXml
         TiebackEndDate = WallEndDate
         myWallLval = Section.Walls(0).MyWall.L
 
-        ' Stage 0 keeps the dates set above. This loop starts at stage 1, and each stage's start
-        ' date is set by the stage before it.
-        For i = 1 To wc_size
+        ' Stage 0 starts from the dates set above. This loop starts at stage 0, and each stage's
+        ' start date is set by the stage before it.
+        For i = 0 To wc_size
 
             StageProgress(i).Stage_Overlap = BinaryResources.GetDouble(8)
             If StageProgress(i).jg = True Then
@@ -453,7 +453,7 @@ Partial Module ConstructionTeamXml
         SUM_EXC_COSTS_1(StageProgress, ConProgSum)
 
         '''' size down the loads of Dewering first 
-        For i = 1 To wc_size
+        For i = 0 To wc_size
 
             Dim mypreviousstage As Integer
             If i = 0 Then mypreviousstage = 0 Else mypreviousstage = i - 1
@@ -462,7 +462,7 @@ Partial Module ConstructionTeamXml
             CostReports.Calculate_DewateringCosts(myMinst, myMmat, RetWall, i, mypreviousstage, StageProgress(i).PileLayerData, ConProgSum, StageProgress, False)
         Next
 
-        For i = 1 To wc_size
+        For i = 0 To wc_size
 
             Call CostReports.COST_ADD_TOTAL(StageProgress(i).PileLayerData, ConProgSum)
             Try
