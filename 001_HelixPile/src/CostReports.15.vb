@@ -74,7 +74,7 @@ Partial Module CostReports
                             ThisStrutMass(isa) = Weight / StrutList(isa).Spacing 'in kg
 
                             Weight_tot += ThisStrutMass(isa)
-                        Case 3
+                        Case 2
                             Weight = Database.Stiffeners(StrutList(isa).Index).GetWeight(Database.StructuralMaterials, Database.GeneralInfo) * StrutList(isa).Lfree
                             ThisStrutMass(isa) = Weight / StrutList(isa).Spacing
 
@@ -140,6 +140,7 @@ Partial Module CostReports
 
         Catch ex As Exception
             STR_QT.Factor56 = 0
+            STR_QT.Factor57 = 0
             STR_QT.Factor54 = 0
             STR_QT.Factor55 = 0
             STR_QT.Factor53 = 0
