@@ -48,6 +48,7 @@ Partial Module CostReports
             ' Walls is indexed from 1 to GetNumberOfWalls beyond the base wall at 0, so it holds
             ' GetNumberOfWalls + 1 entries.
             For I = 1 To (section.GetNumberOfWalls)
+                Exc_L = 0.0
                 For p = 0 To stage
                     Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).Settings.RES.EL(section.Walls(I).Settings.RES.bb(p)))
                 Next p
@@ -288,12 +289,13 @@ Partial Module CostReports
         End If
         If section.GetNumberOfWalls() > 0 Then
             For I = 1 To (section.GetNumberOfWalls)
+                Exc_L = 0.0
                 For p = 0 To stage
                     Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).Settings.RES.EL(section.Walls(I).Settings.RES.bb(p)))
                 Next p
                 ' Unlike Calculate_StageCost, only the quantity step here is gated by the active
                 ' check. Summing and costing run for every wall.
-                If section.BaseWallIsActive(1, stage) Then
+                If section.BaseWallIsActive(I, stage) Then
 
                     If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
 
