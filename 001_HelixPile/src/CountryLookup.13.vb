@@ -410,6 +410,7 @@ Partial Module CountryLookup
             If project.TopoSurfaces IsNot Nothing AndAlso project.TopoSurfaces(0).TopoPoints IsNot Nothing AndAlso project.TopoSurfaces(0).TopoPoints.Points IsNot Nothing Then
                 Dim dtm As sDtm = New sDtm()
                 dtm = project.TopoSurfaces(0).GetDtm()
+                If dtm Is Nothing Then Return
                 Dim segmentDx As DeepExLink.WallSegmentDx = segment.GetSegmentDx(project)
                 If Not (segmentDx Is Nothing) Then
                     For Each item As DeepExLink.WallItemDx In segmentDx.ItemList
@@ -457,7 +458,8 @@ Partial Module CountryLookup
                         item.Transform.Position.z = Math.Round(item.Transform.Position.z, 2)
                     Next
 
-                    ' A segment with a link skips the cloning and model-update steps below.
+                Else
+                    ' A segment without a link skips the cloning and model-update steps below.
                     Continue For
                 End If
 
@@ -542,6 +544,7 @@ Partial Module CountryLookup
             If project.TopoSurfaces(0).TopoPoints.Points Is Nothing Then Return Nothing
             Dim dtm As sDtm = New sDtm()
             dtm = project.TopoSurfaces(0).GetDtm()
+            If dtm Is Nothing Then Return Nothing
             Dim lineStart As sDtmVertexL = New sDtmVertexL With {
                 .x = startNode.X,
                 .y = startNode.Y,
@@ -586,7 +589,7 @@ Partial Module CountryLookup
 
             ' Interpolates the terrain level at endNode and appends it. Nothing is added when
             ' endNode falls outside every triangle.
-            If sectionNodes.Count > 1 AndAlso (sectionNodes(0).X <> endNode.X Or sectionNodes(0).Y <> endNode.Y) Then
+            If sectionNodes.Count > 1 AndAlso (sectionNodes(sectionNodes.Count - 1).X <> endNode.X Or sectionNodes(sectionNodes.Count - 1).Y <> endNode.Y) Then
                 Dim point As sDtmVertexL = New sDtmVertexL With {
                     .x = endNode.X,
                     .y = endNode.Y
