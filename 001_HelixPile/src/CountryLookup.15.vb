@@ -7,10 +7,10 @@ Partial Friend Module CountryLookup
         ''' <param name="b">The view limits of the current view</param>
         Public Function SubwayLineNetworkIsVisible(ByRef a As Integer, ByRef b As GraphDrawing2.GraphSettings, ByRef c As AlignmentModule.Alignment) As Boolean
             If c.Stations.Count = 0 And c.Points.Count = 0 Then Return False
-            ' Pairs are tested for i up to Count - 3, so a line of only two points gives no pair
+            ' Pairs are tested for i up to Count - 2, so a line of only two points gives one pair
             ' here.
             If (c.Points.Count > 1) Then 'first focus on the line designer if there is and then 
-                For i As Integer = 0 To c.Points.Count - 3 Step 1
+                For i As Integer = 0 To c.Points.Count - 2 Step 1
                     If (IsWithinDrawing(b, c.Points(i).Point, c.Points(i + 1).Point) = True) Then Return True
                 Next
             End If
@@ -18,7 +18,7 @@ Partial Friend Module CountryLookup
                 For Each _SubwayStation As AlignmentModule.Station In c.Stations
                     If _SubwayStation.Points.Count > 1 Then
                         ' The same pair range applies to each station's points.
-                        For i As Integer = 0 To _SubwayStation.Points.Count - 3 Step 1
+                        For i As Integer = 0 To _SubwayStation.Points.Count - 2 Step 1
                             If (IsWithinDrawing(b, _SubwayStation.Points(i).Point, _SubwayStation.Points(i + 1).Point) = True) Then Return True
                         Next
                     End If
@@ -84,9 +84,9 @@ Partial Friend Module CountryLookup
             Dim _return As New Entry
             Dim i As Integer
             Dim _is_within_ As Boolean
-            ' Pairs (i, i+1) are tested for i up to Count - 3. Five items give the pairs (0,1),
-            ' (1,2) and (2,3), and fewer than three items give none.
-            For i = 0 To d.Items.Count - 3 Step 1
+            ' Pairs (i, i+1) are tested for i up to Count - 2. Five items give the pairs (0,1),
+            ' (1,2), (2,3) and (3,4), and fewer than two items give none.
+            For i = 0 To d.Items.Count - 2 Step 1
                 ' Both ends of a pair must be active at the stage; otherwise the pair is left out
                 ' even if it lies in the window.
                 If (d.Items(i).IsActive(a) And d.Items(i + 1).IsActive(a)) Then
