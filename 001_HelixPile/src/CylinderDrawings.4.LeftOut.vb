@@ -107,9 +107,9 @@ Partial Module CylinderDrawings
                         End If
                     Else
                         'shear value at the beginning of the beam
-                        If moments(0) <> BinaryResources.GetDouble(8) Then
-                            ' In this branch the start label is gated on moments(0), but the shear
-                            ' value is what gets printed.
+                        If shears(0) <> BinaryResources.GetDouble(8) Then
+                            ' In this branch the start label is gated on shears(0), the value
+                            ' that gets printed.
                             idx = 0
                             textY = CInt(originY + (settings.Ymax - stressPoint.Z(idx)) * yScale + shears(idx) * valueScale * Math.Sin(angle) + offset * Math.Sin(angle) * yScale)
                             textX = CInt(originX + (stressPoint.X(idx) - settings.Xmin) * xScale - shears(idx) * valueScale * Math.Cos(angle) - offset * Math.Cos(angle) * xScale) 'cosφ2
