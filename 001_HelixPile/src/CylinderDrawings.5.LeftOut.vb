@@ -30,7 +30,7 @@ Partial Module CylinderDrawings
                 ' - 2 = 5 - 1 = 4.
                 Dim lL_freef As Double = Lfree()
                 Dim lL_freetot As Double = Lfree() + Lfix() - Pile.ShaftGrout_Offset
-                drawPipe(Pile.ShaftGroutDiameter * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.Tp * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z + lL_freef, lL_freetot - lL_freef, view)
+                drawPipe(Pile.ShaftGroutDiameter * CountryLookup.GeneralInfo.x, anchor.ExternalPipe.Tp * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z - lL_freef, lL_freetot - lL_freef, view)
             End If
 
             ' Drawing the  EXTERNAL PIPE
