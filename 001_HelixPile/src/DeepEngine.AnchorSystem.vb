@@ -153,7 +153,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -254,7 +254,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -353,7 +353,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -446,7 +446,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -485,7 +485,7 @@ Partial Module SlopeStability
                         Force_Element = 0.5 * (wHbar.RES.EL(i) - wHbar.RES.EL(i + 1)) _
                              * ((wHbar.WaterPressureP(i, iStage)) + (wHbar.WaterPressureP(i + 1, iStage)))
                         EL_Layer = (wHbar.RES.EL(i) - wHbar.RES.EL(i + 1))
-                        Center_EL = GeometryHelpers.TrapezoidRight_Center(EL_Layer, wHbar.WaterPressureO(i, iStage), wHbar.WaterPressureO(i + 1, iStage))
+                        Center_EL = GeometryHelpers.TrapezoidRight_Center(EL_Layer, wHbar.WaterPressureP(i, iStage), wHbar.WaterPressureP(i + 1, iStage))
                         Depth_To_Center = wHbar.RES.EL(i) - Center_EL
                         WaterMomentOnWallSide += Force_Element * (Depth_To_Center - CenterAtThisEL)
                     Next
@@ -516,7 +516,7 @@ Partial Module SlopeStability
                         Force_Element = 0.5 * (wHbar.RES.EL(i) - wHbar.RES.EL(i + 1)) _
                              * ((wHbar.WaterPressureP(i, iStage)) + (wHbar.WaterPressureP(i + 1, iStage)))
                         EL_Layer = (wHbar.RES.EL(i) - wHbar.RES.EL(i + 1))
-                        Center_EL = GeometryHelpers.TrapezoidRight_Center(EL_Layer, wHbar.WaterPressureO(i, iStage), wHbar.WaterPressureO(i + 1, iStage))
+                        Center_EL = GeometryHelpers.TrapezoidRight_Center(EL_Layer, wHbar.WaterPressureP(i, iStage), wHbar.WaterPressureP(i + 1, iStage))
                         Depth_To_Center = wHbar.RES.EL(i) - Center_EL
                         WaterMomentOnWallSide += Force_Element * (Depth_To_Center - CenterAtThisEL)
                     Next
@@ -556,7 +556,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -646,7 +646,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -727,6 +727,7 @@ Partial Module SlopeStability
                                ByRef Pressure1 As Double,
                                ByRef Pressure2 As Double) As Double
         Try
+            If AreaOfWall * Pressure1 = 0 Then Throw New DivideByZeroException()
             CalcEquivalentK = ForceOnWall / (AreaOfWall * Pressure1)
         Catch ex As Exception
             ' This fallback is also floored by Pressure2 below.
@@ -767,7 +768,7 @@ Partial Module SlopeStability
             iGround_iEnd = wHbar.ActiveSpringsA.GetUpperBound(0)
 
             iStart1 = Math.Min(iStart, iGround_iEnd)
-            iStart1 = Math.Max(iStart, 0)
+            iStart1 = Math.Max(iStart1, 0)
 
 
             iEnd1 = iEND
@@ -828,7 +829,7 @@ Partial Module SlopeStability
         Catch ex As Exception
 
 
-            AverageSoilVerticalForceOnWallSide = 0.0#
+            Return 0.0#
 
         End Try
         ' A zero-length range skips the division, so an empty range returns 0.
@@ -858,7 +859,7 @@ Partial Module SlopeStability
                 Next
             End If
         Next
-        If (section.Supports2.Count - 1) <> 0 Then
+        If section.Supports2.Count <> 0 Then
             For wallIndex = 0 To section.Supports2.Count - 1
                 If section.Supports2(wallIndex).IsSlave Then
                     For structureStageIndex = 0 To section.Supports2(wallIndex).IsActive.GetUpperBound(0)
