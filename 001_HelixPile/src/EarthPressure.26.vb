@@ -54,7 +54,7 @@ Partial Module EarthPressure
                 ' Reads ElasticModulus and OCR, so it must stay below both assignments.
                 ' ElasticModulus has already been converted and rounded by the time it is read
                 ' here.
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
 
                 SoilType = GetInt(0)
                 Model = GetInt(0) 'Mohr-Coulomb
@@ -112,7 +112,7 @@ Partial Module EarthPressure
                 ElasticModulus = Math.Round(GetDouble(619) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(898) * uc.SectionModulus, uc.ModulusDigits)
 
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
 
                 SoilType = GetInt(0)
                 Model = GetInt(0) 'Mohr-Coulomb; 0 is mohr-coulomb; 1 is tresca
@@ -164,7 +164,7 @@ Partial Module EarthPressure
                 OCR = GetDouble(102)
                 ' OCR was reassigned just above, so Eoed uses that later value. Moving this line
                 ' above the reassignment would change the result.
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(155)
                 PoissonRatio = GetDouble(82)
                 EurRatio = GetDouble(SoilLayer2.BondParameterId)
@@ -209,12 +209,12 @@ Partial Module EarthPressure
 
                 SoilType = GetInt(0)
                 Model = GetInt(0) 'Mohr-Coulomb; 0 is mohr-coulomb; 1 is tresca
-                KnownSoilType = GetInt(0)
+                KnownSoilType = GetInt(18)
 
                 OCR = GetDouble(SoilLayer2.EurCode)
                 ' Reads OCR assigned on the line above and ElasticModulus set earlier in the
                 ' branch, so it must stay after both.
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(155)
                 PoissonRatio = GetDouble(82)
                 EurRatio = GetDouble(SoilLayer2.BondParameterId)
@@ -261,7 +261,7 @@ Partial Module EarthPressure
                 ElasticModulus = Math.Round(GetDouble(3272) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2742) * uc.SectionModulus, uc.ModulusDigits)
 
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(155)
 
                 SoilType = GetInt(0)
@@ -308,7 +308,7 @@ Partial Module EarthPressure
                 ShearModulusG0 = Math.Round(GetDouble(476) * uc.SectionModulus, uc.ModulusDigits)
 
                 ModulusExponent = GetDouble(9)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0) '0 is mohr-coulomb; 1 is tresca
                 KnownSoilType = GetInt(20) 'sensitive clay
@@ -347,7 +347,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(1882) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(2)
                 SoilType = GetInt(0)
                 Model = GetInt(0) 'Mohr-Coulomb
@@ -387,7 +387,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(898) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(653) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(2)
                 SoilType = GetInt(0)
                 Model = GetInt(0)
@@ -431,7 +431,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(510) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2712) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(22)
                 SoilType = GetInt(1)
                 Model = GetInt(0)
@@ -518,7 +518,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(443) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0) 'Mohr-Coulomb
                 KnownSoilType = GetInt(15)
@@ -557,7 +557,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(86) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(871) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0)
                 KnownSoilType = GetInt(16)
@@ -596,7 +596,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4000) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(177)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(177)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0)
                 KnownSoilType = GetInt(17)
@@ -635,7 +635,7 @@ Partial Module EarthPressure
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(510) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2712) * uc.SectionModulus, uc.ModulusDigits)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(17)), uc.ModulusDigits)
                 ModulusExponent = GetDouble(22)
                 SoilType = GetInt(1)
                 Model = GetInt(0)
@@ -719,7 +719,7 @@ Partial Module EarthPressure
                 ElasticModulus = Math.Round(GetDouble(443) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(476) * uc.SectionModulus, uc.ModulusDigits)
                 ModulusExponent = GetDouble(9)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0)
                 KnownSoilType = GetInt(27)
@@ -759,7 +759,7 @@ Partial Module EarthPressure
                 ElasticModulus = Math.Round(GetDouble(4043) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4044) * uc.SectionModulus, uc.ModulusDigits)
                 ModulusExponent = GetDouble(9)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0)
                 KnownSoilType = GetInt(28)
@@ -799,7 +799,7 @@ Partial Module EarthPressure
                 ElasticModulus = Math.Round(GetDouble(4043) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4044) * uc.SectionModulus, uc.ModulusDigits)
                 ModulusExponent = GetDouble(9)
-                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)) * uc.SectionModulus, uc.ModulusDigits)
+                Eoed = Math.Round(ElasticModulus * (OCR ^ GetDouble(111)), uc.ModulusDigits)
                 SoilType = GetInt(0)
                 Model = GetInt(0) '0 is mohr-coulomb; 1 is tresca
                 KnownSoilType = GetInt(14)
@@ -830,7 +830,7 @@ Partial Module EarthPressure
                 ' only when they differ, so a project already in that system receives the values
                 ' unchanged.
                 ucs_new = BoreholeImport.BoreholeRowExtractor.CreateSoilFromCode(Nothing, maincode, Nothing, GetDouble(SoilLayer2.EurCode), name, "")
-                If Not pr.UnitSystem = GetInt(3) Then
+                If Not ucs_new Is Nothing AndAlso Not pr.UnitSystem = GetInt(3) Then
                     Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(3), pr.UnitSystem)
                     ' Conversion is applied to the new layer as a whole before Copy runs, so the
                     ' copy step works from values already in project units.
