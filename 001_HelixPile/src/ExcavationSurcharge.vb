@@ -56,7 +56,7 @@ Module ExcavationSurcharge
                 Next
                 '主支撑以下的第一层弹簧
                 Soil.SurchargeK(iExc, iStep) = Max(Soil.SurchargeK(iExc, iStep),
-                                                  SurchargeCalculations.SurchargeOnSpringFromKaSV(Soil.ActiveSpringsB(iExc), iStep, q, _DefaultSetup))
+                                                  SurchargeCalculations.SurchargeOnSpringFromKaSV(Soil.ActiveSpringsA(iExc), iStep, q, _DefaultSetup))
             Else
                 '后侧
                 Soil.SurchargeL(iSur, iStep) = Min(Soil.SurchargeL(iSur, iStep),
