@@ -473,6 +473,7 @@ Public Class FEfoundationslab3D
         Dim fname As String = tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt"
         Dim file_reader As New System.IO.StreamReader(fname)
         Dim i As Integer = 0
+        Try
         While Not file_reader.EndOfStream
             ' Values are separated by one or more spaces. Empty entries are dropped so the
             ' column positions stay fixed.
@@ -485,13 +486,16 @@ Public Class FEfoundationslab3D
             PileCapResults.Dz.Add(CDbl(SplitLine(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
             i = i + 1
         End While
-        file_reader.Dispose()
+        Finally
+            file_reader.Dispose()
+        End Try
         PileCapResults.getDuMinMax()
         ModMain.WaitFileToOpen(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
         ModMain.WaitIfFileExists(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
         fname = tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt"
         file_reader = New System.IO.StreamReader(fname)
         i = 0
+        Try
         While Not file_reader.EndOfStream
             ' Each line holds 32 values: eight components for each of four points, read into
             ' indices 0 to 3. Line i is element i of slabElements because the element ids are
@@ -533,7 +537,9 @@ Public Class FEfoundationslab3D
             slabElements(i).allocateStressesandRotate()
             i = i + 1
         End While
-        file_reader.Dispose()
+        Finally
+            file_reader.Dispose()
+        End Try
         ' Smoothing runs after every element is filled, so the whole stress file must be read
         ' first.
         PileCapResults.SmoothingStresses(slabnodes, slabElements)
@@ -892,13 +898,12 @@ Public Class FEfoundationslab3D
             ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).Node2.y) * Sclp
             ptpoly(2).X = Myxo + (slabElements(i).Node3.x - MyG.Xmin) * Sclp
             ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).Node3.y) * Sclp
-            Dim g2 As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
+            Using g2 As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
             g2.AddLines(ptpoly)
             g2.CloseFigure()
             ' Any exception while building or filling the brush only skips that triangle.
             Try
-                Dim Br As Drawing2D.PathGradientBrush
-                Br = New Drawing2D.PathGradientBrush(g2)
+                Using Br As Drawing2D.PathGradientBrush = New Drawing2D.PathGradientBrush(g2)
                 ' For a result type outside 1 to 8, the brush keeps its default colours.
                 If slabfemresults = 1 Then
                     Dim min As Double = PileCapResults.Dxmin
@@ -992,9 +997,11 @@ Public Class FEfoundationslab3D
                     Br.SurroundColors = cols
                 End If
                 g.FillPath(Br, g2)
+                End Using
             Catch ex As Exception
 
             End Try
+            End Using
         Next
     End Sub
     Friend Sub PlotOriginal(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Sclp As Double, ByRef g As Graphics)
