@@ -325,15 +325,16 @@ Public Class FEvolume3D
         m(2, 2) = meshTriangles(id).Point3.Z - meshTriangles(id).Point1.Z
 
 
-        ' A zero determinant (line parallel to the face, or a degenerate face) leaves x unwritten,
-        ' so it keeps its previous contents.
+        ' A zero determinant (line parallel to the face, or a degenerate face) sets x to NaN,
+        ' so no range test on it passes.
         If CDbl(VectorMath.det3x3(m)) <> 0 Then
             ReDim e(2)
             e(0) = la(0) - meshTriangles(id).Point1.X
             e(1) = la(1) - meshTriangles(id).Point1.Y
             e(2) = la(2) - meshTriangles(id).Point1.Z
             x = VectorMath.solve3x3(m, e)
-
+        Else
+            x = New Double() {Double.NaN, Double.NaN, Double.NaN}
         End If
 
     End Sub
