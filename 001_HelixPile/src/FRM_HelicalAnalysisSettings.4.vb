@@ -46,8 +46,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim SHOW_IU_RU As Boolean = False
         Dim SHOW_SCALE As Boolean = False
         Select Case Me.AdhesionModeBox.SelectedIndex
-            Case 0 : SHOW_IU_RU = NumericConstants.GetInt(0) <> 0
-            Case 1 : SHOW_SCALE = NumericConstants.GetInt(0) <> 0
+            Case 0 : SHOW_IU_RU = NumericConstants.GetInt(1) <> 0
+            Case 1 : SHOW_SCALE = NumericConstants.GetInt(1) <> 0
             Case 2 'ignore IU-RU (keep setting 
         End Select
 
