@@ -151,7 +151,7 @@ Partial Public Class FRM_UserLoadComb
     End Sub
 
     Private Sub CHK_FS_Toe_Length_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FsToeLength.CheckedChanged
-        PanelGroup8.Visible = FsToe.Checked
+        PanelGroup8.Visible = FsToeLength.Checked
     End Sub
 
     Private Sub CHK_FS_Toe_Rotation_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FsToeRotation.CheckedChanged
@@ -206,7 +206,7 @@ Partial Public Class FRM_UserLoadComb
     End Sub
 
     Private Sub CHK_UseSoilReinf_FS_GEO_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UseSoilReinfFSGeoCheckBox.CheckedChanged
-        SoilReinfGeoPanel.Visible = UseSoilReinfFSCheckBox.Checked
+        SoilReinfGeoPanel.Visible = UseSoilReinfFSGeoCheckBox.Checked
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
