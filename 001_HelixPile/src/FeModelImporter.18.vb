@@ -251,8 +251,8 @@ Partial Class FeModelImporter
 
     'Get results depending from selected result from combobox
     Public Function getCurrentsoilResultList() As List(Of Double)
-        ' Stays Nothing when SelectedNode is outside 0 to 14, including 15 to 17, which
-        ' update3DfemPostProcess_soil does handle.
+        ' Stays Nothing when SelectedNode is outside 0 to 17, the same cases that
+        ' update3DfemPostProcess_soil handles.
         Dim result As List(Of Double)
 
         ' These case numbers must match the combobox order, and the same cases in
@@ -288,6 +288,15 @@ Partial Class FeModelImporter
                 result = SoilResults.qy
             Case Is = 14
                 result = SoilResults.Head
+            Case Is = 15
+                result = New List(Of Double)
+                For i As Integer = 0 To SoilResults.Dx.Count - 1
+                    result.Add(Math.Sqrt((SoilResults.Dx(i) ^ BinaryResources.GetDouble(11)) + (SoilResults.Dy(i) ^ BinaryResources.GetDouble(11)) + (SoilResults.Dz(i) ^ BinaryResources.GetDouble(11))))
+                Next
+            Case Is = 16
+                result = SoilResults.failureRatio
+            Case Is = 17
+                result = SoilResults.lodeAngle
 
         End Select
 
@@ -329,6 +338,12 @@ Partial Class FeModelImporter
                 result = SoilResults.qyMax
             Case Is = 14
                 result = SoilResults.HeadMax
+            Case Is = 15
+                result = SoilResults.UnormMax
+            Case Is = 16
+                result = SoilResults.FailureRatioMax
+            Case Is = 17
+                result = SoilResults.lodeAngleMax
 
         End Select
 
@@ -370,6 +385,12 @@ Partial Class FeModelImporter
                 result = SoilResults.qyMin
             Case Is = 14
                 result = SoilResults.HeadMin
+            Case Is = 15
+                result = SoilResults.UnormMin
+            Case Is = 16
+                result = SoilResults.FailureRatioMin
+            Case Is = 17
+                result = SoilResults.lodeAngleMin
 
         End Select
 
