@@ -78,13 +78,11 @@ Partial Friend Class FeModelImporter
     ''' </summary>
     Friend Sub PassAreaLoadsToPileCapGroupPY(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef slab As FEslab3D, ByRef soilCode As SoilCodeDefaults.SoilCodeSet, ByRef design As SummaryTableBuilder.DesignSection, ByRef angle As Double)
         For ll = 1 To footing.MyAreaLoads.Count - 1
-            ' Slot 0 stays False or zero; stages fill slots 1..Nstages.
+            ' Only the Nstages slot is set, holding the requested stage's values.
             Dim PressureIsActive(Me.Nstages) As Boolean
             Dim PressureArr(Me.Nstages) As Double
-            For j As Integer = 1 To Me.Nstages
-                PressureIsActive(j) = footing.MyAreaLoads.Item(ll).IsActive(j)
-                PressureArr(j) = footing.MyAreaLoads.Item(ll).ReturnDesignPressure(j, soilCode, angle)
-            Next
+            PressureIsActive(Me.Nstages) = footing.MyAreaLoads.Item(ll).IsActive(stage)
+            PressureArr(Me.Nstages) = footing.MyAreaLoads.Item(ll).ReturnDesignPressure(stage, soilCode, angle)
             ' Only the pressure argument carries values, and the same zero array fills every other
             ' component.
             Dim ZeroArray(Me.Nstages) As Double
@@ -101,7 +99,11 @@ Partial Friend Class FeModelImporter
                 'move to footing x,y position
                 GeometryHelpers.Move_Coordinates(myLoadArea.Points, footing.CenterX + footing.Width, footing.CenterY + footing.Depth)
 
-                slab.AddAreaLoad(New FEslabAreaload3D(slab.getPerimeter, ZeroArray, ZeroArray, PressureArr, ZeroArray, ZeroArray, ZeroArray, PressureIsActive, 1))
+                Dim loadPerimeter As New List(Of FEnode3D)
+                For Each nn As GraphDrawing2.DataPoint In myLoadArea.Points
+                    loadPerimeter.Add(New FEnode3D(0, nn.X, nn.Y, slab.CentroidZ, 0))
+                Next
+                slab.AddAreaLoad(New FEslabAreaload3D(loadPerimeter, ZeroArray, ZeroArray, PressureArr, ZeroArray, ZeroArray, ZeroArray, PressureIsActive, 1))
             End If
         Next
     End Sub
@@ -145,31 +147,31 @@ Partial Friend Class FeModelImporter
                     Case 0
                         dforcetmp = directionTheta
                         ForceVy1(Me.Nstages) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
-                        ForceVy1(Me.Nstages) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
+                        ForceVy2(Me.Nstages) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                         'vy
                     Case 1
                         dforcetmp = directionY
                         ForceVx1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
-                        ForceVx1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
+                        ForceVx2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                         'L
                     Case 2
                         dforcetmp = directionX
-                        ForceVx2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
+                        ForceVx1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
                         ForceVx2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                         'B
                     Case 3
                         dforcetmp = directionX
                         ForceP1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
-                        ForceP1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
+                        ForceP2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                         'H
                     Case 4
                         dforcetmp = directionY
-                        ForceVy2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
+                        ForceVy1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
                         ForceVy2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                         'P
                     Case 5
                         dforcetmp = directionTheta
-                        ForceP2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
+                        ForceP1(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(loadingconditionindex, soilCode, dforcetmp)
                         ForceP2(Me.Nstages) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(loadingconditionindex, soilCode, dforcetmp)
                 End Select
 
@@ -235,11 +237,14 @@ Partial Friend Class FeModelImporter
                     slab.AddPointLoad(New FEpointload3D(xLoad, yLoad, slab.CentroidZ, Vx, Vy, P, Mx, My, Mz, IsActive))
                     For mm = 1 To footing.MyLoads.Item(ll).MyLoads.Count - 1
                         If footing.MyLoads.Item(ll).MyLoads(mm).isDynamicExcitation Then
+                            Vx = New Double(Me.Nstages) {} : Vy = New Double(Me.Nstages) {} : P = New Double(Me.Nstages) {}
+                            Mx = New Double(Me.Nstages) {} : My = New Double(Me.Nstages) {} : Mz = New Double(Me.Nstages) {}
                             Vx(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).FX(stage)
                             Vy(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).FY(stage)
                             P(Me.Nstages) = -footing.MyLoads.Item(ll).MyLoads(mm).FZ(stage)
                             Mx(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).Mx(stage)
                             My(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).My(stage)
+                            slab.AddPointLoad(New FEpointload3D(xLoad, yLoad, slab.CentroidZ, Vx, Vy, P, Mx, My, Mz, IsActive))
                         End If
                     Next
                 Next
@@ -264,6 +269,8 @@ Partial Friend Class FeModelImporter
                 slab.AddPointLoad(New FEpointload3D(xLoad, yLoad, slab.CentroidZ, Vx, Vy, P, Mx, My, Mz, IsActive))
                 For ll = 1 To footing.MyLoads.Count - 1
                     For mm = 1 To footing.MyLoads.Item(ll).MyLoads.Count - 1
+                        Vx = New Double(Me.Nstages) {} : Vy = New Double(Me.Nstages) {} : P = New Double(Me.Nstages) {}
+                        Mx = New Double(Me.Nstages) {} : My = New Double(Me.Nstages) {} : Mz = New Double(Me.Nstages) {}
                         Vx(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).FX(stage)
                         Vy(Me.Nstages) = footing.MyLoads.Item(ll).MyLoads(mm).FY(stage)
                         P(Me.Nstages) = -footing.MyLoads.Item(ll).MyLoads(mm).FZ(stage)
@@ -286,14 +293,14 @@ Partial Friend Class FeModelImporter
     End Sub
 
     ''' <summary>
-    ''' Whole-foundation version of the area loads. Pressure and activity are filled for every
-    ''' stage, so one call covers all stages.
+    ''' Whole-foundation version of the area loads. Pressure and activity are filled for the given
+    ''' stage only, so each stage pass adds its own loads.
     ''' </summary>
     Friend Sub PassAreaLoadsToPileCapGroup(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef foundation As FEfoundation3D, ByRef soilCode As SoilCodeDefaults.SoilCodeSet, ByRef design As SummaryTableBuilder.DesignSection, ByRef angle As Double)
         For ll = 1 To footing.MyAreaLoads.Count - 1
             Dim PressureIsActive(Me.Nstages) As Boolean
             Dim PressureArr(Me.Nstages) As Double
-            For j As Integer = 1 To Me.Nstages
+            For j As Integer = stage To stage
                 PressureIsActive(j) = footing.MyAreaLoads.Item(ll).IsActive(j)
                 PressureArr(j) = footing.MyAreaLoads.Item(ll).ReturnDesignPressure(j, soilCode, angle)
             Next
@@ -308,14 +315,18 @@ Partial Friend Class FeModelImporter
                 'move to footing x,y position
                 GeometryHelpers.Move_Coordinates(myLoadArea.Points, footing.CenterX + footing.Width, footing.CenterY + footing.Depth)
 
-                foundation.slab.AddAreaLoad(New FEslabAreaload3D(foundation.slab.getPerimeter, ZeroArray, ZeroArray, PressureArr, ZeroArray, ZeroArray, ZeroArray, PressureIsActive, 1))
+                Dim loadPerimeter As New List(Of FEnode3D)
+                For Each nn As GraphDrawing2.DataPoint In myLoadArea.Points
+                    loadPerimeter.Add(New FEnode3D(0, nn.X, nn.Y, foundation.slab.CentroidZ, 0))
+                Next
+                foundation.slab.AddAreaLoad(New FEslabAreaload3D(loadPerimeter, ZeroArray, ZeroArray, PressureArr, ZeroArray, ZeroArray, ZeroArray, PressureIsActive, 1))
             End If
         Next
     End Sub
 
     ''' <summary>
-    ''' Whole-foundation line loads. Activity and forces are filled for every stage j, regardless of
-    ''' the stage argument.
+    ''' Whole-foundation line loads. Activity and forces are filled for the given stage only, so
+    ''' each stage pass adds its own loads.
     ''' </summary>
     Friend Sub PassLineLoadsToPileCapGroup(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef foundation As FEfoundation3D, ByRef soilCode As SoilCodeDefaults.SoilCodeSet, ByVal directionX As Integer, ByVal directionY As Integer, ByRef directionTheta As Integer)
         Dim Level = (footing.BaseElevation)
@@ -324,9 +335,8 @@ Partial Friend Class FeModelImporter
             ' 3.
             Dim loadingconditionindex As Integer = Math.Min(stage, footing.MyLinearLoads.Item(l).Stages.Count - 1)
             Dim LoadIsPresent(Me.Nstages) As Boolean
-            ' Activity is read per stage, so the slab sees the load only in the stages where it is
-            ' active.
-            For j As Integer = 1 To Me.Nstages
+            ' Activity is read for this stage, so the slab sees the load only where it is active.
+            For j As Integer = stage To stage
                 LoadIsPresent(j) = footing.MyLinearLoads.Item(l).IsActive(j)
             Next
             Dim x1 As Double = footing.MyLinearLoads.Item(l).StartX
@@ -345,7 +355,7 @@ Partial Friend Class FeModelImporter
 
             Dim dforcetmp As Double
             'ftype= 0=Vx,1=Vy,2=L,3=B,4=H,5=P
-            For j As Integer = 1 To Me.Nstages
+            For j As Integer = stage To stage
                 ' dforcetmp is reset for each stage before the ForceType branch sets it, so no
                 ' direction carries over between stages.
                 dforcetmp = 0
@@ -354,35 +364,35 @@ Partial Friend Class FeModelImporter
                     Case 0
                         dforcetmp = directionTheta
                         ForceVy1(j) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
-                        ForceVy1(j) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
+                        ForceVy2(j) = -footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                         'vy
                     Case 1
                         dforcetmp = directionY
                         ForceVx1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
-                        ForceVx1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
+                        ForceVx2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                         'L
                     Case 2
                         dforcetmp = directionX
-                        ForceVx2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
+                        ForceVx1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
                         ForceVx2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                         'B
                     Case 3
                         dforcetmp = directionX
                         ForceP1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
-                        ForceP1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
+                        ForceP2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                         'H
                     Case 4
                         dforcetmp = directionY
-                        ForceVy2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
+                        ForceVy1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
                         ForceVy2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                         'P
                     Case 5
                         dforcetmp = directionTheta
-                        ForceP2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
+                        ForceP1(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ1(j, soilCode, dforcetmp)
                         ForceP2(j) = footing.MyLinearLoads.Item(l).ReturnDesignLoadQ2(j, soilCode, dforcetmp)
                 End Select
             Next
-            ' One line load per entry, carrying all stages in its arrays.
+            ' One line load per entry, carrying this stage in its arrays.
             foundation.slab.AddLineLoad(New FEslabLineLoad3D(x1, y1, Level, x2, y2, Level, ForceVx1, ForceVx2, ForceVy1, _
                     ForceVy2, ForceP1, ForceP2, LoadIsPresent, 1))
 
