@@ -97,7 +97,7 @@ Partial Module FemPileAnalysis
                             G = E / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + mySoil.PoissonRatio))
 
                             Dim Pmax2 As Double
-                            Pmax2 = PmaxFromEquation(mySoil, qinf, PP, G, DRAINED, W_GWT, zmax, ZCut, FracEquation)
+                            Pmax2 = PmaxFromEquation(adatta, qinf, PP, G, DRAINED, W_GWT, zmax, ZCut, FracEquation)
 
                             ' The comparison is strict, so on equal values SoilResults keeps the
                             ' shallower sample. Each time it is written it describes the depth
