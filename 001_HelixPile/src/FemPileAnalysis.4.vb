@@ -801,7 +801,7 @@ Partial Module FemPileAnalysis
                 Dim ijk As Integer = INDEXtr(j)
                 Dim ds As Double = sdfd * FL(j) / FLsum
 
-                D = PT.INST.Nodes(ijk).Thickness * d2H(ijk) + PT.INST.Nodes(ijk).Diameter * d1H(ijk)
+                D = PT.INST.Nodes(ijk).Thickness * d2H(j) + PT.INST.Nodes(ijk).Diameter * d1H(j)
 
 
                 lT += D * (ds)
@@ -900,7 +900,8 @@ Partial Module FemPileAnalysis
                             sjwjk = Me.FluidHydrokineticPressure
                             If Settings.UnitSystem > BinaryResources.GetInt(0) Then
 
-                                sjwjk = BinaryResources.GetDouble(89) * UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), Settings.Grade)
+                                ' Other unit systems use the given value as it is.
+                                sjwjk = Me.FluidHydrokineticPressure
 
                             Else ' converts to kN/m2
                                 ' Converts to kN/m2.
@@ -925,9 +926,9 @@ Partial Module FemPileAnalysis
                 If Me.PipeWeightMethod > BinaryResources.GetInt(1) Then
 
                     ' The slope term is positive when P1 is higher than P0 and negative when it is
-                    ' lower. For example, DX 10, a rise of 1 and Inertia 2 give 10 × 2 × sin(0.1)
-                    ' ≈ 2.0.
-                    P1.INST.Compliance = DX * P1.INST.Inertia * Math.Sin((P1.Position.Z - P0.Position.Z) / DX)
+                    ' lower. For example, DX 10, a rise of 1 and Inertia 2 give 10 × 2 × 0.1
+                    ' = 2.0.
+                    P1.INST.Compliance = DX * P1.INST.Inertia * ((P1.Position.Z - P0.Position.Z) / DX)
 
                     P1.INST.Diameter += P1.INST.Compliance
 
@@ -991,7 +992,7 @@ Partial Module FemPileAnalysis
 
                 ' The wall thickness is removed from the diameter, so PIPEWEIGHT_Invert measures
                 ' the bore that contents can fill.
-                Dim DLi As Double = DL - BinaryResources.GetDouble(11) * TSL * BinaryResources.GetDouble(11)
+                Dim DLi As Double = DL - BinaryResources.GetDouble(11) * TSL
 
                 PIPEWEIGHT_Invert = BinaryResources.GetDouble(10) * DLi ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * (ProjectData.GeneralInfo.Span ^ BinaryResources.GetDouble(11))
 
@@ -1083,7 +1084,9 @@ Partial Module FemPileAnalysis
                     Ps.Fy = ProjectData.Steel(BinaryResources.GetInt(1)).Ft(BinaryResources.GetInt(1))
                 End If
 
-            ElseIf Prj.ConstructionSections.Count > BinaryResources.GetInt(1) Then
+            ElseIf Prj.ConstructionSections.Count > BinaryResources.GetInt(1) AndAlso
+                   TunnelData.TunnelSection.ReturnBasedOnTag(Prj.ConstructionSections(BinaryResources.GetInt(1)).TUNNEL_SECTION_TAG,
+                                                             ProjectData.Stages2) IsNot Nothing Then
 
                 Dim PIPE As TunnelData.TunnelSection = TunnelData.TunnelSection.ReturnBasedOnTag(Prj.ConstructionSections(BinaryResources.GetInt(1)).TUNNEL_SECTION_TAG,
                                                                                                 ProjectData.Stages2)
