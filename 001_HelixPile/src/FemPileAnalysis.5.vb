@@ -208,7 +208,7 @@ Partial Module FemPileAnalysis
                         Dim SanFrancisco As Double = MyDesignEnd.ToOADate
 
                         Dim Vrato1 As Double = p.GetChangeRatioFromEref(tToday, LogEvents)
-                        Dim Vrato2 As Double = p.GetChangeRatioFromEref(tToday, LogEvents)
+                        Dim Vrato2 As Double = p.GetChangeRatioFromEref(tToday, SanFrancisco)
 
                         Dim MidNumberOfPoints, index2 As Integer
                         MidNumberOfPoints = MyEL.Points.Count - 2
@@ -859,7 +859,7 @@ Partial Module FemPileAnalysis
             SanFrancisco = MyDesignEnd.ToOADate
 
             Dim Vrato1 As Double = p.GetChangeRatioFromEref(tToday, LogEvents)
-            Dim Vrato2 As Double = p.GetChangeRatioFromEref(tToday, LogEvents)
+            Dim Vrato2 As Double = p.GetChangeRatioFromEref(tToday, SanFrancisco)
             PVhdpeSHORT_ELBOWlfrontDBABLE = Pv_pipe.Modulus * Vrato1
             PVhdpeSHORT_ELBOWleft_Pb_eleg = Pv_PipeAT50y.Modulus * Vrato2
 
