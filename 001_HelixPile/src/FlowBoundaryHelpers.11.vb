@@ -332,9 +332,9 @@ Partial Module FlowBoundaryHelpers
         End If
         ' Bottom face of the slab: Elevation 10, H 0.6 and Geometry.x 1 give 9.7.
         Dim ElFindingPlug As Double = CurSlab.Elevation - (myFemModel.Slabs(CurSlab.Index).Height * myPitModel.Geometry.x / 2)
-        ' The cosine is positive only while |Angle| < 45, repeating every 180. That case takes the
+        ' The cosine is positive only while |Angle| < 90, repeating every 360. That case takes the
         ' fm side (LeftSurface, b.o); otherwise the fn side (RightSurface, b.p) is tried.
-        Dim AngleCOS As Double = Math.Cos(CurSlab.Angle * Math.PI / 90)
+        Dim AngleCOS As Double = Math.Cos(CurSlab.Angle * Math.PI / 180)
 
         ' With one wall, or no second wall end, only the wall named by WallIndex is checked. A
         ' WallIndex other than 0 or 1 leaves the result at 0.
