@@ -119,17 +119,17 @@ Partial Module FlowBoundaryHelpers
         ' nodes are snapped.
         WallRows = Int((Boundry_max_Y - (Zwall_t - Wall_L)) / (Res_Ydiv + Res_DIV))
 
-        Dim Res2Ydiv_nbr As Int32 = Int(Zwall_t - Wall_L - Graph.Ymin) / (Res_Ydiv + DIV)
+        Dim Res2Ydiv_nbr As Int32 = Int((Zwall_t - Wall_L - Graph.Ymin) / (Res_Ydiv + DIV))
 
         Ydiv_Nbr = WallRows + BinaryResources.GetInt(0) + Res2Ydiv_nbr
 
 
         Try
-            ' If allocation fails, the error is shown and execution continues.
+            ' If allocation fails, the error is shown and then passed on to the caller.
             Grid = New FlowNode(Xdiv_Total, Ydiv_Nbr) {}
         Catch ex As Exception
             MsgBox(ex.ToString)
-
+            Throw
         End Try
 
         ReDim Preserve WaterRows(Xdiv_Total)
@@ -285,7 +285,7 @@ Partial Module FlowBoundaryHelpers
 
             'REMOVE REPEATED VALUES
             For In2 As Int32 = DLDL.Count - BinaryResources.GetInt(0) To BinaryResources.GetInt(0) Step -1
-                For In3 As Int32 = In2 - BinaryResources.GetInt(0) To BinaryResources.GetInt(0) Step -1
+                For In3 As Int32 = In2 - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
                     ' Levels equal after rounding are removed so the same level is not inserted
                     ' twice.
                     If Math.Round(DLDL(In2), BinaryResources.GetInt(2)) = Math.Round(DLDL(In3), BinaryResources.GetInt(2)) Then
@@ -374,6 +374,7 @@ Partial Module FlowBoundaryHelpers
                         Dim xy1234 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iP_zone, Grid(I2d, j2d).X, Grid(I2d, j2d).Y, Stage, Copy_CL, RetWall, Soils, SoilCodes, BinaryResources.GetInt(1) <> 0, Section, BinaryResources.GetInt(1) <> 0,
                                                                    BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Project.Slabs, Project, BinaryResources.GetDouble(8))
 
+                        Grid(I2d, j2d).SoilType = xy1234.SoilType
                         Grid(I2d, j2d).kx = xy1234.ShearStiffnessX
                         Grid(I2d, j2d).ky = xy1234.ShearStiffnessZ
                         Grid(I2d, j2d).Weight = xy1234.PoissonRatio
@@ -439,7 +440,7 @@ Partial Module FlowBoundaryHelpers
         Dim DL4 As Double
 
 
-        Dim WaterHead As Int32 = BinaryResources.GetInt(1)
+        Dim WaterHead As Double = BinaryResources.GetInt(1)
 
 
         For I2d = BinaryResources.GetInt(1) To Ydiv_Nbr_Mark
@@ -450,8 +451,8 @@ Partial Module FlowBoundaryHelpers
 
                 DL3 = Y_water(iP_zone, Stage.WaterData, Nodes(I2d, j2d).X, RetWall.X)
 
-                ' WaterHead is an Int32, so assigning the Double level rounds it to a whole
-                ' number. H therefore holds the rounded water level, not the snapped node Y.
+                ' WaterHead keeps the water level before it is capped. H therefore holds the
+                ' water level, not the snapped node Y.
                 WaterHead = DL3
                 ' The water level is capped at the ground surface, so a water table above ground
                 ' snaps to the surface instead.
