@@ -122,7 +122,7 @@ Partial Module FlowBoundaryHelpers
 
         'Calculate deft fo intermediate part of grid and generate nodal coordinate of this partition
         RigGW = CInt(Int((Y_FallBackPoint - (ActiveWallTop - Wall_LenghtActivePart)) / (deltaxInt + BinaryResources.GetDouble(9))))
-        NewExtNodes = CInt(Int(ActiveWallTop - Wall_LenghtActivePart - Fb.Ymin) / (deltaxInt + BinaryResources.GetDouble(9)))
+        NewExtNodes = CInt(Int((ActiveWallTop - Wall_LenghtActivePart - Fb.Ymin) / (deltaxInt + BinaryResources.GetDouble(9))))
         '
         NewExtNodes = RigGW + BinaryResources.GetInt(0) + NewExtNodes
         '
@@ -130,11 +130,11 @@ Partial Module FlowBoundaryHelpers
         '
         'Allocazione spazio per MyNode
         Try
-            ' A failed allocation only shows the exception text, and the method continues with the
-            ' array MyNode already held.
+            ' A failed allocation shows the exception text and is then passed on to the caller.
             MyNode = New FlowNode(top, NewExtNodes) {}
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Throw
         End Try
 
         ' Preserve keeps the existing entries, and the array grows to one entry per column.
@@ -204,6 +204,17 @@ Partial Module FlowBoundaryHelpers
 
         NewExtNodes = MyNode.GetUpperBound(BinaryResources.GetInt(0))
         top = MyNode.GetUpperBound(BinaryResources.GetInt(1))
+        ' Inserted columns can shift the wall column, so it is located on the face before the
+        ' rows are fitted.
+        monitor = RetWall.X + (RetWall.Top - MyNode(NewIntNodes, BinaryResources.GetInt(1)).Y) * theta
+        If Math.Round(MyNode(NewIntNodes, BinaryResources.GetInt(1)).X, BinaryResources.GetInt(2)) <> Math.Round(monitor, BinaryResources.GetInt(2)) Then
+            For i = BinaryResources.GetInt(1) To MyNode.GetUpperBound(BinaryResources.GetInt(1))
+                If Math.Round(MyNode(i, BinaryResources.GetInt(1)).X, BinaryResources.GetInt(2)) = Math.Round(monitor, BinaryResources.GetInt(2)) Then
+                    NewIntNodes = i
+                    Exit For
+                End If
+            Next i
+        End If
         For j = BinaryResources.GetInt(1) To top
             For i = BinaryResources.GetInt(1) To NewExtNodes - BinaryResources.GetInt(0)
                 ' Only columns at or outside X1 and X2 are fitted to the ground here, and only the
@@ -494,8 +505,8 @@ Partial Module FlowBoundaryHelpers
                     Next j
                     MyNode(BinaryResources.GetInt(1), jmax).IsBottom = BinaryResources.GetInt(0) <> 0
                     MyNode(BinaryResources.GetInt(1), jmax).IsTop = BinaryResources.GetInt(1) <> 0
-                    MyNode(BinaryResources.GetInt(1), jmax).Cohesion = pInf
-                    MyNode(BinaryResources.GetInt(1), jmax).H = pInf
+                    MyNode(BinaryResources.GetInt(1), jmax).Cohesion = pSup
+                    MyNode(BinaryResources.GetInt(1), jmax).H = pSup
                     Set_StandardGWTboundary(MyNode, BinaryResources.GetInt(1), jmax, BinaryResources.GetInt(16)) 'ExtLay
                 Else
                     For j = BinaryResources.GetInt(0) To jmax
@@ -627,8 +638,8 @@ Partial Module FlowBoundaryHelpers
                     Next j
                     MyNode(BinaryResources.GetInt(1), jmax).IsBottom = BinaryResources.GetInt(0) <> 0
                     MyNode(BinaryResources.GetInt(1), jmax).IsTop = BinaryResources.GetInt(1) <> 0
-                    MyNode(BinaryResources.GetInt(1), jmax).Cohesion = pInf
-                    MyNode(BinaryResources.GetInt(1), jmax).H = pInf
+                    MyNode(BinaryResources.GetInt(1), jmax).Cohesion = pSup
+                    MyNode(BinaryResources.GetInt(1), jmax).H = pSup
                     Set_StandardGWTboundary(MyNode, BinaryResources.GetInt(1), jmax, BinaryResources.GetInt(16)) 'ExtLay
                 Else
                     For j = BinaryResources.GetInt(0) To jmax
