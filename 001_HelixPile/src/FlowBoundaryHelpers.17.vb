@@ -100,10 +100,9 @@ Continue_Pipe:
             WallStressCalculator.Find_RT_Xlimits_AtEL(Defined_Geo, MC.PrimaryValue, X1, X2)
             For i = Math.Min(M, iRight.GetUpperBound(0)) To 1 Step -1
 
-                ' At this point j still holds the column from the previous row, or from the loop
-                ' above on the first pass, because it is only refreshed on the next line.
-                If Geometry(i - 1, j).X <= min_X Then Exit Sub
+                ' j is refreshed to this row's right-boundary column before the exit test.
                 j = iRight(i)
+                If Geometry(i - 1, j).X <= min_X Then Exit Sub
 
                 ' A node above PrimaryValue is pulled down to it and given head MC.Z.
                 If Geometry(i, j).Y > MC.PrimaryValue Then
@@ -338,8 +337,8 @@ Continue_Pipe:
 
 Fist_Pipe:
 
-        ' This runs only when wall points 0 and 3 share X and Y and lie right of RES.X.
-        If Defined_Geo.NodeX(0) = Defined_Geo.NodeX(3) And Defined_Geo.NodeY(3) = Defined_Geo.NodeY(0) And Defined_Geo.NodeX(3) > RES.X Then
+        ' This runs only when wall points 0 and 3 share Y, and point 3 lies right of point 0 and of RES.X.
+        If Defined_Geo.NodeX(0) < Defined_Geo.NodeX(3) And Defined_Geo.NodeY(3) = Defined_Geo.NodeY(0) And Defined_Geo.NodeX(3) > RES.X Then
             For i = 0 To M
                 For j = N To 1 Step -1
                     ' This targets a node just below NodeY(0) whose neighbour at j - 1 is above
@@ -388,9 +387,9 @@ Fist_Pipe:
         Dim X1, X2 As Double
         'CHECK IF CF TRANSITION TO THE RT WALL INTERSECTION
         Dim i, j As Integer
-        ' This runs only when wall points 0 and 3 coincide and the solver's x lies left of
-        ' NodeX(3).
-        If Defined_Geo.NodeX(0) = Defined_Geo.NodeX(3) And Defined_Geo.NodeY(3) = Defined_Geo.NodeY(0) Then
+        ' This runs only when wall points 0 and 3 share Y, point 3 lies right of point 0, and the
+        ' solver's x lies left of NodeX(3).
+        If Defined_Geo.NodeX(0) < Defined_Geo.NodeX(3) And Defined_Geo.NodeY(3) = Defined_Geo.NodeY(0) Then
             If RES.RES.x < Defined_Geo.NodeX(3) Then
 
                 For i = 0 To M
@@ -407,7 +406,7 @@ Fist_Pipe:
                                 Geometry(i, j).Edges(3) = j - 1
                             End If
                             Geometry(i, j).Cohesion = MC.Z
-                            Geometry(i, j).Azimuth = MC.Z
+                            Geometry(i, j).H = MC.Z
                         ElseIf Math.Round(Geometry(i, j).X, 15) = Math.Round(Defined_Geo.NodeX(3), 15) And Math.Round(Geometry(i, j).Y, 15) = Math.Round(Defined_Geo.NodeY(3), 15) Then
 
                             Geometry(i, j).IsBottom = True
