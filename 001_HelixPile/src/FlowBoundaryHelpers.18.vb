@@ -99,9 +99,7 @@ Partial Module FlowBoundaryHelpers
 
         EndNodeZ = Int((CriticalTopLevel - Y1) / (dZ + BinaryResources.GetDouble(9)))
 
-        ' Int truncates only the distance, not the quotient, and CInt then rounds the quotient to
-        ' the nearest whole number, with halves going to even.
-        NumberOfNodePointsIn_Z = CInt(Int(Y1 - GridLimits.Ymin) / (dZ + BinaryResources.GetDouble(9)))
+        NumberOfNodePointsIn_Z = CInt(Int((Y1 - GridLimits.Ymin) / (dZ + BinaryResources.GetDouble(9))))
 
         ' The total row bound is the upper part, plus the row at Y1, plus the lower part.
         NumberOfNodePointsIn_Z = EndNodeZ + 1 + NumberOfNodePointsIn_Z
@@ -114,6 +112,7 @@ Partial Module FlowBoundaryHelpers
             ReDim Node(NumberofEndNodesasX, NumberOfNodePointsIn_Z)
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Throw
         End Try
 
         ' ReDim Preserve keeps existing entries, so a column with no free-surface crossing keeps
