@@ -106,8 +106,8 @@ Partial Friend Module FlowBoundaryHelpers
 
     ''' <summary>
     ''' Returns the pore pressure at the picked point (xloc, yloc) for stage pn. Inside the mesh it
-    ''' interpolates node Cross values; above or below the mesh it uses a hydrostatic value. xloc is
-    ''' ByRef and is overwritten by Water_EL, so the caller sees the adjusted X.
+    ''' interpolates node Cross values; above or below the mesh it uses a hydrostatic value. The
+    ''' water level ZD is taken from Water_EL at xloc.
     ''' </summary>
     Public Function U_FlowNetXYZ_2WALLS(ByVal pn As Integer, ByRef Nodes(,) As FlowNode, ByRef NCL_D As AnalysisOptions, ByRef DeepPoint As FlowSettings, ByRef xloc As Double, ByRef yloc As Double, ByRef Test_Int As Integer, ByRef GN As ProjectInfoHelper.ProjectInfo2, ByRef Soils As SummaryTableBuilder.DesignSection) As Double
         '----------------------------------------------------------------------------------------------------------------------------------------------------------
@@ -133,7 +133,7 @@ Partial Friend Module FlowBoundaryHelpers
 
         '------------------------------------------------------------------------------------------------------------------------------------
 
-        xloc = Water_EL(pn, xloc, Soils, FoundIT, Soils.Walls(0).Stages(pn))
+        ZD = Water_EL(pn, xloc, Soils, FoundIT, Soils.Walls(0).Stages(pn))
 
         '*****************************************************************************************************************************************
 
@@ -202,7 +202,7 @@ Partial Friend Module FlowBoundaryHelpers
                         ' If either bounding node is inactive, the result falls through to the
                         ' default.
                         If Nodes(0, rr).IsActive And Nodes(0, rr + 1).IsActive Then
-                            U_FlowNetXYZ_2WALLS = GeometryHelpers.Find_VALinBetweenX(xloc, Nodes(0, rr).Y, Nodes(0, rr).Cross, Nodes(0, rr + 1).Y, Nodes(0, rr + 1).Cross)
+                            U_FlowNetXYZ_2WALLS = GeometryHelpers.Find_VALinBetweenX(yloc, Nodes(0, rr).Y, Nodes(0, rr).Cross, Nodes(0, rr + 1).Y, Nodes(0, rr + 1).Cross)
                             Exit For
                         End If
                         U_FlowNetXYZ_2WALLS = BinaryResources.GetDouble(8)
@@ -228,7 +228,7 @@ Partial Friend Module FlowBoundaryHelpers
                 For rr = 0 To CHA - 1
                     If yloc <= Nodes(CHI, rr).Y And yloc > Nodes(CHI, rr + 1).Y Then
                         If Nodes(CHI, rr).IsActive And Nodes(CHI, rr + 1).IsActive Then
-                            U_FlowNetXYZ_2WALLS = GeometryHelpers.Find_VALinBetweenX(xloc, Nodes(CHI, rr).Y, Nodes(CHI, rr).Cross, Nodes(CHI, rr + 1).Y, Nodes(CHI, rr + 1).Cross)
+                            U_FlowNetXYZ_2WALLS = GeometryHelpers.Find_VALinBetweenX(yloc, Nodes(CHI, rr).Y, Nodes(CHI, rr).Cross, Nodes(CHI, rr + 1).Y, Nodes(CHI, rr + 1).Cross)
                             Exit For
                         End If
                         U_FlowNetXYZ_2WALLS = BinaryResources.GetDouble(8)
