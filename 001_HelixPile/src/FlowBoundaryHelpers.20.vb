@@ -210,7 +210,7 @@ Partial Module FlowBoundaryHelpers
                         If nj.FoundationElements(i).IsActive(nc_) Then
                             If nj.FoundationElements(i).UseBaseSlab = True Then
                                 Try
-                                    Calc_SZ3D_DueToUniformAreaSurcharge(nw, nc, na.ReferenceFactors, nj.FoundationElements(i).BaseArea, na, og, nsw, nj)
+                                    Calc_SZ3D_DueToUniformAreaSurcharge(nw, nc, nn, nj.FoundationElements(i).BaseArea, na, og, nsw, nj)
                                 Catch ex As Exception
                                 End Try
                             End If
@@ -292,7 +292,8 @@ Partial Module FlowBoundaryHelpers
                 ' side of the wall. Both must be at or left of the wall's X, or both at or beyond
                 ' X + WallWidth + pile offset. For example, with X 10, width 0.6 and offset 0.2,
                 ' the right side starts at 10.8.
-                If (((ns.X(0) <= nx.X) = True) And ((nn(0, Y_y).X <= nx.X) = True)) OrElse (((ns.X(0) >= (nx.X + (nx.WallWidth() + ofs))) = True) And ((nn(0, Y_y).X >= (nx.X + (nx.WallWidth() + ofs))) = True)) Then
+                Y_wb = -1
+                If Y_y <= nz AndAlso ((((ns.X(0) <= nx.X) = True) And ((nn(Y_z, Y_y).X <= nx.X) = True)) OrElse (((ns.X(0) >= (nx.X + (nx.WallWidth() + ofs))) = True) And ((nn(Y_z, Y_y).X >= (nx.X + (nx.WallWidth() + ofs))) = True))) Then
                     ' Y_wb is the last index of the loaded columns. It is negative when no column
                     ' lies below the start level.
                     Y_wb = nz - Y_k(Y_z)
@@ -366,7 +367,8 @@ Partial Module FlowBoundaryHelpers
                 Next
                 ' As with area surcharges, the point load affects only nodes on its own side of
                 ' the wall, including the wall width and pile offset.
-                If ((((ns.XCoord <= nx.X)) = True) And (((nn(0, Y_y).X <= nx.X)) = True)) OrElse ((((ns.XCoord >= (nx.X + (nx.WallWidth() + ofs)))) = True) And (((nn(0, Y_y).X >= (nx.X + (nx.WallWidth() + ofs)))) = True)) Then
+                Y_wb = -1
+                If Y_y <= nz AndAlso (((((ns.XCoord <= nx.X)) = True) And (((nn(Y_z, Y_y).X <= nx.X)) = True)) OrElse ((((ns.XCoord >= (nx.X + (nx.WallWidth() + ofs)))) = True) And (((nn(Y_z, Y_y).X >= (nx.X + (nx.WallWidth() + ofs)))) = True))) Then
                     Y_wb = nz - Y_k(Y_z)
                     If Y_wb >= 0 Then
                         ReDim Y_u(Y_wb)
