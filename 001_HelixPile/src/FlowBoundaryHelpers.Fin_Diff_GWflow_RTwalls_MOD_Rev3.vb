@@ -37,6 +37,7 @@ Partial Module FlowBoundaryHelpers
         Catch ex As Exception
             MsgBox(ex.ToString)
             Stage1.ck = False
+            Return
         End Try
         Stage1.ck = True
     End Sub
@@ -76,12 +77,13 @@ Partial Module FlowBoundaryHelpers
         ' Row ExcRows lies exactly at the wall toe (RES.Top - RES.L). For example, Top = 10 and L
         ' = 6 put rows 0..ExcRows between y = 10 and y = 4.
         ExcRows = CInt(Int((Top - (St.RES.Top - St.RES.L)) / (CSLx + BinaryResources.GetDouble(9))))
-        NoRows = CInt(Int(St.RES.Top - St.RES.L - CalcSect.Ymin) / (CSLx + BinaryResources.GetDouble(9)))
+        NoRows = CInt(Int((St.RES.Top - St.RES.L - CalcSect.Ymin) / (CSLx + BinaryResources.GetDouble(9))))
         NoRows = ExcRows + 1 + NoRows
         Try
             ReDim FDM(NoCols, NoRows)
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Throw
         End Try
         ReDim Preserve FlowRowNoPOS(NoCols)
         FDM(0, 0).X = CalcSect.Xmin
