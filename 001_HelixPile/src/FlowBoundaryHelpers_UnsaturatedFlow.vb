@@ -32,8 +32,8 @@ Partial Module FlowBoundaryHelpers
             End If
         Next
         ' This must run before the copy below, so that gaps filled by interpolation reach
-        ' WaterPressureO and WaterPressureP. It is given solver.RES.x, not the adjusted wallX.
-        Refine_RT_U_wall(stageIndex, wall, options, solver.RES.x)
+        ' WaterPressureO and WaterPressureP. It is given the adjusted wallX.
+        Refine_RT_U_wall(stageIndex, wall, options, wallX)
         Dim iyp As Integer
         For seg = 0 To segCount
             If Not wall.LineSegments(seg).yp Is Nothing Then
@@ -138,7 +138,7 @@ Partial Module FlowBoundaryHelpers
                         End If
                     Next
                 Next
-                For m2 = 1 To nn
+                For m2 = 0 To nn
                     ' An exact coordinate match returns that node's value directly.
                     If x2(m2) = pointX And y2(m2) = pointY Then
                         tempdouble = v2(m2)
@@ -146,41 +146,41 @@ Partial Module FlowBoundaryHelpers
                     End If
                 Next
                 ' Slot 1 holds the closest active node, then slot 0, slot 3 and slot 2 hold the
-                ' next three. Slots 4 to 14 stay 0, so the pair loops below also test collected
-                ' node 0 against each chosen node.
+                ' next three. Slots 4 to 14 stay 0, and the pair loops below only use slots 0
+                ' to 3.
                 Dim finalnodes(14) As Integer, nodedist(14) As Double
                 ' Each search starts from a stored large distance. If no node beats it, the slot
                 ' stays 0.
                 nodedist(1) = BinaryResources.GetDouble(320)
-                For m2 = 1 To nn 'find closest node
+                For m2 = 0 To nn 'find closest node
                     If d2(m2) < nodedist(1) Then
                         finalnodes(1) = m2
                         nodedist(1) = d2(m2)
                     End If
                 Next
                 nodedist(0) = BinaryResources.GetDouble(320)
-                For m2 = 1 To nn 'find second closest node
+                For m2 = 0 To nn 'find second closest node
                     If d2(m2) < nodedist(0) And (m2 <> finalnodes(1)) Then
                         finalnodes(0) = m2
                         nodedist(0) = d2(m2)
                     End If
                 Next
                 nodedist(3) = BinaryResources.GetDouble(320)
-                For m2 = 1 To nn 'find third closest node
+                For m2 = 0 To nn 'find third closest node
                     If d2(m2) < nodedist(3) And (m2 <> finalnodes(1)) And (m2 <> finalnodes(0)) Then
                         finalnodes(3) = m2
                         nodedist(3) = d2(m2)
                     End If
                 Next
                 nodedist(2) = BinaryResources.GetDouble(320)
-                For m2 = 1 To nn 'find fourth closest node
+                For m2 = 0 To nn 'find fourth closest node
                     If d2(m2) < nodedist(2) And (m2 <> finalnodes(1)) And (m2 <> finalnodes(0)) And (m2 <> finalnodes(3)) Then
                         finalnodes(2) = m2
                         nodedist(2) = d2(m2)
                     End If
                 Next
-                For m2 = 1 To 3  'try to surround node with nodes
-                    For n = m2 + 1 To (finalnodes.GetUpperBound(0))
+                For m2 = 0 To 3  'try to surround node with nodes
+                    For n = m2 + 1 To 3
                         If x2(finalnodes(m2)) <> x2(finalnodes(n)) Then
                             ' Both slopes are rounded to whole numbers before comparing, so the
                             ' point counts as on the line through the pair when its slope to node
@@ -210,8 +210,8 @@ Partial Module FlowBoundaryHelpers
                 Next
                 ' Second pass: any pair whose bounding box holds the point is used. It
                 ' interpolates by y, or by x if the pair is level.
-                For m2 = 1 To 3  'try to surround node with nodes
-                    For n = m2 + 1 To (finalnodes.GetUpperBound(0))
+                For m2 = 0 To 3  'try to surround node with nodes
+                    For n = m2 + 1 To 3
                         If pointX <= Math.Max(x2(finalnodes(m2)), x2(finalnodes(n))) And pointX >= Math.Min(x2(finalnodes(m2)), x2(finalnodes(n))) Then
                             If pointY <= Math.Max(y2(finalnodes(m2)), y2(finalnodes(n))) And pointY >= Math.Min(y2(finalnodes(m2)), y2(finalnodes(n))) Then
                                 If y2(finalnodes(m2)) <> y2(finalnodes(n)) Then
@@ -268,6 +268,8 @@ Partial Module FlowBoundaryHelpers
                     ' The fill uses the nearest point with a value on each side that is at or
                     ' below zwT, found by searching from j outward.
                     If wall.LineSegments(i).yp(j) < zwT And wall.LineSegments(i).up(j, stageIndex) = BinaryResources.GetDouble(8) Then
+                        v1 = BinaryResources.GetDouble(8)
+                        v2 = BinaryResources.GetDouble(8)
                         For n = j To 0 Step -1
                             If wall.LineSegments(i).up(n, stageIndex) > BinaryResources.GetDouble(8) And wall.LineSegments(i).yp(n) <= zwT Then
                                 y1 = wall.LineSegments(i).yp(n)
@@ -286,7 +288,9 @@ Partial Module FlowBoundaryHelpers
                         Next
                         ' Interpolate by elevation unless both neighbours are at the same level,
                         ' then interpolate by x.
-                        If y1 <> y2 Then
+                        If v1 = BinaryResources.GetDouble(8) Or v2 = BinaryResources.GetDouble(8) Then
+                            ' No valued neighbour on one side, so the sentinel stays.
+                        ElseIf y1 <> y2 Then
                             wall.LineSegments(i).up(j, stageIndex) = GeometryHelpers.Find_VALinBetweenX(wall.LineSegments(i).yp(j), y1, v1, y2, v2)
                         Else
                             wall.LineSegments(i).up(j, stageIndex) = GeometryHelpers.Find_VALinBetweenX(wall.LineSegments(i).xp(j), x1, v1, x2, v2)
@@ -313,7 +317,7 @@ Partial Module FlowBoundaryHelpers
             leftStage.ReferenceFactors(iupst2, a2(iupst2)).IsTop = True
             leftStage.ReferenceFactors(io3, a2(io3)).IsTop = True
             leftStage.ReferenceFactors(im2, a2(im2)).IsTop = True
-            For m2 = 1 To leftStage.ReferenceFactors.GetUpperBound(1)
+            For m2 = 1 To leftStage.ReferenceFactors.GetUpperBound(0)
                 leftStage.ReferenceFactors(m2, a2(m2)).IsTop = True
             Next
             ' This mode selects the FEM routine. Otherwise the fixed iteration count drives the
