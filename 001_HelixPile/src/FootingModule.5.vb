@@ -144,6 +144,8 @@ Partial Module FootingModule
                     Next
                 End If
             End If
+            Apen.Dispose()
+            myBrush.Dispose()
         End Sub
 
         Public Sub DrawAllPlanReactions(ByRef g As Graphics, ByVal iC As Integer, ByRef GS As GraphDrawing2.GraphSettings, ByVal originsLeft As Double, ByVal originsTop As Double, ByRef formX As Integer, ByRef Apen As Pen, ByRef scaleUsual As Double, ByRef UnitSystem_Pascals As ProjectInfoHelper.ProjectInfo2, ByVal IsPost As Boolean)
@@ -233,6 +235,8 @@ Partial Module FootingModule
                 Dim p As New Pen(ApenUSL.Color, 2)
                 p.DashStyle = Drawing2D.DashStyle.Dash
                 g.DrawLine(p, CInt(x1), CInt(y1), CInt(x2), CInt(y2))
+                p.Dispose()
+                mybrush.Dispose()
             End If
         End Sub
         Public Sub GenerateSlabStripGlobalCoordinates()
@@ -320,10 +324,12 @@ Partial Module FootingModule
                 Dim myPath As New Drawing2D.GraphicsPath()
                 myPath.AddLines(ptf)
                 g.DrawPath(apen, myPath)
+                myPath.Dispose()
+                apen.Dispose()
             End If
         End Sub
         Public Sub DrawRebar3Dname(ByRef op As StripModel.PlacedRebar, ByRef g As Graphics, ByRef GS As GraphDrawing2.GraphSettings, ByRef FirstXpt As Integer, ByRef FirstYpt As Integer, ByRef col As Brush, ByVal nFontSize As Integer)
-            If op.Points.Count >= 1 Then
+            If op.Points.Count >= 2 Then
                 Dim i As Integer
                 Dim ptf(op.Points.Count - 1) As PointF
                 For i = 0 To op.Points.Count - 1
@@ -391,6 +397,7 @@ Partial Module FootingModule
                 Catch ex As Exception
 
                 End Try
+                pnt.Dispose()
 
             Else
                 Dim pnt As New Pen(Color.OrangeRed)
@@ -410,6 +417,7 @@ Partial Module FootingModule
                 Catch ex As Exception
 
                 End Try
+                pnt.Dispose()
             End If
 
         End Sub
@@ -423,6 +431,7 @@ Partial Module FootingModule
                 Dim myPath As New Drawing2D.GraphicsPath()
                 myPath.AddLines(ptf)
                 g.DrawPath(apen, myPath)
+                myPath.Dispose()
             End If
         End Sub
 
