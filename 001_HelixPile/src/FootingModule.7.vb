@@ -271,7 +271,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(C_L2 - y)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x > EL2) And (x < EL1) And (y < L4) Then
+            ElseIf (x >= EL2) And (x < EL1) And (y < L4) Then
                 L(0) = Math.Abs(x - C_EL1)
                 C(0) = Math.Abs(C_L2 - y)
                 zV(0) = Me.BaseElevation - z
@@ -291,7 +291,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(C_L1 - y)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x > EL2) And (x < EL1) And (y > L1) Then
+            ElseIf (x >= EL2) And (x < EL1) And (y > L1) Then
 
                 L(0) = Math.Abs(x - EL1)
                 C(0) = Math.Abs(L4 - y)
@@ -312,7 +312,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(L1 - y)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x < EL2) And (y < L4) Then
+            ElseIf (x < EL2) And (y <= L4) Then
 
                 L(0) = Math.Abs(x - C_EL1)
                 C(0) = Math.Abs(C_L2 - y)
@@ -354,7 +354,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(L1 - y)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x < EL2) And (y > L1) Then
+            ElseIf (x < EL2) And (y >= L1) Then
 
                 L(0) = Math.Abs(x - EL1)
                 C(0) = Math.Abs(L4 - y)
@@ -488,7 +488,7 @@ Partial Module FootingModule
             ElseIf (x >= x_Max) And (y_Ref >= y_Max) Then
 
                 L(0) = Math.Abs(x - x_Min)
-                C(0) = Math.Abs(y_Min - y)
+                C(0) = Math.Abs(y_Min - y_Ref)
                 zV(0) = Me.BaseElevation - z
                 r(0) = 1
                 '
@@ -526,7 +526,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(y_Max - y_Ref)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x > x_Min) And (x < x_Max) And (y_Ref < y_Min) Then
+            ElseIf (x >= x_Min) And (x < x_Max) And (y_Ref < y_Min) Then
                 L(0) = Math.Abs(x - x_Max)
                 C(0) = Math.Abs(y_Max - y_Ref)
                 zV(0) = Me.BaseElevation - z
@@ -547,7 +547,7 @@ Partial Module FootingModule
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
 
-            ElseIf (x > x_Min) And (x < x_Max) And (y_Ref > y_Max) Then
+            ElseIf (x >= x_Min) And (x < x_Max) And (y_Ref > y_Max) Then
 
                 L(0) = Math.Abs(x - x_Max)
                 C(0) = Math.Abs(y_Min - y_Ref)
@@ -568,7 +568,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(y_Max - y_Ref)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x < x_Min) And (y_Ref < y_Min) Then
+            ElseIf (x < x_Min) And (y_Ref <= y_Min) Then
 
                 L(0) = Math.Abs(x - x_Max)
                 C(0) = Math.Abs(y_Max - y_Ref)
@@ -589,7 +589,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(y_Min - y_Ref)
                 zV(3) = Me.BaseElevation - z
                 r(3) = 1
-            ElseIf (x < x_Min) And (y > y_Min) And (y_Ref < y_Max) Then
+            ElseIf (x < x_Min) And (y_Ref > y_Min) And (y_Ref < y_Max) Then
 
                 L(0) = Math.Abs(x - x_Max)
                 C(0) = Math.Abs(y_Min - y_Ref)
@@ -610,7 +610,7 @@ Partial Module FootingModule
                 C(3) = Math.Abs(y_Max - y_Ref)
                 zV(3) = Me.BaseElevation - z
                 r(3) = -1
-            ElseIf (x < x_Min) And (y_Ref > y_Max) Then
+            ElseIf (x < x_Min) And (y_Ref >= y_Max) Then
 
                 L(0) = Math.Abs(x - x_Max)
                 C(0) = Math.Abs(y_Min - y_Ref)
@@ -679,6 +679,8 @@ Partial Module FootingModule
             a = Math.Sqrt(Math.Pow(y, 2) + Math.Pow(z, 2))
             r = Math.Sqrt(Math.Pow(x, 2) + Math.Pow(z, 2))
             s = Math.Sqrt(Math.Pow(y, 2) + Math.Pow(x, 2) + Math.Pow(z, 2))
+            ' A rectangle with a zero side has no area and adds nothing.
+            If x = 0 OrElse y = 0 Then Return 0
             Try
                 ' Example: x = y = z = 1 and q = 100 give s = √3 and a² = 2. Then atan(1/√3) =
                 ' 0.5236, minus 1/(2√3) = 0.2887, leaves 0.2349, and × 100 / 4π this is about
