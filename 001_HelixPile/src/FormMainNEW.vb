@@ -24,6 +24,7 @@ Partial Public Class FormMainNew
     Dim DetectionOffsetY As Double
     Dim FrameBuffer As BufferedGraphics
     Dim SelectedStageIndex As Integer
+    Dim DetectionErrorShown As Boolean
 #End Region
 
 #Region "XYZ Menu"
@@ -59,7 +60,8 @@ Partial Public Class FormMainNew
     Private Sub DrawRoutines123()
 
         GraphicsContext = BufferedGraphicsManager.Current
-        FrameBuffer = GraphicsContext.Allocate(Me.CreateGraphics(),
+        Dim formGraphics As Graphics = Me.CreateGraphics()
+        FrameBuffer = GraphicsContext.Allocate(formGraphics,
                                Me.DisplayRectangle)
 
         Dim g As Graphics = FrameBuffer.Graphics
@@ -92,12 +94,15 @@ Partial Public Class FormMainNew
                     Me.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Name
                 End If
 
-                ' A detection-path error is shown in a message box but does not stop the track
+                ' The first detection-path error is shown in a message box but does not stop the track
                 ' drawing or the Render.
                 Try
                     UpdateMyDetectionPaths(HitIndex, HitColumn, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, UnitConversions.LabelFont, AppState.CommonFont, DetectionScale)
                 Catch ex As Exception
-                    MsgBox(ex.ToString(), CType(NumericConstants.GetInt2(1), MsgBoxStyle))
+                    If Not DetectionErrorShown Then
+                        DetectionErrorShown = True
+                        MsgBox(ex.ToString(), CType(NumericConstants.GetInt2(1), MsgBoxStyle))
+                    End If
                 End Try
 
                 ' Track errors are dropped so the rest of the frame still renders.
@@ -118,6 +123,8 @@ Partial Public Class FormMainNew
             CommandInput.Top = StatusBar.Top + NumericConstants.GetInt2(2)
         End If
         FrameBuffer.Render()
+        FrameBuffer.Dispose()
+        formGraphics.Dispose()
     End Sub
 
 End Class
