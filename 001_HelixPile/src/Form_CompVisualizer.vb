@@ -33,8 +33,8 @@ Friend Class Form_CompVisualizer
 
     Private Sub location_SelectedIndexChanged(sender As Object, e As EventArgs) Handles location.SelectedIndexChanged
         Dim Mlocation = GetMonitoredLocation() 'this is an object containing two properties component name and location
-        ' Runs when either combo box has a selection, not only when both do.
-        If Mlocation(0) <> "" Or Mlocation(1) <> "" Then
+        ' Runs only when both combo boxes have a selection.
+        If Mlocation(0) <> "" And Mlocation(1) <> "" Then
             ' With no positive time step the chart is left as is, but the component drawing and
             ' limit state still update.
             If Me.dt > 0 Then
@@ -42,8 +42,10 @@ Friend Class Form_CompVisualizer
 
             End If
             ChartHelpers.NewPointChart(Chart2) 'change the point based on the mouse
-            Dim propertiesObj = bridgeModelRef.drawPerformanceComponent(PictureBox1, PictureBox1.CreateGraphics, Mlocation(0), Mlocation(1)) ' draw component based on location info 
-            DamageText.Text = propertiesObj.maintext
+            Using g As System.Drawing.Graphics = PictureBox1.CreateGraphics
+                Dim propertiesObj = bridgeModelRef.drawPerformanceComponent(PictureBox1, g, Mlocation(0), Mlocation(1)) ' draw component based on location info 
+                DamageText.Text = propertiesObj.maintext
+            End Using
         End If
 
     End Sub
@@ -58,7 +60,7 @@ Friend Class Form_CompVisualizer
     ''' </summary>
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox1.Paint
         Dim Mlocation = GetMonitoredLocation() 'this is an object containing two properties component name and location
-        If Mlocation(0) <> "" Or Mlocation(1) <> "" Then
+        If Mlocation(0) <> "" And Mlocation(1) <> "" Then
             Dim propertiesObj = bridgeModelRef.drawPerformanceComponent(PictureBox1, e.Graphics, Mlocation(0), Mlocation(1)) ' draw component based on location info 
             DamageText.Text = propertiesObj.maintext
         End If
