@@ -25,7 +25,7 @@ Friend Class Form_Span
     End Sub
 
     Private Sub DataGridView2_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView2.CellContentClick
-        If TypeOf CType(sender, DataGridView).Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
+        If e.RowIndex >= 0 AndAlso TypeOf CType(sender, DataGridView).Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
             ' Row index doubles as span index; this holds because rows are added in span order and
             ' users cannot add or delete rows.
             Dim editForm = New Form_spanEdit(mainModelRef.Deck.spans(e.RowIndex))
