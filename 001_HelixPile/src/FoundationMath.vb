@@ -175,11 +175,11 @@ Module FoundationMath
         Public Shared Function Hansen_Ng(ByRef phi As Double) As Double
             ' Nq is recomputed here from phi, unlike Meyerhoff_Ng, which takes it as an argument.
             Dim nq As Double = Hansen_Nq(phi)
-            Hansen_Ng = BinaryResources.GetDouble(239) * (nq + BinaryResources.GetDouble(9)) * Math.Tan(phi)
+            Hansen_Ng = BinaryResources.GetDouble(239) * (nq - BinaryResources.GetDouble(9)) * Math.Tan(phi)
         End Function
 
         Public Shared Function Vesic_Nq(ByRef phi As Double) As Double
-            Vesic_Nq = (BinaryResources.GetDouble(193) ^ (BinaryResources.GetDouble(10) * Math.Tan(phi))) * Math.Tan(BinaryResources.GetDouble(231) + phi / BinaryResources.GetDouble(11))
+            Vesic_Nq = (BinaryResources.GetDouble(193) ^ (BinaryResources.GetDouble(10) * Math.Tan(phi))) * (Math.Tan(BinaryResources.GetDouble(231) + phi / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11))
         End Function
         Public Shared Function Vesic_Nc(ByRef phi As Double) As Double
             ' At the guard value, Nc is the constant also used as the Skempton cap, and
