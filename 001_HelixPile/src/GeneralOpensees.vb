@@ -12,6 +12,7 @@ Module GeneralOpensees
                                                               .WorkingDirectory = url, .WindowStyle = ProcessWindowStyle.Hidden})
         Process.WaitForExit()
         Dim returnValue As Integer = Process.ExitCode
+        Process.Dispose()
 
         If returnValue <> 0 Then
             MsgBox("Analysis - error code: " + returnValue.ToString)
