@@ -179,9 +179,9 @@ over:
         X0 = Path(0).X
         Y0 = Path(0).Y
 
-        ' Only points 0 to Count - 2 enter the sum, and the last point is never read. With exactly
-        ' two points no segment is summed, W stays 0 and the result is True.
-        For cnt = 1 To Num - 1
+        ' Every point enters the sum, and the closing segment from the last point back to the
+        ' first is added after the loop.
+        For cnt = 1 To Num
 
             X1 = Path(cnt).X
             Y1 = Path(cnt).Y
@@ -191,6 +191,7 @@ over:
             X0 = X1
             Y0 = Y1
         Next
+        W = W + AreaUnderLineSegment(X0, Y0, Path(0).X, Path(0).Y)
 
         ' A zero total counts as clockwise. The meaning of the sign comes from
         ' AreaUnderLineSegment.
@@ -211,7 +212,7 @@ over:
         X0 = X(0)
         Y0 = Y(0)
 
-        For cnt = 1 To Num - 1
+        For cnt = 1 To Num
 
             X1 = X(cnt)
             Y1 = Y(cnt)
@@ -221,6 +222,7 @@ over:
             X0 = X1
             Y0 = Y1
         Next
+        W = W + AreaUnderLineSegment(X0, Y0, X(0), Y(0))
 
         If W >= 0 Then Path_IsClockWise = True
 
@@ -238,7 +240,7 @@ over:
         X0 = NODES(0).x
         Y0 = NODES(0).y
 
-        For cnt = 1 To Num - 1
+        For cnt = 1 To Num
 
             X1 = NODES(cnt).x
             Y1 = NODES(cnt).y
@@ -248,6 +250,7 @@ over:
             X0 = X1
             Y0 = Y1
         Next
+        W = W + AreaUnderLineSegment(X0, Y0, NODES(0).x, NODES(0).y)
 
         If W >= 0 Then Path_IsClockWise = True
 
@@ -1005,15 +1008,19 @@ over:
 
         ElseIf Math.Round(this_cos, 15) = -1 Then
 
-            iX1 = p0_x
-            iY1 = p4_y
-            bIntersect1 = 3
-            iX2 = p0_x
-            iY2 = p3_y
-            bIntersect2 = 0
+            If p0_x >= p1_x And p0_x <= p2_X Then
 
-            ArrowBoxIntersect = True
-            Exit Function
+                iX1 = p0_x
+                iY1 = p4_y
+                bIntersect1 = 3
+                iX2 = p0_x
+                iY2 = p3_y
+                bIntersect2 = 0
+
+                ArrowBoxIntersect = True
+                Exit Function
+
+            End If
 
         End If
 
@@ -1032,14 +1039,14 @@ over:
 
             ArrowBoxIntersect = True
 
-        ElseIf y < p4_y Then
+        ElseIf y < p4_y And Y2 >= p4_y Then
 
             iX1 = p0_x + ((p4_y - p0_y) / TempTan)
             iY1 = p4_y
             bIntersect1 = 3
             ArrowBoxIntersect = True
 
-        ElseIf y > p3_y Then
+        ElseIf y > p3_y And Y2 <= p3_y Then
 
             iX1 = p0_x + ((p3_y - p0_y) / TempTan)
             iY1 = p3_y
@@ -1057,7 +1064,7 @@ over:
 
             ArrowBoxIntersect = True
 
-        ElseIf Y2 < p4_y Then
+        ElseIf Y2 < p4_y And y >= p4_y Then
 
             iX2 = p0_x + ((p4_y - p0_y) / TempTan)
             iY2 = p4_y
@@ -1065,7 +1072,7 @@ over:
 
             ArrowBoxIntersect = True
 
-        ElseIf Y2 > p3_y Then
+        ElseIf Y2 > p3_y And y <= p3_y Then
 
             iX2 = p0_x + ((p3_y - p0_y) / TempTan)
             iY2 = p3_y
