@@ -370,7 +370,7 @@ Partial Module GeometryHelpers
             If slope = BinaryResources.GetDouble(8) AndAlso (If(Not (y1 <= centerY + radius), 1, 0) = BinaryResources.GetInt(1) And If(Not (y1 >= centerY - radius), 1, 0) = BinaryResources.GetInt(1)) Then
                 ' For a half circle, a level segment above the center cannot be kept, so the
                 ' function returns before touching any output.
-                If fullCircle AndAlso y1 > centerY Then
+                If Not fullCircle AndAlso y1 > centerY Then
                     Return found
                 End If
                 leftX = centerX - Math.Sqrt(Math.Pow(radius, BinaryResources.GetDouble(11)) - Math.Pow(y1 - centerY, BinaryResources.GetDouble(11)))
