@@ -75,8 +75,8 @@ Partial Module GeometryHelpers
 
         Next
 
-        ' False needs both bounds to end equal to CurVal, the starting value of Right.
-        If InterVal_Left = InterVal_Right And InterVal_Right = CurVal Then
+        ' False when the bounds are still inverted, so no edge met the level.
+        If InterVal_Left > InterVal_Right Then
             Inter_ClosedPath_Y = False
         End If
 
@@ -136,7 +136,7 @@ Partial Module GeometryHelpers
 
         Next
 
-        If InterVal_Left = InterVal_Right And CurVal = InterVal_Right Then
+        If InterVal_Left > InterVal_Right Then
             Inter_ClosedPath_X = False
         End If
 
@@ -214,7 +214,7 @@ Partial Module GeometryHelpers
             End If
         End If
 
-        If InterVal_Left = InterVal_Right And CurVal = InterVal_Right Then
+        If InterVal_Left > InterVal_Right Then
             Inter_ClosedPath_X = False
         End If
 
@@ -361,10 +361,9 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        ' The first two crossings are always stored. After that, a value is
-                        ' dropped only when it exactly equals yarray_(PtCounter - 1), the entry
-                        ' before the most recent one.
-                        If PtCounter <= 0 Then
+                        ' The first crossing is always stored. After that, a value is dropped
+                        ' only when it exactly equals yarray_(PtCounter), the most recent entry.
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -377,7 +376,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray_(PtCounter - 1) Then
+                            If pts_x <> yarray_(PtCounter) Then
 
                                 PtCounter += 1
 
@@ -469,7 +468,7 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        If PtCounter <= 0 Then
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -478,7 +477,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray_(PtCounter - 1) Then
+                            If pts_x <> yarray_(PtCounter) Then
 
                                 PtCounter += 1
 
@@ -605,7 +604,7 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        If PtCounter <= 0 Then
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -614,7 +613,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray_(PtCounter - 1) Then
+                            If pts_x <> yarray_(PtCounter) Then
 
                                 PtCounter += 1
 
@@ -736,7 +735,7 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        If PtCounter <= 0 Then
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -746,7 +745,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray(PtCounter - 1) Then
+                            If pts_x <> yarray(PtCounter) Then
                                 PtCounter += 1
 
                                 ReDim Preserve yarray(PtCounter)
@@ -802,7 +801,7 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        If PtCounter <= 0 Then
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -812,7 +811,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray(PtCounter - 1) Then
+                            If pts_x <> yarray(PtCounter) Then
 
                                 PtCounter += 1
 
@@ -907,7 +906,7 @@ Partial Module GeometryHelpers
                         pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                         pts_x = p1_y + (pts_y * (x - p1_x))
 
-                        If PtCounter <= 0 Then
+                        If PtCounter < 0 Then
 
                             PtCounter += 1
 
@@ -917,7 +916,7 @@ Partial Module GeometryHelpers
 
                         Else
 
-                            If pts_x <> yarray(PtCounter - 1) Then
+                            If pts_x <> yarray(PtCounter) Then
                                 PtCounter += 1
 
                                 ReDim Preserve yarray(PtCounter)
@@ -960,7 +959,7 @@ Partial Module GeometryHelpers
                             pts_y = (p2_y - p1_y) / (p2_x - p1_x)
                             pts_x = p1_y + (pts_y * (x - p1_x))
 
-                            If PtCounter <= 0 Then
+                            If PtCounter < 0 Then
 
                                 PtCounter += 1
 
@@ -970,7 +969,7 @@ Partial Module GeometryHelpers
 
                             Else
 
-                                If pts_x <> yarray(PtCounter - 1) Then
+                                If pts_x <> yarray(PtCounter) Then
 
                                     PtCounter += 1
 
