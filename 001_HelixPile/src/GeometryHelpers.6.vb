@@ -467,16 +467,18 @@ Partial Module GeometryHelpers
             Dim y_Latitude0 As Object = (Math.Sqrt(Math.Pow(DiameterMin, 2) - Math.Pow(x0 - x1, 2)) + y1)
             Dim y_Latitude1 As Object = (-Math.Sqrt(Math.Pow(DiameterMin, 2) - Math.Pow(x0 - x1, 2)) + y1)
             If (y0 = y_Latitude0) Then
-                a_angle = FindAnglefromX(x0, y0, x1, 0)
+                a_angle = FindAnglefromX(x0, y0, x1, y1)
                 a_angle = a_angle - Math.PI / 2
                 y_latitude = Math.Tan(a_angle)
                 TangentOfPointToCircle = True
+                Exit Function
             End If
             If (y0 = y_Latitude1) Then
-                a_angle = FindAnglefromX(x0, y0, x1, 0)
+                a_angle = FindAnglefromX(x0, y0, x1, y1)
                 a_angle = a_angle - Math.PI / 2
                 y_latitude = Math.Tan(a_angle)
                 TangentOfPointToCircle = True
+                Exit Function
             End If
             ' A point strictly between the two circle values lies inside the circle and has no
             ' tangent. The function returns False there and leaves y_latitude unchanged.
@@ -486,7 +488,7 @@ Partial Module GeometryHelpers
         End If
 
         Dim b_length As Double = x1 - x0 'tangent
-        Dim R_side As Double = Math.Sqrt(Math.Pow(b_length, 2) + Math.Pow(y0, 2)) 'hypothenuse
+        Dim R_side As Double = Math.Sqrt(Math.Pow(b_length, 2) + Math.Pow(y0 - y1, 2)) 'hypothenuse
         Dim beta As Double = Math.Asin(DiameterMin / R_side)
         Dim gamma As Double = Math.Asin(b_length / R_side)
         a_angle = beta + gamma - Math.PI / 2
@@ -512,7 +514,7 @@ Partial Module GeometryHelpers
 
         inputNode.X = SourceNode.X + R * Math.Cos(a)
         inputNode.Y = SourceNode.Y + R * Math.Sin(a)
-        inputNode.Z = SourceNode.Z + R * Math.Sin(b)
+        inputNode.Z = SourceNode.Z + R_Distance * Math.Sin(b)
 
         Return inputNode
 
