@@ -898,8 +898,8 @@ Partial Friend Module GeometryHelpers
             BooleanArrayReturnFirstTrue = -1
             Exit Function
         End If
-        ' A one-element array returns -1 without checking its flag.
-        If flags.GetUpperBound(0) = 0 Then
+        ' An empty array returns -1.
+        If flags.GetUpperBound(0) < 0 Then
             BooleanArrayReturnFirstTrue = -1
             Exit Function
         End If
