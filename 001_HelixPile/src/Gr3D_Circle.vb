@@ -64,7 +64,7 @@ Partial Public Class Gr3D_Circle
         ' The first section must not connect and the second must, because the side triangles index
         ' back one full section from the running vertexid.
         calcSection3D(graphics, x1, y1, z1, False, lcx, lcy, lcz, thetax, thetaz, thetay, wireoffset, color1, vertexid, indexid, wireindexid, New Single() {x1 - x2, y1 - y2, z1 - z2})
-        calcSection3D(graphics, x2, y2, z2, True, lcx, lcy, lcz, thetax, thetaz, thetay, wireoffset, color2, vertexid, indexid, wireindexid, New Single() {x1 - x2, y1 - y2, z1 - z2})
+        calcSection3D(graphics, x2, y2, z2, True, lcx, lcy, lcz, thetax, thetaz, thetay, wireoffset, color2, vertexid, indexid, wireindexid, New Single() {x2 - x1, y2 - y1, z2 - z1})
         Return graphics
     End Function
 
@@ -105,7 +105,7 @@ Partial Public Class Gr3D_Circle
         Call normalizeVector(nsec)
         Dim vertices() As Single = SectionVerticesCir(xc, yc, zc, lcx, lcy, lcz, thetax, thetay, thetaz)
         Dim colors() As Single = SectionColorsCir(color)
-        Dim normals() As Single = SectionNormalsCir(vertices, xc, yc, zc, lcx)
+        Dim normals() As Single = SectionNormalsCir(vertices, xc, yc, zc, nsec)
         For i As Integer = 0 To vertices.GetUpperBound(0)
             graphics.vertices(vertexid + i) = vertices(i)
             graphics.Wirevertices(vertexid + i) = vertices(i)
