@@ -83,9 +83,9 @@ Partial Public Class Gr3D_Ibeam
         ' are already stored.
         calcSection3D(graphics, x1, y1, z1, NumericConstants.GetInt(1), xlocal, ylocal, zlocal, thetax, thetaz, thetay, wireoffset, color1, vertexId, indexId, wireIndexId, nsecStart)
         Dim nsecEnd(NumericConstants.GetInt(2) - 1) As Single
-        nsecEnd(NumericConstants.GetInt(1)) = x1 - x2
-        nsecEnd(NumericConstants.GetInt(0)) = y1 - y2
-        nsecEnd(NumericConstants.GetInt(3)) = z1 - z2
+        nsecEnd(NumericConstants.GetInt(1)) = x2 - x1
+        nsecEnd(NumericConstants.GetInt(0)) = y2 - y1
+        nsecEnd(NumericConstants.GetInt(3)) = z2 - z1
         calcSection3D(graphics, x2, y2, z2, NumericConstants.GetInt(0), xlocal, ylocal, zlocal, thetax, thetaz, thetay, wireoffset, color2, vertexId, indexId, wireIndexId, nsecEnd)
         Return graphics
     End Function
