@@ -65,7 +65,7 @@ Partial Public Class Gr3D_rectangular
 
 
         calcSection3D(graphics, Bx, By, x2, y2, z2, 1, xlocal, ylocal, zlocal, thetax, thetay, thetaz, wireoffset, color2, vertexid, indexid, wireindexid,
-                      New Single() {CSng(x1 - x2), CSng(y1 - y2), CSng(z1 - z2)})
+                      New Single() {CSng(x2 - x1), CSng(y2 - y1), CSng(z2 - z1)})
 
         Return graphics
 
@@ -258,7 +258,7 @@ Partial Public Class Gr3D_rectangular
         normalizeVector(n2Neg)
 
         Dim normals(35) As Single
-        ' Both end faces get nsec, the unit direction from end 2 to end 1.
+        ' Each end face gets nsec, the unit direction pointing outward from that end.
         normals(0) = nsec(0)
         normals(1) = nsec(1)
         normals(2) = nsec(2)
