@@ -262,9 +262,9 @@ Partial Module GraphDrawing2
                 End If
 
                 If graph_par.AbsoluteLabels = True Then
-                    If R > graph_par.Xmin Then
+                    If R < graph_par.Xmax Then
                         'SMALL TICK for grid GR
-                        Dim LOG_VALUE_3 As Double = i - BinaryResources.GetDouble(9)
+                        Dim LOG_VALUE_3 As Double = i + BinaryResources.GetDouble(9)
                         Dim BASE_VALUE_2 As Double = BinaryResources.GetDouble(85) ^ LOG_VALUE_3
                         Dim CONST_VALUE As Double = R
                         Dim LOOP_LIMIT_2 As Double = BASE_VALUE_2 - CONST_VALUE
@@ -423,6 +423,7 @@ Partial Module GraphDrawing2
                 End If
             Next
         End If
+        tx_brush.Dispose()
     End Sub
 
     ''' <summary>
@@ -464,6 +465,7 @@ Partial Module GraphDrawing2
         format1.LineAlignment = CType(BinaryResources.GetInt(0), StringAlignment)
 
         g.DrawString(text, font, brush, layoutRectangle1, format1)
+        format1.Dispose()
 
         Dim Rect As Rectangle
         ' The box always extends to the right of x1's pixel. So x1 must be the left end on screen:
