@@ -199,6 +199,8 @@ Partial Friend Module GraphDrawing2
         pyo = H
         ps.Width = 2
         g.FillRectangle(ss2, pxo, pyo, xsiz, ysiz)
+        ss2.Dispose()
+        ps.Dispose()
 
 
         gxo = pxo + 16
@@ -227,6 +229,7 @@ Partial Friend Module GraphDrawing2
                 gyo = CInt(gyo + ss.Height + 2)
             End If
         Next
+        ss1.Dispose()
     End Sub
     Public Sub DrawDimension(ByRef g As Graphics, p1 As HelixPile.sNodeCl, p2 As HelixPile.sNodeCl, linelength As Integer, dimAddition As Integer, Title As String,
                     color As System.Drawing.Color, ByRef Font As Drawing.Font, ByRef xo As Integer, ByRef yo As Integer, ByRef Scale As Double, ByRef AssemblyRectangle As ProjectInfoHelper.ProjectInfo2)
@@ -366,7 +369,7 @@ Partial Friend Module GraphDrawing2
             lly = (Ly + R1y) / 2
             ' In the vertical case, the caption sits left of the tick when dimAddition is zero or
             ' positive and right of it otherwise, centred on the midpoint height.
-            If x1 = x2 And y1 <> 2 Then
+            If x1 = x2 And y1 <> y2 Then
                 stringwidth = g.MeasureString(Title, Font).Width
                 If dimAddition >= 0 Then
                     ulx = llx - stringwidth - linelength / 2
@@ -438,11 +441,13 @@ Partial Friend Module GraphDrawing2
             ' and end points only set the gradient direction.
             Dim linearGradientBrush As New LinearGradientBrush(startPoint, endPoint, color, color)
             g.DrawString(Title, Font, linearGradientBrush, New RectangleF(ulx, uly, lrx, lry))
+            linearGradientBrush.Dispose()
             linepen.Width = 0
             linepen.Color = Drawing.Color.Black
         Catch ex As Exception
 
         End Try
+        linepen.Dispose()
     End Sub
     Public Sub DrawLeader(ByRef g As Graphics, x1 As Double, y1 As Double, LeaderLenght As Double, angle As Double, linelength As Double, dimAddition As Double,
 Title As String, linepen As System.Drawing.Pen, ByRef Font As Drawing.Font)
@@ -587,6 +592,7 @@ Title As String, linepen As System.Drawing.Pen, ByRef Font As Drawing.Font)
             endPoint.Y = y3p
             Dim linearGradientBrush As New LinearGradientBrush(startPoint, endPoint, linepen.Color, linepen.Color)
             g.DrawString(Title, Font, linearGradientBrush, New RectangleF(x2p, y2p, x3p, y3p))
+            linearGradientBrush.Dispose()
         Catch ex As Exception
 
         End Try
@@ -633,7 +639,7 @@ Title As String, linepen As System.Drawing.Pen, ByRef Font As Drawing.Font)
         If isCurve Then
             If (LeaderLenght < 0) Then
                 LeaderLenght = Math.Abs(LeaderLenght)
-                angle = angle + 180
+                angle = angle + Math.PI
             End If
         End If
 
@@ -734,6 +740,7 @@ Title As String, linepen As System.Drawing.Pen, ByRef Font As Drawing.Font)
             endPoint.Y = y3p
             Dim linearGradientBrush As New LinearGradientBrush(startPoint, endPoint, linepen.Color, linepen.Color)
             g.DrawString(Title, Font, linearGradientBrush, New RectangleF(x2p, y2p, x3p, y3p))
+            linearGradientBrush.Dispose()
         Catch ex As Exception
 
         End Try
@@ -887,6 +894,7 @@ Title As String, linepen As System.Drawing.Pen, ByRef Font As Drawing.Font)
             endpoint.Y = lry
             Dim linearGradientBrush As New LinearGradientBrush(startpoint, endpoint, linepen.Color, linepen.Color)
             g.DrawString(Title, Font, linearGradientBrush, New RectangleF(ulx, uly, lrx, lry))
+            linearGradientBrush.Dispose()
         Catch ex As Exception
 
         End Try
