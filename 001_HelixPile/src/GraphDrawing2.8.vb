@@ -136,9 +136,10 @@ Partial Friend Module GraphDrawing2
             ' Both gradient colors are the pen color, so the text paints solid. If start and last
             ' coincide, the brush constructor throws and the empty Catch drops the label. That
             ' includes the case where no branch above set x5 to y7 and they are all still zero.
-            Dim linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
+            Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
 
             acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+            End Using
 
         Catch
         End Try
@@ -414,7 +415,7 @@ Partial Friend Module GraphDrawing2
             ' The same color at both ends gives solid text. If start and last coincide, the
             ' constructor throws, and the empty Catch then skips both the text and the pen reset
             ' below.
-            Dim linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, dimTextColor, dimTextColor)
+            Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, dimTextColor, dimTextColor)
 
 
 
@@ -436,6 +437,7 @@ Partial Friend Module GraphDrawing2
 
                 acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End If
+            End Using
             ' This is reached only if nothing above threw; after a failed draw the caller's pen
             ' keeps whatever width and color it had.
             blackPen.Width = BinaryResources.GetFloat(0)
@@ -599,7 +601,7 @@ Partial Friend Module GraphDrawing2
             start.Y = CSng(H)
             last.X = CSng(w1)
             last.Y = CSng(h1)
-            Dim linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, dimTextColor, dimTextColor)
+            Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, dimTextColor, dimTextColor)
 
 
             If Math.Round(Math.Sin(angle), BinaryResources.GetInt(3)) <> BinaryResources.GetDouble(8) Then
@@ -623,6 +625,7 @@ Partial Friend Module GraphDrawing2
 
                 acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End If
+            End Using
             ' As in the overload above, this reset changes the caller's pen and is skipped when
             ' anything earlier throws.
             blackPen.Width = BinaryResources.GetFloat(0)
@@ -737,7 +740,7 @@ Partial Friend Module GraphDrawing2
                         y7 = y9 + (Height * BinaryResources.GetDouble(11))
                     Else
                         x5 = x6 - (leaderlenght / BinaryResources.GetDouble(11))
-                        y5 = y6 - xtemp2 - (Height)
+                        y5 = y6 + xtemp2
                         x7 = x5 + leaderlenght
                         y7 = y9 + (Height * BinaryResources.GetDouble(11))
 
@@ -766,9 +769,10 @@ Partial Friend Module GraphDrawing2
             last.Y = CSng(y7)
             ' The solid brush needs start and last to differ; otherwise the constructor throws and
             ' the empty Catch drops the label, while the shaft and barb stay drawn.
-            Dim linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
+            Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
 
             acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+            End Using
 
         Catch
         End Try
