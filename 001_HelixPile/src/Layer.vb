@@ -137,14 +137,16 @@ Public Class Layer
         Dim fz As Double = Rult(zin, exf, D, BinaryResources.GetDouble(8), BinaryResources.GetFloat(16))
         Dim zik As Double = Rult(zin, exf, D, BinaryResources.GetDouble(8), BinaryResources.GetFloat(16)) - Ru
         Dim afz As Double
+        Dim i As Integer = BinaryResources.GetInt(1)
 
-        ' Only the tolerance ends this loop. There is no iteration limit.
-        While (Math.Abs(zik) > BinaryResources.GetDouble(240))
+        ' The tolerance or the iteration counter ends this loop.
+        While Math.Abs(zik) > BinaryResources.GetDouble(240) And i < BinaryResources.GetInt(45)
             afz = UltimateResistance(exf, D, BinaryResources.GetInt(1))
             ' The derivative of the integral with respect to its upper limit is the resistance at
             ' that depth, so that value is the Newton slope.
             exf -= (zik) / afz
             zik = Rult(zin, exf, D, BinaryResources.GetDouble(8), BinaryResources.GetFloat(16)) - Ru
+            i += BinaryResources.GetInt(0)
         End While
         Return exf
     End Function
