@@ -115,8 +115,8 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         End Function
 
         ''' <summary>
-        ''' Every caller shown passes PercFromLow already held to 10-90, so Curvalue runs from 0 to
-        ''' 80. 40 is the span each branch divides by.
+        ''' Every caller shown passes PercFromLow already held to 10-90, so Curvalue runs from -40 to
+        ''' 40. 40 is the span each branch divides by.
         ''' </summary>
         Public Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
 
@@ -129,10 +129,10 @@ Module MOD_CPT_DUCTILE_IRON_PILES
             '90 percent is average plus (high - ave)
             'with that 40% value from base 50% we can interpolate to find the percent value
             '50 percent is simply the average
-            Dim Curvalue As Double = PercFromLow - 10
-            'so the 10 to 90 maps from 0 to 80% of the way to the high end.
+            Dim Curvalue As Double = PercFromLow - 50
+            'so the 10 to 90 maps from -40 to 40 around the average.
             'interpolate from Vavg to Vhigh for the high end or from Qavg to Qlow
-            If Curvalue <= 50 Then
+            If Curvalue <= 0 Then
                 'we are between vavg and vlow
                 '50 is from 50 to 10
                 Return Qave + (Qave - Qlow) * Curvalue / 40
