@@ -44,7 +44,7 @@ Module MOD_CPT_EC7_Methods
                 Case 5
                     ALPHA_P = 0.8
                 Case 6
-                    ALPHA_P = 8.8
+                    ALPHA_P = 0.8
                 Case 2
                     ALPHA_P = 1.0
             End Select
