@@ -418,7 +418,7 @@ Partial Module MOD_DeepCalculator
                                 MyXML.Add_SimpleEqual("Factor for elastic loads m", "LF.elastic", mElasticFactor, " (by user to account for wall rigidity)")
                             End If
                             'October 2017
-                            MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LoadFactor * mElasticFactor, 3), " (combined load factor for surcharge)")
+                            MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LoadFactor * mElasticFactorApplied, 3), " (combined load factor for surcharge)")
                         End If
 
                         Dim L_BPoint As Double     'temp variables for load calculation
