@@ -299,12 +299,12 @@ Partial Module MOD_DeepCalculator
                     ' Distance from P1 to the centroid of the trapezoidal load along the slice.
                     ' For q1.X = 10, q2.X = 20 and DX = 2, xC = 30 and CentroidA = P1.X + 0.667 +
                     ' 0.444 = P1.X + 1.111.
-                    CentroidA = P1.X + q1.X * DX / xC * DX / 2 + (q2.X - q1.X) * DX / xC * DX / 3
+                    CentroidA = P1.X + q1.X * DX / xC * ss / 2 + (q2.X - q1.X) * DX / xC * ss / 3
                 End If
                 If yC = 0 Then    'for uniformly distributed loads
                     CentroidYa = (P1.Y + P2.Y) / 2
                 Else
-                    CentroidYa = P1.Y + q1.Y * DZ / yC * DZ / 2 + (q2.Y - q1.Y) * DZ / yC * DZ / 3
+                    CentroidYa = P1.Y + q1.Y * DZ / yC * ss / 2 + (q2.Y - q1.Y) * DZ / yC * ss / 3
                 End If
                 ' Distances are taken as absolute values. cc restores the sign: +1 when the point
                 ' is at or to the right of the centroid.
