@@ -200,6 +200,10 @@ Partial Module MOD_DeepCalculator
                             ' dStep here takes its sign from Lz, so the loop runs from z(0) toward
                             ' z(1).
                             dStep = Lz / NDiv
+                            If Lz = 0 Then
+                                SZ_StripLoad = 0
+                                Exit Try
+                            End If
                             P1.X = MyS.GetX(0)
                             P1.Y = MyS.GetZ(0, MyN)
                             q1.X = MyS.GetStageX(0, MyN)
@@ -255,12 +259,12 @@ Partial Module MOD_DeepCalculator
                 If Qx = 0 Then
                     xc = (P1.X + P2.X) / 2
                 Else
-                    xc = P1.X + q1.X / Qx * dXs / 2 + (q2.X - q1.X) / Qx * dXs / 3
+                    xc = P1.X + (q1.X / Qx * dXs / 2 + (q2.X - q1.X) / Qx * dXs / 3) * L
                 End If
                 If Qz = 0 Then
                     zc = (P1.Y + P2.Y) / 2
                 Else
-                    zc = P1.Y + q1.Y / Qz * dZs / 2 + (q2.Y - q1.Y) / Qz * dZs / 3
+                    zc = P1.Y + (q1.Y / Qz * dZs / 2 + (q2.Y - q1.Y) / Qz * dZs / 3) * L
                 End If
                 ' Only distances are passed on, so the point's side of the load does not change
                 ' the result.
