@@ -127,8 +127,8 @@ UseTerzaghi:
                 If MF <= 0.4 Then
                     .Add_SimpleText("m is smaller equal than 0.4, thus:")
                     ' For m <= 0.4 the result does not depend on m. E.g. Pz = 10, H = 5, n = 0.5
-                    ' gives 0.4 × 0.5/0.41³ ≈ 2.902.
-                    TEMPresult = 0.2 * MyPZ / Hwall * NF / (0.16 + NF ^ 2) ^ 3
+                    ' gives 0.4 × 0.5/0.41² ≈ 1.190.
+                    TEMPresult = 0.2 * MyPZ / Hwall * NF / (0.16 + NF ^ 2) ^ 2
                     Dim AY(1) As String
                     Dim AW(1) As String
                     Dim AK1(1) As String
@@ -140,7 +140,7 @@ UseTerzaghi:
                     Dim ACZ(3) As String
                     Dim ACY(3) As String
                     ABX(0) = "H" : ABW(0) = "wall"
-                    ABX(1) = "(0.16 +" : ABX(2) = "n" : ACZ(2) = "2" : ABX(3) = ")" : ACZ(3) = "3"
+                    ABX(1) = "(0.16 +" : ABX(2) = "n" : ACZ(2) = "2" : ABX(3) = ")" : ACZ(3) = "2"
 
                     .Add_FractionGeneric("Produced surcharge q", "h", AK2, AY, AW, AK1, ACY, ABX, ABW, ACZ, Math.Round(TEMPresult, 3), MyI.UnitS)
 
@@ -359,7 +359,7 @@ EndSub:
 
             If IsSurface Then
                 DXZ2 = (DX ^ 2 + DZ ^ 2) ^ 2
-                TEMPresult = TEMPresult + (2 * MyPX * DX ^ 3 / (pi * DXZ2))
+                TEMPresult = TEMPresult + (2 * MyPX * DX * DZ ^ 2 / (pi * DXZ2))
 
             Else
                 DXZ2 = (DX ^ 2 + DZ ^ 2) 'assume DZ is positive (down)
