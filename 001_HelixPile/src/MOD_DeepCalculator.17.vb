@@ -468,7 +468,7 @@ Partial Module MOD_DeepCalculator
             ElseIf x <= xL Then
                 Zp = Zb - tgA * (x - xL)
                 If Z <= Zp Then
-                    xso = xR + (xL - xR)
+                    xso = xR + (xL - x)
                     xso = Min(xso, xLimR)
                     EffectiveLengthAtElevationRestricted = xso - x
                 Else
