@@ -82,6 +82,7 @@ Partial Module MOD_DeepCalculator
                                 If OptRecordXML = True Then
                                     MyXML.Add_SimpleEqual("Load is ignored in load combination " & LoadCombinationDeterminationI & ", LF", MyIndex, "0", " ")
                                 End If
+                                EchoString = EchoString & EchoPart
                                 Return tempLoadFactor
 
                             Case BehaveType.BT_Unfavorable
@@ -90,6 +91,7 @@ Partial Module MOD_DeepCalculator
                                 If OptRecordXML = True Then
                                     MyXML.Add_SimpleEqual("Load is treated as unfavorable in load combination " & LoadCombinationDeterminationI & ", LF", MyIndex, (Math.Round(tempLoadFactor, 3)), " (" & LoadTypeText & ")")
                                 End If
+                                EchoString = EchoString & EchoPart
                                 Return tempLoadFactor
 
                             Case BehaveType.BT_Favorable
@@ -98,6 +100,7 @@ Partial Module MOD_DeepCalculator
                                 If OptRecordXML = True Then
                                     MyXML.Add_SimpleEqual("Load is treated as favorable in load combination " & LoadCombinationDeterminationI & ", LF", MyIndex, (Math.Round(tempLoadFactor, 3)), " (" & LoadTypeText & ")")
                                 End If
+                                EchoString = EchoString & EchoPart
                                 Return tempLoadFactor
 
                             ' The automatic choice continues below.
