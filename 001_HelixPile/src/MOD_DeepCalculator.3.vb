@@ -43,10 +43,10 @@ Partial Module MOD_DeepCalculator
             'If one side is plugged and the other is not.
             Dim iTopBot As Integer = Find_iAtEL(MyW, MyW.RES.Top - MyW.RES.L) 'we consider to be balanced at the top of the excavation.
             Dim iL_WLEL, iR_WLEL, iL_SurfEL, iR_SurfEL As Integer
-            ' The water level is raised to at least the wall top and then capped at that side's
+            ' The water level is raised to at least the excavation bottom and then capped at that side's
             ' ground surface, so the start row never lies above the ground.
-            iL_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElL, Math.Max(waterLEL, MyW.RES.Top)))
-            iR_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElR, Math.Max(waterREL, MyW.RES.Top)))
+            iL_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElL, Math.Max(waterLEL, MyW.RES.Top - MyW.RES.L)))
+            iR_WLEL = Find_iAtEL(MyW, Math.Min(SurfaceElR, Math.Max(waterREL, MyW.RES.Top - MyW.RES.L)))
             Dim presL As Double = MyW.WaterPressureO(iL_WLEL, MyN)
             Dim presR As Double = MyW.WaterPressureP(iR_WLEL, MyN)
             ' lessPres is the mean of both sides' pressures at the excavation bottom row, e.g. 50
