@@ -127,8 +127,9 @@ Partial Module MOD_DeepCalculator
             '
             'add the layer lines
             '
+            myStage = 0
             For j2 = 0 To n - 1
-                ' On entry, myStage holds the value the stage loop left in it. From here it is the
+                ' myStage starts at 0 here and serves as the
                 ' layer cursor: only layer myStage+1 is tested in each interval, and a match moves
                 ' the cursor to the next layer, capped at Nlayers. The single downward pass needs
                 ' layer elevations in descending order.
