@@ -60,6 +60,9 @@ Partial Module MOD_DesignSection
         SideInfoWidth = Math.Max(SideInfoWidth, g.MeasureString("012345678910112131415161718202122232425", MediumFont).Width)
 
         If UseScreenFontsB Then
+            SmallFont.Dispose()
+            MediumFont.Dispose()
+            LargeFont.Dispose()
             SmallFont = MyFontSmall
             MediumFont = MyFontMedium
             LargeFont = MyFontLarge
@@ -788,6 +791,12 @@ Partial Module MOD_DesignSection
         Catch ex As Exception
 
         End Try
+
+        If Not UseScreenFontsB Then
+            SmallFont.Dispose()
+            MediumFont.Dispose()
+            LargeFont.Dispose()
+        End If
 
     End Sub
 
