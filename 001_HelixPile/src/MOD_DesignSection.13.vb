@@ -90,6 +90,8 @@ Partial Module MOD_DesignSection
         ReDim Preserve MySP.StressCheck(N)
         ReDim Preserve MySP.StressCheckGEO(N)
         ReDim Preserve MySP.StressCheckSTR(N)
+        ReDim Preserve MySP.M(N)
+        ReDim Preserve MySP.Flat(N)
 
         ReDim Preserve MySP.MxALL(N)
         ReDim Preserve MySP.MxULT(N)
@@ -111,6 +113,7 @@ Partial Module MOD_DesignSection
         ReDim Preserve MySP.VultR(N)
         ReDim Preserve MySP.uBottom(N)
         ReDim Preserve MySP.CapGEOcalc(N)
+        ReDim Preserve MySP.CapSTRcalc(N)
 
     End Sub
 
