@@ -298,7 +298,7 @@ Partial Module MOD_DesignSection
 
                     ST(i).Name = ST(j_).Name
                     CopyStage_Methods(ST(j_), ST(i), True, True, IncludeCustomSlopes)
-                    ST(j_).IncludeInReport = ST(i).IncludeInReport
+                    ST(i).IncludeInReport = ST(j_).IncludeInReport
 
                     'Now surface lines
                     ReDim Preserve ST(i).LeftSurface(j)
@@ -351,8 +351,8 @@ Partial Module MOD_DesignSection
         Public Sub Del_Stage_Surcharges(ByRef S As List(Of MOD_Surcharges.Surcharge), ByVal MyN As Integer, ByVal nST As Integer)
             Dim N1 As Integer = S.Count - 1
 
-            'If MyN is < total number of stages then shift all ST variables up
-            If MyN < nST Then
+            'If MyN is <= total number of stages then remove the stage value and shift the later ones up
+            If MyN <= nST Then
 
                 For j = 0 To N1
                     ' Q is a list, so RemoveAt removes the stage's value and shifts the later ones
@@ -568,7 +568,7 @@ Partial Module MOD_DesignSection
 
                     Try
                         'Water
-                        CopyStage_Water(N1, N2)
+                        DS.Stages(N1).WaterData.CopyTo(DS.Stages(N2).WaterData, True, True)
                     Catch ex As Exception
                     End Try
 
