@@ -511,6 +511,7 @@ Partial Module MOD_DesignSection
                     Dim FrmtmpX As New FRM_OptimizeSlabsSelect(MySelStr, Str1, STR_M)
                     ' A negative result from the dialog falls back to the first recommendation.
                     k = Math.Max(FrmtmpX.MyVAL, 0)
+                    FrmtmpX.Dispose()
                     PreselectGeoRecommend = k
                 End If
                 FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).ModeValuesO(k)
