@@ -94,6 +94,8 @@ Partial Module MOD_DesignSection
             PileCapPileSummary.Dmax = 0
             PileCapPileSummary.Vmax = 0
             PileCapPileSummary.Mmax = 0
+            PileCapPileSummary.MxMaxCap = 0
+            PileCapPileSummary.MyMaxCap = 0
             PileCapPileSummary.Dmax = 0
             PileCapPileSummary.Pmax = 0
             PileCapPileSummary.Pmin = 0
@@ -119,7 +121,7 @@ Partial Module MOD_DesignSection
             ' Mmax keeps the largest value among the per-footing Mmax and both directional maxima.
             PileCapPileSummary.Mmax = Math.Max(PileCapPileSummary.Mmax, Math.Max(PileCapPileSummary.Mxmax, PileCapPileSummary.Mymax))
             PileCapPileSummary.MmaxCAP = Math.Max(PileCapPileSummary.MxMaxCap, PileCapPileSummary.MyMaxCap)
-            PileCapPileSummary.Dmax = Math.Max(PileCapPileSummary.Dxmax, PileCapPileSummary.Dymax)
+            PileCapPileSummary.Dmax = Math.Max(PileCapPileSummary.Dmax, Math.Max(PileCapPileSummary.Dxmax, PileCapPileSummary.Dymax))
             ' Pmax is never below 1 after this line, even when there are no footings.
             PileCapPileSummary.Pmax = Math.Max(PileCapPileSummary.Pmax, 1)
         End Sub
