@@ -244,7 +244,9 @@ Partial Module MOD_DesignSection
             End If
             x.WriteElementString("number", UBound)
             If UBound >= 0 Then
-                Supports(i1).MyPile.WriteToXML(x, i1)
+                For i1 = 0 To UBound
+                    Supports(i1).MyPile.WriteToXML(x, i1)
+                Next i1
             End If
             x.WriteEndElement() '"HelicalPiles"
         End Sub
