@@ -48,9 +48,9 @@ Partial Module MOD_DesignSection
 
             'calculating padding
             Padding = Supports(0).MyPile.GetLength()
-            ' The layout is built from the first support's pile, not from ProtoPile. Supports must
-            ' hold at least one entry.
-            FF.GenerateRectPileCap(nX, ny, x_MyPile, y_MyPile, Padding, Supports(0).MyPile)
+            ' The layout is built from ProtoPile; the padding comes from the first support's pile.
+            ' Supports must hold at least one entry.
+            FF.GenerateRectPileCap(nX, ny, x_MyPile, y_MyPile, Padding, ProtoPile)
 
             'Assigning initialvalues for cap
             OverHang = 3.0
@@ -409,17 +409,16 @@ Partial Module MOD_DesignSection
                 Next
             Next
 
-            ' Whenever either side needs widening, MinX is recomputed as round(MinX - Xspace),
-            ' which is always below Xo. The left edge therefore moves out by about Xspace even
-            ' when only the right side triggered this block.
+            ' Each side that needs widening moves out by a further Xspace, rounded to whole
+            ' units. A side that does not need widening is left as it is.
             If Xo > MinX Or Xoo < MaxX Then
                 Dim Xspace As Double
                 Xspace = 10
                 If ProjectInfo.UnitSystem > 1 Then
                     Xspace = 3
                 End If
-                MinX = Math.Round(MinX - Xspace, 0)
                 If Xo > MinX Then
+                    MinX = Math.Round(MinX - Xspace, 0)
                     For k = 0 To Stages.Count - 1
                         Dim lastindex As Integer
                         lastindex = Stages(k).LeftSurface.Count
