@@ -174,6 +174,7 @@ Partial Module MOD_DesignSection
                 If Combinations(i).IsSameAllStages Then n1 = 0 Else n1 = MyStage
                 maxF = Math.Max(maxF, Math.Max(Math.Max(Math.Max(Math.Abs(Combinations(i).Qxf(n1)), Math.Abs(Combinations(i).Qxs(n1))), Math.Abs(Combinations(i).Qzf(n1))), Math.Abs(Combinations(i).Qzs(n1))))
             Next
+            If maxF = 0 Then maxF = 1
 
             Dim Pt1, Pt2, Pt3, Pt4 As Point
             Dim rescX, rescY As Single
@@ -231,8 +232,11 @@ Partial Module MOD_DesignSection
                     s = Math.Round(Math.Sqrt(Combinations(i).Qxf(n1) ^ 2 + Combinations(i).Qzf(n1) ^ 2), 3) & MyI.UnitF
                     wd = g.MeasureString(s, MyFont).Width : he = g.MeasureString(s, MyFont).Height
                     g.DrawString(s, MyFont, myBrushRed, New RectangleF(CSng(Pt3.X - wd * 1.3), CSng(Pt3.Y - he / 2), CSng(wd), CSng(he)))
+                    myBrushRed.Dispose()
                 End If
             Next
+            MyPen.Dispose()
+            MyBrush.Dispose()
         End Sub
 
         Public Sub drawTrapLoad(ByRef g As Graphics, ByRef p1 As Point, ByRef p2 As Point, ByRef p3 As Point, ByRef p4 As Point, ByVal MyPen As Pen, ByRef MyFont As Font)
@@ -250,7 +254,8 @@ Partial Module MOD_DesignSection
             MyBrush.AddLine(-arr, -arr, arr, -arr)
 
 
-            RedPen.CustomEndCap = New Drawing2D.CustomLineCap(MyBrush, Nothing)
+            Dim MyCap As New Drawing2D.CustomLineCap(MyBrush, Nothing)
+            RedPen.CustomEndCap = MyCap
             Dim MyBrushFilling As New SolidBrush(Color.FromArgb(128, 200, 200, 0))
             ' The order p1, p2, p4, p3 walks the outline without crossing itself.
             Dim thePoints() As Point = {p1, p2, p4, p3}
@@ -262,6 +267,10 @@ Partial Module MOD_DesignSection
             g.DrawLine(MyPen, p2, p4)
             g.DrawLine(RedPen, p3, p4)
             g.DrawLine(MyPen, p1, p3)
+            RedPen.Dispose()
+            MyCap.Dispose()
+            MyBrush.Dispose()
+            MyBrushFilling.Dispose()
         End Sub
 
         Public Sub WriteToXML(ByRef x As Xml.XmlWriter, ByRef ID As String)
