@@ -147,7 +147,7 @@ Partial Module MOD_DesignSection
         ' Add middle X points in Surface
         For i = 0 To i2
             Ax = CDbl(MyS.ValuesX(i))
-            For ik = 0 To i1 - 1
+            For ik = 0 To iNT - 1
                 ' A ground X is inserted only when it lies strictly between two excavation points,
                 ' so an X equal to an existing point or outside the excavation's range adds
                 ' nothing.
@@ -337,6 +337,10 @@ Partial Module MOD_DesignSection
 
         Next
 
+        gr.Dispose()
+        BrushWhite.Dispose()
+        PenLine.Dispose()
+        PenSurface.Dispose()
     End Sub
 
     ''' <summary>
@@ -367,6 +371,7 @@ Partial Module MOD_DesignSection
                 ' not compared.
                 If (DS(i).Stages(0).UseMultipleCodes) Then
                     CodeIndex = -2
+                    CaseIndex = -1
                     CodeIndex_cur = -2
 
                     iStage_cur = iStage_cur + 1
@@ -558,10 +563,8 @@ Partial Module MOD_DesignSection
                         End If
                         S(0, iStage_cur) = tmpS
                         S(1, iStage_cur) = CStr(iStage) & ": " & DS(i).Stages(iStage).Name
-                        Steel_Ignore = True
-                        If (DS(i).Stages(iStage).SoilCode_Use) Then
-                            Steel_Ignore = (DS(i).Stages(iStage).SoilCode_Index <> 0)
-                        End If
+                        Steel_Ignore = DS(i).Stages(iStage).UseWallFS
+                        RowCodeIndex(iStage_cur) = CInt(Steel_Ignore)
                         If (CInt(Steel_Ignore) >= 0) Then
                             S(2, iStage_cur) = SoilCodeDefaults.Columns(CInt(Steel_Ignore)).Name
                         Else
