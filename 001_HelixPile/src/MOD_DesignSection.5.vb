@@ -151,6 +151,7 @@ Partial Module MOD_DesignSection
 
         g.DrawString(s1, MyFont, MyBrushB, ComputeXo, YLoc)
         If s0 <> "" Then g.DrawString(s0, MyFont, MyBrushB, ComputeXo, YLoc - 20)
+        MyBrushB.Dispose()
 
     End Sub 'Draw_SeismicAccel
 
@@ -192,6 +193,7 @@ Partial Module MOD_DesignSection
             ' One DrawString call; the vbCrLf breaks give one line per factor group.
             g.DrawString(s, MyFont, MyBrushB, ComputeXo, YPos)
         End If
+        MyBrushB.Dispose()
 
     End Sub 'Draw_SoilCode
 
@@ -361,6 +363,7 @@ Partial Module MOD_DesignSection
 
         s = s + s2
         g.DrawString(s, MyFont, MyBrushB, ComputeXo, YPos)
+        MyBrushB.Dispose()
 
     End Sub
 
@@ -397,7 +400,8 @@ Partial Module MOD_DesignSection
         Ntot = -1
 
         ' The elastic-loads condition must match the one that writes the row further down.
-        If ST.UseConventional Then Ntot = Ntot + 5
+        If ST.UseConventional Then Ntot = Ntot + 5 Else Ntot = Ntot + 4
+        If ST.UseSprings Then Ntot = Ntot + 4
         If ST.mElasticLoads > 1 Or ST.UseElasticityRigidityEquations Then Ntot = Ntot + 1
 
 
