@@ -326,16 +326,14 @@ Partial Module MOD_DesignSection
                     DS(DSindex).LinkIndex = 0
                     Exit Function
                 Else
-                    If DS(ChildIndex).LinkToDesignSection = True Then
+                    If ChildIndex > DS.GetUpperBound(0) Or ChildIndex < 0 Then
+                        DS(DSindex).LinkToDesignSection = False
+                        DS(DSindex).LinkIndex = 0
+                        Exit Function
+                    ElseIf DS(ChildIndex).LinkToDesignSection = True Then
                         DS(DSindex).LinkToDesignSection = False
                         DS(DSindex).LinkIndex = -1
                         Exit Function
-                    Else
-                        If ChildIndex > DS.GetUpperBound(0) Or ChildIndex < 0 Then
-                            DS(DSindex).LinkToDesignSection = False
-                            DS(DSindex).LinkIndex = 0
-                            Exit Function
-                        End If
                     End If
                 End If
                 CheckDSisParent = False
@@ -510,10 +508,10 @@ L0:
             End If
 
             For i = 0 To SoilCodeDefaults.Columns(CodeIndex).Cases.Count - 1
-                ' ADD_DesignSection always appends at the end, so n is the new section only when
-                ' nDES is the last index before the loop. For example, nDES = 2 with three cases
-                ' gives new sections 3, 4 and 5.
-                n = nDES + 1 + i
+                ' ADD_DesignSection always appends at the end, so n is taken from the upper bound
+                ' before each call. For example, sections 0 to 5 with three cases give new
+                ' sections 6, 7 and 8.
+                n = MOD_3D_Project.DesignSections.GetUpperBound(0) + 1
                 ADD_DesignSection(MOD_3D_Project.DesignSections(), nDES, True)
                 nDES = n0
                 MOD_DesignSection.AnalisysCodeSelection(CodeIndex, i, 6, True, False, n)
