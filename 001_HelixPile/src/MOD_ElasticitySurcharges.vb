@@ -92,10 +92,10 @@ Module MOD_ElasticitySurcharges
                     Exit Function
                 End If
                 Regj = Math.Sqrt(L1 ^ 2 + L2 ^ 2)
-                ' In this function Rc takes dHigher alone as its vertical offset.
-                Rc = Math.Sqrt(Regj ^ 2 + dHigher ^ 2)
+                ' As in the sibling functions, Rc takes dHigher + dDistanceSol as its vertical offset.
+                Rc = Math.Sqrt(Regj ^ 2 + (dHigher + dDistanceSol) ^ 2)
                 Rb = Math.Sqrt(Regj ^ 2 + dLower ^ 2)
-                Dim dSigma_b As Double = -(Py) / (8 * Math.PI * (1 - 2 * v))
+                Dim dSigma_b As Double = -(Py) / (8 * Math.PI * (1 - v))
                 Dim df_x1 As Double = (1 - 2 * v) * (dHigher - dDistanceSol) / (Rb ^ 3)
                 ' L1 and L2 enter only squared here, so the side of the load the point lies on
                 ' does not change the result.
@@ -113,8 +113,8 @@ Module MOD_ElasticitySurcharges
                 Dim df_y6 As Double = -4 * (1 - v) * (1 - 2 * v) / (Rc * (Rc + dHigher + dDistanceSol)) * (1 - L2 ^ 2 / (Rc * (Rc + dHigher + dDistanceSol)) - L2 ^ 2 / (Rc ^ 2))
                 Dim dSigma_y As Double = dSigma_b * (df_y1 + df_y2 + df_y3 + df_y4 + df_y5 + df_y6)
                 ' THETArad weights the two horizontal stresses. 0 returns dSigma_x, pi/2 returns
-                ' dSigma_y, and pi/4 gives 0.707 of each.
-                Return dSigma_x * Math.Cos(THETArad) + dSigma_y * Math.Sin(THETArad)
+                ' dSigma_y, and pi/4 gives 0.5 of each.
+                Return dSigma_x * Math.Cos(THETArad) ^ 2 + dSigma_y * Math.Sin(THETArad) ^ 2
             Catch ex As Exception
             End Try
             Exit Function
