@@ -103,9 +103,10 @@ Partial Module MOD_FitSettlementAnalysis
             End If
 
             ' A failed baseline evaluation gives -1, which is also below 0.2, so an unusable
-            ' baseline ends the fit here. It returns Nothing rather than the original soils.
+            ' baseline ends the fit here. It returns the original soils.
             If initialRatio > 3 Or initialRatio < 0.2 Then
-                Return Nothing
+                OpenSeesOperator.SkipLateralAnalysisMessages = False
+                Return MySoilsInit
             End If
             ' populationSize is final only from here on. Aggressive mode may have raised it to 50,
             ' and the fitness and ratio arrays below are sized from it, so any change to the
@@ -195,7 +196,7 @@ Partial Module MOD_FitSettlementAnalysis
                                 Console.WriteLine($"  ★ NEW BEST SOLUTION ★")
                                 Console.WriteLine($"    Fitness: {globalBestFitness.ToString("0.000")}")
                                 Console.WriteLine($"    Ratio: {globalBestRatio.ToString("0.000")}")
-                                Console.WriteLine($"    CPT: {globalBestIndividual.CPT_fs_PercentToUpper.ToString("0.1")}%")
+                                Console.WriteLine($"    CPT: {globalBestIndividual.CPT_fs_PercentToUpper.ToString("0.0")}%")
                                 Console.WriteLine($"    PHI: {globalBestIndividual.PHI_SIDE(stageNum).ToString("0.000")}")
                             End If
                         End If
@@ -469,15 +470,19 @@ Partial Module MOD_FitSettlementAnalysis
                 Console.WriteLine("SUCCESS! CPT optimization found acceptable solution!")
                 Console.WriteLine($"Final ratio: {globalBestRatio.ToString("0.000")} (target: 1.000)")
                 Console.WriteLine($"Final fitness: {globalBestFitness.ToString("0.000")}")
-                Console.WriteLine($"Final CPT_fs_PercentToUpper: {globalBestIndividual.CPT_fs_PercentToUpper.ToString("0.1")}%")
+                Console.WriteLine($"Final CPT_fs_PercentToUpper: {globalBestIndividual.CPT_fs_PercentToUpper.ToString("0.0")}%")
                 Console.WriteLine($"Final PHI_SIDE[{stageNum}]: {globalBestIndividual.PHI_SIDE(stageNum).ToString("0.000")}")
-                geneticParams.BestRatioFitted = globalBestRatio
+                If geneticParams IsNot Nothing Then
+                    geneticParams.BestRatioFitted = globalBestRatio
+                End If
 
             Else
                 Console.WriteLine("WARNING: No acceptable ratio solution found in this iteration")
                 Console.WriteLine($"Best ratio achieved: {globalBestRatio.ToString("0.000")} (target: 1.000)")
                 Console.WriteLine($"Error from target: {Math.Abs(globalBestRatio - 1.0).ToString("0.000")}")
-                geneticParams.BestRatioFitted = globalBestRatio
+                If geneticParams IsNot Nothing Then
+                    geneticParams.BestRatioFitted = globalBestRatio
+                End If
 
             End If
 
