@@ -353,7 +353,8 @@ Partial Module MOD_FitSettlementAnalysis
                         MyST, originalSoils, RES, MyN, g.EnableResidualStrengths, False, g)
 
             Catch ex As Exception
-                ' Any fitting exception is swallowed, and the caller gets Nothing.
+                ' Any fitting exception is logged, and the caller gets Nothing.
+                Console.WriteLine("Soil fitting failed for stage " & MyN & ": " & ex.Message)
                 j = j
             End Try
 
