@@ -128,9 +128,8 @@ Partial Module MOD_FitSettlementAnalysis
                     Dim foundAcceptableInGeneration As Boolean = False
                     Dim generationBestRatDeviation As Double = Double.MaxValue
                     For i As Integer = 0 To (populationSize - 1)
-                        ' If evaluation throws, the individual is skipped silently. Its fitness
-                        ' and ratio keep what the arrays already held and it still enters
-                        ' selection.
+                        ' If evaluation throws, the individual gets the worst fitness and no
+                        ' ratio, so it ranks last in selection.
                         Try
                             ' Adjust step size for this individual
                             ControlMutation.AdjustStepSize(fitness(i))
@@ -167,6 +166,9 @@ Partial Module MOD_FitSettlementAnalysis
                       ", Ratio = " & ratios(i).ToString("0.000") & " [" &
                       If(acceptableIndices.Contains(i), "Acceptable", "Out of range") & "]")
                         Catch ex As Exception
+                            fitness(i) = Double.MaxValue
+                            ratios(i) = -1
+                            Console.WriteLine("  Individual " & i & ": evaluation failed - " & ex.Message)
                         End Try
                     Next
 
@@ -515,9 +517,9 @@ Partial Module MOD_FitSettlementAnalysis
                     minorMutationVsMajorMutation = 0.4  ' More significant change
 
                 ElseIf ratINIT > 2.0 Then
-                    ' ratINIT is above 2 here, so this gives ratINIT itself, which the clamp below
-                    ' cuts to 1.5 (e.g. 3.0 -> 1.5).
-                    pressureMultiplier = Math.Max(0.7, ratINIT)
+                    ' ratINIT is above 2 here, so 1/ratINIT is below 0.5 and this gives 0.7
+                    ' (e.g. 3.0 -> 0.7).
+                    pressureMultiplier = Math.Max(0.7, 1.0 / ratINIT)
 
                     minorMutationVsMajorMutation = 0.4  ' More significant change
                 Else
