@@ -487,7 +487,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
             ' From a neutral 1.0, this tries 1.1 up to 2.0 when the ratio is above target, or 0.9
             ' down to 0.3 otherwise.
             If needsIncrease Then
-                For phiVal As Double = Math.Max(1.1, baseParams.PHI_SIDE(stageNum) + 0.1) To 2.0 Step 0.1
+                For phiVal As Double = Math.Max(1.1, baseParams.PHI_SIDE(stageNum) + 0.1) To 2.0 + 0.000001 Step 0.1
                     phiValues.Add(phiVal)
                 Next
             Else
