@@ -35,6 +35,14 @@ Module MOD_FloodLoads
             ' when Standardize is set.
             If Standardize = True Then FloodWallFactor = FloodWallFactor * (1 / StandardFactor)
             If DoNotAmplifyFlowLoads = True Then FloodWallFactor = 1
+            Select Case MySTAGE.FloodSettings.WallSideMode
+                Case FloodAnalysisSettings.WallSide_Auto
+                    If MySTAGE.DR_Side <> 0 Then SideToCheck = MySTAGE.DR_Side
+                Case FloodAnalysisSettings.WallSide_Left
+                    SideToCheck = -1
+                Case FloodAnalysisSettings.WallSide_Right
+                    SideToCheck = 1
+            End Select
 
             Dim NewY As Double = 0
             Dim NewYr As Double = 0
