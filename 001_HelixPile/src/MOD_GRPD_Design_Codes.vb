@@ -145,7 +145,7 @@ Module MOD_GRPD_Design_Codes
                 ' The tie angle comes from half the pitch over d. For example, S = 4 and d = 20
                 ' give atan(0.1) = 5.71 degrees, so sin + cos = 1.094.
                 Theta = Math.Atan(0.5 * S / d)
-                Call MyXML.Add_TwoParameterFraction("Spiral reinfocement step v", "", "0.5 S", "v", "d", "", Math.Round((0.5 * S) / d), " ")
+                Call MyXML.Add_TwoParameterFraction("Spiral reinfocement step v", "", "0.5 S", "v", "d", "", Math.Round((0.5 * S) / d, 3), " ")
 
                 Call MyXML.Add_SimpleEqual(GREEK_THETA, "", "atan(v)", Math.Round((Theta * 180 / Math.PI), 3) & " degrees")
 
