@@ -69,7 +69,7 @@ Partial Module MOD_Helical
                 ' Li is 0-based while cons counts from 1, so segment cons is Li(cons - 1).
                 While cons <= Lenght
                     Dim Lx As Double = 0
-                    If cons = 0 Then
+                    If cons = 1 Then
                         If HasPlate Then Lx = EmbedDX * MyI.ConvDX
                     End If
                     '0 position is at elev.0
@@ -155,6 +155,7 @@ Partial Module MOD_Helical
                     End If
 
                     Dim BB As Double = Max(P(2).X, P(3).X)
+                    Dim PrevBrush As LinearGradientBrush = LinGrBrush
 
                     ' The shading depends on the external material code. Codes 0 and 1 use grey
                     ' gradients across the corner box. Code 2 uses a brown gradient along
@@ -176,11 +177,13 @@ Partial Module MOD_Helical
                     ' Fill first, then outline, so the border stays visible on top.
                     g.FillPath(LinGrBrush, GP)
                     g.DrawPath(Pens.DarkGray, GP)
+                    If PrevBrush IsNot Nothing AndAlso PrevBrush IsNot LinGrBrush Then PrevBrush.Dispose()
 
                     cons += 1
 
 
                 End While
+                If LinGrBrush IsNot Nothing Then LinGrBrush.Dispose()
 
                 If MyFins.Count > 0 Then
                     Dim DY As Double = GetLength()
@@ -246,10 +249,11 @@ Partial Module MOD_Helical
                                                     ' Transparent mode uses TranLevel for the hatch
                                                     ' lines and half of it for the background.
                                                     ' Color.FromArgb requires alpha in 0..255.
-                                                    If ShowTransparentB Then hatch = New HatchBrush(HatchStyle.DiagonalCross, Color.FromArgb(TranLevel, Color.DarkSlateGray), Color.FromArgb(TranLevel \ 2, Color.DarkSlateGray))
+                                                    If ShowTransparentB Then hatch.Dispose() : hatch = New HatchBrush(HatchStyle.DiagonalCross, Color.FromArgb(TranLevel, Color.DarkSlateGray), Color.FromArgb(TranLevel \ 2, Color.DarkSlateGray))
                                                     g.FillPath(hatch, GPF)
                                                     g.DrawPath(FinPen, GPF)
                                                     hatch.Dispose()
+                                                    GPF.Dispose()
                                                 End If
 
                                             End If
@@ -258,9 +262,12 @@ Partial Module MOD_Helical
 
 
 
+                                        GP1.Dispose()
                                     End If
 
                                 Next
+                                FinBr.Dispose()
+                                FinPen.Dispose()
 
                             End If
 
@@ -275,15 +282,15 @@ Partial Module MOD_Helical
                     ' The bell starts at the shaft width BelledHeight above the tip. It flares to
                     ' BelledDiam at BelledTbase above the tip and runs straight to the tip at Lf.
                     ' Li must hold at least one section here.
-                    Dim Xmid As Double = Xo + (Me.X - (Li(Lenght - 1).Lf - Me.BelledHeight) * Cos(Me.Angle * PI / 180) - xMin) * Dirx * ScaleX
+                    Dim Xmid As Double = Xo + (Me.X - (Li(Lenght - 1).Lf - Me.BelledHeight) * Cos(Me.Angle * PI / 180) * Cos(AnglePlan / 360 * 2 * PI) - xMin) * Dirx * ScaleX
 
                     Dim Ymid As Double = Yo + (Me.Z - (Li(Lenght - 1).Lf - Me.BelledHeight) * Sin(Me.Angle * PI / 180) - Ymin) * Diry * ScaleY
 
-                    X1 = CInt(Xo + (Me.X - (Li(Lenght - 1).Lf - Me.BelledTbase) * Cos(Me.Angle * PI / 180) - xMin) * Dirx * ScaleX)
+                    X1 = CInt(Xo + (Me.X - (Li(Lenght - 1).Lf - Me.BelledTbase) * Cos(Me.Angle * PI / 180) * Cos(AnglePlan / 360 * 2 * PI) - xMin) * Dirx * ScaleX)
 
                     Y1 = CInt(Yo + (Me.Z - (Li(Lenght - 1).Lf - Me.BelledTbase) * Sin(Me.Angle * PI / 180) - Ymin) * Diry * ScaleY)
                     '0 position is at elev.0
-                    X2 = CInt(Xo + (Me.X - Li(Lenght - 1).Lf * Cos(Me.Angle * PI / 180) - xMin) * Dirx * ScaleX)
+                    X2 = CInt(Xo + (Me.X - Li(Lenght - 1).Lf * Cos(Me.Angle * PI / 180) * Cos(AnglePlan / 360 * 2 * PI) - xMin) * Dirx * ScaleX)
                     Y2 = CInt(Yo + (Me.Z - Li(Lenght - 1).Lf * Sin(Me.Angle * PI / 180) - Ymin) * Diry * ScaleY)
 
                     Dim Index As Single = Lenght - 1
@@ -320,6 +327,7 @@ Partial Module MOD_Helical
                     LinGrBrush = New LinearGradientBrush(P(4), P(5), Color.DarkGray, Color.White)
                     g.FillPath(LinGrBrush, GP)
                     g.DrawPath(Pens.DarkGray, GP)
+                    LinGrBrush.Dispose()
 
                 End If
 
