@@ -23,8 +23,8 @@ Partial Module MOD_Helical
 
             ' Any runtime error is skipped and drawing goes on with the next statement.
             On Error Resume Next
-            If IsActive(MyStage) = False Then Exit Sub
-            If OptIncludeShaftFriction = False Then Exit Sub
+            If IsActive(MyStage) = False Then Penarrow.Dispose() : Exit Sub
+            If OptIncludeShaftFriction = False Then Penarrow.Dispose() : Exit Sub
 
             ' X1,Y1 lies Lfree + Lfix along the axis from the head at (X, Z), and X2,Y2 lies Lfree
             ' along it. Screen Y grows downward from MyG.Ymax.
@@ -41,7 +41,7 @@ Partial Module MOD_Helical
             ' less LAX is 0 and the loop draws nothing; 45 pixels gives 2.
             LAX = CInt(DimAx / 30)
             'Diametro assunto pari a quello della punta
-            Dim DiamNominal As Double = MyTB.Dp
+            Dim DiamNominal As Double = System.Math.Max(MyTB.Dp * MyI.ConvDX * MyG.XScale + 6, 4) / 2
             If ShaftIsGrouted Then
                 Dim DgroutScaled As Double = System.Math.Max(MyTB.Dp, ShaftGroutDiameter)
                 DgroutScaled *= MyI.ConvDX
@@ -97,6 +97,8 @@ Partial Module MOD_Helical
 
             Next
 
+            Penarrow.Dispose()
+
         End Sub
 
 
@@ -119,8 +121,8 @@ Partial Module MOD_Helical
 
             ' Any runtime error is skipped and drawing goes on with the next statement.
             On Error Resume Next
-            If IsActive(MyStage) = False Then Exit Sub
-            If OptIncludeShaftFriction = False Then Exit Sub
+            If IsActive(MyStage) = False Then Penarrow.Dispose() : Exit Sub
+            If OptIncludeShaftFriction = False Then Penarrow.Dispose() : Exit Sub
 
             ' Arrows span from the plate at the highest index of MyPlates to the end of Lfree; the
             ' rest of the layout matches DrawSideArrow.
@@ -137,7 +139,7 @@ Partial Module MOD_Helical
 
             LAX = CInt(DimAx / 30)
             'Diametro assunto pari a quello della punta
-            Dim DiamNominal As Double = MyTB.Dp
+            Dim DiamNominal As Double = System.Math.Max(MyTB.Dp * MyI.ConvDX * MyG.XScale + 6, 4) / 2
             If ShaftIsGrouted Then
                 Dim DgroutScaled As Double = System.Math.Max(MyTB.Dp, ShaftGroutDiameter)
                 DgroutScaled *= MyI.ConvDX
@@ -183,6 +185,7 @@ Partial Module MOD_Helical
 
             Next
 
+            Penarrow.Dispose()
 
         End Sub
 
@@ -254,7 +257,7 @@ Partial Module MOD_Helical
 
             ' Both outlines are built before this check, but nothing is filled when shaft friction
             ' is off, so the routine then draws nothing at all.
-            If IncludeShaftFriction = False Then Exit Sub
+            If IncludeShaftFriction = False Then Pen.Dispose() : BrushPN.Dispose() : pth1.Dispose() : pth2.Dispose() : Exit Sub
 
             BrushPN.Color = Color.Orange
             BrushPN.Color = Color.FromArgb(TranLevel, CInt(BrushPN.Color.R), CInt(BrushPN.Color.G), CInt(BrushPN.Color.B))
@@ -281,6 +284,10 @@ Partial Module MOD_Helical
             BrushPN.Color = Color.Red
             BrushPN.Color = Color.FromArgb(TranLevel, CInt(BrushPN.Color.R), CInt(BrushPN.Color.G), CInt(BrushPN.Color.B))
             g.FillPath(BrushPN, pth2)
+            Pen.Dispose()
+            BrushPN.Dispose()
+            pth1.Dispose()
+            pth2.Dispose()
 
 
         End Sub
@@ -564,7 +571,11 @@ Partial Module MOD_Helical
 
                 End Select
 
+                pth.Dispose()
+
             End If
+
+            BrushWF.Dispose()
 
         End Sub
 
