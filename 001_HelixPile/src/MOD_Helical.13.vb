@@ -93,10 +93,10 @@ Partial Module MOD_Helical
 
                 End Try
                 ReDim Preserve SP2.IsActive(nMin)
-                ' IsPrestressed is reallocated without Preserve, so every entry starts False. It
-                ' only holds SP1's flags again when CopyStageStatus is True; otherwise all of
-                ' SP2's prestress flags are cleared.
-                ReDim SP2.IsPrestressed(nMin)
+                ' IsPrestressed is reallocated with Preserve, like the other stage arrays. It
+                ' only takes SP1's flags when CopyStageStatus is True; otherwise SP2's own
+                ' prestress flags are kept.
+                ReDim Preserve SP2.IsPrestressed(nMin)
                 ReDim Preserve SP2.Prestress(nMin)
 
                 ' These lines bring SP1's three stage arrays to the length of its IsActive, so the
@@ -235,7 +235,7 @@ Partial Module MOD_Helical
             ' example, with Angle=30, AnglePlan=0 and Lfix+Lfree=10, X0 = X-8.66 and Z0 = Z-5.
             X0 = Me.X - (Me.Lfix + Me.Lfree) * Math.Cos(m) * XT
             Z0 = Me.Z - (Me.Lfix + Me.Lfree) * Math.Sin(m)
-            X1 = X0 + H.InitialOffset * Math.Cos(m)
+            X1 = X0 + H.InitialOffset * Math.Cos(m) * XT
             Z1 = Z0 + H.InitialOffset * Math.Sin(m)
             S = H.MyPlates(0).S
 
