@@ -64,9 +64,9 @@ Partial Module MOD_Helical
                         RCSectionArea /= H.E
                         Sp += RCSectionArea
                         If OptIncludeAeff Then Sp *= Math.Max(HA.Settlement_Aeffect / 100, 0.001)
-                    End If
-
-                    If (H.SectionType = Helical_Anchor.SectionTypeENUM.PIPE) Then
+                        ' As with the external pipe, the section-type corrosion and Aeff logic
+                        ' below is skipped within the jacket.
+                    ElseIf (H.SectionType = Helical_Anchor.SectionTypeENUM.PIPE) Then
                         DpLossCorrosion = H.Dp
                         TpLossCorrosion = H.Tp
                         If HA.ExamineDesignLife And OptIncludeCorrosion Then
@@ -348,6 +348,7 @@ Partial Module MOD_Helical
                 Case 20 : Return "Screw Piles"
                 Case 21 : Return "Vibrated Only"
                 Case 22 : Return "Vibrated and Impact Driven"
+                Case 23 : Return "Helical"
                 Case Else : Return "Unknown"
             End Select
         End Function
