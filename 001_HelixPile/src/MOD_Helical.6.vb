@@ -339,7 +339,7 @@ err1:
                         ExternalPipePath = SetCircularNodePath(Rp, offSetX, offsetY, True)
                     Case Else
                         'solid does not require to subtract tp
-                        L = (Dp)
+                        L = (Dp) * convDX
                         ExternalPipePath = SetPathRect(L, L, offSetX, offsetY, THETArad, True)
 
                 End Select
