@@ -84,7 +84,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             x.WriteElementString("Soil_EstimateE_FromSPT", CStr(Soil_EstimateE_FromSPT))
             x.WriteElementString("Soil_EstimateSu_FromSPT", CStr(Soil_EstimateSu_FromSPT))
             x.WriteElementString("Soil_EstimateOCR_FromSPT", CStr(Soil_EstimateOCR_FromSPT))
-            x.WriteElementString("Soil_EstimateRQD_FromRecord ", CStr(Soil_EstimateRQD_FromRecord))
+            x.WriteElementString("Soil_EstimateRQD_FromRecord", CStr(Soil_EstimateRQD_FromRecord))
             ' The tieback settings are written as a nested block inside this element, under the
             ' fixed name "TiebackSettings" rather than this element's ID. They land between the
             ' soil-estimate entries and the shaft multipliers.
