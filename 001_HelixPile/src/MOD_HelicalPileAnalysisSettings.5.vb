@@ -71,9 +71,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' </summary>
         Public Function RecommendedNHmethodsAreSame(ByRef H As Helical_Analysis_Settings, ByRef IsHelicalB As Boolean, ByRef MyPileInstallMethod As Integer) As Boolean
             RecommendedNHmethodsAreSame = True
-            Dim BearingCapacityFormulation As Integer
-            Dim BC As Integer
-            Dim SF As Integer
+            Dim BearingCapacityFormulation As Integer = H.BearingCapacityFormulation
+            Dim BC As Integer = H.MyTB.Adhesion_Mode
+            Dim SF As Integer = H.Shaft_Friction_Method
             Dim SPT_EQ As Integer
             Dim OptEstimateOCRKoSPT As Boolean
             Dim DFRconc As Double
@@ -98,9 +98,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
         End Function
 
         Public Sub ApplyRecommendedNHmethods(ByRef H As Helical_Analysis_Settings, ByRef IsHelicalB As Boolean, ByRef MyPileInstallMethod As Integer)
-            Dim BearingCapacityFormulation As Integer
-            Dim BC As Integer
-            Dim SF As Integer
+            Dim BearingCapacityFormulation As Integer = H.BearingCapacityFormulation
+            Dim BC As Integer = H.MyTB.Adhesion_Mode
+            Dim SF As Integer = H.Shaft_Friction_Method
             Dim SPT_EQ As Integer
             Dim OptEstimateOCRKoSPT As Boolean
             Dim DFRconc As Double 'design facotr capacity,ASD (Allowable strength deisgn)=1/DF or LRFD (Load resitance factor destgin)=phi
