@@ -352,13 +352,12 @@ Partial Module MOD_HelicalPileAnalysisSettings
             Return PHI_gt
         End Function
         Function Return_KtestingAS2159(ByRef percent As Double) As Double
-            Dim Rpiles As Double = percent / 100.0
+            Dim Rpiles As Double = percent
             Dim KtestingMAX As Double = 1.33
             ' Dynamic testing methods (4 and 5) get the lower ceiling of 1.13 instead of 1.33.
             If (PileTestingMethod = 5 Or PileTestingMethod = 4) Then KtestingMAX = 1.13
-            ' Percent is 0 to 100, so Rpiles is 0 to 1. Zero percent gives K = 0, so phi_g stays
-            ' at phi_gb. At 100% K is only 1.33/4.3 = 0.309, so the 1.0 cap binds only far above
-            ' 100%.
+            ' Percent is 0 to 100 and is used directly as Rpiles. Zero percent gives K = 0, so phi_g
+            ' stays at phi_gb. With the 1.33 ceiling the 1.0 cap binds from 10% upwards.
             Return Math.Min(KtestingMAX * Rpiles / (Rpiles + 3.3), 1.0)
         End Function
         ''' <summary>
@@ -389,7 +388,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             ' AS2159 blend: phi_g = phi_gb + (phi_tf - phi_gb) * K, never below phi_gb. For
             ' example, static testing (phi_tf 0.9) on 10% of piles with phi_gb 0.5 gives K =
-            ' 1.33*0.1/3.4 = 0.0391 and phi_g = 0.5 + 0.4*0.0391 = 0.516.
+            ' 1.33*10/13.3 = 1.0 and phi_g = 0.5 + 0.4*1.0 = 0.9.
             Return Math.Max(phi_gb + (PHI_gt - phi_gb) * ktes, phi_gb)
         End Function
 
@@ -498,6 +497,14 @@ Partial Module MOD_HelicalPileAnalysisSettings
             P2.UseCustomTolerance = UseCustomTolerance
 
             P2.CustomTolerancePercent = CustomTolerancePercent
+
+            P2.ReportAtDXlevel = ReportAtDXlevel
+            P2.DXreport = DXreport
+            P2.DYN_dt = DYN_dt
+            P2.DYN_N = DYN_N
+            P2.PushoverDOF = PushoverDOF
+            P2.RunEigenAnalysis = RunEigenAnalysis
+            P2.NumModes = NumModes
 
             Array_Copy(DX, P2.DX, -1.0)
 
