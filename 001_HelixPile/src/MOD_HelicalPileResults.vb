@@ -642,7 +642,7 @@ Module MOD_HelicalPileResults
                     If ResultsExist(ST) And IsActive(ST) Then
 
                         Try
-                            If LateralPY(ST).PY IsNot Nothing Then
+                            If LateralPY_YY(ST).PY IsNot Nothing Then
                                 Dim PYx = LateralPY_YY(ST).PY.GetUpperBound(0)
                                 Dim Mx(PYx) As Double
                                 Dim DX(PYx) As Double
@@ -883,7 +883,7 @@ Module MOD_HelicalPileResults
 
                 If StressCheckGEOcomp(i) >= RATmaxCompression Then
                     iCritComp = i
-                    RATmaxCompression = StressCheckGEO(i)
+                    RATmaxCompression = StressCheckGEOcomp(i)
                     RmaxComp = PallGEO(i)
                     FmaxComp = Fx(i)
                 End If
@@ -1381,9 +1381,9 @@ Module MOD_HelicalPileResults
             On Error GoTo L0
 
             Dim Xmax As Double = GeometryHelpers.Array_FindMax(TtorqueCalc)
-            ' The axis must also reach the anchor's Ty, because the capacity line drawn at the end
+            ' The axis must also reach the anchor's |Ty|, because the capacity line drawn at the end
             ' sits at |Ty| and would otherwise fall off the graph.
-            Xmax = Math.Max(Xmax, ModMain.HelicalAnchors(SP.MyPile.Index).Ty)
+            Xmax = Math.Max(Xmax, Math.Abs(ModMain.HelicalAnchors(SP.MyPile.Index).Ty))
             MyGrdPrms.Xmax = Xmax
             MyGrdPrms.Xmin = 0
             MyGrdPrms.MinValue = 10
@@ -1507,7 +1507,7 @@ Module MOD_HelicalPileResults
             MOD_PileResultsTracker.PileResultsTracking.SetFromTorque(MyN, SP, MyGS, FmainX, Xo, Yo, MyGrdPrms)
 ' Any error while drawing the torque curve jumps here, so the capacity line is still attempted.
 L0:
-            If OptShowCAP Then
+            If OptShowCAP AndAlso Zelev IsNot Nothing Then
                 Dim iCapUB As Integer = 1
                 Dim X(iCapUB) As Double
                 Dim Y(iCapUB) As Double
@@ -1985,7 +1985,7 @@ L0:
         Public Sub UpdateLateralCriticalDY(ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
             LateralCritical_YY.DX = StressPoints(0).PYpileRES(0).DY
             LateralCritical_YY.Fx = Math.Abs(StressPoints(0).PYpileRES(0).VBOT_YY)
-            LateralCritical_YY.M = ReturnMaxLatMomentComb(0)
+            LateralCritical_YY.M = ReturnMaxLatMomentYY(0)
             LateralPY_YY(0).FXreport = LateralCritical_YY.Fx
             LateralPY_YY(0).Mreport = LateralCritical_YY.M
             LateralPY_YY(0).DXreport = LateralCritical_YY.DX
