@@ -58,10 +58,9 @@ Partial Module MOD_ImportDingo
                                 ' the level Nothing.
                                 Dim match = System.Text.RegularExpressions.Regex.Match(s2, "\d+\.?\d*")
                                 Dim t As Double
-                                ' Double.TryParse here uses the current culture, so the dot
-                                ' matched by the pattern must also be that culture's decimal
-                                ' separator.
-                                If match.Success AndAlso Double.TryParse(match.Value, t) Then projInfo.GroundWaterLevel = t
+                                ' The pattern matches a dot decimal, so it is parsed with the
+                                ' invariant culture.
+                                If match.Success AndAlso Double.TryParse(match.Value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, t) Then projInfo.GroundWaterLevel = t
                             End If
                         Case Else
                     End Select
@@ -424,7 +423,7 @@ Partial Module MOD_ImportDingo
                 If row.ContainsKey("PTST_ID") Then staticLoadTest.TestId = row("PTST_ID")
                 If row.ContainsKey("PSLT_LOA1") Then staticLoadTest.Load = SafeParseDouble(row("PSLT_LOA1"))
                 If row.ContainsKey("PSLT_SET1") Then staticLoadTest.Settlement = SafeParseDouble(row("PSLT_SET1"))
-                If row.ContainsKey("PSTL_TIME") Then staticLoadTest.Time = SafeParseDouble(row("PSTL_TIME"))
+                If row.ContainsKey("PSLT_TIME") Then staticLoadTest.Time = SafeParseDouble(row("PSLT_TIME"))
                 ' Load cell depths stay as text, while their loads and settlements are parsed as
                 ' numbers.
                 If row.ContainsKey("PSLT_LOC2") Then staticLoadTest.LoadCell2Depth = row("PSLT_LOC2")
