@@ -101,17 +101,17 @@ Partial Module MOD_ImportDingo
         Private Const N0 As Double = -100000
 
         ' Helmert transformation parameters
-        Private Const tx As Double = -446.448
-        Private Const ty As Double = 125.157
-        Private Const tz As Double = -542.06
-        Private Const s As Double = 0.0000204894
+        Private Const tx As Double = 446.448
+        Private Const ty As Double = -125.157
+        Private Const tz As Double = 542.06
+        Private Const s As Double = -0.0000204894
         ''' <summary>
         ''' The rotations are in radians because the transform multiplies them straight into the
         ''' coordinates in small-angle form.
         ''' </summary>
-        Private ReadOnly rx As Double = -7.281901490265231E-07
-        Private ReadOnly ry As Double = -1.1974897923405538E-06
-        Private ReadOnly rz As Double = -4.082616008623402E-06
+        Private ReadOnly rx As Double = 7.281901490265231E-07
+        Private ReadOnly ry As Double = 1.1974897923405538E-06
+        Private ReadOnly rz As Double = 4.082616008623402E-06
 
         ' Structure to hold lat/lon coordinates
         Public Structure Coordinate
