@@ -29,7 +29,7 @@ Partial Friend Module MOD_ImportDingo
             If d.ProjectInfo IsNot Nothing Then
                 ' ProjectInfo.Reference serves both as the pressure reference here and as a
                 ' fallback ground level below.
-                mypressure = SafeParseDouble(d.ProjectInfo.Reference)
+                mypressure = SafeParseDouble(d.ProjectInfo.Reference).GetValueOrDefault()
             End If
             If d.Piezometric IsNot Nothing AndAlso d.Piezometric.Count > 0 Then
                 envelopes = GeneratePressureEnvelopes(d.Piezometric, mypressure, 10)
@@ -126,7 +126,7 @@ Partial Friend Module MOD_ImportDingo
                     ' casing type mentions "sleeve" or "inner".
                     newPile.MyPile.Lfree = 0.1
                     If MyPile.CasingDepth IsNot Nothing Then
-                        If MyPile.CasingType.ToLower.Contains("sleeve") Or MyPile.CasingType.ToLower.Contains("inner") Then
+                        If MyPile.CasingType IsNot Nothing AndAlso (MyPile.CasingType.ToLower.Contains("sleeve") Or MyPile.CasingType.ToLower.Contains("inner")) Then
                             newPile.MyPile.Lfree = MyPile.CasingDepth
                         End If
                     End If
@@ -288,7 +288,7 @@ Partial Friend Module MOD_ImportDingo
                         .ConcCodeIndex = 22
                         .SteelCodeIndex = 26
                         .MySteelCode = .SteelCodeIndex
-                        .MySupportConcCodeALL = .SteelCodeIndex
+                        .MySupportConcCodeALL = .ConcCodeIndex
 
                         ' If a load test is attached, update name
                         If .Stages(0).LoadTestIndex >= 0 Then
@@ -376,8 +376,8 @@ Partial Friend Module MOD_ImportDingo
                         Dim myidxa = MOD_LoadTest.LoadTest.ReturnListFromPileID(MOD_LoadTest.LoadTestRecordsLat, MyPile.Id)
                         ' Lateral tests start at stage 0 and reuse the existing stages, adding
                         ' new ones only beyond the current last index. A pile with a single
-                        ' lateral test gets no lateral link here.
-                        If Not myidxa Is Nothing AndAlso myidxa.Count > 1 Then
+                        ' lateral test is linked at stage 0.
+                        If Not myidxa Is Nothing AndAlso myidxa.Count > 0 Then
                             Dim ns = .GetNumberOfStages
                             For jidx As Integer = 0 To myidxa.Count - 1
                                 If jidx > ns Then
