@@ -401,7 +401,7 @@ Partial Module MOD_ImportDingo
                     ' One section per 3.66 m of length, at least one, rounded by CInt. For
                     ' example, 22 m gives 6 sections with diameters 24, 26.5, 29, … cm, each with
                     ' a 2.5 cm wall.
-                    Dim length As Double = p.GroundLevel - p.BaseLevel
+                    Dim length As Double = o.MyPile.Z - p.BaseLevel
                     Dim nLayers As Integer = Math.Max(CInt(length / 3.66), 1)
                     For il = 1 To nLayers
                         Dim cstp As New ConcreteSection(0)
@@ -422,7 +422,7 @@ Partial Module MOD_ImportDingo
                         cstp.SteelBeams.Add(psb)
                         cstp.Type = secType
 
-                        cstp.Name = "Section " & il + 1 & "CHS" & Math.Round(sectionDia, 1) & "x" & Math.Round(sectionThickness, 1)
+                        cstp.Name = "Section " & il & "CHS" & Math.Round(sectionDia, 1) & "x" & Math.Round(sectionThickness, 1)
                         cSections.Add(addConcreteSectiontoNonhelical(cstp))
                     Next
                     Return cSections
