@@ -47,7 +47,7 @@ Partial Module MOD_ImportDingo
             Dim referentElevation As Double = 0.0
 
             If d.ProjectInfo.Reference <> "" Then
-                referentElevation = d.ProjectInfo.Reference
+                Double.TryParse(d.ProjectInfo.Reference, referentElevation)
             End If
 
             Dim iBoringName As Integer = -1
