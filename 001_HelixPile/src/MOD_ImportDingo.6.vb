@@ -109,7 +109,7 @@ Partial Public Class DingoImporter
         Select Case v.ToUpper
             Case "_W" : Return "Weathered"
             Case "_C" : Return "Cohesive"
-            Case "G" : Return "Granular"
+            Case "_G", "G" : Return "Granular"
             Case "_P" : Return "Peat"
             Case "_R" : Return "Reworked"
             Case "_OSB" : Return "Osbourne beds"
