@@ -63,7 +63,7 @@ Partial Module MOD_ImportDingo
                                 ' "2".
                                 Dim m As Match = Regex.Match(value, "\d+\.?\d*")
                                 Dim val As Double
-                                If m.Success AndAlso Double.TryParse(m.Value, val) Then
+                                If m.Success AndAlso Double.TryParse(m.Value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, val) Then
                                     info.GroundWaterLevel = val
                                 End If
                             End If
@@ -441,7 +441,7 @@ Partial Module MOD_ImportDingo
                 If row.ContainsKey("PTST_ID") Then s.TestId = row("PTST_ID")
                 If row.ContainsKey("PSLT_LOA1") Then s.Load = SafeParseDouble(row("PSLT_LOA1"))
                 If row.ContainsKey("PSLT_SET1") Then s.Settlement = SafeParseDouble(row("PSLT_SET1"))
-                If row.ContainsKey("PSTL_TIME") Then s.Time = SafeParseDouble(row("PSTL_TIME"))
+                If row.ContainsKey("PSLT_TIME") Then s.Time = SafeParseDouble(row("PSLT_TIME"))
                 If row.ContainsKey("PSLT_LOC2") Then s.LoadCell2Depth = row("PSLT_LOC2")
                 If row.ContainsKey("PSLT_LOA2") Then s.LoadCell2Load = SafeParseDouble(row("PSLT_LOA2"))
                 If row.ContainsKey("PSLT_SET2") Then s.LoadCell2Settlement = SafeParseDouble(row("PSLT_SET2"))
