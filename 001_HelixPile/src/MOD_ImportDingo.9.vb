@@ -38,7 +38,7 @@ Partial Module MOD_ImportDingo
                 Return Nothing
             End If
             Dim result As Double
-            If Double.TryParse(value, result) Then
+            If Double.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, result) Then
                 Return result
             End If
             Return Nothing
