@@ -206,6 +206,14 @@ Partial Module MOD_ImportDingo
             Return Nothing ' No test found with the given testId
         End Function
 
+        Private Function GetTestByPileAndId(tests As List(Of DingoPileTest), pileId As String, testId As String) As DingoPileTest
+            If tests Is Nothing OrElse String.IsNullOrEmpty(testId) Then Return Nothing
+            For Each test As DingoPileTest In tests
+                If test IsNot Nothing AndAlso test.PileId = pileId AndAlso test.TestId = testId Then Return test
+            Next
+            Return GetTestById(tests, testId)
+        End Function
+
         Public Sub ImportDingoLoadTests(staticLoadTests As List(Of DingoStaticLoadTestResult), ByRef D As DingoFile)
             ' Leaves LoadTestRecords and LoadTestRecordsLat as the caller set them when there is
             ' nothing to import.
@@ -301,7 +309,7 @@ Partial Module MOD_ImportDingo
                     lT.PY = ExtractPYDataFromDingoTests(testData)
                     cLoadTest.Add(lT)
 
-                    Dim test As DingoPileTest = GetTestById(D.PileTests, testId)
+                    Dim test As DingoPileTest = GetTestByPileAndId(D.PileTests, pileId, testId)
                     ' Defaults to toe compression. A LoadingType beginning with "cap" in any case
                     ' switches the test to capacity.
                     lT.LoadTestType = LoadTestClass.LoadTestType.VerticalCompressionToe
@@ -351,7 +359,7 @@ Partial Module MOD_ImportDingo
                     lT.IsTensionTest = False
                     lT.PY = ExtractPYDataFromDingoTests(testData)
                     LatLoadTests.Add(lT)
-                    Dim test As DingoPileTest = GetTestById(D.PileTests, testId)
+                    Dim test As DingoPileTest = GetTestByPileAndId(D.PileTests, pileId, testId)
                     lT.LoadTestType = LoadTestClass.LoadTestType.VerticalCompressionToe
                     If test IsNot Nothing AndAlso test.LoadingType IsNot Nothing Then
                         If test.LoadingType.ToLower.StartsWith("cap") Then lT.LoadTestType = LoadTestClass.LoadTestType.VerticalCompressionCapacity
