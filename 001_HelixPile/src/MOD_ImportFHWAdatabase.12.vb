@@ -103,6 +103,8 @@ Partial Module MOD_ImportFHWAdatabase
             ' This factor is about kips/ft3 × 1728 in³ per ft³.
             ConversionToSI.Add("kips/in3", 27679900)   ' kips per cubic inch to kg/m³
             ConversionToSI.Add("g/cm3", 1000.0)   ' gram per cubic centimeter to kg/m³
+            ConversionToSI.Add("mm4", 0.000000000001) ' mm⁴ to m⁴
+            ConversionToSI.Add("m4", 1.0)         ' m⁴ (already SI)
 
             ' Velocity units - Convert to m/s (SI)
             ConversionToSI.Add("m/s", 1.0)        ' meters per second (already SI)
@@ -139,6 +141,7 @@ Partial Module MOD_ImportFHWAdatabase
             TargetUnits.Add("Velocity", "m/s")    ' Meters per second
             TargetUnits.Add("Time", "s")          ' Seconds
             TargetUnits.Add("Mass", "kg")         ' Kilograms
+            TargetUnits.Add("Inertia", "m4")      ' Meters to the fourth
         End Sub
 
         ' Initialize comprehensive FHWA field unit dictionary with CORRECTED source units
@@ -641,6 +644,10 @@ Partial Module MOD_ImportFHWAdatabase
                     Return "Density"
                 Case "mass/length"
                     Return "Mass/Length"
+                Case "smalllength"
+                    Return "SmallLength"
+                Case "inertia"
+                    Return "Inertia"
                 Case Else
                     Return "Unknown"
             End Select
