@@ -331,7 +331,7 @@ Partial Module BoreholeImport
                     d.ConcCodeIndex = 68
                     d.SteelCodeIndex = 72
                     d.MySteelCode = d.SteelCodeIndex
-                    d.MySupportConcCodeALL = d.SteelCodeIndex
+                    d.MySupportConcCodeALL = d.ConcCodeIndex
                     d.Stages(0).GeneralInfo.IgnoreCPTsoilStrengths = False
 
                     If d.Stages(0).LoadTestIndex >= 0 Then
@@ -410,7 +410,7 @@ Partial Module BoreholeImport
                     Dim newLL As List(Of Integer)
                     newLL = LoadTestModule.LoadTestData.ReturnListFromPileID(CountryLookup.LoadTestRecordsLat, p.Id)
                     If newLL IsNot Nothing Then
-                        If newLL.Count > 1 Then
+                        If newLL.Count > 0 Then
                             Dim maxidx As Integer = d.GetNumberOfStages
                             For kk As Integer = 0 To newLL.Count - 1
                                 If kk > maxidx Then d.AddStage(d.Stages, kk)
