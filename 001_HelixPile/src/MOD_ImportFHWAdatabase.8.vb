@@ -437,7 +437,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Configure section properties
                 myConc.Type = 9 ' Pre-filled pipe type
-                myConc.Name = $"Section {i + 1} CHS{Math.Round(sectionDiameter, 1)}x{Math.Round(sectionThickness, 1)}"
+                myConc.Name = $"Section {i} CHS{Math.Round(sectionDiameter, 1)}x{Math.Round(sectionThickness, 1)}"
                 mySections.Add(myConc)
 
                 Console.WriteLine($"  Section {i}: Diameter = {sectionDiameter:F1} cm, Thickness = {sectionThickness:F1} cm")

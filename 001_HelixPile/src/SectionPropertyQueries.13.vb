@@ -156,7 +156,7 @@ Partial Module SectionPropertyQueries
                 Tpile.SteelBeams.Add(FLS)
                 Tpile.ConcMatIndex = 0
                 Tpile.Type = 20
-                Tpile.Name = String.Format("Pile Section {0}-D{1}Th{2}", i + 1, Math.Round(diameter_in_feet, 1), Math.Round(thickness_in_feet, 1))
+                Tpile.Name = String.Format("Pile Section {0}-D{1}Th{2}", i, Math.Round(diameter_in_feet, 1), Math.Round(thickness_in_feet, 1))
                 aResults.Add(Tpile)
                 Console.WriteLine(String.Format("Pile Section {0}-D:{1}Th:{2}", i, diameter_in_feet, thickness_in_feet))
             Next
