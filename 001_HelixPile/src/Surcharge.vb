@@ -1026,7 +1026,7 @@ Module SurchargeCalculations
             If Not (Z > zLINE) Then
 
                 'Start of restriction
-                Dim xl2 As Double = XR + (XL - XR)
+                Dim xl2 As Double = XR + (XL - X)
                 xl2 = Math.Min(xl2, GRND_S_XR)
                 EffectiveLengthAtElevationRestricted = xl2 - X
 
