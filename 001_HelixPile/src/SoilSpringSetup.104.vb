@@ -71,6 +71,7 @@ Partial Module SoilSpringSetup
             'this must be done according to what boundary is to the right (downstream)
 
 
+            pointindex = BinaryResources.GetInt(1)
             For indexj = BinaryResources.GetInt(1) To ipoints2 - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 ' This matches only a layer elevation that lies strictly between two neighbouring
                 ' nodes.
