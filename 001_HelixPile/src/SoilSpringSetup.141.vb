@@ -48,7 +48,7 @@ Partial Module SoilSpringSetup
 
             If IsSurface Then
                 r2 = (mXdist ^ 2 + mZdist ^ 2) ^ 2
-                Q += 2 * a * mXdist ^ 3 / (Math.PI * r2)
+                Q += 2 * a * mXdist * mZdist ^ 2 / (Math.PI * r2)
             Else
                 r2 = mXdist ^ 2 + mZdist ^ 2
                 Q += a * Math.Max(mZdist / (2 * Math.PI * (1 - DistanceFromWall) * r2) * ((3 - 2 * DistanceFromWall) / 2 - mXdist ^ 2 / r2), 0)

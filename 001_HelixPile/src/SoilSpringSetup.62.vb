@@ -34,7 +34,7 @@ Partial Module SoilSpringSetup
 
         If IfUseLS = True Then
             B3 = (Z ^ 2 + Y ^ 2) ^ 2
-            QS += 2 * qi * Z ^ 3 / (Math.PI * B3)
+            QS += 2 * qi * Z * Y ^ 2 / (Math.PI * B3)
         Else
             B3 = Z ^ 2 + Y ^ 2
             ' Clamped at zero like the B term above.
