@@ -406,12 +406,12 @@ Partial Module SoilSpringSetup
                     ' The location moves from C toward D, weighted by the difference between the
                     ' two end values. A zero resultant falls back to a combination of C and D so
                     ' there is no division by zero.
-                    avg_xTop = C.X + A.X * xTotal / sx * xTotal / BinaryResources.GetDouble(11) + (B.X - A.X) * xTotal / sx * xTotal / BinaryResources.GetDouble(43)
+                    avg_xTop = C.X + A.X * xTotal / sx * xHatchTrib / BinaryResources.GetDouble(11) + (B.X - A.X) * xTotal / sx * xHatchTrib / BinaryResources.GetDouble(43)
                 Else
                     avg_xTop = (C.X + D.X) / BinaryResources.GetDouble(11)
                 End If
                 If sy <> BinaryResources.GetDouble(8) Then
-                    avg_yTop = C.Y + A.Y * yTotal / sy * yTotal / BinaryResources.GetDouble(11) + (B.Y - A.Y) * yTotal / sy * yTotal / BinaryResources.GetDouble(43)
+                    avg_yTop = C.Y + A.Y * yTotal / sy * xHatchTrib / BinaryResources.GetDouble(11) + (B.Y - A.Y) * yTotal / sy * xHatchTrib / BinaryResources.GetDouble(43)
                 Else
                     avg_yTop = (C.Y + D.Y) / BinaryResources.GetDouble(11)
                 End If

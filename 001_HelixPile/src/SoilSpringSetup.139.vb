@@ -206,12 +206,12 @@ Line46:
                 If Slope = BinaryResources.GetDouble(8) Then
                     BX = (B1.X + B2.X) / BinaryResources.GetDouble(11)
                 Else
-                    BX = B1.X + Q1.X / Slope * DX / BinaryResources.GetDouble(11) + (Q2.X - Q1.X) / Slope * DX / BinaryResources.GetDouble(43)
+                    BX = B1.X + (Q1.X / Slope * DX / BinaryResources.GetDouble(11) + (Q2.X - Q1.X) / Slope * DX / BinaryResources.GetDouble(43)) * R
                 End If
                 If Beta = BinaryResources.GetDouble(8) Then
                     BZ = (B1.Y + B2.Y) / BinaryResources.GetDouble(11)
                 Else
-                    BZ = B1.Y + Q1.Y / Beta * DZ / BinaryResources.GetDouble(11) + (Q2.Y - Q1.Y) / Beta * DZ / BinaryResources.GetDouble(43)
+                    BZ = B1.Y + (Q1.Y / Beta * DZ / BinaryResources.GetDouble(11) + (Q2.Y - Q1.Y) / Beta * DZ / BinaryResources.GetDouble(43)) * R
                 End If
                 ' Both offsets are absolute values, so the result does not depend on which side of
                 ' the resultant the stress point lies.

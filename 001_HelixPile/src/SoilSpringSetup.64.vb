@@ -422,12 +422,12 @@ Partial Module SoilSpringSetup
                 ' the start point. Example: intensities 10 and 20 over dx = 2 give Mx = 30 and
                 ' x_mid = start + 0.667 + 0.444 = start + 1.111, which equals dx(q0 + 2q1)/(3(q0 +
                 ' q1)).
-                x_mid = p_LoadLowerLeft.X + p_QLowerLeft.X * dx / (Mx) * dx / 2 + (p_QUpperRight.X - p_QLowerLeft.X) * dx / (Mx) * dx / 3
+                x_mid = p_LoadLowerLeft.X + p_QLowerLeft.X * dx / (Mx) * hypoth / 2 + (p_QUpperRight.X - p_QLowerLeft.X) * dx / (Mx) * hypoth / 3
             End If
             If My = 0 Then
                 y_mid = (p_LoadLowerLeft.Y + p_LoadUpperRight.Y) / 2
             Else
-                y_mid = p_LoadLowerLeft.Y + p_QLowerLeft.Y * dy / (My) * dy / 2 + (p_QUpperRight.Y - p_QLowerLeft.Y) * dy / (My) * dy / 3
+                y_mid = p_LoadLowerLeft.Y + p_QLowerLeft.Y * dy / (My) * hypoth / 2 + (p_QUpperRight.Y - p_QLowerLeft.Y) * dy / (My) * hypoth / 3
             End If
             Dim myD As Double = (Abs(y_mid - p_MyPoint.Y))
             Dim myX As Double = (Abs(p_MyPoint.X - x_mid))
