@@ -686,9 +686,9 @@ Partial Module MOD_DeepCalculator
             If Not ((Ywl <= MyST.WallBottomActive) And (Ywr <= MyST.WallBottomActive)) AndAlso (Ywl <> Ywr) Then
                 iL = Find_iAtEL(MyW, MyST.WallBottomActive)
                 ' Node indices grow with depth. The start node sits at the lower of this face's
-                ' ground surface and the larger of its water level and RES.Top.
-                iL2 = Find_iAtEL(MyW, Math.Min(ysl, Math.Max(Ywl, MyW.RES.Top)))
-                iR2 = Find_iAtEL(MyW, Math.Min(ysr, Math.Max(Ywr, MyW.RES.Top)))
+                ' ground surface and the larger of its water level and WallBottomActive.
+                iL2 = Find_iAtEL(MyW, Math.Min(ysl, Math.Max(Ywl, MyST.WallBottomActive)))
+                iR2 = Find_iAtEL(MyW, Math.Min(ysr, Math.Max(Ywr, MyST.WallBottomActive)))
                 ' The toe pressure is the average of both faces, so the net water load at the wall
                 ' bottom is zero.
                 Dim Pwben As Double
