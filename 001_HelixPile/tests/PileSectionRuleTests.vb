@@ -94,5 +94,23 @@ Namespace HelixPile.Tests
             Assert.Equal(0.75, state.ACI_ReturnB1(6.0, us), 9)
             Assert.Equal(0.65, state.ACI_ReturnB1(10.0, us), 9)
         End Sub
+
+        <Fact>
+        Public Sub Ec7TipOfPileType6TakesAlphaP08()
+            ' CPT tip resistance (MOD_CPT_EC7_Methods.vb), type 6, no enlarged base, phi 0, L/D 1:
+            ' 0.5 * (0.8 * 0.5) * ((10000 + 8000) / 2 + 6000) = 3000, below the 15000 cap.
+            Dim ec7 As New Global.HelixPile.MOD_CPT_EC7_Methods.CPT_EC7_Method
+            Assert.Equal(3000.0, ec7.Return_qUlt(6, 0, 10000.0, 8000.0, 6000.0, Project(2), 0.0, 1.0, 0.0, 0.3, 0.3), 9)
+        End Sub
+
+        <Fact>
+        Public Sub DuctileIronPileFactorRunsFromLowAt10ThroughAverageAt50ToHighAt90Percent()
+            ' MOD_CPT_DUCTILE_IRON_PILES.vb: low 50, average 60, high 70; 30% lies halfway to low.
+            Dim dip As New Global.HelixPile.MOD_CPT_DUCTILE_IRON_PILES.CPT_DIP_TRM_Piles
+            Assert.Equal(50.0, dip.ReturnValBetweenLowAveHigh(50.0, 60.0, 70.0, 10.0), 9)
+            Assert.Equal(55.0, dip.ReturnValBetweenLowAveHigh(50.0, 60.0, 70.0, 30.0), 9)
+            Assert.Equal(60.0, dip.ReturnValBetweenLowAveHigh(50.0, 60.0, 70.0, 50.0), 9)
+            Assert.Equal(70.0, dip.ReturnValBetweenLowAveHigh(50.0, 60.0, 70.0, 90.0), 9)
+        End Sub
     End Class
 End Namespace

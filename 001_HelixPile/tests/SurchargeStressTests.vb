@@ -35,5 +35,23 @@ Namespace HelixPile.Tests
             Assert.Equal(6.02, Corner(100, 5, 2, 2), 2)
             Assert.Equal(25.0, Corner(100, 0, 2, 2), 9)
         End Sub
+
+        <Fact>
+        Public Sub SurfaceLineLoadVerticalStressTakesTheFlamantTermOfTheHorizontalLoad()
+            ' Wall job's vertical stress under a surface line load (MOD_DeepCalculator.16.vb): a
+            ' horizontal load Px adds 2 Px x z^2 / (pi r^4); Px 10, x 1, z 2 give 80 / (25 pi).
+            Assert.Equal(80 / (25 * Math.PI), Global.HelixPile.MOD_DeepCalculator.DeepCalculatorSimple.SZ_LineLoad(10.0, 0.0, 0.3, 2.0, 1.0, True), 9)
+        End Sub
+
+        <Fact>
+        Public Sub StripPieceIsReducedToALineLoadAtTheCentroidOfItsTrapezoid()
+            ' A vertical piece 2 long with qz 10 at the top and 20 at the bottom
+            ' (MOD_DeepCalculator.15.vb): resultant 30 at 2 (10 + 2 * 20) / (3 * 30) = 10/9 below the
+            ' top. A point 1 aside and 3 below it: 2 * 30 * 3^3 / (pi * 10^2).
+            Dim q1, q2, p1, p2, p As Global.HelixPile.GraphDrawing2.DataPoint
+            q1.Y = 10 : q2.Y = 20 : p2.Y = -2
+            p.X = 1 : p.Y = -10 / 9 - 3
+            Assert.Equal(1620 / (100 * Math.PI), Global.HelixPile.MOD_DeepCalculator.DeepCalculatorSimple.DZ_StripLoad(q1, q2, p1, p2, p, 0.3, True), 9)
+        End Sub
     End Class
 End Namespace
