@@ -31,7 +31,8 @@ Partial Module FlowBoundaryHelpers
                     End If
                 Next
 
-                If (vehicle.XCoords(vehicleIndex) <= wall.X And nodes(0, j).X <= wall.X) OrElse (vehicle.XCoords(vehicleIndex) >= wall.X + (wall.WallWidth() + pileOffset) And nodes(0, j).X >= wall.X + (wall.WallWidth() + pileOffset)) Then
+                count = -1
+                If j <= lastRow AndAlso ((vehicle.XCoords(vehicleIndex) <= wall.X And nodes(i, j).X <= wall.X) OrElse (vehicle.XCoords(vehicleIndex) >= wall.X + (wall.WallWidth() + pileOffset) And nodes(i, j).X >= wall.X + (wall.WallWidth() + pileOffset))) Then
                     count = CInt(lastRow - firstRow(i))
                     If count >= 0 Then
                         ReDim stresses(count)
