@@ -217,7 +217,7 @@ Public Class ConformingPolySurface
         A(0, 0) = -lab(0) : A(1, 0) = -lab(1) : A(2, 0) = -lab(2)
         A(0, 1) = meshTriangles(id).Point2.X - meshTriangles(id).Point1.X : A(1, 1) = meshTriangles(id).Point2.Y - meshTriangles(id).Point1.Y : A(2, 1) = meshTriangles(id).Point2.Z - meshTriangles(id).Point1.Z
         A(0, 2) = meshTriangles(id).Point3.X - meshTriangles(id).Point1.X : A(1, 2) = meshTriangles(id).Point3.Y - meshTriangles(id).Point1.Y : A(2, 2) = meshTriangles(id).Point3.Z - meshTriangles(id).Point1.Z
-        If CDbl(VectorMath.det3x3(A)) = 0.0 Then Exit Sub
+        If CDbl(VectorMath.det3x3(A)) = 0.0 Then x = New Double() {Double.NaN, Double.NaN, Double.NaN} : Exit Sub
         Dim c(2) As Double
         c(0) = la(0) - meshTriangles(id).Point1.X
         c(1) = la(1) - meshTriangles(id).Point1.Y

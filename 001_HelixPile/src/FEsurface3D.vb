@@ -474,6 +474,8 @@ Public Class FEsurface3D
             b(1) = la(1) - meshTriangles(id).Point1.Y
             b(2) = la(2) - meshTriangles(id).Point1.Z
             x = VectorMath.solve3x3(A, b)
+        Else
+            x = New Double() {Double.NaN, Double.NaN, Double.NaN}
         End If
     End Sub
     Function SurfaceElevationAtHorPoint(ByRef xp As Double, ByRef yp As Double, ByRef zp As Double) As Double
