@@ -41,11 +41,14 @@ Partial Friend Class FeModelImporter
                     Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
                     For jv = 0 To asdfas.MyLoads(i).MyLoads.Count - 1
                         If asdfas.MyLoads(i).MyLoads(jv).isDynamicExcitation = True Then 'This is a Dynamic Kinematic excitation
+                            loadsin = New Double(Nstages) {} : loadhin = New Double(Nstages) {} : loadvin = New Double(Nstages) {}
+                            Mxin = New Double(Nstages) {} : Myin = New Double(Nstages) {} : Tin = New Double(Nstages) {}
                             loadsin(VN) = asdfas.MyLoads(i).MyLoads(jv).FX(VN)
                             loadhin(VN) = asdfas.MyLoads(i).MyLoads(jv).FY(VN)
                             loadvin(VN) = -asdfas.MyLoads(i).MyLoads(jv).FZ(VN)
                             Mxin(VN) = asdfas.MyLoads(i).MyLoads(jv).Mx(VN)
                             Myin(VN) = asdfas.MyLoads(i).MyLoads(jv).My(VN)
+                            Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
                         End If
                     Next
                 Next
@@ -66,6 +69,8 @@ Partial Friend Class FeModelImporter
                 Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
                 For i = 0 To asdfas.MyLoads.Count - 1
                     For jv = 0 To asdfas.MyLoads(i).MyLoads.Count - 1
+                        loadsin = New Double(Nstages) {} : loadhin = New Double(Nstages) {} : loadvin = New Double(Nstages) {}
+                        Mxin = New Double(Nstages) {} : Myin = New Double(Nstages) {} : Tin = New Double(Nstages) {}
                         loadsin(VN) = asdfas.MyLoads(i).MyLoads(jv).FX(VN)
                         loadhin(VN) = asdfas.MyLoads(i).MyLoads(jv).FY(VN)
                         loadvin(VN) = -asdfas.MyLoads(i).MyLoads(jv).FZ(VN)
