@@ -231,11 +231,11 @@ Partial Module MOD_PileClass
             Dim zcFinalGrout As Double
             If MyPile.ShaftIsGrouted Then
                 ' The grout starts at Lfree and ends ShaftGrout_Offset short of Lfree + Lfix. For
-                ' example, Lfree 2, Lfix 6 and offset 0.5 give a start at zc + 2 and a length of
+                ' example, Lfree 2, Lfix 6 and offset 0.5 give a start at zc - 2 and a length of
                 ' 5.5.
                 zcStartgrout = Lfree()
                 zcFinalGrout = Lfree() + Lfix() - MyPile.ShaftGrout_Offset
-                drawPipe(MyPile.ShaftGroutDiameter * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc + zcStartgrout, zcFinalGrout - zcStartgrout, wireOffset)
+                drawPipe(MyPile.ShaftGroutDiameter * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc - zcStartgrout, zcFinalGrout - zcStartgrout, wireOffset)
             End If
 
             If Anchor.HasExternalPipe Then
