@@ -113,5 +113,15 @@ Namespace HelixPile.Tests
             Assert.False(a.Y_SlidingSurfaceBase(a, 9.0, z))
             Assert.Equal(0.0, z)
         End Sub
+
+        <Fact>
+        Public Sub PassiveWaterMomentTakesTheArmOfThePassiveWaterPressure()
+            ' EL 10 to 8, passive side (iAtT1D2 > 0): water grows from 0 to 20, F = 20, its centroid
+            ' 2/3 of the 2 m down: arm 10 - 4/3. The active side's uniform 5 would put it at 9.
+            Dim w = Wall({10, 8}, 1)
+            w.WaterPressureP(1, 0) = 20
+            w.WaterPressureO(0, 0) = 5 : w.WaterPressureO(1, 0) = 5
+            Assert.Equal(20 * (10 - 4 / 3.0), Global.HelixPile.SlopeStability.WaterMomentOnWallSide(w, 0, 0, 1, False, 1, False, 0.0, 0.0), 9)
+        End Sub
     End Class
 End Namespace
