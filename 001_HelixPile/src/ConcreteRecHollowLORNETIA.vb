@@ -827,7 +827,7 @@ Public Class ConcreteRecHollowLORNETIA
 
     Public Function SideIndices(vertexId)
         Dim m As Integer = 12
-        Dim output(23) As Short
+        Dim output(31) As Short
         output(0) = vertexId
         output(1) = vertexId + 1
         output(2) = vertexId + 1 - m
@@ -852,6 +852,14 @@ Public Class ConcreteRecHollowLORNETIA
         output(21) = vertexId + 8
         output(22) = vertexId + 8 - m
         output(23) = vertexId + 7 - m
+        output(24) = vertexId + 3
+        output(25) = vertexId + 7
+        output(26) = vertexId + 7 - m
+        output(27) = vertexId + 3 - m
+        output(28) = vertexId + 4
+        output(29) = vertexId + 8
+        output(30) = vertexId + 8 - m
+        output(31) = vertexId + 4 - m
 
         Return output
     End Function

@@ -21,11 +21,11 @@ Partial Module MOD_PileClass
             Dim Npar As Integer = 2
             Dim Ntot As Integer = 36
             Dim NtotIndices As Integer = 16
-            Dim NtotSideIndices As Integer = 24
+            Dim NtotSideIndices As Integer = 32
             Dim NtotWireIndices As Integer = 16
             Dim NtotWireSideIndices As Integer = 8
             ' Each section contributes 36 floats. The face index array holds 16 per section plus
-            ' 24 per joined pair, so with Npar = 2 InD has 56 entries and INDW has 2*16 + 8 = 40.
+            ' 32 per joined pair, so with Npar = 2 InD has 64 entries and INDW has 2*16 + 8 = 40.
             Dim V(Npar * Ntot - 1) As Single
             Dim V2(Npar * Ntot - 1) As Single
             Dim C(Npar * Ntot - 1) As Single
@@ -164,7 +164,7 @@ Partial Module MOD_PileClass
             Dim Npar As Integer = Listaind.Count
             Dim Ntot As Integer = 36
             Dim NtotIndices As Integer = 16
-            Dim NtotSideIndices As Integer = 24
+            Dim NtotSideIndices As Integer = 32
             Dim NtotWireIndices As Integer = 16
             Dim NtotWireSideIndices As Integer = 8
             Dim V(Npar * Ntot - 1) As Single

@@ -141,11 +141,11 @@ Partial Module PlotRenderer
     ''' <summary>
     ''' Each group of four indices is one side face. It is an edge of this section followed by the
     ''' same edge, reversed, in the section whose vertices start offset places earlier. There are
-    ''' six such faces. a must be at least offset, or the subtracted indices turn negative.
+    ''' eight such faces. a must be at least offset, or the subtracted indices turn negative.
     ''' </summary>
     Public Function SideIndicesHS(ByVal a)
         Dim offset As Integer = BinaryResources.GetInt(23)
-        Dim pathindicies(BinaryResources.GetInt(70) - 1) As Integer
+        Dim pathindicies(BinaryResources.GetInt(77) - 1) As Integer
         pathindicies(BinaryResources.GetInt(1)) = a
         pathindicies(BinaryResources.GetInt(0)) = a + BinaryResources.GetInt(0)
         pathindicies(BinaryResources.GetInt(3)) = a + BinaryResources.GetInt(0) - offset
@@ -176,6 +176,14 @@ Partial Module PlotRenderer
 
         pathindicies(BinaryResources.GetInt(68)) = a + BinaryResources.GetInt(19) - offset
         pathindicies(BinaryResources.GetInt(69)) = a + BinaryResources.GetInt(18) - offset
+        pathindicies(BinaryResources.GetInt(70)) = a + BinaryResources.GetInt(2)
+        pathindicies(BinaryResources.GetInt(71)) = a + BinaryResources.GetInt(18)
+        pathindicies(BinaryResources.GetInt(72)) = a + BinaryResources.GetInt(18) - offset
+        pathindicies(BinaryResources.GetInt(73)) = a + BinaryResources.GetInt(2) - offset
+        pathindicies(BinaryResources.GetInt(74)) = a + BinaryResources.GetInt(15)
+        pathindicies(BinaryResources.GetInt(75)) = a + BinaryResources.GetInt(19)
+        pathindicies(BinaryResources.GetInt(76)) = a + BinaryResources.GetInt(19) - offset
+        pathindicies(BinaryResources.GetInt(43)) = a + BinaryResources.GetInt(15) - offset
         Return pathindicies
     End Function
 End Module

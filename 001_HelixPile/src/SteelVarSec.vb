@@ -931,9 +931,9 @@ Class SteelVarSec
     End Function
     Function SideIndicesHS(ByVal vertexId)
         ' h = 12 reaches the same vertex of the previous section. Quads run along the outer edges
-        ' 0–1, 0–10, 1–11 and 10–11 and the inner edges 3–4 and 7–8.
+        ' 0–1, 0–10, 1–11 and 10–11 and the inner edges 3–4, 7–8, 3–7 and 4–8.
         Dim h = 12
-        Dim indices(23) As Integer
+        Dim indices(31) As Integer
         indices(0) = vertexId
         indices(1) = vertexId + 1
         indices(2) = vertexId + 1 - h
@@ -958,6 +958,14 @@ Class SteelVarSec
         indices(21) = vertexId + 8
         indices(22) = vertexId + 8 - h
         indices(23) = vertexId + 7 - h
+        indices(24) = vertexId + 3
+        indices(25) = vertexId + 7
+        indices(26) = vertexId + 7 - h
+        indices(27) = vertexId + 3 - h
+        indices(28) = vertexId + 4
+        indices(29) = vertexId + 8
+        indices(30) = vertexId + 8 - h
+        indices(31) = vertexId + 4 - h
         Return indices
     End Function
     Function WireIndicesHS(ByVal vertexId)
