@@ -475,10 +475,12 @@ Friend Class SeismicAnalyzer
     Public Sub RunOpenSeesAnalysis(folder, recordId)
 
 
-        Dim myProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = folder + TextDecoder.Decode("runDeepSoil.bat", 61461), .Arguments = TextDecoder.Decode("", 60715), .WorkingDirectory = folder, .WindowStyle = CType(BinaryResources.GetInt(0), ProcessWindowStyle)})
-        myProcess.WaitForExit()
+        Dim mytExitCode As Integer
+        Using myProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = folder + TextDecoder.Decode("runDeepSoil.bat", 61461), .Arguments = TextDecoder.Decode("", 60715), .WorkingDirectory = folder, .WindowStyle = CType(BinaryResources.GetInt(0), ProcessWindowStyle)})
+            myProcess.WaitForExit()
 
-        Dim mytExitCode As Integer = myProcess.ExitCode
+            mytExitCode = myProcess.ExitCode
+        End Using
 
         If mytExitCode <> 0 Then
             MsgBox(TextDecoder.Decode("Error in openSees. Exit code", 58653) & mytExitCode)
@@ -491,10 +493,12 @@ Friend Class SeismicAnalyzer
     Public Sub RunOpenSeesAnalysisParallel(folder, recordId)
 
 
-        Dim myProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = folder + TextDecoder.Decode("runDeepSoil.bat", 62909), .Arguments = TextDecoder.Decode("TclEarthquakeAnalysis", 59291) & recordId & TextDecoder.Decode(".tcl", 58530), .WorkingDirectory = folder, .WindowStyle = CType(BinaryResources.GetInt(3), ProcessWindowStyle)})
-        myProcess.WaitForExit()
+        Dim mytExitCode As Integer
+        Using myProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = folder + TextDecoder.Decode("runDeepSoil.bat", 62909), .Arguments = TextDecoder.Decode("TclEarthquakeAnalysis", 59291) & recordId & TextDecoder.Decode(".tcl", 58530), .WorkingDirectory = folder, .WindowStyle = CType(BinaryResources.GetInt(3), ProcessWindowStyle)})
+            myProcess.WaitForExit()
 
-        Dim mytExitCode As Integer = myProcess.ExitCode
+            mytExitCode = myProcess.ExitCode
+        End Using
 
         If mytExitCode <> 0 Then
             MsgBox(TextDecoder.Decode("Error in openSees. Exit code", 61481) & mytExitCode)
@@ -595,7 +599,7 @@ Friend Class SeismicAnalyzer
 
         Dim aa As New System.Collections.Generic.List(Of Double)
 
-        Dim reader As New IO.StreamReader(path)
+        Using reader As New IO.StreamReader(path)
 
         While reader.EndOfStream = False
 
@@ -612,8 +616,7 @@ Friend Class SeismicAnalyzer
 
         End While
 
-
-        reader.Dispose()
+        End Using
 
         Return aa
 
