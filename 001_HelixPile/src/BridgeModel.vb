@@ -311,7 +311,7 @@ Friend Class BridgeModel
         For C = 0 To PierComponents.Count - 1
             Dim depth As Double = Deck.getSectionDepth(C + 1, 0)
             PierComponents(C).export(nodeId, elementId, sectionId, transfId)
-            PierComponents(C).InterfaceConstruction(Deck.spans(C).InterfaceEnd(), Deck.spans(C + 1).InterfaceStart(), Deck.spans(C + 1).contineousEnd)
+            PierComponents(C).InterfaceConstruction(Deck.spans(C).InterfaceEnd(), Deck.spans(C + 1).InterfaceStart(), Deck.spans(C).contineousEnd)
         Next
         'Export abutments
         If IsNothing(StartAbutment) Then
@@ -490,7 +490,7 @@ Friend Class BridgeModel
         Dim w = Deck.getxyFromLi(Deck.DeckPlanGeometry.decklength / 2)
         target = New pointLornetia(w.X + OffsetX, w.Y + OffsetY, w.Z + OffsetZ, 0)
         Dim s = BinaryResources.GetDouble(5) * (Math.Max(Math.Max(Math.Abs(w.X), Math.Abs(w.Y)), Math.Abs(w.Z)))
-        position = New pointLornetia(w.X + OffsetX + s, OffsetY - w.Y - s, OffsetZ + w.Z + s, 0)
+        position = New pointLornetia(w.X + OffsetX + s, OffsetY + w.Y - s, OffsetZ + w.Z + s, 0)
     End Sub
     Public Function drawPerformanceComponent(ByRef pic As PictureBox, ByRef g As Drawing.Graphics, ByVal fc As String, ByVal component As String)
         'display the selected performance component
