@@ -200,6 +200,8 @@ Friend Class CircularConcreteSection
         copy.Nbundle = Nbundle
         copy.Atrans = Atrans
         copy.Strans = Strans
+        copy.ShearSpace = ShearSpace
+        copy.ShearSpaceSecondary = ShearSpaceSecondary
         copy.nameLong = nameLong
         copy.nameTrans = nameTrans
         copy.ConcreteId = ConcreteId

@@ -309,6 +309,7 @@ Friend Class ConcreteRecSec
 
         c.Atrans = Me.Atrans
         c.Strans = Me.Strans
+        c.ShearSpace = Me.ShearSpace
         c.Nstirrups = Me.Nstirrups
 
 

@@ -268,6 +268,7 @@ Class ReinforcedConcreteSection3
 
         temp.Atrans = Atrans
         temp.Strans = Strans
+        temp.ShearSpace = ShearSpace
         temp.Nstirrups = Nstirrups
         temp.Ieq = Ieq
         temp.Aeq = Aeq
