@@ -45,6 +45,12 @@ Partial Module DebrisLoadModule
             If IsStructuralElement Then nts *= BinaryResources.GetDouble(9) / Lattice_Area
             'Lattice************************************************************************
             If ForBuoncyCalculations Then nts = BinaryResources.GetDouble(9)
+            Select Case stage.FloodSettings.WallSideMode
+                Case 0
+                    If stage.DR_Side <> 0 Then isPoint = stage.DR_Side
+                Case 2
+                    isPoint = 1
+            End Select
             '*************************************************************************************
             'Buoncy in common reinforced beton elements - the area is known. interference on the perimeter of wall for the common RC elements must be applied.
             hw1 = FlowBoundaryHelpers.Y_water(stg_i, stage.WaterData, xj, xj)
