@@ -150,7 +150,7 @@ Module CodeSettings
 
             Else
                 Dim alfa_ As Double = Math.Atan(BinaryResources.GetDouble(17) * dv / Sv)
-                Fy_Cs.Add_TwoParameterFraction(TextDecoder.Decode("", 60899), "", TextDecoder.Decode("", 61483), TextDecoder.Decode("", 62979), TextDecoder.Decode("", 60515), "", CStr(Math.Round(BinaryResources.GetDouble(17) * dv / Sv)), TextDecoder.Decode("", 59179))
+                Fy_Cs.Add_TwoParameterFraction(TextDecoder.Decode("", 60899), "", TextDecoder.Decode("", 61483), TextDecoder.Decode("", 62979), TextDecoder.Decode("", 60515), "", CStr(Math.Round(BinaryResources.GetDouble(17) * dv / Sv, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59179))
 
                 Fy_Cs.Add_SimpleEqual(GeometryHelpers.ConfigTextThirteen, "", TextDecoder.Decode("", 63410), CStr(Math.Round(alfa_ * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))) & TextDecoder.Decode("", 60985))
 
