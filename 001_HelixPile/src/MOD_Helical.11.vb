@@ -73,7 +73,7 @@ Partial Module MOD_Helical
                 For i = 1 To Count
 
                     Dim EmbedFactor As Double = 0.0
-                    If i = 0 Then
+                    If i = 1 Then
                         If HasPlate = True Then
                             EmbedFactor = EmbedDX * MyI.ConvDX
                         End If
@@ -645,6 +645,8 @@ Partial Module MOD_Helical
 
 
             Next ' k2
+
+            myPen.Dispose()
 
         End Sub
 
