@@ -498,7 +498,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             If needMoreSettlement Then
                 ' Need more settlement → increase PHI_SIDE since resistance/settlement is related to lateral friction
-                For phi = Math.Max(1.1, baseParams.PHI_SIDE(stageNum) + 0.1) To 2.0 Step 0.1
+                For phi = Math.Max(1.1, baseParams.PHI_SIDE(stageNum) + 0.1) To 2.0 + 0.000001 Step 0.1
                     testValues.Add(phi)
                 Next
             Else
@@ -594,7 +594,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             If needMoreSettlement Then
                 ' Need more settlement → increase mTipBaseResistance
-                For mTipBase = Math.Max(1.1, baseParams.mTipBaseResistance + 0.1) To 2.0 Step 0.1
+                For mTipBase = Math.Max(1.1, baseParams.mTipBaseResistance + 0.1) To 2.0 + 0.000001 Step 0.1
                     testValues.Add(mTipBase)
                 Next
             Else

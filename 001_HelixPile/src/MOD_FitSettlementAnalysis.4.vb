@@ -73,7 +73,7 @@ Partial Module MOD_FitSettlementAnalysis
                 ' The upward sweep never starts below 1.1 and never goes past 2.0. Example:
                 ' from 1.0 the candidates are 1.1 to 2.0. From 1.95 upward the list is empty
                 ' and the baseline is returned.
-                For val As Double = Math.Max(1.1, baseParams.mTipElasticResponse + 0.1) To 2.0 Step 0.1
+                For val As Double = Math.Max(1.1, baseParams.mTipElasticResponse + 0.1) To 2.0 + 0.000001 Step 0.1
                     candidateValues.Add(val)
                 Next
             Else
