@@ -416,7 +416,7 @@ Whoa:
         ''' </summary>
         Public Function RecommendedNHmethodsAreSame(ByRef H As Helical_Analysis_Settings) As Boolean
             RecommendedNHmethodsAreSame = True
-            Dim BCform, Cmethod, SHmethod, SPT_EQ As Integer
+            Dim BCform As Integer = H.BearingCapacityFormulation, Cmethod As Integer = H.MyTB.Adhesion_Mode, SHmethod As Integer = H.Shaft_Friction_Method, SPT_EQ As Integer
             Dim OptEstimateOCRKoSPT As Boolean
             Dim DFRconc As Double
             Me.RecommendedNHmethods(BCform, Cmethod, SHmethod, SPT_EQ, OptEstimateOCRKoSPT, DFRconc)
@@ -436,11 +436,11 @@ Whoa:
             End If
         End Function
         ''' <summary>
-        ''' Bearing, shaft and adhesion methods are always overwritten. SPT equation, OCR estimate
-        ''' and DFRC change only when a recommendation exists.
+        ''' Bearing, shaft and adhesion methods are overwritten for the listed install methods. SPT
+        ''' equation, OCR estimate and DFRC change only when a recommendation exists.
         ''' </summary>
         Public Sub ApplyRecommendedNHmethods(ByRef H As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
-            Dim BCform, Cmethod, SHmethod, SPT_EQ As Integer
+            Dim BCform As Integer = H.BearingCapacityFormulation, Cmethod As Integer = H.MyTB.Adhesion_Mode, SHmethod As Integer = H.Shaft_Friction_Method, SPT_EQ As Integer
             Dim OptEstimateOCRKoSPT As Boolean
             Dim DFRconc As Double
             Me.RecommendedNHmethods(BCform, Cmethod, SHmethod, SPT_EQ, OptEstimateOCRKoSPT, DFRconc)
@@ -460,8 +460,8 @@ Whoa:
         ''' <summary>
         ''' -1 in SPT_EQ and DFRconc means "no recommendation"; the compare and apply routines skip
         ''' those settings. OptEstimateOCRKoSPT is set only for cast in place, and BCform, Cmethod
-        ''' and SHmethod stay untouched for unlisted install methods. Callers must therefore pass
-        ''' fresh locals (False / 0).
+        ''' and SHmethod stay untouched for unlisted install methods, so callers pass in the
+        ''' settings' current values.
         ''' </summary>
         Public Sub RecommendedNHmethods(ByRef BCform As Integer, ByRef Cmethod As Integer, ByRef SHmethod As Integer, ByRef SPT_EQ As Integer, ByRef OptEstimateOCRKoSPT As Boolean, ByRef DFRconc As Double)
             SPT_EQ = -1

@@ -260,10 +260,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Public Const PileTesting_NumberOfTestTypes As Integer = 6
 
         ''' <summary>
-        ''' A fraction, so 1.0 means every pile is tested. This differs from PercentMaxUpliftSVE and
+        ''' A whole percentage, so 100 means every pile is tested, like PercentMaxUpliftSVE and
         ''' CPT_fs_PercentToUpper, which hold whole percentages such as 75.0 and 25.0.
         ''' </summary>
-        Public PercentTestedPiles As Double '0.01 - 1.00
+        Public PercentTestedPiles As Double '0 - 100
 
 
 
