@@ -170,10 +170,10 @@ ByRef pointX As Double, ByRef pointY As Double, ByRef pointZ As Double, ByRef po
             If sumDepth < 0.0 Then Exit Function
             radial = Math.Sqrt(dx ^ 2.0 + dy ^ 2.0)
 
-            r2 = Math.Sqrt(radial ^ 2.0 + sumDepth ^ 2.0)
+            r2 = Math.Sqrt(radial ^ 2.0 + (sumDepth + embedment) ^ 2.0)
             r1 = Math.Sqrt(radial ^ 2.0 + diffDepth ^ 2.0)
 
-            stressX = -(load / (8.0 * Math.PI * (1.0 - 2.0 * poisson))) * (
+            stressX = -(load / (8.0 * Math.PI * (1.0 - poisson))) * (
                 (1.0 - 2.0 * poisson) * (sumDepth - embedment) / r1 ^ 3.0 -
                 3.0 * dx ^ 2.0 * (sumDepth - embedment) / r1 ^ 5.0 +
                 (1.0 + 2.0 * poisson) * (3.0 * (sumDepth - embedment) - 4.0 * poisson * (sumDepth + embedment)) / r2 ^ 3.0 -
@@ -183,7 +183,7 @@ ByRef pointX As Double, ByRef pointY As Double, ByRef pointZ As Double, ByRef po
                 4.0 * (1.0 - poisson) * (1.0 - 2.0 * poisson) / (r2 * (r2 + sumDepth + embedment)) *
                 (1.0 - dx ^ 2.0 / (r2 * (r2 + sumDepth + embedment)) - dx ^ 2.0 / r2 ^ 2.0))
 
-            stressY = -(load / (8.0 * Math.PI * (1.0 - 2.0 * poisson))) * (
+            stressY = -(load / (8.0 * Math.PI * (1.0 - poisson))) * (
                 (1.0 - 2.0 * poisson) * (sumDepth - embedment) / r1 ^ 3.0 -
                 3.0 * dy ^ 2.0 * (sumDepth - embedment) / r1 ^ 5.0 +
                 (1.0 + 2.0 * poisson) * (3.0 * (sumDepth - embedment) - 4.0 * poisson * (sumDepth + embedment)) / r2 ^ 3.0 -
@@ -192,7 +192,7 @@ ByRef pointX As Double, ByRef pointY As Double, ByRef pointZ As Double, ByRef po
                 30.0 * embedment * dy ^ 2.0 * sumDepth * (sumDepth + embedment) / r2 ^ 7.0 -
                 4.0 * (1.0 - poisson) * (1.0 - 2.0 * poisson) / (r2 * (r2 + sumDepth + embedment)) *
                 (1.0 - dy ^ 2.0 / (r2 * (r2 + sumDepth + embedment)) - dy ^ 2.0 / r2 ^ 2.0))
-            Return stressX * Math.Cos(angle) + stressY * Math.Sin(angle)
+            Return stressX * Math.Cos(angle) ^ 2.0 + stressY * Math.Sin(angle) ^ 2.0
         Catch ex As Exception
         End Try
     End Function

@@ -454,14 +454,14 @@ ffffffffff:
                 End If
                 Dxy = Sqrt(DDX ^ 2 + DDY ^ 2)
 
-                R1 = Sqrt(Dxy ^ 2 + DDZ1 ^ 2)
+                R1 = Sqrt(Dxy ^ 2 + (DDZ1 + DDZ3) ^ 2)
                 R2 = Sqrt(Dxy ^ 2 + DDZ2 ^ 2)
 
-                Sx1 = -(Py / (8 * PI * (1 - 2 * v))) * ((1 - 2 * v) * (DDZ1 - DDZ3) / R2 ^ 3 - 3 * DDX ^ 2 * (DDZ1 - DDZ3) / R2 ^ 5 + (1 + 2 * v) * (3 * (DDZ1 - DDZ3) - 4 * v * (DDZ1 + DDZ3)) / R1 ^ 3 - (3 * (3 - 4 * v) * DDX ^ 2 * (DDZ1 - DDZ3) - 6 * DDZ3 * (DDZ1 + DDZ3) * ((1 - 2 * v) * DDZ1 - 2 * v * DDZ3)) / R1 ^ 5 - 30 * DDZ3 * DDX ^ 2 * DDZ1 * (DDZ1 + DDZ3) / R1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (R1 * (R1 + DDZ1 + DDZ3)) * (1 - DDX ^ 2 / (R1 * (R1 + DDZ1 + DDZ3)) - DDX ^ 2 / R1 ^ 2))
-                Sx2 = -(Py / (8 * PI * (1 - 2 * v))) * ((1 - 2 * v) * (DDZ1 - DDZ3) / R2 ^ 3 - 3 * DDY ^ 2 * (DDZ1 - DDZ3) / R2 ^ 5 + (1 + 2 * v) * (3 * (DDZ1 - DDZ3) - 4 * v * (DDZ1 + DDZ3)) / R1 ^ 3 - (3 * (3 - 4 * v) * DDY ^ 2 * (DDZ1 - DDZ3) - 6 * DDZ3 * (DDZ1 + DDZ3) * ((1 - 2 * v) * DDZ1 - 2 * v * DDZ3)) / R1 ^ 5 - 30 * DDZ3 * DDY ^ 2 * DDZ1 * (DDZ1 + DDZ3) / R1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (R1 * (R1 + DDZ1 + DDZ3)) * (1 - DDY ^ 2 / (R1 * (R1 + DDZ1 + DDZ3)) - DDY ^ 2 / R1 ^ 2))
-                ' Sx1 uses the x offset and Sx2 the y offset. They are combined by the cosine
-                ' and sine of the wall angle.
-                Point_Load_Mindlin_Sx_3D = Sx1 * Cos(THETArad) + Sx2 * Sin(THETArad)
+                Sx1 = -(Py / (8 * PI * (1 - v))) * ((1 - 2 * v) * (DDZ1 - DDZ3) / R2 ^ 3 - 3 * DDX ^ 2 * (DDZ1 - DDZ3) / R2 ^ 5 + (1 + 2 * v) * (3 * (DDZ1 - DDZ3) - 4 * v * (DDZ1 + DDZ3)) / R1 ^ 3 - (3 * (3 - 4 * v) * DDX ^ 2 * (DDZ1 - DDZ3) - 6 * DDZ3 * (DDZ1 + DDZ3) * ((1 - 2 * v) * DDZ1 - 2 * v * DDZ3)) / R1 ^ 5 - 30 * DDZ3 * DDX ^ 2 * DDZ1 * (DDZ1 + DDZ3) / R1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (R1 * (R1 + DDZ1 + DDZ3)) * (1 - DDX ^ 2 / (R1 * (R1 + DDZ1 + DDZ3)) - DDX ^ 2 / R1 ^ 2))
+                Sx2 = -(Py / (8 * PI * (1 - v))) * ((1 - 2 * v) * (DDZ1 - DDZ3) / R2 ^ 3 - 3 * DDY ^ 2 * (DDZ1 - DDZ3) / R2 ^ 5 + (1 + 2 * v) * (3 * (DDZ1 - DDZ3) - 4 * v * (DDZ1 + DDZ3)) / R1 ^ 3 - (3 * (3 - 4 * v) * DDY ^ 2 * (DDZ1 - DDZ3) - 6 * DDZ3 * (DDZ1 + DDZ3) * ((1 - 2 * v) * DDZ1 - 2 * v * DDZ3)) / R1 ^ 5 - 30 * DDZ3 * DDY ^ 2 * DDZ1 * (DDZ1 + DDZ3) / R1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (R1 * (R1 + DDZ1 + DDZ3)) * (1 - DDY ^ 2 / (R1 * (R1 + DDZ1 + DDZ3)) - DDY ^ 2 / R1 ^ 2))
+                ' Sx1 uses the x offset and Sx2 the y offset. They are combined by the squared
+                ' cosine and sine of the wall angle.
+                Point_Load_Mindlin_Sx_3D = Sx1 * Cos(THETArad) ^ 2 + Sx2 * Sin(THETArad) ^ 2
 
             Catch ex As Exception
             End Try
