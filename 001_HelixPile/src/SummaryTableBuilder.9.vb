@@ -257,6 +257,7 @@ Partial Friend Module SummaryTableBuilder
 
                         'ایجاد ستون برای در جدول برای این مرحله اجرایی از یک مقطع طراحی
                         mySoilCodeTable_SoilCodeIndex_reference = BinaryResources.GetInt(176)
+                        mySoilCodeTable_CaseCodeIndex_reference = -1
                         mySoilCodeTable_SoilCodeIndex = BinaryResources.GetInt(176)
 
                         nr = nr + 1
@@ -488,10 +489,8 @@ Partial Friend Module SummaryTableBuilder
                         mySoilCodeTable(0, nr) = NM
                         mySoilCodeTable(1, nr) = CStr(j) & " - " & SelectedSections(i).Stages(j).Name
 
-                        UseWallFS = False
-                        If SelectedSections(i).Stages(j).SoilCode_Use Then
-                            UseWallFS = CBool(SelectedSections(i).Stages(j).SoilCode_Index)
-                        End If
+                        UseWallFS = SelectedSections(i).Stages(j).UseWallFS
+                        SoilCodeTableSoilCodeIndex(nr) = CInt(UseWallFS)
 
                         If CInt(UseWallFS) >= 0 Then
                             mySoilCodeTable(2, nr) = SoilCodeDefaults.Columns(CInt(UseWallFS)).Name
