@@ -521,7 +521,7 @@ Partial Friend Module SummaryTableBuilder
 
         Public Sub Del_Stage_Surcharges(ByRef Surcharges As List(Of SurchargeCalculations.Surcharge), ByVal StageIndex As Integer, ByVal NoOfStagesBeforeDel As Integer)
             Dim NoOfLineLoads As Integer = Surcharges.Count - 1
-            If (StageIndex < NoOfStagesBeforeDel) Then
+            If (StageIndex <= NoOfStagesBeforeDel) Then
                 For i = 1 To NoOfLineLoads
                     Surcharges(i).Stages.RemoveAt(StageIndex)
                 Next
