@@ -384,6 +384,8 @@ goToExit:
             Me.PileCapResults.MaxValue2 = 0
             Me.PileCapResults.MaxValue3 = 0
             Me.PileCapResults.MaxValue4 = 0
+            Me.PileCapResults.MaxValue5 = 0
+            Me.PileCapResults.MaxValue6 = 0
             Me.PileCapResults.Dxmax = 0
             Me.PileCapResults.Dymax = 0
             Me.PileCapResults.Dmax = 0
@@ -409,7 +411,7 @@ goToExit:
             Me.PileCapResults.Vmax = Math.Max(Me.PileCapResults.MaxValue1, Me.PileCapResults.MaxValue2)
             Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, Math.Max(Me.PileCapResults.MaxValue3, Me.PileCapResults.MaxValue4))
             Me.PileCapResults.MmaxCAP = Math.Max(Me.PileCapResults.MaxValue5, Me.PileCapResults.MaxValue6)
-            Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dxmax, Me.PileCapResults.Dymax)
+            Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dmax, Math.Max(Me.PileCapResults.Dxmax, Me.PileCapResults.Dymax))
             Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, 1)
         End Sub
 
