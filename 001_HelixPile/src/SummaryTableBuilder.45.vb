@@ -188,7 +188,9 @@ Partial Module SummaryTableBuilder
             End If
             writer.WriteElementString(TextDecoder.Decode("", 60666), count)
             If count >= BinaryResources.GetInt(1) Then
-                Anchors3(index).MyPile.WriteToXML(writer, index)
+                For index = BinaryResources.GetInt(1) To count
+                    Anchors3(index).MyPile.WriteToXML(writer, index)
+                Next
             End If
             writer.WriteEndElement()
         End Sub
