@@ -568,7 +568,7 @@ SVEnoLT:
             hs = Math.Round(spacing * hst, 3)
             Bg = hs
             Dim pileCapHeight = Anchors3(0).MyPile.GetLength
-            p1.GenerateRectPileCap(RowNo, ColNo, hs, Bg, pileCapHeight, Anchors3(0).MyPile)
+            p1.GenerateRectPileCap(RowNo, ColNo, hs, Bg, pileCapHeight, oPile)
             h1 = BinaryResources.GetDouble(43)
             If ProjectInfo.UnitSystem > 0 Then h1 = BinaryResources.GetDouble(9)
             h1 = Math.Min(h1, Math.Round(BinaryResources.GetDouble(Code11) * Db, 1))

@@ -292,8 +292,8 @@ Partial Module SummaryTableBuilder
                 If ProjectInfo.UnitSystem > 1 Then
                     extra = BinaryResources.GetDouble(43)
                 End If
-                minX = Math.Round(minX - extra, 0)
                 If oldMinX > minX Then
+                    minX = Math.Round(minX - extra, 0)
                     For stage As Integer = 0 To Stages().Count - 1
                         Dim pointCount As Integer = Stages(stage).LeftSurface.Count()
                         ReDim Preserve Stages(stage).LeftSurface(pointCount)
