@@ -239,6 +239,7 @@ Partial Module SummaryTableBuilder
                                            Math.Abs(StageSegments(idx).Qzf(stageIndex))), Math.Abs(StageSegments(idx).Qzs(stageIndex))))
 
             Next
+            If maxLoad = 0 Then maxLoad = 1
 
 
             'ΣΧΕΔΙΑΖΕΙ ΚΑΙ ΤΑ ΦΟΡΤΙΑ, ΚΑΙ ΤΑ ΒΑΛΑΕΙ ΝΟΥΜΕΡΑΚΙΑ
@@ -357,10 +358,13 @@ Partial Module SummaryTableBuilder
                     textHeight = gr.MeasureString(label, labelFont).Height
 
                     gr.DrawString(label, labelFont, textBrush, New System.Drawing.RectangleF(loadPt2.X - 0.5 * textWidth, loadPt2.Y - textHeight / 2, textWidth, textHeight))
+                    textBrush.Dispose()
 
                 End If
 
             Next
+            p.Dispose()
+            q.Dispose()
 
         End Sub
 
@@ -373,7 +377,8 @@ Partial Module SummaryTableBuilder
             arrowHead.AddLine(0, 0, 2, -2)
             arrowHead.AddLine(0, 0, -2, -2)
             arrowHead.AddLine(-2, -2, 2, -2)
-            arrowPen.CustomEndCap = New System.Drawing.Drawing2D.CustomLineCap(arrowHead, Nothing)
+            Dim arrowCap As New System.Drawing.Drawing2D.CustomLineCap(arrowHead, Nothing)
+            arrowPen.CustomEndCap = arrowCap
 
 
             Dim fillBrush As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(78, 165, 165, 0))
@@ -392,6 +397,10 @@ Partial Module SummaryTableBuilder
             gr.DrawLine(linePen, baseStart, baseEnd)
             gr.DrawLine(arrowPen, loadEnd, baseEnd)
             gr.DrawLine(linePen, loadStart, loadEnd)
+            arrowPen.Dispose()
+            arrowCap.Dispose()
+            arrowHead.Dispose()
+            fillBrush.Dispose()
 
         End Sub
 
