@@ -53,5 +53,20 @@ Namespace HelixPile.Tests
             p.X = 1 : p.Y = -10 / 9 - 3
             Assert.Equal(1620 / (100 * Math.PI), Global.HelixPile.MOD_DeepCalculator.DeepCalculatorSimple.DZ_StripLoad(q1, q2, p1, p2, p, 0.3, True), 9)
         End Sub
+
+        <Fact>
+        Public Sub MindlinHorizontalStressKeepsEqualStressesAt45DegreesAndStaysFiniteInUndrainedSoil()
+            ' A load 1 below the surface and a point 2 below it on the diagonal (dx = dy = 1), so the
+            ' stresses along x and y are equal and any direction between them gets the same value.
+            Dim py As Double = 100, zSur As Double = 0, xL As Double = 0, yL As Double = 0, zL As Double = -1
+            Dim xC As Double = 1, yC As Double = 1, zC As Double = -3
+            Dim t0 As Double = 0, t45 As Double = Math.PI / 4
+            Dim along As Double = Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Mindlin_Sx_3D(py, zSur, xL, yL, zL, xC, yC, zC, 0.3, t0)
+            Assert.NotEqual(0.0, along)
+            Assert.Equal(along, Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Mindlin_Sx_3D(py, zSur, xL, yL, zL, xC, yC, zC, 0.3, t45), 9)
+            ' Poisson's ratio 0.5 (undrained) is a valid input and gives a finite stress.
+            Dim undrained As Double = Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Mindlin_Sx_3D(py, zSur, xL, yL, zL, xC, yC, zC, 0.5, t0)
+            Assert.False(Double.IsInfinity(undrained) OrElse Double.IsNaN(undrained))
+        End Sub
     End Class
 End Namespace
