@@ -188,8 +188,8 @@ Module MOD_BearingCapacityFactors
         Public Shared Function Hansen_Ng(ByRef PHIrad As Double) As Double
             Dim Nq As Double
             Nq = Hansen_Nq(PHIrad)
-            ' At phi 30, 1.8 * 19.40 * 0.577 = 20.2.
-            Hansen_Ng = 1.8 * (Nq + 1) * Math.Tan(PHIrad)
+            ' At phi 30, 1.8 * 17.40 * 0.577 = 18.1.
+            Hansen_Ng = 1.8 * (Nq - 1) * Math.Tan(PHIrad)
         End Function
 
         Public Shared Function Vesic_Nq(ByRef PHIrad As Double) As Double
