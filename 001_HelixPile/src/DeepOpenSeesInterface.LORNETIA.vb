@@ -14,6 +14,7 @@ Module OpenSeesRunner
 
         ' Here we can inspect the exit code for any errors
         Dim i As Integer = ConsoleApp.ExitCode
+        ConsoleApp.Dispose()
 
         If i <> 0 Then
             MsgBox("" & CStr(i))
