@@ -95,7 +95,7 @@ Partial Class Form_pierComponentEdit
     Private Sub DGV_columns_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGV_columns.CellContentClick
         Dim senderGrid = DirectCast(sender, DataGridView)
 
-        If TypeOf senderGrid.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
+        If TypeOf senderGrid.Columns(e.ColumnIndex) Is DataGridViewButtonColumn AndAlso e.RowIndex > -1 Then
             If e.ColumnIndex = 1 Then
                 Dim frm As Form_pierEdit
                 frm = New Form_pierEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents(e.RowIndex))

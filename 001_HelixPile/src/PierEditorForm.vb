@@ -84,7 +84,7 @@ Class PierEditorForm
     End Sub
 
     Private Sub DGV_columns_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ColumnsGrid.CellContentClick
-        If TypeOf Me.ColumnsGrid.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
+        If TypeOf Me.ColumnsGrid.Columns(e.ColumnIndex) Is DataGridViewButtonColumn AndAlso e.RowIndex > -1 Then
             If e.ColumnIndex = 1 Then
                 Dim pierDialog As New HelixPile.Form_pierEdit(piers(SectionList.SelectedIndex).Bents(e.RowIndex))
                 pierDialog.ShowDialog()
