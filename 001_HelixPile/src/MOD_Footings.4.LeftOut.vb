@@ -389,10 +389,10 @@ Partial Module MOD_Footings
         End Sub
         ''' <summary>
         ''' Needs at least two nodes, because the label is placed on the first segment N(0)-N(1). A
-        ''' one-node bar passes the check above and then fails on index 1.
+        ''' one-node bar gets no label.
         ''' </summary>
         Public Sub DrawRebar3Dname(ByRef R3 As StripModel.PlacedRebar, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
-            If R3.Points.Count < 1 Then Exit Sub
+            If R3.Points.Count < 2 Then Exit Sub
 
             Dim PNT(R3.Points.Count - 1) As PointF
             For i = 0 To R3.Points.Count - 1

@@ -102,7 +102,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(y2 - Y)
                 SIGMA(3) = -1
                 '***************quadrant 4 check
-            ElseIf X > x2 And X < x1 And Y < y1 Then
+            ElseIf X >= x2 And X < x1 And Y < y1 Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - x1)
                 ya(0) = System.Math.Abs(y2 - Y)  'based on full cape coords not just this corner
@@ -121,7 +121,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(y1 - Y)
                 SIGMA(3) = -1
                 '*************quadrant 5 check
-            ElseIf X > x2 And X < x1 And Y > y2 Then
+            ElseIf X >= x2 And X < x1 And Y > y2 Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - x1)
                 ya(0) = System.Math.Abs(y1 - Y)
@@ -139,7 +139,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(y2 - Y)
                 SIGMA(3) = -1
                 '******************quadrant 6 check 
-            ElseIf X < x2 And Y < y1 Then
+            ElseIf X < x2 And Y <= y1 Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - x1)
                 ya(0) = System.Math.Abs(y2 - Y)
@@ -175,7 +175,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(y2 - Y)
                 SIGMA(3) = -1
                 '****************quadrant 8 check 
-            ElseIf X < x2 And Y > y2 Then
+            ElseIf X < x2 And Y >= y2 Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - x1)
                 ya(0) = System.Math.Abs(y1 - Y)
@@ -301,7 +301,7 @@ Partial Module MOD_Footings
             ElseIf X >= xmax And ay >= ymax Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmin)
-                ya(0) = System.Math.Abs(ymin - Y)
+                ya(0) = System.Math.Abs(ymin - ay)
                 SIGMA(0) = 1.0
 
                 za(1) = Me.z - Z
@@ -336,7 +336,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(ymax - ay)
                 SIGMA(3) = -1
                 '***************quadrant 4 check
-            ElseIf X > xmin And X < xmax And ay < ymin Then
+            ElseIf X >= xmin And X < xmax And ay < ymin Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmax)
                 ya(0) = System.Math.Abs(ymax - ay)  'based on full cape coords not just this corner
@@ -355,7 +355,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(ymin - ay)
                 SIGMA(3) = -1
                 '*************quadrant 5 check
-            ElseIf X > xmin And X < xmax And ay > ymax Then
+            ElseIf X >= xmin And X < xmax And ay > ymax Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmax)
                 ya(0) = System.Math.Abs(ymin - ay)
@@ -373,7 +373,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(ymax - ay)
                 SIGMA(3) = -1
                 '******************quadrant 6 check 
-            ElseIf X < xmin And ay < ymin Then
+            ElseIf X < xmin And ay <= ymin Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmax)
                 ya(0) = System.Math.Abs(ymax - ay)
@@ -391,7 +391,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(ymin - ay)
                 SIGMA(3) = 1.0
                 '****************quadrant7 check ay
-            ElseIf X < xmin And Y > ymin And ay < ymax Then
+            ElseIf X < xmin And ay > ymin And ay < ymax Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmax)
                 ya(0) = System.Math.Abs(ymin - ay)
@@ -409,7 +409,7 @@ Partial Module MOD_Footings
                 ya(3) = System.Math.Abs(ymax - ay)
                 SIGMA(3) = -1
                 '****************quadrant 8 check 
-            ElseIf X < xmin And ay > ymax Then
+            ElseIf X < xmin And ay >= ymax Then
                 za(0) = Me.z - Z
                 xa(0) = System.Math.Abs(X - xmax)
                 ya(0) = System.Math.Abs(ymin - ay)
@@ -478,10 +478,11 @@ Partial Module MOD_Footings
 
             m = b / L
             nx = L / z
+            ' A rectangle with a zero side has no area and adds nothing.
+            If b = 0 OrElse L = 0 Then Return 0
             Try
-                ' Double division does not throw, so z = 0 or L = 0 gives Infinity or NaN rather
-                ' than reaching the Catch. The Catch only covers exceptions raised elsewhere in
-                ' the expression.
+                ' Double division does not throw, so z = 0 gives Infinity rather than reaching
+                ' the Catch. The Catch only covers exceptions raised elsewhere in the expression.
                 qx = q * (System.Math.Atan(L * b / (z * barA)) - ((L * b * z) / (barA * barb ^ 2))) / pei2
             Catch ex As Exception
                 qx = 0
