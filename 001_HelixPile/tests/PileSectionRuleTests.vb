@@ -86,6 +86,12 @@ Namespace HelixPile.Tests
         End Sub
 
         <Fact>
+        Public Sub HansenNgTakesNqLessOne()
+            ' 1.8 (Nq - 1) tan phi at 30 degrees: 1.8 * 17.4011 * 0.57735 = 18.0839.
+            Assert.Equal(18.0839, Global.HelixPile.MOD_BearingCapacityFactors.BearingCapacityFactors.Hansen_Ng(Math.PI / 6), 3)
+        End Sub
+
+        <Fact>
         Public Sub AciStressBlockBeta1Is085UpTo4KsiThenDropsToAFloorOf065()
             Dim state As New Global.HelixPile.SectionAnalysis.SectionState
             Dim us = Project(1)

@@ -68,5 +68,20 @@ Namespace HelixPile.Tests
             Dim undrained As Double = Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Mindlin_Sx_3D(py, zSur, xL, yL, zL, xC, yC, zC, 0.5, t0)
             Assert.False(Double.IsInfinity(undrained) OrElse Double.IsNaN(undrained))
         End Sub
+
+        <Fact>
+        Public Sub FootingStressBesideTheLeftEdgeMirrorsTheRightEdgeAndAnEdgePointAtTheBaseIsANumber()
+            ' A 2 by 2 footing at the origin carrying 400: the point below the line of its left edge
+            ' takes the stress of its mirror below the right edge.
+            Dim ft As New Global.HelixPile.FootingModule.Footing(True)
+            ft.BaseWidthX = 2 : ft.BaseWidthY = 2 : ft.Pressures = {400.0}
+            Dim xL As Double = -1, xR As Double = 1, y As Double = -3, z As Double = -2
+            Dim right As Double = ft.qX_Footing_Rect_AtXYZ(0, xR, y, z)
+            Assert.NotEqual(0.0, right)
+            Assert.Equal(right, ft.qX_Footing_Rect_AtXYZ(0, xL, y, z), 9)
+            ' On the right edge at the base elevation the zero-width corner blocks add nothing.
+            Dim y0 As Double = 0, zBase As Double = 0
+            Assert.False(Double.IsNaN(ft.qX_Footing_Rect_AtXYZ(0, xR, y0, zBase)))
+        End Sub
     End Class
 End Namespace
