@@ -444,7 +444,7 @@ ORDER BY lng_KeyDeepFoundation, dbl_KeyDepthToBottom"
                         layer.UnitWeight = SafeGetDouble(reader, "dbl_UnitWeightInterpreted", Nothing)
                         layer.FrictionAngle = SafeGetDouble(reader, "dbl_FrictionAngleInterpreted", Nothing)
                         layer.Cohesion = SafeGetDouble(reader, "dbl_CohesionInterpreted", Nothing)
-                        layer.UndrainedShearStrength = SafeGetDouble(reader, "dbl_WaterContentInterpreted", Nothing)
+                        layer.UndrainedShearStrength = Nothing
 
                         allLayers.Add(layer)
                     End While
