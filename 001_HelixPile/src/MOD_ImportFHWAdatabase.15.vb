@@ -78,7 +78,8 @@ ORDER BY txt_KeyExplorationName, dbl_KeyDepthToBottom"
                         layer.GeologicUnit = SafeGetString(reader, "txt_GeologicUnit")
 
                         ' Interpreted properties
-                        layer.BlowCountInterpreted = SafeGetInt32Nullable(reader, "dbl_BlowCountInterpreted")
+                        Dim blowCount As Double? = SafeGetDouble(reader, "dbl_BlowCountInterpreted")
+                        layer.BlowCountInterpreted = If(blowCount.HasValue, CInt(blowCount.Value), CType(Nothing, Integer?))
                         layer.BlowIncrement = SafeGetDouble(reader, "dbl_BlowIncrement")
                         layer.CohesionInterpreted = SafeGetDouble(reader, "dbl_CohesionInterpreted")
                         layer.FrictionAngleInterpreted = SafeGetDouble(reader, "dbl_FrictionAngleInterpreted")
@@ -134,7 +135,7 @@ ORDER BY txt_KeyExplorationName"
                         Dim boring As New FHWABoring()
 
                         ' Basic identification
-                        boring.BoringKey = SafeGetInt32(reader, "lng_KeyProject")  ' Use project key as unique ID
+                        boring.BoringKey = borings.Count + 1  ' Use sequence number within the project as unique ID
                         boring.ProjectKey = SafeGetInt32(reader, "lng_KeyProject")
                         boring.BoringName = SafeGetString(reader, "txt_KeyExplorationName")
 
@@ -438,7 +439,7 @@ WHERE lng_KeyProject = ? AND txt_KeyExplorationName = ?"
                 ' the other, or the cast throws.
                 Return New OleDb.OleDbCommand(sql, CType(connection, OleDb.OleDbConnection))
             Else
-                Return New SqlClient.SqlCommand(sql, CType(connection, SqlClient.SqlConnection))
+                Return New SqlClient.SqlCommand(ToNamedPlaceholders(sql), CType(connection, SqlClient.SqlConnection))
             End If
         End Function
 
@@ -448,12 +449,27 @@ WHERE lng_KeyProject = ? AND txt_KeyExplorationName = ?"
                 command.Parameters.Add(param)
                 Return param
             Else
-                Dim param As New SqlClient.SqlParameter(name, value)
+                Dim param As New SqlClient.SqlParameter("@p" & command.Parameters.Count, value)
                 ' The command must be a SqlCommand here, because the cast throws for any other
                 ' type.
                 CType(command, SqlClient.SqlCommand).Parameters.Add(param)
                 Return param
             End If
+        End Function
+
+        Private Shared Function ToNamedPlaceholders(sql As String) As String
+            ' Positional ? placeholders become @p0, @p1, ... in order of appearance.
+            Dim sb As New System.Text.StringBuilder()
+            Dim index As Integer = 0
+            For Each c As Char In sql
+                If c = "?"c Then
+                    sb.Append("@p").Append(index)
+                    index += 1
+                Else
+                    sb.Append(c)
+                End If
+            Next
+            Return sb.ToString()
         End Function
     End Class
 
