@@ -407,7 +407,7 @@ Partial Module MOD_ImportFHWAdatabase
                         If foundation.SectionProperties.ContainsKey("FlangeDepth") Then
                             Dim flangeDepth = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("FlangeDepth")), "tbl_DescriptionHPile", "dbl_FlangeDepth")
                             myBeam.tf = (flangeDepth * 100).Value
-                            myBeam.tw = flangeDepth.Value
+                            myBeam.tw = (flangeDepth * 100).Value
                         End If
                         myBeam.D = (depth * 100).Value
                         myBeam.bf = (width * 100).Value
