@@ -471,6 +471,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             Dim mergedNames As New List(Of String)
             mergedNames.Add(primaryTest.Name)
+            Dim mergedIndices As New List(Of Integer) From {ld(0)}
 
             ' Process each continuation test
             For i As Integer = 1 To ld.Count - 1
@@ -510,6 +511,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Merge the continuation test
                 MergeSingleContinuationTest(primaryTest, continuationTest, startIndex)
                 mergedNames.Add(continuationTest.Name)
+                mergedIndices.Add(continuationIndex)
 
                 Console.WriteLine($"Merged continuation test {continuationTest.Name} into {primaryTest.Name}")
             Next
@@ -524,6 +526,7 @@ Partial Module MOD_ImportFHWAdatabase
                 primaryTest.Name = finalName
 
                 Console.WriteLine($"Created merged test: {primaryTest.Name}")
+                ld.RemoveAll(Function(x) Not mergedIndices.Contains(x))
                 ' True only when at least one continuation was actually merged. Otherwise the
                 ' caller leaves indices and stages untouched.
                 Return True
