@@ -65,6 +65,7 @@ Module MOD_LoadTest
             On Error Resume Next
             If S2 Is Nothing Then S2 = New LoadTest()
             S2.Name = Name
+            S2.PileID = PileID
             S2.MyDate = MyDate
             S2.MyOperator = MyOperator
             S2.MyCompany = MyCompany
@@ -252,10 +253,12 @@ MyErr:
                 ' i starts at -1 so the header line is read but not stored, and the first data row
                 ' goes to index 0.
                 If i <> -1 Then
+                    Dim vP As Double = CDbl(Sarr(0))
+                    Dim vY As Double = CDbl(Sarr(1))
                     ReDim Preserve SPR.PY.P(i)
                     ReDim Preserve SPR.PY.y(i)
-                    SPR.PY.P(i) = CDbl(Sarr(0))
-                    SPR.PY.y(i) = CDbl(Sarr(1))
+                    SPR.PY.P(i) = vP
+                    SPR.PY.y(i) = vY
                 End If
                 i = i + 1
             End While
@@ -301,10 +304,10 @@ MyErr:
             If UB >= 0 Then
                 For i = 0 To UB
                     Dim Step0 As Integer = i + 1
-                    S(0, i) = i
-                    S(1, i) = Math.Round(PY.P(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(0, i + 1) = i
+                    S(1, i + 1) = Math.Round(PY.P(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     ' Displacement is shown with one more decimal than the RoundDX setting.
-                    S(2, i) = Math.Round(PY.y(i), MOD_3D_Project.Project3D.GeneralInfo.RoundDX + 1)
+                    S(2, i + 1) = Math.Round(PY.y(i), MOD_3D_Project.Project3D.GeneralInfo.RoundDX + 1)
                 Next
             End If
         End Sub
@@ -369,6 +372,8 @@ MyErr:
                     Return LoadTestCode_OST
                 Case LoadTestType_STA
                     Return LoadTestCode_STA
+                Case LoadTestType_CAP
+                    Return LoadTestCode_CAP
                 Case Else
                     Return String.Empty
             End Select
@@ -834,7 +839,7 @@ MyErr:
                     statistics.Add("displacement_at_max_load", loadTest.PY.y(maxLoadIndex))
 
                     ' Chỉ thêm min_load và min_displacement khi IsTensionTest = True và có giá trị tải trọng âm
-                    If IsTensionTest AndAlso minLoad < 0 Then
+                    If loadTest.IsTensionTest AndAlso minLoad < 0 Then
                         statistics.Add("min_load", minLoad)
                         statistics.Add("min_displacement", minDisplacement)
                     End If
