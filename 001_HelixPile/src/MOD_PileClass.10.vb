@@ -240,9 +240,9 @@ Partial Module MOD_PileClass
 
                 End If
 
-                X_val = MyRes.StressPoints(istg).X3D(Listaind(ic)) + scale * MyRes.StressPoints(istg).PYpileRES3D(Listaind(ic)).dx
-                Y_val = MyRes.StressPoints(istg).Y3D(Listaind(ic)) + scale * MyRes.StressPoints(istg).PYpileRES3D(Listaind(ic)).dy
-                Z_val = MyRes.StressPoints(istg).Z3D(Listaind(ic)) + scale * MyRes.StressPoints(istg).PYpileRES3D(Listaind(ic)).dz
+                X_val = MyRes.StressPoints(istg).X3D(Listaind(ic)) + scale * x1
+                Y_val = MyRes.StressPoints(istg).Y3D(Listaind(ic)) + scale * yv
+                Z_val = MyRes.StressPoints(istg).Z3D(Listaind(ic)) + scale * z
 
                 XRot = scale * MyRes.StressPoints(istg).PYpileRES3D(Listaind(ic)).rx
                 YRot = scale * MyRes.StressPoints(istg).PYpileRES3D(Listaind(ic)).ry
