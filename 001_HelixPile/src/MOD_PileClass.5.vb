@@ -88,6 +88,11 @@ Partial Module MOD_PileClass
 
             Catch ex As Exception
 
+            Finally
+                gpBody.Dispose()
+                MyFillBrushTr.Dispose()
+                myFillNoBrush.Dispose()
+                MyFont.Dispose()
             End Try
             '-------------------------------------
 
