@@ -374,6 +374,8 @@ Partial Module MOD_PileClass
                     Y1 = Y1 + (0 - HT) * Math.Abs(Math.Cos(MyPile.Angle * Math.PI / 180))
 
                     g.DrawString(Result1, MyFont, RectBruch, x1, Y1)
+                    RectBruch.Dispose()
+                    MyLine.Dispose()
 
                 End If
             End If
