@@ -117,6 +117,9 @@ Partial Module MOD_PileClass
             Dx = (p2(Num).X + p2(0).X) / 2 + 10
             Dy = (p2(Num).Y + p2(0).Y) / 2 - 5
             g.DrawString(StringToWrite, MyFont, Brushes.Black, CSng(Dx), CSng(Dy))
+            Pen1.Dispose()
+            MyB.Dispose()
+            MyP.Dispose()
 
         End Sub
 
@@ -168,6 +171,8 @@ Partial Module MOD_PileClass
             ' The text moves right by half that width plus 10 px. For example, side 0.3, ConvDX 1
             ' and ScaleX 100 give 30 px, so the shift is 15 + 10 = 25 px.
             DX2 = CInt(DX2 + (DcylMaxPix / 2 + 10))
+            Pen1.Dispose()
+            SolidBrush1.Dispose()
 
 
             StringToWrite = "Fshaft= " & Math.Round(MyForce, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
@@ -228,6 +233,8 @@ Partial Module MOD_PileClass
             Dim DgroutPix As Integer = MyPile.ShaftGroutDiameter * MyI.ConvDX * Scx
             ' The text clears the wider of the shaft (Dp) and the grout, plus 10 px.
             DX2 = CInt(DX2 + (Math.Max(DcylMaxPix, DgroutPix) / 2 + 10))
+            Pen1.Dispose()
+            SolidBrush1.Dispose()
 
             StringToWrite = "Fshaft= " & Math.Round(MyForce, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
             g.DrawString(StringToWrite, MyFont, Brushes.Black, CSng(DX2), CSng(DY2))
@@ -301,6 +308,9 @@ Partial Module MOD_PileClass
                         MyShape.AddLine(Xb(1), Xb(0))
                         MyShape.CloseFigure()
                         g.DrawPath(Pen1, MyShape)
+                        MyShape.Dispose()
+                        Pen1.Dispose()
+                        SolidBrush1.Dispose()
 
                     End If
                 End If
@@ -438,7 +448,7 @@ Partial Module MOD_PileClass
                     ElseIf LOCAL_Show_ResultCylinderB = True Then
                         Dim NT As Integer = MyRes.MyPlates.GetUpperBound(0)
                         Dim J1 As Integer = -1
-                        If MyRes.MyPlates(NT).DoNotConsiderInCylinder = True Then
+                        If MyRes.MyPlates(NT).DoNotConsiderInCylinder = True AndAlso NT > 0 Then
                             J1 = NT
                             NT = NT - 1
                         End If
