@@ -330,13 +330,13 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.FXcylinderGEO(MyN) = HRES.FXcylinderGEO_ULT(MyN) * tPhiCYL1
                 HRES.FXcylinderGEO_Tension(MyN) = HRES.FXcylinderGEO_ULT(MyN) * tPhiCYL1_Tension
                 HRES.FXcylinderMethod(MyN) = HRES.FXcylinderGEO(MyN) + HRES.FXshaftCylinderGEO(MyN) + HRES.MyPlates(0).CAPGEO(MyN) + HRES.MyTipPlate.CAPGEO(MyN)
-                HRES.FXcylinderMethod_Tension(MyN) = HRES.FXcylinderGEO_Tension(MyN) + HRES.FXshaftCylinderGEOtension(MyN) + HRES.MyPlates(mHpl).CAPGEO(MyN)
+                HRES.FXcylinderMethod_Tension(MyN) = HRES.FXcylinderGEO_Tension(MyN) + HRES.FXshaftCylinderGEOtension(MyN) + HRES.MyPlates(mHpl).CAPGEO_TENS(MyN)
                 HRES.FXshaftGEO(MyN) = HRES.FXshaftGEO_ULT(MyN) * tPhiCYL1
                 HRES.FXshaftTensionGEO(MyN) = HRES.FXshaftGEO_ULT(MyN) * tPhiCYL1_Tension
-                ' Plate mode is rebuilt from PD because its shaft term has just changed. PD itself
-                ' was summed before any factors were applied.
+                ' Plate mode is rebuilt from PD and tmpQdirect because its shaft term has just
+                ' changed. Those sums were taken before any factors were applied.
                 HRES.FXindividualPlate(MyN) = PD + HRES.FXshaftGEO(MyN) + HRES.MyTipPlate.CAPGEO(MyN)
-                HRES.FXindividualPlateTension(MyN) = PD + HRES.FXshaftTensionGEO(MyN)
+                HRES.FXindividualPlateTension(MyN) = tmpQdirect + HRES.FXshaftTensionGEO(MyN)
             End If
 
             'CAPACITIES
