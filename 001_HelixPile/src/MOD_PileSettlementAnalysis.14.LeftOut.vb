@@ -232,7 +232,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     End If
                     'Calculating Shear Side to determine resistance...
-                    STRP.tf_shaft(a) = DSHmult1 * q_norm(a) * Math.Tan(STRP.fr(a) * Math.PI / 180 * DFR) + STRP.c(a) * q0 * DSHmult2 * DSHmult3
+                    STRP.tf_shaft(a) = FRmult * DSHmult1 * q_norm(a) * Math.Tan(STRP.fr(a) * Math.PI / 180 * DFR) + STRP.c(a) * q0 * DSHmult2 * DSHmult3
                     ' This is copied before the grout bond, pressure, free-length and limit steps.
                     ' Those later steps never change this copy except for free-length zeroing, so
                     ' torque keeps the computed friction.
