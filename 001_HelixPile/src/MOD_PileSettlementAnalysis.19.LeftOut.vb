@@ -161,12 +161,12 @@ Partial Module MOD_PileSettlementAnalysis
                     ' so 1000 ultimate becomes 500 design. A factor of 0 gives an infinite divisor
                     ' and a design value of 0.
                     GammaNEW = 1 / tempUserCode.Reinforcements(PileIn).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, PileIn)
-                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
+                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaNEW, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
                 End If
 
-                ' The design value is fixed here from the ultimate value. The disturbance and
-                ' reduction steps below scale only the ultimate values, so QDES and the returned
-                ' value do not include them.
+                ' The design value is first set here from the ultimate value. It is set again after
+                ' the disturbance and reduction steps below, so QDES and the returned value include
+                ' them.
                 HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / GammaNEW
                 HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), P3.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo().UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), P3.GeneralInfo.RoundF), 0, 0, Math.Round(GammaNEW, 3))
 
@@ -186,9 +186,9 @@ Partial Module MOD_PileSettlementAnalysis
 
                 fCompr = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
                 fTens = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
-                ' Both factors are applied only when the compression factor is not 1. A tension
-                ' factor other than 1 is ignored when compression is exactly 1.
-                If Not fCompr = 1.0 Then
+                ' Both factors are applied when either the compression or the tension factor is
+                ' not 1.
+                If Not fCompr = 1.0 Or Not fTens = 1.0 Then
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleText("Installation effects considered:")
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("M", "D.Comp", Math.Round(fCompr, 3), " disturbance factor for compression")
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("M", "D.Tension", Math.Round(fTens, 3), " disturbance factor for tension")
@@ -215,6 +215,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
 
+            If HA.IncludeTipResistance = True Then HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / GammaNEW
             ' QDES is also handed back to the caller by reference.
             QDES = HRES.MyTipPlate.CAPGEO(MyN)
 
