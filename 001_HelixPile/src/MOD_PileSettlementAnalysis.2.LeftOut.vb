@@ -109,7 +109,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Corrosion thickness is set for each stage before that stage's capacities
                         ' are calculated.
                         CalculateCorrosionThickness(I, HP(SP.Index), HA(Math.Min(I, NTrapped)), SP, RES)
-                        CalculateCapacities_Helical(P3, DS, SP, HA(I), I, HP, MyB, MySoils, MyXL(I), RES, OptionLimitSVEtoTopOfPile, False, RT, RTSide)
+                        CalculateCapacities_Helical(P3, DS, SP, HA(Math.Min(I, NTrapped)), I, HP, MyB, MySoils, MyXL(I), RES, OptionLimitSVEtoTopOfPile, False, RT, RTSide)
                     Next
 
                 Case 2 'Stone Column
