@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Call PerformAcceptanceTests(MyN, MyUltimateCapacity, H, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HRES, HP)
 
             Else
-                Call PerformAcceptanceTestsNH(MyN, MyUltimateCapacity, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HP, HRES, False)
+                Call PerformAcceptanceTestsNH(MyN, MyUltimateCapacity, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HP, HRES, optPerformTension)
 
             End If
 
