@@ -240,11 +240,12 @@ Partial Module MOD_PileSettlementAnalysis
 
                 B.Ixx = I2 + H.I
                 B.Iyy = B.Ixx
-                ' With Iyy equal to Ixx, J is √2·Ixx; for example, Ixx 100 gives about 141.4.
-                B.J = System.Math.Sqrt(B.Ixx ^ 2 + B.Iyy ^ 2)
+                ' With Iyy equal to Ixx, J is 2·Ixx; for example, Ixx 100 gives 200.
+                B.J = B.Ixx + B.Iyy
                 B.Sxx = B.Ixx / (D2 * 1 / 2)
                 B.Syy = B.Sxx
                 B.Zxx = Math.Max(B.Sxx, H.ExternalPipe.Zxx)
+                B.Zyy = B.Zxx
                 ' With zero area the radii of gyration keep the value copied from H.r.
                 If B.A > 0 Then
                     B.rX = Math.Sqrt(B.Iyy / B.A)
@@ -369,16 +370,16 @@ Partial Module MOD_PileSettlementAnalysis
                     I2 = StrutFunctions.PipeI(D2, t2, 10)
                     If t2 = 0 Then D2 = B.D 'Για να μην πάρει αρνητικό άπειρο.
                 End If
-                If OptConsiderConcrete And t2 > 0 Then
+                If OptConsiderConcrete Then
                     B.A = H.A + A2
-                    B.A += ((Math.PI / 4 * (D2 - 2 * t2) ^ 2 - H.A) * H.Ec / B.E)
+                    If t2 > 0 Then B.A += ((Math.PI / 4 * (D2 - 2 * t2) ^ 2 - H.A) * H.Ec / B.E)
                     B.Ixx = I2 + H.I
                 Else
                     B.A = A2 'χωρίς Concrete 
                     B.Ixx = I2
                 End If
                 B.Iyy = B.Ixx
-                B.J = System.Math.Sqrt(B.Ixx ^ 2 + B.Iyy ^ 2)
+                B.J = B.Ixx + B.Iyy
                 B.Sxx = B.Ixx / (D2 * 1 / 2)
                 B.Syy = B.Sxx
                 B.Zxx = Math.Max(B.Sxx, H.ExternalPipe.Zxx)
