@@ -78,7 +78,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If A_Conc_Ext >= 0 Then
                     AxialCapacity_EXT = A_Conc_Ext * E_EXT * MyI.ConvFY
                     MyXML.Add_SimpleEqual("External concrete A", "conc.ext", System.Math.Round(A_Conc_Ext, MyI.RoundA), MyI.UnitA)
-                    MyXML.Add_SimpleEqual("Design conc. stress f", "c.ext", System.Math.Round(E_EXT, MyI.RoundF), MyI.UnitFy)
+                    MyXML.Add_SimpleEqual("Design conc. stress f", "c.des.ext", System.Math.Round(E_EXT, MyI.RoundF), MyI.UnitFy)
                     MyXML.Add_TwoParameterMultiply("Concrete area capacity R", "STR.CONC.EXT", "A", "conc.ext", "f", "c.des.ext", System.Math.Round(AxialCapacity_EXT, MyI.RoundF), MyI.UnitF)
 
                 End If
