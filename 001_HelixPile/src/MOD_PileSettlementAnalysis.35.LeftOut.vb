@@ -317,9 +317,9 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 1  '1997 AASHTO method
                     If SP.Tgalvanize > 0 AndAlso SP.ProtectionType = 0 Then
                         LOSSGAL = ThicknessLoss_AASHTO_Galvanizing(HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
-                        ' Once zinc loss passes the coating, the time remaining after 2 × TGALV of
+                        ' Once zinc loss passes 2 × TGALV, the time remaining after 2 × TGALV of
                         ' zinc counts as bare steel loss, taken times two.
-                        If LOSSGAL > SP.Tgalvanize Then
+                        If LOSSGAL > TGALV * 2 Then
                             TIMEV = HA.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(TGALV * 2, MOD_3D_Project.Project3D.GeneralInfo)
                             LOSSSTEEL = ThicknessLoss_AASHTO_BareSteel(TIMEV, MOD_3D_Project.Project3D.GeneralInfo) * 2
                         End If
@@ -424,9 +424,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 1
                     FINALOSS = 40 * timeDes ^ 0.8
                 Case 2 ' see notes from DEVELOP STEEL SECTION PROPERTIES
-                    ' Type 2 delays the power law by 16. A design time below 16 raises a negative
-                    ' base to a fractional power, which gives NaN.
-                    FINALOSS = 40 * (timeDes - 16) ^ 0.8
+                    ' Type 2 delays the power law by 16. A design time below 16 gives no loss.
+                    FINALOSS = 40 * Max(0.0#, timeDes - 16) ^ 0.8
             End Select
             FINALOSS *= ConvertFactorThicknessLossToProperUnits(MyI)
             Return FINALOSS
@@ -462,7 +461,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function TimeFrom_ThicknessLossSteel_AASHTO(ByRef TH1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim T1 As Double = TH1
             T1 *= (1.0# / ConvertFactorThicknessLossToProperUnits(MyI))
-            Return T1 / 0.12
+            Return T1 / 12
         End Function
 
 
