@@ -203,8 +203,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             If F.TreatAsPileRaft Then
                 Try
-                    ' If this call throws, the exception is swallowed and the group analysis
-                    ' continues.
+                    ' If this call throws, the user is told and the group analysis
+                    ' stops.
                     P0con = DZsettle.SetPQresponse(F, 0, F.CenterX, F.CenterY, MySoils, P0cur, P0incr, DS, OptBoundSurchargeForBearingOnly, ReducStage, iMode, 20)
                     Dim NonZero As Boolean = False
                     ' An empty or all-zero raft response is replaced by a three-point curve. Its
@@ -220,7 +220,8 @@ Partial Module MOD_PileSettlementAnalysis
                         P0con.y(2) = 1
                     End If
                 Catch ex As Exception
-                    MaxI = MaxI
+                    MsgBox("Raft settlement response could not be calculated: " & ex.Message & " Analysis aborted.", MsgBoxStyle.Exclamation)
+                    Exit Sub
                 End Try
             End If
 
