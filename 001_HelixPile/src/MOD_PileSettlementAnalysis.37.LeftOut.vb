@@ -311,7 +311,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
@@ -510,10 +510,10 @@ Partial Module MOD_PileSettlementAnalysis
             '-------------------------------------------------
             ' /SECTION   2 create ground profile class
             '-------------------------------------------------
-            If UseProfiles = True Then
+            If UseProfiles = True AndAlso PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles) IsNot Nothing Then
 
-                ' With profiles enabled, an applicable profile must exist for the pile's install
-                ' method, because f2 is used without a Nothing check.
+                ' With profiles enabled, this branch runs only when an applicable profile exists
+                ' for the pile's install method; otherwise the stage settings are used.
                 Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 'create FOUNTATION analysis Method - same for every pile???
