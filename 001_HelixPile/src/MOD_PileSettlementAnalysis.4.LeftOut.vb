@@ -202,7 +202,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     'STR tension
-                    If RES.PallSTR(IP) > 0 Then
+                    If RES.PallSTRtension(IP) > 0 Then
                         ' FxTension -40 with PallSTRtension 200 gives a ratio of 0.2.
                         RES.StressCheckSTRtension(IP) = Math.Abs(Math.Min(RES.FxTension(IP), 0)) / RES.PallSTRtension(IP)
                         With MyXL(IP)
