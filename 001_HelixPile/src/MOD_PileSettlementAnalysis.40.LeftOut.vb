@@ -404,14 +404,15 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 1
                         'SET LATERAL FOOTING PY for pile raft on model-----user raft on fixity on springs-
                         Dim QA As Double
-                        ' On an exception the error is shown and the model is still written,
-                        ' without per-point raft properties. Any method other than 0 or 1 adds no
+                        ' On an exception the error is shown and then raised again, so no model
+                        ' is written. Any method other than 0 or 1 adds no
                         ' raft properties.
                         Try
                             F.SoilProfile.addraftpropertiesAtEachPT(tempFTC, F, MySoils, QA, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
 
                         Catch ex As Exception
                             MsgBox(ex.ToString)
+                            Throw
                         End Try
 
                 End Select
