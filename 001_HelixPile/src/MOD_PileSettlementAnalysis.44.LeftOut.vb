@@ -116,7 +116,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                             ' The plug contribution can never exceed the inner shaft resistance of
                             ' the plug.
-                            dValue = Msigma + Math.Min(Rugh1 * MyRugh, MyCapBOT)
+                            dValue = Msigma + Math.Min(MyRugh, MyCapBOT)
 
 
                     End Select
@@ -217,7 +217,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
 
-            For iL1 As Integer = CInt(iPLUG0 = 1) To sPlug0
+            For iL1 As Integer = iPLUG0 + 1 To sPlug0
 
                 If MOD_PileSettlementAnalysis.StressPointDistanceFromNodes(iPLUG0, iL1, STRP) >= myPlugDepth Then
                     iPLUG = iL1
