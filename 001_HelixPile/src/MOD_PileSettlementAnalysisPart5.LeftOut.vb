@@ -56,11 +56,11 @@ Partial Module MOD_PileSettlementAnalysis
                     myFS = DS.Stages(MyN).FS_STR_Wall
                     MyXL.Add_SimpleEqual("Safety factor for structural design FS", "STR", CStr(Math.Round(myFS, 3)), " used with ultimate codes only")
                 End If
-                Dim myVal As Double = HA.MyTB.AllSTR
+                Dim myVal As Double = 1.0# / myFS
 
                 RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.ConcCodeUlt), True, myFS)
-                ' This reports myVal, which is HA.MyTB.AllSTR, even when myFS came from a stage
-                ' override.
+                ' This reports myVal, which is the inverse of the myFS actually used, including
+                ' a stage override.
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", CStr(Math.Round(myVal, 3)), " design stress factor for structural section.")
                 RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.ConcCodeUlt), True, myFS)
             End If
@@ -374,14 +374,15 @@ Partial Module MOD_PileSettlementAnalysis
             If SP.IsActive(MyN) = False Then Return Ftrap
 
             ' The loop starts at 1 because each trapezoid spans node ii-1 to node ii. A segment is
-            ' emitted only when node ii carries a wave or flow value.
+            ' emitted when node ii-1 or node ii carries a wave or flow value.
             For ii As Integer = 1 To STRP.uWaveX.GetUpperBound(0)
                 Dim myTLoad As New Loads.StagedLoad
                 myTLoad.Type = PileAnalysisModule4.ES_DistributedLoadType.trapezoidal
                 ' The stages are reset before stage MyN is set. With IsSameAllStages False, only
                 ' MyN carries these intensities.
                 myTLoad.ResetStages(DS.GetNumberOfStages)
-                If STRP.uWaveX(ii) <> 0 Or STRP.uWaveY(ii) <> 0 Or STRP.uFlowX(ii) <> 0 Or STRP.uFlowY(ii) <> 0 Then
+                If STRP.uWaveX(ii) <> 0 Or STRP.uWaveY(ii) <> 0 Or STRP.uFlowX(ii) <> 0 Or STRP.uFlowY(ii) <> 0 Or
+                   STRP.uWaveX(ii - 1) <> 0 Or STRP.uWaveY(ii - 1) <> 0 Or STRP.uFlowX(ii - 1) <> 0 Or STRP.uFlowY(ii - 1) <> 0 Then
                     myTLoad.IsActive(MyN) = True
                     myTLoad.name = "Wave node " & CStr(ii)
                     myTLoad.IsSameAllStages = False
