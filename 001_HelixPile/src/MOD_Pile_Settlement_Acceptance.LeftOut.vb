@@ -600,8 +600,8 @@ Module MOD_Pile_Settlement_Acceptance
                     ' Y and P are found with the segment slopes m0 and m2 as the x values and the
                     ' two earlier points as the y values. m0 starts at 0 before any segment has
                     ' been seen.
-                    Yval1 = Find_VALinBetweenX(m1, m0, PY1.y(i - 2), m2, PY1.y(i - 1))
-                    Pval1 = Find_VALinBetweenX(m1, m0, PY1.P(i - 2), m2, PY1.P(i - 1))
+                    Yval1 = Find_VALinBetweenX(m1, m0, PY1.y(Math.Max(i - 2, 0)), m2, PY1.y(i - 1))
+                    Pval1 = Find_VALinBetweenX(m1, m0, PY1.P(Math.Max(i - 2, 0)), m2, PY1.P(i - 1))
                     Return True
                 Else
                     m0 = m2
