@@ -176,7 +176,7 @@ Partial Module MOD_PyPile
             PileSections.Add(New SteelSolidSquare)
             ' Solid square input takes no confined concrete id, so grouting adds only the
             ' unconfined concrete, which sits at materials(1).
-            PileSections(PileSections.Count - 1).inputSteelSolidSquare(materials(0).id, 0, section.Dp * D, section.Tp * D, 0, 0, 0, 0)
+            PileSections(PileSections.Count - 1).inputSteelSolidSquare(materials(0).id, 0, section.Dp * D, section.E * E, 0, 0, 0, 0)
 
             If pile.ShaftIsGrouted Then
                 groutS = pile.Lfree
