@@ -258,7 +258,7 @@ Partial Module MOD_PyPile
             PrintLine(1, "set TmaxAnalysis [expr " & dtnumber * dt & " ]")
             PrintLine(1, " ")
             PrintLine(1, " ")
-            PrintLine(1, "set Tol 1.e-3; ")
+            PrintLine(1, "set Tol " & CustomTolerance & "; ")
             PrintLine(1, "set maxNumIter 100;  ")
             PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
             PrintLine(1, "constraints Transformation")
@@ -272,9 +272,10 @@ Partial Module MOD_PyPile
             PrintLine(1, "analysis Transient")
             PrintLine(1, " set Nsteps [expr int($TmaxAnalysis/$DtAnalysis)];")
 
-            ' Each step first tries KrylovNewton at Tol 1.e-3 with 100 iterations. On failure it
-            ' retries at 5.e-3 with 400, then with NewtonLineSearch. These looser settings stay in
-            ' force for all later steps. If every attempt fails, the loop breaks.
+            ' Each step first tries KrylovNewton at Tol (1.e-3 or the custom tolerance) with 100
+            ' iterations. On failure it retries at 5.e-3 with 400, then with NewtonLineSearch. These
+            ' looser settings stay in force for all later steps. If every attempt fails, the loop
+            ' breaks.
             PrintLine(1, "for {set tid 0} {$tid < $Nsteps} {incr tid} {")
             PrintLine(1, "set ok [analyze 1 $DtAnalysis];")
             PrintLine(1, "puts $tid")
