@@ -35,7 +35,7 @@ Partial Module MOD_PyPile
                 edum = Sin(-planAngle / 360 * 2 * PI)
                 stress.PYpileRES(i).VBOT_YY_global = stress.PYpileRES(i).VBOT_XX * edum + ddum * stress.PYpileRES(i).VBOT_YY
                 stress.PYpileRES(i).VTOP_YY_global = stress.PYpileRES(i).VTOP_XX * edum + ddum * stress.PYpileRES(i).VTOP_YY
-                stress.PYpileRES(i).HReaction_XX_global = stress.PYpileRES(i).HReaction_XX * edum + ddum * -stress.PYpileRES(i).HReaction_YY
+                stress.PYpileRES(i).HReaction_XX_global = stress.PYpileRES(i).HReaction_XX * ddum - edum * -stress.PYpileRES(i).HReaction_YY
                 stress.PYpileRES(i).HReaction_YY_global = stress.PYpileRES(i).HReaction_XX * edum + ddum * -stress.PYpileRES(i).HReaction_YY
 
             Next i
@@ -68,7 +68,7 @@ Partial Module MOD_PyPile
                 edum = Sin(-planAngle / 360 * 2 * PI)
                 stress.PYpileRESDyn(t)(i).VBOT_YY_global = stress.PYpileRESDyn(t)(i).VBOT_XX * edum + ddum * stress.PYpileRESDyn(t)(i).VBOT_YY
                 stress.PYpileRESDyn(t)(i).VTOP_YY_global = stress.PYpileRESDyn(t)(i).VTOP_XX * edum + ddum * stress.PYpileRESDyn(t)(i).VTOP_YY
-                stress.PYpileRESDyn(t)(i).HReaction_XX_global = stress.PYpileRESDyn(t)(i).HReaction_XX * edum + ddum * -stress.PYpileRESDyn(t)(i).HReaction_YY
+                stress.PYpileRESDyn(t)(i).HReaction_XX_global = stress.PYpileRESDyn(t)(i).HReaction_XX * ddum - edum * -stress.PYpileRESDyn(t)(i).HReaction_YY
                 stress.PYpileRESDyn(t)(i).HReaction_YY_global = stress.PYpileRESDyn(t)(i).HReaction_XX * edum + ddum * -stress.PYpileRESDyn(t)(i).HReaction_YY
 
             Next i
