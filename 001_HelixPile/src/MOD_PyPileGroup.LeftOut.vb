@@ -742,7 +742,7 @@ Module MOD_PyPileGroup
 
 
 
-            PrintLine(1, "set Tol 1.e-3; ")
+            PrintLine(1, "set Tol " & tol & "; ")
             PrintLine(1, "set maxNumIter 100;  ")
             PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
 
