@@ -275,6 +275,7 @@ Module MOD_SPT
             S2.nEfficiency = nEfficiency
             S2.TopEL = TopEL
             S2.IsTexasCone = IsTexasCone
+            S2.HammerType = HammerType
             S2.DP = Nothing
 
             Dim n As Integer = -1
