@@ -741,9 +741,9 @@ LOOP1:
                                         ' Layer-applied and wall-specific changes on the same soil
                                         ' index are cut back against each other too.
                                         If SL.Item(i).nACT < SL.Item(j).nACT Then
-                                            SL.Item(i).nFIN = SL.Item(j).nACT - 1
+                                            SL.Item(i).nFIN = Math.Min(SL.Item(i).nFIN, SL.Item(j).nACT - 1)
                                         Else
-                                            SL.Item(j).nFIN = SL.Item(i).nACT - 1
+                                            SL.Item(j).nFIN = Math.Min(SL.Item(j).nFIN, SL.Item(i).nACT - 1)
                                         End If
                                     End If
                                 End If
@@ -757,7 +757,7 @@ LOOP1:
 
         ''' <summary>
         ''' Call this after stage n is removed. Changes starting after n move down one stage, and
-        ''' every nFIN moves down one. Example: n = 3, nACT 5 and nFIN 8 become 4 and 7. A change
+        ''' every nFIN at or after n moves down one. Example: n = 3, nACT 5 and nFIN 8 become 4 and 7. A change
         ''' with nACT = n keeps its start.
         ''' </summary>
         Public Shared Sub Delete_Stage_ForSoilChange(ByRef SL As List(Of SOIL_CHANGE), ByVal n As Integer)
@@ -765,7 +765,7 @@ LOOP1:
                 Dim i As Integer
                 For i = 0 To SL.Count - 1
                     If SL.Item(i).nACT > n Then SL.Item(i).nACT -= 1
-                    SL.Item(i).nFIN -= 1
+                    If SL.Item(i).nFIN >= n Then SL.Item(i).nFIN -= 1
                 Next
             Catch ex As Exception
             End Try
