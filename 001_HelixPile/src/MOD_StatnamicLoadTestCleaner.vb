@@ -132,7 +132,7 @@ Module MOD_StatnamicLoadTestCleaner
             End If
 
             ' Check average displacement magnitude for possible unit issues
-            Dim avgNonZeroDisp As Double = displacements.Where(Function(d) d <> 0).Select(Function(d) Math.Abs(d)).Average()
+            Dim avgNonZeroDisp As Double = displacements.Where(Function(d) d <> 0).Select(Function(d) Math.Abs(d)).DefaultIfEmpty(0).Average()
             Console.WriteLine($"Average non-zero displacement magnitude: {avgNonZeroDisp:F3}")
 
             If avgNonZeroDisp > 100 Then
