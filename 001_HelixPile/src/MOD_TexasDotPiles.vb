@@ -521,10 +521,9 @@ Module MOD_TexasDotPiles
             If Not New List(Of Integer) From {1, 7, 5, 19}.Contains(rocktype_1) Then Return returnVal
 
             Dim TCP As Double = 12 / Nval * 100
-            ' Raising TCP to 2 also lifts the -1200 produced by the Qu entry points, so
-            ' fs_Salman2024 and fb_Salman2024 then see TCP = 2 and take their cone equations; only
-            ' with DontLimitTCP true does a negative TCP reach their Qu-based branches.
-            If DontLimitTCP = False Then TCP = Math.Max(TCP, 2) 'max just determined by Texas Cone method
+            ' The -1200 produced by the Qu entry points is not raised to 2, so fs_Salman2024 and
+            ' fb_Salman2024 see a negative TCP and take their Qu-based branches.
+            If DontLimitTCP = False AndAlso TCP >= 0 Then TCP = Math.Max(TCP, 2) 'max just determined by Texas Cone method
 
             Dim RQD_1 As Double = RQD1
             ' A passed RQD of zero or less counts as not given and is replaced by the soil's RQD;
@@ -599,7 +598,7 @@ Module MOD_TexasDotPiles
             If Not New List(Of Integer) From {1, 7, 5, 19}.Contains(rocktype_1) Then Return returnVal
 
             Dim TCP As Double = 12 / Nval * 100
-            If DontLimitTCP = False Then TCP = Math.Max(TCP, 2) 'max just determined by Texas Cone method
+            If DontLimitTCP = False AndAlso TCP >= 0 Then TCP = Math.Max(TCP, 2) 'max just determined by Texas Cone method
 
             Dim RQD_1 As Double = RQD1
             If RQD_1 <= 0 Then RQD_1 = s.RQD
@@ -837,7 +836,7 @@ Module MOD_TexasDotPiles
                         Dim m4 As Double = 9.072
                         Return C1 * TCP * REC * RQD / (m1 + m2 * TCP + M3 * REC + m4 * RQD)
                     End If
-                Case 5 'shale
+                Case 5, 19 'shale, hard shale
                     If TCP < 0 Then
                         R1 = 2.5 * QUN 'pierce, et al 2021 Texas DOT report page 218
                         Return R1
