@@ -137,7 +137,7 @@ Module MOD_TimberDesign
         Public Function AASHTO_Clambda(ByRef LimitState As Integer) As Double
             'time effect factor for the applicable limit state.
             Dim Clambda As Double = 1
-            ' Limit states 2 and 5, and any value outside 1 to 5, give 1.
+            ' Limit states 2, 3 and 5, and any value outside 1 to 5, give 1.
             If LimitState = 1 Then
                 'str1
                 Clambda = 0.8
@@ -146,7 +146,7 @@ Module MOD_TimberDesign
                 Clambda = 1
             ElseIf LimitState = 3 Then
                 'STR II
-                Clambda = 2
+                Clambda = 1
             ElseIf LimitState = 4 Then
                 '1.3.4 Temporary Wood Construction Loads
                 Clambda = 0.6
@@ -168,7 +168,7 @@ Module MOD_TimberDesign
             'specifies how to calcualte L_E of Section. For sawn lumber the factors used in 4.4.2.2.2.i are used.
             Dim Le As Double
             ' This length-depth term is capped at 50, like Rbx and Rby.
-            Le = Math.Min(Math.Sqrt(LeFeetOrM * MyI.ConvLD * d / b), 50)
+            Le = Math.Min(Math.Sqrt(LeFeetOrM * MyI.ConvLD * d / (b ^ 2)), 50)
             Dim Fbe As Double = Kbe * E / (Le ^ 2)
             Dim BB As Double = Fbe / fb
             ' 3.61 is 1.9 squared. The square-root argument reduces to (B squared - 1.8B +
@@ -176,7 +176,7 @@ Module MOD_TimberDesign
             Dim CL As Double = (1 + BB) / 1.9 - Math.Sqrt(((1 + BB) ^ 2) / (3.61) - BB / (0.95))
             ' A member no deeper than it is wide gets CL = 1.
             If d <= b Then CL = 1
-            Return Fbe * Selastic * CL * MyI.ConvFY / MyI.ConvLD
+            Return fb * Selastic * CL * MyI.ConvFY / MyI.ConvLD
         End Function
 
         Public Function PnRect(ByRef Asection As Double, ByRef Fc As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef kCE As Double, ByRef c As Double) As Double
@@ -476,7 +476,7 @@ Module MOD_TimberDesign
             AASHTO_STR_CHECK_COMP_RECT = (((Pu / Pr) ^ 2)) + (MuX / (MrX * (1 - Pu / (FceX * Asection * MyI.ConvFY)))) + MuY / (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY) - (MuX / MrxBE) ^ 2))
             ' Each remaining capacity holds the other axis' moment at its current value and is
             ' floored at zero.
-            McapX = (1 - (Pu / Pr) ^ 2 - MuY / (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY)))) * (MrX * (1 - Pu / (FceY * Asection * MyI.ConvFY)))
+            McapX = (1 - (Pu / Pr) ^ 2 - MuY / (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY)))) * (MrX * (1 - Pu / (FceX * Asection * MyI.ConvFY)))
             McapX = Math.Max(McapX, 0)
 
             McapY = (1 - (Pu / Pr) ^ 2 - MuX / (MrX * (1 - Pu / (FceX * Asection * MyI.ConvFY)))) * (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY)))
