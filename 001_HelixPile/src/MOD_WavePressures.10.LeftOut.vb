@@ -60,7 +60,7 @@ Partial Module MOD_WavePressures
             Dim IMP As Integer = 8 'impact waves
             Dim ODEN As Integer = DesignMethod_Blackmore '13, odemark & Ahrtens BROKEN WAVES
 
-            If BermHeight <= 0.3 Then
+            If hb <= 0.3 Then
                 If ss < 0.35 Then
                     MyXML.Add_SimpleText("Hs* Is smaller than 0.35 with hb smaller equal to 0.3, waves classified as quasi standing.")
                     PROVERBS_METHOD = C1 'quasy
@@ -129,7 +129,7 @@ Partial Module MOD_WavePressures
                     PROVERBS_METHOD = ODEN '13, odemark & Ahrtens BROKEN WAVES
                     Exit Function
                 End If
-            ElseIf ss > 0.6 Then
+            ElseIf ss >= 0.6 Then
                 'UNDER PROVERBS, Odermark method applies
                 MyXML.Add_SimpleText("Hs* Is greater than  0.6, classify waves as broken.")
                 PROVERBS_METHOD = ODEN '13, odemark & Ahrtens BROKEN WAVES
