@@ -30,10 +30,10 @@ Partial Module MOD_WavePressures
 
             GeometryHelpers.ToRadians(BETA)
 
-            Call Return_BermHeightAndBaseWidth(MyStage, MySIDE, hb, hh, bb, DS.ProjectInfo, MyN, myx)
+            Dim HBerm As Double = Return_BermHeightAndBaseWidth(MyStage, MySIDE, hb, hh, bb, DS.ProjectInfo, MyN, myx)
             MyXML.Add_SimpleEqual("B", "b.base", Math.Round(hb, 3), DS.ProjectInfo.UnitL & " berm width at base")
             MyXML.Add_SimpleEqual("B", "b.top", Math.Round(bb, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("h", "b", Math.Round(bb, 3), DS.ProjectInfo.UnitL & " berm height")
+            MyXML.Add_SimpleEqual("h", "b", Math.Round(HBerm, 3), DS.ProjectInfo.UnitL & " berm height")
             ' Average of the top and base berm widths. Example: 2 and 4 give 3.
             Dim bsur As Double = 0.5 * (bb + hb)
             MyXML.Add_FractionTwoByOne("B", "eq", "B", "b.base", "", "B", "b.top", "", "2", "", "", Math.Round(bsur, 3), DS.ProjectInfo.UnitL & " average berm widht")
@@ -133,9 +133,9 @@ Partial Module MOD_WavePressures
                         MyXML.Add_SimpleText("rat.1 is greater than 0.6 treat as composite wall (shape)")
                         Dim v2 As Double = hs_mo * hw / (Hmo * L)
                         MyXML.Add_FractionTwoByTwo("v", "2", "h", "s.water", "", "d", "f", "", "H", "mo", "", "L", "", "", Math.Round(v2, 3), " ")
-                        If v2 < 0.65 Then
+                        If v2 >= 0.65 Then
                             EQ = 3
-                            MyXML.Add_SimpleText("v2 is smaller than 0.65, use Eq. 6-50.")
+                            MyXML.Add_SimpleText("v2= 0.65 or greater, use Eq. 6-50.")
                         Else
                             If rat < 1.35 Then
                                 EQ = 6
@@ -248,11 +248,11 @@ Partial Module MOD_WavePressures
             ' The ratio is clamped to 0.101 to 1.3499. Example: Rc/Hmo = 2 is evaluated as 1.3499.
             rat = Math.Max(0.101, rat)
             rat = Math.Min(1.3499, rat)
-            Dim Answer As Double = 0.0115 * (Hmo1 / (h * s_mo)) * Math.Exp(-(2.2 * rat))
+            Dim Answer As Double = 0.0115 * (Hmo1 / (h * s_mo)) ^ 0.5 * Math.Exp(-(2.2 * rat))
             Answer *= SQRTgHmo3(Hmo1, MyI) * 1000
             If MyXML IsNot Nothing Then
                 MyXML.Add_FractionSimple("r", "r1", "R", "c", "H", "mo", Math.Round(rat, 3), " but between 0.101 and 1.3499")
-                MyXML.Add_SimpleEqual("q", "overtop", "0.0115 (Hmo/(h s_mo)) * Exp(-(2.2 rr1)) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-51")
+                MyXML.Add_SimpleEqual("q", "overtop", "0.0115 (Hmo/(h s_mo))^0.5 * Exp(-(2.2 rr1)) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-51")
             End If
             Return Answer
         End Function
@@ -260,11 +260,11 @@ Partial Module MOD_WavePressures
             Dim rat As Double = Rc / Hmo1
             ' Ratios below 1.35 are raised to 1.35, so rat^-3 never exceeds about 0.41.
             rat = Math.Max(1.35, rat)
-            Dim Answer As Double = 0.02 * (Hmo1 / (h * s_mo)) ^ 0.5 * (rat ^ -3)
+            Dim Answer As Double = 0.0014 * (Hmo1 / (h * s_mo)) ^ 0.5 * (rat ^ -3)
             Answer *= SQRTgHmo3(Hmo1, MyI) * 1000
             If MyXML IsNot Nothing Then
                 MyXML.Add_FractionSimple("r", "r1", "R", "c", "H", "mo", Math.Round(rat, 3), " but not smaller than 1.35")
-                MyXML.Add_SimpleEqual("q", "overtop", "0.02(Hmo/(h * s_mo))^0.5 (rr1^-3) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-52")
+                MyXML.Add_SimpleEqual("q", "overtop", "0.0014(Hmo/(h * s_mo))^0.5 (rr1^-3) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-52")
             End If
             Return Answer
         End Function
@@ -284,11 +284,11 @@ Partial Module MOD_WavePressures
         Public Function q_EQ_6_54(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef s_mo As Double, ByRef d As Double, ByRef h As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double = Rc / Hmo1
             rat = Math.Max(1.35, rat)
-            Dim Answer As Double = 1.3 * (d / h) ^ 0.5 * 0.014 * (Hmo1 / (h * s_mo)) ^ 0.5 * ((rat) ^ -3)
+            Dim Answer As Double = 1.3 * (d / h) ^ 0.5 * 0.0014 * (Hmo1 / (h * s_mo)) ^ 0.5 * ((rat) ^ -3)
             Answer *= SQRTgHmo3(Hmo1, MyI) * 1000
             If MyXML IsNot Nothing Then
                 MyXML.Add_FractionSimple("r", "r1", "R", "c", "H", "mo", Math.Round(rat, 3), " but not smaller than 1.35")
-                MyXML.Add_SimpleEqual("q", "overtop", "1.3 (df/h)^0.5 * 0.014(Hmo/h s_mo))^0.5 *(rr1^-3) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-54")
+                MyXML.Add_SimpleEqual("q", "overtop", "1.3 (df/h)^0.5 * 0.0014(Hmo/h s_mo))^0.5 *(rr1^-3) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(Answer, 2), " liters per second, Eq. 6-54")
             End If
             Return Answer
         End Function
