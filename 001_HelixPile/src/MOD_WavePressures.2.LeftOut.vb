@@ -202,7 +202,7 @@ Partial Module MOD_WavePressures
                 ' changes the result.
                 Case 5 'Miche method
                     Dim ho1 As Double = (Math.PI * Hwave ^ 2) / (4 * Lwave)
-                    Dim ho2 As Double = 1 + (3 / (4 * (sinh(2 * Math.PI * (d_water) / Lwave)) ^ 2 - 1 / (4 * (Math.Cosh(2 * Math.PI * (d_water) / Lwave)) ^ 2)))
+                    Dim ho2 As Double = 1 + 3 / (4 * (sinh(2 * Math.PI * (d_water) / Lwave)) ^ 2) - 1 / (4 * (Math.Cosh(2 * Math.PI * (d_water) / Lwave)) ^ 2)
                     Dim ho3 As Double = coth(2 * Math.PI * (d_water) / Lwave)
                     ho = ho1 * ho2 * ho3
 
@@ -212,7 +212,7 @@ Partial Module MOD_WavePressures
                                                            "4 L", "wave", "", "" & Math.Round(ho1, 3) & MyI.UnitL, "", _
                                                            Math.Round(Math.PI, 4), 1, 2, Math.Round(Hwave, 3), 1, Math.Round(4 * Lwave, 3))
                         myxml.Add_SimpleEqual("v", "2", _
-                                              "1 + 3/(4 (sinh(2 PI dwater/Lwave))^2 - 1/(4(Cosh(2 PI dwater/Lwave))^2))= " & Math.Round(ho2, 3), " ")
+                                              "1 + 3/(4 (sinh(2 PI dwater/Lwave))^2) - 1/(4(Cosh(2 PI dwater/Lwave))^2)= " & Math.Round(ho2, 3), " ")
                         myxml.Add_SimpleEqual("v", "3", _
                                               "coth(2 " & GREEK_PI & " dwater/Lwave )=" & Math.Round(ho3, 3), "")
                         myxml.Add_ThreeParameterMultiply("h", "o", "v", "1", "v", "2", "v", "3", Math.Round(ho, 3), MyI.UnitL)
