@@ -196,6 +196,10 @@ Partial Module MOD_WavePressures
                     End If
                     ' Rounding to three decimals applies only to the report line.
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("LF", "wave.pressures", Math.Round(mult, 3), " multiplier for waver pressures")
+                    Wres.Radius *= mult
+                    Wres.Thickness *= mult
+                    Wres.Scale *= mult_extra
+                    Wres.Bias *= mult_extra
                 End If
 
             End If
