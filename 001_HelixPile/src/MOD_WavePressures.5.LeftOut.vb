@@ -68,7 +68,7 @@ Partial Module MOD_WavePressures
                 Case 6, 7
                     Select Case MyDesignMethod
                         Case 6
-                            ' Cases 6, 7 and 8 write to MyXML without a Nothing check, so they
+                            ' Cases 6 and 7 write to MyXML without a Nothing check, so they
                             ' need a report object.
                             MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
                         Case 7
@@ -242,7 +242,7 @@ Partial Module MOD_WavePressures
                         Dim nstations As Integer = ST.LeftSurface.GetUpperBound(0)
                         SURFACE_SLOPE = Math.Abs(ST.LeftSurface(nstations).Y - ST.LeftSurface(nstations - 1).Y) / (ST.LeftSurface(nstations).X - ST.LeftSurface(nstations - 1).X)
                     End If
-                    MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(SURFACE_SLOPE, 3), " (i.e. Delta EL/Delta X ratio)")
+                    If Not MyXML Is Nothing Then MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(SURFACE_SLOPE, 3), " (i.e. Delta EL/Delta X ratio)")
 
                     Dim A_Coef As Double = Qwh_Allsop(SURFACE_SLOPE, WATER_DENSITY, Hsi, d, MyXML)
 
@@ -446,7 +446,7 @@ Partial Module MOD_WavePressures
                                   "0.2 H", "mo", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
 
                         MyXML.Add_SimpleEqual("C", "p", Math.Round(Cp, 3), " According to ASCE 7-16 Risk category")
-                        MyXML.Add_SimpleEqual("L", "wave", Math.Round(L, 3), DS.ProjectInfo.UnitL)
+                        MyXML.Add_SimpleEqual("L", "wave", Math.Round(L_READ, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("p", "1.max",
                                               "(0.6 + 0.5 ((4 " & GREEK_PI &
                                               "  d.water/Lwave) / (sinh(4 " & GREEK_PI &
@@ -469,7 +469,7 @@ Partial Module MOD_WavePressures
                     If Not MyXML Is Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
                     SetSainFlouValues(WATER_DENSITY, ST, DS, MyN, FT, L, ELW, d, EL_TOP, EL_MAX, ELBOT,
                                       p1_max, p2_bot,
-                                      p3_lowWave, EL_3, MyXML, MyDesignMethod, p2_seaward, PTS)
+                                      p3_lowWave, EL_3, MyXML, PYSEA, p2_seaward, PTS)
 
                     pu_base = p2_bot
                     pu_base_seaward = p2_seaward
@@ -495,13 +495,15 @@ Partial Module MOD_WavePressures
 
                 End If
             End If
-            ' Example: a seaward uplift of 12 with factor 0.8 becomes 9.6. This line writes to
-            ' MyXML without a Nothing check.
+            ' Example: a seaward uplift of 12 with factor 0.8 becomes 9.6. The report line is
+            ' written only when MyXML is supplied.
             If UseLowWaveAdjustment = True Then
                 pu_base_seaward = pu_base_seaward * lowWaveAdjust
-                MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward",
+                If Not MyXML Is Nothing Then
+                    MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward",
                                Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1),
                        DS.ProjectInfo.UnitS & " base pressure for seaward adjusted times user factor.")
+                End If
             End If
 
         End Sub
