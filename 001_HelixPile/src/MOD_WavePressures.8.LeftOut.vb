@@ -248,7 +248,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("p", "1.max", Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " max pressure")
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterAdd("EL", "wave.top", "EL", "water", "n", "*", Math.Round(EL_TOP, 3), DS.ProjectInfo.UnitL)
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "h", "o", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
-                    If MyXML IsNot Nothing Then MyXML.Add_ThreeParameterMerge("EL", "3", "EL", "water", "", "-", "", "h", "d", "", "+", "h", "o", "", "", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
+                    If MyXML IsNot Nothing Then MyXML.Add_ThreeParameterMerge("EL", "3", "EL", "water", "", "-", "", "h", "d", "", "+", "h", "o", "", "", Math.Round(EL_3, 3), DS.ProjectInfo.UnitL)
                     If MyXML IsNot Nothing Then MyXML.Add_ThreeParameterMerge("p", "u.base", "0.5 cos(" & GREEK_BETA & ") " & GREEK_Lamda, "3", "", "", "", GREEK_ALPHA & "1 " & GREEK_ALPHA & "3 pg", "water", "", "", "H", "d", "", "", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", " ", "", "p", "2.bot.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " bottom pressure seaward")
 
@@ -361,7 +361,7 @@ Partial Module MOD_WavePressures
 
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("L", "arm", "d.water (0.78 Hmo / d.water + 0.34)= " & Math.Round(arm1, 3), DS.ProjectInfo.UnitL & " force location arm")
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("n", "*", "1.5", "", "H", "mo", Math.Round(arm_resultant, 3), DS.ProjectInfo.UnitL)
-                    If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("M", "total", "L", "arm", "Q", "wh", Math.Round(arm_resultant, 3), DS.ProjectInfo.UnitM)
+                    If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("M", "total", "L", "arm", "Q", "wh", Math.Round(arm3, 3), DS.ProjectInfo.UnitM)
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "2.bot", "H", "mo", "g", "water", Math.Round(p2_bot, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " bottom pressure")
 
                     ' end of idenntical FEM and PIXY potions
@@ -445,7 +445,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterAdd("EL", "wave.top", "EL", "water", "n", "*", Math.Round(EL_TOP, 3), DS.ProjectInfo.UnitL)
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "0.2 H", "mo", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("C", "p", Math.Round(ASCE_7RiskCatorgory_Cp, 3), " According to ASCE 7-16 Risk category")
-                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("L", "wave", Math.Round(Twave, 3), DS.ProjectInfo.UnitL)
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("L", "wave", Math.Round(LW, 3), DS.ProjectInfo.UnitL)
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("p", "1.max", "(0.6 + 0.5 ((4 " & GREEK_PI & "  d.water/Lwave) / (sinh(4 " & GREEK_PI & " d.water/Lwave)))^2 + a*) Hs  gwater =" & Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-9")
                     If MyXML IsNot Nothing Then MyXML.Add_FractionOneByTwo("p", "2.bot", "p", "1.max", "", "cosh(2 " & GREEK_PI & " d", "water", "", "/Lwave)", "", "", Math.Round(p2_bot, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-11")
 
@@ -456,9 +456,8 @@ Partial Module MOD_WavePressures
                 Case Else 'all remaining cases on sainFlou
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
 
-                    ' The seaward method argument here is MyDesignMethod itself, not the seaward
-                    ' setting.
-                    SetSainFlouValues(G_WATER, ST, DS, MyN, Wres, Twave, ELW, DEPTH, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod, p2_seaward, P3)
+                    ' The seaward method argument here is the local seaward setting.
+                    SetSainFlouValues(G_WATER, ST, DS, MyN, Wres, Twave, ELW, DEPTH, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, DesignMethod_Seaward_LD, p2_seaward, P3)
                     pu_base = p2_bot
                     pu_base_seaward = p2_seaward
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base", " ", "", "p", "2.bot", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure")
