@@ -24,17 +24,17 @@ Partial Module MOD_WavePressures
             ' Depth to the surface elevation passed in by the caller, which can differ from HWall.
             Dim HW As Double = ELW - EL_SUR
             MyXML.Add_SimpleEqual("d", "water", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " water depth to wall base")
-            MyXML.Add_SimpleEqual("d", "f", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " water depth to ground surface")
+            MyXML.Add_SimpleEqual("d", "f", Math.Round(HW, 3), DS.ProjectInfo.UnitL & " water depth to ground surface")
             ToRadians(BETA)
             Dim B As Double
             Dim BTOP As Double
             Dim HB As Double
             ' The outputs are filled in the order B, BTOP, HB. PROVERBS_METHOD passes them in a
             ' different order.
-            Call Return_BermHeightAndBaseWidth(ST, MySIDE, B, BTOP, HB, DS.ProjectInfo, MyN, Wres.RES.x)
+            Dim HBerm As Double = Return_BermHeightAndBaseWidth(ST, MySIDE, B, BTOP, HB, DS.ProjectInfo, MyN, Wres.RES.x)
             MyXML.Add_SimpleEqual("B", "b.base", Math.Round(B, 3), DS.ProjectInfo.UnitL & " berm width at base")
             MyXML.Add_SimpleEqual("B", "b.top", Math.Round(HB, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("h", "b", Math.Round(HB, 3), DS.ProjectInfo.UnitL & " berm height")
+            MyXML.Add_SimpleEqual("h", "b", Math.Round(HBerm, 3), DS.ProjectInfo.UnitL & " berm height")
             ' Plain mean of the two outputs. For example, 2.0 and 6.0 give 4.0.
             Dim BwidthAvr As Double = 0.5 * (HB + B)
             MyXML.Add_FractionTwoByOne("B", "eq", "B", "b.base", "", "B", "b.top", "", "2", "", "", Math.Round(BwidthAvr, 3), DS.ProjectInfo.UnitL & " average berm widht")
@@ -132,13 +132,13 @@ Partial Module MOD_WavePressures
                     Else
                         MyXML.Add_SimpleText("rat.1 is greater than 0.6 treat as composite wall (shape)")
                         ' For example, D 4, HW 5, Hmo 1.5 and L 40 give 20 / 60 = 0.333, which is
-                        ' below 0.65, so Eq. 6-50 is used.
+                        ' below 0.65, so Eq. 6-53 or Eq. 6-54 is used.
                         Dim VV As Double = (D * HW) / (Hmo * L)
                         MyXML.Add_FractionTwoByTwo("v", "2", "h", "s.water", "", "d", "f", "", "H", "mo", "", "L", "",
                                                    "", Math.Round(VV, 3), " ")
-                        If VV < 0.65 Then
+                        If VV >= 0.65 Then
                             MyEQ_Used = 3
-                            MyXML.Add_SimpleText("v2 is smaller than 0.65, use Eq. 6-50.")
+                            MyXML.Add_SimpleText("v2= 0.65 or greater, use Eq. 6-50.")
                         Else
                             If RO < 1.35 Then
                                 MyEQ_Used = 6
@@ -255,7 +255,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleEqual("h", "b", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hsi, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")
             MyXML.Add_SimpleEqual("b", "mtop", Math.Round(HB, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(HB, 3), DS.ProjectInfo.UnitL & " base berm width")
+            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(BTOP, 3), DS.ProjectInfo.UnitL & " base berm width")
             MyXML.Add_FractionTwoByOne("b", "eq", "b", "mtop", "", "+ b", "mbase", "", "2", "", "", Math.Round(BwidthAvr, 3), DS.ProjectInfo.UnitL & " average berm width")
             ' Relative berm height and relative wave height. For example, a berm of 3 in a depth
             ' of 5 gives C1 = 0.6, the high mound case.
@@ -267,8 +267,8 @@ Partial Module MOD_WavePressures
             Dim WS As Integer = 7
             Dim BR As Integer = 8
             Dim WB As Integer = DesignMethod_Blackmore
-            ' This test uses the absolute berm height, not the ratio C1.
-            If HWall <= 0.3 Then
+            ' This test uses the relative berm height C1.
+            If C1 <= 0.3 Then
                 If C2 < 0.35 Then
                     MyXML.Add_SimpleText("Hs* Is smaller than 0.35 with hb smaller equal to 0.3, waves classified as quasi standing.")
                     SS = WS
@@ -317,7 +317,7 @@ Partial Module MOD_WavePressures
                                 MyXML.Add_SimpleText("b* Is greater than  0.4, classify waves as broken.")
                                 SS = WB
                             End If
-                        ElseIf C2 > 0.6 Then
+                        ElseIf C2 >= 0.6 Then
                             MyXML.Add_SimpleText("Hs* Is greater than  0.6, classify waves as broken.")
                             SS = WB
                         End If
