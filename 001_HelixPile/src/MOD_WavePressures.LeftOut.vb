@@ -210,8 +210,7 @@ Partial Module MOD_WavePressures
 
 
         ''' <summary>
-        ''' Only values 0 to 12 have a label here. Blackmore (13), Camfield (14) and any other value
-        ''' return an empty string.
+        ''' Only values 0 to 14 have a label here. Any other value returns an empty string.
         ''' </summary>
         Public Function ReturnDesignMethod() As String
             Select Case DesignMethod
@@ -242,6 +241,10 @@ Partial Module MOD_WavePressures
                     Return "ASCE 7-16, " & ReturnASCE7CAT()
                 Case DesignMethod_ASCE_7_22
                     Return "ASCE 7-22, " & ReturnASCE7CAT()
+                Case DesignMethod_Blackmore
+                    Return "Blackmore"
+                Case DesignMethod_Camfield
+                    Return "Camfield"
                 Case Else
                     Return ""
             End Select
@@ -358,12 +361,13 @@ Partial Module MOD_WavePressures
         End Sub
         ''' <summary>
         ''' Every field is a value type, so the copy shares nothing with the original. AngleWaveDEG
-        ''' is not in this list, so the copy keeps its default of 0 whatever angle the source holds.
+        ''' is copied along with the other fields.
         ''' </summary>
         Public Function Clone() As WaveAnalysisSettings
             Return New WaveAnalysisSettings() With {
                 .DesignMethod = DesignMethod,
                 .DesignMethod_Seaward = DesignMethod_Seaward,
+                .AngleWaveDEG = AngleWaveDEG,
                 .LowWaveBaseAssumeUplift = LowWaveBaseAssumeUplift,
                 .LowWaveBaseUplift_UseLandwardValue = LowWaveBaseUplift_UseLandwardValue,
                 .BETA = BETA,
