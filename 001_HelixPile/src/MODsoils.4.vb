@@ -477,6 +477,7 @@ jump2:
                 End If
             Loop
 jump1:
+            FileClose(cnt)
             If FR = 0 Then
                 TopVAL = 0
             Else
@@ -487,9 +488,9 @@ jump1:
             TopVAL = Math.Max(TopVAL, -1)
             TopVAL = Math.Min(TopVAL, 1)
 
-            ' The ratio index is rounded to the nearest 0.1 and capped at 10. When both indices
+            ' The ratio index is truncated down to a 0.1 step and capped at 10. When both indices
             ' hit the cap, jik1 = jik2 and one block is used.
-            Bhamroonsize = CInt((tempVAL) / (1 * 0.1))
+            Bhamroonsize = CInt(Math.Floor((tempVAL) / (1 * 0.1)))
             DeltaHamroonsize = Bhamroonsize + 1
             Bhamroonsize = Math.Min(Bhamroonsize, ROCK_TYPE_Dolerite) 'ROCK_TYPE_Diabase - 1
             DeltaHamroonsize = Math.Min(DeltaHamroonsize, ROCK_TYPE_Dolerite) 'ROCK_TYPE_Diabase - 1
@@ -498,7 +499,7 @@ jump1:
 
             ' Friction columns step by 2 degrees and field Bsize+2 holds angle 2·Bsize. For FR =
             ' 30, fields 17 and 18 give 30 and 32 degrees.
-            Bsize = FR / 2
+            Bsize = CInt(Math.Floor(FR / 2))
             Bsize = Math.Min(Bsize, ROCK_TYPE_Schist) 'ROCK_TYPE_Phyllite - 1
             MyStart11 = Bsize * 2 '+1 'Index number to get soil friction angle
 
