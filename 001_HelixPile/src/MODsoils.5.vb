@@ -374,7 +374,7 @@ Partial Module MODsoils
                 CoreE(4) = "ve"
                 CoreZ(5) = ")"
                 highZ(5) = "0.58"
-                .Add_MergeGeneric("N", "60", highE, CoreZ, CoreE, footZ, Math.Round(MyVal, 3), "Liao Whitman corrected SPT")
+                .Add_MergeGeneric("N", "60", highZ, CoreZ, CoreE, footZ, Math.Round(MyVal, 3), "Liao Whitman corrected SPT")
             End With
         Catch ex As Exception
             MyVal = 0.0
@@ -679,6 +679,8 @@ Partial Module MODsoils
         MyTableTitle = "Notation: STD= Standard Deviation, - min Factor x STD + max factor x STD"
         'note 
         g.DrawString(MyTableTitle, MyFont, MySolidBrush, MyXo, (MyYo + (NumC + 3) * ROCK_TYPE_Conglomerate))
+        MyFont.Dispose()
+        MySolidBrush.Dispose()
     End Sub
     ''' <summary>
     ''' Every field is multiplied in place, so each call compounds. Apply U once per change of unit
