@@ -121,6 +121,7 @@ Partial Module MODsoils
                 Case "Coefh" : s.Coefh = CDbl(nd.InnerText)
                 Case "Pa" : s.Pa = CDbl(nd.InnerText)
                 Case "rkur" : s.rkur = CDbl(nd.InnerText)
+                Case "rEur" : s.EurRatio = CDbl(nd.InnerText)
 
                 Case "nSPT" : s.nSPT = CDbl(nd.InnerText)
                 Case "qC" : s.qC = CDbl(nd.InnerText)
