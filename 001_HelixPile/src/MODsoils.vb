@@ -245,7 +245,7 @@ Partial Module MODsoils
 
         '-------------5th Default Medium dense sand------------------------------------
         K = 4
-        MySoils(K).SoilType = 2
+        MySoils(K).SoilType = 0
         MySoils(K).Name = "S1"
         MySoils(K).Description = "Medium dense sand"
         MySoils(K).Cohesion = 0
@@ -621,11 +621,13 @@ Partial Module MODsoils
             tx1 = MyXt
             ty1 = tY
             ev.Graphics.DrawRectangle(blackPen, tx1, ty1, w, h)
+            f.Dispose()
             f = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Text is centred by estimating 2.5 units per character for headers and 3 units per
             ' character in data cells.
             MyX = tx1 + w / 2 - (MyStr(I, 0).Length * 2.5)
             ev.Graphics.DrawString(MyStr(I, 0), f, aBrush, MyX, tY + 10)
+            f.Dispose()
             f = New Font("Times New Roman", 8, FontStyle.Regular)
             MyX = tx1 + w / 2 - (MyStr(I, 1).Length * 2.5)
             ev.Graphics.DrawString(MyStr(I, 1), f, aBrush, MyX, tY + 25)
@@ -652,6 +654,9 @@ Partial Module MODsoils
         ' h1 still holds the top of the last data row from the loop, so the notes are drawn 40
         ' below it.
         ev.Graphics.DrawString(MyM, f, aBrush, tX, h1 + 40)
+        f.Dispose()
+        blackPen.Dispose()
+        aBrush.Dispose()
 
         ' For 8 soils this returns 40 + 20 * 6 + 60 = 220.
         Return (h + ROCK_TYPE_Conglomerate * (mL - 2) + 60) ' in case it is needed
