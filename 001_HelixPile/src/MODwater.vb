@@ -259,6 +259,7 @@ Module MODwater
             X4 = CInt(MyX + TrWadd / 2 - 3 * i)
             g.DrawLine(MyPen, X3, Y1, X4, Y1)
         Next i
+        MyPen.Dispose() : MyBrushWM.Dispose() : GrPath.Dispose()
 
     End Sub
     ''' <summary>
@@ -361,6 +362,7 @@ Module MODwater
                 End If
             Next j
         Next i
+        MyPen.Dispose() : pnNew.Dispose() : MyBrush.Dispose() : MyfontURL.Dispose()
 
     End Sub
     ''' <summary>
@@ -931,7 +933,7 @@ Module MODwater
             ElseIf Y1 = Y2 And X1 <> X2 Then 'Horizontal Line
                 DiffY = X2 - X1 : YR = YL
                 For i = 1 To N2
-                    XR = XL + DiffY
+                    XR = XL + DiffY / N2
                     URight = Water_UatXYZ(MyN, GWT, MyST, MyST, XR, YR, 0.0#, MyU, MyI, DS1)
                     DList += ((URight + ULeft) * DY / 2)
                     XL = XR
@@ -943,8 +945,8 @@ Module MODwater
                 SL = (Y2 - Y1) / (X2 - X1)
                 DiffY = X2 - X1
                 For i = 1 To N2
-                    XR = X1 + (i * DiffY)
-                    YR = YL + (SL * (XR - X1))
+                    XR = X1 + (i * DiffY / N2)
+                    YR = Y1 + (SL * (XR - X1))
                     URight = Water_UatXYZ(MyN, GWT, MyST, MyST, XR, YR, 0.0#, MyU, MyI, DS1)
                     DList += ((URight + ULeft) * DY / 2)
                     XL = XR : YL = YR
@@ -1085,7 +1087,7 @@ Module MODwater
                 ' steps of 0.1, using the stage's own pressure rules.
                 Fs = Water_LineF_and_F_Elevation(MyN, xs, yb, ElevWS, 0.1, DS, DS.ProjectInfo, F_Elev)
             Else
-                F1 = (ElevWS - Ywater) * MyGamma * (ElevWS - yb) / 2
+                F1 = (ElevWS - Ywater) * MyGamma * (ElevWS - Ywater) / 2
                 WFArea1 = Ywater + (ElevWS - Ywater) / 3
                 F2 = Water_LineF_and_F_Elevation(MyN, xs, yb, Ywater, 0.1, DS, DS.ProjectInfo, WFArea2)
                 ' The combined resultant acts at the force-weighted mean of the two part
@@ -1114,8 +1116,8 @@ Module MODwater
         Else
             V2Proj3 = (ElevWS - yt) * MyGamma
             DLTOP2 = (ElevWS - Ywater) * MyGamma
-            F1 = (V2Proj3 + DLTOP2) * (yt - yb) / 2
-            Call Find_Centroid_TrapezoidVals(xs, yt, xs, V2Proj3, yb, DLTOP2, xs, WFArea1)
+            F1 = (V2Proj3 + DLTOP2) * (yt - Ywater) / 2
+            Call Find_Centroid_TrapezoidVals(xs, yt, xs, V2Proj3, Ywater, DLTOP2, xs, WFArea1)
             F2 = Water_LineF_and_F_Elevation(MyN, xs, yb, Ywater, 0.1, DS, DS.ProjectInfo, WFArea2)
             If (F1 + F2) <> 0 Then
                 F_Elev = ((WFArea1 * F1) + (WFArea2 * F2)) / (F1 + F2)
@@ -1166,7 +1168,7 @@ Module MODwater
             ElseIf Y1 = Y2 And X1 <> X2 Then 'Horizontal Line
                 DiffY = X2 - X1 : YR = YL
                 For i = 1 To N2
-                    XR = XL + DiffY
+                    XR = XL + DiffY / N2
                     URight = Water_UatXYZ(MyN, GWT, MyST, MyST, XR, YR, 0.0#, MyU, MyI, DS1)
                     DList += ((URight + ULeft) * DY / 2)
                     XL = XR
@@ -1178,8 +1180,8 @@ Module MODwater
                 SL = (Y2 - Y1) / (X2 - X1)
                 DiffY = X2 - X1
                 For i = 1 To N2
-                    XR = X1 + (i * DiffY)
-                    YR = YL + (SL * (XR - X1))
+                    XR = X1 + (i * DiffY / N2)
+                    YR = Y1 + (SL * (XR - X1))
                     URight = Water_UatXYZ(MyN, GWT, MyST, MyST, XR, YR, 0.0#, MyU, MyI, DS1)
                     DList += ((URight + ULeft) * DY / 2)
                     XL = XR : YL = YR
