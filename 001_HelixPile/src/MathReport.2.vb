@@ -59,7 +59,7 @@ Module MathReport
                 ' gives a 350 x 100 bitmap.
                 Dim bmp As New Bitmap(mathRow.w + 50, mathRow.h + 20)
                 mathImg.Add(bmp)
-                renderMath(a)
+                renderMath(mathImg.Count - 1)
             Catch ex As Exception
                 ' A bad equation is reported and skipped, so the remaining equations are still
                 ' drawn.
@@ -82,7 +82,7 @@ Module MathReport
                 mathRow.getHeight()
                 Dim bmp As New Bitmap(mathRow.w + 50, mathRow.h + 20)
                 myMathImg.Add(bmp)
-                renderMath(a, mathRow, myMathImg)
+                renderMath(myMathImg.Count - 1, mathRow, myMathImg)
             Catch ex As Exception
                 MsgBox(ex.ToString + vbCrLf + myMathXML(a), , "Error: Error writing math equation " & a)
             End Try
@@ -102,7 +102,7 @@ Module MathReport
                 mathRow.getHeight()
                 Dim bmp As New Bitmap(mathRow.w + 50, mathRow.h + 20)
                 myMathImg.Add(bmp)
-                renderMath(a, mathRow, myMathImg)
+                renderMath(myMathImg.Count - 1, mathRow, myMathImg)
             Catch ex As Exception
                 MsgBox(ex.ToString + vbCrLf + myMathXML(a), , "Error: Error writing math equation " & a)
             End Try
@@ -247,6 +247,7 @@ Module MathReport
                 g.FillRectangle(Brushes.Black, item.middle.X, item.middle.Y, item.w, 2)
             End If
         Next
+        g.Dispose()
     End Sub
     Public Sub renderMath(ByVal indx As Integer, ByRef MyMathRow As mRow, ByRef MyMathImg As List(Of Image))
         Dim g As Graphics = Graphics.FromImage(MyMathImg(indx))
@@ -278,6 +279,7 @@ Module MathReport
                 g.FillRectangle(Brushes.Black, item.middle.X, item.middle.Y, item.w, 2)
             End If
         Next
+        g.Dispose()
     End Sub
     Public Sub FlushMathImages()
         ' The images are disposed, not just removed. Any reference a caller still holds becomes
