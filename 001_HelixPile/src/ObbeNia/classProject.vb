@@ -59,6 +59,7 @@ Class classProject
 
 
         deepXlink = New deepXprojectClass(globalArrays)
+        Return deepXlink
     End Function
 
 
@@ -298,7 +299,7 @@ Class classProject
         Dim oldViewportIndex As Double
         Dim viewportColumns As Integer
 
-        If settings.settingUseTemplate Then
+        If useTemplate Then
             If settings.settingSingleViewport = True Or renderallStages = False Then
                 ' Both values are negative heights, so Min makes the row spacing at least one
                 ' viewport tall.
@@ -418,7 +419,7 @@ Class classProject
         End If
 
         'Draw Template
-        If settings.settingDrawViewports And settings.settingUseTemplate Then
+        If settings.settingDrawViewports And useTemplate Then
             Dim originX As Double
             Dim originY As Double
             Select Case viewType
