@@ -130,11 +130,29 @@ Friend Class vertex3DBinarySearch
         End If
         Return foundIndex
     End Function
+    ''' <summary>
+    ''' Returns the lowest sorted position whose value is greater than bound, or -1.
+    ''' </summary>
+    Private Function findFirstIndexAbove(ByVal bound As Double, ByVal coordindex As Integer) As Integer
+        Dim low As Integer = 0
+        Dim high As Integer = sortedX.Count - 1
+        Dim result As Integer = -1
+        While low <= high
+            Dim mid As Integer = (low + high) \ 2
+            If getXYZsortedVal(mid, coordindex) > bound Then
+                result = mid
+                high = mid - 1
+            Else
+                low = mid + 1
+            End If
+        End While
+        Return result
+    End Function
     Friend Function findAllMatchingIndexRange(ByVal startTarget As Double, ByVal endTarget As Double, ByVal coordindex As Integer, ByRef hitList As List(Of Integer), Optional ByVal tolerance As Double = 0.0001) As List(Of Integer)
         Dim foundIndexList As New List(Of Integer)
-        Dim foundIndex1 As Integer = findFirstMatchingIndex(startTarget, coordindex, tolerance)
+        Dim foundIndex1 As Integer = findFirstIndexAbove(startTarget - tolerance, coordindex)
         Dim foundIndex2 As Integer
-        If foundIndex1 > -1 Then
+        If foundIndex1 > -1 AndAlso getXYZsortedVal(foundIndex1, coordindex) <= endTarget + tolerance Then
             ' When hitList is given, only ids that are also in it are kept, which intersects this
             ' axis with earlier results. Contains is linear in hitList's size.
             If hitList IsNot Nothing Then
