@@ -77,18 +77,18 @@ Module OpenSeesOperator
             Dim wmi = GetObject("winmgmts:  ")
             If Environment.Is64BitOperatingSystem = True Then
 
-                For Each prs As Process In wmi.InstancesOf("Win64_process") ' for 64-bit
+                For Each prs As Object In wmi.InstancesOf("Win32_process") ' for 64-bit
 
-                    If InStr(UCase(prs.ProcessName), name) = 1 Then
+                    If InStr(UCase(prs.Name), name) = 1 Then
 
                         look = True
                         Exit For
                     End If
                 Next
             Else
-                For Each prs As Process In wmi.InstancesOf("Win32_process") ' for 32-bit
+                For Each prs As Object In wmi.InstancesOf("Win32_process") ' for 32-bit
 
-                    If InStr(UCase(prs.ProcessName), name) = 1 Then
+                    If InStr(UCase(prs.Name), name) = 1 Then
 
                         look = True
                         Exit For
@@ -106,7 +106,7 @@ Module OpenSeesOperator
         Dim tolvalue As String = "1.e-3"
         If UseCustomTol = True Then
             ' CustomTol is a percentage, e.g. 0.5 becomes a tolerance of 0.005.
-            tolvalue = CustomTol / 100
+            tolvalue = (CustomTol / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
             PrintLine(1, "test RelativeNormUnbalance " & tolvalue & " 500 0;")
         Else
 
@@ -153,7 +153,7 @@ Module OpenSeesOperator
 
         Dim tolvalue As String
         If UseCustomTol = True Then
-            tolvalue = CustomTol / 100
+            tolvalue = (CustomTol / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
             PrintLine(1, "test NormUnbalance  " & tolvalue & " 1 1;")
         Else
 
@@ -174,7 +174,7 @@ Module OpenSeesOperator
         PrintLine(1, " if {$ok != 0} {")
         PrintLine(1, "if {$ok != 0} {")
         If UseCustomTol = True Then
-            tolvalue = CustomTol / 100
+            tolvalue = (CustomTol / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
             ' On failure the test is replaced by RelativeNormUnbalance with 200 iterations and
             ' stays that way for every later step.
             PrintLine(1, "test RelativeNormUnbalance  " & tolvalue & " 200 1;")
@@ -479,7 +479,7 @@ Module OpenSeesOperator
                 Else
                     ' angle is in degrees; at 90 the cosine is 0 and DX takes column 1 alone.
                     stress.PYpileRES(i).DX = stringa(0) * Math.Cos(angle * 2 * Math.PI / 360) + stringa(1) * Math.Sin(angle * 2 * Math.PI / 360)
-                    stress.PYpileRES(i).DZ = stringa(1) * Math.Cos(angle * 2 * Math.PI / 360) + stringa(0) * Math.Sin(angle * 2 * Math.PI / 360)
+                    stress.PYpileRES(i).DZ = stringa(1) * Math.Cos(angle * 2 * Math.PI / 360) - stringa(0) * Math.Sin(angle * 2 * Math.PI / 360)
                     stress.PYpileRES(i).RY = stringa(2)
 
                     stress.PYpileRES(i).DX *= MOD_3D_Project.generalInfo.ConvLD
