@@ -189,7 +189,6 @@ Friend Class Pier
             Bents.Add(DirectCast(bentList(k).copyMe(), Bent))
         Next
 
-        Me.Bents = bentList
         generateDrawPoints()
     End Sub
     ''' <summary>
@@ -823,11 +822,17 @@ Friend Class Pier
             Bents(k).drawDeformed(ho, camera, scale)
         Next
 
-        If MonolithicConnectionL = False Then
-            pierDeckConnectionL.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
-        End If
-        If MonolithicConnectionR = False Then
-            pierDeckConnectionR.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+        If deckIscontineous Then
+            If MonolithicConnection = False Then
+                pierDeckConnection.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
+        Else
+            If MonolithicConnectionL = False Then
+                pierDeckConnectionL.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
+            If MonolithicConnectionR = False Then
+                pierDeckConnectionR.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
         End If
     End Sub
 
