@@ -89,7 +89,7 @@ Partial Module MOD_PileClass
                 Dim EmbedDL As Double = EmbedDX * MyI.ConvDX ' convert to the output units
                 ' EmbedDX is converted to output units before the head is moved along the pile
                 ' axis.
-                X1 = CInt(Xo + (MyPile.X - EmbedDL * Math.Cos(MyPile.Angle * Math.PI / 180) * cos_aplan - X0) * Scalex * ScaleX_C)
+                X1 = CInt(Xo + (MyPile.X + EmbedDL * Math.Cos(MyPile.Angle * Math.PI / 180) * cos_aplan - X0) * Scalex * ScaleX_C)
                 Y1 = CInt(Yo + (MyPile.Z + EmbedDL * Math.Sin(MyPile.Angle * Math.PI / 180) - Y0) * Scaley * ScaleY_C)
 
             End If
@@ -162,6 +162,7 @@ Partial Module MOD_PileClass
                     End If
 
                     g.DrawLine(pGROUT, X2_GROUT, Y2_GROUT, X2, Y2)
+                    pGROUT.Dispose()
                 End If
 
 
@@ -236,9 +237,8 @@ Partial Module MOD_PileClass
                     PointOutEXTERNAL.X = CSng(X2EXT + DPIX * Math.Sin(MyPile.Angle * Math.PI / 180) / 2)
                     PointOutEXTERNAL.Y = CSng(Y2EXT + DPIX * Math.Cos(MyPile.Angle * Math.PI / 180) / 2 * cos_aplan)
 
-                    ' ClearMarkers leaves the shaft figure in the path, so the fill and outline
-                    ' below also repaint the lower shaft with the casing brush.
-                    gp.ClearMarkers()
+                    ' Reset empties the path, so the fill and outline below cover only the casing.
+                    gp.Reset()
                     gp.AddLine(PointInEXTERNAL2, PointOutEXTERNAL2)
                     gp.AddLine(PointOutEXTERNAL2, PointOutEXTERNAL)
                     gp.AddLine(PointOutEXTERNAL, PointInEXTERNAL)
@@ -247,10 +247,13 @@ Partial Module MOD_PileClass
 
 
                     If MyTB.HasExternalPipe Then
+                        LinearGrBrush.Dispose()
                         LinearGrBrush = New Drawing2D.LinearGradientBrush(PointOutEXTERNAL2, PointOutEXTERNAL, Color.DarkGray, Color.LightGray)
                         g.FillPath(LinearGrBrush, gp)
                     Else
-                        g.FillPath(New SolidBrush(Color.Gray), gp)
+                        Using CasingBrush As New SolidBrush(Color.Gray)
+                            g.FillPath(CasingBrush, gp)
+                        End Using
 
 
                     End If
@@ -324,9 +327,12 @@ Partial Module MOD_PileClass
                                 'PLATE 
                                 g.FillPath(BrushPlate, MyGrPATH)
                                 g.DrawPath(pPLATES, MyGrPATH)
+                                MyGrPATH.Dispose()
                             End If
 
                         Next
+                        BrushPlate.Dispose()
+                        pPLATES.Dispose()
                     End If
 
 
@@ -382,6 +388,7 @@ Partial Module MOD_PileClass
                 ' exists, otherwise the shaft gradient.
                 g.FillPath(LinearGrBrush, gp)
                 g.DrawPath(Pens.DarkGray, gp)
+                LinearGrBrush.Dispose()
 
             End If
 
@@ -409,6 +416,9 @@ Partial Module MOD_PileClass
                 pHEIGHT = CSng(Y3 + 60 - 0.5 * g.MeasureString(STRFIN, MyFont, 200).ToSize.Height)
                 g.DrawString(STRFIN, MyFont, MyBrush, pWIDTH, pHEIGHT)
             End If
+            p.Dispose()
+            MyBrush.Dispose()
+            gp.Dispose()
 
         End Sub
 
@@ -418,7 +428,7 @@ Partial Module MOD_PileClass
             MyHP.B = Bplate
             MyHP.D = Bplate
             MyHP.T = Tplate
-            MyHP.X = MyPile.X - EmbedDL * Math.Cos(MyPile.Angle * Math.PI / 180) * cos_aplan
+            MyHP.X = MyPile.X + EmbedDL * Math.Cos(MyPile.Angle * Math.PI / 180) * cos_aplan
             ' The centre is shifted by half the plate thickness, converted with ConvDX. D = B
             ' makes the plate square.
             MyHP.Z = MyPile.Z + EmbedDL * Math.Sin(MyPile.Angle * Math.PI / 180) + Tplate * MyI.ConvDX / 2
