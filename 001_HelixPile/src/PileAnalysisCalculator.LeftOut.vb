@@ -52,10 +52,10 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim D_P = P.D * DS1.ProjectInfo.ConvDX / 2
                     Dim SL As New List(Of Double)
                     SL.Add(s.Cohesion)
-                    ' Each pass samples at P.Z - D_P, and a sample is added only if it is also
+                    ' Pass I1 samples at P.Z - I1 * D_P, and a sample is added only if it is also
                     ' undrained fine-grained. So SL holds the plate value plus up to two more.
                     For I1 = 1 To 2
-                        Dim P_El = P.Z - D_P
+                        Dim P_El = P.Z - D_P * I1
                         Dim s1 = ModMain.SoilAt_XYZ(MyN, P.X, P_El, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
                         If s1.SoilType = MODsoils.SoilType.CLAY Then
@@ -536,7 +536,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' so zqd = 1.32.
                         Dim zqd As Double = 1 + 2 * Math.Tan(FR) * (1 - Math.Sin(FR)) ^ 2 * Math.Atan(Dpl / Bpl)
                         MyXL.Add_ThreeParameterMerge("z", "qd", "1", "", "", "+", "", "2 tan(" & GREEK_PHI & ") [1-sin(" & GREEK_PHI & ")]", "", "2", "", "atan(D/B)", "", "", "", Math.Round(zqd, 3), " depth factor")
-                        Dim zcd As Double = zqd - (1 - zqd) / (NcB * Math.Tan(FR))
+                        Dim zcd As Double = If(FR > 0, zqd - (1 - zqd) / (NcB * Math.Tan(FR)), 1 + 2 * Math.Atan(Dpl / Bpl) / NcB)
                         MyXL.Add_OneParameterMergeTwoParameterFraction("z", "cd", "z", "qd", "-", "1 - z", "qd", "tan(" & GREEK_PHI & ") N", "c", Math.Round(zcd, 3), " cohesion depth factor")
                         MyXL.Add_SimpleEqual("z", "gd", "1", " depth factor for soil density")
                         ' Shape factors take L = B, as for a round or square plate.
