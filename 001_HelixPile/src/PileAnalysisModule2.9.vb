@@ -80,7 +80,7 @@ Partial Module PileAnalysisModule2
                                 ' passes unchanged.
                                 NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
                             Else
-                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, BinaryResources.GetInt(0), BinaryResources.GetInt(0))
+                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale, BinaryResources.GetInt(0))
                             End If
                             If Nodes(p1 - BinaryResources.GetInt(0)).z <= GroundLevel Then
                                 curves.Add(createPYres(Nodes(p1 - BinaryResources.GetInt(0)).z, dummy1, dummy3))
