@@ -306,10 +306,11 @@ Partial Module PileAnalysisModule4
                                     Set_StressPointLateralStress_K = halem.FHWA_1999_BetaSands(RoughCoeff, LayerIndex, CountryLookup.Project3D.GeneralInfo, Sample.SoilType, CalculatedBeta, Sample.PercentGravel)
                                 End If
 
-                                If Sample.SoilType = geo.SoilTypes.Gravel And Sample.Cohesion = 0 And methodsSetting.Soil_EstimateOCR_FromSPT Then
-                                    Set_StressPointLateralStress_K = EarthPressure.Estimate_IGM_Koi_FHWA_1999(RoughCoeff, ActiveCone, Sample.FrictionAngle, CountryLookup.Project3D.GeneralInfo, False)
-                                End If
                             End If
+                        End If
+
+                        If Sample.SoilType = geo.SoilTypes.Gravel And Sample.Cohesion = 0 And methodsSetting.Soil_EstimateOCR_FromSPT Then
+                            Set_StressPointLateralStress_K = EarthPressure.Estimate_IGM_Koi_FHWA_1999(RoughCoeff, ActiveCone, Sample.FrictionAngle, CountryLookup.Project3D.GeneralInfo, False)
                         End If
 
                     End If
