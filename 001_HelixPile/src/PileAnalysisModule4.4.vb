@@ -60,7 +60,7 @@ Partial Module PileAnalysisModule4
                         ' capacities.
                         CalculateCorrosionThickness(i, corrosion(pile.Index), NSPTs(Math.Min(i, stageVariabile)), pile, anchor)
 
-                        CalculateCapacities_Helical(seismicity, geotech, pile, NSPTs(i), i, corrosion, stratigraphy, soilParams, correlations(i), anchor, applyStepLoad, False,
+                        CalculateCapacities_Helical(seismicity, geotech, pile, NSPTs(Math.Min(i, stageVariabile)), i, corrosion, stratigraphy, soilParams, correlations(i), anchor, applyStepLoad, False,
                                                     tauOvrd,
                                                     qOvrd)
                     Next
