@@ -108,7 +108,7 @@ Partial Module PileAnalysisModule4
                             factorsAlongX.Add(factorsX(pileIndex).Values(valueIndex) + ratio * (factorsY(pileIndex).Values(valueIndex) - factorsX(pileIndex).Values(valueIndex)))
                             factorsAlongY.Add(factorsY(pileIndex).Values(valueIndex) + ratio * (factorsX(pileIndex).Values(valueIndex) - factorsY(pileIndex).Values(valueIndex)))
                         Next
-                    ElseIf piles(pileIndex).Element.AnglePlan <= BinaryResources.GetDouble(90) Then
+                    ElseIf planAngle <= BinaryResources.GetDouble(90) Then
                         Dim ratio As Double = (planAngle - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(198)
                         For valueIndex As Integer = 0 To factorsX(pileIndex).Values.Count - 1
                             factorsAlongX.Add(factorsY(pileIndex).Values(valueIndex) + ratio * (factorsX(pileIndex).Values(valueIndex) - factorsY(pileIndex).Values(valueIndex)))
@@ -157,7 +157,7 @@ Partial Module PileAnalysisModule4
                 Call pileSoilModel.addPointDynamicLoads(loadGroups(pileIndex), stage)
                 Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.MyPile.IsPrestressed(stage), footing.Piles(pileIndex).Element.MyPile.Prestress(stage), footing.Piles(pileIndex).Element.MyPile.Lfree)
                 ' Trapezoid loads are optional: the list may be Nothing or hold Nothing entries.
-                If trapezoidLoads Is Nothing = False AndAlso trapezoidLoads.Count - 1 > pileIndex AndAlso trapezoidLoads(pileIndex) Is Nothing = False Then
+                If trapezoidLoads Is Nothing = False AndAlso trapezoidLoads.Count > pileIndex AndAlso trapezoidLoads(pileIndex) Is Nothing = False Then
                     Call pileSoilModel.addTrapezoidLoads(trapezoidLoads(pileIndex), stage)
                 End If
                 pileModels.Add(pileSoilModel)
@@ -256,11 +256,12 @@ Partial Module PileAnalysisModule4
                         Call slabModel.addraftproperties(raftCurve, footing, lateralK)
                     Case 1
                         Try
-                            ' A failure here is only shown to the user, and the solve below still
-                            ' runs without these properties.
+                            ' A failure here is shown to the user and raised again, so the solve
+                            ' below does not run without these properties.
                             Call slabModel.addraftpropertiesAtEachPT(settlementCalc, footing, soilLayers, raftResult, raftValue, section, raftFlag, raftOption, raftMode, stage)
                         Catch ex As Exception
                             MsgBox(ex.ToString)
+                            Throw
                         End Try
                 End Select
             End If
