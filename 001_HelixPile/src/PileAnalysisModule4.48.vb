@@ -113,7 +113,7 @@ Partial Module PileAnalysisModule4
                             N11_bak.Add(T12(mpi).Values(lmli) + gamma_s * (T22(mpi).Values(lmli) - T12(mpi).Values(lmli)))
                         Next
 
-                    ElseIf MyPiles(mpi).Element.AnglePlan <= BinaryResources.GetDouble(90) Then
+                    ElseIf alpha_u <= BinaryResources.GetDouble(90) Then
 
                         ' This band starts from T12 instead of T22, so the roles of the two
                         ' directions swap from one band to the next.
