@@ -596,7 +596,7 @@ Friend Class PilegroupSlab
 
             ' Only a successful run whose output CheckIfTriangle passes ends the loop, because
             ' ShellMit elements are built from four nodes.
-            If (ex = 0 And CheckIfTriangle(meshDir) = False) Then
+            If (ex = 0 AndAlso CheckIfTriangle(meshDir) = False) Then
                 Exit Do
 
             ElseIf ex <> 0 Then
@@ -698,7 +698,6 @@ Friend Class PilegroupSlab
 
                         Case 3.0 'quadrilateral
                             isTriangle = False
-                            Exit While
 
                     End Select
 
@@ -837,6 +836,10 @@ Friend Class PilegroupSlab
 
             For ii = 0 To slabnodes.Count - 1
                 raftElements(ii).matId += matid
+                If includeraftLatRes Then
+                    raftElements(ii).matidLat1 += matid
+                    raftElements(ii).matidLat2 += matid
+                End If
                 raftElements(ii).recordUniaxialMaterials()
                 If includeraftLatRes Then raftElements(ii).recordLateral()
             Next
