@@ -21,6 +21,8 @@ Public Class Piles
     Public Sub clearSections(ByRef section As Object)
 
         sections.Clear()
+        LiListofSections.Clear()
+        LfListofSection.Clear()
 
     End Sub
 
