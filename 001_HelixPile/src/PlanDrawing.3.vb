@@ -48,7 +48,7 @@ Partial Module PlanDrawing
                 If MyAnchors IsNot Nothing Then
                     For i = 0 To MyAnchors.Count - 1
                         WorkingWaler = Math.Min(PhaseIndex, MyAnchors(i).IsActive.GetUpperBound(0))
-                        If MyAnchors(i).IsActive(PhaseIndex) Then
+                        If MyAnchors(i).IsActive(WorkingWaler) Then
                             MyAnchors(i).Draw_Reaction(myView, DeepExcavation.DesignSections, DeepExcavation.Nodes,
                                                        0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, MyCds, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
                         End If
@@ -606,6 +606,8 @@ Partial Module PlanDrawing
 
             myView.FillEllipse(Support_center, myX, mY, Diskos_D, Diskos_D)
             myView.DrawEllipse(Shaft_Pen, myX, mY, Diskos_D, Diskos_D)
+            Shaft_Pen.Dispose()
+            Support_center.Dispose()
         End Sub
 
 
