@@ -365,7 +365,6 @@ Partial Module MOD_PyPile
                 pilenodeid.Add(nodeid)
 
                 eleid = eleid + 1
-                PrintLine(1, "equalDOF " & nodeid & " " & NewSoilnodes(i).id & "  1 2 3;")
                 PrintLine(1, "element elasticBeamColumn " & eleid & " " & NewPilenodes(i).id & " " & nodeid & " 1 200000000 120000000 1 1 1 " & geotrid)
 
 
