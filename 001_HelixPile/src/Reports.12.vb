@@ -108,6 +108,7 @@ Partial Module Reports
                         Dim RestoreShowPlates As Boolean = MOD_Helical.Show_ResultPlates
                         Dim RestoreTension As Boolean = MOD_Helical.Show_ResultTension
 
+                        Try
                         ' Report-specific display: min/max values and dimensions on; axes, grid,
                         ' side info, envelopes and ratios off.
                         ModMain.Show_Soil_CF = False
@@ -206,6 +207,7 @@ Partial Module Reports
                             tmpRep.addImage(0, myBImage)
                         End If
 
+                        Finally
                         ' Restored inside the loop, so every included stage starts from the user's
                         ' settings.
                         ModMain.Show_Soil_CF = RestoreSoil_CF
@@ -236,6 +238,9 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = RestoreShowCylinder
                         MOD_Helical.Show_ResultPlates = RestoreShowPlates
                         MOD_Helical.Show_ResultTension = RestoreTension
+                        drawArea.Dispose()
+                        drawAreaS.Dispose()
+                        End Try
 
                     End If
                 Next
@@ -346,6 +351,7 @@ Partial Module Reports
                         Dim RestoreShowPlates As Boolean = MOD_Helical.Show_ResultPlates
                         Dim RestoreTension As Boolean = MOD_Helical.Show_ResultTension
 
+                        Try
                         ModMain.Show_Soil_CF = False
                         ModMain.Show_XY = False
                         ModMain.Show_MinMax = True
@@ -490,9 +496,12 @@ Partial Module Reports
                                 MOD_DesignSection.UpdateExcavationStagesOnlyPileLateral(thisDs, drawAreaSoil, MyMomX, H, thisDs.Stages(i), DsProjectInfo, MyXY, i, ModMain.XoGen + MyMomX, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, thisPile, True, 3, MyPileFoundationTopBelowPileYregularResults, "Hor. soil react y-y: ", 1)
                                 tmpRep.addImage(0, myBImageSoil)
                             End If
+                            drawArea3.Dispose()
+                            drawAreaSoil.Dispose()
                         End If
 
 
+                        Finally
                         ' Every flag saved above is restored here, in both the deep and shallow
                         ' paths.
                         ModMain.Show_Soil_CF = RestoreSoil_CF
@@ -523,6 +532,9 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = RestoreShowCylinder
                         MOD_Helical.Show_ResultPlates = RestoreShowPlates
                         MOD_Helical.Show_ResultTension = RestoreTension
+                        drawArea.Dispose()
+                        drawAreaS.Dispose()
+                        End Try
 
                     End If
                 Next
