@@ -124,7 +124,7 @@ Partial Module Reports
                     myWidth(i) = 60
                 Next
                 myWidth(0) = 80
-                myRep.addTable(0, "Table: Helical plate results, stage " & MyN, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                myRep.addTable(0, "Table: " & IIf(myds.Anchors3(0).IsHelical, "Helical plate results", "Pile end bearing results") & ", stage " & MyN, myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                 myRep.addSpace(10)
                 Return myRep.getReport
 
