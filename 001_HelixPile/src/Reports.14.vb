@@ -221,6 +221,7 @@ Partial Module Reports
                 g = Graphics.FromImage(aBmp)
                 g.Clear(Color.White)
                 sp.DrawSettlementPY_GraphOnly(MyN, g, DS.ProjectInfo, 60, 60, MyFontLarge, MyFontMedium, 600, 450, DS, 0)
+                g.Dispose()
 
                 rb.addImage(0, aBmp)
 
@@ -386,6 +387,7 @@ Partial Module Reports
         ''' 5  Fx (+)
         ''' </param>
         Public Shared Function shadingGraphs(shading As Integer, dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
+            Dim tmpDrawMyResults() As Boolean = Nothing
             Try
                 Dim rb = New XtraReportBuilder
 
@@ -399,7 +401,7 @@ Partial Module Reports
 
                 ' The shared flags are copied so they can be restored after drawing, which keeps
                 ' the report from changing the flags used elsewhere.
-                Dim tmpDrawMyResults(DrawMyResults.GetUpperBound(0)) As Boolean
+                ReDim tmpDrawMyResults(DrawMyResults.GetUpperBound(0))
                 For i = 0 To DrawMyResults.GetUpperBound(0)
                     tmpDrawMyResults(i) = DrawMyResults(i)
                 Next
@@ -456,6 +458,8 @@ Partial Module Reports
 
                 Next
 
+                g.Dispose()
+
                 ' Restores the saved flags after all stages are drawn.
                 For gg = 0 To DrawMyResults.GetUpperBound(0)
                     DrawMyResults(gg) = tmpDrawMyResults(gg)
@@ -464,6 +468,11 @@ Partial Module Reports
 
                 Return rb.getReport()
             Catch ex As Exception
+                If tmpDrawMyResults IsNot Nothing Then
+                    For gg = 0 To tmpDrawMyResults.GetUpperBound(0)
+                        DrawMyResults(gg) = tmpDrawMyResults(gg)
+                    Next
+                End If
                 Return Nothing
             End Try
         End Function
