@@ -334,11 +334,12 @@ Partial Module Reports
                     ' The bitmap size, 622 x 500, must match the width and height passed to
                     ' DrawReportPlan, or the plan is clipped or leaves blank margins.
                     Dim Myimag As New Bitmap(622, 500)
-                    Dim g As Graphics = Graphics.FromImage(Myimag)
-                    ' Clearing to white gives the plan a white background instead of the bitmap's
-                    ' initial transparent pixels.
-                    g.Clear(Color.White)
-                    Foot.DrawReportPlan(0, g, 622, 500, myDS, False, 0, 0)
+                    Using g As Graphics = Graphics.FromImage(Myimag)
+                        ' Clearing to white gives the plan a white background instead of the bitmap's
+                        ' initial transparent pixels.
+                        g.Clear(Color.White)
+                        Foot.DrawReportPlan(0, g, 622, 500, myDS, False, 0, 0)
+                    End Using
                     rb.addImage(0, Myimag)
 
                     ' Mode 0 prints one summary table and mode 1 prints one table per sub-load at
