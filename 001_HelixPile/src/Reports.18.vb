@@ -499,6 +499,9 @@ Partial Module Reports
                                                  CType(IIf(font Is Nothing, defaultFont, font), Font).Height * 1.2, columnWidths, data, _
                                                            borders, CType(IIf(font Is Nothing, defaultFont, font), Font), _
                                                            foreColor, backColor1, backColor2, headerRows, headerColor)
+            If table Is Nothing Then
+                Return Nothing
+            End If
             table.CanGrow = False
             table.CanShrink = True
             table.Left = 0
