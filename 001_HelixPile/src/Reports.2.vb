@@ -10,6 +10,7 @@ Partial Module Reports
         ' design section, a heading plus its template sections, each to its own RTF piece. It then
         ' merges the pieces in Word, adds "page / pages" numbering, fits the tables and saves to
         ' fileName. Returns True on success and False after showing the error.
+        Dim newWordDoc As Object = Nothing
         Try
 
             Dim tmpFilename As String
@@ -77,6 +78,7 @@ Partial Module Reports
             sectionReport.ExportOptions.Rtf.ExportMode = DevExpress.XtraPrinting.RtfExportMode.SingleFile
 
             sectionReport.ExportToRtf(tmpFilename.Replace(".doc", i & ".rtf"))
+            sectionReport = Nothing
 
             ' With an empty template both section loops run 0 To -1 and do nothing, leaving only
             ' the cover and the headings.
@@ -374,7 +376,7 @@ nextDS:
 
 
             ' now add all pieces to Word document of RTF type- easier than for docx file
-            Dim AppWord, newWordDoc, TheDocuments, thisDoc, TheContent, TheRange As Object
+            Dim AppWord, TheDocuments, thisDoc, TheContent, TheRange As Object
 
             ' Word is started through its ProgID and late binding, so Word must be installed. If
             ' it cannot be created, the outer catch reports the error and returns False.
@@ -660,8 +662,8 @@ nextDS:
                    System.Reflection.BindingFlags.InvokeMethod, _
                    Nothing, thisDoc, New System.Object(0) {fileName})
 
-            ' Word is closed only after a successful SaveAs. Any exception before this point skips
-            ' Quit.
+            ' Word is closed here after a successful SaveAs. After an exception it is closed in the
+            ' catch below.
             newWordDoc.GetType.InvokeMember( _
                     "Quit", _
                    System.Reflection.BindingFlags.InvokeMethod, _
@@ -673,6 +675,15 @@ nextDS:
             ' Any failure not handled by an inner catch ends the export here with a message and
             ' False.
             MessageBox.Show(ex.ToString)
+            If Not (newWordDoc Is Nothing) Then
+                Try
+                    newWordDoc.GetType.InvokeMember( _
+                            "Quit", _
+                           System.Reflection.BindingFlags.InvokeMethod, _
+                           Nothing, newWordDoc, New System.Object(0) {False})
+                Catch ex2 As Exception
+                End Try
+            End If
             Return False
         End Try
 
