@@ -41,6 +41,7 @@ Partial Module Reports
                                             MOD_3D_Project.DesignSections(dsIndex).Geometry,
                                             MOD_3D_Project.DesignSections(dsIndex).GroundProfile,
                                             stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
+                g.Dispose()
 
                 If Reports.useInfoRectInSketches Then
                     builder.addImage(0, Utils.insertInfoRectangle(img, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, ProjFile, Date.Now.ToShortDateString))
@@ -224,6 +225,9 @@ Partial Module Reports
                         End If
                     End If
 
+                    g.Dispose()
+
+                    ShowInfoOnSideInReports = ksh
                     Show_ResultControling = SR_Ct
                     Show_ResultCylinder = SR_Cy
                     Show_ResultPlates = SR_P
@@ -381,6 +385,9 @@ Partial Module Reports
                                         builder.addImage(0, bmp5)
 
                                     End If
+                                    gr5.Dispose()
+                                    CorVP.Dispose()
+                                    CorVP2.Dispose()
                                 End If
 
                             End If
@@ -420,6 +427,7 @@ Partial Module Reports
 
 
                         builder.addImage(0, imgMe)
+                        gi.Dispose()
 
                         S = DS.Footings(DS.ActiveStage).GeneratePileCriticalSummary(DS.ProjectInfo)
 
