@@ -77,7 +77,7 @@ Partial Module Reports
                 Next
                 Call REP1.addTable(0, Widths, TABLE, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, TABLE_FONT, 2, True)
                 Dim PlateNo As Integer
-                Widths = New Integer() {60, 60, 60, 60, 60}
+                Widths = New Integer() {60, 60, 60, 60, 60, 60, 60}
                 For i = 0 To nHel
                     If ModMain.HelicalAnchors(usedAnchors(i)).UseDifferentPlates Then
                         Call REP1.addLine(0, "Helical anchor: " & ModMain.HelicalAnchors(usedAnchors(i)).Name & ", uses different plate sizes.", SECTION_TEXT_FONT)
@@ -238,8 +238,11 @@ Partial Module Reports
             ' A new Bitmap starts transparent. Clearing to white gives the printed diagram a white
             ' background.
             g.Clear(Drawing.Color.White)
-            g.DrawImage(IMG, 0, 0)
+            g.DrawImage(IMG, 0, 0, IM1.Width, IM1.Height)
             Call REP1.addImage(0, IM1)
+            g.Dispose()
+            IMG.Dispose()
+            graph.Dispose()
         End Sub
 
     End Class
