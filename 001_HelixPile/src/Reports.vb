@@ -80,12 +80,13 @@ Partial Module Reports
 
         If report Is Nothing Then Return False
 
+        Dim app As Word.Application = Nothing
         Try
             report.ExportOptions.Rtf.ExportMode = RtfExportMode.SingleFilePageByPage
             ' Builds the pages so Pages.Count is filled before the loop.
             report.CreateDocument()
 
-            Dim app As New Word.Application
+            app = New Word.Application
             Dim docs As Word.Documents = app.Documents
             Dim doc As Word.Document = docs.Add()
 
@@ -98,10 +99,12 @@ Partial Module Reports
                 report2.CreateDocument()
                 report2.Pages.Add(report.Pages(i))
                 report2.PrintingSystem.ContinuousPageNumbering = True
-                report2.ShowPreviewDialog()
                 ' Page 2 of "out.doc" gives "out.doc2_tmp.rtf".
                 Dim tmpFileName = fileName & i.ToString & "_tmp.rtf"
                 report2.ExportToRtf(tmpFileName)
+                Dim rng As Word.Range = doc.Content
+                rng.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
+                rng.InsertFile(tmpFileName)
                 File.Delete(tmpFileName)
             Next
 
@@ -110,7 +113,12 @@ Partial Module Reports
 
             Return True
         Catch ex As Exception
-
+            If app IsNot Nothing Then
+                Try
+                    app.Quit(Word.WdSaveOptions.wdDoNotSaveChanges)
+                Catch
+                End Try
+            End If
             Return False
         End Try
     End Function

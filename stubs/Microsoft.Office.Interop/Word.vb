@@ -1,6 +1,6 @@
 ' Stand-in for Word's interop library (Microsoft.Office.Interop.Word). It is NOT Word nor its
 ' interop: Office is not on these machines. The report export builds a document through it
-' (New Word.Application, Documents.Add, Range.InsertFile, Paragraphs, the page fields, SaveAs).
+' (New Word.Application, Documents.Add, Content, Range.Collapse and InsertFile, Paragraphs, the page fields, SaveAs).
 ' What it does: keeps the document in memory as paragraphs of plain text (body, header, footer).
 ' InsertFile puts in a file's text (an RTF file is turned into its plain text), page fields are
 ' kept as {PAGE} and {NUMPAGES}, and SaveAs/SaveAs2 write the document as a plain UTF-8 text file
@@ -33,6 +33,15 @@ Namespace Global.Microsoft.Office.Interop.Word
         wdAutoFitWindow = 2
     End Enum
 
+    Public Enum WdCollapseDirection
+        wdCollapseEnd = 0
+        wdCollapseStart = 1
+    End Enum
+
+    Public Enum WdSaveOptions
+        wdDoNotSaveChanges = 0
+    End Enum
+
     Public Enum WdRowHeightRule
         wdRowHeightAuto = 0
         wdRowHeightAtLeast = 1
@@ -52,7 +61,8 @@ Namespace Global.Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public Sub Quit()
+        ''' <summary>Closes every document; nothing is saved, whatever SaveChanges says.</summary>
+        Public Sub Quit(Optional ByVal SaveChanges As Object = Nothing)
             Documents.Items.Clear()
         End Sub
     End Class
@@ -101,6 +111,13 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public ReadOnly Property Paragraphs As Paragraphs
             Get
                 Return Range().Paragraphs
+            End Get
+        End Property
+
+        ''' <summary>The whole body, as Range().</summary>
+        Public ReadOnly Property Content As Range
+            Get
+                Return Range()
             End Get
         End Property
 
@@ -154,6 +171,11 @@ Namespace Global.Microsoft.Office.Interop.Word
                 End Using
             End If
             Replace(content.Replace(vbCrLf, vbLf).TrimEnd(ControlChars.Lf).Split(ControlChars.Lf))
+        End Sub
+
+        ''' <summary>Shrinks the range to its end or its start, where an insert then adds without replacing.</summary>
+        Public Sub Collapse(Optional ByVal Direction As Object = WdCollapseDirection.wdCollapseStart)
+            If CType(Direction, WdCollapseDirection) = WdCollapseDirection.wdCollapseEnd Then Start = [End] Else [End] = Start
         End Sub
 
         Public Sub InsertBreak(Optional ByVal Type As Object = Nothing)
