@@ -56,6 +56,7 @@ Partial Module SectionAnalysis
             Dim minDistance As Double
             Dim distance As Double
             Dim barNode As New sNodeCl
+            Dim foundPositive As Boolean, foundNegative As Boolean
             positiveExtreme = center.clone
             negativeExtreme = center.clone
             ' Both running extremes start from the same constant. A bar counts only if its signed
@@ -81,19 +82,20 @@ Partial Module SectionAnalysis
                         negativeExtreme = projected.clone
                         minDistance = (distance * side)
                         hasNegative = CBool(BinaryResources.GetInt(0))
+                        foundNegative = True
                     End If
                     If ((distance * side) > maxDistance) Then
                         positiveExtreme = projected.clone
                         maxDistance = (distance * side)
                         hasPositive = CBool(BinaryResources.GetInt(0))
+                        foundPositive = True
                     End If
                 End If
             Next
             ' The flags come in by reference and are only assigned inside the loop, and nothing
-            ' clears them. A flag already set by the caller or by an earlier search makes this
-            ' block run even when this call found nothing, and the node then lands at the start
-            ' distance.
-            If hasPositive Then
+            ' clears them. The nodes below are moved only for a side on which this call found a
+            ' bar, so a node from an earlier search is otherwise kept.
+            If foundPositive Then
                 ' Only the signed distance is kept from the winning bar. The node is moved onto a
                 ' ray from center at nodeAngle, at the absolute distance. For example, a bar at
                 ' signed distance -0.25 gives a node 0.25 from center along the negative ray.
@@ -102,7 +104,7 @@ Partial Module SectionAnalysis
                 positiveNode.x = center.x + Math.Abs(maxDistance) * Math.Cos(nodeAngle)
                 positiveNode.y = center.y + Math.Abs(maxDistance) * Math.Sin(nodeAngle)
             End If
-            If hasNegative Then
+            If foundNegative Then
                 negativeNode = negativeExtreme.clone
                 Dim nodeAngle As Double = angle + BinaryResources.GetDouble(12)
                 negativeNode.x = center.x + Math.Abs(minDistance) * Math.Cos(nodeAngle)
@@ -125,6 +127,7 @@ Partial Module SectionAnalysis
             ' signed distances -3, 2 and 5 leave min at -3 and max at 5, so the nodes end 3 and 5
             ' from center.
             Dim maxDistance As Double, minDistance As Double
+            Dim foundPositive As Boolean, foundNegative As Boolean
             positiveExtreme = center.clone
             negativeExtreme = center.clone
             Dim side As Integer
@@ -137,21 +140,23 @@ Partial Module SectionAnalysis
                         negativeExtreme = points(i).clone
                         minDistance = (distance * side)
                         hasNegative = CBool(BinaryResources.GetInt(0))
+                        foundNegative = True
                     End If
                     If ((distance * side) > maxDistance) Then
                         positiveExtreme = points(i).clone
                         maxDistance = (distance * side)
                         hasPositive = CBool(BinaryResources.GetInt(0))
+                        foundPositive = True
                     End If
                 End If
             Next
-            If hasPositive Then
+            If foundPositive Then
                 positiveNode = positiveExtreme.clone
                 Dim nodeAngle As Double = angle + BinaryResources.GetDouble(12) + BinaryResources.GetDouble(10)
                 positiveNode.x = center.x + Math.Abs(maxDistance) * Math.Cos(nodeAngle)
                 positiveNode.y = center.y + Math.Abs(maxDistance) * Math.Sin(nodeAngle)
             End If
-            If hasNegative Then
+            If foundNegative Then
                 negativeNode = negativeExtreme.clone
                 Dim nodeAngle As Double = angle + BinaryResources.GetDouble(12)
                 negativeNode.x = center.x + Math.Abs(minDistance) * Math.Cos(nodeAngle)
@@ -222,7 +227,7 @@ Partial Module SectionAnalysis
         End Sub
 
         Public Function DistanceBetweenNodes(ByRef firstNode As sNodeCl, ByRef secondNode As sNodeCl) As Double    'return distance between two sNodeCl nodes
-            Return Math.Sqrt(((secondNode.x - firstNode.x) ^ BinaryResources.GetDouble(11)) + ((secondNode.y - firstNode.y) ^ BinaryResources.GetDouble(11)) + (secondNode.z - firstNode.z))
+            Return Math.Sqrt(((secondNode.x - firstNode.x) ^ BinaryResources.GetDouble(11)) + ((secondNode.y - firstNode.y) ^ BinaryResources.GetDouble(11)) + ((secondNode.z - firstNode.z) ^ BinaryResources.GetDouble(11)))
         End Function
 
         ''' <summary>
@@ -280,7 +285,7 @@ Partial Module SectionAnalysis
             End If
             ' Slice forces, bar forces and stresses must be regenerated for this strain pair
             ' before the force and moment sums below, which only read them back.
-            Me.GenerateAllSectionStressStrains(concrete, CountryLookup.RebarSteel(Me.RebarMatIndex), code, strainA, strainB, nodeA, nodeB, areaValue, section)
+            Me.GenerateAllSectionStressStrains(concrete, CountryLookup.RebarSteel(Me.RebarMatIndex), code, strainA, strainB, nodeA, nodeB, axisAngle, section)
 
             'Searching the axis where the areas in compression are equal to the areas in tension
             isFound = GeometryHelpers.Find_ZeroValFromNodes(nodeA, nodeB, strainA, strainB, neutralNode)
