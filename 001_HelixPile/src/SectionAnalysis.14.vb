@@ -33,7 +33,7 @@ Partial Module SectionAnalysis
             Dim cc As Double, IPW As New sNodeCl
             ' Cleared so points from an earlier call cannot survive. The ReDim Preserve calls
             ' below then grow the arrays one point at a time.
-            Erase Me.Capacities, Me.Strains, Me.Depths, Me.Eccentricities, Me.Nodes, Me.IsActive
+            Erase Me.Capacities, Me.Strains, Me.Depths, Me.Eccentricities, Me.Nodes, Me.IsActive, Me.Curvatures
             Dim NoIterationFirstTime As Boolean, j As Integer, i As Integer
             Dim BalancedAdded As Boolean, PointAdded As Boolean
             j = -1 : j += BinaryResources.GetInt(0)
@@ -103,6 +103,7 @@ Partial Module SectionAnalysis
                     ' never cut off.
                     If i > BinaryResources.GetInt(21) And PnY = Me.Strains(j - BinaryResources.GetInt(0)) And Me.Capacities(j - BinaryResources.GetInt(0)) = -IPH Then
                         'two consecutives iterations didn't change
+                        j = j - BinaryResources.GetInt(0)
                         Exit For
                     End If
                     ReDim Preserve Me.Strains(j), Me.Capacities(j), Me.Depths(j), Me.Eccentricities(j), Me.Nodes(j), Me.IsActive(j), Me.Curvatures(j)
