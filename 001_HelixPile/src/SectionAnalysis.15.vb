@@ -251,7 +251,7 @@ CONT01:
             End If
 
             ' Ru = 3 sets 0.9, and any secondary steel overrides both choices with 0.85.
-            Phi = 0.002
+            Phi = 1
             If (Ru = 3) Then
                 Phi = 0.9
             End If
