@@ -296,9 +296,10 @@ ByRef DefineReinforcement As Boolean, _
             End If
 
 
-            ' placeShVert is passed where the other shapes pass IncludeArmirozamov, and it also
-            ' decides below whether reinforcement is placed.
-            Me.Slice = New classPolygonSlice(x, y, Me.Area, Delta_x, placeShVert)
+            ' The callers pass the reinforcement flag as placeShVert and the reslice flag as
+            ' DefineReinforcement, the order the other shapes take as DefineReinforcement and
+            ' IncludeArmirozamov.
+            Me.Slice = New classPolygonSlice(x, y, Me.Area, Delta_x, DefineReinforcement)
 
 
             If placeShVert = True Then
@@ -382,7 +383,7 @@ ByRef DefineReinforcement As Boolean, _
                                 p, poly_extending, steelBeam, BinaryResources.GetDouble(9), IncludeArmirozamov)
 
                 Case enSteelBeamTypes.typeDoubleH8
-                    SetPolyDoubleHbeam(p, Slice, steelBeam, BinaryResources.GetDouble(9), IncludeArmirozamov, delta)
+                    SetPolyDoubleHbeam(p, poly_extending, steelBeam, BinaryResources.GetDouble(9), IncludeArmirozamov, delta)
             End Select
 
         End Sub
@@ -722,8 +723,6 @@ ByRef poly_extending As classPolygonSlice, _
             p = New classPolygonSlice(x, y, Area, Delta_x, IncludeArmirozamov)
 
 
-            If sinfi <> BinaryResources.GetDouble(8) Then
-
                 x(BinaryResources.GetInt(1)) = -beam.SteelSection.bf / BinaryResources.GetDouble(11)
                 x(BinaryResources.GetInt(0)) = beam.SteelSection.bf / BinaryResources.GetDouble(11)
                 x(BinaryResources.GetInt(3)) = beam.SteelSection.bf / BinaryResources.GetDouble(11)
@@ -733,7 +732,6 @@ ByRef poly_extending As classPolygonSlice, _
                 y(BinaryResources.GetInt(0)) = beam.SteelSection.D / BinaryResources.GetDouble(11)
                 y(BinaryResources.GetInt(3)) = -beam.SteelSection.D / BinaryResources.GetDouble(11)
                 y(BinaryResources.GetInt(2)) = -beam.SteelSection.D / BinaryResources.GetDouble(11)
-            End If
             ' Each corner moves inward by tP in both x and y, so the island is narrower and
             ' shorter than the outline by twice tP in each direction.
             x(BinaryResources.GetInt(1)) += beam.SteelSection.tP
