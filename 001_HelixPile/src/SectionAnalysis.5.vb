@@ -68,6 +68,7 @@ Partial Friend Module SectionAnalysis
                     Me.Slices.Item(sliceIdx).drawMe(gr, fill, originX, originY, scale, info, slicePath, Color.Crimson)
                     path.AddPath(slicePath, BinaryResources.GetInt(0))
                 Next
+                slicePath.Dispose()
             End If
 
 
@@ -175,7 +176,7 @@ Partial Friend Module SectionAnalysis
             If section.UseGFRP Then barColor = Color.DarkGreen
 
             Me.DrawPositionedRebarsRotated(gr, Me.Rebars, BinaryResources.GetInt(1), pointX, pointY, scale, barScale, angle, barColor)
-            Me.DrawPositionedSteelBeamsRotated(gr, section.SteelBeams, BinaryResources.GetInt(1), pointX, pointY, scale, barScale, angle, CountryLookup.Project3D.GeneralInfo)
+            Me.DrawPositionedSteelBeamsRotated(gr, section.SteelBeams, BinaryResources.GetInt(1), pointX, pointY, barScale, scale, angle, CountryLookup.Project3D.GeneralInfo)
             Me.DrawPositionedRebarsRotated(gr, Me.SecondaryRebars, BinaryResources.GetInt(1), pointX, pointY, scale, barScale, BinaryResources.GetDouble(12) - angle, Color.DarkViolet)
 
 
@@ -222,6 +223,7 @@ Partial Friend Module SectionAnalysis
                 plan.FillColor = Color.LightGray
                 plan.sDrawPolygonCustomScaleAtReferencePoint(Pens.Black, gr, pointX, pointY, scale, path, factor)
             End If
+            path.Dispose()
         End Sub
         ''' <summary>
         ''' Coordinates are multiplied by Span and then rotated. No info.Left/Top offset and no Y
@@ -336,6 +338,8 @@ Partial Friend Module SectionAnalysis
             Dim axisPen As New Pen(axisColor)
             gr.DrawLine(axisPen, px, CSng(py - BinaryResources.GetDouble(11) * radius), px, CSng(py + BinaryResources.GetDouble(11) * radius))
             gr.DrawLine(axisPen, CSng(px - BinaryResources.GetDouble(11) * radius), py, CSng(px + BinaryResources.GetDouble(11) * radius), py)
+            axisPen.Dispose()
+            brush.Dispose()
 
         End Sub
 
@@ -357,6 +361,8 @@ Partial Friend Module SectionAnalysis
             Dim axisPen As New Pen(axisColor)
             gr.DrawLine(axisPen, px, CSng(py - BinaryResources.GetDouble(11) * radius), px, CSng(py + BinaryResources.GetDouble(11) * radius))
             gr.DrawLine(axisPen, CSng(px - BinaryResources.GetDouble(11) * radius), py, CSng(px + BinaryResources.GetDouble(11) * radius), py)
+            axisPen.Dispose()
+            brush.Dispose()
         End Sub
 
     End Class
