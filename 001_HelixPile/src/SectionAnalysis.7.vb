@@ -130,6 +130,7 @@ Partial Friend Module SectionAnalysis
             Me.Eccentricities = Nothing
             Me.Nodes = Nothing
             Me.IsActive = Nothing
+            Me.Curvatures = Nothing
             Index = -1
             ' Index 0 is always the pure compression point, so every later point has a predecessor
             ' to compare against.
