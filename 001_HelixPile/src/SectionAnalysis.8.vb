@@ -60,7 +60,7 @@ Partial Module SectionAnalysis
             Dim rebarCrossed As Boolean
             ' Clearing all result arrays makes each call rebuild the curve from nothing instead of
             ' extending the last angle's points.
-            Capacities = Nothing : Strains = Nothing : Depths = Nothing : Eccentricities = Nothing : Nodes = Nothing : IsActive = Nothing
+            Capacities = Nothing : Strains = Nothing : Depths = Nothing : Eccentricities = Nothing : Nodes = Nothing : IsActive = Nothing : Curvatures = Nothing
 
             count = -1
             count = count + BinaryResources.GetInt(0)
