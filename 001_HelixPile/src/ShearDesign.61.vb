@@ -238,9 +238,9 @@ Partial Module ShearDesign
                 If GeometryHelpers.Find_VALatX(upperCurve, clampedDistance, result, BinaryResources.GetInt(1)) Then
                     Return result
                 Else
-                    ' This fallback scales the raw distance rather than the clamped one, so its
-                    ' result keeps growing with depth past the clamp limit.
-                    Return BinaryResources.GetDouble(247) * distance
+                    ' This fallback scales the clamped distance, so its result stops growing
+                    ' with depth past the clamp limit.
+                    Return BinaryResources.GetDouble(247) * clampedDistance
                 End If
             ElseIf fireTime <= BinaryResources.GetDouble(195) Then
                 ' Times at or below the shortest duration read the T30 curve alone.
