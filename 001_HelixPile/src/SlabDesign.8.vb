@@ -66,6 +66,9 @@ Partial Module SlabDesign
         ' Fill comes before the outline so the fill does not paint over the pen stroke.
         gr.FillPath(fillBrush, gp)
         gr.DrawPath(outlinePen, gp)
+        fillBrush.Dispose()
+        outlinePen.Dispose()
+        gp.Dispose()
         Dim xBar, yBar As Integer
         Dim spc, barsSpace As Double
         Dim xRot, yRot As Double
@@ -180,6 +183,9 @@ Partial Module SlabDesign
 
         gr.FillPath(fillBrush, gp)
         gr.DrawPath(outlinePen, gp)
+        fillBrush.Dispose()
+        outlinePen.Dispose()
+        gp.Dispose()
         Dim xBar, yBar As Integer
         Dim spc, barsSpace As Double
         Dim xRot, yRot As Double
@@ -289,6 +295,9 @@ Partial Module SlabDesign
 
         gr.FillPath(fillBrush, gp)
         gr.DrawPath(outlinePen, gp)
+        fillBrush.Dispose()
+        outlinePen.Dispose()
+        gp.Dispose()
 
         For iur = BinaryResources.GetInt(1) To section.RStop.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
             ' Top groups are spread across the full flange width, while bottom groups use only the
@@ -339,8 +348,8 @@ Partial Module SlabDesign
             Dim naRebar As Integer = Abs(Int(hfl / section.Tsection_RBspace))
 
             ' One call for each web face; the two yOffset values differ only in sign.
-            DrawVerticalReinforcementAtSpace(gr, section.Tsection_RBside, bw, hfl, x0, y0, angle, alfaRad, scale, -section.FlangeThickness / BinaryResources.GetDouble(11) + section.RSbot(BinaryResources.GetInt(1)).CentreCoord, naRebar)
-            DrawVerticalReinforcementAtSpace(gr, section.Tsection_RBside, bw, hfl, x0, y0, angle, alfaRad, scale, section.FlangeThickness / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord, naRebar)
+            DrawVerticalReinforcementAtSpace(gr, section.Tsection_RBside, bw, hfl, x0, y0, angle, alfaRad, scale, -section.WebThickness / BinaryResources.GetDouble(11) + section.RSbot(BinaryResources.GetInt(1)).CentreCoord, naRebar)
+            DrawVerticalReinforcementAtSpace(gr, section.Tsection_RBside, bw, hfl, x0, y0, angle, alfaRad, scale, section.WebThickness / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord, naRebar)
 
 
         End If
@@ -356,7 +365,7 @@ Partial Module SlabDesign
                                               ByRef x0 As Integer, ByRef y0 As Integer, ByRef angle As Double, ByRef alfaRad As Double,
                                               ByRef scale As Double, ByRef yOffset As Double, ByRef nBars As Integer)
         If nBars > BinaryResources.GetInt(1) And width - BinaryResources.GetDouble(11) * bars.CentreCoord > BinaryResources.GetDouble(8) And nBars < BinaryResources.GetInt(41) Then
-            Dim barspace As Double = (width - BinaryResources.GetDouble(11) * bars.CentreCoord) / (nBars - BinaryResources.GetInt(0))
+            Dim barspace As Double = (width - BinaryResources.GetDouble(11) * bars.CentreCoord) / Max(nBars - BinaryResources.GetInt(0), BinaryResources.GetInt(0))
             Dim startY As Double = -(BinaryResources.GetDouble(17) * width - bars.CentreCoord) + yOffset
             Dim xBarGlobal As Integer = x0 + xPos * scale
             Dim yBarGlobal As Integer
@@ -390,7 +399,7 @@ Partial Module SlabDesign
                                               ByRef x0 As Integer, ByRef y0 As Integer, ByRef angle As Double, ByRef alfaRad As Double,
                                               ByRef scale As Double, ByRef yOffset As Double, ByRef nBars As Integer)
         If nBars > BinaryResources.GetInt(1) And width - BinaryResources.GetDouble(11) * layer.Cover > BinaryResources.GetDouble(8) And nBars < BinaryResources.GetInt(41) Then
-            Dim barspace As Double = (width - BinaryResources.GetDouble(11) * layer.Cover) / (nBars - BinaryResources.GetInt(0))
+            Dim barspace As Double = (width - BinaryResources.GetDouble(11) * layer.Cover) / Max(nBars - BinaryResources.GetInt(0), BinaryResources.GetInt(0))
             Dim startY As Double = -(BinaryResources.GetDouble(17) * width - layer.Cover) + yOffset
             Dim xBarGlobal As Integer = x0 + xPos * scale
             Dim yBarGlobal As Integer
@@ -419,7 +428,7 @@ Partial Module SlabDesign
                                               ByRef x0 As Integer, ByRef y0 As Integer, ByRef angle As Double, ByRef alfaRad As Double,
                                               ByRef scale As Double, ByRef yOffset As Double, ByRef nBars As Integer)
         If nBars > BinaryResources.GetInt(1) And Math.Abs(length) > BinaryResources.GetDouble(8) And nBars < BinaryResources.GetInt(41) Then
-            Dim barspace As Double = (length) / (nBars - BinaryResources.GetInt(0))
+            Dim barspace As Double = (length) / Max(nBars - BinaryResources.GetInt(0), BinaryResources.GetInt(0))
             Dim startY As Double = yOffset
             Dim xBarGlobal As Integer = x0 + xStart * scale
             Dim yBarGlobal As Integer
