@@ -84,6 +84,9 @@ Partial Module SlabDesign
 
         canvas.FillPath(m_Brush, m_GraphicsPath)
         canvas.DrawPath(m_Pen, m_GraphicsPath)
+        m_Brush.Dispose()
+        m_Pen.Dispose()
+        m_GraphicsPath.Dispose()
 
         '16-10-15: reinforcement
         For i = BinaryResources.GetInt(1) To section.RStop.GetUpperBound(BinaryResources.GetInt(1))
@@ -99,14 +102,14 @@ Partial Module SlabDesign
         '2016.9.30: inner flange reinforcement
         If section.Tsection_HasInnerFlangeReinf Then
             ' The two calls mirror the inner flange bars on either side of the web, each drawing
-            ' CInt(nBars / GetDouble(11)) bars. Both need RSbot and RStop to hold an element at
+            ' CInt(nBars / GetDouble(11)) bars. Both need RSbot to hold an element at
             ' index GetInt(1).
             DrawHorizontalReinforcementLayer(canvas, section.Tsection_InnerFlange,
                                             BinaryResources.GetDouble(17) * section.Height - section.FlangeThickness + section.RSbot(BinaryResources.GetInt(1)).CentreCoord,
                                              (section.FlangeWidth - section.WebThickness) / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord, originX, originY, angle, m_Angle, scaleFactor,
                                              section.FlangeWidth / BinaryResources.GetDouble(11) - section.WebThickness / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord, CInt(section.Tsection_InnerFlange.nBars / BinaryResources.GetDouble(11)))
             DrawHorizontalReinforcementLayer(canvas, section.Tsection_InnerFlange,
-                                            BinaryResources.GetDouble(17) * section.Height - section.FlangeThickness + section.RStop(BinaryResources.GetInt(1)).CentreCoord,
+                                            BinaryResources.GetDouble(17) * section.Height - section.FlangeThickness + section.RSbot(BinaryResources.GetInt(1)).CentreCoord,
                                              (section.FlangeWidth - section.WebThickness) / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord, originX, originY, angle, m_Angle, scaleFactor,
                                              -section.FlangeWidth / BinaryResources.GetDouble(11) + section.WebThickness / BinaryResources.GetDouble(11) + section.RSbot(BinaryResources.GetInt(1)).CentreCoord, CInt(section.Tsection_InnerFlange.nBars / BinaryResources.GetDouble(11)))
         End If
@@ -143,9 +146,9 @@ Partial Module SlabDesign
 
             ' The two calls mirror each other at opposite lateral offsets.
             DrawVerticalReinforcementAtSpace(canvas, section.Tsection_RBside,
-                                            m_Zi, m_Z, originX, originY, angle, m_Angle, scaleFactor, -section.FlangeThickness / BinaryResources.GetDouble(11) + section.RStop(BinaryResources.GetInt(1)).CentreCoord, N)
+                                            m_Zi, m_Z, originX, originY, angle, m_Angle, scaleFactor, -section.WebThickness / BinaryResources.GetDouble(11) + section.RStop(BinaryResources.GetInt(1)).CentreCoord, N)
             DrawVerticalReinforcementAtSpace(canvas, section.Tsection_RBside,
-                                            m_Zi, m_Z, originX, originY, angle, m_Angle, scaleFactor, section.FlangeThickness / BinaryResources.GetDouble(11) - section.RStop(BinaryResources.GetInt(1)).CentreCoord, N)
+                                            m_Zi, m_Z, originX, originY, angle, m_Angle, scaleFactor, section.WebThickness / BinaryResources.GetDouble(11) - section.RStop(BinaryResources.GetInt(1)).CentreCoord, N)
         End If
 
     End Sub
@@ -294,6 +297,7 @@ Partial Module SlabDesign
         Dim m_Brush As New SolidBrush(fillColor)
         ' The ellipse box is offset by m_R on both axes so it is centred on (centerX, centerY).
         If m_R >= BinaryResources.GetInt(0) Then canvas.FillEllipse(m_Brush, centerX - m_R, centerY - m_R, BinaryResources.GetInt(3) * m_R, BinaryResources.GetInt(3) * m_R)
+        m_Brush.Dispose()
     End Sub
 
     Public Sub Draw_Rebar(ByRef canvas As Graphics,
@@ -313,6 +317,7 @@ Partial Module SlabDesign
             path.AddEllipse(centerX - m_R, centerY - m_R, BinaryResources.GetInt(3) * m_R, BinaryResources.GetInt(3) * m_R)
             path.CloseFigure()
         End If
+        m_Brush.Dispose()
     End Sub
 
 #End Region
