@@ -70,8 +70,8 @@ Partial Module SlabReinforcement
                         Reinforcements(row2).HasHooks = BinaryResources.GetInt(1) <> 0
                         Reinforcements(row2).Points(BinaryResources.GetInt(1)).X = BinaryResources.GetDouble(8)
                         Reinforcements(row2).Points(BinaryResources.GetInt(0)).X = LengthX
-                        Reinforcements(row2).Points(BinaryResources.GetInt(1)).Z = (Sections(BinaryResources.GetInt(1)).Height - Sections(BinaryResources.GetInt(1)).OffsetX) * CountryLookup.GeneralInfo().x
-                        Reinforcements(row2).Points(BinaryResources.GetInt(0)).Z = (Sections(BinaryResources.GetInt(1)).Height - Sections(BinaryResources.GetInt(1)).OffsetX) * CountryLookup.GeneralInfo().x
+                        Reinforcements(row2).Points(BinaryResources.GetInt(1)).Z = (Sections(BinaryResources.GetInt(1)).Height - Sections(BinaryResources.GetInt(1)).OffsetX) * Units.Span
+                        Reinforcements(row2).Points(BinaryResources.GetInt(0)).Z = (Sections(BinaryResources.GetInt(1)).Height - Sections(BinaryResources.GetInt(1)).OffsetX) * Units.Span
                         ' Only the first row of the window gets an absolute Y. Every later row is
                         ' chained off an earlier row, so an error in this value shifts the whole
                         ' layer.
@@ -433,7 +433,7 @@ Partial Module SlabReinforcement
                     End If
                     Define_Slab_reinforcement_table_length(iDivide_X0, RowNum, LineNumUntillBottom)
                     Dim row1 As Integer
-                    For row1 = BinaryResources.GetInt(1) To iDivide_X0 Step BinaryResources.GetInt(0)
+                    For row1 = LineNumUntillBottom + BinaryResources.GetInt(0) To RowNum Step BinaryResources.GetInt(0)
                         Reinforcements(row1) = New BarSegment
                         Reinforcements(row1).IsSecondary = BinaryResources.GetInt(0) <> 0
                         Reinforcements(row1).HasStartHook = BinaryResources.GetInt(1) <> 0
