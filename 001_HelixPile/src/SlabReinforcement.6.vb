@@ -216,12 +216,11 @@ Partial Friend Module SlabReinforcement
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Y = Me.Reinforcements(l).Length1 + Me.Reinforcements(l).Length2
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Y = Me.Reinforcements(l).Length1 + Me.Reinforcements(l).Length2 + Me.Reinforcements(l).Depth
 
-                            ' Z here uses OffsetX, where the main bars use OffsetY, while Length2
-                            ' above is still computed from OffsetY.
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetX * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(0)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetX * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetX) * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetX) * Ud.Span
+                            ' Z uses OffsetY, like the main bars and Length2 above.
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetY * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(0)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetY * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
 
                             ' The first bar of this group restarts at SW + Diac, so the group is
                             ' laid across the same width as the main bars rather than continuing
@@ -285,7 +284,7 @@ Partial Friend Module SlabReinforcement
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Y = LengthY
                             ' Z drops from (Height − OffsetY) to OffsetY between the second and
                             ' third points, so Tail is the inclined run. This group uses OffsetY,
-                            ' whereas the first-edge group uses OffsetX.
+                            ' as the first-edge group does.
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(0)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetY * Ud.Span
@@ -612,10 +611,10 @@ Partial Friend Module SlabReinforcement
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Y = Me.Reinforcements(l).Length1 + Me.Reinforcements(l).Length2
                             Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Y = Me.Reinforcements(l).Length1 + Me.Reinforcements(l).Length2 + Me.Reinforcements(l).Depth
 
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetX * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(0)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetX * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetX) * Ud.Span
-                            Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetX) * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetY * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(0)).Z = Me.Sections(BinaryResources.GetInt(1)).OffsetY * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(3)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
+                            Me.Reinforcements(l).Points(BinaryResources.GetInt(2)).Z = (Me.Sections(BinaryResources.GetInt(1)).Height - Me.Sections(BinaryResources.GetInt(1)).OffsetY) * Ud.Span
 
                             If l = s + BinaryResources.GetInt(0) Then
                                 Me.Reinforcements(l).Points(BinaryResources.GetInt(1)).X = SW + Diac
