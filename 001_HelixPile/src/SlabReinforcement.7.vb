@@ -551,7 +551,7 @@ Partial Friend Module SlabReinforcement
 
                         Reinforcements(barIndex).Points(BinaryResources.GetInt(1)).Y = BinaryResources.GetDouble(8)
                         Reinforcements(barIndex).Points(BinaryResources.GetInt(0)).Y = Reinforcements(barIndex).Length1 + Reinforcements(barIndex).Length2 + Reinforcements(barIndex).Depth
-                        Reinforcements(barIndex).Points(BinaryResources.GetInt(1)).Z = Sections(BinaryResources.GetInt(1)).OffsetX * info.Span
+                        Reinforcements(barIndex).Points(BinaryResources.GetInt(1)).Z = Sections(BinaryResources.GetInt(1)).OffsetY * info.Span
                         Reinforcements(barIndex).Points(BinaryResources.GetInt(0)).Z = Reinforcements(barIndex).Points(BinaryResources.GetInt(1)).Z
 
                         If barIndex = firstIndex + BinaryResources.GetInt(0) Then
