@@ -427,6 +427,7 @@ Partial Public Class SlopeAnalysis
 
     Public Function FS_WallCapacity_Used(ByRef Wall1 As WallDesign.Wall, ByRef FDC As SummaryTableBuilder.DesignSection, ByRef i As Integer, ByRef MyStages As SoilCodeDefaults.SoilCodeSet) As Double
         Dim iStage As Integer, WasConsidered As Boolean, PusedFact As Double, STeelType As String
+        iStage = i
 
         FS_WallCapacity_Used = BinaryResources.GetDouble(9)
 
@@ -601,6 +602,8 @@ Partial Public Class SlopeAnalysis
         Dim PenBlack As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.Black), PenBlue As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.Black)
         PenBlack.Width = BinaryResources.GetFloat(2)
         Draw_SlipSlices(g, FDC, Gra, XA, Y, DocolorAase, DoColorTheta, DocolorStresses, DoColorW, DoColorSuMob, DoColorWper, PenBlack, PenBlue)
+        PenBlack.Dispose()
+        PenBlue.Dispose()
 
     End Sub
 
