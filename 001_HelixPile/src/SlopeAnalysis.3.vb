@@ -99,7 +99,7 @@ Partial Module SlopeStability2
                           eliteCount As Integer) As Boolean
             ' The bound is capped by the array length, so an eliteCount larger than the array
             ' cannot index past it.
-            For I = 1 To Math.Min(eliteCount - 1, eliteIndices.Length - 1)
+            For I = 0 To Math.Min(eliteCount - 1, eliteIndices.Length - 1)
                 If eliteIndices(I) = nestIndex Then Return True
             Next
             Return False
