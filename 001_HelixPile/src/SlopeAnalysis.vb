@@ -293,6 +293,7 @@ Partial Friend Module SlopeStability2
 
                     End If
 
+                    Generated = True
                 End If
 
             Catch ex As Exception
@@ -474,7 +475,7 @@ Partial Friend Module SlopeStability2
 
         ''' <summary>
         ''' Returns 0 when there are no nails or for the excluded SUP_Type. An exception ends the
-        ''' loop and returns the moment summed so far. NailAxialForces, BaseWidths, ActiveForce and
+        ''' loop and is passed on to the caller. NailAxialForces, BaseWidths, ActiveForce and
         ''' BaseLength2 must have a slot for every nail index.
         ''' </summary>
         Public Function Bishop_PlaceSoilNailFxFyMXY(ByRef Analysis As SlopeAnalysis, ByRef StageObject As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer,
@@ -546,7 +547,7 @@ Partial Friend Module SlopeStability2
                                     ' DR_Side sets which way the shear direction turns from the
                                     ' nail axis. SetSlices can change DR_Side.
                                     ShearAngle = AngleRad + DR_Side * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(11)
-                                    sl = Fx * Math.Cos(ShearAngle) * (PZ.X - NBS)
+                                    sl = Fx * Math.Sin(ShearAngle) * (PZ.X - NBS)
                                     MomentTotal += Math.Abs(sl)
                                 End If
 
@@ -556,7 +557,7 @@ Partial Friend Module SlopeStability2
                     End If
                 Next
             Catch ex As Exception
-
+                Throw
             End Try
             Return MomentTotal
 
@@ -670,10 +671,11 @@ Partial Friend Module SlopeStability2
                 ByRef ComputeWaterForce As Boolean, ByVal CalcSteps As Boolean, ByRef ST_Pt_if As CountryLookup.ProjectModel, ByVal EQ_Enhance As Boolean)
 
             Dim X(), Y(), ZB() As Double
-            Dim i, Attempt, StartPi As Integer
+            Dim i, Attempt, StartPi, StartWallI As Integer
 
             Attempt = BinaryResources.GetInt(1)
             StartPi = Pi
+            StartWallI = wallI
             Do
                 'Acquire this failure surface
                 GenerateSlipSurface(radius_Stepcount, X, Y, ZB, Support, si.Walls(BinaryResources.GetInt(1)).Stages(radius_Stepcount),
@@ -706,10 +708,10 @@ Partial Friend Module SlopeStability2
 
                 End If
 
-                If Pi = StartPi Then Exit Do
+                If Pi = StartPi AndAlso wallI = StartWallI Then Exit Do
 
                 Attempt = Attempt + BinaryResources.GetInt(0)
-            Loop While Attempt < BinaryResources.GetInt(0)
+            Loop While Attempt < BinaryResources.GetInt(3)
 
             SetSlicesFromPoints(radius_Stepcount, Pi, si, ST_Pt_i, pss, Support, PZ, ReqdFS, OGate, IB1, LowerLimit, UpperLimit, maxT,
                                 xs, ModifySubSlicebottomTobeLinear, CheckWallCoord, WallL, ComputeWaterForce, X, Y,
@@ -729,10 +731,11 @@ Partial Friend Module SlopeStability2
                 ByRef ComputeWaterForce As Boolean, ByRef ST_Pt_if As CountryLookup.ProjectModel, ByVal EQ_Enhance As Boolean)
 
             Dim X(), Y(), ZB() As Double
-            Dim i, Attempt, StartPi As Integer
+            Dim i, Attempt, StartPi, StartWallI As Integer
 
             Attempt = BinaryResources.GetInt(1)
             StartPi = Pi
+            StartWallI = wallI
             Do
                 'Acquire this failure surface
                 GenerateSlipSurfaceCustom(radius_Stepcount, X, Y, ZB, Support, si.Walls(BinaryResources.GetInt(1)).Stages(radius_Stepcount),
@@ -758,9 +761,9 @@ Partial Friend Module SlopeStability2
 
                 End If
 
-                If Pi = StartPi Then Exit Do
+                If Pi = StartPi AndAlso wallI = StartWallI Then Exit Do
                 Attempt = Attempt + BinaryResources.GetInt(0)
-            Loop While Attempt < BinaryResources.GetInt(0)
+            Loop While Attempt < BinaryResources.GetInt(3)
 
             SetSlicesFromPoints(radius_Stepcount, Pi, si, ST_Pt_i, pss, Support, PZ, ReqdFS, OGate, IB1, LowerLimit, UpperLimit, maxT,
                                 xs, ModifySubSlicebottomTobeLinear, CheckWallCoord, WallL, ComputeWaterForce, X, Y,
