@@ -91,10 +91,14 @@ Partial Module SlopeStability
         ' Despite their names, the Cohesion arrays hold friction angles. They are scaled by a
         ' fixed ratio before they feed Math.Tan in the force passes.
         Cohesion(Amax) = Suelo.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-        ' The end node takes CV and peak angles from the soil whatever its type. The start and
-        ' interior nodes fall back to the base angle for soil types other than 1.
-        CohesionCV(Amax) = Suelo.ConstantVolumeFrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-        CohesionPeak(Amax) = Suelo.FRpeak * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+        ' Every node falls back to the base angle for soil types other than 1.
+        If Suelo.SoilType = 1 Then
+            CohesionCV(Amax) = Suelo.ConstantVolumeFrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            CohesionPeak(Amax) = Suelo.FRpeak * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+        Else
+            CohesionCV(Amax) = Cohesion(Amax)
+            CohesionPeak(Amax) = Cohesion(Amax)
+        End If
         CP(Amax) = BinaryResources.GetDouble(8)
         If Suelo.SoilType = 1 Then
             CP(Amax) = BinaryResources.GetDouble(3)
