@@ -104,7 +104,7 @@ Partial Module SlopeStability
             CC(k) = SoilPt.Cohesion / CohUnit
             PKA(k) = SoilPt.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             UDepth(k) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(k), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
-            OGammaS(k) = SurfaceCalculations.SVE(DEEPSOIL.Slabs, ss, Zp(k), Xw(k), Xw(k), BinaryResources.GetDouble(8), BH, ZS, BC, BinaryResources.GetInt(1) <> 0, nEQ, Vixn, Proj, BinaryResources.GetInt(1) <> 0, SVE_Use, water, BinaryResources.GetInt(0) <> 0, DEEPSOIL)
+            OGammaS(k) = SurfaceCalculations.SVE(DEEPSOIL.Slabs, ss, Zp(k), Xw(k), UDepth(k), BinaryResources.GetDouble(8), BH, ZS, BC, BinaryResources.GetInt(1) <> 0, nEQ, Vixn, Proj, BinaryResources.GetInt(1) <> 0, SVE_Use, water, BinaryResources.GetInt(0) <> 0, DEEPSOIL)
             If y >= x Then
                 ByElDev = BH.RightSurface(BH.RightSurface.GetUpperBound(BinaryResources.GetInt(1))).X
                 Uy(k) = FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Min(Zp(k), ByElDev), Xw(k), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL)
@@ -116,7 +116,7 @@ Partial Module SlopeStability
             If y >= x Then
                 QW(k) = Max(BinaryResources.GetDouble(8), FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Min(Zp(k), ByElDev), Ys(k), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL))
             Else
-                QW(k) = Max(BinaryResources.GetDouble(8), FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Max(Zp(k), ByElDev), Ys(k), nEQ, BinaryResources.GetInt(1), Proj.ProjectInfo, Proj, PP, DEEPSOIL))
+                QW(k) = Max(BinaryResources.GetDouble(8), FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Max(Zp(k), ByElDev), Ys(k), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL))
             End If
             Xw(BinaryResources.GetInt(1)) = z
             Zp(BinaryResources.GetInt(1)) = x
@@ -173,7 +173,7 @@ Partial Module SlopeStability
                     phiA_peak(j) = BinaryResources.GetDouble(3)
                 End If
                 OGammaS(j) = SurfaceCalculations.SVE(DEEPSOIL.Slabs, ss, Zp(j), Xw(j), UDepth(j), BinaryResources.GetDouble(8), BH, ZS, BC, BinaryResources.GetInt(1) <> 0, nEQ, Vixn, Proj, BinaryResources.GetInt(1) <> 0, SVE_Use, water, BinaryResources.GetInt(0) <> 0, DEEPSOIL)
-                If y >= BinaryResources.GetDouble(8) Then
+                If y >= x Then
                     Uy(j) = FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Min(Zp(j), ByElDev), Xw(j), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL)
                 Else
                     Uy(j) = FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Max(Zp(j), ByElDev), Xw(j), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL)
@@ -181,7 +181,7 @@ Partial Module SlopeStability
 
                 Ys(j) = SurfaceCalculations.Y_Surface(ss, Zp(j), BH, BC, DEEPSOIL, BinaryResources.GetInt(1) <> 0)
 
-                If y >= BinaryResources.GetDouble(8) Then
+                If y >= x Then
                     ' QW never drops below the resource floor, whatever Water_U returns.
                     QW(j) = Max(BinaryResources.GetDouble(8), FlowBoundaryHelpers.Water_U(ss, D, Min(Zp(j), ByElDev), Ys(j), PP.RES.x, Proj.ProjectInfo, Proj))
                 Else
@@ -196,7 +196,7 @@ Partial Module SlopeStability
                 BIG_ALPHA(M1) = Atan((Xw(j) - Xw(j - BinaryResources.GetInt(0))) / W1)
                 BIG_ALPHAB(M1) = Atan((Ys(j) - Ys(j - BinaryResources.GetInt(0))) / W1)
                 ' ------ Water pressure on i Point
-                If y >= BinaryResources.GetDouble(8) Then
+                If y >= x Then
                     POaA(j) = FlowBoundaryHelpers.Water_LineF(ss, D, BC, BH, Min(Zp(j), ByElDev), Xw(j), Min(Zp(j), ByElDev), Ys(j), BinaryResources.GetDouble(9), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL, BW)
                 Else
                     POaA(j) = FlowBoundaryHelpers.Water_LineF(ss, D, BC, BH, Max(Zp(j), ByElDev), Xw(j), Max(Zp(j), ByElDev), Ys(j), BinaryResources.GetDouble(9), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL, BW)
