@@ -138,15 +138,26 @@ CalcLoad:               'Analyzes the bearing pad with the new starting and endi
                             GoTo NextStep
                         End If
                         ' The start point is outside the band, so its load is interpolated at the
-                        ' limit it lies beyond and integrated up to the end point.
+                        ' limit it lies beyond and integrated up to the end point, or up to the
+                        ' other limit when the end point lies beyond that one.
                         LoadPlotfxmax = Ac.GetStageZ(1, i)
                         If Ac.GetZ(0, i) > P1 Then
                             LoadPlotfxmin = Sreduc * (P1 - Ac.GetZ(0, i)) + Ac.GetStageZ(0, i)
+                            If Ac.GetZ(1, i) < P2 Then
+                                LoadPlotfxmax = Sreduc * (P2 - Ac.GetZ(0, i)) + Ac.GetStageZ(0, i)
+                                Qy_StripLoad = (LoadPlotfxmin + LoadPlotfxmax) * Math.Abs(P1 - P2) / 2.0#
+                                GoTo NextStep
+                            End If
                             Qy_StripLoad = (LoadPlotfxmin + LoadPlotfxmax) * Math.Abs(P1 - Ac.GetZ(1, i)) / 2.0#
                             GoTo NextStep
                         End If
                         If Ac.GetZ(0, i) < P2 Then
                             LoadPlotfxmin = Sreduc * (P2 - Ac.GetZ(0, i)) + Ac.GetStageZ(0, i)
+                            If Ac.GetZ(1, i) > P1 Then
+                                LoadPlotfxmax = Sreduc * (P1 - Ac.GetZ(0, i)) + Ac.GetStageZ(0, i)
+                                Qy_StripLoad = (LoadPlotfxmin + LoadPlotfxmax) * Math.Abs(P1 - P2) / 2.0#
+                                GoTo NextStep
+                            End If
                             Qy_StripLoad = (LoadPlotfxmin + LoadPlotfxmax) * Math.Abs(P2 - Ac.GetZ(1, i)) / 2.0#
                         End If
                         GoTo NextStep
@@ -279,7 +290,7 @@ NextStep:
             Yvalz = C0.Y + C0.WallSpacing() / 2
             Try
                 For t = 0 To vs.Count - 1
-                    If vs.Item(CInt(t)).IsActive(j) Then
+                    If vs.Item(CInt(t)).IsActive(i) Then
                         Asum = Math.Max(Asum, vs.Item(CInt(t)).Spacing)
                         tval = False
                     End If
@@ -321,7 +332,7 @@ NextStep:
                 For t = 0.0 To Raster.GetUpperBound(0)
                     If Raster(t).IsActive(i) Then
                         j = i
-                        j = Math.Min(j, Raster.GetUpperBound(0))
+                        j = Math.Min(j, Raster(t).IsActive.GetUpperBound(0))
                         ' Index 0 and 1 of AxleYBounds are the two Y bounds of axle k; both are
                         ' included.
                         For k = 0.0 To Raster(t).AxleOffset.GetUpperBound(0)
