@@ -323,8 +323,7 @@ Partial Module SlopeStability2
         ''' <summary>
         ''' Applies support loads as per-unit-width forces on slices for the given stage. Nothing is
         ''' placed when there are no supports or when SUP_Type equals GetInt(2). An exception ends
-        ''' placement silently, so supports handled before it keep their loads and later ones get
-        ''' none.
+        ''' placement and is passed on to the caller.
         ''' </summary>
         Public Sub MP_PlaceSupportFxFyMXY(ByRef analysis As SlopeAnalysis, ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef boringData As BoringHelpers.Boring, ByRef searchSettings As SlopeSearchSettings, ByRef firstOption As Boolean, ByRef secondOption As Boolean, ByRef project As CountryLookup.ProjectModel)
             Dim supportIndex, wallSlice, endSlice, tiebackSlice As Integer
@@ -529,6 +528,7 @@ Partial Module SlopeStability2
                             End If
                         Next
                     Catch ex As Exception
+                        Throw
                     End Try
                 End If
             End If
