@@ -142,12 +142,14 @@ Partial Module SlopeStability2
                                 GoTo MP_PlaceoSupportNext
 
                             Case 4
+                                angle = BinaryResources.GetDouble(8)
                                 ' Types 4 and 5 always take AxialForces whatever SUP_Type is, and
                                 ' keep its sign, unlike the branches above.
                                 force = section.Supports2(supportIndex).AxialForces(stage) / section.Supports2(supportIndex).Spacing
                                 analysis.Slices(sliceIndex).Force_GenerateNormalNailForcesToSlices(force, angle, DR_Side)
                                 GoTo MP_PlaceoSupportNext
                             Case 5
+                                angle = BinaryResources.GetDouble(8)
                                 force = section.Supports2(supportIndex).AxialForces(stage) / section.Supports2(supportIndex).Spacing
                                 analysis.Slices(sliceIndex).Force_GenerateNormalNailForcesToSlices(force, angle, DR_Side)
                                 GoTo MP_PlaceoSupportNext
@@ -199,6 +201,7 @@ MP_PlaceoSupportNext:
                     End If
                 Next
             Catch ex As Exception
+                Throw
 
 
             End Try
@@ -261,7 +264,7 @@ MP_PlaceoSupportNext:
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
         End Sub
         ''' <summary>
@@ -340,7 +343,7 @@ MP_PlaceoSupportNext:
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
         End Sub
         ''' <summary>
@@ -367,15 +370,15 @@ MP_PlaceoSupportNext:
                 Dim shear As Double
                 Dim shearAngle As Double
                 Dim nailAngle As Double
-                ' Sized only when missing, from the current nail count. All four arrays are
+                ' Sized when missing or shorter than the current nail count. All four arrays are
                 ' checked through NailAxialForces alone.
-                If analysis.NailAxialForces Is Nothing Then
+                If analysis.NailAxialForces Is Nothing OrElse analysis.NailAxialForces.GetUpperBound(0) < tmaxIndex Then
                     ReDim Preserve analysis.NailAxialForces(tmaxIndex), analysis.BaseWidths(tmaxIndex), analysis.ActiveForce(tmaxIndex), analysis.BaseLength2(tmaxIndex)
                 End If
 
                 ' AccumulatedLoad and NailMatrix are sized together here and are also used by the
                 ' other nail routines.
-                If Me.AccumulatedLoad Is Nothing Then
+                If Me.AccumulatedLoad Is Nothing OrElse Me.AccumulatedLoad.GetUpperBound(0) < tmaxIndex Then
                     ReDim Preserve Me.AccumulatedLoad(tmaxIndex)
                     ReDim Preserve Me.NailMatrix(BinaryResources.GetInt(16) - 1, tmaxIndex)
                 End If
@@ -424,7 +427,7 @@ MP_PlaceoSupportNext:
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
         End Sub
         ''' <summary>
