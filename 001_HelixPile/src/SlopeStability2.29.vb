@@ -254,6 +254,7 @@ ExitBlend:
                 Next
 
             Catch ex As Exception
+                Throw
             End Try
 
         End Sub
@@ -396,7 +397,7 @@ NextStepNext:
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
@@ -525,7 +526,7 @@ NextStepNext:
 
 
             Catch ex As Exception
-
+                Throw
             End Try
 
 
