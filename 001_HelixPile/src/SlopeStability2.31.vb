@@ -81,10 +81,10 @@ Partial Module SlopeStability2
             LastFoot = myOptimization.FoundationElements.Count - 1
             Try
                 For i = 0 To LastFoot
-                    ' IsActive is indexed here by SegmentNumber without clamping. An index past
-                    ' its end throws into the outer Catch, and that ends the loop for the
-                    ' remaining elements.
-                    If myOptimization.FoundationElements(i).IsActive(SegmentNumber) Then
+                    ' Stages past the end of IsActive reuse its last entry, as in the load
+                    ' routine. Any other exception goes to the outer Catch and ends the loop for
+                    ' the remaining elements.
+                    If myOptimization.FoundationElements(i).IsActive(Math.Min(SegmentNumber, myOptimization.FoundationElements(i).IsActive.GetUpperBound(0))) Then
                         ' A failure for one building footing skips only that element. Elements
                         ' already merged keep their widened limits.
                         Try
