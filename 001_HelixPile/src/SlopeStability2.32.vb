@@ -272,7 +272,7 @@ SurfaceLength:
                             If (Surch.GetZ(0, Stage) >= StripNodeJ) And (Surch.GetZ(1, Stage) >= StripNodeJ) Then
                                 'STRIP NODES EXCLUDED
                                 Qy_StripLoad = 0
-                            ElseIf (Surch.GetZ(0, Stage) <= StripNodeI) And (Surch.GetZ(1, Stage) <= StripNodeJ) Then
+                            ElseIf (Surch.GetZ(0, Stage) <= StripNodeI) And (Surch.GetZ(1, Stage) <= StripNodeI) Then
                                 'STRIP NODES EXCLUDED
                                 Qy_StripLoad = 0
                             ElseIf (StripNodeI <= Surch.GetZ(0, Stage)) And (Surch.GetZ(0, Stage) <= StripNodeJ) Then
@@ -290,12 +290,22 @@ SurfaceLength:
                                     Qy_StripLoad = (Surch.GetStageZ(0, Stage) + Pis) * Math.Abs(StripNodeI - Surch.GetZ(0, Stage)) / 2
                                 End If
                             Else
-                                Pis = Surch.GetStageZ(1, 0)
+                                Pis = Surch.GetStageZ(1, Stage)
                                 If Surch.GetZ(0, Stage) > StripNodeJ Then
                                     Pjs = dPdx * (StripNodeJ - Surch.GetZ(0, Stage)) + Surch.GetStageZ(0, Stage)
+                                    If Surch.GetZ(1, Stage) < StripNodeI Then
+                                        Pis = dPdx * (StripNodeI - Surch.GetZ(0, Stage)) + Surch.GetStageZ(0, Stage)
+                                        Qy_StripLoad = (Pjs + Pis) * Math.Abs(StripNodeJ - StripNodeI) / 2
+                                        GoTo Finish
+                                    End If
                                     Qy_StripLoad = (Pjs + Pis) * Math.Abs(StripNodeJ - Surch.GetZ(1, Stage)) / 2
                                 ElseIf Surch.GetZ(0, Stage) < StripNodeI Then
                                     Pjs = dPdx * (StripNodeI - Surch.GetZ(0, Stage)) + Surch.GetStageZ(0, Stage)
+                                    If Surch.GetZ(1, Stage) > StripNodeJ Then
+                                        Pis = dPdx * (StripNodeJ - Surch.GetZ(0, Stage)) + Surch.GetStageZ(0, Stage)
+                                        Qy_StripLoad = (Pjs + Pis) * Math.Abs(StripNodeJ - StripNodeI) / 2
+                                        GoTo Finish
+                                    End If
                                     Qy_StripLoad = (Pjs + Pis) * Math.Abs(StripNodeI - Surch.GetZ(1, Stage)) / 2
                                 End If
                             End If
@@ -342,7 +352,7 @@ SurfaceLength:
                         If Pz = 1 Then GoTo TwoPoints
                     End If
 
-                    If GeometryHelpers.LineSegmentsIntesect(XLeft, YBottomLeft, XRight, YBottomLeft, Surch.GetX(0), Surch.GetZ(0, Stage),
+                    If GeometryHelpers.LineSegmentsIntesect(XLeft, YBottomLeft, XRight, YBottomRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
                         Pz += 1
                         XInt(CInt(Pz)) = ChX
@@ -350,7 +360,7 @@ SurfaceLength:
                         If Pz = 1 Then GoTo TwoPoints
                     End If
 
-                    If GeometryHelpers.LineSegmentsIntesect(XRight, YTopRight, XRight, YTopRight, Surch.GetX(0), Surch.GetZ(0, Stage),
+                    If GeometryHelpers.LineSegmentsIntesect(XLeft, YTopLeft, XRight, YTopRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
                         Pz += 1
                         XInt(CInt(Pz)) = ChX
