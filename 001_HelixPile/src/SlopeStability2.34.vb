@@ -417,7 +417,7 @@ Partial Module SlopeStability2
                     GoTo SKIP
                 End If
             End If
-            For i1 = 0 To NiM1 - 1
+            For i1 = 0 To NiM1
                 is_inside = LineSegmentsIntesect(analysis.Slices(i1).LeftX, analysis.Slices(i1).BottomLeftY, analysis.Slices(i1).RightX, analysis.Slices(i1).BottomLevel, xw, yw, XT, yt, xp, yp)
                 If is_inside = True Then
                     xCross = xp
