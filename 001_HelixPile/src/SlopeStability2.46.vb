@@ -120,8 +120,8 @@ Partial Module SlopeStability2
                 Dim newPileTop As Double = newPile.StartZ - (System.Math.Sin(GeometryHelpers.ToRadians(SoilPile.Angle)) * singleSliceSectionsShearProfile.Xs(i))
 
                 dummyPushOver = oPilesoil1.PerformePilePushOverAllStagesAtLengthFromTop(oFoundationSoilLayers, newPile, Boreholes, newPileTop, eITProjectLoading, oFPCFP, DistributedLoadIndex)
-                Dim VcapAtDepth As Double = dummyPushOver.GetVcapAtDepth(s, eITProjectLoading)
-                Dim McapAtDepth As Double = dummyPushOver.GetMcapAtDepth(s, eITProjectLoading, DistributedLoadIndex)
+                Dim VcapAtDepth As Double = dummyPushOver.GetVcapAtDepth(singleSliceSectionsShearProfile.Xs(i), eITProjectLoading)
+                Dim McapAtDepth As Double = dummyPushOver.GetMcapAtDepth(singleSliceSectionsShearProfile.Xs(i), eITProjectLoading, DistributedLoadIndex)
 
                 Dim nmaxPushIndto = dummyPushOver.LateralPY(eITProjectLoading).PY.GetUpperBound(0)
                 ReDim singleSliceSectionsShearProfile.Nodes(i).PY(nmaxPushIndto)
