@@ -28,11 +28,11 @@ Partial Friend Module SlopeStability2
         ''' less, the first draw is returned. FoS must not be empty.
         ''' </summary>
         Private Function TournamentSelection(ByRef FoS As Double(), ByVal tournamentSize As Integer) As Integer
-            Dim bestIndex As Integer = CInt(Rnd() * (FoS.Length - 1))
+            Dim bestIndex As Integer = CInt(Math.Floor(CDbl(Rnd()) * FoS.Length))
             Dim bestFoS As Double = FoS(bestIndex)
 
             For i As Integer = 1 To tournamentSize - 1
-                Dim candidateIndex As Integer = CInt(Rnd() * (FoS.Length - 1))
+                Dim candidateIndex As Integer = CInt(Math.Floor(CDbl(Rnd()) * FoS.Length))
                 If FoS(candidateIndex) < bestFoS Then
                     bestIndex = candidateIndex
                     bestFoS = FoS(candidateIndex)
