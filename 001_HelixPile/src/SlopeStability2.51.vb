@@ -79,8 +79,8 @@ Partial Module SlopeStability2
                     ' sweep.
                     Try
                         'Interpolate boundaries and widen the interval to achieve search diversity:
-                        Dim alpha As Double = CDbl(i) / CDbl(MaxSurfacesPerCall - 1)
-                        Dim beta As Double = CDbl((MaxSurfacesPerCall - 1) - i) / CDbl(MaxSurfacesPerCall - 1)
+                        Dim alpha As Double = CDbl(i) / CDbl(Math.Max(1, MaxSurfacesPerCall - 1))
+                        Dim beta As Double = CDbl((MaxSurfacesPerCall - 1) - i) / CDbl(Math.Max(1, MaxSurfacesPerCall - 1))
                         Dim adjXLmin As Double = GH.AUTO_XLmin + (alpha * (GH.AUTO_XLmax - GH.AUTO_XLmin))
                         Dim adjXRmin As Double = GH.AUTO_XRmin + (beta * (GH.AUTO_XRmax - GH.AUTO_XRmin))
                         ' Each bound is shifted by a random amount proportional to its own range
