@@ -565,6 +565,7 @@ Partial Module SlopeStability2
                     SetSlopeStabilityResultsForDS(a_DS, a_CI, SI, GBP) ' Set all results
                 ElseIf (Not Me.ChildAnalysis Is Nothing) AndAlso (Me.ChildAnalysis.HasResult) Then
                     Me.ChildAnalysis.CopyTo(GBP)
+                    Me.ChildAnalysis.CopySlicesTo(GBP)
                     GBP.FactorOfSafety = Me.LastFactorOfSafety
                     GBP.HasResult = True
                     a_DS.Stages(a_CI).HasResult = True ' Mark the stage as having a result
