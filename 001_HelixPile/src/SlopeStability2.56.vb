@@ -102,7 +102,7 @@ Partial Friend Module SlopeStability2
 
                         Dim XTest As Double = xMin + CDbl(SamplePointIndex) * focusXPointSpacing
 
-                        Dim CurrentBoring As BoringHelpers.Boring = f.BoringAtX(SamplePointIndex, CurrentCenterIndex, j.Sleeves, j.Borings, j, False)
+                        Dim CurrentBoring As BoringHelpers.Boring = f.BoringAtX(XTest, CurrentCenterIndex, j.Sleeves, j.Borings, j, False)
 
                         ' برای سطوح لغزش منحصراً گردشی، تولید سطوح جستجو با لحاظ جستجوی لایه‌های نرم
                         Dim XTest_SearchElevations As List(Of Double) = CurrentBoring.GenerateLayerAwareSearchElevations(SurfaceElevation, TestDepth)
@@ -473,9 +473,10 @@ ByRef BlockSurface As SurfaceLineModule.SurfaceLine, ByRef PointsX() As Double, 
                         Dim randomFactor As Double = (Rnd() - 0.5) * variation
 
                         ' اطمینان از حرکت بهتر در جهت واقعی لغزش
-                        If iX < nP AndAlso YCoords(iX) + randomFactor > YCoords(iX + 1) Then
+                        Dim nextBaseY As Double = SoftMidHeight + ((iX + 1 - middleEndIndex) / (nP - middleEndIndex)) * (YBottom - SoftMidHeight)
+                        If iX < nP AndAlso YCoords(iX) + randomFactor > nextBaseY Then
                             ' تشویق به رفتار شبه تخت یا نزولی
-                            randomFactor = Math.Min(randomFactor, YCoords(iX + 1) - YCoords(iX) - 0.5)
+                            randomFactor = Math.Min(randomFactor, nextBaseY - YCoords(iX) - 0.5)
                         End If
 
                         ' مطمئن شوید که از مقدار معقول و مختص کننده کمتر نباشد
