@@ -215,7 +215,17 @@ Partial Module SlopeStability2
 
                         If (intyl = True) And (intyr = True) Then
                             ' entirely within slice
-                            Exit Sub
+                            valpx0 = load.GetX(0)
+                            valpx1 = load.GetStageX(0, stage)
+                            valpy0 = load.GetX(1)
+                            valpy1 = load.GetStageX(1, stage)
+                            MforceL = GeometryHelpers.Find_VALinBetweenX(LowerPoint, valpx0, valpx1, valpy0, valpy1)
+                            MforceR = GeometryHelpers.Find_VALinBetweenX(UpperPoint, valpx0, valpx1, valpy0, valpy1)
+
+                            valpx1 = load.GetStageZ(0, stage)
+                            valpy1 = load.GetStageZ(1, stage)
+                            OverlapL = GeometryHelpers.Find_VALinBetweenX(LowerPoint, valpx0, valpx1, valpy0, valpy1)
+                            OverlapR = GeometryHelpers.Find_VALinBetweenX(UpperPoint, valpx0, valpx1, valpy0, valpy1)
 
                         ElseIf intyl = False And intyr = True Then
                             valL = GeometryHelpers.Find_VALinBetweenX(LowerPoint, LeftX, LeftHead, RightX, RightHead)
@@ -383,7 +393,7 @@ Partial Module SlopeStability2
             Q = 0.5 * (Entry + Reaction)
             ' Entry and Reaction are only rescaled inside this test, so a change to its condition
             ' changes every base shear that reaches here.
-            If A = Q AndAlso Q = 0 Then
+            If A <> Q AndAlso Q <> 0 Then
                 Entry *= A / Q
                 Reaction *= A / Q
             End If
