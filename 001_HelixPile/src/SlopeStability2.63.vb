@@ -197,6 +197,7 @@ Partial Module SlopeStability2
 				pen.Color = Drawing.Color.OrangeRed
 				graphics.DrawLine(pen, topX1, topY1, topX2, topY2)
 			End If
+			pen.Dispose()
 
 		End Sub
 
@@ -248,11 +249,12 @@ Partial Module SlopeStability2
 					GraphDrawing2.Draw_Arrow_FromTo(graphics, arrowX1, arrowY1, arrowX2, arrowY2, CStr(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, Drawing.Color.Blue, font, brush)
 				Next
 			End If
-			GraphDrawing2.Draw_Arrow_FromTo(graphics, topX1, topY1, baseX1, baseY1, CStr(Math.Round(Me.Surcharge, BinaryResources.GetInt(2))), showValues, System.Drawing.Color.Blue, font, brush)
-			GraphDrawing2.Draw_Arrow_FromTo(graphics, topX2, topY2, baseX2, baseY2, CStr(Math.Round(Me.Elevation, BinaryResources.GetInt(2))), showValues, System.Drawing.Color.Blue, font, brush)
+			GraphDrawing2.Draw_Arrow_FromTo(graphics, topX1, topY1, baseX1, baseY1, CStr(Math.Round(Me.PressureUp, BinaryResources.GetInt(2))), showValues, System.Drawing.Color.Blue, font, brush)
+			GraphDrawing2.Draw_Arrow_FromTo(graphics, topX2, topY2, baseX2, baseY2, CStr(Math.Round(Me.PressureDown, BinaryResources.GetInt(2))), showValues, System.Drawing.Color.Blue, font, brush)
 
 			pen.Color = Drawing.Color.Blue
 			graphics.DrawLine(pen, topX1, topY1, topX2, topY2)
+			pen.Dispose()
 		End Sub
 
 		''' <summary>
