@@ -117,6 +117,7 @@ Partial Module SlopeStability2
 
             S2.nDIV = nDIV
             S2.DesignLoad = DesignLoad
+            S2.UsePercentageLoss = UsePercentageLoss
             S2.Spacing = Spacing
             S2.AnglePlate = AnglePlate
             S2.UsePlate = UsePlate
