@@ -156,7 +156,7 @@ Partial Module SlopeStability2
                 End If
             End If
             ' The same test is made on the right face of slice cn for the other DR_Side value.
-            ' Unlike the left-face case, segX1X2Chk is not changed here.
+            ' As in the left-face case, segX1X2Chk is cleared here.
             If cSurfaceB.Slices(cn).RightHead > cSurfaceB.Slices(cn).BottomLevel And cSurfaceB.DR_Side = BinaryResources.GetInt(0) Then
                 LinesIntersect = GeometryHelpers.LineSegmentsIntesect(cSurfaceB.Slices(cn).RightX, cSurfaceB.Slices(cn).BottomLevel, cSurfaceB.Slices(cn).RightX, cSurfaceB.Slices(cn).RightHead, L, M, P, Q, xInt, zInt)
                 If LinesIntersect Then
@@ -164,6 +164,7 @@ Partial Module SlopeStability2
                     deltaH = zInt
                     NailEdIndex = cn
                     checkYofNailIntersectionANGLE = CBool(BinaryResources.GetInt(0))
+                    segX1X2Chk = CBool(BinaryResources.GetInt(1))
                     GoTo sal
                 End If
             End If
@@ -285,10 +286,11 @@ ReturnPoint:
                             FacingLoad = Me.FacingAnchors(NailLayerIndex)
                         End If
                         ' Internal check: the lesser of the two sides, with the facing load added
-                        ' to the side away from v2. If AnchorX >= EndX and DamageLimit is above
-                        ' the threshold, Sum stays zero.
+                        ' to the side away from v2, for either nail direction and any DamageLimit.
                         If Me.AnchorX >= Me.EndX Then
                             If DamageLimit <= BinaryResources.GetInt(1) Then
+                                Sum = Math.Min(v2, FacingLoad + Me.CumulativeForce(BinaryResources.GetInt(1), NailLayerIndex) - v2)
+                            Else
                                 Sum = Math.Min(v2, FacingLoad + Me.CumulativeForce(BinaryResources.GetInt(1), NailLayerIndex) - v2)
                             End If
                         Else
@@ -497,8 +499,8 @@ ReturnPoint:
 
         Function CriterionC4(ByRef MyK0 As Double, ByRef Mypultimate As Double, ByRef IntermediateNailAdhesion As Double, ByRef IntermediateSkinFriction As Double, ByRef SoilGroutBondStrength As Double, ByRef AxialDeflection As Double, ByRef SoilNailTensileStress As Double, ByRef SoilNailFinite As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Tc4 As Double = ReturnNailTco(IntermediateNailAdhesion, SoilGroutBondStrength, AxialDeflection, SoilNailTensileStress)
-            ReturnNailTc4max(MyK0, IntermediateNailAdhesion, SoilGroutBondStrength, AxialDeflection, SoilNailTensileStress, IntermediateSkinFriction, SoilNailFinite)
-            CriterionC4 = Math.Min(Tc4, Tc4)
+            Dim Tc4max As Double = ReturnNailTc4max(MyK0, IntermediateNailAdhesion, SoilGroutBondStrength, AxialDeflection, SoilNailTensileStress, IntermediateSkinFriction, SoilNailFinite)
+            CriterionC4 = Math.Min(Tc4, Tc4max)
         End Function
 
         Sub ApplyExternalInternalAnalyis(ByRef MyNail As List(Of SoilNail), ByVal CmbInteralAnalsis As Boolean)
