@@ -416,7 +416,7 @@ Partial Module SoilCodeDefaults
             'New AS Australian Standar AS1170  
             If SoilCaseColumnIndex < BinaryResources.GetInt(172) And SoilCaseColumnIndex > BinaryResources.GetInt(263) Then
                 If SoilCaseSelected.HasAS1170Factors Then
-                    Select Case SoilCaseColumnIndex - BinaryResources.GetInt(172)
+                    Select Case SoilCaseColumnIndex - (BinaryResources.GetInt(263) + 1)
                         Case 0  'New AS1170 .FS_AS1170_FLOORS_DISTRIBUTED
                             ValueFS_Max = SoilCaseSelected.FS_AS1170_FLOORS_DISTRIBUTED.ValMax
                             ValueFS_Min = SoilCaseSelected.FS_AS1170_FLOORS_DISTRIBUTED.ValMin
@@ -464,7 +464,7 @@ Partial Module SoilCodeDefaults
             If SoilCaseColumnIndex < BinaryResources.GetInt(301) And SoilCaseColumnIndex > BinaryResources.GetInt(296) Then 'AS1170 others
                 If SoilCaseSelected.HasAS1170Factors Then
 
-                    Select Case SoilCaseColumnIndex - BinaryResources.GetInt(301)
+                    Select Case SoilCaseColumnIndex - (BinaryResources.GetInt(296) + 1)
                         Case 0
                             ValueFS_Max = SoilCaseSelected.FS_Additional1.ValMax
                             ValueFS_Min = SoilCaseSelected.FS_Additional1.ValMin
