@@ -217,11 +217,11 @@ Partial Friend Module SoilCodeDefaults
             'Flood Loads
             Case 52
                 CodeCase.FS_FLOOD_COASTAL.ValMax = ValMaximum
-                CodeCase.FS_FLOOD_COASTAL.ValMin = ValMaximum
+                CodeCase.FS_FLOOD_COASTAL.ValMin = ValMinimum
 
             Case 53
                 CodeCase.FS_FLOOD_NONCOASTAL.ValMax = ValMaximum
-                CodeCase.FS_FLOOD_NONCOASTAL.ValMin = ValMaximum
+                CodeCase.FS_FLOOD_NONCOASTAL.ValMin = ValMinimum
 
             Case 54 'External Buoyancy
                 CodeCase.FS_Additional1.ValMax = ValMaximum
@@ -241,7 +241,7 @@ Partial Friend Module SoilCodeDefaults
 
             Case 58
                 CodeCase.FS_Additional5.ValMax = ValMaximum
-                CodeCase.FS_Additional5.ValMin = ValMaximum
+                CodeCase.FS_Additional5.ValMin = ValMinimum
 
         End Select
 
