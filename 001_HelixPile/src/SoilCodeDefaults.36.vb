@@ -70,7 +70,7 @@ Partial Module SoilCodeDefaults
         CP.FS_SE.SetValues(CeTgF, BinaryResources.GetDouble(8))
 
         'soil heav on piles
-        CP.FS_SH.SetValues(CeTgF, BinaryResources.GetDouble(8))
+        CP.FS_SH.SetValues(SHgF, BinaryResources.GetDouble(8))
 
         'settlment due to dwatering
         CP.FS_EL.SetValues(CeTgF, BinaryResources.GetDouble(8))
