@@ -539,7 +539,7 @@ Partial Module SoilCodeDefaults
                     .F_EQ = .FS_EQ.ValMax
                     .FS_DeadLoad.SetValues(BinaryResources.GetDouble(111), BinaryResources.GetDouble(111))
                     .FS_EV.SetValues(BinaryResources.GetDouble(111), BinaryResources.GetDouble(111))
-                    .FS_EQ.SetValues(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                    .FS_EQ.SetValues(BinaryResources.GetDouble(2), BinaryResources.GetDouble(8))
                     .FS_SNOW.SetValues(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                     .FS_WL.SetValues(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                     .FS_WS.SetValues(BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
