@@ -58,6 +58,14 @@ Partial Module SoilReinforcement
                         AuxValue8(i) = AuxValue8(y)
                         AuxValue9(i) = AuxValue9(y)
                         AuxValue10(i) = AuxValue10(y)
+                        FxBasic(i) = FxBasic(y)
+                        Depth(i) = Depth(y)
+                        DisplacementsEnd(i) = DisplacementsEnd(y)
+                        AuxValue11(i) = AuxValue11(y)
+                        StageLabel1(i) = StageLabel1(y)
+                        StageLabel2(i) = StageLabel2(y)
+                        AuxValue12(i) = AuxValue12(y)
+                        AuxValue13(i) = AuxValue13(y)
                     Catch ex As Exception
                     End Try
                 Next
@@ -65,9 +73,8 @@ Partial Module SoilReinforcement
                 'Réduit la taille des tableaux
                 y = iLastStageIndex - 1
                 ' Shortens every array to upper bound iLastStageIndex - 1, e.g. 4 becomes 3.
-                ' FxBasic, Depth, DisplacementsEnd, AuxValue11, StageLabel1, StageLabel2,
-                ' AuxValue12 and AuxValue13 are not shifted above, so only their last entry is
-                ' removed. When iLastStageIndex is 0, the bound becomes -1 and the arrays end up
+                ' All arrays were shifted above, so dropping the last slot removes the deleted
+                ' stage. When iLastStageIndex is 0, the bound becomes -1 and the arrays end up
                 ' empty.
                 ReDim Preserve AutoLength(y)
                 ReDim Preserve AxialForces(y)
