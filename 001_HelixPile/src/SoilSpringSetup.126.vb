@@ -180,10 +180,8 @@ Partial Module SoilSpringSetup
                             solver.ActiveSpringsB(NodeIdx).IsActive(BoringIdx) = False
                         End If
 
-                        ' This case tests the Y of the last point of the stage's left surface, not
-                        ' Yb. It runs after the Yb tests, so a node sitting on that point ends
-                        ' with only B on, whether it lies above or below Yb.
-                        If solver.RES.EL(NodeIdx) = stages(BoringIdx).LeftSurface(LastPoint).Y Then
+                        ' A node sitting exactly on Yb ends with only B on.
+                        If solver.RES.EL(NodeIdx) = Yb Then
                             'set il valore super
                             solver.ActiveSpringsA(NodeIdx).IsActive(BoringIdx) = False
                             solver.ActiveSpringsB(NodeIdx).IsActive(BoringIdx) = True
@@ -422,7 +420,7 @@ Partial Module SoilSpringSetup
                                 .ActiveSpringsB(i).k(stage) = .ActiveSpringsA(i).k(stage)
 
                                 .ActiveSpringsB(i).OCR(0) = layerBoring.Layers(j).OCR
-                                .ActiveSpringsB(i).Ko = .ActiveSpringsA(i).Ko
+                                .ActiveSpringsB(i).Ko(stage) = .ActiveSpringsA(i).Ko(stage)
                                 .ActiveSpringsB(i).e(stage) = .ActiveSpringsA(i).e(stage)
 
                                 .PressureAu(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
@@ -498,9 +496,9 @@ Partial Module SoilSpringSetup
                                     j = j
                                 End If
                                 ' A node at or below the next layer's top moves to that layer. j
-                                ' never goes back and rises by at most one layer per node, so
+                                ' never goes back and may pass several layers per node, so
                                 ' nodes are read from the top down and layers in descending EL.
-                                If solver.RES.EL(i) <= layerBoring.Layers(j + 1).EL Then j = j + 1
+                                Do While j + 1 <= Nstrati AndAlso solver.RES.EL(i) <= layerBoring.Layers(j + 1).EL : j = j + 1 : Loop
                             End If
                             ' Keeps j within 1 to Nstrati.
                             j = Math.Min(j, Nstrati)
@@ -547,7 +545,7 @@ Partial Module SoilSpringSetup
                                 ' lying on a boundary therefore takes the upper layer for A and
                                 ' the lower layer for B. With Layers(2).EL = -5 and a node at -5,
                                 ' B reads layer 2 and A stays on layer 1.
-                                If solver.RES.EL(i) < layerBoring.Layers(j + 1).EL Then j = j + 1
+                                Do While j + 1 <= Nstrati AndAlso solver.RES.EL(i) < layerBoring.Layers(j + 1).EL : j = j + 1 : Loop
 
                             End If
                             j = Math.Min(j, Nstrati)
@@ -661,7 +659,7 @@ Partial Module SoilSpringSetup
 
                                     j = j
                                 End If
-                                If solver.RES.EL(i) <= layerBoring.Layers(j + 1).EL Then j = j + 1
+                                Do While j + 1 <= Nstrati AndAlso solver.RES.EL(i) <= layerBoring.Layers(j + 1).EL : j = j + 1 : Loop
                             End If
                             j = Math.Min(j, Nstrati)
 
@@ -697,7 +695,7 @@ Partial Module SoilSpringSetup
                                 End If
                                 ' The test is strictly below, as on the left side, so a node on a
                                 ' boundary keeps the upper layer for A.
-                                If solver.RES.EL(i) < layerBoring.Layers(j + 1).EL Then j = j + 1
+                                Do While j + 1 <= Nstrati AndAlso solver.RES.EL(i) < layerBoring.Layers(j + 1).EL : j = j + 1 : Loop
                             End If
                             j = Math.Min(j, Nstrati)
 
