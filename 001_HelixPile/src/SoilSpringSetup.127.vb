@@ -235,7 +235,7 @@ Partial Module SoilSpringSetup
 
 
                     ' The layer walk assumes nodes run from top to bottom and layers are listed in
-                    ' falling elevation. z only moves down, and by at most one layer per node.
+                    ' falling elevation. z only moves down, and may pass several layers per node.
                     z = 1
                     For IP = 1 To ss.NodeCount()
 
@@ -250,11 +250,11 @@ Partial Module SoilSpringSetup
                             ' A node lying exactly on the next layer's top elevation takes the
                             ' lower layer in this B pass. The A pass tests strictly and keeps such
                             ' a node in the upper layer.
-                            If ss.RES.EL(IP) <= profile.Layers(z + 1).EL Then
+                            Do While z + 1 <= n AndAlso ss.RES.EL(IP) <= profile.Layers(z + 1).EL
                                 ' IF THE NEXT LAYER HAS HIGHER DEPTH
 
                                 z = z + 1
-                            End If
+                            Loop
                         End If
 
                         ' Keeps z within 1..n for the Layers lookup.
@@ -375,9 +375,9 @@ Partial Module SoilSpringSetup
                                 z = z
                             End If
 
-                            If ss.RES.EL(IP) < profile.Layers(z + 1).EL Then
+                            Do While z + 1 <= n AndAlso ss.RES.EL(IP) < profile.Layers(z + 1).EL
                                 z = z + 1
-                            End If
+                            Loop
                         End If
 
                         z = Math.Min(z, n)
