@@ -99,7 +99,7 @@ Partial Module SoilSpringSetup
             Dim wri As Integer = -1
             ' Only results within 1000 plan units can be chosen. Because of the <= test, a tie
             ' keeps the later result.
-            Dim mindist As Integer = 1000
+            Dim mindist As Double = 1000
             For Each sd In Footing.FootingLinks
                 li = li + 1
 
@@ -146,7 +146,7 @@ Partial Module SoilSpringSetup
                 If IsActive(istag) Then
                     Dim r1 As Integer = res_res.GetNd()
                     Dim r2 As Integer = rest_res.GetNd()
-                    If res_res.WaveLoad(r1, istag) <> 0 Or rest_res.WaveLoad(r1, istag) <> 0 Then
+                    If res_res.WaveLoad(r1, istag) <> 0 Or rest_res.WaveLoad(r2, istag) <> 0 Then
                         stageParams.IsActive = IsActive(istag)
                         ' Both ends are negated and scaled by the start result's Spacing.
                         stageParams.StartValue = -res_res.WaveLoad(r1, istag) * res_res.Spacing
