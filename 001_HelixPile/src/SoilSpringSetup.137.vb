@@ -130,7 +130,7 @@ Partial Module SoilSpringSetup
 
                         End If
 
-                        If zp.X > Wall.GetX(BinaryResources.GetInt(1)) And zp.X < Wall.GetX(BinaryResources.GetInt(0)) Then
+                        If zp.X > Math.Min(Wall.GetX(BinaryResources.GetInt(1)), Wall.GetX(BinaryResources.GetInt(0))) And zp.X < Math.Max(Wall.GetX(BinaryResources.GetInt(1)), Wall.GetX(BinaryResources.GetInt(0))) Then
 
                             Return BinaryResources.GetDouble(8)
 
@@ -356,7 +356,7 @@ Partial Module SoilSpringSetup
 
                             End If
 
-                            For zPosition = Wall.GetZ(BinaryResources.GetInt(1), wsIndx) + dz To Wall.GetZ(BinaryResources.GetInt(0), wsIndx) Step dz
+                            For zPosition = Wall.GetZ(BinaryResources.GetInt(1), wsIndx) + dz To Wall.GetZ(BinaryResources.GetInt(0), wsIndx) + dz / 2 Step dz
 
                                 ZAveNext.X = ZAve.X
                                 ZAveNext.Y = zPosition
@@ -365,11 +365,10 @@ Partial Module SoilSpringSetup
                                 YValue = SurfaceCalculations.Y_Surface(wsIndx, ZAveNext.X, Soils, GridLines, LoadBuildupMethod, CBool(BinaryResources.GetInt(1)))
 
                                 ' Only steps whose end is at or below the ground surface add
-                                ' force. ZAve still advances past skipped steps.
+                                ' force. ZAve and the load value still advance past skipped steps.
+                                wDirInfluenceNext.X = Wall.GetStageX(BinaryResources.GetInt(1), wsIndx) + dxdh_At0 * (zPosition - Wall.GetZ(BinaryResources.GetInt(1), wsIndx)) 'x
+                                wDirInfluenceNext.Y = Wall.GetStageZ(BinaryResources.GetInt(1), wsIndx) + dxdh_AtLast * (zPosition - Wall.GetZ(BinaryResources.GetInt(1), wsIndx)) 'z
                                 If YValue >= ZAveNext.Y Then
-
-                                    wDirInfluenceNext.X = Wall.GetStageX(BinaryResources.GetInt(1), wsIndx) + dxdh_At0 * (zPosition - Wall.GetZ(BinaryResources.GetInt(1), wsIndx)) 'x
-                                    wDirInfluenceNext.Y = Wall.GetStageZ(BinaryResources.GetInt(1), wsIndx) + dxdh_AtLast * (zPosition - Wall.GetZ(BinaryResources.GetInt(1), wsIndx)) 'z
 
                                     forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth - ZAveNext.Y, CBool(BinaryResources.GetInt(1)), boundaryParameter, BinaryResources.GetInt(1), Project_Settings.ProjectInfo)
 
