@@ -101,7 +101,7 @@ Partial Module SoilSpringSetup
                             zReturn = BinaryResources.GetDouble(8) : GoTo 61
                         End If
                     End If
-                    If PT.X > s.GetX(BinaryResources.GetInt(1)) And PT.X < s.GetX(BinaryResources.GetInt(0)) Then
+                    If PT.X > Min(s.GetX(BinaryResources.GetInt(1)), s.GetX(BinaryResources.GetInt(0))) And PT.X < Max(s.GetX(BinaryResources.GetInt(1)), s.GetX(BinaryResources.GetInt(0))) Then
                         zReturn = BinaryResources.GetDouble(8) : GoTo 61
                     End If
                 End If
@@ -263,9 +263,11 @@ Partial Module SoilSpringSetup
 
                         zCurrent = s.GetZ(BinaryResources.GetInt(1), sCase) + depthTotal
 
-                        zmax = s.GetZ(BinaryResources.GetInt(0), sCase)
+                        ' zmax lies half a step past the load's far end, so rounding in the
+                        ' repeated additions cannot drop the last step.
+                        zmax = s.GetZ(BinaryResources.GetInt(0), sCase) + depthTotal / 2
                         ' The loop direction follows the sign of the step, so loads listed
-                        ' top-down and bottom-up both end at zmax.
+                        ' top-down and bottom-up both end at the far end.
                         bIsExiting = (Not (depthTotal >= BinaryResources.GetDouble(8))) = CBool(BinaryResources.GetInt(1))
 
                         Do While If(bIsExiting, (Not (zCurrent <= zmax)) = CBool(BinaryResources.GetInt(1)), (Not (zCurrent >= zmax)) = CBool(BinaryResources.GetInt(1)))
@@ -275,9 +277,9 @@ Partial Module SoilSpringSetup
 
                             ' Steps above the ground surface are skipped, but the points and
                             ' values still advance so the next step starts in the right place.
+                            ZTopAvg.X = s.GetStageX(BinaryResources.GetInt(1), sCase) + m_topx * (zCurrent - s.GetZ(BinaryResources.GetInt(1), sCase))
+                            ZTopAvg.Y = s.GetStageZ(BinaryResources.GetInt(1), sCase) + m_topz * (zCurrent - s.GetZ(BinaryResources.GetInt(1), sCase))
                             If Not (zBotSoil < ZBot.Y) Then
-                                ZTopAvg.X = s.GetStageX(BinaryResources.GetInt(1), sCase) + m_topx * (zCurrent - s.GetZ(BinaryResources.GetInt(1), sCase))
-                                ZTopAvg.Y = s.GetStageZ(BinaryResources.GetInt(1), sCase) + m_topz * (zCurrent - s.GetZ(BinaryResources.GetInt(1), sCase))
                                 'Add this bit
                                 zReturn += DH_StripLoad(ZBots, ZTopAvg, ZTops, ZBot, PT, gUnsat, CheckY, dy - ZBot.Y, CBool(BinaryResources.GetInt(1)), zchk, BinaryResources.GetInt(1), Proj.ProjectInfo)
                             End If
