@@ -61,13 +61,14 @@ Partial Module ReportModule
 
     Public Function exportToWord(ByRef report As DevExpress.XtraReports.UI.XtraReport, ByRef fileName As String) As Boolean
         If report Is Nothing Then Return False
+        Dim x As Microsoft.Office.Interop.Word.Application = Nothing
         Try
 
             'https://www.devexpress.com/Support/Center/p/Q516108
 
             report.ExportOptions.Rtf.ExportMode = 1
             report.CreateDocument()
-            Dim x As Microsoft.Office.Interop.Word.Application = New Microsoft.Office.Interop.Word.ApplicationClass
+            x = New Microsoft.Office.Interop.Word.ApplicationClass
             Dim w As Microsoft.Office.Interop.Word.Document = x.Documents.Add()
 
             For pagec = 0 To report.Pages.Count - 1
@@ -81,10 +82,12 @@ Partial Module ReportModule
 
                 r.Pages.Add(report.Pages.Item(pagec))
                 r.PrintingSystem.ContinuousPageNumbering = True
-                r.ShowPreviewDialog()
 
                 Dim tyx As String = fileName & pagec.ToString & ".rtf"
                 r.ExportToRtf(tyx)
+                Dim rng As Microsoft.Office.Interop.Word.Range = w.Content
+                rng.Collapse(Microsoft.Office.Interop.Word.WdCollapseDirection.wdCollapseEnd)
+                rng.InsertFile(tyx)
 
                 System.IO.File.Delete(tyx)
 
@@ -95,6 +98,12 @@ Partial Module ReportModule
 
             Return True
         Catch ex As Exception
+            If x IsNot Nothing Then
+                Try
+                    x.Quit(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                Catch
+                End Try
+            End If
             Return False
         End Try
 
