@@ -95,9 +95,8 @@ Partial Friend Module SectionAnalysis
             EndNode = New sNodeCl
 
             ' Clearing these makes each call rebuild the results from index 0 instead of appending
-            ' to the previous run. Curvatures is not cleared, but the ReDim below cuts it to one
-            ' element.
-            Capacities = Nothing : Strains = Nothing : Depths = Nothing : Eccentricities = Nothing : Nodes = Nothing : IsActive = Nothing
+            ' to the previous run.
+            Capacities = Nothing : Strains = Nothing : Depths = Nothing : Eccentricities = Nothing : Nodes = Nothing : IsActive = Nothing : Curvatures = Nothing
 
             Dim strainCount As Integer = -1
 
