@@ -381,5 +381,8 @@ NextRebar:
                 Loop
             End If
         Next
+        SolidBrush.Dispose()
+        FlangPen.Dispose()
+        FlangePath.Dispose()
     End Sub
 End Module
