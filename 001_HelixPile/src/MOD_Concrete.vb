@@ -2935,9 +2935,9 @@ EndOfFunction:
             ' The number of side-bar sets is the whole number of spacings in L, made positive.
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.FlangeThickness / 2 + S.RSbot(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.WebThickness / 2 + S.RSbot(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.FlangeThickness / 2 - S.RSbot(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.WebThickness / 2 - S.RSbot(0).CentreCoord, NumBarSets)
 
         End If
     End Sub
@@ -2950,7 +2950,7 @@ EndOfFunction:
                            ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                            ByRef Yinit As Double, ByRef nBar As Integer)
         If nBar > 0 And Twidth - 2 * RS.CentreCoord > 0 And nBar < 200 Then
-            Dim HBARSPACE As Double = (Twidth - 2 * RS.CentreCoord) / (nBar - 1)
+            Dim HBARSPACE As Double = (Twidth - 2 * RS.CentreCoord) / Max(nBar - 1, 1)
             Dim nBarH As Double = -(0.5 * Twidth - RS.CentreCoord) + Yinit
             Dim barX As Double
             Dim x2 As Integer
@@ -2976,7 +2976,7 @@ EndOfFunction:
                        ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                        ByRef Yinit As Double, ByRef nBar As Integer)
         If nBar > 0 And Twidth - 2 * RS.Cover > 0 And nBar < 200 Then
-            Dim HBARSPACE As Double = (Twidth - 2 * RS.Cover) / (nBar - 1)
+            Dim HBARSPACE As Double = (Twidth - 2 * RS.Cover) / Max(nBar - 1, 1)
             Dim nBarH As Double = -(0.5 * Twidth - RS.Cover) + Yinit
             Dim barX As Double
             Dim x2 As Integer
@@ -3005,7 +3005,7 @@ EndOfFunction:
                    ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                    ByRef Yinit As Double, ByRef nBar As Integer)
         If nBar > 0 And Math.Abs(Twidth) > 0 And nBar < 200 Then
-            Dim HBARSPACE As Double = (Twidth) / (nBar - 1)
+            Dim HBARSPACE As Double = (Twidth) / Max(nBar - 1, 1)
             Dim nBarH As Double = Yinit
             Dim barX As Double
             Dim x2 As Integer
@@ -3121,7 +3121,7 @@ EndOfFunction:
                                                                    S.FlangeWidth / 2 - S.WebThickness / 2 - S.RSbot(0).CentreCoord,
                                                                    S.Tsection_InnerFlange.nBars / 2)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                0.5 * S.Height - S.FlangeThickness + S.RStop(0).CentreCoord,
+                                                                0.5 * S.Height - S.FlangeThickness + S.RSbot(0).CentreCoord,
                                                                 (S.FlangeWidth - S.WebThickness) / 2 - S.RSbot(0).CentreCoord,
                                                                Xo, Yo, THETA, THETAR, SCL,
                                                                -S.FlangeWidth / 2 + S.WebThickness / 2 + S.RSbot(0).CentreCoord,
@@ -3154,9 +3154,9 @@ EndOfFunction:
 
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.FlangeThickness / 2 + S.RStop(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.WebThickness / 2 + S.RStop(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.FlangeThickness / 2 - S.RStop(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.WebThickness / 2 - S.RStop(0).CentreCoord, NumBarSets)
 
         End If
     End Sub
