@@ -519,7 +519,7 @@ Partial Module SoilSpringSetup
 
 
                         theSoilSprings.ActiveSpringsB(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
-                        theSoilSprings.ActiveSpringsB(i).Ko = theSoilSprings.ActiveSpringsA(i).Ko
+                        theSoilSprings.ActiveSpringsB(i).Ko(j) = theSoilSprings.ActiveSpringsA(i).Ko(j)
 
                         ' PressureAu and PressureAv are per node, not per stage, so each call
                         ' overwrites what the previous stage or side wrote.
@@ -546,9 +546,8 @@ Partial Module SoilSpringSetup
 
                 Layer = 1
 
-                ' The layer cursor only moves down, by at most one layer per node. Nodes must
-                ' therefore run from top to bottom in elevation and be spaced no wider than the
-                ' thinnest layer for each node to land in its own layer.
+                ' The layer cursor only moves down, and may pass several layers per node. Nodes
+                ' must therefore run from top to bottom in elevation.
                 For i = 0 To theSoilSprings.NodeCount
 
 
@@ -560,9 +559,9 @@ Partial Module SoilSpringSetup
                         ' lower layer, while the A pass below uses < and keeps the upper one.
                         ' Example: the next layer's top is at EL 10.0 and a node is at 10.0, so B
                         ' gets layer 2 and A stays in layer 1.
-                        If (theSoilSprings.RES.EL(i) <= LayerStratigraphy.Layers(Layer + 1).EL) Then
+                        Do While Layer + 1 <= LayersRBOR AndAlso (theSoilSprings.RES.EL(i) <= LayerStratigraphy.Layers(Layer + 1).EL)
                             Layer = Layer + 1
-                        End If
+                        Loop
                     End If
 
                     'if bottom layer and still below ground surface, fix at last layer segment
@@ -614,12 +613,12 @@ Partial Module SoilSpringSetup
                         End If
                         ' Strict < here, unlike the B pass, so an A spring exactly on a boundary
                         ' stays in the upper layer.
-                        If (theSoilSprings.RES.EL(i) < LayerStratigraphy.Layers(Layer + 1).EL) Then
+                        Do While Layer + 1 <= LayersRBOR AndAlso (theSoilSprings.RES.EL(i) < LayerStratigraphy.Layers(Layer + 1).EL)
 
                             Layer = Layer + 1
 
 
-                        End If
+                        Loop
 
                     End If
 
@@ -732,8 +731,8 @@ Partial Module SoilSpringSetup
             Case Is > 1   'when number of boring layers is > 1
 
                 Layer = 1
-                ' Same cursor rule as the left side: nodes run top to bottom and the cursor drops
-                ' at most one layer per node.
+                ' Same cursor rule as the left side: nodes run top to bottom and the cursor only
+                ' drops.
                 For i = 0 To theSoilSprings.NodeCount
 
                     If (Layer + 1 <= LayersRBOR) Then
@@ -742,9 +741,9 @@ Partial Module SoilSpringSetup
                         End If
                         ' Same boundary split as the left side: on an exact boundary B takes the
                         ' lower layer and A, in the pass below, keeps the upper one.
-                        If (theSoilSprings.RES.EL(i) <= LayerStratigraphy.Layers(Layer + 1).EL) Then
+                        Do While Layer + 1 <= LayersRBOR AndAlso (theSoilSprings.RES.EL(i) <= LayerStratigraphy.Layers(Layer + 1).EL)
                             Layer = Layer + 1
-                        End If
+                        Loop
                     End If
 
                     'if bottom layer and still below ground surface, fix at last layer segment
@@ -788,11 +787,11 @@ Partial Module SoilSpringSetup
                         If ((theSoilSprings.RES.EL(i) < LayerStratigraphy.Layers(Layer).EL And theSoilSprings.RES.EL(i) >= LayerStratigraphy.Layers(Layer + 1).EL) = True) Then
                             Layer = Layer + 0
                         End If
-                        If (theSoilSprings.RES.EL(i) < LayerStratigraphy.Layers(Layer + 1).EL) Then
+                        Do While Layer + 1 <= LayersRBOR AndAlso (theSoilSprings.RES.EL(i) < LayerStratigraphy.Layers(Layer + 1).EL)
 
                             Layer = Layer + 1
 
-                        End If
+                        Loop
 
                     End If
 
