@@ -466,7 +466,7 @@ Partial Module MODsoils
         Soils(3).Bond = 20
 
         ' Layer 5 sand
-        Soils(4).SoilType = 2
+        Soils(4).SoilType = 0
         Soils(4).Name = "S1"
         Soils(4).Description = "Medium dense sand"
         Soils(4).Cohesion = 0
