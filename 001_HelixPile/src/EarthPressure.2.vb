@@ -147,6 +147,7 @@ Partial Module EarthPressure
             Y_Cor = CSng(y)
 
             e.Graphics.DrawRectangle(pen, X_Cor, Y_Cor, CellWidth, CellHeight)
+            font2.Dispose()
             font2 = New Font(TextDecoder.Decode("", 58506), BinaryResources.GetSingle(5), CType(BinaryResources.GetInt(3), FontStyle))
 
             Dim fontHead As Integer
@@ -157,6 +158,7 @@ Partial Module EarthPressure
             e.Graphics.DrawString(SoilSummary(i, BinaryResources.GetInt(1)), font2,
                                   b, CSng(fontHead), CSng(y + BinaryResources.GetDouble(85)))
 
+            font2.Dispose()
             font2 = New Font(TextDecoder.Decode("", 58506), BinaryResources.GetSingle(5), CType(BinaryResources.GetInt(1), FontStyle))
 
             fontHead = CInt(X_Cor + CellWidth / BinaryResources.GetSingle(2) - SoilSummary(i, BinaryResources.GetInt(0)).Length * BinaryResources.GetDouble(101))
@@ -190,6 +192,9 @@ Partial Module EarthPressure
         b.Color = Color.Black
 
         e.Graphics.DrawString(TableName, font2, b, CSng(x), Y_Ind + BinaryResources.GetSingle(Sixteen))
+        font2.Dispose()
+        pen.Dispose()
+        b.Dispose()
 
 
         Return CInt(CellHeight + BinaryResources.GetInt(42) * (maxLine - BinaryResources.GetInt(3)) + BinaryResources.GetSingle(63))
