@@ -212,7 +212,7 @@ Friend Class DrawingProject
         Dim nVpPages As Integer
         Dim remainder As Double
 
-        If Settings.settingUseTemplate Then
+        If doUseTemplate Then
             If Settings.settingSingleViewport Or renderEachStage = False Then
                 dxPage = Math.Min(dxPage, -kyY)
                 cutOffDistance = Math.Max(cutOffDistance, kyX)
@@ -310,7 +310,7 @@ Friend Class DrawingProject
             Next
         End If
 
-        If Settings.settingDrawViewports And Settings.settingUseTemplate Then
+        If Settings.settingDrawViewports And doUseTemplate Then
             Dim viewportYorigin As Double
             Dim viewportXorigin As Double
             Select Case RenderMode
