@@ -422,7 +422,7 @@ Module AnalysisFileIO
                     display += 1
                 Else
                     result.PYpileRES(display).DX = CDbl(parts(0)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(1)) * Math.Sin(angle * (-2) * Math.PI / 180)
-                    result.PYpileRES(display).DZ = CDbl(parts(1)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(0)) * Math.Sin(angle * (-2) * Math.PI / 180)
+                    result.PYpileRES(display).DZ = CDbl(parts(1)) * Math.Cos(angle * (-2) * Math.PI / 180) - CDbl(parts(0)) * Math.Sin(angle * (-2) * Math.PI / 180)
                     result.PYpileRES(display).RY = CDbl(parts(2))
                     result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
                     result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
