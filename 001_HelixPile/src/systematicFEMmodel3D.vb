@@ -1351,7 +1351,7 @@ Public Class systematicFEMmodel3D
         'if the solution does not work with the normal tolerance update test tolerance else keep trying again with linesearch
         If UseCustomTol Then
             ' The tolerance is given in percent, so 5 becomes 0.05.
-            SstCustomTol = CustomTol / 100
+            SstCustomTol = (CustomTol / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
             PrintLine(1, "test NormUnbalance  " & SstCustomTol & " 1 1;")
         Else
             PrintLine(1, "test NormUnbalance 2.e-2 1 1;")
