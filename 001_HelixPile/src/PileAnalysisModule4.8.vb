@@ -106,7 +106,7 @@ Partial Module PileAnalysisModule4
 						MarginOfSafetyResults.StressCheckSTRcomp(i) = 99.9999
 						GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>STR</sub>", "N/A", "Positive")
 					End If
-					If MarginOfSafetyResults.PallSTR(i) > 0 Then
+					If MarginOfSafetyResults.PallSTRtension(i) > 0 Then
 						MarginOfSafetyResults.StressCheckSTRtension(i) = System.Math.Abs(Min(MarginOfSafetyResults.FxTension(i), 0)) / MarginOfSafetyResults.PallSTRtension(i)
 						GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minSTR</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckSTRtension(i), 2), "", Math.Round(System.Math.Max(System.Math.Abs(MarginOfSafetyResults.FxTension(i)), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTRtension(i), PassedProject.ProjectInfo.DecimalNumbers))
 					Else
