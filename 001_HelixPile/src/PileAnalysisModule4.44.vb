@@ -116,7 +116,7 @@ Partial Friend Module PileAnalysisModule4
                 Case 1
                     If CAnchor.Tgalvanize > BinaryResources.GetDouble(8) AndAlso CAnchor.ProtectionType = 0 Then
                         ThLoss = ThicknessLoss_AASHTO_Galvanizing(CLateralDesignStandard.TimeDesign, CountryLookup.Project3D.GeneralInfo)
-                        If ThLoss > CAnchor.Tgalvanize Then
+                        If ThLoss > TGalvonized * BinaryResources.GetDouble(11) Then
                             CorrosionLoss = ThicknessLoss_AASHTO_BareSteel(CLateralDesignStandard.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(TGalvonized * BinaryResources.GetDouble(11), CountryLookup.Project3D.GeneralInfo), CountryLookup.Project3D.GeneralInfo) * BinaryResources.GetDouble(11)
                         End If
                     End If
@@ -205,7 +205,7 @@ Partial Friend Module PileAnalysisModule4
                 Case Is = 1
                     ThLoss = BinaryResources.GetDouble(359) * Math.Pow(TimeTl, BinaryResources.GetDouble(155))
                 Case Is = 2
-                    ThLoss = BinaryResources.GetDouble(359) * Math.Pow(TimeTl - BinaryResources.GetDouble(487), BinaryResources.GetDouble(155))
+                    ThLoss = BinaryResources.GetDouble(359) * Math.Pow(Math.Max(BinaryResources.GetDouble(8), TimeTl - BinaryResources.GetDouble(487)), BinaryResources.GetDouble(155))
             End Select
             'UNIT CALCULATIONS
             ThLoss *= ConvertFactorThicknessLossToProperUnits(GeneralInfo)
