@@ -175,6 +175,8 @@ Partial Module PileAnalysisModule4
                         End If
                     End With
                 Catch ex As Exception
+                    MsgBox(ex.Message, CType(BinaryResources.GetInt(174), MsgBoxStyle))
+                    Exit Sub
                 End Try
             End If
 
