@@ -180,8 +180,8 @@ Partial Friend Module PileAnalysisModule4
                 Dim pqFactor As Double = BinaryResources.GetDouble(82)
                 Dim pqFlag As Boolean = BinaryResources.GetInt(0) <> 0
                 Dim pqOption As Integer = BinaryResources.GetInt(1)
-                ' Stays Nothing for footings not treated as a pile raft, and also when
-                ' SetPQresponse throws. The model call below receives it either way.
+                ' Stays Nothing for footings not treated as a pile raft. If SetPQresponse
+                ' throws, the exception is raised again and no model is built.
                 Dim pqCurve As MOD_HelicalPileResults.PYresponse = Nothing
                 If footingData.TreatAsPileRaft Then
                     Try
@@ -199,7 +199,7 @@ Partial Friend Module PileAnalysisModule4
                             pqCurve.y(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
                         End If
                     Catch ex As Exception
-                        lastPile = lastPile
+                        Throw
                     End Try
                 End If
                 Dim analysisSettings As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
@@ -328,9 +328,9 @@ Partial Friend Module PileAnalysisModule4
         ''' </summary>
         Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef pile As FootingModule.FootingPile, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim result As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
-            If useProfiles Then
-                ' When useProfiles is set, a profile matching the pile's install method is
-                ' required, because the result is used without a Nothing check.
+            If useProfiles AndAlso PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo) IsNot Nothing Then
+                ' This branch runs only when a profile matches the pile's install method;
+                ' otherwise the stage settings are used below.
                 Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
                 ' These overrides change profile.Options only. The per-stage settings receive just
                 ' the bearing capacity, shaft friction, adhesion and DfrCurrent values copied
@@ -380,9 +380,13 @@ Partial Friend Module PileAnalysisModule4
             Dim result As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             If useProfiles Then
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    ' When useProfiles is set, every pile's install method must have an applicable
-                    ' profile, because it is dereferenced directly.
+                    ' A pile whose install method has no applicable profile takes a profile built
+                    ' from the stage settings, so it gets the stage's own values.
                     Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footingData.Piles(pileIndex).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
+                    If profile Is Nothing Then
+                        profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
+                        section.Stages(stage).GeneralInfo.CopyTo(profile.Options)
+                    End If
                     profile.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
                     profile.Options.LateralAssume.HeadIsFixedForRotation = footingData.PilesAreFixed
                     profile.Options.LateralAssume.SetDefaultDX(section.ProjectInfo)
