@@ -284,8 +284,8 @@ Partial Module PileAnalysisModule4
                         PropC = ProfileSummary.SetLateralK(theFooting, SerialKey, theFooting.CenterX, theFooting.CenterY, VR, GeotechProject)
                         theFooting.SoilProfile.addraftproperties(M11_Interaction, theFooting, PropC)
                     Case BinaryResources.GetInt(0)
-                        ' If raft properties fail, a message box shows the exception and the model
-                        ' is still written, without those raft springs.
+                        ' If raft properties fail, a message box shows the exception and it is
+                        ' raised again, so no model is written without those raft springs.
                         Try
 
                             theFooting.SoilProfile.addraftpropertiesAtEachPT(ProfileSummary, theFooting, VR, pileRaftK, LateralKpileCap, GeotechProject, TreatAsPileRaft, NpileX, NpileY, SerialKey)
@@ -293,6 +293,7 @@ Partial Module PileAnalysisModule4
                         Catch ex As Exception
 
                             MsgBox(ex.ToString, CType(BinaryResources.GetInt(1), MsgBoxStyle))
+                            Throw
 
                         End Try
                 End Select
