@@ -100,7 +100,8 @@ Partial Module PileAnalysisModule4
                 NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
                 NewTrapLoad.ResetStages(lg.GetNumberOfStages)
 
-                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.uFlowY(i) = 0 = False Then
+                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.uFlowY(i) = 0 = False Or
+                   WaveGlobal.uWaveX(i - 1) = 0 = False Or WaveGlobal.uWaveY(i - 1) = 0 = False Or WaveGlobal.uFlowX(i - 1) = 0 = False Or WaveGlobal.uFlowY(i - 1) = 0 = False Then
 
                     NewTrapLoad.IsActive(Stage) = True
                     NewTrapLoad.name = "Stress Load on Node " & i
