@@ -119,7 +119,7 @@ Partial Module PileAnalysisModule4
 
                     Results.PallSTR(StageIndex) = AxialCapacityWithPileSTRcode_NH_DES(Pile, NegativePull, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.SteelCodeIndex), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(d.ConcCodeUlt), CBool(BinaryResources.GetInt(0)), FS_ALL_STR, U)
 
-                    Dim qua_ult_Tip As Double
+                    Dim qua_ult_Tip As Double = BinaryResources.GetDouble(9) / FS_ALL_STR
                     Report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59955), Math.Round(qua_ult_Tip, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58645))
                     Results.PallSTRtension(StageIndex) = AxialCapacityWithPileSTRcode_NH_DES(Pile, -1, SlabDesign.MaterialCodes(d.ConcCodeIndex), SteelCodes.CodeRecords(d.SteelCodeIndex), d.ProjectInfo, TimberDesignModule.TimberDesignCodes(d.ConcCodeUlt), CBool(BinaryResources.GetInt(0)), FS_ALL_STR, U)
 
