@@ -643,8 +643,8 @@ Public Class CriterionSettings
             Slope = (MyPy.y(i) - MyPy.y(i - 1)) / (MyPy.P(i) - MyPy.P(i - 1))
 
             If Slope >= MinSlope Then
-                AtSlopeY = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.y(i - 3), Slope, MyPy.y(i - 1))
-                AtSlopePy = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.P(i - 3), Slope, MyPy.P(i - 1))
+                AtSlopeY = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.y(Math.Max(i - 3, 0)), Slope, MyPy.y(i - 1))
+                AtSlopePy = Find_VALinBetweenX(MinSlope, Pxmin, MyPy.P(Math.Max(i - 3, 0)), Slope, MyPy.P(i - 1))
                 Return True
             End If
             Pxmin = Slope
