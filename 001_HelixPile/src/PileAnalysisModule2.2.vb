@@ -77,7 +77,7 @@ Partial Module PileAnalysisModule2
                 _materials(_materials.Count - BinaryResources.GetInt(0)).inputconcrete(anchor.Fc * pp, BinaryResources.GetDouble(679), anchor.Ec * esf1) 'grout
             End If
             'Define the sections
-            _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), anchor.Dp * esf2, anchor.Tp * esf2, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+            _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), anchor.Dp * esf2, anchor.E * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
             If pile.ShaftIsGrouted = True Then
                 'ASSUMPTION: Mixed free_and_fixed length pile is always considered to have grout
                 ' for the the fixed part of the section: confined section
