@@ -54,8 +54,8 @@ Partial Module PileAnalysisModule2
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
                             Else
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor, 1)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor, 1)
                             End If
                         End If
                     Next

@@ -66,8 +66,8 @@ Partial Module PileAnalysisModule2
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
                             Else
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou, 1)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou, 1)
                             End If
                         End If
                     Next
