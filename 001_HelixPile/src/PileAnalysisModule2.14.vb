@@ -237,7 +237,7 @@ Partial Module PileAnalysisModule2
                 point.PYpileRES(idx).VBOT_YY_global = point.PYpileRES(idx).VBOT_XX * sinA + cosA * point.PYpileRES(idx).VBOT_YY
                 point.PYpileRES(idx).VTOP_YY_global = point.PYpileRES(idx).VTOP_XX * sinA + cosA * point.PYpileRES(idx).VTOP_YY
 
-                point.PYpileRES(idx).HReaction_XX_global = point.PYpileRES(idx).HReaction_XX * sinA + cosA * (-point.PYpileRES(idx).HReaction_YY)
+                point.PYpileRES(idx).HReaction_XX_global = point.PYpileRES(idx).HReaction_XX * cosA - sinA * (-point.PYpileRES(idx).HReaction_YY)
                 point.PYpileRES(idx).HReaction_YY_global = point.PYpileRES(idx).HReaction_XX * sinA + cosA * (-point.PYpileRES(idx).HReaction_YY)
 
             Next idx
@@ -265,7 +265,7 @@ Partial Module PileAnalysisModule2
                 point.PYpileRESDyn(stepIndex)(idx).VBOT_YY_global = point.PYpileRESDyn(stepIndex)(idx).VBOT_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).VBOT_YY
                 point.PYpileRESDyn(stepIndex)(idx).VTOP_YY_global = point.PYpileRESDyn(stepIndex)(idx).VTOP_XX * sinA + cosA * point.PYpileRESDyn(stepIndex)(idx).VTOP_YY
 
-                point.PYpileRESDyn(stepIndex)(idx).HReaction_XX_global = point.PYpileRESDyn(stepIndex)(idx).HReaction_XX * sinA + cosA * (-point.PYpileRESDyn(stepIndex)(idx).HReaction_YY)
+                point.PYpileRESDyn(stepIndex)(idx).HReaction_XX_global = point.PYpileRESDyn(stepIndex)(idx).HReaction_XX * cosA - sinA * (-point.PYpileRESDyn(stepIndex)(idx).HReaction_YY)
                 point.PYpileRESDyn(stepIndex)(idx).HReaction_YY_global = point.PYpileRESDyn(stepIndex)(idx).HReaction_XX * sinA + cosA * (-point.PYpileRESDyn(stepIndex)(idx).HReaction_YY)
             Next idx
         End Sub
