@@ -46,7 +46,7 @@ Partial Module PileAnalysisModule4
                 smoothDataU.Add(sLayerAtZbase.Cohesion)
                 Dim iSu As Integer = BinaryResources.GetInt(0)
                 Do
-                    Dim dz As Double = Point.Z - gCa
+                    Dim dz As Double = Point.Z - gCa * iSu
                     Dim sLayerAtZbase2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iStage, Point.X, dz, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
                     If sLayerAtZbase2.SoilType = BinaryResources.GetInt(0) Then smoothDataU.Add(sLayerAtZbase2.Cohesion)
                     iSu += BinaryResources.GetInt(0)
@@ -593,7 +593,7 @@ Partial Module PileAnalysisModule4
                         Dim dq As Double = BinaryResources.GetDouble(9) + BinaryResources.GetDouble(11) * Math.Tan(Fr) * (BinaryResources.GetDouble(9) - Math.Sin(Fr)) ^ BinaryResources.GetDouble(11) * Math.Atan(DepthBelowSurface / Bwidth)
                         Messages.Add_ThreeParameterMerge(TextDecoder.Decode("", 60629), TextDecoder.Decode("", 58441), TextDecoder.Decode("", 58457), "", "", TextDecoder.Decode("", 60874), "", TextDecoder.Decode("", 58474) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 60154) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62800), "", TextDecoder.Decode("", 62177), "", TextDecoder.Decode("", 59943), "", "", "", CStr(Math.Round(dq, BinaryResources.GetInt(2))), TextDecoder.Decode("", 60506))
 
-                        Dim dc As Double = dq - (BinaryResources.GetDouble(9) - dq) / (NqVesic * Math.Tan(Fr))
+                        Dim dc As Double = If(Fr > BinaryResources.GetDouble(8), dq - (BinaryResources.GetDouble(9) - dq) / (NqVesic * Math.Tan(Fr)), BinaryResources.GetDouble(9) + BinaryResources.GetDouble(11) * Math.Atan(DepthBelowSurface / Bwidth) / NqVesic)
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 60629), TextDecoder.Decode("", 60795), TextDecoder.Decode("", 60629), TextDecoder.Decode("", 58441), TextDecoder.Decode("", 61087), TextDecoder.Decode("", 58260), TextDecoder.Decode("", 58441), TextDecoder.Decode("", 57351) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 57556), TextDecoder.Decode("", 63728), CStr(Math.Round(dc, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62177))
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 60629), TextDecoder.Decode("", 61393), TextDecoder.Decode("", 58457), TextDecoder.Decode("", 62124))
 
