@@ -705,9 +705,9 @@ START:
                                 If A(w).TYPE = A(q).TYPE Then
                                     If A(w).nACT <> A(q).nACT Then
                                         If A(w).nACT < A(q).nACT Then
-                                            A(w).nFIN = A(q).nACT - 1
+                                            A(w).nFIN = Math.Min(A(w).nFIN, A(q).nACT - 1)
                                         Else
-                                            A(q).nFIN = A(w).nACT - 1
+                                            A(q).nFIN = Math.Min(A(q).nFIN, A(w).nACT - 1)
                                         End If
                                     End If
                                 End If
@@ -727,7 +727,7 @@ START:
                     If A(w).nACT > nStage Then
                         A(w).nACT -= 1
                     End If
-                    A(w).nFIN -= 1
+                    If A(w).nFIN >= nStage Then A(w).nFIN -= 1
                 Next
             Catch ex As Exception
             End Try
