@@ -223,7 +223,7 @@ Partial Module FlowBoundaryHelpers
                 ds = ds
                 For sub_math_index = BinaryResources.GetInt(0) To Nsubd Step BinaryResources.GetInt(0)
 
-                    Dim xk As Double = xm + Xsub
+                    Dim xk As Double = xm + Xsub / Nsubd
 
                     Ufinsub = Water_UatXYZ(StageIndex, Lining, Wall, Stage, RefStage, xk, yplus, BinaryResources.GetDouble(8), UnitSystem, var, mType, Solver, Chk)
 
@@ -239,8 +239,8 @@ Partial Module FlowBoundaryHelpers
                 m = (YEnd - YStart) / (XEnd - P_Start)
                 Xsub = XEnd - P_Start
                 For sub_math_index = BinaryResources.GetInt(0) To Nsubd Step BinaryResources.GetInt(0)
-                    Dim xk As Double = P_Start + sub_math_index * Xsub
-                    yplus = YM + m * (xk - P_Start)
+                    Dim xk As Double = P_Start + sub_math_index * Xsub / Nsubd
+                    yplus = YStart + m * (xk - P_Start)
 
                     Ufinsub = Water_UatXYZ(StageIndex, Lining, Wall, Stage, RefStage, xk, yplus, BinaryResources.GetDouble(8), UnitSystem, var, mType, Solver, Chk)
 
@@ -326,7 +326,7 @@ Partial Module FlowBoundaryHelpers
                 ds = ds
                 For sub_math_index = BinaryResources.GetInt(0) To Nsubd Step BinaryResources.GetInt(0)
 
-                    Dim xk As Double = xm + Xsub
+                    Dim xk As Double = xm + Xsub / Nsubd
 
                     Ufinsub = Water_UatXYZ(StageIndex, Lining, Stage, Stage, xk, yplus, BinaryResources.GetDouble(8), UnitSystem, var, mType)
 
@@ -342,8 +342,8 @@ Partial Module FlowBoundaryHelpers
                 m = (YEnd - YStart) / (XEnd - P_Start)
                 Xsub = XEnd - P_Start
                 For sub_math_index = BinaryResources.GetInt(0) To Nsubd Step BinaryResources.GetInt(0)
-                    Dim xk As Double = P_Start + sub_math_index * Xsub
-                    yplus = YM + m * (xk - P_Start)
+                    Dim xk As Double = P_Start + sub_math_index * Xsub / Nsubd
+                    yplus = YStart + m * (xk - P_Start)
 
                     Ufinsub = Water_UatXYZ(StageIndex, Lining, Stage, Stage, xk, yplus, BinaryResources.GetDouble(8), UnitSystem, var, mType)
 

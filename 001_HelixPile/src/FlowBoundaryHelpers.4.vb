@@ -40,7 +40,7 @@ Partial Module FlowBoundaryHelpers
                     FORCE_PER_L = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YTOPOFWATER, BinaryResources.GetDouble(16),
                                                               CurrentProjectFile, CurrentProjectFile.ProjectInfo, Y_coord_at_water_pressure_resultant)
                 Else
-                    FbotF = (YTOPOFWATER - YSURFACE) * gamw * (YTOPOFWATER - Y_at_TOP_of_zone) / BinaryResources.GetDouble(11)
+                    FbotF = (YTOPOFWATER - YSURFACE) * gamw * (YTOPOFWATER - YSURFACE) / BinaryResources.GetDouble(11)
                     FbotY = YSURFACE + (YTOPOFWATER - YSURFACE) / BinaryResources.GetDouble(43)
                     FtopF = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YSURFACE, BinaryResources.GetDouble(16),
                                                         CurrentProjectFile, CurrentProjectFile.ProjectInfo, FtopY)
@@ -66,8 +66,8 @@ Partial Module FlowBoundaryHelpers
                 Else
                     FbotArea = (YTOPOFWATER - Y_at_BOTTOM_of_zone) * gamw
                     FtopArea = (YTOPOFWATER - YSURFACE) * gamw
-                    FbotF = (FbotArea + FtopArea) * (Y_at_BOTTOM_of_zone - Y_at_TOP_of_zone) / BinaryResources.GetDouble(11)
-                    GeometryHelpers.Find_Centroid_TrapezoidVals(Ybelow, Y_at_BOTTOM_of_zone, Ybelow, FbotArea, Y_at_TOP_of_zone, FtopArea,
+                    FbotF = (FbotArea + FtopArea) * (Y_at_BOTTOM_of_zone - YSURFACE) / BinaryResources.GetDouble(11)
+                    GeometryHelpers.Find_Centroid_TrapezoidVals(Ybelow, Y_at_BOTTOM_of_zone, Ybelow, FbotArea, YSURFACE, FtopArea,
                                                                 Ybelow, FbotY)
                     FtopF = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YSURFACE, BinaryResources.GetDouble(16),
                                                         CurrentProjectFile, CurrentProjectFile.ProjectInfo, FtopY)
@@ -138,7 +138,7 @@ Partial Module FlowBoundaryHelpers
                 SimpsonMULTIPLIER = Xabove - Xbelow
                 term2 = y
                 For i = BinaryResources.GetInt(0) To N Step BinaryResources.GetInt(0)
-                    term1 = x + SimpsonMULTIPLIER
+                    term1 = x + SimpsonMULTIPLIER / N
                     WaterpressurePT2 = Water_UatXYZ(BelowDL, Options, Stage, Stage, term1, term2, BinaryResources.GetDouble(8), UnitSystem,
                                                     tempProject, CurrentProjectFile)
                     Sum = Sum + (WaterpressurePT2 + WaterpressurePT1) * deltaz / BinaryResources.GetDouble(11)
@@ -149,8 +149,8 @@ Partial Module FlowBoundaryHelpers
                 slope = (Yabove - Ybelow) / (Xabove - Xbelow)
                 SimpsonMULTIPLIER = Xabove - Xbelow
                 For i = BinaryResources.GetInt(0) To N Step BinaryResources.GetInt(0)
-                    term1 = Xbelow + i * SimpsonMULTIPLIER
-                    term2 = y + slope * (term1 - Xbelow)
+                    term1 = Xbelow + i * SimpsonMULTIPLIER / N
+                    term2 = Ybelow + slope * (term1 - Xbelow)
                     WaterpressurePT2 = Water_UatXYZ(BelowDL, Options, Stage, Stage, term1, term2, BinaryResources.GetDouble(8), UnitSystem,
                                                     tempProject, CurrentProjectFile)
                     Sum = Sum + (WaterpressurePT2 + WaterpressurePT1) * deltaz / BinaryResources.GetDouble(11)
