@@ -306,6 +306,7 @@ Partial Module FlowBoundaryHelpers
             X2 = CInt(X + LG2 / 11 - 3 * i)
             g.DrawLine(WaterSurPen, X1, Y1, X2, Y1)
         Next i
+        WaterSurPen.Dispose() : msgWaterBrush.Dispose() : gArrow.Dispose()
     End Sub
     Public Sub DrawWaterMark(ByRef g As Graphics, ByVal X As Integer, ByVal Y As Integer, ByRef WaterVisible As Boolean, ByRef Transparency As Integer, ByVal WaterSurPen As System.Drawing.Pen, ByVal msgWaterBrush As System.Drawing.SolidBrush, ByRef LG2 As Integer)
         Dim X1 As Integer, X2 As Integer, Y1 As Integer, Y2 As Integer
@@ -334,6 +335,7 @@ Partial Module FlowBoundaryHelpers
             X2 = CInt(X + LG2 / 11 - 3 * i)
             g.DrawLine(WaterSurPen, X1, Y1, X2, Y1)
         Next i
+        gArrow.Dispose()
     End Sub
     Public Sub DrawGroundWaterGrid(ByRef g As System.Drawing.Graphics, ByRef Grid(,) As FlowNode, ByRef gc As GraphDrawing2.GraphSettings, ByVal UnitsInfo As ProjectInfoHelper.ProjectInfo2, ByVal X As Integer, ByVal Y As Integer)
         'Draws the ground water pressure grid as small grids
@@ -419,6 +421,7 @@ Partial Module FlowBoundaryHelpers
                 End If
             Next j
         Next i
+        WaterEditBoxPen.Dispose() : WaterPlanePen.Dispose() : WaterEditBoxBrush.Dispose() : FontLabel.Dispose()
 
     End Sub
 End Module
