@@ -57,7 +57,7 @@ Partial Module TimberDesignModule
             report.Add_SimpleEqual(TextDecoder.Decode("", 63014), "", CStr(Math.Round(d, projectManagerUnit.Alignment)), projectManagerUnit.Coating & TextDecoder.Decode("", 60753))
             report.Add_SimpleEqual(TextDecoder.Decode("", 59613), "", CStr(Math.Round(b, projectManagerUnit.Alignment)), projectManagerUnit.Coating & TextDecoder.Decode("", 60753))
 
-            Dim rB As Double = Math.Min(Math.Sqrt(le * projectManagerUnit.Scale * d / b), BinaryResources.GetDouble(87))
+            Dim rB As Double = Math.Min(Math.Sqrt(le * projectManagerUnit.Scale * d / b ^ BinaryResources.GetDouble(11)), BinaryResources.GetDouble(87))
             report.Add_SimpleEqual(TextDecoder.Decode("", 63551), TextDecoder.Decode("", 59613), TextDecoder.Decode("", 62834) & CStr(Math.Round(rB, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59692))
             Dim rBT As Double = ke * E / rB ^ BinaryResources.GetDouble(11)
             report.Add_FractionTwoByOne(TextDecoder.Decode("", 63029), TextDecoder.Decode("", 59684), TextDecoder.Decode("", 63459), TextDecoder.Decode("", 59684), "", TextDecoder.Decode("", 57355), "", "", TextDecoder.Decode("", 63551), TextDecoder.Decode("", 59613), TextDecoder.Decode("", 62831), CStr(Math.Round(rBT, projectManagerUnit.Style + BinaryResources.GetInt(0))), projectManagerUnit.Solvent & TextDecoder.Decode("", 58517))
@@ -73,7 +73,7 @@ Partial Module TimberDesignModule
                 rT = (BinaryResources.GetDouble(9) + rTB) / BinaryResources.GetDouble(1014) - Math.Sqrt((BinaryResources.GetDouble(9) + rTB) ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(2703) - rTB / BinaryResources.GetDouble(248))
                 report.Add_SimpleEqual(TextDecoder.Decode("", 57626), TextDecoder.Decode("", 63597), TextDecoder.Decode("", 62686) & CStr(Math.Round(rT, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59024))
             End If
-            AASHTO_MnB_Rect = rBT * S * rT * projectManagerUnit.Ratio / projectManagerUnit.Scale
+            AASHTO_MnB_Rect = Fb * S * rT * projectManagerUnit.Ratio / projectManagerUnit.Scale
             report.Add_ThreeParameterMultiply(TextDecoder.Decode("", 60800), TextDecoder.Decode("", 60828) & direction, TextDecoder.Decode("", 63029), TextDecoder.Decode("", 59684), TextDecoder.Decode("", 58009), TextDecoder.Decode("", 62916) & direction, TextDecoder.Decode("", 57626), TextDecoder.Decode("", 63597), CStr(Math.Round(AASHTO_MnB_Rect, projectManagerUnit.Flags)), projectManagerUnit.Packaging & TextDecoder.Decode("", 59586))
             Return AASHTO_MnB_Rect
         End Function
