@@ -376,6 +376,7 @@ Partial Module LoadTestHelpers
             'Track which tests were merged for renaming
             Dim mergedNames As New List(Of String)()
             mergedNames.Add(firstLoadTest.Name)
+            Dim mergedIndexes As New List(Of Integer) From {loadTestIndexes(0)}
 
             'Process each continuation test
             For i As Integer = 1 To loadTestIndexes.Count - 1
@@ -401,6 +402,7 @@ Partial Module LoadTestHelpers
                 ' Merge the continuation test into the first test
                 MergeSingleContinuationTest(firstLoadTest, nextLoadTest, startIndex)
                 mergedNames.Add(nextLoadTest.Name)
+                mergedIndexes.Add(loadTestIndexes(i))
                 Console.WriteLine($"Merged load test '{nextLoadTest.Name}' into '{firstLoadTest.Name}'")
             Next
 
@@ -412,6 +414,7 @@ Partial Module LoadTestHelpers
                 Next
                 firstLoadTest.Name = mergedName
                 Console.WriteLine($"Renamed merged test to: '{firstLoadTest.Name}'")
+                loadTestIndexes.RemoveAll(Function(x) Not mergedIndexes.Contains(x))
                 Return True
             End If
 

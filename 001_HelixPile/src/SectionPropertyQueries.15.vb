@@ -183,6 +183,7 @@ Partial Module SectionPropertyQueries
 
             Dim mergedNames As New List(Of String)
             mergedNames.Add(mainLoadTest.Name)
+            Dim mergedIndices As New List(Of Integer) From {loadTestIndices(0)}
 
             ' 遍历其余的加载测试
             For i As Integer = 1 To loadTestIndices.Count - 1
@@ -216,6 +217,7 @@ Partial Module SectionPropertyQueries
 
                 ' 保存连续加载测试的名称（合并后保留）
                 mergedNames.Add(continuationTest.Name)
+                mergedIndices.Add(testIndex)
                 Console.WriteLine($"  继续追加加载测试: '{continuationTest.Name}' -> '{mainLoadTest.Name}'")
             Next
 
@@ -230,6 +232,7 @@ Partial Module SectionPropertyQueries
                 ' 设置主加载测试的名称
                 mainLoadTest.Name = newCombinedName
                 Console.WriteLine($"  加载测试已合并: '{mainLoadTest.Name}'")
+                loadTestIndices.RemoveAll(Function(x) Not mergedIndices.Contains(x))
                 Return True
             End If
 
