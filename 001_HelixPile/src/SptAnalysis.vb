@@ -178,6 +178,7 @@ Friend Module SptAnalysis
             S2.Name = Name : S2.MyDate = MyDate : S2.MyOperator = MyOperator : S2.MyCompany = MyCompany
             S2.WaterEL = WaterEL : S2.nEfficiency = nEfficiency : S2.TopEL = TopEL
             S2.IsTexasCone = IsTexasCone : S2.SequenceNumber = SequenceNumber
+            S2.HammerType = HammerType
             S2.Points = If(Points Is Nothing, Nothing, DirectCast(Points.Clone(), SPT_Point()))
         End Sub
 
