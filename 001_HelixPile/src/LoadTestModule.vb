@@ -789,7 +789,7 @@ Module LoadTestModule
                     Dim maxPId As Integer = Array.IndexOf(tl.Curve.P, maxP)
                     newsumm.Add("sdfatmaxp", tl.Curve.y(maxPId))
 
-                    If IsTensionTest = True AndAlso minP < 0 Then
+                    If tl.IsTensionTest = True AndAlso minP < 0 Then
 
                         newsumm.Add("ultimatecapacitytension", minP)
                         newsumm.Add("ultimatedisplacementtension", minY)
