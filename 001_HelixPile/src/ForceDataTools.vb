@@ -121,7 +121,7 @@ Module ForceDataTools
             End If
 
             ' Average of the absolute non-zero displacement values
-            Dim zeroDisplacementAverageForce As Double = displacements.Where(Function(d) d <> 0).Select(Function(d) Math.Abs(d)).Average()
+            Dim zeroDisplacementAverageForce As Double = displacements.Where(Function(d) d <> 0).Select(Function(d) Math.Abs(d)).DefaultIfEmpty(0).Average()
             Console.WriteLine($"Average force at near-zero displacement: {zeroDisplacementAverageForce}")
 
             If zeroDisplacementAverageForce > 100 Then
