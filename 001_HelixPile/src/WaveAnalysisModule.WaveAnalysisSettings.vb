@@ -49,7 +49,7 @@ Partial Module WaveAnalysisModule
                     End If
                 Case 4
                     Dim X As Double = BinaryResources.GetDouble(CosinePhaseFactor) * designHeight ^ BinaryResources.GetDouble(PowerExponent) / (BinaryResources.GetDouble(CodeFifteen) * waveLength)
-                    Dim Y As Double = BinaryResources.GetDouble(9) + BinaryResources.GetDouble(43) / (BinaryResources.GetDouble(CodeFifteen) * GeometryHelpers.sinh(BinaryResources.GetDouble(397) * depth / waveLength) ^ BinaryResources.GetDouble(PowerExponent) - BinaryResources.GetDouble(9) / (BinaryResources.GetDouble(CodeFifteen) * Math.Cosh(BinaryResources.GetDouble(397) * depth / waveLength) ^ BinaryResources.GetDouble(PowerExponent)))
+                    Dim Y As Double = BinaryResources.GetDouble(9) + BinaryResources.GetDouble(43) / (BinaryResources.GetDouble(CodeFifteen) * GeometryHelpers.sinh(BinaryResources.GetDouble(397) * depth / waveLength) ^ BinaryResources.GetDouble(PowerExponent)) - BinaryResources.GetDouble(9) / (BinaryResources.GetDouble(CodeFifteen) * Math.Cosh(BinaryResources.GetDouble(397) * depth / waveLength) ^ BinaryResources.GetDouble(PowerExponent))
                     Dim Z As Double = GeometryHelpers.coth(BinaryResources.GetDouble(397) * depth / waveLength)
                     Return_ho = X * Y * Z
                     If steps IsNot Nothing Then
