@@ -557,6 +557,10 @@ Partial Module MOD_WavePressures
                 If MyXML IsNot Nothing Then
                     MyXML.Add_SimpleEqual("LF", "wave.pressures", Math.Round(MyFactor, 3), " multiplier for waver pressures")
                 End If
+                Wres.Radius *= MyFactor
+                Wres.Thickness *= MyFactor
+                Wres.Scale *= MyFactor2
+                Wres.Bias *= MyFactor2
             End If
         End Sub
 

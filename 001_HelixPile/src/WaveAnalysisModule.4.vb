@@ -152,6 +152,10 @@ Partial Module WaveAnalysisModule
                 End If
 
                 If KModel IsNot Nothing Then KModel.Add_SimpleEqual("F<sub>wave</sub> =", "(0.5L<sub>spacing</sub>)", CStr(Math.Round(WaveFactorlocal, BinaryResources.GetInt(2))), "L<sub>spacing</sub> :Lateral center to center spacing of piles (m)")
+                MiscCalcs.Radius *= WaveFactorlocal
+                MiscCalcs.Thickness *= WaveFactorlocal
+                MiscCalcs.Scale *= WaveFactorlocal_leadingSpace
+                MiscCalcs.Bias *= WaveFactorlocal_leadingSpace
             End If
 
         End Sub
@@ -266,6 +270,10 @@ Partial Module WaveAnalysisModule
                 End If
 
                 If KModel IsNot Nothing Then KModel.Add_SimpleEqual(TextDecoder.Decode("", 60310), TextDecoder.Decode("", 61523), CStr(Math.Round(WaveFactorlocal, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62760))
+                MiscCalcs.Radius *= WaveFactorlocal
+                MiscCalcs.Thickness *= WaveFactorlocal
+                MiscCalcs.Scale *= WaveFactorlocal_leadingSpace
+                MiscCalcs.Bias *= WaveFactorlocal_leadingSpace
             End If
 
         End Sub
