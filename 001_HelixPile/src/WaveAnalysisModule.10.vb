@@ -265,7 +265,7 @@ Partial Friend Module WaveAnalysisModule
                     If gen IsNot Nothing Then
                         gen.Add_SimpleEqual(TextDecoder.Decode("", 62789), "", TextDecoder.Decode("", 57645) & Math.Round(f9, BinaryResources.GetInt(2)), BB.ProjectInfo.Panel & TextDecoder.Decode("", 61808))
                         gen.Add_TwoParameterMultiply(TextDecoder.Decode("", 60587), TextDecoder.Decode("", 60990), TextDecoder.Decode("", 60399), "", TextDecoder.Decode("", 59111), TextDecoder.Decode("", 62256), Math.Round(f10, BinaryResources.GetInt(2)), BB.ProjectInfo.Panel)
-                        gen.Add_TwoParameterMultiply(TextDecoder.Decode("", 61094), TextDecoder.Decode("", 59194), TextDecoder.Decode("", 62789), "", " * ( ", TextDecoder.Decode("", 59756), Math.Round(f10, BinaryResources.GetInt(2)), BB.ProjectInfo.Packaging)
+                        gen.Add_TwoParameterMultiply(TextDecoder.Decode("", 61094), TextDecoder.Decode("", 59194), TextDecoder.Decode("", 62789), "", " * ( ", TextDecoder.Decode("", 59756), Math.Round(f11, BinaryResources.GetInt(2)), BB.ProjectInfo.Packaging)
                         gen.Add_TwoParameterMultiply(TextDecoder.Decode("", 59818), "", TextDecoder.Decode("", 59111), TextDecoder.Decode("", 62256), TextDecoder.Decode("", 58154), "", Math.Round(q2, BB.ProjectInfo.Style + BinaryResources.GetInt(0)), BB.ProjectInfo.Grade & TextDecoder.Decode("", 59819))
                     End If
 
@@ -338,7 +338,7 @@ Partial Friend Module WaveAnalysisModule
                         gen.Add_TwoParameterAdd(TextDecoder.Decode("", 58519), "", TextDecoder.Decode("", 58519), "", TextDecoder.Decode("", 60407), TextDecoder.Decode("", 62256), Math.Round(q4, BinaryResources.GetInt(2)), BB.ProjectInfo.Panel)
                         gen.Add_SimpleEqual("Cp ", TextDecoder.Decode("", 59818), Math.Round(ReturnCP, BinaryResources.GetInt(2)), ">= 0.40 for Stepped Slopes")
 
-                        gen.Add_SimpleEqual(TextDecoder.Decode("", 62789), TextDecoder.Decode("", 60445), Math.Round(LL, BinaryResources.GetInt(2)), BB.ProjectInfo.Panel)
+                        gen.Add_SimpleEqual(TextDecoder.Decode("", 62789), TextDecoder.Decode("", 60445), Math.Round(Awl, BinaryResources.GetInt(2)), BB.ProjectInfo.Panel)
 
                         gen.Add_SimpleEqual(TextDecoder.Decode("", 59818), "", TextDecoder.Decode("", 61670) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 57710) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 60663) & Math.Round(q3, BB.ProjectInfo.Style + BinaryResources.GetInt(0)), BB.ProjectInfo.Grade & TextDecoder.Decode("", 58222))
                         gen.Add_FractionOneByTwo(TextDecoder.Decode("", 59818), "", TextDecoder.Decode("", 59818), "", "", TextDecoder.Decode("", 60783) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59361), "", "", TextDecoder.Decode("", 57430), "", "", Math.Round(q2, BB.ProjectInfo.Style + BinaryResources.GetInt(0)), BB.ProjectInfo.Grade & TextDecoder.Decode("", 63428))
@@ -349,7 +349,7 @@ Partial Friend Module WaveAnalysisModule
 
                     If gen IsNot Nothing Then gen.Add_SimpleText("Large Scale Wave Impact Assessment ")
 
-                    SetSainFlouValues(alpha, mSTRUCTURE, BB, uid, SS, LL, mwl, WS, q1, q4, z2, q3, q2, p3, q5, gen, Method, p2, project)
+                    SetSainFlouValues(alpha, mSTRUCTURE, BB, uid, SS, LL, mwl, WS, q1, q4, z2, q3, q2, p3, q5, gen, DesignType, p2, project)
 
                     q7 = q2
                     s36 = p2

@@ -147,7 +147,7 @@ Partial Friend Module WaveAnalysisModule
                         Q2.Add_SimpleEqual("", "", Math.Round(Pmu, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade & "")
                         Q2.Add_TwoParameterAdd("", "", "", "", "=", "", Math.Round(htm, 3), BW.ProjectInfo.Panel)
                         Q2.Add_TwoParameterAdd("", "", "", "", "=", "", Math.Round(hrm, 3), BW.ProjectInfo.Panel)
-                        Q2.Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(hrm, 3), BW.ProjectInfo.Panel)
+                        Q2.Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(PW0, 3), BW.ProjectInfo.Panel)
                         Q2.Add_ThreeParameterMerge("", " = ", "" & GeometryHelpers.CaptionText & "" & GeometryHelpers.ConfigTextOne, "", "", "", "", GeometryHelpers.ConfigTextSeven & "" & GeometryHelpers.ConfigTextSeven & "", "", "", "", "", "", "", "", Math.Round(q, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade)
                         Q2.Add_TwoParameterMultiply("", "", "", "", "=", "", Math.Round(r, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade & "")
                     End If
@@ -233,7 +233,7 @@ Partial Friend Module WaveAnalysisModule
                         Q2.Add_SimpleEqual("", "", "" & Math.Round(c1, 3), BW.ProjectInfo.Panel & "")
 
                         Q2.Add_TwoParameterMultiply("", " = ", "11.3", "", "Hmo=", "", Math.Round(Pu3, 3), BW.ProjectInfo.Panel)
-                        Q2.Add_TwoParameterMultiply("", " = ", "11.3", "", "Hmo=", "", Math.Round(Pu3, 3), BW.ProjectInfo.Packaging)
+                        Q2.Add_TwoParameterMultiply("", " = ", "11.3", "", "Hmo=", "", Math.Round(PmuCuomo, 3), BW.ProjectInfo.Packaging)
                         Q2.Add_TwoParameterMultiply("", "", "", "", " =", "", Math.Round(Pmu2, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade & "")
                     End If
                     Call LinearSolver.loadReturn(c1, Hmo, Phi, PmuCuomo, ds + BinaryResources.GetDouble(82) * Hmo, Pu3, Pmu)
@@ -301,7 +301,7 @@ Partial Friend Module WaveAnalysisModule
                         Q2.Add_TwoParameterAdd("", "", "", "", "=", "", Math.Round(htm, 3), BW.ProjectInfo.Panel)
                         Q2.Add_TwoParameterAdd("", "", "", "", "=", "", Math.Round(hrm, 3), BW.ProjectInfo.Panel)
                         Q2.Add_SimpleEqual("  CP=", "", Math.Round(cp, 3), " kN/m^2")
-                        Q2.Add_SimpleEqual("", "", Math.Round(L, 3), BW.ProjectInfo.Panel)
+                        Q2.Add_SimpleEqual("", "", Math.Round(Lasce, 3), BW.ProjectInfo.Panel)
                         Q2.Add_SimpleEqual("", "=", "0." & GeometryHelpers.SecondaryLabel & "" & GeometryHelpers.SecondaryLabel & "" & Math.Round(Pmu, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade & "")
 
                         Q2.Add_FractionOneByTwo("", "=", "", "m", "", "" & GeometryHelpers.SecondaryLabel & "", "", "", "", "", "", Math.Round(Pmu2, BW.ProjectInfo.Style + 1), BW.ProjectInfo.Grade & "")
@@ -313,7 +313,7 @@ Partial Friend Module WaveAnalysisModule
                     If Q2 IsNot Nothing Then
                         Q2.Add_SimpleText("others")
                     End If
-                    SetSainFlouValues(wl, BrW, BW, SectionIndex, X, L, Y, ds, htm, hrm, hb, Pmu, Pmu2, mStar, PW0, Q2, Direction, PW1, board)
+                    SetSainFlouValues(wl, BrW, BW, SectionIndex, X, L, Y, ds, htm, hrm, hb, Pmu, Pmu2, mStar, PW0, Q2, seaward, PW1, board)
 
 
                     q = Pmu2

@@ -192,7 +192,7 @@ Partial Module WaveAnalysisModule
                                                        "", TextDecoder.Decode("", 58679), "", TextDecoder.Decode("", 58407),
                                                        TextDecoder.Decode("", 61760), "", TextDecoder.Decode("", 59657), TextDecoder.Decode("", 58407),
                                                        TextDecoder.Decode("", 59900), "", "",
-                                                       Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                       Math.Round(HwLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
                             f1.Add_ThreeParameterMerge(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387),
                                                        TextDecoder.Decode("", 59365) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 62556) & GeometryHelpers.ConfigTextOne,
                                                        TextDecoder.Decode("", 61258), "", "", "",
@@ -330,7 +330,7 @@ Partial Module WaveAnalysisModule
                                                         Math.Round(crestHeight, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 61746), TextDecoder.Decode("", 58801), TextDecoder.Decode("", 57767), TextDecoder.Decode("", 58695),
                                                         TextDecoder.Decode("", 57781), TextDecoder.Decode("", 61136),
-                                                        Math.Round(crestHeight, BinaryResources.GetInt(2)), Project.ProjectInfo.Packaging)
+                                                        Math.Round(pressureReduced, BinaryResources.GetInt(2)), Project.ProjectInfo.Packaging)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891), TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821),
                                                         TextDecoder.Decode("", 60698), TextDecoder.Decode("", 60256),
                                                         Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
@@ -435,7 +435,7 @@ Partial Module WaveAnalysisModule
                                                    TextDecoder.Decode("", 62188), TextDecoder.Decode("", 57821),
                                                    Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58239), TextDecoder.Decode("", 58785), Math.Round(cpAsce, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57591))
-                            f1.Add_SimpleEqual(TextDecoder.Decode("", 57767), TextDecoder.Decode("", 60229), Math.Round(waveLen, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                            f1.Add_SimpleEqual(TextDecoder.Decode("", 57767), TextDecoder.Decode("", 60229), Math.Round(waveLenAsce, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
                                                TextDecoder.Decode("", 57572) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59731) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 62356) &
                                                Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
@@ -458,7 +458,7 @@ Partial Module WaveAnalysisModule
 
                         SetSainFlouValues(waterUnitWeight, stageMargins, Project, Stage, Footing, waveLen, SwlLevel, waterDepth,
                                           EtaStarLevel, HcLevel, SeabedLevel, P1, P3, SainflouP3, HwLevel, f1,
-                                          methodNu, P2Bottom, pointsList)
+                                          designMethodSide, P2Bottom, pointsList)
                         Pu = P3
                         PuLandward = P2Bottom
 

@@ -124,7 +124,7 @@ Partial Friend Module WaveAnalysisModule
                         rpt.Add_SimpleEqual(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 60075), Math.Round(ZH, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 58039))
                         rpt.Add_TwoParameterAdd(TextDecoder.Decode("", 57680), TextDecoder.Decode("", 60273), TextDecoder.Decode("", 57680), "", TextDecoder.Decode("", 62158), TextDecoder.Decode("", 63025), Math.Round(h, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
                         rpt.Add_TwoParameterAdd(TextDecoder.Decode("", 57680), TextDecoder.Decode("", 59185), TextDecoder.Decode("", 57680), "", TextDecoder.Decode("", 61807), TextDecoder.Decode("", 60340), Math.Round(ZT, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
-                        rpt.Add_ThreeParameterMerge(TextDecoder.Decode("", 57680), "λ3", TextDecoder.Decode("", 57680), "", "", TextDecoder.Decode("", 63320), "", TextDecoder.Decode("", 61807), "d_w", "", TextDecoder.Decode("", 62407), TextDecoder.Decode("", 61807), TextDecoder.Decode("", 60340), "", "", Math.Round(ZT, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
+                        rpt.Add_ThreeParameterMerge(TextDecoder.Decode("", 57680), "λ3", TextDecoder.Decode("", 57680), "", "", TextDecoder.Decode("", 63320), "", TextDecoder.Decode("", 61807), "d_w", "", TextDecoder.Decode("", 62407), TextDecoder.Decode("", 61807), TextDecoder.Decode("", 60340), "", "", Math.Round(p3, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
                         rpt.Add_ThreeParameterMerge(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 59186), TextDecoder.Decode("", 58438) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 63303) & GeometryHelpers.ConfigTextOne, "λ3", "", "", "", GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 58030) & GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 63482), "", "", "", "L", "d_w", "", "", Math.Round(p3L, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade)
                         rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 60516), TextDecoder.Decode("", 62869), "", TextDecoder.Decode("", 61636), TextDecoder.Decode("", 61341), Math.Round(P1topL, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 61697))
                     End If
@@ -198,7 +198,7 @@ Partial Friend Module WaveAnalysisModule
                     If Not rpt Is Nothing Then
                         rpt.Add_SimpleEqual(TextDecoder.Decode("", 58158), TextDecoder.Decode("", 63109), TextDecoder.Decode("", 61501) & Math.Round(HMO___, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel & TextDecoder.Decode("", 58680))
                         rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 62158), TextDecoder.Decode("", 63025), TextDecoder.Decode("", 59045), "", "L", "", Math.Round(Hmin, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
-                        rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 62209), TextDecoder.Decode("", 63158), TextDecoder.Decode("", 58158), TextDecoder.Decode("", 63109), TextDecoder.Decode("", 57943), TextDecoder.Decode("", 62554), Math.Round(Hmin, BinaryResources.GetInt(2)), PP.ProjectInfo.Packaging)
+                        rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 62209), TextDecoder.Decode("", 63158), TextDecoder.Decode("", 58158), TextDecoder.Decode("", 63109), TextDecoder.Decode("", 57943), TextDecoder.Decode("", 62554), Math.Round(PBOTL, BinaryResources.GetInt(2)), PP.ProjectInfo.Packaging)
                         rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 59843), "L", "", TextDecoder.Decode("", 60866), "", Math.Round(n_, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 58200))
                     End If
 
@@ -241,7 +241,7 @@ Partial Friend Module WaveAnalysisModule
                         rpt.Add_TwoParameterAdd(TextDecoder.Decode("", 57680), TextDecoder.Decode("", 60273), TextDecoder.Decode("", 57680), "", TextDecoder.Decode("", 62158), TextDecoder.Decode("", 63025), Math.Round(h, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
                         rpt.Add_TwoParameterAdd(TextDecoder.Decode("", 57680), TextDecoder.Decode("", 59185), TextDecoder.Decode("", 57680), "", TextDecoder.Decode("", 61068), "", Math.Round(ZT, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
                         rpt.Add_SimpleEqual("C_p", TextDecoder.Decode("", 61636), Math.Round(CP, BinaryResources.GetInt(2)), "-")
-                        rpt.Add_SimpleEqual(TextDecoder.Decode("", 58158), TextDecoder.Decode("", 60958), Math.Round(LBottom, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
+                        rpt.Add_SimpleEqual(TextDecoder.Decode("", 58158), TextDecoder.Decode("", 60958), Math.Round(L_bottom, BinaryResources.GetInt(2)), PP.ProjectInfo.Panel)
                         rpt.Add_SimpleEqual(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 60075), TextDecoder.Decode("", 63280) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59878) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 58893) & Math.Round(ZH, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 59706))
                         rpt.Add_FractionOneByTwo(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 59843), TextDecoder.Decode("", 61636), TextDecoder.Decode("", 60075), "", TextDecoder.Decode("", 57649) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 61794), "", "", TextDecoder.Decode("", 62723), "", "", Math.Round(n_, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 63006))
                         rpt.Add_TwoParameterMultiply(TextDecoder.Decode("", 61636), TextDecoder.Decode("", 59186), TextDecoder.Decode("", 62869), "", TextDecoder.Decode("", 61636), TextDecoder.Decode("", 59843), Math.Round(p3L, PP.ProjectInfo.Style + BinaryResources.GetInt(0)), PP.ProjectInfo.Grade & TextDecoder.Decode("", 57948))
@@ -267,7 +267,7 @@ Partial Friend Module WaveAnalysisModule
                 Case Else
 
                     If Not rpt Is Nothing Then rpt.Add_SimpleText("Madrigal & Parga (1997)")
-                    Call SetSainFlouValues(Mammin, XS, PP, Stage, Nothing, LBottom, Z_toe, dw, h, ZT, Zc, ZH, n_, P1top, p3, rpt, CalcType, P1BOTL, ZLs)
+                    Call SetSainFlouValues(Mammin, XS, PP, Stage, Nothing, LBottom, Z_toe, dw, h, ZT, Zc, ZH, n_, P1top, p3, rpt, SeawardMethod, P1BOTL, ZLs)
                     p3L = n_
                     P1topL = P1BOTL
                     If Not rpt Is Nothing Then

@@ -418,7 +418,7 @@ Partial Module MOD_WavePressures
                         MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "0.2 H", "mo",
                                        System.Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("C", "p", System.Math.Round(CP, 3), " According to ASCE 7-16 Risk category")
-                        MyXML.Add_SimpleEqual("L", "wave", System.Math.Round(WaveLen, 3), DS.ProjectInfo.UnitL)
+                        MyXML.Add_SimpleEqual("L", "wave", System.Math.Round(LL, 3), DS.ProjectInfo.UnitL)
 
                         MyXML.Add_SimpleEqual("p", "1.max", "(0.6 + 0.5 ((4 " + GREEK_PI + "  d.water/Lwave) / (sinh(4 " + GREEK_PI + " d.water/Lwave)))^2 + a*) Hs  gwater =" & System.Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-9")
                         MyXML.Add_FractionOneByTwo("p", "2.bot", "p", "1.max", "", "cosh(2 " + GREEK_PI + " d", "water", "", "/Lwave)", "", "", System.Math.Round(p2_bot, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-11")
@@ -429,11 +429,9 @@ Partial Module MOD_WavePressures
                     If Not MyXML Is Nothing Then
                         MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
                     End If
-                    ' This branch passes MyDesignMethod where the Allsop and Cuomo branches pass
-                    ' Method_Seaward.
                     SetSainFlouValues(p,
                                   MyStage, DS, MyN, Nothing, WaveLen, ELW, d,
-                                  EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod,
+                                  EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, Method_Seaward,
                                   p2_seaward, Surface)
                     pu_base = p2_bot
                     pu_base_seaward = p2_seaward
