@@ -55,7 +55,7 @@ Partial Module WaveAnalysisModule
 
             Figure.Add_FractionSimple(TextDecoder.Decode("Hs1", 63568), TextDecoder.Decode("/", 59300), "", TextDecoder.Decode("Z", 62466), TextDecoder.Decode("", 61170), "", "", TextDecoder.Decode("", 62466), TextDecoder.Decode("", 57841), "", "", Math.Round(B, BinaryResources.GetInt(2)), "")
             Dim ResultDegree As Integer = BinaryResources.GetInt(18), ResultDegree2 As Integer = BinaryResources.GetInt(18), ResultDegree3 As Integer = BinaryResources.GetInt(19), ResultDegree4 As Integer = BinaryResources.GetInt(25)
-            If BermW <= BinaryResources.GetDouble(5) Then
+            If A <= BinaryResources.GetDouble(5) Then
                 If B < BinaryResources.GetDouble(103) Then
                     Figure.Add_SimpleText(TextDecoder.Decode("بنابراین", 57831))
                     Return ResultDegree
@@ -106,7 +106,7 @@ Partial Module WaveAnalysisModule
                                 Return ResultDegree4
                             End If
 
-                        ElseIf B > BinaryResources.GetDouble(111) Then
+                        ElseIf B >= BinaryResources.GetDouble(111) Then
                             Figure.Add_SimpleText(TextDecoder.Decode("پس دستگاهی قابل قبول نیست.", 59933))
 
                             Return ResultDegree4

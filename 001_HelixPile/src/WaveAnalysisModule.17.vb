@@ -52,7 +52,7 @@ Partial Module WaveAnalysisModule
             Dim Broken As Integer = BinaryResources.GetInt(19)
             Dim NOBROKEN As Integer = BinaryResources.GetInt(25)
 
-            If BermHeightAndBaseWidth <= BinaryResources.GetDouble(5) Then
+            If b_h <= BinaryResources.GetDouble(5) Then
 
                 If hm_d < BinaryResources.GetDouble(103) Then
                     Report.Add_SimpleText(TextDecoder.Decode("", 59588))
@@ -107,7 +107,7 @@ Partial Module WaveAnalysisModule
                                         Return NOBROKEN
                                     End If
 
-                                ElseIf hm_d > BinaryResources.GetDouble(111) Then
+                                ElseIf hm_d >= BinaryResources.GetDouble(111) Then
                                     Report.Add_SimpleText(TextDecoder.Decode("", 62191))
                                     Return NOBROKEN
 

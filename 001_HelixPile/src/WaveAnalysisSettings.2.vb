@@ -58,7 +58,7 @@ Partial Module WaveAnalysisModule
             Dim FoundDepth_At_Penetration As Integer = BinaryResources.GetInt(18)
 
 
-            If BermLength <= BinaryResources.GetDouble(5) Then
+            If P1_Div_P2_Vertex <= BinaryResources.GetDouble(5) Then
 
                 If D0_Div_P2_Vertex < BinaryResources.GetDouble(103) Then
 
@@ -124,7 +124,7 @@ Partial Module WaveAnalysisModule
                             Return FoundDepth_At_Dragdown
                         End If
 
-                    ElseIf D0_Div_P2_Vertex > BinaryResources.GetDouble(111) Then
+                    ElseIf D0_Div_P2_Vertex >= BinaryResources.GetDouble(111) Then
 
                         MyReport.Add_SimpleText("d₀/d₁ > 1.11. Set Dragdown to most conservative.")
                         Return FoundDepth_At_Dragdown
