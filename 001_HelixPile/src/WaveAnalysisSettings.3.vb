@@ -99,7 +99,7 @@ Partial Module WaveAnalysisModule
             Dim hb_ratio As Double = TP_LTP / HS_LTP
             hb_ratio = Max(BinaryResources.GetDouble(2990), hb_ratio)
             hb_ratio = Min(BinaryResources.GetDouble(2991), hb_ratio)
-            Dim q_lt As Double = BinaryResources.GetDouble(2992) * (HS_LTP / (hm * d_toe)) * Exp(-(BinaryResources.GetDouble(843) * hb_ratio))
+            Dim q_lt As Double = BinaryResources.GetDouble(2992) * (HS_LTP / (hm * d_toe)) ^ BinaryResources.GetDouble(17) * Exp(-(BinaryResources.GetDouble(843) * hb_ratio))
             q_lt *= SQRTgHmo3(HS_LTP, unit) * BinaryResources.GetDouble(86)
 
             If nv IsNot Nothing Then
