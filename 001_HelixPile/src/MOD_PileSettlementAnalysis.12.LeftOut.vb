@@ -464,11 +464,12 @@ Partial Module MOD_PileSettlementAnalysis
                                     Ko = funz.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, MOD_3D_Project.[Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
                                 End If
 
-                                If SL1.SoilType = SoilType.ROCK1 And SL1.Cohesion = 0 And H.Soil_EstimateOCR_FromSPT Then
-                                    'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FrictionAngle, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
-                                End If
                             End If
+                        End If
+
+                        If SL1.SoilType = SoilType.ROCK1 And SL1.Cohesion = 0 And H.Soil_EstimateOCR_FromSPT Then
+                            'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
+                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FrictionAngle, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
                         End If
                     End If
 
