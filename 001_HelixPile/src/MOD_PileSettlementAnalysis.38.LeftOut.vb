@@ -196,7 +196,7 @@ Partial Module MOD_PileSettlementAnalysis
                             Predxxp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
                             Predyyp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
                         Next
-                    ElseIf SP(i).Element.AnglePlan <= 180.0 Then
+                    ElseIf ANGXY <= 180.0 Then
                         ltemp = (ANGXY - 90.0) / 90.0
                         For j = 0 To Predxx(i).Pred.Count - 1
                             Predxxp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))

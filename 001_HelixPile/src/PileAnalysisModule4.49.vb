@@ -116,7 +116,7 @@ Partial Module PileAnalysisModule4
                             avpY_minus_side1.Add(UserCodeMX_Plan(lc1).Values(lc2) + (anglePlperct * (UserCodeMY_Plan(lc1).Values(lc2) - UserCodeMX_Plan(lc1).Values(lc2))))
                             avpY_minus_side2.Add(UserCodeMY_Plan(lc1).Values(lc2) + (anglePlperct * (UserCodeMX_Plan(lc1).Values(lc2) - UserCodeMY_Plan(lc1).Values(lc2))))
                         Next
-                    ElseIf Piles(lc1).Element.AnglePlan <= BinaryResources.GetDouble(90) Then
+                    ElseIf anglePlinter <= BinaryResources.GetDouble(90) Then
                         Dim anglePlperct = (anglePlinter - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(198)
                         For lc2 = BinaryResources.GetInt(1) To UserCodeMX_Plan(lc1).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                             avpY_minus_side1.Add(UserCodeMY_Plan(lc1).Values(lc2) + (anglePlperct * (UserCodeMX_Plan(lc1).Values(lc2) - UserCodeMY_Plan(lc1).Values(lc2))))
