@@ -250,11 +250,11 @@ Partial Module PileAnalysisModule4
                 PileResults.FXcylinderGEO(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) * PhiFactorA
                 PileResults.FXcylinderGEO_Tension(index_StressPoint) = PileResults.FXcylinderGEO_ULT(index_StressPoint) * PhiFactorB
                 PileResults.FXcylinderMethod(index_StressPoint) = PileResults.FXcylinderGEO(index_StressPoint) + PileResults.FXshaftCylinderGEO(index_StressPoint) + PileResults.MyPlates(0).CAPGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
-                PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXcylinderGEO_Tension(index_StressPoint) + PileResults.FXshaftCylinderGEOtension(index_StressPoint) + PileResults.MyPlates(psp).CAPGEO(index_StressPoint)
+                PileResults.FXcylinderMethod_Tension(index_StressPoint) = PileResults.FXcylinderGEO_Tension(index_StressPoint) + PileResults.FXshaftCylinderGEOtension(index_StressPoint) + PileResults.MyPlates(psp).CAPGEO_TENS(index_StressPoint)
                 PileResults.FXshaftGEO(index_StressPoint) = PileResults.FXshaftGEO_ULT(index_StressPoint) * PhiFactorA
                 PileResults.FXshaftTensionGEO(index_StressPoint) = PileResults.FXshaftGEO_ULT(index_StressPoint) * PhiFactorB
                 PileResults.FXindividualPlate(index_StressPoint) = SumAllowable + PileResults.FXshaftGEO(index_StressPoint) + PileResults.MyTipPlate.CAPGEO(index_StressPoint)
-                PileResults.FXindividualPlateTension(index_StressPoint) = SumAllowable + PileResults.FXshaftTensionGEO(index_StressPoint)
+                PileResults.FXindividualPlateTension(index_StressPoint) = SumAllowable2 + PileResults.FXshaftTensionGEO(index_StressPoint)
             End If
 
             PileResults.PallGEO(index_StressPoint) = Math.Min(PileResults.FXindividualPlate(index_StressPoint), PileResults.FXcylinderMethod(index_StressPoint))
