@@ -197,7 +197,7 @@ Partial Module PileAnalysisModule4
                         End If
                 End Select
                 InitBoreholes.tf_cylinder(i) = AlphaArr(i) * TanDFr + InitBoreholes.c(i) * CovA
-                InitBoreholes.tf_shaft(i) = CovB * FrFA * AlphaArr(i) * TanDFrTanWFr + InitBoreholes.c(i) * CovA * CohFA * CohMult
+                InitBoreholes.tf_shaft(i) = FrictionFactor * CovB * FrFA * AlphaArr(i) * TanDFrTanWFr + InitBoreholes.c(i) * CovA * CohFA * CohMult
                 InitBoreholes.tf_shaftForTorque(i) = InitBoreholes.tf_shaft(i)
             Next
             For iii = 0 To loa

@@ -193,7 +193,7 @@ Partial Friend Module PileAnalysisModule4
                         End If
                     End If
                 End If
-                stressPoint.tf_shaft(LayerIndex) = Shaft_FrictionMultipy * NormalStress(LayerIndex) * Math.Tan(stressPoint.fr(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * FrictionMultiply) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient * ShaftDisturbanceFactor * Shaft_Cohesion_Multiply
+                stressPoint.tf_shaft(LayerIndex) = ShaftFriction * Shaft_FrictionMultipy * NormalStress(LayerIndex) * Math.Tan(stressPoint.fr(LayerIndex) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * FrictionMultiply) + stressPoint.c(LayerIndex) * StressPointShearDisturbanceCoefficient * ShaftDisturbanceFactor * Shaft_Cohesion_Multiply
                 stressPoint.tf_shaftForTorque(LayerIndex) = stressPoint.tf_shaft(LayerIndex)
             Next LayerIndex
             'accounts for grouted piles
