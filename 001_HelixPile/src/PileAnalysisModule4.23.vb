@@ -239,7 +239,7 @@ Partial Module PileAnalysisModule4
 
                     CurrentTipLoad = 1.0 / ObliqueLoadFactors.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.MyTipPlate.MySL(i3).SoilType, itempSoilCodePileType)
 
-                    PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(AtoCritical, 2)), PileFEMResults.MyTipPlate.MySL(i3).Name)
+                    PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(CurrentTipLoad, 2)), PileFEMResults.MyTipPlate.MySL(i3).Name)
 
                 End If
 
@@ -290,7 +290,7 @@ Partial Module PileAnalysisModule4
                     Multiply = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
                     MultiplyExt = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
 
-                    If Multiply <> 1.0 Then
+                    If Multiply <> 1.0 Or MultiplyExt <> 1.0 Then
                         PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleText("Installation Disturbance")
                         PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
 
@@ -315,6 +315,7 @@ Partial Module PileAnalysisModule4
                 PileFEMResults.MyTipPlate.CAPGEOULT_TENS(i3) *= ULU_Reduction_Factor
             End If
 
+            If ULTFEMAnalysis.IncludeTipResistance = True Then PileFEMResults.MyTipPlate.CAPGEO(i3) = PileFEMResults.MyTipPlate.CAPGEOULT(i3) / CurrentTipLoad
             RembSoil = PileFEMResults.MyTipPlate.CAPGEO(i3)
             SetTipPlate_StrengthsNH = RembSoil
 

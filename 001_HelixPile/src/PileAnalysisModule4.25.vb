@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
                 If cd.IsActive6 = True Then
                     Dim NrIndex As Integer = _ProjectInfo.Return_SoilCodePileType(s, _ProjectInfo, HELcriticalPile.PileInstallMethod)
                     q1 = BinaryResources.GetDouble(9) / cd.Reinforcements(NrIndex).Return_TipResist(cc.MyTipPlate.MySL(s).SoilType, NrIndex)
-                    cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58940) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60942), Math.Round(qTip, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62393) & cc.MyTipPlate.MySL(s).Name)
+                    cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58940) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60942), Math.Round(q1, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62393) & cc.MyTipPlate.MySL(s).Name)
                 End If
 
                 cc.MyTipPlate.CAPGEO(s) = cc.MyTipPlate.CAPGEOULT(s) / q1
@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
                     Dim Pcoeff_T As Double = BinaryResources.GetDouble(9)
                     Pcoeff = CodeTables.PileHandler.Return_Installation_Distrurbance(BinaryResources.GetInt(1))
                     Pcoeff_T = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(BinaryResources.GetInt(1))
-                    If Pcoeff <> BinaryResources.GetDouble(9) Then
+                    If Pcoeff <> BinaryResources.GetDouble(9) Or Pcoeff_T <> BinaryResources.GetDouble(9) Then
                         cc.MyTipPlate.MyXML(s).Add_SimpleText(TextDecoder.Decode("", 62899))
 
                         cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 63721), TextDecoder.Decode("", 60469), Math.Round(Pcoeff, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62127))
@@ -94,6 +94,7 @@ Partial Module PileAnalysisModule4
                 cc.MyTipPlate.CAPGEOULT_TENS(s) *= NcFactor
             End If
 
+            If ff.IncludeTipResistance = True Then cc.MyTipPlate.CAPGEO(s) = cc.MyTipPlate.CAPGEOULT(s) / q1
             theta = cc.MyTipPlate.CAPGEO(s)
 
             Return theta
