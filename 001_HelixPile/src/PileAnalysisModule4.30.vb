@@ -122,7 +122,7 @@ Partial Module PileAnalysisModule4
             If L.IsHelical Then
                 PerformAcceptanceTests(i, MyL, Au, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, bh, L, Cylinder_Detailed_Mode)
             Else
-                PerformAcceptanceTestsNH(i, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, BinaryResources.GetInt(1) <> 0)
+                PerformAcceptanceTestsNH(i, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, Cylinder_Detailed_Mode)
             End If
             ' Design loads are set from the curve only when capacity is defined by settlement, and
             ' only after the tests above.
