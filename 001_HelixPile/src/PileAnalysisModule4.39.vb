@@ -216,11 +216,12 @@ Partial Module PileAnalysisModule4
 
                 Beam.Ixx = Iext + SteelPipeProperties.I
                 Beam.Iyy = Beam.Ixx
-                Beam.J = Sqrt(Beam.Ixx ^ 2 + Beam.Iyy ^ 2)
+                Beam.J = Beam.Ixx + Beam.Iyy
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
                 Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.Zxx)
+                Beam.Zyy = Beam.Zxx
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
                 Beam.rY = Beam.rX
@@ -317,16 +318,16 @@ Partial Module PileAnalysisModule4
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
                 End If
-                If IncreaseRadius And tPext > 0 Then
+                If IncreaseRadius Then
                     Beam.A = SteelPipeProperties.A + Aext
-                    Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
+                    If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
                     Beam.Ixx = Iext + SteelPipeProperties.I
                 Else
                     Beam.A = Aext
                     Beam.Ixx = Iext
                 End If
                 Beam.Iyy = Beam.Ixx
-                Beam.J = Sqrt(Beam.Ixx ^ 2 + Beam.Iyy ^ 2)
+                Beam.J = Beam.Ixx + Beam.Iyy
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
