@@ -465,6 +465,11 @@ Err_:
                 g.DrawPath(MyPen, GP)
             Catch ex As Exception
 
+            Finally
+                GP.Dispose()
+                myBrushT.Dispose()
+                MyBrushTrans.Dispose()
+                MyFont10.Dispose()
             End Try
             '--------------------------------------------------------------------
             'Find max min and draw
@@ -537,6 +542,11 @@ Err_:
                 g.DrawPath(MyPen, GP)
             Catch ex As Exception
 
+            Finally
+                GP.Dispose()
+                myBrushT.Dispose()
+                MyBrushTrans.Dispose()
+                MyFont10.Dispose()
             End Try
             '--------------------------------------------------------------------
             'Find max min and draw
