@@ -177,7 +177,7 @@ Partial Module CylinderDrawings
                     extL.Y = extY - fl * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11) * xk
                     extR.X = extX + fl * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11)
                     extR.Y = extY + fl * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11) * xk
-                    hl.ClearMarkers()
+                    hl.Reset()
                     hl.AddLine(extHeadL, extL)
                     hl.AddLine(extL, extR)
                     hl.AddLine(extR, extHeadR)
