@@ -301,7 +301,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The cylinder value is not scaled by al or by the disturbance and additional
                     ' multipliers.
                     .tf_cylinder(A2) = AvgNormalEffStress(A2) * TanPhiHelical + .c(A2) * ADJE
-                    .tf_shaft(A2) = al * AdditionalFrictionFactor * AvgNormalEffStress(A2) * SoilFriction1 + .c(A2) * ADJE * FrictionFactor * AdditionalCohesionFactor
+                    .tf_shaft(A2) = FR * al * AdditionalFrictionFactor * AvgNormalEffStress(A2) * SoilFriction1 + .c(A2) * ADJE * FrictionFactor * AdditionalCohesionFactor
                     ' The torque value is copied before the sand cap below, so the cap never
                     ' limits it. Only the free-length zeroing affects it.
                     .tf_shaftForTorque(A2) = .tf_shaft(A2)
