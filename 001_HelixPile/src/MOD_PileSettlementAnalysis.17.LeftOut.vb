@@ -75,7 +75,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If tempUserCode.IsActive6 = True And tempUserCode.Cases(0).RiskBasedMethodForPileCapacity = SoilCodeDefaults.Soil_Code_Method.Pile_design Then
                     Dim iCONFIG As Integer = DS1.Return_SoilCodePileType(MyN, DS1, SP.PileInstallMethod)
                     Gammaf = 1 / (tempUserCode.Reinforcements(iCONFIG).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, iCONFIG))
-                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
+                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(Gammaf, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
                 End If
 
                 ' Gammaf must be non-zero.
@@ -116,7 +116,7 @@ Partial Module MOD_PileSettlementAnalysis
                     MyM1 = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
                     MyM2 = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
 
-                    If MyM1 <> 1 Then
+                    If MyM1 <> 1 Or MyM2 <> 1 Then
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleText("Installation effects considered:")
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("M", "D.Comp", Math.Round(MyM1, 3), " disturbance factor for compression")
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("M", "D.Tension", Math.Round(MyM2, 3), " disturbance factor for tension")
@@ -140,8 +140,9 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.MyTipPlate.CAPGEOULT(MyN) *= PREDUCTION
                 HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= PREDUCTION
             End If
-            ' CAPGEO was set before the user, disturbance and reduction factors. Those factors
-            ' change only the ultimate values, not the value returned here.
+            ' CAPGEO is set again after the user, disturbance and reduction factors, so the value
+            ' returned here includes them.
+            If HA.IncludeTipResistance = True Then HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / Gammaf
             QDES = HRES.MyTipPlate.CAPGEO(MyN)
 
             Return QDES
