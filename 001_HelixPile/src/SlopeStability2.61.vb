@@ -169,7 +169,7 @@ Partial Module SlopeStability2
         End Sub
 
         Public Function PointInSlice(ByRef x As Double, ByRef y As Double) As Boolean
-            PointInSlice = True
+            PointInSlice = False
             '---------------------------------------- check if between the two lines
             If x >= LeftX AndAlso x <= RightX = True Then
 
@@ -179,7 +179,7 @@ Partial Module SlopeStability2
                     Dim SLLevalatXP As Double = GeometryHelpers.Find_VALinBetweenX(x, LeftX, BottomLeftY, RightX, BottomLevel)
                     If y <= SLLavalatXP = True AndAlso y >= SLLevalatXP = True Then
                         '---------------------------------- found the slice
-                        PointInSlice = False
+                        PointInSlice = True
                     End If
                 End If
 
