@@ -510,11 +510,12 @@ Partial Module MOD_PileSettlementAnalysis
             '-------------------------------------------------
             ' /SECTION   2 create ground profile class
             '-------------------------------------------------
-            If UseProfiles = True AndAlso PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles) IsNot Nothing Then
+            Dim f2 As PileAnalysisProfile = Nothing
+            If UseProfiles = True Then f2 = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
+            If f2 IsNot Nothing Then
 
                 ' With profiles enabled, this branch runs only when an applicable profile exists
                 ' for the pile's install method; otherwise the stage settings are used.
-                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Element.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 'create FOUNTATION analysis Method - same for every pile???
                 f2.H.LateralAssume.AnalysisType = 0      'user defined group

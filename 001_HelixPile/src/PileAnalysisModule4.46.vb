@@ -328,10 +328,11 @@ Partial Friend Module PileAnalysisModule4
         ''' </summary>
         Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef pile As FootingModule.FootingPile, ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef useProfiles As Boolean) As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim result As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
-            If useProfiles AndAlso PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo) IsNot Nothing Then
+            Dim profile As PileProfileModule.AnalysisProfile = Nothing
+            If useProfiles Then profile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
+            If profile IsNot Nothing Then
                 ' This branch runs only when a profile matches the pile's install method;
                 ' otherwise the stage settings are used below.
-                Dim profile As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(pile.Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, section.ProjectInfo)
                 ' These overrides change profile.Options only. The per-stage settings receive just
                 ' the bearing capacity, shaft friction, adhesion and DfrCurrent values copied
                 ' below.
