@@ -118,22 +118,30 @@ Class VertexSorter
     End Function
 
 
-    Friend Function findAllMatchingIndexRange(minVal As Double, maxVal As Double, whichAxis As Integer, ByRef subSetList As List(Of Integer), Optional errCeiling As Double = 0.0001) As List(Of Integer)
-        findAllMatchingIndexRange = New List(Of Integer)
-        ' i1 is the first sorted position above minVal - errCeiling, so a range whose lower
-        ' bound matches no point still finds the points inside it.
-        Dim i1 As Integer = -1
+    ''' <summary>
+    ''' Returns the lowest sorted position whose value is greater than bound, or -1.
+    ''' </summary>
+    Private Function findFirstIndexAbove(bound As Double, whichAxis As Integer) As Integer
+        Dim result As Integer = -1
         Dim botIndex As Integer = 0
         Dim topIndex As Integer = XSortedIndices.Count - 1
         Do While botIndex <= topIndex
             Dim midIndex As Integer = (topIndex + botIndex) \ 2
-            If Me.getXYZsortedVal(midIndex, whichAxis) > minVal - errCeiling Then
-                i1 = midIndex
+            If Me.getXYZsortedVal(midIndex, whichAxis) > bound Then
+                result = midIndex
                 topIndex = midIndex - 1
             Else
                 botIndex = midIndex + 1
             End If
         Loop
+        Return result
+    End Function
+
+    Friend Function findAllMatchingIndexRange(minVal As Double, maxVal As Double, whichAxis As Integer, ByRef subSetList As List(Of Integer), Optional errCeiling As Double = 0.0001) As List(Of Integer)
+        findAllMatchingIndexRange = New List(Of Integer)
+        ' i1 is the first sorted position above minVal - errCeiling, so a range whose lower
+        ' bound matches no point still finds the points inside it.
+        Dim i1 As Integer = findFirstIndexAbove(minVal - errCeiling, whichAxis)
         If i1 > -1 AndAlso Me.getXYZsortedVal(i1, whichAxis) <= maxVal + errCeiling Then  'valid minimum found: not outside list boundaries
             If Not subSetList Is Nothing Then
                 If subSetList.Contains(Me.getXYZsortedIndex(i1, whichAxis)) Then
