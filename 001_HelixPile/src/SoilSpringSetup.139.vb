@@ -93,8 +93,8 @@ Partial Module SoilSpringSetup
                             SlopeZ = BinaryResources.GetDouble(8)
                         End Try
 
-                        If (If(P.X >= FirstPnt.X, 0, 1) = BinaryResources.GetInt(1)) And (If(P.X <= TPD.GetX(BinaryResources.GetInt(0)), 0, 1) = BinaryResources.GetInt(1)) AndAlso (P.Y = FirstPnt.Y + dz * dx * (P.X - FirstPnt.X)) Then
-                            Total = SlopeZ * (P.X - FirstPnt.X) + TPD.GetStageX(BinaryResources.GetInt(1), i)
+                        If (If(P.X >= FirstPnt.X, 0, 1) = BinaryResources.GetInt(1)) And (If(P.X <= TPD.GetX(BinaryResources.GetInt(0)), 0, 1) = BinaryResources.GetInt(1)) AndAlso (P.Y = FirstPnt.Y + dz / dx * (P.X - FirstPnt.X)) Then
+                            Total = SlopeZ * (P.X - FirstPnt.X) + TPD.GetStageZ(BinaryResources.GetInt(1), i)
                             GoTo Line46
                         End If
 
@@ -160,14 +160,14 @@ Partial Module SoilSpringSetup
                         Do While If(Descending, If(Zvalue <= ZEnd, 0, 1) = BinaryResources.GetInt(1), If(Zvalue >= ZEnd, 0, 1) = BinaryResources.GetInt(1))
                             E.X = FirstPnt.X
                             E.Y = Zvalue
-                            Ymin = SurfaceCalculations.Y_SurfaceNoWalls(i, Xvalue, Wall)
+                            Ymin = SurfaceCalculations.Y_SurfaceNoWalls(i, FirstPnt.X, Wall)
 
                             ' A segment is added only when this ground test passes. FirstPnt and S
                             ' still advance, so a failed segment is dropped, not merged into the
                             ' next one.
                             If Not (Ymin < E.Y) Then
-                                SNext.X = TPD.GetStageZ(BinaryResources.GetInt(1), i) + SlopeX * (Zvalue - TPD.GetZ(BinaryResources.GetInt(1), i))
-                                SNext.Y = TPD.GetStageZ(BinaryResources.GetInt(1), i) + SlopeZ * (Xvalue - TPD.GetZ(BinaryResources.GetInt(1), i))
+                                SNext.X = TPD.GetStageX(BinaryResources.GetInt(1), i) + SlopeX * (Zvalue - TPD.GetZ(BinaryResources.GetInt(1), i))
+                                SNext.Y = TPD.GetStageZ(BinaryResources.GetInt(1), i) + SlopeZ * (Zvalue - TPD.GetZ(BinaryResources.GetInt(1), i))
 
                                 Total = Total + DZ_StripLoad(S, SNext, FirstPnt, E, P, G0, NoCrossSurf)
                             End If
