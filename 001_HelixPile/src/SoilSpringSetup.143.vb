@@ -140,21 +140,21 @@ Partial Module SoilSpringSetup
                     ' Right-of-wall (_Elast) loads are subtracted because they act from the
                     ' opposite side of the wall.
                     DistributeSUR.SurchargeK(j, iLP) = DistributeSUR.SurchargeK(j, iLP) - (SurchargeOnSpringFromKoSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldR_Elast(j), DistributeSUR))
-                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKoSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldL_Elast(j), DistributeSUR))
+                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKoSV(DistributeSUR.PassiveSpringsB(j), iLP, qs_ldL_Elast(j), DistributeSUR))
                 Next
             ElseIf Wall.AnalysisMethod = BinaryResources.GetInt(19) Then
                 For j As Integer = IQSl To IBottomWall
                     DistributeSUR.SurchargeK(j, iLP) = DistributeSUR.SurchargeK(j, iLP) + SurchargeOnSpringFromKaKoSV(DistributeSUR.ActiveSpringsA(j), iLP, qs_ldR(j), DistributeSUR, Wall)
                     DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) + (SurchargeOnSpringFromKaKoSV(DistributeSUR.ActiveSpringsB(j), iLP, qs_ldL(j), DistributeSUR, Wall))
                     DistributeSUR.SurchargeK(j, iLP) = DistributeSUR.SurchargeK(j, iLP) - (SurchargeOnSpringFromKaKoSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldR_Elast(j), DistributeSUR, Wall))
-                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKaKoSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldL_Elast(j), DistributeSUR, Wall))
+                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKaKoSV(DistributeSUR.PassiveSpringsB(j), iLP, qs_ldL_Elast(j), DistributeSUR, Wall))
                 Next
             Else
                 For j As Integer = IQSl To IBottomWall
                     DistributeSUR.SurchargeK(j, iLP) = DistributeSUR.SurchargeK(j, iLP) + SurchargeOnSpringFromKaSV(DistributeSUR.ActiveSpringsA(j), iLP, qs_ldR(j), Wall)
                     DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) + (SurchargeOnSpringFromKaSV(DistributeSUR.ActiveSpringsB(j), iLP, qs_ldL(j), Wall))
                     DistributeSUR.SurchargeK(j, iLP) = DistributeSUR.SurchargeK(j, iLP) - (SurchargeOnSpringFromKaSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldR_Elast(j), Wall))
-                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKaSV(DistributeSUR.PassiveSpringsA(j), iLP, qs_ldL_Elast(j), Wall))
+                    DistributeSUR.SurchargeL(j, iLP) = DistributeSUR.SurchargeL(j, iLP) - (SurchargeOnSpringFromKaSV(DistributeSUR.PassiveSpringsB(j), iLP, qs_ldL_Elast(j), Wall))
                 Next
             End If
         End Sub
@@ -367,7 +367,7 @@ Partial Module SoilSpringSetup
                                 Exit For
                             End If
                         Next
-                        X_i = iHit
+                        X_i = iB
                         q_i = WallsX(iB)
                         Stress = LoadPath.GetStageZ(0, i) * MuStripSurch + (Z_end1 - LoadPath.GetX(0)) * StressWalls
                         X_end2 = iHit - 1
@@ -556,7 +556,7 @@ Partial Module SoilSpringSetup
                 ' The band top is clipped to the ground surface at the wall.
                 Ka_top = Math.Min(Ka_top, EL_Surface)
                 If Ka_bot >= Ka_top Then
-                    Ka_top = Ka_bot - Ka_height
+                    Ka_bot = Ka_top - Ka_height
                 End If
 
                 If Ka_height > 0.0# Then
