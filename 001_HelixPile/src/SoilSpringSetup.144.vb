@@ -24,21 +24,21 @@ Partial Module SoilSpringSetup
                     ' Terms from passive-side springs are subtracted, so they work against the
                     ' active-side additions in the same totals.
                     solver.SurchargeK(xf, stageIndex) -= SurchargeOnSpringFromKoSV(solver.PassiveSpringsA(xf), stageIndex, sv4(xf), wall)
-                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKoSV(solver.PassiveSpringsA(xf), stageIndex, sv3(xf), wall)
+                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKoSV(solver.PassiveSpringsB(xf), stageIndex, sv3(xf), wall)
                 Next
             ElseIf settings.LateralPressureMode = BinaryResources.GetInt(19) Then
                 For xf As Integer = firstNode To lastNode Step BinaryResources.GetInt(0)
                     solver.SurchargeK(xf, stageIndex) += SurchargeOnSpringFromKaKoSV(solver.ActiveSpringsA(xf), stageIndex, sv2(xf), wall, settings)
                     solver.SurchargeL(xf, stageIndex) += SurchargeOnSpringFromKaKoSV(solver.ActiveSpringsB(xf), stageIndex, sv1(xf), wall, settings)
                     solver.SurchargeK(xf, stageIndex) -= SurchargeOnSpringFromKaKoSV(solver.PassiveSpringsA(xf), stageIndex, sv4(xf), wall, settings)
-                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKaKoSV(solver.PassiveSpringsA(xf), stageIndex, sv3(xf), wall, settings)
+                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKaKoSV(solver.PassiveSpringsB(xf), stageIndex, sv3(xf), wall, settings)
                 Next
             Else
                 For xf As Integer = firstNode To lastNode Step BinaryResources.GetInt(0)
                     solver.SurchargeK(xf, stageIndex) += SurchargeOnSpringFromKaSV(solver.ActiveSpringsA(xf), stageIndex, sv2(xf), wall)
                     solver.SurchargeL(xf, stageIndex) += SurchargeOnSpringFromKaSV(solver.ActiveSpringsB(xf), stageIndex, sv1(xf), wall)
                     solver.SurchargeK(xf, stageIndex) -= SurchargeOnSpringFromKaSV(solver.PassiveSpringsA(xf), stageIndex, sv4(xf), wall)
-                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKaSV(solver.PassiveSpringsA(xf), stageIndex, sv3(xf), wall)
+                    solver.SurchargeL(xf, stageIndex) -= SurchargeOnSpringFromKaSV(solver.PassiveSpringsB(xf), stageIndex, sv3(xf), wall)
                 Next
             End If
 
@@ -73,7 +73,7 @@ Partial Module SoilSpringSetup
             Dim ZConfinLeft = strip.GetStageZ(BinaryResources.GetInt(0), stageIndex)
             Dim ZConfinRight = strip.GetStageZ(BinaryResources.GetInt(1), stageIndex)
             Dim ZInclusLeft = strip.GetStageZ(BinaryResources.GetInt(0), stageIndex)
-            Dim X_2_FooritingRightX As Double
+            Dim X_2_FooritingRightX As Double = solver.RES.x
 
             Dim B_Bet_i10x = Math.Abs(strip.GetX(BinaryResources.GetInt(0)) - strip.GetX(BinaryResources.GetInt(1)))
 
