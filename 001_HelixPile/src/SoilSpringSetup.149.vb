@@ -716,6 +716,9 @@ SkipCalculationsAccordingToElevation:
                 Dim R As Double = Math.Sqrt(DeltaX ^ BinaryResources.GetDouble(11) + DeltaY ^ BinaryResources.GetDouble(11))
                 R2 = Math.Sqrt(R ^ BinaryResources.GetDouble(11) + ZPlus ^ BinaryResources.GetDouble(11))
                 R1 = Math.Sqrt(R ^ BinaryResources.GetDouble(11) + ZMinus ^ BinaryResources.GetDouble(11))
+                ' From here on ZPlus holds the depth of the point below the surface, as used in the
+                ' numerator terms below.
+                ZPlus = ZPlus - LoadDepth
 
                 ' Sxx and Syy are the same expression with DeltaX swapped for DeltaY. An edit to
                 ' one must be mirrored in the other.
