@@ -303,7 +303,7 @@ Partial Module SoilSpringSetup
                         ' Example: DFRP = 0.5 and uo = 30 give Dw = 0.5 * 30 / 45 = 0.333.
                         Dw = s.DFRP * uo / 45.0
                     Case 2
-                        Dw = s.DFR * 0.1 / 45.0
+                        Dw = s.DFR * (Math.PI / 4.0) / 45.0
                 End Select
 
                 sinDw_Assign(sinДw, Ѳw, Dw)
