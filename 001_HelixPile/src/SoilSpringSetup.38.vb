@@ -351,7 +351,6 @@ Partial Friend Module SoilSpringSetup
                     c = PropertyArray(SoilIndex).Cohesion / StressFactor
                 End If
                 If PropertyArray(SoilIndex).SoilType = BinaryResources.GetInt(0) Then
-                    Solver.ActiveSpringsA(JL).SoilType(N) = BinaryResources.GetInt(0)
                     Solver.PassiveSpringsA(JL).SoilType(N) = BinaryResources.GetInt(0)
                     Select Case StageSets(N).UndrainedAnalysis
                         Case 0
