@@ -18,7 +18,7 @@ Partial Module SoilSpringSetup
         ' An empty change list leaves all springs as they are.
         If SOLLmoves.Count = 0 Then Exit Sub
         Dim Aerial(m.NodeCount()) As Boolean, Aerial2(m.NodeCount()) As Boolean
-        ' An exception anywhere in this block ends the update without any report. Springs already
+        ' An exception anywhere in this block ends the update and is passed to the caller. Springs already
         ' recomputed keep their new values, and the remaining nodes and changes are not processed.
         Try
             'πρώτον πρέπει να προσδιοριστεί εαν έχουν προκύψει αλλαγές στο σύστημα αναρτήρων, 
@@ -120,7 +120,7 @@ Partial Module SoilSpringSetup
                                     SoilSpringPressuresKp(WIN, m.PassiveSpringsA(j), m.ResultsRa(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestU(j, WIN), IO, multiplier)
 
                                 ElseIf EP.DR_Side = 1 Then
-                                    SoilSpringPressuresKp(WIN, m.ActiveSpringsA(j), m.AtRestV(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestU(j, WIN), IO, multiplier)
+                                    SoilSpringPressuresKp(WIN, m.ActiveSpringsA(j), m.AtRestV(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestT(j, WIN), IO, multiplier)
 
                                 End If
 
@@ -186,7 +186,7 @@ Partial Module SoilSpringSetup
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -210,7 +210,7 @@ Partial Module SoilSpringSetup
 
             Dim n = m.ActiveSpringsA(0).IsActive.GetUpperBound(0)
             For i As Integer = 0 To iend
-                If SOLLmoves(i).VAR = BinaryResources.GetInt(17) Then ires = True : Exit For
+                If SOLLmoves(i).VAR = BinaryResources.GetInt(16) Then ires = True : Exit For
             Next
 
             If Not ires Then Exit Sub
@@ -279,7 +279,7 @@ Partial Module SoilSpringSetup
                                     SoilSpringPressuresKa(WIN, m.PassiveSpringsA(j), m.ResultsRa(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestU(j, WIN), IO, multiplier)
 
                                 ElseIf EP.DR_Side = 1 Then
-                                    SoilSpringPressuresKa(WIN, m.ActiveSpringsA(j), m.AtRestV(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestU(j, WIN), IO, multiplier)
+                                    SoilSpringPressuresKa(WIN, m.ActiveSpringsA(j), m.AtRestV(j, WIN), EP, SuSp, False, Nothing, theVal, undrained, m.AtRestT(j, WIN), IO, multiplier)
 
                                 End If
 
@@ -346,7 +346,7 @@ Partial Module SoilSpringSetup
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
