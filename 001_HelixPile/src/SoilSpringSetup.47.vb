@@ -165,7 +165,7 @@ Partial Module SoilSpringSetup
                     SearchStart = (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))) * StartFactor * Math.Tan(BinaryResources.GetDouble(231) + Wall.PassiveSpringsB(CInt(iNode)).FrictionAngle(SuppNo) / BinaryResources.GetDouble(11))
                     SearchEnd = (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))) * EndFactor * Math.Tan(BinaryResources.GetDouble(231) + Wall.PassiveSpringsB(CInt(iNode)).FrictionAngle(SuppNo) / BinaryResources.GetDouble(11))
                     If EHm And iNode > iTop + BinaryResources.GetInt(21) Then
-                        SearchStart = Math.Max(LastCritDist - BinaryResources.GetDouble(16) * (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))), BinaryResources.GetDouble(234) * (Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))))
+                        SearchStart = Math.Max(LastCritDist - BinaryResources.GetDouble(16) * (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))), BinaryResources.GetDouble(234) * (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode))))
                         SearchEnd = LastCritDist + BinaryResources.GetDouble(16) * (TopOffset + Wall.RES.EL(iTop) - Wall.RES.EL(CInt(iNode)))
                     End If
                     If SearchStep = BinaryResources.GetDouble(8) Then
@@ -225,7 +225,7 @@ Partial Module SoilSpringSetup
             Next
             If Stage.WallTopActive < GroundElev Then
                 TopForceL = PassiveP_LevelGround(SuppNo, Stage.LeftSurface(Stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, GroundElev, Stage.WallTopActive, BinaryResources.GetDouble(1),
-                                                 Section, LevelFactor1, LevelFactor2, RetWall, WaterElevRight, Bore, Soils, Code, EH4c, Stage, Project)
+                                                 Section, LevelFactor1, LevelFactor2, RetWall, WaterElevLeft, Bore, Soils, Code, EH4c, Stage, Project)
             End If
 
             ' A fresh stage whose surface is a two-point horizontal line at GroundElev. SVE then
