@@ -128,7 +128,7 @@ Partial Friend Module SoilSpringSetup
         ' end.
         Dim PassThrust_indx As Double = SlopeStability.SoilForceOnWallSide(cProf, iSubSoil, BinaryResources.GetInt(1), cProf.NodeCount(), CBool(BinaryResources.GetInt(0)), i, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8))
 
-        If i = -1 Then
+        If i <= BinaryResources.GetInt(1) Then
 
             topofthewall = wLeft.LeftSurface(wLeft.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
             ELEVMAX = topofthewall
@@ -469,7 +469,7 @@ Partial Friend Module SoilSpringSetup
             ArrowStepIterat = ArrowStepIterat + BinaryResources.GetInt(0)
             SmartBoolean = CBool(BinaryResources.GetInt(1))
 
-            If ArrowStepIterat = BinaryResources.GetInt(2) Then Return RpassResult
+            If ArrowStepIterat = BinaryResources.GetInt(2) Then Exit Do
 
         Loop
 
@@ -497,11 +497,12 @@ Partial Friend Module SoilSpringSetup
         For j = BinaryResources.GetInt(1) To MinimaStage.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
             If RpFinallist(j) > BinaryResources.GetDouble(8) Then
                 Cix = RpFinallist(j)
+                Kp_min_J = j
                 Exit For
             End If
         Next
 
-        Kp_min_I = BinaryResources.GetInt(1)
+        Kp_min_I = Kp_min_J
         Kp_min_J = Kp_min_I + BinaryResources.GetInt(0)
 
         For j = Kp_min_J To MinimaStage.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
