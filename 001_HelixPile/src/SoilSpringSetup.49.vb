@@ -116,7 +116,7 @@ Partial Module SoilSpringSetup
                 QRIGHT = BinaryResources.GetDouble(11) * (xSide(ksmooth) - xSide(ksmooth - BinaryResources.GetInt(0))) / (WALL.RES.EL(ksmooth - BinaryResources.GetInt(0)) - WALL.RES.EL(ksmooth)) - WALL.PassiveSpringsB(ksmooth - BinaryResources.GetInt(0)).Porosity(hwspan)
 
                 If QRIGHT > BinaryResources.GetDouble(8) Then
-                    WALL.PassiveSpringsA(ksmooth).Porosity(hwspan) = QRIGHT
+                    WALL.PassiveSpringsA(ksmooth).Flow(hwspan) = QRIGHT
                     AdjustJsoilSpringActivePressureFromI(WALL.PassiveSpringsA(ksmooth), hwspan, WALL.PassiveSpringsB(ksmooth), ptna(ksmooth), slopeFactor(ksmooth))
                 End If
 
