@@ -86,7 +86,7 @@ Partial Module SoilSpringSetup
         If Step_Integ = BinaryResources.GetDouble(8) Then
             Ax = BinaryResources.GetInt(0)
             Step_Integ = Y1 - Y2
-        Else : Ax = (Y1 - Y2) / Step_Integ
+        Else : Ax = Math.Max(CInt((Y1 - Y2) / Step_Integ), BinaryResources.GetInt(0))
         End If
         Dim sv As EarthPressure.SoilLayer2
         Dim H_idx As Double, B_idx As Double, Sigma_Idx As Double, Kp_Idx As Double
@@ -142,7 +142,7 @@ Partial Module SoilSpringSetup
         If Step_Integ = BinaryResources.GetDouble(8) Then
             Ax = BinaryResources.GetInt(0)
             Step_Integ = Y1 - Y2
-        Else : Ax = (Y1 - Y2) / Step_Integ
+        Else : Ax = Math.Max(CInt((Y1 - Y2) / Step_Integ), BinaryResources.GetInt(0))
         End If
         Dim sv As EarthPressure.SoilLayer2
         Dim H_idx As Double, B_idx As Double, Sigma_Idx As Double, Ka_Idx As Double
