@@ -89,8 +89,8 @@ Partial Module SoilSpringSetup
             If cốtmặtđất_sau_hố >= cốtđáyhố Then
                 Qe(sốđoạn) = Math.Max(0, FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Min(Qa(sốđoạn), bien_1), Z(sốđoạn), 0, ND, prj.ProjectInfo, prj, WPOUTs, hs))
             Else
-                Qe(sốđoạn) = Math.Max(0, FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Max(Qa(sốđoạn), bien_1), Z(sốđoạn), ND, _
-                                                 0, prj.ProjectInfo, prj, WPOUTs, hs))
+                Qe(sốđoạn) = Math.Max(0, FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Max(Qa(sốđoạn), bien_1), Z(sốđoạn), 0, _
+                                                 ND, prj.ProjectInfo, prj, WPOUTs, hs))
             End If
             ' Rock nodes take friction and cohesion from the effective stress QF − Qd and flag
             ' SVE, which selects the iterating branch below.
@@ -123,7 +123,7 @@ Partial Module SoilSpringSetup
                 Qb(i) = TTC(i).Cohesion / NC
                 Qc(i) = TTC(i).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 QF(i) = SurfaceCalculations.SVE(hs.Slabs, LB, Qa(i), Y(i), Uc(i), 0, Phía_trái_, TT, Back, False, ND, PerU, prj, True, KT, eI, True, hs)
-                If cốtmặtđất_sau_hố >= 0 Then
+                If cốtmặtđất_sau_hố >= cốtđáyhố Then
                     Qd(i) = FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Min(Qa(i), bien_1), Y(i), 0, ND, prj.ProjectInfo, prj, WPOUTs, hs)
                 Else
                     Qd(i) = FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Max(Qa(i), bien_1), Y(i), 0, ND, prj.ProjectInfo, prj, WPOUTs, hs)
@@ -133,7 +133,7 @@ Partial Module SoilSpringSetup
                     RockShearModels.ShearStrength.SetFrictionAndCohesion(TTC(i), QF(i) - Qd(i), eI.Cases(0).F_Su, Qc(i), Qb(i))
                 End If
                 Z(i) = SurfaceCalculations.Y_Surface(LB, Qa(i), Phía_trái_, Back, hs, False)
-                If cốtmặtđất_sau_hố >= 0 Then
+                If cốtmặtđất_sau_hố >= cốtđáyhố Then
                     Qe(i) = Math.Max(0, FlowBoundaryHelpers.Water_U(LB, BackWater, Math.Min(Qa(i), bien_1), Z(i), Back.X, prj.ProjectInfo, prj))
                 Else
                     Qe(i) = Math.Max(0, FlowBoundaryHelpers.Water_U(LB, BackWater, Math.Max(Qa(i), bien_1), Z(i), Back.X, prj.ProjectInfo, prj))
@@ -147,7 +147,7 @@ Partial Module SoilSpringSetup
                 ' follow the direction of travel.
                 ALPHA(i - 1) = Math.Atan((Y(i) - Y(i - 1)) / Δσ)
                 BETHA(i - 1) = Math.Atan((Z(i) - Z(i - 1)) / Δσ)
-                If cốtmặtđất_sau_hố >= 0 Then
+                If cốtmặtđất_sau_hố >= cốtđáyhố Then
                     U1(i) = FlowBoundaryHelpers.Water_LineF(LB, BackWater, Back, Phía_trái_, Math.Min(Qa(i), bien_1), Y(i), Math.Min(Qa(i), bien_1), Z(i), BinaryResources.GetDouble(9), ND, prj.ProjectInfo, prj, WPOUTs, hs, Phía_phải)
                 Else
                     U1(i) = FlowBoundaryHelpers.Water_LineF(LB, BackWater, Back, Phía_trái_, Math.Max(Qa(i), bien_1), Y(i), Math.Max(Qa(i), bien_1), Z(i), BinaryResources.GetDouble(9), ND, prj.ProjectInfo, prj, WPOUTs, hs, Phía_phải)
