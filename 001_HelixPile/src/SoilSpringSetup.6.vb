@@ -277,6 +277,7 @@ Partial Module SoilSpringSetup
                         Next
 
                     ElseIf iSoilPW = BinaryResources.GetInt(0) And j < SoilModel.GetNumberOfStages Then
+                        i = j
                         x = SoilModel.Walls(BinaryResources.GetInt(0)).Stages(i).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
                         If SoilModel.Walls(BinaryResources.GetInt(0)).Stages(i).LeftSurface(x).Y > SoilModel.Walls(BinaryResources.GetInt(0)).Stages(i).RightSurface(BinaryResources.GetInt(1)).Y Then
                             DrivingSide = -1
@@ -312,6 +313,7 @@ Partial Module SoilSpringSetup
                         DrivingSide = -1
 
                         'in the case of single sheet pile
+                        i = j
                         elB = AverageStageSurfaceEL(SoilModel.Walls(iSoilPW).Stages(i).LeftSurface)
                         EL2B = AverageStageSurfaceEL(SoilModel.Walls(iSoilPW).Stages(i).RightSurface)
 
