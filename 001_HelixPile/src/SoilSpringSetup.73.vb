@@ -176,15 +176,15 @@ Partial Module SoilSpringSetup
             For i0 = iMax To b.NodeCount() - BinaryResources.GetInt(3)
                 Select Case g
                     Case -1
-                        b.ActiveSpringsA(i0).R(a) = ShearTotD_New(iLoop)
-                        b.ActiveSpringsB(i0).R(a) = MoTotD_New(iLoop)
-                        b.PassiveSpringsA(i0).R(a) = ShearTotR_Out(iLoop)
-                        b.PassiveSpringsB(i0).R(a) = MoTotR_Out(iLoop)
+                        b.ActiveSpringsA(i0).R(a) = ShearTotD_New(i0)
+                        b.ActiveSpringsB(i0).R(a) = MoTotD_New(i0)
+                        b.PassiveSpringsA(i0).R(a) = ShearTotR_Out(i0)
+                        b.PassiveSpringsB(i0).R(a) = MoTotR_Out(i0)
                     Case 1
-                        b.ActiveSpringsA(i0).R(a) = ShearTotA_New(iLoop)
-                        b.ActiveSpringsB(i0).R(a) = MoTotA_New(iLoop)
-                        b.PassiveSpringsA(i0).R(a) = ShearTotR_New(iLoop)
-                        b.PassiveSpringsB(i0).R(a) = MoTotR_New(iLoop)
+                        b.ActiveSpringsA(i0).R(a) = ShearTotA_New(i0)
+                        b.ActiveSpringsB(i0).R(a) = MoTotA_New(i0)
+                        b.PassiveSpringsA(i0).R(a) = ShearTotR_New(i0)
+                        b.PassiveSpringsB(i0).R(a) = MoTotR_New(i0)
                 End Select
 
                 ip = False
