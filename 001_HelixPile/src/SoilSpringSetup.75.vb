@@ -219,7 +219,7 @@ Partial Module SoilSpringSetup
 
             Next i
 
-            Place_MomentFromNodeToNode = Moment(r.NodeCount)
+            Place_MomentFromNodeToNode = Moment(secondnode)
 
         Else
 
@@ -541,6 +541,7 @@ Partial Module SoilSpringSetup
             iMsecB = ksi1sec * Watersec ^ BinaryResources.GetDouble(60) / BinaryResources.GetDouble(99)
             iMsecC = HorRsec * Watersec ^ BinaryResources.GetDouble(43) / BinaryResources.GetDouble(92)
             iMsecD = iSandsec * Watersec ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(11)
+            i21secMe = iMsecA + iMsecB + iMsecC + iMsecD
 
             Moment(ikcant) = Moment(ikcant + 1) + BinaryResources.GetDouble(9) / EIsec * i21secMe + _
                 Q(ikcant + 1) * Watersec
@@ -1556,7 +1557,7 @@ Partial Module SoilSpringSetup
                 ' 6) / 2 = 9; with amn11 = 8 the result is 8.
                 d.PassiveSpringsA(i).R(iseism) = (Math.Abs(sa) + d.ActiveSpringsA(i).R(iseism) * sgamm) / sphi
                 d.PassiveSpringsA(i).R(iseism) = System.Math.Min(d.PassiveSpringsA(i).R(iseism), amn11(i))
-                d.PassiveSpringsB(i).R(iseism) = (Math.Abs(sg) + d.ActiveSpringsB(i).R(iseism) * sgamm) / sphi
+                d.PassiveSpringsB(i).R(iseism) = (Math.Abs(sg) + d.ActiveSpringsB(i).R(iseism) * sgammpass) / sphipass
                 d.PassiveSpringsB(i).R(iseism) = System.Math.Min(d.PassiveSpringsB(i).R(iseism), aon11(i))
 
             Case 1
@@ -1571,7 +1572,7 @@ Partial Module SoilSpringSetup
                 ' infinity, but NaN stays NaN.
                 d.ActiveSpringsA(i).R(iseism) = (Math.Abs(sa) + d.PassiveSpringsA(i).R(iseism) * sphi) / sgamm
                 d.ActiveSpringsA(i).R(iseism) = System.Math.Min(d.ActiveSpringsA(i).R(iseism), am11(i))
-                d.ActiveSpringsB(i).R(iseism) = (Math.Abs(sg) + d.PassiveSpringsB(i).R(iseism) * sphi) / sgamm
+                d.ActiveSpringsB(i).R(iseism) = (Math.Abs(sg) + d.PassiveSpringsB(i).R(iseism) * sphipass) / sgammpass
                 d.ActiveSpringsB(i).R(iseism) = System.Math.Min(d.ActiveSpringsB(i).R(iseism), ao11(i))
 
         End Select
@@ -1830,14 +1831,12 @@ Partial Module SoilSpringSetup
 
                     End If
 
-                    ' Only a positive ditch adds the scaled net water term to sat and sgt here.
-                    ' With ditch <= 0 and consider_ak_as set, this routine adds no water term to
-                    ' either side.
-                    sat(inode) = sat(inode) + sgammwater * test
-
-                    sgt(inode) = sgt(inode) + sgammwaterpass * test
-
                 End If
+
+                ' Every ditch value adds the scaled net water term to sat and sgt here.
+                sat(inode) = sat(inode) + sgammwater * test
+
+                sgt(inode) = sgt(inode) + sgammwaterpass * test
 
             End If
 
