@@ -30,7 +30,7 @@ Partial Module SoilSpringSetup
         BMENCOR = (BMENbot - BMEN(NL))
         ' The weight is 1 at NL, so BMEN(NL) becomes BMENbot, and 0 at iSHR. The lower bound never
         ' goes below index 2.
-        For j = NL To System.Math.Max(iSHR - 1, 2) Step -1 ' RECORRECT FROM NL TO THE FIXED LEVEL IN THIS CASE WE CORRECT ONLY IN EXCAVATE SIDE I COMMENT LEVEL IN THE BERM SIDE
+        For j = NL To System.Math.Max(iSHR, 2) Step -1 ' RECORRECT FROM NL TO THE FIXED LEVEL IN THIS CASE WE CORRECT ONLY IN EXCAVATE SIDE I COMMENT LEVEL IN THE BERM SIDE
             ' When iSHR equals NL the denominator is zero, so the step is skipped.
             If iSHR <> NL Then BMEN(j) = BMEN(j) + BMENCOR * (L.RES.EL(iSHR) - L.RES.EL(j)) / (L.RES.EL(iSHR) - L.RES.EL(NL))
         Next
