@@ -43,7 +43,7 @@ Partial Module SoilSpringSetup
         Select Case wRes.WallCapacityMode
             Case 1 'uncoupled
                 iToe = WallDesign.Find_iAtEL(SI.RES.EL, SupportElevation)
-                If wRes.DR_Side <= 1 Then
+                If wRes.DR_Side <= 0 Then
                     Fmob = Math.Abs(SI.RES.ForceSide1(iToe, iStage))
                 Else
                     Fmob = Math.Abs(SI.RES.ForceSide2(iToe, iStage))
@@ -67,8 +67,8 @@ Partial Module SoilSpringSetup
         Select Case wRes.ToeDisplacementMode
             Case 0 'coupled toedis
                 MtopWall = Mtop_about_i_WallResults(iToe, 1, SI, 0, wRes.DR_Side, myWall.MyWall(iWall), iStage)
-                bUseMtop = False
             Case 1 'uncoupled
+                bUseMtop = False
         End Select
 
         If bUseMtop Then Fmob = Math.Min(Fmob, Math.Abs(MtopWall))
