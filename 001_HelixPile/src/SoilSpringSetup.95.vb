@@ -153,7 +153,7 @@ Partial Module SoilSpringSetup
                     ' Same search for the opposite sign. Unlike the -1 case, d_PL_ON_bottom is not
                     ' recorded here.
                     If (MyFEM_BeforeRot(ri) >= 0) = True And ri < sn Then
-                        If Math.Abs(MyFEM_BeforeRot(ri)) >= Math.Abs(UR(ri - 1)) Then
+                        If Math.Abs(MyFEM_BeforeRot(ri)) <= Math.Abs(UR(ri - 1)) Then
                             lastActiveNode = ri
                             Exit For
                         Else
@@ -196,10 +196,10 @@ Partial Module SoilSpringSetup
 
         Next
 
-        Dim LDP As Integer
+        Dim LDP As Integer = cc_ON
 
-        ' LDP becomes cc_ON only when the deepest support sits exactly on lastActiveNode;
-        ' otherwise it keeps its default of 0.
+        ' LDP starts as cc_ON, the deepest support, so the arrays below hold every support
+        ' whether or not that support sits exactly on lastActiveNode.
         If dx_ct_ON(cc_ON) = lastActiveNode Then
 
             LDP = cc_ON
@@ -295,7 +295,7 @@ Partial Module SoilSpringSetup
 
         If Place_MostCriticalWL_Node = False Then
 
-            For i = 0 To cc_ON
+            For i = 0 To cc_ON - 1
 
                 Elev_Start = Solver.RES.EL(dx_ct_ON(i))
                 Elev_end = Solver.RES.EL(dx_ct_ON(i + 1))
@@ -359,7 +359,7 @@ Partial Module SoilSpringSetup
 
             For pp = 1 To 364
 
-                For i = 0 To cc_ON
+                For i = 0 To cc_ON - 1
                     ' Half of each balancing moment carries over to the far end of the span. The
                     ' number of rounds is fixed at 364 and there is no convergence test.
                     dxra(i + 1) = DXT4(i) / 2
@@ -464,7 +464,7 @@ Partial Module SoilSpringSetup
 
         If Place_MostCriticalWL_Node = False Then
 
-            For i = 0 To cc_ON
+            For i = 0 To cc_ON - 1
                 ' The continuity end moments divided by the span move reaction between the two
                 ' supports of the span. The amounts are equal and opposite, so the total load is
                 ' unchanged.
@@ -588,8 +588,8 @@ Partial Module SoilSpringSetup
 
             uStress_Soil = UnitConversions.SoilAt_XYZ_DS(Wn, Solver.RES.x, Stage.WallBottomActive, Section, BoringData, m_w.Sleeves, Codes, False, Section.UseCustomLineMode, True, True, m_w.Slabs, m_w, 0.0)
 
-            Dim DeltaB As Double = WtBack_Def * Math.Tan(RtWall.BaseDeltaPercent * uStress_Soil.FrictionAngle / 180)
-            Dim aB As Double = RtWall.adhesionPer / 180 * uStress_Soil.Cohesion
+            Dim DeltaB As Double = WtBack_Def * Math.Tan(RtWall.BaseDeltaPercent / 100 * uStress_Soil.FrictionAngle * Math.PI / 180)
+            Dim aB As Double = RtWall.adhesionPer / 100 * uStress_Soil.Cohesion
 
             ' Base resistance is friction from DeltaB plus adhesion times wall base width times
             ' ProjectInfo.w.
