@@ -286,7 +286,7 @@ Partial Module SoilSpringSetup
 
             z = wfi * (X.RES.EL(ST) - X.RES.EL(i + GetInt(0)))
 
-            fi = vv - fi
+            fi = vv - z
 
             M1 += Q(i + GetInt(0)) * fi * fi * z / (vv ^ GetDouble(11))
 
@@ -356,7 +356,7 @@ Partial Module SoilSpringSetup
 
             z = (X.RES.EL(ST) - X.RES.EL(i + GetInt(0)))
 
-            fi = vv - fi
+            fi = vv - z
 
             M1 += Q(i + GetInt(0)) * fi * z * z / (vv ^ GetDouble(11))
 
