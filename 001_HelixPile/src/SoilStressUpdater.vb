@@ -451,7 +451,7 @@ Friend Module SoilStressUpdater
                     ' Example: BaseStress 80 with layer OCR 1.5 gives a preconsolidation stress of
                     ' 120.
                     TempCol.PreconsolidationStress = TempCol.BaseStress * SoilCol.OCR(SoilNtv)
-                    TempCol.PoreWaterPressure = FlowBoundaryHelpers.Water_UatXYZ(UserCode, expr, x1, TempCol.Depth, TempCol.LateralOffset, expr.ProjectInfo)
+                    TempCol.PoreWaterPressure = FlowBoundaryHelpers.Water_UatXYZ(UserCode, expr, x1, TempCol.Depth, y1, expr.ProjectInfo)
                     TempCol.EffectiveStress = SurfaceCalculations.SVE_BASE(UserCode, x1, TempCol.Depth, ELw, TempCol.PoreWaterPressure, expr.Stages(UserCode), SoilCol, CBool(BinaryResources.GetInt(0)), expr.ProjectInfo.UnitSystem, ELs, expr, CBool(BinaryResources.GetInt(0)))
                     TempCol.MaxStress = Math.Max(TempCol.PreconsolidationStress, TempCol.EffectiveStress)
                     TempCol.OCR = BinaryResources.GetDouble(9)
@@ -780,7 +780,7 @@ Friend Module SoilStressUpdater
                     If YZLsigrel > soilcol.EffectiveStress + soilcol.StressZIncrement Then
                         temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticStiffness, soilcol.EffectiveStress + soilcol.StressZIncrement - soilcol.EffectiveStress, expr)
                         temp_DeltaStern = temp_DeltaElastic
-                        temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticStiffness * BinaryResources.GetDouble(241), y_addtl - (soilcol.EffectiveStress + soilcol.StressZIncrement), expr)
+                        temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticStiffness * BinaryResources.GetDouble(241), y_addtl - soilcol.StressZIncrement, expr)
                         temp_DeltaStern += temp_DeltaElastic
                     End If
                 End If
@@ -801,7 +801,7 @@ Friend Module SoilStressUpdater
                         If YZLsigrel > soilcol.EffectiveStress + soilcol.StressZIncrement Then
                             temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus, soilcol.EffectiveStress + soilcol.StressZIncrement - soilcol.PreconsolidationStress, expr)
                             DeltaStern2 = temp_DeltaElastic
-                            temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus * BinaryResources.GetDouble(241), ELElast - (soilcol.EffectiveStress + soilcol.StressZIncrement), expr)
+                            temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus * BinaryResources.GetDouble(241), YZLsigrel - (soilcol.EffectiveStress + soilcol.StressZIncrement), expr)
                             DeltaStern2 += temp_DeltaElastic
                         End If
                     End If
@@ -893,8 +893,8 @@ Friend Module SoilStressUpdater
             Dim tempR_sig_q As Double
             tempCenterPQ_p = CircleAtYzeroXcenter(SoilCol.EffectiveStress + SoilCol.OverburdenStress, temptxystressoverpyz, SoilCol.LateralStress + Math.Abs(SoilCol.StressX), tempr_txz)
             tempCenterPQ_q = CircleAtYzeroXcenter(SoilCol.EffectiveStress + SoilCol.OverburdenStress, temptxystressoverpyz, SoilCol.LateralStress + Math.Abs(SoilCol.StressY), tempr_tyz)
-            tempR_sig_p = Math.Sqrt((SoilCol.EffectiveStress + SoilCol.OverburdenStress) ^ BinaryResources.GetDouble(11) + Math.Abs(SoilCol.LateralStress + Math.Abs(SoilCol.StressX) - tempCenterPQ_p) ^ BinaryResources.GetDouble(17))
-            tempR_sig_q = Math.Sqrt((SoilCol.EffectiveStress + SoilCol.OverburdenStress) ^ BinaryResources.GetDouble(11) + Math.Abs(SoilCol.LateralStress + Math.Abs(SoilCol.StressY) - tempCenterPQ_q) ^ BinaryResources.GetDouble(17))
+            tempR_sig_p = Math.Sqrt(tempr_txz ^ BinaryResources.GetDouble(11) + Math.Abs(SoilCol.LateralStress + Math.Abs(SoilCol.StressX) - tempCenterPQ_p) ^ BinaryResources.GetDouble(11))
+            tempR_sig_q = Math.Sqrt(tempr_tyz ^ BinaryResources.GetDouble(11) + Math.Abs(SoilCol.LateralStress + Math.Abs(SoilCol.StressY) - tempCenterPQ_q) ^ BinaryResources.GetDouble(11))
             If tempR_sig_p >= tempR_sig_q Then
                 SoilCol.PStress = tempCenterPQ_p
                 SoilCol.QStress = tempR_sig_p
