@@ -424,6 +424,7 @@ Friend Class accessory
                     'No vertex in vertexList
                 End Try
         End Select
+        redpen.Dispose()
     End Sub
 End Class
 End Namespace
