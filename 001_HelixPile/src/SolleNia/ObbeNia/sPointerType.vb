@@ -87,11 +87,13 @@ Public Class sPointerType
                 Dim p As Double = 50 / transform.scale
                 surf.DrawLine(brown, CSng(X - p), CSng(-Y), CSng(X + p), CSng(-Y))
                 surf.DrawLine(brown, CSng(X), CSng(-Y - p), CSng(X), CSng(-Y + p))
+                brown.Dispose()
 
             Case sPointerType.sPointerWidget.PICKBOX
                 Dim cyan As New Pen(Brushes.Cyan, CSng(1 / transform.scale))
                 Dim p As Double = 17 / transform.scale
                 surf.DrawRectangles(cyan, {New RectangleF(CSng(X - p / 2), CSng(-Y - p / 2), CSng(p), CSng(p))})
+                cyan.Dispose()
 
 
         End Select
@@ -113,6 +115,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    bluep.Dispose()
 
                 Case sPointerType.sSnapType.POINT
                     Dim bluep As New Pen(Brushes.Blue, CSng(2 / transform.scale))
@@ -122,6 +125,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    bluep.Dispose()
                 Case sPointerType.sSnapType.INCLINOMETER
                     Dim bluep As New Pen(Brushes.Blue, CSng(2 / transform.scale))
                     Dim p As Double = 15 / transform.scale
@@ -133,6 +137,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    bluep.Dispose()
             End Select
         End If
 
