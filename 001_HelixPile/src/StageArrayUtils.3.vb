@@ -53,14 +53,24 @@ Partial Module StageArrayUtils
 
                 End Try
 
+                Try
+                    d.Depth(i) = d.Depth(j)
+                    d.DisplacementsEnd(i) = d.DisplacementsEnd(j)
+                    d.FxBasic(i) = d.FxBasic(j)
+                    d.AuxValue11(i) = d.AuxValue11(j)
+                    d.StageLabel1(i) = d.StageLabel1(j)
+                    d.StageLabel2(i) = d.StageLabel2(j)
+                Catch ex As Exception
+
+                End Try
+
             Next i
             ' ReDim Preserve keeps elements 0 to j and drops every element above j. An array that
             ' is already that size keeps its contents.
             j = n - BinaryResources.GetInt(0)
             ReDim Preserve d.AutoLength(j)
-            ' Depth, DisplacementsEnd and FxBasic are only trimmed, not shifted in the loop, so
-            ' their entries keep their old positions. The same holds for AuxValue11, StageLabel1
-            ' and StageLabel2.
+            ' Depth, DisplacementsEnd and FxBasic are shifted in the loop like the other arrays.
+            ' The same holds for AuxValue11, StageLabel1 and StageLabel2.
             ReDim Preserve d.Depth(j)
             ReDim Preserve d.DisplacementsEnd(j)
             ReDim Preserve d.AxialForces(j)
