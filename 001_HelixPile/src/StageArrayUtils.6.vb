@@ -106,7 +106,7 @@ comprueba:
 tratarRM:
         ' The last right point is moved onto the right wall's inclined face. The surface is then
         ' truncated at that X in the same way as above.
-        If aWySect.UseRightWall AndAlso AllWalls(0).MyWall.WallIsInclined Then
+        If aWySect.UseRightWall AndAlso (AllWalls(0).MyWall.WallIsInclined OrElse AllWalls(1).MyWall.WallIsInclined) Then
             For Count = 0 To nmax
                 MM = AllStgCoordInRiverPoint(Count).RightSurface.GetUpperBound(0)
                 AllStgCoordInRiverPoint(Count).RightSurface(MM).X = AllWalls(1).MyWall.X + (AllWalls(1).MyWall.Top - AllStgCoordInRiverPoint(Count).RightSurface(MM).Y) * Math.Tan(AllWalls(1).MyWall.BetaWall * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
