@@ -318,10 +318,10 @@ Partial Friend Module StageArrayUtils
         If useLeft Or stage.RightSurface Is Nothing Then
             last = stage.LeftSurface.GetUpperBound(0)
             yLine = y0 + slope * (stage.LeftSurface(0).X - x0)
-            ' The surface begins above the line. A rising line then never reaches it; otherwise
+            ' The surface begins above the line. A rising or level line then misses it; otherwise
             ' the hit is placed at the first point's height, with x found by inverting the line.
             If stage.LeftSurface(0).Y > yLine Then
-                If slope > 0 Then
+                If slope >= 0 Then
                     found = False
                 Else
                     found = True
@@ -348,11 +348,11 @@ Partial Friend Module StageArrayUtils
         If Not finished AndAlso Not useLeft AndAlso stage.RightSurface IsNot Nothing Then
             last = stage.RightSurface.GetUpperBound(0)
             yLine = y0 + slope * (stage.RightSurface(last).X - x0)
-            ' Mirror test at the right surface's last point: a falling line misses, a rising one
+            ' Mirror test at the right surface's last point: a falling or level line misses, a rising one
             ' is met at that point's height. For example, x0 = 0, y0 = 0, slope = 0.5 and last
             ' point (10, 8) put the line at 5 there, below 8, so the hit is y = 8, x = 16.
             If stage.RightSurface(last).Y > yLine Then
-                If slope < 0 Then
+                If slope <= 0 Then
                     found = False
                 Else
                     found = True
@@ -616,8 +616,8 @@ Partial Friend Module StageArrayUtils
                     found = True
                     yi = ys(lastIdx)
                     xi = (yi - y0) / slope + x0
-                    segStart = 0
-                    segEnd = 1
+                    segStart = lastIdx - 1
+                    segEnd = lastIdx
                 End If
             Else
                 x1 = xs(lastIdx)
@@ -629,8 +629,8 @@ Partial Friend Module StageArrayUtils
                     ' the same order the forward scan uses.
                     found = GeometryHelpers.LinesIntersect(x0, y0, slope, x2, y2, x1, y1, xi, yi)
                     If found Then
-                        segStart = i - 1
-                        segEnd = i
+                        segStart = i
+                        segEnd = i + 1
                         Exit For
                     End If
                     x1 = x2
