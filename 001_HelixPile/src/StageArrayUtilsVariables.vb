@@ -33,7 +33,7 @@ Partial Module StageArrayUtils
                                 temp = (xs(k + 1) - xs(k)) / (ys(k + 1) - ys(k))
                                 foundX = xs(k) + temp * (y0 - ys(k))
                             Else
-                                foundX = ys(k) + temp * (y0 - ys(k))
+                                foundX = xs(k) + temp * (y0 - ys(k))
                             End If
                             found = True
                             index1 = k
@@ -65,7 +65,7 @@ Partial Module StageArrayUtils
                                 temp = (xs(k + 1) - xs(k)) / (ys(k + 1) - ys(k))
                                 foundX = xs(k) + temp * (y0 - ys(k))
                             Else
-                                foundX = ys(k) + temp * (y0 - ys(k))
+                                foundX = xs(k) + temp * (y0 - ys(k))
                             End If
                             index1 = k + 1
                             index2 = k
@@ -248,10 +248,11 @@ Partial Module StageArrayUtils
     End Sub
 
     Public Function SPWcanPerform(ByRef design As SummaryTableBuilder.DesignSection) As Boolean
-        Dim result As Boolean
+        Dim result As Boolean = True
         If design.Supports2.Count - 1 >= 0 Then
             For k As Integer = 0 To design.Supports2.Count - 1
                 If design.Supports2(k).Type <> 0 And Not (design.Supports2(k).Type = BinaryResources.GetInt(15)) Then
+                    result = False
                     Exit For
                 End If
             Next
