@@ -105,6 +105,7 @@ Partial Module SteelBeamXml
                     End If
                     gr.FillPath(myBrush, wPath)
                     gr.DrawPath(MyPen, wPath)
+                    wPath.Dispose()
                 Else
                     'plot square
                     Dim ySC As Double = mybf / BinaryResources.GetDouble(11) + section.bf / BinaryResources.GetDouble(11)
@@ -165,10 +166,14 @@ Partial Module SteelBeamXml
                     gr.FillPath(myBrush, wPath)
                     gr.DrawPath(MyPen, wPath)
                     wPath.CloseFigure()
+                    If outline IsNot Nothing Then
+                        outline.AddPath(wPath, CBool(BinaryResources.GetInt(1)))
+                    End If
 
                     ' Every vertex is rebuilt from the section values, so the second copy does not
                     ' depend on what the first copy's offset and rotation steps left in the
                     ' arrays.
+                    wPath.Dispose()
                     wPath = New GraphicsPath
                     wx = BinaryResources.GetDouble(17) * (section.D - section.tf)
                     wy = BinaryResources.GetDouble(17) * section.D
@@ -216,13 +221,13 @@ Partial Module SteelBeamXml
                     Next
                     wPath.AddLine(myPaperX(BinaryResources.GetInt(23)), myPaperY(BinaryResources.GetInt(23)), myPaperX(BinaryResources.GetInt(1)), myPaperY(BinaryResources.GetInt(1)))
 
-                    ' Only this second copy is added to outline. The first copy is drawn but not
-                    ' collected.
+                    ' This second copy is added to outline, as the first copy was.
                     gr.FillPath(myBrush, wPath)
                     gr.DrawPath(MyPen, wPath)
                     If outline IsNot Nothing Then
                         outline.AddPath(wPath, CBool(BinaryResources.GetInt(1)))
                     End If
+                    wPath.Dispose()
                 End If
             Case 1
                 'circular
@@ -271,6 +276,9 @@ Partial Module SteelBeamXml
                 If outline IsNot Nothing Then
                     outline.AddPath(mcPath, CBool(BinaryResources.GetInt(1)))
                 End If
+                myInnerPath.Dispose()
+                myReg.Dispose()
+                mcPath.Dispose()
             Case 3
                 Dim myX(BinaryResources.GetInt(20) - 1) As Double
                 Dim myY(BinaryResources.GetInt(20) - 1) As Double
@@ -326,7 +334,13 @@ Partial Module SteelBeamXml
                 End If
                 ' Exiting here leaves only the upper profile drawn and collected. Anything placed
                 ' after the Select would also be skipped for this case.
-                If myDrawPlotEdge = False Then Exit Sub
+                If myDrawPlotEdge = False Then
+                    wPath.Dispose()
+                    MyPen.Dispose()
+                    myBrush.Dispose()
+                    myHatchBrush.Dispose()
+                    Exit Sub
+                End If
                 'draw lower w flange
                 wx = BinaryResources.GetDouble(17) * (section.D - section.tf)
                 ' The lower profile mirrors the upper one with every Y negated, so the pair sits
@@ -376,6 +390,7 @@ Partial Module SteelBeamXml
                 If outline IsNot Nothing Then
                     outline.AddPath(wPath, CBool(BinaryResources.GetInt(1)))
                 End If
+                wPath.Dispose()
             Case 2
                 'tube
                 Dim myX(BinaryResources.GetInt(15) - 1) As Double
@@ -438,6 +453,7 @@ Partial Module SteelBeamXml
                     myPaperY(w) = -myY(w) * scale + centerY
                     myPath.AddLine(myPaperX(w - BinaryResources.GetInt(0)), myPaperY(w - BinaryResources.GetInt(0)), myPaperX(w), myPaperY(w))
                 Next
+                myPath.AddLine(myPaperX(pUB), myPaperY(pUB), myPaperX(BinaryResources.GetInt(1)), myPaperY(BinaryResources.GetInt(1)))
                 ' Excluding the inner path leaves only the wall to fill. Both edges are stroked,
                 ' but only the outer path goes to outline.
                 myReg.Exclude(myPath)
@@ -447,6 +463,9 @@ Partial Module SteelBeamXml
                 If outline IsNot Nothing Then
                     outline.AddPath(wPath, CBool(BinaryResources.GetInt(1)))
                 End If
+                myReg.Dispose()
+                myPath.Dispose()
+                wPath.Dispose()
             ' These types draw nothing and add nothing to outline. A type that matches no case is
             ' treated the same way.
             Case 4, 5, 7, 8, 9
@@ -490,7 +509,11 @@ Partial Module SteelBeamXml
                 If outline IsNot Nothing Then
                     outline.AddPath(wPath, CBool(BinaryResources.GetInt(1)))
                 End If
+                wPath.Dispose()
         End Select
+        MyPen.Dispose()
+        myBrush.Dispose()
+        myHatchBrush.Dispose()
 
     End Sub
 
