@@ -92,7 +92,7 @@ Module StressCheckHelpers
                 For i = BinaryResources.GetInt(1) To moments.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     cMomCap = MX_Pzero
                     tMomcap = MY_Pzero
-                    tLoadCap = Pcap
+                    tLoadCap = Pcapz
                     CLoadCap = Pcap
                     Act_LoadCap = tLoadCap
                     ActMomCap = tMomcap
@@ -269,6 +269,7 @@ Module StressCheckHelpers
                         act_PCap_MCom *= NewMcapMult
                         Mzcap_Pcap *= NewMcapMult
                         Mzcap_MCom *= NewMcapMult
+                        Pcap_act_comb *= NewMcapMult
                     End If
                     'Actual Moment Check/UCR
                     Try
