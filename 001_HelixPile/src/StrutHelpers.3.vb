@@ -260,7 +260,7 @@ Partial Module StrutHelpers
                             DOITAGAIN = BinaryResources.GetInt(0) <> 0
                     End Select
 
-                ElseIf If(pers_index2 < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And If(pers_index1 > BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
+                ElseIf If(pers_index2 < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And pers_index1 < BinaryResources.GetInt(1) Then
 
                     ' Mirror of the first branch: points are taken from end 2's perimeter with
                     ' OFFset2.
@@ -495,6 +495,7 @@ y1:
                     lasty = y1
                 Next
             End If
+            myPen.Dispose()
 y4:
         End Sub
     End Class
