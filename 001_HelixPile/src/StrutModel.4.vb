@@ -128,6 +128,8 @@ Partial Module StrutModel
                 Next
             End If
 
+            brush.Dispose()
+            pen.Dispose()
         End Sub
 
 
@@ -379,7 +381,7 @@ Partial Module StrutModel
 
             ' Length must be non-zero here. The angle is used only in the hub branch, where the
             ' end plates get its negative.
-            slopeAngle = Atan((5.0) * (dEnd - dStart) * config.Span / transition.Length)
+            slopeAngle = Atan((0.5) * (dEnd - dStart) * config.Span / transition.Length)
             If angle <> 0 Then
                 GeometryHelpers.Rotate_CoordinatesMult(xs, ys, xStart, yStart, angle)
             End If
@@ -390,6 +392,7 @@ Partial Module StrutModel
             Dim axisPen As New Pen(Color.Black, 1)
             axisPen.DashStyle = DashStyle.Dash
             gr.DrawPath(axisPen, path)
+            axisPen.Dispose()
             ' Side stiffeners run along both faces, widening from Dstiff1 outside the face at the
             ' start to Dstiff2 at the end. The centre plate of thickness Tstiff is stroked only
             ' and is left out of outline.
@@ -621,6 +624,7 @@ Partial Module StrutModel
             If JackType = 1 Then
                 Dim hatch As New HatchBrush(HatchStyle.Cross, Color.LightGray, Color.Gray)
                 gr.FillPath(hatch, cylinderPath)
+                hatch.Dispose()
 
             End If
             gr.FillPath(brush, rodPath)
