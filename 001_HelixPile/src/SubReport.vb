@@ -135,6 +135,7 @@ Partial Module Reports
                                     ' centred on this row's y. For example, y = 3.0 passes 2.8 to
                                     ' 3.2.
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, False)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     bmp = New Bitmap(ImageWidth, ImageHeight)                      'generate whole cap image
                                     g = Graphics.FromImage(bmp)
@@ -145,6 +146,7 @@ Partial Module Reports
                                     LoadCase(8) = False
                                     LoadCase(10) = True
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, False)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     PageBuilder.addSpace(10)
                                     PageBuilder.addPageBreak()
@@ -158,6 +160,7 @@ Partial Module Reports
                                     LoadCase(8) = True
                                     LoadCase(10) = False
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, True)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     bmp = New Bitmap(ImageWidth, ImageHeight)                      'generate whole cap image
                                     g = Graphics.FromImage(bmp)
@@ -165,6 +168,7 @@ Partial Module Reports
                                     LoadCase(8) = False
                                     LoadCase(10) = True
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, True)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     PageBuilder.addSpace(10)
                                     PageBuilder.addPageBreak()
@@ -180,6 +184,7 @@ Partial Module Reports
                                     LoadCase(9) = True
                                     LoadCase(26) = False
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, False)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     bmp = New Bitmap(ImageWidth, ImageHeight)                      'generate whole cap image
                                     g = Graphics.FromImage(bmp)
@@ -187,6 +192,7 @@ Partial Module Reports
                                     ' The flags are unchanged from the previous draw, so the only
                                     ' difference is the final argument.
                                     ftg.DrawReportSideView(iStage, g, ImageWidth, ImageHeight, y - 0.2, y + 0.2, ds, LoadCase, True)
+                                    g.Dispose()
                                     PageBuilder.addImage(0, bmp)
                                     PageBuilder.addSpace(10)
                                     PageBuilder.addPageBreak()
@@ -265,6 +271,7 @@ Partial Module Reports
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
                             ftg.DrawReportPlan(0, g, 622, 600, ds, True, 1, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
@@ -295,7 +302,8 @@ Partial Module Reports
                             Dim bmp As New Bitmap(622, 600)                      'generate whole cap image
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            ftg.DrawReportPlan(0, g, 622, 600, ds, True, 1, 0)
+                            ftg.DrawReportPlan(0, g, 622, 600, ds, True, 2, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
@@ -331,6 +339,7 @@ Partial Module Reports
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
                             ftg.DrawReportPlan(0, g, 622, 600, ds, True, 3, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
@@ -361,6 +370,7 @@ Partial Module Reports
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
                             ftg.DrawReportPlan(0, g, 622, 600, ds, True, 4, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
@@ -392,6 +402,7 @@ Partial Module Reports
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
                             ftg.DrawReportPlan(0, g, 622, 600, ds, True, 5, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
@@ -422,6 +433,7 @@ Partial Module Reports
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
                             ftg.DrawReportPlan(0, g, 622, 600, ds, True, 6, 0)
+                            g.Dispose()
                             PageBuilder.addImage(0, bmp)
                         End If
                     Next
