@@ -300,7 +300,7 @@ RestartLeftInclined:
             Next i
             For i = 0 To l
 RestartRightInclined:
-                For j = 0 To s(i).RightSurface.GetUpperBound(0) - 1
+                For j = 1 To s(i).RightSurface.GetUpperBound(0) - 1
                     If s(i).RightSurface(j).X <= s(i).RightSurface(0).X Then
                         Erase_SurfacePoint(s(i), j, False)
                         GoTo RestartRightInclined
@@ -321,7 +321,7 @@ RestartLeft:
             Next i
             For i = 0 To l
 RestartRight:
-                For j = 0 To s(i).RightSurface.GetUpperBound(0) - 1
+                For j = 1 To s(i).RightSurface.GetUpperBound(0) - 1
                     If s(i).RightSurface(j).X <= w.X + SW Then
                         Erase_SurfacePoint(s(i), j, False)
                         GoTo RestartRight
@@ -447,7 +447,7 @@ RestartLeftOneWall:
             'Προσάρμοση της επιφάνειας της αμέσως ανάντη 
             For i = 0 To l
 RestartRightOneWall:
-                For j = 0 To s(i).RightSurface.GetUpperBound(0) - 1
+                For j = 1 To s(i).RightSurface.GetUpperBound(0) - 1
                     If s(i).RightSurface(j).X <= ON_RAILWAY.X + SW Then
                         Erase_SurfacePoint(s(i), j, False)
                         GoTo RestartRightOneWall
