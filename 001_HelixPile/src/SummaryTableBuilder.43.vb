@@ -105,7 +105,7 @@ Partial Module SummaryTableBuilder
                             bond_elev = Me.ScaleFactor
                         Case 4
                             Dim a1 As Double
-                            For i = 0 To Me.Walls.Count - 1
+                            For i = 0 To Me.GetNumberOfStages
                                 If Me.Walls(0).Stages(i).EQ_Use Then
                                     ' a1 is the largest absolute EQ_ax over stages flagged EQ_Use.
                                     ' It stays 0 when none is flagged, and the factor grows
@@ -120,10 +120,10 @@ Partial Module SummaryTableBuilder
                             CorrFactKf = BinaryResources.GetDouble(16)
                     End Select
                     ' These running maxima, and Factor_double_line, are declared outside the wall
-                    ' loop and never reset. A later wall replaces them only when its retained
-                    ' height is at least as large.
+                    ' loop. Yt is reset for each wall, so its first stage sets them all anew.
                     Dim Yt, ytall, Htb As Double
                     For Nd As Integer = 0 To Me.GetNumberOfWalls
+                        Yt = 0
                         For i = 0 To Me.GetNumberOfStages
                             Dim g As Integer
                             g = Me.Walls(Nd).Stages(i).LeftSurface.GetUpperBound(0)
@@ -292,7 +292,7 @@ Partial Module SummaryTableBuilder
                             Htb0 = Math.Max(Y10 - (Me.Walls(0).MyWall.Top - Me.Walls(0).MyWall.L), BinaryResources.GetDouble(8))
                         End If
                         If Me.UseRightWall Then
-                            g1 = Me.Walls(0).Stages(i).RightSurface.GetUpperBound(0)
+                            g1 = Me.Walls(1).Stages(i).LeftSurface.GetUpperBound(0)
                             Y01 = Math.Max(Me.Walls(1).Stages(i).LeftSurface(g1).Y, Me.Walls(1).Stages(i).RightSurface(0).Y)
                             Y11 = Math.Min(Me.Walls(1).Stages(i).LeftSurface(g1).Y, Me.Walls(1).Stages(i).RightSurface(0).Y)
                             loclen1 = Y01 - Y11
@@ -305,15 +305,17 @@ Partial Module SummaryTableBuilder
                         End If
                     Next
 
+                    sb = Me.Walls(0).MyWall.Top - Me.Walls(0).MyWall.L
                     soil = UnitConversions.SoilAt_XYZ(
                     jFactor_double_line, Me.Walls(0).MyWall.X, sb,
                     Me.Walls(0).Stages(jFactor_double_line), SPT, Me.Walls(0).MyWall, Soils, CASE_1, False, Me, U,
                     False, False, Project.Slabs, Project, BinaryResources.GetDouble(8))
                     Fh0 = soil.FrictionAngle * BinaryResources.GetDouble(Code10) / BinaryResources.GetDouble(90)
                     If UseRightWall Then
+                        sb = Me.Walls(1).MyWall.Top - Me.Walls(1).MyWall.L
                         soil = UnitConversions.SoilAt_XYZ(
                         iFactor_double_line, Me.Walls(1).MyWall.X, sb,
-                        Me.Walls(1).Stages(jFactor_double_line), SPT, Me.Walls(1).MyWall, Soils, CASE_1, False, Me, U,
+                        Me.Walls(1).Stages(iFactor_double_line), SPT, Me.Walls(1).MyWall, Soils, CASE_1, False, Me, U,
                         False, False, Project.Slabs, Project, BinaryResources.GetDouble(8))
                         Fh1 = soil.FrictionAngle * BinaryResources.GetDouble(Code10) / BinaryResources.GetDouble(90)
 
