@@ -238,7 +238,7 @@ Partial Public Class DesignSection
                     If suppel.IsActive(s) Then
                         Select Case suppel.Type
                             Case St.GeoSpring
-                                suppel.MySupport.AxialForces(s) = suppel.MySupport.AxialForces(s)
+                                suppel.MySupport.AxialForces(s) = suppel.FemResults(s).BottomNormal(suppel.FemResults(s).BottomNormal.GetUpperBound(0))
                             Case St.GeoGrid
                                 ' GeoGrid takes the last Nb entry as its axial force.
                                 suppel.MySupport.AxialForces(s) = suppel.FemResults(s).BottomNormal(suppel.FemResults(s).BottomNormal.GetUpperBound(0))
@@ -679,9 +679,9 @@ nextw:
 
         End If
 
-        ' ControlPoints must not be Nothing here. The Count is used as a condition, so any nonzero
-        ' count enters the block.
-        If Me.ControlPoints.Count Then
+        ' ControlPoints may be Nothing here, and then the block is skipped. The Count is used as a
+        ' condition, so any nonzero count enters the block.
+        If Me.ControlPoints IsNot Nothing AndAlso Me.ControlPoints.Count Then
 
             If NailMatList IsNot Nothing Then
                 For Each inc In Me.ControlPoints
