@@ -55,7 +55,7 @@ Partial Module SummaryTableBuilder
 
             lb_EW = GetNumberOfWalls()
             For i = 0 To lb_EW
-                sur = Walls(0).Stages(stg)
+                sur = Walls(i).Stages(stg)
                 ub_EW = p.Count - 1
                 ' Inserting every profile x as a vertex first lets the raise below follow the
                 ' profile's own break points.
