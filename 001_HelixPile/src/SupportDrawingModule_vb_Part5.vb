@@ -188,6 +188,7 @@ Partial Friend Module SupportDrawingModule
 
 			End If
 
+			white_.Dispose()
 
 		End Sub
 
@@ -370,6 +371,8 @@ Partial Friend Module SupportDrawingModule
 
 			End If
 
+			aa.Dispose()
+
 
 		End Sub
 
@@ -410,6 +413,11 @@ Partial Friend Module SupportDrawingModule
 
 			End Select
 
+			If k Is Nothing Then
+				aa.Dispose()
+				Return
+			End If
+
 			Dim Xfinal As Integer
 			Dim Yfinal As Integer
 			If mrot <> 0 Then
@@ -434,9 +442,11 @@ Partial Friend Module SupportDrawingModule
 			Next
 
 			aa.AddLines(yy)
+			aa.CloseFigure()
 
 			gx.FillPath(brushwall, aa)
 			gx.DrawPath(pnblack_, aa)
+			aa.Dispose()
 
 		End Sub
 
