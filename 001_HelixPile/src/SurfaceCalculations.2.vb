@@ -362,7 +362,7 @@ Partial Module SurfaceCalculations
 
                 'add the top points of the superstructure
                 If ds.Type <> BinaryResources.GetInt(25) Then
-                    If ds.NodeY(1) = ds.NodeY(3) And ds.NodeY(3) > MywAL.X Then
+                    If ds.NodeY(1) = ds.NodeY(3) And ds.NodeX(3) > MywAL.X Then
                         If ds.NodeY(2) <= mylweX(It0).Y Then
                             It0 += 1
                             ReDim Preserve mylweX(It0)
@@ -532,14 +532,16 @@ Partial Module SurfaceCalculations
             ' surface first. Otherwise it is the end of the segment, searching the right surface
             ' first, and the angle is positive when that end is higher.
             If ClearOutWalls = True Then
-                For i = 0 To MyWall.LeftSurface.GetUpperBound(0) - 1
-                    If MyWall.LeftSurface(i).X < xx And MyWall.LeftSurface(i + 1).X >= xx Then
-                        xh = MyWall.LeftSurface(i).X
-                        yh = MyWall.LeftSurface(i).Y
-                        bFound = True
-                        Exit For
-                    End If
-                Next
+                If Not MyWall.LeftSurface Is Nothing Then
+                    For i = 0 To MyWall.LeftSurface.GetUpperBound(0) - 1
+                        If MyWall.LeftSurface(i).X < xx And MyWall.LeftSurface(i + 1).X >= xx Then
+                            xh = MyWall.LeftSurface(i).X
+                            yh = MyWall.LeftSurface(i).Y
+                            bFound = True
+                            Exit For
+                        End If
+                    Next
+                End If
                 If Not bFound Then
                     For i = 0 To MyWall.RightSurface.GetUpperBound(0) - 1
                         If MyWall.RightSurface(i).X < xx And MyWall.RightSurface(i + 1).X >= xx Then
