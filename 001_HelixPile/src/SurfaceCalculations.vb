@@ -64,7 +64,7 @@ Partial Module SurfaceCalculations
         ' interval is wholly dry or wholly total weight. The new entry repeats the profile index
         ' of the interval it splits, which keeps both lists aligned and descending.
         If Yact < lstY(0) AndAlso Yact > lstY(lstY.Count - 1) And Yact < lstY(0) AndAlso Not lstY.Contains(Yact) Then
-            For i = lstY.Count - 3 To 0 Step -1
+            For i = lstY.Count - 2 To 0 Step -1
                 If Yact < lstY(i) And Yact > lstY(i + 1) Then
                     lstY.Insert(i + 1, Yact)
                     lst_PId.Insert(i + 1, lst_PId(i))
@@ -85,7 +85,7 @@ Partial Module SurfaceCalculations
         ' with the in-situ weight.
         Dim StoneColumnEffect = MyStoneColumn.ReturnEffectRatio
         L1 = 0.0#
-        For i = 0 To lstY.Count - 3
+        For i = 0 To lstY.Count - 2
             L1 = lstY(i) - lstY(i + 1)
 
             Dim gt1 As Double
