@@ -214,13 +214,14 @@ Partial Friend Module SurfaceLineModule
                 ' ReturnMyIndex reads only its argument, so calling it on SurfaceLines(0) works
                 ' for every line.
                 IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(0), SP)
-                myBrush = New System.Drawing.SolidBrush(MySoils(IndexStratig).Color)
+                myBrush.Color = MySoils(IndexStratig).Color
                 If VerifyOCR Then
                     ' Only the alpha changes. Color.FromArgb throws if OCR_AlphaValue is outside 0
                     ' to 255.
                     myBrush.Color = Drawing.Color.FromArgb(OCR_AlphaValue, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
                 End If
                 FillRegion(EXAMPLEgraph, myBrush, X2BP, Y2BP, scLOC, gXc, gYc)
+                myBrush.Dispose()
                 Exit Sub
             End If
             'CASO NORMAL*************
@@ -243,7 +244,7 @@ Partial Friend Module SurfaceLineModule
 
                     GenerateRegionPolygon(MyProject.SurfaceLines(i), MyProject.SurfaceLines(i + 1), XCUT, YCUT, X2BP, Y2BP, xBP)
                     IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-                    myBrush = New System.Drawing.SolidBrush(MySoils(IndexStratig).Color)
+                    myBrush.Color = MySoils(IndexStratig).Color
 
                     If VerifyOCR Then
                         myBrush.Color = Drawing.Color.FromArgb(OCR_AlphaValue, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
@@ -255,11 +256,12 @@ Partial Friend Module SurfaceLineModule
             'Y LAST REGION AND GROUND SURFACE
             GenerateRegionPolygonOneLineWithEL(MyProject.SurfaceLines(sgb), BottomEL, XCUT, YCUT, X2BP, Y2BP, xBP)
             IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(sgb), SP)
-            myBrush = New System.Drawing.SolidBrush(MySoils(IndexStratig).Color)
+            myBrush.Color = MySoils(IndexStratig).Color
             If VerifyOCR Then
                 myBrush.Color = Drawing.Color.FromArgb(OCR_AlphaValue, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
             End If
             FillRegion(EXAMPLEgraph, myBrush, X2BP, Y2BP, scLOC, gXc, gYc)
+            myBrush.Dispose()
 
         End Sub
         ''' <summary>
@@ -294,6 +296,7 @@ Partial Friend Module SurfaceLineModule
             Next
             myp.CloseFigure()
             g.FillPath(b, myp)
+            myp.Dispose()
 
         End Sub
         ''' <summary>
