@@ -287,10 +287,11 @@ Partial Module UnitConversions
     ''' </summary>
     Public Function SoilAt_XYZ(ByVal asi As Integer, ByVal x As Double, ByVal y As Double, ByRef runi As StageListHelpers.StageSettings, ByRef ds_boring As BoringHelpers.Boring, ByRef wall As WallAnalysis.RetainingWall, ByRef prof_boring As List(Of EarthPressure.SoilLayer2), ByRef Pgrid As SoilCodeDefaults.SoilCodeSet, ByRef prajapati_cohesion As Boolean, ByRef runs As SummaryTableBuilder.DesignSection, ByRef doextandadjusted As Boolean, ByRef doadjustundrained As Boolean, ByRef dosecondcheck As Boolean, ByRef GME As SectionModule.ConcreteSection(), ByRef stds As CountryLookup.ProjectModel, Optional ByVal cohesion_basement As Double = 0) As EarthPressure.SoilLayer2
         SoilAt_XYZ = New EarthPressure.SoilLayer2(GetInt(1) <> 0)
-        Dim a = GetInt(1)
+        Dim a = Math.Min(asi, runs.Supports.GetUpperBound(GetInt(1)))
         If doextandadjusted = False Then
             If runs.SoilZones.Count = 0 Then
-                ' Every call in this function uses the support at index a, whatever the stage asi.
+                ' Every call in this function uses the support at index a, the support for stage asi
+                ' or the last support beyond it.
                 SoilAt_XYZ = SoilAt_XYZ_BASE(asi, x, y, runi, ds_boring, wall, prof_boring, Pgrid, prajapati_cohesion, doadjustundrained, runs.Supports(a), runs, stds, cohesion_basement)
                 If SoilAt_XYZ.SoilType = GetInt(0) And SoilAt_XYZ.UseClaySVEslope Then
                     If runi.UndrainedAnalysis <> GetInt(2) Then
