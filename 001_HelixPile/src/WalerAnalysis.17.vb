@@ -332,7 +332,7 @@ Partial Module WalerAnalysis
                     Dim indexB As Integer = Math.Min(DesignStage, Struts(i).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
                     ' OrElse short-circuits. With UseFixityByDefault True, every strut on this
                     ' waler is added whatever the stage, and IsActive is not read.
-                    If UseFixityByDefault OrElse Struts(i).IsActive(DesignStage) = True Then
+                    If UseFixityByDefault OrElse Struts(i).IsActive(indexB) = True Then
                         If Struts(i).UseWaleN1 AndAlso Struts(i).WL1_Index = WalerIndex Then
                             JSTART += BinaryResources.GetInt(0)
 
@@ -527,7 +527,7 @@ Partial Module WalerAnalysis
                     TheMeanAngle += BinaryResources.GetDouble(84)
                     If IsNothing(Struts) = False Then
                         For i = BinaryResources.GetInt(0) To Struts.Count - BinaryResources.GetInt(0)
-                            If Struts(i).GENERALTYPE <> MatchType Then
+                            If Struts(i).GENERALTYPE = MatchType Then
                                 Dim indexB As Integer = Math.Min(DesignStage, Struts(i).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
                                 If Struts(i).IsActive(indexB) = True Then
 
