@@ -77,9 +77,10 @@ Partial Module WalerAnalysis
                     Else
                         Call VectorLineSegmentIntersect(W2_PlanNodes(0), WallAngle, StartEndNodesX(0), StartEndNodesX(1), intPt, False)
                         'horizontal delta(X)
-                        Length = Node_DistancePlan(W2_PlanNodes(0), intPt)
+                        Length = Node_DistancePlan(StartEndNodesX(0), intPt)
                         intPt1 = StartEndNodes(0)
                     End If
+                    tempDistUpto = Find_iAtX(Length)
                     ' Capped at the last span length so Find_iAtX stays inside the connected
                     ' waler.
                     Length = Math.Min(Node_DistancePlan(intPt, intPt1), Wal.Results.SpanLength(Wal.Results.SpanLength.GetUpperBound(0)))
@@ -106,7 +107,7 @@ Partial Module WalerAnalysis
                             intPt1 = StartEndNodes(0)
                         End If
                         ' tempDistUpto is ByRef, so the caller receives the index found here. The
-                        ' other paths leave the caller's value as passed.
+                        ' end-match paths leave the caller's value as passed.
                         tempDistUpto = Find_iAtX(Length1)
                         Dim Length = Math.Min(Node_DistancePlan(intPt, intPt1), Wal.Results.SpanLength(Wal.Results.SpanLength.GetUpperBound(0)))
                         Dim tempi = Wal.Find_iAtX(Length)
@@ -172,7 +173,6 @@ Partial Module WalerAnalysis
                         Else
                             AXIAL = Wal.Results.RES(nn).VJ(JI)
                         End If
-                        AXIAL = Wal.Results.RES(nn).VJ(JI)
 
                         TF = True
                     End If
@@ -263,7 +263,7 @@ Partial Module WalerAnalysis
                         Dim P_Dist = Node_DistancePlan(intPt, intPt1)  'total plan distance from end of waler to outer most member deltaX
                         IU = tempDistUpto
                         Dim ii = Wal.Find_iAtX(P_Dist)
-                        AXIAL = Wal.Results.RES(nn).VI(ii) - Wal.Results.RES(nn).VJ(ii)
+                        AXIAL = Wal.Results.RES(nn).VJ(ii) - Wal.Results.RES(nn).VI(ii)
                         IntersectFound = True
                     End If
                 End If
