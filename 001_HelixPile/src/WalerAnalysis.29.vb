@@ -69,7 +69,7 @@ Partial Friend Module WalerAnalysis
                     ' neighbours do not call back into one another. AndAlso stops a negative
                     ' index, which means no neighbour, from being used.
                     If WalerIndex >= 0 AndAlso g_Walers(WalerIndex).OffsetFromWallType > 0 Then
-                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, True)
+                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
                         Dim NewNod As New NodeTools.Node(False)
                         ' When the two lines do not intersect, the end point stays where it is.
                         If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(Coos(0), Coos(1), Node1, Node2, NewNod) = True Then
@@ -79,7 +79,7 @@ Partial Friend Module WalerAnalysis
                     End If
                     WalerIndex = EndWalerIndex
                     If WalerIndex >= 0 AndAlso g_Walers(WalerIndex).OffsetFromWallType > 0 Then
-                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, True)
+                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
                         Dim NewNod As New NodeTools.Node(False)
                         If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(Coos(0), Coos(1), Node1, Node2, NewNod) = True Then
                             Node2.X = NewNod.X
@@ -123,7 +123,7 @@ Partial Friend Module WalerAnalysis
             ' This offset is applied last, after extension, trimming and the horizontal offset,
             ' and it also applies to bracing-line nodes. Both points move by the same amount, so
             ' the direction is kept.
-            If OffsetFromWallType > 0 And OffsetFromWall > BinaryResources.GetDouble(8) Then
+            If Nodes.Count > 1 AndAlso OffsetFromWallType > 0 And OffsetFromWall > BinaryResources.GetDouble(8) Then
                 Dim ang = GeometryHelpers.FindAnglefromX(Nodes(0), Nodes(1))
                 Dim CompAng As Double = ang - BinaryResources.GetDouble(12)
                 GeometryHelpers.OffSetNodeRAD(Nodes(0), OffsetFromWall, CompAng, BinaryResources.GetDouble(8))
@@ -484,7 +484,7 @@ Partial Friend Module WalerAnalysis
             Return False
         End Function
         Public Function WaleStartMatchesW2PlanNodesOnStart(ByRef w1 As Waler) As Boolean
-            If IsVar1() = w1.IsVar2() AndAlso StartNodeId() = w1.StartNodeId() Then Return True
+            If IsVar1() = w1.IsVar1() AndAlso StartNodeId() = w1.StartNodeId() Then Return True
             Return False
         End Function
 
@@ -493,7 +493,7 @@ Partial Friend Module WalerAnalysis
             Return False
         End Function
         Public Function WaleEndMatchesW2PlanNodesOnStart(ByRef w1 As Waler) As Boolean
-            If IsVar2() = w1.IsVar2() AndAlso EndNodeId() = w1.StartNodeId() Then Return True
+            If IsVar2() = w1.IsVar1() AndAlso EndNodeId() = w1.StartNodeId() Then Return True
             Return False
         End Function
 
@@ -530,9 +530,9 @@ Partial Friend Module WalerAnalysis
                         Dim C As Integer
                         For i As Integer = 0 To ListOfConnectedSegments.Count - 1
                             C = ListOfConnectedSegments.Item(i)
-                            ' The segment whose index equals WS_Index is skipped so that this
+                            ' The segment at WS_Index on perimeter WP_Index is skipped so that this
                             ' waler's own wall is not loaded onto it.
-                            If C <> WS_Index Then
+                            If p <> WP_Index OrElse C <> WS_Index Then
                                 CalculateLineLoadDueToAdjWallSegment(JPH_Index, TJPH_Index, g_WallPerimeters, g_WallPerimeters(p).SEGS(C), g_ALLNODES, g_BlueNodes, StartW, EndW)
                             End If
                         Next i
