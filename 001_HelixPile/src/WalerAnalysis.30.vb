@@ -25,9 +25,9 @@ Partial Module WalerAnalysis
                 PlacePilePointLoadsWithAdjacentWalls.Item(0) += PL
             End If
             If Me.EndWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWalls.Count > 0 Then
-                ' Indexing by the last pile location assumes the result holds one load per
-                ' location, that is, every location fell within the span.
-                Dim iLastPos As Integer = pileLocations.Count - 1
+                ' Indexing by the last load in the result, which may hold fewer loads than
+                ' there are locations when some fell outside the span.
+                Dim iLastPos As Integer = PlacePilePointLoadsWithAdjacentWalls.Count - 1
                 PL = CalculateLineLoadDueToAdjWallSegmentsPointLoad(iSection,
                                                                     Me.EndNodeId(),
                                                                     desWallPerimeters,
@@ -62,7 +62,7 @@ Partial Module WalerAnalysis
                 PlacePilePointLoadsWithAdjacentWallsForBracingLine.Item(0) += PL
             End If
             If Me.EndWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWallsForBracingLine.Count > 0 Then
-                Dim iLastPos As Integer = pileLocations.Count - 1
+                Dim iLastPos As Integer = PlacePilePointLoadsWithAdjacentWallsForBracingLine.Count - 1
                 PL = CalculateLineLoadDueToAdjWallSegmentsPointLoad(iSection,
                                                                     Me.EndNodeId(),
                                                                     desWallPerimeters,
@@ -189,9 +189,9 @@ Partial Module WalerAnalysis
                 ConnectedWallSegs = desWallPerimeters(i).GenerateListOfConnectedWallSegments(xPos)
                 If ConnectedWallSegs.Count > 0 Then
                     For iConnectedSeg = 0 To ConnectedWallSegs.Count - 1
-                        ' This waler's own segment index is skipped so its own wall load is not
-                        ' counted again as an adjacent share.
-                        If ConnectedWallSegs(iConnectedSeg) <> Me.WS_Index Then
+                        ' This waler's own segment, WS_Index on perimeter WP_Index, is skipped so its
+                        ' own wall load is not counted again as an adjacent share.
+                        If i <> Me.WP_Index OrElse ConnectedWallSegs(iConnectedSeg) <> Me.WS_Index Then
                             'Then this wall contributes
                             CalculateLineLoadDueToAdjWallSegmentsPointLoad += CalculateLineLoadDueToAdjWallSeg(iStage, desWallPerimeters, desWallPerimeters(i).SEGS(ConnectedWallSegs(iConnectedSeg)), desNodes, pileKeepOutLocations, iLoadPos)
                         End If
@@ -398,9 +398,10 @@ NextWallPerimeter:
                                                                     desWallPerimeters,
                                                                     desNodes,
                                                                     desKeepOutLocations)
-            'remove negative locations (because these were not included in the pileLoads)
+            'remove locations outside the span (because these were not included in the pileLoads)
             For i = pileLocations.Count - 1 To 0 Step -1
-                If pileLocations(i) < 0 Then
+                Dim iAtLoc As Integer = Find_iAtX(pileLocations(i))
+                If iAtLoc < 0 Or iAtLoc > Me.Results.SpanLength.GetUpperBound(0) Then
                     pileLocations.RemoveAt(i)
                 End If
             Next
