@@ -566,9 +566,9 @@ Partial Module WallAnalysis2
             Next
             ' Reinitialize some stagnant particles
             For Each index As Integer In stagnant
-                ' The test compares the particle's swarm index, not its position in the stagnant
-                ' list, so low-index stagnant particles are the ones reinitialized.
-                If index < stagnant.Count / BinaryResources.GetDouble(11) Then
+                ' The test uses the particle's position in the stagnant list, not its swarm
+                ' index, so the first part of the stagnant list is reinitialized.
+                If stagnant.IndexOf(index) < stagnant.Count / BinaryResources.GetDouble(11) Then
                     ReinitializeParticle(Particles(index), False, section, stage, codeSet, boring, soilLayers, project)
                 End If
             Next
@@ -585,7 +585,7 @@ Partial Module WallAnalysis2
             Next
             ' Reinitialize some stagnant particles
             For Each index As Integer In stagnant
-                If index < stagnant.Count / BinaryResources.GetDouble(11) Then
+                If stagnant.IndexOf(index) < stagnant.Count / BinaryResources.GetDouble(11) Then
                     ReinitializeParticle(Particles(index), True, section, stage, codeSet, boring, soilLayers, project)
                 End If
             Next
@@ -617,6 +617,11 @@ Partial Module WallAnalysis2
             End If
             ' Initialize velocity and best position
             particle.Velocity = InitializeSurfaceVelocity(particle.Surface, SearchLimits)
+            If particle.IsScaleParticle Then
+                particle.ScaleSurface = New SurfaceLineModule.SurfaceLine
+                particle.Surface.Copy(particle.Surface, particle.ScaleSurface)
+                particle.ScaleFactor = BinaryResources.GetDouble(248) + _random.NextDouble() * BinaryResources.GetDouble(16)
+            End If
             ' The personal best is reset to the new surface, so the old best position is dropped.
             particle.Surface.Copy(particle.Surface, particle.PersonalBest)
         End Sub
