@@ -149,6 +149,7 @@ Partial Module WallAnalysis2
                 If Is3D = True Then SVEmaxLIM3D = MaxLimitingSVE3D(aoStage, aWall, iStage)
 
                 AnalyzeCriticalSurfaces(iStage, aoln, aqwt, atomTL, txtbox, myMainForm, UseCircleAlgorithm, UsePREDRILL, UseNonCircleAlgorithm, DX, ShowCircleArc, ats, UseADR3)
+                If Candidates Is Nothing Then Exit Sub
 
                 If UseProgBardsim Then
 
@@ -254,11 +255,11 @@ Partial Module WallAnalysis2
             Dim dz, yt As Double
             ' Callers only call this when the gap exceeds DZmax, so the ratio is above 1 and nn is
             ' at least 1. CInt rounds halves to even. Example: a gap of 7 with DZmax 2 gives nn =
-            ' 4 and dz = 1.75. Since 1.75 is below 2, nn becomes 5, dz becomes 1.4, and four
-            ' points are inserted.
+            ' 4 and dz = 1.75. Since 1.75 is not above 2, nn stays 4 and three points are
+            ' inserted. A gap of 4.8 gives nn = 2 and dz = 2.4, so nn becomes 3 and dz 1.6.
             nn = CInt((TopOfDivisionEL - array(i_Below)) / DZmax)
             dz = (TopOfDivisionEL - array(i_Below)) / nn
-            If (dz < DZmax) Then
+            If (dz > DZmax) Then
                 nn = nn + 1
                 dz = (TopOfDivisionEL - array(i_Below)) / nn
             End If
@@ -380,7 +381,8 @@ Partial Module WallAnalysis2
             To0 = Candidates.GetUpperBound(0)
             Try
                 ' If one candidate throws, the message is shown and the candidates after it are
-                ' not analyzed. The caller still goes on to set IsCalculated.
+                ' not analyzed. The candidates are then cleared so the caller leaves IsCalculated
+                ' False.
                 For i = 0 To To0
                     Candidates(i).Boundary = New SlopeStability2.SlopeAnalysis
                     Candidates(i).Is3D = Is3D
@@ -399,6 +401,7 @@ Partial Module WallAnalysis2
 
             Catch ex As Exception
                 MsgBox(ex.ToString)
+                Candidates = Nothing
             End Try
 
             'this sub will calculate and store the minimum SR for the provided search surface
