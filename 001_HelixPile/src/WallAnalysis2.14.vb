@@ -300,7 +300,7 @@ Partial Module WallAnalysis2
                     End If
                 Next i
             Else
-                controlPointStresses.Add(wprof.PassiveSpringsB(stressStart).R(ErrNo))
+                controlPointStresses.Add(wprof.PassiveSpringsB(stressStart).n(ErrNo))
                 controlPointElevations.Add(wprof.RES.EL(stressStart))
 
                 For i As Integer = stressStart + 1 To stressEnd - 1
