@@ -210,10 +210,10 @@ Partial Module WallDesign
                 SetUpSPTCwallEI(solver, wpb, moments, FU, NA.ProjectInfo, MyWall, ym1, ym2, IsAdditive)
 
             Case Is = enumWallType.Line_continuous_wall
-                SetUpCustomWallEI(solver, wpb, moments, FU, NA.ProjectInfo, MyWall)
+                SetUpCustomWallEI(solver, wpb, moments, FU, NA.ProjectInfo, MyWall, ym1, ym2, IsAdditive)
 
             Case Is = enumWallType.Combination_sheet_pile_wall
-                SetUpCombinedSheetPileEI(solver, wpb, NA.ProjectInfo.UnitSystem, NA.ProjectInfo, MyWall, 0, -1, False)
+                SetUpCombinedSheetPileEI(solver, wpb, NA.ProjectInfo.UnitSystem, NA.ProjectInfo, MyWall, ym1, ym2, IsAdditive)
 
             Case Is = enumWallType.Box_Sheet_Pile_wall
                 SetUpBoxSheetPileEI(solver, wpb, moments, FU, NA.ProjectInfo, MyWall, ym1, ym2, IsAdditive)
@@ -340,20 +340,19 @@ Partial Module WallDesign
     ''' Method that evaluates section EI for Custom user-defined walls
     ''' </summary>
     Public Sub SetUpCustomWallEI(ByRef solver As WallAnalysis.WallSolver, ByVal wpb As Integer, ByVal moments As Double(),
-                                 ByRef FU As Integer, ByRef NA As ProjectInfoHelper.ProjectInfo2, ByRef MyWall As WallDesign.Wall)
+                                 ByRef FU As Integer, ByRef NA As ProjectInfoHelper.ProjectInfo2, ByRef MyWall As WallDesign.Wall, Optional ByVal ym1 As Integer = 0, Optional ByVal ym2 As Integer = -1, Optional ByVal IsAdditive As Boolean = False)
         'set-up EI due to cont walls
         Dim _S As Double = 1
+        Dim _ym2 As Integer = solver.GetNd
+        If ym2 > 0 Then _ym2 = ym2
 
         'unit conversator
         If FU >= 2 Then
             _S = NA.Width / NA.Spacing
         End If
-        ' Only the first user beam is used. Every node 0..NodeCount is assigned, never added,
-        ' whatever node range a caller has in mind.
+        ' Only the first user beam is used.
         Dim i As Double = MyWall.UserBeams(0).MomentOfInertia * MyWall.UserBeams(0).ElasticModulus * _S
-        For ik = 0 To solver.NodeCount
-            solver.FlexuralStiffness(ik, wpb) = i
-        Next
+        SetOrAddToEI(solver, i, wpb, ym1, _ym2, IsAdditive)
     End Sub
 
     ''' <summary>
@@ -431,6 +430,12 @@ Partial Module WallDesign
         Dim _ym2 As Integer = ym2
         ' In this setup, ym2 of 0 or less means the whole wall.
         If ym2 <= 0 Then _ym2 = solver.GetNd
+        Dim _base As Double() = New Double(_ym2) {}
+        If IsAdditive Then
+            For _i = ym1 To _ym2
+                _base(_i) = solver.FlexuralStiffness(_i, wpb)
+            Next _i
+        End If
         If FU >= 2 Then
             S = NA.Width / NA.Spacing
         End If
@@ -528,9 +533,9 @@ Partial Module WallDesign
         For _i = ym1 To _ym2
             summ_EI += solver.FlexuralStiffness(_i, wpb)
         Next _i
-        summ_EI /= solver.NodeCount + 1
+        summ_EI /= (_ym2 - ym1 + 1)
         For _i = ym1 To _ym2
-            solver.FlexuralStiffness(_i, wpb) = summ_EI
+            solver.FlexuralStiffness(_i, wpb) = summ_EI + _base(_i)
         Next _i
     End Sub
 
@@ -733,7 +738,7 @@ Partial Module WallDesign
 
             X1 = Math.Max(X1, X2)
             If X1 >= 0 Then
-                Dim PartA As Double = Ix + A * (D / 2.0# - X1)
+                Dim PartA As Double = Ix + A * (D / 2.0# - X1) ^ 2
                 Dim PartB As Double = bf * (X1 ^ 3) / 3.0#
                 ICrack_SecantWall = PartA + PartB
             Else
