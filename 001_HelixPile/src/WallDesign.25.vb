@@ -170,7 +170,7 @@ Partial Module WallDesign
                             fc_bar_top_B = Math.Sqrt(Math.Pow(fc_bar_top, 2) * Math.Pow(Math.Abs(Math.Cos(Alpha)), 2) + Math.Pow(fc_bar_top2, 2) * Math.Pow(Math.Abs(Math.Sin(Alpha)), 2))
                             fc_bar_bot_B = Math.Sqrt(Math.Pow(fc_bar_bot, 2) * Math.Pow(Math.Cos(Alpha), 2) + Math.Pow(fc_bar_bot2, 2) * Math.Pow(Math.Sin(Alpha), 2))
 
-                            Dim M_StressCheck = WALL_STR_CHECK(Mc, fc_bar_top_B, fc_bar_top_B, Wt)
+                            Dim M_StressCheck = WALL_STR_CHECK(Mc, fc_bar_top_B, fc_bar_bot_B, Wt)
                             ' StressCheckM is replaced rather than maxed, so the pure-bending
                             ' ratios found above no longer count toward it. StressCheck is then
                             ' reset from this value and Pz_Pn.
@@ -230,7 +230,7 @@ Partial Module WallDesign
 
             For j = 0 To sol.GetElementUpperBound()
                 Dim tw_cp = Wt
-                If Not sol.Excluded(j, i) = True Then
+                If sol.Excluded Is Nothing OrElse sol.Excluded(j, i) = False Then
 
 
                     Dim fc_bar_top As Double = Mallow_top(sol.SlabIndex(j))
@@ -250,7 +250,7 @@ Partial Module WallDesign
 
 
                         SectionModule.DetermineAllowableMomentsFromEnvelope(sec(sol.SlabIndex(j)), fc_bar_top, fc_bar_bot, axialLoads(j), True)
-                        Dim t = WALL_STR_CHECK(sol.Moment(j, i), fc_bar_top, fc_bar_top, tw_cp)
+                        Dim t = WALL_STR_CHECK(sol.Moment(j, i), fc_bar_top, If(sec(sol.SlabIndex(j)).UseUserRebars, fc_bar_bot, fc_bar_top), tw_cp)
                         sol.StressCheckM(j, i) = t
 
                         sec(it).DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(sec(sol.SlabIndex(j)), Pn, Pallow_Padjusted, Mallow_top_adjusted, Mallow_bot_adjusted, sol.Moment(j, i), axialLoads(j), False)
@@ -271,12 +271,12 @@ Partial Module WallDesign
 
 
                     'CHECK ANTI CRACKING CONDITION
-                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityPositive(j, i) / Wt) Then
-                        ' CapacityPositive(j, i) is read here before it is rewritten at the end of
-                        ' this iteration, so the limit uses whatever the column held on entry. The
+                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), If(sec(sol.SlabIndex(j)).UseUserRebars, fc_bar_bot, fc_bar_top) / Wt) Then
+                        ' The limit uses the positive capacity found above for this element, which
+                        ' is the value stored at the end of this iteration. The
                         ' ratio is |M| over the smaller of Fr and that value. For example, |M| 90,
                         ' Fr 60 and capacity/Wt 80 give 90 / 60 = 1.5.
-                        Dim AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityPositive(j, i) / Wt)
+                        Dim AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), If(sec(sol.SlabIndex(j)).UseUserRebars, fc_bar_bot, fc_bar_top) / Wt)
 
                         ' NaN is replaced by the same fallback value used when the interaction
                         ' ratio throws.
@@ -290,11 +290,11 @@ Partial Module WallDesign
                         sol.StressCheckM(j, i) = AR_Der
                     End If
 
-                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityNegative(j, i) / Wt) Then
+                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), fc_bar_top / Wt) Then
                         ' This is the same test against the negative capacity. It runs after the
                         ' positive test, so when both trigger, StressCheckM keeps this ratio,
                         ' while StressCheck keeps the larger of the two.
-                        Dim AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityNegative(j, i) / Wt)
+                        Dim AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), fc_bar_top / Wt)
 
                         If Double.IsNaN(AR_Der) Then
                             AR_Der = BinaryResources.GetDouble(88)
@@ -479,10 +479,10 @@ Partial Module WallDesign
 
                     'CHECK ANTI CRACKING CONDITION
                     Dim AR_Der As Double
-                    ' As in the pile routine, CapacityPositive and CapacityNegative are read
-                    ' before this iteration rewrites them.
-                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityPositive(j, i) / Wt) Then
-                        AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityPositive(j, i) / Wt)
+                    ' As in the pile routine, the limits use the capacities found above for this
+                    ' element, the same values stored at the end of this iteration.
+                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), fc_bar_top / Wt) Then
+                        AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), fc_bar_top / Wt)
 
                         If Double.IsNaN(AR_Der) Then
                             AR_Der = BinaryResources.GetDouble(88)
@@ -493,8 +493,8 @@ Partial Module WallDesign
 
                     End If
 
-                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityNegative(j, i) / Wt) Then
-                        AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), sol.CapacityNegative(j, i) / Wt)
+                    If Math.Abs(sol.Moment(j, i)) > Math.Min(Fr(sol.SlabIndex(j)), fc_bar_bot / Wt) Then
+                        AR_Der = Math.Abs(sol.Moment(j, i)) / Math.Min(Fr(sol.SlabIndex(j)), fc_bar_bot / Wt)
 
                         If Double.IsNaN(AR_Der) Then
                             AR_Der = BinaryResources.GetDouble(88)
