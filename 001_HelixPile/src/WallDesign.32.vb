@@ -316,8 +316,8 @@ Partial Module WallDesign
                             m_Dy = A_Section.ElementLengths(Me.ElevationIndices(k - 1)) - A_Section.ElementLengths(Me.ElevationIndices(k))
                         End If
                     Else
-                        Me.Lux(Me.Count) = 0.0
-                        Me.LowerBound(Me.Count) = Absr
+                        Me.Lux(i) = 0.0
+                        Me.LowerBound(i) = Absr
                     End If
                 Next
             Catch ex As Exception
@@ -428,8 +428,8 @@ Partial Module WallDesign
                             m_Dy = A_Section.ElementLengths(Me.ElevationIndices(k - 1)) - A_Section.ElementLengths(Me.ElevationIndices(k))
                         End If
                     Else
-                        Me.Lux(Me.Count) = 0.0
-                        Me.LowerBound(Me.Count) = BinaryResources.GetDouble(241)
+                        Me.Lux(i) = 0.0
+                        Me.LowerBound(i) = BinaryResources.GetDouble(241)
                     End If
                 Next
             Catch ex As Exception
