@@ -143,8 +143,8 @@ Partial Module WallDesign
                         LEquivalent1 = Board.RES.EL(I_EL_WallTop(index2 - BinaryResources.GetInt(0))) - Board.RES.EL(I_EL_WallTop(index2))
                     End If
                 Else
-                    LEquivalent(nEL) = BinaryResources.GetDouble(9)
-                    Lb(nEL) = BinaryResources.GetDouble(9)
+                    LEquivalent(i) = BinaryResources.GetDouble(9)
+                    Lb(i) = BinaryResources.GetDouble(9)
                 End If
             Next
         Catch ex As Exception
@@ -324,8 +324,8 @@ CalcCapacity:
                     End If
 
                 Else
-                    LEquivalent(nEL) = BinaryResources.GetDouble(9)
-                    Lb(nEL) = BinaryResources.GetDouble(9)
+                    LEquivalent(i) = BinaryResources.GetDouble(9)
+                    Lb(i) = BinaryResources.GetDouble(9)
                 End If
             Next
         Catch ex As Exception
