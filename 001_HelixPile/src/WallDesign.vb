@@ -114,7 +114,7 @@ Partial Module WallDesign
         ' CInt of a Boolean gives -1 for True and 0 for False, so UseRT_Wall is compared in that
         ' encoding.
         If CInt(retainingWall.UseRT_Wall) = BinaryResources.GetInt(18) Then
-            yPt = section.Walls(wallIndex).TieRods.NodeY(0) + Math.Min(section.Walls(wallIndex).TieRods.Th, section.Walls(0).TieRods.Tt)
+            yPt = section.Walls(wallIndex).TieRods.NodeY(0) + Math.Min(section.Walls(wallIndex).TieRods.Th, section.Walls(wallIndex).TieRods.Tt)
             If section.Walls(wallIndex).TieRods.Type = BinaryResources.GetInt(25) Then
                 yPt = section.Walls(wallIndex).TieRods.NodeY(0) + BinaryResources.GetDouble(16)
             End If
@@ -304,7 +304,7 @@ Partial Module WallDesign
             ' onto it. The walk stops early once a node at or below it is found.
             If solver.RES.EL(solver.RES.EL.GetUpperBound(0)) < retainingWall.Top - retainingWall.L Then
                 yPt = retainingWall.Top - retainingWall.L
-                For c = retainingWall.Nd - 1 To 0 Step -1
+                For c = solver.RES.EL.GetUpperBound(0) - 1 To 0 Step -1
                     If yPt <= solver.RES.EL(c) And yPt > solver.RES.EL(c + 1) Then
                         solver.RES.EL(c) = yPt
                         Exit For
@@ -420,9 +420,9 @@ Partial Module WallDesign
         ' Each step below has its own Try, so a failure in one step does not stop the later ones
         ' for the same wall.
         For i = 0 To section.GetNumberOfWalls()
-            SetUpWallElevationsNew(section.Supports2, section.Walls(0), project.Borings(section.BoringIndex), section, 0, True, project)
+            SetUpWallElevationsNew(section.Supports2, section.Walls(i), project.Borings(section.BoringIndex), section, i, True, project)
             Try
-                RedimensionWallParameters(section.Walls(i).Settings, stageCount, section, True, section.Walls(i).MyWall.MyRT_WallIndex, i, section.Walls(i).MyWall, project)
+                RedimensionWallParameters(section.Walls(i).Settings, stageCount, section, True, i, i, section.Walls(i).MyWall, project)
             Catch ex As Exception
                 ex.ToString()
             End Try
@@ -432,7 +432,7 @@ Partial Module WallDesign
                 ex.ToString()
             End Try
             Try
-                SoilSpringSetup.SetUp_SoilSpringStrengths(project.Borings(section.BoringIndex), section.Walls(i).Settings, section.Walls(i).Stages, section.Walls(0).GroundWater, project.Sleeves, codeSet, section, True, 0, firstOption, secondOption, section.Walls(i).MyWall, logFile,
+                SoilSpringSetup.SetUp_SoilSpringStrengths(project.Borings(section.BoringIndex), section.Walls(i).Settings, section.Walls(i).Stages, section.Walls(i).GroundWater, project.Sleeves, codeSet, section, True, 0, firstOption, secondOption, section.Walls(i).MyWall, logFile,
                                                           project.Borings, project.Sleeves, project.SptRecords, project.CptRecords, project)
             Catch ex As Exception
                 ex.ToString()
