@@ -197,17 +197,18 @@ Partial Friend Module WallStressCalculator
                                     'calculate all entities
                                     Dist = Math.Abs(Wall_Test.LineSegments(i_Cur_Curve).xp(jp) - Wall_Test.LineSegments(i_Cur_Curve).xp(j))
 
+                                    '' just 1 Meter of it
+                                    ha = Wall_Test.LineSegments(i_Cur_Curve).sy(j, i_LE_Coord) * Uplift_Factor +
+                                        Wall_Test.LineSegments(i_Cur_Curve).up(j, i_LE_Coord)
+
+                                    hb = Wall_Test.LineSegments(i_Cur_Curve).sy(jp, i_LE_Coord) * Uplift_Factor +
+                                         Wall_Test.LineSegments(i_Cur_Curve).up(jp, i_LE_Coord)
+
+                                    Uplift_Load = 0.5 * Dist * (ha + hb)
+
                                     ' Uplift moment is taken only from intervals that end at or
                                     ' before Total_Ph.
                                     If Wall_Test.LineSegments(i_Cur_Curve).xp(jp) <= Total_Ph Then
-                                        '' just 1 Meter of it
-                                        ha = Wall_Test.LineSegments(i_Cur_Curve).sy(j, i_LE_Coord) * Uplift_Factor +
-                                            Wall_Test.LineSegments(i_Cur_Curve).up(j, i_LE_Coord)
-
-                                        hb = Wall_Test.LineSegments(i_Cur_Curve).sy(jp, i_LE_Coord) * Uplift_Factor +
-                                             Wall_Test.LineSegments(i_Cur_Curve).up(jp, i_LE_Coord)
-
-                                        Uplift_Load = 0.5 * Dist * (ha + hb)
 
                                         ''Bot of Heel diagram
                                         hAvg = GeometryHelpers.TrapezoidRight_Center(Dist, ha, hb) + Wall_Test.LineSegments(i_Cur_Curve).xp(j)
@@ -275,8 +276,8 @@ Partial Friend Module WallStressCalculator
                 ' Additional_Load acts at the boundary, so its arm is Total_Ph minus the boundary.
                 Sum_Moment += Additional_Load * Math.Abs(Total_Ph - xPress_at_WH_Bot_Of_Heel_Force_Hor_Top)
 
-                ' An exception in the anchor loop ends the loop without failing the function. The
-                ' sums reached so far are kept.
+                ' An exception in the anchor loop is passed on, so the function fails. The sums
+                ' reached so far are kept.
                 Try
 
                     For iAnc = 0 To files_For_Anchors.Count - 1
@@ -308,7 +309,7 @@ Partial Friend Module WallStressCalculator
                     Next
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
@@ -459,6 +460,8 @@ Partial Friend Module WallStressCalculator
                 ''Remove Uplift force from resistance for the Area under Toe
                 For iCur_Y_Index = 0 To WallProp.LineSegments.GetUpperBound(0)
 
+                    If WallProp.LineSegments(iCur_Y_Index).xp Is Nothing OrElse WallProp.LineSegments(iCur_Y_Index).IsAtBot Is Nothing Then Continue For
+
                     End_x = WallProp.LineSegments(iCur_Y_Index).xp.GetUpperBound(0)
 
                     If WallProp.LineSegments(iCur_Y_Index).IsAtBot(0) = True Then
@@ -579,6 +582,7 @@ Partial Friend Module WallStressCalculator
                     Next
 
                 Catch ex As Exception
+                    Throw
                 End Try
 
             End If
@@ -1024,9 +1028,9 @@ Partial Friend Module WallStressCalculator
                 ' and THETA 30 it is 1.0 + 1.299 = 2.299. At THETA 0 it is just BaseWidthY.
                 dx = Fting.BaseWidthX * Math.Sin(Fting.THETA * Math.PI / 180.0) + Fting.BaseWidthY * Math.Cos(Fting.THETA * Math.PI / 180.0)
 
-                Try
+                For i = 0 To i_End_x
 
-                    For i = 0 To i_End_x
+                    Try
 
                         ''Check if the element is above the y0
                         If WallPH.LineSegments(i).xp Is Nothing = False Then
@@ -1041,6 +1045,8 @@ Partial Friend Module WallStressCalculator
                                     ' Segments whose first and last x are equal are skipped,
                                     ' because the load is spread over the x width.
                                     If WallPH.LineSegments(i).xp(0) <> WallPH.LineSegments(i).xp(ParAxis_iP) Then
+
+                                        Dim Fting_qy(ParAxis_iP) As Double
 
                                         For j = 0 To ParAxis_iP - 1
 
@@ -1094,15 +1100,18 @@ Partial Friend Module WallStressCalculator
                                                 dx_1_Load = RES_qx_1 / Math.Abs(xPH1 - xPH2)
                                                 RES_qx_1_2 = RES_qx_1 / Math.Abs(xPH1 - xPH2)
 
-                                                ' qy is assigned, not accumulated. Point j+1 is
-                                                ' written again by the next interval, and a later
-                                                ' footing with a nonzero result replaces an earlier
-                                                ' footing's values.
-                                                WallPH.LineSegments(i).qy(j, CASEID) = dx_1_Load
-                                                WallPH.LineSegments(i).qy(j + 1, CASEID) = RES_qx_1_2
+                                                ' Within one footing a point is assigned, and point
+                                                ' j+1 is written again by the next interval. Each
+                                                ' footing's values are then added to qy.
+                                                Fting_qy(j) = dx_1_Load
+                                                Fting_qy(j + 1) = RES_qx_1_2
 
                                             End If
 
+                                        Next
+
+                                        For j = 0 To ParAxis_iP
+                                            WallPH.LineSegments(i).qy(j, CASEID) += Fting_qy(j)
                                         Next
                                     End If
                                 End If
@@ -1162,11 +1171,11 @@ step_Next_xPH:
                             End If
                         End If
 
-                    Next
+                    Catch ex As Exception
 
-                Catch ex As Exception
+                    End Try
 
-                End Try
+                Next
 
             End If
 
