@@ -185,6 +185,8 @@ Partial Module WallStressCalculator
         Dim PA, FrictionA, Delrad, PN, FN, PT, AngTemp As Double
         If WallType = -1 Then
             Dim UBnd_yp, UBnd_xp As Integer
+            Dim DoneA As New System.Collections.Generic.HashSet(Of Integer)
+            Dim DoneB As New System.Collections.Generic.HashSet(Of Integer)
             UBnd_yp = RTWlls.LineSegments.GetUpperBound(0)
 
             For j = 0 To UBnd_yp
@@ -200,6 +202,7 @@ Partial Module WallStressCalculator
                         If UnitConversions.SoilAt_XYZ(WinIndex, RTWlls.LineSegments(j).xp(i), RTWlls.LineSegments(j).yp(i), SlabData_at_Joint, GI, SysSetts, RVals, SSI, False, GWI, CantBool, False, False, MP.Slabs, MP, 0.0#).FrictionAngle > 0 Then
 
                             PA = BWspr.ActiveSpringsA(i).e(WinIndex)
+                            PN = BWspr.ActiveSpringsA(i).R(WinIndex)
                             PT = RTWlls.LineSegments(j).sxi(i, WinIndex)
 
                             If SlabData_at_Joint.UseWallFRA Then
@@ -223,13 +226,13 @@ Partial Module WallStressCalculator
                             ' R and n are scaled by FrictionA / FN, the ratio of the friction
                             ' coefficient to the frictionless one. With Delrad = 0 and AngTemp =
                             ' π/2 the ratio is exactly 1, so R and n stay unchanged.
-                            BWspr.ActiveSpringsA(i).R(WinIndex) = PN * FrictionA / FN
+                            If DoneA.Add(i) Then BWspr.ActiveSpringsA(i).R(WinIndex) = PN * FrictionA / FN
                             BWspr.ActiveSpringsA(i).n(WinIndex) = PT * FrictionA / FN
                         End If
                     End If
 
                     ' Springs that are inactive or have e <= 0 keep their values.
-                    If BWspr.ActiveSpringsB(i).IsActive(WinIndex) AndAlso BWspr.ActiveSpringsB(i).e(WinIndex) > 0 Then
+                    If BWspr.ActiveSpringsB(i).IsActive(WinIndex) AndAlso BWspr.ActiveSpringsB(i).e(WinIndex) > 0 AndAlso DoneB.Add(i) Then
                         PA = BWspr.ActiveSpringsB(i).e(WinIndex)
                         PN = BWspr.ActiveSpringsB(i).R(WinIndex)
                         PT = BWspr.ActiveSpringsB(i).n(WinIndex)
