@@ -31,7 +31,7 @@ Partial Module WallStressCalculator
             Dim np, j As Integer
             Dim Rxi, Rx, Ryi As Double
             Dim Wave1, Qh1 As Double
-            ' If LineSegments is Nothing, GetUpperBound throws here and the empty Catch returns
+            ' If LineSegments is Nothing, GetUpperBound throws here and the Catch rethrows it
             ' with all outputs unchanged.
             For j = BinaryResources.GetInt(1) To wall.LineSegments.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 ' A segment whose IsAtBot is Nothing takes neither branch below and adds nothing
@@ -290,6 +290,8 @@ Partial Module WallStressCalculator
                                         sumMf = sumMf + Up1 * (Ryi - hw_a)
                                         sumHp = sumHp + Wave1
                                         sumMf = sumMf + Wave1 * (Ryi - hw_a)
+                                        sumHp = sumHp + Flow1
+                                        sumMf = sumMf + Flow1 * (Ryi - hw_a)
                                         sumHpWater = sumHpWater + Up1
                                         sumHpWaterM = sumHpWaterM + Up1 * (Ryi - hw_a)
 
@@ -544,6 +546,7 @@ key1:
             Ha_Flow_M = sumHaFlowM
             Hp_Flow_M = sumHpFlowM
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -661,11 +664,9 @@ key1:
                                             sumFwM = sumFwM + Fr * Abs(Fp - Rx)
                                         End If
                                     Else
-                                        ' For side up to GetInt(1), passive soil is scaled at or
-                                        ' below yg, while the other side scales only strictly
-                                        ' below it. A node exactly at yg is treated differently by
-                                        ' the two sides.
-                                        If wall.LineSegments(j).yp(u) <= yg Then P_h = P_h * Rap
+                                        ' Passive soil is scaled only for nodes strictly below yg,
+                                        ' as on the other side.
+                                        If wall.LineSegments(j).yp(u) < yg Then P_h = P_h * Rap
                                         sumHp = sumHp + P_h
                                         sumMf = sumMf + P_h * (Ryi - hw_a)
                                         sumHpSoil = sumHpSoil + P_h
@@ -839,6 +840,7 @@ key1:
             Ws = sumWs
             Uw = sumUw
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
