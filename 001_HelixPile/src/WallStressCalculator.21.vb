@@ -129,7 +129,7 @@ Partial Friend Module WallStressCalculator
                     SecF.LeftSurface(m).Y = StrY
                     Mat = BinaryResources.GetDouble(9)
 
-                ElseIf tqx.GetX(BinaryResources.GetInt(1)) >= (WP.X = WP.WallWidth) Then
+                ElseIf tqx.GetX(BinaryResources.GetInt(1)) >= (WP.X + WP.WallWidth) Then
 
                     StrX2 = WP.X + WP.WallWidth
                     Dim iw As Integer = BinaryResources.GetInt(1)
@@ -218,7 +218,7 @@ Partial Friend Module WallStressCalculator
                 StrY = SecF.LeftSurface(m).Y
                 Mat = BinaryResources.GetDouble(9)
                 aw_ *= Mat
-            ElseIf tqx.GetX(BinaryResources.GetInt(1)) >= (WP.X = WP.WallWidth) Then
+            ElseIf tqx.GetX(BinaryResources.GetInt(1)) >= (WP.X + WP.WallWidth) Then
                 StrX2 = WP.X + WP.WallWidth
                 Dim iw As Integer = BinaryResources.GetInt(1)
                 StrY = SecF.RightSurface(iw).Y
@@ -396,6 +396,7 @@ Partial Friend Module WallStressCalculator
                     For mg = BinaryResources.GetInt(1) To ej Step BinaryResources.GetInt(0)
                         If p.LineSegments(tg).sy(mg, s) > BinaryResources.GetDouble(8) Then
                             mmel1 = Math.Max(mg - BinaryResources.GetInt(0), BinaryResources.GetInt(1))
+                            Exit For
                         End If
                     Next
                 End If
@@ -409,6 +410,7 @@ Partial Friend Module WallStressCalculator
                         If p.LineSegments(tg).sy(mgk, s) > BinaryResources.GetDouble(8) Then
 
                             mmel2 = Math.Min(mgk + BinaryResources.GetInt(0), ej)
+                            Exit For
                         End If
 
                     Next
@@ -474,7 +476,7 @@ Partial Friend Module WallStressCalculator
                 ' p2 segments with no points, or flagged at bottom, are passed over.
                 For tj = BinaryResources.GetInt(1) To p2.LineSegments.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If p2.LineSegments(tj).xp Is Nothing Then GoTo p_410
-                    If p2.LineSegments(tj).IsAtBot(BinaryResources.GetInt(1)) Then GoTo p_410
+                    If p2.LineSegments(tj).IsAtBot IsNot Nothing AndAlso p2.LineSegments(tj).IsAtBot(BinaryResources.GetInt(1)) Then GoTo p_410
 
 
                     If p2.LineSegments(tj).xDir(BinaryResources.GetInt(1)) = mult Then
@@ -493,7 +495,7 @@ Partial Friend Module WallStressCalculator
                                         ' returns.
                                         Dim indid = WallDesign.Find_iAtEL(RES.RES.EL, PO.Y)
 
-                                        av_ = RES.PressureAv(indid)
+                                        av_ = RES.PressureAv(If(indid >= BinaryResources.GetInt(1), indid, BinaryResources.GetInt(1)))
 
 
                                         aw_ = Mat * SoilSpringSetup.MseCalculator.SH_StripLoad(tqx, s, PO, av_, a_, SecF, WP, f, BinaryResources.GetInt(1), tqx.CutOffAboveElevation, ui, BinaryResources.GetInt(1)) * FC
@@ -525,7 +527,8 @@ P_410:
         Dim oko As Integer
 
         If tqx.GetX(BinaryResources.GetInt(1)) <= WP.X Then
-            StrX2 = oko = SecF.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+            StrX2 = RES.RES.x
+            oko = SecF.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
             StrY = SecF.LeftSurface(oko).Y
             Mat = BinaryResources.GetDouble(9)
             aw_ *= Mat
@@ -573,7 +576,7 @@ P_410:
             Case 0
                 For tj = BinaryResources.GetInt(1) To p2.LineSegments.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If p2.LineSegments(tj).xp Is Nothing Then GoTo P_810
-                    If p2.LineSegments(tj).IsAtBot(BinaryResources.GetInt(1)) Then GoTo P_810
+                    If p2.LineSegments(tj).IsAtBot IsNot Nothing AndAlso p2.LineSegments(tj).IsAtBot(BinaryResources.GetInt(1)) Then GoTo P_810
 
 
                     If p2.LineSegments(tj).xDir(BinaryResources.GetInt(1)) = mult Then
