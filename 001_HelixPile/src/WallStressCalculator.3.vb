@@ -27,7 +27,7 @@ Partial Module WallStressCalculator
                 ' e.g. Top 10, WallHeight 6 and a point at Y 2 give a node elevation of 6.
                 a.NodeY(i) = b.Top - (a.WallHeight - a.UserPT(i).Y)
             Next
-            If (a.NodeX(BinaryResources.GetInt(1)) = a.UserPT(Since).X) = CBool(BinaryResources.GetInt(1)) Or (a.NodeY(BinaryResources.GetInt(1)) = a.UserPT(Since).Y) = CBool(BinaryResources.GetInt(1)) Then
+            If (a.UserPT(BinaryResources.GetInt(1)).X = a.UserPT(Since).X) = CBool(BinaryResources.GetInt(1)) Or (a.UserPT(BinaryResources.GetInt(1)).Y = a.UserPT(Since).Y) = CBool(BinaryResources.GetInt(1)) Then
                 i = Since : a.NodeX(i) = b.X + a.UserPT(i).X : a.NodeY(i) = b.Top - (a.WallHeight - a.UserPT(i).Y)
                 Since += BinaryResources.GetInt(0)
                 ReDim Preserve a.NodeX(Since), a.NodeY(Since)
