@@ -34,9 +34,8 @@ Partial Module WallStressCalculator
                 ' Horizontal pixel is the line position minus the scaled stress times the
                 ' direction. Example: x0=50, xp=3, Xmin=1, distFcoof=20 gives 90; a value of -4.5
                 ' with stressFcoof=2 and xDir=1 gives 90-9=81. Abs keeps the outline on the side
-                ' set by xDir whatever the stress sign; Max picks the larger of the two values
-                ' before Abs.
-                Beam_Y0 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof - Math.Abs(Math.Max(PRSx(ipw, frrr), timestep(ipw, frrr))) * stressFcoof * stressLine.xDir(ipw))
+                ' set by xDir whatever the stress sign.
+                Beam_Y0 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof - Math.Abs(PRSx(ipw, frrr)) * stressFcoof * stressLine.xDir(ipw))
                 counter = BinaryResources.GetInt(1)
                 ' A nonzero direction converts to True, so points with zero direction are skipped
                 ' and do not advance the counter.
