@@ -64,7 +64,7 @@ Partial Module WallStressCalculator
         End If
 
         ' RANGE_L1 stays at the last node when no node sits at Top - L.
-        Dim RANGE_L0 As Integer = RES_TOP_PT + BinaryResources.GetInt(0), RANGE_L1 As Integer = a.NodeX.GetUpperBound(BinaryResources.GetInt(1))
+        Dim RANGE_L0 As Integer = RES_TOP_PT, RANGE_L1 As Integer = a.NodeX.GetUpperBound(BinaryResources.GetInt(1))
         For i = RANGE_L0 To a.NodeX.GetUpperBound(BinaryResources.GetInt(1))
             If Math.Round(a.NodeY(i), BinaryResources.GetInt(2)) = Math.Round(b.RES.Top - b.RES.L, BinaryResources.GetInt(2)) Then
                 RANGE_L1 = i : Exit For
