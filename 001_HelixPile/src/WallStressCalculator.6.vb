@@ -190,7 +190,7 @@ Partial Module WallStressCalculator
                 sws.ResizeReinforcementSet(JJ, False)
                 Math.Min(NPk, JJ)
 
-                If NPk + 1 < JJ Then
+                If NPk + 1 <= JJ Then
                     For II = NPk + 1 To JJ Step 1
                         Dim j1 As Integer = Math.Max(NPk, 0)
                         sws.Reinforcements(II) = sws.Reinforcements(j1).clone()
@@ -362,7 +362,7 @@ Partial Module WallStressCalculator
         ' reached.
         Try
             Dim NPk As Integer = sws.Reinforcements.Count - 1
-            sws.ResizeReinforcementSet(NPk, False)
+            sws.ResizeReinforcementSet(Math.Max(NPk, IJmax), False)
             If NPk < IJmax Then
                 For J = NPk + 1 To IJmax
                     sws.Reinforcements(J) = sws.Reinforcements(NPk).clone()
@@ -444,6 +444,7 @@ Partial Module WallStressCalculator
         ' The points are laid out level from x12 over the bar length Lnew. Rotating them about
         ' (x12, y12) by the bar angle makes the line parallel to the bar.
         If dang <> 0.0# Then Rotate_CoordinatesMult(xp, yp, x12, y12, dang)
+        RebarPen.Dispose()
     End Sub
 
     '=================================================================================================================================
@@ -577,7 +578,7 @@ Partial Module WallStressCalculator
                 Else
                     ' Find where the limits of the wall in the EL coresponding to the poiners
                     Find_RT_Xlimits_AtEL(sws, Dsxa(K).RightSurface(NPb).Y, xl1, xr1)
-                    If xl1 = XRT1 AndAlso YU = sws.NodeY(0) Then xl1 = sws.NodeX(3)
+                    If xl1 = XRT1 AndAlso YU = sws.NodeY(0) Then xr1 = sws.NodeX(3)
                     XV = xr1
                 End If
 
@@ -659,8 +660,8 @@ NextB:
                     ' On a level segment both sides share one soil. A point on a layer change (JJ
                     ' > 1) is resampled slightly below, so it takes the lower layer.
                     If sws.LineSegments(NW).yp(0) = sws.LineSegments(NW).yp(NNS1) Then
-                        sws.LineSegments(NW).ci(J) = P_Soil1.Cohesion * Section.ProjectInfo.w
-                        sws.LineSegments(NW).cj(J) = P_Soil1.Cohesion * Section.ProjectInfo.w
+                        sws.LineSegments(NW).ci(J) = P_Soil1.Cohesion / cp_of_Soil
+                        sws.LineSegments(NW).cj(J) = P_Soil1.Cohesion / cp_of_Soil
                         sws.LineSegments(NW).fri(J) = P_Soil1.FrictionAngle
                         sws.LineSegments(NW).frj(J) = P_Soil1.FrictionAngle
                         If JJ > 1 Then
