@@ -60,9 +60,13 @@ Public Class deckGirder
                 For j = 0 To polygonals(0).polygons(i).points2d.Count - 1
                     polygon(j) = New pointLornetia(Me.x - xc + polygonals(0).polygons(i).points2d(j).x, Me.y - yc + polygonals(0).polygons(i).points2d(j).y, 0, 0)
                 Next
-                sectionGraphics.drawFillPolygon(blackPen, New System.Drawing.SolidBrush(illustration.BackColor), polygon, scale, 0, 0)
+                Using holeBrush As New System.Drawing.SolidBrush(illustration.BackColor)
+                    sectionGraphics.drawFillPolygon(blackPen, holeBrush, polygon, scale, 0, 0)
+                End Using
             End If
         Next
+        blackPen.Dispose()
+        grayPen.Dispose()
     End Sub
 
 
