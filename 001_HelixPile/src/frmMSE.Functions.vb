@@ -134,19 +134,19 @@ Partial Module SoilSpringSetup
             Else
                 If SoilShear < MSEWall.yp(d3) Then
                     'Interpolate new sigfx value at layer change 
-                    sig_fx(d3, iZone) = Find_VALinBetweenX(depth, MSEWall.yp(d3 + GetInt(0)), sig_fx(d3 + GetInt(0), iZone), MSEWall.yp(d3), sig_fx(d3, iZone))
+                    sig_fx(d3, iZone) = Find_VALinBetweenX(SoilShear, MSEWall.yp(d3 + GetInt(0)), sig_fx(d3 + GetInt(0), iZone), MSEWall.yp(d3), sig_fx(d3, iZone))
                     'Insert New El in yp
                     MSEWall.yp(d3) = SoilShear
                 ElseIf SoilShear > MSEWall.yp(d3) Then
                     'Interpolate new sigfx value at layer change 
-                    sig_fx(d3 - GetInt(0), iZone) = Find_VALinBetweenX(depth, MSEWall.yp(d3), sig_fx(d3, iZone), MSEWall.yp(d3 - GetInt(0)), sig_fx(d3 - GetInt(0), iZone))
+                    sig_fx(d3 - GetInt(0), iZone) = Find_VALinBetweenX(SoilShear, MSEWall.yp(d3), sig_fx(d3, iZone), MSEWall.yp(d3 - GetInt(0)), sig_fx(d3 - GetInt(0), iZone))
                     'Insert New El in yp
                     MSEWall.yp(d3 - GetInt(0)) = SoilShear
                     ' The start node was replaced one position up, so the start index moves with
                     ' it and the loop covers the new top slice.
                     d3 += -1
                 End If
-                If depth < MSEWall.yp(d1) Then
+                If depth < MSEWall.yp(d1) AndAlso d1 < wall_N_index Then
                     'Interpolate new sigfx value at layer change 
                     sig_fx(d1 + GetInt(0), iZone) = Find_VALinBetweenX(depth, MSEWall.yp(d1 + GetInt(0)), sig_fx(d1 + GetInt(0), iZone), MSEWall.yp(d1), sig_fx(d1, iZone))
                     'Insert New El in yp
@@ -293,7 +293,7 @@ Partial Module SoilSpringSetup
             Dim valAY2 As Double
 
             If pointX >= loweX And pointX <= highX Then
-                If Find_VALatX(wc_right.xp, wc_right.yp, pointY, valAY2, GetInt(1)) Then
+                If Find_VALatX(wc_right.xp, wc_right.yp, pointX, valAY2, GetInt(1)) Then
                     If pointY >= valAY2 Then
                         Return True
                     Else
@@ -301,7 +301,7 @@ Partial Module SoilSpringSetup
                     End If
                 End If
             Else
-                If Find_VALatX(wc_left.xp, wc_left.yp, pointY, valAY, GetInt(1)) Then
+                If Find_VALatX(wc_left.xp, wc_left.yp, pointX, valAY, GetInt(1)) Then
                     If pointY >= valAY Then
                         Return True
                     Else
