@@ -43,7 +43,7 @@ Class meshElement
             Else
                 ' The local x axis lies in the global x-z plane and the second vector is global y.
                 ' With angle 30 this writes about 0.866 0 0.5 0 1 0.
-                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & " -dir " & dir & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * 3.141592653589793) & " 0 1 0")
+                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & " -dir " & dir & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
             End If
         Else
             'transformation points 
@@ -123,7 +123,7 @@ Class meshElement
                 ' materialIDx acts in local direction 1 and materialIDy in local direction 2.
                 PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2)
             Else
-                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
+                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
 
             End If
         Else
@@ -208,7 +208,7 @@ Class meshElement
             PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " -dir 1")
         Else
             ' Unlike the other methods, this orientation puts local x in the global x-y plane.
-            PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " -dir 1  -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 1 0")
+            PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " -dir 1  -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 1 0")
         End If
     End Sub
     Public Sub recordZeroSpring3D(angle, rot)
@@ -219,7 +219,7 @@ Class meshElement
                 ' The same fixed material is used in both local directions 1 and 2.
                 PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " 10000001 -dir 1 2")
             Else
-                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " 10000001 -dir 1 2 -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 1 0 1")
+                PrintLine(1, "element" & Chr(9) & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & "10000001" & " 10000001 -dir 1 2 -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
             End If
         Else
             'transformation points 
