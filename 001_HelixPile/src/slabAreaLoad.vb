@@ -53,7 +53,17 @@ Class SlabAreaLoad
 
             ' Touching a vertex or edge counts as inside at once; otherwise an odd crossing count
             ' means inside.
-            If int(0) = 1 Or int(0) = 2 Then Return True
+            If int(0) = 1 Then
+                ' The ray runs along this edge's line; only a point lying on the edge touches it.
+                If xo >= Math.Min(x(i), x(i + 1)) And xo <= Math.Max(x(i), x(i + 1)) And yo >= Math.Min(y(i), y(i + 1)) And yo <= Math.Max(y(i), y(i + 1)) Then Return True
+            ElseIf int(0) = 2 And (int.Length = 1 OrElse int(1) = 1) Then
+                Return True
+            ElseIf int(0) = 2 Then
+                ' The ray passes through a vertex: count the edge only if its other end lies left of the ray.
+                Dim k As Integer
+                If int(2) = 2 Then k = i Else k = i + 1
+                If (xo - xx) * (y(k) - yy) - (yo - yy) * (x(k) - xx) > 0 Then count += 1
+            End If
             If int(0) = 3 Then count += 1
         Next
         If count Mod 2 = 0 Then
