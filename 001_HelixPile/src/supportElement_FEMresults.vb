@@ -519,11 +519,12 @@ Public Class supportElement_FEMresults
 
 
     ''' <summary>
-    ''' Unlike calcLi, this distance also includes the y difference from the reference point.
+    ''' Like calcLi, this distance uses only the x and z differences from the reference point, so
+    ''' the dense lookups can compare their dist against it.
     ''' </summary>
     Public Sub calcLiOriginal()
         For i = BinaryResources.GetInt(0) To OriginalX.GetUpperBound(BinaryResources.GetInt(1))
-            OriginalArcLength(i) = Math.Sqrt((OriginalX(i) - OriginalX(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (OriginalZ(i) - OriginalZ(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (OriginalY(i) - OriginalY(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+            OriginalArcLength(i) = Math.Sqrt((OriginalX(i) - OriginalX(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11) + (OriginalZ(i) - OriginalZ(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
         Next
     End Sub
     ''' <summary>
@@ -669,9 +670,8 @@ Public Class supportElement_FEMresults
                 ' This linear value is overwritten below before Return.
                 dza = OriginalDz(i) + (dist - OriginalArcLength(i)) / (OriginalArcLength(i + BinaryResources.GetInt(0)) - OriginalArcLength(i)) * (OriginalDz(i + BinaryResources.GetInt(0)) - OriginalDz(i))
 
-                ' The local x hides the coordinate array and holds dist itself, not the offset
-                ' from node i.
-                Dim x As Double = dist
+                ' The local x hides the coordinate array and holds the offset from node i.
+                Dim x As Double = dist - OriginalArcLength(i)
                 Dim L As Double = OriginalArcLength(i + BinaryResources.GetInt(0)) - OriginalArcLength(i)
 
 
