@@ -366,8 +366,8 @@ Public Class DispBeam2Dex
         ' Kloc arrives with earlier content and every entry is built with +=, so it is cleared
         ' first.
         For i = 0 To 5 Step 1
-            For s = 0 To 5 Step 1
-                Kloc(i, s) = 0
+            For j = 0 To 5 Step 1
+                Kloc(i, j) = 0
             Next
         Next
 
@@ -544,7 +544,7 @@ Public Class DispBeam2Dex
         ' Both load accumulators are summed, so loads from either add method reach the output.
         Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDispLoad(0), DistributedLoad(1) + ExternalDispLoad(1))
 
-        Dim F As Matrix = T.Multiply(Fi - Fnodal)
+        Dim F As Matrix = T.Multiply(Fi) - Fnodal
 
         Dim p As String = ""
         For ii = 1 To F.RowCount Step 1
@@ -614,8 +614,8 @@ Public Class DispBeam2Dex
         ' j.
         Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDispLoad(0), DistributedLoad(1) + ExternalDispLoad(1))
 
-        ' Rotated with T, not T transposed as the internal forces are.
-        Return T.Multiply(Fnodal)
+        ' Rotated with T transposed, as the internal forces are.
+        Return T.TransposeThisAndMultiply(Fnodal)
 
     End Function
     Public Overrides Sub addDistributedLoad(ByVal p1 As Double, ByVal p2 As Double)
