@@ -68,15 +68,15 @@ Public Class FiberSection
         Dim Am As Double
         Dim Deltatheta As Double
         Dim r As Double
-        Deltatheta = 360 / Ntheta
+        Deltatheta = (thetaF - thetaS) / Ntheta
         For i = 0 To Nr - 1
             r = (Rf - Ri) * (i + 0.5) / Nr + Ri
-            ' Each ring's annulus area is split over Ntheta sectors; Ri = 0, Rf = 2, Nr = 2,
-            ' Ntheta = 4 gives pi/4 at r = 0.5 and 3pi/4 at r = 1.5.
-            Am = PI * (Math.Pow((Ri + (Rf - Ri) * (i + 1) / Nr), 2) - Math.Pow(Ri + (Rf - Ri) * i / Nr, 2)) / Ntheta
+            ' Each ring's annulus area within the arc is split over Ntheta sectors; a full circle with
+            ' Ri = 0, Rf = 2, Nr = 2, Ntheta = 4 gives pi/4 at r = 0.5 and 3pi/4 at r = 1.5.
+            Am = PI * (Math.Pow((Ri + (Rf - Ri) * (i + 1) / Nr), 2) - Math.Pow(Ri + (Rf - Ri) * i / Nr, 2)) * (thetaF - thetaS) / 360 / Ntheta
             For j = 0 To Ntheta - 1
-                Fibers.Add(New Fiber(yc + r * Math.Cos((j + 0.5) * Deltatheta / 360 * 2 * PI),
-                                     zc + r * Math.Sin((j + 0.5) * Deltatheta / 360 * 2 * PI),
+                Fibers.Add(New Fiber(yc + r * Math.Cos((thetaS + (j + 0.5) * Deltatheta) / 360 * 2 * PI),
+                                     zc + r * Math.Sin((thetaS + (j + 0.5) * Deltatheta) / 360 * 2 * PI),
                                      Am, CType(uniaxiallaw.copyMe, uniaxialLaw)))
             Next
         Next
