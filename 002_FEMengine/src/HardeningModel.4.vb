@@ -267,7 +267,7 @@ Partial Public Class HardeningModel
                     s(1) = sig2 - dGamA2 * M2 - dGamB2 * M1
                     s(2) = sig3 - (dGamA2 + dGamB2) * M3
 
-                    If s(0) >= s(1) And s(1) >= s(2) Then
+                    If s(0) - s(1) >= -0.000001 And s(1) - s(2) >= -0.000001 Then
 
                         snRtemp = voigtToNormal(Vdir1s * s(0) + Vdir2s * s(1) + Vdir3s * s(2))
                         etotTemp = etot.Add(de6)
