@@ -53,7 +53,7 @@ Partial Public Class HardeningModel
 
         ' This is the discriminant of the cubic. A value near zero means at least two principal
         ' stresses coincide.
-        Dim delta As Double = 18 * I1 * I2 * I3 - 4 * I1 ^ 3 * I3 + I1 ^ 2 * I2 ^ 2 - 4 * I2 ^ 3 - 27 * I3 ^ 2
+        Dim delta As Double = 18 * CDbl(I1) * I2 * I3 - 4 * I1 ^ 3 * I3 + I1 ^ 2 * I2 ^ 2 - 4 * I2 ^ 3 - 27 * I3 ^ 2
 
         'Special Cases
         If ((Math.Abs(delta) < 0.00000001) Or (s(0, 0) = s(1, 0) And s(0, 0) = s(2, 0) And s(3, 0) = 0 And s(4, 0) = 0 And s(5, 0) = 0)) Then
@@ -112,21 +112,21 @@ Partial Public Class HardeningModel
             If s1 = s2 Then
                 ' Each direction is a 3x3 eigenprojection, not a vector. Only diagonal entries are
                 ' set for the repeated directions.
-                Dir3 = s3 / (2 * (s3) ^ 3 - I1 * (s3) ^ 2 + I3) * (m * m - (I1 - s3) * m + I3 / s3 * ConstantValues.IdentityV3)
+                Dir3 = 1 / (3 * s3 ^ 2 - 2 * I1 * s3 + I2) * (m * m - (I1 - s3) * m + (I2 - s3 * (I1 - s3)) * ConstantValues.IdentityV3)
                 Dir1(2, 2) = 1
                 Dir2(1, 1) = 1
             ElseIf s1 = s3 Then
-                Dir2 = s2 / (2 * s2 ^ 3 - I1 * s2 ^ 2 + I3) * (m * m - (I1 - s2) * m + I3 / s2 * ConstantValues.IdentityV3)
+                Dir2 = 1 / (3 * s2 ^ 2 - 2 * I1 * s2 + I2) * (m * m - (I1 - s2) * m + (I2 - s2 * (I1 - s2)) * ConstantValues.IdentityV3)
                 Dir1(2, 2) = 1
                 Dir3(0, 0) = 1
             ElseIf s3 = s2 Then
-                Dir1 = s1 / (2 * s1 ^ 3 - I1 * s1 ^ 2 + I3) * (m * m - (I1 - s1) * m + I3 / s1 * ConstantValues.IdentityV3)
+                Dir1 = 1 / (3 * s1 ^ 2 - 2 * I1 * s1 + I2) * (m * m - (I1 - s1) * m + (I2 - s1 * (I1 - s1)) * ConstantValues.IdentityV3)
                 Dir2(1, 1) = 1
                 Dir3(0, 0) = 1
             Else
-                Dir1 = s1 / (2 * s1 ^ 3 - I1 * s1 ^ 2 + I3) * (m * m - (I1 - s1) * m + I3 / s1 * ConstantValues.IdentityV3)
-                Dir2 = s2 / (2 * s2 ^ 3 - I1 * s2 ^ 2 + I3) * (m * m - (I1 - s2) * m + I3 / s2 * ConstantValues.IdentityV3)
-                Dir3 = s3 / (2 * s3 ^ 3 - I1 * s3 ^ 2 + I3) * (m * m - (I1 - s3) * m + I3 / s3 * ConstantValues.IdentityV3)
+                Dir1 = 1 / (3 * s1 ^ 2 - 2 * I1 * s1 + I2) * (m * m - (I1 - s1) * m + (I2 - s1 * (I1 - s1)) * ConstantValues.IdentityV3)
+                Dir2 = 1 / (3 * s2 ^ 2 - 2 * I1 * s2 + I2) * (m * m - (I1 - s2) * m + (I2 - s2 * (I1 - s2)) * ConstantValues.IdentityV3)
+                Dir3 = 1 / (3 * s3 ^ 2 - 2 * I1 * s3 + I2) * (m * m - (I1 - s3) * m + (I2 - s3 * (I1 - s3)) * ConstantValues.IdentityV3)
 
             End If
 
