@@ -17,7 +17,7 @@ Partial Public Class HardeningModel
         I3 = CType(s(0, 0) * s(1, 0) * s(2, 0) + 2 * s(3, 0) * s(4, 0) * s(5, 0) - s(0, 0) * s(3, 0) ^ 2 - s(1, 0) * s(4, 0) ^ 2 - s(2, 0) * s(5, 0) ^ 2, Decimal)
         ' v is the discriminant of the characteristic cubic. A value near zero means at least two
         ' principal stresses coincide, so the trigonometric branch is skipped.
-        Dim v As Decimal = CType(18 * I1 * I2 * I3 - 4 * (I1 ^ 3) * I3 + (I1 ^ 2) * (I2 ^ 2) - 4 * (I2 ^ 3) - 27 * (I3 ^ 2), Decimal)
+        Dim v As Double = CType(18 * CDbl(I1) * I2 * I3 - 4 * (I1 ^ 3) * I3 + (I1 ^ 2) * (I2 ^ 2) - 4 * (I2 ^ 3) - 27 * (I3 ^ 2), Double)
         If System.Math.Abs(v) < 1.0E-08 Or (s(0, 0) = s(1, 0) And s(0, 0) = s(2, 0) And s(3, 0) = 0 And s(4, 0) = 0 And s(5, 0) = 0) Then
             Dim g As Double = CType(I1 ^ 2 - 3 * I2, Double)
             ' For roots a, a, b, g equals (a-b)^2, so g near zero means all three roots are equal.
