@@ -36,7 +36,7 @@ Partial Public Class HardeningModel
 
         ' Discriminant of λ^3 - I1λ^2 + I2λ - I3. It is zero when two roots repeat. Example
         ' diag(1,1,2): I1=4, I2=5, I3=2, L=720-512+400-500-108=0.
-        Dim L As Double = 18 * I1 * I2 * I3 - 4 * I1 ^ 3 * I3 + I1 ^ 2 * I2 ^ 2 - 4 * I2 ^ 3 - 27 * I3 ^ 2
+        Dim L As Double = 18 * CDbl(I1) * I2 * I3 - 4 * I1 ^ 3 * I3 + I1 ^ 2 * I2 ^ 2 - 4 * I2 ^ 3 - 27 * I3 ^ 2
 
         'Hydrostatic states 
         If s(0, 0) = s(1, 0) And s(1, 0) = s(2, 0) And s(3, 0) = 0 And s(4, 0) = 0 And s(5, 0) = 0 Then  'hydrostatic state
@@ -49,7 +49,7 @@ Partial Public Class HardeningModel
             ' M is zero only when all three roots coincide.
             Dim M As Double = I1 ^ 2 - 3 * I2
             'Case 1b: 2 principal stresses equals
-            If M = 0 Then       'Hydrostatic state in situ
+            If M < 0.00000001 Then       'Hydrostatic state in situ
                 Me.s1 = I1 / 3
                 Me.s2 = I1 / 3
                 Me.s3 = I1 / 3
@@ -129,22 +129,22 @@ Partial Public Class HardeningModel
 
                 If s1 = s2 Then
                     ' Eigenprojection of a for root s_i: (a - s_j I)(a - s_k
-                    ' I)/((s_i-s_j)(s_i-s_k)), with s_j+s_k = I1-s_i and s_j*s_k = I3/s_i.
-                    Dir3 = s3 / ((2 * (s3 ^ 3) - I1 * (s3 ^ 2) + I3)) * ((a * a) - (I1 - s3) * a + (I3 / s3) * ConstantValues.IdentityV3)
+                    ' I)/((s_i-s_j)(s_i-s_k)), with s_j+s_k = I1-s_i and s_j*s_k = I2-s_i*(I1-s_i).
+                    Dir3 = 1 / (3 * s3 ^ 2 - 2 * I1 * s3 + I2) * ((a * a) - (I1 - s3) * a + (I2 - s3 * (I1 - s3)) * ConstantValues.IdentityV3)
                     Dir1(2, 2) = 1
                     Dir2(1, 1) = 1
                 ElseIf s1 = s3 Then
-                    Dir2 = s2 / ((2 * (s2 ^ 3) - I1 * (s2 ^ 2) + I3)) * ((a * a) - (I1 - s2) * a + (I3 / s2) * ConstantValues.IdentityV3)
+                    Dir2 = 1 / (3 * s2 ^ 2 - 2 * I1 * s2 + I2) * ((a * a) - (I1 - s2) * a + (I2 - s2 * (I1 - s2)) * ConstantValues.IdentityV3)
                     Dir1(2, 2) = 1
                     Dir3(0, 0) = 1
                 ElseIf s3 = s2 Then
-                    Dir1 = s1 / ((2 * (s1 ^ 3) - I1 * (s1 ^ 2) + I3)) * ((a * a) - (I1 - s1) * a + (I3 / s1) * ConstantValues.IdentityV3)
+                    Dir1 = 1 / (3 * s1 ^ 2 - 2 * I1 * s1 + I2) * ((a * a) - (I1 - s1) * a + (I2 - s1 * (I1 - s1)) * ConstantValues.IdentityV3)
                     Dir2(1, 1) = 1
                     Dir3(0, 0) = 1
                 Else
-                    Dir1 = s1 / ((2 * (s1 ^ 3) - I1 * (s1 ^ 2) + I3)) * ((a * a) - (I1 - s1) * a + (I3 / s1) * ConstantValues.IdentityV3)
-                    Dir2 = s2 / ((2 * (s2 ^ 3) - I1 * (s2 ^ 2) + I3)) * ((a * a) - (I1 - s2) * a + (I3 / s2) * ConstantValues.IdentityV3)
-                    Dir3 = s3 / ((2 * (s3 ^ 3) - I1 * (s3 ^ 2) + I3)) * ((a * a) - (I1 - s3) * a + (I3 / s3) * ConstantValues.IdentityV3)
+                    Dir1 = 1 / (3 * s1 ^ 2 - 2 * I1 * s1 + I2) * ((a * a) - (I1 - s1) * a + (I2 - s1 * (I1 - s1)) * ConstantValues.IdentityV3)
+                    Dir2 = 1 / (3 * s2 ^ 2 - 2 * I1 * s2 + I2) * ((a * a) - (I1 - s2) * a + (I2 - s2 * (I1 - s2)) * ConstantValues.IdentityV3)
+                    Dir3 = 1 / (3 * s3 ^ 2 - 2 * I1 * s3 + I2) * ((a * a) - (I1 - s3) * a + (I2 - s3 * (I1 - s3)) * ConstantValues.IdentityV3)
                 End If
             End If
         End If
