@@ -77,10 +77,10 @@ Public Class HyperbolicDuncan
         delta(0, 0) = dePS(0, 0)
         delta(1, 0) = dePS(1, 0)
         delta(2, 0) = dePS(2, 0)
-        ' Only the shear components are halved, and etotTemp accumulates these halved values.
-        delta(3, 0) = dePS(3, 0) / 2
-        delta(4, 0) = dePS(4, 0) / 2
-        delta(5, 0) = dePS(5, 0) / 2
+        ' The shear components are taken as given, and etotTemp accumulates these values.
+        delta(3, 0) = dePS(3, 0)
+        delta(4, 0) = dePS(4, 0)
+        delta(5, 0) = dePS(5, 0)
 
         etotTemp = CType(etot.Add(delta), DenseMatrix)
         'calc stress
@@ -127,7 +127,7 @@ Public Class HyperbolicDuncan
         delta(1, 0) = dePS(1, 0)
         ' In plane strain, dePS is (xx, yy, xy), and xy goes into slot 5. zz strain stays zero,
         ' but snTemp(2,0) still changes through v coupling.
-        delta(5, 0) = dePS(2, 0) / 2
+        delta(5, 0) = dePS(2, 0)
 
         'calc stress
         Dim m As Integer = 10
