@@ -15,8 +15,8 @@ Public Class InterfaceFrictionLaw
         Dt = Kt
         Dn = Kn
         ' Angles are in degrees. The trailing factor converts them to radians.
-        hp = 1000 * Math.Tan(psi / 360 * 2 * Math.PI)
-        h = 1000 * Math.Tan(phi / 360 * 2 * Math.PI)
+        hp = Math.Tan(psi / 360 * 2 * Math.PI)
+        h = Math.Tan(phi / 360 * 2 * Math.PI)
         IsElastic = iselastic
     End Sub
 
@@ -64,12 +64,16 @@ Public Class InterfaceFrictionLaw
                 Dep(0, 1) = -hp * Dn * Dt * dST / (Dt + h * Dn * hp)
                 Dep(1, 0) = -h * Dn * Dt * dST / (Dt + h * Dn * hp)
                 sTemp = Sn.Clone()
-                etotTemp = etotTemp.Add(de)
+                etotTemp = etot.Add(de)
 
 
             Else
 
-                gamma = h * dSN / (h * Dn * hp)
+                If hp <> 0 Then
+                    gamma = dSN / (Dn * hp)
+                Else
+                    gamma = 0
+                End If
                 If (dSN - gamma * Dn * hp) < 0 Then  ' arrachement
                 End If
                 Sn(0, 0) = 0 * (dSN - gamma * Dn * hp)
@@ -79,7 +83,7 @@ Public Class InterfaceFrictionLaw
                 Dep(1, 1) = 0 * Dt
 
                 sTemp = Sn.Clone()
-                etotTemp = etotTemp.Add(de)
+                etotTemp = etot.Add(de)
 
             End If
         Else
@@ -90,7 +94,7 @@ Public Class InterfaceFrictionLaw
             Dep(0, 0) = Dn
             Dep(1, 1) = Dt
             sTemp = Sn.Clone()
-            etotTemp = etotTemp.Add(de)
+            etotTemp = etot.Add(de)
         End If
 
     End Sub
@@ -128,7 +132,7 @@ Public Class InterfaceFrictionLaw
                     Dep(1, 0) = 0
 
                     sTemp = Sn.Clone()
-                    etotTemp = etotTemp.Add(de)
+                    etotTemp = etot.Add(de)
                 Else
 
                     Sn(0, 0) = dSN - gamma * Dn * hp
@@ -140,7 +144,7 @@ Public Class InterfaceFrictionLaw
                     Dep(0, 1) = -hp * Dn * Dt * dST / (Dt + h * Dn * hp)
                     Dep(1, 0) = -h * Dn * Dt * dST / (Dt + h * Dn * hp)
                     sTemp = Sn.Clone()
-                    etotTemp = etotTemp.Add(de)
+                    etotTemp = etot.Add(de)
 
                 End If
 
@@ -153,7 +157,7 @@ Public Class InterfaceFrictionLaw
                 Dep(1, 1) = 0.1 * Dt
 
                 sTemp = Sn.Clone()
-                etotTemp = etotTemp.Add(de)
+                etotTemp = etot.Add(de)
 
             End If
         Else
@@ -164,7 +168,7 @@ Public Class InterfaceFrictionLaw
             Dep(0, 0) = Dn
             Dep(1, 1) = Dt
             sTemp = Sn.Clone()
-            etotTemp = etotTemp.Add(de)
+            etotTemp = etot.Add(de)
         End If
 
     End Sub

@@ -10,15 +10,15 @@ Public Class FrictionTriaxialReductionTests
 
     <Fact>
     Public Sub InterfaceShearIsCappedByTheFrictionLimit()
-        ' Kt = 100, Kn = 1000, phi = 30 degrees; the law takes h = 1000*tan(phi) as its limit factor.
+        ' Kt = 100, Kn = 1000, phi = 30 degrees; the law takes h = tan(phi) as its limit factor.
         Dim law As New InterfaceFrictionLaw(30.0, 0.0, 100.0, 1000.0)
-        Dim h = 1000 * Math.Tan(Math.PI / 6)
-        ' Under sigma_n = -0.001 the trial shear 1 exceeds h*0.001 = 0.577, so it slides back to it.
+        Dim h = Math.Tan(Math.PI / 6)
+        ' Under sigma_n = -0.001 the trial shear 1 exceeds h*0.001 = 0.000577, so it slides back to it.
         Dim s = Slip(law, -0.000001, 0.01)
         Assert.Equal(-0.001, s(0), 12)
         Assert.Equal(h * 0.001, s(1), 9)
-        ' A shear below the limit stays elastic.
-        Assert.Equal(0.1, Slip(law, -0.000001, 0.001)(1), 12)
+        ' A shear below the limit (h*1 = 0.577 under sigma_n = -1) stays elastic.
+        Assert.Equal(0.1, Slip(law, -0.001, 0.001)(1), 12)
     End Sub
 
     <Fact>
