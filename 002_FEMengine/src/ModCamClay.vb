@@ -202,8 +202,8 @@ Public Class ModCamClay
                 Dim h12 As Double
                 Dim initial_trace As Double
 
-                h11 = ksi / hta
-                h12 = ksi / htapaula
+                h11 = ksi / htapaula
+                h12 = ksi / hta
 
                 ' initial_trace is the volumetric plastic strain increment: it makes (co +
                 ' Ho*(etotalplastic + h11*initial_trace))*h12 equal the new mean stress trialsmean
@@ -382,8 +382,8 @@ Public Class ModCamClay
                 Dim h12 As Double
                 Dim initial_trace As Double
 
-                h11 = ksi / hta
-                h12 = ksi / htapaula
+                h11 = ksi / htapaula
+                h12 = ksi / hta
 
                 initial_trace = -(YieldingStress(etotalplastic, co, Ho) * h12 - trialsmean) / (h11 * h12 * Ho + K)
 
@@ -579,7 +579,7 @@ Public Class ModCamClay
     End Sub
 
     Public Function CopyMat()
-        Return New MohrCoulomb(MATid, E, v, co, phi, psi, Ho)
+        Return New ModCamClay(MATid, E, v, co, phi, psi, Ho)
     End Function
 
     ''' <summary>
