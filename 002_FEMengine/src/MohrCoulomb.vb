@@ -158,8 +158,8 @@ Public Class MohrCoulomb
             Else '  'apex
                 ' hta and htapaula are divisors here, so the apex branch needs phi and psi
                 ' nonzero.
-                Dim dgv = ksi / hta
-                Dim dgs = ksi / htapaula
+                Dim dgv = ksi / htapaula
+                Dim dgs = ksi / hta
 
                 ' Here smean holds the plastic volumetric strain increment, solved from (c +
                 ' Ho*dgv*smean)*dgs = smtrial - K*smean, where c is the current yieldingStress; S
@@ -324,8 +324,8 @@ Public Class MohrCoulomb
 
             Else '  'apex
 
-                Dim dgv = ksi / hta
-                Dim dgs = ksi / htapaula
+                Dim dgv = ksi / htapaula
+                Dim dgs = ksi / hta
                 Dim smean As Double = -(yieldingStress(etotalplastic, co, Ho) * dgs - smtrial) / (dgv * dgs * Ho + K)
                 Dim S = smtrial - K * smean
                 Sn(0, 0) = S
