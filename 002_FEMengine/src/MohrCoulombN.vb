@@ -169,7 +169,7 @@ Public Class MohrCoulombN
                 Dim L1 As Double
                 ' This chooses the second plane. Case A pairs f(s1,s3) with f(s1,s2), and case B
                 ' pairs it with f(s2,s3).
-                If ((1 - Sin(psi)) * s1 - 2 * s3 + (1 + Sin(psi)) * s2) > 0 Then   'case A
+                If ((1 - Sin(psi)) * s1 - 2 * s2 + (1 + Sin(psi)) * s3) > 0 Then   'case A
                     L1 = 2 * G * (1 + Sin(phi) + Sin(psi) - Sin(phi) * Sin(psi) / 3) + 4 * K * Sin(phi) * Sin(psi)
                     ' DQ1 and DQ3 solve [L L1; L1 L]·[DQ1; DQ3] = [f(s1,s3); f(s1,s2)] by Cramer's
                     ' rule, so both surfaces are zero after the return. This requires L² ≠ L1².
@@ -194,7 +194,7 @@ Public Class MohrCoulombN
                 If dif >= dif2 And dif2 >= dif3 Then    'smooth surface (not tip of the cone)
                     '   corrector
                     etotTemp = etot.Add(dee)
-                    Sn = voigtToNormal(Ep1 * dif + Ep2 * dif2 + Ep3 * dif3)
+                    Sn = voigtToNormal(Ep1 * dif3 + Ep2 * dif2 + Ep3 * dif)
                     Dim shydro As Double = (Sn(0, 0) + Sn(1, 0) + Sn(2, 0)) / 3
                     Dim sdev1 = Sn.Clone
                     sdev1(0, 0) = sdev1(0, 0) - shydro
@@ -446,7 +446,7 @@ Public Class MohrCoulombN
 
                 '   corrector
                 etotTemp = etot.Add(dee)
-                Dim theSn As Object = voigtToNormal(Ep1 * dif + Ep2 * dif2 + Ep3 * dif3)
+                Dim theSn As Object = voigtToNormal(Ep1 * dif3 + Ep2 * dif2 + Ep3 * dif)
                 Sn(0, 0) = theSn(0, 0)
                 Sn(1, 0) = theSn(1, 0)
                 Sn(2, 0) = theSn(5, 0)
@@ -466,7 +466,7 @@ Public Class MohrCoulombN
 
                 Dim DQ1, DQ3 As Double
                 Dim L1 As Double
-                If ((1 - Sin(psi)) * s1 - 2 * s3 + (1 + Sin(psi)) * s2) > 0 Then   'case A
+                If ((1 - Sin(psi)) * s1 - 2 * s2 + (1 + Sin(psi)) * s3) > 0 Then   'case A
                     L1 = 2 * G * (1 + Sin(phi) + Sin(psi) - Sin(phi) * Sin(psi) / 3) + 4 * K * Sin(phi) * Sin(psi)
                     DQ1 = -(-L / (L ^ 2 - L1 ^ 2) * yieldingF + L1 / (L ^ 2 - L1 ^ 2) * yieldingFunction(s1, s2))
                     DQ3 = -(L1 / (L ^ 2 - L1 ^ 2) * yieldingF - L / (L ^ 2 - L1 ^ 2) * yieldingFunction(s1, s2))
@@ -489,7 +489,7 @@ Public Class MohrCoulombN
                 If dif >= dif2 And dif2 >= dif3 Then    'smooth surface (not tip of the cone)
                     '   corrector
                     etotTemp = etot.Add(dee)
-                    Dim theSn As Object = voigtToNormal(Ep1 * dif + Ep2 * dif2 + Ep3 * dif3)
+                    Dim theSn As Object = voigtToNormal(Ep1 * dif3 + Ep2 * dif2 + Ep3 * dif)
                     Sn(0, 0) = theSn(0, 0)
                     Sn(1, 0) = theSn(1, 0)
                     Sn(2, 0) = theSn(5, 0)
