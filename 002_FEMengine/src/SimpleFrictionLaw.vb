@@ -30,7 +30,7 @@ Public Class SimpleFrictionLaw
 
     End Function
     Sub CalculationDepSnPlaneStrain(ByRef de As Double_LinearAlgebra.DenseMatrix, ByRef Dep As Double_LinearAlgebra.DenseMatrix, ByRef Sn As Double_LinearAlgebra.DenseMatrix)
-        Dim stressNormTemp As Double = s(0, 0) + Dn * de(0, 0)
+        Dim stressNormTemp As Double = If(etot(0, 0) < 0.0, s(0, 0) + Dn * de(0, 0), Dn * (etot(0, 0) + de(0, 0)))
         Dim stressTanTemp As Double = s(1, 0) + Dt * de(1, 0)
 
         ' Closed means the converged normal strain plus this increment is below zero. Exactly zero
@@ -47,7 +47,7 @@ Public Class SimpleFrictionLaw
             Dep(1, 1) = Dt
 
             sTemp = Sn.Clone()
-            etotTemp = etotTemp.Add(de)
+            etotTemp = etot.Add(de)
         Else
             status = "no contact"
 
@@ -58,7 +58,7 @@ Public Class SimpleFrictionLaw
             Dep(1, 1) = 0
 
             sTemp = Sn.Clone()
-            etotTemp = etotTemp.Add(de)
+            etotTemp = etot.Add(de)
         End If
     End Sub
     Function getstress()
