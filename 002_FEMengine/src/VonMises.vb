@@ -121,6 +121,7 @@ Public Class VonMises
             'update temp elastic strain
             etotTemp = etot.Add(dStrain)
             eeTemp = ee.Add(dStrain)
+            etotalplasticTemp = etotalplastic
             IsYielded = False
         Else
             IsYielded = True
@@ -211,6 +212,7 @@ Public Class VonMises
             'update temp elastic strain
             etotTemp = etot.Add(dStrain)
             eeTemp = ee.Add(dStrain)
+            etotalplasticTemp = etotalplastic
             IsYielded = False
             
         Else
@@ -236,7 +238,7 @@ Public Class VonMises
             etotalplasticTemp = etotalplastic + deltalamda
         End If
 
-        If ftrial <= 0 Then
+        If ((ftrial / YieldingStress(etotalplastic, Syo, Ho)) > tol) = False Then
             'fill Dep DEPARTING from ELASTIC
             Dep(0, 0) = Cel(0, 0)
             Dep(0, 1) = Cel(0, 1)
