@@ -209,15 +209,15 @@ Public Class elasticOpt
 
 
     ''' <summary>
-    ''' Only components 0 to 3 (xx, yy, zz, xy) are committed, the same four that are saved and
-    ''' restored.
+    ''' All six components are committed, while only components 0 to 3 (xx, yy, zz, xy) are saved
+    ''' and restored.
     ''' </summary>
     Public Overrides Sub update()
         Dim i As Integer
-        For i = 0 To 3
+        For i = 0 To 5
             etot(i) = etotTemp(i)
         Next
-        For i = 0 To 3
+        For i = 0 To 5
             stot(i) = stotTemp(i)
         Next
         SexcessPore = SexcessPoreTemp
@@ -310,6 +310,7 @@ Public Class UserDefinedOpt
     Public Sub New(ByRef Ninternal As Double, ByRef PythonScript As String, ByRef inputParameters() As Double)
 
         Me.inputParameters = inputParameters
+        Me.PythonScript = PythonScript
         ' Ninternal = 0 gives empty arrays, and the loops over them then run zero times.
         ReDim ChangingParameters(Ninternal - 1)
         ReDim ChangingParametersTemp(Ninternal - 1)
@@ -511,7 +512,7 @@ Public Class UserDefinedOpt
         Next
         Dim NParams As Double
         NParams = ChangingParameters_length
-        Dim UserDefinedMat As New UserDefinedOpt(NParams, PythonScript, inputParameters)
+        Dim UserDefinedMat As New UserDefinedOpt(NParams, PythonScript, inputParameters2)
         ChangingParameters_length = NParams
         Return CType(UserDefinedMat, UserDefinedOpt)
     End Function
@@ -673,7 +674,7 @@ Public Class CapModel
                 etotTemp(1) = etot(1) + de(1)
                 ' In this class the tensor xy shear strain is held in slot 5, not slot 3.
                 etotTemp(5) = etot(5) + de(2) / 2
-                etotalplasticTemp = etotalplasticTemp + dg
+                etotalplasticTemp = etotalplastic + dg
             Else
                 '=================================================
                 'Apex Return Correction'
@@ -689,6 +690,7 @@ Public Class CapModel
                 Pn = Ptrial - K * D2
                 Sn(0) = Pn
                 Sn(1) = Pn
+                Sn(2) = 0
                 Sn(3) = Pn
                 ' At the apex the deviatoric stress is zero, so only the mean stress is kept.
                 sDevtotTemp(0) = 0
@@ -703,7 +705,7 @@ Public Class CapModel
                 etotTemp(0) = etot(0) + de(0)
                 etotTemp(1) = etot(1) + de(1)
                 etotTemp(5) = etot(5) + de(2) / 2
-                etotalplasticTemp = etotalplasticTemp + dg
+                etotalplasticTemp = etotalplastic + dg
             End If
         Else
             Sn(0) = devstr(0) + Ptrial
