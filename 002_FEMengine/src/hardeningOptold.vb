@@ -71,7 +71,7 @@ Public Class hardeningOptold
         mins = Math.Min(S(0), Math.Min(S(1), S(2)))
         maxs = Math.Max(S(0), Math.Max(S(1), S(2)))
 
-        gp = yieldingFunction(calcQa(maxs), E50ref, maxs - mins, Eurref, gp)
+        gp = yieldingFunction(calcQa(maxs), E50ref, maxs - mins, Eurref, 0)
         IgnoreHardening = True
     End Sub
 
@@ -221,7 +221,7 @@ Public Class hardeningOptold
                 F = F / Math.Abs(co)
             End If
 
-            If F / co > tol Then
+            If F > tol Then
 
                 Dim cp, ccp, dcp, Dd, dd1, dd2, dd3, bb1, ssm, gpn As Double
                 Dim ddl1, ddl2, scl, ha, Stol As Double
@@ -309,7 +309,7 @@ Public Class hardeningOptold
                     If right = True Then
 
                         Dim S, Ss
-                        Dim ABt, ABs, gi, r0, r1, corr As Double
+                        Dim ABt, ABs, gi, r0, r1, corr, res As Double
                         Dim dr0a, dr0b, dr1a, dr1b
 
                         ' When the trial deviator already reaches qa on either surface,
@@ -340,16 +340,16 @@ Public Class hardeningOptold
 
                         gi = 0.0000000001
 
-                        ' This assigns the class field tol, not a local. The yield tests F / co >
-                        ' tol and qaMC > tol read the same field, and after the loop it holds the
-                        ' last residual norm, which is below 1e-8.
-                        tol = 1000
+                        ' This assigns the local res, not the class field tol, which the yield
+                        ' tests F > tol and qaMC > tol read. After the loop res holds the last
+                        ' residual norm, which is below 1e-8.
+                        res = 1000
 
 
                         ' Newton iteration on the two yield residuals with no iteration limit. It
                         ' ends only when the residual norm reaches 1e-8 or becomes NaN, since NaN
                         ' > 1e-8 is False.
-                        Do While tol > 0.00000001
+                        Do While res > 0.00000001
                             r0 = yieldingFunction(calcQa(sp0 - (DLa + DLb) * cp), E50, sp0 - (DLa + DLb) * cp - (sp2 - DLa * dcp - DLb * ccp), Eur, gp + 2 * (DLa + DLb) * (1 + dphi))
                             r1 = yieldingFunction(calcQa(sp0 - (DLa + DLb) * cp), E50, sp0 - (DLa + DLb) * cp - (sp1 - DLa * ccp - DLb * dcp), Eur, gp + 2 * (DLa + DLb) * (1 + dphi))
                             dr0a = (yieldingFunction(calcQa(sp0 - (DLa + gi + DLb) * cp), E50, sp0 - (DLa + gi + DLb) * cp - (sp2 - (DLa + gi) * dcp - DLb * ccp), Eur, gp + 2 * (DLa + gi + DLb) * (1 + dphi)) - r0) / gi
@@ -367,7 +367,7 @@ Public Class hardeningOptold
                             ' The norm comes from residuals taken before this update, so the
                             ' accepted multipliers are one Newton step past the state that passed
                             ' the test.
-                            tol = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
+                            res = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
                         Loop
 
 
@@ -388,7 +388,7 @@ Public Class hardeningOptold
                     Else
 
                         Dim S, Ss
-                        Dim ABt, ABs, gi, gu0, gu1, r0, r1, corr, t0, t1, t2 As Double
+                        Dim ABt, ABs, gi, gu0, gu1, r0, r1, corr, t0, t1, t2, res As Double
                         Dim dr0a, dr0b, dr1a, dr1b
 
                         If (calcQa(sp0) <= (sp0 - sp2) Or calcQa(sp1) <= (sp1 - sp2)) Then
@@ -408,10 +408,10 @@ Public Class hardeningOptold
 
                         gi = 0.0000000001
 
-                        tol = 1000
+                        res = 1000
 
 
-                        Do While tol > 0.00000001
+                        Do While res > 0.00000001
 
                             t0 = sp0 - gu0 * cp - gu1 * ccp
                             t1 = sp1 - gu0 * ccp - gu1 * cp
@@ -430,7 +430,7 @@ Public Class hardeningOptold
                             gu0 = gu0 - (r1 - dr1b * corr) / dr1a
                             gu1 = gu1 - corr
 
-                            tol = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
+                            res = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
 
                         Loop
 
@@ -1051,7 +1051,7 @@ lblAlone:
             f = f / Math.Abs(co)
         End If
 
-        If f / co > tol Then
+        If f > tol Then
             ' Unlike the plane strain routine, dphi keeps the value derived from gama, and this
             ' return runs regardless of IgnoreHardening.
             ABt = 2 * G * (1 + dphi / 3) + 2 * K * dphi
@@ -1109,7 +1109,7 @@ lblAlone:
                 If right = True Then
 
                     Dim S, Ss
-                    Dim ABa, ABb, gi, gu0, gu1, r0, r1, corr As Double
+                    Dim ABa, ABb, gi, gu0, gu1, r0, r1, corr, res As Double
                     Dim dr0a, dr0b, dr1a, dr1b
 
                     If (calcQa(sr0) <= (sr0 - sr2) Or calcQa(sr0) <= (sr0 - sr1)) Then
@@ -1131,22 +1131,22 @@ lblAlone:
                     gi = 0.0000000001
 
 
-                    ' This is the same class field tol that the yield tests read.
-                    tol = 1000
+                    ' This is the local res, not the class field tol that the yield tests read.
+                    res = 1000
 
-                    Do While tol > 0.00000001
-                        r0 = yieldingFunction(calcQa(sr0 - (gu0 + gu1) * ABt), E50, sr0 - (gu0 + gu1) * ABt - (sr2 - gu0 * ga - gu1 * ABs), Eur, 2 * (gu0 + gu1) * (1 + dphi))
-                        r1 = yieldingFunction(calcQa(sr0 - (gu0 + gu1) * ABt), E50, sr0 - (gu0 + gu1) * ABt - (sr1 - gu0 * ABs - gu1 * ga), Eur, 2 * (gu0 + gu1) * (1 + dphi))
-                        dr0a = (yieldingFunction(calcQa(sr0 - (gu0 + gi + gu1) * ABt), E50, sr0 - (gu0 + gi + gu1) * ABt - (sr2 - (gu0 + gi) * ga - gu1 * ABs), Eur, 2 * (gu0 + gi + gu1) * (1 + dphi)) - r0) / gi
-                        dr0b = (yieldingFunction(calcQa(sr0 - (gu0 + (gu1 + gi)) * ABt), E50, sr0 - (gu0 + (gu1 + gi)) * ABt - (sr2 - gu0 * ga - (gu1 + gi) * ABs), Eur, 2 * (gu0 + gu1 + gi) * (1 + dphi)) - r0) / gi
-                        dr1a = (yieldingFunction(calcQa(sr0 - (gu0 + gi + gu1) * ABt), E50, sr0 - (gu0 + gi + gu1) * ABt - (sr1 - (gu0 + gi) * ABs - gu1 * ga), Eur, 2 * (gu0 + gi + gu1) * (1 + dphi)) - r1) / gi
-                        dr1b = (yieldingFunction(calcQa(sr0 - (gu0 + (gu1 + gi)) * ABt), E50, sr0 - (gu0 + (gu1 + gi)) * ABt - (sr1 - gu0 * ABs - (gu1 + gi) * ga), Eur, 2 * (gu0 + gu1 + gi) * (1 + dphi)) - r1) / gi
+                    Do While res > 0.00000001
+                        r0 = yieldingFunction(calcQa(sr0 - (gu0 + gu1) * ABt), E50, sr0 - (gu0 + gu1) * ABt - (sr2 - gu0 * ga - gu1 * ABs), Eur, gp + 2 * (gu0 + gu1) * (1 + dphi))
+                        r1 = yieldingFunction(calcQa(sr0 - (gu0 + gu1) * ABt), E50, sr0 - (gu0 + gu1) * ABt - (sr1 - gu0 * ABs - gu1 * ga), Eur, gp + 2 * (gu0 + gu1) * (1 + dphi))
+                        dr0a = (yieldingFunction(calcQa(sr0 - (gu0 + gi + gu1) * ABt), E50, sr0 - (gu0 + gi + gu1) * ABt - (sr2 - (gu0 + gi) * ga - gu1 * ABs), Eur, gp + 2 * (gu0 + gi + gu1) * (1 + dphi)) - r0) / gi
+                        dr0b = (yieldingFunction(calcQa(sr0 - (gu0 + (gu1 + gi)) * ABt), E50, sr0 - (gu0 + (gu1 + gi)) * ABt - (sr2 - gu0 * ga - (gu1 + gi) * ABs), Eur, gp + 2 * (gu0 + gu1 + gi) * (1 + dphi)) - r0) / gi
+                        dr1a = (yieldingFunction(calcQa(sr0 - (gu0 + gi + gu1) * ABt), E50, sr0 - (gu0 + gi + gu1) * ABt - (sr1 - (gu0 + gi) * ABs - gu1 * ga), Eur, gp + 2 * (gu0 + gi + gu1) * (1 + dphi)) - r1) / gi
+                        dr1b = (yieldingFunction(calcQa(sr0 - (gu0 + (gu1 + gi)) * ABt), E50, sr0 - (gu0 + (gu1 + gi)) * ABt - (sr1 - gu0 * ABs - (gu1 + gi) * ga), Eur, gp + 2 * (gu0 + gu1 + gi) * (1 + dphi)) - r1) / gi
 
                         corr = (r0 - dr0a * r1 / dr1a) / (dr0b - dr0a * dr1b / dr1a)
                         gu0 = gu0 - (r1 - dr1b * corr) / dr1a
                         gu1 = gu1 - corr
 
-                        tol = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
+                        res = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
                     Loop
 
                     If Double.IsNaN(gu0) Then
@@ -1159,12 +1159,12 @@ lblAlone:
                     S0 = sr0 - (gu0 + gu1) * ABt
                     S1 = sr1 - gu0 * ABs - gu1 * ga
                     S2 = sr2 - gu0 * ga - gu1 * ABs
-                    gptemp = dg + 2 * (gu0 + gu1) * (1 + dphi)
+                    gptemp = gp + 2 * (gu0 + gu1) * (1 + dphi)
 
                 Else
 
                     Dim S, Ss
-                    Dim ABa, ABb, gi, gu0, gu1, r0, r1, corr, d00, d10, d20 As Double
+                    Dim ABa, ABb, gi, gu0, gu1, r0, r1, corr, d00, d10, d20, res As Double
                     Dim dr0a, dr0b, dr1a, dr1b
 
                     If (calcQa(sr0) <= (sr0 - sr2) Or calcQa(sr1) <= (sr1 - sr2)) Then
@@ -1186,9 +1186,9 @@ lblAlone:
                     gi = 0.0000000001
 
 
-                    tol = 1000
+                    res = 1000
 
-                    Do While tol > 0.00000001
+                    Do While res > 0.00000001
                         d00 = sr0 - gu0 * ABt - gu1 * ABs
                         d10 = sr1 - gu0 * ABs - gu1 * ABt
                         d20 = sr2 - (gu0 + gu1) * ga
@@ -1204,7 +1204,7 @@ lblAlone:
                         gu0 = gu0 - (r1 - dr1b * corr) / dr1a
                         gu1 = gu1 - corr
 
-                        tol = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
+                        res = Math.Sqrt(r0 ^ 2 + r1 ^ 2)
                     Loop
 
                     S0 = sr0 - gu0 * ABt - gu1 * ABs
@@ -1517,12 +1517,12 @@ lblAlone:
 
             Dim eigenvector As MathNet.Numerics.LinearAlgebra.Matrix(Of Double) = evd3.EigenVectors
             eigproj(0, 0) = eigenvector(0, 0) ^ 2
-            eigproj(1, 0) = eigenvector(0, 0) * eigenvector(1, 0)
-            eigproj(2, 0) = eigenvector(0, 1) ^ 2
+            eigproj(1, 0) = eigenvector(1, 0) ^ 2
+            eigproj(2, 0) = eigenvector(0, 0) * eigenvector(1, 0)
 
             eigproj(0, 1) = eigenvector(0, 1) ^ 2
-            eigproj(1, 1) = eigenvector(0, 1) * eigenvector(1, 1)
-            eigproj(2, 1) = eigenvector(1, 1) ^ 2
+            eigproj(1, 1) = eigenvector(1, 1) ^ 2
+            eigproj(2, 1) = eigenvector(0, 1) * eigenvector(1, 1)
 
 
         Else
