@@ -32,6 +32,7 @@ Public Class uniaxialLawParatie
     End Function
     Public Overrides Function getF(ByRef du As Double) As Double
         Dim Pntrial As Double = Pn + Kur * du
+        Po_hardtemp = Po_hard
         If isYielding_Hardening(Pntrial) = True Then
             Pntemp = returnHardening(Pntrial, du)
             ' Ultimate limits are checked on Pn, not on Pn + P_Ko. In this branch the clamp is
@@ -61,10 +62,10 @@ Public Class uniaxialLawParatie
 
         ' The elastic part up to Po_hard uses Kur and the rest uses Kv. Example: Pn = 5, Po_hard =
         ' 10, Kur = 100, Kv = 20 and du = 0.2 give 13.
-        If Pmax - Abs(Psig) > 0.00000001 Then
+        If Abs(Sign(Pntrial) * Pmax - Psig) > 0.00000001 Then
             'Compression along positive axis
-            Dim dee_corrected As Double = du - (Sign(Pn) * Po_hard - Pn) / Kur
-            correction = Pn + (Sign(Pn) * Po_hard - Pn) + Kv * dee_corrected
+            Dim dee_corrected As Double = du - (Sign(Pntrial) * Po_hard - Pn) / Kur
+            correction = Pn + (Sign(Pntrial) * Po_hard - Pn) + Kv * dee_corrected
         Else
             'Return New stress
             correction = Pn + Kv * du
@@ -78,10 +79,10 @@ Public Class uniaxialLawParatie
         Dim Psig As Double = Pn
         Dim Pmax As Double = Po_hard
 
-        If Pmax - Abs(Psig) > 0.00000001 Then
+        If Abs(Sign(Pntrial) * Pmax - Psig) > 0.00000001 Then
             'Compression along positive axis
-            Dim dee_corrected As Double = du - (Sign(Pn) * Po_hard - Pn) / Kur
-            correction = Pn + (Sign(Pn) * Po_hard - Pn) + Kv * dee_corrected
+            Dim dee_corrected As Double = du - (Sign(Pntrial) * Po_hard - Pn) / Kur
+            correction = Pn + (Sign(Pntrial) * Po_hard - Pn) + Kv * dee_corrected
         Else
             'Return New stress
             correction = Pn + Kv * du
