@@ -85,8 +85,8 @@ Partial Friend Module SoilSpringSetup
                             QzInclination = 0
                         End Try
 
-                        If Point.X >= ToiPoint1.X And Point.X <= sur.GetX(1) AndAlso Point.Y = ToiPoint1.Y + (DeltaZ * DeltaX * (Point.X - ToiPoint1.X)) Then
-                            Return (QzInclination * (Point.X - ToiPoint1.X)) + sur.GetStageX(0, ix)
+                        If Point.X >= ToiPoint1.X And Point.X <= sur.GetX(1) AndAlso Point.Y = ToiPoint1.Y + (DeltaZ / DeltaX * (Point.X - ToiPoint1.X)) Then
+                            Return (QzInclination * (Point.X - ToiPoint1.X)) + sur.GetStageZ(0, ix)
                         End If
 
                         For x1 = sur.GetX(0) + w_i To sur.GetX(1) Step w_i
