@@ -391,7 +391,6 @@ Partial Module SoilSpringSetup
                     End If
                     If soilParams(soilIndex).SoilType = 0 Then
                         'not drained conditions
-                        results.ActiveSpringsA(nodeIndex).SoilType(layerIndex) = 0
                         results.PassiveSpringsA(nodeIndex).SoilType(layerIndex) = 0
                         Select Case boundaries(layerIndex).UndrainedAnalysis
                             Case 0
