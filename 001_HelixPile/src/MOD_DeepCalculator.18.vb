@@ -343,7 +343,7 @@ Partial Module MOD_DeepCalculator
             ' SPANO is measured before the top is clipped to the ground surface at the wall.
             Dim SPANO As Double = tempELw - tempELv
             tempELw = Math.Min(tempELw, ZSurf)
-            If tempELv >= tempELw Then tempELw = tempELv - SPANO
+            If tempELv >= tempELw Then tempELv = tempELw - SPANO
             If SPANO <= 0.0# Then Exit Sub
 
             Dim j1 As Integer

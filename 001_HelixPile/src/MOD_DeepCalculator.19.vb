@@ -145,7 +145,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKoSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyW)
                     MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKoSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyW)
                     MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyW)
-                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyW)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.PassiveSpringsB(i), MyN, SVR(i), MyW)
                 Next
             ElseIf MyST.DriveMethod = 8 Then
                 '''Ka*Ko method
@@ -154,7 +154,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyW, MyST)
                     MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyW, MyST)
                     MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyW, MyST)
-                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyW, MyST)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.PassiveSpringsB(i), MyN, SVR(i), MyW, MyST)
                 Next
             Else
 
@@ -162,7 +162,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SurchargeK(i, MyN) += SurchargeOnSpringFromKaSV(MyW.ActiveSpringsA(i), MyN, SVLI(i), MyST)
                     MyW.SurchargeL(i, MyN) += SurchargeOnSpringFromKaSV(MyW.ActiveSpringsB(i), MyN, SVL(i), MyST)
                     MyW.SurchargeK(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.PassiveSpringsA(i), MyN, SVRI(i), MyST)
-                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.PassiveSpringsA(i), MyN, SVR(i), MyST)
+                    MyW.SurchargeL(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.PassiveSpringsB(i), MyN, SVR(i), MyST)
                 Next
             End If
 
@@ -186,7 +186,7 @@ Partial Module MOD_DeepCalculator
                 Dim QVr As Double = .GetStageZ(0, MyN) '''QVr Is the Load on Right Of The Footing End
                 Dim qStripL As Double = .GetStageZ(1, MyN) '''qStripL Is the Load on Left Of The Footing Start
                 Dim DxSL As Double = Math.Abs(.GetX(1) - .GetX(0)) '''DxSL Is The Leght Of The Footing
-                Dim xSR As Double
+                Dim xSR As Double = MyW.RES.x
                 Dim DxSR As Double = 0
 
                 Dim [iS] As Integer = -1 '''considering que a sobrecarga esta totalmente para a direita

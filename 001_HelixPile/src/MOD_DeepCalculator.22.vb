@@ -453,6 +453,7 @@ ffffffffff:
                     Exit Function
                 End If
                 Dxy = Sqrt(DDX ^ 2 + DDY ^ 2)
+                DDZ1 = DDZ1 - DDZ3
 
                 R1 = Sqrt(Dxy ^ 2 + (DDZ1 + DDZ3) ^ 2)
                 R2 = Sqrt(Dxy ^ 2 + DDZ2 ^ 2)

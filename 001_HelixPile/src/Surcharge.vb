@@ -1521,7 +1521,7 @@ Module SurchargeCalculations
         Dim AnsweringYCOS As Double = Math.Max(WL.LeftSurface(WL.LeftSurface.GetUpperBound(0)).Y, WL.RightSurface(0).Y)
         Dim MajorStepCollapse As Double = YCOS - YSin
         YCOS = Math.Min(YCOS, AnsweringYCOS)
-        If YSin >= YCOS Then YCOS = YSin - MajorStepCollapse
+        If YSin >= YCOS Then YSin = YCOS - MajorStepCollapse
 
         If MajorStepCollapse <= 0 Then Exit Sub
 
@@ -1694,7 +1694,7 @@ Module SurchargeCalculations
                 SB.SurchargeK(J, IEP) += SurchargeOnSpringFromKoSV(SB.ActiveSpringsA(J), IEP, SVL(J), DataPoints_SEGMENTWISE)
                 SB.SurchargeL(J, IEP) += SurchargeOnSpringFromKoSV(SB.ActiveSpringsB(J), IEP, SVLINC(J), DataPoints_SEGMENTWISE)
                 SB.SurchargeK(J, IEP) += -SurchargeOnSpringFromKoSV(SB.PassiveSpringsA(J), IEP, SVR(J), DataPoints_SEGMENTWISE)
-                SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKoSV(SB.PassiveSpringsA(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE)
+                SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKoSV(SB.PassiveSpringsB(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE)
             Next J
             Exit Sub
         End If
@@ -1703,7 +1703,7 @@ Module SurchargeCalculations
                 SB.SurchargeK(J, IEP) += SurchargeOnSpringFromKaKoSV(SB.ActiveSpringsA(J), IEP, SVL(J), DataPoints_SEGMENTWISE, WL)
                 SB.SurchargeL(J, IEP) += SurchargeOnSpringFromKaKoSV(SB.ActiveSpringsB(J), IEP, SVLINC(J), DataPoints_SEGMENTWISE, WL)
                 SB.SurchargeK(J, IEP) += -SurchargeOnSpringFromKaKoSV(SB.PassiveSpringsA(J), IEP, SVR(J), DataPoints_SEGMENTWISE, WL)
-                SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKaKoSV(SB.PassiveSpringsA(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE, WL)
+                SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKaKoSV(SB.PassiveSpringsB(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE, WL)
             Next J
             Exit Sub
         End If
@@ -1711,7 +1711,7 @@ Module SurchargeCalculations
             SB.SurchargeK(J, IEP) += SurchargeOnSpringFromKaSV(SB.ActiveSpringsA(J), IEP, SVL(J), DataPoints_SEGMENTWISE)
             SB.SurchargeL(J, IEP) += SurchargeOnSpringFromKaSV(SB.ActiveSpringsB(J), IEP, SVLINC(J), DataPoints_SEGMENTWISE)
             SB.SurchargeK(J, IEP) += -SurchargeOnSpringFromKaSV(SB.PassiveSpringsA(J), IEP, SVR(J), DataPoints_SEGMENTWISE)
-            SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKaSV(SB.PassiveSpringsA(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE)
+            SB.SurchargeL(J, IEP) += -SurchargeOnSpringFromKaSV(SB.PassiveSpringsB(J), IEP, SVRINC(J), DataPoints_SEGMENTWISE)
         Next J
     End Sub
     Public Sub SurchargeApplyLateralFromVertical(ByRef SB As WallAnalysis.WallSolver _
@@ -1748,7 +1748,7 @@ Module SurchargeCalculations
         Dim Ka As Double = S.GetStageZ(1, IEP)
         Dim KaCO As Double = S.GetStageZ(0, IEP)
         Dim K0 As Double = S.GetStageZ(1, IEP)
-        Dim BaseWidth As Double
+        Dim BaseWidth As Double = SB.RES.x
         Dim MONEY As Double = Math.Abs(S.GetX(1) - S.GetX(0))
         Dim ElevRIM As Integer = -1
 
