@@ -112,6 +112,7 @@ Module ElasticLoadSolutions
                 ' those routines r4 uses z2 + z1 instead, so keep the names apart when copying
                 ' terms.
                 r4 = Math.Sqrt(Math.Pow(r1, BinaryResources.GetDouble(11)) + Math.Pow(k, BinaryResources.GetDouble(11)))
+                z2 = z2 - z1
                 Sxx = (-(Q / (BinaryResources.GetDouble(483) * (BinaryResources.GetDouble(9) - BinaryResources.GetDouble(11) * v)))) * (
         ((BinaryResources.GetDouble(9) - BinaryResources.GetDouble(11) * v) * (z2 - z1) / Math.Pow(r4, BinaryResources.GetDouble(43))) -
         (BinaryResources.GetDouble(43) * (Math.Pow(dx, BinaryResources.GetDouble(11))) * (z2 - z1) / (Math.Pow(r4, BinaryResources.GetDouble(60)))) +

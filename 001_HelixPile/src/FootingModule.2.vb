@@ -169,6 +169,7 @@ ByRef pointX As Double, ByRef pointY As Double, ByRef pointZ As Double, ByRef po
             End If
             If sumDepth < 0.0 Then Exit Function
             radial = Math.Sqrt(dx ^ 2.0 + dy ^ 2.0)
+            sumDepth = sumDepth - embedment
 
             r2 = Math.Sqrt(radial ^ 2.0 + (sumDepth + embedment) ^ 2.0)
             r1 = Math.Sqrt(radial ^ 2.0 + diffDepth ^ 2.0)

@@ -92,7 +92,7 @@ Module MOD_ElasticitySurcharges
                     Exit Function
                 End If
                 Regj = Math.Sqrt(L1 ^ 2 + L2 ^ 2)
-                ' As in the sibling functions, Rc takes dHigher + dDistanceSol as its vertical offset.
+                dHigher = dHigher - dDistanceSol
                 Rc = Math.Sqrt(Regj ^ 2 + (dHigher + dDistanceSol) ^ 2)
                 Rb = Math.Sqrt(Regj ^ 2 + dLower ^ 2)
                 Dim dSigma_b As Double = -(Py) / (8 * Math.PI * (1 - v))
