@@ -723,7 +723,7 @@ Module MOD_FootingSettlements
                         'the one that falls under the limit is the unload reload curve with Eur
                         Dim SettEquivalentQbearingLimit As Double = DeltaElastic(c, c.Eur, c.sv + c.dsv_qBearingCap - c.sv, MyI)
                         'the load in excess of the limit adds settlement using the virgin modulus (arbitrarily set to 1% of Eur)
-                        SettUnLoading = SettEquivalentQbearingLimit + DeltaElastic(c, c.Eur * 0.01, DQZ - (c.sv + c.dsv_qBearingCap), MyI)
+                        SettUnLoading = SettEquivalentQbearingLimit + DeltaElastic(c, c.Eur * 0.01, DQZ - c.dsv_qBearingCap, MyI)
                     End If
                 End If
                 'add the adjusted soil E factor for elasticitt using the secant modulus stress history prior to today
@@ -749,7 +749,7 @@ Module MOD_FootingSettlements
                         If SigSum > (c.sv + c.dsv_qBearingCap) Then
                             Dim SettEquivalentQbearingLimit As Double = DeltaElastic(c, c.E, c.sv + c.dsv_qBearingCap - c.svPast, MyI)
                             'the load in excess of the limit adds settlement using the percentage of E (an estimate of the E unloading state, An arbitrary  factor set to E.unload
-                            ElasticSettlement = SettEquivalentQbearingLimit + DeltaElastic(c, c.E * 0.01, DqBeyondHistory - (c.sv + c.dsv_qBearingCap), MyI)
+                            ElasticSettlement = SettEquivalentQbearingLimit + DeltaElastic(c, c.E * 0.01, SigSum - (c.sv + c.dsv_qBearingCap), MyI)
                         End If
                     End If
                     ElasticSettlement *= ElasticMC_poissonCalibration(c.v)
@@ -837,8 +837,8 @@ Module MOD_FootingSettlements
 
             Dim qzx As Double = CircleAtYzeroXcenter(c.sv + c.dSv, ryx, c.sh0 + Abs(c.dSx), rzx)
             Dim qzy As Double = CircleAtYzeroXcenter(c.sv + c.dSv, ryx, c.sh0 + Abs(c.dSy), rzy)
-            Dim rCirc1 As Double = Sqrt(((c.sv + c.dSv) ^ 2) + Abs(c.sh0 + Abs(c.dSx) - qzx) ^ 0.5)
-            Dim rCirc2 As Double = Sqrt(((c.sv + c.dSv) ^ 2) + Abs(c.sh0 + Abs(c.dSy) - qzy) ^ 0.5)
+            Dim rCirc1 As Double = Sqrt(rzx ^ 2 + Abs(c.sh0 + Abs(c.dSx) - qzx) ^ 2)
+            Dim rCirc2 As Double = Sqrt(rzy ^ 2 + Abs(c.sh0 + Abs(c.dSy) - qzy) ^ 2)
             ' The larger of the two circles is kept as the governing stress point.
             If rCirc1 >= rCirc2 Then
                 c.p = qzx
