@@ -226,6 +226,7 @@ Class VertexCommand
                 End Try
 
         End Select
+        myPen.Dispose()
     End Sub
 
 End Class

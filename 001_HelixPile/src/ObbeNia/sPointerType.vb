@@ -95,11 +95,13 @@ Public Class sPointerType
 
                 g.DrawLine(myPen, New PointF(X - Rcross, -Y), New PointF(X + Rcross, -Y))
                 g.DrawLine(myPen, New PointF(X, -Y - Rcross), New PointF(X, -Y + Rcross))
+                myPen.Dispose()
 
             Case NumberConstants.GetInt(2)
                 Dim myPen As New Pen(Brushes.Cyan, NumberConstants.GetDouble(9) / (coordinateSystem.Precision))
                 Dim R As Double = NumberConstants.GetDouble(831) / (coordinateSystem.Precision)
                 g.DrawRectangles(myPen, {New RectangleF(X - R / NumberConstants.GetDouble(11), -Y - R / NumberConstants.GetDouble(11), R, R)})
+                myPen.Dispose()
 
         End Select
 
@@ -117,6 +119,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    myPen.Dispose()
 
                     Exit Select
                 Case sSnapType.POINT
@@ -129,6 +132,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    myPen.Dispose()
                     Exit Select
                 Case NumberConstants.GetInt(310)
                     Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.Precision))
@@ -141,6 +145,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    myPen.Dispose()
                     Exit Select
             End Select
 
