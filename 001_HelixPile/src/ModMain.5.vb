@@ -347,10 +347,10 @@ Partial Module ModMain
             'Look for intersection over the stage
             mm = (ST.LeftSurface.GetUpperBound(0))
             Ye = Y0 + m * (X0 - ST.LeftSurface(0).X)
-            ' If the first surface point is above Ye and m > 0, the line is treated as missing the
+            ' If the first surface point is above Ye and m >= 0, the line is treated as missing the
             ' stage. Otherwise the hit is set at that point's elevation along the line.
             If ST.LeftSurface(0).Y > Ye Then
-                If m > 0 Then
+                If m >= 0 Then
                     found = False
                 Else
                     found = True
@@ -410,7 +410,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             Exit For
@@ -443,7 +443,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             Exit For
@@ -526,7 +526,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             iP1 = iSeg : iP2 = iSeg + 1
@@ -558,7 +558,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             iP1 = iSeg + 1 : iP2 = iSeg
@@ -637,7 +637,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             iP1 = iSeg : iP2 = iSeg + 1
@@ -669,7 +669,7 @@ Partial Module ModMain
                                     ymax = (Xground(iSeg + 1) - Xground(iSeg)) / (Zground(iSeg + 1) - Zground(iSeg))
                                     xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 Else
-                                    xout = Zground(iSeg) + ymax * (Y0 - Zground(iSeg))
+                                    xout = Xground(iSeg) + ymax * (Y0 - Zground(iSeg))
                                 End If
                             End If
                             iP1 = iSeg + 1 : iP2 = iSeg
