@@ -152,6 +152,7 @@ Partial Module SectionAnalysis
 
                         PnVectorCap *= Scale
                         MnVectorCap *= Scale
+                        PnVector *= Scale
                     End If
 
                     Try

@@ -49,7 +49,7 @@ Partial Friend Module SectionModule
                 For i As Integer = BinaryResources.GetInt(1) To PLoad.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     MomentCap2 = CDbl(InitMoment2)
                     MomentCap1 = CDbl(InitMoment1)
-                    AxialCap2 = CDbl(InitAxial1)
+                    AxialCap2 = CDbl(InitAxial2)
                     AxialCap1 = CDbl(InitAxial1)
                     Pcap = AxialCap2
                     Mcap = MomentCap1
