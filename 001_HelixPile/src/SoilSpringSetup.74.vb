@@ -658,10 +658,10 @@ Partial Module SoilSpringSetup
         iExc = WallDesign.Find_iExc(Solver, StageData)
 
         If iExc >= 1 Then
-            ' Side 1 or less clears the passive spring on face A, and other sides clear the active
+            ' Side 0 or less clears the passive spring on face A, and other sides clear the active
             ' spring on face A. The spring is flagged active and its reaction set to zero for this
             ' stage only.
-            If StageData.DR_Side <= 1 Then
+            If StageData.DR_Side <= 0 Then
                 Solver.PassiveSpringsA(iExc).IsActive(StageIndex) = True
                 Solver.PassiveSpringsA(iExc).R(StageIndex) = 0.0
 
