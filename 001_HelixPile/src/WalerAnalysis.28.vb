@@ -323,7 +323,7 @@ Partial Friend Module WalerAnalysis
                     Listofstartandend.Add(endNode)
                 End If
             End If
-            If Me.OffsetFromWallType > 1 And Me.OffsetFromWall > 0.008 Then
+            If Listofstartandend.Count > 1 AndAlso Me.OffsetFromWallType > 1 And Me.OffsetFromWall > 0.008 Then
                 Dim a2 As Double = GeometryHelpers.FindAnglefromX(Listofstartandend(0), Listofstartandend(1))
                 Dim ang As Double = a2 - BinaryResources.GetDouble(12)
                 GeometryHelpers.OffSetNodeRAD(Listofstartandend(1), OffsetFromWall, ang, BinaryResources.GetDouble(8))
