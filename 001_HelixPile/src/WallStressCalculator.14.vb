@@ -36,6 +36,7 @@ Partial Friend Module WallStressCalculator
                         ' Check to see if the end is open
                         nLoads = ysur.xp.GetUpperBound(0)
                         If ysur.xp(0) <> ysur.xp(nLoads) Then
+                            Dim Ftg_qy(nLoads) As Double
 
                             For i = 0 To nLoads - 1
                                 SoilLoadOnFooting = 0
@@ -64,9 +65,13 @@ Partial Friend Module WallStressCalculator
                                 If Pstrip <> 0 Then
                                     SoilLoadOnFooting = Pstrip / System.Math.Abs(PrevPoint - NextPoint)
                                     SoilPEPLoadOnFooting = Pstrip / System.Math.Abs(PrevPoint - NextPoint)
-                                    ysur.qy(i, nosc) = SoilLoadOnFooting
-                                    ysur.qy(i + 1, nosc) = SoilPEPLoadOnFooting
+                                    Ftg_qy(i) = SoilLoadOnFooting
+                                    Ftg_qy(i + 1) = SoilPEPLoadOnFooting
                                 End If
+                            Next
+                            ' Each footing's values are added to qy, so footings on the same line add up.
+                            For i = 0 To nLoads
+                                ysur.qy(i, nosc) += Ftg_qy(i)
                             Next
 
                         End If
