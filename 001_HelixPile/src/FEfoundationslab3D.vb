@@ -225,7 +225,7 @@ Public Class FEfoundationslab3D
 
 
     ''' <summary>
-    ''' Ray test. It counts proper crossings between the perimeter edges and a segment from the
+    ''' Ray test. It counts crossings between the perimeter edges and a segment from the
     ''' query point to a point beyond the largest x and y. An odd count means inside.
     ''' </summary>
     Public Function withinperimeter(ByVal xo As Double, ByVal yo As Double) As Boolean
@@ -251,10 +251,17 @@ Public Class FEfoundationslab3D
         ' back to the first is not tested.
         For i = 0 To xp.Count - 2
             Dim segmentsintersect = SegmentsIntersecting(New dpSegment(New dpNode(0, xp(i), yp(i), 0), New dpNode(0, xp(i + 1), yp(i + 1), 0)), New dpSegment(New dpNode(0, extremexp, extremeyp, 0), New dpNode(0, xo, yo, 0)))
-            ' Codes 1 and 2 (collinear overlap or contact at a segment end) end the test at
-            ' once as inside. Only code 3 crossings are counted.
-            If segmentsintersect(0) = 1 Or segmentsintersect(0) = 2 Then
+            ' A point on an edge or vertex ends the test at once as inside. Code 3 crossings are
+            ' counted, and so is an edge whose end the ray passes through when its other end lies
+            ' left of the ray.
+            If segmentsintersect(0) = 1 Then
+                If xo >= Math.Min(xp(i), xp(i + 1)) And xo <= Math.Max(xp(i), xp(i + 1)) And yo >= Math.Min(yp(i), yp(i + 1)) And yo <= Math.Max(yp(i), yp(i + 1)) Then Return True
+            ElseIf segmentsintersect(0) = 2 And (segmentsintersect.Length = 1 OrElse segmentsintersect(1) = 1) Then
                 Return True
+            ElseIf segmentsintersect(0) = 2 Then
+                Dim k As Integer
+                If segmentsintersect(2) = 2 Then k = i Else k = i + 1
+                If (xo - extremexp) * (yp(k) - extremeyp) - (yo - extremeyp) * (xp(k) - extremexp) > 0 Then intersections = intersections + 1
             ElseIf segmentsintersect(0) = 3 Then
                 intersections = intersections + 1
             End If

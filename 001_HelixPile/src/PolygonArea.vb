@@ -54,7 +54,17 @@ Partial Friend Class PolygonArea
 
             tmp = SlabAreaLoad.SegmentsIntersecting(New dpSegment(New dpNode(0, XCoords(i), YCoords(i), 0), New dpNode(0, XCoords(i + 1), YCoords(i + 1), 0)), New dpSegment(New dpNode(0, xprim, yprim, 0), New dpNode(0, px, py, 0)))
 
-            If tmp(0) = 1 Or tmp(0) = 2 Then Return True
+            If tmp(0) = 1 Then
+                ' The ray runs along this edge's line; only a point lying on the edge touches it.
+                If px >= Math.Min(XCoords(i), XCoords(i + 1)) And px <= Math.Max(XCoords(i), XCoords(i + 1)) And py >= Math.Min(YCoords(i), YCoords(i + 1)) And py <= Math.Max(YCoords(i), YCoords(i + 1)) Then Return True
+            ElseIf tmp(0) = 2 And (tmp.Length = 1 OrElse tmp(1) = 1) Then
+                Return True
+            ElseIf tmp(0) = 2 Then
+                ' The ray passes through a vertex: count the edge only if its other end lies left of the ray.
+                Dim k As Integer
+                If tmp(2) = 2 Then k = i Else k = i + 1
+                If (px - xprim) * (YCoords(k) - yprim) - (py - yprim) * (XCoords(k) - xprim) > 0 Then a1 += 1
+            End If
             If tmp(0) = 3 Then a1 += 1
 
         Next
