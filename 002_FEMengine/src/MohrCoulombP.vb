@@ -200,8 +200,8 @@ Public Class MohrCoulombP
                 etotalplasticTemp = etotalplastic + ksi * ds
             Else
                 'apex
-                Dim minasteriscos As Double = ksi / hta
-                Dim minasterisco As Double = ksi / htapaula
+                Dim minasteriscos As Double = ksi / htapaula
+                Dim minasterisco As Double = ksi / hta
                 ' Solves p_trial - K*dl - minasterisco*(co + Ho*(etotalplastic +
                 ' minasteriscos*dl)) = 0 for the plastic volumetric strain dl.
                 Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pause) / (minasteriscos * minasterisco * Ho + K)
@@ -373,8 +373,8 @@ Public Class MohrCoulombP
                 etotalplasticTemp = etotalplastic + ksi * ds
             Else
                 'apex
-                Dim minasteriscos As Double = ksi / hta
-                Dim minasterisco As Double = ksi / htapaula
+                Dim minasteriscos As Double = ksi / htapaula
+                Dim minasterisco As Double = ksi / hta
                 Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pause) / (minasteriscos * minasterisco * Ho + K)
 
                 Dim pAux As Object = pause - (K * dl)
