@@ -1,4 +1,4 @@
-' The nested code enums of the soil class, moved over from the older copy MODsoils.Soil (issue 7).
+' The nested code enums of the soil class, moved over from the older copy MODsoils.Soil.
 Partial Module EarthPressure
 
     Partial Public Class SoilLayer2

@@ -1,4 +1,4 @@
-' The angle test of a strength-anisotropy band, moved over from the older copy MODsoils.StrengthAnisotropyLayer (issue 7).
+' The angle test of a strength-anisotropy band, moved over from the older copy MODsoils.StrengthAnisotropyLayer.
 Partial Module EarthPressure
 
     Partial Public Class AngleBand

@@ -321,7 +321,7 @@ Partial Module MOD_Helical
     End Class
 End Module
 Partial Module MOD_Helical
-    ' Members that only the CodeTables copies of the anchor, its plate and the pile held (issue 7), under these copies' field names
+    ' Members that only the CodeTables copies of the anchor, its plate and the pile held, under these copies' field names
     Partial Public Class Helical_Anchor
         Function NumberOfHelixPlatesZeroBased() As Integer
             If UseDifferentPlates Then

@@ -1,4 +1,4 @@
-' Class MOD_PileSettlementAnalysis.PileAnalysisCalculator, left out of the build (issue 7): an older
+' Class MOD_PileSettlementAnalysis.PileAnalysisCalculator, left out of the build: an older
 ' copy of PileAnalysisModule4.PileAnalyzer, which holds all its routines; its callers point there.
 Partial Module MOD_PileSettlementAnalysis
 #Region "MASTER_STACK"

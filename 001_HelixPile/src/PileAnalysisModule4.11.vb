@@ -512,7 +512,7 @@ Partial Module PileAnalysisModule4
 End Module
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
-        ' The installation torque over the settings' depth range, as PileAnalysisCalculator holds it (issue 7)
+        ' The installation torque over the settings' depth range, as PileAnalysisCalculator holds it
         Sub CalculateInstallationTorqueDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByVal tempsoils As List(Of EarthPressure.SoilLayer2), ByRef SP As MOD_Helical.Helical_Pile,
                                                      ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                                      ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As SummaryTableBuilder.LoadCalculator)

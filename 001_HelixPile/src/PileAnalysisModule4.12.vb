@@ -281,7 +281,7 @@ Partial Module PileAnalysisModule4
             Return totalTorque
         End Function
 
-        ' The pile's unbraced length above the ground surface at a stage (moved from the twin PileAnalysisCalculator, issue 7)
+        ' The pile's unbraced length above the ground surface at a stage (moved from the twin PileAnalysisCalculator)
         Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim DistanceToSurface As Double

@@ -105,7 +105,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
         ' Pile cap results of the 3D FE pile group Indx, per stage (the body of the twin PileAnalysisCalculator, whose
-        ' only caller, ZalreRel, now calls here; issue 7)
+        ' only caller, ZalreRel, now calls here)
         Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As FootingModule.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Indx As Integer)
             F.PileSprings.Clear()
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)

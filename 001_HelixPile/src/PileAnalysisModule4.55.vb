@@ -1,4 +1,4 @@
-' Routines that only the twin MOD_PileSettlementAnalysis.PileAnalysisCalculator held, moved here unchanged (issue 7).
+' Routines that only the twin MOD_PileSettlementAnalysis.PileAnalysisCalculator held, moved here unchanged.
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
         ' LateralAssume.AnalysisType 1, the pushover (p-multiplier p-y) analysis, as the design
