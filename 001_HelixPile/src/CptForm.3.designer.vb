@@ -1,4 +1,0 @@
-Partial Class CptForm
-    Inherits System.Windows.Forms.Form
-
-End Class

@@ -1,4 +1,0 @@
-Partial Friend Class FootingDesignForm
-    Inherits System.Windows.Forms.Form
-
-End Class

@@ -1,4 +1,0 @@
-Partial Class FRM_ModSupport
-    Inherits System.Windows.Forms.Form
-
-End Class

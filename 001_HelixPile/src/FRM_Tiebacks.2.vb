@@ -1,4 +1,0 @@
-Partial Public Class FRM_Tiebacks
-    Inherits Form
-
-End Class

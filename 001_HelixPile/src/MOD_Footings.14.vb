@@ -1,8 +1,0 @@
-Option Strict Off
-Option Explicit On
-Partial Module MOD_Footings
-
-
-
-
-End Module

@@ -1,4 +1,0 @@
-Imports System.Drawing.Drawing2D
-
-Partial Module MOD_Footings
-End Module

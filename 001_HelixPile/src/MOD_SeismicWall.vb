@@ -1,6 +1,0 @@
-Imports HelixPile.GeometryHelpers
-
-Partial Module MOD_Seismic
-
-
-End Module

@@ -1,4 +1,0 @@
-Partial Class OptionsForm
-    Inherits System.Windows.Forms.Form
-
-End Class

@@ -1,5 +1,0 @@
-Imports System.Math
-
-Partial Module SteelDesignChecks
-
-End Module
