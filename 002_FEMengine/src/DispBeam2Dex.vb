@@ -29,7 +29,7 @@ Public Class DispBeam2Dex
 
 
     Public DistributedLoad(1) As Double
-    Public ExternalDispLoad(1) As Double
+    Public ExternalDistributedLoad(1) As Double
 
     Public contractionTarget As Double
 
@@ -102,9 +102,9 @@ Public Class DispBeam2Dex
 
     'calculates updated stiffness of the element given the deltaDisp input
     Public Overrides Sub calculateStiffnessForce(ByRef du As DenseMatrix, ByRef Klocal As DenseMatrix, ByRef Fin As DenseMatrix)
-        Dim inte(3) As Double
+        Dim eps(3) As Double
         Dim stress(3) As Double
-        Dim ForceGlobal(5) As Double
+        Dim Fbasic(5) As Double
         Dim Kcorot(5, 5) As Double
         Dim corotdisp As DenseMatrix
         ' du is in global axes; T turns it into local axes and T transposed turns forces and
@@ -133,16 +133,16 @@ Public Class DispBeam2Dex
 
         For i As Integer = 0 To np - 1 Step 1
 
-            inte = BasicDispToStrain(ksi_beam(i), vxBasic)
-            BeamIntegrationPoints(i).calculateStress(inte, stress)
-            integrationFbasic(ForceGlobal, stress, wi_beam(i), ksi_beam(i))
+            eps = BasicDispToStrain(ksi_beam(i), vxBasic)
+            BeamIntegrationPoints(i).calculateStress(eps, stress)
+            integrationFbasic(Fbasic, stress, wi_beam(i), ksi_beam(i))
             Dim D(3, 3) As Double
-            BeamIntegrationPoints(i).calculateTangentStiffness(inte, D)
+            BeamIntegrationPoints(i).calculateTangentStiffness(eps, D)
             integrationKbasic(Kcorot, D, wi_beam(i), ksi_beam(i))
         Next
 
         'calculate internal forces in the basic system
-        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(ForceGlobal)
+        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(Fbasic)
 
         Fin = (T.TransposeThisAndMultiply(FLocalInternal))
 
@@ -157,9 +157,9 @@ Public Class DispBeam2Dex
 
     Public Overrides Sub calculateStiffnessForceElastic(ByRef du As DenseMatrix, ByRef Klocal As DenseMatrix, ByRef Fin As DenseMatrix)
 
-        Dim inte(3) As Double
+        Dim eps(3) As Double
         Dim stress(3) As Double
-        Dim ForceGlobal(5) As Double
+        Dim Fbasic(5) As Double
         Dim Kcorot(5, 5) As Double
         Dim corotdisp As DenseMatrix
         corotdisp = T * du
@@ -183,9 +183,9 @@ Public Class DispBeam2Dex
 
         For i As Integer = 0 To np - 1 Step 1
 
-            inte = BasicDispToStrain(ksi_beam(i), vxBasic)
-            BeamIntegrationPoints(i).calculateStress(inte, stress)
-            integrationFbasic(ForceGlobal, stress, wi_beam(i), ksi_beam(i))
+            eps = BasicDispToStrain(ksi_beam(i), vxBasic)
+            BeamIntegrationPoints(i).calculateStress(eps, stress)
+            integrationFbasic(Fbasic, stress, wi_beam(i), ksi_beam(i))
             Dim D(3, 3) As Double
             ' The stiffness is elastic, but internal forces still come from stresses at the trial
             ' strains.
@@ -194,7 +194,7 @@ Public Class DispBeam2Dex
         Next
 
         'calculate internal forces in the basic system
-        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(ForceGlobal)
+        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(Fbasic)
 
         Fin = (T.TransposeThisAndMultiply(FLocalInternal))
 
@@ -234,9 +234,9 @@ Public Class DispBeam2Dex
     'calculates just the updated nodal forces given the input
     Public Overrides Sub calculateForce(ByRef du As DenseMatrix, ByRef Fin As DenseMatrix)
 
-        Dim inte(3) As Double
+        Dim eps(3) As Double
         Dim stress(3) As Double
-        Dim ForceGlobal(5) As Double
+        Dim Fbasic(5) As Double
         Dim Kcorot(5, 5) As Double
         Dim corotdisp As DenseMatrix
         corotdisp = T * du
@@ -259,11 +259,11 @@ Public Class DispBeam2Dex
 
         For i As Integer = 0 To np - 1 Step 1
 
-            inte = BasicDispToStrain(ksi_beam(i), vxBasic)
-            BeamIntegrationPoints(i).calculateStress(inte, stress)
-            integrationFbasic(ForceGlobal, stress, wi_beam(i), ksi_beam(i))
+            eps = BasicDispToStrain(ksi_beam(i), vxBasic)
+            BeamIntegrationPoints(i).calculateStress(eps, stress)
+            integrationFbasic(Fbasic, stress, wi_beam(i), ksi_beam(i))
         Next
-        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(ForceGlobal)
+        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(Fbasic)
 
         Fin = (T.TransposeThisAndMultiply(FLocalInternal))
 
@@ -287,16 +287,16 @@ Public Class DispBeam2Dex
 
     ' calculates basic reponses to strains given input and basic forces
     Public Function BasicDispToStrain(ByRef ksi As Double, ByRef v As Double()) As Double()
-        Dim inte(3) As Double
+        Dim eps(3) As Double
 
-        inte(0) = v(0) / Lelem
+        eps(0) = v(0) / Lelem
         ' Hermitian curvature: at ksi = 0 it is (-4*v(1) - 2*v(2))/L, at ksi = 0.5 (v(2) -
         ' v(1))/L, at ksi = 1 (2*v(1) + 4*v(2))/L.
-        inte(1) = ((6 * ksi - 4) * v(1) + (6 * ksi - 2) * v(2)) / Lelem
-        inte(2) = ((6 * ksi - 4) * v(3) + (6 * ksi - 2) * v(4)) / Lelem
-        inte(3) = v(5) / Lelem
+        eps(1) = ((6 * ksi - 4) * v(1) + (6 * ksi - 2) * v(2)) / Lelem
+        eps(2) = ((6 * ksi - 4) * v(3) + (6 * ksi - 2) * v(4)) / Lelem
+        eps(3) = v(5) / Lelem
 
-        Return inte
+        Return eps
 
     End Function
 
@@ -304,21 +304,21 @@ Public Class DispBeam2Dex
     Function BasicForcesToLocalForces(ByRef Fbasic() As Double) As DenseMatrix
 
         ' calculate internal forces in the basic system
-        Dim positive As Integer() = {0, -1, 1, -1, 2, -1, 3, -1, 4, -1, 5, -1}
+        Dim slotToLocal As Integer() = {0, -1, 1, -1, 2, -1, 3, -1, 4, -1, 5, -1}
 
 
         Dim FLocalInternal As New DenseMatrix(6, 1)
         ' Every local force is divided by Seq, so Seq = 0 gives infinite or NaN forces. Only basic
         ' forces 0, 3 and 4 reach the result. For q3 = 10, q4 = 20, L = 2, Seq = 1: shears -15 at
         ' i and 15 at j, moments 10 and 20.
-        FLocalInternal(positive(0), 0) = -Fbasic(0) / Seq
-        FLocalInternal(positive(6), 0) = Fbasic(0) / Seq
+        FLocalInternal(slotToLocal(0), 0) = -Fbasic(0) / Seq
+        FLocalInternal(slotToLocal(6), 0) = Fbasic(0) / Seq
 
-        FLocalInternal(positive(2), 0) = -(Fbasic(3) + Fbasic(4)) / Lelem / Seq
-        FLocalInternal(positive(8), 0) = (Fbasic(3) + Fbasic(4)) / Lelem / Seq
+        FLocalInternal(slotToLocal(2), 0) = -(Fbasic(3) + Fbasic(4)) / Lelem / Seq
+        FLocalInternal(slotToLocal(8), 0) = (Fbasic(3) + Fbasic(4)) / Lelem / Seq
 
-        FLocalInternal(positive(4), 0) = Fbasic(3) / Seq
-        FLocalInternal(positive(10), 0) = Fbasic(4) / Seq
+        FLocalInternal(slotToLocal(4), 0) = Fbasic(3) / Seq
+        FLocalInternal(slotToLocal(10), 0) = Fbasic(4) / Seq
 
         Return FLocalInternal
 
@@ -341,7 +341,7 @@ Public Class DispBeam2Dex
     Public Sub AssembleK_localToBasic_EulerBernoulli(ByVal Kbasic(,) As Double, ByRef Kloc As DenseMatrix)
 
 
-        Dim positive As Integer() = {0, -1, 1, -1, 2, -1, 3, -1, 4, -1, 5, -1}
+        Dim slotToLocal As Integer() = {0, -1, 1, -1, 2, -1, 3, -1, 4, -1, 5, -1}
 
         Dim vx0 = {0, 6}
         Dim vx1 = {1, 5, 7}
@@ -394,10 +394,10 @@ Public Class DispBeam2Dex
                         For nc = 0 To vxi.Length - 1 Step 1
                             Dim ci As Integer = vxi(nc)
                             Dim cj As Double = Fxi(nc)
-                            If positive(ri) = -1 OrElse positive(ci) = -1 Then
+                            If slotToLocal(ri) = -1 OrElse slotToLocal(ci) = -1 Then
                                 Continue For
                             End If
-                            Kloc(positive(ri), positive(ci)) += kij * fr * cj / Seq
+                            Kloc(slotToLocal(ri), slotToLocal(ci)) += kij * fr * cj / Seq
                         Next
                     Next
                 Else
@@ -408,14 +408,14 @@ Public Class DispBeam2Dex
                             Dim ci As Integer = vxj(nc)
                             Dim cj As Double = Fxj(nc)
                             Dim kij_ci_cj As Double = kij * fr * cj
-                            If positive(ri) = -1 OrElse positive(ci) = -1 Then
+                            If slotToLocal(ri) = -1 OrElse slotToLocal(ci) = -1 Then
                                 Continue For
                             End If
                             ' Pair (i, j) is added at (r, c) and (c, r) to stand for both
                             ' Kbasic(i, j) and Kbasic(j, i). Where slots coincide, such as slot 2
                             ' or 8 in rows 3 and 4, the diagonal gets both terms, as it should.
-                            Kloc(positive(ri), positive(ci)) += kij_ci_cj / Seq
-                            Kloc(positive(ci), positive(ri)) += kij_ci_cj / Seq
+                            Kloc(slotToLocal(ri), slotToLocal(ci)) += kij_ci_cj / Seq
+                            Kloc(slotToLocal(ci), slotToLocal(ri)) += kij_ci_cj / Seq
                         Next
                     Next
                 End If
@@ -490,13 +490,13 @@ Public Class DispBeam2Dex
         Next
 
 
-        Dim ForceGlobal(5) As Double
+        Dim Fbasic(5) As Double
         Dim stress(3) As Double
         For i As Integer = 0 To BeamIntegrationPoints.Count - 1 Step 1
             BeamIntegrationPoints(i).calculateStress(New Double(3) {}, stress)
-            integrationFbasic(ForceGlobal, stress, wi_beam(i), ksi_beam(i))
+            integrationFbasic(Fbasic, stress, wi_beam(i), ksi_beam(i))
         Next
-        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(ForceGlobal)
+        Dim FLocalInternal As DenseMatrix = BasicForcesToLocalForces(Fbasic)
 
         Fi = (T.TransposeThisAndMultiply(FLocalInternal))
 
@@ -542,7 +542,7 @@ Public Class DispBeam2Dex
 
         Dim Fnodal As New DenseMatrix(6, 1)
         ' Both load accumulators are summed, so loads from either add method reach the output.
-        Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDispLoad(0), DistributedLoad(1) + ExternalDispLoad(1))
+        Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDistributedLoad(0), DistributedLoad(1) + ExternalDistributedLoad(1))
 
         Dim F As Matrix = T.Multiply(Fi) - Fnodal
 
@@ -594,8 +594,8 @@ Public Class DispBeam2Dex
 
     Public Overrides Sub clearDistributedLoad()
         ' Clears both accumulators and the left and right splits together.
-        ExternalDispLoad(0) = 0
-        ExternalDispLoad(1) = 0
+        ExternalDistributedLoad(0) = 0
+        ExternalDistributedLoad(1) = 0
 
         DistributedLoad(0) = 0
         DistributedLoad(1) = 0
@@ -612,7 +612,7 @@ Public Class DispBeam2Dex
         Dim Fnodal As New DenseMatrix(6, 1)
         ' Full span: DistributedLoad(0) is the intensity at node i and DistributedLoad(1) at node
         ' j.
-        Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDispLoad(0), DistributedLoad(1) + ExternalDispLoad(1))
+        Fnodal = GetEquivNodalForcesDist(Lelem, 0, Lelem, DistributedLoad(0) + ExternalDistributedLoad(0), DistributedLoad(1) + ExternalDistributedLoad(1))
 
         ' Rotated with T transposed, as the internal forces are.
         Return T.TransposeThisAndMultiply(Fnodal)
@@ -645,8 +645,8 @@ Public Class DispBeam2Dex
 
         ' Kept apart from DistributedLoad and not split into leftLoad or Rightload, but summed
         ' with DistributedLoad wherever nodal forces are formed.
-        ExternalDispLoad(0) += p1
-        ExternalDispLoad(1) += p2
+        ExternalDistributedLoad(0) += p1
+        ExternalDistributedLoad(1) += p2
 
 
     End Sub

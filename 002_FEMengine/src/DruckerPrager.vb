@@ -68,11 +68,11 @@ Public Class DruckerPrager
         Dim eetrial As Matrix(Of Double) = de + ee
         Dim volstrial As Double = eetrial(0, 0) + eetrial(1, 0) + eetrial(2, 0)
         ' Multiply(1.0) makes a copy, so eetrial itself keeps its volumetric part.
-        Dim sotriav = (eetrial.Multiply(1.0R))
-        sotriav(0, 0) -= volstrial / 3
-        sotriav(1, 0) -= volstrial / 3
-        sotriav(2, 0) -= volstrial / 3
-        Dim strial As Matrix(Of Double) = sotriav.Multiply(2 * G)
+        Dim etrialdev = (eetrial.Multiply(1.0R))
+        etrialdev(0, 0) -= volstrial / 3
+        etrialdev(1, 0) -= volstrial / 3
+        etrialdev(2, 0) -= volstrial / 3
+        Dim strial As Matrix(Of Double) = etrialdev.Multiply(2 * G)
         Dim Ptrial As Double = K * volstrial
         Dim sigtrialeffect As Matrix(Of Double) = strial.Clone
         sigtrialeffect(0, 0) += Ptrial
@@ -216,14 +216,11 @@ Public Class DruckerPrager
 
     End Function
     Function J2calc(ByRef s)  'as normal
-        Dim q = (1.0 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(2, 0)) ^ 2 + (s(2, 0) - s(0, 0)) ^ 2) + s(3, 0) ^ 2 + s(4, 0) ^ 2 + s(5, 0) ^ 2)
-
-        Return q
+        Return (1.0 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(2, 0)) ^ 2 + (s(2, 0) - s(0, 0)) ^ 2) + s(3, 0) ^ 2 + s(4, 0) ^ 2 + s(5, 0) ^ 2)
     End Function
     Function J2s(ByRef s)     'as isotropic strain
         ' Equals J2 only for a deviatoric argument.
-        Dim q = innerProduct(s, s) / 2
-        Return q
+        Return innerProduct(s, s) / 2
     End Function
     ''' <summary>
     ''' Linear hardening c + H*eps_p.
@@ -246,11 +243,11 @@ Public Class DruckerPrager
 
         Dim etrial As Matrix(Of Double) = eeTemp.Clone
         Dim volstrial As Double = etrial(0, 0) + etrial(1, 0) + etrial(2, 0)
-        Dim sotriav = (etrial.Multiply(1.0R))
-        sotriav(0, 0) -= volstrial / 3
-        sotriav(1, 0) -= volstrial / 3
-        sotriav(2, 0) -= volstrial / 3
-        Dim strial1 As Matrix(Of Double) = sotriav.Multiply(2 * G)
+        Dim etrialdev = (etrial.Multiply(1.0R))
+        etrialdev(0, 0) -= volstrial / 3
+        etrialdev(1, 0) -= volstrial / 3
+        etrialdev(2, 0) -= volstrial / 3
+        Dim strial1 As Matrix(Of Double) = etrialdev.Multiply(2 * G)
         Dim Ptrial As Double = K * volstrial
         Dim a = (Math.Sqrt(J2s(strial1)) + hta * Ptrial - ksi * YieldingStress(etotalplastic, co, Ho)) ^ 2
         Dim Cela = strial1.Multiply(1 / (Math.Sqrt((J2s(strial1)))) / 2)

@@ -55,21 +55,21 @@ Public Class DruckerPragerOpt2
         'MAPPING = 2 apex return mapping point
         'MAPPING = 3 tension chopped region
 
-        Dim trialP, p, q As Double
+        Dim evol, p, q As Double
 
         'trial deviatoric strain components,
         'which at most will be modified by the returing algorithm
 
         'first compute trial mean pressure and deviatoric strain components
-        trialP = ee(0) + de(0) + ee(1) + de(1) + ee(2)
-        p = K * trialP
+        evol = ee(0) + de(0) + ee(1) + de(1) + ee(2)
+        p = K * evol
 
-        edev(0) = ee(0) + de(0) - trialP / 3
-        edev(1) = ee(1) + de(1) - trialP / 3
+        edev(0) = ee(0) + de(0) - evol / 3
+        edev(1) = ee(1) + de(1) - evol / 3
         ' de(2) is engineering shear strain. Halving it gives the tensor component that ee(5) and
         ' edev(2) hold. The out-of-plane strain ee(2) gets no increment under plane strain.
         edev(2) = ee(5) + de(2) / 2.0F
-        edev(3) = ee(2) - trialP / 3
+        edev(3) = ee(2) - evol / 3
 
         Dim es(3) As Double
         'compute trial stress and then invariant measures
@@ -103,12 +103,12 @@ Public Class DruckerPragerOpt2
                 Sn(3) = es(3) + Pt
 
                 'update elastic strains
-                trialP = Pt / K
+                evol = Pt / K
                 ' Elastic strains are rebuilt from the returned stress: the deviator divided by
                 ' 2G, plus a third of Pt/K on each normal component.
-                eeTemp(0) = es(0) / 2 / G + trialP / 3
-                eeTemp(1) = es(1) / 2 / G + trialP / 3
-                eeTemp(2) = es(3) / 2 / G + trialP / 3
+                eeTemp(0) = es(0) / 2 / G + evol / 3
+                eeTemp(1) = es(1) / 2 / G + evol / 3
+                eeTemp(2) = es(3) / 2 / G + evol / 3
                 eeTemp(5) = es(2) / 2 / G
 
                 'update total stress
@@ -194,10 +194,10 @@ Public Class DruckerPragerOpt2
 
                 'update elastic strain
                 x = x / 2 / G
-                trialP = Sm / K
-                eeTemp(0) = x * es(0) + trialP / 3
-                eeTemp(1) = x * es(1) + trialP / 3
-                eeTemp(2) = x * es(3) + trialP / 3
+                evol = Sm / K
+                eeTemp(0) = x * es(0) + evol / 3
+                eeTemp(1) = x * es(1) + evol / 3
+                eeTemp(2) = x * es(3) + evol / 3
                 eeTemp(5) = x * es(2)
 
                 'update total strain
@@ -255,10 +255,10 @@ Public Class DruckerPragerOpt2
                     Sn(3) = es(3) + Sm
 
                     'update elastic strain
-                    trialP = Sm / K
-                    eeTemp(0) = es(0) / 2 / G + trialP / 3 'update elastic strains
-                    eeTemp(1) = es(1) / 2 / G + trialP / 3
-                    eeTemp(2) = es(3) / 2 / G + trialP / 3
+                    evol = Sm / K
+                    eeTemp(0) = es(0) / 2 / G + evol / 3 'update elastic strains
+                    eeTemp(1) = es(1) / 2 / G + evol / 3
+                    eeTemp(2) = es(3) / 2 / G + evol / 3
                     eeTemp(5) = es(2) / 2 / G
 
                     'update total stress
@@ -303,10 +303,10 @@ Public Class DruckerPragerOpt2
 
                     'update elastic strain
                     x = x / 2 / G
-                    trialP = Sm / K
-                    eeTemp(0) = x * es(0) + trialP / 3
-                    eeTemp(1) = x * es(1) + trialP / 3
-                    eeTemp(2) = x * es(3) + trialP / 3
+                    evol = Sm / K
+                    eeTemp(0) = x * es(0) + evol / 3
+                    eeTemp(1) = x * es(1) + evol / 3
+                    eeTemp(2) = x * es(3) + evol / 3
                     eeTemp(5) = x * es(2)
 
                     'update total strain

@@ -28,12 +28,12 @@ Partial Public Class HardeningModel
         devdeps(2, 0) = devdeps(2, 0) - div / 3
 
         Dim dev2G As Matrix(Of Double) = devdeps.Multiply(2 * Gur)
-        ' Despite its name this holds Kur*div, and it is added only to the normal components.
-        Dim K2div As Double = Kur * div
+        ' This holds Kur*div, and it is added only to the normal components.
+        Dim Kdiv As Double = Kur * div
         Dim snRtrial As Matrix(Of Double) = snR + dev2G
-        snRtrial(0, 0) = snRtrial(0, 0) + K2div
-        snRtrial(1, 0) = snRtrial(1, 0) + K2div
-        snRtrial(2, 0) = snRtrial(2, 0) + K2div
+        snRtrial(0, 0) = snRtrial(0, 0) + Kdiv
+        snRtrial(1, 0) = snRtrial(1, 0) + Kdiv
+        snRtrial(2, 0) = snRtrial(2, 0) + Kdiv
 
         Dim Vdir1s As New DenseMatrix(3, 3)
         Dim Vdir2s As New DenseMatrix(3, 3)
@@ -207,7 +207,7 @@ Partial Public Class HardeningModel
                         ' to zero and the hardening parameter grows by the volumetric strain over
                         ' sin psi. dGam3 equals div, so div = 0.001 with sin psi = 0.2 adds 0.005.
                         ' psi must be non-zero.
-                        Dim dGam3 As Double = K2div / Kur
+                        Dim dGam3 As Double = Kdiv / Kur
                         s(0) = 0 : s(1) = 0 : s(2) = 0
                         snRtemp = snRtemp * 0
                         etotTemp = etot.Add(de6)
@@ -287,7 +287,7 @@ Partial Public Class HardeningModel
                         Dep(2, 2) = Cel(5, 5) * factor
                     Else
 
-                        Dim dGam3 As Double = K2div / Kur
+                        Dim dGam3 As Double = Kdiv / Kur
                         s(0) = 0 : s(1) = 0 : s(2) = 0
                         snRtemp = snRtemp * 0
                         etotTemp = etot.Add(de6)

@@ -25,33 +25,33 @@ Partial Public Class HardeningModel
         ' vur must stay below 0.5, or 1 - 2*vur reaches zero and Kur becomes infinite.
         Kur = Eur / 3.0 / (1.0 - 2 * vur)
         'Elastic increment stress = C*depsP
-        Dim sigmap As Double
-        Dim devsigma As Matrix(Of Double), devsigmap As Matrix(Of Double)
+        Dim deVol As Double
+        Dim deDev As Matrix(Of Double), devsigmap As Matrix(Of Double)
         ' Volumetric strain increment. deps3D(2, 0) is never set, so this equals the sum of the
         ' two in-plane normals.
-        sigmap = deps3D(0, 0) + deps3D(1, 0) + deps3D(2, 0)
-        devsigma = deps3D.Clone
-        devsigma(0, 0) -= sigmap / 3
-        devsigma(1, 0) -= sigmap / 3
-        devsigma(2, 0) -= sigmap / 3
-        devsigmap = devsigma.Multiply(2.0 * Gur)
-        Dim K_sigmap As Double
-        K_sigmap = Kur * sigmap
-        Dim delsigma As Matrix(Of Double)
+        deVol = deps3D(0, 0) + deps3D(1, 0) + deps3D(2, 0)
+        deDev = deps3D.Clone
+        deDev(0, 0) -= deVol / 3
+        deDev(1, 0) -= deVol / 3
+        deDev(2, 0) -= deVol / 3
+        devsigmap = deDev.Multiply(2.0 * Gur)
+        Dim KdeVol As Double
+        KdeVol = Kur * deVol
+        Dim snRtrial As Matrix(Of Double)
 
-        ' Despite its name, delsigma holds the total trial stress: the previous stress snR plus
+        ' snRtrial holds the total trial stress: the previous stress snR plus
         ' the elastic increment K*dev + 2G*deviatoric.
-        delsigma = snR + devsigmap 'This is to calculate the incremental stress
-        delsigma(0, 0) += K_sigmap
-        delsigma(1, 0) += K_sigmap
-        delsigma(2, 0) += K_sigmap
+        snRtrial = snR + devsigmap 'This is to calculate the incremental stress
+        snRtrial(0, 0) += KdeVol
+        snRtrial(1, 0) += KdeVol
+        snRtrial(2, 0) += KdeVol
 
         'Determination of principal stresses
 
         Dim vn1 As New DenseMatrix(3, 3)
         Dim vn2 As New DenseMatrix(3, 3)
         Dim vn3 As New DenseMatrix(3, 3)
-        calcPrincipalStressesWithDirs(delsigma, vn1, vn2, vn3)
+        calcPrincipalStressesWithDirs(snRtrial, vn1, vn2, vn3)
 
         Dim s1, s2, s3 As Double
         ' The local names are swapped against the fields: local s3 takes Me.s1 and local s1 takes
@@ -70,15 +70,15 @@ Partial Public Class HardeningModel
         ' unchanged.
         If f <= 0 Then
 
-            snRtemp = delsigma.Clone
+            snRtemp = snRtrial.Clone
             etotTemp = etot.Add(deps3D)
             sigma1Temp = s3
             IsYielded = False
-            Sn(0, 0) = delsigma(0, 0)
-            Sn(1, 0) = delsigma(1, 0)
+            Sn(0, 0) = snRtrial(0, 0)
+            Sn(1, 0) = snRtrial(1, 0)
             ' Sn keeps only xx, yy and the shear (index 5); the out-of-plane stress stays in
             ' snRtemp.
-            Sn(2, 0) = delsigma(5, 0)
+            Sn(2, 0) = snRtrial(5, 0)
 
             ' Cel is scaled by E/((1+v)(1-2v)); e.g. E=20000, v=0.2 gives 20000/(1.2*0.6) =
             ' 27777.8.
@@ -99,7 +99,7 @@ Partial Public Class HardeningModel
             nph(0, 0) = 1 + Math.Sin(psi)
             nph(2, 0) = -1 + Math.Sin(psi)
 
-            Dim k, df1, df2, err, residual As Double
+            Dim k, fk, dfdk, kStep, residual As Double
             If calcQa(s3) <= s3 - s1 Then
                 ' The starting guess divides the yield excess qa - q by its linearised rate per
                 ' unit k, enlarged by 1.0001. With no excess it starts at zero.
@@ -108,17 +108,17 @@ Partial Public Class HardeningModel
                 k = 0
             End If
 
-            ' err is the forward-difference step for df/dk. Setting residual to 1000 makes the
+            ' kStep is the forward-difference step for df/dk. Setting residual to 1000 makes the
             ' loop run at least once. It ends only when |f| is 1e-8 or less.
-            err = 0.0000000001
+            kStep = 0.0000000001
             residual = 1000
             While residual > 0.00000001
 
-                df1 = yieldingFunction(calcQa(s3 - k * nph1), calcE50(s3 - k * nph1), s3 - k * nph1 - (s1 - k * nph3), calcEur(s3 - k * nph1), calcGama(nph * k))
-                Dim fTest As Object = yieldingFunction(calcQa(s3 - (k + err) * nph1), calcE50(s3 - (k + err) * nph1), s3 - (k + err) * nph1 - (s1 - (k + err) * nph3), calcEur(s3 - (k + err) * nph1), calcGama(nph * (k + err)))
-                df2 = (yieldingFunction(calcQa(s3 - (k + err) * nph1), calcE50(s3 - (k + err) * nph1), s3 - (k + err) * nph1 - (s1 - (k + err) * nph3), calcEur(s3 - (k + err) * nph1), calcGama(nph * (k + err))) - df1) / err
-                k = k - df1 / df2
-                residual = Math.Abs(df1)
+                fk = yieldingFunction(calcQa(s3 - k * nph1), calcE50(s3 - k * nph1), s3 - k * nph1 - (s1 - k * nph3), calcEur(s3 - k * nph1), calcGama(nph * k))
+                Dim fTest As Object = yieldingFunction(calcQa(s3 - (k + kStep) * nph1), calcE50(s3 - (k + kStep) * nph1), s3 - (k + kStep) * nph1 - (s1 - (k + kStep) * nph3), calcEur(s3 - (k + kStep) * nph1), calcGama(nph * (k + kStep)))
+                dfdk = (yieldingFunction(calcQa(s3 - (k + kStep) * nph1), calcE50(s3 - (k + kStep) * nph1), s3 - (k + kStep) * nph1 - (s1 - (k + kStep) * nph3), calcEur(s3 - (k + kStep) * nph1), calcGama(nph * (k + kStep))) - fk) / kStep
+                k = k - fk / dfdk
+                residual = Math.Abs(fk)
             End While
             '
             'Return mapping trial stress back to yield line
@@ -176,15 +176,15 @@ Partial Public Class HardeningModel
                         k2 = 0
                     End If
 
-                    err = 0.0000000001
+                    kStep = 0.0000000001
                     residual = 1000
                     While residual > 0.00000001
                         g1 = yieldingFunction(calcQa(s3 - (k1 + k2) * nph1), calcE50(s3 - (k1 + k2) * nph1), s3 - (k1 + k2) * nph1 - (s1 - k1 * nph3 - k2 * nph2), calcEur(s3 - (k1 + k2) * nph1), calcGama(k1 * nph + k2 * nphB))
                         g2 = yieldingFunction(calcQa(s3 - (k1 + k2) * nph1), calcE50(s3 - (k1 + k2) * nph1), s3 - (k1 + k2) * nph1 - (s2 - k1 * nph2 - k2 * nph3), calcEur(s3 - (k1 + k2) * nph1), calcGama(k1 * nph + k2 * nphB))
-                        d11 = (yieldingFunction(calcQa(s3 - (k1 + err + k2) * nph1), calcE50(s3 - (k1 + err + k2) * nph1), s3 - (k1 + err + k2) * nph1 - (s1 - (k1 + err) * nph3 - k2 * nph2), calcEur(s3 - (k1 + err + k2) * nph1), calcGama((k1 + err) * nph + k2 * nphB)) - g1) / err
-                        d12 = (yieldingFunction(calcQa(s3 - (k1 + (k2 + err)) * nph1), calcE50(s3 - (k1 + (k2 + err)) * nph1), s3 - (k1 + (k2 + err)) * nph1 - (s1 - k1 * nph3 - (k2 + err) * nph2), calcEur(s3 - (k1 + (k2 + err)) * nph1), calcGama(k1 * nph + (k2 + err) * nphB)) - g1) / err
-                        d21 = (yieldingFunction(calcQa(s3 - (k1 + err + k2) * nph1), calcE50(s3 - (k1 + err + k2) * nph1), s3 - (k1 + err + k2) * nph1 - (s2 - (k1 + err) * nph2 - k2 * nph3), calcEur(s3 - (k1 + err + k2) * nph1), calcGama((k1 + err) * nph + k2 * nphB)) - g2) / err
-                        d22 = (yieldingFunction(calcQa(s3 - (k1 + (k2 + err)) * nph1), calcE50(s3 - (k1 + (k2 + err)) * nph1), s3 - (k1 + (k2 + err)) * nph1 - (s2 - k1 * nph2 - (k2 + err) * nph3), calcEur(s3 - (k1 + (k2 + err)) * nph1), calcGama(k1 * nph + (k2 + err) * nphB)) - g2) / err
+                        d11 = (yieldingFunction(calcQa(s3 - (k1 + kStep + k2) * nph1), calcE50(s3 - (k1 + kStep + k2) * nph1), s3 - (k1 + kStep + k2) * nph1 - (s1 - (k1 + kStep) * nph3 - k2 * nph2), calcEur(s3 - (k1 + kStep + k2) * nph1), calcGama((k1 + kStep) * nph + k2 * nphB)) - g1) / kStep
+                        d12 = (yieldingFunction(calcQa(s3 - (k1 + (k2 + kStep)) * nph1), calcE50(s3 - (k1 + (k2 + kStep)) * nph1), s3 - (k1 + (k2 + kStep)) * nph1 - (s1 - k1 * nph3 - (k2 + kStep) * nph2), calcEur(s3 - (k1 + (k2 + kStep)) * nph1), calcGama(k1 * nph + (k2 + kStep) * nphB)) - g1) / kStep
+                        d21 = (yieldingFunction(calcQa(s3 - (k1 + kStep + k2) * nph1), calcE50(s3 - (k1 + kStep + k2) * nph1), s3 - (k1 + kStep + k2) * nph1 - (s2 - (k1 + kStep) * nph2 - k2 * nph3), calcEur(s3 - (k1 + kStep + k2) * nph1), calcGama((k1 + kStep) * nph + k2 * nphB)) - g2) / kStep
+                        d22 = (yieldingFunction(calcQa(s3 - (k1 + (k2 + kStep)) * nph1), calcE50(s3 - (k1 + (k2 + kStep)) * nph1), s3 - (k1 + (k2 + kStep)) * nph1 - (s2 - k1 * nph2 - (k2 + kStep) * nph3), calcEur(s3 - (k1 + (k2 + kStep)) * nph1), calcGama(k1 * nph + (k2 + kStep) * nphB)) - g2) / kStep
                         ' Newton step solving the 2x2 finite-difference Jacobian by elimination on
                         ' the second row. d21 must be nonzero.
                         dk2 = (g1 - d11 * g2 / d21) / (d12 - d11 * d22 / d21)
@@ -230,15 +230,15 @@ Partial Public Class HardeningModel
                         k2 = 0
                     End If
 
-                    err = 0.0000000001
+                    kStep = 0.0000000001
                     residual = 1000
                     While residual > 0.00000001
                         g1 = yieldingFunction(calcQa(s3 - k1 * nph1 - k2 * nph2), calcE50(s3 - k1 * nph1 - k2 * nph2), s3 - k1 * nph1 - k2 * nph2 - (s1 - (k1 + k2) * nph3), calcEur(s3 - k1 * nph1 - k2 * nph2), calcGama(k1 * nph + k2 * nphC))
                         g2 = yieldingFunction(calcQa(s2 - k1 * nph2 - k2 * nph1), calcE50(s2 - k1 * nph2 - k2 * nph1), s2 - k1 * nph2 - k2 * nph1 - (s1 - (k1 + k2) * nph3), calcEur(s2 - k1 * nph2 - k2 * nph1), calcGama(k1 * nph + k2 * nphC))
-                        d11 = (yieldingFunction(calcQa(s3 - (k1 + err) * nph1 - k2 * nph2), calcE50(s3 - (k1 + err) * nph1 - k2 * nph2), s3 - (k1 + err) * nph1 - k2 * nph2 - (s1 - (k1 + err + k2) * nph3), calcEur(s3 - (k1 + err) * nph1 - k2 * nph2), calcGama((k1 + err) * nph + k2 * nphC)) - g1) / err
-                        d12 = (yieldingFunction(calcQa(s3 - k1 * nph1 - (k2 + err) * nph2), calcE50(s3 - k1 * nph1 - (k2 + err) * nph2), s3 - k1 * nph1 - (k2 + err) * nph2 - (s1 - (k1 + (k2 + err)) * nph3), calcEur(s3 - k1 * nph1 - (k2 + err) * nph2), calcGama(k1 * nph + (k2 + err) * nphC)) - g1) / err
-                        d21 = (yieldingFunction(calcQa(s2 - (k1 + err) * nph2 - k2 * nph1), calcE50(s2 - (k1 + err) * nph2 - k2 * nph1), s2 - (k1 + err) * nph2 - k2 * nph1 - (s1 - (k1 + err + k2) * nph3), calcEur(s2 - (k1 + err) * nph2 - k2 * nph1), calcGama((k1 + err) * nph + k2 * nphC)) - g2) / err
-                        d22 = (yieldingFunction(calcQa(s2 - k1 * nph2 - (k2 + err) * nph1), calcE50(s2 - k1 * nph2 - (k2 + err) * nph1), s2 - k1 * nph2 - (k2 + err) * nph1 - (s1 - (k1 + (k2 + err)) * nph3), calcEur(s2 - k1 * nph2 - (k2 + err) * nph1), calcGama(k1 * nph + (k2 + err) * nphC)) - g2) / err
+                        d11 = (yieldingFunction(calcQa(s3 - (k1 + kStep) * nph1 - k2 * nph2), calcE50(s3 - (k1 + kStep) * nph1 - k2 * nph2), s3 - (k1 + kStep) * nph1 - k2 * nph2 - (s1 - (k1 + kStep + k2) * nph3), calcEur(s3 - (k1 + kStep) * nph1 - k2 * nph2), calcGama((k1 + kStep) * nph + k2 * nphC)) - g1) / kStep
+                        d12 = (yieldingFunction(calcQa(s3 - k1 * nph1 - (k2 + kStep) * nph2), calcE50(s3 - k1 * nph1 - (k2 + kStep) * nph2), s3 - k1 * nph1 - (k2 + kStep) * nph2 - (s1 - (k1 + (k2 + kStep)) * nph3), calcEur(s3 - k1 * nph1 - (k2 + kStep) * nph2), calcGama(k1 * nph + (k2 + kStep) * nphC)) - g1) / kStep
+                        d21 = (yieldingFunction(calcQa(s2 - (k1 + kStep) * nph2 - k2 * nph1), calcE50(s2 - (k1 + kStep) * nph2 - k2 * nph1), s2 - (k1 + kStep) * nph2 - k2 * nph1 - (s1 - (k1 + kStep + k2) * nph3), calcEur(s2 - (k1 + kStep) * nph2 - k2 * nph1), calcGama((k1 + kStep) * nph + k2 * nphC)) - g2) / kStep
+                        d22 = (yieldingFunction(calcQa(s2 - k1 * nph2 - (k2 + kStep) * nph1), calcE50(s2 - k1 * nph2 - (k2 + kStep) * nph1), s2 - k1 * nph2 - (k2 + kStep) * nph1 - (s1 - (k1 + (k2 + kStep)) * nph3), calcEur(s2 - k1 * nph2 - (k2 + kStep) * nph1), calcGama(k1 * nph + (k2 + kStep) * nphC)) - g2) / kStep
                         dk2 = (g1 - d11 * g2 / d21) / (d12 - d11 * d22 / d21)
                         k1 = k1 - (g2 - d22 * dk2) / d21
                         k2 = k2 - dk2

@@ -17,9 +17,9 @@ Partial Public Class HardeningModel
         I3 = CType(s(0, 0) * s(1, 0) * s(2, 0) + 2 * s(3, 0) * s(4, 0) * s(5, 0) - s(0, 0) * s(3, 0) ^ 2 - s(1, 0) * s(4, 0) ^ 2 - s(2, 0) * s(5, 0) ^ 2, Decimal)
         ' v is the discriminant of the characteristic cubic. A value near zero means at least two
         ' principal stresses coincide, so the trigonometric branch is skipped.
-        Dim v As Double = CType(18 * CDbl(I1) * I2 * I3 - 4 * (I1 ^ 3) * I3 + (I1 ^ 2) * (I2 ^ 2) - 4 * (I2 ^ 3) - 27 * (I3 ^ 2), Double)
+        Dim v As Double = 18 * CDbl(I1) * I2 * I3 - 4 * (I1 ^ 3) * I3 + (I1 ^ 2) * (I2 ^ 2) - 4 * (I2 ^ 3) - 27 * (I3 ^ 2)
         If System.Math.Abs(v) < 1.0E-08 Or (s(0, 0) = s(1, 0) And s(0, 0) = s(2, 0) And s(3, 0) = 0 And s(4, 0) = 0 And s(5, 0) = 0) Then
-            Dim g As Double = CType(I1 ^ 2 - 3 * I2, Double)
+            Dim g As Double = I1 ^ 2 - 3 * I2
             ' For roots a, a, b, g equals (a-b)^2, so g near zero means all three roots are equal.
             If System.Math.Abs(g) < 1.0E-08 Or (s(0, 0) = s(1, 0) And s(0, 0) = s(2, 0) And s(3, 0) = 0 And s(4, 0) = 0 And s(5, 0) = 0) Then
                 s1 = I1 / 3
@@ -30,7 +30,7 @@ Partial Public Class HardeningModel
                 ' g leaves a.
                 s1 = CType((-9 * I3 + I1 * I2) / 2, Double) / g
                 s2 = s1
-                s3 = CType(-4 * I1 * I2 + 9 * I3 + I1 ^ 3, Double) / g
+                s3 = (-4 * I1 * I2 + 9 * I3 + I1 ^ 3) / g
                 ' Swap so that s1 holds the larger value and s3 the smaller.
                 If s1 < s3 Then
                     s1 = s3
@@ -40,12 +40,12 @@ Partial Public Class HardeningModel
         Else
             ' The clamp keeps Acos defined when rounding pushes the ratio past ±1. Example: normal
             ' stresses 3, 2, 1 with no shear give I1=6, I2=11, I3=6, a ratio of 0 and f=pi/6.
-            f = CType(1 / 3 * Acos(Max(-1, Min(1, (2 * I1 ^ 3 - 9 * I1 * I2 + 27 * I3) / (2 * (I1 ^ 2 - 3 * I2) ^ 1.5)))), Double)
+            f = 1 / 3 * Acos(Max(-1, Min(1, (2 * I1 ^ 3 - 9 * I1 * I2 + 27 * I3) / (2 * (I1 ^ 2 - 3 * I2) ^ 1.5))))
             ' Because f lies in [0, pi/3], the results come out ordered with s1 >= s2 >= s3. In
             ' the example, s1 = 2 + 2/3*sqrt(3)*cos(pi/6) = 3.
-            s1 = CType(I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f), Double)
-            s2 = CType(I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f - 120 / 180 * PI), Double)
-            s3 = CType(I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f - 240 / 180 * PI), Double)
+            s1 = I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f)
+            s2 = I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f - 120 / 180 * PI)
+            s3 = I1 / 3 + 2 / 3 * Sqrt(I1 ^ 2 - 3 * I2) * Cos(f - 240 / 180 * PI)
         End If
     End Sub
 End Class

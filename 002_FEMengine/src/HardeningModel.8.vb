@@ -62,12 +62,12 @@ Partial Public Class HardeningModel
             End If
         Else        'Case 2b
             ' Clamping keeps Acos from returning NaN when rounding pushes the argument past ±1.
-            ' QQQ lies in [0, π/3], which gives s1 >= s2 >= s3.
-            Dim QQQ As Double = 1 / 3 * Math.Acos(Math.Max(-1, Math.Min(1, (2 * I1 ^ 3 - 9 * I1 * I2 + 27 * I3) / (2 * (I1 ^ 2 - 3 * I2) ^ (3 / 2)))))
-            Me.f = QQQ
-            Me.s1 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(QQQ)
-            Me.s2 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(QQQ - 2 * Math.PI / 3)
-            Me.s3 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(QQQ - 4 * Math.PI / 3)
+            ' theta lies in [0, π/3], which gives s1 >= s2 >= s3.
+            Dim theta As Double = 1 / 3 * Math.Acos(Math.Max(-1, Math.Min(1, (2 * I1 ^ 3 - 9 * I1 * I2 + 27 * I3) / (2 * (I1 ^ 2 - 3 * I2) ^ (3 / 2)))))
+            Me.f = theta
+            Me.s1 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(theta)
+            Me.s2 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(theta - 2 * Math.PI / 3)
+            Me.s3 = I1 / 3 + 2 / 3 * Math.Sqrt(I1 ^ 2 - 3 * I2) * Math.Cos(theta - 4 * Math.PI / 3)
         End If
 
         ' The fields s1..s3 keep the unsorted order. Only the outputs are sorted.

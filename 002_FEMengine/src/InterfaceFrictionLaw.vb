@@ -29,40 +29,40 @@ Public Class InterfaceFrictionLaw
     Public Sub CalculationDepSnPlaneStrain(ByRef de As DenseMatrix, ByRef Dep As DenseMatrix, ByRef Sn As DenseMatrix)
 
 
-        Dim dSN, dsTT As Double
-        Dim dST As Integer
-        dSN = s(0, 0) + Dn * de(0, 0)
-        dsTT = s(1, 0) + Dt * de(1, 0)
+        Dim snTrial, tauTrial As Double
+        Dim tauSign As Integer
+        snTrial = s(0, 0) + Dn * de(0, 0)
+        tauTrial = s(1, 0) + Dt * de(1, 0)
 
         ' Trial stress stays elastic when |tau| + h·sigma_n < 0, so compression is negative. A
         ' zero trial stress is also treated as elastic, so Sign(0) never reaches the return.
-        If Not ((Math.Abs(dsTT) + h * dSN) < 0 Or IsElastic = True Or dsTT = 0 And dSN = 0) Then
+        If Not ((Math.Abs(tauTrial) + h * snTrial) < 0 Or IsElastic = True Or tauTrial = 0 And snTrial = 0) Then
             ' le critère de rupture n'est pas vérifié
-            dST = Math.Sign(dsTT)
+            tauSign = Math.Sign(tauTrial)
             Dim gamma As Double
             ' Plastic multiplier that returns the trial stress onto f = 0. Example: Dt = Dn = 1, h
             ' = hp = 1, trial (sn, tau) = (-1, 3) gives f = 2, gamma = 1, and the result (-2, 2)
             ' satisfies |2| + 1·(-2) = 0.
-            gamma = (Math.Abs(dsTT) + h * dSN) / (Dt + h * Dn * hp)
+            gamma = (Math.Abs(tauTrial) + h * snTrial) / (Dt + h * Dn * hp)
             Dim ff As Double
 
-            ff = Math.Abs(Math.Abs(dsTT - gamma * Dt * dST) + h * (dSN - gamma * Dn * hp))
+            ff = Math.Abs(Math.Abs(tauTrial - gamma * Dt * tauSign) + h * (snTrial - gamma * Dn * hp))
 
             ' The return is kept only if the shear keeps its sign and lands on the surface within
             ' 1e-8. Otherwise the joint is treated as separated.
-            If (CInt(Math.Sign(dsTT - gamma * Dt * dST)) = dST) And ff < 0.00000001 Then
-                If (dsTT - gamma * Dt * dST) >= 0 And (dSN - gamma * Dn * hp) >= 0 Then ' glissement
+            If (Math.Sign(tauTrial - gamma * Dt * tauSign) = tauSign) And ff < 0.00000001 Then
+                If (tauTrial - gamma * Dt * tauSign) >= 0 And (snTrial - gamma * Dn * hp) >= 0 Then ' glissement
 
                 End If
-                Sn(0, 0) = dSN - gamma * Dn * hp
-                Sn(1, 0) = dsTT - gamma * Dt * dST
+                Sn(0, 0) = snTrial - gamma * Dn * hp
+                Sn(1, 0) = tauTrial - gamma * Dt * tauSign
 
 
                 ' Consistent tangent of the return mapping. It is non-symmetric unless h = hp.
                 Dep(0, 0) = Dn - h * Dn ^ 2 * hp / (Dt + h * Dn * hp)
-                Dep(1, 1) = Dt - dST * Dt ^ 2 * dST / (Dt + h * Dn * hp)
-                Dep(0, 1) = -hp * Dn * Dt * dST / (Dt + h * Dn * hp)
-                Dep(1, 0) = -h * Dn * Dt * dST / (Dt + h * Dn * hp)
+                Dep(1, 1) = Dt - tauSign * Dt ^ 2 * tauSign / (Dt + h * Dn * hp)
+                Dep(0, 1) = -hp * Dn * Dt * tauSign / (Dt + h * Dn * hp)
+                Dep(1, 0) = -h * Dn * Dt * tauSign / (Dt + h * Dn * hp)
                 sTemp = Sn.Clone()
                 etotTemp = etot.Add(de)
 
@@ -70,13 +70,13 @@ Public Class InterfaceFrictionLaw
             Else
 
                 If hp <> 0 Then
-                    gamma = dSN / (Dn * hp)
+                    gamma = snTrial / (Dn * hp)
                 Else
                     gamma = 0
                 End If
-                If (dSN - gamma * Dn * hp) < 0 Then  ' arrachement
+                If (snTrial - gamma * Dn * hp) < 0 Then  ' arrachement
                 End If
-                Sn(0, 0) = 0 * (dSN - gamma * Dn * hp)
+                Sn(0, 0) = 0 * (snTrial - gamma * Dn * hp)
                 Sn(1, 0) = 0
 
                 Dep(0, 0) = 0 * Dn
@@ -88,8 +88,8 @@ Public Class InterfaceFrictionLaw
             End If
         Else
 
-            Sn(0, 0) = dSN
-            Sn(1, 0) = dsTT
+            Sn(0, 0) = snTrial
+            Sn(1, 0) = tauTrial
 
             Dep(0, 0) = Dn
             Dep(1, 1) = Dt
@@ -105,27 +105,27 @@ Public Class InterfaceFrictionLaw
     Public Sub CalculationDepSnPlaneStrainOld(ByRef de As DenseMatrix, ByRef Dep As DenseMatrix, ByRef Sn As DenseMatrix)
 
 
-        Dim dSN, dsTT As Double
-        Dim dST As Integer
-        dSN = s(0, 0) + Dn * de(0, 0)
-        dsTT = s(1, 0) + Dt * de(1, 0)
+        Dim snTrial, tauTrial As Double
+        Dim tauSign As Integer
+        snTrial = s(0, 0) + Dn * de(0, 0)
+        tauTrial = s(1, 0) + Dt * de(1, 0)
 
-        If Not ((Math.Abs(dsTT) + h * dSN) < 0 Or IsElastic = True Or dsTT = 0 And dSN = 0) Then
+        If Not ((Math.Abs(tauTrial) + h * snTrial) < 0 Or IsElastic = True Or tauTrial = 0 And snTrial = 0) Then
             ' le critère de rupture n'est pas vérifié
-            dST = Math.Sign(dsTT)
+            tauSign = Math.Sign(tauTrial)
             Dim gamma As Double
-            If dST = 0 Then
-                gamma = h * dSN / (h * Dn * hp)
+            If tauSign = 0 Then
+                gamma = h * snTrial / (h * Dn * hp)
             Else
-                gamma = (Math.Abs(dsTT) + h * dSN) / (Dt + h * Dn * hp)
+                gamma = (Math.Abs(tauTrial) + h * snTrial) / (Dt + h * Dn * hp)
             End If
 
-            If CInt(Math.Sign(dsTT - gamma * Dt * dST)) = dST Then
+            If Math.Sign(tauTrial - gamma * Dt * tauSign) = tauSign Then
 
-                If dST = 0 Then
+                If tauSign = 0 Then
 
-                    Sn(0, 0) = dSN - gamma * Dn * hp
-                    Sn(1, 0) = dsTT - gamma * Dt * dST
+                    Sn(0, 0) = snTrial - gamma * Dn * hp
+                    Sn(1, 0) = tauTrial - gamma * Dt * tauSign
                     Dep(0, 0) = 0
                     Dep(1, 1) = 0
                     Dep(0, 1) = 0
@@ -135,14 +135,14 @@ Public Class InterfaceFrictionLaw
                     etotTemp = etot.Add(de)
                 Else
 
-                    Sn(0, 0) = dSN - gamma * Dn * hp
-                    Sn(1, 0) = dsTT - gamma * Dt * dST
+                    Sn(0, 0) = snTrial - gamma * Dn * hp
+                    Sn(1, 0) = tauTrial - gamma * Dt * tauSign
 
 
                     Dep(0, 0) = Dn - h * Dn ^ 2 * hp / (Dt + h * Dn * hp)
-                    Dep(1, 1) = Dt - dST * Dt ^ 2 * dST / (Dt + h * Dn * hp)
-                    Dep(0, 1) = -hp * Dn * Dt * dST / (Dt + h * Dn * hp)
-                    Dep(1, 0) = -h * Dn * Dt * dST / (Dt + h * Dn * hp)
+                    Dep(1, 1) = Dt - tauSign * Dt ^ 2 * tauSign / (Dt + h * Dn * hp)
+                    Dep(0, 1) = -hp * Dn * Dt * tauSign / (Dt + h * Dn * hp)
+                    Dep(1, 0) = -h * Dn * Dt * tauSign / (Dt + h * Dn * hp)
                     sTemp = Sn.Clone()
                     etotTemp = etot.Add(de)
 
@@ -150,7 +150,7 @@ Public Class InterfaceFrictionLaw
 
             Else
 
-                Sn(0, 0) = 0 * (dSN - gamma * Dn * hp)
+                Sn(0, 0) = 0 * (snTrial - gamma * Dn * hp)
                 Sn(1, 0) = 0
 
                 Dep(0, 0) = 0.1 * Dn
@@ -162,8 +162,8 @@ Public Class InterfaceFrictionLaw
             End If
         Else
 
-            Sn(0, 0) = dSN
-            Sn(1, 0) = dsTT
+            Sn(0, 0) = snTrial
+            Sn(1, 0) = tauTrial
 
             Dep(0, 0) = Dn
             Dep(1, 1) = Dt

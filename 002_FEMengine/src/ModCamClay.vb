@@ -113,10 +113,10 @@ Public Class ModCamClay
 
         'trial stress calculation
         'calculation of mean stress and trial stress vector
-        Dim dummy As Matrix(Of Double) = (estr.Add(ee))
-        Dim tr As Double = dummy(0, 0) + dummy(1, 0) + dummy(2, 0) 'trace of the trial elastic strain tensor in voigt form
-        ' Multiply(1) yields a separate matrix, so removing the mean from eed leaves dummy intact.
-        Dim eed As Matrix(Of Double) = dummy.Multiply(1)
+        Dim eeTrial As Matrix(Of Double) = (estr.Add(ee))
+        Dim tr As Double = eeTrial(0, 0) + eeTrial(1, 0) + eeTrial(2, 0) 'trace of the trial elastic strain tensor in voigt form
+        ' Multiply(1) yields a separate matrix, so removing the mean from eed leaves eeTrial intact.
+        Dim eed As Matrix(Of Double) = eeTrial.Multiply(1)
         eed(0, 0) = eed(0, 0) - tr / 3
         eed(1, 0) = eed(1, 0) - tr / 3
         eed(2, 0) = eed(2, 0) - tr / 3
@@ -193,24 +193,24 @@ Public Class ModCamClay
                 etotTemp = etot.Add(estr)
 
                 ' etotalplastic is the hardening variable read by YieldingStress: it grows by
-                ' ksi*dg on the cone and by h11*initial_trace at the apex.
+                ' ksi*dg on the cone and by h11*depsv at the apex.
                 etotalplasticTemp = etotalplastic + ksi * dg
 
             Else
                 'plasticity at the apex
                 Dim h11 As Double
                 Dim h12 As Double
-                Dim initial_trace As Double
+                Dim depsv As Double
 
                 h11 = ksi / htapaula
                 h12 = ksi / hta
 
-                ' initial_trace is the volumetric plastic strain increment: it makes (co +
-                ' Ho*(etotalplastic + h11*initial_trace))*h12 equal the new mean stress trialsmean
-                ' - K*initial_trace. Linear hardening allows this closed form.
-                initial_trace = -(YieldingStress(etotalplastic, co, Ho) * h12 - trialsmean) / (h11 * h12 * Ho + K)
+                ' depsv is the volumetric plastic strain increment: it makes (co +
+                ' Ho*(etotalplastic + h11*depsv))*h12 equal the new mean stress trialsmean
+                ' - K*depsv. Linear hardening allows this closed form.
+                depsv = -(YieldingStress(etotalplastic, co, Ho) * h12 - trialsmean) / (h11 * h12 * Ho + K)
 
-                Dim Sigma_New As Object = trialsmean - K * initial_trace
+                Dim Sigma_New As Object = trialsmean - K * depsv
 
                 Sn(0, 0) = Sigma_New
                 Sn(1, 0) = Sigma_New
@@ -226,7 +226,7 @@ Public Class ModCamClay
                 eeTemp(1, 0) = Sigma_New / 3 / K
                 eeTemp(2, 0) = Sigma_New / 3 / K
                 etotTemp = etot.Add(estr)
-                etotalplasticTemp = etotalplastic + h11 * initial_trace
+                etotalplasticTemp = etotalplastic + h11 * depsv
             End If
         End If
 
@@ -304,11 +304,11 @@ Public Class ModCamClay
         'calculation of mean and deviatoric stress
 
         'calculation of mean stress and trial stress vector
-        Dim dummy As Matrix(Of Double) = (estr.Add(ee))
+        Dim eeTrial As Matrix(Of Double) = (estr.Add(ee))
         ' ee(2,0) is kept although the zz increment is zero: after plastic steps the out-of-plane
         ' elastic strain need not vanish, and it feeds the trace.
-        Dim tr As Double = dummy(0, 0) + dummy(1, 0) + dummy(2, 0)
-        Dim eed As Matrix(Of Double) = dummy.Multiply(1)
+        Dim tr As Double = eeTrial(0, 0) + eeTrial(1, 0) + eeTrial(2, 0)
+        Dim eed As Matrix(Of Double) = eeTrial.Multiply(1)
         eed(0, 0) = eed(0, 0) - tr / 3
         eed(1, 0) = eed(1, 0) - tr / 3
         eed(2, 0) = eed(2, 0) - tr / 3
@@ -380,14 +380,14 @@ Public Class ModCamClay
                 'plasticity at the apex
                 Dim h11 As Double
                 Dim h12 As Double
-                Dim initial_trace As Double
+                Dim depsv As Double
 
                 h11 = ksi / htapaula
                 h12 = ksi / hta
 
-                initial_trace = -(YieldingStress(etotalplastic, co, Ho) * h12 - trialsmean) / (h11 * h12 * Ho + K)
+                depsv = -(YieldingStress(etotalplastic, co, Ho) * h12 - trialsmean) / (h11 * h12 * Ho + K)
 
-                Dim Sigma_New As Object = trialsmean - K * initial_trace
+                Dim Sigma_New As Object = trialsmean - K * depsv
 
                 Sn(0, 0) = Sigma_New
                 Sn(1, 0) = Sigma_New
@@ -402,7 +402,7 @@ Public Class ModCamClay
                 eeTemp(1, 0) = Sigma_New / 3 / K
                 eeTemp(2, 0) = Sigma_New / 3 / K
                 etotTemp = etot.Add(estr)
-                etotalplasticTemp = etotalplastic + h11 * initial_trace
+                etotalplasticTemp = etotalplastic + h11 * depsv
             End If
         End If
 
@@ -513,9 +513,7 @@ Public Class ModCamClay
     ''' it gives 1.
     ''' </summary>
     Function J2s(ByRef s) 'second invariant of deviatoric stress vector
-        Dim J1 As Double
-        J1 = InnerProduct(s, s) / 2
-        Return J1
+        Return InnerProduct(s, s) / 2
     End Function
 
 

@@ -161,11 +161,11 @@ Public Class MohrCoulomb
                 Dim dgv = ksi / htapaula
                 Dim dgs = ksi / hta
 
-                ' Here smean holds the plastic volumetric strain increment, solved from (c +
-                ' Ho*dgv*smean)*dgs = smtrial - K*smean, where c is the current yieldingStress; S
+                ' Here depsv holds the plastic volumetric strain increment, solved from (c +
+                ' Ho*dgv*depsv)*dgs = smtrial - K*depsv, where c is the current yieldingStress; S
                 ' is then the apex mean stress.
-                Dim smean As Double = -(yieldingStress(etotalplastic, co, Ho) * dgs - smtrial) / (dgv * dgs * Ho + K)
-                Dim S = smtrial - K * smean
+                Dim depsv As Double = -(yieldingStress(etotalplastic, co, Ho) * dgs - smtrial) / (dgv * dgs * Ho + K)
+                Dim S = smtrial - K * depsv
                 Sn(0, 0) = S
                 Sn(1, 0) = S
                 Sn(2, 0) = S
@@ -178,7 +178,7 @@ Public Class MohrCoulomb
                 eeTemp(2, 0) = S / 3 / K
 
                 etotTemp = etot.Add(dStrain)
-                etotalplasticTemp = etotalplastic + dgv * smean
+                etotalplasticTemp = etotalplastic + dgv * depsv
             End If
         End If
         'this is all for charic model. We have now the Dep which is fourth order tensor (for D multy) and we need the Csigmaepsilon stress tensor in actual configuration
@@ -326,8 +326,8 @@ Public Class MohrCoulomb
 
                 Dim dgv = ksi / htapaula
                 Dim dgs = ksi / hta
-                Dim smean As Double = -(yieldingStress(etotalplastic, co, Ho) * dgs - smtrial) / (dgv * dgs * Ho + K)
-                Dim S = smtrial - K * smean
+                Dim depsv As Double = -(yieldingStress(etotalplastic, co, Ho) * dgs - smtrial) / (dgv * dgs * Ho + K)
+                Dim S = smtrial - K * depsv
                 Sn(0, 0) = S
                 Sn(1, 0) = S
                 Sn(2, 0) = 0
@@ -340,7 +340,7 @@ Public Class MohrCoulomb
 
                 'Following lines are only used to check the results
                 '==========================================================================================
-                etotalplasticTemp = etotalplastic + dgv * smean 'Here the sign is + dg because hta is <0 (dilatancy)
+                etotalplasticTemp = etotalplastic + dgv * depsv 'Here the sign is + dg because hta is <0 (dilatancy)
 
                 'Calculations to check the results
                 Dim fapex = yieldingStress(etotalplastic, co, Ho) * dgs - S

@@ -284,8 +284,8 @@ Public Class MohrCoulombN
 
             ' The 1e-6 relative tolerance keeps nearly equal returned stresses on the smooth
             ' branch. With values near 100, differences of up to 1e-4 in the order are accepted.
-            Dim prev = Max(Abs(dif3), Max(Abs(dif), Abs(dif2))) * 0.000001
-            If dif + prev >= dif2 And dif2 + prev >= dif3 Then    'smooth surface (not tip of the cone)
+            Dim tol = Max(Abs(dif3), Max(Abs(dif), Abs(dif2))) * 0.000001
+            If dif + tol >= dif2 And dif2 + tol >= dif3 Then    'smooth surface (not tip of the cone)
 
                 '   corrector
                 etotTemp = etot.Add(dee)
@@ -306,21 +306,20 @@ Public Class MohrCoulombN
 
 
                 'start Planestrain modification
-                Dim c1, phy1 As Double
-                c1 = Sin(phi)
-                phy1 = Sin(psi)
-                Dim sp4 As Double = 4 * (G + (K + G / 3) * phy1 * c1)
+                Dim sinPhi, sinPsi As Double
+                sinPhi = Sin(phi)
+                sinPsi = Sin(psi)
+                Dim sp4 As Double = 4 * (G + (K + G / 3) * sinPsi * sinPhi)
 
                 Dim deNOverN As New DenseVector(3)
-                ' Each entry is (aᵀD)_j / L. sp4 expands to the same value as L, and c1 and phy1
-                ' are sinφ and sinψ.
-                deNOverN(0) = ((Cel(0, 0) - Cel(2, 0) + (Cel(0, 0) + Cel(2, 0)) * c1) / sp4)
-                deNOverN(1) = ((Cel(0, 1) - Cel(2, 1) + (Cel(0, 1) + Cel(2, 1)) * c1) / sp4)
-                deNOverN(2) = ((Cel(0, 2) - Cel(2, 2) + (Cel(0, 2) + Cel(2, 2)) * c1) / sp4)
+                ' Each entry is (aᵀD)_j / L. sp4 expands to the same value as L.
+                deNOverN(0) = ((Cel(0, 0) - Cel(2, 0) + (Cel(0, 0) + Cel(2, 0)) * sinPhi) / sp4)
+                deNOverN(1) = ((Cel(0, 1) - Cel(2, 1) + (Cel(0, 1) + Cel(2, 1)) * sinPhi) / sp4)
+                deNOverN(2) = ((Cel(0, 2) - Cel(2, 2) + (Cel(0, 2) + Cel(2, 2)) * sinPhi) / sp4)
 
                 Dim MGs As New DenseVector(3)
-                MGs(0) = (1 + phy1)
-                MGs(2) = (-1 + phy1)
+                MGs(0) = (1 + sinPsi)
+                MGs(2) = (-1 + sinPsi)
 
                 ' This is the principal elastoplastic tangent for the smooth surface, D - D·b ⊗
                 ' (aᵀD)/L. MGs is the flow direction; its middle entry stays 0.
@@ -351,8 +350,8 @@ Public Class MohrCoulombN
                     dif3 = s3 - (DQ1 + DQ3) * b3
 
                 End If
-                prev = Max(Abs(dif3), Max(Abs(dif), Abs(dif2))) * 0.000001
-                If dif + prev >= dif2 And dif2 + prev >= dif3 Then    'smooth surface (not tip of the cone)
+                tol = Max(Abs(dif3), Max(Abs(dif), Abs(dif2))) * 0.000001
+                If dif + tol >= dif2 And dif2 + tol >= dif3 Then    'smooth surface (not tip of the cone)
                     '   corrector
                     etotTemp = etot.Add(dee)
                     Dim theSn As Object = voigtToNormal(Ep1 * dif3 + Ep2 * dif2 + Ep3 * dif)
@@ -857,8 +856,7 @@ Public Class MohrCoulombN
     ''' over.
     ''' </summary>
     Public Function CopyMat()
-        Dim newMAT As New MohrCoulombN(MATid, E, v, co, phi, psi)
-        Return newMAT
+        Return New MohrCoulombN(MATid, E, v, co, phi, psi)
     End Function
 
     ''' <summary>

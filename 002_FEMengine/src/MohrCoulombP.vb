@@ -144,15 +144,15 @@ Public Class MohrCoulombP
         dD1(2, 0) -= vol1 / 3
         Dim saux1 As MathNet.Numerics.LinearAlgebra.Matrix(Of Double) = dD1.Multiply(2 * G)
         ' Mean stress increment, K times the volumetric strain.
-        Dim pause As Double = K * vol1 ' helmostresstensor 
+        Dim pmean As Double = K * vol1 ' helmostresstensor 
         Dim strialaux As MathNet.Numerics.LinearAlgebra.Matrix(Of Double) = saux1.Clone
-        strialaux(0, 0) += pause
-        strialaux(1, 0) += pause
-        strialaux(2, 0) += pause
+        strialaux(0, 0) += pmean
+        strialaux(1, 0) += pmean
+        strialaux(2, 0) += pmean
 
         strialaux = strialaux.Add(Sn)
         Dim ds As Double
-        Dim yieldline As Double = Math.Sqrt(J2s(saux1)) + hta * pause - ksi * YieldingStress(etotalplastic, co, Ho)
+        Dim yieldline As Double = Math.Sqrt(J2s(saux1)) + hta * pmean - ksi * YieldingStress(etotalplastic, co, Ho)
         If yieldline <= 0 Then ''elastic step
             Sn(0, 0) = strialaux(0, 0)
             Sn(1, 0) = strialaux(1, 0)
@@ -168,13 +168,13 @@ Public Class MohrCoulombP
             IsYielded = True
             ' The cone return has a closed form because hardening is linear: ds = f_trial / (G +
             ' K*hta*htapaula + Ho*ksi^2).
-            ds = (Math.Sqrt(J2s(saux1)) + hta * pause - ksi * YieldingStress(etotalplastic, co, Ho)) / (G + K * hta * htapaula + Ho * ksi ^ 2)
+            ds = (Math.Sqrt(J2s(saux1)) + hta * pmean - ksi * YieldingStress(etotalplastic, co, Ho)) / (G + K * hta * htapaula + Ho * ksi ^ 2)
             ' If this is negative, scaling would flip the deviatoric stress, so the state must
             ' return to the apex instead.
             If (Math.Sqrt(J2s(saux1)) - G * ds >= 0) Then
                 ''yield check
                 Dim nAux As Object = saux1.Multiply(1 - ((ds * (G)) / Math.Sqrt(J2s(saux1))))
-                Dim pAux As Object = pause - (K * htapaula * ds)
+                Dim pAux As Object = pmean - (K * htapaula * ds)
                 Dim GetStrial As Object = nAux.Clone
                 GetStrial(0, 0) += pAux
                 GetStrial(1, 0) += pAux
@@ -204,9 +204,9 @@ Public Class MohrCoulombP
                 Dim minasterisco As Double = ksi / hta
                 ' Solves p_trial - K*dl - minasterisco*(co + Ho*(etotalplastic +
                 ' minasteriscos*dl)) = 0 for the plastic volumetric strain dl.
-                Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pause) / (minasteriscos * minasterisco * Ho + K)
+                Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pmean) / (minasteriscos * minasterisco * Ho + K)
 
-                Dim pAux As Object = pause - (K * dl)
+                Dim pAux As Object = pmean - (K * dl)
 
 
                 ' At the apex the stress is purely hydrostatic.
@@ -314,22 +314,22 @@ Public Class MohrCoulombP
         ' The trial deviatoric stress is the committed deviator plus 2G times the deviatoric
         ' strain increment.
         Dim saux1 As MathNet.Numerics.LinearAlgebra.Matrix(Of Double) = dD1.Multiply(2 * G) + dev1
-        Dim pause As Double = K * vol1 + p / 3 ' helmostresstensor
+        Dim pmean As Double = K * vol1 + p / 3 ' helmostresstensor
 
         calcEGK(p + K * vol1 / 2)
 
-        ' The predictor is rebuilt after the moduli are recalculated, so saux1 and pause use the
+        ' The predictor is rebuilt after the moduli are recalculated, so saux1 and pmean use the
         ' current G and K.
         saux1 = dD1.Multiply(2 * G) + dev1
-        pause = K * vol1 + p / 3
+        pmean = K * vol1 + p / 3
 
         Dim strialaux As MathNet.Numerics.LinearAlgebra.Matrix(Of Double) = saux1.Clone
-        strialaux(0, 0) += pause
-        strialaux(1, 0) += pause
-        strialaux(2, 0) += pause
+        strialaux(0, 0) += pmean
+        strialaux(1, 0) += pmean
+        strialaux(2, 0) += pmean
 
         Dim ds As Double
-        Dim yieldline As Double = Math.Sqrt(J2s(saux1)) + hta * pause - ksi * YieldingStress(etotalplastic, co, Ho)
+        Dim yieldline As Double = Math.Sqrt(J2s(saux1)) + hta * pmean - ksi * YieldingStress(etotalplastic, co, Ho)
         If yieldline <= 0 Then
             Sn(0, 0) = strialaux(0, 0)
             Sn(1, 0) = strialaux(1, 0)
@@ -348,14 +348,14 @@ Public Class MohrCoulombP
 
             'elastic predictor
             saux1 = dD1.Multiply(2 * G) + dev1
-            pause = K * vol1 + p / 3 ' helmostresstensor
+            pmean = K * vol1 + p / 3 ' helmostresstensor
 
             'newton stress update
-            ds = (Math.Sqrt(J2s(saux1)) + hta * pause - ksi * YieldingStress(etotalplastic, co, Ho)) / (G + K * hta * htapaula + Ho * ksi ^ 2)
+            ds = (Math.Sqrt(J2s(saux1)) + hta * pmean - ksi * YieldingStress(etotalplastic, co, Ho)) / (G + K * hta * htapaula + Ho * ksi ^ 2)
             If (Math.Sqrt(J2s(saux1)) - G * ds >= 0) Then
                 ''yield check
                 Dim nAux As Object = saux1.Multiply(1 - ((ds * (G)) / Math.Sqrt(J2s(saux1))))
-                Dim pAux As Object = pause - K * htapaula * ds
+                Dim pAux As Object = pmean - K * htapaula * ds
                 Dim GetStrial As Object = nAux.Clone
                 GetStrial(0, 0) += pAux
                 GetStrial(1, 0) += pAux
@@ -375,9 +375,9 @@ Public Class MohrCoulombP
                 'apex
                 Dim minasteriscos As Double = ksi / htapaula
                 Dim minasterisco As Double = ksi / hta
-                Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pause) / (minasteriscos * minasterisco * Ho + K)
+                Dim dl As Double = -(YieldingStress(etotalplastic, co, Ho) * minasterisco - pmean) / (minasteriscos * minasterisco * Ho + K)
 
-                Dim pAux As Object = pause - (K * dl)
+                Dim pAux As Object = pmean - (K * dl)
 
                 Sn(0, 0) = pAux
                 Sn(1, 0) = pAux
@@ -481,10 +481,9 @@ Public Class MohrCoulombP
 
 
     Function J2calc(ByRef s) As Object
-        Dim auxiliar As Double = 1 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(
+        Return 1 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(
         2, 0)) ^ 2 + (s(2, 0) - s(0, 0)) ^ 2) + s(3, 0) ^ 2 + s(
         4, 0) ^ 2 + s(5, 0) ^ 2
-        Return auxiliar
     End Function
 
 
@@ -492,8 +491,7 @@ Public Class MohrCoulombP
     ''' J2 = s:s / 2 for a deviatoric s. For example, s = (1, -1, 0, 0, 0, 0) gives 1.
     ''' </summary>
     Function J2s(ByRef s) As Object
-        Dim auxiliar As Double = InnerProduct(s, s) / 2
-        Return auxiliar
+        Return InnerProduct(s, s) / 2
     End Function
 
     ''' <summary>

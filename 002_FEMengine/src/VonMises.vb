@@ -299,10 +299,10 @@ Public Class VonMises
 
     Public Function yieldingcriterion(ByRef s, ByRef sy)
 
-        ' This is J2 from the Voigt stress. For uniaxial s=(σ,0,0,0,0,0), deltas=σ²/3, so the
+        ' This is J2 from the Voigt stress. For uniaxial s=(σ,0,0,0,0,0), J2=σ²/3, so the
         ' result is σ - sy.
-        Dim deltas As Double = 1 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(2, 0)) ^ 2 + (s(2, 0) - s(0, 0)) ^ 2) + s(3, 0) ^ 2 + s(4, 0) ^ 2 + s(5, 0) ^ 2
-        Return Math.Sqrt(3 * deltas) - sy
+        Dim J2 As Double = 1 / 6 * ((s(0, 0) - s(1, 0)) ^ 2 + (s(1, 0) - s(2, 0)) ^ 2 + (s(2, 0) - s(0, 0)) ^ 2) + s(3, 0) ^ 2 + s(4, 0) ^ 2 + s(5, 0) ^ 2
+        Return Math.Sqrt(3 * J2) - sy
     End Function
 
     Public Function YieldingStress(ByRef etotalplastic, ByRef Syo, ByRef Ho)
@@ -312,8 +312,7 @@ Public Class VonMises
     Public Function CopyMat()
         ' The new object starts with zero strain history and MATid 1; the history of this one is
         ' not copied.
-        Dim N = New VonMises(1, E, v, Syo, Ho)
-        Return N
+        Return New VonMises(1, E, v, Syo, Ho)
     End Function
 
     Public Overrides Function getStress()

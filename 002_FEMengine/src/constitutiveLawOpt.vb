@@ -265,9 +265,7 @@ Public Class elasticOpt
         Dim Kw As Double
         Kw = Me.Kw
 
-        Dim Material As elasticOpt = New elasticOpt(MATid, E, v, Kw)
-
-        Return CType(Material, elasticOpt)
+        Return New elasticOpt(MATid, E, v, Kw)
     End Function
     Public Overrides Function getStress()
         ' case of the plane strain
@@ -514,7 +512,7 @@ Public Class UserDefinedOpt
         NParams = ChangingParameters_length
         Dim UserDefinedMat As New UserDefinedOpt(NParams, PythonScript, inputParameters2)
         ChangingParameters_length = NParams
-        Return CType(UserDefinedMat, UserDefinedOpt)
+        Return UserDefinedMat
     End Function
     Public Overrides Function getStress()
         ' case of the plane strain
@@ -584,7 +582,7 @@ Public Class CapModel
     ''' which CalculationDnPlaneStrain reads, so it must be called first.
     ''' </summary>
     Public Overrides Sub CalculationSnPlaneStrain(ByRef de() As Double, ByRef Sn() As Double)
-        Dim devstr(3), j2, ftrialstress As Double
+        Dim devstr(3), sqrtJ2, ftrialstress As Double
         'Calculating of the deviatoric strain increment tensor
         Dim dev As Double
         dev = de(0) + de(1)
@@ -606,12 +604,12 @@ Public Class CapModel
         edev(2) = devstr(2) / 2 / G
         edev(3) = devstr(3) / 2 / G
 
-        ' Despite its name this is sqrt(J2): the shear term counts in full and the normal
+        ' This is sqrt(J2): the shear term counts in full and the normal
         ' deviators with weight 0.5.
-        j2 = Sqrt(devstr(2) ^ 2 + 0.5 * (devstr(0) ^ 2 + devstr(1) ^ 2 + devstr(3) ^ 2))
+        sqrtJ2 = Sqrt(devstr(2) ^ 2 + 0.5 * (devstr(0) ^ 2 + devstr(1) ^ 2 + devstr(3) ^ 2))
         ' * Calculating of the trial stress state
 
-        ftrialstress = j2 + Me.eta * Ptrial - ksi * co
+        ftrialstress = sqrtJ2 + Me.eta * Ptrial - ksi * co
         Dim yield As Double
         yield = ftrialstress
         ' Dividing by |co| makes tol relative to the cohesion. With co = 0, tol is an absolute
@@ -626,7 +624,7 @@ Public Class CapModel
             dg = ftrialstress / (Me.G + Me.K * Me.eta * Me.etaBar)
             ' * Apex return correction
             Dim J2P As Double
-            J2P = j2 - G * dg
+            J2P = sqrtJ2 - G * dg
             ' A negative reduced sqrt(J2) means the return would overshoot the cone axis, so the
             ' state goes to the apex instead.
             If J2P >= 0 Then
@@ -643,12 +641,12 @@ Public Class CapModel
                 'Calculating of the correction factor'
                 Dim a As Double
                 ' This guards against division by zero when the trial deviator vanishes.
-                If j2 = 0 Then
+                If sqrtJ2 = 0 Then
                     a = 0
                 Else
                     ' This scales the trial deviator radially back onto the cone while keeping its
                     ' direction.
-                    a = (1 - G * dg / j2)
+                    a = (1 - G * dg / sqrtJ2)
                 End If
                 Dim tranSX, tranSY, tranSXY As Double
                 tranSX = a * devstr(0)
@@ -746,16 +744,16 @@ Public Class CapModel
             If ApexReturn = False Then
 
 
-                Dim J2 As Double
+                Dim edevNorm As Double
                 ' This is the norm of the trial deviatoric strain, with shear counted twice as a
                 ' tensor term. It equals sqrt(2*J2)/(2G) of the trial stress.
-                J2 = Sqrt(edev(0) ^ 2 + edev(1) ^ 2 + 2 * edev(2) ^ 2 + edev(3) ^ 2)
+                edevNorm = Sqrt(edev(0) ^ 2 + edev(1) ^ 2 + 2 * edev(2) ^ 2 + edev(3) ^ 2)
                 Dim W As Double
                 ' A zero norm sets the direction AR to zero instead of dividing by zero.
-                If J2 = 0 Then
+                If edevNorm = 0 Then
                     W = 0
                 Else
-                    W = 1 / J2
+                    W = 1 / edevNorm
                 End If
 
                 Dim AR(2) As Double
@@ -765,9 +763,9 @@ Public Class CapModel
 
                 ' This is the same denominator used for dg.
                 Dim Halfa = 1 / (Me.G + Me.K * Me.eta * Me.etaBar)
-                Dim Ct1 = 2 * Me.G * (1 - dg / (Sqrt(2) * J2))
+                Dim Ct1 = 2 * Me.G * (1 - dg / (Sqrt(2) * edevNorm))
                 Dim Ct2 = Ct1 / 3
-                Dim Ct3 = 2 * Me.G * (dg / (Sqrt(2) * J2) - Me.G * Halfa)
+                Dim Ct3 = 2 * Me.G * (dg / (Sqrt(2) * edevNorm) - Me.G * Halfa)
                 Dim Ct4 = -Sqrt(2) * Me.G * Me.K * Halfa
                 Dim Ct5 = Me.K * (1 - K * eta * etaBar * Halfa)
 
@@ -815,8 +813,7 @@ Public Class CapModel
     End Function
     Public Function CopyMat()
         ' Only parameters are copied, so the new instance starts with zero strain and stress.
-        Dim CapModel As New CapModel(MATid, E, v, co, ph, ps, Kw)
-        Return CType(CapModel, CapModel)
+        Return New CapModel(MATid, E, v, co, ph, ps, Kw)
     End Function
     Public Overrides Function getStress()
         ' The total stress is rebuilt as deviator plus mean stress, in the 2D order {xx, yy, xy,

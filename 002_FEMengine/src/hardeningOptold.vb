@@ -323,11 +323,10 @@ Public Class hardeningOptold
                             Ss = calcQa(sp0) - (sp0 - sp1)
 
                             ' ABt and ABs are rates of qa - q per unit multiplier with qa linear
-                            ' in the stress. Math.Sin(phi) equals sinphi, and 0.9 equals Rf, which
-                            ' this class never reassigns.
-                            ABt = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + cp - dcp
+                            ' in the stress. Math.Sin(phi) equals sinphi.
+                            ABt = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + cp - dcp
 
-                            ABs = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + cp - ccp
+                            ABs = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + cp - ccp
 
                             DLb = (S - ABt * Ss / ABs) / (ABs - ABt ^ 2 / ABs)
                             DLa = (Ss - ABt * DLb) / ABs
@@ -395,8 +394,8 @@ Public Class hardeningOptold
 
                             S = calcQa(sp0) - (sp0 - sp2)
                             Ss = calcQa(sp1) - (sp1 - sp2)
-                            ABt = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + cp - dcp
-                            ABs = 2 * (-(-ccp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + ccp - dcp
+                            ABt = 2 * (-(-cp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + cp - dcp
+                            ABs = 2 * (-(-ccp) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + ccp - dcp
                             gu1 = (S - ABt * Ss / ABs) / (ABs - ABt ^ 2 / ABs)
                             gu0 = (Ss - ABt * gu1) / ABs
                             gu0 = -1.0000001 * gu0
@@ -475,11 +474,11 @@ Public Class hardeningOptold
 
             End If
 
-            ' calcQa(S0)·0.9 is qa times Rf, the Mohr–Coulomb failure deviator. A returned
+            ' calcQa(S0)·Rf is qa times Rf, the Mohr–Coulomb failure deviator. A returned
             ' deviator above it sends the step to the Mohr–Coulomb return from the trial stresses.
             ' Without hardening yield, S0 to S2 are still 0, so the test reads 0 > 2·co·cosphi/(1
             ' - sinphi).
-            If (S0 - S2) > (calcQa(S0) * 0.9) Then GoTo lblHP
+            If (S0 - S2) > (calcQa(S0) * Rf) Then GoTo lblHP
             GoTo skip
 
         End If
@@ -1116,9 +1115,9 @@ lblAlone:
                         S = calcQa(sr0) - (sr0 - sr2)
                         Ss = calcQa(sr0) - (sr0 - sr1)
 
-                        ABa = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + ABt - ga
+                        ABa = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + ABt - ga
 
-                        ABb = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + ABt - ABs
+                        ABb = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + ABt - ABs
 
                         gu1 = (S - ABa * Ss / ABb) / (ABb - ABa ^ 2 / ABb)
                         gu0 = (Ss - ABa * gu1) / ABb
@@ -1171,9 +1170,9 @@ lblAlone:
                         S = calcQa(sr0) - (sr0 - sr2)
                         Ss = calcQa(sr1) - (sr1 - sr2)
 
-                        ABa = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + ABt - ga
+                        ABa = 2 * (-(-ABt) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + ABt - ga
 
-                        ABb = 2 * (-(-ABs) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / 0.9 + ABs - ga
+                        ABb = 2 * (-(-ABs) * Math.Sin(phi)) / (1 - Math.Sin(phi)) / Rf + ABs - ga
                         gu1 = (S - ABa * Ss / ABb) / (ABb - ABa ^ 2 / ABb)
                         gu0 = (Ss - ABa * gu1) / ABb
                         gu0 = -1.0000001 * gu0
@@ -1239,7 +1238,7 @@ lblAlone:
         End If
         ' In this routine states 1 and 2 also label the Mohr–Coulomb main plane and edge returns,
         ' and state 3 the apex.
-        If (S0 - S2) > (calcQa(S0) * 0.9) Then
+        If (S0 - S2) > (calcQa(S0) * Rf) Then
 
             fTrial = sr0 - sr2 + (sr0 + sr2) * sinphi
             fMC = fTrial - 2 * cosphi * co

@@ -164,11 +164,11 @@ Public Class triaxialTest
     ''' matrix.
     ''' </summary>
     Public Function calcDiafora(ByVal sexternal, ByVal sn)
-        Dim ds As New DenseMatrix(6, 1)
+        Dim residual As New DenseMatrix(6, 1)
         For i = 0 To 5
-            ds(i, 0) = sexternal(i) - sn(i, 0)
+            residual(i, 0) = sexternal(i) - sn(i, 0)
         Next
-        Return ds
+        Return residual
     End Function
     ''' <summary>
     ''' Euclidean norm, e.g. a residual of (3, 4) gives 5.

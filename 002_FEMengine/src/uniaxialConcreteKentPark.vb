@@ -135,17 +135,17 @@ Public Class uniaxialConcreteKentPark
 
         Dim U1 As Double = TminStrain - TendStrain
         Dim Et0 As Double = 2.0 * fpc / epsc0
-        Dim stiff As Double = Tstress / Et0
+        Dim unloadStrain As Double = Tstress / Et0
 
         ' The unload slope is never stiffer than Et0. If Tstress/U1 would exceed it, TendStrain is
         ' moved instead.
         If U1 > -Double.Epsilon Then
             TunloadSlope = Et0
-        ElseIf U1 <= stiff Then
+        ElseIf U1 <= unloadStrain Then
             TendStrain = TminStrain - U1
             TunloadSlope = Tstress / U1
         Else
-            TendStrain = TminStrain - stiff
+            TendStrain = TminStrain - unloadStrain
             TunloadSlope = Et0
         End If
     End Sub

@@ -73,7 +73,7 @@ Public Class uniaxialConcreteKentParkTension
             If (eps <= epsc) Then
                 ' occurrence of crack in compression
                 Dim sigtemp As Double = sigr0 + Er * (eps - ecmin)
-                Dim Etemp As Double = Er * 0.5 * (eps - epsc)
+                Dim sigHalfSlope As Double = Er * 0.5 * (eps - epsc)
                 sig = sigP + E0 * dStrain
                 e = E0
                 ' Stress is bounded below by the Er line and above by the half-slope line through
@@ -82,8 +82,8 @@ Public Class uniaxialConcreteKentParkTension
                     sig = sigtemp
                     e = Er
                 End If
-                If (sig >= Etemp) Then
-                    sig = Etemp
+                If (sig >= sigHalfSlope) Then
+                    sig = sigHalfSlope
                     e = 0.5 * Er
                 End If
             Else
