@@ -168,33 +168,33 @@ Partial Module FormulaFormatting
 
         Sub Add_FractionTwoByTwo(ByRef term1 As String, ByRef term2 As String, ByRef term3 As String, ByRef term4 As String, ByRef term5 As String, ByRef term6 As String, ByRef term7 As String, ByRef term8 As String, ByRef term9 As String, ByRef term10 As String, ByRef term11 As String, ByRef term12 As String, ByRef term13 As String, ByRef term14 As String, ByRef term15 As String, ByRef term16 As String, ByRef term17 As String, ByRef term18 As String)
 
-            Dim qwer As String = "[ ( " & term1 & ")"
-            If Not term2 = "" Then qwer = qwer & "-" & term2 & ")"
-            qwer &= " / ("
-            qwer &= "( "
+            Dim formulaText As String = "[ ( " & term1 & ")"
+            If Not term2 = "" Then formulaText = formulaText & "-" & term2 & ")"
+            formulaText &= " / ("
+            formulaText &= "( "
 
-            qwer = qwer & "( " & term3 & ")"
-            If Not term4 = "" Then qwer = qwer & "-" & term4 & ")"
-            If Not term5 = "" Then qwer = qwer & "-" & term5 & ")"
-            qwer = qwer & "( " & term17 & term6 & ")"
-            If Not term7 = "" Then qwer = qwer & "-" & term7 & ")"
-            If Not term8 = "" Then qwer = qwer & "-" & term8 & ")"
-
-
-            qwer &= ")/("
-            qwer &= ""
-            qwer = qwer & "( " & term9 & ")"
-            If Not term10 = "" Then qwer = qwer & "-" & term10 & ")"
-            If Not term11 = "" Then qwer = qwer & "-" & term11 & ")"
-            qwer = qwer & "( " & term18 & term12 & ")"
-            If Not term13 = "" Then qwer = qwer & "-" & term13 & ")"
-            If Not term14 = "" Then qwer = qwer & "-" & term14 & ")"
-            qwer &= ""
+            formulaText = formulaText & "( " & term3 & ")"
+            If Not term4 = "" Then formulaText = formulaText & "-" & term4 & ")"
+            If Not term5 = "" Then formulaText = formulaText & "-" & term5 & ")"
+            formulaText = formulaText & "( " & term17 & term6 & ")"
+            If Not term7 = "" Then formulaText = formulaText & "-" & term7 & ")"
+            If Not term8 = "" Then formulaText = formulaText & "-" & term8 & ")"
 
 
-            qwer = qwer & "( " & term15 & ")  " & term16 & "] "
+            formulaText &= ")/("
+            formulaText &= ""
+            formulaText = formulaText & "( " & term9 & ")"
+            If Not term10 = "" Then formulaText = formulaText & "-" & term10 & ")"
+            If Not term11 = "" Then formulaText = formulaText & "-" & term11 & ")"
+            formulaText = formulaText & "( " & term18 & term12 & ")"
+            If Not term13 = "" Then formulaText = formulaText & "-" & term13 & ")"
+            If Not term14 = "" Then formulaText = formulaText & "-" & term14 & ")"
+            formulaText &= ""
 
-            Me.Formulas.Add(qwer)
+
+            formulaText = formulaText & "( " & term15 & ")  " & term16 & "] "
+
+            Me.Formulas.Add(formulaText)
 
             Exit Sub
 

@@ -2,7 +2,7 @@ Imports System.Math
 
 Partial Module ConnectionLayout
 Partial Public Class ConnectionRegenerator
-    Public Shared Sub SetStiffeners(ByRef form As SteelConnection, ByRef w As WalerAnalysis.Waler, ByRef bm As StrutHelpers.Strut, ByRef wp As List(Of WallModel.WallPerimeter), ByRef PtColl As List(Of NodeTools.Node), ByRef OpColl As List(Of GeometryHelpers.NodeWithLayers), ByRef IsH As Boolean, ByRef Walers_ As List(Of WalerAnalysis.Waler), ByRef ghost As ProjectInfoHelper.ProjectInfo2, ByRef DistFromWaler As Double, ByRef HorizontalSpacing As Double, ByRef VerticalSpacing As Double, ByRef Fence As CountryLookup.ProjectModel)
+    Public Shared Sub SetStiffeners(ByRef form As SteelConnection, ByRef w As WalerAnalysis.Waler, ByRef bm As StrutHelpers.Strut, ByRef wp As List(Of WallModel.WallPerimeter), ByRef PtColl As List(Of NodeTools.Node), ByRef OpColl As List(Of GeometryHelpers.NodeWithLayers), ByRef IsH As Boolean, ByRef Walers_ As List(Of WalerAnalysis.Waler), ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef stiffenerThickness As Double, ByRef weldSize As Double, ByRef stiffenerHeight As Double, ByRef project As CountryLookup.ProjectModel)
         Dim StiffIndexes As New List(Of Double)
         Dim Ang = ToRadians(form.AngHOR)
         Dim Plist As New List(Of NodeTools.Node)
@@ -10,9 +10,9 @@ Partial Public Class ConnectionRegenerator
         If form.NAME = "" Then form.NAME = w.Name & " " & bm.Name
         Dim DistHor As Double = bm.DistanceFromStartWaleNode(w, IsH, PtColl, OpColl, wp, Walers_, False)
 
-        Dim SectionStrut = w.Return_SteelBeam(Fence.DesignLoads, Fence.Connectors2, w.WL_Index)
+        Dim SectionStrut = w.Return_SteelBeam(project.DesignLoads, project.Connectors2, w.WL_Index)
         Dim Pstr As New List(Of NodeTools.Node)
-        Pstr = bm.GetStartEndNodes(0, PtColl, CountryLookup.Project3D.GeneralInfo, Walers_, False, Fence, False, False)
+        Pstr = bm.GetStartEndNodes(0, PtColl, CountryLookup.Project3D.GeneralInfo, Walers_, False, project, False, False)
 
         Dim Ang11 = FindAnglefromX(Plist(0), Plist(1)) + Math.PI / 2
 
@@ -25,43 +25,43 @@ Partial Public Class ConnectionRegenerator
             AngStrut = FindAnglefromX(Pstr(0), Pstr(1))
         End If
 
-        Dim ZBeam = w.Elevation + VerticalSpacing * ghost.Span
-        Dim ZWeld = w.Elevation - SectionStrut.tw / 2 * ghost.Span
+        Dim ZBeam = w.Elevation + stiffenerHeight * info.Span
+        Dim ZWeld = w.Elevation - SectionStrut.tw / 2 * info.Span
 
 
         Select Case bm.StrutSectionType
             Case 0
                 Dim section As SteelBeamXml.SteelBeamSection
                 If form.ConnectionBeamType = 0 Then
-                    section = Fence.Corners(bm.SP_Index).BeamData
+                    section = project.Corners(bm.SP_Index).BeamData
                 Else
                     section = form.Beam
                     section.IsFlat = True
                 End If
                 Select Case section.Type
                     Case 1
-                        Dim d = Math.Round(BinaryResources.GetDouble(247) * section.D / 2 / Abs(Math.Cos(Ang)), ghost.Alignment) * ghost.Span
+                        Dim d = Math.Round(BinaryResources.GetDouble(247) * section.D / 2 / Abs(Math.Cos(Ang)), info.Alignment) * info.Span
                         StiffIndexes.Add(DistHor - d)
                         StiffIndexes.Add(DistHor + d)
 
                     Case 2
                         If section.IsFlat = False Then
-                            Dim db = Math.Round((section.bf - section.tP) / 2 / Abs(Math.Cos(Ang)), ghost.Alignment) * ghost.Span
+                            Dim db = Math.Round((section.bf - section.tP) / 2 / Abs(Math.Cos(Ang)), info.Alignment) * info.Span
                             StiffIndexes.Add(DistHor - db)
                             StiffIndexes.Add(DistHor + db)
-                            DistFromWaler = Math.Max(DistFromWaler, section.tP)
+                            stiffenerThickness = Math.Max(stiffenerThickness, section.tP)
                         Else
-                            Dim dh = Math.Round((section.D - section.tP) / 2 / Abs(Math.Cos(Ang)), ghost.Alignment) * ghost.Span
+                            Dim dh = Math.Round((section.D - section.tP) / 2 / Abs(Math.Cos(Ang)), info.Alignment) * info.Span
                             StiffIndexes.Add(DistHor - dh)
                             StiffIndexes.Add(DistHor + dh)
                         End If
                     Case Else
                         If section.IsFlat Then
-                            Dim dh = Math.Round((section.D - section.tf) / 2 / Abs(Math.Cos(Ang)), ghost.Alignment) * ghost.Span
+                            Dim dh = Math.Round((section.D - section.tf) / 2 / Abs(Math.Cos(Ang)), info.Alignment) * info.Span
                             StiffIndexes.Add(DistHor - dh)
                             StiffIndexes.Add(DistHor + dh)
                         Else
-                            DistFromWaler = Math.Max(DistFromWaler, section.tw)
+                            stiffenerThickness = Math.Max(stiffenerThickness, section.tw)
                             StiffIndexes.Add(DistHor)
                         End If
                 End Select
@@ -81,8 +81,8 @@ Partial Public Class ConnectionRegenerator
         upperLimit = form.Stiffeners.Count \ 2 - 1
 
 
-        Dim wdHorizontal = SectionStrut.tf * ghost.Span
-        Dim vertSpace1 = (SectionStrut.D - SectionStrut.tf) * ghost.Span
+        Dim wdHorizontal = SectionStrut.tf * info.Span
+        Dim vertSpace1 = (SectionStrut.D - SectionStrut.tf) * info.Span
         For index = 0 To maxExisting
             Dim tHorNode = ProjectionNode(Plist(0), Plist(1), StiffIndexes(index), wdHorizontal)
             tHorNode.Z = ZBeam
@@ -94,7 +94,7 @@ Partial Public Class ConnectionRegenerator
             bVerNode.Z = ZWeld
 
             If index > upperLimit Then
-                Dim sph As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
+                Dim sph As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = stiffenerThickness, .Weld = weldSize, .Width = beamWidth, .Height = stiffenerHeight}
 
                 sph.Name = "Stiffener " & (index + 1) & " Rear Plate"
                 sph.N1.X = tHorNode.X
@@ -104,7 +104,7 @@ Partial Public Class ConnectionRegenerator
                 sph.N2.Y = bHorNode.Y
                 sph.N2.Z = bHorNode.Z
 
-                Dim stiff1 As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
+                Dim stiff1 As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = stiffenerThickness, .Weld = weldSize, .Width = beamWidth, .Height = stiffenerHeight}
                 stiff1.Name = "Stiffener " & (index + 1) & " Front Plate"
                 stiff1.N1.X = tHorNode.X
                 stiff1.N1.Y = tHorNode.Y
@@ -114,8 +114,8 @@ Partial Public Class ConnectionRegenerator
                 stiff1.N2.Z = ZWeld
                 stiff1.LocationType = 1
 
-                sph.SetPath(ghost)
-                stiff1.SetPath(ghost)
+                sph.SetPath(info)
+                stiff1.SetPath(info)
 
                 form.Stiffeners.Add(sph)
                 form.Stiffeners.Add(stiff1)
@@ -125,9 +125,9 @@ Partial Public Class ConnectionRegenerator
                 Dim pIndex = index * 2
                 Dim sph = form.Stiffeners(pIndex)
 
-                sph.T = DistFromWaler
-                sph.Weld = HorizontalSpacing
-                sph.Height = VerticalSpacing
+                sph.T = stiffenerThickness
+                sph.Weld = weldSize
+                sph.Height = stiffenerHeight
                 sph.Width = beamWidth
                 sph.N1.X = tHorNode.X
                 sph.N1.Y = tHorNode.Y
@@ -139,9 +139,9 @@ Partial Public Class ConnectionRegenerator
                 Dim stiff1 = form.Stiffeners(pIndex + 1)
 
                 stiff1.LocationType = 1
-                stiff1.T = DistFromWaler
-                stiff1.Weld = HorizontalSpacing
-                stiff1.Height = VerticalSpacing
+                stiff1.T = stiffenerThickness
+                stiff1.Weld = weldSize
+                stiff1.Height = stiffenerHeight
                 stiff1.Width = beamWidth
                 stiff1.N1.X = tHorNode.X
                 stiff1.N1.Y = tHorNode.Y
@@ -149,8 +149,8 @@ Partial Public Class ConnectionRegenerator
                 stiff1.N2.X = bHorNode.X
                 stiff1.N2.Y = bHorNode.Y
                 stiff1.N2.Z = ZWeld
-                sph.SetPath(ghost)
-                stiff1.SetPath(ghost)
+                sph.SetPath(info)
+                stiff1.SetPath(info)
 
             End If
 
@@ -159,29 +159,29 @@ Partial Public Class ConnectionRegenerator
 
 
     End Sub
-    Public Shared Sub AdjustWeldLength(ByRef SP As StrutHelpers.Strut, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
-        Dim maxDepth = form.ConnectionDepthLimit(Fence.Walers, Fence.DesignLoads, Fence)
+    Public Shared Sub AdjustWeldLength(ByRef SP As StrutHelpers.Strut, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef project As CountryLookup.ProjectModel)
+        Dim maxDepth = form.ConnectionDepthLimit(project.Walers, project.DesignLoads, project)
         Select Case SP.StrutSectionType
 
             Case 0
                 Select Case form.ConnectionBeamType
                     Case 0
                         Dim l As Double
-                        Dim section = Fence.Corners(SP.SP_Index).BeamData
+                        Dim section = project.Corners(SP.SP_Index).BeamData
                         Select Case section.Type
                             Case 1
                                 l = Math.PI * section.D / Abs(Math.Cos(Ang))
                                 If w.SideIndex = 0 Then w.L = l
                                 Dim Pd1 As SlopeStability2.BearingPlate
-                                If form.IsAtStartOfStrut(SP, Fence.Walers) Then
-                                    Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedStartPlateTag)
+                                If form.IsAtStartOfStrut(SP, project.Walers) Then
+                                    Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedStartPlateTag)
                                 Else
-                                    Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedEndPlateTag)
+                                    Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedEndPlateTag)
                                 End If
                                 If Not Pd1 Is Nothing Then Return
-                                Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(Fence.Walers, form.WALER_TAG)
+                                Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(project.Walers, form.WALER_TAG)
                                 If Wal Is Nothing Then Return
-                                Dim bmx = Fence.DesignLoads(Wal.WL_Index)
+                                Dim bmx = project.DesignLoads(Wal.WL_Index)
                                 Dim wbx = bmx.BM.bf
                                 If bmx.UseMultipleBeams Then wbx = bmx.BM.bf * bmx.nBeams + bmx.Cclear * (bmx.nBeams - 1)
                                 If wbx >= section.D Then Return
@@ -221,11 +221,11 @@ Partial Public Class ConnectionRegenerator
         End Select
 
     End Sub
-    Public Shared Sub AdjustWeldLength(ByRef W1 As WalerAnalysis.Waler, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
-        Dim maxDepth = form.ConnectionDepthLimit(Fence.Walers, Fence.DesignLoads, Fence)
+    Public Shared Sub AdjustWeldLength(ByRef W1 As WalerAnalysis.Waler, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef project As CountryLookup.ProjectModel)
+        Dim maxDepth = form.ConnectionDepthLimit(project.Walers, project.DesignLoads, project)
         Select Case W1.WalerSectionType
             Case 0
-                Dim section = Fence.DesignLoads(W1.WL_Index).BM
+                Dim section = project.DesignLoads(W1.WL_Index).BM
                 Select Case section.Type
                     Case 1
                     Case 2
@@ -318,13 +318,13 @@ Partial Public Class ConnectionRegenerator
         Pnew.Y += Math.Sin(Ang) * dShift
         Return Pnew
     End Function
-    Public Shared Sub SetRecommendedWelds(ByRef form As SteelConnection, ByRef SP As StrutHelpers.Strut, ByRef Ang As Double, ByRef Fence As CountryLookup.ProjectModel)
+    Public Shared Sub SetRecommendedWelds(ByRef form As SteelConnection, ByRef SP As StrutHelpers.Strut, ByRef Ang As Double, ByRef project As CountryLookup.ProjectModel)
         Dim Wd As Double
         Select Case SP.StrutSectionType
             Case 0
                 Dim section As SteelBeamXml.SteelBeamSection
                 If form.ConnectionBeamType = 0 Then
-                    section = Fence.Corners(SP.SP_Index).BeamData
+                    section = project.Corners(SP.SP_Index).BeamData
                 Else
                     section = form.Beam
                     section.IsFlat = True
@@ -334,15 +334,15 @@ Partial Public Class ConnectionRegenerator
                     Case 1
                         Wd = Math.PI * section.D / Abs(Math.Cos(Ang))
                         Dim Pd1 As SlopeStability2.BearingPlate
-                        If form.IsAtStartOfStrut(SP, Fence.Walers) Then
-                            Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedStartPlateTag)
+                        If form.IsAtStartOfStrut(SP, project.Walers) Then
+                            Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedStartPlateTag)
                         Else
-                            Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedEndPlateTag)
+                            Pd1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedEndPlateTag)
                         End If
                         If Pd1 Is Nothing Then
-                            Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(Fence.Walers, form.WALER_TAG)
+                            Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(project.Walers, form.WALER_TAG)
                             If Wal Is Nothing Then Return
-                            Dim bmx = Fence.DesignLoads(Wal.WL_Index)
+                            Dim bmx = project.DesignLoads(Wal.WL_Index)
                             Dim wbx = bmx.BM.bf
                             If bmx.UseMultipleBeams Then wbx = bmx.BM.bf * bmx.nBeams + bmx.Cclear * (bmx.nBeams - 1)
                             If wbx < section.D Then
@@ -395,23 +395,23 @@ Partial Public Class ConnectionRegenerator
 
         End Select
     End Sub
-    Public Shared Sub SetWeldDrawingPathsPlan(ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
+    Public Shared Sub SetWeldDrawingPathsPlan(ByRef form As SteelConnection, ByRef project As CountryLookup.ProjectModel)
         Try
 
 
-            Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(Fence.Walers, form.WALER_TAG)
+            Dim Wal As WalerAnalysis.Waler = WalerAnalysis.Waler.ReturnFromTag(project.Walers, form.WALER_TAG)
             Dim Plist = New List(Of NodeTools.Node)
-            Plist = Wal.GetStartEndNodes(Fence.Nodes, Fence.Connectors, Fence.WallPerimeters, Fence.Walers, True)
+            Plist = Wal.GetStartEndNodes(project.Nodes, project.Connectors, project.WallPerimeters, project.Walers, True)
 
-            Dim SP As StrutHelpers.Strut = StrutHelpers.Strut.ReturnFromTag(Fence.Struts, form.STRUT_TAG)
+            Dim SP As StrutHelpers.Strut = StrutHelpers.Strut.ReturnFromTag(project.Struts, form.STRUT_TAG)
             Dim AngPref = ToRadians(form.AngHOR)
             Dim Plist2 = New List(Of NodeTools.Node)
-            Plist2 = SP.GetStartEndNodes(0, Fence.Nodes, CountryLookup.Project3D.GeneralInfo, Fence.Walers, False, Fence, False, False)
+            Plist2 = SP.GetStartEndNodes(0, project.Nodes, CountryLookup.Project3D.GeneralInfo, project.Walers, False, project, False, False)
 
             Dim IsSwitched As Boolean = True
 
             If SP.GENERALTYPE = 0 Then
-                If SP.UseWaleN2 AndAlso form.WALER_TAG = Fence.Walers(SP.WL2_Index).Tag Then IsSwitched = False
+                If SP.UseWaleN2 AndAlso form.WALER_TAG = project.Walers(SP.WL2_Index).Tag Then IsSwitched = False
 
             End If
             Dim SS As New NodeTools.Node(False)
@@ -431,7 +431,7 @@ Partial Public Class ConnectionRegenerator
             If IsSwitched Then
                 If SP.AttachedStartPlateTag.Length > 2 Then
 
-                    Dim plt1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedStartPlateTag)
+                    Dim plt1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedStartPlateTag)
 
                     If Not plt1 Is Nothing Then
                         Dim rdSh1 As Double = plt1.Thickness * CountryLookup.Project3D.GeneralInfo.Span
@@ -441,7 +441,7 @@ Partial Public Class ConnectionRegenerator
             Else
                 If SP.AttachedEndPlateTag.Length > 2 Then
 
-                    Dim plt1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(Fence.BearingPlates, SP.AttachedEndPlateTag)
+                    Dim plt1 = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(project.BearingPlates, SP.AttachedEndPlateTag)
                     If Not plt1 Is Nothing Then
 
                         Dim rdSh1 As Double = plt1.Thickness * CountryLookup.Project3D.GeneralInfo.Span
@@ -450,7 +450,7 @@ Partial Public Class ConnectionRegenerator
                 End If
             End If
 
-            SetWeldDrawingPathsPlan(form, SP, AngPref, IsSwitched, CountryLookup.Project3D.GeneralInfo, Ang01, SS, Wal, SS1, Fence)
+            SetWeldDrawingPathsPlan(form, SP, AngPref, IsSwitched, CountryLookup.Project3D.GeneralInfo, Ang01, SS, Wal, SS1, project)
 
         Catch ex As Exception
 

@@ -384,9 +384,7 @@ Partial Module GeometryHelpers
     ''' </summary>
     Public Function GetAngle(ByVal ptX As Single, ByVal ptY As Single, ByVal pt1X As Single, ByVal pt1Y As Single, ByVal pt2X As Single, ByVal pt2Y As Single) As Single
         Dim dotProductValue As Single = DotProduct(ptX, ptY, pt1X, pt1Y, pt2X, pt2Y)
-        Dim rtn As Single = ATan2(CrossProductLength(ptX, ptY, pt1X, pt1Y, pt2X, pt2Y), dotProductValue)
-
-        Return rtn
+        Return ATan2(CrossProductLength(ptX, ptY, pt1X, pt1Y, pt2X, pt2Y), dotProductValue)
     End Function
 
     Private Function DotProduct(ByVal ptX As Single, ByVal ptY As Single, ByVal pt1X As Single, ByVal pt1Y As Single, ByVal pt2X As Single, ByVal pt2Y As Single) As Single
@@ -394,8 +392,7 @@ Partial Module GeometryHelpers
         Dim ay As Single = ptY - pt1Y
         Dim bx As Single = pt2X - pt1X
         Dim by As Single = pt2Y - pt1Y
-        Dim rtn As Single = ax * bx + ay * by
-        Return rtn
+        Return ax * bx + ay * by
     End Function
 
     Public Function CrossProductLength(ByVal ptX As Single, ByVal ptY As Single, ByVal pt1X As Single, ByVal pt1Y As Single, ByVal pt2X As Single, ByVal pt2Y As Single) As Single
@@ -403,8 +400,7 @@ Partial Module GeometryHelpers
         Dim ay As Single = ptY - pt1Y
         Dim bx As Single = pt2X - pt1X
         Dim by As Single = pt2Y - pt1Y
-        Dim rtn As Single = ax * by - ay * bx
-        Return rtn
+        Return ax * by - ay * bx
     End Function
 
     ''' <summary>
@@ -501,12 +497,12 @@ Partial Module GeometryHelpers
 
         Dim inputNode As NodeTools.Node = SourceNode
         ' Turns angles given in degrees into the radians that Cos and Sin take.
-        Const LC_RAD_TO_DEGREE As Double = Math.PI / 180.0#
+        Const LC_DEGREE_TO_RAD As Double = Math.PI / 180.0#
         Dim a = Rotation_Alpha
         Dim b = Rotation_Beta
         If (Not RadToRise_Batter) Then
-            a *= LC_RAD_TO_DEGREE
-            b *= LC_RAD_TO_DEGREE
+            a *= LC_DEGREE_TO_RAD
+            b *= LC_DEGREE_TO_RAD
         End If
         ' The horizontal projection of R_Distance. Abs keeps the offset from flipping direction
         ' when Cos(b) is negative.

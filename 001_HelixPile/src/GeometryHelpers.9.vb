@@ -815,7 +815,7 @@ Partial Friend Module GeometryHelpers
                 Dim Interval As Double = i + fraction
 
                 ' Return the position as segment index plus the fraction along that segment.
-                Return CDbl(Interval)
+                Return Interval
             Else
                 ' This segment does not contain the intersection, so just update totalLength.
                 totalLength += segmentLength

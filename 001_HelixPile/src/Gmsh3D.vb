@@ -245,22 +245,22 @@ Public Class Gmsh3D
                                 ByRef x3 As Double, ByRef y3 As Double, ByRef z3 As Double,
                                 ByRef x4 As Double, ByRef y4 As Double, ByRef z4 As Double)
 
-        Dim nosese1 As Integer = addgetPoint(x1, y1, z1)
-        Dim nosese2 As Integer = addgetPoint(x2, y2, z2)
-        Dim nosese3 As Integer = addgetPoint(x3, y3, z3)
-        Dim nosese4 As Integer = addgetPoint(x4, y4, z4)
+        Dim pointIndex1 As Integer = addgetPoint(x1, y1, z1)
+        Dim pointIndex2 As Integer = addgetPoint(x2, y2, z2)
+        Dim pointIndex3 As Integer = addgetPoint(x3, y3, z3)
+        Dim pointIndex4 As Integer = addgetPoint(x4, y4, z4)
 
         Dim s1 As Integer 'number of segment 1
         Dim t1 As Integer 'indicating  direction 
         Dim s2, t2, s3, t3, s4, t4 As Integer
 
-        s1 = addgetsegment(points(nosese1), points(nosese2), t1)
+        s1 = addgetsegment(points(pointIndex1), points(pointIndex2), t1)
 
-        s2 = addgetsegment(points(nosese2), points(nosese3), t2)
+        s2 = addgetsegment(points(pointIndex2), points(pointIndex3), t2)
 
-        s3 = addgetsegment(points(nosese3), points(nosese4), t3)
+        s3 = addgetsegment(points(pointIndex3), points(pointIndex4), t3)
 
-        s4 = addgetsegment(points(nosese4), points(nosese1), t4)
+        s4 = addgetsegment(points(pointIndex4), points(pointIndex1), t4)
 
         Surfaces.Add(New MeshSurface3D(Surfaces.Count, New List(Of MeshSegment3D) From {segments(s1), segments(s2), segments(s3), segments(s4)}, 0))
         Surfaces(Surfaces.Count - 1).dir = New List(Of Integer) From {t1, t2, t3, t4}
@@ -385,11 +385,11 @@ Public Class Gmsh3D
     ''' <param name="z2"></param>
     ''' <remarks></remarks>
     Public Sub addLineInVolume(x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 As Double, z2 As Double)
-        Dim nosese1 As Integer = addgetPoint(x1, y1, z1)
-        Dim nosese2 As Integer = addgetPoint(x2, y2, z2)
+        Dim pointIndex1 As Integer = addgetPoint(x1, y1, z1)
+        Dim pointIndex2 As Integer = addgetPoint(x2, y2, z2)
         Dim s1 As Integer 'number of segment 1
         Dim t1 As Integer 'indicating  direction 
-        s1 = addgetsegment(points(nosese1), points(nosese2), t1)
+        s1 = addgetsegment(points(pointIndex1), points(pointIndex2), t1)
         segments(s1).addInVolume = True
     End Sub
     ''' <summary>

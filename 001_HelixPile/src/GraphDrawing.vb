@@ -364,16 +364,16 @@ Test:
         End Sub
         Shared Function SetDataSeriesSettings(ByRef lo_LAYER As List(Of SoilSetRegistry.SoilEstimationSet)) As List(Of GraphDrawing2.SeriesStyle)
 
-            Dim aaa As New List(Of Integer)
-            aaa = SetListOfEquations(lo_LAYER)
+            Dim equations As New List(Of Integer)
+            equations = SetListOfEquations(lo_LAYER)
 
-            If aaa.Count = 0 Then Return Nothing
+            If equations.Count = 0 Then Return Nothing
             Dim DSETS As New List(Of GraphDrawing2.SeriesStyle)
             Dim tds As GraphDrawing2.SeriesStyle
 
             Dim j As Integer
             Dim aII As Integer
-            For Each aII In aaa
+            For Each aII In equations
                 tds.Title = ReferenceData.EquationCatalog.ReturnReferenceDescription(aII)
 
                 tds.UseBackColor = BinaryResources.GetInt(0) <> 0
@@ -695,12 +695,12 @@ Test:
             val1 = Math.Max(val1, pvall.Maximum)
             val = pvall.Minimum
 
-            Dim MinCount As Integer
-            Dim Maxcount As Integer
+            Dim MaxPointCount As Integer
+            Dim TotalPointCount As Integer
 
-            MinCount = Math.Max(MinCount, pvall.PointCount)
+            MaxPointCount = Math.Max(MaxPointCount, pvall.PointCount)
 
-            Maxcount = Maxcount + pvall.PointCount
+            TotalPointCount = TotalPointCount + pvall.PointCount
 
 
             Dim standardDeviation As Double
@@ -751,7 +751,7 @@ Test:
             Dim elObj As SoilSetRegistry.ValueRange
             For Each elObj In pvall.Ranges
 
-                Dim BarHeight As Double = BinaryResources.GetInt(45) * elObj.Count / Maxcount
+                Dim BarHeight As Double = BinaryResources.GetInt(45) * elObj.Count / TotalPointCount
                 If BarHeight > BinaryResources.GetDouble(8) Then
                     Dim d As Integer = WinLeft + (elObj.ValMin - MyDS.Xmin) * MyDS.XScale
                     Dim R As Integer = WinLeft + (elObj.ValMax - MyDS.Xmin) * MyDS.XScale
@@ -786,7 +786,7 @@ Test:
                 For Each vl In pvall.Points
                     If elObj.ValIsWithin(vl.VAL) Then
                         zCount = zCount + BinaryResources.GetInt(0)
-                        BarHeight = BinaryResources.GetInt(45) * zCount / Maxcount
+                        BarHeight = BinaryResources.GetInt(45) * zCount / TotalPointCount
                         Dim cx As Integer = WinLeft + (vl.VAL - MyDS.Xmin) * MyDS.XScale
                         Dim cy As Integer = WinBottom + (MyDS.Ymax - BarHeight) * MyDS.YScale
                         GraphDrawing2.DrawSimpleMark(pG, cx, cy, BinaryResources.GetInt(15), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(17),
@@ -843,8 +843,8 @@ Test:
 
             Dim val1 As Double
             Dim val As Double
-            Dim MinCount As Integer
-            Dim Maxcount As Integer
+            Dim MaxPointCount As Integer
+            Dim TotalPointCount As Integer
             Dim standardDeviation As Double
 
 
@@ -852,8 +852,8 @@ Test:
 
                 val1 = Math.Max(val1, vl.Maximum)
                 val = Math.Min(val, vl.Minimum)
-                MinCount = Math.Max(MinCount, vl.PointCount)
-                Maxcount = Maxcount + vl.PointCount
+                MaxPointCount = Math.Max(MaxPointCount, vl.PointCount)
+                TotalPointCount = TotalPointCount + vl.PointCount
             Next vl
 
             Dim MyDS As New GraphDrawing2.GraphSettings
@@ -890,7 +890,7 @@ Test:
             For Each vll As SoilSetRegistry.DistributionSet In pvall
                 For Each elObj In vll.Ranges
 
-                    Dim BarHeight As Double = BinaryResources.GetInt(45) * elObj.Count / Maxcount
+                    Dim BarHeight As Double = BinaryResources.GetInt(45) * elObj.Count / TotalPointCount
                     If BarHeight > BinaryResources.GetDouble(8) Then
                         Dim Win_Left As Integer = WinLeft + (elObj.ValMin - MyDS.Xmin) * MyDS.XScale
                         Dim Win_Right As Integer = WinLeft + (elObj.ValMax - MyDS.Xmin) * MyDS.XScale

@@ -3,7 +3,7 @@ Partial Module GraphDrawing2
         Dim a1 As Graphics = pe.Graphics()
 
         Dim i As Integer
-        Dim pppp As Integer
+        Dim labelLength As Integer
         Dim s1 As String
         Dim s2 As String
 
@@ -192,8 +192,8 @@ Partial Module GraphDrawing2
             i = bd.YLabel.IndexOf(TextDecoder.Decode("»", 61384))
             If i > BinaryResources.GetInt(1) Then
                 s2 = bd.YLabel.Substring(BinaryResources.GetInt(1), i) & TextDecoder.Decode("m", 62088)
-                pppp = bd.YLabel.Length
-                s2 = s2 & bd.YLabel.Substring(i, pppp - i)
+                labelLength = bd.YLabel.Length
+                s2 = s2 & bd.YLabel.Substring(i, labelLength - i)
             Else
                 s2 = bd.YLabel
 
@@ -302,8 +302,8 @@ Partial Module GraphDrawing2
             i = bd.YLabel.IndexOf(TextDecoder.Decode("mq", 61384))
             If i > BinaryResources.GetInt(1) Then
                 s2 = bd.YLabel.Substring(BinaryResources.GetInt(1), i) & TextDecoder.Decode("m", 62088)
-                pppp = bd.YLabel.Length
-                s2 = s2 & bd.YLabel.Substring(i, pppp - i)
+                labelLength = bd.YLabel.Length
+                s2 = s2 & bd.YLabel.Substring(i, labelLength - i)
             Else
                 s2 = bd.YLabel
 
@@ -393,7 +393,7 @@ Partial Module GraphDrawing2
         Dim a1 As Graphics = pe.Graphics()
 
         Dim i As Integer
-        Dim pppp As Integer
+        Dim labelLength As Integer
         Dim s1 As String
         Dim s2 As String
 
@@ -589,8 +589,8 @@ Partial Module GraphDrawing2
             i = bd.YLabel.IndexOf(TextDecoder.Decode("æq", 62182))
             If i > BinaryResources.GetInt(1) Then
                 s2 = bd.YLabel.Substring(BinaryResources.GetInt(1), i) & TextDecoder.Decode("m", 61651)
-                pppp = bd.YLabel.Length
-                s2 = s2 & bd.YLabel.Substring(i, pppp - i)
+                labelLength = bd.YLabel.Length
+                s2 = s2 & bd.YLabel.Substring(i, labelLength - i)
             Else
                 s2 = bd.YLabel
 
@@ -691,8 +691,8 @@ Partial Module GraphDrawing2
             i = bd.YLabel.IndexOf(TextDecoder.Decode("æq", 62182))
             If i > BinaryResources.GetInt(1) Then
                 s2 = bd.YLabel.Substring(BinaryResources.GetInt(1), i) & TextDecoder.Decode("m", 61651)
-                pppp = bd.YLabel.Length
-                s2 = s2 & bd.YLabel.Substring(i, pppp - i)
+                labelLength = bd.YLabel.Length
+                s2 = s2 & bd.YLabel.Substring(i, labelLength - i)
             Else
                 s2 = bd.YLabel
 

@@ -545,7 +545,7 @@ Partial Module GraphDrawing2
                 x_1 = left + (j - sheet.Xmin) * scaleX
                 If (sheet.ShowFill) Then g.DrawLine(MyPen, x_1, y_1, x_1, x_2)
                 If (sheet.ShowFill Or sheet.ShowPoints) Then
-                    L = Math.Round(CDbl(j), BinaryResources.GetInt(3))
+                    L = Math.Round(j, BinaryResources.GetInt(3))
                     g.DrawString(L, myFont, Blackcolor, x_1 - BinaryResources.GetInt(16), y_1 - BinaryResources.GetInt(42))
                 End If
 

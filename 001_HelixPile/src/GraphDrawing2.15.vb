@@ -2,14 +2,14 @@ Partial Module GraphDrawing2
     ' length unit of the printed graphs below (legend width, margins, column pitch and font size are multiples of it), as in FRM_SteelBeam
     Private Const cm As Double = 10.0
 
-    Public Sub DrawDataSeries_ChangeValsP(ByRef aaa As Printing.PrintPageEventArgs, ByVal bXco As Double, ByVal bYco As Double, ByRef bsMARK As SeriesStyle, ByRef bsX As GraphSettings,
+    Public Sub DrawDataSeries_ChangeValsP(ByRef pe As Printing.PrintPageEventArgs, ByVal bXco As Double, ByVal bYco As Double, ByRef bsMARK As SeriesStyle, ByRef bsX As GraphSettings,
                                 ByRef YdataOriginal() As Double, ByRef XdataOriginal() As Double, ByVal lenData As Integer, ByVal NoDec As Integer, ByVal noteMaxMin As Boolean,
                                 ByVal iWidth As Integer,
                                 ByVal iheight As Integer)
-        Dim G As Graphics = aaa.Graphics
+        Dim G As Graphics = pe.Graphics
         Dim i As Integer
         Dim xx, yy As Integer
-        Dim xxxx, yyyy As Integer
+        Dim labelX, labelY As Integer
         Dim myFont As Font
         Dim XScale As Double
         Dim YScale As Double
@@ -81,9 +81,9 @@ Partial Module GraphDrawing2
                         ElseIf YdataOriginal(i + 1) > 10 ^ 4 Then
                             dx = 5 / 3 * 51
                         End If
-                        xxxx = CInt(bXco + (YdataOriginal(i + 1) - startX) * isXincreasing * XScale + dx)
-                        yyyy = CInt(bYco + (XdataOriginal(i + 1) - startY) * isYincreasing * YScale + 43)
-                        G.DrawString(yLab, myFont, myBrush, xxxx, yyyy)
+                        labelX = CInt(bXco + (YdataOriginal(i + 1) - startX) * isXincreasing * XScale + dx)
+                        labelY = CInt(bYco + (XdataOriginal(i + 1) - startY) * isYincreasing * YScale + 43)
+                        G.DrawString(yLab, myFont, myBrush, labelX, labelY)
                     End If
                 End If
                 If i = ixmax And Ymaxval <> 10 ^ 4 Then
@@ -192,8 +192,8 @@ Partial Module GraphDrawing2
         Return CInt(boxhgt + 42 * kM)
     End Function
 
-    Public Function DrawTableP(ByRef aaa As Printing.PrintPageEventArgs, ByVal firsthead As Boolean, ByRef k1Title As Integer, ByRef kdat As Integer, ByRef kHeadings As Integer, ByRef X0 As Integer, ByRef Y0 As Integer, ByRef vallist(,) As String, ByRef showheading As Boolean, ByRef headname As String, headfntsze As Integer) As Integer
-        Dim G As Graphics = aaa.Graphics
+    Public Function DrawTableP(ByRef pe As Printing.PrintPageEventArgs, ByVal firsthead As Boolean, ByRef k1Title As Integer, ByRef kdat As Integer, ByRef kHeadings As Integer, ByRef X0 As Integer, ByRef Y0 As Integer, ByRef vallist(,) As String, ByRef showheading As Boolean, ByRef headname As String, headfntsze As Integer) As Integer
+        Dim G As Graphics = pe.Graphics
         Dim UB1, UB, I, J, kM, Jhead As Integer
         Dim myFont As Font
         Dim FmtNoDec As Integer

@@ -3,8 +3,8 @@ Imports System.Drawing.Drawing2D
 Partial Module GraphDrawing2
 
     Public Sub Draw_NewSingleArrayGraph(ByRef gr As Graphics,
-                                  ByRef x() As Double, ByRef y() As Double, ByRef Lxsec As Double,
-                                  ByRef Lytab As GraphSettings, ByRef LxTab As SeriesStyle, ByRef xTabWidthInPix As Double, ByRef YTabHeightInPix As Double, ByVal Xo As Double, ByVal yo As Double,
+                                  ByRef x() As Double, ByRef y() As Double, ByRef valueDivider As Double,
+                                  ByRef Lytab As GraphSettings, ByRef LxTab As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal Xo As Double, ByVal yo As Double,
                                   ByRef DrawMaxValue As Boolean, ByRef unitnom As String, ByRef LineType As Integer, ByRef FillBrush As Brush, ByRef xminusSigns As Boolean,
                                   ByRef FillTab As GraphSettings, ByRef Decimals As Integer, ByRef Efont As Font)
         '******************Draw a set of lines from an array***********
@@ -59,12 +59,12 @@ Partial Module GraphDrawing2
                 Next i
 
             End If
-            xmax = xmax / Lxsec
-            Xmin = Xmin / Lxsec
+            xmax = xmax / valueDivider
+            Xmin = Xmin / valueDivider
 
             'draw tabular plot
 
-            Xbase = CInt(Xo + (YTabHeightInPix - Lytab.Xmin) * ScaleX)           'setting up coordinates of tab-ref   
+            Xbase = CInt(Xo + (baselineX - Lytab.Xmin) * ScaleX)           'setting up coordinates of tab-ref   
             If FillTab.HasCustomPosition Then Xbase = FillTab.CustomPosition.X
             pth.Reset()
 
@@ -73,17 +73,17 @@ Partial Module GraphDrawing2
                 Ystart = 0
                 j = 0
                 Ystart = CInt(yo + (Lytab.Ymax - y(j)) * ScaleY)
-                pos1 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                pos1 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                 j = 1
 
                 Yend = CInt(yo + (Lytab.Ymax - y(j)) * ScaleY)
-                pos2 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                pos2 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                 pth.AddLine(pos1, Ystart, pos2, Yend)
                 For j = 1 To N
                     Ycurrent = CInt(yo + (Lytab.Ymax - y(j)) * ScaleY)
-                    pos2 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                     pth.AddLine(pos1, Ystart, pos2, Ycurrent)
                     pos1 = pos2
@@ -170,9 +170,9 @@ Partial Module GraphDrawing2
 
                         For k = N To 0 Step -NumberOfLabels
 
-                            If Math.Abs(x(k) * xTabWidthInPix) > BinaryResources.GetDouble(95) Then
+                            If Math.Abs(x(k) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Yend = CInt(yo + (Lytab.Ymax - y(k)) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 Draw_Arrow_FromToGR(gr, BinaryResources.GetInt(21), BinaryResources.GetInt(21), pos2, Yend, Xbase, Yend, "", False, LxTab.LinePen.Color, Efont)
 
@@ -182,9 +182,9 @@ Partial Module GraphDrawing2
 
                         For k = 0 To N Step NumberOfLabels
 
-                            If Math.Abs(x(k) * xTabWidthInPix) > BinaryResources.GetDouble(95) Then
+                            If Math.Abs(x(k) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Yend = CInt(yo + (Lytab.Ymax - y(k)) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 Draw_Arrow_FromToGR(gr, BinaryResources.GetInt(21), BinaryResources.GetInt(21), Xbase, Yend, pos2, Yend, "", False, LxTab.LinePen.Color, Efont)
 
@@ -198,7 +198,7 @@ Partial Module GraphDrawing2
 
                 If LxTab.LineWidth > 0 Then
                     For k = 0 To N
-                        pos1 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                        pos1 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
                         Ystart = CInt(yo + (Lytab.Ymax - y(k)) * ScaleY)
                         DrawMarkGR(gr, LxTab.MarkerSize, LxTab.MarkerSize, pos1, Ystart, LxTab)
                     Next k
@@ -208,14 +208,14 @@ Partial Module GraphDrawing2
                 If DrawMaxValue Then
                     BoldText = unitnom
                     Yend = CInt(yo + (Lytab.Ymax - y(xminIndex)) * ScaleY)
-                    pos2 = CInt(Xbase + x(xminIndex) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(xminIndex) / valueDivider * valueMultiplier)
                     If x(xminIndex) < BinaryResources.GetDouble(8) Then
 
-                        Magnitude = Math.Round(x(xminIndex) / Lxsec, Decimals) & " " & BoldText
+                        Magnitude = Math.Round(x(xminIndex) / valueDivider, Decimals) & " " & BoldText
                         If xminIndex = 0 Then Yend = Yend - BinaryResources.GetInt(18)
 
                         If xminusSigns Then
-                            Magnitude = Math.Abs(Math.Round(x(xminIndex) / Lxsec, Decimals)) & " " & BoldText
+                            Magnitude = Math.Abs(Math.Round(x(xminIndex) / valueDivider, Decimals)) & " " & BoldText
                         End If
                         Para = gr.MeasureString(Magnitude, Efont).Width
 
@@ -223,14 +223,14 @@ Partial Module GraphDrawing2
 
                     End If
                     Yend = CInt(yo + (Lytab.Ymax - y(xmaxIndex)) * ScaleY)
-                    pos2 = CInt(Xbase + x(xmaxIndex) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(xmaxIndex) / valueDivider * valueMultiplier)
                     If x(xmaxIndex) > BinaryResources.GetDouble(8) Then
 
                         If xmaxIndex = 0 Then Yend = Yend - BinaryResources.GetInt(18)
-                        If xTabWidthInPix >= BinaryResources.GetDouble(8) Then
-                            gr.DrawString(Math.Round(x(xmaxIndex) / Lxsec, Decimals) & " " & BoldText, Efont, BoldBrush, pos2 + BinaryResources.GetInt(21), Yend - BinaryResources.GetInt(18))
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            gr.DrawString(Math.Round(x(xmaxIndex) / valueDivider, Decimals) & " " & BoldText, Efont, BoldBrush, pos2 + BinaryResources.GetInt(21), Yend - BinaryResources.GetInt(18))
                         Else
-                            Magnitude = Math.Round(x(xmaxIndex) / Lxsec, Decimals) & " " & BoldText
+                            Magnitude = Math.Round(x(xmaxIndex) / valueDivider, Decimals) & " " & BoldText
                             Para = gr.MeasureString(Magnitude, Efont).Width
                             gr.DrawString(Magnitude, Efont, BoldBrush, pos2 - BinaryResources.GetInt(16) - Para, Yend - BinaryResources.GetInt(18))
                         End If
@@ -243,14 +243,14 @@ Partial Module GraphDrawing2
                             If x(k) <> x(pp) Then
 
                                 Yend = CInt(yo + (Lytab.Ymax - y(k)) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 If (x(k) = BinaryResources.GetDouble(8)) = False And (k = xmaxIndex) = False And (k = xminIndex) = False Then
 
-                                    Magnitude = Math.Round(x(k) / Lxsec, Decimals) & " " & BoldText
+                                    Magnitude = Math.Round(x(k) / valueDivider, Decimals) & " " & BoldText
 
                                     If xminusSigns Then
-                                        Magnitude = Math.Abs(Math.Round(x(k) / Lxsec, Decimals)) & " " & BoldText
+                                        Magnitude = Math.Abs(Math.Round(x(k) / valueDivider, Decimals)) & " " & BoldText
                                     End If
                                     Para = gr.MeasureString(Magnitude, Efont).Width
                                     If x(k) > BinaryResources.GetDouble(8) Then Para = BinaryResources.GetDouble(1653)
@@ -259,15 +259,15 @@ Partial Module GraphDrawing2
                                 End If
 
                                 Yend = CInt(yo + (Lytab.Ymax - y(pp)) * ScaleY)
-                                pos2 = CInt(Xbase + x(pp) / Lxsec * xTabWidthInPix + BinaryResources.GetDouble(43))
+                                pos2 = CInt(Xbase + x(pp) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
                                 If (x(pp) = BinaryResources.GetDouble(8)) = False And (pp = xmaxIndex) = False And (pp = xminIndex) = False Then
 
-                                    Magnitude = Math.Round(x(pp) / Lxsec, Decimals) & " " & BoldText
+                                    Magnitude = Math.Round(x(pp) / valueDivider, Decimals) & " " & BoldText
 
                                     If xminusSigns Then
 
-                                        Magnitude = Math.Abs(Math.Round(x(pp) / Lxsec, Decimals)) & " " & BoldText
+                                        Magnitude = Math.Abs(Math.Round(x(pp) / valueDivider, Decimals)) & " " & BoldText
                                     End If
                                     Para = gr.MeasureString(Magnitude, Efont).Width
                                     If x(pp) > BinaryResources.GetDouble(8) Then Para = BinaryResources.GetDouble(1653)
@@ -308,12 +308,12 @@ Partial Module GraphDrawing2
                 Next i
 
             End If
-            xmax = xmax / Lxsec
-            Xmin = Xmin / Lxsec
+            xmax = xmax / valueDivider
+            Xmin = Xmin / valueDivider
 
             'draw tabular plot
 
-            Xbase = CInt(Xo + (YTabHeightInPix - Lytab.Xmin) * ScaleX)           'setting up coordinates of tab-ref   
+            Xbase = CInt(Xo + (baselineX - Lytab.Xmin) * ScaleX)           'setting up coordinates of tab-ref   
             If FillTab.HasCustomPosition Then Xbase = FillTab.CustomPosition.X
             pth.Reset()
 
@@ -322,16 +322,16 @@ Partial Module GraphDrawing2
                 Ystart = 0
                 j = 0
                 Ystart = CInt(yo + (y(j) - Lytab.Ymin) * ScaleY)
-                pos1 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                pos1 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                 j = 1
                 Yend = CInt(yo + (y(j) - Lytab.Ymin) * ScaleY)
-                pos2 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                pos2 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                 pth.AddLine(pos1, Ystart, pos2, Yend)
                 For j = 1 To N
                     Ycurrent = CInt(yo + (y(j) - Lytab.Ymin) * ScaleY)
-                    pos2 = CInt(Xbase + x(j) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(j) / valueDivider * valueMultiplier)
 
                     pth.AddLine(pos1, Ystart, pos2, Ycurrent)
                     pos1 = pos2
@@ -416,9 +416,9 @@ Partial Module GraphDrawing2
 
                         For k = N To 0 Step -NumberOfLabels
 
-                            If Math.Abs(x(k) * xTabWidthInPix) > BinaryResources.GetDouble(95) Then
+                            If Math.Abs(x(k) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Yend = CInt(yo + (y(k) - Lytab.Ymin) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 Draw_Arrow_FromToGR(gr, BinaryResources.GetInt(21), BinaryResources.GetInt(21), pos2, Yend, Xbase, Yend, "", False, LxTab.LinePen.Color, Efont)
 
@@ -428,9 +428,9 @@ Partial Module GraphDrawing2
 
                         For k = 0 To N Step NumberOfLabels
 
-                            If Math.Abs(x(k) * xTabWidthInPix) > BinaryResources.GetDouble(95) Then
+                            If Math.Abs(x(k) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Yend = CInt(yo + (y(k) - Lytab.Ymin) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 Draw_Arrow_FromToGR(gr, BinaryResources.GetInt(21), BinaryResources.GetInt(21), Xbase, Yend, pos2, Yend, "", False, LxTab.LinePen.Color, Efont)
 
@@ -445,7 +445,7 @@ Partial Module GraphDrawing2
                 If LxTab.LineWidth > 0 Then
 
                     For k = 0 To N
-                        pos1 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                        pos1 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
                         Ystart = CInt(yo + (y(k) - Lytab.Ymin) * ScaleY)
                         DrawMarkGR(gr, LxTab.MarkerSize, LxTab.MarkerSize, pos1, Ystart, LxTab)
                     Next k
@@ -455,14 +455,14 @@ Partial Module GraphDrawing2
                 If DrawMaxValue Then
                     BoldText = unitnom
                     Yend = CInt(yo + (y(xminIndex) - Lytab.Ymin) * ScaleY)
-                    pos2 = CInt(Xbase + x(xminIndex) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(xminIndex) / valueDivider * valueMultiplier)
                     If x(xminIndex) < BinaryResources.GetDouble(8) Then
 
-                        Magnitude = Math.Round(x(xminIndex) / Lxsec, Decimals) & " " & BoldText
+                        Magnitude = Math.Round(x(xminIndex) / valueDivider, Decimals) & " " & BoldText
                         If xminIndex = 0 Then Yend = Yend - BinaryResources.GetInt(18)
 
                         If xminusSigns Then
-                            Magnitude = Math.Abs(Math.Round(x(xminIndex) / Lxsec, Decimals)) & " " & BoldText
+                            Magnitude = Math.Abs(Math.Round(x(xminIndex) / valueDivider, Decimals)) & " " & BoldText
                         End If
                         Para = gr.MeasureString(Magnitude, Efont).Width
 
@@ -471,14 +471,14 @@ Partial Module GraphDrawing2
                     End If
 
                     Yend = CInt(yo + (y(xmaxIndex) - Lytab.Ymin) * ScaleY)
-                    pos2 = CInt(Xbase + x(xmaxIndex) / Lxsec * xTabWidthInPix)
+                    pos2 = CInt(Xbase + x(xmaxIndex) / valueDivider * valueMultiplier)
                     If x(xmaxIndex) > BinaryResources.GetDouble(8) Then
 
                         If xmaxIndex = 0 Then Yend = Yend - BinaryResources.GetInt(18)
-                        If xTabWidthInPix >= BinaryResources.GetDouble(8) Then
-                            gr.DrawString(Math.Round(x(xmaxIndex) / Lxsec, Decimals) & " " & BoldText, Efont, BoldBrush, pos2 + BinaryResources.GetInt(21), Yend - BinaryResources.GetInt(18))
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            gr.DrawString(Math.Round(x(xmaxIndex) / valueDivider, Decimals) & " " & BoldText, Efont, BoldBrush, pos2 + BinaryResources.GetInt(21), Yend - BinaryResources.GetInt(18))
                         Else
-                            Magnitude = Math.Round(x(xmaxIndex) / Lxsec, Decimals) & " " & BoldText
+                            Magnitude = Math.Round(x(xmaxIndex) / valueDivider, Decimals) & " " & BoldText
                             Para = gr.MeasureString(Magnitude, Efont).Width
                             gr.DrawString(Magnitude, Efont, BoldBrush, pos2 - BinaryResources.GetInt(16) - Para, Yend - BinaryResources.GetInt(18))
                         End If
@@ -492,14 +492,14 @@ Partial Module GraphDrawing2
                             If x(k) <> x(pp) Then
 
                                 Yend = CInt(yo + (y(k) - Lytab.Ymin) * ScaleY)
-                                pos2 = CInt(Xbase + x(k) / Lxsec * xTabWidthInPix)
+                                pos2 = CInt(Xbase + x(k) / valueDivider * valueMultiplier)
 
                                 If (x(k) = BinaryResources.GetDouble(8)) = False And (k = xmaxIndex) = False And (k = xminIndex) = False Then
 
-                                    Magnitude = Math.Round(x(k) / Lxsec, Decimals) & " " & BoldText
+                                    Magnitude = Math.Round(x(k) / valueDivider, Decimals) & " " & BoldText
 
                                     If xminusSigns Then
-                                        Magnitude = Math.Abs(Math.Round(x(k) / Lxsec, Decimals)) & " " & BoldText
+                                        Magnitude = Math.Abs(Math.Round(x(k) / valueDivider, Decimals)) & " " & BoldText
                                     End If
                                     Para = gr.MeasureString(Magnitude, Efont).Width
                                     If x(k) > BinaryResources.GetDouble(8) Then Para = BinaryResources.GetDouble(1653)
@@ -508,15 +508,15 @@ Partial Module GraphDrawing2
                                 End If
 
                                 Yend = CInt(yo + (y(pp) - Lytab.Ymin) * ScaleY)
-                                pos2 = CInt(Xbase + x(pp) / Lxsec * xTabWidthInPix + BinaryResources.GetDouble(43))
+                                pos2 = CInt(Xbase + x(pp) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
                                 If (x(pp) = BinaryResources.GetDouble(8)) = False And (pp = xmaxIndex) = False And (pp = xminIndex) = False Then
 
-                                    Magnitude = Math.Round(x(pp) / Lxsec, Decimals) & " " & BoldText
+                                    Magnitude = Math.Round(x(pp) / valueDivider, Decimals) & " " & BoldText
 
                                     If xminusSigns Then
 
-                                        Magnitude = Math.Abs(Math.Round(x(pp) / Lxsec, Decimals)) & " " & BoldText
+                                        Magnitude = Math.Abs(Math.Round(x(pp) / valueDivider, Decimals)) & " " & BoldText
                                     End If
                                     Para = gr.MeasureString(Magnitude, Efont).Width
                                     If x(pp) > BinaryResources.GetDouble(8) Then Para = BinaryResources.GetDouble(1653)

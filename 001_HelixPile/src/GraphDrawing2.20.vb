@@ -1,12 +1,12 @@
 Imports System.Drawing.Drawing2D
 
 Partial Module GraphDrawing2
-    Public Sub Draw_NewSingleArrayMarkerGraph(ByRef er As Graphics, ByRef aqv() As Double, ByRef aqw() As Double _
-                                        , ByRef uzai As Double _
+    Public Sub Draw_NewSingleArrayMarkerGraph(ByRef er As Graphics, ByRef values() As Double, ByRef yPositions() As Double _
+                                        , ByRef valueDivider As Double _
                                         , ByRef px As GraphSettings, ByRef py As SeriesStyle _
-                                        , ByRef vzafu As Double, ByRef vzaec As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
+                                        , ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
                                         , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef brushtext As Brush, ByRef bAbs As Boolean _
-                                        , ByRef pz As GraphSettings, ByRef xfir As Integer, ByRef fontDraw As Font, ByRef q5 As Integer, ByRef q7 As Integer)
+                                        , ByRef pz As GraphSettings, ByRef decimals As Integer, ByRef fontDraw As Font, ByRef q5 As Integer, ByRef q7 As Integer)
 
         Dim pseudopen As New Pen(Color.Black)
         Dim p3 As Pen = py.LinePen
@@ -36,7 +36,7 @@ Partial Module GraphDrawing2
         Dim slash As String
 
         If px.DrawCurve Then
-            ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+            ll = yPositions.GetUpperBound(BinaryResources.GetInt(1))
 
             'Search for the positive maximum and the negative minimum
             If bmsigndetection Then
@@ -46,20 +46,20 @@ Partial Module GraphDrawing2
                 pos_posm = BinaryResources.GetInt(1)
 
                 For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
-                    If aqv(j) > massp Then
-                        massp = aqv(j)
+                    If values(j) > massp Then
+                        massp = values(j)
                         pos_posm = j
                     End If
-                    If aqv(j) < massn Then
-                        massn = aqv(j)
+                    If values(j) < massn Then
+                        massn = values(j)
                         pos_negm = j
                     End If
                 Next
             End If
-            massp = massp / uzai
-            massn = massn / uzai
+            massp = massp / valueDivider
+            massn = massn / valueDivider
 
-            y2 = Math.Round(Xcoord0 + (vzaec - px.Xmin) * xp)
+            y2 = Math.Round(Xcoord0 + (baselineX - px.Xmin) * xp)
             If pz.HasCustomPosition Then y2 = pz.CustomPosition.X
 
             Try
@@ -67,8 +67,8 @@ Partial Module GraphDrawing2
                 k2 = x2
                 If py.LineWidth > BinaryResources.GetInt(1) Then
                     For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll
-                        l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
-                        k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
+                        k2 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         DrawMarkGR(er, q7, q7, l1, k2, py)
                     Next j
                 End If
@@ -76,56 +76,56 @@ Partial Module GraphDrawing2
 
                 If bmsigndetection Then
                     slash = massa
-                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_negm)) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_negm) / uzai * vzafu)
-                    If aqv(pos_negm) < BinaryResources.GetDouble(8) Then
-                        masstextoFin = (Math.Round(aqv(pos_negm) / uzai, xfir)) & "" & slash
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(pos_negm)) * yp)
+                    l1 = Math.Round(y2 + values(pos_negm) / valueDivider * valueMultiplier)
+                    If values(pos_negm) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(values(pos_negm) / valueDivider, decimals)) & "" & slash
                         If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm) / uzai, xfir))) & "" & slash
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(pos_negm) / valueDivider, decimals))) & "" & slash
 
-                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        xp = er.MeasureString(masstextoFin, fontDraw).Width
+                        er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                     End If
 
-                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_posm)) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_posm) / uzai * vzafu)
-                    If aqv(pos_posm) > BinaryResources.GetDouble(8) Then
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(pos_posm)) * yp)
+                    l1 = Math.Round(y2 + values(pos_posm) / valueDivider * valueMultiplier)
+                    If values(pos_posm) > BinaryResources.GetDouble(8) Then
                         If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If vzafu >= BinaryResources.GetDouble(8) Then
-                            er.DrawString(Math.Round(aqv(pos_posm) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(values(pos_posm) / valueDivider, decimals) & "" & slash, fontDraw, pseudobrush, CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
                         Else
-                            masstextoFin = (Math.Round(aqv(pos_posm) / uzai, xfir)) & "" & slash
-                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                            masstextoFin = (Math.Round(values(pos_posm) / valueDivider, decimals)) & "" & slash
+                            xp = er.MeasureString(masstextoFin, fontDraw).Width
+                            er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                         End If
                     End If
 
                     For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
                         k = j + BinaryResources.GetInt(0)
-                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
-                            If Not aqv(j) = aqv(k) Then
-                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                                l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+                        If Math.Round(yPositions(j), BinaryResources.GetInt(16)) = Math.Round(yPositions(k), BinaryResources.GetInt(16)) Then
+                            If Not values(j) = values(k) Then
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                                l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
 
-                                If Not aqv(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(j) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j) / uzai, xfir))) & "" & slash
+                                If Not values(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(values(j) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(j) / valueDivider, decimals))) & "" & slash
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
                                 End If
 
-                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(k)) * yp)
-                                l1 = Math.Round(y2 + aqv(k) / uzai * vzafu + BinaryResources.GetDouble(43))
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(k)) * yp)
+                                l1 = Math.Round(y2 + values(k) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
-                                If Not aqv(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(k) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k) / uzai, xfir))) & "" & slash
+                                If Not values(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(values(k) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(k) / valueDivider, decimals))) & "" & slash
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
                                 End If
                             End If
                         End If
@@ -140,7 +140,7 @@ Partial Module GraphDrawing2
             'vertical
 
             Try
-                ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+                ll = yPositions.GetUpperBound(BinaryResources.GetInt(1))
 
                 'Search for the positive maximum and the negative minimum
                 If bmsigndetection Then
@@ -149,23 +149,23 @@ Partial Module GraphDrawing2
                     pos_negm = BinaryResources.GetInt(1)
                     pos_posm = BinaryResources.GetInt(1)
                     For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll because later in the routine is referred to j+1
-                        If aqv(j) > massp Then
-                            massp = aqv(j)
+                        If values(j) > massp Then
+                            massp = values(j)
                             pos_posm = j
                         End If
-                        If aqv(j) < massn Then
-                            massn = aqv(j)
+                        If values(j) < massn Then
+                            massn = values(j)
                             pos_negm = j
                         End If
                     Next
                 End If
-                massp = massp / uzai
-                massn = massn / uzai
+                massp = massp / valueDivider
+                massn = massn / valueDivider
 
                 If py.LineWidth > BinaryResources.GetInt(1) Then
                     For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
-                        l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
-                        k2 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                        l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
+                        k2 = Math.Round(Ycoord0 + (yPositions(j) - px.Ymin) * yp)
                         DrawMarkGR(er, q7, q7, l1, k2, py)
                     Next j
                 End If
@@ -174,57 +174,57 @@ Partial Module GraphDrawing2
                 If bmsigndetection Then
                     slash = massa
 
-                    l0 = Math.Round(Ycoord0 + (aqw(pos_negm) - px.Ymin) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_negm) / uzai * vzafu)
-                    If aqv(pos_negm) < BinaryResources.GetDouble(8) Then
-                        masstextoFin = (Math.Round(aqv(pos_negm) / uzai, xfir)) & "" & slash
+                    l0 = Math.Round(Ycoord0 + (yPositions(pos_negm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + values(pos_negm) / valueDivider * valueMultiplier)
+                    If values(pos_negm) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(values(pos_negm) / valueDivider, decimals)) & "" & slash
                         If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm) / uzai, xfir))) & "" & slash
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(pos_negm) / valueDivider, decimals))) & "" & slash
 
-                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        xp = er.MeasureString(masstextoFin, fontDraw).Width
+                        er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                     End If
 
-                    l0 = Math.Round(Ycoord0 + (aqw(pos_posm) - px.Ymin) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_posm) / uzai * vzafu)
-                    If aqv(pos_posm) > BinaryResources.GetDouble(8) Then
+                    l0 = Math.Round(Ycoord0 + (yPositions(pos_posm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + values(pos_posm) / valueDivider * valueMultiplier)
+                    If values(pos_posm) > BinaryResources.GetDouble(8) Then
                         If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If vzafu >= BinaryResources.GetDouble(8) Then
-                            er.DrawString(Math.Round(aqv(pos_posm) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(values(pos_posm) / valueDivider, decimals) & "" & slash, fontDraw, pseudobrush, CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
                         Else
-                            masstextoFin = (Math.Round(aqv(pos_posm) / uzai, xfir)) & "" & slash
-                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                            masstextoFin = (Math.Round(values(pos_posm) / valueDivider, decimals)) & "" & slash
+                            xp = er.MeasureString(masstextoFin, fontDraw).Width
+                            er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                         End If
                     End If
 
                     For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
                         k = j + BinaryResources.GetInt(0)
-                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
-                            If Not aqv(j) = aqv(k) Then
-                                l0 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
-                                l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+                        If Math.Round(yPositions(j), BinaryResources.GetInt(16)) = Math.Round(yPositions(k), BinaryResources.GetInt(16)) Then
+                            If Not values(j) = values(k) Then
+                                l0 = Math.Round(Ycoord0 + (yPositions(j) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
 
-                                If Not aqv(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(j) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j) / uzai, xfir))) & "" & slash
+                                If Not values(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(values(j) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(j) / valueDivider, decimals))) & "" & slash
 
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
                                 End If
 
-                                l0 = Math.Round(Ycoord0 + (aqw(k) - px.Ymin) * yp)
-                                l1 = Math.Round(y2 + aqv(k) / uzai * vzafu + BinaryResources.GetDouble(43))
+                                l0 = Math.Round(Ycoord0 + (yPositions(k) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + values(k) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
-                                If Not aqv(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(k) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k) / uzai, xfir))) & "" & slash
+                                If Not values(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(values(k) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(k) / valueDivider, decimals))) & "" & slash
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
                                 End If
                             End If
                         End If
@@ -238,13 +238,13 @@ Partial Module GraphDrawing2
         End If
 
     End Sub
-    Public Sub Draw_NewSinglePointGraph(ByRef er As Graphics, ByVal aa As Integer, ByRef aqv(,) As Double, ByRef aqw() As Double _
-                                        , ByRef uzai As Double _
+    Public Sub Draw_NewSinglePointGraph(ByRef er As Graphics, ByVal aa As Integer, ByRef values(,) As Double, ByRef yPositions() As Double _
+                                        , ByRef valueDivider As Double _
                                         , ByRef px As GraphSettings, ByRef py As SeriesStyle _
-                                        , ByRef vzafu As Double, ByRef vzaec As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
+                                        , ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
                                         , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef jq As Integer, ByRef o As Brush _
                                         , ByRef bAbs As Boolean _
-                                        , ByRef pz As GraphSettings, ByRef xfir As Integer, ByRef klog2d(,) As Double, ByRef klog1nd(,) As Double, ByRef fontDraw As Font)
+                                        , ByRef pz As GraphSettings, ByRef decimals As Integer, ByRef klog2d(,) As Double, ByRef klog1nd(,) As Double, ByRef fontDraw As Font)
 
 
         Dim pseudopen As New Pen(Color.Black)
@@ -274,7 +274,7 @@ Partial Module GraphDrawing2
 
         If px.DrawCurve Then
             'Horizontal
-            ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+            ll = yPositions.GetUpperBound(BinaryResources.GetInt(1))
             'Search for the positive maximum and the negative minimum
             If bmsigndetection Then
                 massp = BinaryResources.GetDouble(8)
@@ -283,18 +283,18 @@ Partial Module GraphDrawing2
                 pos_posm = BinaryResources.GetInt(1)
 
                 For j = BinaryResources.GetInt(1) To ll
-                    If aqv(j, aa) > massp Then
-                        massp = aqv(j, aa)
+                    If values(j, aa) > massp Then
+                        massp = values(j, aa)
                         pos_posm = j
                     End If
-                    If aqv(j, aa) < massn Then
-                        massn = aqv(j, aa)
+                    If values(j, aa) < massn Then
+                        massn = values(j, aa)
                         pos_negm = j
                     End If
                 Next
             End If
 
-            y2 = Math.Round(Xcoord0 + (vzaec - px.Xmin) * xp)
+            y2 = Math.Round(Xcoord0 + (baselineX - px.Xmin) * xp)
             If pz.HasCustomPosition Then y2 = pz.CustomPosition.X
             'Drawing of the 1-D upper line
             parrayfill.Reset() 'initialization of the array
@@ -305,18 +305,18 @@ Partial Module GraphDrawing2
 
                 j = BinaryResources.GetInt(1)
 
-                k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                k2 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                l1 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
 
                 j = BinaryResources.GetInt(0)
-                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
 
                 parrayfill.AddLine(l1, k2, l2, l0)
 
                 For j = BinaryResources.GetInt(0) To ll
-                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                    l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                    l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
 
                     parrayfill.AddLine(l1, k2, l2, l0)
 
@@ -340,11 +340,11 @@ Partial Module GraphDrawing2
                     Case 0
                         'only lines
                         j = ll
-                        k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        k2 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l1 = y2
 
                         j = BinaryResources.GetInt(1)
-                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l2 = y2
 
                         er.DrawLine(integpenline, l1, k2, l2, l0)
@@ -354,7 +354,7 @@ Partial Module GraphDrawing2
                     Case 1
                         ArrayfillNeg = parrayfill
                         j = ll
-                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l2 = y2
                         ArrayfillNeg.AddLine(l1, k2, l2, l0)
 
@@ -362,7 +362,7 @@ Partial Module GraphDrawing2
                         k2 = l0
 
                         j = BinaryResources.GetInt(1)
-                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l2 = y2
 
                         ArrayfillNeg.AddLine(l1, k2, l2, l0)
@@ -378,7 +378,7 @@ Partial Module GraphDrawing2
                         ArrayfillPos.AddPath(parrayfill, BinaryResources.GetInt(1) <> 0)
 
                         j = ll
-                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l2 = y2
                         ArrayfillPos.AddLine(l1, k2, l2, l0)
 
@@ -386,7 +386,7 @@ Partial Module GraphDrawing2
                         k2 = l0
 
                         j = BinaryResources.GetInt(1)
-                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         l2 = y2
 
                         ArrayfillPos.AddLine(l1, k2, l2, l0)
@@ -407,25 +407,25 @@ Partial Module GraphDrawing2
                         For j = BinaryResources.GetInt(0) To ll ' changed ll-1 to ll
                             kcolorin = BinaryResources.GetDouble(85)
                             Try
-                                If aqv(j, aa) >= BinaryResources.GetDouble(8) Then
+                                If values(j, aa) >= BinaryResources.GetDouble(8) Then
                                     If klog1nd(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                    kcolorin = Math.Abs(aqv(j, aa) / klog1nd(j, aa))
+                                    kcolorin = Math.Abs(values(j, aa) / klog1nd(j, aa))
                                 Else
                                     If klog2d(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                    kcolorin = Math.Abs(aqv(j, aa) / klog2d(j, aa))
+                                    kcolorin = Math.Abs(values(j, aa) / klog2d(j, aa))
                                 End If
                             Catch ex As Exception
-                                If aqv(j, aa) = BinaryResources.GetDouble(8) Then
+                                If values(j, aa) = BinaryResources.GetDouble(8) Then
                                     kcolorin = BinaryResources.GetDouble(8)
                                 Else
                                     kcolorin = BinaryResources.GetDouble(85)
                                 End If
                             End Try
                             SxpartialPath.Reset()
-                            l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j - BinaryResources.GetInt(0))) * yp)
-                            k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                            l2 = Math.Round(y2 + aqv(j - BinaryResources.GetInt(0), aa) / uzai * vzafu)
-                            l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                            l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j - BinaryResources.GetInt(0))) * yp)
+                            k2 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                            l2 = Math.Round(y2 + values(j - BinaryResources.GetInt(0), aa) / valueDivider * valueMultiplier)
+                            l1 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
                             SxpartialPath.AddLine(y2, l0, l2, l0)
                             SxpartialPath.AddLine(l2, l0, l1, k2)
                             SxpartialPath.AddLine(l1, k2, y2, k2)
@@ -440,7 +440,7 @@ Partial Module GraphDrawing2
                 'Draws arrows at regular intervals along the graph
                 If py.ShowBars Then
                     Dim hpix As Double
-                    hpix = Math.Abs((aqw(BinaryResources.GetInt(1)) - aqw(ll)) * xp)
+                    hpix = Math.Abs((yPositions(BinaryResources.GetInt(1)) - yPositions(ll)) * xp)
                     k = Math.Round(hpix / BinaryResources.GetDouble(195))
                     If k < 1 Then k = 1
                     k = Math.Round(ll / k)
@@ -448,18 +448,18 @@ Partial Module GraphDrawing2
 
                     If Not (py.Smooth = True) Then
                         For j = ll To BinaryResources.GetInt(1) Step -k
-                            If Math.Abs(aqv(j, aa) * vzafu) > BinaryResources.GetDouble(95) Then
-                                l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                            If Math.Abs(values(j, aa) * valueMultiplier) > BinaryResources.GetDouble(95) Then
+                                l1 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                                l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
                                 Draw_Arrow_FromToGR(er, BinaryResources.GetInt(21), BinaryResources.GetInt(21), l2, l1, y2, l1, "", BinaryResources.GetInt(1) <> 0, py.LinePen.Color, fontDraw)
 
                             End If
                         Next
                     Else
                         For j = BinaryResources.GetInt(1) To ll Step k
-                            If Math.Abs(aqv(j, aa) * vzafu) > BinaryResources.GetDouble(95) Then
-                                l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                            If Math.Abs(values(j, aa) * valueMultiplier) > BinaryResources.GetDouble(95) Then
+                                l1 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                                l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
                                 Draw_Arrow_FromToGR(er, BinaryResources.GetInt(21), BinaryResources.GetInt(21), y2, l1, l2, l1, "", BinaryResources.GetInt(1) <> 0, py.LinePen.Color, fontDraw)
                             End If
                         Next
@@ -470,8 +470,8 @@ Partial Module GraphDrawing2
                 'It draws the marks in every point
                 If py.LineWidth > BinaryResources.GetInt(1) Then
                     For j = BinaryResources.GetInt(1) To ll ' ll-1 to ll
-                        l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
-                        l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
+                        l1 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
                         DrawMarkGR(er, py.MarkerSize, py.MarkerSize, l2, l1, py)
                     Next j
                 End If
@@ -479,51 +479,51 @@ Partial Module GraphDrawing2
                 If bmsigndetection Then
                     slash = massa
 
-                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_negm)) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_negm, aa) / uzai * vzafu)
-                    If aqv(pos_negm, aa) < BinaryResources.GetDouble(8) Then
-                        masstextoFin = (Math.Round(aqv(pos_negm, aa) / uzai, xfir)) & "" & slash
-                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm, aa) / uzai, xfir))) & "" & slash
-                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(pos_negm)) * yp)
+                    l1 = Math.Round(y2 + values(pos_negm, aa) / valueDivider * valueMultiplier)
+                    If values(pos_negm, aa) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(values(pos_negm, aa) / valueDivider, decimals)) & "" & slash
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(pos_negm, aa) / valueDivider, decimals))) & "" & slash
+                        xp = er.MeasureString(masstextoFin, fontDraw).Width
+                        er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                     End If
 
-                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_posm)) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_posm, aa) / uzai * vzafu)
-                    If aqv(pos_posm, aa) > BinaryResources.GetDouble(8) Then
-                        If vzafu >= BinaryResources.GetDouble(8) Then
-                            er.DrawString(Math.Round(aqv(pos_posm, aa) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(pos_posm)) * yp)
+                    l1 = Math.Round(y2 + values(pos_posm, aa) / valueDivider * valueMultiplier)
+                    If values(pos_posm, aa) > BinaryResources.GetDouble(8) Then
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(values(pos_posm, aa) / valueDivider, decimals) & "" & slash, fontDraw, pseudobrush, CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
                         Else
-                            masstextoFin = (Math.Round(aqv(pos_posm, aa) / uzai, xfir)) & "" & slash
-                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                            masstextoFin = (Math.Round(values(pos_posm, aa) / valueDivider, decimals)) & "" & slash
+                            xp = er.MeasureString(masstextoFin, fontDraw).Width
+                            er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                         End If
                     End If
 
                     For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
                         k = j + BinaryResources.GetInt(0)
-                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
-                            If Not aqv(j, aa) = aqv(k, aa) Then
-                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
-                                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                        If Math.Round(yPositions(j), BinaryResources.GetInt(16)) = Math.Round(yPositions(k), BinaryResources.GetInt(16)) Then
+                            If Not values(j, aa) = values(k, aa) Then
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
+                                l1 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
 
-                                If Not aqv(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(j, aa) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j, aa) / uzai, xfir))) & "" & slash
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                If Not values(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(values(j, aa) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(j, aa) / valueDivider, decimals))) & "" & slash
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
                                 End If
 
-                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(k)) * yp)
-                                l1 = Math.Round(y2 + aqv(k, aa) / uzai * vzafu + BinaryResources.GetDouble(43))
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - yPositions(k)) * yp)
+                                l1 = Math.Round(y2 + values(k, aa) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
-                                If Not aqv(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(k, aa) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k, aa) / uzai, xfir))) & "" & slash
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                If Not values(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(values(k, aa) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(k, aa) / valueDivider, decimals))) & "" & slash
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
                                 End If
                             End If
                         End If
@@ -537,7 +537,7 @@ Partial Module GraphDrawing2
         Else
             'vertical
             Try
-                ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+                ll = yPositions.GetUpperBound(BinaryResources.GetInt(1))
                 'Search for the positive maximum and the negative minimum
                 If bmsigndetection Then
                     massp = BinaryResources.GetDouble(8)
@@ -546,12 +546,12 @@ Partial Module GraphDrawing2
                     pos_posm = BinaryResources.GetInt(1)
 
                     For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll because later in the routine is referred to j+1
-                        If aqv(j, aa) > massp Then
-                            massp = aqv(j, aa)
+                        If values(j, aa) > massp Then
+                            massp = values(j, aa)
                             pos_posm = j
                         End If
-                        If aqv(j, aa) < massn Then
-                            massn = aqv(j, aa)
+                        If values(j, aa) < massn Then
+                            massn = values(j, aa)
                             pos_negm = j
                         End If
                     Next
@@ -562,8 +562,8 @@ Partial Module GraphDrawing2
                 parrayfill.Reset()
                 If py.LineWidth > BinaryResources.GetInt(1) Then
                     For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
-                        l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
-                        l1 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                        l2 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
+                        l1 = Math.Round(Ycoord0 + (yPositions(j) - px.Ymin) * yp)
                         DrawMarkGR(er, py.MarkerSize, py.MarkerSize, l2, l1, py)
                     Next j
                 End If
@@ -573,57 +573,57 @@ Partial Module GraphDrawing2
 
                     slash = massa
 
-                    l0 = Math.Round(Ycoord0 + (aqw(pos_negm) - px.Ymin) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_negm, aa) / uzai * vzafu)
-                    If aqv(pos_negm, aa) < BinaryResources.GetDouble(8) Then
-                        masstextoFin = (Math.Round(aqv(pos_negm, aa) / uzai, xfir)) & "" & slash
+                    l0 = Math.Round(Ycoord0 + (yPositions(pos_negm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + values(pos_negm, aa) / valueDivider * valueMultiplier)
+                    If values(pos_negm, aa) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(values(pos_negm, aa) / valueDivider, decimals)) & "" & slash
                         If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm, aa) / uzai, xfir))) & "" & slash
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(pos_negm, aa) / valueDivider, decimals))) & "" & slash
 
-                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        xp = er.MeasureString(masstextoFin, fontDraw).Width
+                        er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                     End If
 
-                    l0 = Math.Round(Ycoord0 + (aqw(pos_posm) - px.Ymin) * yp)
-                    l1 = Math.Round(y2 + aqv(pos_posm, aa) / uzai * vzafu)
-                    If aqv(pos_posm, aa) > BinaryResources.GetDouble(8) Then
+                    l0 = Math.Round(Ycoord0 + (yPositions(pos_posm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + values(pos_posm, aa) / valueDivider * valueMultiplier)
+                    If values(pos_posm, aa) > BinaryResources.GetDouble(8) Then
                         If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
-                        If vzafu >= BinaryResources.GetDouble(8) Then
-                            er.DrawString(Math.Round(aqv(pos_posm, aa) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(values(pos_posm, aa) / valueDivider, decimals) & "" & slash, fontDraw, pseudobrush, CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
                         Else
-                            masstextoFin = (Math.Round(aqv(pos_posm, aa) / uzai, xfir)) & "" & slash
+                            masstextoFin = (Math.Round(values(pos_posm, aa) / valueDivider, decimals)) & "" & slash
 
-                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                            xp = er.MeasureString(masstextoFin, fontDraw).Width
+                            er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
                         End If
                     End If
 
                     For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
                         k = j + BinaryResources.GetInt(0)
-                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
-                            If Not aqv(j, aa) = aqv(k, aa) Then
-                                l0 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
-                                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                        If Math.Round(yPositions(j), BinaryResources.GetInt(16)) = Math.Round(yPositions(k), BinaryResources.GetInt(16)) Then
+                            If Not values(j, aa) = values(k, aa) Then
+                                l0 = Math.Round(Ycoord0 + (yPositions(j) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + values(j, aa) / valueDivider * valueMultiplier)
 
-                                If Not aqv(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(j, aa) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j, aa) / uzai, xfir))) & "" & slash
+                                If Not values(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(values(j, aa) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(j, aa) / valueDivider, decimals))) & "" & slash
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
                                 End If
 
-                                l0 = Math.Round(Ycoord0 + (aqw(k) - px.Ymin) * yp)
-                                l1 = Math.Round(y2 + aqv(k, aa) / uzai * vzafu + BinaryResources.GetDouble(43))
+                                l0 = Math.Round(Ycoord0 + (yPositions(k) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + values(k, aa) / valueDivider * valueMultiplier + BinaryResources.GetDouble(43))
 
-                                If Not aqv(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
-                                    masstextoFin = (Math.Round(aqv(k, aa) / uzai, xfir)) & "" & slash
-                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k, aa) / uzai, xfir))) & "" & slash
+                                If Not values(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(values(k, aa) / valueDivider, decimals)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(values(k, aa) / valueDivider, decimals))) & "" & slash
 
-                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
-                                    If aqv(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
-                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                    xp = er.MeasureString(masstextoFin, fontDraw).Width
+                                    If values(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(masstextoFin, fontDraw, pseudobrush, CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
                                 End If
                             End If
                         End If

@@ -1,5 +1,5 @@
 Partial Module GraphDrawing2
-    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef zeta() As Double, ByRef stepZ As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef graph_magn_IN_Y As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef s13 As Double(,) = Nothing, Optional ByRef level_axial_types As Double(,) = Nothing, Optional ByRef font_style As Font = Nothing, Optional ByRef flip_signs As Boolean = False)
+    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef zeta() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef s13 As Double(,) = Nothing, Optional ByRef level_axial_types As Double(,) = Nothing, Optional ByRef font_style As Font = Nothing, Optional ByRef flip_signs As Boolean = False)
 
 
         Dim p_green As New Pen(Color.Black)
@@ -40,7 +40,7 @@ Partial Module GraphDrawing2
                 Next i
             End If
 
-            xt2 = CInt(OriginX + (graph_magn_IN_Y - main_plot.Xmin) * magnX)
+            xt2 = CInt(OriginX + (baselineX - main_plot.Xmin) * magnX)
 
             If secondary_plot.HasCustomPosition Then
                 xt2 = secondary_plot.CustomPosition.X
@@ -49,14 +49,14 @@ Partial Module GraphDrawing2
             Try
                 xp1 = xt2 : yp1 = yt2
                 first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                xp1 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                xp1 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                 first_d = BinaryResources.GetInt(0) : y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                 dblCorner.AddLine(xp1, yp1, x2, y2)
                 For first_d = BinaryResources.GetInt(0) To time_steps Step BinaryResources.GetInt(0)
 
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                    x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                     dblCorner.AddLine(xp1, yp1, x2, y2)
                     xp1 = x2 : yp1 = y2
 
@@ -144,7 +144,7 @@ Partial Module GraphDrawing2
                             End Try
 
                             dblFill.Reset()
-                            yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d - BinaryResources.GetInt(0))) * magnY) : y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : xp1 = CInt(xt2 + (((fx(first_d - BinaryResources.GetInt(0), comb)) / stepZ) * graph_magn_IN_X)) : x2 = CInt(xt2 + (((fx(first_d, comb)) / stepZ) * graph_magn_IN_X))
+                            yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d - BinaryResources.GetInt(0))) * magnY) : y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : xp1 = CInt(xt2 + (((fx(first_d - BinaryResources.GetInt(0), comb)) / valueDivider) * graph_magn_IN_X)) : x2 = CInt(xt2 + (((fx(first_d, comb)) / valueDivider) * graph_magn_IN_X))
                             dblFill.AddLine(xt2, yp1, xp1, yp1)
 
                             dblFill.AddLine(xp1, yp1, x2, y2)
@@ -166,7 +166,7 @@ Partial Module GraphDrawing2
                         For first_d = time_steps To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - next_i
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / stepZ) * graph_magn_IN_X)
+                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider) * graph_magn_IN_X)
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), x2, y2, xt2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -176,7 +176,7 @@ Partial Module GraphDrawing2
                         For first_d = BinaryResources.GetInt(1) To time_steps Step next_i
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), xt2, y2, x2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -187,7 +187,7 @@ Partial Module GraphDrawing2
                 If sec_plot.LineWidth > BinaryResources.GetInt(1) Then
 
                     For first_d = BinaryResources.GetInt(1) To time_steps Step BinaryResources.GetInt(0)
-                        xp1 = CInt(xt2 - (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                        xp1 = CInt(xt2 - (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                         yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
                         DrawMarkGR(g, sec_plot.MarkerSize, sec_plot.MarkerSize, xp1, yp1, sec_plot)
                     Next first_d
@@ -195,21 +195,21 @@ Partial Module GraphDrawing2
                 If end_point Then
                     end_value_string = letter
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_1)) * magnY)
-                    x2 = CInt(xt2 + (fx(end_point_index_1, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(end_point_index_1, comb) / valueDivider * graph_magn_IN_X))
 
                     If fx(end_point_index_1, comb) < BinaryResources.GetDouble(8) Then
-                        end_value_string_suffix = Math.Round(fx(end_point_index_1, comb) / stepZ, case_type) & TextDecoder.Decode("", 57459) & end_value_string
-                        If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(end_point_index_1, comb) / stepZ, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
+                        end_value_string_suffix = Math.Round(fx(end_point_index_1, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
+                        If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(end_point_index_1, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
                         txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                         g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                     End If
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_2)) * magnY)
-                    x2 = CInt(xt2 + (fx(end_point_index_2, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(end_point_index_2, comb) / valueDivider * graph_magn_IN_X))
                     If fx(end_point_index_2, comb) > BinaryResources.GetDouble(8) Then
                         If graph_magn_IN_X >= BinaryResources.GetDouble(8) Then
-                            g.DrawString(Math.Round(fx(end_point_index_2, comb) / stepZ, case_type) & TextDecoder.Decode("", 57459) & end_value_string, font_style, text_color, x2 + BinaryResources.GetInt(21), y2 - BinaryResources.GetInt(18))
+                            g.DrawString(Math.Round(fx(end_point_index_2, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string, font_style, text_color, x2 + BinaryResources.GetInt(21), y2 - BinaryResources.GetInt(18))
                         Else
-                            end_value_string_suffix = Math.Round(fx(end_point_index_2, comb) / stepZ, case_type) & TextDecoder.Decode("", 57459) & end_value_string
+                            end_value_string_suffix = Math.Round(fx(end_point_index_2, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
                             txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                             g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                         End If
@@ -224,19 +224,19 @@ Partial Module GraphDrawing2
 
                             Else
                                 y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                                x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                                x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 If If(fx(first_d, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
-                                    end_value_string_suffix = Math.Round(fx(first_d, comb) / stepZ, case_type) & TextDecoder.Decode("", 57459) & end_value_string
-                                    If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(first_d, comb) / stepZ, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
+                                    end_value_string_suffix = Math.Round(fx(first_d, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
+                                    If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(first_d, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
                                     txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                                     If fx(first_d, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
                                     g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(26))
                                 End If
                                 y2 = CInt(OriginY + (main_plot.Ymax - zeta(next_i)) * magnY)
-                                x2 = CInt(xt2 + (fx(next_i, comb) / stepZ * graph_magn_IN_X + BinaryResources.GetDouble(43)))
+                                x2 = CInt(xt2 + (fx(next_i, comb) / valueDivider * graph_magn_IN_X + BinaryResources.GetDouble(43)))
                                 If If(fx(next_i, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
-                                    end_value_string_suffix = Math.Round(fx(next_i, comb) / stepZ, case_type) & TextDecoder.Decode("", 57459) & end_value_string
-                                    If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(next_i, comb) / stepZ, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
+                                    end_value_string_suffix = Math.Round(fx(next_i, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
+                                    If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(next_i, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 57459) & end_value_string
                                     txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                                     If fx(next_i, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
 
@@ -253,7 +253,7 @@ Partial Module GraphDrawing2
         End If
 
     End Sub
-    Public Sub Draw_NewDoublePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef fy(,) As Double, ByRef zeta() As Double, ByRef stepZ As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef graph_magn_IN_Y As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef font_style As Font = Nothing)
+    Public Sub Draw_NewDoublePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef fy(,) As Double, ByRef zeta() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef font_style As Font = Nothing)
 
         Dim p_green As New Pen(Color.Black)
         Dim p_green_brush As New SolidBrush(Color.Black)
@@ -314,8 +314,8 @@ Partial Module GraphDrawing2
                 Next i
             End If
 
-            sup_max_m23 /= stepZ : sup_min_m23 /= stepZ
-            xt2 = CInt(OriginX + (graph_magn_IN_Y - main_plot.Xmin) * magnX)
+            sup_max_m23 /= valueDivider : sup_min_m23 /= valueDivider
+            xt2 = CInt(OriginX + (baselineX - main_plot.Xmin) * magnX)
             If secondary_plot.HasCustomPosition Then
                 xt2 = secondary_plot.CustomPosition.X
             End If
@@ -325,16 +325,16 @@ Partial Module GraphDrawing2
             Try
                 xp1 = xt2 : yp1 = yt2
                 first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                xp1 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
-                x3 = CInt(xt2 + (fy(first_d, comb) / stepZ * graph_magn_IN_X))
+                xp1 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
+                x3 = CInt(xt2 + (fy(first_d, comb) / valueDivider * graph_magn_IN_X))
                 dblCorner.AddLine(xp1, yp1, x3, yp1)
 
                 xp1 = x3
                 For first_d = BinaryResources.GetInt(0) To time_steps Step BinaryResources.GetInt(0)
 
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                    x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
-                    x3 = CInt(xt2 + (fy(first_d, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
+                    x3 = CInt(xt2 + (fy(first_d, comb) / valueDivider * graph_magn_IN_X))
                     dblCorner.AddLine(xp1, yp1, x2, y2)
                     dblCorner.AddLine(x2, y2, x3, y2)
 
@@ -419,7 +419,7 @@ Partial Module GraphDrawing2
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
                                 y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                                x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                                x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), x2, y2, xt2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -433,7 +433,7 @@ Partial Module GraphDrawing2
 
 
                                 y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                                x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                                x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), xt2, y2, x2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -444,7 +444,7 @@ Partial Module GraphDrawing2
                 If sec_plot.LineWidth > BinaryResources.GetInt(1) Then
 
                     For first_d = BinaryResources.GetInt(1) To time_steps Step BinaryResources.GetInt(0)
-                        xp1 = CInt(xt2 - (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                        xp1 = CInt(xt2 - (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                         yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
                         DrawMarkGR(g, sec_plot.MarkerSize, sec_plot.MarkerSize, xp1, yp1, sec_plot)
                     Next first_d
@@ -454,25 +454,25 @@ Partial Module GraphDrawing2
                     end_value_string = letter
 
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_1)) * magnY)
-                    x2 = CInt(xt2 + (fx(end_point_index_1, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(end_point_index_1, comb) / valueDivider * graph_magn_IN_X))
 
                     If fx(end_point_index_1, comb) < BinaryResources.GetDouble(8) Then
-                        end_value_string_suffix = Math.Round(fx(end_point_index_1, comb) / stepZ, case_type) & TextDecoder.Decode("", 63213) & end_value_string
+                        end_value_string_suffix = Math.Round(fx(end_point_index_1, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string
                         If end_point_index_1 = 0 Then y2 = y2 - BinaryResources.GetInt(18)
-                        If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(end_point_index_1, comb) / stepZ, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
+                        If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(end_point_index_1, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
                         txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                         g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                     End If
                     y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_2)) * magnY)
-                    x2 = CInt(xt2 + (fx(end_point_index_2, comb) / stepZ * graph_magn_IN_X))
+                    x2 = CInt(xt2 + (fx(end_point_index_2, comb) / valueDivider * graph_magn_IN_X))
                     If fx(end_point_index_2, comb) > BinaryResources.GetDouble(8) Then
                         If end_point_index_2 = 0 Then y2 = y2 - BinaryResources.GetInt(18)
                         If graph_magn_IN_X >= BinaryResources.GetDouble(8) Then
 
-                            g.DrawString(Math.Round(fx(end_point_index_2, comb) / stepZ, case_type) & TextDecoder.Decode("", 63213) & end_value_string, font_style, text_color, x2 + BinaryResources.GetInt(21), y2 - BinaryResources.GetInt(18))
+                            g.DrawString(Math.Round(fx(end_point_index_2, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string, font_style, text_color, x2 + BinaryResources.GetInt(21), y2 - BinaryResources.GetInt(18))
 
                         Else
-                            end_value_string_suffix = Math.Round(fx(end_point_index_2, comb) / stepZ, case_type) & TextDecoder.Decode("", 63213) & end_value_string
+                            end_value_string_suffix = Math.Round(fx(end_point_index_2, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string
                             txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                             g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                         End If
@@ -486,19 +486,19 @@ Partial Module GraphDrawing2
 
 
                             y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
-                            x2 = CInt(xt2 + (fx(first_d, comb) / stepZ * graph_magn_IN_X))
+                            x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                             If If(fx(first_d, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
-                                end_value_string_suffix = Math.Round(fx(first_d, comb) / stepZ, case_type) & TextDecoder.Decode("", 63213) & end_value_string
-                                If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(first_d, comb) / stepZ, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
+                                end_value_string_suffix = Math.Round(fx(first_d, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string
+                                If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(first_d, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
                                 txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                                 If fx(first_d, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
                                 g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(26))
                             End If
                             y2 = CInt(OriginY + (main_plot.Ymax - zeta(next_i)) * magnY)
-                            x2 = CInt(xt2 + (fx(next_i, comb) / stepZ * graph_magn_IN_X + BinaryResources.GetDouble(43)))
+                            x2 = CInt(xt2 + (fx(next_i, comb) / valueDivider * graph_magn_IN_X + BinaryResources.GetDouble(43)))
                             If If(fx(next_i, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
-                                end_value_string_suffix = Math.Round(fx(next_i, comb) / stepZ, case_type) & TextDecoder.Decode("", 63213) & end_value_string
-                                If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(next_i, comb) / stepZ, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
+                                end_value_string_suffix = Math.Round(fx(next_i, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string
+                                If hatch Then end_value_string_suffix = Math.Abs(Math.Round(fx(next_i, comb) / valueDivider, case_type)) & TextDecoder.Decode("", 63213) & end_value_string
                                 txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                                 If fx(next_i, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
 

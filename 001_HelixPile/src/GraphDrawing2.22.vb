@@ -1,9 +1,9 @@
 Partial Module GraphDrawing2
 
 
-    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal Station As Integer, ByRef Flow(,) As Double, ByRef YArray() As Double, ByRef MaxY As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef Xaxis As Double, ByRef YFlow As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String,
+    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal column As Integer, ByRef values(,) As Double, ByRef YArray() As Double, ByRef valueDivider As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String,
                               ByRef i1 As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean,
-                              ByRef TempScalar As GraphSettings, ByRef SectionDecimalPointString As Integer,
+                              ByRef TempScalar As GraphSettings, ByRef decimals As Integer,
                               ByRef MinMaxArray(,) As Double, ByRef ArrayToMinimized(,) As Double, ByRef LabelFont As Font,
                               ByRef LabelSignChangesOnly As Boolean, ByVal Is_Element_Inactive(,) As Boolean)
 
@@ -43,12 +43,12 @@ Partial Module GraphDrawing2
             nExtremeX = BinaryResources.GetInt(1)
             LastExtremeX = BinaryResources.GetInt(1)
             For pc = BinaryResources.GetInt(1) To XSbuffer Step BinaryResources.GetInt(0)
-                If Flow(pc, Station) > MaxXNum Then
-                    MaxXNum = Flow(pc, Station)
+                If values(pc, column) > MaxXNum Then
+                    MaxXNum = values(pc, column)
                     LastExtremeX = pc
                 End If
-                If Flow(pc, Station) < MinXNum Then
-                    MinXNum = Flow(pc, Station)
+                If values(pc, column) < MinXNum Then
+                    MinXNum = values(pc, column)
                     nExtremeX = pc
                 End If
             Next
@@ -58,7 +58,7 @@ Partial Module GraphDrawing2
         Dim XSpointY, XSpointX As Integer
         Dim XSpointY2, XSpointX2 As Integer
 
-        MaxXPixals = ((YFlow - Scalar.Xmin) * ScalarX) + ScalarStartX
+        MaxXPixals = ((baselineX - Scalar.Xmin) * ScalarX) + ScalarStartX
         If TempScalar.HasCustomPosition = True Then
             MaxXPixals = TempScalar.CustomPosition.X
         End If
@@ -69,16 +69,16 @@ Partial Module GraphDrawing2
             XSpointY = XSpointY2
             XSection = BinaryResources.GetInt(1)
             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-            XSpointX = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
+            XSpointX = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
             XSection = BinaryResources.GetInt(0)
             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-            XSpointX2 = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
+            XSpointX2 = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
 
-            If Is_Element_Inactive(XSection, Station) = False Then NewPath.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
+            If Is_Element_Inactive(XSection, column) = False Then NewPath.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
             For XSection = BinaryResources.GetInt(0) To XSbuffer Step BinaryResources.GetInt(0)
                 XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                XSpointX2 = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
-                If Is_Element_Inactive(XSection, Station) = False Then
+                XSpointX2 = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
+                If Is_Element_Inactive(XSection, column) = False Then
                     NewPath.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
                 Else
                     XSpointX2 = MaxXPixals
@@ -152,30 +152,30 @@ Partial Module GraphDrawing2
 
                         Try
 
-                            If Flow(XSection, Station) >= BinaryResources.GetDouble(8) Then
-                                If ArrayToMinimized(XSection, Station) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                HTR = System.Math.Abs(Flow(XSection, Station) / ArrayToMinimized(XSection, Station))
+                            If values(XSection, column) >= BinaryResources.GetDouble(8) Then
+                                If ArrayToMinimized(XSection, column) = BinaryResources.GetDouble(8) Then Throw New Exception
+                                HTR = System.Math.Abs(values(XSection, column) / ArrayToMinimized(XSection, column))
                             Else
-                                If MinMaxArray(XSection, Station) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                HTR = System.Math.Abs(Flow(XSection, Station) / MinMaxArray(XSection, Station))
+                                If MinMaxArray(XSection, column) = BinaryResources.GetDouble(8) Then Throw New Exception
+                                HTR = System.Math.Abs(values(XSection, column) / MinMaxArray(XSection, column))
                             End If
                         Catch ex As Exception
 
-                            If Flow(XSection, Station) = BinaryResources.GetDouble(8) Then HTR = BinaryResources.GetDouble(8) Else HTR = BinaryResources.GetDouble(85)
+                            If values(XSection, column) = BinaryResources.GetDouble(8) Then HTR = BinaryResources.GetDouble(8) Else HTR = BinaryResources.GetDouble(85)
                         End Try
 
                         NewPath3.Reset()
 
                         XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection - BinaryResources.GetInt(0))) * ScalarY)
                         XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                        XSpointX = MaxXPixals + (Flow(XSection - BinaryResources.GetInt(0), Station) / MaxY * Xaxis)
-                        XSpointX2 = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
-                        If Is_Element_Inactive(XSection, Station) = False Then NewPath3.AddLine(MaxXPixals, XSpointY, XSpointX, XSpointY)
+                        XSpointX = MaxXPixals + (values(XSection - BinaryResources.GetInt(0), column) / valueDivider * valueMultiplier)
+                        XSpointX2 = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
+                        If Is_Element_Inactive(XSection, column) = False Then NewPath3.AddLine(MaxXPixals, XSpointY, XSpointX, XSpointY)
 
-                        If Is_Element_Inactive(XSection, Station) = False Then NewPath3.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
+                        If Is_Element_Inactive(XSection, column) = False Then NewPath3.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
 
-                        If Is_Element_Inactive(XSection, Station) = False Then NewPath3.AddLine(XSpointX2, XSpointY2, MaxXPixals, XSpointY2)
-                        If Is_Element_Inactive(XSection, Station) = False Then NewPath3.CloseFigure()
+                        If Is_Element_Inactive(XSection, column) = False Then NewPath3.AddLine(XSpointX2, XSpointY2, MaxXPixals, XSpointY2)
+                        If Is_Element_Inactive(XSection, column) = False Then NewPath3.CloseFigure()
 
                         FillBrush.Color = UnitConversions.interpolatedColor(HTR)
                         g.FillPath(FillBrush, NewPath3)
@@ -192,21 +192,21 @@ Partial Module GraphDrawing2
 
                 If FrancisCurveSetting.Smooth = False Then
                     For XSection = XSbuffer To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - nAutoInterval
-                        If Math.Abs(Flow(XSection, Station) * Xaxis) > BinaryResources.GetDouble(95) Then
+                        If Math.Abs(values(XSection, column) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX2 = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
+                            XSpointX2 = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
 
-                            If Is_Element_Inactive(XSection, Station) = False Then
+                            If Is_Element_Inactive(XSection, column) = False Then
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), XSpointX2, XSpointY2, MaxXPixals, XSpointY2, "", CBool(BinaryResources.GetInt(1)), FrancisCurveSetting.LinePen.Color, LabelFont)
                             End If
                         End If
                     Next
                 Else
                     For XSection = BinaryResources.GetInt(1) To XSbuffer Step nAutoInterval
-                        If Math.Abs(Flow(XSection, Station) * Xaxis) > BinaryResources.GetDouble(95) Then
+                        If Math.Abs(values(XSection, column) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX2 = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
-                            If Is_Element_Inactive(XSection, Station) = False Then
+                            XSpointX2 = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
+                            If Is_Element_Inactive(XSection, column) = False Then
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), MaxXPixals, XSpointY2, XSpointX2, XSpointY2, "", CBool(BinaryResources.GetInt(1)), FrancisCurveSetting.LinePen.Color, LabelFont)
                             End If
                         End If
@@ -215,29 +215,29 @@ Partial Module GraphDrawing2
             End If
             If FrancisCurveSetting.LineWidth > BinaryResources.GetInt(1) Then
                 For XSection = BinaryResources.GetInt(1) To XSbuffer Step BinaryResources.GetInt(0)
-                    XSpointX = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
+                    XSpointX = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
                     XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                    If Is_Element_Inactive(XSection, Station) = False Then DrawMarkGR(g, FrancisCurveSetting.MarkerSize, FrancisCurveSetting.MarkerSize, XSpointX, XSpointY, FrancisCurveSetting)
+                    If Is_Element_Inactive(XSection, column) = False Then DrawMarkGR(g, FrancisCurveSetting.MarkerSize, FrancisCurveSetting.MarkerSize, XSpointX, XSpointY, FrancisCurveSetting)
                 Next
             End If
             If DisplayMaxMin = True Then
                 xmnstr = LeftMarginLabel
                 XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(nExtremeX)) * ScalarY)
-                XSpointX = MaxXPixals + (Flow(nExtremeX, Station) / MaxY * Xaxis)
-                If Flow(nExtremeX, Station) < BinaryResources.GetDouble(8) Then
-                    xmxstr = CStr(System.Math.Round(Flow(nExtremeX, Station) / MaxY, SectionDecimalPointString)) & TextDecoder.Decode("і", 60755) & xmnstr
-                    If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(Flow(nExtremeX, Station) / MaxY, SectionDecimalPointString))) & TextDecoder.Decode("і", 60755) & xmnstr
+                XSpointX = MaxXPixals + (values(nExtremeX, column) / valueDivider * valueMultiplier)
+                If values(nExtremeX, column) < BinaryResources.GetDouble(8) Then
+                    xmxstr = CStr(System.Math.Round(values(nExtremeX, column) / valueDivider, decimals)) & TextDecoder.Decode("і", 60755) & xmnstr
+                    If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(values(nExtremeX, column) / valueDivider, decimals))) & TextDecoder.Decode("і", 60755) & xmnstr
                     MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                     g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY - BinaryResources.GetInt(18))
 
                 End If
                 XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(LastExtremeX)) * ScalarY)
-                XSpointX = MaxXPixals + (Flow(LastExtremeX, Station) / MaxY * Xaxis)
-                If Flow(LastExtremeX, Station) > BinaryResources.GetDouble(8) Then
-                    If Xaxis >= BinaryResources.GetDouble(8) Then
-                        g.DrawString(CStr(System.Math.Round(Flow(LastExtremeX, Station) / MaxY, SectionDecimalPointString)) & TextDecoder.Decode("і", 60755) & xmnstr, LabelFont, BrushColor, XSpointX + BinaryResources.GetInt(21), XSpointY - BinaryResources.GetInt(18))
+                XSpointX = MaxXPixals + (values(LastExtremeX, column) / valueDivider * valueMultiplier)
+                If values(LastExtremeX, column) > BinaryResources.GetDouble(8) Then
+                    If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                        g.DrawString(CStr(System.Math.Round(values(LastExtremeX, column) / valueDivider, decimals)) & TextDecoder.Decode("і", 60755) & xmnstr, LabelFont, BrushColor, XSpointX + BinaryResources.GetInt(21), XSpointY - BinaryResources.GetInt(18))
                     Else
-                        xmxstr = CStr(System.Math.Round(Flow(LastExtremeX, Station) / MaxY, SectionDecimalPointString)) & TextDecoder.Decode("і", 60755) & xmnstr
+                        xmxstr = CStr(System.Math.Round(values(LastExtremeX, column) / valueDivider, decimals)) & TextDecoder.Decode("і", 60755) & xmnstr
                         MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                         g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY - BinaryResources.GetInt(18))
                     End If
@@ -245,32 +245,32 @@ Partial Module GraphDrawing2
                 For XSection = BinaryResources.GetInt(1) To XSbuffer - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Num = XSection + BinaryResources.GetInt(0)
                     If Math.Round(YArray(XSection), BinaryResources.GetInt(16)) = Math.Round(YArray(Num), BinaryResources.GetInt(16)) Then
-                        If Flow(XSection, Station) <> Flow(Num, Station) Then
+                        If values(XSection, column) <> values(Num, column) Then
                             If LabelSignChangesOnly = True Then
-                                If ((Not Flow(XSection, Station) >= BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (Not Flow(Num, Station) >= BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1))) Or (Flow(XSection, Station) < BinaryResources.GetDouble(8) And Flow(Num, Station) < BinaryResources.GetDouble(8)) Then
+                                If ((Not values(XSection, column) >= BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (Not values(Num, column) >= BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1))) Or (values(XSection, column) < BinaryResources.GetDouble(8) And values(Num, column) < BinaryResources.GetDouble(8)) Then
                                     GoTo ChkStation10
                                 End If
                             End If
                             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX = MaxXPixals + (Flow(XSection, Station) / MaxY * Xaxis)
+                            XSpointX = MaxXPixals + (values(XSection, column) / valueDivider * valueMultiplier)
 
-                            If (Flow(XSection, Station) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (XSection = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (XSection = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
-                                xmxstr = CStr(System.Math.Round(Flow(XSection, Station) / MaxY, SectionDecimalPointString)) & TextDecoder.Decode("і", 60755) & xmnstr
+                            If (values(XSection, column) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (XSection = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (XSection = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
+                                xmxstr = CStr(System.Math.Round(values(XSection, column) / valueDivider, decimals)) & TextDecoder.Decode("і", 60755) & xmnstr
                                 If Print_Neg_As_Pos = True Then
-                                    xmxstr = CStr(System.Math.Abs(System.Math.Round(Flow(XSection, Station) / MaxY, SectionDecimalPointString))) & TextDecoder.Decode("і", 60755) & xmnstr
+                                    xmxstr = CStr(System.Math.Abs(System.Math.Round(values(XSection, column) / valueDivider, decimals))) & TextDecoder.Decode("і", 60755) & xmnstr
                                 End If
                                 MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
-                                If Flow(XSection, Station) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
+                                If values(XSection, column) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
                                 g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY - BinaryResources.GetInt(26))
                             End If
 
                             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(Num)) * ScalarY)
-                            XSpointX = MaxXPixals + (Flow(Num, Station) / MaxY * Xaxis) + BinaryResources.GetDouble(43)
-                            If (Flow(Num, Station) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (Num = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (Num = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
-                                xmxstr = CStr(System.Math.Round(Flow(Num, Station) / MaxY, SectionDecimalPointString)) & TextDecoder.Decode("і", 60755) & xmnstr
-                                If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(Flow(Num, Station) / MaxY, SectionDecimalPointString))) & TextDecoder.Decode("і", 60755) & xmnstr
+                            XSpointX = MaxXPixals + (values(Num, column) / valueDivider * valueMultiplier) + BinaryResources.GetDouble(43)
+                            If (values(Num, column) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (Num = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (Num = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
+                                xmxstr = CStr(System.Math.Round(values(Num, column) / valueDivider, decimals)) & TextDecoder.Decode("і", 60755) & xmnstr
+                                If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(values(Num, column) / valueDivider, decimals))) & TextDecoder.Decode("і", 60755) & xmnstr
                                 MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
-                                If Flow(Num, Station) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
+                                If values(Num, column) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
                                 g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY + BinaryResources.GetInt(2))
                             End If
                         End If
@@ -283,7 +283,7 @@ ChkStation10:
         End Try
     End Sub
 
-    Public Sub Draw_NewSingleArrayGraphRotated(ByRef g As Graphics, ByRef PointArray() As Double, ByRef YArray() As Double, ByRef Xaxis2 As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef MaxY As Double, ByRef Xaxis As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String, ByRef i1 As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean, ByRef TempScalar As GraphSettings, ByRef SectionDecimalPointString As Integer, ByRef LabelFont As Font)
+    Public Sub Draw_NewSingleArrayGraphRotated(ByRef g As Graphics, ByRef PointArray() As Double, ByRef YArray() As Double, ByRef valueDivider As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String, ByRef i1 As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean, ByRef TempScalar As GraphSettings, ByRef decimals As Integer, ByRef LabelFont As Font)
 
         Dim NoShadowBrush As New Pen(Color.Black)
         Dim pn As Pen = FrancisCurveSetting.LinePen
@@ -331,14 +331,14 @@ ChkStation10:
                 End If
             Next
         End If
-        MaxXNum = MaxXNum / Xaxis2
-        MinXNum = MinXNum / Xaxis2
+        MaxXNum = MaxXNum / valueDivider
+        MinXNum = MinXNum / valueDivider
 
         Dim XSection As Integer
         Dim XSpointY, XSpointX As Integer
         Dim XSpointY2, XSpointX2 As Integer
 
-        MaxXPixals = ((Xaxis - Scalar.Xmin) * ScalarX) + ScalarStartX
+        MaxXPixals = ((baselineX - Scalar.Xmin) * ScalarX) + ScalarStartX
         If TempScalar.HasCustomPosition = True Then
             MaxXPixals = TempScalar.CustomPosition.X
         End If
@@ -349,16 +349,16 @@ ChkStation10:
             XSpointY = XSpointY2
             XSection = BinaryResources.GetInt(1)
             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-            XSpointX = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+            XSpointX = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
             XSection = BinaryResources.GetInt(0)
             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-            XSpointX2 = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+            XSpointX2 = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
 
             NewPath.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
 
             For XSection = BinaryResources.GetInt(0) To XSbuffer Step BinaryResources.GetInt(0)
                 XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                XSpointX2 = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+                XSpointX2 = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
                 NewPath.AddLine(XSpointX, XSpointY, XSpointX2, XSpointY2)
                 XSpointX = XSpointX2
                 XSpointY = XSpointY2
@@ -429,17 +429,17 @@ ChkStation10:
 
                 If FrancisCurveSetting.Smooth = False Then
                     For XSection = XSbuffer To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - nAutoInterval
-                        If Math.Abs(PointArray(XSection) * MaxY) > BinaryResources.GetDouble(95) Then
+                        If Math.Abs(PointArray(XSection) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX2 = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+                            XSpointX2 = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
                             Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), XSpointX2, XSpointY2, MaxXPixals, XSpointY2, "", CBool(BinaryResources.GetInt(1)), FrancisCurveSetting.LinePen.Color, LabelFont)
                         End If
                     Next
                 Else
                     For XSection = BinaryResources.GetInt(1) To XSbuffer Step nAutoInterval
-                        If Math.Abs(PointArray(XSection) * MaxY) > BinaryResources.GetDouble(95) Then
+                        If Math.Abs(PointArray(XSection) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                             XSpointY2 = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX2 = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+                            XSpointX2 = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
                             Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), MaxXPixals, XSpointY2, XSpointX2, XSpointY2, "", CBool(BinaryResources.GetInt(1)), FrancisCurveSetting.LinePen.Color, LabelFont)
                         End If
                     Next
@@ -449,34 +449,34 @@ ChkStation10:
             If FrancisCurveSetting.LineWidth > BinaryResources.GetInt(1) Then
                 For XSection = BinaryResources.GetInt(1) To XSbuffer Step BinaryResources.GetInt(0)
                     XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                    XSpointX = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+                    XSpointX = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
                     DrawMarkGR(g, FrancisCurveSetting.MarkerSize, FrancisCurveSetting.MarkerSize, XSpointX, XSpointY, FrancisCurveSetting)
                 Next
             End If
             If DisplayMaxMin = True Then
                 xmnstr = LeftMarginLabel
                 XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(nExtremeX)) * ScalarY)
-                XSpointX = MaxXPixals + (PointArray(nExtremeX) / Xaxis2 * MaxY)
+                XSpointX = MaxXPixals + (PointArray(nExtremeX) / valueDivider * valueMultiplier)
                 If PointArray(nExtremeX) < BinaryResources.GetDouble(8) Then
-                    xmxstr = CStr(System.Math.Round(PointArray(nExtremeX) / Xaxis2, SectionDecimalPointString)) & TextDecoder.Decode("і", 62376) & xmnstr
+                    xmxstr = CStr(System.Math.Round(PointArray(nExtremeX) / valueDivider, decimals)) & TextDecoder.Decode("і", 62376) & xmnstr
                     If nExtremeX = 0 Then
                         XSpointY = XSpointY - BinaryResources.GetInt(18)
                     End If
-                    If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(nExtremeX) / Xaxis2, SectionDecimalPointString))) & TextDecoder.Decode("і", 62376) & xmnstr
+                    If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(nExtremeX) / valueDivider, decimals))) & TextDecoder.Decode("і", 62376) & xmnstr
                     MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                     g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY - BinaryResources.GetInt(18))
                 End If
 
                 XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(LastExtremeX)) * ScalarY)
-                XSpointX = MaxXPixals + (PointArray(LastExtremeX) / Xaxis2 * MaxY)
+                XSpointX = MaxXPixals + (PointArray(LastExtremeX) / valueDivider * valueMultiplier)
                 If PointArray(LastExtremeX) > BinaryResources.GetDouble(8) Then
                     If LastExtremeX = 0 Then
                         XSpointY = XSpointY - BinaryResources.GetInt(18)
                     End If
-                    If MaxY >= BinaryResources.GetDouble(8) Then
-                        g.DrawString(CStr(System.Math.Round(PointArray(LastExtremeX) / Xaxis2, SectionDecimalPointString)) & TextDecoder.Decode("і", 62376) & xmnstr, LabelFont, BrushColor, XSpointX + BinaryResources.GetInt(21), XSpointY - BinaryResources.GetInt(18))
+                    If valueMultiplier >= BinaryResources.GetDouble(8) Then
+                        g.DrawString(CStr(System.Math.Round(PointArray(LastExtremeX) / valueDivider, decimals)) & TextDecoder.Decode("і", 62376) & xmnstr, LabelFont, BrushColor, XSpointX + BinaryResources.GetInt(21), XSpointY - BinaryResources.GetInt(18))
                     Else
-                        xmxstr = CStr(System.Math.Round(PointArray(LastExtremeX) / Xaxis2, SectionDecimalPointString)) & TextDecoder.Decode("і", 62376) & xmnstr
+                        xmxstr = CStr(System.Math.Round(PointArray(LastExtremeX) / valueDivider, decimals)) & TextDecoder.Decode("і", 62376) & xmnstr
                         MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                         g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY - BinaryResources.GetInt(18))
                     End If
@@ -487,12 +487,12 @@ ChkStation10:
                         If PointArray(XSection) <> PointArray(Num) Then
 
                             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
-                            XSpointX = MaxXPixals + (PointArray(XSection) / Xaxis2 * MaxY)
+                            XSpointX = MaxXPixals + (PointArray(XSection) / valueDivider * valueMultiplier)
 
                             If (PointArray(XSection) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (XSection = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (XSection = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
-                                xmxstr = CStr(System.Math.Round(PointArray(XSection) / Xaxis2, SectionDecimalPointString)) & TextDecoder.Decode("і", 62376) & xmnstr
+                                xmxstr = CStr(System.Math.Round(PointArray(XSection) / valueDivider, decimals)) & TextDecoder.Decode("і", 62376) & xmnstr
                                 If Print_Neg_As_Pos = True Then
-                                    xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(XSection) / Xaxis2, SectionDecimalPointString))) & TextDecoder.Decode("і", 62376) & xmnstr
+                                    xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(XSection) / valueDivider, decimals))) & TextDecoder.Decode("і", 62376) & xmnstr
                                 End If
                                 MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                                 If PointArray(XSection) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
@@ -500,10 +500,10 @@ ChkStation10:
                             End If
 
                             XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(Num)) * ScalarY)
-                            XSpointX = MaxXPixals + (PointArray(Num) / Xaxis2 * MaxY) + BinaryResources.GetDouble(43)
+                            XSpointX = MaxXPixals + (PointArray(Num) / valueDivider * valueMultiplier) + BinaryResources.GetDouble(43)
                             If (PointArray(Num) = BinaryResources.GetDouble(8)) = CBool(BinaryResources.GetInt(1)) And (Num = LastExtremeX) = CBool(BinaryResources.GetInt(1)) And (Num = nExtremeX) = CBool(BinaryResources.GetInt(1)) Then
-                                xmxstr = CStr(System.Math.Round(PointArray(Num) / Xaxis2, SectionDecimalPointString)) & TextDecoder.Decode("і", 62376) & xmnstr
-                                If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(Num) / Xaxis2, SectionDecimalPointString))) & TextDecoder.Decode("і", 62376) & xmnstr
+                                xmxstr = CStr(System.Math.Round(PointArray(Num) / valueDivider, decimals)) & TextDecoder.Decode("і", 62376) & xmnstr
+                                If Print_Neg_As_Pos = True Then xmxstr = CStr(System.Math.Abs(System.Math.Round(PointArray(Num) / valueDivider, decimals))) & TextDecoder.Decode("і", 62376) & xmnstr
                                 MaxPixlas = g.MeasureString(xmxstr, LabelFont).Width
                                 If PointArray(Num) > BinaryResources.GetDouble(8) Then MaxPixlas = BinaryResources.GetDouble(1653)
                                 g.DrawString(xmxstr, LabelFont, BrushColor, XSpointX - BinaryResources.GetInt(16) - MaxPixlas, XSpointY + BinaryResources.GetInt(2))

@@ -2,7 +2,7 @@ Imports System.Drawing.Drawing2D
 
 Partial Module GraphDrawing2
 
-    Sub Draw_NewSinglePointGraph_WithMaxAboveI(ByRef g As Graphics, ByVal PointI As Integer, ByRef NewVals(,) As Double, ByRef newheaders() As Double, ByRef valueDivider As Double, ByRef Grp As GraphSettings, ByRef fog As SeriesStyle, ByRef valueMultiplier As Double, ByRef LoadMatrix As Double, ByVal ZeroX As Double, ByVal ZeroY As Double, ByRef PrintMaxValue As Boolean, ByRef maxTextBefore As String, ByRef GraphStyle As Integer, ByRef BrushFeltolt As Brush, ByRef WriteOppositeSign As Boolean, ByRef Grp2 As GraphSettings, ByRef Decimals As Integer, ByRef GraphText_Font As Font, ByRef breakPhoint As Integer)
+    Sub Draw_NewSinglePointGraph_WithMaxAboveI(ByRef g As Graphics, ByVal PointI As Integer, ByRef NewVals(,) As Double, ByRef newheaders() As Double, ByRef valueDivider As Double, ByRef Grp As GraphSettings, ByRef fog As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ZeroX As Double, ByVal ZeroY As Double, ByRef PrintMaxValue As Boolean, ByRef maxTextBefore As String, ByRef GraphStyle As Integer, ByRef BrushFeltolt As Brush, ByRef WriteOppositeSign As Boolean, ByRef Grp2 As GraphSettings, ByRef Decimals As Integer, ByRef GraphText_Font As Font, ByRef breakPhoint As Integer)
         Dim blackPen As New Pen(Color.Black)
         Dim BlackBrush As New SolidBrush(Color.Black)
         Dim bBrush As New SolidBrush(Color.Black)
@@ -73,7 +73,7 @@ Partial Module GraphDrawing2
             maxXD = maxXD / valueDivider
             maxI = maxI / valueDivider
             maxD = maxD / valueDivider
-            ZeroPointX = ZeroX + (LoadMatrix - Grp.Xmin) * x_scale
+            ZeroPointX = ZeroX + (baselineX - Grp.Xmin) * x_scale
             If Grp2.HasCustomPosition Then
                 ZeroPointX = Grp2.CustomPosition.X
             End If

@@ -158,8 +158,8 @@ Partial Module GraphDrawing2
                 Dim str2 As String
                 str1 = paramSet.YLabel.Substring(0, index1)
                 str1 = str1 & "L"
-                Dim lll As Integer = paramSet.YLabel.Length
-                str2 = paramSet.YLabel.Substring(index1, lll - index1)
+                Dim labelLength As Integer = paramSet.YLabel.Length
+                str2 = paramSet.YLabel.Substring(index1, labelLength - index1)
                 xstring = str1 & str2
             Else
                 xstring = paramSet.YLabel
@@ -236,8 +236,8 @@ Partial Module GraphDrawing2
                 Dim str2 As String
                 str1 = paramSet.YLabel.Substring(0, index1)
                 str1 = str1 & "L"
-                Dim lll As Integer = paramSet.YLabel.Length
-                str2 = paramSet.YLabel.Substring(index1, lll - index1)
+                Dim labelLength As Integer = paramSet.YLabel.Length
+                str2 = paramSet.YLabel.Substring(index1, labelLength - index1)
                 xstring = str1 & str2
             Else
                 xstring = paramSet.YLabel
@@ -446,11 +446,11 @@ Partial Module GraphDrawing2
 
             Dim index1 As Integer = paramSet.YLabel.IndexOf("of")
             If (index1 > 0) Then
-                Dim lll As Integer
+                Dim labelLength As Integer
                 str1 = paramSet.YLabel.Substring(0, index1)
                 str1 = str1 & "log"
-                lll = paramSet.YLabel.Length
-                str2 = paramSet.YLabel.Substring(index1, lll - index1)
+                labelLength = paramSet.YLabel.Length
+                str2 = paramSet.YLabel.Substring(index1, labelLength - index1)
                 xstring = str1 & str2
             Else
                 xstring = paramSet.YLabel
@@ -516,11 +516,11 @@ Partial Module GraphDrawing2
 
             Dim index1 As Integer = paramSet.YLabel.IndexOf("of")
             If (index1 > 0) Then
-                Dim lll As Integer
+                Dim labelLength As Integer
                 str1 = paramSet.YLabel.Substring(0, index1)
                 str1 = str1 & "log"
-                lll = paramSet.YLabel.Length
-                str2 = paramSet.YLabel.Substring(index1, lll - index1)
+                labelLength = paramSet.YLabel.Length
+                str2 = paramSet.YLabel.Substring(index1, labelLength - index1)
                 xstring = str1 & str2
             Else
                 xstring = paramSet.YLabel

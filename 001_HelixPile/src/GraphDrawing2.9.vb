@@ -12,8 +12,8 @@ Partial Module GraphDrawing2
                                          ByRef CourierNewFont As Font, ByRef DrawBrush As Brush, ByRef Pen1 As Pen)
         Dim strSize As SizeF
         Dim textposx As Integer, textposy As Integer
-        Dim zkzsjz As Double
-        Dim zkzsjj As Integer
+        Dim textHeight As Double
+        Dim textWidth As Integer
         Dim kk1 = str.Length
         Dim str1 As Integer
         Dim linelistitem As String = str
@@ -24,10 +24,10 @@ Partial Module GraphDrawing2
             MsgBox(ex.ToString)
         End Try
 
-        zkzsjj = strSize.Width
+        textWidth = strSize.Width
 
         Do
-            If zkzsjj > Width0 - 5 Then
+            If textWidth > Width0 - 5 Then
                 Select Case textalignon
                     Case -1
                         str1 = kk1 - 1
@@ -44,26 +44,26 @@ Partial Module GraphDrawing2
                 End Select
             End If
             strSize = gr.MeasureString(linelistitem, CourierNewFont)
-            zkzsjj = strSize.Width
-        Loop While zkzsjj > Width0 - 5
+            textWidth = strSize.Width
+        Loop While textWidth > Width0 - 5
 
         Select Case textalignon
             Case -1
                 textposx = x1 + 2
             Case 0
-                textposx = CInt(x1 + Width0 / 2 - zkzsjj / 2)
+                textposx = CInt(x1 + Width0 / 2 - textWidth / 2)
 
             Case 1
-                textposx = x1 + Width0 - zkzsjj - 2
+                textposx = x1 + Width0 - textWidth - 2
         End Select
 
         Select Case Lineon0
             Case -1
                 textposy = y1 + 2
             Case 0
-                textposy = CInt(y1 + 2 + (zkzsjz / 2))
+                textposy = CInt(y1 + 2 + (textHeight / 2))
             Case 1
-                textposy = CInt(y1 + Height0 - 2 - zkzsjz)
+                textposy = CInt(y1 + Height0 - 2 - textHeight)
         End Select
 
         gr.DrawString(linelistitem, CourierNewFont, DrawBrush, textposx, textposy)
@@ -80,8 +80,8 @@ Partial Module GraphDrawing2
                                          ByRef FillRectangle0 As Boolean, ByRef rectanglebrush As Brush)
         Dim strSize As SizeF
         Dim textposx As Integer, textposy As Integer
-        Dim zkzsjz As Double
-        Dim zkzsjj As Integer
+        Dim textHeight As Double
+        Dim textWidth As Integer
         Dim kk1 = str.Length
         Dim str1 As Integer
         Dim linelistitem As String = str
@@ -92,11 +92,11 @@ Partial Module GraphDrawing2
             MsgBox(ex.ToString)
         End Try
 
-        zkzsjj = strSize.Width
+        textWidth = strSize.Width
 
 
         Do
-            If zkzsjj > Width0 - 5 Then
+            If textWidth > Width0 - 5 Then
                 Select Case textalignon
                     Case -1
                         str1 = kk1 - 1
@@ -113,25 +113,25 @@ Partial Module GraphDrawing2
                 End Select
             End If
             strSize = gr.MeasureString(linelistitem, CourierNewFont)
-            zkzsjj = strSize.Width
-        Loop While zkzsjj > Width0 - 5
+            textWidth = strSize.Width
+        Loop While textWidth > Width0 - 5
         Select Case textalignon
             Case -1
                 textposx = x1 + 2
             Case 0
-                textposx = CInt(x1 + Width0 / 2 - zkzsjj / 2)
+                textposx = CInt(x1 + Width0 / 2 - textWidth / 2)
 
             Case 1
-                textposx = x1 + Width0 - zkzsjj - 2
+                textposx = x1 + Width0 - textWidth - 2
         End Select
 
         Select Case Lineon0
             Case -1
                 textposy = y1 + 2
             Case 0
-                textposy = CInt(y1 + 2 + (zkzsjz / 2))
+                textposy = CInt(y1 + 2 + (textHeight / 2))
             Case 1
-                textposy = CInt(y1 + Height0 - 2 - zkzsjz)
+                textposy = CInt(y1 + Height0 - 2 - textHeight)
         End Select
         If FillRectangle0 Then
             gr.FillRectangle(rectanglebrush, x1, y1, Width0, Height0)
@@ -417,8 +417,8 @@ Partial Module GraphDrawing2
             yyy = LeftAxesOptions.YLabel.IndexOf(ChrW(59430))
             If yyy > 0 Then
                 textu = LeftAxesOptions.YLabel.Substring(0, yyy) + ChrW(61588)
-                Dim kkkk As Integer = LeftAxesOptions.YLabel.Length
-                textu = textu + LeftAxesOptions.YLabel.Substring(yyy, kkkk - yyy)
+                Dim labelLength As Integer = LeftAxesOptions.YLabel.Length
+                textu = textu + LeftAxesOptions.YLabel.Substring(yyy, labelLength - yyy)
             Else
                 textu = LeftAxesOptions.YLabel
             End If
@@ -478,8 +478,8 @@ Partial Module GraphDrawing2
             yyy = LeftAxesOptions.YLabel.IndexOf(ChrW(59430))
             If yyy > 0 Then
                 textu = LeftAxesOptions.YLabel.Substring(0, yyy) + ChrW(61588)
-                Dim kkkk As Integer = LeftAxesOptions.YLabel.Length
-                textu = textu + LeftAxesOptions.YLabel.Substring(yyy, kkkk - yyy)
+                Dim labelLength As Integer = LeftAxesOptions.YLabel.Length
+                textu = textu + LeftAxesOptions.YLabel.Substring(yyy, labelLength - yyy)
             Else
                 textu = LeftAxesOptions.YLabel
             End If

@@ -250,21 +250,21 @@ Public Class Graphics2D
     ''' <param name="ycenter">شاخص افقی محور عمودی</param>
     Public Sub drawfillPipe(pen As Object, brush As Object, diameter As Object, th As Object, scale As Object, xcenter As Object, ycenter As Object)
 
-        Dim petaa As Single = NumericConstants.GetFloat(38)
+        Dim pointCount As Single = NumericConstants.GetFloat(38)
         Dim radios As Single = scale * diameter / 2
-        Dim pointsP(0 To petaa - 1) As Point
-        For i As Single = 0 To petaa - 1 Step 1
-            pointsP(i).X = Me._originX + (scale * xcenter) + (radios * Math.Sin((i + 1) / petaa * 2 * Math.PI))
-            pointsP(i).Y = Me._originY - (scale * ycenter) + (radios * Math.Cos((i + 1) / petaa * 2 * Math.PI))
+        Dim pointsP(0 To pointCount - 1) As Point
+        For i As Single = 0 To pointCount - 1 Step 1
+            pointsP(i).X = Me._originX + (scale * xcenter) + (radios * Math.Sin((i + 1) / pointCount * 2 * Math.PI))
+            pointsP(i).Y = Me._originY - (scale * ycenter) + (radios * Math.Cos((i + 1) / pointCount * 2 * Math.PI))
         Next
 
         Dim a As New System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding)
         a.AddLines(pointsP)
         radios = scale * (diameter / 2 - th)
-        Dim pointsP2(0 To petaa - 1) As Point
-        For i As Single = 0 To petaa - 1 Step 1
-            pointsP2(i).X = Me._originX + (scale * xcenter) + (radios * Math.Sin((i + 1) / petaa * 2 * Math.PI))
-            pointsP2(i).Y = Me._originY - (scale * ycenter) + (radios * Math.Cos((i + 1) / petaa * 2 * Math.PI))
+        Dim pointsP2(0 To pointCount - 1) As Point
+        For i As Single = 0 To pointCount - 1 Step 1
+            pointsP2(i).X = Me._originX + (scale * xcenter) + (radios * Math.Sin((i + 1) / pointCount * 2 * Math.PI))
+            pointsP2(i).Y = Me._originY - (scale * ycenter) + (radios * Math.Cos((i + 1) / pointCount * 2 * Math.PI))
         Next
         Dim a2 As New System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding)
         a2.AddLines(pointsP2)
@@ -393,15 +393,15 @@ Public Class Graphics2D
     ''' <param name="y">شاخص عمودی</param>
     Public Sub drawCg(ByVal x As Object, ByVal y As Object)
 
-        Dim petaa As Single = NumericConstants.GetFloat(16)
+        Dim pointCount As Single = NumericConstants.GetFloat(16)
         Dim radios As Single = NumericConstants.GetFloat(14)
-        Dim points(0 To petaa - 1) As Point
+        Dim points(0 To pointCount - 1) As Point
         For i As Integer = 1 To 4
             points(0).X = _originX
             points(0).Y = _originY
-            For j As Single = 1 To petaa - 1 Step 1
-                points(j).X = (_originX + radios * Math.Sin(((j + 1) / petaa * Math.PI / 2 + i * Math.PI / 2)))
-                points(j).Y = (_originY + radios * Math.Cos(((j + 1) / petaa * Math.PI / 2 + i * Math.PI / 2)))
+            For j As Single = 1 To pointCount - 1 Step 1
+                points(j).X = (_originX + radios * Math.Sin(((j + 1) / pointCount * Math.PI / 2 + i * Math.PI / 2)))
+                points(j).Y = (_originY + radios * Math.Cos(((j + 1) / pointCount * Math.PI / 2 + i * Math.PI / 2)))
             Next
             If GeometryHelpers.IsOdd(i) Then
                 _bufferedGraphics.Graphics.FillPolygon(Brushes.Black, points)

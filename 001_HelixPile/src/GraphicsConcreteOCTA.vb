@@ -109,17 +109,17 @@ Public Class GraphicsConcreteOCta
 
                         Dim x As Single = CSng(-(PRS.BarDiameter - dbar / 2) / 2 + (PRS.BarDiameter - dbar / 2) * (i) / (PRS.PrestressSet_NbarsX - 1))
                         Dim y As Single = -CSng((PRS.BarSpacing - dbar / 2) / 2)
-                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, CSng(x), CSng(y))
+                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, x, y)
                         y = CSng((PRS.BarSpacing - dbar / 2) / 2)
-                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, CSng(x), CSng(y))
+                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, x, y)
                     Next
                     For j As Integer = 0 To PRS.PrestressSet_NbarsY
 
                         Dim y As Single = CSng(-(PRS.BarSpacing - dbar / 2) / 2 + (PRS.BarSpacing - dbar / 2) * (j) / (PRS.PrestressSet_NbarsY + 1))
                         Dim x As Single = -CSng((PRS.BarDiameter - dbar / 2) / 2)
-                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, CSng(x), CSng(y))
+                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, x, y)
                         x = CSng((PRS.BarDiameter - dbar / 2) / 2)
-                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, CSng(x), CSng(y))
+                        drawFillCircle(PbrFloor, Brushes.Magenta, dbar, scale, x, y)
                     Next
                 Case 3
                     For μ = 1 To PRS.Layers.Count

@@ -695,12 +695,12 @@ Partial Module HeelBlockModule
         End Sub
         Private Function RTline_ComputeFKa(ByRef line As SectionGeometry.RtLine, ByRef backslope As Double, ByRef column As Integer) As Double
             If line.yp Is Nothing Then Return 0
-            Dim StRaji As Double
+            Dim Ka As Double
             For i As Integer = 0 To line.yp.GetUpperBound(0)
-                StRaji = EarthPressure.Coulomb_Ka(line.fri(i), Math.PI / 180, backslope, 0, False, False)
-                line.sxi(i, column) = Math.Max(StRaji * line.sve(i, column) - 2 * line.ci(i) * Math.Sqrt(StRaji), 0)
-                StRaji = EarthPressure.Coulomb_Ka(line.frj(i), Math.PI / 180, backslope, 0, False, False)
-                line.sxj(i, column) = Math.Max(StRaji * line.sve(i, column) - 2 * line.cj(i) * Math.Sqrt(StRaji), 0)
+                Ka = EarthPressure.Coulomb_Ka(line.fri(i), Math.PI / 180, backslope, 0, False, False)
+                line.sxi(i, column) = Math.Max(Ka * line.sve(i, column) - 2 * line.ci(i) * Math.Sqrt(Ka), 0)
+                Ka = EarthPressure.Coulomb_Ka(line.frj(i), Math.PI / 180, backslope, 0, False, False)
+                line.sxj(i, column) = Math.Max(Ka * line.sve(i, column) - 2 * line.cj(i) * Math.Sqrt(Ka), 0)
             Next
             Dim Fk As Double
             Dim Fq As Double
@@ -714,13 +714,13 @@ Partial Module HeelBlockModule
             If line.yp Is Nothing Then Return 0
             Dim FK As Double
             Dim Fq As Double
-            Dim StRaji As Double
+            Dim Kp As Double
             Dim df1 As Double = Math.Abs(fric) + Math.PI / 180
             For i As Integer = 0 To line.yp.GetUpperBound(0)
-                StRaji = EarthPressure.Coulomb_Kp(line.fri(i), F1_Front, df1, 0, False, False, 0, 0)
-                line.sxi(i, column) = StRaji * line.sve(i, column) + 2 * line.ci(i) * Math.Sqrt(StRaji)
-                StRaji = EarthPressure.Coulomb_Kp(line.frj(i), F1_Front, df1, 0, False, False, 0, 0)
-                line.sxj(i, column) = StRaji * line.sve(i, column) + 2 * line.cj(i) * Math.Sqrt(StRaji)
+                Kp = EarthPressure.Coulomb_Kp(line.fri(i), F1_Front, df1, 0, False, False, 0, 0)
+                line.sxi(i, column) = Kp * line.sve(i, column) + 2 * line.ci(i) * Math.Sqrt(Kp)
+                Kp = EarthPressure.Coulomb_Kp(line.frj(i), F1_Front, df1, 0, False, False, 0, 0)
+                line.sxj(i, column) = Kp * line.sve(i, column) + 2 * line.cj(i) * Math.Sqrt(Kp)
             Next
             For i As Integer = 0 To line.yp.GetUpperBound(0) - 1
                 Fq = Math.Max(0.5 * (line.sxj(i, column) + line.sxi(i + 1, column)) * Math.Abs(line.yp(i) - line.yp(i + 1)), 0)
@@ -846,21 +846,21 @@ Partial Module HeelBlockModule
             Dim r As Double = 0
             Dim ResistV As Double
             Dim ActiveForce As Double
-            Dim Dummy As String = ": Sliding "
+            Dim summaryText As String = ": Sliding "
             If StageResults(stage).LoadX >= 0 Then
                 ResistV = StageResults(stage).LoadX + StageResults(stage).DemandLeft
                 ActiveForce = StageResults(stage).ResistanceRatioRight
-                Dummy = "= 0.85* ("
+                summaryText = "= 0.85* ("
 
-                Dummy = Dummy & "(" & Math.Round(StageResults(stage).LoadX, 1) &
+                summaryText = summaryText & "(" & Math.Round(StageResults(stage).LoadX, 1) &
                     "+" & Math.Round(StageResults(stage).DemandLeft, 1) &
                     " or " & Math.Round(StageResults(stage).ResistanceRatioRight, 1) &
                     "+" & Math.Round(StageResults(stage).BaseFrictionRatio, 1) & ")"
             Else
                 ResistV = Math.Abs(StageResults(stage).LoadX) + StageResults(stage).DemandRight
                 ActiveForce = StageResults(stage).ResistanceRatioLeft
-                Dummy = ""
-                Dummy = Dummy & "(" & Math.Round(Math.Abs(StageResults(stage).LoadX), 1) &
+                summaryText = ""
+                summaryText = summaryText & "(" & Math.Round(Math.Abs(StageResults(stage).LoadX), 1) &
                     "+" & Math.Round(StageResults(stage).DemandRight, 1) &
                     " or " & Math.Round(StageResults(stage).ResistanceRatioLeft, 1) &
                     "+" & Math.Round(StageResults(stage).BaseFrictionRatio, 1) & ")"
@@ -874,17 +874,17 @@ Partial Module HeelBlockModule
             Else
                 If ActiveForce > 0 Then
                     r = ResistV / ActiveForce
-                    Dummy = Dummy & "(" & Math.Round(ResistV, 1) &
+                    summaryText = summaryText & "(" & Math.Round(ResistV, 1) &
                         "/" & Math.Round(ActiveForce, 1) &
                         ")=" & Math.Round(r, 3)
-                    If r >= 1 Then Dummy &= ": FAIL!"
+                    If r >= 1 Then summaryText &= ": FAIL!"
 
                 Else
                     r = 90 'MeanReactionToDemand
                 End If
             End If
             StageResults(stage).DemandRatio = r
-            StageResults(stage).DemandSummary = Dummy
+            StageResults(stage).DemandSummary = summaryText
         End Sub
         Public Sub GenerateSummaryTable(ByRef table As String(,), ByRef section As SummaryTableBuilder.DesignSection, ByRef info As ProjectInfoHelper.ProjectInfo2)
             Dim Stages As Integer = CInt(IsActive.GetUpperBound(0))

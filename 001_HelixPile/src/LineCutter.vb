@@ -51,12 +51,12 @@ restartLines:
 
         End Function
         Public Function Clone() As CutLine
-            Dim natiewe As New CutLine
-            natiewe.X1 = Me.X1
-            natiewe.X2 = Me.X2
-            natiewe.Y1 = Me.Y1
-            natiewe.Y2 = Me.Y2
-            Return natiewe
+            Dim copy As New CutLine
+            copy.X1 = Me.X1
+            copy.X2 = Me.X2
+            copy.Y1 = Me.Y1
+            copy.Y2 = Me.Y2
+            Return copy
         End Function
 
         Public Function CutLineFromHorizontalBlock(ByRef rect As ClipBox) As List(Of CutLine)

@@ -63,7 +63,7 @@ Friend Class LoadSegmentBuilder
                 Dim x2 As Double = Context.GetX(1)
                 Dim y1 As Double = Context.GetZ(0, j)
                 Dim y2 As Double = Context.GetZ(1, j)
-                Dim xyz As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
+                Dim segmentLength As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
                 For k As Integer = 0 To mm.segments.Count - 1
                     If mm.segments(k).Active Then
                         If mm.NodeInSegment(mm.segments(k).StartNode.x, mm.segments(k).StartNode.y, x1, y1, x2, y2) AndAlso mm.NodeInSegment(mm.segments(k).EndNode.x, mm.segments(k).EndNode.y, x1, y1, x2, y2) Then
@@ -71,7 +71,7 @@ Friend Class LoadSegmentBuilder
                         End If
                     End If
                 Next
-                mm.meshEdgeFields.Add(New MeshFieldedge(mm.meshEdgeFields.Count + 1, segnsA, xyz, xR, BinaryResources.GetDouble(17) * xyz, xR))
+                mm.meshEdgeFields.Add(New MeshFieldedge(mm.meshEdgeFields.Count + 1, segnsA, segmentLength, xR, BinaryResources.GetDouble(17) * segmentLength, xR))
             Next
         End If
     End Sub
@@ -89,7 +89,7 @@ Friend Class LoadSegmentBuilder
             Next
         Else
             Dim P0() As Integer = {2, 0, 1}
-            Dim xyz As Double = Math.Sqrt((Context.GetX(1) - Context.GetX(0)) ^ 2 + (Context.GetZ(1, StageName) - Context.GetZ(0, StageName)) ^ 2)
+            Dim segmentLength As Double = Math.Sqrt((Context.GetX(1) - Context.GetX(0)) ^ 2 + (Context.GetZ(1, StageName) - Context.GetZ(0, StageName)) ^ 2)
             Dim theta, theta0 As Double
             theta = (Context.GetZ(1, StageName) - Context.GetZ(0, StageName)) / (Context.GetX(1) - Context.GetX(0))
             theta0 = Context.GetZ(0, StageName) - (Context.GetZ(1, StageName) - Context.GetZ(0, StageName)) / (Context.GetX(1) - Context.GetX(0)) * Context.GetX(0)
@@ -109,10 +109,10 @@ Friend Class LoadSegmentBuilder
                                 If checkreoccurance(x3, z3, x4, z4, segnsA) Then
                                     Dim xA As Double = Math.Sqrt((x3 - Context.GetX(0)) ^ 2 + (z3 - Context.GetZ(0, StageName)) ^ 2)
                                     Dim xB As Double = Math.Sqrt((x4 - Context.GetX(0)) ^ 2 + (z4 - Context.GetZ(0, StageName)) ^ 2)
-                                    Dim stress11 As Double = topography * (xA / xyz * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
-                                    Dim stress22 As Double = topography * (xB / xyz * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
-                                    Dim stress12 As Double = topography * (xA / xyz * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
-                                    Dim stress21 As Double = topography * (xB / xyz * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
+                                    Dim stress11 As Double = topography * (xA / segmentLength * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
+                                    Dim stress22 As Double = topography * (xB / segmentLength * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
+                                    Dim stress12 As Double = topography * (xA / segmentLength * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
+                                    Dim stress21 As Double = topography * (xB / segmentLength * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
                                     If k = 0 Then
                                         stageFile.add((j + 1) & " 0.," & stress12 & " ,0.," & stress21 & " , 0., 0.," & -stress11 & " ,0.," & -stress22 & " 0.,")
                                     ElseIf k = 1 Then
@@ -137,7 +137,7 @@ Friend Class LoadSegmentBuilder
         Dim x2 As Double = SurfaceXs(StageName)(endIndex)
         Dim y1 As Double = SurfaceYs(StageName)(startIndex)
         Dim y2 As Double = SurfaceYs(StageName)(endIndex)
-        Dim xyz As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
+        Dim segmentLength As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
         Dim theta, theta0 As Double
         theta = (y2 - y1) / (x2 - x1)
         theta0 = y1 - (y2 - y1) / (x2 - x1) * x1
@@ -156,10 +156,10 @@ Friend Class LoadSegmentBuilder
                             If checkreoccurance(x3, z3, x4, z4, segnsA) Then
                                 Dim xA As Double = Math.Sqrt((x3 - x1) ^ 2 + (z3 - y1) ^ 2)
                                 Dim xB As Double = Math.Sqrt((x4 - x1) ^ 2 + (z4 - y1) ^ 2)
-                                Dim stress11 As Double = topography * (xA / xyz * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
-                                Dim stress22 As Double = topography * (xB / xyz * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
-                                Dim stress12 As Double = topography * (xA / xyz * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
-                                Dim stress21 As Double = topography * (xB / xyz * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
+                                Dim stress11 As Double = topography * (xA / segmentLength * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
+                                Dim stress22 As Double = topography * (xB / segmentLength * (Context.GetStageZ(1, StageName) - Context.GetStageZ(0, StageName)) + Context.GetStageZ(0, StageName))
+                                Dim stress12 As Double = topography * (xA / segmentLength * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
+                                Dim stress21 As Double = topography * (xB / segmentLength * (Context.GetStageX(1, StageName) - Context.GetStageX(0, StageName)) + Context.GetStageX(0, StageName))
                                 If k = 0 Then
                                     stageFile.add((j + 1) & " 0.," & stress12 & " ,0.," & stress21 & " , 0., 0.," & -stress11 & " ,0.," & -stress22 & " 0.,")
                                 ElseIf k = 1 Then

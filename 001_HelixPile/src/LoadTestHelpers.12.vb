@@ -24,121 +24,121 @@ Partial Friend Module LoadTestHelpers
             End Enum
             Private Shared Function GetIowaSPTRange(ByVal description As String) As SptRange
 
-                Dim lazy As SptRange
+                Dim result As SptRange
                 Dim lowered As String = description.ToLower()
                 If lowered.Contains(TextDecoder.Decode("", 60678)) And lowered.Contains(TextDecoder.Decode("", 63253)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
+                    result = New SptRange(BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59858)) And lowered.Contains(TextDecoder.Decode("", 63253)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(43), BinaryResources.GetDouble(11), BinaryResources.GetDouble(15))
+                    result = New SptRange(BinaryResources.GetDouble(43), BinaryResources.GetDouble(11), BinaryResources.GetDouble(15))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 58870)) And lowered.Contains(TextDecoder.Decode("", 63253)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
+                    result = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 63253)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 58870)) And lowered.Contains(TextDecoder.Decode("", 58146)) And (If(lowered.Contains(TextDecoder.Decode("", 58379)), 1, 0) = BinaryResources.GetInt(1)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(43), BinaryResources.GetDouble(94))
+                    result = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(43), BinaryResources.GetDouble(94))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 58870)) And lowered.Contains(TextDecoder.Decode("", 62243)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
+                    result = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 58870)) And lowered.Contains(TextDecoder.Decode("", 58052)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
+                    result = New SptRange(BinaryResources.GetDouble(92), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59631)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(93), BinaryResources.GetDouble(43), BinaryResources.GetDouble(1022))
+                    result = New SptRange(BinaryResources.GetDouble(93), BinaryResources.GetDouble(43), BinaryResources.GetDouble(1022))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 62246)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(1022), BinaryResources.GetDouble(92), BinaryResources.GetDouble(97))
+                    result = New SptRange(BinaryResources.GetDouble(1022), BinaryResources.GetDouble(92), BinaryResources.GetDouble(97))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61101)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(96), BinaryResources.GetDouble(93), BinaryResources.GetDouble(1034))
+                    result = New SptRange(BinaryResources.GetDouble(96), BinaryResources.GetDouble(93), BinaryResources.GetDouble(1034))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59199)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(95), BinaryResources.GetDouble(367))
+                    result = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(95), BinaryResources.GetDouble(367))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 60960)) Or lowered.Contains(TextDecoder.Decode("", 62443)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(326), BinaryResources.GetDouble(127), BinaryResources.GetDouble(3147))
+                    result = New SptRange(BinaryResources.GetDouble(326), BinaryResources.GetDouble(127), BinaryResources.GetDouble(3147))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 62238)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(359), BinaryResources.GetDouble(359), BinaryResources.GetDouble(3376))
+                    result = New SptRange(BinaryResources.GetDouble(359), BinaryResources.GetDouble(359), BinaryResources.GetDouble(3376))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 61670)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 63326)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(95), BinaryResources.GetDouble(690), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(95), BinaryResources.GetDouble(690), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 59198)) And (If(lowered.Contains(TextDecoder.Decode("", 61479)), 1, 0) = BinaryResources.GetInt(1)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(127), BinaryResources.GetDouble(94), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 57751)) And (If(lowered.Contains(TextDecoder.Decode("", 61479)), 1, 0) = BinaryResources.GetInt(1)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(1022), BinaryResources.GetDouble(690), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(1022), BinaryResources.GetDouble(690), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59904)) And lowered.Contains(TextDecoder.Decode("", 60586)) And lowered.Contains(TextDecoder.Decode("", 59198)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(368), BinaryResources.GetDouble(127), BinaryResources.GetDouble(831))
+                    result = New SptRange(BinaryResources.GetDouble(368), BinaryResources.GetDouble(127), BinaryResources.GetDouble(831))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 60586)) And lowered.Contains(TextDecoder.Decode("", 59198)) And (If(lowered.Contains(TextDecoder.Decode("", 58145)), 1, 0) = BinaryResources.GetInt(1)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(306), BinaryResources.GetDouble(831), BinaryResources.GetDouble(195))
+                    result = New SptRange(BinaryResources.GetDouble(306), BinaryResources.GetDouble(831), BinaryResources.GetDouble(195))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 60586)) And lowered.Contains(TextDecoder.Decode("", 57751)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(288), BinaryResources.GetDouble(96), BinaryResources.GetDouble(195))
+                    result = New SptRange(BinaryResources.GetDouble(288), BinaryResources.GetDouble(96), BinaryResources.GetDouble(195))
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61156)) Or (lowered.Contains(TextDecoder.Decode("", 61165)) And lowered.Contains(TextDecoder.Decode("", 58002))) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(316), BinaryResources.GetDouble(316), BinaryResources.GetDouble(3376))
+                    result = New SptRange(BinaryResources.GetDouble(316), BinaryResources.GetDouble(316), BinaryResources.GetDouble(3376))
                 Else
-                    lazy = GetStandardSPTRange(description)
+                    result = GetStandardSPTRange(description)
                 End If
 
-                Return lazy
+                Return result
 
             End Function
             Private Shared Function GetStandardSPTRange(ByVal description As String) As SptRange
 
-                Dim lazy As SptRange
+                Dim result As SptRange
                 Dim lowered As String = description.ToLower()
                 If lowered.Contains(TextDecoder.Decode("сцбчоч ьлвлв", 59565)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), BinaryResources.GetDouble(11))
+                    result = New SptRange(BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), BinaryResources.GetDouble(11))
                 ElseIf lowered.Contains(TextDecoder.Decode("сцбчоч ьлвлв Щпчб", 63571)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(11), BinaryResources.GetDouble(11), BinaryResources.GetDouble(15))
+                    result = New SptRange(BinaryResources.GetDouble(11), BinaryResources.GetDouble(11), BinaryResources.GetDouble(15))
                 ElseIf lowered.Contains(TextDecoder.Decode("жлщжц ьлвлв", 59085)) Or lowered.Contains(TextDecoder.Decode("жесй", 59913)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(60), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
+                    result = New SptRange(BinaryResources.GetDouble(60), BinaryResources.GetDouble(15), BinaryResources.GetDouble(93))
                 ElseIf lowered.Contains(TextDecoder.Decode("лчашлч", 63247)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(95), BinaryResources.GetDouble(93), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(95), BinaryResources.GetDouble(93), BinaryResources.GetDouble(96))
                 ElseIf lowered.Contains(TextDecoder.Decode("лчшлч", 57383)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(96), BinaryResources.GetDouble(195))
+                    result = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(96), BinaryResources.GetDouble(195))
                 ElseIf lowered.Contains(TextDecoder.Decode("йомужй с", 62425)) Then
-                    lazy = New SptRange(BinaryResources.GetDouble(316), BinaryResources.GetDouble(195), BinaryResources.GetDouble(3376))
+                    result = New SptRange(BinaryResources.GetDouble(316), BinaryResources.GetDouble(195), BinaryResources.GetDouble(3376))
                 ElseIf lowered.Contains(TextDecoder.Decode("ганмтш", 60225)) Then
                     If lowered.Contains(TextDecoder.Decode("гтф.", 57662)) Then
-                        lazy = New SptRange(BinaryResources.GetDouble(93), BinaryResources.GetDouble(15), BinaryResources.GetDouble(85))
+                        result = New SptRange(BinaryResources.GetDouble(93), BinaryResources.GetDouble(15), BinaryResources.GetDouble(85))
                     ElseIf lowered.Contains(TextDecoder.Decode("лчшлч", 59085)) Then
-                        lazy = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(85), BinaryResources.GetDouble(195))
+                        result = New SptRange(BinaryResources.GetDouble(97), BinaryResources.GetDouble(85), BinaryResources.GetDouble(195))
                     ElseIf lowered.Contains(TextDecoder.Decode("йомужй", 59216)) Then
-                        lazy = New SptRange(BinaryResources.GetDouble(359), BinaryResources.GetDouble(195), BinaryResources.GetDouble(87))
+                        result = New SptRange(BinaryResources.GetDouble(359), BinaryResources.GetDouble(195), BinaryResources.GetDouble(87))
                     Else
-                        lazy = New SptRange(BinaryResources.GetDouble(85), BinaryResources.GetDouble(60), BinaryResources.GetDouble(96))
+                        result = New SptRange(BinaryResources.GetDouble(85), BinaryResources.GetDouble(60), BinaryResources.GetDouble(96))
                     End If
                 Else
-                    lazy = New SptRange(BinaryResources.GetDouble(85), BinaryResources.GetDouble(60), BinaryResources.GetDouble(96))
+                    result = New SptRange(BinaryResources.GetDouble(85), BinaryResources.GetDouble(60), BinaryResources.GetDouble(96))
                 End If
 
-                Return lazy
+                Return result
 
             End Function
             Private Shared Function GetIowaSuFromSPT(ByVal description As String, ByVal sptValue As Double) As Double
 
-                Dim lazy As Double
+                Dim result As Double
                 Dim lowered As String = description.ToLower()
                 If lowered.Contains(TextDecoder.Decode("", 61098)) And lowered.Contains(TextDecoder.Decode("", 61426)) Then
-                    lazy = BinaryResources.GetDouble(3377)
+                    result = BinaryResources.GetDouble(3377)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 63208)) And lowered.Contains(TextDecoder.Decode("", 61426)) Then
-                    lazy = BinaryResources.GetDouble(874)
+                    result = BinaryResources.GetDouble(874)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59915)) And lowered.Contains(TextDecoder.Decode("", 61426)) Then
-                    lazy = BinaryResources.GetDouble(3378)
+                    result = BinaryResources.GetDouble(3378)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 61426)) Then
-                    lazy = BinaryResources.GetDouble(3379)
+                    result = BinaryResources.GetDouble(3379)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 59915)) And lowered.Contains(TextDecoder.Decode("", 60102)) Then
-                    lazy = BinaryResources.GetDouble(3378)
+                    result = BinaryResources.GetDouble(3378)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 58445)) Then
-                    lazy = BinaryResources.GetDouble(3380)
+                    result = BinaryResources.GetDouble(3380)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 60180)) Then
-                    lazy = BinaryResources.GetDouble(3380)
+                    result = BinaryResources.GetDouble(3380)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 58240)) And (If(lowered.Contains(TextDecoder.Decode("", 60381)), 1, 0) = BinaryResources.GetInt(1)) Then
-                    lazy = BinaryResources.GetDouble(3381)
+                    result = BinaryResources.GetDouble(3381)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 62400)) Then
-                    lazy = BinaryResources.GetDouble(3381)
+                    result = BinaryResources.GetDouble(3381)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 61618)) And lowered.Contains(TextDecoder.Decode("", 58576)) And lowered.Contains(TextDecoder.Decode("", 58240)) Then
-                    lazy = BinaryResources.GetDouble(3382)
+                    result = BinaryResources.GetDouble(3382)
                 ElseIf lowered.Contains(TextDecoder.Decode("", 58576)) And lowered.Contains(TextDecoder.Decode("", 58240)) Then
-                    lazy = BinaryResources.GetDouble(3382)
+                    result = BinaryResources.GetDouble(3382)
                 Else
-                    lazy = GetStandardSuFromSPT(description, sptValue)
+                    result = GetStandardSuFromSPT(description, sptValue)
                 End If
 
-                Return lazy
+                Return result
 
             End Function
             Private Shared Function GetStandardSuFromSPT(ByVal description As String, ByVal sptValue As Double) As Double
@@ -146,78 +146,78 @@ Partial Friend Module LoadTestHelpers
             End Function
             Private Shared Function GetIowaSoilClassification(ByVal sptValue As Double, ByVal soilType As String) As String
 
-                Dim lazy As String
+                Dim result As String
                 Dim lowered As String = soilType.ToLower()
                 If lowered.Contains(TextDecoder.Decode("серелоьфцжфч", 59586)) Then
                     If sptValue <= BinaryResources.GetDouble(9) Then
-                        lazy = TextDecoder.Decode("юлжчйжлй,", 61689)
+                        result = TextDecoder.Decode("юлжчйжлй,", 61689)
                     ElseIf sptValue <= BinaryResources.GetDouble(15) Then
-                        lazy = TextDecoder.Decode("скчекчрр ыюимчлщ", 61699)
+                        result = TextDecoder.Decode("скчекчрр ыюимчлщ", 61699)
                     ElseIf sptValue <= BinaryResources.GetDouble(93) Then
-                        lazy = TextDecoder.Decode("дпчфаимцф", 61220)
+                        result = TextDecoder.Decode("дпчфаимцф", 61220)
                     ElseIf sptValue <= BinaryResources.GetDouble(96) Then
-                        lazy = TextDecoder.Decode("уцтлнимаб", 61281)
+                        result = TextDecoder.Decode("уцтлнимаб", 61281)
                     ElseIf sptValue <= BinaryResources.GetDouble(831) Then
-                        lazy = TextDecoder.Decode("пюпглуфтзъ", 58548)
+                        result = TextDecoder.Decode("пюпглуфтзъ", 58548)
                     ElseIf sptValue <= BinaryResources.GetDouble(195) Then
-                        lazy = TextDecoder.Decode("лчшлч", 63215)
+                        result = TextDecoder.Decode("лчшлч", 63215)
                     Else
-                        lazy = TextDecoder.Decode("йомужк", 59569)
+                        result = TextDecoder.Decode("йомужк", 59569)
                     End If
                 ElseIf lowered.Contains(TextDecoder.Decode("даен хьоцьна фе наюиюлдб", 62759)) Then
                     If sptValue <= BinaryResources.GetDouble(1022) Then
-                        lazy = TextDecoder.Decode("пюпглуфтзълсс", 59937)
+                        result = TextDecoder.Decode("пюпглуфтзълсс", 59937)
                     ElseIf sptValue <= BinaryResources.GetDouble(97) Then
-                        lazy = TextDecoder.Decode("йцдр", 61555)
+                        result = TextDecoder.Decode("йцдр", 61555)
                     ElseIf sptValue <= BinaryResources.GetDouble(1034) Then
-                        lazy = TextDecoder.Decode("дпчфаимцф", 63235)
+                        result = TextDecoder.Decode("дпчфаимцф", 63235)
                     ElseIf sptValue <= BinaryResources.GetDouble(367) Then
-                        lazy = TextDecoder.Decode("лоз", 58355)
+                        result = TextDecoder.Decode("лоз", 58355)
                     ElseIf sptValue <= BinaryResources.GetDouble(3147) Then
-                        lazy = TextDecoder.Decode("пюпгз", 58847)
+                        result = TextDecoder.Decode("пюпгз", 58847)
                     Else
-                        lazy = TextDecoder.Decode("щймкл", 60403)
+                        result = TextDecoder.Decode("щймкл", 60403)
                     End If
                 Else
-                    lazy = soilType
+                    result = soilType
                 End If
 
-                Return lazy
+                Return result
 
             End Function
             Private Shared Function GetStandardSoilClassification(ByVal sptValue As Double, ByVal soilType As String) As String
 
-                Dim lazy As String
+                Dim result As String
                 Dim lowered As String = soilType.ToLower()
                 If lowered.Contains(TextDecoder.Decode("келсбшк лц наюымлхтчл", 60638)) Then
                     If sptValue <= BinaryResources.GetDouble(11) Then
-                        lazy = TextDecoder.Decode("  скчекчрр... Щпчб", 61602)
+                        result = TextDecoder.Decode("  скчекчрр... Щпчб", 61602)
                     ElseIf sptValue <= BinaryResources.GetDouble(15) Then
-                        lazy = TextDecoder.Decode("Щгтзтиый", 59069)
+                        result = TextDecoder.Decode("Щгтзтиый", 59069)
                     ElseIf sptValue <= BinaryResources.GetDouble(93) Then
-                        lazy = TextDecoder.Decode("слтапвл", 62051)
+                        result = TextDecoder.Decode("слтапвл", 62051)
                     ElseIf sptValue <= BinaryResources.GetDouble(96) Then
-                        lazy = TextDecoder.Decode("  дмйлт, пюдчйчбамлб", 61021)
+                        result = TextDecoder.Decode("  дмйлт, пюдчйчбамлб", 61021)
                     ElseIf sptValue <= BinaryResources.GetDouble(195) Then
-                        lazy = TextDecoder.Decode("уфтсбцг", 59408)
+                        result = TextDecoder.Decode("уфтсбцг", 59408)
                     Else
-                        lazy = TextDecoder.Decode("йомужг", 63182)
+                        result = TextDecoder.Decode("йомужг", 63182)
                     End If
                 ElseIf lowered.Contains(TextDecoder.Decode("вздгфшл", 59879)) Then
                     If sptValue <= BinaryResources.GetDouble(85) Then
-                        lazy = TextDecoder.Decode("тоабц, узхлгсу os альщопф узсколц", 57367)
+                        result = TextDecoder.Decode("тоабц, узхлгсу os альщопф узсколц", 57367)
                     ElseIf sptValue <= BinaryResources.GetDouble(195) Then
-                        lazy = TextDecoder.Decode("рксвко", 60456)
+                        result = TextDecoder.Decode("рксвко", 60456)
                     ElseIf sptValue <= BinaryResources.GetDouble(87) Then
-                        lazy = TextDecoder.Decode("общшкклнколмф, узсколмл го лбацкмц", 61340)
+                        result = TextDecoder.Decode("общшкклнколмф, узсколмл го лбацкмц", 61340)
                     Else
-                        lazy = TextDecoder.Decode("сотьскгб укйотгукмс", 63412)
+                        result = TextDecoder.Decode("сотьскгб укйотгукмс", 63412)
                     End If
                 Else
-                    lazy = soilType
+                    result = soilType
                 End If
 
-                Return lazy
+                Return result
 
             End Function
         End Class

@@ -58,13 +58,13 @@ Module MOD_CPT_FHWA_GEC8_Method
         ''' </summary>
         Function Return_qUlt(ByRef PILEINSTALL As Integer, ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PERCENTp As Double) As Double
 
-            Dim GROUPCURVE1 As Integer = 0 'TIP_CFA_BaseLine
-            Dim GROUPCURVE2 As Integer = 1 'TIP_CFA_UpperLimit
+            Dim GROUPCURVE1 As Integer = TIP_CFA_BaseLine
+            Dim GROUPCURVE2 As Integer = TIP_CFA_UpperLimit
 
             If PILEINSTALL = 6 Then
 
-                GROUPCURVE1 = 3 'TIP_DDpilesLow
-                GROUPCURVE2 = 5 'TIP_DDpilesUpper
+                GROUPCURVE1 = TIP_DDpilesLow
+                GROUPCURVE2 = TIP_DDpilesUpper
 
             End If
 

@@ -1556,7 +1556,7 @@ EndOfCalc:
         Dim isOK() As Boolean
         Dim AsRequired() As Double
         Dim RatiosAchieved() As Double
-        Dim nzcviz As Integer
+        Dim lastIndex As Integer
         Dim p3cptemp() As Double
         Dim TempRebars() As Rebar
         Dim TempXR3cp() As Boolean
@@ -1586,8 +1586,8 @@ EndOfCalc:
             ' one block of the catalogue. A blank name makes Substring throw; the outer Catch
             ' shows it and the result is False.
             If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
-                nzcviz = N2
-                For i = 0 To nzcviz
+                lastIndex = N2
+                For i = 0 To lastIndex
                     If R(i).Name.Substring(0, 1) = "D" Then
                         N2 = i - 1
                         Exit For
@@ -1596,8 +1596,8 @@ EndOfCalc:
             End If
 
             If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
-                nzcviz = N2
-                For i = 0 To nzcviz
+                lastIndex = N2
+                For i = 0 To lastIndex
                     If R(i).Name.Substring(0, 1) = "D" Then
                         N1 = i
                         Exit For
@@ -1610,7 +1610,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 AAmp = 0.0
                 Art = SL_P.FlangeWidth / 12 'deflection   'Ratio to Obtain MOMENT
                 DividedM = M * MyFS
-                nzcviz = -1
+                lastIndex = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RSbot(0).Bar = R(i)
@@ -1618,33 +1618,33 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ' 12 gives Ast = 0.4 and N = 2.
                         SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
-                        nzcviz += 1
-                        ' The result arrays grow by one per candidate. nzcviz restarts at -1 for
+                        lastIndex += 1
+                        ' The result arrays grow by one per candidate. lastIndex restarts at -1 for
                         ' each thickness, so entries beyond it from an earlier pass are never read
                         ' by the selection loop.
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RSbot(0).Position2
-                        TempRebars(nzcviz) = SL_P.RSbot(0).Bar
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        ReDim Preserve TempXR3cp(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RSbot(0).Position2
+                        TempRebars(lastIndex) = SL_P.RSbot(0).Bar
                         ' Spacing below 2.5 bar diameters rejects the candidate, so a bar of
                         ' diameter 1.0 needs a spacing of at least 2.5.
                         If Smini < SL_P.RSbot(0).Bar.Diameter * 2.5 Then
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
                             If SL_P.RSbot(0).SteelArea < AsMin Then
                                 ' Below the minimum steel, the candidate is kept but flagged, and
                                 ' its moment demand is checked at 4/3: a factored M of 30 is
                                 ' compared as 40.
-                                TempXR3cp(nzcviz) = True
+                                TempXR3cp(lastIndex) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
                             If SL_P.RSbot(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 Try
                                     ' Only Simple sections are evaluated; for other types isOK is
@@ -1663,18 +1663,18 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                         ' Axial compression must be matched by a non-negative
                                         ' axial capacity, and axial tension by a negative one.
                                         If PP >= 0 Then
-                                            If Pu >= 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu >= 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         Else
-                                            If Pu < 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu < 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         End If
                                         'END OF HISTOGRAM OPTIONS
                                     End If
                                 Catch EX As Exception
                                     Pu = 0
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 End Try
                                 Try
-                                    If TempXR3cp(nzcviz) = False Then
+                                    If TempXR3cp(lastIndex) = False Then
                                         ' The ratio is a vector sum: P/Pu = 0.6 with M/Mu = 0.8
                                         ' gives exactly 1.0, which still passes.
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2)
@@ -1682,11 +1682,11 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (4 * DividedM / (3 * Mu)) ^ 2)
                                     End If
                                 Catch ex As Exception
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RSbot(0).SteelArea
-                                RatiosAchieved(nzcviz) = Ratio
+                                AsRequired(lastIndex) = SL_P.RSbot(0).SteelArea
+                                RatiosAchieved(lastIndex) = Ratio
                             End If
                         End If
                     Next i
@@ -1694,7 +1694,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 ' Ratio is reused here as the smallest area found so far. The strict < keeps the
                 ' first candidate of equal area, which has the smaller spacing.
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RSbot(0).Bar = TempRebars(i)
@@ -1742,32 +1742,32 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
-                nzcviz = -1
+                lastIndex = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RSbot(0).Bar = R(i)
                         SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
-                        nzcviz += 1
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RSbot(0).Position2
-                        TempRebars(nzcviz) = SL_P.RSbot(0).Bar
+                        lastIndex += 1
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RSbot(0).Position2
+                        TempRebars(lastIndex) = SL_P.RSbot(0).Bar
                         If Smini < SL_P.RSbot(0).Bar.Diameter * 2.5 Then
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
                             If SL_P.RSbot(0).SteelArea < AsMin Then
                                 ' This path rejects a layout below the minimum outright instead of
                                 ' checking 4/3 of the moment.
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 AsMax = Concrete_Asmax_Comp(0, SL_P)
                                 If SL_P.RSbot(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 Else
                                     Try
                                         If SL_P.Type <> ConcType.Simple Then
@@ -1780,36 +1780,36 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                                                 Pu = 1.0
                                             End If
                                             If PP >= 0 Then
-                                                If Pu > 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                                If Pu > 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                             Else
                                                 If Pu < 0 Then
-                                                    isOK(nzcviz) = True
+                                                    isOK(lastIndex) = True
                                                 Else
-                                                    isOK(nzcviz) = False
+                                                    isOK(lastIndex) = False
                                                 End If
                                             End If
                                             'END OF HISTOGRAM OPTIONS
                                         End If
                                     Catch EX As Exception
                                         Pu = 0
-                                        isOK(nzcviz) = False
+                                        isOK(lastIndex) = False
                                     End Try
                                     Try
                                         Ratio = (PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2
                                         Ratio = Sqrt(Ratio)
                                     Catch ex As Exception
-                                        isOK(nzcviz) = False
+                                        isOK(lastIndex) = False
                                         Ratio = 100000
                                     End Try
-                                    AsRequired(nzcviz) = SL_P.RSbot(0).SteelArea
-                                    RatiosAchieved(nzcviz) = Ratio
+                                    AsRequired(lastIndex) = SL_P.RSbot(0).SteelArea
+                                    RatiosAchieved(lastIndex) = Ratio
                                 End If
                             End If
                         End If
                     Next i
                 Next Smini
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RSbot(0).Bar = TempRebars(i)
@@ -1880,7 +1880,7 @@ EndOfFunction:
         Dim isOK() As Boolean
         Dim AsRequired() As Double
         Dim RatiosAchieved() As Double
-        Dim nzcviz As Integer
+        Dim lastIndex As Integer
         Dim p3cptemp() As Double
         Dim TempRebars() As Rebar
         Dim TempXR3cp() As Boolean
@@ -1905,8 +1905,8 @@ EndOfFunction:
             N2 = R.GetUpperBound(0)
 
             If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
-                nzcviz = N2
-                For i = 0 To nzcviz
+                lastIndex = N2
+                For i = 0 To lastIndex
                     If R(i).Name.Substring(0, 1) = "D" Then
                         N2 = i - 1
                         Exit For
@@ -1915,8 +1915,8 @@ EndOfFunction:
             End If
 
             If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
-                nzcviz = N2
-                For i = 0 To nzcviz
+                lastIndex = N2
+                For i = 0 To lastIndex
                     If R(i).Name.Substring(0, 1) = "D" Then
                         N1 = i
                         Exit For
@@ -1929,31 +1929,31 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 AAmp = 0.0
                 Art = SL_P.FlangeWidth / 12 'deflection   'Ratio to Obtain MOMENT
                 DividedM = M * MyFS
-                nzcviz = -1
+                lastIndex = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
                         SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
-                        nzcviz += 1
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
-                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        lastIndex += 1
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        ReDim Preserve TempXR3cp(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RStop(0).Position2
+                        TempRebars(lastIndex) = SL_P.RStop(0).Bar
                         If Smini < SL_P.RStop(0).Bar.Diameter * 2.5 Then
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
                             If SL_P.RStop(0).SteelArea < AsMin Then
-                                TempXR3cp(nzcviz) = True
+                                TempXR3cp(lastIndex) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
                             If SL_P.RStop(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 Try
                                     If SL_P.Type <> ConcType.Simple Then
@@ -1966,34 +1966,34 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
-                                            If Pu >= 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu >= 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         Else
-                                            If Pu < 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu < 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         End If
                                         'END OF HISTOGRAM OPTIONS
                                     End If
                                 Catch EX As Exception
                                     Pu = 0
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 End Try
                                 Try
-                                    If TempXR3cp(nzcviz) = False Then
+                                    If TempXR3cp(lastIndex) = False Then
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2)
                                     Else
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (4 * DividedM / (3 * Mu)) ^ 2)
                                     End If
                                 Catch ex As Exception
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
-                                RatiosAchieved(nzcviz) = Ratio
+                                AsRequired(lastIndex) = SL_P.RStop(0).SteelArea
+                                RatiosAchieved(lastIndex) = Ratio
                             End If
                         End If
                     Next i
                 Next Smini
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RStop(0).Bar = TempRebars(i)
@@ -2038,27 +2038,27 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 
 ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
-                nzcviz = -1
+                lastIndex = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
                         SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
-                        nzcviz += 1
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
-                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        lastIndex += 1
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RStop(0).Position2
+                        TempRebars(lastIndex) = SL_P.RStop(0).Bar
                         AsMin = Concrete_Amin(0, SL_P)
                         If SL_P.RStop(0).SteelArea < AsMin Then
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
                             If SL_P.RStop(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 Try
                                     If SL_P.Type <> ConcType.Simple Then
@@ -2071,31 +2071,31 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
-                                            If Pu > 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu > 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         Else
-                                            If Pu < 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu < 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         End If
                                         'END OF HISTOGRAM OPTIONS
                                     End If
                                 Catch EX As Exception
                                     Pu = 0 'either Mu or Pu was 0
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 End Try
                                 Try
                                     Ratio = (PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2
                                     Ratio = Sqrt(Ratio)
                                 Catch ex As Exception
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                     Ratio = 100000.0
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
-                                RatiosAchieved(nzcviz) = Ratio
+                                AsRequired(lastIndex) = SL_P.RStop(0).SteelArea
+                                RatiosAchieved(lastIndex) = Ratio
                             End If
                         End If
                     Next i
                 Next Smini
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RStop(0).Bar = TempRebars(i)
@@ -2163,7 +2163,7 @@ EndOfFunction:
         Dim isOK() As Boolean
         Dim AsRequired() As Double
         Dim RatiosAchieved() As Double
-        Dim nzcviz As Integer
+        Dim lastIndex As Integer
         Dim p3cptemp() As Double
         Dim TempRebars() As Rebar
         Dim TempXR3cp() As Boolean
@@ -2172,7 +2172,7 @@ EndOfFunction:
         Dim PP As Double = P
         Dim N1 As Integer
         Dim N2 As Integer
-        Dim Mkuu As Double
+        Dim lastBarIndex As Double
         Dim asreq As Double
         Dim AsMin As Double, AsMax As Double, W As Double
         Dim WTS As Double
@@ -2186,8 +2186,8 @@ EndOfFunction:
         Eprd = MREB(S.RebarMatIndex).E
         ' This bar-name test runs before the Try, so a blank top bar name throws to the caller.
         If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
-            Mkuu = N2
-            For i = 0 To Mkuu
+            lastBarIndex = N2
+            For i = 0 To lastBarIndex
                 If R(i).Name.Substring(0, 1) = "D" Then
                     N2 = i - 1
                     Exit For
@@ -2195,8 +2195,8 @@ EndOfFunction:
             Next i
         End If
         If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
-            Mkuu = N2
-            For i = 0 To Mkuu
+            lastBarIndex = N2
+            For i = 0 To lastBarIndex
                 If R(i).Name.Substring(0, 1) = "D" Then
                     N1 = i
                     Exit For
@@ -2215,7 +2215,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 ' Circumference of the bar circle. H = 24 and C = 3 give pi*18, about 56.5, and
                 ' Smini = 6 then gives N = 9 bars.
                 asreq = ((SL_P.Height - 2 * SL_P.RStop(0).CentreCoord) * PI)
-                nzcviz = -1
+                lastIndex = -1
                 'Examine moment for discrete rebar selections
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
@@ -2224,25 +2224,25 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.RStop(0).Position2
                         ' All bars are carried in RStop, and the bottom layer is cleared.
                         SL_P.RSbot(0).SteelArea = 0
-                        nzcviz += 1
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
-                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        lastIndex += 1
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        ReDim Preserve TempXR3cp(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RStop(0).Position2
+                        TempRebars(lastIndex) = SL_P.RStop(0).Bar
                         If Smini < SL_P.RStop(0).Bar.Diameter * 2.5 Then   'Most common aggregate
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
                             If SL_P.RStop(0).SteelArea < AsMin Then
-                                TempXR3cp(nzcviz) = True
+                                TempXR3cp(lastIndex) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
                             If SL_P.RStop(0).SteelArea > AsMax Then
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 Try
                                     If SL_P.Type <> ConcType.CircCol Then
@@ -2255,18 +2255,18 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
-                                            If Pu >= 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu >= 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         Else
-                                            If Pu < 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                            If Pu < 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                         End If
                                         'END OF HISTOGRAM OPTIONS
                                     End If
                                 Catch EX As Exception
                                     Pu = 0
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 End Try
                                 Try
-                                    If TempXR3cp(nzcviz) = False Then
+                                    If TempXR3cp(lastIndex) = False Then
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2)
                                     Else
                                         Ratio = Sqrt((PP * MyFS / Pu) ^ 2 + (4 * DividedM / (3 * Mu)) ^ 2)
@@ -2275,17 +2275,17 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     ' candidate can never be selected.
                                     If Ratio = 0 And DividedM = 0 Then Ratio = 10
                                 Catch EX As Exception
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
-                                RatiosAchieved(nzcviz) = Ratio
+                                AsRequired(lastIndex) = SL_P.RStop(0).SteelArea
+                                RatiosAchieved(lastIndex) = Ratio
                             End If
                         End If
                     Next i
                 Next Smini
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RStop(0).Bar = TempRebars(i)
@@ -2333,7 +2333,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
                 asreq = (SL_P.Height - 2 * SL_P.RStop(0).CentreCoord) * PI
-                nzcviz = -1
+                lastIndex = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
@@ -2342,21 +2342,21 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                         SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.RStop(0).Position2
                         'Amount will be determined at the end
                         SL_P.RSbot(0).SteelArea = 0
-                        nzcviz += 1
-                        ReDim Preserve AsRequired(nzcviz)
-                        ReDim Preserve isOK(nzcviz)
-                        ReDim Preserve RatiosAchieved(nzcviz)
-                        ReDim Preserve p3cptemp(nzcviz)
-                        ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
-                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        lastIndex += 1
+                        ReDim Preserve AsRequired(lastIndex)
+                        ReDim Preserve isOK(lastIndex)
+                        ReDim Preserve RatiosAchieved(lastIndex)
+                        ReDim Preserve p3cptemp(lastIndex)
+                        ReDim Preserve TempRebars(lastIndex)
+                        p3cptemp(lastIndex) = SL_P.RStop(0).Position2
+                        TempRebars(lastIndex) = SL_P.RStop(0).Bar
                         AsMin = Concrete_Amin(0, SL_P)
                         If SL_P.RStop(0).SteelArea < AsMin Then
-                            isOK(nzcviz) = False
+                            isOK(lastIndex) = False
                         Else
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
                             If SL_P.RStop(0).SteelArea > AsMax Then
-                                isOK(nzcviz) = False
+                                isOK(lastIndex) = False
                             Else
                                 Try
                                     If PP <> 0 Then
@@ -2367,31 +2367,31 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                                         Pu = 1.0
                                     End If
                                     If PP >= 0 Then
-                                        If Pu > 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                        If Pu > 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                     Else
-                                        If Pu < 0 Then isOK(nzcviz) = True Else isOK(nzcviz) = False
+                                        If Pu < 0 Then isOK(lastIndex) = True Else isOK(lastIndex) = False
                                     End If
                                     'END OF HISTOGRAM OPTIONS
                                 Catch EX As Exception
                                     Pu = 0
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                 End Try
                                 Try
                                     Ratio = (PP * MyFS / Pu) ^ 2 + (DividedM / Mu) ^ 2
                                     Ratio = Sqrt(Ratio)
                                 Catch EX As Exception
-                                    isOK(nzcviz) = False
+                                    isOK(lastIndex) = False
                                     Ratio = 100000.0
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
-                                RatiosAchieved(nzcviz) = Ratio
+                                AsRequired(lastIndex) = SL_P.RStop(0).SteelArea
+                                RatiosAchieved(lastIndex) = Ratio
 
                             End If
                         End If
                     Next i
                 Next Smini
                 Ratio = 1000000.0!
-                For i = 0 To nzcviz
+                For i = 0 To lastIndex
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
                             SL_P.RStop(0).Bar = TempRebars(i)

@@ -100,8 +100,7 @@ Partial Module MOD_DeepCalculator
             Dim SVo As Double = SurchargeOnSpringFromKoSV(S, MyN, SV1, MyW)
             ' Linear blend between active and at-rest: ratio 0 gives the Ka value, 1 the Ko value.
             ' Example: Ka part 3, Ko part 5, ratio 0.5 gives 4.
-            Dim SV As Double = SVa + (SVo - SVa) * ST.DriveLimitFS
-            Return SV
+            Return SVa + (SVo - SVa) * ST.DriveLimitFS
         End Function
 
         ' ============================================================================================================

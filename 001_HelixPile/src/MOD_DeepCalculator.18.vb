@@ -303,22 +303,22 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As WallAnalysis.WallSolver, ByRef ST As StageListHelpers.StageSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
-            ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
+            ' THETArad holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.
-            Dim THETAdeg As Double = (90.0 - DS.Stages(0).STRIP_BETA) * Math.PI / 180.0#
+            Dim THETArad As Double = (90.0 - DS.Stages(0).STRIP_BETA) * Math.PI / 180.0#
             Dim TRIG As Double = 1.0#
             Dim tempELw As Double
             Dim tempELv As Double
 
             Dim M1, M2 As Double
             If OptConsiderSoilPHI <> 0.0# Then
-                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle
+                THETArad = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle
             End If
-            M1 = -System.Math.Tan(THETAdeg)
-            ' The pressure band lies between two rays from the load: the upper at THETAdeg, the
-            ' lower at 45 degrees plus half of it. With THETAdeg = 30 degrees and the load 2 from
+            M1 = -System.Math.Tan(THETArad)
+            ' The pressure band lies between two rays from the load: the upper at THETArad, the
+            ' lower at 45 degrees plus half of it. With THETArad = 30 degrees and the load 2 from
             ' the wall, the band runs from 1.15 to 3.46 below the load elevation.
-            M2 = -System.Math.Tan(0.7853981633974483 + (THETAdeg / 2.0#))
+            M2 = -System.Math.Tan(Math.PI / 4 + (THETArad / 2.0#))
 
             ' A load left of the wall uses the left springs and adds positive pressure; a load
             ' right of it adds negative pressure. A load exactly at the wall's x adds nothing.

@@ -206,9 +206,9 @@ ffffffffff:
                 If F.ShearX(tempMyN) <> 0 Or F.ShearY(tempMyN) <> 0 Then
                     'horizontal load X,Y
                     Dim Pplanx, Pplany As Double
-                    Dim qqqAlfa As Double = GeometryHelpers.ToRadians(F.THETA)
-                    Pplanx = F.ShearX(tempMyN) * MyLF * Cos(qqqAlfa)
-                    Pplany = F.ShearY(tempMyN) * MyLF * Sin(qqqAlfa)
+                    Dim alfaRad As Double = GeometryHelpers.ToRadians(F.THETA)
+                    Pplanx = F.ShearX(tempMyN) * MyLF * Cos(alfaRad)
+                    Pplany = F.ShearY(tempMyN) * MyLF * Sin(alfaRad)
                     Dim zSS As Double
                     zSS = ModMain.Y_SurfaceGeneral(MyN1, X, DS)
                     ' zSS is never below F.z, so the embedment zS - zL passed to the Mindlin

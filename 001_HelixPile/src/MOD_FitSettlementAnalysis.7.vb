@@ -87,9 +87,7 @@ Partial Module MOD_FitSettlementAnalysis
             End Try
 
             ' Use the settlement-focused fitness calculation that takes ratio into account
-            Dim fitness As Double = CalculateSettlementFitnessError(RES.PYresponse(stageNum), PYsettlement, stageNum, currentRatio, finalCapacityImportance)
-
-            Return fitness
+            Return CalculateSettlementFitnessError(RES.PYresponse(stageNum), PYsettlement, stageNum, currentRatio, finalCapacityImportance)
         End Function
 
         ''' <summary>
@@ -211,9 +209,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 ' Lower is better, and 0 is a perfect fit. For example, RMSE 0.3, capacity error
                 ' 0.1 and importance 0.95 give 0.05 * 0.3 + 0.95 * 0.1 = 0.11.
-                Dim fitness = (1 - capacityImportance) * weightedRMSE + capacityImportance * capacityError
-
-                Return fitness
+                Return (1 - capacityImportance) * weightedRMSE + capacityImportance * capacityError
             Catch ex As Exception
                 ' Any exception, including one caused by arrays of mismatched length, gives the
                 ' failure pair of Double.MaxValue and a ratio of -1.

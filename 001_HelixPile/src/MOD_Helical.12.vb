@@ -464,7 +464,7 @@ Partial Module MOD_Helical
                         PTS(1).Y = CInt(Y2 - Lxpix / 2)
 
                         PTS(2).X = CInt(X2 + Lpix / 2)
-                        PTS(2).Y = CInt(Y2)
+                        PTS(2).Y = Y2
 
                         PTS(3).X = CInt(X2 + Lxpix / 2)
                         PTS(3).Y = CInt(Y2 + Lxpix / 2)
@@ -473,7 +473,7 @@ Partial Module MOD_Helical
                         PTS(4).Y = CInt(Y2 + Lxpix / 2)
 
                         PTS(5).X = CInt(X2 - Lpix / 2)
-                        PTS(5).Y = CInt(Y2)
+                        PTS(5).Y = Y2
 
                         PTS(6).X = PTS(0).X
                         PTS(6).Y = PTS(0).Y

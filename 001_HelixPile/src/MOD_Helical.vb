@@ -167,7 +167,7 @@ Partial Module MOD_Helical
         H(ITEM).Tp = 0.125 'in
         ' This is π/4 * (Dp² - (Dp - 2Tp)²). For Dp = 3 and Tp = 0.125 the bore is 2.75, so A =
         ' 0.7854 * (9 - 7.5625) ≈ 1.129 in2.
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 8
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
@@ -206,7 +206,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 3 'in
         H(ITEM).Tp = 0.125 'in
         H(ITEM).Qshaft = 70 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 8
         ' TorqueRating and kT must both be set before the Ty line multiplies them.
         H(ITEM).TorqueRating = 6 'kip-ft
@@ -240,7 +240,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 3 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 136 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 8
         H(ITEM).TorqueRating = 8.7 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -271,7 +271,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 3 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 136 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 8
         H(ITEM).TorqueRating = 12.7 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -302,7 +302,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 4 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 210 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         ' With kT = 5.7 the product is not a whole number: 24 * 5.7 = 136.8, which rounds to Ty =
         ' 137.
         H(ITEM).kT = 5.7
@@ -335,7 +335,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 4 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 210 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 5.7
         H(ITEM).TorqueRating = 28 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -366,7 +366,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 4 'in
         H(ITEM).Tp = 0.31 'in
         H(ITEM).Qshaft = 262 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 5.7
         H(ITEM).TorqueRating = 29 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -398,7 +398,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 4 'in
         H(ITEM).Tp = 0.31 'in
         H(ITEM).Qshaft = 262 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 5.7
         H(ITEM).TorqueRating = 34 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -430,7 +430,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 272 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 40 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -461,7 +461,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.25 'in
         H(ITEM).Qshaft = 272 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 45 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -492,7 +492,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.37 'in
         H(ITEM).Qshaft = 392 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 58 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -523,7 +523,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.37 'in
         H(ITEM).Qshaft = 392 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 65 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -555,7 +555,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.46 'in
         H(ITEM).Qshaft = 506 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 74 'kip-ft
         H(ITEM).Fy = 65 'ksi
@@ -586,7 +586,7 @@ Partial Module MOD_Helical
         H(ITEM).Dp = 5.72 'in
         H(ITEM).Tp = 0.46 'in
         H(ITEM).Qshaft = 506 'kips
-        H(ITEM).A = 0.7853981633974483 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
+        H(ITEM).A = Math.PI / 4 * (Math.Pow(H(ITEM).Dp, 2) - Math.Pow(H(ITEM).Dp - 2 * H(ITEM).Tp, 2))    ' in2
         H(ITEM).kT = 4.6
         H(ITEM).TorqueRating = 83 'kip-ft
         H(ITEM).Fy = 65 'ksi

@@ -384,7 +384,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             UseShaftDisturbanceFactor = False
             ShaftDistrurbanceFactor = 1.0
 
-            CPT_fsSideMethod = 0 'CPT_fsSideMethod_Default
+            CPT_fsSideMethod = CPT_fsSideMethod_Default
             CPT_fs_PercentToUpper = 25.0
 
             DFRC = 66.0   'ASD factor for cyciclc

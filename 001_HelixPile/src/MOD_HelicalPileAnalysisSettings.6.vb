@@ -199,7 +199,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             ' The lateral rows always written are analysis type, pile head, cyclic loading and
             ' pile section. PY multipliers and a nonzero lateral load add one row each.
-            If DS.LateralAnalysisToBePerformed = True AndAlso (DS.LateralAnalysisToBePerformed(MyN) = True Or DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = 1) Then
+            If DS.LateralAnalysisToBePerformed = True AndAlso (DS.LateralAnalysisToBePerformed(MyN) = True Or DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver) Then
                 UseLateral = True
                 KUP += 4
                 If DS.Stages(MyN).GeneralInfo.LateralAssume.UsePYmultipliers = True Then KUP += 1
@@ -1053,7 +1053,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 L += 1
                 S(0, L) = "Lateral analysis"
                 MyS = "Single load"
-                If DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = 1 Then MyS = "Pushover"
+                If DS.Stages(MyN).GeneralInfo.LateralAssume.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver Then MyS = "Pushover"
                 S(1, L) = MyS
 
                 L += 1

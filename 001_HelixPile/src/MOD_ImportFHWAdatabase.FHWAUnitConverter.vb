@@ -99,8 +99,7 @@ Partial Module MOD_ImportFHWAdatabase
                     Return valueInSI ' Return SI value as fallback
                 End If
 
-                Dim valueInTarget As Double = valueInSI / ConversionToSI(targetUnit)
-                Return valueInTarget
+                Return valueInSI / ConversionToSI(targetUnit)
 
             Catch ex As Exception
                 ' Any exception returns the original unconverted value, so a caller cannot tell a

@@ -181,8 +181,8 @@ Partial Module MOD_PyPile
             Dim NlongsBot As Single = ModMain.NonHelicalSections(id).NlongBottom
             ' Bar area from diameter as pi*d^2/4. For example, d = 1 gives about 0.785 before the
             ' area factor A2 is applied.
-            Dim AlongD2 As Single = ModMain.NonHelicalSections(id).DlongTop ^ 2 * 3.141592653589793 / 4
-            Dim AlongD3 As Single = ModMain.NonHelicalSections(id).DlongBottom ^ 2 * 3.141592653589793 / 4
+            Dim AlongD2 As Single = ModMain.NonHelicalSections(id).DlongTop ^ 2 * Math.PI / 4
+            Dim AlongD3 As Single = ModMain.NonHelicalSections(id).DlongBottom ^ 2 * Math.PI / 4
 
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100000 + materials.Count
