@@ -62,13 +62,13 @@ Partial Module StiffenerDesignModule
         ''' </summary>
         Public Sub ASDStiffenerDesign(ByRef WS As SteelConnection.ConnectionInput, ByVal Puc As Double, ByVal Pu As Double, ByVal Mu As Double, ByRef Strut As SteelConnection.ConnectionResults)
             Select Case WS.ProfileIndex - BinaryResources.GetInt(0)
-                Case 0
+                Case ModeNone
                     Strut.TextWarnings.Add("Automatic design of bearing stiffeners is disabled." & Chr(10))
                     Strut.UseStiffeners = CBool(BinaryResources.GetInt(1))
-                Case 1
+                Case ModeOne
                     Strut.TextWarnings.Add("Design of bearing stiffeners is selected to be performed automatically..." & Chr(10))
                     AutoDesignStiffenerASD(WS, Strut.Nbear, Puc, Pu, WS.Tolerance, Strut)
-                Case 2
+                Case ModeTwo
                     Strut.TextWarnings.Add("Verification of bearing stiffeners is selected to be performed..." & Chr(10))
                     CheckStiffenerASD(WS, Strut.Nbear, Puc, Pu, Mu, Strut)
             End Select

@@ -268,9 +268,9 @@ Partial Module AlignmentModule
             Dim OS As String
             OS = NAME
             Select Case STATION_DEF
-                Case 0
+                Case StationModeNone
                     OS += "Sta "
-                Case 1
+                Case StationDefined
                     OS = OS & "Sta " & Math.Round(STATION1, 3) & " to " & Math.Round(STATION2, 3)
             End Select
 

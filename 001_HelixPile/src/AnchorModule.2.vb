@@ -115,9 +115,9 @@ Partial Module AnchorModule
             Dim Index As Integer
             If Not TBC Is Nothing Then
                 Index = -1
-                For Each foo As AnchorModule.SoilReinforcement In TBC
+                For Each reinforcement As AnchorModule.SoilReinforcement In TBC
                     Index += 1
-                    foo.WriteToXML(w, Index, "SOILREINFORCEMENT")
+                    reinforcement.WriteToXML(w, Index, "SOILREINFORCEMENT")
                 Next
             End If
             w.WriteEndElement()

@@ -1605,8 +1605,7 @@ Module AssessmentData
             If Me.ValMax = Me.ValMin Then
                 Return BinaryResources.GetDouble(8)
             Else
-                Dim temp As Double = (val - Me.ValMin) / (Me.ValMax - Me.ValMin)
-                Return temp
+                Return (val - Me.ValMin) / (Me.ValMax - Me.ValMin)
             End If
 
         End Function
@@ -1617,8 +1616,7 @@ Module AssessmentData
             If Me.ValMax = Me.ValMin Then
                 Return BinaryResources.GetDouble(8)
             Else
-                Dim temp As Double = (val - Me.ValMin * mmult) / (mmult * (Me.ValMax - Me.ValMin))
-                Return temp
+                Return (val - Me.ValMin * mmult) / (mmult * (Me.ValMax - Me.ValMin))
             End If
 
         End Function

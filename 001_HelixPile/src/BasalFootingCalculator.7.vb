@@ -113,7 +113,7 @@ Partial Friend Module BasalFootingCalculator
                         Csc.Add_SimpleEqual("اختلاف فشار آب در دو طرف جداره در مقطع گسیختگی برشی خاک زیر جداره", "حفر کمتر از 20 متر برای آن فاکتور اطمینان را برای گسیختگی ناشی از جریان منفذی خواهیم داشت", "", "")
                     End If
                 Else
-                    Dim tftf As Double, tftf2 As Double
+                    Dim factorNq As Double, factorNc As Double
                     Dim dpy(wz_irf) As Double
                     Dim minFS As Double = BinaryResources.GetDouble(86)
                     Dim IRF As Integer = -1
@@ -122,13 +122,13 @@ Partial Friend Module BasalFootingCalculator
                         If (ShowDetails) Then
                             Csc.Add_SimpleText("مقطع مورد بررسی ارتفاع  " & Math.Round(Tmp_layers(s), 3) & las.Panel)
                         End If
-                        tftf = ftg.FOOT_Nq(FI(s), False)
-                        tftf2 = ftg.FOOT_Nc(FI(s), False)
+                        factorNq = ftg.FOOT_Nq(FI(s), False)
+                        factorNc = ftg.FOOT_Nc(FI(s), False)
                         ftg.FOOT_Ng(0, FI(s), False)
                         If (s > 0) Then 'calculate via exact depth
                             SetVerticalStressesForBasal(Qu1st_Check, Tmp_layers(s), gwt, dm, basal, mit, TmpCl, bore, FOS, las, sap, mnz, mxz, Csc, ShowDetails, pq, lr, mj, ml, wall, pST)
                         End If
-                        dpy(s) = ((pq * tftf) + (basal.ProjectInfo.w * CC(s) * tftf2)) / (lr)
+                        dpy(s) = ((pq * factorNq) + (basal.ProjectInfo.w * CC(s) * factorNc)) / (lr)
                         If (ShowDetails) Then
                             Csc.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, "ΔTw'", Math.Round(dTw, 3), las.Grade & "(فاکتور کاهشی)" & vbNewLine)
                             '
@@ -144,8 +144,8 @@ Partial Friend Module BasalFootingCalculator
                             Csc.Add_SimpleText(vbNewLine & "مقدار بازدارندگی خاک زیر جداره ")
                             Csc.Add_SimpleEqual("", "T", Math.Round(CC(s), las.Style), las.Thickness)
                             Csc.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, "", Math.Round(FI(s), 2), "")
-                            Csc.Add_SimpleEqual("", "", Math.Round(tftf2, 3), vbNewLine)
-                            Csc.Add_SimpleEqual("", "", Math.Round(tftf, 3), vbNewLine)
+                            Csc.Add_SimpleEqual("", "", Math.Round(factorNc, 3), vbNewLine)
+                            Csc.Add_SimpleEqual("", "", Math.Round(factorNq, 3), vbNewLine)
                             '
                             Tmtx_w2(0) = ""
                             Tmtx_w3(0) = "T"

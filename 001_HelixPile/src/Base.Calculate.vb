@@ -142,7 +142,7 @@ Partial Module SoilSpringSetup
             Dim dy As Double = Footing.BaseWidthY / nFootNy
             Dim Darea As Double = dx * dy
             Dim ij As Double
-            ij = Min(CDbl(Footing.IsActive.GetUpperBound(0)), CDbl(i_Stage))
+            ij = Min(CDbl(Footing.IsActive.GetUpperBound(0)), i_Stage)
             Dim Ps As Double
             Ps = Footing.Pressures(CInt(ij)) * Darea / (Footing.BaseWidthX * Footing.BaseWidthY)
             Dim minix As Double

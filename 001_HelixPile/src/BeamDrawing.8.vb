@@ -10,7 +10,7 @@ Partial Module BeamDrawing
         ''' <param name="Walls_Input">Duvar özellik verisi.</param>
         Public Sub PassShearReinforcementToTable(ByRef Table_Input(,) As String, ByRef Data_Input As WallElement, ByRef satirindex As Integer, ByVal Walls_Input() As WallDesign.Wall, ByVal PierIndex As Integer)
 
-            Dim dummyText, AvailableBarsForVerticalSpacing, RequiredReinforcementRatioText, RequiredArea As String
+            Dim cellText, AvailableBarsForVerticalSpacing, RequiredReinforcementRatioText, RequiredArea As String
 
             Dim j, i As Integer
 
@@ -38,20 +38,20 @@ Partial Module BeamDrawing
 
                     'Shear donatı ile ilgili açıklama yapılıyor.
                     j = j + BinaryResources.GetInt(0) '------------------------------------------------------------------
-                    dummyText = "Shear"
+                    cellText = "Shear"
 
-                    Table_Input(satirindex, j) = dummyText
+                    Table_Input(satirindex, j) = cellText
 
                     'Shear donatısı kullanılıyorsa.
                     If Data_Input.HasBraces(i) Then
 
-                        dummyText = "Single Link for Shear"
+                        cellText = "Single Link for Shear"
 
                         ShearCheckCount = ShearCheckCount + BinaryResources.GetInt(0)
 
                     Else
 
-                        dummyText = "Shear Stirrups"
+                        cellText = "Shear Stirrups"
 
                         VerticalIsSingleRowFound = BinaryResources.GetInt(1) <> 0
 
@@ -67,7 +67,7 @@ Partial Module BeamDrawing
 
                         j = j + BinaryResources.GetInt(0)
 
-                        Table_Input(satirindex, j) = dummyText
+                        Table_Input(satirindex, j) = cellText
 
                         j = j + BinaryResources.GetInt(0)
 
@@ -97,43 +97,43 @@ Partial Module BeamDrawing
 
                     If ShearCheckForHorizontal >= BinaryResources.GetDouble(8) Then
 
-                        dummyText = CStr(Math.Round(ShearCheckForHorizontal, BinaryResources.GetInt(16)))
+                        cellText = CStr(Math.Round(ShearCheckForHorizontal, BinaryResources.GetInt(16)))
 
                     Else
 
-                        dummyText = ""
+                        cellText = ""
 
                     End If
 
-                    Table_Input(satirindex, j) = dummyText
+                    Table_Input(satirindex, j) = cellText
 
                     j = j + BinaryResources.GetInt(0)
 
                     If Data_Input.EndCapacity(i) >= BinaryResources.GetDouble(8) Then
-                        dummyText = CStr(Math.Round(Data_Input.EndCapacity(i), BinaryResources.GetInt(16)))
+                        cellText = CStr(Math.Round(Data_Input.EndCapacity(i), BinaryResources.GetInt(16)))
                     Else
-                        dummyText = ""
+                        cellText = ""
                     End If
 
-                    Table_Input(satirindex, j) = dummyText
+                    Table_Input(satirindex, j) = cellText
 
                     j = j + BinaryResources.GetInt(0)
 
                     If Data_Input.Clearances(i) >= BinaryResources.GetDouble(8) Then
 
                         If Data_Input.Anchors(i) = BinaryResources.GetDouble(3) Then
-                            dummyText = "Applied"
+                            cellText = "Applied"
                         Else
-                            dummyText = "Minimum"
+                            cellText = "Minimum"
                         End If
 
                     Else
 
-                        dummyText = ""
+                        cellText = ""
 
                     End If
 
-                    Table_Input(satirindex, j) = dummyText
+                    Table_Input(satirindex, j) = cellText
 
                     'Burada Dairesel çemberleme için yapılacak işlemler var
 

@@ -435,15 +435,15 @@ Partial Module BoreholeImport
             End If
 
             'add the non helical section in elements
-            Dim bbb As Boolean = False
+            Dim noNonHelicalSections As Boolean = False
             If ee.NonHelicalSections Is Nothing Then
-                bbb = True
+                noNonHelicalSections = True
             Else
                 If ee.NonHelicalSections.Count = 0 Then
-                    bbb = True
+                    noNonHelicalSections = True
                 End If
             End If
-            If bbb Then
+            If noNonHelicalSections Then
                 Dim tts As New CircularConcreteSection("here" & CountryLookup.NonHelicalSections.Count)
                 tts.WizardInput(290, 21, CountryLookup.Rebars(2).SteelArea, 19, CountryLookup.Rebars(2).Name, 0, 0)
                 tts.ParametrizationConcreteSection()

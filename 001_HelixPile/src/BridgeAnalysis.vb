@@ -113,7 +113,7 @@ Class BridgeAnalysis
     Sub LatinHypercubeSamplingParallel(ByVal analysisPath, ByVal databaseurl)
         ' Overwritten here so that ImportProbabilisticData later uses the same count per level.
         SamplingPointsPerIM = GroundMotionSelection.NumberofGMsPerPga
-        Dim N = CInt(SamplingPointsPerIM)
+        Dim N = SamplingPointsPerIM
 
 
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
@@ -169,7 +169,7 @@ Class BridgeAnalysis
 
     Sub LatinHypercubeSampling(ByVal analysisPath, ByVal databaseurl)
         SamplingPointsPerIM = GroundMotionSelection.NumberofGMsPerPga
-        Dim N = CInt(SamplingPointsPerIM)
+        Dim N = SamplingPointsPerIM
 
 
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1

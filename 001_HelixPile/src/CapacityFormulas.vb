@@ -7,8 +7,7 @@ Module CapacityFormulas
         Public Const SoilClassV As Integer = 5
 
         Public Function Returnfs(ByRef SoilType As Double, ByRef VolWeight As Double, ByRef unitGr As ProjectInfoHelper.ProjectInfo2, ByRef p As Double, ByRef FS As Double, ByRef virtualfFs As Double) As Double
-            Dim result As Double = Math.Min(FS / (BinaryResources.GetDouble(93) * virtualfFs), BinaryResources.GetDouble(9)) * Returnfs(SoilType, VolWeight, unitGr, p)
-            Return result
+            Return Math.Min(FS / (BinaryResources.GetDouble(93) * virtualfFs), BinaryResources.GetDouble(9)) * Returnfs(SoilType, VolWeight, unitGr, p)
         End Function
         Public Function Returnfs(ByRef SoilType As Double, ByRef VolWeight As Double, ByRef unitGr As ProjectInfoHelper.ProjectInfo2, ByRef p As Double) As Double
 
@@ -19,23 +18,23 @@ Module CapacityFormulas
         Public Function ReturnCsVal(ByRef SoilProfile As Integer, ByRef P As Double) As Double
             Dim _VLow, _VMed, _VHigh As Double
             Select Case SoilProfile
-                Case 1
+                Case SoilClassI
                     _VLow = BinaryResources.GetDouble(2722)
                     _VHigh = BinaryResources.GetDouble(2723)
                     _VMed = BinaryResources.GetDouble(93)
-                Case 2
+                Case SoilClassII
                     _VLow = BinaryResources.GetDouble(2724)
                     _VHigh = BinaryResources.GetDouble(2725)
                     _VMed = BinaryResources.GetDouble(60)
-                Case 3
+                Case SoilClassIII
                     _VLow = BinaryResources.GetDouble(2726)
                     _VHigh = BinaryResources.GetDouble(100)
                     _VMed = BinaryResources.GetDouble(101)
-                Case 4
+                Case SoilClassIV
                     _VLow = BinaryResources.GetDouble(1884)
                     _VHigh = BinaryResources.GetDouble(1615)
                     _VMed = BinaryResources.GetDouble(9)
-                Case 0, 5
+                Case 0, SoilClassV
                     _VLow = BinaryResources.GetDouble(1028)
                     _VHigh = BinaryResources.GetDouble(111)
                     _VMed = BinaryResources.GetDouble(22)
@@ -44,7 +43,6 @@ Module CapacityFormulas
         End Function
         Public Function Return_Qult(ByRef Factor As Double, ByRef Cs As Double, ByRef PerimeterofGrosssection As Double, ByRef unitGr As ProjectInfoHelper.ProjectInfo2) As Double
 
-            Dim result As Double
             Dim FFactor As Double = BinaryResources.GetDouble(9)
             Dim _VLow As Double = BinaryResources.GetDouble(846)
             Dim _VHigh As Double = BinaryResources.GetDouble(684)
@@ -53,9 +51,7 @@ Module CapacityFormulas
                 Alpha *= BinaryResources.GetDouble(310)
             End If
             FFactor = Math.Min(BinaryResources.GetDouble(9) / Alpha, BinaryResources.GetDouble(9))
-            result = CDbl(GeometryHelpers.ReturnValBetweenLowAveHigh(_VLow, _VHigh, _VHigh, Cs)) * FFactor * Factor
-
-            Return result
+            Return CDbl(GeometryHelpers.ReturnValBetweenLowAveHigh(_VLow, _VHigh, _VHigh, Cs)) * FFactor * Factor
         End Function
 
         Public Function SoilProfile(ByVal SoilType As Double, ByRef VolWeight As Double, ByRef unitGr As ProjectInfoHelper.ProjectInfo2) As Integer

@@ -48,8 +48,7 @@ Public Class ColorGradient
             Dim a As Single = minA + (maxA - minA) * r
             Dim g As Single = minG + (maxG - minG) * r
             Dim b As Single = minB + (maxB - minB) * r
-            Dim retColor As Color = System.Drawing.Color.FromArgb(CInt(a), CInt(minR + (maxR - minR) * r), CInt(g), CInt(b))
-            Return retColor
+            Return System.Drawing.Color.FromArgb(CInt(a), CInt(minR + (maxR - minR) * r), CInt(g), CInt(b))
 
         Catch ex As Exception
             Beep()

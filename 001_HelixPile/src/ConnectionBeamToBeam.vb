@@ -23,7 +23,7 @@ Public Class ConnectionBeamToBeam
     Private NodesBeam2 As New List(Of FEnode3D)
     Private Connectors As New List(Of FEspring6DOFelastic3D)
     Public Sub New(ByRef beam1tag As String, ByRef beam2tag As String, ByRef connectiontype As Integer)
-        Me.type = 0
+        Me.type = type_autoLocationBased
         Me.Beam1Tag = beam1tag
         Me.Beam2Tag = beam2tag
         Me.connectionType = connectiontype
@@ -31,7 +31,7 @@ Public Class ConnectionBeamToBeam
     Public Sub New(ByRef beam1tag As String, ByRef beam2tag As String, ByRef connectiontype As Integer,
                    ByRef kx As Double, ByRef ky As Double, ByRef kz As Double,
                    ByRef krx As Double, ByRef kry As Double, ByRef krz As Double)
-        Me.type = 0
+        Me.type = type_autoLocationBased
         Me.Beam1Tag = beam1tag
         Me.Beam2Tag = beam2tag
         Me.connectionType = connectiontype
@@ -43,7 +43,7 @@ Public Class ConnectionBeamToBeam
         Me.Krz = krz
     End Sub
     Public Sub New(ByRef beam1tag As String, ByRef beam1side As Integer, ByRef beam2tag As String, ByRef beam2side As Integer, ByRef connectiontype As Integer)
-        Me.type = 1
+        Me.type = type_sidesBased
         Me.Beam1Tag = beam1tag
         Me.Beam2Tag = beam2tag
         Me.beam1side = beam1side
@@ -51,9 +51,9 @@ Public Class ConnectionBeamToBeam
         Me.connectionType = connectiontype
     End Sub
     Public Sub createInterface(ByRef beam1 As FEgenericBeam3D, ByRef beam2 As FEgenericBeam3D, ByRef eleid As Integer)
-        If Me.type = 0 Then
+        If Me.type = type_autoLocationBased Then
             createInterface_location(beam1, beam2)
-        ElseIf Me.type = 1 Then
+        ElseIf Me.type = type_sidesBased Then
             createInterface_side(beam1, beam2)
         End If
         createELements(eleid)
@@ -61,9 +61,9 @@ Public Class ConnectionBeamToBeam
     Public Sub createInterface_location(ByRef beam1 As FEgenericBeam3D, ByRef beam2 As FEgenericBeam3D)
         For i = 0 To beam1.beamNodes.Count - 1
             For j = 0 To beam2.beamNodes.Count - 1
-                If (System.Math.Abs(beam1.beamNodes(i).x - CDbl(beam2.beamNodes(j).x)) <= NumericConstants.GetDouble(426)) AndAlso
-                    (System.Math.Abs(beam1.beamNodes(i).y - CDbl(beam2.beamNodes(j).y)) <= NumericConstants.GetDouble(426)) AndAlso
-                    (System.Math.Abs(beam1.beamNodes(i).z - CDbl(beam2.beamNodes(j).z)) <= NumericConstants.GetDouble(426)) Then
+                If (System.Math.Abs(beam1.beamNodes(i).x - beam2.beamNodes(j).x) <= NumericConstants.GetDouble(426)) AndAlso
+                    (System.Math.Abs(beam1.beamNodes(i).y - beam2.beamNodes(j).y) <= NumericConstants.GetDouble(426)) AndAlso
+                    (System.Math.Abs(beam1.beamNodes(i).z - beam2.beamNodes(j).z) <= NumericConstants.GetDouble(426)) Then
                     NodesBeam1.Add(beam1.beamNodes(i))
                     NodesBeam2.Add(beam2.beamNodes(j))
                     Exit For
@@ -84,7 +84,7 @@ Public Class ConnectionBeamToBeam
         End If
     End Sub
     Public Sub createELements(ByRef eleid As Integer)
-        If Me.connectionType = 2 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.NodesBeam1.Count - 1
                 Me.Connectors.Add(New FEspring6DOFelastic3D(eleid + 1, Me.NodesBeam1(i), Me.NodesBeam2(i), _
                                                    Me.Kx, Me.Ky, Me.Kz, Me.Krx, Me.Kry, Me.Krz))
@@ -98,7 +98,7 @@ Public Class ConnectionBeamToBeam
         End If
     End Sub
     Public Sub record(ByRef outputfile As StreamWriter)
-        If Me.connectionType = 2 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.Connectors.Count - 1
                 Me.Connectors(i).record(outputfile)
             Next

@@ -19,9 +19,9 @@ Public Class ConnectionBeamToFixedSpring
     End Sub
     Public Sub createInterface(ByRef beam As FEgenericBeam3D, ByRef eleid As Integer)
         For i = 0 To beam.beamNodes.Count - 1
-            If (System.Math.Abs(beam.beamNodes(i).x - CDbl(Me.xc)) <= NumericConstants.GetDouble(426)) AndAlso
-                (System.Math.Abs(beam.beamNodes(i).y - CDbl(Me.yc)) <= NumericConstants.GetDouble(426)) AndAlso
-                (System.Math.Abs(beam.beamNodes(i).z - CDbl(Me.zc)) <= NumericConstants.GetDouble(426)) Then
+            If (System.Math.Abs(beam.beamNodes(i).x - Me.xc) <= NumericConstants.GetDouble(426)) AndAlso
+                (System.Math.Abs(beam.beamNodes(i).y - Me.yc) <= NumericConstants.GetDouble(426)) AndAlso
+                (System.Math.Abs(beam.beamNodes(i).z - Me.zc) <= NumericConstants.GetDouble(426)) Then
                 node = beam.beamNodes(i)
                 Exit For
             End If

@@ -53,7 +53,7 @@ Public Class ConnectionBeamToShell
         createELements(eleid)
     End Sub
     Public Sub createELements(ByRef eleid As Integer)
-        If Me.connectionType = 2 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.nodei.Count - 1
                 Me.Connectors.Add(New FEspring6DOFelastic3D(eleid + 1, Me.nodei(i), Me.nodej(i), _
                                                    Me.Kx, Me.Ky, Me.Kz, Me.Krx, Me.Kry, Me.Krz))
@@ -62,7 +62,7 @@ Public Class ConnectionBeamToShell
         End If
     End Sub
     Public Sub record(ByRef outputfile As StreamWriter)
-        If Me.connectionType = 2 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.Connectors.Count - 1
                 Me.Connectors(i).record(outputfile)
             Next
@@ -71,18 +71,18 @@ Public Class ConnectionBeamToShell
     Public Sub recordStage(ByRef stg As Integer, ByRef outputfile As StreamWriter, ByRef active As Boolean)
         If active Then
             For i = 0 To Me.nodei.Count - 1
-                If Me.connectionType = 0 Then
+                If Me.connectionType = connectionType_rigid Then
                     outputfile.WriteLine("equalDOF " & Me.nodei(i).id & " " & Me.nodej(i).id)
-                ElseIf Me.connectionType = 1 Then
+                ElseIf Me.connectionType = connectionType_translational Then
                     outputfile.WriteLine("equalDOF " & Me.nodei(i).id & " " & Me.nodej(i).id & " 1 2 3")
-                ElseIf Me.connectionType = 2 Then
+                ElseIf Me.connectionType = connectionType_spring Then
                     If nodei(i).Active(stg) = False Then
                         outputfile.WriteLine("remove element " & Me.Connectors(i).eleid)
                     End If
                 End If
             Next
         Else
-            If Me.connectionType = 2 Then
+            If Me.connectionType = connectionType_spring Then
                 For i = 0 To Me.Connectors.Count - 1
                     outputfile.WriteLine("remove element " & Me.Connectors(i).eleid)
                 Next

@@ -43,7 +43,7 @@ Public Class ConnectionBeamToVolume
         createELements(eleid)
     End Sub
     Public Sub createELements(ByRef eleid As Integer)
-        If Me.connectionType = 1 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.nodesVolume.Count - 1
                 Me.Connectors.Add(New FEspring3DOFelastic3D(eleid + 1, Me.nodesVolume(i), Me.nodesBeam(i),
                                                             Me.Kx, Me.Ky, Me.Kz))
@@ -52,7 +52,7 @@ Public Class ConnectionBeamToVolume
         End If
     End Sub
     Public Sub record(ByRef outputfile As StreamWriter)
-        If Me.connectionType = 1 Then
+        If Me.connectionType = connectionType_spring Then
             For i = 0 To Me.Connectors.Count - 1
                 Me.Connectors(i).record(outputfile)
             Next

@@ -317,7 +317,7 @@ Partial Module ConnectionLayout
                     Dim rat As Double
                     ' Flat picks which strut end the stubs sit at. The direction runs from that
                     ' end toward the other one, and the same end is offset by DistForStub.
-                    If CBool(Flat) Then
+                    If Flat Then
                         rat = GeometryHelpers.FindAnglefromX(WP(BinaryResources.GetInt(1)), WP(BinaryResources.GetInt(0)))
 
                         ' The end node is replaced in WP by one moved DistForStub along rat. The
@@ -384,7 +384,7 @@ Partial Module ConnectionLayout
             Dim AngleOfPlou As Double = sup.AngHOR * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             ' Flat chooses which strut end is the base point. This matches the end that
             ' SetWeldDrawingPathsPlan picks for stub placement under the same flag.
-            If CBool(Flat) Then
+            If Flat Then
                 Call SetWeldDrawingPathsPlan(sup, sp, AngleOfPlou, Flat, onePer, rat, WPStand(BinaryResources.GetInt(1)), wA, StartNode4, project)
             Else
                 Call SetWeldDrawingPathsPlan(sup, sp, AngleOfPlou, Flat, onePer, rat, WPStand(BinaryResources.GetInt(0)), wA, StartNode4, project)

@@ -288,11 +288,9 @@ Partial Module CostReports
 
     Public Function COST_CalculateLaggingHeight(ByRef index As Integer, ByRef EXC_current As WallAnalysis.WallSolver, ByRef MyWall As StageListHelpers.StageSettings) As Double
         Dim dExc_Lvl As Double = MyWall.GetExcavationLevel()
-        Dim FinalAnswer As Double
         ' The result is clamped at 0 when excavation is above the wall top. Example: top 10,
         ' excavation 4 gives 6; excavation 12 gives 0.
-        FinalAnswer = MyWall.WallTopActive - Min(MyWall.WallTopActive, dExc_Lvl)
-        Return FinalAnswer
+        Return MyWall.WallTopActive - Min(MyWall.WallTopActive, dExc_Lvl)
     End Function
 
     ''' <summary>

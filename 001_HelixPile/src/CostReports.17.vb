@@ -364,8 +364,8 @@ Partial Module CostReports
         ' With no markups included, Prosaug is 1 and ms and mi are the indexed values alone.
         Prosaug = 1.0 + Prosaug / 100.0
 
-        ms = ms * CDbl(Prosaug)
-        mi = mi * CDbl(Prosaug)
+        ms = ms * Prosaug
+        mi = mi * Prosaug
     End Sub
 
     ''' <summary>
@@ -448,8 +448,8 @@ Partial Module CostReports
         ' divided by it.
         Prosaug = 1.0 + (ape + msost + mosost) / 100.0
 
-        ms = ms * CDbl(Prosaug)
-        mi = mi * CDbl(Prosaug)
+        ms = ms * Prosaug
+        mi = mi * Prosaug
 
         '' 'ΧΡΕΩΣΕΙΣ
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -504,7 +504,7 @@ Partial Module CostReports
         End If
 
         Prosaug = 1.0 + Prosaug / 100.0
-        MP = MP * CDbl(Prosaug)
+        MP = MP * Prosaug
 
         Return MP
     End Function

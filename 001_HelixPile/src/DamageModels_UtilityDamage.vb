@@ -114,23 +114,23 @@ Partial Module DamageModels
         Public Shared Function GenerateStandard(ByRef UNITS As ProjectInfoHelper.ProjectInfo2, ByRef C As Integer) As DamageClassification
             Dim app As New DamageClassification(True)
             Select Case C
-                Case 0
+                Case Rcp
                     app.SetDefaultRCP(UNITS)
-                Case 1
+                Case Brick
                     app.SetDefaultBrick(UNITS)
-                Case 2
+                Case Wsp
                     app.SetDefaultWSP(UNITS)
-                Case 3
+                Case Cip
                     app.SetDefaultCIP(UNITS)
-                Case 4
+                Case Tcp
                     app.SetDefaultTCP(UNITS)
-                Case 5
+                Case Vcp
                     app.SetDefaultVCP(UNITS)
-                Case 6
+                Case Dip
                     app.SetDefaultDIP(UNITS)
-                Case 7
+                Case CastIron
                     app.SetCastIron(UNITS)
-                Case 8
+                Case NoType
                     Return Nothing
             End Select
 

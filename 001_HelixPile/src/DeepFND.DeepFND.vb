@@ -361,10 +361,10 @@ Module PathDetection
         Dim it As Integer
 
         DetectStagePointLpixel = -1
-        Dim Sgn(m) As Boolean
+        Dim wasEnabled(m) As Boolean
 
         For it = BinaryResources.GetInt(1) To m
-            Sgn(it) = Stage.LeftSurface(it).Anchor.IsEnabled
+            wasEnabled(it) = Stage.LeftSurface(it).Anchor.IsEnabled
             Stage.LeftSurface(it).Anchor.IsEnabled = CBool(BinaryResources.GetInt(1))
         Next
         For it = BinaryResources.GetInt(1) To m
@@ -382,7 +382,7 @@ Module PathDetection
 
         Next
         For it = BinaryResources.GetInt(1) To m
-            If Sgn(it) <> Stage.LeftSurface(it).Anchor.IsEnabled Then
+            If wasEnabled(it) <> Stage.LeftSurface(it).Anchor.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
                 Exit For
 
@@ -396,10 +396,10 @@ Module PathDetection
         DetectHelicalSupportPixel = -1
         Try
             m = Supports.Count - BinaryResources.GetInt(0)
-            Dim Sgn(m) As Boolean
+            Dim wasEnabled(m) As Boolean
 
             For i = BinaryResources.GetInt(1) To m
-                Sgn(i) = Supports(i).MyPile.Details.IsEnabled
+                wasEnabled(i) = Supports(i).MyPile.Details.IsEnabled
                 Supports(i).MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To m
@@ -416,7 +416,7 @@ Module PathDetection
 
             Next
             For i = BinaryResources.GetInt(1) To m
-                If Sgn(i) <> Supports(i).MyPile.Details.IsEnabled Then
+                If wasEnabled(i) <> Supports(i).MyPile.Details.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -434,10 +434,10 @@ Module PathDetection
         DetectPileCapPixel = -1
         Try
             m = fom.Count - BinaryResources.GetInt(0)
-            Dim Sgn(m) As Boolean
+            Dim wasEnabled(m) As Boolean
 
             For i = BinaryResources.GetInt(1) To m
-                Sgn(i) = fom(i).DetectionSideView.IsEnabled
+                wasEnabled(i) = fom(i).DetectionSideView.IsEnabled
                 fom(i).DetectionSideView.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To m
@@ -454,7 +454,7 @@ Module PathDetection
 
             Next
             For i = BinaryResources.GetInt(1) To m
-                If Sgn(i) <> fom(i).DetectionSideView.IsEnabled Then
+                If wasEnabled(i) <> fom(i).DetectionSideView.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -488,20 +488,20 @@ Module PathDetection
 
     End Function
     Function DetectFootingPilePixel(ByVal fom As List(Of FootingModule.FootingPile), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
-        Dim fomd As Integer
+        Dim lastIndex As Integer
         Dim i As Integer
 
         DetectFootingPilePixel = -1
         Try
 
-            fomd = fom.Count - BinaryResources.GetInt(0)
-            Dim Sgn(fomd) As Boolean
+            lastIndex = fom.Count - BinaryResources.GetInt(0)
+            Dim wasEnabled(lastIndex) As Boolean
 
-            For i = BinaryResources.GetInt(1) To fomd
-                Sgn(i) = fom(i).Element.MyPile.Details.IsEnabled
+            For i = BinaryResources.GetInt(1) To lastIndex
+                wasEnabled(i) = fom(i).Element.MyPile.Details.IsEnabled
                 fom(i).Element.MyPile.Details.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
-            For i = BinaryResources.GetInt(1) To fomd
+            For i = BinaryResources.GetInt(1) To lastIndex
 
                 Try
                     If fom(i).Element.MyPile.Details.IsDetected(PX, PY) Then
@@ -514,8 +514,8 @@ Module PathDetection
                 End Try
 
             Next
-            For i = BinaryResources.GetInt(1) To fomd
-                If Sgn(i) <> fom(i).Element.MyPile.Details.IsEnabled Then
+            For i = BinaryResources.GetInt(1) To lastIndex
+                If wasEnabled(i) <> fom(i).Element.MyPile.Details.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -527,19 +527,19 @@ Module PathDetection
     End Function
     Function DetectSurchargePixel(ByRef Surcharges As List(Of SurchargeCalculations.Surcharge), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         Dim i As Integer
-        Dim occ As Integer
+        Dim lastIndex As Integer
         DetectSurchargePixel = -1
         Try
 
-            occ = Surcharges.Count - BinaryResources.GetInt(0)
-            Dim Sgn(occ) As Boolean
+            lastIndex = Surcharges.Count - BinaryResources.GetInt(0)
+            Dim wasEnabled(lastIndex) As Boolean
 
-            For i = BinaryResources.GetInt(1) To occ
-                Sgn(i) = Surcharges(i).ExtraParameters.IsEnabled
+            For i = BinaryResources.GetInt(1) To lastIndex
+                wasEnabled(i) = Surcharges(i).ExtraParameters.IsEnabled
                 Surcharges(i).ExtraParameters.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
 
-            For i = BinaryResources.GetInt(1) To occ
+            For i = BinaryResources.GetInt(1) To lastIndex
 
                 Try
                     If Surcharges(i).ExtraParameters.IsDetected(PX, PY) Then
@@ -554,8 +554,8 @@ Module PathDetection
 
             Next
 
-            For i = BinaryResources.GetInt(1) To occ
-                If Sgn(i) <> Surcharges(i).ExtraParameters.IsEnabled Then
+            For i = BinaryResources.GetInt(1) To lastIndex
+                If wasEnabled(i) <> Surcharges(i).ExtraParameters.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -568,17 +568,17 @@ Module PathDetection
     End Function
     Function DetectLineLoadPixel(ByRef LineLoadList As List(Of LineLoads.LineLoad), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         Dim i As Integer
-        Dim occ As Integer
+        Dim lastIndex As Integer
         DetectLineLoadPixel = -1
         Try
 
-            occ = LineLoadList.Count - BinaryResources.GetInt(0)
-            Dim Sgn(occ) As Boolean
-            For i = BinaryResources.GetInt(1) To occ
-                Sgn(i) = LineLoadList(i).Model.IsEnabled
+            lastIndex = LineLoadList.Count - BinaryResources.GetInt(0)
+            Dim wasEnabled(lastIndex) As Boolean
+            For i = BinaryResources.GetInt(1) To lastIndex
+                wasEnabled(i) = LineLoadList(i).Model.IsEnabled
                 LineLoadList(i).Model.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
-            For i = BinaryResources.GetInt(1) To occ
+            For i = BinaryResources.GetInt(1) To lastIndex
 
                 Try
                     If LineLoadList(i).Model.IsDetected(PX, PY) Then
@@ -591,8 +591,8 @@ Module PathDetection
                 End Try
 
             Next
-            For i = BinaryResources.GetInt(1) To occ
-                If Sgn(i) <> LineLoadList(i).Model.IsEnabled Then
+            For i = BinaryResources.GetInt(1) To lastIndex
+                If wasEnabled(i) <> LineLoadList(i).Model.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -605,17 +605,17 @@ Module PathDetection
     End Function
     Function DetectLoadGroupPixel(ByRef LoadGroups As List(Of MOD_PileClass.Pile), ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         Dim i As Integer
-        Dim occ As Integer
+        Dim lastIndex As Integer
 
         DetectLoadGroupPixel = -1
         Try
-            occ = LoadGroups.Count - BinaryResources.GetInt(0)
-            Dim Sgn(occ) As Boolean
-            For i = BinaryResources.GetInt(1) To occ
-                Sgn(i) = LoadGroups(i).MyLoads.Foundation.IsEnabled
+            lastIndex = LoadGroups.Count - BinaryResources.GetInt(0)
+            Dim wasEnabled(lastIndex) As Boolean
+            For i = BinaryResources.GetInt(1) To lastIndex
+                wasEnabled(i) = LoadGroups(i).MyLoads.Foundation.IsEnabled
                 LoadGroups(i).MyLoads.Foundation.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
-            For i = BinaryResources.GetInt(1) To occ
+            For i = BinaryResources.GetInt(1) To lastIndex
 
                 Try
                     If LoadGroups(i).MyLoads.Foundation.IsDetected(PX, PY) Then
@@ -628,8 +628,8 @@ Module PathDetection
                 End Try
 
             Next
-            For i = BinaryResources.GetInt(1) To occ
-                If Sgn(i) <> LoadGroups(i).MyLoads.Foundation.IsEnabled Then
+            For i = BinaryResources.GetInt(1) To lastIndex
+                If wasEnabled(i) <> LoadGroups(i).MyLoads.Foundation.IsEnabled Then
                     ch = CBool(BinaryResources.GetInt(0))
                     Exit For
                 End If
@@ -644,9 +644,9 @@ Module PathDetection
 
         DetectLoadGroupTrapPixel = -1
         Try
-            Dim Sgn(BinaryResources.GetInt(0) - 1) As Boolean
+            Dim wasEnabled(BinaryResources.GetInt(0) - 1) As Boolean
 
-            Sgn(i) = LoadGroup.FoundationModel.IsEnabled
+            wasEnabled(i) = LoadGroup.FoundationModel.IsEnabled
             LoadGroup.FoundationModel.IsEnabled = CBool(BinaryResources.GetInt(1))
 
             Try
@@ -659,7 +659,7 @@ Module PathDetection
 
             End Try
 
-            If Sgn(BinaryResources.GetInt(1)) <> LoadGroup.FoundationModel.IsEnabled Then
+            If wasEnabled(BinaryResources.GetInt(1)) <> LoadGroup.FoundationModel.IsEnabled Then
                 ch = CBool(BinaryResources.GetInt(0))
 
             End If
@@ -670,7 +670,7 @@ Module PathDetection
     Function DetectBoringPixel(ByRef tr As BoringHelpers.Boring, ByRef CurBoringIndex As Integer, ByRef PX As Integer, ByRef PY As Integer, ByRef ch As Boolean) As Integer
         DetectBoringPixel = -1
         Try
-            Dim Sgn As Boolean = tr.Figure.IsEnabled
+            Dim wasEnabled As Boolean = tr.Figure.IsEnabled
             Try
 
                 If tr.Figure.IsDetected(PX, PY) Then
@@ -684,7 +684,7 @@ Module PathDetection
 
             End Try
 
-            If Sgn <> tr.Figure.IsEnabled Then
+            If wasEnabled <> tr.Figure.IsEnabled Then
                 ch = CBool(BinaryResources.GetInt(0))
 
             End If
@@ -698,12 +698,12 @@ Module PathDetection
         DetectWaterPixel = -1
 
         Dim k As Integer = BinaryResources.GetInt(1)
-        Dim Sgn(k + BinaryResources.GetInt(0)) As Boolean
+        Dim wasEnabled(k + BinaryResources.GetInt(0)) As Boolean
         Try
 
-            Sgn(BinaryResources.GetInt(1)) = NewPro.Water.Upper.IsEnabled
+            wasEnabled(BinaryResources.GetInt(1)) = NewPro.Water.Upper.IsEnabled
             NewPro.Water.Upper.IsEnabled = CBool(BinaryResources.GetInt(1))
-            Sgn(BinaryResources.GetInt(0)) = NewPro.Water.Lower.IsEnabled
+            wasEnabled(BinaryResources.GetInt(0)) = NewPro.Water.Lower.IsEnabled
             NewPro.Water.Lower.IsEnabled = CBool(BinaryResources.GetInt(1))
             If Not NewPro.Stages(nS).WaterData.UseWaterLine Then
                 Try
@@ -723,7 +723,7 @@ Module PathDetection
             Else
 
                 Try
-                    Sgn(BinaryResources.GetInt(1)) = NewPro.Stages(nS).WaterData.CustomSurface.Boundary.IsEnabled
+                    wasEnabled(BinaryResources.GetInt(1)) = NewPro.Stages(nS).WaterData.CustomSurface.Boundary.IsEnabled
                     NewPro.Stages(nS).WaterData.CustomSurface.Boundary.IsEnabled = CBool(BinaryResources.GetInt(1))
                 Catch ex As Exception
 
@@ -735,13 +735,13 @@ Module PathDetection
                 End If
 
             End If
-            If Sgn(BinaryResources.GetInt(1)) <> NewPro.Water.Upper.IsEnabled Then
+            If wasEnabled(BinaryResources.GetInt(1)) <> NewPro.Water.Upper.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
-            ElseIf Sgn(BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
+            ElseIf wasEnabled(BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
             ElseIf it > BinaryResources.GetInt(1) Then
                 For i = BinaryResources.GetInt(0) To k
-                    If Sgn(i + BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
+                    If wasEnabled(i + BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
                         changed = CBool(BinaryResources.GetInt(0))
                         Exit For
                     End If
@@ -759,19 +759,19 @@ Module PathDetection
         Dim i As Integer
         Dim foundP As Boolean
         foundP = CBool(BinaryResources.GetInt(1))
-        Dim Sgn() As Boolean
+        Dim wasEnabled() As Boolean
         Dim counter As Integer = -1
 
         Try
 
             m = SurfaceLines.Count - BinaryResources.GetInt(0)
-            ReDim Sgn(m)
+            ReDim wasEnabled(m)
             ReDim indexSurfaceLine(m)
             For i = BinaryResources.GetInt(1) To m
                 If SurfaceLines(i).Boundary Is Nothing Then
                     SurfaceLines(i).Boundary = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                 End If
-                Sgn(i) = SurfaceLines(i).Boundary.IsEnabled
+                wasEnabled(i) = SurfaceLines(i).Boundary.IsEnabled
                 SurfaceLines(i).Boundary.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To m
@@ -786,7 +786,7 @@ Module PathDetection
                     SurfaceLines(i).Boundary.IsEnabled = CBool(BinaryResources.GetInt(0))
                 End If
             Next
-            If Sgn(BinaryResources.GetInt(1)) <> SurfaceLines(BinaryResources.GetInt(1)).Boundary.IsEnabled Then
+            If wasEnabled(BinaryResources.GetInt(1)) <> SurfaceLines(BinaryResources.GetInt(1)).Boundary.IsEnabled Then
                 ch = CBool(BinaryResources.GetInt(0))
             End If
 
@@ -801,19 +801,19 @@ Module PathDetection
         Dim i As Integer
         Dim foundP As Boolean
         foundP = CBool(BinaryResources.GetInt(1))
-        Dim Sgn() As Boolean
+        Dim wasEnabled() As Boolean
         Dim counter As Integer = -1
 
         Try
 
             m = SurfaceLines.GetUpperBound(BinaryResources.GetInt(1))
-            ReDim Sgn(m)
+            ReDim wasEnabled(m)
             ReDim indexSurfaceLine(m)
             For i = BinaryResources.GetInt(1) To m
                 If SurfaceLines(i).Boundary Is Nothing Then
                     SurfaceLines(i).Boundary = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                 End If
-                Sgn(i) = SurfaceLines(i).Boundary.IsEnabled
+                wasEnabled(i) = SurfaceLines(i).Boundary.IsEnabled
                 SurfaceLines(i).Boundary.IsEnabled = CBool(BinaryResources.GetInt(1))
             Next
             For i = BinaryResources.GetInt(1) To m
@@ -828,7 +828,7 @@ Module PathDetection
                     SurfaceLines(i).Boundary.IsEnabled = CBool(BinaryResources.GetInt(0))
                 End If
             Next
-            If Sgn(BinaryResources.GetInt(1)) <> SurfaceLines(BinaryResources.GetInt(1)).Boundary.IsEnabled Then
+            If wasEnabled(BinaryResources.GetInt(1)) <> SurfaceLines(BinaryResources.GetInt(1)).Boundary.IsEnabled Then
                 ch = CBool(BinaryResources.GetInt(0))
             End If
 
@@ -897,20 +897,20 @@ Module PathDetection
             Dim xF As Integer
             Dim yF As Integer
             Dim z As New Pen(Color.DimGray)
-            Dim auftx, ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
+            Dim xScale, yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
             DPath.ReferenceX = Support.BaseOffset
             DPath.ReferenceY = Support.Elevation
 
-            xs = SecNum + (Support.BaseOffset - SC.Xmin) * auftx
-            YS = PY + (SC.Ymax - Support.Elevation) * ofty
+            xs = SecNum + (Support.BaseOffset - SC.Xmin) * xScale
+            YS = PY + (SC.Ymax - Support.Elevation) * yScale
 
-            xE = xs - Support.Lfree * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * auftx
-            YE = YS + Support.Lfree * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * ofty
+            xE = xs - Support.Lfree * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xScale
+            YE = YS + Support.Lfree * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * yScale
 
-            xF = xs - (Support.Lfree + Support.Lfix) * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * auftx
-            yF = YS + (Support.Lfree + Support.Lfix) * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * ofty
+            xF = xs - (Support.Lfree + Support.Lfix) * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xScale
+            yF = YS + (Support.Lfree + Support.Lfix) * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * yScale
 
             DPath.LabelPoint.X = BinaryResources.GetInt(1)
             DPath.LabelPoint.Y = BinaryResources.GetInt(1)
@@ -918,7 +918,7 @@ Module PathDetection
             z.Width = BinaryResources.GetFloat(4)
             If Support.IsActive(sn) Then
                 z.Width = BinaryResources.GetFloat(5)
-                z.Width = Math.Max(z.Width, MyAnalysis.Dfix * tr.Span * auftx)
+                z.Width = Math.Max(z.Width, MyAnalysis.Dfix * tr.Span * xScale)
                 z.Width = z.Width - BinaryResources.GetFloat(2)
             End If
 
@@ -927,34 +927,34 @@ Module PathDetection
             z.Width = BinaryResources.GetFloat(2)
             z.Color = Color.DimGray
 
-            Dim fxswr As Integer
-            Dim rwefs As Integer
-            fxswr = radpixel * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            rwefs = fcvwidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim gcdsx As Integer
-            Dim htres As Integer
-            gcdsx = radpixel * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            htres = fcvwidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim freeOffsetX As Integer
+            Dim fixedOffsetX As Integer
+            freeOffsetX = radpixel * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            fixedOffsetX = fcvwidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim freeOffsetY As Integer
+            Dim fixedOffsetY As Integer
+            freeOffsetY = radpixel * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            fixedOffsetY = fcvwidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
 
 
             ReDim PTS(BinaryResources.GetInt(19) - 1)
-            PTS(BinaryResources.GetInt(1)).X = xs - fxswr
-            PTS(BinaryResources.GetInt(0)).X = xE - fxswr
-            PTS(BinaryResources.GetInt(3)).X = xE - rwefs
-            PTS(BinaryResources.GetInt(2)).X = xF - rwefs
-            PTS(BinaryResources.GetInt(15)).X = xF + rwefs
-            PTS(BinaryResources.GetInt(16)).X = xE + rwefs
-            PTS(BinaryResources.GetInt(17)).X = xE + fxswr
-            PTS(BinaryResources.GetInt(18)).X = xs + fxswr
+            PTS(BinaryResources.GetInt(1)).X = xs - freeOffsetX
+            PTS(BinaryResources.GetInt(0)).X = xE - freeOffsetX
+            PTS(BinaryResources.GetInt(3)).X = xE - fixedOffsetX
+            PTS(BinaryResources.GetInt(2)).X = xF - fixedOffsetX
+            PTS(BinaryResources.GetInt(15)).X = xF + fixedOffsetX
+            PTS(BinaryResources.GetInt(16)).X = xE + fixedOffsetX
+            PTS(BinaryResources.GetInt(17)).X = xE + freeOffsetX
+            PTS(BinaryResources.GetInt(18)).X = xs + freeOffsetX
 
-            PTS(BinaryResources.GetInt(1)).Y = YS - gcdsx
-            PTS(BinaryResources.GetInt(0)).Y = YE - gcdsx
-            PTS(BinaryResources.GetInt(3)).Y = YE - htres
-            PTS(BinaryResources.GetInt(2)).Y = yF - htres
-            PTS(BinaryResources.GetInt(15)).Y = yF + htres
-            PTS(BinaryResources.GetInt(16)).Y = YE + htres
-            PTS(BinaryResources.GetInt(17)).Y = YE + gcdsx
-            PTS(BinaryResources.GetInt(18)).Y = YS + gcdsx
+            PTS(BinaryResources.GetInt(1)).Y = YS - freeOffsetY
+            PTS(BinaryResources.GetInt(0)).Y = YE - freeOffsetY
+            PTS(BinaryResources.GetInt(3)).Y = YE - fixedOffsetY
+            PTS(BinaryResources.GetInt(2)).Y = yF - fixedOffsetY
+            PTS(BinaryResources.GetInt(15)).Y = yF + fixedOffsetY
+            PTS(BinaryResources.GetInt(16)).Y = YE + fixedOffsetY
+            PTS(BinaryResources.GetInt(17)).Y = YE + freeOffsetY
+            PTS(BinaryResources.GetInt(18)).Y = YS + freeOffsetY
 
 
             Path.Reset()
@@ -970,26 +970,26 @@ Module PathDetection
             Dim xF As Integer
             Dim yF As Integer
             Dim z As New Pen(Color.DimGray)
-            Dim auftx, ofty As Double
+            Dim xScale, yScale As Double
 
-            auftx = SC.XScale
-            ofty = SC.YScale
+            xScale = SC.XScale
+            yScale = SC.YScale
 
 
-            Dim bval As Double
-            bval = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
+            Dim planAngleCos As Double
+            planAngleCos = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
 
             DPath.ReferenceX = Support.X
             DPath.ReferenceY = Support.Z
 
-            xs = SecNum + (Support.X - SC.Xmin) * auftx
-            YS = PY + (SC.Ymax - Support.Z) * ofty
+            xs = SecNum + (Support.X - SC.Xmin) * xScale
+            YS = PY + (SC.Ymax - Support.Z) * yScale
 
-            xE = xs - Support.Lfree * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval * auftx
-            YE = YS + Support.Lfree * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * ofty
+            xE = xs - Support.Lfree * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos * xScale
+            YE = YS + Support.Lfree * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * yScale
 
-            xF = xs - (Support.Lfree + Support.Lfix) * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval * auftx
-            yF = YS + (Support.Lfree + Support.Lfix) * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * ofty
+            xF = xs - (Support.Lfree + Support.Lfix) * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos * xScale
+            yF = YS + (Support.Lfree + Support.Lfix) * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * yScale
 
             DPath.LabelPoint.X = BinaryResources.GetInt(1)
             DPath.LabelPoint.Y = BinaryResources.GetInt(1)
@@ -998,40 +998,40 @@ Module PathDetection
 
             Dim fcvwidth As Double
             Dim SCvWidth As Double
-            fcvwidth = HSupport.Dp * tr.Span * auftx / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(11)
+            fcvwidth = HSupport.Dp * tr.Span * xScale / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(11)
             If Support.ShaftIsGrouted Then
-                SCvWidth = Math.Max(Math.Max(z.Width, Support.ShaftGroutDiameter * tr.Span * auftx), HSupport.Dp * tr.Span * auftx + BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(11)
+                SCvWidth = Math.Max(Math.Max(z.Width, Support.ShaftGroutDiameter * tr.Span * xScale), HSupport.Dp * tr.Span * xScale + BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(11)
             Else
                 SCvWidth = fcvwidth
             End If
 
-            Dim fxswr As Integer
-            Dim rwefs As Integer
-            fxswr = fcvwidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            rwefs = SCvWidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim gcdsx As Integer
-            Dim htres As Integer
-            gcdsx = fcvwidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
-            htres = SCvWidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+            Dim freeOffsetX As Integer
+            Dim fixedOffsetX As Integer
+            freeOffsetX = fcvwidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            fixedOffsetX = SCvWidth * Math.Sin(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim freeOffsetY As Integer
+            Dim fixedOffsetY As Integer
+            freeOffsetY = fcvwidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
+            fixedOffsetY = SCvWidth * Math.Cos(Support.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
             ReDim PTS(BinaryResources.GetInt(19) - 1)
-            PTS(BinaryResources.GetInt(1)).X = xs - fxswr
-            PTS(BinaryResources.GetInt(0)).X = xE - fxswr
-            PTS(BinaryResources.GetInt(3)).X = xE - rwefs
-            PTS(BinaryResources.GetInt(2)).X = xF - rwefs
-            PTS(BinaryResources.GetInt(15)).X = xF + rwefs
-            PTS(BinaryResources.GetInt(16)).X = xE + rwefs
-            PTS(BinaryResources.GetInt(17)).X = xE + fxswr
-            PTS(BinaryResources.GetInt(18)).X = xs + fxswr
+            PTS(BinaryResources.GetInt(1)).X = xs - freeOffsetX
+            PTS(BinaryResources.GetInt(0)).X = xE - freeOffsetX
+            PTS(BinaryResources.GetInt(3)).X = xE - fixedOffsetX
+            PTS(BinaryResources.GetInt(2)).X = xF - fixedOffsetX
+            PTS(BinaryResources.GetInt(15)).X = xF + fixedOffsetX
+            PTS(BinaryResources.GetInt(16)).X = xE + fixedOffsetX
+            PTS(BinaryResources.GetInt(17)).X = xE + freeOffsetX
+            PTS(BinaryResources.GetInt(18)).X = xs + freeOffsetX
 
-            PTS(BinaryResources.GetInt(1)).Y = YS - gcdsx
-            PTS(BinaryResources.GetInt(0)).Y = YE - gcdsx
-            PTS(BinaryResources.GetInt(3)).Y = YE - htres
-            PTS(BinaryResources.GetInt(2)).Y = yF - htres
-            PTS(BinaryResources.GetInt(15)).Y = yF + htres
-            PTS(BinaryResources.GetInt(16)).Y = YE + htres
-            PTS(BinaryResources.GetInt(17)).Y = YE + gcdsx
-            PTS(BinaryResources.GetInt(18)).Y = YS + gcdsx
+            PTS(BinaryResources.GetInt(1)).Y = YS - freeOffsetY
+            PTS(BinaryResources.GetInt(0)).Y = YE - freeOffsetY
+            PTS(BinaryResources.GetInt(3)).Y = YE - fixedOffsetY
+            PTS(BinaryResources.GetInt(2)).Y = yF - fixedOffsetY
+            PTS(BinaryResources.GetInt(15)).Y = yF + fixedOffsetY
+            PTS(BinaryResources.GetInt(16)).Y = YE + fixedOffsetY
+            PTS(BinaryResources.GetInt(17)).Y = YE + freeOffsetY
+            PTS(BinaryResources.GetInt(18)).Y = YS + freeOffsetY
 
             Path.Reset()
             Path.AddLines(PTS)
@@ -1043,10 +1043,10 @@ Module PathDetection
 
             Dim z As New Pen(Color.DimGray)
             Dim i As Integer
-            Dim auftx, ofty, bval As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
-            bval = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
+            Dim xScale, yScale, planAngleCos As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
+            planAngleCos = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
 
             Dim angle1 As Double
             angle1 = BinaryResources.GetDouble(90) - Support.Angle
@@ -1062,8 +1062,8 @@ Module PathDetection
             Dim xTEN2(tc), yTEN2(tc) As Single
             Dim xfix, yfix As Single
             Dim Cfix, Tfix As Single
-            xfix = SecNum + (Support.X - SC.Xmin) * auftx
-            yfix = PY + (SC.Ymax - Support.Z) * ofty
+            xfix = SecNum + (Support.X - SC.Xmin) * xScale
+            yfix = PY + (SC.Ymax - Support.Z) * yScale
 
             For i = BinaryResources.GetInt(0) To Support.Li.Count
 
@@ -1075,20 +1075,20 @@ Module PathDetection
                     Tfix = Cfix
                 End If
 
-                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Tfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (-Tfix * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * yScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 If i = Support.Li.Count And Support.UseBelledCaisson Then
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Cfix * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 Else
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (-Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (-Cfix * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * yScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 End If
             Next
 
@@ -1101,20 +1101,20 @@ Module PathDetection
                 Else
                     Tfix = Cfix
                 End If
-                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Tfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Tfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 If i = Support.Li.Count And Support.UseBelledCaisson Then
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Cfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 Else
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Cfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
                 End If
             Next
@@ -1137,10 +1137,10 @@ Module PathDetection
 
             Dim z As New Pen(Color.DimGray)
             Dim i As Integer
-            Dim auftx, ofty, bval As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
-            bval = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
+            Dim xScale, yScale, planAngleCos As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
+            planAngleCos = Math.Cos(Support.AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
 
             Dim angle1 As Double
             angle1 = BinaryResources.GetDouble(90) - Support.Angle
@@ -1156,8 +1156,8 @@ Module PathDetection
             Dim xTEN2(tc), yTEN2(tc) As Single
             Dim xfix, yfix As Single
             Dim Cfix, Tfix As Single
-            xfix = SecNum + (Support.X - SC.Xmin) * auftx
-            yfix = PY + (SC.Ymax - Support.Z) * ofty
+            xfix = SecNum + (Support.X - SC.Xmin) * xScale
+            yfix = PY + (SC.Ymax - Support.Z) * yScale
 
             For i = BinaryResources.GetInt(0) To Support.Li.Count
 
@@ -1169,20 +1169,20 @@ Module PathDetection
                     Tfix = Cfix
                 End If
 
-                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Tfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Tfix * yScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 If i = Support.Li.Count And Support.UseBelledCaisson Then
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Cfix * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Cfix * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Cfix * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 Else
-                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * ofty) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Cfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN1(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (-Cfix * yScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 End If
             Next
 
@@ -1195,20 +1195,20 @@ Module PathDetection
                 Else
                     Tfix = Cfix
                 End If
-                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Tfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Tfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + Tfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(0)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).LowerBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Tfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 If i = Support.Li.Count And Support.UseBelledCaisson Then
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - Cfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledHeight) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + Cfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = xfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(2)) = yfix + (Support.Li(i - BinaryResources.GetInt(0)).UpperBound - Support.BelledTbase) * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval - (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * auftx) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos - (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(15)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + (Support.BelledDiam / BinaryResources.GetDouble(11) * xScale) * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
                 Else
-                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval + Cfix * auftx * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * ofty * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Cfix * auftx * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * bval
+                    xTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = xfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos + Cfix * xScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                    yTEN2(BinaryResources.GetInt(3) * (i - BinaryResources.GetInt(0)) + BinaryResources.GetInt(3)) = yfix + Support.Li(i - BinaryResources.GetInt(0)).UpperBound * yScale * Math.Sin(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Cfix * xScale * Math.Cos(angle1 * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * planAngleCos
 
                 End If
             Next
@@ -1271,63 +1271,63 @@ Module PathDetection
                 pEnd.X = x3
                 pEnd.Y = y3
 
-                Dim hjp, bgwd, lxc As Double
+                Dim textHeight, labelWidth, leaderSlope As Double
                 Dim sd As SizeF
                 sd = gr.MeasureString(txt, LOFOnt)
-                bgwd = sd.ToPointF.X * BinaryResources.GetDouble(17) + BinaryResources.GetDouble(11)
-                hjp = sd.ToPointF.Y
+                labelWidth = sd.ToPointF.X * BinaryResources.GetDouble(17) + BinaryResources.GetDouble(11)
+                textHeight = sd.ToPointF.Y
 
                 If Xa <> x3 Then
-                    lxc = (YA - y3) / (Xa - x3)
-                    If lxc < BinaryResources.GetDouble(9) And lxc > BinaryResources.GetDouble(3) Then
+                    leaderSlope = (YA - y3) / (Xa - x3)
+                    If leaderSlope < BinaryResources.GetDouble(9) And leaderSlope > BinaryResources.GetDouble(3) Then
                         If Xa > x3 Then
-                            xr = x3 - ArrowWidth / BinaryResources.GetDouble(11) - bgwd
-                            yr = y3 - hjp / BinaryResources.GetDouble(11)
+                            xr = x3 - ArrowWidth / BinaryResources.GetDouble(11) - labelWidth
+                            yr = y3 - textHeight / BinaryResources.GetDouble(11)
 
-                            scw = x3 + bgwd
-                            lhp = y3 + hjp * BinaryResources.GetDouble(11)
+                            scw = x3 + labelWidth
+                            lhp = y3 + textHeight * BinaryResources.GetDouble(11)
                             chfs = BinaryResources.GetInt(0)
                         Else
                             xr = x3 + ArrowWidth / BinaryResources.GetDouble(11)
-                            yr = y3 - hjp / BinaryResources.GetDouble(11)
+                            yr = y3 - textHeight / BinaryResources.GetDouble(11)
 
-                            scw = x3 + bgwd
-                            lhp = y3 + hjp * BinaryResources.GetDouble(11)
+                            scw = x3 + labelWidth
+                            lhp = y3 + textHeight * BinaryResources.GetDouble(11)
 
                         End If
                     End If
-                    If Math.Abs(lxc) >= BinaryResources.GetDouble(9) Then
+                    If Math.Abs(leaderSlope) >= BinaryResources.GetDouble(9) Then
                         If YA >= y3 Then
-                            xr = x3 - bgwd / BinaryResources.GetDouble(11)
-                            yr = y3 - pixeldist - hjp
+                            xr = x3 - labelWidth / BinaryResources.GetDouble(11)
+                            yr = y3 - pixeldist - textHeight
 
-                            scw = xr + bgwd
-                            lhp = ymid + hjp * BinaryResources.GetDouble(11)
+                            scw = xr + labelWidth
+                            lhp = ymid + textHeight * BinaryResources.GetDouble(11)
                         Else
 
-                            xr = x3 - bgwd / BinaryResources.GetDouble(11)
-                            yr = y3 - pixeldist - hjp
+                            xr = x3 - labelWidth / BinaryResources.GetDouble(11)
+                            yr = y3 - pixeldist - textHeight
 
-                            scw = xr + bgwd
-                            lhp = ymid + hjp * BinaryResources.GetDouble(11)
+                            scw = xr + labelWidth
+                            lhp = ymid + textHeight * BinaryResources.GetDouble(11)
                         End If
                     End If
                 End If
                 If Math.Round(Xa, BinaryResources.GetInt(3)) = Math.Round(x3, BinaryResources.GetInt(3)) Then
 
                     If YA >= y3 Then
-                        xr = x3 - bgwd / BinaryResources.GetDouble(11)
-                        yr = y3 - pixeldist - hjp
+                        xr = x3 - labelWidth / BinaryResources.GetDouble(11)
+                        yr = y3 - pixeldist - textHeight
 
-                        scw = xr + bgwd
-                        lhp = ymid + hjp * BinaryResources.GetDouble(11)
+                        scw = xr + labelWidth
+                        lhp = ymid + textHeight * BinaryResources.GetDouble(11)
                     Else
 
-                        xr = x3 - bgwd / BinaryResources.GetDouble(11)
+                        xr = x3 - labelWidth / BinaryResources.GetDouble(11)
                         yr = y3 + pixeldist
 
-                        scw = xr + bgwd
-                        lhp = ymid + hjp * BinaryResources.GetDouble(11)
+                        scw = xr + labelWidth
+                        lhp = ymid + textHeight * BinaryResources.GetDouble(11)
                     End If
                 End If
 
@@ -1338,33 +1338,33 @@ Module PathDetection
                 scw = sd.ToPointF.X + BinaryResources.GetFloat(2)
                 ReDim PTS(BinaryResources.GetInt(22) - 1)
 
-                Dim helpd As Double
-                helpd = BinaryResources.GetDouble(11)
-                PTS(BinaryResources.GetInt(1)).X = pA.X + helpd * Math.Cos(angle)
-                PTS(BinaryResources.GetInt(1)).Y = pA.Y + helpd * Math.Sin(angle)
-                PTS(BinaryResources.GetInt(0)).X = pE.X - helpd * Math.Sin(angle)
-                PTS(BinaryResources.GetInt(0)).Y = pE.Y + helpd * Math.Cos(angle)
+                Dim margin As Double
+                margin = BinaryResources.GetDouble(11)
+                PTS(BinaryResources.GetInt(1)).X = pA.X + margin * Math.Cos(angle)
+                PTS(BinaryResources.GetInt(1)).Y = pA.Y + margin * Math.Sin(angle)
+                PTS(BinaryResources.GetInt(0)).X = pE.X - margin * Math.Sin(angle)
+                PTS(BinaryResources.GetInt(0)).Y = pE.Y + margin * Math.Cos(angle)
                 PTS(BinaryResources.GetInt(3)).X = pE.X + (pixeldist - BinaryResources.GetDouble(11)) * Math.Sin(angle)
                 PTS(BinaryResources.GetInt(3)).Y = pE.Y - (pixeldist - BinaryResources.GetDouble(11)) * Math.Cos(angle)
                 Select Case chfs
                     Case 0
-                        PTS(BinaryResources.GetInt(2)).X = pEnd.X - helpd * Math.Sin(angle)
+                        PTS(BinaryResources.GetInt(2)).X = pEnd.X - margin * Math.Sin(angle)
                         PTS(BinaryResources.GetInt(2)).Y = pEnd.Y
                         PTS(BinaryResources.GetInt(15)).X = xr - BinaryResources.GetDouble(60)
                         PTS(BinaryResources.GetInt(15)).Y = PTS(BinaryResources.GetInt(2)).Y
                         PTS(BinaryResources.GetInt(16)).X = PTS(BinaryResources.GetInt(15)).X
-                        PTS(BinaryResources.GetInt(16)).Y = PTS(BinaryResources.GetInt(15)).Y - hjp - helpd
-                        PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(16)).X + BinaryResources.GetDouble(11) * bgwd
+                        PTS(BinaryResources.GetInt(16)).Y = PTS(BinaryResources.GetInt(15)).Y - textHeight - margin
+                        PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(16)).X + BinaryResources.GetDouble(11) * labelWidth
                         PTS(BinaryResources.GetInt(17)).Y = PTS(BinaryResources.GetInt(16)).Y
                         PTS(BinaryResources.GetInt(18)).X = PTS(BinaryResources.GetInt(17)).X
                         PTS(BinaryResources.GetInt(18)).Y = PTS(BinaryResources.GetInt(2)).Y
-                        PTS(BinaryResources.GetInt(19)).X = pEnd.X + helpd * Math.Sin(angle)
+                        PTS(BinaryResources.GetInt(19)).X = pEnd.X + margin * Math.Sin(angle)
                         PTS(BinaryResources.GetInt(19)).Y = PTS(BinaryResources.GetInt(2)).Y
                     Case BinaryResources.GetInt(0)
                         PTS(BinaryResources.GetInt(2)).X = pEnd.X
-                        PTS(BinaryResources.GetInt(2)).Y = pEnd.Y + helpd * Math.Cos(angle)
+                        PTS(BinaryResources.GetInt(2)).Y = pEnd.Y + margin * Math.Cos(angle)
                         PTS(BinaryResources.GetInt(15)).X = PTS(BinaryResources.GetInt(2)).X
-                        PTS(BinaryResources.GetInt(15)).Y = yr + hjp
+                        PTS(BinaryResources.GetInt(15)).Y = yr + textHeight
                         PTS(BinaryResources.GetInt(16)).X = PTS(BinaryResources.GetInt(15)).X - scw
                         PTS(BinaryResources.GetInt(16)).Y = PTS(BinaryResources.GetInt(15)).Y
                         PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(16)).X
@@ -1372,10 +1372,10 @@ Module PathDetection
                         PTS(BinaryResources.GetInt(18)).X = PTS(BinaryResources.GetInt(2)).X
                         PTS(BinaryResources.GetInt(18)).Y = PTS(BinaryResources.GetInt(17)).Y
                         PTS(BinaryResources.GetInt(19)).X = PTS(BinaryResources.GetInt(2)).X
-                        PTS(BinaryResources.GetInt(19)).Y = pEnd.Y - helpd * Math.Cos(angle)
+                        PTS(BinaryResources.GetInt(19)).Y = pEnd.Y - margin * Math.Cos(angle)
                 End Select
-                PTS(BinaryResources.GetInt(21)).X = pC.X + helpd * Math.Sin(angle)
-                PTS(BinaryResources.GetInt(21)).Y = pC.Y - helpd * Math.Cos(angle)
+                PTS(BinaryResources.GetInt(21)).X = pC.X + margin * Math.Sin(angle)
+                PTS(BinaryResources.GetInt(21)).Y = pC.Y - margin * Math.Cos(angle)
                 PTS(BinaryResources.GetInt(20)).X = PTS(BinaryResources.GetInt(21)).X - pixeldist * Math.Sin(angle)
                 PTS(BinaryResources.GetInt(20)).Y = PTS(BinaryResources.GetInt(21)).Y + pixeldist * Math.Cos(angle)
 
@@ -1404,30 +1404,30 @@ Module PathDetection
         End Sub
         Sub GenerateFromSurfaceSurcharge(ByRef Sn As SurchargeCalculations.Surcharge, ByRef Dr As StageHelpers.WallModel, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape)
             Dim dh As Integer
-            Dim tem As Integer
-            Dim auftx As Double
-            Dim ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
-            Dim ha As Integer
-            Dim xsd As Integer
-            Dim ysgn As Integer
-            Dim xsf As Double
-            Dim ovs As Double
-            ha = BinaryResources.GetInt(1)
-            xsd = BinaryResources.GetInt(0)
+            Dim surfaceUpperBound As Integer
+            Dim xScale As Double
+            Dim yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
+            Dim lastIndex As Integer
+            Dim xSign As Integer
+            Dim ySign As Integer
+            Dim xOrigin As Double
+            Dim yOrigin As Double
+            lastIndex = BinaryResources.GetInt(1)
+            xSign = BinaryResources.GetInt(0)
 
-            xsf = SC.Xmin
-            ysgn = -1
-            ovs = SC.Ymax
+            xOrigin = SC.Xmin
+            ySign = -1
+            yOrigin = SC.Ymax
 
-            Dim iwq As Integer = PX + (Sn.X1 - xsf) * xsd * auftx
-            Dim zsfw As Integer = PY + (Sn.Stages(BinaryResources.GetInt(1)).Z1 - ovs) * ysgn * ofty
+            Dim startX As Integer = PX + (Sn.X1 - xOrigin) * xSign * xScale
+            Dim startY As Integer = PY + (Sn.Stages(BinaryResources.GetInt(1)).Z1 - yOrigin) * ySign * yScale
 
             Dim x As Double
             Dim z As Double
-            Dim clf As Double
-            Dim zxs As Double
+            Dim qzSlope As Double
+            Dim qxSlope As Double
             Dim XF(), ZF(), XS(), zs() As Integer
             Dim xps() As Double
             ReDim Preserve xps(BinaryResources.GetInt(0) - 1)
@@ -1442,49 +1442,49 @@ Module PathDetection
                 zps(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).Z1
                 qxps(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qX1
                 qzps(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qZ1
-                tem = Dr.Stages(SectionNumber).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+                surfaceUpperBound = Dr.Stages(SectionNumber).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
                 Try
-                    clf = (Sn.Stages(SectionNumber).qZ2 - Sn.Stages(SectionNumber).qZ1) / (Sn.X2 - Sn.X1)
+                    qzSlope = (Sn.Stages(SectionNumber).qZ2 - Sn.Stages(SectionNumber).qZ1) / (Sn.X2 - Sn.X1)
                 Catch ex As Exception
-                    clf = BinaryResources.GetDouble(8)
+                    qzSlope = BinaryResources.GetDouble(8)
                 End Try
                 Try
-                    zxs = (Sn.Stages(SectionNumber).qX2 - Sn.Stages(SectionNumber).qX1) / (Sn.X2 - Sn.X1)
+                    qxSlope = (Sn.Stages(SectionNumber).qX2 - Sn.Stages(SectionNumber).qX1) / (Sn.X2 - Sn.X1)
                 Catch ex As Exception
-                    zxs = BinaryResources.GetDouble(8)
+                    qxSlope = BinaryResources.GetDouble(8)
                 End Try
-                For dh = BinaryResources.GetInt(1) To tem - BinaryResources.GetInt(0)
+                For dh = BinaryResources.GetInt(1) To surfaceUpperBound - BinaryResources.GetInt(0)
                     x = Dr.Stages(SectionNumber).LeftSurface(dh).X
                     z = Dr.Stages(SectionNumber).LeftSurface(dh).Y
                     If If(x >= Sn.X1, 0, 1) = BinaryResources.GetInt(1) And If(x <= Sn.X2, 0, 1) = BinaryResources.GetInt(1) Then
-                        ha = ha + BinaryResources.GetInt(0)
-                        ReDim Preserve xps(ha)
-                        ReDim Preserve zps(ha)
-                        ReDim Preserve qxps(ha)
-                        ReDim Preserve qzps(ha)
-                        xps(ha) = x
-                        zps(ha) = z
-                        qzps(ha) = Sn.Stages(SectionNumber).qZ1 + clf * (x - Sn.X1)
-                        qxps(ha) = Sn.Stages(SectionNumber).qX1 + zxs * (x - Sn.X1)
+                        lastIndex = lastIndex + BinaryResources.GetInt(0)
+                        ReDim Preserve xps(lastIndex)
+                        ReDim Preserve zps(lastIndex)
+                        ReDim Preserve qxps(lastIndex)
+                        ReDim Preserve qzps(lastIndex)
+                        xps(lastIndex) = x
+                        zps(lastIndex) = z
+                        qzps(lastIndex) = Sn.Stages(SectionNumber).qZ1 + qzSlope * (x - Sn.X1)
+                        qxps(lastIndex) = Sn.Stages(SectionNumber).qX1 + qxSlope * (x - Sn.X1)
                     End If
                 Next
-                ha = ha + BinaryResources.GetInt(0)
-                ReDim Preserve xps(ha)
-                ReDim Preserve zps(ha)
-                ReDim Preserve qxps(ha)
-                ReDim Preserve qzps(ha)
-                xps(ha) = Sn.X2
-                zps(ha) = Sn.Stages(SectionNumber).Z2
-                qzps(ha) = Sn.Stages(SectionNumber).qZ2
-                qxps(ha) = Sn.Stages(SectionNumber).qX2
-                ReDim XF(ha)
-                ReDim ZF(ha)
-                ReDim XS(ha)
-                ReDim zs(ha)
+                lastIndex = lastIndex + BinaryResources.GetInt(0)
+                ReDim Preserve xps(lastIndex)
+                ReDim Preserve zps(lastIndex)
+                ReDim Preserve qxps(lastIndex)
+                ReDim Preserve qzps(lastIndex)
+                xps(lastIndex) = Sn.X2
+                zps(lastIndex) = Sn.Stages(SectionNumber).Z2
+                qzps(lastIndex) = Sn.Stages(SectionNumber).qZ2
+                qxps(lastIndex) = Sn.Stages(SectionNumber).qX2
+                ReDim XF(lastIndex)
+                ReDim ZF(lastIndex)
+                ReDim XS(lastIndex)
+                ReDim zs(lastIndex)
 
-                For dh = BinaryResources.GetInt(1) To ha
-                    XF(dh) = PX + (xps(dh) - xsf) * auftx
-                    ZF(dh) = PY + (ovs - zps(dh)) * ofty
+                For dh = BinaryResources.GetInt(1) To lastIndex
+                    XF(dh) = PX + (xps(dh) - xOrigin) * xScale
+                    ZF(dh) = PY + (yOrigin - zps(dh)) * yScale
                     XS(dh) = XF(dh) - qxps(dh) * CurDrag
                     zs(dh) = ZF(dh) - qzps(dh) * CurDrag
                     If XS(dh) = XF(dh) And zs(dh) = ZF(dh) Then
@@ -1492,15 +1492,15 @@ Module PathDetection
                     End If
                 Next
 
-                ReDim PTS(ha * BinaryResources.GetInt(3) + BinaryResources.GetInt(0))
-                For dh = BinaryResources.GetInt(1) To ha
+                ReDim PTS(lastIndex * BinaryResources.GetInt(3) + BinaryResources.GetInt(0))
+                For dh = BinaryResources.GetInt(1) To lastIndex
                     PTS(dh).X = XF(dh)
                     PTS(dh).Y = ZF(dh)
                 Next
 
-                For dh = ha To BinaryResources.GetInt(1) Step -1
-                    PTS(ha + ha + BinaryResources.GetInt(0) - dh).X = XS(dh)
-                    PTS(ha + ha + BinaryResources.GetInt(0) - dh).Y = zs(dh)
+                For dh = lastIndex To BinaryResources.GetInt(1) Step -1
+                    PTS(lastIndex + lastIndex + BinaryResources.GetInt(0) - dh).X = XS(dh)
+                    PTS(lastIndex + lastIndex + BinaryResources.GetInt(0) - dh).Y = zs(dh)
                 Next
                 Path.Reset()
                 Path.AddLines(PTS)
@@ -1513,67 +1513,67 @@ Module PathDetection
         End Sub
         Sub GenerateFromSurchargeGeneral(ByRef Sn As SurchargeCalculations.Surcharge, ByRef Dr As StageHelpers.WallModel, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape)
             Dim qz As Integer
-            Dim tna As Integer
-            Dim fru As Integer
-            Dim wa As Double
-            Dim gfh As Double
-            Dim auftx, ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
-            Dim mtxtA As Integer
-            tna = BinaryResources.GetInt(1)
-            mtxtA = BinaryResources.GetInt(0)
-            wa = SC.Xmin
-            fru = -1
-            gfh = SC.Ymax
-            Dim yh As Integer = PX + (Sn.X1 - wa) * mtxtA * auftx
-            Dim MWL As Integer = PY + (Sn.Stages(BinaryResources.GetInt(1)).Z1 - gfh) * fru * ofty
-            Dim xyer As Boolean = Sn.Stages(SectionNumber).IsActive
-            Dim hdyx(BinaryResources.GetInt(3) - 1) As Double
-            Dim vryz(BinaryResources.GetInt(3) - 1) As Double
-            Dim tmxt(BinaryResources.GetInt(3) - 1) As Double
-            Dim sfdt(BinaryResources.GetInt(3) - 1) As Double
+            Dim lastIndex As Integer
+            Dim ySign As Integer
+            Dim xMin As Double
+            Dim yMax As Double
+            Dim xScale, yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
+            Dim xSign As Integer
+            lastIndex = BinaryResources.GetInt(1)
+            xSign = BinaryResources.GetInt(0)
+            xMin = SC.Xmin
+            ySign = -1
+            yMax = SC.Ymax
+            Dim startX As Integer = PX + (Sn.X1 - xMin) * xSign * xScale
+            Dim startY As Integer = PY + (Sn.Stages(BinaryResources.GetInt(1)).Z1 - yMax) * ySign * yScale
+            Dim isActive As Boolean = Sn.Stages(SectionNumber).IsActive
+            Dim pointX(BinaryResources.GetInt(3) - 1) As Double
+            Dim pointZ(BinaryResources.GetInt(3) - 1) As Double
+            Dim loadX(BinaryResources.GetInt(3) - 1) As Double
+            Dim loadZ(BinaryResources.GetInt(3) - 1) As Double
 
             If Sn.IsOnWall Or If(Sn.IsSurface, 1, 0) = BinaryResources.GetInt(1) Then
-                hdyx(BinaryResources.GetInt(1)) = Sn.X1
-                vryz(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).Z1
-                tmxt(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qX1
-                sfdt(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qZ1
+                pointX(BinaryResources.GetInt(1)) = Sn.X1
+                pointZ(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).Z1
+                loadX(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qX1
+                loadZ(BinaryResources.GetInt(1)) = Sn.Stages(SectionNumber).qZ1
                 Dim bound As Integer = Dr.Stages(SectionNumber).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
-                hdyx(BinaryResources.GetInt(0)) = Sn.X2
-                vryz(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).Z2
-                sfdt(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).qZ2
-                tmxt(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).qX2
+                pointX(BinaryResources.GetInt(0)) = Sn.X2
+                pointZ(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).Z2
+                loadZ(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).qZ2
+                loadX(BinaryResources.GetInt(0)) = Sn.Stages(SectionNumber).qX2
             End If
 
-            tna = BinaryResources.GetInt(0)
-            Dim yw As Integer()
-            ReDim yw(tna)
-            Dim drhf As Integer()
-            ReDim drhf(tna)
-            Dim sa As Integer()
-            ReDim sa(tna)
-            Dim sarfs As Integer()
-            ReDim sarfs(tna)
+            lastIndex = BinaryResources.GetInt(0)
+            Dim baseX As Integer()
+            ReDim baseX(lastIndex)
+            Dim baseY As Integer()
+            ReDim baseY(lastIndex)
+            Dim tipX As Integer()
+            ReDim tipX(lastIndex)
+            Dim tipY As Integer()
+            ReDim tipY(lastIndex)
 
-            For qz = BinaryResources.GetInt(1) To tna
-                yw(qz) = PX + (hdyx(qz) - wa) * auftx
-                drhf(qz) = PY + (gfh - vryz(qz)) * ofty
-                sa(qz) = CInt(yw(qz) - tmxt(qz) * CurDrag)
-                sarfs(qz) = CInt(drhf(qz) - sfdt(qz) * CurDrag)
-                If sa(qz) = yw(qz) And sarfs(qz) = drhf(qz) Then
-                    sarfs(qz) = drhf(qz) - BinaryResources.GetInt(3)
+            For qz = BinaryResources.GetInt(1) To lastIndex
+                baseX(qz) = PX + (pointX(qz) - xMin) * xScale
+                baseY(qz) = PY + (yMax - pointZ(qz)) * yScale
+                tipX(qz) = CInt(baseX(qz) - loadX(qz) * CurDrag)
+                tipY(qz) = CInt(baseY(qz) - loadZ(qz) * CurDrag)
+                If tipX(qz) = baseX(qz) And tipY(qz) = baseY(qz) Then
+                    tipY(qz) = baseY(qz) - BinaryResources.GetInt(3)
                 End If
             Next
 
-            ReDim PTS(tna * BinaryResources.GetInt(3) + BinaryResources.GetInt(0))
-            For qz = BinaryResources.GetInt(1) To tna
-                PTS(qz).X = yw(qz)
-                PTS(qz).Y = drhf(qz)
+            ReDim PTS(lastIndex * BinaryResources.GetInt(3) + BinaryResources.GetInt(0))
+            For qz = BinaryResources.GetInt(1) To lastIndex
+                PTS(qz).X = baseX(qz)
+                PTS(qz).Y = baseY(qz)
             Next
-            For qz = tna To BinaryResources.GetInt(1) Step -1
-                PTS(tna + tna + BinaryResources.GetInt(0) - qz).X = sa(qz)
-                PTS(tna + tna + BinaryResources.GetInt(0) - qz).Y = sarfs(qz)
+            For qz = lastIndex To BinaryResources.GetInt(1) Step -1
+                PTS(lastIndex + lastIndex + BinaryResources.GetInt(0) - qz).X = tipX(qz)
+                PTS(lastIndex + lastIndex + BinaryResources.GetInt(0) - qz).Y = tipY(qz)
             Next
 
             Path.Reset()
@@ -1583,24 +1583,24 @@ Module PathDetection
         End Sub
         Sub GenerateFromLineLoad(ByRef g As Graphics, ByVal Sn As LineLoads.LineLoad, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape)
 
-            Dim auftx, ofty As Double
+            Dim xScale, yScale As Double
             Dim PXX As Double
             Dim Angleinx As Integer = BinaryResources.GetInt(19)
             Dim PScZ1, PScZ2 As Integer
             PXX = CurDrag
             Dim Pn As New Pen(Color.DimGray)
-            Dim blafb As New SolidBrush(Color.Red)
+            Dim redBrush As New SolidBrush(Color.Red)
 
-            auftx = SC.XScale
-            ofty = SC.YScale
+            xScale = SC.XScale
+            yScale = SC.YScale
             Pn.Width = BinaryResources.GetFloat(0)
-            PScZ1 = PX + (Sn.XPosition - SC.Xmin) * auftx
-            PScZ2 = PY + (SC.Ymax - Sn.ZPositions(SectionNumber)) * ofty
+            PScZ1 = PX + (Sn.XPosition - SC.Xmin) * xScale
+            PScZ2 = PY + (SC.Ymax - Sn.ZPositions(SectionNumber)) * yScale
             Pn.Color = Color.Red
-            Dim angleauftX As Double
+            Dim loadAngle As Double
             Dim PXsqlZsq As Double
             Try
-                angleauftX = GeometryHelpers.FindAnglefromX(Sn.PxLoads(SectionNumber), Sn.PzLoads(SectionNumber), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                loadAngle = GeometryHelpers.FindAnglefromX(Sn.PxLoads(SectionNumber), Sn.PzLoads(SectionNumber), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Catch ex As Exception
 
             End Try
@@ -1616,30 +1616,30 @@ Module PathDetection
             DPath.LabelPoint.X = PScZ1
             DPath.LabelPoint.Y = PScZ2
 
-            GenerateFromLeader(g, PScZ1, PScZ2, PXsqlZsq * PXX, angleauftX, Angleinx, BinaryResources.GetDouble(8), CStr(PXsqlZsq), DPath)
+            GenerateFromLeader(g, PScZ1, PScZ2, PXsqlZsq * PXX, loadAngle, Angleinx, BinaryResources.GetDouble(8), CStr(PXsqlZsq), DPath)
 
         End Sub
         Sub GenerateFromLoadGroup(ByRef g As Graphics, ByVal Sn As Loads.LoadGroup, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As MOD_Helical.Helical_Pile)
 
-            Dim auftx, ofty As Double
+            Dim xScale, yScale As Double
             Dim PXX As Double
             Dim Angleinx As Integer = BinaryResources.GetInt(19)
             Dim PScZ1, PScZ2 As Integer
             PXX = CurDrag
             Dim Pn As New Pen(Color.DimGray)
-            Dim blafb As New SolidBrush(Color.Red)
+            Dim redBrush As New SolidBrush(Color.Red)
 
-            auftx = SC.XScale
-            ofty = SC.YScale
+            xScale = SC.XScale
+            yScale = SC.YScale
             Pn.Width = BinaryResources.GetFloat(0)
-            PScZ1 = PX + (Sn.X - SC.Xmin) * auftx
-            PScZ2 = PY + (SC.Ymax - Sn.Z) * ofty
+            PScZ1 = PX + (Sn.X - SC.Xmin) * xScale
+            PScZ2 = PY + (SC.Ymax - Sn.Z) * yScale
             Pn.Color = Color.Red
-            Dim angleauftX As Double
+            Dim loadAngle As Double
             Dim PXsqlZsq As Double
             Try
-                angleauftX = GeometryHelpers.FindAnglefromX(Sn.HorizontalXPrimary(SectionNumber), Sn.AxialPrimary(SectionNumber), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
-                angleauftX += Math.Atan(Math.Tan(BinaryResources.GetDouble(12) - Wal.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * SC.XScale / SC.YScale)
+                loadAngle = GeometryHelpers.FindAnglefromX(Sn.HorizontalXPrimary(SectionNumber), Sn.AxialPrimary(SectionNumber), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                loadAngle += Math.Atan(Math.Tan(BinaryResources.GetDouble(12) - Wal.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * SC.XScale / SC.YScale)
             Catch ex As Exception
 
             End Try
@@ -1651,104 +1651,104 @@ Module PathDetection
             DPath.LabelPoint.X = PScZ1
             DPath.LabelPoint.Y = PScZ2
 
-            GenerateFromLeader(g, PScZ1, PScZ2, PXsqlZsq * PXX, angleauftX, Angleinx, BinaryResources.GetDouble(8), CStr(PXsqlZsq), DPath)
+            GenerateFromLeader(g, PScZ1, PScZ2, PXsqlZsq * PXX, loadAngle, Angleinx, BinaryResources.GetDouble(8), CStr(PXsqlZsq), DPath)
 
 
         End Sub
         Sub GenerateFromLoadGroupTrap(ByRef g As Graphics, ByVal SnInd As Integer, ByRef Sn As SummaryTableBuilder.LoadCalculator, ByVal SectionNumber As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByVal CurDrag As Double, ByRef PX As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef Wal As MOD_Helical.Helical_Pile)
 
             Dim i As Integer
-            Dim sdad As Loads.StagedLoad = Sn.StageSegments(SnInd)
+            Dim segment As Loads.StagedLoad = Sn.StageSegments(SnInd)
             Dim Pn As New Pen(Color.DimGray)
-            Dim blafb As New SolidBrush(Color.Red)
+            Dim redBrush As New SolidBrush(Color.Red)
 
-            Dim auftx, ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
+            Dim xScale, yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
             Pn.Width = BinaryResources.GetFloat(0)
-            Dim igj, gwqtx As Integer
-            Dim yftxs, ysf As Single
+            Dim xSign, ySign As Integer
+            Dim xOrigin, yOrigin As Single
             Dim axe As Single
             axe = BinaryResources.GetDouble(198) - Wal.Angle
             If Not SC.ReverseXAxis Then
-                igj = BinaryResources.GetInt(0)
-                yftxs = SC.Xmin
+                xSign = BinaryResources.GetInt(0)
+                xOrigin = SC.Xmin
             Else
-                igj = -1
-                yftxs = SC.Xmax
+                xSign = -1
+                xOrigin = SC.Xmax
             End If
             If Not SC.DrawCurve Then
-                gwqtx = BinaryResources.GetInt(0)
-                ysf = SC.Ymin
+                ySign = BinaryResources.GetInt(0)
+                yOrigin = SC.Ymin
             Else
-                gwqtx = -1
-                ysf = SC.Ymax
+                ySign = -1
+                yOrigin = SC.Ymax
             End If
 
-            Dim hmaxz, maxQ As Single
-            Dim bxf As Integer
+            Dim maxWidth, maxQ As Single
+            Dim stageIndex As Integer
             Select Case Wal.GeneralType
 
                 Case 1
-                    hmaxz = BinaryResources.GetFloat(20)
-                    hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).Dp)
-                    If Wal.ShaftIsGrouted Then hmaxz = Math.Max(hmaxz, Wal.ShaftGroutDiameter)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.Dp)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).RC.Height)
+                    maxWidth = BinaryResources.GetFloat(20)
+                    maxWidth = Math.Max(maxWidth, CountryLookup.HelicalAnchors(Wal.Index).Dp)
+                    If Wal.ShaftIsGrouted Then maxWidth = Math.Max(maxWidth, Wal.ShaftGroutDiameter)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then maxWidth = Math.Max(maxWidth, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.Dp)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then maxWidth = Math.Max(maxWidth, CountryLookup.HelicalAnchors(Wal.Index).RC.Height)
 
                 Case 0
-                    hmaxz = BinaryResources.GetFloat(20)
+                    maxWidth = BinaryResources.GetFloat(20)
                     For i = BinaryResources.GetInt(0) To Wal.Li.Count
-                        If CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D > hmaxz Then hmaxz = CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D
+                        If CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D > maxWidth Then maxWidth = CountryLookup.NonHelicalSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).D
                     Next
                 Case 2
-                    hmaxz = BinaryResources.GetFloat(20)
+                    maxWidth = BinaryResources.GetFloat(20)
 
                     For i = BinaryResources.GetInt(0) To Wal.Li.Count
-                        If CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter > hmaxz Then hmaxz = CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
+                        If CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter > maxWidth Then maxWidth = CountryLookup.Project3D.StoneColumnSections(Wal.Li(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
                     Next
-                    hmaxz *= tr.Scale
+                    maxWidth *= tr.Scale
 
             End Select
 
             For i = BinaryResources.GetInt(1) To Sn.StageSegments.Count - BinaryResources.GetInt(0)
                 If Sn.StageSegments(i).IsSameAllStages Then
-                    bxf = BinaryResources.GetInt(1)
+                    stageIndex = BinaryResources.GetInt(1)
                 Else
-                    bxf = SectionNumber
+                    stageIndex = SectionNumber
                 End If
-                maxQ = Math.Max(maxQ, Math.Max(Math.Max(Math.Max(Math.Abs(Sn.StageSegments(i).Qxf(bxf)), Math.Abs(Sn.StageSegments(i).Qxs(bxf))), Math.Abs(Sn.StageSegments(i).Qzf(bxf))), Math.Abs(Sn.StageSegments(i).Qzs(bxf))))
+                maxQ = Math.Max(maxQ, Math.Max(Math.Max(Math.Max(Math.Abs(Sn.StageSegments(i).Qxf(stageIndex)), Math.Abs(Sn.StageSegments(i).Qxs(stageIndex))), Math.Abs(Sn.StageSegments(i).Qzf(stageIndex))), Math.Abs(Sn.StageSegments(i).Qzs(stageIndex))))
             Next
-            If sdad.IsSameAllStages Then
-                bxf = BinaryResources.GetInt(1)
+            If segment.IsSameAllStages Then
+                stageIndex = BinaryResources.GetInt(1)
             Else
-                bxf = SectionNumber
+                stageIndex = SectionNumber
             End If
             ReDim PTS(BinaryResources.GetInt(15) - 1)
 
-            If sdad.IsActive(bxf) Or sdad.IsSameAllStages Then
-                Dim aws As Single = Math.Max(hmaxz, BinaryResources.GetDouble(98) / tr.Span / auftx) * tr.Span / BinaryResources.GetDouble(11)
+            If segment.IsActive(stageIndex) Or segment.IsSameAllStages Then
+                Dim loadScale As Single = Math.Max(maxWidth, BinaryResources.GetDouble(98) / tr.Span / xScale) * tr.Span / BinaryResources.GetDouble(11)
                 Pn.Color = Color.Red
-                Dim ufhg As Single = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj - aws * sdad.Qxs(bxf) / maxQ
-                Dim dfssq As Single = sdad.Li(bxf) - Wal.Z - aws * sdad.Qzs(bxf) / maxQ
+                Dim localX As Single = -maxWidth * tr.Span / BinaryResources.GetDouble(11) * xSign - loadScale * segment.Qxs(stageIndex) / maxQ
+                Dim localZ As Single = segment.Li(stageIndex) - Wal.Z - loadScale * segment.Qzs(stageIndex) / maxQ
 
-                PTS(BinaryResources.GetInt(1)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
-                PTS(BinaryResources.GetInt(1)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                PTS(BinaryResources.GetInt(1)).X = CInt(PX + -xOrigin * xSign * xScale + localX * xScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - localZ * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                PTS(BinaryResources.GetInt(1)).Y = CInt(PY + -yOrigin * ySign * yScale + localZ * yScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + localX * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
-                ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj
-                dfssq = sdad.Li(bxf) - Wal.Z
-                PTS(BinaryResources.GetInt(0)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
-                PTS(BinaryResources.GetInt(0)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                localX = -maxWidth * tr.Span / BinaryResources.GetDouble(11) * xSign
+                localZ = segment.Li(stageIndex) - Wal.Z
+                PTS(BinaryResources.GetInt(0)).X = CInt(PX + -xOrigin * xSign * xScale + localX * xScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - localZ * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                PTS(BinaryResources.GetInt(0)).Y = CInt(PY + -yOrigin * ySign * yScale + localZ * yScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + localX * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
-                ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj - aws * sdad.Qxf(bxf) / maxQ
-                dfssq = sdad.Lf(bxf) - Wal.Z - aws * sdad.Qzf(bxf) / maxQ
-                PTS(BinaryResources.GetInt(2)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
-                PTS(BinaryResources.GetInt(2)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                localX = -maxWidth * tr.Span / BinaryResources.GetDouble(11) * xSign - loadScale * segment.Qxf(stageIndex) / maxQ
+                localZ = segment.Lf(stageIndex) - Wal.Z - loadScale * segment.Qzf(stageIndex) / maxQ
+                PTS(BinaryResources.GetInt(2)).X = CInt(PX + -xOrigin * xSign * xScale + localX * xScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - localZ * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                PTS(BinaryResources.GetInt(2)).Y = CInt(PY + -yOrigin * ySign * yScale + localZ * yScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + localX * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
 
-                ufhg = -hmaxz * tr.Span / BinaryResources.GetDouble(11) * igj
-                dfssq = sdad.Lf(bxf) - Wal.Z
-                PTS(BinaryResources.GetInt(3)).X = CInt(PX + -yftxs * igj * auftx + ufhg * auftx * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - dfssq * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
-                PTS(BinaryResources.GetInt(3)).Y = CInt(PY + -ysf * gwqtx * ofty + dfssq * ofty * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + ufhg * auftx * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                localX = -maxWidth * tr.Span / BinaryResources.GetDouble(11) * xSign
+                localZ = segment.Lf(stageIndex) - Wal.Z
+                PTS(BinaryResources.GetInt(3)).X = CInt(PX + -xOrigin * xSign * xScale + localX * xScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) - localZ * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
+                PTS(BinaryResources.GetInt(3)).Y = CInt(PY + -yOrigin * ySign * yScale + localZ * yScale * Math.Cos(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)) + localX * xScale * Math.Sin(axe / BinaryResources.GetFloat(59) * BinaryResources.GetDouble(10)))
             End If
             Path.Reset()
             Path.AddLines(PTS)
@@ -1756,57 +1756,57 @@ Module PathDetection
         End Sub
         Sub GenerateFromPoint(ByRef gr As Graphics, ByRef pt As GraphDrawing2.SeriesStyle, ByRef SC As GraphDrawing2.GraphSettings, ByRef px As Double, ByRef PY As Double, ByRef SectionNumber As Integer, ByRef PStart As Integer, ByRef DPath As PathShape)
             Dim qrst01 As Integer
-            Dim auftx As Double
-            Dim ofty As Double
+            Dim xScale As Double
+            Dim yScale As Double
             Dim ysx As Integer
             Dim GenFont As New Font(TextDecoder.Decode("", 57987), BinaryResources.GetFloat(5), CType(BinaryResources.GetInt(1), FontStyle))
-            auftx = SC.XScale
-            ofty = SC.YScale
-            Dim deixxp As Double
-            If SC.Xmin >= BinaryResources.GetDouble(85) Then deixxp = Math.Log(SC.Xmin, BinaryResources.GetDouble(85))
-            Dim sdf As New SolidBrush(Color.Black)
-            Dim fxz As Integer
-            Dim zxsd As Integer
-            Dim Notok As String = Nothing
+            xScale = SC.XScale
+            yScale = SC.YScale
+            Dim logXmin As Double
+            If SC.Xmin >= BinaryResources.GetDouble(85) Then logXmin = Math.Log(SC.Xmin, BinaryResources.GetDouble(85))
+            Dim blackBrush As New SolidBrush(Color.Black)
+            Dim pointX As Integer
+            Dim pointY As Integer
+            Dim labelText As String = Nothing
             Dim Sg As Boolean
             Sg = CBool(BinaryResources.GetInt(1))
-            fxz = pt.MarkerSize + BinaryResources.GetInt(16)
-            zxsd = fxz
+            pointX = pt.MarkerSize + BinaryResources.GetInt(16)
+            pointY = pointX
 
             Try
-                Dim vy As Integer
-                Dim zrsf As Integer
-                Dim VL1 As Double
-                Dim vl2, Cc As Double
+                Dim xSign As Integer
+                Dim ySign As Integer
+                Dim markerHalfSize As Double
+                Dim yOrigin, xOrigin As Double
                 If Not SC.ReverseXAxis Then
-                    vy = BinaryResources.GetInt(0)
-                    Cc = SC.Xmin
+                    xSign = BinaryResources.GetInt(0)
+                    xOrigin = SC.Xmin
                 Else
-                    vy = -1
-                    Cc = SC.Xmax
+                    xSign = -1
+                    xOrigin = SC.Xmax
                 End If
                 If Not SC.DrawCurve Then
-                    zrsf = BinaryResources.GetInt(0)
-                    vl2 = SC.Ymin
+                    ySign = BinaryResources.GetInt(0)
+                    yOrigin = SC.Ymin
                 Else
 
-                    zrsf = -1
-                    vl2 = SC.Ymax
+                    ySign = -1
+                    yOrigin = SC.Ymax
                 End If
-                fxz = SectionNumber + (px - Cc) * vy * auftx
+                pointX = SectionNumber + (px - xOrigin) * xSign * xScale
                 If SC.LogXAxis Then
 
-                    fxz = SectionNumber + (Math.Log(px, BinaryResources.GetDouble(85)) - deixxp) * vy * auftx
+                    pointX = SectionNumber + (Math.Log(px, BinaryResources.GetDouble(85)) - logXmin) * xSign * xScale
                 End If
 
-                zxsd = PStart + (PY - vl2) * zrsf * ofty
+                pointY = PStart + (PY - yOrigin) * ySign * yScale
 
                 DPath.ReferenceX = px
                 DPath.ReferenceY = PY
                 If pt.ShowCaption Or pt.ShowDataLabels Then Sg = CBool(BinaryResources.GetInt(0))
                 If pt.LineWidth = 0 Then
-                    qrst01 = fxz + BinaryResources.GetInt(0)
-                    ysx = zxsd + BinaryResources.GetInt(0)
+                    qrst01 = pointX + BinaryResources.GetInt(0)
+                    ysx = pointY + BinaryResources.GetInt(0)
                 End If
                 Select Case pt.LineWidth
                     Case BinaryResources.GetInt(1)
@@ -1814,37 +1814,37 @@ Module PathDetection
 
                 If pt.ShowCaption And pt.ShowDataLabels Then
 
-                    Notok = TextDecoder.Decode("", 63367) & CStr(Math.Round(px, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 63491) & CStr(Math.Round(PY, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 62243)
+                    labelText = TextDecoder.Decode("", 63367) & CStr(Math.Round(px, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 63491) & CStr(Math.Round(PY, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 62243)
                 ElseIf If(pt.ShowCaption, 1, 0) = BinaryResources.GetInt(1) And pt.ShowDataLabels Then
-                    Notok = CStr(Math.Round(PY, BinaryResources.GetInt(3)))
+                    labelText = CStr(Math.Round(PY, BinaryResources.GetInt(3)))
                 ElseIf pt.ShowCaption And If(pt.ShowDataLabels, 1, 0) = BinaryResources.GetInt(1) Then
 
-                    Notok = Math.Round(px, BinaryResources.GetInt(3)).ToString()
+                    labelText = Math.Round(px, BinaryResources.GetInt(3)).ToString()
                 End If
 
-                DPath.LabelPoint.X = fxz
-                DPath.LabelPoint.Y = zxsd
+                DPath.LabelPoint.X = pointX
+                DPath.LabelPoint.Y = pointY
                 ReDim PTS(BinaryResources.GetInt(15) - 1)
-                VL1 = Math.Max(pt.MarkerSize / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(9), BinaryResources.GetDouble(11))
-                PTS(BinaryResources.GetInt(1)).X = fxz
-                PTS(BinaryResources.GetInt(0)).X = fxz + VL1
-                PTS(BinaryResources.GetInt(3)).X = fxz
-                PTS(BinaryResources.GetInt(2)).X = fxz - VL1
+                markerHalfSize = Math.Max(pt.MarkerSize / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(9), BinaryResources.GetDouble(11))
+                PTS(BinaryResources.GetInt(1)).X = pointX
+                PTS(BinaryResources.GetInt(0)).X = pointX + markerHalfSize
+                PTS(BinaryResources.GetInt(3)).X = pointX
+                PTS(BinaryResources.GetInt(2)).X = pointX - markerHalfSize
 
-                PTS(BinaryResources.GetInt(1)).Y = zxsd - VL1
-                PTS(BinaryResources.GetInt(0)).Y = zxsd
-                PTS(BinaryResources.GetInt(3)).Y = zxsd + VL1
-                PTS(BinaryResources.GetInt(2)).Y = zxsd
+                PTS(BinaryResources.GetInt(1)).Y = pointY - markerHalfSize
+                PTS(BinaryResources.GetInt(0)).Y = pointY
+                PTS(BinaryResources.GetInt(3)).Y = pointY + markerHalfSize
+                PTS(BinaryResources.GetInt(2)).Y = pointY
 
                 If Sg Then
                     ReDim Preserve PTS(BinaryResources.GetInt(20) - 1)
                     PTS(BinaryResources.GetInt(15)).X = PTS(BinaryResources.GetInt(1)).X
                     PTS(BinaryResources.GetInt(15)).Y = PTS(BinaryResources.GetInt(1)).Y
-                    PTS(BinaryResources.GetInt(16)).X = fxz - BinaryResources.GetInt(42)
+                    PTS(BinaryResources.GetInt(16)).X = pointX - BinaryResources.GetInt(42)
                     PTS(BinaryResources.GetInt(16)).Y = PTS(BinaryResources.GetInt(15)).Y
-                    Dim s1 As SizeF = gr.MeasureString(Notok, GenFont)
+                    Dim s1 As SizeF = gr.MeasureString(labelText, GenFont)
                     PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(16)).X
-                    PTS(BinaryResources.GetInt(17)).Y = zxsd - BinaryResources.GetInt(26)
+                    PTS(BinaryResources.GetInt(17)).Y = pointY - BinaryResources.GetInt(26)
                     PTS(BinaryResources.GetInt(18)).X = PTS(BinaryResources.GetInt(17)).X + s1.ToPointF.X
                     PTS(BinaryResources.GetInt(18)).Y = PTS(BinaryResources.GetInt(17)).Y
                     PTS(BinaryResources.GetInt(19)).X = PTS(BinaryResources.GetInt(18)).X
@@ -1863,45 +1863,45 @@ Module PathDetection
             Dim xa, yA, xb, yb As Integer
             Dim pq01 As Integer
 
-            Dim auftx As Double
-            Dim ofty As Double
+            Dim xScale As Double
+            Dim yScale As Double
 
-            auftx = SC.XScale
-            ofty = SC.YScale
-            Dim deixxp As Double
-            If SC.Xmin >= BinaryResources.GetDouble(85) Then deixxp = Math.Log(SC.Xmin, BinaryResources.GetDouble(85))
+            xScale = SC.XScale
+            yScale = SC.YScale
+            Dim logXmin As Double
+            If SC.Xmin >= BinaryResources.GetDouble(85) Then logXmin = Math.Log(SC.Xmin, BinaryResources.GetDouble(85))
             Try
-                Dim zxs As Integer
-                Dim bnnf As Integer
-                Dim xsf As Double
-                Dim MWt As Double
+                Dim xSign As Integer
+                Dim ySign As Integer
+                Dim xOrigin As Double
+                Dim yOrigin As Double
                 If Not SC.ReverseXAxis Then
-                    zxs = BinaryResources.GetInt(0)
-                    xsf = SC.Xmin
+                    xSign = BinaryResources.GetInt(0)
+                    xOrigin = SC.Xmin
                 Else
-                    zxs = -1
-                    xsf = SC.Xmax
+                    xSign = -1
+                    xOrigin = SC.Xmax
                 End If
                 If Not SC.DrawCurve Then
-                    bnnf = BinaryResources.GetInt(0)
-                    MWt = SC.Ymin
+                    ySign = BinaryResources.GetInt(0)
+                    yOrigin = SC.Ymin
                 Else
 
-                    bnnf = -1
-                    MWt = SC.Ymax
+                    ySign = -1
+                    yOrigin = SC.Ymax
                 End If
-                xa = SectionNumber + (px1 - xsf) * zxs * auftx
+                xa = SectionNumber + (px1 - xOrigin) * xSign * xScale
                 If SC.LogXAxis Then
 
-                    xa = SectionNumber + (Math.Log(px1, BinaryResources.GetDouble(85)) - deixxp) * zxs * auftx
+                    xa = SectionNumber + (Math.Log(px1, BinaryResources.GetDouble(85)) - logXmin) * xSign * xScale
                 End If
-                yA = PStart + (py1 - MWt) * bnnf * ofty
-                xb = SectionNumber + (px2 - px1) * zxs * auftx
+                yA = PStart + (py1 - yOrigin) * ySign * yScale
+                xb = SectionNumber + (px2 - px1) * xSign * xScale
                 If SC.LogXAxis Then
 
-                    xb = SectionNumber + (Math.Log(px2, BinaryResources.GetDouble(85)) - Math.Log(px1, BinaryResources.GetDouble(85))) * zxs * auftx
+                    xb = SectionNumber + (Math.Log(px2, BinaryResources.GetDouble(85)) - Math.Log(px1, BinaryResources.GetDouble(85))) * xSign * xScale
                 End If
-                yb = PStart + (py2 - py1) * bnnf * ofty
+                yb = PStart + (py2 - py1) * ySign * yScale
                 DPath.ReferenceX = px1
                 DPath.ReferenceY = py1
                 If xb < xa Then
@@ -1915,23 +1915,23 @@ Module PathDetection
                 DPath.LabelPoint.X = xa
                 DPath.LabelPoint.Y = yA
 
-                Dim xup(BinaryResources.GetInt(15) - 1) As Double
-                Dim ytp(BinaryResources.GetInt(15) - 1) As Double
-                xup(BinaryResources.GetInt(1)) = xa
-                xup(BinaryResources.GetInt(0)) = xb
-                xup(BinaryResources.GetInt(3)) = xb
-                xup(BinaryResources.GetInt(2)) = xa
-                ytp(BinaryResources.GetInt(1)) = yA + BinaryResources.GetInt(0)
-                ytp(BinaryResources.GetInt(0)) = yb + BinaryResources.GetInt(0)
-                ytp(BinaryResources.GetInt(3)) = yb - BinaryResources.GetInt(0)
-                ytp(BinaryResources.GetInt(2)) = yA - BinaryResources.GetInt(0)
+                Dim pathX(BinaryResources.GetInt(15) - 1) As Double
+                Dim pathY(BinaryResources.GetInt(15) - 1) As Double
+                pathX(BinaryResources.GetInt(1)) = xa
+                pathX(BinaryResources.GetInt(0)) = xb
+                pathX(BinaryResources.GetInt(3)) = xb
+                pathX(BinaryResources.GetInt(2)) = xa
+                pathY(BinaryResources.GetInt(1)) = yA + BinaryResources.GetInt(0)
+                pathY(BinaryResources.GetInt(0)) = yb + BinaryResources.GetInt(0)
+                pathY(BinaryResources.GetInt(3)) = yb - BinaryResources.GetInt(0)
+                pathY(BinaryResources.GetInt(2)) = yA - BinaryResources.GetInt(0)
                 Try
                     Dim f1 As Double = BinaryResources.GetDouble(9)
-                    GeometryHelpers.Offset_Path(xup, ytp, xup, ytp, f1, CBool(BinaryResources.GetInt(0)))
+                    GeometryHelpers.Offset_Path(pathX, pathY, pathX, pathY, f1, CBool(BinaryResources.GetInt(0)))
                     ReDim PTS(BinaryResources.GetInt(15) - 1)
                     For pq01 = BinaryResources.GetInt(1) To BinaryResources.GetInt(2)
-                        PTS(pq01).X = xup(pq01)
-                        PTS(pq01).Y = ytp(pq01)
+                        PTS(pq01).X = pathX(pq01)
+                        PTS(pq01).Y = pathY(pq01)
                     Next
                     Path.Reset()
                     Path.AddLines(PTS)
@@ -1942,54 +1942,54 @@ Module PathDetection
 
             End Try
         End Sub
-        Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal tr As BoringHelpers.Boring, ByVal SC As GraphDrawing2.GraphSettings, ByVal Mwjfy As Integer, ByRef NewPro As SummaryTableBuilder.DesignSection, ByRef SectionNumber As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef GenFont As Font, ByRef GenLayerFont As Font, ByVal nbj As Boolean, ByRef Tick As Boolean, ByRef LayersArr As List(Of EarthPressure.SoilLayer2))
-            Dim bmgh As Integer
-            Dim qwf As Integer
+        Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal tr As BoringHelpers.Boring, ByVal SC As GraphDrawing2.GraphSettings, ByVal stageNumber As Integer, ByRef NewPro As SummaryTableBuilder.DesignSection, ByRef SectionNumber As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef GenFont As Font, ByRef GenLayerFont As Font, ByVal showBoringOnSide As Boolean, ByRef Tick As Boolean, ByRef LayersArr As List(Of EarthPressure.SoilLayer2))
+            Dim boxLeft As Integer
+            Dim boxTop As Integer
             Dim NewY As Integer
-            Dim auftx As Double
-            Dim ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
+            Dim xScale As Double
+            Dim yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
 
-            Dim TLXL As Integer = BinaryResources.GetInt(21)
+            Dim boxWidth As Integer = BinaryResources.GetInt(21)
             Dim tbw As Double = Math.Max(tr.Z, tr.EL(BinaryResources.GetInt(0)))
 
-            If Not nbj Then
+            If Not showBoringOnSide Then
 
-                qwf = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * ofty
-                NewY = PY + (SC.Ymax - SC.Ymin) * ofty
+                boxTop = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * yScale
+                NewY = PY + (SC.Ymax - SC.Ymin) * yScale
 
-                bmgh = SectionNumber + (tr.X - SC.Xmin) * auftx - TLXL / BinaryResources.GetDouble(11)
-                Dim RWttx As Integer = g.MeasureString(tr.Name, GenFont).ToPointF.X
+                boxLeft = SectionNumber + (tr.X - SC.Xmin) * xScale - boxWidth / BinaryResources.GetDouble(11)
+                Dim nameWidth As Integer = g.MeasureString(tr.Name, GenFont).ToPointF.X
                 Dim BXsd As SizeF = g.MeasureString(tr.Name, GenFont)
-                Dim jgy As Integer = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * ofty
+                Dim labelBaseY As Integer = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * yScale
 
                 DPath.ReferenceX = tr.X
                 DPath.ReferenceY = tr.EL(BinaryResources.GetInt(0))
 
                 ReDim PTS(BinaryResources.GetInt(19) - 1)
-                PTS(BinaryResources.GetInt(1)).X = bmgh
+                PTS(BinaryResources.GetInt(1)).X = boxLeft
                 PTS(BinaryResources.GetInt(0)).X = PTS(BinaryResources.GetInt(1)).X
-                PTS(BinaryResources.GetInt(3)).X = bmgh + TLXL
+                PTS(BinaryResources.GetInt(3)).X = boxLeft + boxWidth
                 PTS(BinaryResources.GetInt(2)).X = PTS(BinaryResources.GetInt(3)).X
 
-                PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(1)).X - RWttx / BinaryResources.GetDouble(11)
-                PTS(BinaryResources.GetInt(15)).X = PTS(BinaryResources.GetInt(1)).X + RWttx / BinaryResources.GetDouble(11) + TLXL
+                PTS(BinaryResources.GetInt(17)).X = PTS(BinaryResources.GetInt(1)).X - nameWidth / BinaryResources.GetDouble(11)
+                PTS(BinaryResources.GetInt(15)).X = PTS(BinaryResources.GetInt(1)).X + nameWidth / BinaryResources.GetDouble(11) + boxWidth
                 PTS(BinaryResources.GetInt(16)).X = PTS(BinaryResources.GetInt(15)).X
                 PTS(BinaryResources.GetInt(18)).X = PTS(BinaryResources.GetInt(17)).X
 
-                PTS(BinaryResources.GetInt(1)).Y = qwf
+                PTS(BinaryResources.GetInt(1)).Y = boxTop
 
                 PTS(BinaryResources.GetInt(18)).Y = PTS(BinaryResources.GetInt(1)).Y
-                PTS(BinaryResources.GetInt(17)).Y = jgy - BinaryResources.GetInt(26)
+                PTS(BinaryResources.GetInt(17)).Y = labelBaseY - BinaryResources.GetInt(26)
                 PTS(BinaryResources.GetInt(16)).Y = PTS(BinaryResources.GetInt(17)).Y
                 PTS(BinaryResources.GetInt(15)).Y = PTS(BinaryResources.GetInt(1)).Y
                 PTS(BinaryResources.GetInt(2)).Y = PTS(BinaryResources.GetInt(1)).Y
 
-                DPath.LabelPoint.X = (bmgh + TLXL / BinaryResources.GetDouble(11))
-                DPath.LabelPoint.Y = qwf
+                DPath.LabelPoint.X = (boxLeft + boxWidth / BinaryResources.GetDouble(11))
+                DPath.LabelPoint.Y = boxTop
 
-                PTS(BinaryResources.GetInt(0)).Y = PY + (SC.Ymax - SC.Ymin) * ofty
+                PTS(BinaryResources.GetInt(0)).Y = PY + (SC.Ymax - SC.Ymin) * yScale
                 PTS(BinaryResources.GetInt(0)).Y = Math.Max(PTS(BinaryResources.GetInt(0)).Y, PTS(BinaryResources.GetInt(1)).Y)
                 PTS(BinaryResources.GetInt(3)).Y = PTS(BinaryResources.GetInt(0)).Y
 
@@ -1999,40 +1999,40 @@ Module PathDetection
                 Dim Nlayers As Integer
                 Nlayers = tr.Nlayers()
                 Dim Counter As Integer
-                Dim tb, fh As Double
-                Dim qwarh As String
+                Dim strength, friction As Double
+                Dim strengthLabel As String
 
                 Dim LNS(Nlayers) As String
                 Dim LB(Nlayers) As String
                 Dim Ldt(Nlayers) As String
                 Dim Y1(Nlayers) As Double, Y2(Nlayers) As Double
 
-                qwf = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * ofty
-                NewY = Math.Abs(SC.Ymax - SC.Ymin) * ofty + PY
+                boxTop = PY + (SC.Ymax - tr.EL(BinaryResources.GetInt(0))) * yScale
+                NewY = Math.Abs(SC.Ymax - SC.Ymin) * yScale + PY
 
-                bmgh = SectionNumber + (NewPro.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X - SC.Xmin) * auftx
+                boxLeft = SectionNumber + (NewPro.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X - SC.Xmin) * xScale
 
                 For Counter = BinaryResources.GetInt(0) To Nlayers
-                    tb = Math.Round(LayersArr(tr.MyLayerIndex(Counter)).Cohesion, BinaryResources.GetInt(1))
-                    fh = Math.Round(LayersArr(tr.MyLayerIndex(Counter)).FrictionAngle, BinaryResources.GetInt(3))
-                    qwarh = TextDecoder.Decode("", 59192)
+                    strength = Math.Round(LayersArr(tr.MyLayerIndex(Counter)).Cohesion, BinaryResources.GetInt(1))
+                    friction = Math.Round(LayersArr(tr.MyLayerIndex(Counter)).FrictionAngle, BinaryResources.GetInt(3))
+                    strengthLabel = TextDecoder.Decode("", 59192)
 
                     If LayersArr(tr.MyLayerIndex(Counter)).SoilType = BinaryResources.GetInt(0) Then
 
-                        Select Case NewPro.Stages(Mwjfy).UndrainedAnalysis
+                        Select Case NewPro.Stages(stageNumber).UndrainedAnalysis
                             Case AnalysisModeEnum.Effective
-                                qwarh = TextDecoder.Decode("", 57874)
-                                tb = LayersArr(tr.MyLayerIndex(Counter)).Cohesion
-                                fh = LayersArr(tr.MyLayerIndex(Counter)).FrictionAngle
+                                strengthLabel = TextDecoder.Decode("", 57874)
+                                strength = LayersArr(tr.MyLayerIndex(Counter)).Cohesion
+                                friction = LayersArr(tr.MyLayerIndex(Counter)).FrictionAngle
                             Case AnalysisModeEnum.Undrained
-                                qwarh = TextDecoder.Decode("", 63227)
-                                tb = LayersArr(tr.MyLayerIndex(Counter)).UndrainedShearStrength
-                                fh = BinaryResources.GetDouble(8)
+                                strengthLabel = TextDecoder.Decode("", 63227)
+                                strength = LayersArr(tr.MyLayerIndex(Counter)).UndrainedShearStrength
+                                friction = BinaryResources.GetDouble(8)
                             Case AnalysisModeEnum.EffectiveWithUndrainedParams
-                                qwarh = TextDecoder.Decode("", 59216)
-                                tb = LayersArr(tr.MyLayerIndex(Counter)).UndrainedShearStrength
+                                strengthLabel = TextDecoder.Decode("", 59216)
+                                strength = LayersArr(tr.MyLayerIndex(Counter)).UndrainedShearStrength
                                 If LayersArr(tr.MyLayerIndex(Counter)).IsUndrained Then
-                                    fh = BinaryResources.GetDouble(8)
+                                    friction = BinaryResources.GetDouble(8)
                                 End If
                         End Select
 
@@ -2043,40 +2043,40 @@ Module PathDetection
                     Ldt(Counter) = Ldt(Counter) + CStr(Math.Round(LayersArr(tr.MyLayerIndex(Counter)).UnitWeightTotal, BinaryResources.GetInt(2)))
                     Ldt(Counter) = Ldt(Counter) + TextDecoder.Decode("", 62900) & NewPro.ProjectInfo.Coating
 
-                    If tb > BinaryResources.GetDouble(8) Then
-                        LB(Counter) = qwarh
-                        LB(Counter) = LB(Counter) + CStr(Math.Round(tb, BinaryResources.GetInt(0)))
+                    If strength > BinaryResources.GetDouble(8) Then
+                        LB(Counter) = strengthLabel
+                        LB(Counter) = LB(Counter) + CStr(Math.Round(strength, BinaryResources.GetInt(0)))
                         LB(Counter) = LB(Counter) + TextDecoder.Decode("", 62900) & NewPro.ProjectInfo.Thickness
                     End If
                     LNS(Counter) = TextDecoder.Decode("", 62850)
-                    LNS(Counter) = LNS(Counter) + CStr(Math.Round(fh, BinaryResources.GetInt(2)))
+                    LNS(Counter) = LNS(Counter) + CStr(Math.Round(friction, BinaryResources.GetInt(2)))
                     LNS(Counter) = LNS(Counter) + TextDecoder.Decode("", 63032)
 
-                    TLXL = Math.Max(TLXL, g.MeasureString(LayersArr(tr.MyLayerIndex(Counter)).Name, GenFont).Width)
-                    TLXL = Math.Max(TLXL, g.MeasureString(Ldt(Counter), GenLayerFont).Width)
+                    boxWidth = Math.Max(boxWidth, g.MeasureString(LayersArr(tr.MyLayerIndex(Counter)).Name, GenFont).Width)
+                    boxWidth = Math.Max(boxWidth, g.MeasureString(Ldt(Counter), GenLayerFont).Width)
 
 
-                    Y1(Counter) = tb
-                    Y2(Counter) = fh
+                    Y1(Counter) = strength
+                    Y2(Counter) = friction
 
-                    If tb > BinaryResources.GetDouble(8) Then
-                        TLXL = Math.Max(TLXL, g.MeasureString(LB(Counter), GenLayerFont).Width)
+                    If strength > BinaryResources.GetDouble(8) Then
+                        boxWidth = Math.Max(boxWidth, g.MeasureString(LB(Counter), GenLayerFont).Width)
                     End If
-                    If fh > BinaryResources.GetDouble(8) Then
-                        TLXL = Math.Max(TLXL, g.MeasureString(LNS(Counter), GenLayerFont).Width)
+                    If friction > BinaryResources.GetDouble(8) Then
+                        boxWidth = Math.Max(boxWidth, g.MeasureString(LNS(Counter), GenLayerFont).Width)
                     End If
                 Next
-                TLXL = TLXL + BinaryResources.GetInt(42)
+                boxWidth = boxWidth + BinaryResources.GetInt(42)
 
-                If Tick Then bmgh = bmgh - TLXL
+                If Tick Then boxLeft = boxLeft - boxWidth
                 ReDim PTS(BinaryResources.GetInt(15) - 1)
 
-                PTS(BinaryResources.GetInt(1)).X = bmgh
+                PTS(BinaryResources.GetInt(1)).X = boxLeft
                 PTS(BinaryResources.GetInt(0)).X = PTS(BinaryResources.GetInt(1)).X
-                PTS(BinaryResources.GetInt(3)).X = bmgh + TLXL
+                PTS(BinaryResources.GetInt(3)).X = boxLeft + boxWidth
                 PTS(BinaryResources.GetInt(2)).X = PTS(BinaryResources.GetInt(3)).X
 
-                PTS(BinaryResources.GetInt(1)).Y = qwf
+                PTS(BinaryResources.GetInt(1)).Y = boxTop
                 PTS(BinaryResources.GetInt(0)).Y = Math.Max(PTS(BinaryResources.GetInt(1)).Y, NewY)
                 PTS(BinaryResources.GetInt(3)).Y = PTS(BinaryResources.GetInt(0)).Y
                 PTS(BinaryResources.GetInt(2)).Y = PTS(BinaryResources.GetInt(1)).Y
@@ -2090,29 +2090,29 @@ Module PathDetection
         Sub GenerateFromGroundWaterTable(ByRef g As Graphics, ByVal GWSimple As FlowBoundaryHelpers.AnalysisOptions, ByVal Stage As StageListHelpers.StageSettings, ByVal SN As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef FromSurface As Boolean, ByRef yer As Double, ByRef reg As Double, ByRef SectionNumber As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef NewProject As SummaryTableBuilder.DesignSection)
             Dim p1 As New Pen(Color.DimGray)
             Dim p2 As New SolidBrush(Color.LightBlue)
-            Dim auftx As Double
-            Dim ofty As Double
-            auftx = SC.XScale
-            ofty = SC.YScale
-            Dim teqg As Integer
+            Dim xScale As Double
+            Dim yScale As Double
+            xScale = SC.XScale
+            yScale = SC.YScale
+            Dim xSign As Integer
             Dim x1 As Integer
             Dim z1 As Integer
-            Dim deixxp As Double
-            teqg = BinaryResources.GetInt(0)
-            deixxp = SC.Xmin
+            Dim xOrigin As Double
+            xSign = BinaryResources.GetInt(0)
+            xOrigin = SC.Xmin
 
             p1.Width = BinaryResources.GetFloat(0)
             p1.Color = Color.Blue
             ReDim PTS(BinaryResources.GetInt(22) - 1)
-            x1 = SectionNumber + (SC.Xmin - deixxp) * teqg * auftx
-            Dim xmax As Integer = SectionNumber + (SC.Xmax - SC.Xmin) * teqg * auftx
+            x1 = SectionNumber + (SC.Xmin - xOrigin) * xSign * xScale
+            Dim xmax As Integer = SectionNumber + (SC.Xmax - SC.Xmin) * xSign * xScale
             DPath.ReferenceX = SC.Xmin
             If FromSurface Then
-                x1 = SectionNumber + (yer - deixxp) * teqg * auftx
-                xmax = SectionNumber + (reg - deixxp) * teqg * auftx
+                x1 = SectionNumber + (yer - xOrigin) * xSign * xScale
+                xmax = SectionNumber + (reg - xOrigin) * xSign * xScale
                 DPath.ReferenceX = yer
             End If
-            z1 = PY + (SC.Ymax - GWSimple.Z) * ofty
+            z1 = PY + (SC.Ymax - GWSimple.Z) * yScale
             Dim z5 As Integer = z1
             DPath.ReferenceY = GWSimple.Z
             If Not (GWSimple.Z > tr.Top Or GWSimple.Z < tr.Bottom) Then
@@ -2184,19 +2184,19 @@ Module PathDetection
             Dim om1 As Double
             Dim Angleinx As Double = BinaryResources.GetDouble(3400)
             Dim p1, p2, ptA1, ptB1, ptA2, ptA3, ptA4, ptA5, ptB2, ptB3, ptB4, ptB5 As Point
-            Dim rad01 As Double
-            Dim spc01 As Double
-            Dim stpfu As Double
-            Dim VL3 As Double
+            Dim cos1 As Double
+            Dim sin1 As Double
+            Dim cos2 As Double
+            Dim sin2 As Double
             Dim mh As Double = bh / BinaryResources.GetDouble(11)
             mh = mh * (angle2 - angle1) / Math.Abs(angle2 - angle1)
-            rad01 = Math.Cos(angle1)
-            spc01 = Math.Sin(angle1)
-            stpfu = Math.Cos(angle2)
-            VL3 = Math.Sin(angle2)
+            cos1 = Math.Cos(angle1)
+            sin1 = Math.Sin(angle1)
+            cos2 = Math.Cos(angle2)
+            sin2 = Math.Sin(angle2)
 
             Try
-                Dim PixToInput01 As Double = (angle1 + angle2) / BinaryResources.GetDouble(11)
+                Dim midAngle As Double = (angle1 + angle2) / BinaryResources.GetDouble(11)
                 om1 = angle1
                 Dim ra As New Pen(Color.Black)
                 ra.Width = bq
@@ -2319,8 +2319,8 @@ Module PathDetection
             Dim xp(BinaryResources.GetInt(15) - 1) As Integer
             Dim yp(BinaryResources.GetInt(15) - 1) As Integer
             Dim x1, y1, x2, y2, dy, dx As Double
-            Dim auftx As Double = SC.XScale
-            Dim ofty As Double = SC.YScale
+            Dim xScale As Double = SC.XScale
+            Dim yScale As Double = SC.YScale
             Search.WaterProfile.Path = New Drawing2D.GraphicsPath()
             Dim UseSingle As Boolean
             Dim k As Integer
@@ -2357,11 +2357,11 @@ Module PathDetection
             If Not Search.UseUserSurface AndAlso Not UseSingle Then
                 Dim rot As Double = -Search.Rotation * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 GeometryHelpers.Rotate_CoordinatesMult(xg, yg, xg(BinaryResources.GetInt(1)), yg(BinaryResources.GetInt(1)), rot)
-                xp(k) = PX + (xg(k) - SC.Xmin) * auftx
-                yp(k) = PY + (SC.Ymax - yg(k)) * ofty
+                xp(k) = PX + (xg(k) - SC.Xmin) * xScale
+                yp(k) = PY + (SC.Ymax - yg(k)) * yScale
                 For k = BinaryResources.GetInt(0) To BinaryResources.GetInt(2)
-                    xp(k) = PX + (xg(k) - SC.Xmin) * auftx
-                    yp(k) = PY + (SC.Ymax - yg(k)) * ofty
+                    xp(k) = PX + (xg(k) - SC.Xmin) * xScale
+                    yp(k) = PY + (SC.Ymax - yg(k)) * yScale
                     Search.WaterProfile.Path.AddLine(xp(k - BinaryResources.GetInt(0)), yp(k - BinaryResources.GetInt(0)), xp(k), yp(k))
                 Next
                 Search.WaterProfile.Path.CloseAllFigures()
@@ -2370,8 +2370,8 @@ Module PathDetection
             Dim xc, yc As Integer
             Dim hs As Integer = BinaryResources.GetInt(16)
             Dim cross(BinaryResources.GetInt(23) - 1) As Point
-            xc = PX + (xg(k) - SC.Xmin) * auftx
-            yc = PY + (SC.Ymax - yg(k)) * ofty
+            xc = PX + (xg(k) - SC.Xmin) * xScale
+            yc = PY + (SC.Ymax - yg(k)) * yScale
             cross(BinaryResources.GetInt(1)).X = xc - BinaryResources.GetInt(0)
             cross(BinaryResources.GetInt(1)).Y = yc - BinaryResources.GetInt(0)
             cross(BinaryResources.GetInt(0)).X = xc - BinaryResources.GetInt(0)

@@ -1,7 +1,7 @@
 Partial Module EarthPressure
 
     Function Soil_EST_GT_Nspt(ByRef Nspt As Double, ByVal FieldTest As Integer,
-                              ByRef depth As Double, ByRef DR As Double, ByRef asas As FormulaFormatting.FractionBuilder,
+                              ByRef depth As Double, ByRef DR As Double, ByRef report As FormulaFormatting.FractionBuilder,
                               ByVal showproc As Boolean, ByRef sptcorr As ProjectInfoHelper.ProjectInfo2) As Double
         Dim CN1, CN2 As Double
         Dim verbose As Integer = BinaryResources.GetInt(0)
@@ -9,10 +9,10 @@ Partial Module EarthPressure
         If showproc = False Then
             If FieldTest = BinaryResources.GetInt(3) Then
                 DR = Nspt / BinaryResources.GetDouble(195)
-                asas.Add_FractionSimple(TextDecoder.Decode("", 58737), "", "", "DR = N<sub>55</sub>",
+                report.Add_FractionSimple(TextDecoder.Decode("", 58737), "", "", "DR = N<sub>55</sub>",
                     "/", "", "", "√", "", "", "", DR, "N<sub>55</sub>")
             Else
-                DR = Soil_EST_DR_Sand_Nspt(Nspt, asas) / BinaryResources.GetDouble(88)
+                DR = Soil_EST_DR_Sand_Nspt(Nspt, report) / BinaryResources.GetDouble(88)
             End If
         End If
 
@@ -47,13 +47,13 @@ Partial Module EarthPressure
                     DR = Math.Min(DR, BinaryResources.GetDouble(9))
             End Select
 
-            asas.Add_SimpleEqual("DR" & GeometryHelpers.ConfigTextNine, "=", CStr(Math.Round(CN1, ApplicationBase.iNumbersAfterComma + BinaryResources.GetInt(0))), "")
-            asas.Add_SimpleEqual("DRNP" & GeometryHelpers.ConfigTextNine, "=", CStr(Math.Round(CN2, ApplicationBase.iNumbersAfterComma + BinaryResources.GetInt(0))), "")
+            report.Add_SimpleEqual("DR" & GeometryHelpers.ConfigTextNine, "=", CStr(Math.Round(CN1, ApplicationBase.iNumbersAfterComma + BinaryResources.GetInt(0))), "")
+            report.Add_SimpleEqual("DRNP" & GeometryHelpers.ConfigTextNine, "=", CStr(Math.Round(CN2, ApplicationBase.iNumbersAfterComma + BinaryResources.GetInt(0))), "")
         End If
 
         Soil_EST_GT_Nspt = Math.Round(DR * (CN1 - CN2) + CN2, verbose)
 
-        asas.Add_ThreeParameterMerge(GeometryHelpers.ConfigTextNine, "D<sub class='r'>r</sub>", TextDecoder.Decode("", 57932) & GeometryHelpers.ConfigTextNine, "=", "",
+        report.Add_ThreeParameterMerge(GeometryHelpers.ConfigTextNine, "D<sub class='r'>r</sub>", TextDecoder.Decode("", 57932) & GeometryHelpers.ConfigTextNine, "=", "",
                                   TextDecoder.Decode("", 61880), "", GeometryHelpers.ConfigTextNine, "=", "", TextDecoder.Decode("", 61616), GeometryHelpers.ConfigTextNine, "=", "", "",
                                   CStr(Math.Round(Soil_EST_GT_Nspt, ApplicationBase.iNumbersAfterComma)), "")
         Return Soil_EST_GT_Nspt
@@ -87,7 +87,7 @@ Partial Module EarthPressure
     End Function
 
     Function Soil_EST_N60_LiaoWhitman(ByRef efficiency As Double, ByRef displace As Double, ByRef depth_m As Double,
-                                   ByRef D_b_bar As Integer, ByRef D_b_bar_m As Double, ByRef ashjb As FormulaFormatting.FractionBuilder) As Double
+                                   ByRef D_b_bar As Integer, ByRef D_b_bar_m As Double, ByRef report As FormulaFormatting.FractionBuilder) As Double
         Dim PA_Bar = BinaryResources.GetDouble(3373)
         Dim D_b_pa As Double = BinaryResources.GetDouble(9)
         If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).SectionModulus
@@ -121,13 +121,13 @@ Partial Module EarthPressure
             From3(BinaryResources.GetInt(Sixteen)) = "g<sub class=""r"">HB</sub>"
 
 
-            ashjb.Add_MergeGeneric("N<sub class=""r"">60</sub>", "=", From4, From1, From2, From5,
+            report.Add_MergeGeneric("N<sub class=""r"">60</sub>", "=", From4, From1, From2, From5,
                                    CStr(Math.Round(Soil_EST_N60_LiaoWhitman, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62737))
 
         Catch ex As Exception
             Soil_EST_N60_LiaoWhitman = BinaryResources.GetDouble(8)
 
-            ashjb.Add_SimpleEqual("N<sub class=""r"">60</sub>", "=", "ERROR", TextDecoder.Decode("", 62619))
+            report.Add_SimpleEqual("N<sub class=""r"">60</sub>", "=", "ERROR", TextDecoder.Decode("", 62619))
         End Try
 
     End Function

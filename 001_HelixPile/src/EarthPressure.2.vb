@@ -131,7 +131,7 @@ Partial Module EarthPressure
 
         X_Cor = CSng(x)
 
-        Dim x_Cor_Int As Integer = CInt(x)
+        Dim x_Cor_Int As Integer = x
 
 
         SoilDimension(BinaryResources.GetInt(1)) = BinaryResources.GetInt(1)

@@ -218,8 +218,8 @@ Module EarthPressureMath
             Dim averageForce As Double = ((stressAtBase + Tadherenza) * pPA) / BinaryResources.GetDouble(11) * spacing
             Dim delta As Double = (phi * wallFrictionPercent / BinaryResources.GetDouble(88))
             Dim theta As Double = (BinaryResources.GetDouble(231) - (phi / BinaryResources.GetDouble(11)))
-            Dim slipLength As Double = pPA / CDbl(Math.Cos(theta))
-            Dim tanPhi As Double = CDbl(Math.Tan(phi))
+            Dim slipLength As Double = pPA / Math.Cos(theta)
+            Dim tanPhi As Double = Math.Tan(phi)
             Dim cohesion As Double = (soils(layerIndex).Cohesion * projectInfo.Offset)
             Dim numerator As Double = slipLength * cohesion * spacing + averageForce * Math.Cos(theta) * tanPhi - averageForce * Math.Sin(theta)
             Dim denominator As Double = Math.Sin(theta - delta) - Math.Cos(delta) * Math.Cos(theta) * tanPhi

@@ -376,11 +376,11 @@ Module EmbankmentTemplateModule
                 Return TOP_ELout
             End If
             Select Case Me.HarborSide_SurfaceMode
-                Case 0 ' roadway at BTW elevation
+                Case SurfaceModeTop ' roadway at BTW elevation
                     Return TOP_ELout
-                Case 2
+                Case SurfaceModeFixed
                     Return Me.HarborSide_SurfaceEL
-                Case 1 ' harbor side has a surface relative to the roadway
+                Case SurfaceModeDepth ' harbor side has a surface relative to the roadway
                     TOP_ELout = Me.WallTopEL - Me.Wall_Height + Me.Wall_BaseThick - Me.HarborSide_DepthBelowRoadway
             End Select
             Return TOP_ELout
@@ -388,7 +388,7 @@ Module EmbankmentTemplateModule
         Public Function GetSeasideTopElevation() As Double
             If Not Me.UseRTwall Then Return Me.TOP_EL
             Select Case Me.TOP_ROCK_ARMOR_ELEVATION_TYPE
-                Case 0
+                Case ElevationTypeOffset
                     If Me.UseRTwall Or Me.UseWall Then
                         Return Me.WallTopEL - Me.TOP_ROCK_ELEVATION_OFFSET
                     Else

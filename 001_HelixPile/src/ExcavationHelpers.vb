@@ -48,8 +48,7 @@ Module ExcavationHelpers
 
         Public Shared Function SaveToString(ByRef Ver As Double, ByRef vbDel As String) As String
             If Ver >= 23 Then
-                Dim out As String = CStr(IsCorrectionEnabled) + vbDel + CStr(IsRedistributionEnabled) + vbDel + ""
-                Return out
+                Return CStr(IsCorrectionEnabled) + vbDel + CStr(IsRedistributionEnabled) + vbDel + ""
             Else
                 Return Nothing
             End If

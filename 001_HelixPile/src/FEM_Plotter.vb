@@ -1367,7 +1367,7 @@ Public Class FEM_Plotter
                 datapiiY = CInt(Y0 + (d.Ymax - plistY(i)) * scaley + plist(i) * scale_method * Math.Sin(rad_to) + rsc * Math.Sin(rad_to) * scaley)
                 datapiiX = CInt(X0 + (plistX(i) - d.Xmin) * scalex - plist(i) * scale_method * Math.Cos(rad_to) - rsc * Math.Cos(rad_to) * scalex)
                 Dim myString = CStr(Math.Round(plist(i), numDecimal)) & myaddon
-                g.DrawString(myString, UnitConversions.TitleFont, Brushes.Black, CInt(datapiiX), CInt(datapiiY))
+                g.DrawString(myString, UnitConversions.TitleFont, Brushes.Black, datapiiX, datapiiY)
             End If
 
         Catch ex As Exception

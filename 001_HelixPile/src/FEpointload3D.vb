@@ -13,7 +13,7 @@ Public Px() As Double
   Public isActive() As Boolean
   Public LoadNode As FEnode3D
   
-   Private Gr3ddd As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
+   Private GraphicsObjects As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
   Sub New(ByRef x As double, ByRef y As double, ByRef z As Double, ByRef px As Double(), ByRef py As Double(), ByRef pz As Double(), ByRef mx As Double(), ByRef my As Double(), ByRef mz As Double(), ByRef isActive() As Boolean)
    
    Me.isActive = isActive
@@ -62,19 +62,19 @@ Public Px() As Double
   Public Sub updateGraphics(ByRef Arrow_t As Double, ByRef scale_Force As Double, ByRef scale_Moment As Double, ByRef stg As Integer, ByRef color As System.Drawing.Color)
    If isActive(stg)=False Then color = Drawing.Color.DarkSlateGray
    
-  Me.Gr3ddd.Clear()
+  Me.GraphicsObjects.Clear()
    
    	Dim t As New GraphicsObjectInt
    	t.createArrow({CSng(Me.x),CSng(Me.y),CSng(15 + Me.z)},{CSng(Px(stg)), CSng(Py(stg)), CSng(Pz(stg))},Arrow_t,scale_Force*Math.Sqrt(Px(stg)^2+Py(stg)^2+Pz(stg)^2), color)
-	Me.Gr3ddd.Add(t)
+	Me.GraphicsObjects.Add(t)
 	
    	Dim t2 As New GraphicsObjectInt
    	t2.createPerimeter({Me.x-Px(stg)*scale_Force,Me.x},{Me.y-Py(stg) * scale_Force,Me.y},{Me.z-Pz(stg) * scale_Force+15,Me.z+15},color)
-	Me.Gr3ddd.Add(t2)
+	Me.GraphicsObjects.Add(t2)
 	
 	Dim t3 As New GraphicsObjectInt
 	t3.createArcMoment({CSng(Me.x),CSng(Me.y),CSng(15 + Me.z)},{CSng(Mx(stg)), CSng(Me.My(stg)), CSng(Mz(stg))},Arrow_t,scale_Moment*Math.Sqrt(Mx(stg)^2+Me.My(stg)^2+Mz(stg)^2), color)
-	Me.Gr3ddd.Add(t3)
+	Me.GraphicsObjects.Add(t3)
    
    
   
@@ -82,9 +82,9 @@ Public Px() As Double
   
   Public Sub renderGraphics()
    Dim n As Integer
-   For n = 0 To Me.Gr3ddd.Count - 1
-    Me.Gr3ddd(n).drawWire()
-    Me.Gr3ddd(n).drawGraphics()
+   For n = 0 To Me.GraphicsObjects.Count - 1
+    Me.GraphicsObjects(n).drawWire()
+    Me.GraphicsObjects(n).drawGraphics()
    Next
    End Sub
   
@@ -136,7 +136,7 @@ Public Px() As Double
   Public isActive() As Boolean
   Public LoadNode As FEnode3D
   
-   Private Gr3ddd As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
+   Private GraphicsObjects As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
   Sub New(ByRef x As double, ByRef y As double, ByRef z As Double, ByRef px As Double(), ByRef py As Double(), ByRef pz As Double(), ByRef isActive() As Boolean)
    
    Me.isActive = isActive
@@ -182,24 +182,24 @@ Public Px() As Double
    Public Sub updateGraphics(ByRef Arrow_t As Double, ByRef scale_Force As Double, ByRef stg As Integer, ByRef color As System.Drawing.Color)
    If isActive(stg)=False Then color = Drawing.Color.DarkSlateGray
    
-  Me.Gr3ddd.Clear()
+  Me.GraphicsObjects.Clear()
    
    	Dim t As New GraphicsObjectInt
    	t.createArrow({CSng(Me.x),CSng(Me.y),CSng(15 + Me.z)},{CSng(Px(stg)), CSng(Py(stg)), CSng(Pz(stg))},Arrow_t,scale_Force* Math.Sqrt(Px(stg)^2+Py(stg)^2+Pz(stg)^2), color)
-	Me.Gr3ddd.Add(t)
+	Me.GraphicsObjects.Add(t)
 	
    	Dim t2 As New GraphicsObjectInt
    	t2.createPerimeter({Me.x-Px(stg)*scale_Force,Me.x},{Me.y-Py(stg) * scale_Force,Me.y},{Me.z-Pz(stg) * scale_Force+15,Me.z+15},color)
-	Me.Gr3ddd.Add(t2)
+	Me.GraphicsObjects.Add(t2)
    
   
   End Sub
   
   Public Sub renderGraphics()
    Dim n As Integer
-   For n = 0 To Me.Gr3ddd.Count - 1
-    Me.Gr3ddd(n).drawWire()
-    Me.Gr3ddd(n).drawGraphics()
+   For n = 0 To Me.GraphicsObjects.Count - 1
+    Me.GraphicsObjects(n).drawWire()
+    Me.GraphicsObjects(n).drawGraphics()
    Next
    End Sub
   
@@ -254,7 +254,7 @@ Public Px() As Double
   	Private q1_toline() As Double
    Private q2_toline() As Double
    
-   Private Gr3ddd As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
+   Private GraphicsObjects As List(Of GraphicsObjectInt) = New List(Of GraphicsObjectInt)
    
     Public Sub record(ByRef outputfile As System.IO.StreamWriter, ByRef stg As Integer, ByRef disablestruct As Boolean)
   
@@ -270,41 +270,41 @@ End If
   
    If isActive(stg)=False Then color = Drawing.Color.DarkSlateGray
    
-   Me.Gr3ddd.Clear()
+   Me.GraphicsObjects.Clear()
    
    
    Dim t1 As New GraphicsObjectInt
    t1.createArrow({CSng(loadElement.Node1.x),CSng(loadElement.Node1.y),CSng(loadElement.Node1.z)},{CSng(Me.Q1(0)),CSng(Me.Q1(1)),CSng(Me.Q1(2))},Arrow_t,scale_trap * Math.Sqrt(Q1(0)^2 + Q1(1)^2 + Q1(2)^2), color)
-   Me.Gr3ddd.Add(t1)
+   Me.GraphicsObjects.Add(t1)
    
     Dim t2 As New GraphicsObjectInt
    t2.createArrow({CSng(loadElement.Node2.x),CSng(loadElement.Node2.y),CSng(loadElement.Node2.z)},{CSng(Me.Q2(0)),CSng(Me.Q2(1)),CSng(Me.Q2(2))},Arrow_t,scale_trap * Math.Sqrt(Q2(0)^2 + Q2(1)^2 + Q2(2)^2), color)
-   Me.Gr3ddd.Add(t2)
+   Me.GraphicsObjects.Add(t2)
    
    
     Dim t3 As New GraphicsObjectInt
    t3.createArrow({CSng(loadElement.Node3.x),CSng(loadElement.Node3.y),CSng(loadElement.Node3.z)},{CSng(Me.Q3(0)),CSng(Me.Q3(1)),CSng(Me.Q3(2))},Arrow_t,scale_trap * Math.Sqrt(Q3(0)^2 + Q3(1)^2 + Q3(2)^2), color)
-   Me.Gr3ddd.Add(t3)
+   Me.GraphicsObjects.Add(t3)
    
    Dim t4 As New GraphicsObjectInt
    t4.createPerimeter({loadElement.Node1.x-Me.Q1(0)*scale_trap,loadElement.Node2.x-Me.Q2(0)*scale_trap,loadElement.Node3.x-Me.Q3(0)*scale_trap},{loadElement.Node1.y-Me.Q1(1)*scale_trap,loadElement.Node2.y-Me.Q2(1)*scale_trap,loadElement.Node3.y-Me.Q3(1)*scale_trap},{loadElement.Node1.z-Me.Q1(2)*scale_trap,loadElement.Node2.z-Me.Q2(2)*scale_trap,loadElement.Node3.z-Me.Q3(2)*scale_trap},color)
-   Me.Gr3ddd.Add(t4)
+   Me.GraphicsObjects.Add(t4)
    
     Dim t5 As New GraphicsObjectInt
    t5.createPerimeter({loadElement.Node1.x,loadElement.Node2.x,loadElement.Node3.x},{loadElement.Node1.y,loadElement.Node2.y,loadElement.Node3.y},{loadElement.Node1.z,loadElement.Node2.z,loadElement.Node3.z},color)
-   Me.Gr3ddd.Add(t5)
+   Me.GraphicsObjects.Add(t5)
    
    
   End Sub
   
    Public Sub renderGraphics()
    Dim n As Integer
-	 For n = 0 To Me.Gr3ddd.Count - 3
-    Me.Gr3ddd(n).drawWire()
-    Me.Gr3ddd(n).drawGraphics()
+	 For n = 0 To Me.GraphicsObjects.Count - 3
+    Me.GraphicsObjects(n).drawWire()
+    Me.GraphicsObjects(n).drawGraphics()
    Next
-   Me.Gr3ddd(Me.Gr3ddd.Count-2).drawWire()
-     Me.Gr3ddd(Me.Gr3ddd.Count-1).drawWire()
+   Me.GraphicsObjects(Me.GraphicsObjects.Count-2).drawWire()
+     Me.GraphicsObjects(Me.GraphicsObjects.Count-1).drawWire()
    End Sub
   
   

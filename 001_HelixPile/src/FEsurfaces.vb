@@ -632,9 +632,7 @@ Public Class FEsurfaces
            (Math.Round(intersectionY1, NumericConstants.GetInt(16)) >= Math.Round(Math.Min(y1, y2), NumericConstants.GetInt(16)) And
             Math.Round(intersectionY1, NumericConstants.GetInt(16)) <= Math.Round(Math.Max(y1, y2), NumericConstants.GetInt(16))) Then
 
-            Dim reta As Double = Math.Sqrt((intersectionX1 - x1) ^ 2 + (intersectionY1 - y1) ^ 2) / Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
-
-            Return reta
+            Return Math.Sqrt((intersectionX1 - x1) ^ 2 + (intersectionY1 - y1) ^ 2) / Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
         Else
             'no intersection
             Return -1
