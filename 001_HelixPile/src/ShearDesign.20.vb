@@ -166,7 +166,7 @@ Partial Module ShearDesign
 
         Public Function Return_As_min_calc(ByRef slab As SlabReinforcement.RcSlab, ByRef sectionIndex As Integer, ByRef effectiveDepth As Double, ByRef log As String, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef formula As FormulaFormatting.FractionBuilder) As Double
 
-            Dim result, asMinimum, fy As Double
+            Dim asMinimum, fy As Double
 
             Dim fctm As Double
 
@@ -198,14 +198,13 @@ Partial Module ShearDesign
 
             End If
 
-            result = asMinimum
+            Return asMinimum
 
-            Return result
 
         End Function
         Public Function Return_pmin_slab(ByRef slab As SlabReinforcement.RcSlab, ByRef sectionIndex As Integer, ByRef effectiveDepth As Double, ByRef log As String, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef formula As FormulaFormatting.FractionBuilder) As Double
 
-            Dim result, ratioMin As Double
+            Dim ratioMin As Double
 
             Dim fy As Double
 
@@ -229,14 +228,13 @@ Partial Module ShearDesign
 
             End If
 
-            result = ratioMin
+            Return ratioMin
 
-            Return result
 
         End Function
         Public Function Return_pmin_slab(ByRef concreteSection As SectionModule.ConcreteSection, ByRef log As String, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef formula As FormulaFormatting.FractionBuilder) As Double
 
-            Dim result, ratioMin As Double
+            Dim ratioMin As Double
 
             Dim fy As Double
 
@@ -260,15 +258,14 @@ Partial Module ShearDesign
 
             End If
 
-            result = ratioMin
+            Return ratioMin
 
-            Return result
 
         End Function
 
         Public Function Slab_Return_As_min_nom(ByRef slab As SlabReinforcement.RcSlab, ByRef sectionIndex As Integer, ByRef effectiveDepth As Double, ByRef log As String, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef formula As FormulaFormatting.FractionBuilder) As Double
 
-            Dim result, asNominal As Double
+            Dim asNominal As Double
             Dim scaleFactor As Double
             scaleFactor = info.Scale
             asNominal = BinaryResources.GetDouble(1863) * scaleFactor * effectiveDepth
@@ -290,9 +287,8 @@ Partial Module ShearDesign
 
             End If
 
-            result = asNominal
+            Return asNominal
 
-            Return result
 
         End Function
 

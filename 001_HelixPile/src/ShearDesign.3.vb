@@ -111,10 +111,7 @@ Partial Module ShearDesign
 
         End Function
         Public Function EC2_Return_As_minSlab(ByRef a As SectionModule.ConcreteSection, ByRef b As String, ByRef c As ProjectInfoHelper.ProjectInfo2, ByRef d As FormulaFormatting.FractionBuilder, ByRef e As Boolean) As Double
-            Dim faaa As Double
-
-            faaa = Return_pmin_slab(a, b, c, d) * a.Area
-            Return faaa
+            Return Return_pmin_slab(a, b, c, d) * a.Area
 
         End Function
 

@@ -142,7 +142,7 @@ Partial Module ShearDesign
             Dim s1, z1, i, j As Integer
             Dim kt As Double
             kt = Return_kt(Bars_Data, c)
-            Dim frlng As Integer
+            Dim lastGradeIndex As Integer
             If Not ShearDesign.IsActive Then ' Δεν εχει υποστει τροποποιηση
                 pr.Formulas.Add(TextDecoder.Decode("", 60632) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2824)) & TextDecoder.Decode("", 59734))
                 pr.Formulas.Add(TextDecoder.Decode("", 60632) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2825)) & TextDecoder.Decode("", 59734))
@@ -181,8 +181,8 @@ Partial Module ShearDesign
             End If
 
             If z1 > -1 Then
-                pr.Formulas.Add(TextDecoder.Decode("", 60632) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2957)) & TextDecoder.Decode("", 61351)) : frlng = z1
-                For kx = 0 To frlng
+                pr.Formulas.Add(TextDecoder.Decode("", 60632) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2957)) & TextDecoder.Decode("", 61351)) : lastGradeIndex = z1
+                For kx = 0 To lastGradeIndex
 
                     pr.Formulas.Add(TextDecoder.Decode("", 60632) & SectionModule.ConcreteGrades(kx).Name & TextDecoder.Decode("", 62433) & SectionModule.ConcreteGrades(kx).Position.X & TextDecoder.Decode("", 59514) & SectionModule.ConcreteGrades(kx).Position.Y & TextDecoder.Decode("", 63504) & SectionModule.ConcreteGrades(kx).Position.Z & TextDecoder.Decode("", 63137))
                 Next

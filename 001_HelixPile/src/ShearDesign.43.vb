@@ -284,14 +284,14 @@ Partial Module ShearDesign
         ' ============================================================
 
         Public Function ACI_RectCrackWidth(ByRef Section As SectionModule.ConcreteSection,
-                                           ByRef Beton As MaterialRoutines.Material, ByRef Sterial As MaterialRoutines.Material,
+                                           ByRef Beton As MaterialRoutines.Material, ByRef steelMaterial As MaterialRoutines.Material,
                                            ByRef Code As ProjectInfoHelper.ProjectInfo2,
                                            ByRef M_Service As Double, ByRef Kappa As Double,
                                            ByVal CrngL As Double, Optional ByRef Beta As Double = 1.0#,
                                            Optional ByVal ftcracksetup As Double = -1.0#) As Double
 
             Dim n As Double 'St / Cc
-            n = Sterial.ElasticModulus / (Beton.ElasticModulus * Beta)
+            n = steelMaterial.ElasticModulus / (Beton.ElasticModulus * Beta)
 
             Dim IgrossXX, hc, M_crakcing, fctm_ As Double
 
@@ -322,7 +322,7 @@ Partial Module ShearDesign
             Dim fs_c_ As Double = BinaryResources.GetDouble(8)
             If M_Service <> BinaryResources.GetDouble(8) Then
 
-                fs_c_ = M_Service * Sterial.ElasticModulus / (Beton.ElasticModulus * Beta * M_crakcing)
+                fs_c_ = M_Service * steelMaterial.ElasticModulus / (Beton.ElasticModulus * Beta * M_crakcing)
 
             End If
             Dim fs_c As Double
@@ -349,7 +349,7 @@ Partial Module ShearDesign
             Dim Act As Double = BinaryResources.GetDouble(DepthDivisor) * dc_t * plate_b
 
             Dim fst_Calc As Double = (Section.Height - yt) / (dc_c - yt)
-            Dim fst_value As Double = Sterial.ElasticModulus * Code.Ratio
+            Dim fst_value As Double = steelMaterial.ElasticModulus * Code.Ratio
             Dim Wo_t As Double = BinaryResources.GetDouble(DepthDivisor) * (fs_c * fst_Calc / fst_value * Sqrt(dc_t ^ BinaryResources.GetDouble(DepthDivisor) + (BinaryResources.GetDouble(IndexSeventeen) * plate_b) ^ BinaryResources.GetDouble(DepthDivisor)))
 
             Dim Wto As Double = BinaryResources.GetDouble(IndexSixteen) * fs_c * (dc_t * Act) ^ BinaryResources.GetDouble(430) / BinaryResources.GetDouble(86)

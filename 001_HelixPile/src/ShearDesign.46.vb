@@ -46,17 +46,13 @@ Partial Module ShearDesign
         End Function
         Public Function SpiralVolumetricRatio(ByRef Dc As Double, ByRef Ds As Double, ByRef Asp As Double, ByRef Fyh As Double) As Double
 
-            Dim VR As Double
-            VR = Asp * Ds * BinaryResources.GetDouble(10) / (BinaryResources.GetDouble(10) * Dc ^ BinaryResources.GetDouble(DepthDivisor) * BinaryResources.GetDouble(1) * Fyh)
+            Return Asp * Ds * BinaryResources.GetDouble(10) / (BinaryResources.GetDouble(10) * Dc ^ BinaryResources.GetDouble(DepthDivisor) * BinaryResources.GetDouble(1) * Fyh)
 
-            Return VR
         End Function
         Public Function AREMA_MinSpiralVolumeRatioUSunits(ByRef d0 As Double, ByRef dc As Double, ByRef rho As Double, ByRef fy As Double) As Double
 
-            Dim VR_min As Double
-            VR_min = BinaryResources.GetDouble(IndexTwentyThree) * (d0 / dc - BinaryResources.GetDouble(9)) * rho / Math.Min(fy, BinaryResources.GetDouble(98))
+            Return BinaryResources.GetDouble(IndexTwentyThree) * (d0 / dc - BinaryResources.GetDouble(9)) * rho / Math.Min(fy, BinaryResources.GetDouble(98))
 
-            Return VR_min
         End Function
         Public Function IS456_2000_BeamShearCapacity(ByRef beamSection As SectionModule.ConcreteSection, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef solution As FormulaFormatting.FractionBuilder, ByRef col_section_force As BeamLoadFunctions.BeamLoad,
                                                      ByRef IsAdditionaHorzInCompZone As Boolean, ByRef IsAdditionalVertInCompZone As Boolean,

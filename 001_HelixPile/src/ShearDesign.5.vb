@@ -1,7 +1,7 @@
 Partial Friend Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Sub Beams_Calculate_As_req(ByRef beam_in_data As SectionXmlHelper.ConcreteElement, ByRef i_combo As Integer, ByRef como_out As Double, ByRef bar_area As String, ByRef code_type As ProjectInfoHelper.ProjectInfo2, ByRef instance As ConcreteCodeDefaults.ConcreteCode, ByRef is_proper As Boolean, ByRef instancias As FormulaFormatting.FractionBuilder)
+        Public Sub Beams_Calculate_As_req(ByRef beam_in_data As SectionXmlHelper.ConcreteElement, ByRef i_combo As Integer, ByRef como_out As Double, ByRef reportText As String, ByRef code_type As ProjectInfoHelper.ProjectInfo2, ByRef instance As ConcreteCodeDefaults.ConcreteCode, ByRef is_proper As Boolean, ByRef instancias As FormulaFormatting.FractionBuilder)
             Dim Ft, As_provided, As_calc, As_ec2_max, As_ec8_min As Double
             Dim selected_bar_num As Integer
             Dim Bar_Name As String
@@ -13,8 +13,8 @@ Partial Friend Module ShearDesign
                 IsTension = BinaryResources.GetInt(0) <> 0
             End If
             If i_combo = BinaryResources.GetInt(0) Then
-                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
-                bar_area &= ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 62379) & As_calc & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 61643)
+                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                reportText &= ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 62379) & As_calc & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 61643)
                 If is_proper Then
                     Select Case instance.GeneralType
                         Case 1
@@ -23,8 +23,8 @@ Partial Friend Module ShearDesign
                                 As_calc = As_ec8_min
                             End If
                         Case 0
-                            As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                            As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
+                            As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                            As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
                             If As_ec8_min > As_calc Then
                                 As_calc = As_ec8_min
                             End If
@@ -34,7 +34,7 @@ Partial Friend Module ShearDesign
                             End If
 
                         Case 3
-                            As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
+                            As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
                             If As_ec8_min > As_calc Then
                                 As_calc = As_ec8_min
                             End If
@@ -50,7 +50,7 @@ Partial Friend Module ShearDesign
                     End If
                     As_provided = selected_bar_num * Ft
                     As_provided = System.Math.Round(As_provided, BinaryResources.GetInt(2))
-                    bar_area &= TextDecoder.Decode("", 60329) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 58865)
+                    reportText &= TextDecoder.Decode("", 60329) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 58865)
                     instancias.Formulas.Add(TextDecoder.Decode("", 63510) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2845)) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 60072))
                 End If
                 Exit Sub
@@ -58,15 +58,15 @@ Partial Friend Module ShearDesign
                 Select Case instance.GeneralType
                     Case BinaryResources.GetInt(0)
                         As_ec8_min = ACI_BeamMinReinforcement(As_provided, As_calc, beam_in_data.ConcreteSections(i_combo).ConcreteStrength, beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, beam_in_data.ConcreteSections(i_combo), instancias, IsTension, instance, code_type)
-                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                         is_proper = BinaryResources.GetInt(0) <> 0
                         como_out = Math.Min(As_calc, As_ec2_max)
                         como_out = Math.Max(como_out, As_ec8_min)
                         como_out = System.Math.Round(como_out, BinaryResources.GetInt(2))
 
                     Case BinaryResources.GetInt(2)
-                        As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                        As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                         is_proper = BinaryResources.GetInt(0) <> 0
                         como_out = Math.Min(As_calc, As_ec2_max)
                         como_out = Math.Max(como_out, As_ec8_min)
@@ -75,17 +75,17 @@ Partial Friend Module ShearDesign
                 End Select
 
 
-                bar_area &= TextDecoder.Decode("", 59712) & como_out & code_type.Texture & TextDecoder.Decode("", 61643)
+                reportText &= TextDecoder.Decode("", 59712) & como_out & code_type.Texture & TextDecoder.Decode("", 61643)
                 instancias.Formulas.Add(TextDecoder.Decode("", 63510) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 58468) & como_out & TextDecoder.Decode("", 62836))
                 Beams_Return_Number_of_placed_bars(beam_in_data, i_combo, selected_bar_num, Ft, Bar_Name, como_out, instance, instancias, code_type)
                 As_provided = selected_bar_num * Ft
                 As_provided = System.Math.Round(As_provided, BinaryResources.GetInt(2))
-                bar_area &= TextDecoder.Decode("", 60329) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 58865)
+                reportText &= TextDecoder.Decode("", 60329) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 61750) & code_type.Texture & TextDecoder.Decode("", 58865)
                 instancias.Formulas.Add(TextDecoder.Decode("", 63510) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2845)) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 60083) & As_provided & TextDecoder.Decode("", 60072))
             End If
         End Sub
 
-        Public Sub ConcreteSection_Calculate_As_req(ByRef beam_in_data As SectionXmlHelper.ConcreteElement, ByRef i_combo As Integer, ByRef como_out As Double, ByRef bar_area As String, ByRef code_type As ProjectInfoHelper.ProjectInfo2, ByRef instance As ConcreteCodeDefaults.ConcreteCode, ByRef is_proper As Boolean, ByRef instancias As FormulaFormatting.FractionBuilder)
+        Public Sub ConcreteSection_Calculate_As_req(ByRef beam_in_data As SectionXmlHelper.ConcreteElement, ByRef i_combo As Integer, ByRef como_out As Double, ByRef reportText As String, ByRef code_type As ProjectInfoHelper.ProjectInfo2, ByRef instance As ConcreteCodeDefaults.ConcreteCode, ByRef is_proper As Boolean, ByRef instancias As FormulaFormatting.FractionBuilder)
             Dim Ft, As_provided, As_calc, As_ec2_max, As_ec8_min As Double
             Dim selected_bar_num As Integer
             Dim Bar_Name As String
@@ -97,8 +97,8 @@ Partial Friend Module ShearDesign
                 IsTension = BinaryResources.GetInt(0) <> 0
             End If
             If i_combo = BinaryResources.GetInt(0) Then
-                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
-                bar_area &= ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 63650) & As_calc & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 62992)
+                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                reportText &= ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 63650) & As_calc & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 62992)
                 If is_proper Then
                     Select Case instance.GeneralType
                         Case 1
@@ -107,8 +107,8 @@ Partial Friend Module ShearDesign
                                 As_calc = As_ec8_min
                             End If
                         Case 0
-                            As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                            As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
+                            As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                            As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
                             If As_ec8_min > As_calc Then
                                 As_calc = As_ec8_min
                             End If
@@ -118,7 +118,7 @@ Partial Friend Module ShearDesign
                             End If
 
                         Case 3
-                            As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
+                            As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
                             If As_ec8_min > As_calc Then
                                 As_calc = As_ec8_min
                             End If
@@ -134,7 +134,7 @@ Partial Friend Module ShearDesign
                     End If
                     As_provided = selected_bar_num * Ft
                     As_provided = System.Math.Round(As_provided, BinaryResources.GetInt(2))
-                    bar_area &= TextDecoder.Decode("", 63350) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 59190)
+                    reportText &= TextDecoder.Decode("", 63350) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 59190)
                     instancias.Formulas.Add(TextDecoder.Decode("", 61613) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2845)) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 63053))
                 End If
                 Exit Sub
@@ -142,7 +142,7 @@ Partial Friend Module ShearDesign
                 Select Case instance.GeneralType
                     Case 1
                         As_ec8_min = ACI_BeamMinReinforcement(As_provided, As_calc, beam_in_data.ConcreteSections(i_combo).ConcreteStrength, beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, beam_in_data.ConcreteSections(i_combo), instancias, IsTension, instance, code_type)
-                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                         is_proper = BinaryResources.GetInt(0) <> 0
                         como_out = Math.Min(As_calc, As_ec2_max)
                         como_out = Math.Max(como_out, As_ec8_min)
@@ -150,9 +150,9 @@ Partial Friend Module ShearDesign
                     Case 0
                         Select Case BarSize
                             Case CStr(BinaryResources.GetInt(1))
-                                As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                                As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                                As_ec2_max = EC2_Return_As_max(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                                As_ec8_min = EC2_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                                 If is_proper Then
                                     If As_calc > As_ec2_max Then
                                         is_proper = BinaryResources.GetInt(1) <> 0
@@ -167,10 +167,10 @@ Partial Friend Module ShearDesign
                                     Exit Sub
                                 End If
                             Case CStr(BinaryResources.GetInt(0))
-                                As_ec8_min = Return_As_min_calc_EC8(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
+                                As_ec8_min = Return_As_min_calc_EC8(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
                                 Calc_Final_pmin_EC8(beam_in_data.ConcreteSections(i_combo), As_ec8_min, instancias, IsTension)
-                                Calc_maximun_bar_diameter_for_Beam(beam_in_data, SectionModule.BarSizesMetric, SectionModule.ConcreteGrades, instance, bar_area, instancias, code_type)
-                                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                                Calc_maximun_bar_diameter_for_Beam(beam_in_data, SectionModule.BarSizesMetric, SectionModule.ConcreteGrades, instance, reportText, instancias, code_type)
+                                As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                                 If is_proper Then
                                     como_out = Math.Max(As_calc, As_ec8_min)
                                     como_out = System.Math.Round(como_out, BinaryResources.GetInt(2))
@@ -182,8 +182,8 @@ Partial Friend Module ShearDesign
 
 
                     Case 3
-                        As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instancias, IsTension)
-                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), bar_area, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
+                        As_ec8_min = AS3600_2018_Return_As_min(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instancias, IsTension)
+                        As_calc = Return_As_calc(beam_in_data.ConcreteSections(i_combo), reportText, code_type, instance, is_proper, instancias, beam_in_data.BottomLoads(i_combo).Mxx, IsTension, BinaryResources.GetInt(1) <> 0)
                         If is_proper Then
                             If As_calc > As_ec2_max Then
                                 is_proper = BinaryResources.GetInt(1) <> 0
@@ -201,12 +201,12 @@ Partial Friend Module ShearDesign
                 End Select
 
 
-                bar_area &= TextDecoder.Decode("", 60729) & como_out & code_type.Texture & TextDecoder.Decode("", 62992)
+                reportText &= TextDecoder.Decode("", 60729) & como_out & code_type.Texture & TextDecoder.Decode("", 62992)
                 instancias.Formulas.Add(TextDecoder.Decode("", 61613) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2844)) & TextDecoder.Decode("", 62720) & como_out & TextDecoder.Decode("", 62591))
                 Beams_Return_Number_of_placed_bars(beam_in_data, i_combo, selected_bar_num, Ft, Bar_Name, como_out, instance, instancias, code_type)
                 As_provided = selected_bar_num * Ft
                 As_provided = System.Math.Round(As_provided, BinaryResources.GetInt(2))
-                bar_area &= TextDecoder.Decode("", 63350) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 59190)
+                reportText &= TextDecoder.Decode("", 63350) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 61133) & code_type.Texture & TextDecoder.Decode("", 59190)
                 instancias.Formulas.Add(TextDecoder.Decode("", 61613) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2845)) & selected_bar_num & Bar_Name & TextDecoder.Decode("", 58693) & As_provided & TextDecoder.Decode("", 63053))
             End If
         End Sub

@@ -383,7 +383,7 @@ Partial Module ShearDesign
         End Function
 
         Public Overloads Function GFRP_LRFD_ShearCapacity(ByRef concreteSection As SectionModule.ConcreteSection,
-                                                           ByRef Chilli As MaterialLibrary.Laminate,
+                                                           ByRef gfrpLaminate As MaterialLibrary.Laminate,
                                                           ByRef code As ConcreteCodeDefaults.ConcreteCode,
                                                            ByRef report As FormulaFormatting.FractionBuilder,
                                                           ByRef Forces As BeamLoadFunctions.BeamLoad,
@@ -402,10 +402,10 @@ Partial Module ShearDesign
             Dim shearArea As Double = CodeSettings.CodeSetting.ReturnConcreteShearArea(concreteSection, ShearReinfCheck, DeflectionCheck, report, project)
 
             Dim fc As Double = concreteSection.ConcreteStrength
-            Dim concreteShear = GFRP_Shear_stress_vc(concreteSection, fc, report, project, Chilli) * shearArea
+            Dim concreteShear = GFRP_Shear_stress_vc(concreteSection, fc, report, project, gfrpLaminate) * shearArea
 
             Dim reinfArea As Double
-            Dim reinforcementShear = CodeSettings.CodeSetting.Return_Vf_LRFD(Chilli, Beta, concreteSection, project, DeflectionCheck, report, SimpleDesign, reinfArea)
+            Dim reinforcementShear = CodeSettings.CodeSetting.Return_Vf_LRFD(gfrpLaminate, Beta, concreteSection, project, DeflectionCheck, report, SimpleDesign, reinfArea)
 
             Dim shearStrength = BinaryResources.GetDouble(234) * (reinforcementShear + concreteShear)
 
@@ -430,7 +430,7 @@ Partial Module ShearDesign
                 If Not CodeSettings.CodeSetting.MeetsMinShearReinfSize(concreteSection, project, minSize) Then
                     MeetsMinArea = BinaryResources.GetInt(1) <> 0
                 End If
-                Dim minArea As Double = CodeSettings.CodeSetting.MinShearReinfArea(concreteSection, Chilli, project)
+                Dim minArea As Double = CodeSettings.CodeSetting.MinShearReinfArea(concreteSection, gfrpLaminate, project)
                 If reinfArea < minArea Then
                     MeetsMinArea = BinaryResources.GetInt(1) <> 0
                 End If

@@ -418,8 +418,7 @@ Partial Module ShearDesign
         Public Function Return_Fcm(ByRef kbm As SectionModule.ConcreteSection, ByRef kprj As ProjectInfoHelper.ProjectInfo2) As Double
 
 
-            Dim eps_c3 As Double = ((kbm.ConcreteStrength * UnitConversions.MaterialTable(kprj.UnitSystem - 1).DensityFactor / UnitConversions.MaterialTable(1).DensityFactor) + BinaryResources.GetDouble(93)) * (UnitConversions.MaterialTable(1).DensityFactor / UnitConversions.MaterialTable(kprj.UnitSystem - 1).DensityFactor)
-            Return eps_c3
+            Return ((kbm.ConcreteStrength * UnitConversions.MaterialTable(kprj.UnitSystem - 1).DensityFactor / UnitConversions.MaterialTable(1).DensityFactor) + BinaryResources.GetDouble(93)) * (UnitConversions.MaterialTable(1).DensityFactor / UnitConversions.MaterialTable(kprj.UnitSystem - 1).DensityFactor)
 
         End Function
 

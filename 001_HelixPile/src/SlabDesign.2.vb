@@ -148,14 +148,13 @@ Partial Module SlabDesign
 
     Public Function W_Slab(ByRef section As SectionModule.ConcreteSection, ByVal index%, ByRef info As ProjectInfoHelper.ProjectInfo2,
                            ByRef Fs#) As Double
-        Dim Apl#, Fu#, Fs0#, Am# : Fu = Math.Pow(info.Scale, BinaryResources.GetDouble(11))
+        Dim Apl#, Fu#, Fs0# : Fu = Math.Pow(info.Scale, BinaryResources.GetDouble(11))
         Fs0 = Fs : Apl = section.Area
         Select Case section.Type
             Case SectionModule.SectionShape.Rect : Apl = section.Height * section.FlangeWidth
             Case SectionModule.SectionShape.T_beam, SectionModule.SectionShape.I_beam, SectionModule.SectionShape.L_reverse, SectionModule.SectionShape.CEE : Apl = A_Tbeam(section.FlangeWidth, section.WebThickness, section.FlangeThickness, section.Height)
         End Select
-        Am = Apl * Fs0 / Fu
-        Return Am
+        Return Apl * Fs0 / Fu
     End Function
 
     Public Function Ieff_ConcRect(ByRef section As SectionModule.ConcreteSection, ByVal kc#, ByVal v#,

@@ -44,8 +44,8 @@ Public Class SlabPointLoad
         For i = 0 To a1
 
             If Math.Round(nodes(i).x, 5) = Math.Round(xc, 5) And Math.Round(nodes(i).y, 5) = Math.Round(yc, 5) Then
-                Dim excite As Integer = 1
-                FileSystem.PrintLine(excite, "load " & nodes(i).id & "" & Px & "" & Py & "" & Pz & "" & Mx & "" & My & "" & Mz)
+                Dim fileNumber As Integer = 1
+                FileSystem.PrintLine(fileNumber, "load " & nodes(i).id & "" & Px & "" & Py & "" & Pz & "" & Mx & "" & My & "" & Mz)
             End If
         Next
 
@@ -56,8 +56,8 @@ Public Class SlabPointLoad
         For i = 0 To a1
 
             If Math.Round(nodes(i).x, 5) = Math.Round(xc, 5) And Math.Round(nodes(i).y, 5) = Math.Round(yc, 5) And Math.Round(nodes(i).z, 5) = Math.Round(zc, 5) Then
-                Dim excite As Integer = 1
-                FileSystem.PrintLine(excite, "load " & nodes(i).id & "" & Px & "" & Py & "" & Pz & "" & Mx & "" & My & "" & Mz)
+                Dim fileNumber As Integer = 1
+                FileSystem.PrintLine(fileNumber, "load " & nodes(i).id & "" & Px & "" & Py & "" & Pz & "" & Mx & "" & My & "" & Mz)
             End If
         Next
 

@@ -3,7 +3,7 @@ Partial Friend Module SlopeStability
 
     Public Function PAR_GEN_ELPL_FromTimberStrut(ByVal Extremo1 As String, ByVal Extremo2 As String, ByRef Strut As SoilReinforcement.Support, _
                                          ByRef Aseccion As TimberSectionLibrary.TimberSection, ByRef Grupo As String, ByVal IndiceCombinacion As Integer, _
-                                         ByRef Peso As Double, TipoCalcu As Integer, ByRef DatosEsquema As ProjectInfoHelper.ProjectInfo2, ByRef DeltaS As String, ByRef DeltaZ As String, ByRef IsElementFoundation As Boolean) As String
+                                         ByRef Peso As Double, TipoCalcu As Integer, ByRef DatosEsquema As ProjectInfoHelper.ProjectInfo2, ByRef TextToWrite As String, ByRef TextToWriteParam As String, ByRef IsElementFoundation As Boolean) As String
 
         Dim rtn As String = ""
 
@@ -41,22 +41,22 @@ Partial Friend Module SlopeStability
         S = Math.Round(S, 10)
 
 
-        DeltaS = DeltaZ & ".EXC(0)=PAR.EXC(0)+" & Strut.Elevation & "" & Extremo2 & ""
+        TextToWrite = TextToWriteParam & ".EXC(0)=PAR.EXC(0)+" & Strut.Elevation & "" & Extremo2 & ""
 
-        DeltaS &= DeltaZ & ""
-        DeltaS &= DeltaZ & "" & AFact & "" & Math.Round(Aseccion.Area, 4) & DatosEsquema.Texture & "" & Alfa2 & DatosEsquema.Texture & "" & DatosEsquema.Panel & "" & Strut.Spacing & " " & DatosEsquema.Panel & "" & Strut.Lfree & " " & DatosEsquema.Panel & "" & S & ""
+        TextToWrite &= TextToWriteParam & ""
+        TextToWrite &= TextToWriteParam & "" & AFact & "" & Math.Round(Aseccion.Area, 4) & DatosEsquema.Texture & "" & Alfa2 & DatosEsquema.Texture & "" & DatosEsquema.Panel & "" & Strut.Spacing & " " & DatosEsquema.Panel & "" & Strut.Lfree & " " & DatosEsquema.Panel & "" & S & ""
 
-        DeltaS &= DeltaZ & "" & Math.Round(Strut.Pult(IndiceCombinacion), 3) & "" & Strut.Spacing & "" & Math.Round(Pult, 3) & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
-        DeltaS &= DeltaZ & "" & Math.Round(PreLoad1, 3) & " " & DatosEsquema.Material & "" & Math.Round(Strut.Spacing, 3) & " " & DatosEsquema.Panel & "" & PreLoad & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
+        TextToWrite &= TextToWriteParam & "" & Math.Round(Strut.Pult(IndiceCombinacion), 3) & "" & Strut.Spacing & "" & Math.Round(Pult, 3) & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
+        TextToWrite &= TextToWriteParam & "" & Math.Round(PreLoad1, 3) & " " & DatosEsquema.Material & "" & Math.Round(Strut.Spacing, 3) & " " & DatosEsquema.Panel & "" & PreLoad & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
 
 
         If Strut.AllowTension = True Then
-            DeltaS &= DeltaZ & ""
+            TextToWrite &= TextToWriteParam & ""
             PultPresf = -Pult
 
         End If
 
-        DeltaS &= DeltaZ & ""
+        TextToWrite &= TextToWriteParam & ""
 
         If Strut.AllowTension = True Then
             PultPresf = 999999
@@ -72,16 +72,16 @@ Partial Friend Module SlopeStability
 
 
         If IsElementFoundation Then
-            rtn = DeltaZ & ".PAR(0)={STANDARD PAR=0 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Peso & " " & Pult & " " & PultPresf & Alias1 & " P_0}"
+            rtn = TextToWriteParam & ".PAR(0)={STANDARD PAR=0 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Peso & " " & Pult & " " & PultPresf & Alias1 & " P_0}"
         Else
-            rtn = DeltaZ & ".PAR(0)={STANDARD PAR=26 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Pult & " " & PultPresf & " " & Peso & Alias1 & " P_0}"
+            rtn = TextToWriteParam & ".PAR(0)={STANDARD PAR=26 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Pult & " " & PultPresf & " " & Peso & Alias1 & " P_0}"
         End If
 
         Return rtn
     End Function
     Public Function PAR_GEN_ELPL_FromSLAB(ByVal Extremo1 As String, ByVal Extremo2 As String, ByRef Strut As SoilReinforcement.Support, _
                                          ByRef Aseccion As SectionModule.ConcreteSection, ByRef Grupo As String, ByVal IndiceCombinacion As Integer, _
-                                         ByRef Peso As Double, TipoCalcu As Integer, ByRef DatosEsquema As ProjectInfoHelper.ProjectInfo2, ByRef DeltaS As String, ByRef DeltaZ As String) As String
+                                         ByRef Peso As Double, TipoCalcu As Integer, ByRef DatosEsquema As ProjectInfoHelper.ProjectInfo2, ByRef TextToWrite As String, ByRef TextToWriteParam As String) As String
 
 
         Dim Alfa2 As Double = 0.0305 '  m²/Mn/m²
@@ -120,13 +120,13 @@ Partial Friend Module SlopeStability
         S = Math.Round(S, 10)
 
 
-        DeltaS = DeltaZ & ".EXC(0)=PAR.EXC(0)+" & Strut.Elevation & "" & Extremo2 & ""
+        TextToWrite = TextToWriteParam & ".EXC(0)=PAR.EXC(0)+" & Strut.Elevation & "" & Extremo2 & ""
 
-        DeltaS &= DeltaZ & ""
-        DeltaS &= DeltaZ & "" & AFact & "" & Math.Round(Aseccion.Area, 4) & DatosEsquema.Texture & "" & Alfa2 & DatosEsquema.Texture & "" & DatosEsquema.Panel & "" & Strut.Spacing & " " & DatosEsquema.Panel & "" & Strut.Lfree & " " & DatosEsquema.Panel & "" & S & ""
+        TextToWrite &= TextToWriteParam & ""
+        TextToWrite &= TextToWriteParam & "" & AFact & "" & Math.Round(Aseccion.Area, 4) & DatosEsquema.Texture & "" & Alfa2 & DatosEsquema.Texture & "" & DatosEsquema.Panel & "" & Strut.Spacing & " " & DatosEsquema.Panel & "" & Strut.Lfree & " " & DatosEsquema.Panel & "" & S & ""
 
-        DeltaS &= DeltaZ & "" & Math.Round(Strut.Pult(IndiceCombinacion), 3) & "" & Strut.Spacing & "" & Math.Round(PultPresf, 3) & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
-        DeltaS &= DeltaZ & "" & Math.Round(PreLoad1, 3) & " " & DatosEsquema.Material & "" & Math.Round(Strut.Spacing, 3) & " " & DatosEsquema.Panel & "" & PreLoad & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
+        TextToWrite &= TextToWriteParam & "" & Math.Round(Strut.Pult(IndiceCombinacion), 3) & "" & Strut.Spacing & "" & Math.Round(PultPresf, 3) & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
+        TextToWrite &= TextToWriteParam & "" & Math.Round(PreLoad1, 3) & " " & DatosEsquema.Material & "" & Math.Round(Strut.Spacing, 3) & " " & DatosEsquema.Panel & "" & PreLoad & " " & DatosEsquema.Material & "" & DatosEsquema.Panel & ""
 
         Dim Alias1 As String = ""
         If Strut.IsSlave Then
@@ -134,7 +134,7 @@ Partial Friend Module SlopeStability
         End If
 
 
-        Return DeltaZ & ".PAR(0)={STANDARD PAR=26 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Pult & " " & PultPresf & " " & Peso & Alias1 & " P_0}"
+        Return TextToWriteParam & ".PAR(0)={STANDARD PAR=26 " & Extremo1 & " " & Extremo2 & " " & Strut.Elevation & " " & Grupo & " " & S & " " & PreLoad & " " & Pult & " " & PultPresf & " " & Peso & Alias1 & " P_0}"
 
     End Function
 

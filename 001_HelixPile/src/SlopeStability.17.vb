@@ -19,11 +19,11 @@ Partial Module SlopeStability
 
         Dim PULTSTR As Double = 0
         Dim PULTGEO As Double = 0
-        Dim theta As Double = Math.Cos(tb.Angle * Math.PI / 180)
+        Dim cosAngle As Double = Math.Cos(tb.Angle * Math.PI / 180)
 
         If PULTSTR = 0 Then PULTGEO = 0
-        If k11 = 0 Then theta = 0
-        If k11 = 0 And PULTSTR = 0 Then theta = Math.Cos(tb.Angle * Math.PI / 180)
+        If k11 = 0 Then cosAngle = 0
+        If k11 = 0 And PULTSTR = 0 Then cosAngle = Math.Cos(tb.Angle * Math.PI / 180)
 
 
         res29 = TextDecoder.Decode("", 62293)
@@ -41,7 +41,7 @@ Partial Module SlopeStability
 & CStr(k11) & TextDecoder.Decode("", 60447) _
 & CStr(PULTSTR) & TextDecoder.Decode("", 60447) _
 & CStr(PULTGEO) & TextDecoder.Decode("", 60447) _
-& CStr(theta) & temp19 _
+& CStr(cosAngle) & temp19 _
 & TextDecoder.Decode("", 58908)
 
         Return res29
@@ -89,16 +89,16 @@ Partial Module SlopeStability
                 PULTSTR = Math.Round(PTIEBACK / tb.Spacing, 4)
             End If
         End If
-        Dim theta As Double = 1
+        Dim cosAnglePlane As Double = 1
         Dim planeText As String
         Dim planeNote As String
         If IsInVerticalPlane = True Then
-            theta = Math.Cos(tb.AnglePlane * Math.PI / 180)
-            KWIRE *= theta
+            cosAnglePlane = Math.Cos(tb.AnglePlane * Math.PI / 180)
+            KWIRE *= cosAnglePlane
             planeText = TextDecoder.Decode("", 59359) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 58647) & Math.Round(tb.AnglePlane, 2) & TextDecoder.Decode("", 57718)
             planeNote = TextDecoder.Decode("", 58026) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 57718)
-            prestress *= theta
-            PULTSTR *= theta
+            prestress *= cosAnglePlane
+            PULTSTR *= cosAnglePlane
         End If
         Dim adjust As Double = tb.StiffAdjustPercent / 100
         If tb.AdjustStiffness = False Then

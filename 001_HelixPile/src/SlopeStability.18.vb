@@ -34,7 +34,7 @@ Partial Module SlopeStability
         End If
     End Function
 
-    Public Sub PAR_DET_SUPPORTS(ByRef WallList As List(Of SoilReinforcement.Support), ByRef InsertLineSupportType As Integer, ByRef Means As String(), ByRef WallIndexList As Integer(), ByRef SupportLevelIndexList As Integer(),
+    Public Sub PAR_DET_SUPPORTS(ByRef WallList As List(Of SoilReinforcement.Support), ByRef InsertLineSupportType As Integer, ByRef supportNames As String(), ByRef WallIndexList As Integer(), ByRef SupportLevelIndexList As Integer(),
                                 ByRef EndSupportLevelIndexList As Integer(), ByRef NIDZ As Integer)
         Dim WallIndex, SupportLevelIndex As Integer
         Dim Includelast As Integer = -1
@@ -55,13 +55,13 @@ Partial Module SlopeStability
                             If WallList(WallIndex).IsActive(SupportLevelIndex) And Includelast < 0 Then
                                 TotalInclude = TotalInclude + 1
 
-                                ReDim Preserve Means(TotalInclude + 0)
+                                ReDim Preserve supportNames(TotalInclude + 0)
                                 ReDim Preserve WallIndexList(TotalInclude + 0)
                                 ReDim Preserve SupportLevelIndexList(TotalInclude + 0)
                                 ReDim Preserve EndSupportLevelIndexList(TotalInclude + 0)
 
 
-                                Means(TotalInclude) = "Strut" & TotalInclude
+                                supportNames(TotalInclude) = "Strut" & TotalInclude
                                 WallIndexList(TotalInclude) = WallIndex
                                 SupportLevelIndexList(TotalInclude) = SupportLevelIndex
                                 EndSupportLevelIndexList(TotalInclude) = NIDZ + 1
@@ -86,13 +86,13 @@ Partial Module SlopeStability
                             If WallList(WallIndex).IsActive(SupportLevelIndex) And Includelast < 0 Then
                                 TotalInclude = TotalInclude + 1
 
-                                ReDim Preserve Means(TotalInclude + 0)
+                                ReDim Preserve supportNames(TotalInclude + 0)
                                 ReDim Preserve WallIndexList(TotalInclude + 0)
                                 ReDim Preserve SupportLevelIndexList(TotalInclude + 0)
                                 ReDim Preserve EndSupportLevelIndexList(TotalInclude + 0)
 
 
-                                Means(TotalInclude) = "Anchor" & TotalInclude
+                                supportNames(TotalInclude) = "Anchor" & TotalInclude
                                 WallIndexList(TotalInclude) = WallIndex
                                 SupportLevelIndexList(TotalInclude) = SupportLevelIndex
                                 EndSupportLevelIndexList(TotalInclude) = NIDZ + 1
@@ -121,13 +121,13 @@ Partial Module SlopeStability
                             If WallList(WallIndex).IsActive(SupportLevelIndex) And Includelast < 0 Then
                                 TotalInclude = TotalInclude + 1
 
-                                ReDim Preserve Means(TotalInclude + 0)
+                                ReDim Preserve supportNames(TotalInclude + 0)
                                 ReDim Preserve WallIndexList(TotalInclude + 0)
                                 ReDim Preserve SupportLevelIndexList(TotalInclude + 0)
                                 ReDim Preserve EndSupportLevelIndexList(TotalInclude + 0)
 
 
-                                Means(TotalInclude) = "other" & TotalInclude
+                                supportNames(TotalInclude) = "other" & TotalInclude
                                 WallIndexList(TotalInclude) = WallIndex
                                 SupportLevelIndexList(TotalInclude) = SupportLevelIndex
                                 EndSupportLevelIndexList(TotalInclude) = NIDZ + 1
@@ -151,13 +151,13 @@ Partial Module SlopeStability
                             If WallList(WallIndex).IsActive(SupportLevelIndex) And Includelast < 0 Then
                                 TotalInclude = TotalInclude + 1
 
-                                ReDim Preserve Means(TotalInclude + 0)
+                                ReDim Preserve supportNames(TotalInclude + 0)
                                 ReDim Preserve WallIndexList(TotalInclude + 0)
                                 ReDim Preserve SupportLevelIndexList(TotalInclude + 0)
                                 ReDim Preserve EndSupportLevelIndexList(TotalInclude + 0)
 
 
-                                Means(TotalInclude) = "other" & TotalInclude
+                                supportNames(TotalInclude) = "other" & TotalInclude
                                 WallIndexList(TotalInclude) = WallIndex
                                 SupportLevelIndexList(TotalInclude) = SupportLevelIndex
                                 EndSupportLevelIndexList(TotalInclude) = NIDZ + 1

@@ -12,7 +12,7 @@ Partial Module SlopeStability
         Dim vHP_el As Double
         Dim maxVs = ""
         Dim matTotLayers = VerticalLine.Nlayers()
-        Dim MainMatId As Integer, var_test, ratio_su_pa, uz_corr_OCR As Double
+        Dim MainMatId As Integer, factoredPhiDeg, factoredPhiRad, factoredKo As Double
         Dim div_Faktor_to_consistem As Double = 1
         Dim div_strenght_to_consistem As Double = 1
 
@@ -55,19 +55,19 @@ Partial Module SlopeStability
 
             If with_P1SCALED And tipo_.F_Fr <> 1 Then
 
-                var_test = MatsList(MainMatId).FrictionAngle
+                factoredPhiDeg = MatsList(MainMatId).FrictionAngle
 
-                ratio_su_pa = var_test * Math.PI / 180
-                ratio_su_pa = Math.Atan(Math.Tan(ratio_su_pa) / tipo_.F_Fr)
+                factoredPhiRad = factoredPhiDeg * Math.PI / 180
+                factoredPhiRad = Math.Atan(Math.Tan(factoredPhiRad) / tipo_.F_Fr)
 
-                var_test = ratio_su_pa * 180 / Math.PI
+                factoredPhiDeg = factoredPhiRad * 180 / Math.PI
 
-                uz_corr_OCR = Math.Round(1 - Math.Sin(ratio_su_pa), 4)
+                factoredKo = Math.Round(1 - Math.Sin(factoredPhiRad), 4)
 
                 tx &= mt & mt & mt & TextDecoder.Decode("", 63529) 'titolo
-                tx &= mt & mt & mt & TextDecoder.Decode("", 58840) & CStr(Math.Round(MatsList(MainMatId).FrictionAngle, 3)) & TextDecoder.Decode("", 63163) & CStr(Math.Round(tipo_.F_Fr, 3)) & TextDecoder.Decode("", 58411) & CStr(Math.Round(var_test, 3)) & TextDecoder.Decode("", 62491) 'Phi value
-                tx &= mt & mt & mt & TextDecoder.Decode("", 58617) & CStr(Math.Round(var_test, 3)) & TextDecoder.Decode("", 58411) & CStr(Math.Round(uz_corr_OCR, 4)) & TextDecoder.Decode("", 57963)
-                tx &= mt & mt & mt & TextDecoder.Decode("", 63229) & CStr(Math.Round(uz_corr_OCR, 5)) & TextDecoder.Decode("", 61020) & CStr(MatsList(MainMatId).NormalisedOcr) & TextDecoder.Decode("", 59387) & CStr(VerticalLine.Layers(i).OCR) & TextDecoder.Decode("", 57963) 'Corrected
+                tx &= mt & mt & mt & TextDecoder.Decode("", 58840) & CStr(Math.Round(MatsList(MainMatId).FrictionAngle, 3)) & TextDecoder.Decode("", 63163) & CStr(Math.Round(tipo_.F_Fr, 3)) & TextDecoder.Decode("", 58411) & CStr(Math.Round(factoredPhiDeg, 3)) & TextDecoder.Decode("", 62491) 'Phi value
+                tx &= mt & mt & mt & TextDecoder.Decode("", 58617) & CStr(Math.Round(factoredPhiDeg, 3)) & TextDecoder.Decode("", 58411) & CStr(Math.Round(factoredKo, 4)) & TextDecoder.Decode("", 57963)
+                tx &= mt & mt & mt & TextDecoder.Decode("", 63229) & CStr(Math.Round(factoredKo, 5)) & TextDecoder.Decode("", 61020) & CStr(MatsList(MainMatId).NormalisedOcr) & TextDecoder.Decode("", 59387) & CStr(VerticalLine.Layers(i).OCR) & TextDecoder.Decode("", 57963) 'Corrected
 
             Else
                 tx &= mt & mt & mt & TextDecoder.Decode("", 63229) & CStr(Math.Round(MatsList(MainMatId).KoNormallyConsolidated, 6)) & TextDecoder.Decode("", 61020) & CStr(MatsList(MainMatId).NormalisedOcr) & TextDecoder.Decode("", 59387) & CStr(VerticalLine.Layers(i).OCR) & TextDecoder.Decode("", 57963) 'Corrected

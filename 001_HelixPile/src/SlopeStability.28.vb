@@ -59,16 +59,16 @@ Partial Friend Module SlopeStability
 
         Dim DL, Lcum, AvTotale As Double
         Dim GeoX(), Geoy() As Double
-        Dim InvSinga As Double
+        Dim lineSlope As Double
         Dim Icount, ICsup, ICinf, ICstart As Integer
         Dim xi, yj As Double
         Dim xLoop, xtmp, ytmp, YsurfaceStart As Double
 
         YsurfaceStart = SurfaceCalculations.Y_Surface(MaxIndex, X0, Stage, Wall, Project, False)
         If reverse Then
-            InvSinga = Math.Tan(Angle * Math.PI / 180 + Math.PI / 4)
+            lineSlope = Math.Tan(Angle * Math.PI / 180 + Math.PI / 4)
         Else
-            InvSinga = Math.Tan(Math.PI / 4 - Angle * Math.PI / 180)
+            lineSlope = Math.Tan(Math.PI / 4 - Angle * Math.PI / 180)
         End If
 
         'Determino geometria di superficie partendo dal nodo attivo della mesh
@@ -77,7 +77,7 @@ Partial Friend Module SlopeStability
 
 
         xLoop = YsurfaceStart
-        If StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(X0, GroundWaterTable, InvSinga, xi, yj, GeoX, Geoy, reverse, ICsup, ICinf) Then
+        If StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(X0, GroundWaterTable, lineSlope, xi, yj, GeoX, Geoy, reverse, ICsup, ICinf) Then
             Xint = xi
             Yint = yj
             If ICsup > ICinf Then

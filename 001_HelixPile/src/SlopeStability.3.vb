@@ -2,7 +2,7 @@ Partial Module SlopeStability
 
     Function PAR_ADD_SOILstrength(ByRef pz As EarthPressure.SoilLayer2, PileConctructionMethod As Integer, ACS As SoilCodeDefaults.SoilCodeCase, CapTotalPar17 As Boolean, ByRef FO As ProjectInfoHelper.ProjectInfo2, ByRef Footing As StageListHelpers.StageSettings, ByRef adh As WallAnalysis.RetainingWall, ByRef cntMod As BoringHelpers.Boring, ByRef sp As SummaryTableBuilder.DesignSection, ByRef ProjectTypeIndex As Integer, ByRef SuProfileList As List(Of ProfileStore.Profile)) As String
         Dim P17 As String = ""
-        Dim Linksetjekis As Integer = -1
+        Dim drainageFlag As Integer = -1
         Dim eee As Double = BinaryResources.GetDouble(86)
         If PileConctructionMethod >= BinaryResources.GetInt(3) Then eee = FO.Offset
         If pz.SoilType <> BinaryResources.GetInt(0) Then
@@ -15,9 +15,9 @@ Partial Module SlopeStability
             End If
         Else
             If pz.IsUndrained Then
-                Linksetjekis = BinaryResources.GetInt(0)
+                drainageFlag = BinaryResources.GetInt(0)
             Else
-                Linksetjekis = BinaryResources.GetInt(1)
+                drainageFlag = BinaryResources.GetInt(1)
             End If
             Dim Eulocal, Kwulocal As Double
             If (If(CapTotalPar17, 1, 0) = BinaryResources.GetInt(1)) Or (If(pz.UseInVariation, 1, 0) = BinaryResources.GetInt(1)) Then
@@ -55,7 +55,7 @@ Partial Module SlopeStability
                     Sul = Sul * AdhesionModi
                     P17 &= TextDecoder.Decode("", 60604) + CStr(Math.Round(AdhesionModi, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 59164)
                 End If
-                P17 = TextDecoder.Decode("", 57468) + CStr(Linksetjekis) + TextDecoder.Decode("", 63604) + CStr(pz.ConstantVolumeFrictionAngle) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.ActiveCoefficientCv, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.PassiveCoefficientCv, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(pz.FRpeak) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.RankineActiveCoefficient, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.RankinePassiveCoefficient, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Sul / eee, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Eulocal) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Kwulocal, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 59164)
+                P17 = TextDecoder.Decode("", 57468) + CStr(drainageFlag) + TextDecoder.Decode("", 63604) + CStr(pz.ConstantVolumeFrictionAngle) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.ActiveCoefficientCv, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.PassiveCoefficientCv, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(pz.FRpeak) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.RankineActiveCoefficient, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(pz.RankinePassiveCoefficient, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Sul / eee, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Eulocal) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Kwulocal, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 59164)
             Else
                 Dim KaCV_stab, KaCV_DISP, KpCV_DISP, KaP_P_disp, KpP_P_stab As Double
                 Dim gR_SU, gF_R, gR_SU_STAB, GR_SU_DISP As Double
@@ -196,7 +196,7 @@ Partial Module SlopeStability
                     KaCV_stab *= AdhesionModi
                     P17 &= TextDecoder.Decode("", 60604) + CStr(Math.Round(AdhesionModi, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 59164)
                 End If
-                P17 &= TextDecoder.Decode("", 57468) + CStr(Linksetjekis) + TextDecoder.Decode("", 63604) + CStr(Math.Round(gF_R_DISP, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaCV_DISP, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KpCV_DISP, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Fr_stab) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaP_P_disp, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KpP_P_stab, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaCV_stab, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Eulocal, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Kwulocal, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 59164)
+                P17 &= TextDecoder.Decode("", 57468) + CStr(drainageFlag) + TextDecoder.Decode("", 63604) + CStr(Math.Round(gF_R_DISP, BinaryResources.GetInt(2))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaCV_DISP, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KpCV_DISP, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Fr_stab) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaP_P_disp, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KpP_P_stab, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(KaCV_stab, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Eulocal, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 63604) + CStr(Math.Round(Kwulocal, BinaryResources.GetInt(15))) + TextDecoder.Decode("", 59164)
             End If
         End If
 

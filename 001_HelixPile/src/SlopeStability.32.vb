@@ -41,7 +41,7 @@ Partial Module SlopeStability
         Dim DxB(Nslices) As Double
         Dim FiAngSup(Nslices) As Double
         Dim FiAngInf(Nslices) As Double
-        Dim DevQ5 As Double
+        Dim yStep As Double
         Dim Qnt(Nslices) As Double
         Dim Qnt1(Nslices) As Double
         Dim lateral(Nslices) As Double
@@ -199,11 +199,11 @@ Partial Module SlopeStability
             ' the ground surface over the same Y step.
             Dz(Inferior) = Math.Sqrt((Y(i) - Y(Inferior)) ^ BinaryResources.GetDouble(11) + (Xx(i) - Xx(Inferior)) ^ BinaryResources.GetDouble(11))
             DxB(Inferior) = Math.Sqrt((Y(i) - Y(Inferior)) ^ BinaryResources.GetDouble(11) + (XxSurf(i) - XxSurf(Inferior)) ^ BinaryResources.GetDouble(11))
-            ' DevQ5 is the Y step, so it is never zero once dy is nonzero. Each Atan gives the
+            ' yStep is the Y step, so it is never zero once dy is nonzero. Each Atan gives the
             ' inclination measured from the Y direction.
-            DevQ5 = Y(i) - Y(Inferior)
-            FiAngSup(Inferior) = Math.Atan((Xx(i) - Xx(Inferior)) / DevQ5)
-            FiAngInf(Inferior) = Math.Atan((XxSurf(i) - XxSurf(Inferior)) / DevQ5)
+            yStep = Y(i) - Y(Inferior)
+            FiAngSup(Inferior) = Math.Atan((Xx(i) - Xx(Inferior)) / yStep)
+            FiAngInf(Inferior) = Math.Atan((XxSurf(i) - XxSurf(Inferior)) / yStep)
             If Yend >= Yinit Then
                 lateral(i) = FlowBoundaryHelpers.Water_LineF(s, Contornos, qline, ppProbeLine, Math.Min(Y(i), xh), Xx(i), Math.Min(Y(i), xh), XxSurf(i), BinaryResources.GetDouble(9), NES, Stratum.ProjectInfo, Stratum, FS, SlabProps, OBLine)
             Else
@@ -249,9 +249,9 @@ Partial Module SlopeStability
         QuBishop = QuBishop + ui2(Inferior)
         ui3(Inferior) = (hmedia(i) + hmedia(Inferior)) * Dz(Inferior) / BinaryResources.GetDouble(11)
         QxBishop = QxBishop + ui3(Inferior)
-        DevQ5 = Y(i) - Y(Inferior)
-        FiAngSup(Inferior) = Math.Atan((Xx(i) - Xx(Inferior)) / DevQ5)
-        FiAngInf(Inferior) = Math.Atan((XxSurf(i) - XxSurf(Inferior)) / DevQ5)
+        yStep = Y(i) - Y(Inferior)
+        FiAngSup(Inferior) = Math.Atan((Xx(i) - Xx(Inferior)) / yStep)
+        FiAngInf(Inferior) = Math.Atan((XxSurf(i) - XxSurf(Inferior)) / yStep)
         Qn(Inferior) = (Wi(i) + Wi(Inferior) - BinaryResources.GetDouble(8) * SoilStress(i) - BinaryResources.GetDouble(8) * SoilStress(Inferior)) * Math.Abs(Y(i) - Y(Inferior)) / BinaryResources.GetDouble(11)
         QlBishop = QlBishop + Qn(Inferior)
         miuaver(Inferior) = (Cohesion(i) + Cohesion(Inferior)) / BinaryResources.GetDouble(11)

@@ -18,10 +18,10 @@ Partial Module SlopeStability
                         Else
                             z = BinaryResources.GetDouble(17) * (ThisBase.Layers(i).EL + ThisBase.Layers(i + BinaryResources.GetInt(0)).EL)
                         End If
-                        Dim jaxa As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(SoilProps(ThisBase.Layers(i).SoilTypeIndex), ThisBase.Layers(i).SoilTypeIndex, ThisBase, UI, z, UFE.SuProfiles)
-                        If jaxa IsNot Nothing Then
-                            ThisBase.Layers(i).OCR = jaxa.OCR
-                            ThisBase.Layers(i).Ko = EarthPressure.Ko_nOCR(SoilProps(ThisBase.Layers(i).SoilTypeIndex), jaxa.OCR)
+                        Dim suPoint As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(SoilProps(ThisBase.Layers(i).SoilTypeIndex), ThisBase.Layers(i).SoilTypeIndex, ThisBase, UI, z, UFE.SuProfiles)
+                        If suPoint IsNot Nothing Then
+                            ThisBase.Layers(i).OCR = suPoint.OCR
+                            ThisBase.Layers(i).Ko = EarthPressure.Ko_nOCR(SoilProps(ThisBase.Layers(i).SoilTypeIndex), suPoint.OCR)
                         End If
                     End If
                 Next

@@ -11,7 +11,7 @@ Partial Module SlopeStability
         Dim sapPi As Double = Math.Round(-prmSupPar.Pult(i) / prmSupPar.Spacing, BinaryResources.GetInt(16))
 
 
-        Dim elpl54 As Double = BinaryResources.GetDouble(8)
+        Dim tensionLimit As Double = BinaryResources.GetDouble(8)
 
         Dim sapPresigeo As Double = Math.Round(prmSupPar.Prestress(i) / prmSupPar.Spacing, BinaryResources.GetInt(15))
         Dim sapPres As Double = prmSupPar.Prestress(i)
@@ -63,14 +63,14 @@ Partial Module SlopeStability
 
         If prmSupPar.AllowTension Then
             prmGROUP &= prmSlaveGroup & TextDecoder.Decode("", 58713)
-            elpl54 = -sapPi
+            tensionLimit = -sapPi
         End If
 
         If prmSSOL.MainStrutSection.ModelAsElastic Then
 
             prmGROUP &= prmSlaveGroup & TextDecoder.Decode("", 60390)
 
-            If prmSupPar.AllowTension = True Then elpl54 = BinaryResources.GetDouble(246)
+            If prmSupPar.AllowTension = True Then tensionLimit = BinaryResources.GetDouble(246)
             sapPi = BinaryResources.GetDouble(797)
 
         End If
@@ -83,11 +83,11 @@ Partial Module SlopeStability
 
         If prmisMasterSupport Then
 
-            aa = prmSlaveGroup & TextDecoder.Decode("", 57487) & prmDescription & TextDecoder.Decode("", 57384) & prmProfile & TextDecoder.Decode("", 57384) & prmSupPar.Elevation & TextDecoder.Decode("", 57384) & prmIDFORCE & TextDecoder.Decode("", 57384) & prop & TextDecoder.Decode("", 57384) & sapPresigeo & TextDecoder.Decode("", 57384) & prmSUPDISPL & TextDecoder.Decode("", 57384) & sapPi & TextDecoder.Decode("", 57384) & elpl54 & Slave & TextDecoder.Decode("", 57823)
+            aa = prmSlaveGroup & TextDecoder.Decode("", 57487) & prmDescription & TextDecoder.Decode("", 57384) & prmProfile & TextDecoder.Decode("", 57384) & prmSupPar.Elevation & TextDecoder.Decode("", 57384) & prmIDFORCE & TextDecoder.Decode("", 57384) & prop & TextDecoder.Decode("", 57384) & sapPresigeo & TextDecoder.Decode("", 57384) & prmSUPDISPL & TextDecoder.Decode("", 57384) & sapPi & TextDecoder.Decode("", 57384) & tensionLimit & Slave & TextDecoder.Decode("", 57823)
 
         Else
 
-            aa = prmSlaveGroup & TextDecoder.Decode("", 59741) & prmDescription & TextDecoder.Decode("", 57384) & prmProfile & TextDecoder.Decode("", 57384) & prmSupPar.Elevation & TextDecoder.Decode("", 57384) & prmIDFORCE & TextDecoder.Decode("", 57384) & prop & TextDecoder.Decode("", 57384) & sapPresigeo & TextDecoder.Decode("", 57384) & sapPi & TextDecoder.Decode("", 57384) & elpl54 & TextDecoder.Decode("", 57384) & prmSUPDISPL & Slave & TextDecoder.Decode("", 57823)
+            aa = prmSlaveGroup & TextDecoder.Decode("", 59741) & prmDescription & TextDecoder.Decode("", 57384) & prmProfile & TextDecoder.Decode("", 57384) & prmSupPar.Elevation & TextDecoder.Decode("", 57384) & prmIDFORCE & TextDecoder.Decode("", 57384) & prop & TextDecoder.Decode("", 57384) & sapPresigeo & TextDecoder.Decode("", 57384) & sapPi & TextDecoder.Decode("", 57384) & tensionLimit & TextDecoder.Decode("", 57384) & prmSUPDISPL & Slave & TextDecoder.Decode("", 57823)
 
         End If
 

@@ -246,13 +246,13 @@ NextStep:
     ''' <param name="i"></param>
     ''' <param name="C0"></param>
     ''' <param name="vs"></param>
-    ''' <param name="Raster"></param>
+    ''' <param name="pointLoads"></param>
     ''' <param name="Ymin"></param>
     ''' <param name="Ymax"></param>
     ''' <param name="Gz"></param>
     ''' <remarks></remarks>
-    Sub Find_Ylimits_PointLoads(ByRef i As Integer, ByRef C0 As WallAnalysis.RetainingWall, ByRef vs As List(Of SoilReinforcement.Support), ByRef Raster() As LoadCalculator.PointLoad, ByRef Ymin As Double, ByRef Ymax As Double, ByRef Gz As SlopeSearchSettings)
-        Dim t, j, Yval, Yvalz, Asum As Double
+    Sub Find_Ylimits_PointLoads(ByRef i As Integer, ByRef C0 As WallAnalysis.RetainingWall, ByRef vs As List(Of SoilReinforcement.Support), ByRef pointLoads() As LoadCalculator.PointLoad, ByRef Ymin As Double, ByRef Ymax As Double, ByRef Gz As SlopeSearchSettings)
+        Dim t, j, Yval, Yvalz, maxSpacing As Double
         Dim tval As Boolean = True
         ' Type 0 uses one wall spacing centred on the wall's Y.
         If Gz.L3D_Type = 0 Then
@@ -262,14 +262,14 @@ NextStep:
             Yval = C0.Y
             Yvalz = C0.Y
             Try
-                For t = 0.0 To Raster.GetUpperBound(0)
+                For t = 0.0 To pointLoads.GetUpperBound(0)
                     j = i
                     ' The stage index is clamped to the last stage stored for this load, so a load
                     ' with fewer entries uses its last one.
-                    j = Math.Min(j, Raster(t).IsActive.GetUpperBound(0))
-                    If Raster(t).IsActive(j) Then
-                        Yval = Math.Min(Yval, Raster(t).YCoord)
-                        Yvalz = Math.Max(Yvalz, Raster(t).YCoord)
+                    j = Math.Min(j, pointLoads(t).IsActive.GetUpperBound(0))
+                    If pointLoads(t).IsActive(j) Then
+                        Yval = Math.Min(Yval, pointLoads(t).YCoord)
+                        Yvalz = Math.Max(Yvalz, pointLoads(t).YCoord)
                         tval = False
                     End If
                 Next
@@ -285,18 +285,18 @@ NextStep:
         ElseIf Gz.L3D_Type = 3 Then
             ' Type 3 uses the larger of the wall spacing and the widest spacing among the active
             ' supports, centred on the wall's Y.
-            Asum = C0.WallSpacing()
+            maxSpacing = C0.WallSpacing()
             Yval = C0.Y - C0.WallSpacing() / 2
             Yvalz = C0.Y + C0.WallSpacing() / 2
             Try
                 For t = 0 To vs.Count - 1
                     If vs.Item(CInt(t)).IsActive(i) Then
-                        Asum = Math.Max(Asum, vs.Item(CInt(t)).Spacing)
+                        maxSpacing = Math.Max(maxSpacing, vs.Item(CInt(t)).Spacing)
                         tval = False
                     End If
                 Next
-                Yval = C0.Y - Asum / 2
-                Yvalz = C0.Y + Asum / 2
+                Yval = C0.Y - maxSpacing / 2
+                Yvalz = C0.Y + maxSpacing / 2
             Catch ex As Exception
                 Yval = C0.Y - C0.WallSpacing() / 2
                 Yvalz = C0.Y + C0.WallSpacing() / 2
@@ -319,8 +319,8 @@ NextStep:
     ''' vehicle active at stage i, falling back to the wall spacing when none is active or the scan
     ''' fails.
     ''' </summary>
-    Sub Find_Ylimits_VehicleLoads(ByRef i As Integer, ByRef C0 As WallAnalysis.RetainingWall, ByRef vs As List(Of SoilReinforcement.Support), ByRef Raster() As LoadCalculator.Vehicle, ByRef Ymin As Double, ByRef Ymax As Double, ByRef Gz As SlopeSearchSettings)
-        Dim t, j, k, Yval, Yvalz, Asum As Double
+    Sub Find_Ylimits_VehicleLoads(ByRef i As Integer, ByRef C0 As WallAnalysis.RetainingWall, ByRef vs As List(Of SoilReinforcement.Support), ByRef vehicleLoads() As LoadCalculator.Vehicle, ByRef Ymin As Double, ByRef Ymax As Double, ByRef Gz As SlopeSearchSettings)
+        Dim t, j, k, Yval, Yvalz, maxSpacing As Double
         Dim tval As Boolean = True
         If Gz.L3D_Type = 0 Then
             Yval = C0.Y - C0.WallSpacing() / 2
@@ -329,17 +329,17 @@ NextStep:
             Yval = C0.Y
             Yvalz = C0.Y
             Try
-                For t = 0.0 To Raster.GetUpperBound(0)
-                    If Raster(t).IsActive(i) Then
+                For t = 0.0 To vehicleLoads.GetUpperBound(0)
+                    If vehicleLoads(t).IsActive(i) Then
                         j = i
-                        j = Math.Min(j, Raster(t).IsActive.GetUpperBound(0))
+                        j = Math.Min(j, vehicleLoads(t).IsActive.GetUpperBound(0))
                         ' Index 0 and 1 of AxleYBounds are the two Y bounds of axle k; both are
                         ' included.
-                        For k = 0.0 To Raster(t).AxleOffset.GetUpperBound(0)
-                            Yval = Math.Min(Yval, Raster(t).AxleYBounds(k, 0, j))
-                            Yvalz = Math.Max(Yvalz, Raster(t).AxleYBounds(k, 0, j))
-                            Yval = Math.Min(Yval, Raster(t).AxleYBounds(k, 1, j))
-                            Yvalz = Math.Max(Yvalz, Raster(t).AxleYBounds(k, 1, j))
+                        For k = 0.0 To vehicleLoads(t).AxleOffset.GetUpperBound(0)
+                            Yval = Math.Min(Yval, vehicleLoads(t).AxleYBounds(k, 0, j))
+                            Yvalz = Math.Max(Yvalz, vehicleLoads(t).AxleYBounds(k, 0, j))
+                            Yval = Math.Min(Yval, vehicleLoads(t).AxleYBounds(k, 1, j))
+                            Yvalz = Math.Max(Yvalz, vehicleLoads(t).AxleYBounds(k, 1, j))
                             tval = False
                         Next
                     End If
@@ -353,18 +353,18 @@ NextStep:
                 Yvalz = C0.Y + C0.WallSpacing() / 2
             End Try
         ElseIf Gz.L3D_Type = 3 Then
-            Asum = C0.WallSpacing()
+            maxSpacing = C0.WallSpacing()
             Yval = C0.Y - C0.WallSpacing() / 2
             Yvalz = C0.Y + C0.WallSpacing() / 2
             Try
                 For t = 0 To vs.Count - 1
                     If vs.Item(CInt(t)).IsActive(i) Then
-                        Asum = Math.Max(Asum, vs.Item(CInt(t)).Spacing)
+                        maxSpacing = Math.Max(maxSpacing, vs.Item(CInt(t)).Spacing)
                         tval = False
                     End If
                 Next
-                Yval = C0.Y - Asum / 2
-                Yvalz = C0.Y + Asum / 2
+                Yval = C0.Y - maxSpacing / 2
+                Yvalz = C0.Y + maxSpacing / 2
             Catch ex As Exception
                 Yval = C0.Y - C0.WallSpacing() / 2
                 Yvalz = C0.Y + C0.WallSpacing() / 2

@@ -160,16 +160,16 @@ Partial Friend Module SlopeStability2
 
         segIndex = -1
         RFup = False
-        Dim Xs_Dist As Double = SPS.Angle * Math.PI / 180
+        Dim angleRad As Double = SPS.Angle * Math.PI / 180
         Dim RF_Interset As Boolean = False
         Dim RFHFPinSlope As Boolean = False
 
         '=======================================================
         'Check if RF is within geosynthetic area
-        xx = SPS.BaseOffset - SPS.Lfree * Math.Cos(Xs_Dist)
-        yy = SPS.Elevation - SPS.Lfree * Math.Sin(Xs_Dist)
-        xx1 = (SPS.BaseOffset - (SPS.Lfree + SPS.Lfix) * Math.Cos(Xs_Dist))
-        yy1 = (SPS.Elevation - (SPS.Lfree + SPS.Lfix) * Math.Sin(Xs_Dist))
+        xx = SPS.BaseOffset - SPS.Lfree * Math.Cos(angleRad)
+        yy = SPS.Elevation - SPS.Lfree * Math.Sin(angleRad)
+        xx1 = (SPS.BaseOffset - (SPS.Lfree + SPS.Lfix) * Math.Cos(angleRad))
+        yy1 = (SPS.Elevation - (SPS.Lfree + SPS.Lfix) * Math.Sin(angleRad))
 
         Dim IsWithinGEO1 As Boolean = Slope.Y_SlidingSurfaceBase(Slope, xx, pp)
         Dim IsWithinGEO2 As Boolean = Slope.Y_SlidingSurfaceBase(Slope, xx1, pp1)

@@ -106,7 +106,7 @@ Partial Module SlopeStability2
 
             If slope.AUTO_DXi <= 0 Then slope.AUTO_DXi = BinaryResources.GetDouble(9)
 
-            Dim TVLS1 As Double
+            Dim trialFs As Double
             Dim BreakCycle0 As Boolean
             Dim BreakCycle1 As Boolean
             Dim notchFlag As Boolean
@@ -127,10 +127,10 @@ Partial Module SlopeStability2
                         vSurf2.Copy(vSurf2, vSurf3)
                         vSurf3.Copy(vSurf3, vSurf4)
                         BreakCycle0 = True
-                        TVLS1 = Me.FactorOfSafety
-                        opt_limit_CF = TVLS1
+                        trialFs = Me.FactorOfSafety
+                        opt_limit_CF = trialFs
 
-                        textString = "    >>>    " & Math.Round(TVLS1, 3) & " "
+                        textString = "    >>>    " & Math.Round(trialFs, 3) & " "
                         UnitConversions.ProjectName = textString
                         UnitConversions.Update_TXTbox(TXT, textString)
                         useInitialLine = True
@@ -221,8 +221,8 @@ Partial Module SlopeStability2
                     vSurf3.Copy(vSurf3, vSurf4)
                     ok = AnalyzeSlopeStabilityCase(boreholeIndex, designSection, codeSet, DR_Side, SPH, soilLayers, slope, vNotch, notchValue, stage, co, no_slip, no, cancel, P3, P4, a_act, a_pas, vSurf3, point_geometry_invalid, notch_dxt_, notch_dzt_, BinaryResources.GetDouble(9),
                                                notchFlag, XM, middleFlag, True, state_, _UseXDirection, sa.Walls, sa)
-                    TVLS1 = Me.FactorOfSafety
-                    opt_limit_CF = TVLS1
+                    trialFs = Me.FactorOfSafety
+                    opt_limit_CF = trialFs
                     Dim stepX As Double
                     Dim stepZ As Double
                     If DR_Side <= 0 Then
@@ -253,12 +253,12 @@ Partial Module SlopeStability2
 
 
                             Dim val_evaluate As Boolean
-                            val_evaluate = ExamineSlidingSurfaceToExistingAuto(boreholeIndex, TVLS1, vSurf3,
+                            val_evaluate = ExamineSlidingSurfaceToExistingAuto(boreholeIndex, trialFs, vSurf3,
                                 X1, X2, designSection, codeSet, DR_Side, SPH, soilLayers, slope, stage, co,
                                 cancel, no_slip, no, point_geometry_invalid, notch_dxt_, notch_dzt_,
                                 vNotch, notchValue, P3, P4, a_act, a_pas,
                                 notchFlag, XM, middleFlag, state_, _UseXDirection, sa)
-                            If val_evaluate And TVLS1 < opt_limit_CF Then
+                            If val_evaluate And trialFs < opt_limit_CF Then
                                 If Me.HasResult Then
 
                                     Dim bIsSoundSlice As Boolean
@@ -266,7 +266,7 @@ Partial Module SlopeStability2
                                     If bIsSoundSlice = False Then Me.HasResult = False
                                 End If
                                 If Me.HasResult Then
-                                    opt_limit_CF = TVLS1
+                                    opt_limit_CF = trialFs
                                     BreakCycle1 = True
                                     Try
                                         iter = iter + 1
@@ -274,7 +274,7 @@ Partial Module SlopeStability2
                                             If TXT IsNot Nothing Then TXT.Text = ""
                                             iter = 0
                                         End If
-                                        textString = "iter " & Math.Round(X1, 3) & " /" & Math.Round(X2, 3) & "   NEW LSC = " & Math.Round(TVLS1, 3) & " "
+                                        textString = "iter " & Math.Round(X1, 3) & " /" & Math.Round(X2, 3) & "   NEW LSC = " & Math.Round(trialFs, 3) & " "
 
                                         UnitConversions.Update_TXTbox(TXT, textString)
                                         vSurf2.Copy(vSurf3, vSurf2)

@@ -17,7 +17,7 @@ Partial Module SlopeStability2
                                              ByVal slidesLimit As Boolean) As Boolean
 
             Dim ff As Boolean = CBool(BinaryResources.GetInt(0))
-            Dim asdf As String
+            Dim statusText As String
 
             With Me
 
@@ -134,10 +134,10 @@ Partial Module SlopeStability2
                             BreaktheLoop = CBool(BinaryResources.GetInt(0))
                             FS = FactorOfSafety
                             arsp = FS
-                            asdf = "  Fs: " & Math.Round(FS, BinaryResources.GetInt(2)) & "  "
-                            UnitConversions.ProjectName = asdf
+                            statusText = "  Fs: " & Math.Round(FS, BinaryResources.GetInt(2)) & "  "
+                            UnitConversions.ProjectName = statusText
                             Dim lastFs As Double = FactorOfSafety
-                            UnitConversions.Update_TXTbox(xyText, asdf)
+                            UnitConversions.Update_TXTbox(xyText, statusText)
 
                             AutoSearchSetInitial = CBool(BinaryResources.GetInt(1))
                             Exit Function
@@ -154,10 +154,10 @@ Partial Module SlopeStability2
                             _XRi = SL.AUTO_XRmax + DXid * X
                             bolx = GenerateReasonableCustomSurfaceNew(Index, DS, _XLi, _XRi, ctx.GroundSurface, SL.AUTO_nP, Side, Codes, vGp, Layer, SL, ProjectSettings)
                             If bolx = False Then
-                                asdf = "Failed to generate initial slides at run: " & Index & " due to existing surface "
-                                UnitConversions.ProjectName = asdf
+                                statusText = "Failed to generate initial slides at run: " & Index & " due to existing surface "
+                                UnitConversions.ProjectName = statusText
                                 Final_Fs = vdx
-                                UnitConversions.Update_TXTbox(xyText, asdf)
+                                UnitConversions.Update_TXTbox(xyText, statusText)
                                 GoTo CopyResults
                             End If
                             If SlopeSurfaceMeetsAngleLimitCriteria(ctx.GroundSurface, Strengths, Weights, SL) Then
@@ -237,8 +237,8 @@ Partial Module SlopeStability2
                                                 candidates.Add(objx)
                                                 number_of_slides_analyzed += BinaryResources.GetInt(0)
                                                 Try
-                                                    asdf = "A: " & number_of_slides_analyzed & " out of " & Nslides & " slides " & "(" & jps & "," & jadtol & ")" & "  Fs: " & Math.Round(objx.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(2)) & "  "
-                                                    UnitConversions.Update_TXTbox(xyText, asdf)
+                                                    statusText = "A: " & number_of_slides_analyzed & " out of " & Nslides & " slides " & "(" & jps & "," & jadtol & ")" & "  Fs: " & Math.Round(objx.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(2)) & "  "
+                                                    UnitConversions.Update_TXTbox(xyText, statusText)
                                                 Catch ex As Exception
                                                 End Try
                                             End If
@@ -250,13 +250,13 @@ Partial Module SlopeStability2
                             If BreaktheLoop AndAlso number_of_slides_analyzed < Nslides Then
                                 candidates.Add(ctx)
                                 number_of_slides_analyzed += BinaryResources.GetInt(0)
-                                Try : asdf = "B: Fs: " & Math.Round(ctx.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(2)) & "  " : UnitConversions.Update_TXTbox(xyText, asdf) : Catch ex As Exception : End Try
+                                Try : statusText = "B: Fs: " & Math.Round(ctx.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(2)) & "  " : UnitConversions.Update_TXTbox(xyText, statusText) : Catch ex As Exception : End Try
                             End If
                             FoundSlide = number_of_slides_analyzed > BinaryResources.GetInt(1)
                             If number_of_slides_analyzed > BinaryResources.GetInt(1) Then
                                 Try
-                                    asdf = "Updated " & number_of_slides_analyzed & " slides  "
-                                    UnitConversions.Update_TXTbox(xyText, asdf)
+                                    statusText = "Updated " & number_of_slides_analyzed & " slides  "
+                                    UnitConversions.Update_TXTbox(xyText, statusText)
                                 Catch ex As Exception
                                 End Try
                             End If
@@ -300,8 +300,8 @@ Partial Module SlopeStability2
                                                     If xyText IsNot Nothing Then xyText.Text = ""
                                                     cnt = CInt(BinaryResources.GetInt(1))
                                                 End If
-                                                asdf = " Fs: " & Math.Round(_XLi, BinaryResources.GetInt(2)) & " , " & Math.Round(_XRi, BinaryResources.GetInt(2)) & "  Fs:  " & Math.Round(FS, BinaryResources.GetInt(2)) & "  "
-                                                UnitConversions.Update_TXTbox(xyText, asdf)
+                                                statusText = " Fs: " & Math.Round(_XLi, BinaryResources.GetInt(2)) & " , " & Math.Round(_XRi, BinaryResources.GetInt(2)) & "  Fs:  " & Math.Round(FS, BinaryResources.GetInt(2)) & "  "
+                                                UnitConversions.Update_TXTbox(xyText, statusText)
                                                 ctx.GroundSurface.Copy(ctx.WaterSurface, ctx.GroundSurface)
                                             Catch ex As Exception
                                             End Try
@@ -348,10 +348,10 @@ Partial Module SlopeStability2
 
                             bolx = GenerateReasonableCustomSurfaceNew(Index, DS, _XLi, _XRi, jad.GroundSurface, SL.AUTO_nP, Side, Codes, vGp, Layer, SL, ProjectSettings)
                             If bolx = False Then
-                                asdf = "Failed to generate initial slides at run: " & Index & " due to existing surface "
-                                UnitConversions.ProjectName = asdf
+                                statusText = "Failed to generate initial slides at run: " & Index & " due to existing surface "
+                                UnitConversions.ProjectName = statusText
                                 Final_Fs = vdx
-                                UnitConversions.Update_TXTbox(xyText, asdf)
+                                UnitConversions.Update_TXTbox(xyText, statusText)
                                 GoTo CopyResults
                             End If
                             If SlopeSurfaceMeetsAngleLimitCriteria(jad.GroundSurface, Strengths, Weights, SL) Then
@@ -368,8 +368,8 @@ Partial Module SlopeStability2
 
                     If SL.UseSoftLayerExploration Then
                         Try
-                            asdf = " Exploring soil layer iso-curves..."
-                            UnitConversions.Update_TXTbox(xyText, asdf)
+                            statusText = " Exploring soil layer iso-curves..."
+                            UnitConversions.Update_TXTbox(xyText, statusText)
                             Dim nsl As New List(Of SurfaceLineModule.SurfaceLine)
                             GenerateEnhancedSoftLayerExplorationSurfaces(SL, DS, Index, Side, Codes, vGp, Layer, ProjectSettings, SL.AUTO_nP, nsl, Strengths, Weights)
                             Dim soillayer As Int32 = BinaryResources.GetInt(1)
@@ -385,20 +385,20 @@ Partial Module SlopeStability2
                                             _s.Copy(_s, x4.WaterSurface)
                                             candidates.Add(x4)
                                             soillayer += CInt(BinaryResources.GetInt(0))
-                                            asdf = "Added soil layer slide Fs: " & Math.Round(x4.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(15)) & "  "
-                                            UnitConversions.Update_TXTbox(xyText, asdf)
+                                            statusText = "Added soil layer slide Fs: " & Math.Round(x4.LeftSlipData.FactorOfSafety, BinaryResources.GetInt(15)) & "  "
+                                            UnitConversions.Update_TXTbox(xyText, statusText)
                                         End If
                                     End If
                                 Catch ex As Exception
                                 End Try
                             Next '_s
                             If soillayer > BinaryResources.GetInt(1) Then
-                                asdf = "Added " & soillayer & " soil layer slides "
-                                UnitConversions.Update_TXTbox(xyText, asdf)
+                                statusText = "Added " & soillayer & " soil layer slides "
+                                UnitConversions.Update_TXTbox(xyText, statusText)
                             End If
                         Catch ex As Exception
-                            asdf = "[Error] Exploring soil iso-curves ..."
-                            UnitConversions.Update_TXTbox(xyText, asdf)
+                            statusText = "[Error] Exploring soil iso-curves ..."
+                            UnitConversions.Update_TXTbox(xyText, statusText)
                         End Try
                     End If
                 End If 'BreaktheLoop

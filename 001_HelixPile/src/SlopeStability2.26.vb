@@ -111,7 +111,7 @@ Partial Module SlopeStability2
             Dim CosB(trg) As Double
             Dim TanB(trg) As Double
             Dim deltaFs, FS1 As Double
-            Dim HUHK As Integer
+            Dim iterCount As Integer
 
             For p1 = BinaryResources.GetInt(1) To trg
                 CosB(p1) = Math.Cos(C5.Slices(p1).BaseAngle)
@@ -133,32 +133,32 @@ Partial Module SlopeStability2
             Next
             deltaFs = BinaryResources.GetDouble(69)
             FS1 = BinaryResources.GetDouble(9)
-            HUHK = BinaryResources.GetInt(0)
+            iterCount = BinaryResources.GetInt(0)
             MP_SetSlicePHI(C5, Lamda_OLD_0, FS)
             FS1 = MP_FsMIN(C5, Lamda_OLD_0)
             If FS < FS1 Then FS = FS1 + BinaryResources.GetDouble(69)
             FS = Math.Max(FS1, FS)
 
             For n = BinaryResources.GetInt(1) To obA.nIter 'start each iteration
-                HUHK += BinaryResources.GetInt(0)
+                iterCount += BinaryResources.GetInt(0)
                 MP_SetSlicePHI(C5, Lamda_OLD_0, FS)
                 FS1 = MP_FsMIN(C5, Lamda_OLD_0)
                 If FS < FS1 Then
-                    FS = FS1 + deltaFs * HUHK
+                    FS = FS1 + deltaFs * iterCount
                 End If
                 MP_SetSlicePSI(C5, Lamda_OLD_0, FS, K)
                 FSO = MP_FSequation6(C5, K)
 
-                If FSO < FS1 Then FSO = FS1 + deltaFs * HUHK
+                If FSO < FS1 Then FSO = FS1 + deltaFs * iterCount
                 MP_SetSlicePHI(C5, Lamda_OLD_0, FSO) 'FS Should be viable
                 FS1 = MP_FsMIN(C5, Lamda_OLD_0)
                 If FSO < FS1 Then
-                    FSO = FS1 + deltaFs * HUHK
+                    FSO = FS1 + deltaFs * iterCount
                 End If
                 MP_SetSlicePSI(C5, Lamda_OLD_0, FSO, K)
                 FSO = MP_FSequation6(C5, K)
                 If FSO < FS1 Then
-                    FSO = FS1 + deltaFs * HUHK
+                    FSO = FS1 + deltaFs * iterCount
                 End If
                 'Getting ready for the next step
                 MP_CalculateEI(C5, FSO, K)
@@ -169,7 +169,7 @@ Partial Module SlopeStability2
                         SolutionExists = BinaryResources.GetInt(1)
                         MP_CalculateN_Tbase(C5, K, Lamda_NEW, FSO, TOL1, M1, M2, SolutionExists, FS_New)
                         If SolutionExists = True Then
-                            If HUHK > obA.nIter Then
+                            If iterCount > obA.nIter Then
                                 If WallDesign.SuppressMessages Then
                                     Exit For
                                 Else
@@ -218,7 +218,7 @@ Partial Module SlopeStability2
             Dim CosB(trg) As Double
             Dim TanB(trg) As Double
             Dim deltaFs, FS1 As Double
-            Dim HUHK As Integer
+            Dim iterCount As Integer
 
             For p1 = BinaryResources.GetInt(1) To trg
                 CosB(p1) = Math.Cos(C5.Slices(p1).BaseAngle)
@@ -240,7 +240,7 @@ Partial Module SlopeStability2
             Next
             deltaFs = BinaryResources.GetDouble(69)
             FS1 = BinaryResources.GetDouble(9)
-            HUHK = BinaryResources.GetInt(0)
+            iterCount = BinaryResources.GetInt(0)
             Lamda_OLD_0 = obA.MP_LamdaZero
 ReStart1:
             MP_SetSlicePHI(C5, Lamda_OLD_0, FS)
@@ -249,28 +249,28 @@ ReStart1:
             FS = Math.Max(FS1, FS)
 
             For n = BinaryResources.GetInt(1) To obA.nIter 'start each iteration
-                HUHK += BinaryResources.GetInt(0)
-                If HUHK > BinaryResources.GetInt(1381) Then
+                iterCount += BinaryResources.GetInt(0)
+                If iterCount > BinaryResources.GetInt(1381) Then
                     Exit For
                 End If
                 MP_SetSlicePHI(C5, Lamda_OLD_0, FS)
                 FS1 = MP_FsMIN(C5, Lamda_OLD_0)
                 If FS < FS1 Then
-                    FS = FS1 + deltaFs * HUHK
+                    FS = FS1 + deltaFs * iterCount
                 End If
                 MP_SetSlicePSI(C5, Lamda_OLD_0, FS, K)
                 FSO = MP_FSequation6(C5, K)
 
-                If FSO < FS1 Then FSO = FS1 + deltaFs * HUHK
+                If FSO < FS1 Then FSO = FS1 + deltaFs * iterCount
                 MP_SetSlicePHI(C5, Lamda_OLD_0, FSO) 'FS Should be viable
                 FS1 = MP_FsMIN(C5, Lamda_OLD_0)
                 If FSO < FS1 Then
-                    FSO = FS1 + deltaFs * HUHK
+                    FSO = FS1 + deltaFs * iterCount
                 End If
                 MP_SetSlicePSI(C5, Lamda_OLD_0, FSO, K)
                 FSO = MP_FSequation6(C5, K)
                 If FSO < FS1 Then
-                    FSO = FS1 + deltaFs * HUHK
+                    FSO = FS1 + deltaFs * iterCount
                 End If
                 'Getting ready for the next step
                 MP_CalculateEI(C5, FSO, K)
@@ -296,7 +296,7 @@ ReStart1:
 
 
                         If SolutionExists = True Then
-                            If HUHK > obA.nIter Then
+                            If iterCount > obA.nIter Then
                                 If WallDesign.SuppressMessages Then
                                     Exit For
                                 Else

@@ -173,9 +173,9 @@ Partial Module SlopeStability2
                 Dim ChX As Double
                 Dim ChY As Double
                 Dim LengthXInt As Double
-                ' Pz counts the points found and starts at -1, so the first point goes to index 0
+                ' pointIdx counts the points found and starts at -1, so the first point goes to index 0
                 ' and the second to index 1, which jumps to TwoPoints.
-                Dim Pz As Double = -1
+                Dim pointIdx As Double = -1
                 Dim XInt() As Double = New Double(2) {}
                 Dim ZInt() As Double = New Double(2) {}
                 Dim PressureInt() As Double = New Double(2) {}
@@ -317,20 +317,20 @@ SurfaceLength:
                     StripNodeI = YBottomLeft + b1 * (Surch.GetX(0) - XLeft)
                     If (XLeft <= Surch.GetX(0)) And (Surch.GetX(0) <= XRight) Then
                         If (Surch.GetZ(0, Stage) <= StripNodeJ) And (Surch.GetZ(0, Stage) >= StripNodeI) Then
-                            Pz += 1
-                            XInt(CInt(Pz)) = Surch.GetX(0)
-                            ZInt(CInt(Pz)) = Surch.GetZ(0, Stage)
-                            If Pz = 1 Then GoTo TwoPoints
+                            pointIdx += 1
+                            XInt(CInt(pointIdx)) = Surch.GetX(0)
+                            ZInt(CInt(pointIdx)) = Surch.GetZ(0, Stage)
+                            If pointIdx = 1 Then GoTo TwoPoints
                         End If
                     End If
                     StripNodeJ = YTopLeft + a1 * (Surch.GetX(1) - XLeft)
                     StripNodeI = YBottomLeft + b1 * (Surch.GetX(1) - XLeft)
                     If (XLeft <= Surch.GetX(1)) And (Surch.GetX(1) <= XRight) Then
                         If (Surch.GetZ(1, Stage) <= StripNodeJ) And (Surch.GetZ(1, Stage) >= StripNodeI) Then
-                            Pz += 1
-                            XInt(CInt(Pz)) = Surch.GetX(1)
-                            ZInt(CInt(Pz)) = Surch.GetZ(1, Stage)
-                            If Pz = 1 Then GoTo TwoPoints
+                            pointIdx += 1
+                            XInt(CInt(pointIdx)) = Surch.GetX(1)
+                            ZInt(CInt(pointIdx)) = Surch.GetZ(1, Stage)
+                            If pointIdx = 1 Then GoTo TwoPoints
                         End If
                     End If
 
@@ -338,42 +338,42 @@ SurfaceLength:
                     ' edge crossing gives the clipped segment.
                     If GeometryHelpers.LineSegmentsIntesect(XLeft, YBottomLeft, XLeft, YTopLeft, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
-                        Pz += 1
-                        XInt(CInt(Pz)) = ChX
-                        ZInt(CInt(Pz)) = ChY
-                        If Pz = 1 Then GoTo TwoPoints
+                        pointIdx += 1
+                        XInt(CInt(pointIdx)) = ChX
+                        ZInt(CInt(pointIdx)) = ChY
+                        If pointIdx = 1 Then GoTo TwoPoints
                     End If
 
                     If GeometryHelpers.LineSegmentsIntesect(XRight, YBottomRight, XRight, YTopRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
-                        Pz += 1
-                        XInt(CInt(Pz)) = ChX
-                        ZInt(CInt(Pz)) = ChY
-                        If Pz = 1 Then GoTo TwoPoints
+                        pointIdx += 1
+                        XInt(CInt(pointIdx)) = ChX
+                        ZInt(CInt(pointIdx)) = ChY
+                        If pointIdx = 1 Then GoTo TwoPoints
                     End If
 
                     If GeometryHelpers.LineSegmentsIntesect(XLeft, YBottomLeft, XRight, YBottomRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
-                        Pz += 1
-                        XInt(CInt(Pz)) = ChX
-                        ZInt(CInt(Pz)) = ChY
-                        If Pz = 1 Then GoTo TwoPoints
+                        pointIdx += 1
+                        XInt(CInt(pointIdx)) = ChX
+                        ZInt(CInt(pointIdx)) = ChY
+                        If pointIdx = 1 Then GoTo TwoPoints
                     End If
 
                     If GeometryHelpers.LineSegmentsIntesect(XLeft, YTopLeft, XRight, YTopRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
-                        Pz += 1
-                        XInt(CInt(Pz)) = ChX
-                        ZInt(CInt(Pz)) = ChY
-                        If Pz = 1 Then GoTo TwoPoints
+                        pointIdx += 1
+                        XInt(CInt(pointIdx)) = ChX
+                        ZInt(CInt(pointIdx)) = ChY
+                        If pointIdx = 1 Then GoTo TwoPoints
                     End If
 
                     If GeometryHelpers.LineSegmentsIntesect(XLeft, YBottomLeft, XRight, YBottomRight, Surch.GetX(0), Surch.GetZ(0, Stage),
                             Surch.GetX(1), Surch.GetZ(1, Stage), ChX, ChY) Then
-                        Pz += 1
-                        XInt(CInt(Pz)) = ChX
-                        ZInt(CInt(Pz)) = ChY
-                        If Pz = 1 Then GoTo TwoPoints
+                        pointIdx += 1
+                        XInt(CInt(pointIdx)) = ChX
+                        ZInt(CInt(pointIdx)) = ChY
+                        If pointIdx = 1 Then GoTo TwoPoints
                     End If
 
                     ' Fewer than two points inside the slice means the load only touches or misses
@@ -381,7 +381,7 @@ SurfaceLength:
                     Qy_StripLoad = 0
                     GoTo Finish
 TwoPoints:
-                    If Pz = 1 Then
+                    If pointIdx = 1 Then
                         ' Pressures at the two points are interpolated along x from the load's
                         ' first end, then integrated along the length of the clipped segment.
                         PressureInt(0) = Surch.GetStageZ(0, Stage) + dPdx * (XInt(0) - Surch.GetX(0))

@@ -588,7 +588,7 @@ Partial Module SlopeStability2
             Dim e2 As Integer = Math.Min(e1, Tr.IsActive.GetUpperBound(BinaryResources.GetInt(1)))
             Dim CS As Double
             Dim e4 As Integer
-            Dim Raze As Double
+            Dim loadArea As Double
             Dim X_c, Y_c As Integer
 
             If Tr.IsActive(e2) = False Then Return CS
@@ -597,10 +597,10 @@ Partial Module SlopeStability2
             Try
                 Dim LoadLenght As Double = Math.Abs(CenterY - BottomElevation)
 
-                Raze = GeometryHelpers.Path_Area_WithinBoundaries(Tr.X, Tr.Y, NewSlice.Slices(e4).RightX, NewSlice.Slices(BinaryResources.GetInt(1)).LeftX, CenterY, BottomElevation, X_c, Y_c)
+                loadArea = GeometryHelpers.Path_Area_WithinBoundaries(Tr.X, Tr.Y, NewSlice.Slices(e4).RightX, NewSlice.Slices(BinaryResources.GetInt(1)).LeftX, CenterY, BottomElevation, X_c, Y_c)
 
-                If Raze > BinaryResources.GetDouble(8) Then
-                    CS = Raze * Tr.LoadValues(e2) * L_F * (CurSurf.X - X_c) / LoadLenght
+                If loadArea > BinaryResources.GetDouble(8) Then
+                    CS = loadArea * Tr.LoadValues(e2) * L_F * (CurSurf.X - X_c) / LoadLenght
                 End If
             Catch ex As Exception
 

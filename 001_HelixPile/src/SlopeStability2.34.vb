@@ -68,17 +68,17 @@ Partial Module SlopeStability2
                                     SupportAxial = Math.Min(support.PultSTR(stage), tpout) / support.Spacing
                             End Select
                             If SupportAxial > 0 Then
-                                Dim yWaterDist, Kfs As Double
-                                ' Here the crossing lies on a slice base. yWaterDist takes pi
+                                Dim reversedBaseAngle, supportAngleRad As Double
+                                ' Here the crossing lies on a slice base. reversedBaseAngle takes pi
                                 ' minus that slice's base angle.
                                 If pvalue = False Then
-                                    yWaterDist = Math.PI - analysis.Slices(LowYpointtriWEdgeIndex).BaseAngle
+                                    reversedBaseAngle = Math.PI - analysis.Slices(LowYpointtriWEdgeIndex).BaseAngle
                                     ' There are two modes. One adds the shear effect directly as a
                                     ' moment. The other pushes the tieback force into the crossing
                                     ' slice's forces.
                                     If settings.Option_IncreaseBaseShearDueToTiebacks = False Then
-                                        Kfs = support.Angle * Math.PI / 180
-                                        Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, Kfs, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, yWaterDist, analysis.Slices(LowYpointtriWEdgeIndex).FrictionAngle)
+                                        supportAngleRad = support.Angle * Math.PI / 180
+                                        Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, supportAngleRad, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, reversedBaseAngle, analysis.Slices(LowYpointtriWEdgeIndex).FrictionAngle)
                                         If settings.UseFactorForTiebackShear = True Then
                                             ' The factor is capped at 1 here, so it can only
                                             ' reduce the moment. The other mode uses it uncapped.
@@ -87,7 +87,7 @@ Partial Module SlopeStability2
                                     Else
                                         Dim fsShear As Double = 1
                                         If settings.UseFactorForTiebackShear = True Then fsShear = settings.FactorTiebackShear
-                                        analysis.Slices(LowYpointtriWEdgeIndex).UpliftForce += ForceShearAtSlice_DueToF(fsShear * SupportAxial, support.Angle * Math.PI / 180, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, yWaterDist, analysis.Slices(LowYpointtriWEdgeIndex).FrictionAngle)
+                                        analysis.Slices(LowYpointtriWEdgeIndex).UpliftForce += ForceShearAtSlice_DueToF(fsShear * SupportAxial, support.Angle * Math.PI / 180, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, reversedBaseAngle, analysis.Slices(LowYpointtriWEdgeIndex).FrictionAngle)
                                         'added 2014
                                         analysis.Slices(LowYpointtriWEdgeIndex).Cohesion3 += SupportAxial * Math.Sin(support.Angle * Math.PI / 180 + analysis.Slices(LowYpointtriWEdgeIndex).Gap)
                                         analysis.Slices(LowYpointtriWEdgeIndex).Drag += SupportAxial * Math.Abs(Math.Cos(support.Angle * Math.PI / 180 + analysis.Slices(LowYpointtriWEdgeIndex).Gap))
@@ -108,21 +108,21 @@ Partial Module SlopeStability2
                                     ' The crossing is on an end face, index 0 for the left end and
                                     ' the last slice for the right. Soil is looked up at the
                                     ' crossing point, and a fixed value takes the place of
-                                    ' yWaterDist.
+                                    ' reversedBaseAngle.
                                     If LowYpointtriWEdgeIndex = 0 Then
                                         Dim Usp As Boolean = UseSoilMassParameters(Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2)
                                         Dim soil As EarthPressure.SoilLayer2 = SoilAt_XYZ_DS(stage, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, section, boring, soils, codeSet, True, isSeismic, useSoilCode, Usp, project.Slabs, project, 0)
                                         ' Zero friction at the crossing leaves Rtiebacks at 0.
                                         If soil.FrictionAngle > 0 Then
-                                            Kfs = support.Angle * Math.PI / 180
-                                            Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, Kfs, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, 2.25, soil.FrictionAngle)
+                                            supportAngleRad = support.Angle * Math.PI / 180
+                                            Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, supportAngleRad, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, 2.25, soil.FrictionAngle)
                                         End If
                                     ElseIf LowYpointtriWEdgeIndex > 0 Then
                                         Dim Usp As Boolean = UseSoilMassParameters(Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2)
                                         Dim soil As EarthPressure.SoilLayer2 = SoilAt_XYZ_DS(stage, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, section, boring, soils, codeSet, True, isSeismic, useSoilCode, Usp, project.Slabs, project, 0)
                                         If soil.FrictionAngle > 0 Then
-                                            Kfs = support.Angle * Math.PI / 180
-                                            Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, Kfs, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, 4, soil.FrictionAngle)
+                                            supportAngleRad = support.Angle * Math.PI / 180
+                                            Rtiebacks = Moment_ForceShearAtSlice(SupportAxial, supportAngleRad, Ptriwedge_base_mid_Str, Ptriwedge_base_mid_Str2, center.X, center.Y, 4, soil.FrictionAngle)
                                         End If
                                     End If
                                 End If

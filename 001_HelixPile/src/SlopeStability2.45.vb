@@ -8,7 +8,7 @@ Partial Friend Module SlopeStability2
         ''' </summary>
         Public Sub AUTO_MovePoints(ByRef gp As SurfaceLine, ByRef Wall As SummaryTableBuilder.DesignSection, ByRef StageID As Integer, ByRef SeedPointID As Integer, ByVal DispFract As Double, ByVal DimenLimit As Double,
                                    ByRef gy As SlopeSearchSettings, ByRef MaxNormalMotionInteger As Integer(), ByRef MinNormalMotionInteger As Integer(),
-                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
+                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef groundX As Double(), ByRef groundY As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel)
 
             Dim LastIndex As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
@@ -99,7 +99,7 @@ Partial Friend Module SlopeStability2
             ' The check runs on gp after the write-back. On failure the vertex is restored from
             ' PreviousPt, not from its value before this call, so the caller must pass the point
             ' held before the move.
-            If CheckSurfaceIsReasonableSpecificPoint(gp, hftxi, hftyi, SeedPointID, gy) = False Then
+            If CheckSurfaceIsReasonableSpecificPoint(gp, groundX, groundY, SeedPointID, gy) = False Then
                 gp.Points(SeedPointID) = PreviousPt
                 cancel = BinaryResources.GetInt(0) <> 0
             Else
@@ -113,7 +113,7 @@ Partial Friend Module SlopeStability2
         ''' </summary>
         Public Sub AUTO_MovePoints(ByRef gp As SurfaceLine, ByRef myWall As SummaryTableBuilder.DesignSection, ByRef StageID As Integer, ByRef SeedPointID As Integer, ByVal DispFract As Double, ByVal DimenLimit As Double,
                                    ByRef gy As SlopeSearchSettings, ByRef MaxNormalMotionInteger As Integer(), ByRef MinNormalMotionInteger As Integer(),
-                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
+                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef groundX As Double(), ByRef groundY As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef FixYValue As Boolean, ByRef FixYValueY As Double, ByRef FixYValueToo As Boolean, ByRef FixYValueYToo As Double, ByRef Project As CountryLookup.ProjectModel)
             Dim NumOfVertices As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             Dim finalPoint As GraphDrawing2.DataPoint = gp.Points(SeedPointID)
@@ -183,7 +183,7 @@ Partial Friend Module SlopeStability2
                 cancel = BinaryResources.GetInt(0) <> 0
             End If
 
-            Dim FinalCheck As Boolean = CheckSurfaceIsReasonableSpecificPoint(gp, hftxi, hftyi, SeedPointID, gy)
+            Dim FinalCheck As Boolean = CheckSurfaceIsReasonableSpecificPoint(gp, groundX, groundY, SeedPointID, gy)
             ' For the first and last vertex, a point inside an active wall replaces the check
             ' result with a fixed value. The ground and angle tests then no longer decide that
             ' move.
@@ -199,12 +199,12 @@ Partial Friend Module SlopeStability2
         End Sub
 
         ''' <summary>
-        ''' End points slide along the ground polyline hftxi/hftyi by a distance measured along the
+        ''' End points slide along the ground polyline groundX/groundY by a distance measured along the
         ''' line. Interior points move as in AUTO_MovePoints.
         ''' </summary>
         Public Sub AUTO_MovePointsFollowSurface(ByRef gp As SurfaceLine, ByRef Wall As SummaryTableBuilder.DesignSection, ByRef StageID As Integer, ByRef SeedPointID As Integer, ByVal DispFract As Double, ByVal DimenLimit As Double,
                                    ByRef gy As SlopeSearchSettings, ByRef MaxNormalMotionInteger As Integer(), ByRef MinNormalMotionInteger As Integer(),
-                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
+                                   ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef groundX As Double(), ByRef groundY As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef FixYValue As Boolean, ByRef FixYValueY As Double, ByRef FixYValueToo As Boolean, ByRef FixYValueYToo As Double)
             Dim LastIndex As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             Dim finalPoint As GraphDrawing2.DataPoint = gp.Points(SeedPointID)
@@ -221,24 +221,24 @@ Partial Friend Module SlopeStability2
                     Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
                     ' The return value is not read. If the move would leave the ground line, the
                     ' point stays where it was and the clamps below still apply.
-                    AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, DispFract)
+                    AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, DispFract)
                     ' The X gap to the limit is passed as a distance along the surface. On a
                     ' sloping segment the resulting X shift is smaller than that gap.
                     If finalPoint.X > Math.Min(gy.AUTO_XLmax, HighestXValue) Then
-                        AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, Math.Min(gy.AUTO_XLmax, HighestXValue) - finalPoint.X)
+                        AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, Math.Min(gy.AUTO_XLmax, HighestXValue) - finalPoint.X)
                     ElseIf finalPoint.X < gy.AUTO_XLmin Then
-                        AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, gy.AUTO_XLmin - finalPoint.X)
+                        AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, gy.AUTO_XLmin - finalPoint.X)
                     End If
                 Case LastIndex
                     PositiveMotionCounter = Math.Max(BinaryResources.GetInt(18), PositiveMotionCounter)
                     DimenLimit = BinaryResources.GetDouble(8)
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
                     Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
-                    AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, DispFract)
+                    AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, DispFract)
                     If finalPoint.X > gy.AUTO_XRmax Then
-                        AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, gy.AUTO_XRmax - finalPoint.X)
+                        AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, gy.AUTO_XRmax - finalPoint.X)
                     ElseIf finalPoint.X < Math.Max(gy.AUTO_XRmin, LowestXValue) Then
-                        AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, Math.Max(gy.AUTO_XRmin, LowestXValue) - finalPoint.X)
+                        AUTO_MovePointAlongSurfaceLine(finalPoint, groundX, groundY, Math.Max(gy.AUTO_XRmin, LowestXValue) - finalPoint.X)
                     End If
                 Case Else
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
@@ -264,7 +264,7 @@ Partial Friend Module SlopeStability2
             Else
                 cancel = BinaryResources.GetInt(0) <> 0
             End If
-            If CheckSurfaceIsReasonableSpecificPoint(gp, hftxi, hftyi, SeedPointID, gy) = False Then
+            If CheckSurfaceIsReasonableSpecificPoint(gp, groundX, groundY, SeedPointID, gy) = False Then
                 gp.Points(SeedPointID) = PreviousPt
                 cancel = BinaryResources.GetInt(0) <> 0
             Else
@@ -410,7 +410,7 @@ Partial Friend Module SlopeStability2
         ''' the ground crosses the path between its ends. The other value is returned only when
         ''' neither happens.
         ''' </summary>
-        Public Function CheckSurfaceIsReasonable(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double) As Boolean
+        Public Function CheckSurfaceIsReasonable(ByRef gp As SurfaceLine, ByRef groundX() As Double, ByRef groundY() As Double) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
 
             For i = BinaryResources.GetInt(0) To gp.Points.GetUpperBound(BinaryResources.GetInt(1))
@@ -420,17 +420,17 @@ Partial Friend Module SlopeStability2
             Next
 
             Dim StartPoint As GraphDrawing2.DataPoint
-            StartPoint.X = hftxi(BinaryResources.GetInt(1))
-            StartPoint.Y = hftheti(BinaryResources.GetInt(1))
-            Dim CountSurfaceLine As Integer = hftxi.GetUpperBound(BinaryResources.GetInt(1))
+            StartPoint.X = groundX(BinaryResources.GetInt(1))
+            StartPoint.Y = groundY(BinaryResources.GetInt(1))
+            Dim CountSurfaceLine As Integer = groundX.GetUpperBound(BinaryResources.GetInt(1))
             Dim PathUpperBound As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             ' Each test segment runs from the first ground point to point i, rather than between
             ' consecutive ground points.
             For i = BinaryResources.GetInt(0) To CountSurfaceLine
                 Dim PointCollection As GraphDrawing2.DataPoint() = Nothing
                 Dim EndPoint As New GraphDrawing2.DataPoint
-                EndPoint.X = hftxi(i)
-                EndPoint.Y = hftheti(i)
+                EndPoint.X = groundX(i)
+                EndPoint.Y = groundY(i)
                 If gp.PathLineIntersections(StartPoint, EndPoint, PointCollection, BinaryResources.GetInt(0) <> 0) Then
                     If PointCollection(BinaryResources.GetInt(1)).X > gp.Points(BinaryResources.GetInt(1)).X And PointCollection(BinaryResources.GetInt(1)).X < gp.Points(PathUpperBound).X Then
                         Return Reasonable
@@ -448,7 +448,7 @@ Partial Friend Module SlopeStability2
         ''' enabled in gy, the two angle limits. Every Exit Select leaves the starting result; only
         ''' a surface passing all tests reaches the final assignment.
         ''' </summary>
-        Public Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings) As Boolean
+        Public Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef groundX() As Double, ByRef groundY() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
             Dim SurfaceLineUpperbound As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             ' The minimum gap is the surface's X span divided by a multiple of the vertex count,
@@ -489,12 +489,12 @@ Partial Friend Module SlopeStability2
                         End If
                     End If
 CheckPointIntersections:        'Modified around 20.7.2018
-                    If SlidingSurfaceIntersectedByGround(gp, hftxi, hftheti) Then Exit Select
+                    If SlidingSurfaceIntersectedByGround(gp, groundX, groundY) Then Exit Select
                     Dim tempx As Double = BinaryResources.GetDouble(8), FoundPoint As Integer = BinaryResources.GetInt(1)
                     For i = BinaryResources.GetInt(0) To gp.Points.GetUpperBound(BinaryResources.GetInt(1))
                         ' Each surface segment is sampled at its midpoint. A ground level below
                         ' that midpoint means the segment runs above ground.
-                        If GeometryHelpers.Find_VALatX(hftxi, hftheti, BinaryResources.GetDouble(17) * (gp.Points(i - BinaryResources.GetInt(0)).X + gp.Points(i).X), tempx, FoundPoint) Then
+                        If GeometryHelpers.Find_VALatX(groundX, groundY, BinaryResources.GetDouble(17) * (gp.Points(i - BinaryResources.GetInt(0)).X + gp.Points(i).X), tempx, FoundPoint) Then
                             If tempx < BinaryResources.GetDouble(17) * (gp.Points(i - BinaryResources.GetInt(0)).Y + gp.Points(i).Y) Then
                                 Exit Select
                             End If
@@ -509,7 +509,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
         ''' Shared variant that takes the angle limits as arguments and always applies both. It
         ''' skips the midpoint-above-ground test.
         ''' </summary>
-        Public Shared Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings, ByRef LimitAngNeg As Double, ByRef LimitAngPos As Double) As Boolean
+        Public Shared Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef groundX() As Double, ByRef groundY() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings, ByRef LimitAngNeg As Double, ByRef LimitAngPos As Double) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
             Dim MinimumDistanceCondition As Double = Math.Abs(gp.Points(gp.Points.GetUpperBound(BinaryResources.GetInt(1))).X - gp.Points(BinaryResources.GetInt(1)).X) / (BinaryResources.GetInt(16) * gp.Points.GetUpperBound(BinaryResources.GetInt(1)))
             Select Case SeedPointId
@@ -540,7 +540,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
                         Exit Select
                     End If
 CheckPointIntersections:        'Modified around 20.7.2018
-                    If Not SlidingSurfaceIntersectedByGround(gp, hftxi, hftheti) Then Reasonable = BinaryResources.GetInt(0) <> 0
+                    If Not SlidingSurfaceIntersectedByGround(gp, groundX, groundY) Then Reasonable = BinaryResources.GetInt(0) <> 0
             End Select
             Return Reasonable
         End Function
@@ -569,14 +569,14 @@ CheckPointIntersections:        'Modified around 20.7.2018
         ''' between the surface's first and last X. Rounding keeps the surface's own end points,
         ''' which sit on the ground, from counting.
         ''' </summary>
-        Public Shared Function SlidingSurfaceIntersectedByGround(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double) As Boolean
+        Public Shared Function SlidingSurfaceIntersectedByGround(ByRef gp As SurfaceLine, ByRef groundX() As Double, ByRef groundY() As Double) As Boolean
             Dim Intersected As Boolean
             Dim StartPoint As New GraphDrawing2.DataPoint, EndPoint As New GraphDrawing2.DataPoint
-            StartPoint.X = hftxi(BinaryResources.GetInt(1))
-            StartPoint.Y = hftheti(BinaryResources.GetInt(1))
-            For i = BinaryResources.GetInt(0) To hftxi.GetUpperBound(BinaryResources.GetInt(1))
-                EndPoint.X = hftxi(i)
-                EndPoint.Y = hftheti(i)
+            StartPoint.X = groundX(BinaryResources.GetInt(1))
+            StartPoint.Y = groundY(BinaryResources.GetInt(1))
+            For i = BinaryResources.GetInt(0) To groundX.GetUpperBound(BinaryResources.GetInt(1))
+                EndPoint.X = groundX(i)
+                EndPoint.Y = groundY(i)
                 Dim Intersections As GraphDrawing2.DataPoint() = Nothing
                 If gp.PathLineIntersections(StartPoint, EndPoint, Intersections, BinaryResources.GetInt(0) <> 0) Then
                     If Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) > Math.Round(gp.Points(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) And Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) < Math.Round(gp.Points(gp.Points.GetUpperBound(BinaryResources.GetInt(1))).X, BinaryResources.GetInt(16)) Then
@@ -613,7 +613,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
         ''' gp3 is written only when the candidate surface passes CheckSurfaceIsReasonable;
         ''' otherwise it is left as it was.
         ''' </summary>
-        Public Function AUTO_ExtrapolateSurface(ByRef gp1 As SurfaceLine, ByRef gp2 As SurfaceLine, ByRef gp3 As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double) As Boolean
+        Public Function AUTO_ExtrapolateSurface(ByRef gp1 As SurfaceLine, ByRef gp2 As SurfaceLine, ByRef gp3 As SurfaceLine, ByRef groundX() As Double, ByRef groundY() As Double) As Boolean
             Dim tempgpUseBelow As New SurfaceLine
             Dim i As Integer
             ReDim tempgpUseBelow.Points(gp1.Points.GetUpperBound(BinaryResources.GetInt(1)))
@@ -623,7 +623,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
             For i = BinaryResources.GetInt(1) To gp1.Points.GetUpperBound(BinaryResources.GetInt(1))
                 tempgpUseBelow.Points(i).Y = BinaryResources.GetDouble(11) * tempgpUseBelow.Points(i).Y - gp1.Points(i).Y
             Next
-            Dim Reasonable As Boolean = CheckSurfaceIsReasonable(tempgpUseBelow, hftxi, hftheti)
+            Dim Reasonable As Boolean = CheckSurfaceIsReasonable(tempgpUseBelow, groundX, groundY)
             If Reasonable Then
                 tempgpUseBelow.Copy(tempgpUseBelow, gp3)
             End If

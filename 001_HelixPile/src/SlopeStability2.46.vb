@@ -25,8 +25,7 @@ Partial Module SlopeStability2
                 Else
                     Dim pileLength As Double = System.Math.Sqrt((pile.StartX - pile.EndX) ^ 2 + (pile.StartZ - pile.EndZ) ^ 2)
                     Dim lastIndex = v0.Xs.GetUpperBound(0)
-                    Dim ShearProfileLast As Double = GeometryHelpers.Find_VALinBetweenX(distnewPointtoTop, v0.Xs(lastIndex), v0.Fx(lastIndex), pileLength, 0.0)
-                    Return ShearProfileLast
+                    Return GeometryHelpers.Find_VALinBetweenX(distnewPointtoTop, v0.Xs(lastIndex), v0.Fx(lastIndex), pileLength, 0.0)
                 End If
             Else
 
@@ -53,7 +52,7 @@ Partial Module SlopeStability2
             Return False
         End Function
 
-        Public Sub SetSupportElementShearProfiles(ByRef FoundationLayers As SummaryTableBuilder.DesignSection, ByRef ProjectTypeLoading As Integer, ByRef DistributedLoadIndex As Integer, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef soilGenerator As BoringHelpers.Boring, ByRef oFPCFP As CountryLookup.ProjectModel)
+        Public Sub SetSupportElementShearProfiles(ByRef FoundationLayers As SummaryTableBuilder.DesignSection, ByRef ProjectTypeLoading As Integer, ByRef DistributedLoadIndex As Integer, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef soilGenerator As BoringHelpers.Boring, ByRef projectData As CountryLookup.ProjectModel)
             'computing each of the pile's section shear resistance - shear profile
             Constraints.Clear()
             Dim MinimumSoilHeight As Double
@@ -69,7 +68,7 @@ Partial Module SlopeStability2
                         Dim Borehole As New BoringHelpers.Boring(False, False)
 
 
-                        Borehole = FoundationLayers.BoringAtX(oPile.StartX(), ProjectTypeLoading, Boreholes, oFPCFP.Borings, oFPCFP, True)
+                        Borehole = FoundationLayers.BoringAtX(oPile.StartX(), ProjectTypeLoading, Boreholes, projectData.Borings, projectData, True)
 
                         If (FoundationLayers.UseCustomLineMode Or FoundationLayers.SoilZones.Count > 0) Then
                             ' Starts at 1, so the elevation of layer 0 is never rounded.
@@ -77,13 +76,13 @@ Partial Module SlopeStability2
                                 Borehole.Layers(i).EL = Math.Round(Borehole.Layers(i).EL, BinaryResources.GetInt(16))
                             Next
                         End If
-                        singleSliceSectionsShearProfile = SetSupportElementShearProfile(MinimumSoilHeight, oPile, ProjectTypeLoading, FoundationLayers, DistributedLoadIndex, Boreholes, Borehole, oFPCFP)
+                        singleSliceSectionsShearProfile = SetSupportElementShearProfile(MinimumSoilHeight, oPile, ProjectTypeLoading, FoundationLayers, DistributedLoadIndex, Boreholes, Borehole, projectData)
                         Constraints.Add(singleSliceSectionsShearProfile)
                     End If
                 Next
             End If
         End Sub
-        Public Function SetSupportElementShearProfile(ByRef MinimumSoilHeight As Double, ByRef SoilPile As SupportElements.SupportElement, ByRef eITProjectLoading As Integer, ByRef oFoundationSoilLayers As SummaryTableBuilder.DesignSection, ByRef DistributedLoadIndex As Integer, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef singleSoilBorehole As BoringHelpers.Boring, ByRef oFPCFP As CountryLookup.ProjectModel) As InterslicePoint
+        Public Function SetSupportElementShearProfile(ByRef MinimumSoilHeight As Double, ByRef SoilPile As SupportElements.SupportElement, ByRef eITProjectLoading As Integer, ByRef oFoundationSoilLayers As SummaryTableBuilder.DesignSection, ByRef DistributedLoadIndex As Integer, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef singleSoilBorehole As BoringHelpers.Boring, ByRef projectData As CountryLookup.ProjectModel) As InterslicePoint
             Dim singleSliceSectionsShearProfile As New InterslicePoint
             Dim Soilheight As Double = System.Math.Sqrt((SoilPile.StartX() - SoilPile.EndX) ^ 2 + (SoilPile.StartZ - SoilPile.EndZ) ^ 2)
             ' Assigning a Double to an Integer rounds to nearest, half to even. The next check
@@ -119,7 +118,7 @@ Partial Module SlopeStability2
                 ' Angle 90 and Xs 4 puts the top 4 below StartZ.
                 Dim newPileTop As Double = newPile.StartZ - (System.Math.Sin(GeometryHelpers.ToRadians(SoilPile.Angle)) * singleSliceSectionsShearProfile.Xs(i))
 
-                dummyPushOver = oPilesoil1.PerformePilePushOverAllStagesAtLengthFromTop(oFoundationSoilLayers, newPile, Boreholes, newPileTop, eITProjectLoading, oFPCFP, DistributedLoadIndex)
+                dummyPushOver = oPilesoil1.PerformePilePushOverAllStagesAtLengthFromTop(oFoundationSoilLayers, newPile, Boreholes, newPileTop, eITProjectLoading, projectData, DistributedLoadIndex)
                 Dim VcapAtDepth As Double = dummyPushOver.GetVcapAtDepth(singleSliceSectionsShearProfile.Xs(i), eITProjectLoading)
                 Dim McapAtDepth As Double = dummyPushOver.GetMcapAtDepth(singleSliceSectionsShearProfile.Xs(i), eITProjectLoading, DistributedLoadIndex)
 

@@ -307,47 +307,47 @@ Partial Module SlopeStability2
 
         End Function
 
-        Sub Force_GenerateMomentsForcesToSlices(ByRef benign As Double, ByRef xLoc As Double,
+        Sub Force_GenerateMomentsForcesToSlices(ByRef force As Double, ByRef xLoc As Double,
                 ByRef yLoc As Double, ByRef angle As Double, ByRef side As Integer, ByRef addMoment As Boolean)
-            ExternalForceB += benign * Math.Sin(angle)
-            HorizontalDelta += benign * Math.Cos(angle)
+            ExternalForceB += force * Math.Sin(angle)
+            HorizontalDelta += force * Math.Cos(angle)
             If addMoment = True Then
                 If side <= BinaryResources.GetInt(1) Then
                     'the section of interest is on the left side
-                    Gradient += (-(benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
+                    Gradient += (-(force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
                 Else
                     'the section of interest is on the right side
-                    Gradient += ((benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
+                    Gradient += ((force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
                 End If
             End If
 
         End Sub
 
-        Sub Force_GenerateMomentsForcesToSlices(ByRef benign As Double, ByRef xLoc As Double,
+        Sub Force_GenerateMomentsForcesToSlices(ByRef force As Double, ByRef xLoc As Double,
                 ByRef yLoc As Double, ByRef angle As Double, ByRef side As Integer, ByRef addMoment As Boolean, abs As Boolean)
 
             If abs = True Then
-                ExternalForceB += System.Math.Abs(benign * Math.Sin(angle))
-                HorizontalDelta += System.Math.Abs(benign * Math.Cos(angle))
+                ExternalForceB += System.Math.Abs(force * Math.Sin(angle))
+                HorizontalDelta += System.Math.Abs(force * Math.Cos(angle))
                 If addMoment = True Then
                     If side <= BinaryResources.GetInt(1) Then
                         'the section of interest is on the left side
-                        Gradient += (-(benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
+                        Gradient += (-(force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
                     Else
                         'the section of interest is on the right side
-                        Gradient += ((benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
+                        Gradient += ((force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
                     End If
                 End If
             Else
-                ExternalForceB += benign * Math.Sin(angle)
-                HorizontalDelta += benign * Math.Cos(angle)
+                ExternalForceB += force * Math.Sin(angle)
+                HorizontalDelta += force * Math.Cos(angle)
                 If addMoment = True Then
                     If side <= BinaryResources.GetInt(1) Then
                         'the section of interest is on the left side
-                        Gradient += (-(benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
+                        Gradient += (-(force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (xLoc - BinaryResources.GetDouble(17) * (LeftX + RightX)))
                     Else
                         'the section of interest is on the right side
-                        Gradient += ((benign) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (benign * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
+                        Gradient += ((force) * Math.Cos(angle) * (yLoc - (BottomLevel + BottomLeftY) * BinaryResources.GetDouble(17)) + (force * Math.Sin(angle)) * (BinaryResources.GetDouble(17) * (LeftX + RightX) - xLoc))
                     End If
                 End If
 

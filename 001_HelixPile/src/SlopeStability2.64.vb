@@ -46,7 +46,6 @@ Partial Friend Module SlopeStability2
         '
         'Evaluates the fluid pressure at the bottom
         Public Function FluidForceAtBase(ByRef waterLevel As Double, ByRef unitWeight As Double, ByRef factor As Double) As Double
-            Dim force As Double
             Dim upper As Double = Me.BottomLeftY
             Dim lower As Double = BottomLevel
             If upper < lower Then
@@ -60,8 +59,7 @@ Partial Friend Module SlopeStability2
             End If
             Dim depthUpper As Double = waterLevel - upper
             Dim depthLower As Double = waterLevel - lower
-            force = unitWeight * (upper - lower) * (depthUpper + depthLower) / BinaryResources.GetDouble(11)
-            Return force
+            Return unitWeight * (upper - lower) * (depthUpper + depthLower) / BinaryResources.GetDouble(11)
         End Function
         '
         Public Function CalculateQn(ByRef other As Slice) As Double

@@ -391,7 +391,7 @@ RecheckWall:
     End Sub
 
     Public Sub Draw_SlopePointsFSShades(ByRef g As Graphics, ByRef ZParameter As WallAnalysis.RetainingWall,
-                                        ByRef FoSArr(,) As SlipPoint, ByRef mydo As GraphDrawing2.GraphSettings, ByVal MyOffset As ProjectInfoHelper.ProjectInfo2,
+                                        ByRef FoSArr(,) As SlipPoint, ByRef gridGraph As GraphDrawing2.GraphSettings, ByVal MyOffset As ProjectInfoHelper.ProjectInfo2,
                                         ByVal Xb As Integer, ByVal Yb As Integer, ByRef FM_MySlopeStab As SummaryTableBuilder.DesignSection)
         ' Draws the slope stability points identifying the FoS
 
@@ -476,7 +476,7 @@ RecheckWall:
                         blx = g5 + i * FoSStep
                         brx = blx + FoSStep
                         CColor = UnitConversions.interpolatedColor(CInt(660 - (1 + i) * ColorScale) / 660)
-                        Call FlowBoundaryHelpers.Draw_GridShade(g, blx, brx, GridPointsX, GridPointsY, GridPointsFoS, Xb, Yb, mydo, CColor)
+                        Call FlowBoundaryHelpers.Draw_GridShade(g, blx, brx, GridPointsX, GridPointsY, GridPointsFoS, Xb, Yb, gridGraph, CColor)
                     Next i
                 End If
 

@@ -131,8 +131,7 @@ Partial Module SlopeStability2
                 Next
                 Dim Pl_X As Double = Return_Pl_X_Y(plX, Asl)
                 Dim Pl_Y As Double = Return_Pl_X_Y(plY, Asl)
-                Dim Pl As Double = Return_Pl(Pl_X, Pl_Y)
-                Return Pl
+                Return Return_Pl(Pl_X, Pl_Y)
             Else
                 For n = 0 To SLab.RSbot.GetUpperBound(0)
                     plX = plX + SLab.RSbot(n).Bar.SteelArea * SLab.RSbot(n).Position2
@@ -140,8 +139,7 @@ Partial Module SlopeStability2
                 Next
                 Dim Pl_X As Double = Return_Pl_X_Y(plX, Asl)
                 Dim Pl_Y As Double = Return_Pl_X_Y(plY, Asl)
-                Dim Pl As Double = Return_Pl(Pl_X, Pl_Y)
-                Return Pl
+                Return Return_Pl(Pl_X, Pl_Y)
 
             End If
         End Function

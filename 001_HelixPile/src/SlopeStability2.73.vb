@@ -9,15 +9,15 @@ Partial Module SlopeStability2
             If EL2(0) < EL2(EL2.GetUpperBound(0)) Then
                 Array.Reverse(BaseLine.Points)
             End If
-            Dim str As Integer = BaseLine.Points.GetUpperBound(0)
+            Dim lastPointIndex As Integer = BaseLine.Points.GetUpperBound(0)
 
             For J As Integer = 0 To NoOfStages
                 Me.IsActive(J) = False
-                CustomEL(J) = BaseLine.Points(str).Y
+                CustomEL(J) = BaseLine.Points(lastPointIndex).Y
             Next
             For J As Integer = NoOfStages To Me.IsActive.GetUpperBound(0)
                 Me.IsActive(J) = True
-                CustomEL(J) = BaseLine.Points(str).Y
+                CustomEL(J) = BaseLine.Points(lastPointIndex).Y
             Next
 
             Me.GenerateDrawingLine(Project)
@@ -388,8 +388,7 @@ Partial Module SlopeStability2
 
             Dim Resistance As Double = CorrectionFactor * (FricRs + FricRa) / 2000.0 * (qult * Lra / Lrs) * Pa
             Dim Correction_2 As Double = UnitConversions.MaterialTable(1).PoissonRatio / UnitConversions.MaterialTable(UnitSystemIndex - 1).PoissonRatio
-            Dim FHWAR As Double = Resistance * Correction_2
-            Return FHWAR
+            Return Resistance * Correction_2
         End Function
         Public Function FHWA_Equation5_42b(ByRef CorrectionFactor As Double, ByVal qult As Double, ByVal Lrs As Double,
                                            ByVal Lra As Double, ByVal Pa As Double, ByVal FricRs As Double, ByVal FricRa As Double,
@@ -404,8 +403,7 @@ Partial Module SlopeStability2
 
             Dim Resistance As Double = CorrectionFactor * (FricRs + FricRa) / 2000.0 * (qult * Lra / Lrs) * Pa
             Dim Correction_2 As Double = UnitConversions.MaterialTable(1).PoissonRatio / UnitConversions.MaterialTable(UnitSystemIndex - 1).PoissonRatio
-            Dim FHWAR As Double = Resistance * Correction_2
-            Return FHWAR
+            Return Resistance * Correction_2
         End Function
 
 #End Region

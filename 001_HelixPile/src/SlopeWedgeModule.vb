@@ -89,15 +89,15 @@ Module SlopeWedgeModule
                 kUnknownPt = BinaryResources.GetInt(1)
                 nIndexPt = BinaryResources.GetInt(0)
             End If
-            Dim nsss As New SlopeStability2.SlopeAnalysis
+            Dim wedgeAnalysis As New SlopeStability2.SlopeAnalysis
             Dim nSlip As SlopeStability2.SlipPoint
             sglLRF = BinaryResources.GetDouble(85)
-            nsss.SetOutOfPlane3Dlimits(stageIndex, design.Walls(wallIndex).MyWall, design, TRIAL, model)
+            wedgeAnalysis.SetOutOfPlane3Dlimits(stageIndex, design.Walls(wallIndex).MyWall, design, TRIAL, model)
             Dim chaX_old, chaY_old As Double
-            ' These are read after SetOutOfPlane3Dlimits has run on nsss, so that call must stay
+            ' These are read after SetOutOfPlane3Dlimits has run on wedgeAnalysis, so that call must stay
             ' first.
-            chaX_old = nsss.BottomElevation
-            chaY_old = nsss.CenterY
+            chaX_old = wedgeAnalysis.BottomElevation
+            chaY_old = wedgeAnalysis.CenterY
             Dim iMode As Integer = BinaryResources.GetInt(1)
             Dim kFSRefMin As Double = BinaryResources.GetDouble(86)
             Dim kShearMin As Integer
@@ -116,13 +116,13 @@ Module SlopeWedgeModule
             If design.SoilNails.Count > BinaryResources.GetInt(1) Then
                 Dim aws As Integer = design.SoilNails.Count - BinaryResources.GetInt(0)
                 SlopeStability2.SoilNails_SetUltSkin(design, stageIndex, codeSet, layers, boring, design.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, model)
-                nsss.NailAxialForces = New Double(aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.NailResults = New Double(aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.AccumulatedLoad = New Double(aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.NailMatrix = New Double(BinaryResources.GetInt(16) - 1, aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.BaseWidths = New Double(aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.ActiveForce = New Double(aws + BinaryResources.GetInt(0) - 1) {}
-                nsss.BaseLength2 = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.NailAxialForces = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.NailResults = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.AccumulatedLoad = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.NailMatrix = New Double(BinaryResources.GetInt(16) - 1, aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.BaseWidths = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.ActiveForce = New Double(aws + BinaryResources.GetInt(0) - 1) {}
+                wedgeAnalysis.BaseLength2 = New Double(aws + BinaryResources.GetInt(0) - 1) {}
             End If
             Dim nPoint3 As GraphDrawing2.DataPoint
             Dim i1 As Integer
@@ -133,30 +133,30 @@ Module SlopeWedgeModule
                 nPoint3.X = nPoint1.X + i1 / jmax_left * (nPoint2.X - nPoint1.X)
                 nPoint3.Y = nPoint1.Y + i1 / jmax_left * (nPoint2.Y - nPoint1.Y)
                 nSurf.Points(kUnknownPt) = nPoint3
-                nsss.AnalyzeSlopeStabilityCaseTipWedge(stageIndex, design, codeSet, nIndexPt, boring, layers, TRIAL, nSlip, sglLRF, wallIndex, iMode, Xii, Yii, design.UseCustomLineMode, nLimit1, nLimit2, kLimit1, kLimit2, nSurf, NEWRUN, chaX_old, chaY_old, BinaryResources.GetDouble(9), bOption, nLimit3, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, ta1, W1, kVerticalStageAtWall, model)
+                wedgeAnalysis.AnalyzeSlopeStabilityCaseTipWedge(stageIndex, design, codeSet, nIndexPt, boring, layers, TRIAL, nSlip, sglLRF, wallIndex, iMode, Xii, Yii, design.UseCustomLineMode, nLimit1, nLimit2, kLimit1, kLimit2, nSurf, NEWRUN, chaX_old, chaY_old, BinaryResources.GetDouble(9), bOption, nLimit3, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, ta1, W1, kVerticalStageAtWall, model)
                 ' Only trials that produced a result count. Because the test is "<=", a tie goes
                 ' to the later trial, which lies nearer nPoint1.
-                If nsss.HasResult AndAlso nsss.FactorOfSafety <= kFSRefMin Then
-                    kFSRefMin = nsss.FactorOfSafety
+                If wedgeAnalysis.HasResult AndAlso wedgeAnalysis.FactorOfSafety <= kFSRefMin Then
+                    kFSRefMin = wedgeAnalysis.FactorOfSafety
                     nmin1.X = nPoint3.X
                     nmin1.Y = nPoint3.Y
                     kShearMin = i1
                 End If
             Next
-            ' After the loop, nsss holds the last trial, not the minimum. The analysis is rerun at
+            ' After the loop, wedgeAnalysis holds the last trial, not the minimum. The analysis is rerun at
             ' the best point so that the copied slices match the reported factor.
             If kShearMin >= BinaryResources.GetInt(1) Then
                 Dim km As Integer = kShearMin
                 nPoint3.X = nPoint1.X + km / jmax_left * (nPoint2.X - nPoint1.X)
                 nPoint3.Y = nPoint1.Y + km / jmax_left * (nPoint2.Y - nPoint1.Y)
                 nSurf.Points(kUnknownPt) = nPoint3
-                nsss.AnalyzeSlopeStabilityCaseTipWedge(stageIndex, design, codeSet, nIndexPt, boring, layers, TRIAL, nSlip, sglLRF, wallIndex, iMode, Xii, Yii, design.UseCustomLineMode, nLimit1, nLimit2, kLimit1, kLimit2, nSurf, NEWRUN, chaX_old, chaY_old, BinaryResources.GetDouble(9), bOption, nLimit3, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, ta1, W1, kVerticalStageAtWall, model)
+                wedgeAnalysis.AnalyzeSlopeStabilityCaseTipWedge(stageIndex, design, codeSet, nIndexPt, boring, layers, TRIAL, nSlip, sglLRF, wallIndex, iMode, Xii, Yii, design.UseCustomLineMode, nLimit1, nLimit2, kLimit1, kLimit2, nSurf, NEWRUN, chaX_old, chaY_old, BinaryResources.GetDouble(9), bOption, nLimit3, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, ta1, W1, kVerticalStageAtWall, model)
                 ' A new array is used so that Surface does not share nSurf's point array.
                 Surface.Points = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
                 Surface.Points(BinaryResources.GetInt(1)) = nSurf.Points(BinaryResources.GetInt(1))
                 Surface.Points(BinaryResources.GetInt(0)) = nSurf.Points(BinaryResources.GetInt(0))
-                nsss.Copy(nsss, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
-                nsss.CopySlices(nsss, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
+                wedgeAnalysis.Copy(wedgeAnalysis, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
+                wedgeAnalysis.CopySlices(wedgeAnalysis, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
             End If
             If kFSRefMin <> BinaryResources.GetDouble(86) Then kValueOut = kFSRefMin
             Return kValueOut

@@ -1819,22 +1819,22 @@ Friend Module SlurryModule
 
         End Sub
 
-        Public Sub ModifyUnits_GraphAxis(ByRef graphzz As GraphDrawing2.GraphSettings, ByVal factors As UnitConversions.UnitConversion, ByVal unit As ProjectInfoHelper.ProjectInfo2, ByVal RoundForSolverSolution As Boolean)
+        Public Sub ModifyUnits_GraphAxis(ByRef graph As GraphDrawing2.GraphSettings, ByVal factors As UnitConversions.UnitConversion, ByVal unit As ProjectInfoHelper.ProjectInfo2, ByVal RoundForSolverSolution As Boolean)
 
-            graphzz.YLabel = TextDecoder.Decode("", 59596) & unit.Panel
+            graph.YLabel = TextDecoder.Decode("", 59596) & unit.Panel
 
-            graphzz.Ymax *= factors.L
-            graphzz.Ymin *= factors.L
+            graph.Ymax *= factors.L
+            graph.Ymin *= factors.L
 
-            graphzz.Offset *= factors.L
-            graphzz.Spacing *= factors.L
+            graph.Offset *= factors.L
+            graph.Spacing *= factors.L
 
             If RoundForSolverSolution Then
 
-                graphzz.Ymax = Math.Round(graphzz.Ymax, factors.h)
-                graphzz.Ymin = Math.Round(graphzz.Ymin, factors.h)
-                graphzz.Offset = Math.Round(graphzz.Offset, factors.h)
-                graphzz.Spacing = Math.Round(graphzz.Spacing, factors.h)
+                graph.Ymax = Math.Round(graph.Ymax, factors.h)
+                graph.Ymin = Math.Round(graph.Ymin, factors.h)
+                graph.Offset = Math.Round(graph.Offset, factors.h)
+                graph.Spacing = Math.Round(graph.Spacing, factors.h)
             End If
 
         End Sub

@@ -123,10 +123,10 @@ Partial Public Class SoilData
         MainContextMenu.Show(Me, RadioGroupFour.Left + EstKreeseButton.Location.X + 76 + 38, RadioGroupFour.Top + EstKreeseButton.Location.Y + 435)
     End Sub
     Private Sub SoftClays002ToolStripMenuItem_Click(a As Object, b As EventArgs) Handles SoftClays002MenuItem.Click, SoftClaysSecondMenuItem.Click, SoftClaysThirdMenuItem.Click, SoftClaysFourthMenuItem.Click, SoftClaysFifthMenuItem.Click
-        Dim str As Double = a.Tag
-        E50Box.Text = str
+        Dim e50Value As Double = a.Tag
+        E50Box.Text = e50Value
         Dim so As Integer = LayerListBox.SelectedIndex + 1
-        If so >= 1 Then _layers(so).e50 = str
+        If so >= 1 Then _layers(so).e50 = e50Value
     End Sub
     Private Sub BTN_EST_e50_Click(a As Object, b As EventArgs) Handles EstE50Button.Click
         SecondContextMenu.Show(Me, RadioGroupFour.Left + EstE50Button.Location.X + 76 + 38, RadioGroupFour.Top + EstE50Button.Location.Y + 435)

@@ -252,8 +252,7 @@ skip:
             ConvertProject3DtoUnitSystem2(CountryLookup.Project3D)
         End If
 
-        Dim json = PileDataTransformer.TransformAll(PileJsonExport.PileJsonWriter.CreateJson(CountryLookup.Project3D, False, False), 0)
-        Return json
+        Return PileDataTransformer.TransformAll(PileJsonExport.PileJsonWriter.CreateJson(CountryLookup.Project3D, False, False), 0)
     End Function
 
     Private Function ConvertProject3DtoUnitSystem2(ByRef Project3D As ProjectModel) As ProjectModel

@@ -51,25 +51,25 @@ Partial Friend Module SoilReinforcement
                     UtilizationStr(stage) = BinaryResources.GetDouble(88)
                 End If
 
-                Dim bittt As Double = BinaryResources.GetDouble(3)
+                Dim connectionResistance As Double = BinaryResources.GetDouble(3)
 
                 Select Case MSE_ConnectionStrengthType
                     Case ConnectionTypeZero
                     Case 1
                         'MSE (% Normalized To the strength of the reinforcement)
                         '------------------------------------------------------------
-                        bittt = PallSTR(stage) * MSE_ConnectionPercent / BinaryResources.GetDouble(88)
+                        connectionResistance = PallSTR(stage) * MSE_ConnectionPercent / BinaryResources.GetDouble(88)
                         'Details
-                        builder.Add_TwoParameterMultiply(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), Math.Round(MSE_ConnectionPercent, BinaryResources.GetInt(2)) & TextDecoder.Decode(" επί της Εφελκυστικής Ικανότητας αυτής της Χαλύβδινης Ταινίας και Υπολογίζεται:", 59367), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode(" * ", 61000), Math.Round(bittt, BinaryResources.GetInt(2)), project.GeneralInfo.b)
+                        builder.Add_TwoParameterMultiply(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), Math.Round(MSE_ConnectionPercent, BinaryResources.GetInt(2)) & TextDecoder.Decode(" επί της Εφελκυστικής Ικανότητας αυτής της Χαλύβδινης Ταινίας και Υπολογίζεται:", 59367), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode(" * ", 61000), Math.Round(connectionResistance, BinaryResources.GetInt(2)), project.GeneralInfo.b)
                     Case 2
                         'USER DETERMIND STRENGTH OF THE CONNECTION
                         '----------------------------------------------------------
-                        bittt = MSE_ConnectionStrengthUser * PallSTR(stage) / PultSTR(stage) * Spacing
+                        connectionResistance = MSE_ConnectionStrengthUser * PallSTR(stage) / PultSTR(stage) * Spacing
                         'Details
-                        builder.Add_FractionTwoByOne(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), TextDecoder.Decode("s * Qp", 63098), TextDecoder.Decode("s", 63194), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("A3 = ", 60533), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("", 62398), "", Math.Round(bittt, BinaryResources.GetInt(2)), project.GeneralInfo.b)
+                        builder.Add_FractionTwoByOne(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), TextDecoder.Decode("s * Qp", 63098), TextDecoder.Decode("s", 63194), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("A3 = ", 60533), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("", 62398), "", Math.Round(connectionResistance, BinaryResources.GetInt(2)), project.GeneralInfo.b)
                 End Select
 
-                If bittt > BinaryResources.GetDouble(8) Then
+                If connectionResistance > BinaryResources.GetDouble(8) Then
                     Dim St_AttachToFace_AllowableForce_wall As Double = Math.Max(ChildSupports(stage).Buffer(BinaryResources.GetInt(1)), ChildSupports(stage).Buffer(BinaryResources.GetInt(0)))
                     If St_AttachToFace_AllowableForce_wall > BinaryResources.GetDouble(8) Then
                         'equatation the allowable force
@@ -79,13 +79,13 @@ Partial Friend Module SoilReinforcement
                         builder.Add_SimpleEqual(TextDecoder.Decode("Επιτρεπόμενη Δύναμη Σύνδεσης A3:", 62921), TextDecoder.Decode("Qp,a3", 58276), Math.Round(St_AttachToFace_AllowableForce_wall, project.GeneralInfo.ai), project.GeneralInfo.b & TextDecoder.Decode("", 63542))
                     End If
 
-                    Dim StressCheckRatio As Double = St_AttachToFace_AllowableForce_wall / bittt
+                    Dim StressCheckRatio As Double = St_AttachToFace_AllowableForce_wall / connectionResistance
                     'Add To Description 
                     builder.Add_FractionSimple(TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("", 61547), TextDecoder.Decode("Έλεγχος Φορτίου Εφλεσιμότητας Χαλύβδινης Ταινίας 3= ", 58722), TextDecoder.Decode("Qp,a3", 58276), TextDecoder.Decode("(3)", 60215), TextDecoder.Decode("", 60089), Math.Round(StressCheckRatio, BinaryResources.GetInt(2)), TextDecoder.Decode(" < pd1 || ok!", 60964))
                     UtilizationStr(stage) = Math.Max(UtilizationStr(stage), StressCheckRatio)
                     builder.Add_TwoParameterMaxComma(TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("= max(", 61319), TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("= max(", 61319), TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("", 61547), UtilizationStr(stage), TextDecoder.Decode("max(d1, d3)", 58654))
                 End If
-                ChildSupports(stage).Spacing = bittt
+                ChildSupports(stage).Spacing = connectionResistance
             Else
                 'CALCULATE THE SOILREINFORCEMENT CAPACITIES USING THE FEM METHOD
                 '1. MSE INTEGRATED TABULAR PILE STRENGTH CALCULATION MODULE 
@@ -144,31 +144,31 @@ Partial Friend Module SoilReinforcement
                     builder.Add_TwoParameterMaxComma(TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("= max(", 61319), TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("= max(", 61319), TextDecoder.Decode("Πληρωτικό Ποσοστό Υπαρκτής Προεντασης Σε Σχέση με το Εντατικό Ικανότητας", 59380), TextDecoder.Decode(" = ", 63064), UtilizationStr(stage), TextDecoder.Decode("", 61560))
                 End If
 
-                Dim bittt As Double = BinaryResources.GetDouble(3)
+                Dim connectionResistance As Double = BinaryResources.GetDouble(3)
 
                 Select Case MSE_ConnectionStrengthType
                     Case ConnectionTypeZero
                     Case 1
                         'MSE (% Normalized To the strength of the reinforcement)
                         '------------------------------------------------------------
-                        bittt = PallSTR(stage) * MSE_ConnectionPercent / BinaryResources.GetDouble(88)
+                        connectionResistance = PallSTR(stage) * MSE_ConnectionPercent / BinaryResources.GetDouble(88)
                         'Details
-                        builder.Add_TwoParameterMultiply(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), Math.Round(MSE_ConnectionPercent, BinaryResources.GetInt(2)) & TextDecoder.Decode(" επί της Εφελκυστικής Ικανότητας αυτής της Χαλύβδινης Ταινίας και Υπολογίζεται:", 59367), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode(" * ", 61000), Math.Round(bittt, BinaryResources.GetInt(2)), project.GeneralInfo.b)
+                        builder.Add_TwoParameterMultiply(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), Math.Round(MSE_ConnectionPercent, BinaryResources.GetInt(2)) & TextDecoder.Decode(" επί της Εφελκυστικής Ικανότητας αυτής της Χαλύβδινης Ταινίας και Υπολογίζεται:", 59367), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode(" * ", 61000), Math.Round(connectionResistance, BinaryResources.GetInt(2)), project.GeneralInfo.b)
                     Case 2
                         'USER DETERMIND STRENGTH OF THE CONNECTION
                         '----------------------------------------------------------
-                        bittt = MSE_ConnectionStrengthUser * PallSTR(stage) / PultSTR(stage) * Spacing
+                        connectionResistance = MSE_ConnectionStrengthUser * PallSTR(stage) / PultSTR(stage) * Spacing
                         'Details
-                        builder.Add_FractionTwoByOne(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), TextDecoder.Decode("s * Qp", 63098), TextDecoder.Decode("s", 63194), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("A3 = ", 60533), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("", 62398), "", Math.Round(bittt, BinaryResources.GetInt(2)), project.GeneralInfo.b)
+                        builder.Add_FractionTwoByOne(TextDecoder.Decode("Η Αντίσταση της Σύνδεσης αυτής της Χαλύβδινης Ταινίας της ΟΙΚ αποτελεί ποσοστό ", 59592), TextDecoder.Decode("", 60089), TextDecoder.Decode("s * Qp", 63098), TextDecoder.Decode("s", 63194), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("A3 = ", 60533), "", TextDecoder.Decode("Qp", 62726), TextDecoder.Decode("", 62398), "", Math.Round(connectionResistance, BinaryResources.GetInt(2)), project.GeneralInfo.b)
                 End Select
-                ChildSupports(stage).Spacing = bittt
+                ChildSupports(stage).Spacing = connectionResistance
 
-                If bittt > BinaryResources.GetDouble(8) Then
+                If connectionResistance > BinaryResources.GetDouble(8) Then
 
                     Dim St_AttachToFace_AllowableForce_wall As Double = Math.Max(-FemResults(stage).TopNormal(BinaryResources.GetInt(1)), -FemResults(stage).TopNormal(BinaryResources.GetInt(0)))
                     builder.Add_SimpleEqual(TextDecoder.Decode("Επιτρεπόμενη Δύναμη Σύνδεσης A3:", 62921), TextDecoder.Decode("Qp,a3", 58276), Math.Round(St_AttachToFace_AllowableForce_wall, project.GeneralInfo.ai), project.GeneralInfo.b & TextDecoder.Decode("", 63080))
 
-                    Dim StressCheckRatio As Double = St_AttachToFace_AllowableForce_wall / bittt 'My Be changed!!!! if the multilayer FEM Calculations are applied ==> GetMax of each Layer
+                    Dim StressCheckRatio As Double = St_AttachToFace_AllowableForce_wall / connectionResistance 'My Be changed!!!! if the multilayer FEM Calculations are applied ==> GetMax of each Layer
                     'Add To Description
                     builder.Add_FractionSimple(TextDecoder.Decode("Έλεγχος τασεων όπλισης στο πέρας της χάλκινης ταινίας 3", 61701), TextDecoder.Decode("", 61547), TextDecoder.Decode("Έλεγχος Φορτίου Εφλεσιμότητας Χαλύβδινης Ταινίας 3= ", 58722), TextDecoder.Decode("Qp,a3", 58276), TextDecoder.Decode("(3)", 60215), TextDecoder.Decode("", 60089), Math.Round(StressCheckRatio, BinaryResources.GetInt(2)), TextDecoder.Decode(" < pd1 || ok!", 60964))
                     UtilizationStr(stage) = Math.Max(UtilizationStr(stage), StressCheckRatio)

@@ -16,7 +16,7 @@ Partial Friend Module SoilReinforcement
             Dim Fyd2 As Double
 
             Dim sg As New ShearDesign.ShearCalculator
-            Dim Fidd As New StressCheckHelpers.SlabStressChecker
+            Dim stressChecker As New StressCheckHelpers.SlabStressChecker
 
             'would have to be done for each SLS
             Dim BottomT(T.GetUpperBound(0)), TopT(T.GetUpperBound(0)), Axial(T.GetUpperBound(0)), AxialT(T.GetUpperBound(0)) As Double
@@ -127,9 +127,9 @@ Partial Friend Module SoilReinforcement
             End If
 
             'ok, now redo the fixed-end and allowable moments
-            Fidd.SlabAllowableMoments_STRChecks(SlabIn, T, U)
+            stressChecker.SlabAllowableMoments_STRChecks(SlabIn, T, U)
 
-            Fidd.Slab_CombinedSTRChecks(SlabIn, T, U, hwater, False)
+            stressChecker.Slab_CombinedSTRChecks(SlabIn, T, U, hwater, False)
 
         End Sub
         Public Function Redesign_SlabSupport(ByRef SL As SoilReinforcement.Support, ByRef BGrid() As SectionModule.ConcreteSection, ByRef Com As String, ByRef Slab As ConcreteCodeDefaults.ConcreteCode, ByRef Nsize As Integer, ByRef Tunits As Integer, ByRef WallsColl() As SummaryTableBuilder.DesignSection, ByRef iSeisNum As Integer, ByRef i_SLB As Integer, ByRef Slb As String, ByRef CodeStr As String, ByRef rM As CountryLookup.ProjectModel) As Boolean

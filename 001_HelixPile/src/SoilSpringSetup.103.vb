@@ -193,30 +193,30 @@ RightWall:
         Else
 
             '------------- Unknown Failure Width Elevations Case ----------->
-            Dim trcT As New SlurryModule.SlurryCombination
-            trcT.MyMesh = SoilMeshDensity
-            If FD.ProjectInfo.UnitSystem > 1 Then trcT.MyMesh = SoilMeshDensity2
-            trcT.Dslurry = 8 ' Slurry Stability
-            trcT.Gsl = FD.Walls(0).Soil.Gamma * 0.0001
-            trcT.Top = C1.RES.EL(0)
-            trcT.Dtrench = C1.RES.EL(0) - C1.RES.EL(C1.RES.EL.GetUpperBound(0))
+            Dim slurryCase As New SlurryModule.SlurryCombination
+            slurryCase.MyMesh = SoilMeshDensity
+            If FD.ProjectInfo.UnitSystem > 1 Then slurryCase.MyMesh = SoilMeshDensity2
+            slurryCase.Dslurry = 8 ' Slurry Stability
+            slurryCase.Gsl = FD.Walls(0).Soil.Gamma * 0.0001
+            slurryCase.Top = C1.RES.EL(0)
+            slurryCase.Dtrench = C1.RES.EL(0) - C1.RES.EL(C1.RES.EL.GetUpperBound(0))
 
-            trcT.Ls = B1.FactorSettingsLeft.Width3D
-            trcT.Cred = B1.FactorSettingsLeft.RC_Side
-            trcT.MyStage = i
-            trcT.DivisionCount = CInt(Math.Max(5, C1.NodeCount() / 15))
-            trcT.DSindex = pindex
-            trcT.Windex = Bindex
-            trcT.IntelligentSearch = True
-            trcT.StartAminus = 30 * 15.925
-            trcT.StartAplus = 5
+            slurryCase.Ls = B1.FactorSettingsLeft.Width3D
+            slurryCase.Cred = B1.FactorSettingsLeft.RC_Side
+            slurryCase.MyStage = i
+            slurryCase.DivisionCount = CInt(Math.Max(5, C1.NodeCount() / 15))
+            slurryCase.DSindex = pindex
+            slurryCase.Windex = Bindex
+            slurryCase.IntelligentSearch = True
+            slurryCase.StartAminus = 30 * 15.925
+            slurryCase.StartAplus = 5
 
-            trcT.X = B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).X
+            slurryCase.X = B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).X
             Dim LimitEtop = Math.Max(B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).Y, B1.RightSurface(0).Y)
-            If a0 = 1 Then trcT.X = B1.RightSurface(0).X
+            If a0 = 1 Then slurryCase.X = B1.RightSurface(0).X
 
             Dim WaterIndex As Integer
-            trcT.WaterEL = FlowBoundaryHelpers.Water_EL(i, trcT.X, FD, WaterIndex, FD.Walls(0).Stages(i))
+            slurryCase.WaterEL = FlowBoundaryHelpers.Water_EL(i, slurryCase.X, FD, WaterIndex, FD.Walls(0).Stages(i))
             Dim bet = Math.Min(LimitEtop, B1.WallTopActive)
             Dim HW = bet - B1.WallBottomActive
             Dim hw2 = bet - Math.Min(B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).Y, B1.RightSurface(0).Y)
@@ -227,15 +227,15 @@ RightWall:
                 Hsearch = hw2 * B1.FactorSettingsLeft.Limit3DHP
             End If
             Hsearch = Math.Min(Hsearch, B1.FactorSettingsLeft.Width3D)
-            trcT.AnalyzeTrenchStabilityT(trcT, FD, trcT, False, Hsearch, a0, DP)
+            slurryCase.AnalyzeTrenchStabilityT(slurryCase, FD, slurryCase, False, Hsearch, a0, DP)
 
-            Dim NN = trcT.EL.GetUpperBound(0)
+            Dim NN = slurryCase.EL.GetUpperBound(0)
             Dim Depth_For_Width(NN) As Double : Dim Width_Meters(NN) As Double
             For Nl = 0 To NN
-                Width_Meters(Nl) = trcT.EL(Nl)
+                Width_Meters(Nl) = slurryCase.EL(Nl)
                 Depth_For_Width(Nl) = 9
-                If trcT.ShearStrengths(Nl) > 8 Then
-                    Depth_For_Width(Nl) = Math.Max(trcT.SafetyFactors(Nl) / trcT.ShearStrengths(Nl), 8)
+                If slurryCase.ShearStrengths(Nl) > 8 Then
+                    Depth_For_Width(Nl) = Math.Max(slurryCase.SafetyFactors(Nl) / slurryCase.ShearStrengths(Nl), 8)
                 End If
             Next
             Array.Reverse(Depth_For_Width)

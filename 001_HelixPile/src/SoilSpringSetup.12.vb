@@ -1,5 +1,5 @@
 Partial Module SoilSpringSetup
-    Public Sub Drive_ReCALC_WallFriction_With_Bwall(ByVal StageC As Integer, ByVal AnalysisMode As Integer, ByRef GeoW As WallAnalysis.WallSolver, ByRef Bwall As StageListHelpers.StageSettings, ByRef UseRankineSkinForSeismic As Boolean, ByRef UseRecommendedWallAndSoilFrictionDeltaR As Boolean, ByRef GWTHydrodynamicWaterDCorrection_SeismicStage As String, ByRef GWTHydrodynamicWaterD2Correction_SeismicStage As String, ByRef WallDeltaKO As WallAnalysis.RetainingWall, ByRef Soils As List(Of EarthPressure.SoilLayer2))
+    Public Sub Drive_ReCALC_WallFriction_With_Bwall(ByVal StageC As Integer, ByVal AnalysisMode As Integer, ByRef GeoW As WallAnalysis.WallSolver, ByRef Bwall As StageListHelpers.StageSettings, ByRef UseRankineSkinForSeismic As Boolean, ByRef UseRecommendedWallAndSoilFrictionDeltaR As Boolean, ByRef TextToWrite As String, ByRef TextToWriteParam As String, ByRef WallDeltaKO As WallAnalysis.RetainingWall, ByRef Soils As List(Of EarthPressure.SoilLayer2))
         Dim TCC As Integer = -1
         Dim i As Integer
         Dim MTAW As Double
@@ -42,16 +42,16 @@ Partial Module SoilSpringSetup
                     End If
 
                     If TCC <> GeoW.ActiveSpringsA(i).SoilIndex(StageC) Then
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Layer= " & Soils(GeoW.ActiveSpringsA(i).SoilIndex(StageC)).Name & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "K0 = " & Math.Round(KO, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "sinα = " & Math.Round(Ea, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Pa = " & Math.Round(C, 3) & vbCrLf
+                        TextToWrite &= vbCrLf
+                        TextToWrite &= TextToWriteParam & "Layer= " & Soils(GeoW.ActiveSpringsA(i).SoilIndex(StageC)).Name & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "K0 = " & Math.Round(KO, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
+                        TextToWrite &= TextToWriteParam & "sinα = " & Math.Round(Ea, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Pa = " & Math.Round(C, 3) & vbCrLf
                         TCC = GeoW.ActiveSpringsA(i).SoilIndex(StageC)
                     End If
                 End If
@@ -81,16 +81,16 @@ Partial Module SoilSpringSetup
                     End If
 
                     If TCC <> GeoW.ActiveSpringsB(i).SoilIndex(StageC) Then
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Layer= " & Soils(GeoW.ActiveSpringsB(i).SoilIndex(StageC)).Name & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "K0 = " & Math.Round(KO, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "sinα = " & Math.Round(Ea, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Pa = " & Math.Round(C, 3) & vbCrLf
+                        TextToWrite &= vbCrLf
+                        TextToWrite &= TextToWriteParam & "Layer= " & Soils(GeoW.ActiveSpringsB(i).SoilIndex(StageC)).Name & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "K0 = " & Math.Round(KO, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
+                        TextToWrite &= TextToWriteParam & "sinα = " & Math.Round(Ea, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Pa = " & Math.Round(C, 3) & vbCrLf
                         TCC = GeoW.ActiveSpringsB(i).SoilIndex(StageC)
                     End If
                 End If
@@ -135,16 +135,16 @@ Partial Module SoilSpringSetup
                         GeoW.PassiveSpringsA(i).R(StageC) = runi * GeoW.PassiveSpringsA(i).n(StageC) / MTAW
                     End If
                     If TCC <> GeoW.PassiveSpringsA(i).SoilIndex(StageC) Then
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Layer= " & Soils(GeoW.PassiveSpringsA(i).SoilIndex(StageC)).Name & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "K0 = " & Math.Round(KO, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "sinα = " & Math.Round(Ea, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Pa = " & Math.Round(C, 3) & vbCrLf
+                        TextToWrite &= vbCrLf
+                        TextToWrite &= TextToWriteParam & "Layer= " & Soils(GeoW.PassiveSpringsA(i).SoilIndex(StageC)).Name & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "K0 = " & Math.Round(KO, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
+                        TextToWrite &= TextToWriteParam & "sinα = " & Math.Round(Ea, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Pa = " & Math.Round(C, 3) & vbCrLf
 
                         TCC = GeoW.PassiveSpringsA(i).SoilIndex(StageC)
                     End If
@@ -178,16 +178,16 @@ Partial Module SoilSpringSetup
                         GeoW.PassiveSpringsB(i).R(StageC) = runi * GeoW.PassiveSpringsB(i).n(StageC) / MTAW
                     End If
                     If TCC <> GeoW.PassiveSpringsB(i).SoilIndex(StageC) Then
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Layer= " & Soils(GeoW.PassiveSpringsB(i).SoilIndex(StageC)).Name & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "K0 = " & Math.Round(KO, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "sinα = " & Math.Round(Ea, 3) & vbCrLf
-                        GWTHydrodynamicWaterDCorrection_SeismicStage &= GWTHydrodynamicWaterD2Correction_SeismicStage & "Pa = " & Math.Round(C, 3) & vbCrLf
+                        TextToWrite &= vbCrLf
+                        TextToWrite &= TextToWriteParam & "Layer= " & Soils(GeoW.PassiveSpringsB(i).SoilIndex(StageC)).Name & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δactive = " & Math.Round(ai * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "δ = " & Math.Round(Active_wall_friction_angle_delta_r_rad * 180 / Math.PI, 2) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "K0 = " & Math.Round(KO, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Rankine = " & Math.Round(rcp, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Coulomb = " & Math.Round(EaCoeff, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "α_wall = " & Math.Round(180 * alpha / Math.PI, 3) & "°" & vbCrLf
+                        TextToWrite &= TextToWriteParam & "sinα = " & Math.Round(Ea, 3) & vbCrLf
+                        TextToWrite &= TextToWriteParam & "Pa = " & Math.Round(C, 3) & vbCrLf
 
                         TCC = GeoW.PassiveSpringsB(i).SoilIndex(StageC)
                     End If

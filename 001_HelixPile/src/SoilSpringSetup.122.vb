@@ -84,10 +84,10 @@ Partial Module SoilSpringSetup
             Next
 
             For step_ As Integer = 1 To Nstrata
-                Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
+                Dim waterLevel As Double = stages.Item(step_).WaterData.Z
                 Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
                 If stages.Item(step_).WaterData.UseWaterLine = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    waterLevel = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                     Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, CountryLookup.Project3D)
@@ -121,7 +121,7 @@ Partial Module SoilSpringSetup
                     End If
                     nodes.ActiveSpringsA(m).v(step_) = True
                     nodes.ActiveSpringsB(m).v(step_) = True
-                    If nodes.RES.EL(m) < Ylqu_0 Then
+                    If nodes.RES.EL(m) < waterLevel Then
                         nodes.ActiveSpringsA(m).v(step_) = False
                         nodes.ActiveSpringsB(m).v(step_) = False
                     End If
@@ -160,10 +160,10 @@ Partial Module SoilSpringSetup
             Next
             For step_ As Integer = iBC1 To Nstrata
                 y5 = stages.Item(step_).LeftSurface.GetUpperBound(iBC1)
-                Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
+                Dim waterLevel As Double = stages.Item(step_).WaterData.Z
                 Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
                 If stages.Item(step_).WaterData.UseWaterLine = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    waterLevel = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
 
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, project)
@@ -199,7 +199,7 @@ Partial Module SoilSpringSetup
 
                     nodes.ActiveSpringsA(m).v(step_) = True
                     nodes.ActiveSpringsB(m).v(step_) = True
-                    If nodes.RES.EL(m) < Ylqu_0 Then
+                    If nodes.RES.EL(m) < waterLevel Then
                         nodes.ActiveSpringsA(m).v(step_) = False
                         nodes.ActiveSpringsB(m).v(step_) = False
                     End If
@@ -232,10 +232,10 @@ Partial Module SoilSpringSetup
             Next
 
             For step_ As Integer = 1 To Nstrata
-                Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
+                Dim waterLevel As Double = stages.Item(step_).WaterData.Z
                 Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
                 If stages.Item(step_).WaterData.UseWaterLine = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    waterLevel = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                     Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, CountryLookup.Project3D)
@@ -269,7 +269,7 @@ Partial Module SoilSpringSetup
                     End If
                     nodes.ActiveSpringsA(m).v(step_) = True
                     nodes.ActiveSpringsB(m).v(step_) = True
-                    If nodes.RES.EL(m) < Ylqu_0 Then
+                    If nodes.RES.EL(m) < waterLevel Then
                         nodes.ActiveSpringsA(m).v(step_) = False
                         nodes.ActiveSpringsB(m).v(step_) = False
                     End If
@@ -309,10 +309,10 @@ Partial Module SoilSpringSetup
 
             For step_ As Integer = iBC1 To Nstrata
                 Dim y5 As Integer = stages.Item(step_).LeftSurface.GetUpperBound(iBC1)
-                Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
+                Dim waterLevel As Double = stages.Item(step_).WaterData.Z
                 Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
                 If stages.Item(step_).WaterData.UseWaterLine = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    waterLevel = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                     Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
 
@@ -349,7 +349,7 @@ Partial Module SoilSpringSetup
 
                     nodes.ActiveSpringsA(m).v(step_) = True
                     nodes.ActiveSpringsB(m).v(step_) = True
-                    If nodes.RES.EL(m) < Ylqu_0 Then
+                    If nodes.RES.EL(m) < waterLevel Then
                         nodes.ActiveSpringsA(m).v(step_) = False
                         nodes.ActiveSpringsB(m).v(step_) = False
                     End If

@@ -15,18 +15,18 @@ Partial Module SoilSpringSetup
             Dim RightLevel As Double
             Dim LeftRight_LoType As New BoringHelpers.Boring(False, False)
 
-            Dim Side As Integer
-            ' Side counts stages, not wall sides. It is passed as the stage index.
-            For Side = 0 To stages.Count - 1
+            Dim stageIndex As Integer
+            ' stageIndex counts stages, not wall sides. It is passed as the stage index.
+            For stageIndex = 0 To stages.Count - 1
                 sourceBoring.CopyTo(LeftRight_LoType, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(LeftRight_LoType, Side, solver.RES.x, soilLayers, section.SoilZones)
-                Setup_LeftSoilSpringsStandardOneStage(LeftRight_LoType, solver, soilLayers, Side, section)
+                SoilModel.SoilZone.AdjustBoringForZones(LeftRight_LoType, stageIndex, solver.RES.x, soilLayers, section.SoilZones)
+                Setup_LeftSoilSpringsStandardOneStage(LeftRight_LoType, solver, soilLayers, stageIndex, section)
             Next
 
-            For Side = 0 To stages.Count - 1
+            For stageIndex = 0 To stages.Count - 1
                 sourceBoring.CopyTo(LeftRight_LoType, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(LeftRight_LoType, Side, solver.RES.x, soilLayers, section.SoilZones)
-                Setup_RightSoilSpringsStandardOneStage(LeftRight_LoType, solver, soilLayers, Side, section)
+                SoilModel.SoilZone.AdjustBoringForZones(LeftRight_LoType, stageIndex, solver.RES.x, soilLayers, section.SoilZones)
+                Setup_RightSoilSpringsStandardOneStage(LeftRight_LoType, solver, soilLayers, stageIndex, section)
             Next
 
 
@@ -253,11 +253,11 @@ Partial Module SoilSpringSetup
             'SAME AS BEFORE BUT WITH NEW LEFTZONEADJUSTION
             section.SurfaceLines(0).GenerateEquivalentBoringAtX(0, solver.RES.x, section, MyOriginalPair, soilLayers, project)
 
-            Dim Side As Integer
-            For Side = 0 To stages.Count - 1    'Itera attraverso ciascun sondaggio
+            Dim stageIndex As Integer
+            For stageIndex = 0 To stages.Count - 1    'Itera attraverso ciascun sondaggio
                 MyOriginalPair.CopyTo(FreeFieldBoring, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(FreeFieldBoring, Side, solver.RES.x, soilLayers, section.SoilZones)
-                Setup_LeftSoilSpringsStandardOneStage(FreeFieldBoring, solver, soilLayers, Side, section)
+                SoilModel.SoilZone.AdjustBoringForZones(FreeFieldBoring, stageIndex, solver.RES.x, soilLayers, section.SoilZones)
+                Setup_LeftSoilSpringsStandardOneStage(FreeFieldBoring, solver, soilLayers, stageIndex, section)
             Next
 
 
@@ -265,10 +265,10 @@ Partial Module SoilSpringSetup
             ' boring as the left.
             section.SurfaceLines(0).GenerateEquivalentBoringAtX(0, solver.RES.x, section, MyOriginalPair, soilLayers, project)
 
-            For Side = 0 To stages.Count - 1    'Itera attraverso ciascun sondaggio
+            For stageIndex = 0 To stages.Count - 1    'Itera attraverso ciascun sondaggio
                 MyOriginalPair.CopyTo(FreeFieldBoring, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(FreeFieldBoring, Side, solver.RES.x, soilLayers, section.SoilZones)
-                Setup_RightSoilSpringsStandardOneStage(FreeFieldBoring, solver, soilLayers, Side, section)
+                SoilModel.SoilZone.AdjustBoringForZones(FreeFieldBoring, stageIndex, solver.RES.x, soilLayers, section.SoilZones)
+                Setup_RightSoilSpringsStandardOneStage(FreeFieldBoring, solver, soilLayers, stageIndex, section)
             Next
 
 

@@ -601,7 +601,7 @@ Partial Module SoilSpringSetup
 
 
             ' Only the last point of LeftSurface is used, for the active-side boundary test below.
-            Dim GRLD As Integer = LD.LeftSurface.GetUpperBound(0)
+            Dim lastLeftSurfaceIndex As Integer = LD.LeftSurface.GetUpperBound(0)
             Dim Y_WLL As Double = LD.WaterData.Z
             Dim Y_W0L As Double = LD.WaterData.PrimaryValue
             ' A custom water line replaces both water levels with the line's elevation at x.
@@ -631,7 +631,7 @@ Partial Module SoilSpringSetup
                 End If
                 ' Exact Double equality applies, so this only triggers when the node elevation
                 ' matches the surface point bit for bit. In that case only side A stays active.
-                If XSPR.RES.EL(layer) = LD.LeftSurface(GRLD).Y Then
+                If XSPR.RES.EL(layer) = LD.LeftSurface(lastLeftSurfaceIndex).Y Then
                     XSPR.ActiveSpringsA(layer).IsActive(j) = True
                     XSPR.ActiveSpringsB(layer).IsActive(j) = False
                 End If

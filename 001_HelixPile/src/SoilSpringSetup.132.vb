@@ -396,9 +396,9 @@ Partial Module SoilSpringSetup
             Dim tot_ntf As Double = w.RES.ntf
             ' Adds back the at-rest thrust that was subtracted from the direction 0 curve, giving
             ' the total wall thrust along the wall normal.
-            Dim Rxkts As Double = sp.Rx(asi) + sp.FKo(asi) * Math.Cos(tot_ntf)
-            Dim Rykts As Double = sp.Ry(asi) + sp.FKo(asi) * Math.Sin(tot_ntf)
-            Dim resltant As Double = Math.Sqrt(Rxkts ^ 2 + Rykts ^ 2)
+            Dim totalRx As Double = sp.Rx(asi) + sp.FKo(asi) * Math.Cos(tot_ntf)
+            Dim totalRy As Double = sp.Ry(asi) + sp.FKo(asi) * Math.Sin(tot_ntf)
+            Dim resltant As Double = Math.Sqrt(totalRx ^ 2 + totalRy ^ 2)
 
             ' A resultant exactly equal to FKact takes this branch. Anything at or above FKpass,
             ' or one that fails every comparison, falls through to Resist_Kp.

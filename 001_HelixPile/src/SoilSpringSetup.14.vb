@@ -3,7 +3,7 @@ Imports System.Math
 Partial Module SoilSpringSetup
     Public Sub Drive_Ka_Alpha_DFR(ByRef pcount As Integer, ByRef stg As WallAnalysis.WallSolver, ByRef stm As StageListHelpers.StageSettings, ByRef state As Integer, ByRef BackSLOPE As Double, ByRef STNo As Integer,
                                ByVal SPH As Boolean, ByVal Horizontal As Boolean, ByRef txtCurrent As String, ByRef txt As String, ByRef ReportTXTfile As FormulaFormatting.FractionBuilder, ByRef ActiveWinProp As WallAnalysis.RetainingWall,
-                               ByRef SMNology As List(Of EarthPressure.SoilLayer2), ByRef WordReport As ProjectInfoHelper.ProjectInfo2, ByVal DFRFLAG As Boolean)
+                               ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef WordReport As ProjectInfoHelper.ProjectInfo2, ByVal DFRFLAG As Boolean)
 
         Dim LEN As Integer = stg.WaterLoadAw.GetUpperBound(BinaryResources.GetInt(1))
         Dim prevSOIL As Integer = -1
@@ -36,7 +36,7 @@ Partial Module SoilSpringSetup
                             If prevSOIL <> stg.ActiveSpringsA(i).SoilIndex(pcount) Then
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61185) & Round(stg.ActiveSpringsA(i).delta(pcount) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 58750) & Round(BackSLOPE * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 61148) & Round(DW * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 62363) & Round(By * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57844)
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.ActiveSpringsA(i).SoilIndex(pcount)).Name)
+                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.ActiveSpringsA(i).SoilIndex(pcount)).Name)
                                 EarthPressure.Coulomb_Ka(stg.ActiveSpringsA(i).delta(pcount), By, BackSLOPE, DW, CBool(BinaryResources.GetInt(0)), Horizontal, ReportTXTfile)
                             End If
                     End Select
@@ -46,7 +46,7 @@ Partial Module SoilSpringSetup
                         If prevSOIL <> stg.ActiveSpringsA(i).SoilIndex(pcount) Then
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 63545)
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.ActiveSpringsA(i).SoilIndex(pcount)).Name)
+                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.ActiveSpringsA(i).SoilIndex(pcount)).Name)
                             ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62807))
                             ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 63636), TextDecoder.Decode("", 62105), Round(ka, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61469))
                         End If
@@ -89,7 +89,7 @@ Partial Module SoilSpringSetup
                             If prevSOIL <> stg.ActiveSpringsB(i).SoilIndex(pcount) Then
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61185) & Round(stg.ActiveSpringsB(i).delta(pcount) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57391) & Round(BackSLOPE * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 62909) & Round(DW * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 59093) & Round(By * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57844)
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.ActiveSpringsB(i).SoilIndex(pcount)).Name)
+                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.ActiveSpringsB(i).SoilIndex(pcount)).Name)
                                 EarthPressure.Coulomb_Ka(stg.ActiveSpringsB(i).delta(pcount), By, BackSLOPE, DW, CBool(BinaryResources.GetInt(0)), Horizontal, ReportTXTfile)
                             End If
                     End Select
@@ -99,7 +99,7 @@ Partial Module SoilSpringSetup
                         If prevSOIL <> stg.ActiveSpringsB(i).SoilIndex(pcount) Then
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 63545)
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.ActiveSpringsB(i).SoilIndex(pcount)).Name)
+                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.ActiveSpringsB(i).SoilIndex(pcount)).Name)
                             ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62807))
                             ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 63636), TextDecoder.Decode("", 62105), Round(ka, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61469))
                         End If
@@ -112,7 +112,7 @@ Partial Module SoilSpringSetup
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62875) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 60720)
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61707) & Round(stg.AtRestV(i, pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 60600) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 57799) & Round(stg.ActiveSpringsB(i).c(pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62983) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61619) & Round(R, BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62898)
                         prevSOIL = stg.ActiveSpringsB(i).SoilIndex(pcount)
-                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(prevSOIL).Name)
+                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(prevSOIL).Name)
                         ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 61821), "", Round(stg.ActiveSpringsB(i).c(pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 59536))
                         ReportTXTfile.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), Round(stg.AtRestV(i, pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 58822))
                         ReportTXTfile.Add_ThreeParameterMerge(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 60025), GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), "", "", "", TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), "", TextDecoder.Decode("", 57738), TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), TextDecoder.Decode("", 58094), "", Round(R, BinaryResources.GetInt(2)), WordReport.Grade)
@@ -153,7 +153,7 @@ Partial Module SoilSpringSetup
                             If prevSOIL <> stg.PassiveSpringsA(i).SoilIndex(pcount) Then
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61185) & Round(stg.PassiveSpringsA(i).delta(pcount) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57391) & Round(BackSLOPE * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 62909) & Round(DW * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 59093) & Round(By * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57844)
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.PassiveSpringsA(i).SoilIndex(pcount)).Name)
+                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.PassiveSpringsA(i).SoilIndex(pcount)).Name)
                                 EarthPressure.Coulomb_Ka(stg.PassiveSpringsA(i).delta(pcount), By, BackSLOPE, DW, CBool(BinaryResources.GetInt(0)), Horizontal, ReportTXTfile)
                             End If
                     End Select
@@ -163,7 +163,7 @@ Partial Module SoilSpringSetup
                         If prevSOIL <> stg.PassiveSpringsA(i).SoilIndex(pcount) Then
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 63545)
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.PassiveSpringsA(i).SoilIndex(pcount)).Name)
+                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.PassiveSpringsA(i).SoilIndex(pcount)).Name)
                             ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62807))
                             ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 63636), TextDecoder.Decode("", 62105), Round(ka, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61469))
                         End If
@@ -176,7 +176,7 @@ Partial Module SoilSpringSetup
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62875) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 60720)
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61707) & Round(stg.AtRestV(i, pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 60600) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 57799) & Round(stg.PassiveSpringsA(i).c(pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62983) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61619) & Round(R, BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62898)
                         prevSOIL = stg.PassiveSpringsA(i).SoilIndex(pcount)
-                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(prevSOIL).Name)
+                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(prevSOIL).Name)
                         ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 61821), "", Round(stg.PassiveSpringsA(i).c(pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 59536))
                         ReportTXTfile.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), Round(stg.ResultsRa(i, pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 58822))
                         ReportTXTfile.Add_ThreeParameterMerge(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 60025), GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), "", "", "", TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), "", TextDecoder.Decode("", 57738), TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), TextDecoder.Decode("", 58094), "", Round(R, BinaryResources.GetInt(2)), WordReport.Grade)
@@ -204,7 +204,7 @@ Partial Module SoilSpringSetup
                             If prevSOIL <> stg.PassiveSpringsB(i).SoilIndex(pcount) Then
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61185) & Round(stg.PassiveSpringsB(i).delta(pcount) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57391) & Round(BackSLOPE * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 62909) & Round(DW * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 59093) & Round(By * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(3)) & TextDecoder.Decode("", 57844)
                                 txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.PassiveSpringsB(i).SoilIndex(pcount)).Name)
+                                ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.PassiveSpringsB(i).SoilIndex(pcount)).Name)
                                 EarthPressure.Coulomb_Ka(stg.PassiveSpringsB(i).delta(pcount), By, BackSLOPE, DW, CBool(BinaryResources.GetInt(0)), Horizontal, ReportTXTfile)
                             End If
                     End Select
@@ -214,7 +214,7 @@ Partial Module SoilSpringSetup
                         If prevSOIL <> stg.PassiveSpringsB(i).SoilIndex(pcount) Then
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 63545)
                             txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62975) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 62898)
-                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(stg.PassiveSpringsB(i).SoilIndex(pcount)).Name)
+                            ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 58913) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(stg.PassiveSpringsB(i).SoilIndex(pcount)).Name)
                             ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62807))
                             ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 63636), TextDecoder.Decode("", 62105), Round(ka, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61469))
                         End If
@@ -224,7 +224,7 @@ Partial Module SoilSpringSetup
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 62875) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 60720)
                         txtCurrent = txtCurrent & txt & TextDecoder.Decode("", 61707) & Round(stg.AtRestV(i, pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 60600) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 57799) & Round(stg.PassiveSpringsB(i).c(pcount), BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62983) & Round(ka, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61619) & Round(R, BinaryResources.GetInt(2)) & WordReport.Grade & TextDecoder.Decode("", 62898)
                         prevSOIL = stg.PassiveSpringsB(i).SoilIndex(pcount)
-                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & SMNology(prevSOIL).Name)
+                        ReportTXTfile.Add_SimpleText(TextDecoder.Decode("", 62894) & Round(stg.RES.EL(i), BinaryResources.GetInt(2)) & WordReport.Panel & TextDecoder.Decode("", 57778) & soilLayers(prevSOIL).Name)
                         ReportTXTfile.Add_SimpleEqual(TextDecoder.Decode("", 61821), "", Round(stg.PassiveSpringsB(i).c(pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 59536))
                         ReportTXTfile.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), Round(stg.ResultsRa(i, pcount), BinaryResources.GetInt(2)), WordReport.Grade & TextDecoder.Decode("", 58822))
                         ReportTXTfile.Add_ThreeParameterMerge(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 60025), GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57856), "", "", "", TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), "", TextDecoder.Decode("", 57738), TextDecoder.Decode("", 63720), TextDecoder.Decode("", 61157), TextDecoder.Decode("", 58094), "", Round(R, BinaryResources.GetInt(2)), WordReport.Grade)

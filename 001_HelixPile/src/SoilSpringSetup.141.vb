@@ -17,15 +17,14 @@ Partial Module SoilSpringSetup
                                                     ByVal X1 As Double,
                                                     ByRef z0 As Double) As Double
 
-            Dim v, h As Double, q As Double = Nothing
+            Dim v, h As Double
 
             If X1 = 0 Then Return 0
 
             v = Math.Abs(z / X1)
             h = Math.Abs(c / X1)
-            q = 2 * z0 * a * (v ^ 2) * h / (Math.PI * X1 * ((v ^ 2 + h ^ 2) ^ 2))
+            Return 2 * z0 * a * (v ^ 2) * h / (Math.PI * X1 * ((v ^ 2 + h ^ 2) ^ 2))
 
-            Return q
         End Function
 
         Public Shared Function SZ_LineLoad(ByVal a As Double, ' Load intensity

@@ -346,8 +346,8 @@ Partial Friend Module SoilSpringSetup
                     ElseIf (Math.Abs((Math.Round(Cos(GeometryHelpers.ToRadians(FOOTING.THETA) - alfa_bottom_footing), BinaryResources.GetInt(2))))) = BinaryResources.GetDouble(8) Then
                         'transforms into a strip load along the rotated direction
                         Dim VERTVECTOR As Double = (alfa_bottom_footing * BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(10)
-                        Dim fvstriploa As New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)
-                        FOOTING.Copy(fvstriploa, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
+                        Dim rotatedFooting As New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)
+                        FOOTING.Copy(rotatedFooting, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
                         Dim LocX() As Double
                         Dim LocY() As Double
                         ReDim LocX(0 To BinaryResources.GetInt(0) - 1)
@@ -356,12 +356,12 @@ Partial Friend Module SoilSpringSetup
                         LocY(BinaryResources.GetInt(1)) = FOOTING.CenterY
                         GeometryHelpers.TransformCoordinatesXref(LocX, LocY, XProfilefooting, YProfilefooting, VERTVECTOR, BinaryResources.GetInt(0) <> 0)
                         'new coordinates of the footing
-                        fvstriploa.CenterX = LocX(BinaryResources.GetInt(1))
-                        fvstriploa.CenterY = LocY(BinaryResources.GetInt(1))
-                        fvstriploa.THETA += VERTVECTOR
+                        rotatedFooting.CenterX = LocX(BinaryResources.GetInt(1))
+                        rotatedFooting.CenterY = LocY(BinaryResources.GetInt(1))
+                        rotatedFooting.THETA += VERTVECTOR
                         If FOOTING.IsSurface = True Then
                             Try
-                                sigmaVnf = fvstriploa.qX_Footing_Rect_AtXYZ(LoadIndex, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), ZElevationToCalculateAt)
+                                sigmaVnf = rotatedFooting.qX_Footing_Rect_AtXYZ(LoadIndex, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), ZElevationToCalculateAt)
                             Catch ex As Exception
                                 sigmaVnf = BinaryResources.GetDouble(8)
                             End Try
@@ -379,7 +379,7 @@ Partial Friend Module SoilSpringSetup
                                 sigmaVnf = BinaryResources.GetDouble(8)
                             Else
                                 Try
-                                    sigmaVnf = fvstriploa.qX_Footing_Rect_AtXYZ(LoadIndex, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), ZElevationToCalculateAt)
+                                    sigmaVnf = rotatedFooting.qX_Footing_Rect_AtXYZ(LoadIndex, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), ZElevationToCalculateAt)
                                 Catch ex As Exception
                                     sigmaVnf = BinaryResources.GetDouble(8)
                                 End Try

@@ -4,7 +4,7 @@ Partial Module SoilSpringSetup
     ' The divisor that turns the wall adhesion (adhesionPerSu) into a ratio of the cohesion, as its other
     ' readers take it (SoilSpringSetup.4: adhesionPerSu / the same number).
     Private ReadOnly ONE_THIRD_RAD As Double = BinaryResources.GetDouble(88)
-    Sub Resist_ReCALC_WallFriction_SoilSpring(ByRef Node As SoilMath.SoilData2, ByRef SI_p As Integer, ByRef WallSoil As StageListHelpers.StageSettings, ByRef Wall As WallAnalysis.WallSolver, ByRef PrevInc_WallSoil As Integer, ByRef PrevSect_WallSoil As Integer, ByRef PrevSect_Nd_PrevSoil As String, ByRef PrevSect_ExcessData_PrevSoil As String, ByRef FS As Double, ByRef ULS_FS_Resist As Double, ByRef FileOpen As Boolean, ByRef WorkSheet As FormulaFormatting.FractionBuilder, ByRef NodeVarName As String, ByRef vOfEdge_Node As Double, ByRef Inc_Node As Integer, ByRef WallSoil_SoilMechVars As WallAnalysis.RetainingWall, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef PrintReport As ProjectInfoHelper.ProjectInfo2)
+    Sub Resist_ReCALC_WallFriction_SoilSpring(ByRef Node As SoilMath.SoilData2, ByRef SI_p As Integer, ByRef WallSoil As StageListHelpers.StageSettings, ByRef Wall As WallAnalysis.WallSolver, ByRef PrevInc_WallSoil As Integer, ByRef PrevSect_WallSoil As Integer, ByRef TextToWrite As String, ByRef TextToWriteParam As String, ByRef FS As Double, ByRef ULS_FS_Resist As Double, ByRef FileOpen As Boolean, ByRef WorkSheet As FormulaFormatting.FractionBuilder, ByRef NodeVarName As String, ByRef vOfEdge_Node As Double, ByRef Inc_Node As Integer, ByRef WallSoil_SoilMechVars As WallAnalysis.RetainingWall, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef PrintReport As ProjectInfoHelper.ProjectInfo2)
 
         Dim Phi As Double = Node.VoidRatio(SI_p)
         Dim Kp, Kp_Def As Double
@@ -25,10 +25,10 @@ Partial Module SoilSpringSetup
         If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
             (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-            PrevSect_Nd_PrevSoil &= vbTab & vbTab
-            PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & vbTab & vbTab & vbTab & vbTab & NodeVarName & vbTab & vbTab & vbTab & Soils(Node.SoilIndex(SI_p)).Name & vbTab & vbTab
-            PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "φ= " & Math.Round(Phi * 180 / PI, 2) & vbTab & vbTab
-            PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "δ= " & Math.Round(Fr * 180 / PI, 2) & vbTab & vbTab
+            TextToWrite &= vbTab & vbTab
+            TextToWrite &= TextToWriteParam & vbTab & vbTab & vbTab & vbTab & NodeVarName & vbTab & vbTab & vbTab & Soils(Node.SoilIndex(SI_p)).Name & vbTab & vbTab
+            TextToWrite &= TextToWriteParam & "φ= " & Math.Round(Phi * 180 / PI, 2) & vbTab & vbTab
+            TextToWrite &= TextToWriteParam & "δ= " & Math.Round(Fr * 180 / PI, 2) & vbTab & vbTab
 
             If FileOpen = True Then
                 WorkSheet.Add_SimpleEqual("",
@@ -56,9 +56,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp,EC7,Lancellota=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp,EC7,Lancellota=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",
@@ -92,9 +92,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp,EC7,Lancellota=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(δ=0)=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp,EC7,Lancellota=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp(δ=0)=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
 
@@ -125,9 +125,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(δ=0)=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp(δ=0)=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",
@@ -157,9 +157,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",
@@ -193,9 +193,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp,Caquot & Kerisel=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",
@@ -230,9 +230,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(Coulomb-Das)=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(δ)=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp(Coulomb-Das)=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp(δ)=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",
@@ -257,9 +257,9 @@ Partial Module SoilSpringSetup
                 If (Node.SoilIndex(SI_p) <> PrevInc_WallSoil) Or
                     (PrevSect_WallSoil = Wall.NodeCount()) Then
 
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & ""
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(Coulomb-Das)=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
-                    PrevSect_Nd_PrevSoil &= PrevSect_ExcessData_PrevSoil & "Kp(δ)=" & Math.Round(Kp, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & ""
+                    TextToWrite &= TextToWriteParam & "Kp(Coulomb-Das)=" & Math.Round(Kp_Def, 3) & vbTab & vbTab
+                    TextToWrite &= TextToWriteParam & "Kp(δ)=" & Math.Round(Kp, 3) & vbTab & vbTab
 
                     If FileOpen = True Then
                         WorkSheet.Add_SimpleEqual("",

@@ -10,13 +10,13 @@ Partial Module SoilSpringSetup
 
     ''' <summary>
     ''' Recomputes spring pressures at stage WIN for every node whose soil or layer matches a change
-    ''' from SOLLmoves. Each change is applied in list order, so a later matching change at the same
+    ''' from soilChanges. Each change is applied in list order, so a later matching change at the same
     ''' node overwrites an earlier one.
     ''' </summary>
-    Public Sub MODIFY_WALLsprings_ChangeKp(ByRef Windex As Int32, ByRef m As WallAnalysis.WallSolver, ByRef WIN As Int32, ByRef SOLLmoves As List(Of SoilChangeFunctions.SoilChange), ByRef EP As StageListHelpers.StageSettings, ByRef Stage As Int32, ByRef SOILS As List(Of EarthPressure.SoilLayer2), ByRef IO As ProjectInfoHelper.ProjectInfo2, ByVal undrained As Boolean, ByRef sng As WallAnalysis.RetainingWall, Optional ByVal multiplier As Double = 1)
+    Public Sub MODIFY_WALLsprings_ChangeKp(ByRef Windex As Int32, ByRef m As WallAnalysis.WallSolver, ByRef WIN As Int32, ByRef soilChanges As List(Of SoilChangeFunctions.SoilChange), ByRef EP As StageListHelpers.StageSettings, ByRef Stage As Int32, ByRef SOILS As List(Of EarthPressure.SoilLayer2), ByRef IO As ProjectInfoHelper.ProjectInfo2, ByVal undrained As Boolean, ByRef sng As WallAnalysis.RetainingWall, Optional ByVal multiplier As Double = 1)
 
         ' An empty change list leaves all springs as they are.
-        If SOLLmoves.Count = 0 Then Exit Sub
+        If soilChanges.Count = 0 Then Exit Sub
         Dim Aerial(m.NodeCount()) As Boolean, Aerial2(m.NodeCount()) As Boolean
         ' An exception anywhere in this block ends the update and is passed to the caller. Springs already
         ' recomputed keep their new values, and the remaining nodes and changes are not processed.
@@ -26,7 +26,7 @@ Partial Module SoilSpringSetup
 
             'κατ΄αρχήν θα πρέπει να εντοπίσουμε τις κατηγορίες των Kp που έχουν αλλάξει. Μόνο αυτές θα πρέπει να ανανεωθούν
 
-            Dim iend = SOLLmoves.Count - 1, ires As Boolean
+            Dim iend = soilChanges.Count - 1, ires As Boolean
             If iend < 0 Then Exit Sub
             Dim j As Int32
 
@@ -36,7 +36,7 @@ Partial Module SoilSpringSetup
             For i As Integer = 0 To iend
                 ' Stops at the first change with this variable code. If no change carries it, the
                 ' sub exits and no spring is touched.
-                If SOLLmoves(i).VAR = BinaryResources.GetInt(17) Then ires = True : Exit For
+                If soilChanges(i).VAR = BinaryResources.GetInt(17) Then ires = True : Exit For
             Next
 
             If Not ires Then Exit Sub
@@ -63,34 +63,34 @@ Partial Module SoilSpringSetup
 
                 ' Only changes with this variable code that also apply to this Windex are used;
                 ' any other change skips straight to the next one.
-                If SOLLmoves(i).VAR <> BinaryResources.GetInt(17) Then GoTo 3443
-                If SoilChangeIsApplicableToWindex(Windex, SOLLmoves(i)) = False Then GoTo 3443
+                If soilChanges(i).VAR <> BinaryResources.GetInt(17) Then GoTo 3443
+                If SoilChangeIsApplicableToWindex(Windex, soilChanges(i)) = False Then GoTo 3443
 
                 For j = 0 To m.NodeCount()
 
                     ' A change that targets a layer is matched by layer id, and otherwise by soil
                     ' index. Both are read at stage WIN, so the same change can hit different
                     ' nodes in different stages.
-                    If SOLLmoves(i).IsAppliedToLayer = False Then
-                        If SOLLmoves(i).Soil_Index <> m.ActiveSpringsA(j).SoilIndex(WIN) Then GoTo 455
+                    If soilChanges(i).IsAppliedToLayer = False Then
+                        If soilChanges(i).Soil_Index <> m.ActiveSpringsA(j).SoilIndex(WIN) Then GoTo 455
                     Else
-                        If SOLLmoves(i).nLayer <> m.ActiveSpringsA(j).LayerIds(WIN) Then GoTo 455
+                        If soilChanges(i).nLayer <> m.ActiveSpringsA(j).LayerIds(WIN) Then GoTo 455
                     End If
                     'go only for links containing the soil which has been changeed
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
+                    If WIN >= soilChanges(i).nACT And WIN <= soilChanges(i).nFIN Then
 
 
                         ' Reached only while WIN lies in the change's inclusive stage window; with
                         ' nACT 2 and ActiveUntil 4, stages 2, 3 and 4 apply.
                         Dim theVal As Double
-                        theVal = SOLLmoves(i).VAL
+                        theVal = soilChanges(i).VAL
 
                         ' For 'less', DR_Side -1 recomputes only the active spring, 1 only the
                         ' passive spring, and 0 both. 'more' swaps which side is recomputed, and
                         ' 'similar' always does both. Any other DR_Side value leaves this node
                         ' unchanged.
-                        Select Case SOLLmoves(i).TYPE
+                        Select Case soilChanges(i).TYPE
 
                             Case t_relativ.less
                                 If EP.DR_Side = -1 Then
@@ -132,18 +132,18 @@ Partial Module SoilSpringSetup
 
                     ' The B side is matched against its own soil or layer, separately from A, so
                     ' one change can update one side of a node and not the other.
-                    If SOLLmoves(i).IsAppliedToLayer = False Then
-                        If SOLLmoves(i).Soil_Index <> m.ActiveSpringsB(j).SoilIndex(WIN) Then GoTo 456
+                    If soilChanges(i).IsAppliedToLayer = False Then
+                        If soilChanges(i).Soil_Index <> m.ActiveSpringsB(j).SoilIndex(WIN) Then GoTo 456
                     Else
-                        If SOLLmoves(i).nLayer <> m.ActiveSpringsB(j).LayerIds(WIN) Then GoTo 456
+                        If soilChanges(i).nLayer <> m.ActiveSpringsB(j).LayerIds(WIN) Then GoTo 456
                     End If
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
+                    If WIN >= soilChanges(i).nACT And WIN <= soilChanges(i).nFIN Then
 
                         Dim theVal As Double
-                        theVal = SOLLmoves(i).VAL
+                        theVal = soilChanges(i).VAL
 
-                        Select Case SOLLmoves(i).TYPE
+                        Select Case soilChanges(i).TYPE
 
                             Case t_relativ.less
                                 If EP.DR_Side = -1 Then
@@ -196,21 +196,21 @@ Partial Module SoilSpringSetup
     ''' SoilSpringPressuresKa. The node matching, the stage window and the DR_Side branches follow
     ''' the same rules.
     ''' </summary>
-    Public Sub MODIFY_WALLsprings_ChangeKa(ByRef Windex As Int32, ByRef m As WallAnalysis.WallSolver, ByRef WIN As Int32, ByRef SOLLmoves As List(Of SoilChangeFunctions.SoilChange), ByRef EP As StageListHelpers.StageSettings, ByRef Stage As Int32, ByRef SOILS As List(Of EarthPressure.SoilLayer2), ByRef IO As ProjectInfoHelper.ProjectInfo2, ByVal undrained As Boolean, ByRef sng As WallAnalysis.RetainingWall, Optional ByVal multiplier As Double = 1)
+    Public Sub MODIFY_WALLsprings_ChangeKa(ByRef Windex As Int32, ByRef m As WallAnalysis.WallSolver, ByRef WIN As Int32, ByRef soilChanges As List(Of SoilChangeFunctions.SoilChange), ByRef EP As StageListHelpers.StageSettings, ByRef Stage As Int32, ByRef SOILS As List(Of EarthPressure.SoilLayer2), ByRef IO As ProjectInfoHelper.ProjectInfo2, ByVal undrained As Boolean, ByRef sng As WallAnalysis.RetainingWall, Optional ByVal multiplier As Double = 1)
 
-        If SOLLmoves.Count - 1 < 0 Then Exit Sub
+        If soilChanges.Count - 1 < 0 Then Exit Sub
         Dim Aerial(m.NodeCount()) As Boolean, Aerial2(m.NodeCount()) As Boolean
         Try
             'πρώτον πρέπει να προσδιοριστεί εαν έχουν προκύψει αλλαγές στο σύστημα αναρτήρων, 
             'για αυτό τον λόγο θα πρέπει να κοιτάξουμε τακινήσεις που είναι πριν από το συγκεκριμένο στάδιο
 
-            Dim iend = SOLLmoves.Count - 1, ires As Boolean
+            Dim iend = soilChanges.Count - 1, ires As Boolean
             If iend < 0 Then Exit Sub
             Dim j As Int32
 
             Dim n = m.ActiveSpringsA(0).IsActive.GetUpperBound(0)
             For i As Integer = 0 To iend
-                If SOLLmoves(i).VAR = BinaryResources.GetInt(16) Then ires = True : Exit For
+                If soilChanges(i).VAR = BinaryResources.GetInt(16) Then ires = True : Exit For
             Next
 
             If Not ires Then Exit Sub
@@ -233,25 +233,25 @@ Partial Module SoilSpringSetup
 
                 ' Only changes with this variable code that also apply to this Windex are used;
                 ' any other change skips to the next one.
-                If SOLLmoves(i).VAR <> BinaryResources.GetInt(16) Then GoTo 3443
-                If SoilChangeIsApplicableToWindex(Windex, SOLLmoves(i)) = False Then GoTo 3443
+                If soilChanges(i).VAR <> BinaryResources.GetInt(16) Then GoTo 3443
+                If SoilChangeIsApplicableToWindex(Windex, soilChanges(i)) = False Then GoTo 3443
 
                 For j = 0 To m.NodeCount()
 
                     ' A change that targets a layer is matched by layer id, and otherwise by soil
                     ' index, both read at stage WIN.
-                    If SOLLmoves(i).IsAppliedToLayer = False Then
-                        If SOLLmoves(i).Soil_Index <> m.ActiveSpringsA(j).SoilIndex(WIN) Then GoTo 455
+                    If soilChanges(i).IsAppliedToLayer = False Then
+                        If soilChanges(i).Soil_Index <> m.ActiveSpringsA(j).SoilIndex(WIN) Then GoTo 455
                     Else
-                        If SOLLmoves(i).nLayer <> m.ActiveSpringsA(j).LayerIds(WIN) Then GoTo 455
+                        If soilChanges(i).nLayer <> m.ActiveSpringsA(j).LayerIds(WIN) Then GoTo 455
                     End If
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
+                    If WIN >= soilChanges(i).nACT And WIN <= soilChanges(i).nFIN Then
 
                         Dim theVal As Double
-                        theVal = SOLLmoves(i).VAL
+                        theVal = soilChanges(i).VAL
 
-                        Select Case SOLLmoves(i).TYPE
+                        Select Case soilChanges(i).TYPE
 
                             Case t_relativ.less
                                 If EP.DR_Side = -1 Then
@@ -291,19 +291,19 @@ Partial Module SoilSpringSetup
 
                     ' The B side is matched on its own, so a change can update one side of a node
                     ' and not the other.
-                    If SOLLmoves(i).IsAppliedToLayer = False Then
-                        If SOLLmoves(i).Soil_Index <> m.ActiveSpringsB(j).SoilIndex(WIN) Then GoTo 456
+                    If soilChanges(i).IsAppliedToLayer = False Then
+                        If soilChanges(i).Soil_Index <> m.ActiveSpringsB(j).SoilIndex(WIN) Then GoTo 456
                     Else
-                        If SOLLmoves(i).nLayer <> m.ActiveSpringsB(j).LayerIds(WIN) Then GoTo 456
+                        If soilChanges(i).nLayer <> m.ActiveSpringsB(j).LayerIds(WIN) Then GoTo 456
                     End If
 
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
+                    If WIN >= soilChanges(i).nACT And WIN <= soilChanges(i).nFIN Then
 
                         Dim theVal As Double
-                        theVal = SOLLmoves(i).VAL
+                        theVal = soilChanges(i).VAL
 
-                        Select Case SOLLmoves(i).TYPE
+                        Select Case soilChanges(i).TYPE
 
                             Case t_relativ.less
                                 If EP.DR_Side = -1 Then

@@ -580,8 +580,8 @@ Partial Module SoilSpringSetup
 
             Dim FrictRefUn As New FractionBuilder
 
-            Dim zzzz As Double = Nothing
-            MySoilSpring.OCR(NwkInd) = SPT.SetOCRatElevation(z, MySoilUn, WT, zzzz, SPTwt, UndrainedStrengthMultipliers)
+            Dim sptN160 As Double = Nothing
+            MySoilSpring.OCR(NwkInd) = SPT.SetOCRatElevation(z, MySoilUn, WT, sptN160, SPTwt, UndrainedStrengthMultipliers)
             ' The friction passed in is the spring's VoidRatio as it stood before this step.
             MySoilSpring.Ko(NwkInd) = EarthPressure.Ko_MayneKullhawy_1982_Sands(MySoilSpring.OCR(BinaryResources.GetInt(1)), MySoilUn.FrictionAngle, BinaryResources.GetInt(0) <> 0)
         End If

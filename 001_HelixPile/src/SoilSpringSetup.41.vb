@@ -62,9 +62,9 @@ Partial Module SoilSpringSetup
 
     Public Sub SetUp_SoilSpringSoilTypes(ByRef RES As WallSolver, _
                                          ByRef Soils_i As List(Of EarthPressure.SoilLayer2), _
-                                         ByRef YYYY As Integer)
+                                         ByRef upperIndex As Integer)
 
-        For Counter = 0 To YYYY
+        For Counter = 0 To upperIndex
             For Incr = 0 To RES.ActiveSpringsA.GetUpperBound(0)
 
                 'Left

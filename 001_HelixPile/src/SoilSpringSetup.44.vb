@@ -4,9 +4,9 @@ Partial Module SoilSpringSetup
                                                ByRef BlockM As WallAnalysis.WallSolver,
                                                ByVal Soil As BoringHelpers.Boring,
                                                ByVal LoadsApplied As StageListHelpers.StageSettings,
-                                               ByVal Environ As FlowBoundaryHelpers.FlowSettings,
+                                               ByVal flowSet As FlowBoundaryHelpers.FlowSettings,
                                                ByRef InitialPhase As Integer,
-                                               ByRef Lndo As List(Of EarthPressure.SoilLayer2),
+                                               ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
                                                ByRef Structure_Retaining_All As ProjectInfoHelper.ProjectInfo2,
                                                ByRef S1 As SummaryTableBuilder.DesignSection,
                                                ByRef Current_Building_Phase As Integer,
@@ -57,7 +57,7 @@ Partial Module SoilSpringSetup
 
         BlockM.AtRestT(0, _ANALYSISORDERNumber) = 0.0
         If TopEL < LoadsApplied.LeftSurface(LoadsApplied.LeftSurface.GetUpperBound(0)).Y Then
-            tmps = SurfaceCalculations.SVE(constants.Slabs, _ANALYSISORDERNumber, BlockM.RES.x, TopEL, Ystr, 0.0, LoadsApplied, Soil, StructureLining, True, InitialPhase, Lndo, S1, False, UseConstructionStage, SoilCodeDefaults.Columns(0), False, constants)
+            tmps = SurfaceCalculations.SVE(constants.Slabs, _ANALYSISORDERNumber, BlockM.RES.x, TopEL, Ystr, 0.0, LoadsApplied, Soil, StructureLining, True, InitialPhase, soilLayers, S1, False, UseConstructionStage, SoilCodeDefaults.Columns(0), False, constants)
             BlockM.AtRestT(0, _ANALYSISORDERNumber) += tmps
         End If
 
@@ -67,9 +67,9 @@ Partial Module SoilSpringSetup
             For di = 1 To nqua
                 BlockM.AtRestT(di, _ANALYSISORDERNumber) = 0.0
                 If BlockM.RES.EL(di) <= Ystr Then
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
+                    _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                 Else
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
+                    _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                 End If
                 If BlockM.RES.EL(di) < LoadsApplied.LeftSurface(cnt_soil).Y Then
                     BlockM.AtRestT(di, _ANALYSISORDERNumber) = BlockM.AtRestT(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.LeftSurface(cnt_soil).Y) - BlockM.RES.EL(di))
@@ -85,9 +85,9 @@ Partial Module SoilSpringSetup
                 End If
                 iActiveSoilLayer = Math.Min(iActiveSoilLayer, Soil.Nlayers)
                 If BlockM.RES.EL(di) <= Ystr Then
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
+                    _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                 Else
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
+                    _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                 End If
                 If BlockM.RES.EL(di) < LoadsApplied.LeftSurface(cnt_soil).Y Then
                     BlockM.AtRestT(di, _ANALYSISORDERNumber) = BlockM.AtRestT(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.LeftSurface(cnt_soil).Y) - BlockM.RES.EL(di))
@@ -99,7 +99,7 @@ Partial Module SoilSpringSetup
         If Ystr > LoadsApplied.LeftSurface(cnt_soil).Y Then
             For ei = 1 To BlockM.RES.EL.GetUpperBound(0)
                 If BlockM.RES.EL(ei) <= Ystr Then
-                    tmps = (Ystr - LoadsApplied.LeftSurface(cnt_soil).Y) * Environ.Height / _Density_Water
+                    tmps = (Ystr - LoadsApplied.LeftSurface(cnt_soil).Y) * flowSet.Height / _Density_Water
                     For eij = ei To BlockM.NodeCount
                         If BlockM.RES.EL(eij) >= LoadsApplied.LeftSurface(cnt_soil).Y Then
                             BlockM.AtRestT(eij, _ANALYSISORDERNumber) = BlockM.WaterPressureO(eij, _ANALYSISORDERNumber)
@@ -116,7 +116,7 @@ Partial Module SoilSpringSetup
         If LoadsApplied.RightSurface IsNot Nothing Then
             BlockM.AtRestU(0, _ANALYSISORDERNumber) = 0.0
             If TopEL < LoadsApplied.RightSurface(0).Y Then
-                tmps = SurfaceCalculations.SVE(constants.Slabs, _ANALYSISORDERNumber, LoadsApplied.RightSurface(0).X, TopEL, Ywater, 0.0, LoadsApplied, Soil, StructureLining, True, InitialPhase, Lndo, S1, False, UseConstructionStage, SoilCodeDefaults.Columns(0), False, constants)
+                tmps = SurfaceCalculations.SVE(constants.Slabs, _ANALYSISORDERNumber, LoadsApplied.RightSurface(0).X, TopEL, Ywater, 0.0, LoadsApplied, Soil, StructureLining, True, InitialPhase, soilLayers, S1, False, UseConstructionStage, SoilCodeDefaults.Columns(0), False, constants)
                 BlockM.AtRestU(0, _ANALYSISORDERNumber) += tmps
             End If
             Dim nqub As Integer
@@ -127,9 +127,9 @@ Partial Module SoilSpringSetup
                 For di = 1 To nqub
                     BlockM.AtRestU(di, _ANALYSISORDERNumber) = 0.0
                     If BlockM.RES.EL(di) <= Ywater Then
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
+                        _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                     Else
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
+                        _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                     End If
                     If BlockM.RES.EL(di) < LoadsApplied.RightSurface(cnt_wall).Y Then
                         BlockM.AtRestU(di, _ANALYSISORDERNumber) = BlockM.AtRestU(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.RightSurface(cnt_wall).Y) - BlockM.RES.EL(di))
@@ -147,9 +147,9 @@ Partial Module SoilSpringSetup
                     End If
                     iActiveSoilLayer = Math.Min(iActiveSoilLayer, Soil.Nlayers)
                     If BlockM.RES.EL(di) <= Ywater Then
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
+                        _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                     Else
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
+                        _Density = soilLayers(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                     End If
                     If BlockM.RES.EL(di) < LoadsApplied.RightSurface(cnt_wall).Y Then
                         BlockM.AtRestU(di, _ANALYSISORDERNumber) = BlockM.AtRestU(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.RightSurface(cnt_wall).Y) - BlockM.RES.EL(di))
@@ -161,7 +161,7 @@ Partial Module SoilSpringSetup
                 nqub = BlockM.NodeCount
                 For ei = 0 To nqub
                     If BlockM.RES.EL(ei) <= Ywater Then
-                        tmps = (Ywater - LoadsApplied.RightSurface(cnt_wall).Y) * Environ.Height / _Density_Water
+                        tmps = (Ywater - LoadsApplied.RightSurface(cnt_wall).Y) * flowSet.Height / _Density_Water
                         For eij = ei To BlockM.NodeCount
                             If BlockM.RES.EL(eij) >= LoadsApplied.RightSurface(cnt_wall).Y Then
                                 BlockM.AtRestU(eij, _ANALYSISORDERNumber) = BlockM.WaterPressureP(eij, _ANALYSISORDERNumber)
@@ -219,7 +219,7 @@ Partial Module SoilSpringSetup
                 Dim ELB = LoadsApplied.LeftSurface(LoadsApplied.LeftSurface.GetUpperBound(0)).Y
                 _LINING_HEIGHT = Ystr - ELB
                 _LINING_HEIGHT = Math.Max(_LINING_HEIGHT, 0.0#)
-                _LINING_HEIGHT = _LINING_HEIGHT * Environ.Height * Structure_Retaining_All.Gap
+                _LINING_HEIGHT = _LINING_HEIGHT * flowSet.Height * Structure_Retaining_All.Gap
 
                 If _LINING_HEIGHT > 0.0# Then
                     Dim imaxje As Integer = BlockM.NodeCount()
@@ -237,7 +237,7 @@ Partial Module SoilSpringSetup
                 Dim ELB = LoadsApplied.RightSurface(0).Y
                 _LINING_HEIGHT = Ywater - ELB
                 _LINING_HEIGHT = Math.Max(_LINING_HEIGHT, 0.0#)
-                _LINING_HEIGHT = _LINING_HEIGHT * Environ.Height * Structure_Retaining_All.Gap
+                _LINING_HEIGHT = _LINING_HEIGHT * flowSet.Height * Structure_Retaining_All.Gap
 
                 If _LINING_HEIGHT > 0.0# Then
                     Dim imaxje As Integer = BlockM.NodeCount

@@ -159,7 +159,7 @@ Partial Module SoilSpringSetup
     ''' Returns the stage surface between the two excavation edges, densified so that no plan gap
     ''' exceeds the stage width divided by a fixed resource count.
     ''' </summary>
-    Public Function StageSurfaceAssemblePointList(ByRef New_Wall As StageListHelpers.StageSettings, ByRef Newris As WallAnalysis.RetainingWall, ByRef StageLeft As Double, ByRef StageRight As Double, ByRef WallPointMaxIndex As Integer, ByRef Kassembly As Integer, ByRef InputGeotech As CountryLookup.ProjectModel) As List(Of GraphDrawing2.DataPoint)
+    Public Function StageSurfaceAssemblePointList(ByRef New_Wall As StageListHelpers.StageSettings, ByRef retWall As WallAnalysis.RetainingWall, ByRef StageLeft As Double, ByRef StageRight As Double, ByRef WallPointMaxIndex As Integer, ByRef Kassembly As Integer, ByRef InputGeotech As CountryLookup.ProjectModel) As List(Of GraphDrawing2.DataPoint)
 
         Dim NewSurface As New List(Of GraphDrawing2.DataPoint)
 
@@ -172,8 +172,8 @@ Partial Module SoilSpringSetup
         End If
         ' Both edge levels are taken with the same side argument, -1, whichever surface list is
         ' used afterwards.
-        Dim spanElLeft As Double = SurfaceCalculations.Y_Surface(-1, exc_L_x, New_Wall, Newris, InputGeotech, CBool(BinaryResources.GetInt(1)))
-        Dim spanElRight As Double = SurfaceCalculations.Y_Surface(-1, exc_R_x, New_Wall, Newris, InputGeotech, CBool(BinaryResources.GetInt(1)))
+        Dim spanElLeft As Double = SurfaceCalculations.Y_Surface(-1, exc_L_x, New_Wall, retWall, InputGeotech, CBool(BinaryResources.GetInt(1)))
+        Dim spanElRight As Double = SurfaceCalculations.Y_Surface(-1, exc_R_x, New_Wall, retWall, InputGeotech, CBool(BinaryResources.GetInt(1)))
 
         ' Kassembly only selects which stored surface supplies the intermediate points.
         If Kassembly <= BinaryResources.GetInt(1) Then
@@ -348,7 +348,7 @@ Retry_:
     ''' </summary>
     Public Sub PassiveP_Slope_AdjustSoilPressures(ByRef Ks As Integer, ByRef WALL As WallAnalysis.WallSolver, ByRef CHECKDX As Double, ByRef kSide As Integer, ByRef QleftAct As Double(), ByRef Qleft As Double(), ByRef tempWall As StageListHelpers.StageSettings, ByRef slopeFactor As Double(), ByRef Ris As WallAnalysis.RetainingWall, ByRef inputGeotech As CountryLookup.ProjectModel)
         'ADJUST PRESSURES
-        Dim NEQDAW As Boolean
+        Dim isFlat As Boolean
         Dim ktop As Integer
         If kSide = -1 Then
             For ktop = BinaryResources.GetInt(1) To WALL.NodeCount()
@@ -367,9 +367,9 @@ Retry_:
                         End If
                     End If
                     ' CheckFlat is called per node because slopeFactor(ktop) changes with ktop.
-                    NEQDAW = CheckFlat(Ks, tempWall, kSide, slopeFactor(ktop), Ris, inputGeotech)
-                    If tempWall.WedgeSettingsData.Flag Then NEQDAW = CBool(BinaryResources.GetInt(1))
-                    If NEQDAW = False Then
+                    isFlat = CheckFlat(Ks, tempWall, kSide, slopeFactor(ktop), Ris, inputGeotech)
+                    If tempWall.WedgeSettingsData.Flag Then isFlat = CBool(BinaryResources.GetInt(1))
+                    If isFlat = False Then
                         'adjust based of act/pass ratio
                         WALL.ActiveSpringsA(ktop).Flow(Ks) *= ratioMultiplyer
                         WALL.ActiveSpringsB(ktop).Flow(Ks) *= ratioMultiplyer

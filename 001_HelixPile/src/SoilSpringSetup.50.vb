@@ -346,10 +346,10 @@ Partial Module SoilSpringSetup
             If Not IsOscillation Then
                 Dim JumpBefore As Double = Math.Abs(Jsoil3 - Jsoil2)
                 Dim JumpAfter As Double = Math.Abs(Jsoil4 - Jsoil3)
-                ' Despite its name, this is the arithmetic mean of the five values.
-                Dim Median As Double = (Jsoil1 + Jsoil2 + Jsoil3 + Jsoil4 + Jsoil5) / 5.0
+                ' The arithmetic mean of the five values.
+                Dim MeanOfFive As Double = (Jsoil1 + Jsoil2 + Jsoil3 + Jsoil4 + Jsoil5) / 5.0
 
-                If Median > BinaryResources.GetDouble(16) And (JumpBefore > Median * BinaryResources.GetDouble(5) Or JumpAfter > Median * BinaryResources.GetDouble(5)) Then
+                If MeanOfFive > BinaryResources.GetDouble(16) And (JumpBefore > MeanOfFive * BinaryResources.GetDouble(5) Or JumpAfter > MeanOfFive * BinaryResources.GetDouble(5)) Then
                     IsOscillation = True
                 End If
             End If

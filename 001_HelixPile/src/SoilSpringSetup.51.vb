@@ -1,5 +1,5 @@
 Partial Friend Module SoilSpringSetup
-    Public Sub Calculate_ActiveP_Slope_Wall(ByVal StartLayer As Integer, ByVal Mode As Integer, ByRef Solver As WallSolver, ByRef wwwW As FlowBoundaryHelpers.AnalysisOptions, ByRef LayerAboveSlopeFace As StageListHelpers.StageSettings, ByRef LayerBelowSlopeFace As StageListHelpers.StageSettings, ByRef LayerThroughSoilNail As BoringHelpers.Boring, ByVal Inverted As Boolean, ByRef ActivePressures() As Double, ByRef Search_Outp As Integer, ByRef sa As List(Of EarthPressure.SoilLayer2), ByRef GWTS As SoilCodeDefaults.SoilCodeSet, ByRef AppVariableArray As SummaryTableBuilder.DesignSection, ByRef SlopeInvert As Boolean, ByRef TxtBxERR As TextBox, ByRef MultiLayered As Boolean, ByRef g1 As WallAnalysis.RetainingWall, ByRef LOGGER As FileUtilities.LogFile, ByRef sw As CountryLookup.ProjectModel)
+    Public Sub Calculate_ActiveP_Slope_Wall(ByVal StartLayer As Integer, ByVal Mode As Integer, ByRef Solver As WallSolver, ByRef wwwW As FlowBoundaryHelpers.AnalysisOptions, ByRef LayerAboveSlopeFace As StageListHelpers.StageSettings, ByRef LayerBelowSlopeFace As StageListHelpers.StageSettings, ByRef LayerThroughSoilNail As BoringHelpers.Boring, ByVal Inverted As Boolean, ByRef ActivePressures() As Double, ByRef Search_Outp As Integer, ByRef sa As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef AppVariableArray As SummaryTableBuilder.DesignSection, ByRef SlopeInvert As Boolean, ByRef TxtBxERR As TextBox, ByRef MultiLayered As Boolean, ByRef g1 As WallAnalysis.RetainingWall, ByRef LOGGER As FileUtilities.LogFile, ByRef sw As CountryLookup.ProjectModel)
 
         Dim ActiveT_Prev_S As Double, Wwj As Double, WwI As Double, Wwj_hardbot As Double, Wwi_hardbot As Double
         Do
@@ -62,7 +62,7 @@ Search:
                         End If
                         entrycnt = BinaryResources.GetInt(1)
                         For DIRECTION = LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X + JdistSLimitWH2 To LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X + JdistSLimitWH1 Step -JdistSMAX
-                            ActiveP_Trial = Rx_Active(StartLayer, Solver, wwwW, Mode, Solver.RES.EL(i), LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X, DIRECTION, LayerAboveSlopeFace, LayerBelowSlopeFace, LayerThroughSoilNail, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), newtonraphson, Search_Outp, sa, GWTS, AppVariableArray, MultiLayered, g1, sw)
+                            ActiveP_Trial = Rx_Active(StartLayer, Solver, wwwW, Mode, Solver.RES.EL(i), LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X, DIRECTION, LayerAboveSlopeFace, LayerBelowSlopeFace, LayerThroughSoilNail, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), newtonraphson, Search_Outp, sa, codeSet, AppVariableArray, MultiLayered, g1, sw)
                             If ActiveP_Trial > ActiveP_S(i) Then
                                 Dim msgParts(BinaryResources.GetInt(20) - 1) As String
                                 msgParts(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62009)
@@ -152,7 +152,7 @@ Search2:
                         End If
                         ActiveT_Prev_S = Solver.RES.x - (JdistSLimitWH2 + JdistSLimitWH1) / BinaryResources.GetDouble(11)
                         For DIRECTION = Solver.RES.x - JdistSLimitWH2 To Solver.RES.x - JdistSLimitWH1 Step JdistSMAX
-                            ActiveP_Trial = Rx_Active(StartLayer, Solver, wwwW, Mode, Solver.RES.EL(i), Solver.RES.x, DIRECTION, LayerAboveSlopeFace, LayerBelowSlopeFace, LayerThroughSoilNail, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), newtonraphson, Search_Outp, sa, GWTS, AppVariableArray, MultiLayered, g1, sw)
+                            ActiveP_Trial = Rx_Active(StartLayer, Solver, wwwW, Mode, Solver.RES.EL(i), Solver.RES.x, DIRECTION, LayerAboveSlopeFace, LayerBelowSlopeFace, LayerThroughSoilNail, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), newtonraphson, Search_Outp, sa, codeSet, AppVariableArray, MultiLayered, g1, sw)
                             If ActiveP_Trial > ActiveP_S(i) Then
                                 Dim msgParts(BinaryResources.GetInt(20) - 1) As String
                                 msgParts(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62009)
@@ -232,7 +232,7 @@ Search2:
             If Mode <= BinaryResources.GetInt(1) Then
                 j = LayerAboveSlopeFace.LeftSurface(LayerAboveSlopeFace.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
                 If LayerAboveSlopeFace.WallTopActive < j Then
-                    Wwj_hardbot = ActiveP_LevelGround(StartLayer, LayerAboveSlopeFace.LeftSurface(LayerAboveSlopeFace.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, j, LayerAboveSlopeFace.WallTopActive, BinaryResources.GetDouble(1), AppVariableArray, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), g1, WwI, LayerThroughSoilNail, sa, GWTS, MultiLayered, LayerAboveSlopeFace, sw)
+                    Wwj_hardbot = ActiveP_LevelGround(StartLayer, LayerAboveSlopeFace.LeftSurface(LayerAboveSlopeFace.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, j, LayerAboveSlopeFace.WallTopActive, BinaryResources.GetDouble(1), AppVariableArray, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), g1, WwI, LayerThroughSoilNail, sa, codeSet, MultiLayered, LayerAboveSlopeFace, sw)
                 End If
 
                 Soil2Cutoff.LeftSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
@@ -243,7 +243,7 @@ Search2:
                 If LayerAboveSlopeFace.WaterData.Mode <= BinaryResources.GetInt(0) Or LayerAboveSlopeFace.WaterData.Mode = BinaryResources.GetInt(2) Then
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer)))
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, Solver.WaterPressureO(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, Solver.WaterPressureO(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))
@@ -256,13 +256,13 @@ Search2:
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer)))
                         y_dist = Math.Max(Wwj - Solver.RES.EL(i), BinaryResources.GetDouble(8)) * GammaW
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, y_dist, Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, y_dist, Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))
 
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer)))
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, Solver.WaterPressureO(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, Solver.RES.x, Solver.RES.EL(i), Wwj, Solver.WaterPressureO(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP_Wedge(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev_Wedge(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.ActiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))
@@ -286,7 +286,7 @@ Search2:
                     j = Math.Max(j, LayerAboveSlopeFace.RightSurface(i).Y)
                 Next i
                 If LayerAboveSlopeFace.WallTopActive < LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).Y Then
-                    Wwi_hardbot = ActiveP_LevelGround(StartLayer, LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X, LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).Y, LayerAboveSlopeFace.WallTopActive, BinaryResources.GetDouble(1), AppVariableArray, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), g1, WwI, LayerThroughSoilNail, sa, GWTS, MultiLayered, LayerAboveSlopeFace, sw)
+                    Wwi_hardbot = ActiveP_LevelGround(StartLayer, LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).X, LayerAboveSlopeFace.RightSurface(BinaryResources.GetInt(1)).Y, LayerAboveSlopeFace.WallTopActive, BinaryResources.GetDouble(1), AppVariableArray, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), g1, WwI, LayerThroughSoilNail, sa, codeSet, MultiLayered, LayerAboveSlopeFace, sw)
                 End If
                 Soil2Cutoff.LeftSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
                 Soil2Cutoff.LeftSurface(BinaryResources.GetInt(1)).X = LayerAboveSlopeFace.LeftSurface(BinaryResources.GetInt(1)).X : Soil2Cutoff.LeftSurface(BinaryResources.GetInt(1)).Y = LayerAboveSlopeFace.LeftSurface(LayerAboveSlopeFace.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
@@ -296,7 +296,7 @@ Search2:
                 If LayerAboveSlopeFace.WaterData.Mode <= BinaryResources.GetInt(0) Or LayerAboveSlopeFace.WaterData.Mode = BinaryResources.GetInt(2) Then
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer)))
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, Solver.WaterPressureP(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, Solver.WaterPressureP(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))
@@ -309,13 +309,13 @@ Search2:
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer)))
                         y_dist = Math.Max(WwI - Solver.RES.EL(i), BinaryResources.GetDouble(8)) * GammaW
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, y_dist, Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, y_dist, Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))
 
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer)))
-                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, Solver.WaterPressureP(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, GWTS, True, sw)
+                        VerticalStress(i) = SurfaceCalculations.SVE(sw.Slabs, StartLayer, g1.X + g1.WallWidth(), Solver.RES.EL(i), WwI, Solver.WaterPressureP(i, StartLayer), Soil2Cutoff, LayerThroughSoilNail, g1, True, Search_Outp, sa, AppVariableArray, True, MultiLayered, codeSet, True, sw)
                         ActiveP_Wedge(i) = Math.Max(VerticalStress(i) * ActiveT_slope_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsA(i).c(StartLayer) * Math.Sqrt(ActiveT_slope_PriorArray(i)), BinaryResources.GetDouble(8))
                         ActiveT_Prev_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsB(i).e(StartLayer)))
                         ActiveP_Prev_Wedge(i) = Math.Max(VerticalStress(i) * ActiveT_Prev_PriorArray(i) - BinaryResources.GetDouble(11) * Solver.PassiveSpringsB(i).c(StartLayer) * Math.Sqrt(ActiveT_Prev_PriorArray(i)), BinaryResources.GetDouble(8))

@@ -35,7 +35,7 @@ Partial Module SoilSpringSetup
         ' and slice i spans nodes i and i+1.
         Dim YS(SLxt), Ys12(SLxt), Skinfriction(SLxt), JF(SLxt), Rvh(SLxt), WF(SLxt), WA(SLxt), LoadA(SLxt) As Double
         Dim ELForce(SLxt) As EarthPressure.SoilLayer2
-        Dim SGDF(SLxt - 1), EY(SLxt - 1), deltaXY(SLxt - 1), deltaXA(SLxt - 1), N(SLxt - 1), tt(SLxt - 1),
+        Dim sliceLength(SLxt - 1), EY(SLxt - 1), deltaXY(SLxt - 1), deltaXA(SLxt - 1), N(SLxt - 1), tt(SLxt - 1),
             FWT(SLxt - 1), ELR(SLxt - 1), EH(SLxt - 1), iRX(SLxt - 1), SJ(SLxt - 1), LoadS(SLxt - 1), CJ(SLxt - 1), deltaXT(SLxt - 1) As Double
         Dim Evh(SLxt) As Double
         Dim KA As Double = BinaryResources.GetDouble(86)
@@ -149,9 +149,9 @@ Partial Module SoilSpringSetup
 
             End If
 
-            ' SGDF is the slice length along the trial line, and EY is its length along the
+            ' sliceLength is the slice length along the trial line, and EY is its length along the
             ' surface.
-            SGDF(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(YS(angz) - YS(angz - 1), BinaryResources.GetDouble(11)))
+            sliceLength(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(YS(angz) - YS(angz - 1), BinaryResources.GetDouble(11)))
             EY(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(Ys12(angz) - Ys12(angz - 1), BinaryResources.GetDouble(11)))
             dTA = Xt(angz) - Xt(angz - 1)
             deltaXY(angz - 1) = System.Math.Atan((YS(angz) - YS(angz - 1)) / dTA)
@@ -168,7 +168,7 @@ Partial Module SoilSpringSetup
             ' Each slice value averages its two nodes. The horizontal width is taken as Abs, so SJ
             ' does not depend on the direction in which the wedge runs.
             EH(angz - 1) = (WF(angz) + WF(angz - 1)) * EY(angz - 1) / BinaryResources.GetDouble(11)
-            iRX(angz - 1) = (Rvh(angz) + Rvh(angz - 1)) * SGDF(angz - 1) / BinaryResources.GetDouble(11)
+            iRX(angz - 1) = (Rvh(angz) + Rvh(angz - 1)) * sliceLength(angz - 1) / BinaryResources.GetDouble(11)
             SJ(angz - 1) = (WA(angz) + WA(angz - 1) - BinaryResources.GetDouble(8) * WF(angz) - BinaryResources.GetDouble(8) * WF(angz - 1)) * System.Math.Abs(Xt(angz) - Xt(angz - 1)) / BinaryResources.GetDouble(11)
             deltaXT(angz - 1) = (JF(angz) + JF(angz - 1)) / BinaryResources.GetDouble(11)
             CJ(angz - 1) = (Skinfriction(angz) + Skinfriction(angz - 1)) / BinaryResources.GetDouble(11)
@@ -177,7 +177,7 @@ Partial Module SoilSpringSetup
         ' The last slice is closed here because its right node is the top point, whose values were
         ' computed before the loop.
         angz = SLxt
-        SGDF(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(YS(angz) - YS(angz - 1), BinaryResources.GetDouble(11)))
+        sliceLength(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(YS(angz) - YS(angz - 1), BinaryResources.GetDouble(11)))
         EY(angz - 1) = System.Math.Sqrt(System.Math.Pow(Xt(angz) - Xt(angz - 1), BinaryResources.GetDouble(11)) + System.Math.Pow(Ys12(angz) - Ys12(angz - 1), BinaryResources.GetDouble(11)))
         If Xis >= Xctoe Then
             FWT(angz - 1) = FlowBoundaryHelpers.Water_LineF(C, GeoMatls, GWChartB, ELta, System.Math.Min(Xt(angz - 1), U), YS(angz - 1), System.Math.Min(Xt(angz - 1), U), Ys12(angz - 1), BinaryResources.GetDouble(9), Sid, GWLayer.ProjectInfo, GWLayer, XON, Slabs, ELtas)
@@ -195,7 +195,7 @@ Partial Module SoilSpringSetup
         Evh(angz) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(angz), XON.RES.x, GWLayer.Walls(0).Stages(C))
 
         EH(angz - 1) = (WF(angz) + WF(angz - 1)) * EY(angz - 1) / BinaryResources.GetDouble(11)
-        iRX(angz - 1) = (Rvh(angz) + Rvh(angz - 1)) * SGDF(angz - 1) / BinaryResources.GetDouble(11)
+        iRX(angz - 1) = (Rvh(angz) + Rvh(angz - 1)) * sliceLength(angz - 1) / BinaryResources.GetDouble(11)
         dTA = Xt(angz) - Xt(angz - 1)
         deltaXY(angz - 1) = System.Math.Atan((YS(angz) - YS(angz - 1)) / dTA)
         deltaXA(angz - 1) = System.Math.Atan((Ys12(angz) - Ys12(angz - 1)) / dTA)
@@ -214,18 +214,18 @@ Partial Module SoilSpringSetup
         Dim ncc As Double = BinaryResources.GetDouble(8)
         If Not BOOLvb Then
             For angz = 0 To SLxt - 1
-                ' N solves the slice's vertical balance with base shear N·tan(deltaXT) + CJ·SGDF.
+                ' N solves the slice's vertical balance with base shear N·tan(deltaXT) + CJ·sliceLength.
                 ' With a level base (deltaXY = 0), N equals time_E.
                 time_E = LoadA(angz) + LoadS(angz) + SJ(angz) - iRX(angz) * System.Math.Cos(deltaXY(angz)) +
                     EH(angz) * System.Math.Abs(System.Math.Cos(deltaXA(angz))) - TOLE * CJ(angz) *
-                    SGDF(angz) * System.Math.Sin(deltaXY(angz))
+                    sliceLength(angz) * System.Math.Sin(deltaXY(angz))
                 N(angz) = time_E / (System.Math.Cos(deltaXY(angz)) + System.Math.Tan(deltaXT(angz)) * System.Math.Sin(deltaXY(angz)))
                 If N(angz) > BinaryResources.GetDouble(8) Then
                     ndu = ndu + 1
                 End If
                 ' tt is the base shear strength, and SliceRes is the horizontal drive left after
                 ' that resistance.
-                tt(angz) = N(angz) * System.Math.Tan(deltaXT(angz)) + CJ(angz) * SGDF(angz)
+                tt(angz) = N(angz) * System.Math.Tan(deltaXT(angz)) + CJ(angz) * sliceLength(angz)
                 SliceRes = N(angz) * System.Math.Sin(deltaXY(angz)) - tt(angz) * System.Math.Cos(deltaXY(angz))
                 ' yWT1 scales only the horizontal part of the surface water force.
                 SliceWater = ELR(angz) + iRX(angz) * System.Math.Sin(deltaXY(angz)) - FWT(angz) - EH(angz) * System.Math.Sin(deltaXA(angz)) * yWT1
@@ -243,10 +243,10 @@ Partial Module SoilSpringSetup
 
                     time_E = LoadA(angz) + LoadS(angz) + SJ(angz) - iRX(angz) * System.Math.Cos(deltaXY(angz)) +
                         EH(angz) * System.Math.Abs(System.Math.Cos(deltaXA(angz))) - TOLE * CJ(angz) *
-                        SGDF(angz) * System.Math.Sin(deltaXY(angz))
+                        sliceLength(angz) * System.Math.Sin(deltaXY(angz))
                     N(angz) = time_E / (System.Math.Cos(deltaXY(angz)) + System.Math.Tan(deltaXT(angz)) * System.Math.Sin(deltaXY(angz)))
 
-                    ' Rock strength depends on the normal stress N / SGDF, and N depends on that
+                    ' Rock strength depends on the normal stress N / sliceLength, and N depends on that
                     ' strength, so the two are repeated until N settles. At most ncdMax + 2 passes
                     ' run. The new strength is written into the slice values deltaXT and CJ, not
                     ' the node values.
@@ -254,12 +254,12 @@ Partial Module SoilSpringSetup
                     ncd = 0
                     Do
                         USVI = N(angz)
-                        UARBT = N(angz) / SGDF(angz)
+                        UARBT = N(angz) / sliceLength(angz)
                         RockShearModels.ShearStrength.SetFrictionAndCohesion(ELForce(angz), UARBT, accIndex.Cases(0).F_Su, deltaXT(angz), CJ(angz))
 
                         time_E = LoadA(angz) + LoadS(angz) + SJ(angz) - iRX(angz) * System.Math.Cos(deltaXY(angz)) +
                              EH(angz) * System.Math.Abs(System.Math.Cos(deltaXA(angz))) - TOLE * CJ(angz) *
-                             SGDF(angz) * System.Math.Sin(deltaXY(angz))
+                             sliceLength(angz) * System.Math.Sin(deltaXY(angz))
                         N(angz) = time_E / (System.Math.Cos(deltaXY(angz)) + System.Math.Tan(deltaXT(angz)) * System.Math.Sin(deltaXY(angz)))
                         If ncd > ncdMax Then GoTo d24
                         ' The tolerance is relative to the previous N, so when that N is zero only
@@ -274,14 +274,14 @@ Partial Module SoilSpringSetup
                 ' branch above.
                 time_E = LoadA(angz) + LoadS(angz) + SJ(angz) - iRX(angz) * System.Math.Cos(deltaXY(angz)) +
                     EH(angz) * System.Math.Abs(System.Math.Cos(deltaXA(angz))) - TOLE * CJ(angz) *
-                    SGDF(angz) * System.Math.Sin(deltaXY(angz))
+                    sliceLength(angz) * System.Math.Sin(deltaXY(angz))
                 N(angz) = time_E / (System.Math.Cos(deltaXY(angz)) + System.Math.Tan(deltaXT(angz)) * System.Math.Sin(deltaXY(angz)))
 d24:
                 If N(angz) > BinaryResources.GetDouble(8) Then
 
                     ndu = ndu + 1
                 End If
-                tt(angz) = N(angz) * System.Math.Tan(deltaXT(angz)) + CJ(angz) * SGDF(angz)
+                tt(angz) = N(angz) * System.Math.Tan(deltaXT(angz)) + CJ(angz) * sliceLength(angz)
                 SliceRes = N(angz) * System.Math.Sin(deltaXY(angz)) - tt(angz) * System.Math.Cos(deltaXY(angz))
                 SliceWater = ELR(angz) + iRX(angz) * System.Math.Sin(deltaXY(angz)) - FWT(angz) - EH(angz) * System.Math.Sin(deltaXA(angz)) * yWT1
                 SliceRes = SliceRes + SliceWater

@@ -202,22 +202,22 @@ Partial Friend Module SoilSpringSetup
 
     Public Sub Calculate_WallSurcharges(ByVal ix As Integer, ByRef bearing As WallAnalysis.WallSolver, ByRef PWPC As StageListHelpers.StageSettings, ByVal WallIndex As Integer, ByRef sw As SummaryTableBuilder.DesignSection, ByRef DES_obj As SoilCodeDefaults.SoilCodeSet, ByRef Stripnumber As Integer, ByRef myStr As String, ByRef OutStrpNumber As Integer, ByRef IsOutputString As Boolean, ByRef SeepageQlimArContour As Double, ByRef IsCalc As Boolean, ByRef Formula As FormulaFormatting.FractionBuilder, ByRef msgprint As FileUtilities.LogFile)
         If sw.Surcharges.Count = 0 Then Exit Sub
-        Dim Zesik As Integer
-        Dim rokkant As Double = Double.MaxValue
+        Dim swapNode As Integer
+        Dim loadFactor As Double = Double.MaxValue
 
         Dim NumString As String = ""
 
         Dim SurNumString As String = ""
 
-        Dim eger As Integer
-        Dim egyesek As Integer
+        Dim firstNode As Integer
+        Dim lastNode As Integer
         Dim dari As Integer
         Dim mok As Integer
 
 
         For jk = 0 To sw.Surcharges.Count - 1
 
-            rokkant = Double.MaxValue
+            loadFactor = Double.MaxValue
 
 
             If sw.Surcharges(jk).IsOnWall = True And sw.Surcharges(jk).IsActive(ix) Then
@@ -241,7 +241,7 @@ Partial Friend Module SoilSpringSetup
                     End If
 
                     NumString = ""
-                    rokkant = FootingLoadFactors.LoadFactor_StripSurcharge(ix, sw.Surcharges(jk), jk, sw, PWPC, DES_obj, Stripnumber, NumString, OutStrpNumber, IsOutputString, SeepageQlimArContour, SurNumString, IsCalc, Formula)
+                    loadFactor = FootingLoadFactors.LoadFactor_StripSurcharge(ix, sw.Surcharges(jk), jk, sw, PWPC, DES_obj, Stripnumber, NumString, OutStrpNumber, IsOutputString, SeepageQlimArContour, SurNumString, IsCalc, Formula)
 
                     myStr = myStr & NumString
 
@@ -250,17 +250,17 @@ Partial Friend Module SoilSpringSetup
                     'Megkeressük a teher kezdő- és végpontjában, hogy kikerülnek a vizsgált pontok az első sávból
 
                     'Itt ugyanis azt feltételezzük, hogy csak lineáris teher van, ezért elegendő a teher bal- és jobb végpontjaiban ellőre felsorolni a falpontokat, és azok között csak lineárisan számítunk.
-                    eger = WallDesign.Find_iAtEL(bearing, sw.Surcharges(jk).GetZ(0, ix))
-                    egyesek = WallDesign.Find_iAtEL(bearing, sw.Surcharges(jk).GetZ(1, ix))
+                    firstNode = WallDesign.Find_iAtEL(bearing, sw.Surcharges(jk).GetZ(0, ix))
+                    lastNode = WallDesign.Find_iAtEL(bearing, sw.Surcharges(jk).GetZ(1, ix))
                     If msgprint IsNot Nothing Then msgprint.WriteMSG(SurNumString & NumString)
-                    If msgprint IsNot Nothing Then msgprint.WriteMSG(SurNumString & "Terhelés szorzója: " & rokkant)
-                    If Not rokkant = Double.MaxValue Then
-                        Formula.Add_SimpleEqual("A felszíni teher hatásvonal bal végpontjának bal oldali influenciált feszültsége:  ", "q1", CStr(Math.Round(sw.Surcharges(jk).GetStageX(0, ix) * rokkant, 3)), sw.ProjectInfo.AreaUnit & "")
-                        Formula.Add_SimpleEqual("A felszíni teher hatásvonal jobb végpontjának bal oldali influenciált feszültsége:  ", "q2", CStr(Math.Round(sw.Surcharges(jk).GetStageX(1, ix) * rokkant, 3)), sw.ProjectInfo.LengthUnit & "")
+                    If msgprint IsNot Nothing Then msgprint.WriteMSG(SurNumString & "Terhelés szorzója: " & loadFactor)
+                    If Not loadFactor = Double.MaxValue Then
+                        Formula.Add_SimpleEqual("A felszíni teher hatásvonal bal végpontjának bal oldali influenciált feszültsége:  ", "q1", CStr(Math.Round(sw.Surcharges(jk).GetStageX(0, ix) * loadFactor, 3)), sw.ProjectInfo.AreaUnit & "")
+                        Formula.Add_SimpleEqual("A felszíni teher hatásvonal jobb végpontjának bal oldali influenciált feszültsége:  ", "q2", CStr(Math.Round(sw.Surcharges(jk).GetStageX(1, ix) * loadFactor, 3)), sw.ProjectInfo.LengthUnit & "")
                     End If
 
 
-                    If eger = -1 Or egyesek = -1 Then Exit For
+                    If firstNode = -1 Or lastNode = -1 Then Exit For
                     If sw.Surcharges(jk).GetZ(0, ix) >= sw.Surcharges(jk).GetZ(1, ix) Then
                         dari = 0
                         mok = 1
@@ -269,33 +269,33 @@ Partial Friend Module SoilSpringSetup
                         mok = 0
                     End If
 
-                    If eger = egyesek Then
-                        egyesek = eger + 1
+                    If firstNode = lastNode Then
+                        lastNode = firstNode + 1
                     End If
 
 
-                    If eger > egyesek Then
-                        Zesik = eger
-                        eger = egyesek
-                        egyesek = Zesik
+                    If firstNode > lastNode Then
+                        swapNode = firstNode
+                        firstNode = lastNode
+                        lastNode = swapNode
                     End If
 
-                    Dim I_lin As Double = (sw.Surcharges(jk).GetStageX(mok, ix) - sw.Surcharges(jk).GetStageX(dari, ix)) / (bearing.RES.EL(eger) - bearing.RES.EL(egyesek))
+                    Dim I_lin As Double = (sw.Surcharges(jk).GetStageX(mok, ix) - sw.Surcharges(jk).GetStageX(dari, ix)) / (bearing.RES.EL(firstNode) - bearing.RES.EL(lastNode))
                     Dim I_point As Integer
 
-                    If msgprint IsNot Nothing Then msgprint.WriteMSG(SurNumString & "Az adott teher fedi a(z) " & eger & ", " & egyesek & " indexű pontok bal oldalát, ezért ezen pontokban intenzitás:" & I_lin & " és:")
+                    If msgprint IsNot Nothing Then msgprint.WriteMSG(SurNumString & "Az adott teher fedi a(z) " & firstNode & ", " & lastNode & " indexű pontok bal oldalát, ezért ezen pontokban intenzitás:" & I_lin & " és:")
 
 
-                    For I_point = eger To egyesek
+                    For I_point = firstNode To lastNode
                         'Ebben a for ciklusban még az egész felszíni teher vagy annak egy része benne lehet a gödörben
 
-                        bearing.SurchargeK(I_point, ix) = bearing.SurchargeK(I_point, ix) + (rokkant * ((sw.Surcharges(jk).GetStageX(dari, ix)) + (I_lin * (bearing.RES.EL(eger) - bearing.RES.EL(I_point)))))
-                        bearing.SurchargeL(I_point, ix) = bearing.SurchargeL(I_point, ix) + (rokkant * ((sw.Surcharges(jk).GetStageX(dari, ix)) + (I_lin * (bearing.RES.EL(eger) - bearing.RES.EL(I_point)))))
+                        bearing.SurchargeK(I_point, ix) = bearing.SurchargeK(I_point, ix) + (loadFactor * ((sw.Surcharges(jk).GetStageX(dari, ix)) + (I_lin * (bearing.RES.EL(firstNode) - bearing.RES.EL(I_point)))))
+                        bearing.SurchargeL(I_point, ix) = bearing.SurchargeL(I_point, ix) + (loadFactor * ((sw.Surcharges(jk).GetStageX(dari, ix)) + (I_lin * (bearing.RES.EL(firstNode) - bearing.RES.EL(I_point)))))
 
                     Next
 
-                    bearing.SurchargeK(eger, ix) = bearing.SurchargeK(eger, ix) - (sw.Surcharges(jk).GetStageX(dari, ix) * rokkant)
-                    bearing.SurchargeL(egyesek, ix) = bearing.SurchargeL(egyesek, ix) - (sw.Surcharges(jk).GetStageX(mok, ix) * rokkant)
+                    bearing.SurchargeK(firstNode, ix) = bearing.SurchargeK(firstNode, ix) - (sw.Surcharges(jk).GetStageX(dari, ix) * loadFactor)
+                    bearing.SurchargeL(lastNode, ix) = bearing.SurchargeL(lastNode, ix) - (sw.Surcharges(jk).GetStageX(mok, ix) * loadFactor)
 
 
 

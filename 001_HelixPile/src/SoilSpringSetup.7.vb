@@ -10,7 +10,7 @@ Partial Friend Module SoilSpringSetup
                              ByRef WallTemp As StageListHelpers.StageSettings,
                              ByRef SpringTemp As BoringHelpers.Boring,
                              ByRef lstNeo As List(Of EarthPressure.SoilLayer2),
-                             ByRef UseDAJBNUQ As SoilCodeDefaults.SoilCodeSet,
+                             ByRef codeSet As SoilCodeDefaults.SoilCodeSet,
                              ByVal isTinhNoiLuc As Boolean,
                              ByRef plaxisload As String,
                              ByRef plaxis As String,
@@ -37,26 +37,26 @@ Partial Friend Module SoilSpringSetup
                     Call Drive_ReCALC_WallFriction(idI, EP1_Water, CLC_DATA, WallTemp, plaxisload, plaxis, BinaryResources.GetInt(1) <> 0, tb, gs, lsttiepgiap, PI.ProjectInfo)
                 End If
             End If
-            Call Drive_ShMIN_Clays(idI, CLC_DATA, EP1_Water, WallTemp, SpringTemp, BinaryResources.GetInt(0) <> 0, lstNeo, UseDAJBNUQ, plaxisload, plaxis, tb, PI.ProjectInfo)
+            Call Drive_ShMIN_Clays(idI, CLC_DATA, EP1_Water, WallTemp, SpringTemp, BinaryResources.GetInt(0) <> 0, lstNeo, codeSet, plaxisload, plaxis, tb, PI.ProjectInfo)
 
             If KQ = True Then
                 Call WallTemp.EquationSettings.SetMinActivePressures(CLC_DATA, idI, EP1_Water, WallTemp, PI, dem, -1)
             End If
 
             '-----------------------------------------------------------------------Lấy lực đất
-            Dim Qaweek As Double
+            Dim soilForce As Double
             If EP1_Water = -1 Then
                 For i As Integer = BinaryResources.GetInt(1) To CLC_DATA.RES.bb(idI) - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Qaweek += (CLC_DATA.ActiveSpringsB(i).R(idI) + CLC_DATA.ActiveSpringsA(i + BinaryResources.GetInt(0)).R(idI)) * (CLC_DATA.RES.EL(i) - CLC_DATA.RES.EL(i + BinaryResources.GetInt(0)))
+                    soilForce += (CLC_DATA.ActiveSpringsB(i).R(idI) + CLC_DATA.ActiveSpringsA(i + BinaryResources.GetInt(0)).R(idI)) * (CLC_DATA.RES.EL(i) - CLC_DATA.RES.EL(i + BinaryResources.GetInt(0)))
                 Next
             End If
             If EP1_Water = BinaryResources.GetInt(0) Then
                 For i As Integer = BinaryResources.GetInt(1) To CLC_DATA.RES.bb(idI) - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Qaweek += (CLC_DATA.PassiveSpringsB(i).R(idI) + CLC_DATA.PassiveSpringsA(i + BinaryResources.GetInt(0)).R(idI)) * (CLC_DATA.RES.EL(i) - CLC_DATA.RES.EL(i + BinaryResources.GetInt(0)))
+                    soilForce += (CLC_DATA.PassiveSpringsB(i).R(idI) + CLC_DATA.PassiveSpringsA(i + BinaryResources.GetInt(0)).R(idI)) * (CLC_DATA.RES.EL(i) - CLC_DATA.RES.EL(i + BinaryResources.GetInt(0)))
                 Next
             End If
-            Dim Q_2 As Double = BinaryResources.GetDouble(17) * Qaweek
-            Qaweek = BinaryResources.GetDouble(17) * Qaweek * H4P1
+            Dim Q_2 As Double = BinaryResources.GetDouble(17) * soilForce
+            soilForce = BinaryResources.GetDouble(17) * soilForce * H4P1
             Dim ZdemTren As Double = CLC_DATA.RES.EL(CLC_DATA.RES.bc(idI)) - CLC_DATA.RES.EL(CLC_DATA.RES.bb(idI))
             Dim ZdemTrenPhaiDemTam As Double = ZdemTren * DelP1Up / BinaryResources.GetDouble(88)
             Dim ZdemDuoiPhaiDemTam As Double = ZdemTren * DelP1Down / BinaryResources.GetDouble(88)
@@ -69,7 +69,7 @@ Partial Friend Module SoilSpringSetup
             plaxisload = plaxisload & plaxis & TextDecoder.Decode("", 59302) & Math.Round(DelP1Down, BinaryResources.GetInt(3)) & ChrW(176)
             plaxisload = plaxisload & plaxis & "Ks tính đẩy σzb=" & Math.Round(ZdemDuoiPhaiDemTam, BinaryResources.GetInt(2)) & PI.ProjectInfo.pan & vbCrLf
             plaxisload = plaxisload & plaxis & TextDecoder.Decode("", 59218) & Math.Round(Q_2, BinaryResources.GetInt(2)) & PI.ProjectInfo.b & " " & PI.ProjectInfo.pan & vbCrLf
-            plaxisload = plaxisload & plaxis & TextDecoder.Decode("", 62540) & Math.Round(Qaweek, BinaryResources.GetInt(2)) & PI.ProjectInfo.b & " " & PI.ProjectInfo.pan & vbCrLf
+            plaxisload = plaxisload & plaxis & TextDecoder.Decode("", 62540) & Math.Round(soilForce, BinaryResources.GetInt(2)) & PI.ProjectInfo.b & " " & PI.ProjectInfo.pan & vbCrLf
 
             Call tb.Add_SimpleEqual("Chiều cao đoạn đất đang xét", TextDecoder.Decode("", 63044), Math.Round(ZdemTren, BinaryResources.GetInt(2)), PI.ProjectInfo.pan)
             Call tb.Add_TwoParameterMultiply("Góc giữa đất và tường", "α", Math.Round(DelP1Up, BinaryResources.GetInt(3)) & TextDecoder.Decode("", 59302), TextDecoder.Decode("", 57729), TextDecoder.Decode("", 61675), TextDecoder.Decode("", 63044), Math.Round(ZdemTrenPhaiDemTam, BinaryResources.GetInt(2)), PI.ProjectInfo.pan)
@@ -82,9 +82,9 @@ Partial Friend Module SoilSpringSetup
                 Call tb.Add_TwoParameterMultiply(TextDecoder.Decode("", 63439) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 58140), Math.Round(WallTemp.Drive_TwoStep_RM1, BinaryResources.GetInt(17)), "", TextDecoder.Decode("", 61675), TextDecoder.Decode("", 63044), Math.Round(Pall, BinaryResources.GetInt(2)), PI.ProjectInfo.c)
             Else
                 Call tb.Add_SimpleEqual("Lực đẩy ngang hệ số Ka: σa=" & ChrW(947) & ".H.Ka.s", TextDecoder.Decode("", 61180), Math.Round(Q_2, PI.ProjectInfo.ai), PI.ProjectInfo.b & " " & PI.ProjectInfo.pan)
-                Call tb.Add_TwoParameterMultiply("Hệ số ngàm", TextDecoder.Decode("", 61272), TextDecoder.Decode("", 62203), "", "tính theo công thức", TextDecoder.Decode("", 61180), Math.Round(Qaweek, PI.ProjectInfo.ai), PI.ProjectInfo.b & " " & PI.ProjectInfo.pan)
+                Call tb.Add_TwoParameterMultiply("Hệ số ngàm", TextDecoder.Decode("", 61272), TextDecoder.Decode("", 62203), "", "tính theo công thức", TextDecoder.Decode("", 61180), Math.Round(soilForce, PI.ProjectInfo.ai), PI.ProjectInfo.b & " " & PI.ProjectInfo.pan)
                 Try
-                    Pall = BinaryResources.GetDouble(11) * Qaweek / (BinaryResources.GetDouble(11) * ZdemTren - ZdemTrenPhaiDemTam - ZdemDuoiPhaiDemTam)
+                    Pall = BinaryResources.GetDouble(11) * soilForce / (BinaryResources.GetDouble(11) * ZdemTren - ZdemTrenPhaiDemTam - ZdemDuoiPhaiDemTam)
                     plaxisload = plaxisload & plaxis & "Vậy khi tính dầm liên tục ta có lực đẩy thêm là: σ'=2Q./C=" & Math.Round(Pall, BinaryResources.GetInt(2)) & PI.ProjectInfo.c & vbCrLf
                     Call tb.Add_TwoParameterFraction(TextDecoder.Decode("", 63439) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 58140), "2*Q", TextDecoder.Decode("", 61272), "", "", Math.Round(Pall, BinaryResources.GetInt(2)), PI.ProjectInfo.c)
                     If ZdemTrenPhaiDemTam > BinaryResources.GetDouble(8) Then

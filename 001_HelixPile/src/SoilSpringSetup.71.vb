@@ -168,7 +168,7 @@ Partial Module SoilSpringSetup
                               ByRef waterT As SummaryTableBuilder.DesignSection,
                               ByRef Steel_possible As Boolean, ByRef Statik_Designmodel As Double, ByRef errMsg As String, ByRef TextboxStatik_OUT_Designmodel As System.Windows.Forms.TextBox,
                               ByRef CalcBothWaterPressures As Boolean, ByRef Endanker_Nodes As String, ByRef CalcEndAnker As Boolean,
-                              ByRef eqs_L As FormulaFormatting.FractionBuilder, ByRef emme As HelixPile.FormMainNew,
+                              ByRef eqs_L As FormulaFormatting.FractionBuilder, ByRef mainForm As HelixPile.FormMainNew,
                               ByRef CalcDiaphragm As Boolean,
                               ByRef attrs As WallAnalysis.RetainingWall,
                               ByRef logFile As FileUtilities.LogFile,
@@ -225,7 +225,7 @@ Partial Module SoilSpringSetup
             Cantilever_FixedEarth(CalcLevel, s, T, Fixlist, gr, gp, step1_H, Step2_FirstCalcMainPile, Step3_ToeLevel, loadcaseGlobal,
                                   excav_infos, subsoil, waterT, BinaryResources.GetInt(1), Steel_possible,
                                   Statik_Designmodel, errMsg, TextboxStatik_OUT_Designmodel, CalcBothWaterPressures, Endanker_Nodes,
-                                  CalcEndAnker, eqs_L, emme, CalcDiaphragm, attrs, logFile, Statik)
+                                  CalcEndAnker, eqs_L, mainForm, CalcDiaphragm, attrs, logFile, Statik)
 
         End If
 

@@ -19,7 +19,7 @@ Partial Module SoilSpringSetup
                                            ByRef MRES As Double,
                                            ByRef MtaS As Double,
                                            ByRef TextAreaStr As String,
-                                                     ByRef Temp_Area As String,
+                                                     ByRef linePrefix As String,
                                            ByRef extremepressuresON As Boolean,
                                            ByRef report As FormulaFormatting.FractionBuilder,
                                            ByRef STRPRESON_3 As Boolean,
@@ -77,15 +77,15 @@ Partial Module SoilSpringSetup
 
             MTot = MactualOT_NonExtreme + MtaS
             MRES = MactualOT_Extreme + Abs(q)
-            TextAreaStr = TextAreaStr + Temp_Area + "Check Relative Stress Area:"
+            TextAreaStr = TextAreaStr + linePrefix + "Check Relative Stress Area:"
 
-            TextAreaStr = TextAreaStr & Temp_Area & "                                                    //Using Extreme water                                                                      #@r@@c#   " & Math.Round(BOR.RES.EL(seis), 3) &
+            TextAreaStr = TextAreaStr & linePrefix & "                                                    //Using Extreme water                                                                      #@r@@c#   " & Math.Round(BOR.RES.EL(seis), 3) &
             rounding.Panel & "</P>"
-            TextAreaStr = TextAreaStr & Temp_Area & "                                                    //Using Non - Extreme water                                                                      #@r@@c#   " & Math.Round(BOR.RES.EL(si), 3) &
+            TextAreaStr = TextAreaStr & linePrefix & "                                                    //Using Non - Extreme water                                                                      #@r@@c#   " & Math.Round(BOR.RES.EL(si), 3) &
              rounding.Panel & "</P>"
 
-            TextAreaStr = TextAreaStr & Temp_Area & "    Mot = " & Math.Round(MactualOT_NonExtreme, 3) & rounding.Packaging & "</P>"
-            TextAreaStr = TextAreaStr & Temp_Area & "    Mres = " & Math.Round(MactualOT_Extreme, 3) & rounding.Packaging & "</P>"
+            TextAreaStr = TextAreaStr & linePrefix & "    Mot = " & Math.Round(MactualOT_NonExtreme, 3) & rounding.Packaging & "</P>"
+            TextAreaStr = TextAreaStr & linePrefix & "    Mres = " & Math.Round(MactualOT_Extreme, 3) & rounding.Packaging & "</P>"
 
             If extremepressuresON Then
                 report.Add_SimpleText("" & Math.Round(BOR.RES.EL(seis), 3) & rounding.Panel)
@@ -98,7 +98,7 @@ Partial Module SoilSpringSetup
 
             If MactualOT_NonExtreme <> 0 Then
                 FSTOE = Abs(MactualOT_Extreme / MTot)
-                TextAreaStr = TextAreaStr & Temp_Area & "    FSTOE=Mr/Mot = " & Math.Round(FSTOE, 3) & "</P>"
+                TextAreaStr = TextAreaStr & linePrefix & "    FSTOE=Mr/Mot = " & Math.Round(FSTOE, 3) & "</P>"
 
                 If extremepressuresON Then
                     report.Add_TwoParameterFraction("FS=Mres/Mot = ", "Mres", " / ", "Mot", " = ", "Mres", Math.Round(FSTOE, 3), "")
@@ -106,11 +106,11 @@ Partial Module SoilSpringSetup
             Else
                 If MactualOT_NonExtreme = 0 And MactualOT_Extreme <> 0 Then
                     FSTOE = BinaryResources.GetDouble(86)
-                    TextAreaStr = TextAreaStr + Temp_Area + "Mot = 0, Mres =0, SLIDING CAN NOT HAPPEN. STRONGLY BEDROCK!"
+                    TextAreaStr = TextAreaStr + linePrefix + "Mot = 0, Mres =0, SLIDING CAN NOT HAPPEN. STRONGLY BEDROCK!"
                     report.Add_SimpleEqual("Overturning moment, Mot =", "0.00", "", "Resisting moment, Mres = 0.00")
                 Else
                     FSTOE = BinaryResources.GetDouble(86)
-                    TextAreaStr = TextAreaStr + Temp_Area + "Mot = 0, Mres-0 & poo, No sliding. is GOOD!"
+                    TextAreaStr = TextAreaStr + linePrefix + "Mot = 0, Mres-0 & poo, No sliding. is GOOD!"
                     report.Add_SimpleEqual("Overturning moment, Mot =", "0.00", "", "Stabilitazing moment, Mres = High value")
                 End If
             End If
@@ -163,8 +163,8 @@ Partial Module SoilSpringSetup
                     End If
 
 
-                    TextAreaStr = TextAreaStr & Temp_Area & "                                                                       #@r@@c#   " & Math.Round(BOR.RES.EL(n), 3) & rounding.Panel & "</P>"
-                    TextAreaStr = TextAreaStr & Temp_Area & "May=" & Math.Round(MactualOT_Extreme, 3) & rounding.Packaging & "Mao=" & Math.Round(MactualOT_NonExtreme, 3) & rounding.Packaging & "</P>"
+                    TextAreaStr = TextAreaStr & linePrefix & "                                                                       #@r@@c#   " & Math.Round(BOR.RES.EL(n), 3) & rounding.Panel & "</P>"
+                    TextAreaStr = TextAreaStr & linePrefix & "May=" & Math.Round(MactualOT_Extreme, 3) & rounding.Packaging & "Mao=" & Math.Round(MactualOT_NonExtreme, 3) & rounding.Packaging & "</P>"
                     If extremepressuresON Then
                         report.Add_SimpleEqual("El Br= ", "", Math.Round(BOR.RES.EL(n), 3), rounding.Panel & "")
                         report.Add_SimpleEqual("", "", Math.Round(MactualOT_NonExtreme, rounding.Flags), rounding.Packaging & "//Overturning moment")

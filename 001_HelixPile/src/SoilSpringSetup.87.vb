@@ -1,64 +1,64 @@
 Partial Module SoilSpringSetup
 
 
-    Function FS_Toe_MULTI_NETPRESSURES(pbrn As Integer, ByRef PROJE As WallAnalysis.WallSolver, ByRef section As StageListHelpers.StageSettings, search As Integer, startindex As Integer, ByRef NET_AP() As Double, wparcaligirlik As Double, ByRef toek As Double, ByRef xmax As Double, ByRef ymax As Double, ByRef only_rets_disp As Boolean, ByRef Res_PLOT As Double, ByRef res_PLOT2 As Double, ByRef Res_PLOT3 As Double, ByRef final_text_res2 As String, ByRef temp_text2 As String, ByRef calculate_report As Boolean, ByRef PTABLE As FormulaFormatting.FractionBuilder, ByRef shear_riba As Boolean, ByRef acc As WallAnalysis.RetainingWall, ByRef unt As ProjectInfoHelper.ProjectInfo2, Optional shear As Double = 0) As Double
+    Function FS_Toe_MULTI_NETPRESSURES(pbrn As Integer, ByRef PROJE As WallAnalysis.WallSolver, ByRef section As StageListHelpers.StageSettings, search As Integer, startindex As Integer, ByRef NET_AP() As Double, wparcaligirlik As Double, ByRef toeDepth As Double, ByRef xmax As Double, ByRef ymax As Double, ByRef only_rets_disp As Boolean, ByRef Res_PLOT As Double, ByRef res_PLOT2 As Double, ByRef Res_PLOT3 As Double, ByRef final_text_res2 As String, ByRef temp_text2 As String, ByRef calculate_report As Boolean, ByRef PTABLE As FormulaFormatting.FractionBuilder, ByRef shear_riba As Boolean, ByRef acc As WallAnalysis.RetainingWall, ByRef unt As ProjectInfoHelper.ProjectInfo2, Optional shear As Double = 0) As Double
         Dim res As Double
         Dim max_x_2 As Double
         Dim res_2 As Double
         Dim FS As Double = BinaryResources.GetDouble(3)
-        Dim ayna As Integer = PROJE.RES.EL.GetUpperBound(0)
-        Dim layerno As Integer = ayna
-        Dim veek(layerno) As Double
-        Dim mefaxl(layerno) As Double
-        Dim veekmin(layerno) As Double
-        Dim mefaxlmin(layerno) As Double
+        Dim lastNode As Integer = PROJE.RES.EL.GetUpperBound(0)
+        Dim layerno As Integer = lastNode
+        Dim stressE(layerno) As Double
+        Dim stressF(layerno) As Double
+        Dim stressEmin(layerno) As Double
+        Dim stressFmin(layerno) As Double
         Dim MF(layerno) As Double
         Dim MR(layerno) As Double
-        Dim dbnkyu As Integer = WallDesign.Find_iAtEL(PROJE, section.WallBottomActive)
+        Dim bottomIndex As Integer = WallDesign.Find_iAtEL(PROJE, section.WallBottomActive)
         Dim max_x As Double
         Dim max_y As Double
-        Dim yukasd As Double
+        Dim prevDepth As Double
         Dim toe_interp As Double
-        Dim eklet3 As Double
+        Dim prevRatio As Double
 
 
         If search <= 0 Then
-            For i = startindex To ayna
+            For i = startindex To lastNode
 
-                veek(i) = Math.Max(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
-                mefaxl(i) = Math.Max(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
-                veekmin(i) = Math.Min(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
-                mefaxlmin(i) = Math.Min(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
+                stressE(i) = Math.Max(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
+                stressF(i) = Math.Max(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
+                stressEmin(i) = Math.Min(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
+                stressFmin(i) = Math.Min(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
 
             Next
-            For MF_MR = 0 To dbnkyu
+            For MF_MR = 0 To bottomIndex
 
                 MF(MF_MR) = Math.Max(NET_AP(MF_MR), BinaryResources.GetDouble(8))
                 MR(MF_MR) = Math.Min(NET_AP(MF_MR), BinaryResources.GetDouble(8))
 
             Next
-            max_x = Mbot_about_iTOE(startindex, dbnkyu, PROJE, MR, veek, mefaxl, BinaryResources.GetDouble(8), 1, acc)
+            max_x = Mbot_about_iTOE(startindex, bottomIndex, PROJE, MR, stressE, stressF, BinaryResources.GetDouble(8), 1, acc)
             max_x = Math.Abs(max_x)
-            max_y = Mbot_about_iTOE(startindex, dbnkyu, PROJE, MF, veekmin, mefaxlmin, BinaryResources.GetDouble(8), -1, acc)
+            max_y = Mbot_about_iTOE(startindex, bottomIndex, PROJE, MF, stressEmin, stressFmin, BinaryResources.GetDouble(8), -1, acc)
             max_y = Math.Abs(max_y)
         Else
-            For i = startindex To ayna
+            For i = startindex To lastNode
 
-                veek(i) = Math.Min(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
-                mefaxl(i) = Math.Min(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
-                veekmin(i) = Math.Max(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
-                mefaxlmin(i) = Math.Max(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
+                stressE(i) = Math.Min(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
+                stressF(i) = Math.Min(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
+                stressEmin(i) = Math.Max(PROJE.NodalStressE(i, pbrn), BinaryResources.GetDouble(8))
+                stressFmin(i) = Math.Max(PROJE.NodalStressF(i, pbrn), BinaryResources.GetDouble(8))
 
             Next
-            For MF_MR = 0 To dbnkyu
+            For MF_MR = 0 To bottomIndex
 
                 MF(MF_MR) = Math.Max(NET_AP(MF_MR), BinaryResources.GetDouble(8))
                 MR(MF_MR) = Math.Min(NET_AP(MF_MR), BinaryResources.GetDouble(8))
 
             Next
-            max_x = Mbot_about_iTOE(startindex, dbnkyu, PROJE, MR, veek, mefaxl, BinaryResources.GetDouble(8), 1, acc)
+            max_x = Mbot_about_iTOE(startindex, bottomIndex, PROJE, MR, stressE, stressF, BinaryResources.GetDouble(8), 1, acc)
             max_x = Math.Abs(max_x)
-            max_y = Mbot_about_iTOE(startindex, dbnkyu, PROJE, MF, veekmin, mefaxlmin, BinaryResources.GetDouble(8), -1, acc)
+            max_y = Mbot_about_iTOE(startindex, bottomIndex, PROJE, MF, stressEmin, stressFmin, BinaryResources.GetDouble(8), -1, acc)
             max_y = Math.Abs(max_y)
         End If
 
@@ -70,14 +70,14 @@ Partial Module SoilSpringSetup
             final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 57418)
 
             final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 57396) & Math.Round(PROJE.RES.EL(startindex), 3) & unt.Panel & TextDecoder.Decode("", 59533)
-            final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 62086) & Math.Round(PROJE.RES.EL(dbnkyu), 3) & unt.Panel & TextDecoder.Decode("", 59533)
+            final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 62086) & Math.Round(PROJE.RES.EL(bottomIndex), 3) & unt.Panel & TextDecoder.Decode("", 59533)
             final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 60252) & Math.Round(max_x, 3) & unt.Packaging & TextDecoder.Decode("", 59533)
             final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 62944) & Math.Round(max_y, 3) & unt.Packaging & TextDecoder.Decode("", 59533)
 
             If calculate_report = True Then
                 With PTABLE
                     .Add_SimpleText(TextDecoder.Decode("", 58340) & Math.Round(PROJE.RES.EL(startindex), 3) & unt.Panel)
-                    .Add_SimpleEqual(TextDecoder.Decode("", 62323), TextDecoder.Decode("", 60957), Math.Round(PROJE.RES.EL(dbnkyu), 3), unt.Panel)
+                    .Add_SimpleEqual(TextDecoder.Decode("", 62323), TextDecoder.Decode("", 60957), Math.Round(PROJE.RES.EL(bottomIndex), 3), unt.Panel)
                     .Add_SimpleEqual(TextDecoder.Decode("", 60186), TextDecoder.Decode("", 58519), Math.Round(max_x, unt.Flags), unt.Packaging & TextDecoder.Decode("", 58945))
                     .Add_SimpleEqual(TextDecoder.Decode("", 60186), TextDecoder.Decode("", 58298), Math.Round(max_y, unt.Flags), unt.Packaging & TextDecoder.Decode("", 59645))
                     .Add_SimpleEqual(TextDecoder.Decode("", 60186), TextDecoder.Decode("", 62588), Math.Round(Res_PLOT3, unt.Flags), unt.Packaging & TextDecoder.Decode("", 58750))
@@ -126,18 +126,18 @@ Partial Module SoilSpringSetup
         End Try
 
         If FS > BinaryResources.GetDouble(8) Then
-            PROJE.NodeForceBf(pbrn) = dbnkyu
-            For i = PROJE.RES.bb(pbrn) To dbnkyu
+            PROJE.NodeForceBf(pbrn) = bottomIndex
+            For i = PROJE.RES.bb(pbrn) To bottomIndex
 
                 If search = -1 Then
-                    max_x = Mbot_about_iTOE(startindex, i, PROJE, MF, veek, mefaxl, BinaryResources.GetDouble(8), -1, acc)
+                    max_x = Mbot_about_iTOE(startindex, i, PROJE, MF, stressE, stressF, BinaryResources.GetDouble(8), -1, acc)
                     max_x = Math.Abs(max_x)
-                    max_y = Mbot_about_iTOE(startindex, i, PROJE, MR, veekmin, mefaxlmin, BinaryResources.GetDouble(8), 1, acc)
+                    max_y = Mbot_about_iTOE(startindex, i, PROJE, MR, stressEmin, stressFmin, BinaryResources.GetDouble(8), 1, acc)
                     max_y = Math.Abs(max_y)
                 Else
-                    max_x = Mbot_about_iTOE(startindex, i, PROJE, MR, veek, mefaxl, BinaryResources.GetDouble(8), 1, acc)
+                    max_x = Mbot_about_iTOE(startindex, i, PROJE, MR, stressE, stressF, BinaryResources.GetDouble(8), 1, acc)
                     max_x = Math.Abs(max_x)
-                    max_y = Mbot_about_iTOE(startindex, i, PROJE, MF, veekmin, mefaxlmin, BinaryResources.GetDouble(8), -1, acc)
+                    max_y = Mbot_about_iTOE(startindex, i, PROJE, MF, stressEmin, stressFmin, BinaryResources.GetDouble(8), -1, acc)
                     max_y = Math.Abs(max_y)
                 End If
 
@@ -164,13 +164,13 @@ Partial Module SoilSpringSetup
 
                 If res >= BinaryResources.GetDouble(9) Then
 
-                    toek = PROJE.RES.EL(PROJE.RES.bb(pbrn)) - PROJE.RES.EL(i)
+                    toeDepth = PROJE.RES.EL(PROJE.RES.bb(pbrn)) - PROJE.RES.EL(i)
                     If max_x_2 <> BinaryResources.GetDouble(8) And i > 0 Then
-                        yukasd = PROJE.RES.EL(PROJE.RES.bb(pbrn)) - PROJE.RES.EL(i - 1)
-                        eklet3 = res_2 / max_x_2
+                        prevDepth = PROJE.RES.EL(PROJE.RES.bb(pbrn)) - PROJE.RES.EL(i - 1)
+                        prevRatio = res_2 / max_x_2
                         Dim ddtt As Double = BinaryResources.GetDouble(9)
-                        toe_interp = GeometryHelpers.Find_VALinBetweenX(ddtt, eklet3, yukasd, res, toek)
-                        toek = toe_interp
+                        toe_interp = GeometryHelpers.Find_VALinBetweenX(ddtt, prevRatio, prevDepth, res, toeDepth)
+                        toeDepth = toe_interp
                     End If
 
                     final_text_res2 = final_text_res2 & temp_text2 & TextDecoder.Decode("", 57843) & Math.Round(PROJE.RES.EL(i), 3) & unt.Panel & TextDecoder.Decode("", 59533)
@@ -183,7 +183,7 @@ Partial Module SoilSpringSetup
 
                             .Add_SimpleEqual(TextDecoder.Decode("", 60186), TextDecoder.Decode("", 62941), Math.Round(max_x, unt.Flags), unt.Packaging & TextDecoder.Decode("", 58945))
                             .Add_SimpleEqual(TextDecoder.Decode("", 60186), TextDecoder.Decode("", 61606), Math.Round(max_y, unt.Flags), unt.Packaging & TextDecoder.Decode("", 59645))
-                            .Add_SimpleEqual(TextDecoder.Decode("", 61415), TextDecoder.Decode("", 63045), Math.Round(toek, 3), unt.Panel & TextDecoder.Decode("", 60972))
+                            .Add_SimpleEqual(TextDecoder.Decode("", 61415), TextDecoder.Decode("", 63045), Math.Round(toeDepth, 3), unt.Panel & TextDecoder.Decode("", 60972))
 
                         End With
 
@@ -195,7 +195,7 @@ Partial Module SoilSpringSetup
 
 
             Next
-            toek = BinaryResources.GetDouble(3)
+            toeDepth = BinaryResources.GetDouble(3)
             If calculate_report = True Then
                 With PTABLE
                     .Add_SimpleText(TextDecoder.Decode("", 61010))

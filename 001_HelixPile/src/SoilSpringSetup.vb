@@ -74,7 +74,7 @@ Partial Module SoilSpringSetup
             ' The active side is tested against the last point of LeftSurface, while the passive
             ' side uses point 0 of RightSurface.
             upper = stages(j).LeftSurface.GetUpperBound(0)
-            Dim barzza As Integer = 0
+            Dim rightIndex As Integer = 0
             For i = 1 To nd
                 ' Elevations are compared exactly, without rounding. Nodes below the surface lose
                 ' both springs and nodes above keep both. A node exactly on the surface keeps only
@@ -89,11 +89,11 @@ Partial Module SoilSpringSetup
                     wall.ActiveSpringsA(i).IsActive(j) = True
                     wall.ActiveSpringsB(i).IsActive(j) = False
                 End If
-                If wall.RES.EL(i) < stages(j).RightSurface(barzza).Y Then
+                If wall.RES.EL(i) < stages(j).RightSurface(rightIndex).Y Then
                     'Target embedment
                     wall.PassiveSpringsA(i).IsActive(j) = False
                     wall.PassiveSpringsB(i).IsActive(j) = False
-                ElseIf wall.RES.EL(i) > stages(j).RightSurface(barzza).Y Then
+                ElseIf wall.RES.EL(i) > stages(j).RightSurface(rightIndex).Y Then
                     wall.PassiveSpringsA(i).IsActive(j) = True
                     wall.PassiveSpringsB(i).IsActive(j) = True
                 Else 'equal

@@ -426,7 +426,7 @@ Friend Module SoilStressUpdater
         ''' Splits one layer into slabs of roughly ElementHeight. Nothing is added when ELTop is not
         ''' above ELbottom.
         ''' </summary>
-        Private Sub AddSoilColElementsToList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef tempList As List(Of SoilElement), ByRef ELTop As Double, ByRef ELbottom As Double, ByRef SoilNtv As Integer, ByRef SoilCol As BoringHelpers.Boring, ByRef expr As SummaryTableBuilder.DesignSection, ByRef TempNA As SoilCodeSet)
+        Private Sub AddSoilColElementsToList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef tempList As List(Of SoilElement), ByRef ELTop As Double, ByRef ELbottom As Double, ByRef layerIdx As Integer, ByRef SoilCol As BoringHelpers.Boring, ByRef expr As SummaryTableBuilder.DesignSection, ByRef TempNA As SoilCodeSet)
             Dim ELdiff = ELTop - ELbottom
             If ELdiff > BinaryResources.GetDouble(8) Then
                 Dim ELsteps As Integer
@@ -440,7 +440,7 @@ Friend Module SoilStressUpdater
                     Dim TempCol As New SoilElement
                     ' LayerIndex is an index into ELs, not into the boring's layer list. Later
                     ' lookups use it as ELs(LayerIndex).
-                    TempCol.LayerIndex = SoilCol.Layers(SoilNtv).SoilTypeIndex
+                    TempCol.LayerIndex = SoilCol.Layers(layerIdx).SoilTypeIndex
                     TempCol.TopElevation = ELTop - (x - BinaryResources.GetInt(0)) * ELstep
                     TempCol.BottomElevation = TempCol.TopElevation - ELstep
                     TempCol.Depth = BinaryResources.GetDouble(17) * (TempCol.BottomElevation + TempCol.TopElevation)
@@ -450,14 +450,14 @@ Friend Module SoilStressUpdater
                     TempCol.BaseStress = SurfaceCalculations.SVE_BASE(BinaryResources.GetInt(1), x1, TempCol.Depth, ELw, Uw, expr.Stages(UserCode), SoilCol, CBool(BinaryResources.GetInt(0)), expr.ProjectInfo.UnitSystem, ELs, expr, CBool(BinaryResources.GetInt(0)))
                     ' Example: BaseStress 80 with layer OCR 1.5 gives a preconsolidation stress of
                     ' 120.
-                    TempCol.PreconsolidationStress = TempCol.BaseStress * SoilCol.OCR(SoilNtv)
+                    TempCol.PreconsolidationStress = TempCol.BaseStress * SoilCol.OCR(layerIdx)
                     TempCol.PoreWaterPressure = FlowBoundaryHelpers.Water_UatXYZ(UserCode, expr, x1, TempCol.Depth, y1, expr.ProjectInfo)
                     TempCol.EffectiveStress = SurfaceCalculations.SVE_BASE(UserCode, x1, TempCol.Depth, ELw, TempCol.PoreWaterPressure, expr.Stages(UserCode), SoilCol, CBool(BinaryResources.GetInt(0)), expr.ProjectInfo.UnitSystem, ELs, expr, CBool(BinaryResources.GetInt(0)))
                     TempCol.MaxStress = Math.Max(TempCol.PreconsolidationStress, TempCol.EffectiveStress)
                     TempCol.OCR = BinaryResources.GetDouble(9)
                     ' Example: an effective stress of 100 with Ko 0.5 gives a lateral stress of
                     ' 50.
-                    TempCol.LateralStress = TempCol.EffectiveStress * SoilCol.Layers(SoilNtv).Ko
+                    TempCol.LateralStress = TempCol.EffectiveStress * SoilCol.Layers(layerIdx).Ko
                     ' MeanStress and ShearRadius are derived from the in-situ vertical and lateral
                     ' stresses. FindFailurePt uses them as the start of the stress path.
                     TempCol.MeanStress = BinaryResources.GetDouble(17) * (TempCol.EffectiveStress + TempCol.LateralStress)
@@ -493,10 +493,10 @@ Friend Module SoilStressUpdater
                 Case 0
                     For Each f As PointLoad In PointLoads
                         If f.PosZ > z1 Then
-                            Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
+                            Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
                             ' A point outside every boring layer receives no contribution.
-                            If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                            If layerIdx >= BinaryResources.GetInt(0) Then
+                                Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 Dim q As Double = f.Load / f.Area
                                 Dim ZDeep As Double = f.PosZ - z1
@@ -508,9 +508,9 @@ Friend Module SoilStressUpdater
                 Case BinaryResources.GetInt(0)
                     For Each f As PointLoad In PointLoads
                         If f.PosZ > z1 Then
-                            Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                            If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                            Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                            If layerIdx >= BinaryResources.GetInt(0) Then
+                                Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Point_Load_Mindlin_Sz_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                 ' When fr0 is set, each Mindlin contribution is floored at the
@@ -539,9 +539,9 @@ Friend Module SoilStressUpdater
                 Case 0
                     If Offsetdirection = 0 Then
                         For Each f As PointLoad In PointLoads
-                            Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                            If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                            Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                            If layerIdx >= BinaryResources.GetInt(0) Then
+                                Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                 IncSd = IncSd + tempELstress
@@ -550,9 +550,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection < BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosX - BinaryResources.GetDouble(17) * f.SpacingX <= x1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -562,9 +562,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection > BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosX + f.SpacingX * BinaryResources.GetDouble(17) >= x1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -576,9 +576,9 @@ Friend Module SoilStressUpdater
                     If Offsetdirection = 0 Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -588,9 +588,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection < BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosX <= x1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -600,9 +600,9 @@ Friend Module SoilStressUpdater
                     Else
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosX >= x1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -623,9 +623,9 @@ Friend Module SoilStressUpdater
                 Case 0
                     If Offsetdirection = 0 Then
                         For Each f As PointLoad In PointLoads
-                            Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                            If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                            Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                            If layerIdx >= BinaryResources.GetInt(0) Then
+                                Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                 IncSd = IncSd + tempELstress
@@ -634,9 +634,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection < BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosY - BinaryResources.GetDouble(17) * f.SpacingY <= y1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -646,9 +646,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection > BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosY + f.SpacingY * BinaryResources.GetDouble(17) >= y1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -660,9 +660,9 @@ Friend Module SoilStressUpdater
                     If Offsetdirection = 0 Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     ' σy comes from the σx solution by swapping the x and y
                                     ' coordinates of both the load and the point.
@@ -674,9 +674,9 @@ Friend Module SoilStressUpdater
                     ElseIf Offsetdirection < BinaryResources.GetInt(1) Then
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosY <= y1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosY, f.PosX, f.PosZ, y1, x1, z1, Eudeep, BinaryResources.GetDouble(12))
                                     IncSd = IncSd + tempELstress
@@ -686,9 +686,9 @@ Friend Module SoilStressUpdater
                     Else
                         For Each f As PointLoad In PointLoads
                             If f.PosZ > z1 And If(f.PosY >= y1, 0, 1) = BinaryResources.GetInt(1) Then
-                                Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                                If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                                Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                                If layerIdx >= BinaryResources.GetInt(0) Then
+                                    Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosY, f.PosX, f.PosZ, y1, x1, z1, Eudeep, BinaryResources.GetDouble(12))
                                     IncSd = IncSd + tempELstress
@@ -710,9 +710,9 @@ Friend Module SoilStressUpdater
             Dim IncSd As Double
             For Each f As PointLoad In PointLoads
                 If f.PosZ > z1 Then
-                    Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                    If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                    Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                    If layerIdx >= BinaryResources.GetInt(0) Then
+                        Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Txy_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress
@@ -728,9 +728,9 @@ Friend Module SoilStressUpdater
             Dim IncSd As Double
             For Each f As PointLoad In PointLoads
                 If f.PosZ > z1 Then
-                    Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                    If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                    Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                    If layerIdx >= BinaryResources.GetInt(0) Then
+                        Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Tyz_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress
@@ -746,9 +746,9 @@ Friend Module SoilStressUpdater
             Dim IncSd As Double
             For Each f As PointLoad In PointLoads
                 If f.PosZ > z1 Then
-                    Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
-                    If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
+                    Dim layerIdx As Integer = SVE_col.LayerIndexAtEL(z1)
+                    If layerIdx >= BinaryResources.GetInt(0) Then
+                        Dim SoilCalced As Integer = SVE_col.Layers(layerIdx).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Tzx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress

@@ -78,11 +78,11 @@ Module SoilTestGraphs
             Dim YValues As New List(Of GraphDrawing2.AxisLabel)
             Dim iftbl As Integer = UnifiedSieveTestSizes.Count - BinaryResources.GetInt(0)
             Dim i As Integer
-            Dim temptbl As GraphDrawing2.AxisLabel
+            Dim sieveLabel As GraphDrawing2.AxisLabel
             For i = BinaryResources.GetInt(1) To iftbl
-                temptbl.Value = UnifiedSieveTestSizes(i).SieveOpeningMm
-                temptbl.Text = UnifiedSieveTestSizes(i).Name
-                YValues.Add(temptbl)
+                sieveLabel.Value = UnifiedSieveTestSizes(i).SieveOpeningMm
+                sieveLabel.Text = UnifiedSieveTestSizes(i).Name
+                YValues.Add(sieveLabel)
             Next
 
             GraphDrawing2.DrawLogGraphAxesGR(gx, XT, YT, gXX, gYY, g, UnitConversions.LabelFont, UnitConversions.TitleFont, YValues)
@@ -982,7 +982,7 @@ Module SoilTestGraphs
             End If
         End Sub
 
-        Public Shared Sub DrawCFparameters(ByRef gx As Graphics, ByVal g As GraphDrawing2.GraphSettings, ByRef tcpc As GeotacImporter.StrengthRecord, ByRef XT As Integer, ByRef YT As Integer, ByRef ProjectGeneralInfo As ProjectInfoHelper.ProjectInfo2)
+        Public Shared Sub DrawCFparameters(ByRef gx As Graphics, ByVal g As GraphDrawing2.GraphSettings, ByRef cfRecord As GeotacImporter.StrengthRecord, ByRef XT As Integer, ByRef YT As Integer, ByRef ProjectGeneralInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim pp As New Pen(Color.Black)
             Dim sbb As New SolidBrush(Color.Black)
@@ -1003,15 +1003,15 @@ Module SoilTestGraphs
             Dim YCoord As Integer = YT + (g.Ymax - yOrigin) * yFactor * yPerUnit + BinaryResources.GetDouble(85)
 
             Dim Str2 As String
-            Dim StrFr As String = CStr(Math.Round(tcpc.Cohesion, ProjectGeneralInfo.Style)) & TextDecoder.Decode("", 61449) & ProjectGeneralInfo.Thickness
+            Dim StrFr As String = CStr(Math.Round(cfRecord.Cohesion, ProjectGeneralInfo.Style)) & TextDecoder.Decode("", 61449) & ProjectGeneralInfo.Thickness
             Str2 = TextDecoder.Decode("", 60110) & StrFr & TextDecoder.Decode("", 60705)
 
-            Str2 = Str2 & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59750) & CStr(Math.Round(tcpc.FR * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(Ten), BinaryResources.GetInt(0))) & TextDecoder.Decode("", 58041)
+            Str2 = Str2 & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59750) & CStr(Math.Round(cfRecord.FR * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(Ten), BinaryResources.GetInt(0))) & TextDecoder.Decode("", 58041)
 
             gx.DrawString(Str2, textFont, sbb, XCoord, YCoord)
 
         End Sub
-        Public Sub DrawLN_FIT_Parameters(ByRef gx As Graphics, ByVal g As GraphDrawing2.GraphSettings, ByRef tcpc As GeotacImporter.StrengthRecord, ByRef XT As Integer, ByRef YT As Integer, ByRef ProjectGeneralInfo As ProjectInfoHelper.ProjectInfo2)
+        Public Sub DrawLN_FIT_Parameters(ByRef gx As Graphics, ByVal g As GraphDrawing2.GraphSettings, ByRef lnRecord As GeotacImporter.StrengthRecord, ByRef XT As Integer, ByRef YT As Integer, ByRef ProjectGeneralInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim pp As New Pen(Color.Black)
             Dim sbb As New SolidBrush(Color.Black)
@@ -1032,16 +1032,16 @@ Module SoilTestGraphs
             Dim YCoord As Integer = YT + (g.Ymax - yOrigin) * yFactor * yPerUnit + BinaryResources.GetDouble(85)
 
             Dim Str2 As String
-            Dim StrFr As String = CStr(Math.Round(tcpc.Depth4, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 58276) & ProjectGeneralInfo.Grade
+            Dim StrFr As String = CStr(Math.Round(lnRecord.Depth4, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 58276) & ProjectGeneralInfo.Grade
             Dim StrCohesion As String
-            If tcpc.Depth4 > BinaryResources.GetDouble(8) Then StrCohesion = TextDecoder.Decode("", 63692) Else StrCohesion = TextDecoder.Decode("", 58276)
+            If lnRecord.Depth4 > BinaryResources.GetDouble(8) Then StrCohesion = TextDecoder.Decode("", 63692) Else StrCohesion = TextDecoder.Decode("", 58276)
 
-            Str2 = TextDecoder.Decode("", 58485) & CStr(Math.Round(tcpc.OverburdenPressure, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 58010) & StrCohesion & StrFr & TextDecoder.Decode("", 59468)
+            Str2 = TextDecoder.Decode("", 58485) & CStr(Math.Round(lnRecord.OverburdenPressure, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 58010) & StrCohesion & StrFr & TextDecoder.Decode("", 59468)
 
             gx.DrawString(Str2, textFont, sbb, XCoord, YCoord)
 
         End Sub
-        Public Sub Draw_LN_Envelope(ByRef gx As Graphics, ByRef tcpc As Object, ByRef g As GraphDrawing2.GraphSettings, ByRef m As Double, ByRef Nt As Double, ByRef Sn As Double, ByRef XT As Double, ByRef YT As Double, ByRef s As GraphDrawing2.SeriesStyle)
+        Public Sub Draw_LN_Envelope(ByRef gx As Graphics, ByRef lnRecord As Object, ByRef g As GraphDrawing2.GraphSettings, ByRef m As Double, ByRef Nt As Double, ByRef Sn As Double, ByRef XT As Double, ByRef YT As Double, ByRef s As GraphDrawing2.SeriesStyle)
             Dim x_values() As Double
             Dim y_values() As Double
 

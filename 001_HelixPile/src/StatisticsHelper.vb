@@ -234,15 +234,12 @@ Module StatisticsHelper
     End Sub
     Public Function xAtCumulativeDensityFunction(ByVal mean, ByVal standardDeviation, ByVal percentage)
         'p is percentage <=1
-        Dim tmpValue = mean + standardDeviation * Math.Sqrt(2.0) * inverf(2 * percentage - 1)
-        Return tmpValue
+        Return mean + standardDeviation * Math.Sqrt(2.0) * inverf(2 * percentage - 1)
     End Function
     Public Function inverf(ByVal a As Double)
         'inverse error function
-        Dim value As Double
 
-        value = Math.Sqrt(Math.PI) / 2.0 * a * (1.0 - Math.PI * (a ^ 2) / 12.0 + 7.0 * Math.PI ^ 2 * a ^ 4 / 480.0) / (1.0 - 4.0 * Math.PI * (a ^ 2) / 12.0 + (Math.PI ^ 2) * (a ^ 4) / 10.0)
-        Return value
+        Return Math.Sqrt(Math.PI) / 2.0 * a * (1.0 - Math.PI * (a ^ 2) / 12.0 + 7.0 * Math.PI ^ 2 * a ^ 4 / 480.0) / (1.0 - 4.0 * Math.PI * (a ^ 2) / 12.0 + (Math.PI ^ 2) * (a ^ 4) / 10.0)
     End Function
     Public Function NORMAL_Integrate(ByVal limit1 As Double, ByVal limit2 As Double, avarage_u As Double, standard_deviation_dd As Double, n As Integer) As Double
         'limit1,limit2=gioi han tich

@@ -671,15 +671,15 @@ Module SteelConnectionModule
                     ff1 = WALE2.Find_iAtX(R_effW)
                     ff2 = Math.Max(0, ff1 - 1)
                 Else
-                    Dim Mexei As Integer = WALE2.Results.RES(i).PI.GetUpperBound(0)
-                    Px = WALE2.Results.RES(i).PI(Mexei)
-                    Px = Math.Max(Px, WALE2.Results.RES(i).PJ(Mexei))
+                    Dim lastIndex As Integer = WALE2.Results.RES(i).PI.GetUpperBound(0)
+                    Px = WALE2.Results.RES(i).PI(lastIndex)
+                    Px = Math.Max(Px, WALE2.Results.RES(i).PJ(lastIndex))
 
                     ff1 = WALE2.Find_iAtX(L2 - R_effW)
                     If ff1 < 0 Then
-                        ff1 = Mexei
+                        ff1 = lastIndex
                     End If
-                    ff2 = Math.Min(ff1 + 1, Mexei)
+                    ff2 = Math.Min(ff1 + 1, lastIndex)
                 End If
                 ff1 = Math.Max(ff1, 0)
                 Dim Vu As Double = Math.Max(Math.Abs(WALE2.Results.RES(i).VI(ff1)), Math.Abs(WALE2.Results.RES(i).VJ(ff1)))

@@ -4,7 +4,6 @@ Partial Module SteelDesignChecks
 
         Public Function StrongAxisMomentCapacity(ByRef S As SteelBeamXml.SteelBeamSection, ByRef L As SteelBeamXml.BeamCheckData, ByRef F As SteelCodes.SteelCode, ByRef s_BendingX As String) As Double
             Dim Mu As Double
-            Dim Mu_35 As Double
             Dim a1 = BinaryResources.GetDouble(85)
             Dim Lp = BinaryResources.GetDouble(962)
             Dim CLF = BinaryResources.GetDouble(247)
@@ -180,13 +179,11 @@ Partial Module SteelDesignChecks
 
             End If
 
-            Mu_35 = F.Width * Mu / BinaryResources.GetDouble(95)
+            Return F.Width * Mu / BinaryResources.GetDouble(95)
 
-            Return Mu_35
         End Function
         Public Function WeakAxisMomentCapacity(ByRef S As SteelBeamXml.SteelBeamSection, ByRef L As SteelBeamXml.BeamCheckData, ByRef F As SteelCodes.SteelCode, ByRef s_BendingY As String) As Double
             Dim Mu As Double
-            Dim Mu_35 As Double
             Dim a1 = BinaryResources.GetDouble(85)
 
 
@@ -276,9 +273,8 @@ Partial Module SteelDesignChecks
                 End If
 
             End If
-            Mu_35 = F.Height * Mu / BinaryResources.GetDouble(95)
+            Return F.Height * Mu / BinaryResources.GetDouble(95)
 
-            Return Mu_35
         End Function
         Public Function Check_SteelBeam_LRFD_3(ByRef S As SteelBeamXml.SteelBeamSection, ByRef L As SteelBeamXml.BeamCheckData, ByRef F As SteelCodes.SteelCode, ByRef S_CheckStressAndBracing As String, A_Design As Double, X_Design As Double, Y_Design As Double) As Double
             Dim a1 = Abs(A_Design / S.A)

@@ -1,6 +1,6 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Function AISC_360_22_Fcr_E3_E4(ByRef Lc As Double, ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef mbr As SteelBeamXml.BeamCheckData, ByRef byttxt As String, ByRef Eblm As FormulaFormatting.FractionBuilder, ByRef MFy As Double, ByRef FTF As Double, ByRef Fyz As Double, Optional ByVal ofY As String = "22") As Double
+        Public Function AISC_360_22_Fcr_E3_E4(ByRef Lc As Double, ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef mbr As SteelBeamXml.BeamCheckData, ByRef byttxt As String, ByRef formulaReport As FormulaFormatting.FractionBuilder, ByRef MFy As Double, ByRef FTF As Double, ByRef Fyz As Double, Optional ByVal ofY As String = "22") As Double
             Dim checkTorsion As Boolean, MFe As Double, MFcrc As Double, strAppend As String, HTF As Double, FYMd As Double
             FYMd = BinaryResources.GetDouble(955) * Math.Pow((Sec.E / Sec.Fy), BinaryResources.GetDouble(17))
             HTF = Math.Pow(BinaryResources.GetDouble(10), BinaryResources.GetDouble(11)) * Sec.E / Math.Pow(Lc, BinaryResources.GetDouble(11))
@@ -10,19 +10,19 @@ Partial Friend Module SteelDesignChecks
             feParts(BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59277)
             feParts(BinaryResources.GetInt(2)) = CStr(Math.Round(HTF, BinaryResources.GetInt(3)))
             feParts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 57522)
-            Eblm.Formulas.Add(String.Concat(feParts))
+            formulaReport.Formulas.Add(String.Concat(feParts))
             If Lc <= FYMd Then
                 strAppend = TextDecoder.Decode("", 63439) & CStr(Math.Round(FYMd, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58928)
-                Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 MFcrc = Math.Pow(BinaryResources.GetDouble(959), Sec.Fy / HTF) * Sec.Fy
-                Eblm.Formulas.Add(TextDecoder.Decode("", 57501) & CStr(Math.Round(HTF, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58575))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 57501) & CStr(Math.Round(HTF, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58575))
                 byttxt = TextDecoder.Decode("", 62216) & ofY & TextDecoder.Decode("", 61462)
             Else
                 strAppend = TextDecoder.Decode("", 57725) & CStr(Math.Round(FYMd, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 62954)
-                Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 MFcrc = BinaryResources.GetDouble(960) * HTF
                 strAppend = TextDecoder.Decode("", 60418) & CStr(Math.Round(MFcrc, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 60056)
-                Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 byttxt = TextDecoder.Decode("", 62216) & ofY & TextDecoder.Decode("", 57542)
             End If
 
@@ -41,7 +41,7 @@ Partial Friend Module SteelDesignChecks
             End If
             If checkTorsion Then
                 strAppend = TextDecoder.Decode("", 60438)
-                Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 Dim MFcrcTorsion As Double
                 Dim effLength As Double = mbr.Kx * mbr.Lb * BinaryResources.GetDouble(95)
                 Dim GJFactor As Double = Sec.E * BinaryResources.GetDouble(962) / BinaryResources.GetDouble(624)
@@ -55,7 +55,7 @@ Partial Friend Module SteelDesignChecks
                         torsionParts(BinaryResources.GetInt(2)) = CStr(Math.Round(MFe, BinaryResources.GetInt(3)))
                         torsionParts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 61594)
                         strAppend = String.Concat(torsionParts)
-                        Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                        formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                     Case BinaryResources.GetInt(2)
                         Dim FeX As Double = Math.Pow(BinaryResources.GetDouble(10), BinaryResources.GetDouble(11)) * Sec.E / Math.Pow(MFy, BinaryResources.GetDouble(11))
                         Dim FeY As Double = Math.Pow(BinaryResources.GetDouble(10), BinaryResources.GetDouble(11)) * Sec.E / Math.Pow(FTF, BinaryResources.GetDouble(11))
@@ -63,29 +63,29 @@ Partial Friend Module SteelDesignChecks
                         Dim factorH As Double = BinaryResources.GetDouble(9)
                         MFe = (FeY + FeZ) / (BinaryResources.GetDouble(11) * factorH) * (BinaryResources.GetDouble(9) - Math.Sqrt(BinaryResources.GetDouble(9) - BinaryResources.GetDouble(15) * FeY * FeZ * factorH / Math.Pow(FeX + FeZ, BinaryResources.GetDouble(11))))
                         strAppend = TextDecoder.Decode("", 63011) & CStr(Math.Round(MFe, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 63285)
-                        Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                        formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 End Select
                 strAppend = TextDecoder.Decode("", 58799)
                 HTF = MFe
-                Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 If Lc <= FYMd Then
                     strAppend = TextDecoder.Decode("", 63439) & CStr(Math.Round(FYMd, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58928)
-                    Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                    formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                     MFcrcTorsion = Math.Pow(BinaryResources.GetDouble(959), Sec.Fy / HTF) * Sec.Fy
-                    Eblm.Formulas.Add(TextDecoder.Decode("", 61670) & CStr(Math.Round(HTF, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58575))
+                    formulaReport.Formulas.Add(TextDecoder.Decode("", 61670) & CStr(Math.Round(HTF, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 58575))
                     byttxt = TextDecoder.Decode("", 62216) & ofY & TextDecoder.Decode("", 61462)
                 Else
                     strAppend = TextDecoder.Decode("", 57725) & CStr(Math.Round(FYMd, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 62954)
-                    Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                    formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                     MFcrcTorsion = BinaryResources.GetDouble(960) * HTF
                     strAppend = TextDecoder.Decode("", 63422) & CStr(Math.Round(MFcrcTorsion, BinaryResources.GetInt(3))) & TextDecoder.Decode("", 60056)
-                    Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                    formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                     byttxt = TextDecoder.Decode("", 62216) & ofY & TextDecoder.Decode("", 57542)
                 End If
                 If MFcrcTorsion < MFcrc Then
                     MFcrc = MFcrcTorsion
                     strAppend = TextDecoder.Decode("", 62670)
-                    Eblm.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
+                    formulaReport.Formulas.Add(TextDecoder.Decode("", 61377) & strAppend & TextDecoder.Decode("", 61534))
                 End If
             End If
             Return MFcrc

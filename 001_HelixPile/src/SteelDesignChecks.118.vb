@@ -45,7 +45,7 @@ Partial Module SteelDesignChecks
             Dim SectionDesignationList() As String, selectable() As String
             Dim Selactionable() As Boolean, Sectword() As FormulaFormatting.FractionBuilder
             Dim DiameterList() As Double, passedStatus() As Boolean, WList() As Double, tPlist() As Double, casto() As Double
-            Dim assist() As BeamLoadFunctions.BeamLoad
+            Dim beamLoads() As BeamLoadFunctions.BeamLoad
 
             If Force_redesign = False Then
                 For D = Dmin To Dmax Step ΔD
@@ -60,7 +60,7 @@ Partial Module SteelDesignChecks
             End If
 
             ReDim Tcomp(iM), Two2(iM), NNsection(iM), GLGL(iM), CMext(iM)
-            ReDim Preserve SectionDesignationList(iM), DiameterList(iM), tPlist(iM), casto(iM), passedStatus(iM), WList(iM), assist(iM)
+            ReDim Preserve SectionDesignationList(iM), DiameterList(iM), tPlist(iM), casto(iM), passedStatus(iM), WList(iM), beamLoads(iM)
 
             If Force_redesign = False Then
                 i = -1
@@ -84,12 +84,12 @@ Partial Module SteelDesignChecks
                         Tcomp(i).rY = Tcomp(i).rX
                         Tcomp(i).rT = Tcomp(i).rX
                         Tcomp(i).W = Tcomp(i).A * unitSpecificWeight
-                        assist(i).MomentX = Two.MomentX
-                        assist(i).MomentY = Two.MomentY
-                        assist(i).AxialForce = Two.AxialForce
-                        assist(i).ShearX = Two.ShearX
-                        assist(i).ShearY = Two.ShearY
-                        assist(i).AxialForce = Two.AxialForce
+                        beamLoads(i).MomentX = Two.MomentX
+                        beamLoads(i).MomentY = Two.MomentY
+                        beamLoads(i).AxialForce = Two.AxialForce
+                        beamLoads(i).ShearX = Two.ShearX
+                        beamLoads(i).ShearY = Two.ShearY
+                        beamLoads(i).AxialForce = Two.AxialForce
                         Two2(i).Ltotal = TwoLM.Ltotal
                         Two2(i).Ly = TwoLM.Ly
                         Two2(i).Lx = TwoLM.Lx
@@ -105,7 +105,7 @@ Partial Module SteelDesignChecks
                         Two2(i).Eccentricity = TwoLM.Eccentricity
                         Two2(i).FlexuralCapacity = TwoLM.FlexuralCapacity
                         Two2(i).ShearCapacity = TwoLM.ShearCapacity
-                        If TwoLM.IsSwayFrame Then SteelBeamXml.DL_Moments(Two2(i), Tcomp(i).W * deck.Radius * WLRD, assist(i).Offset, assist(i).Spacing)
+                        If TwoLM.IsSwayFrame Then SteelBeamXml.DL_Moments(Two2(i), Tcomp(i).W * deck.Radius * WLRD, beamLoads(i).Offset, beamLoads(i).Spacing)
 
                         Try
                             Tcomp(i).DES = CStr(i + BinaryResources.GetInt(0)) : Tcomp(i).Name = CStr(i + BinaryResources.GetInt(0))
@@ -138,12 +138,12 @@ Partial Module SteelDesignChecks
                     Tcomp(i).rY = Tcomp(i).rX
                     Tcomp(i).rT = Tcomp(i).rX
                     Tcomp(i).W = Tcomp(i).A * unitSpecificWeight
-                    assist(i).MomentX = Two.MomentX
-                    assist(i).MomentY = Two.MomentY
-                    assist(i).AxialForce = Two.AxialForce
-                    assist(i).ShearX = Two.ShearX
-                    assist(i).ShearY = Two.ShearY
-                    assist(i).AxialForce = Two.AxialForce
+                    beamLoads(i).MomentX = Two.MomentX
+                    beamLoads(i).MomentY = Two.MomentY
+                    beamLoads(i).AxialForce = Two.AxialForce
+                    beamLoads(i).ShearX = Two.ShearX
+                    beamLoads(i).ShearY = Two.ShearY
+                    beamLoads(i).AxialForce = Two.AxialForce
                     Two2(i).Ltotal = TwoLM.Ltotal
                     Two2(i).Ly = TwoLM.Ly
                     Two2(i).Lx = TwoLM.Lx
@@ -159,7 +159,7 @@ Partial Module SteelDesignChecks
                     Two2(i).Eccentricity = TwoLM.Eccentricity
                     Two2(i).FlexuralCapacity = TwoLM.FlexuralCapacity
                     Two2(i).ShearCapacity = TwoLM.ShearCapacity
-                    If TwoLM.IsSwayFrame Then SteelBeamXml.DL_Moments(Two2(i), Tcompa.W * deck.Radius * WLRD, assist(i).Offset, assist(i).Spacing)
+                    If TwoLM.IsSwayFrame Then SteelBeamXml.DL_Moments(Two2(i), Tcompa.W * deck.Radius * WLRD, beamLoads(i).Offset, beamLoads(i).Spacing)
 
 
                     Try
@@ -172,10 +172,10 @@ Partial Module SteelDesignChecks
                     End Try
                 Next tP
             End If
-            Analyze_SteelBeamsMultiple(Tcomp, assist, Two2, selectable, report, deck.UnitSystem, NNsection, CBool(BinaryResources.GetInt(1)),
+            Analyze_SteelBeamsMultiple(Tcomp, beamLoads, Two2, selectable, report, deck.UnitSystem, NNsection, CBool(BinaryResources.GetInt(1)),
                              Selactionable, Sectword, ToCounter, deck)
 
-            Dim RCHGI As Double = BinaryResources.GetDouble(252), WInt As Integer = -1, WInt2 As Integer = -1, EL() As Integer, dI() As Double, descA() As String
+            Dim minW As Double = BinaryResources.GetDouble(252), WInt As Integer = -1, WInt2 As Integer = -1, EL() As Integer, dI() As Double, descA() As String
             For k = BinaryResources.GetInt(1) To Two2.GetUpperBound(BinaryResources.GetInt(1))
                 If Two2(k).StressCheck <= BinaryResources.GetDouble(9) And Two2(k).StressCheck > BinaryResources.GetDouble(8) Then
                     WInt2 += BinaryResources.GetInt(0) : ReDim Preserve EL(WInt2), dI(WInt2), descA(WInt2)
@@ -183,8 +183,8 @@ Partial Module SteelDesignChecks
                     descA(WInt2) = SectionDesignationList(k) & TextDecoder.Decode("", 58191) & CStr(Math.Round(Two2(k).StressCheck, BinaryResources.GetInt(2)))
 
                     Try
-                        If WList(k) <= RCHGI Then
-                            RCHGI = WList(k) : WInt = k
+                        If WList(k) <= minW Then
+                            minW = WList(k) : WInt = k
                         End If
 
                     Catch ex As Exception

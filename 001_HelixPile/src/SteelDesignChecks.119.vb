@@ -128,11 +128,11 @@ Partial Friend Module SteelDesignChecks
 
             Dim MinWeight As Double = BinaryResources.GetDouble(252)
             Dim LocMinWeight As Int32 = -1
-            Dim nrowsll As Int32 = ArrSteelFO.GetUpperBound(0)
+            Dim lastRow As Int32 = ArrSteelFO.GetUpperBound(0)
             Dim QualifiedSteelSections As Int32 = -1
             If Not UseBeamLibrary Then
                 If Not SymmetryC Then
-                    For I_Row = 0 To nrowsll
+                    For I_Row = 0 To lastRow
                         If ArrSteelFO(I_Row).StressCheck <= BinaryResources.GetDouble(9) And ArrSteelFO(I_Row).StressCheck > BinaryResources.GetDouble(8) And ArrSteelPropP(I_Row).Type = BeamSec.Type Then
                             QualifiedSteelSections = QualifiedSteelSections + 1
                             ReDim Preserve ArrNumberProps(QualifiedSteelSections), ArrStressRatio(QualifiedSteelSections), QualifiedList(QualifiedSteelSections)
@@ -151,7 +151,7 @@ Partial Friend Module SteelDesignChecks
                 Else
                     MinDepth = BeamSec.D - IntersectionDepthPos
                     MaxDepth = BeamSec.D + IntersectionDepthNeg
-                    For I_Row = 0 To nrowsll
+                    For I_Row = 0 To lastRow
                         If ArrSteelPropWidth(I_Row) >= MinDepth And ArrSteelPropWidth(I_Row) <= MaxDepth Then
                             If ArrSteelPropP(I_Row).Type = BeamSec.Type Then
                                 If ArrSteelFO(I_Row).StressCheck <= BinaryResources.GetDouble(9) And ArrSteelFO(I_Row).StressCheck > BinaryResources.GetDouble(8) Then
@@ -176,7 +176,7 @@ Partial Friend Module SteelDesignChecks
                 SymmetryC = True
                 MinDepth = BeamSec.D - IntersectionDepthPos
                 MaxDepth = BeamSec.D + IntersectionDepthNeg
-                For I_Row = 0 To nrowsll
+                For I_Row = 0 To lastRow
                     If ArrSteelPropWidth(I_Row) >= MinDepth And ArrSteelPropWidth(I_Row) <= MaxDepth Then
                         If ArrSteelPropP(I_Row).Type = BeamSec.Type Then
                             If ArrSteelFO(I_Row).StressCheck <= BinaryResources.GetDouble(9) And ArrSteelFO(I_Row).StressCheck > BinaryResources.GetDouble(8) Then

@@ -385,8 +385,7 @@ Public Class deepSectionGenerator
             Me.sectionPoints = sectionPoints
         End Sub
         Public Function getPointByIndex(index As Integer) As searchableByPosition Implements vertexProvider.getPointByIndex
-            Dim vertices As sTopoPointType = sectionPoints(index)
-            Return vertices
+            Return sectionPoints(index)
         End Function
         Public Function getPointIndicesList() As List(Of Integer) Implements vertexProvider.getPointIndicesList
             Dim indices As New List(Of Integer)
