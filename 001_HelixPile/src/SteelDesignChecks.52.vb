@@ -68,8 +68,7 @@ Partial Module SteelDesignChecks
 
         Private Function EC7_Compression_Bucling_LamdaDash(ByRef A As Double, ByRef λ As Double, ByRef rII As Double, ByRef oYY As ProjectInfoHelper.ProjectInfo2) As Double
             Dim LλCRIT As Double = oYY.Spacing
-            Dim LamdaDash = (Math.Sqrt(A * λ * LλCRIT / rII))
-            Return LamdaDash
+            Return (Math.Sqrt(A * λ * LλCRIT / rII))
         End Function
 
         Private Function EC7_Compression_Bucling_LamdaDash(ByRef A As Double, ByRef L As Double, ByRef rxx As Double, ByRef len_λ1_xx As Double, ByRef section As ProjectInfoHelper.ProjectInfo2, ByRef sb As FormulaFormatting.FractionBuilder, ByRef xORyORz As String) As Double

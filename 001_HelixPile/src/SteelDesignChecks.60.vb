@@ -200,9 +200,7 @@ Partial Friend Module SteelDesignChecks
 
             Dim Ms_iy = UebifAct / (BinaryResources.GetDouble(9) - (PCase1 / Pebif_Iy))
             Ms_iy = Math.Max(Ms_iy, BinaryResources.GetDouble(9))
-            Dim msva = Math.Max(Ms_ix, Ms_iy)
-
-            Return msva
+            Return Math.Max(Ms_ix, Ms_iy)
 
 
         End Function

@@ -161,9 +161,7 @@ Partial Module SteelDesignChecks
                 Buckling = BS5950_Return_Fy_from_Lamda(fy, Lamda)
             End If
 
-            Dim Final_fc As Double = pffx1 * Buckling * unit.Ratio * unit.Span
-
-            Return Final_fc
+            Return pffx1 * Buckling * unit.Ratio * unit.Span
 
         End Function
 

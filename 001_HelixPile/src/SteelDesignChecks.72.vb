@@ -18,10 +18,10 @@ Partial Module SteelDesignChecks
                 End If
                 lamdaF = lamdaF1 * section.bf / section.tf
                 If section.Type = 3 Then
-                    hoptxt = TextDecoder.Decode("", 63404) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62617) & CDbl(Math.Round(lamdaF, 3)) & mto
+                    hoptxt = TextDecoder.Decode("", 63404) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62617) & Math.Round(lamdaF, 3) & mto
                     lines.Add(tb3 + hoptxt & ".")
                 Else
-                    hoptxt = TextDecoder.Decode("", 63404) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61834) & CDbl(Math.Round(lamdaF, 3)) & mto
+                    hoptxt = TextDecoder.Decode("", 63404) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61834) & Math.Round(lamdaF, 3) & mto
                     lines.Add(tb3 + hoptxt & ".")
                 End If
 
@@ -31,14 +31,14 @@ Partial Module SteelDesignChecks
                 Dim Kc As Double = BinaryResources.GetDouble(9)
                 If section.IsWelded Then
                     lamdah = BinaryResources.GetDouble(926) * (section.E / section.Fy) ^ BinaryResources.GetDouble(17)
-                    lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63430) & CDbl(Math.Round(lamdah, 3)) & TextDecoder.Decode("", 59515))
+                    lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63430) & Math.Round(lamdah, 3) & TextDecoder.Decode("", 59515))
                 Else 'rolled
                     Kc = BinaryResources.GetDouble(15) / Math.Sqrt((section.D - BinaryResources.GetDouble(11) * section.tf) / section.tw)
                     Kc = Math.Max(Kc, BinaryResources.GetDouble(103))
                     Kc = Math.Min(Kc, BinaryResources.GetDouble(979))
                     lamdah = BinaryResources.GetDouble(967) * (Kc * section.E / section.Fy) ^ BinaryResources.GetDouble(17)
-                    lines.Add(TextDecoder.Decode("", 60061) & CDbl(Math.Round(Kc, 3)) & ":")
-                    lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62945) & CDbl(Math.Round(lamdah, 3)) & ":")
+                    lines.Add(TextDecoder.Decode("", 60061) & Math.Round(Kc, 3) & ":")
+                    lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62945) & Math.Round(lamdah, 3) & ":")
                 End If
                 If lamdaF <= lamdah Then
                     pi3 = 1
@@ -60,8 +60,8 @@ Partial Module SteelDesignChecks
                 Else 'rolled
                     lamdar = BinaryResources.GetDouble(9) * (section.E / section.Fy) ^ BinaryResources.GetDouble(17)
                 End If
-                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63740) & CDbl(Math.Round(lamdah, 3)) & TextDecoder.Decode("", 61802))
-                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57834) & CDbl(lamdap0) & TextDecoder.Decode("", 59248) & CDbl(Math.Round(lamdar, 3)) & TextDecoder.Decode("", 59996))
+                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63740) & Math.Round(lamdah, 3) & TextDecoder.Decode("", 61802))
+                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57834) & lamdap0 & TextDecoder.Decode("", 59248) & Math.Round(lamdar, 3) & TextDecoder.Decode("", 59996))
                 If lamdaF <= lamdah Then
                     pi4 = 0
                     hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61450) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59745)
@@ -79,9 +79,9 @@ Partial Module SteelDesignChecks
 
                 lamdaF = (section.D - section.k * BinaryResources.GetDouble(11)) / section.tw
                 lamdah = BinaryResources.GetDouble(969) * (section.E / section.Fy) ^ BinaryResources.GetDouble(17)
-                hoptxt = TextDecoder.Decode("", 59531) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63044) & CDbl(Math.Round(lamdaF, 3)) & mto
+                hoptxt = TextDecoder.Decode("", 59531) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63044) & Math.Round(lamdaF, 3) & mto
                 lines.Add(tb3 + hoptxt & ".")
-                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57831) & CDbl(Math.Round(lamdah, 3)) & TextDecoder.Decode("", 63032))
+                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57831) & Math.Round(lamdah, 3) & TextDecoder.Decode("", 63032))
                 If lamdaF <= lamdah Then
                     pi1 = 1
                     hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61450) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62953)
@@ -95,8 +95,8 @@ Partial Module SteelDesignChecks
                 lines.Add(tb2 + hoptxt + ":")
                 lamdar = BinaryResources.GetDouble(445) * (section.E / section.Fy) ^ BinaryResources.GetDouble(17)
                 lamdah = BinaryResources.GetDouble(973) * (section.E / section.Fy) ^ BinaryResources.GetDouble(17)
-                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60901) & CDbl(Math.Round(lamdah, 3)) & TextDecoder.Decode("", 62403))
-                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58239) & CDbl(Math.Round(lamdar, 3)) & TextDecoder.Decode("", 62403))
+                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60901) & Math.Round(lamdah, 3) & TextDecoder.Decode("", 62403))
+                lines.Add(tb2 & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58239) & Math.Round(lamdar, 3) & TextDecoder.Decode("", 62403))
                 If lamdaF <= lamdah Then
                     pi2 = 0
                     hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61450) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63529)
@@ -114,15 +114,15 @@ Partial Module SteelDesignChecks
                 hoptxt = "For round end shape(S7.x)"
                 lines.Add(tb2 + hoptxt + ":")
                 lamdaF = section.D / section.tP
-                hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60960) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & CDbl(Math.Round(lamdaF, 3))
+                hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60960) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & Math.Round(lamdaF, 3)
                 lines.Add(tb2 + hoptxt + ":")
 
                 If Not section.IsComposite Then 'for HSS round
                     lamdah = BinaryResources.GetDouble(970) * section.E / section.Fy
-                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59709) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59709) & Math.Round(lamdah, 3)
                 Else 'composite
                     lamdah = BinaryResources.GetDouble(1592) * section.E / section.Fy
-                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58364) & CDbl(Math.Round(lamdah, 3)) & TextDecoder.Decode("", 58412)
+                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58364) & Math.Round(lamdah, 3) & TextDecoder.Decode("", 58412)
                 End If
                 lines.Add(tb2 + hoptxt + ":")
 
@@ -142,7 +142,7 @@ Partial Module SteelDesignChecks
                 Else
 
                     lamdap = BinaryResources.GetDouble(286) * section.E / section.Fy
-                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59319) & CDbl(Math.Round(lamdap, 3)) & TextDecoder.Decode("", 62880)
+                    hoptxt = TextDecoder.Decode("", 62897) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59319) & Math.Round(lamdap, 3) & TextDecoder.Decode("", 62880)
                     lines.Add(tb2 + hoptxt + ":")
 
                     If lamdaF > lamdah Then
@@ -168,18 +168,18 @@ Partial Module SteelDesignChecks
                     lines.Add(tb2 + hoptxt + ":")
                     lamdah = BinaryResources.GetDouble(827) * section.E / section.Fy
                     lamdap = BinaryResources.GetDouble(146) * section.E / section.Fy
-                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57459) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57459) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60373) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60373) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 Else
                     hoptxt = TextDecoder.Decode("", 58968)
                     lines.Add(tb2 + hoptxt + ":")
                     lamdah = BinaryResources.GetDouble(1010) * section.E / section.Fy
                     lamdap = BinaryResources.GetDouble(146) * section.E / section.Fy
-                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62414) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62414) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60373) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = TextDecoder.Decode("", 60674) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 60373) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 End If
 
@@ -204,11 +204,11 @@ Partial Module SteelDesignChecks
                     lamdaF = (section.bf - BinaryResources.GetDouble(11) * section.tP) / section.tP
                     lamdah = BinaryResources.GetDouble(974) * Math.Sqrt(section.E / section.Fy)
                     lamdap = BinaryResources.GetDouble(52) * Math.Sqrt(section.E / section.Fy)
-                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59037) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & CDbl(Math.Round(lamdaF, 3))
+                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59037) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & Math.Round(lamdaF, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59641) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59641) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58623) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 58623) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 Else
                     hoptxt = TextDecoder.Decode("", 62026)
@@ -216,11 +216,11 @@ Partial Module SteelDesignChecks
                     lamdaF = (section.bf - BinaryResources.GetDouble(11) * section.tP) / section.tP
                     lamdah = BinaryResources.GetDouble(1593) * Math.Sqrt(section.E / section.Fy)
                     lamdap = BinaryResources.GetDouble(43) * Math.Sqrt(section.E / section.Fy)
-                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59037) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & CDbl(Math.Round(lamdaF, 3))
+                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59037) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & Math.Round(lamdaF, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61528) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 61528) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59329) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59329) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 End If
 
@@ -254,26 +254,26 @@ Partial Module SteelDesignChecks
                     hoptxt = TextDecoder.Decode("", 59211)
                     lines.Add(tb2 + hoptxt + ":")
                     lamdaF = (section.D - BinaryResources.GetDouble(11) * section.tP) / section.tP
-                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59388) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & CDbl(Math.Round(lamdaF, 3))
+                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59388) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & Math.Round(lamdaF, 3)
                     lines.Add(tb2 + hoptxt + ":")
                     lamdah = BinaryResources.GetDouble(975) * Math.Sqrt(section.E / section.Fy)
                     lamdap = BinaryResources.GetDouble(445) * Math.Sqrt(section.E / section.Fy)
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63649) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 63649) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57799) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57799) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 Else
                     hoptxt = TextDecoder.Decode("", 59994)
                     endTxt = TextDecoder.Decode("", 58718)
                     lines.Add(tb2 + hoptxt + ":")
                     lamdaF = (section.D - BinaryResources.GetDouble(11) * section.tP) / section.tP
-                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59388) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & CDbl(Math.Round(lamdaF, 3))
+                    hoptxt = TextDecoder.Decode("", 62051) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 59388) & Math.Round(section.D, 3) & TextDecoder.Decode("", 61152) & Math.Round(section.tP, 3) & TextDecoder.Decode("", 59770) & Math.Round(lamdaF, 3)
                     lines.Add(tb2 + hoptxt + ":")
                     lamdah = BinaryResources.GetDouble(43) * Math.Sqrt(section.E / section.Fy)
                     lamdap = BinaryResources.GetDouble(445) * Math.Sqrt(section.E / section.Fy)
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62160) & CDbl(Math.Round(lamdah, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62160) & Math.Round(lamdah, 3)
                     lines.Add(tb2 + hoptxt + ":")
-                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57799) & CDbl(Math.Round(lamdap, 3))
+                    hoptxt = GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 57799) & Math.Round(lamdap, 3)
                     lines.Add(tb2 + hoptxt + ":")
                 End If
 

@@ -68,23 +68,19 @@ Partial Module StiffenerDesignModule
         Public Function FBendingPlateWeld(ByVal Mx As Double, ByVal My As Double, ByVal Sx As Double, ByVal Sy As Double) As Double
             Dim qx As Double = Abs(Mx * 1000000) / Sx
             Dim qy As Double = Abs(My * 1000000 / Sy)
-            Dim fBv As Double = qx + qy
-            Return fBv
+            Return qx + qy
         End Function
         Public Function FshearPlateWeld(ByVal Vu As Double, ByVal Tu As Double, ByVal tw As Double, ByVal tf As Double, ByVal bfc As Double, ByVal j As Double) As Double
             tf = Min(tf, bfc)
             Dim hp As Double = (tf + tw) * 2
-            Dim fvx As Double = (Vu ^ 2 + Tu ^ 2) ^ (1 / 2) / (hp * j)
-            Return fvx
+            Return (Vu ^ 2 + Tu ^ 2) ^ (1 / 2) / (hp * j)
         End Function
         Public Function SxxWeldsEndPlate(ByVal tw As Double, ByVal Hc As Double, ByVal bfc As Double, ByVal j As Double) As Double
             Hc = Min(Hc, bfc)
-            Dim Sx As Double = (3 * j * tw ^ 3 * 2 + (3 * tw * j ^ 3 + (tw / 2) ^ 2 * tw * j) * 2) / (tw / 2)
-            Return Sx
+            Return (3 * j * tw ^ 3 * 2 + (3 * tw * j ^ 3 + (tw / 2) ^ 2 * tw * j) * 2) / (tw / 2)
         End Function
         Public Function SyyWeldsEndPlate(ByVal tw As Double, ByVal Hc As Double, ByVal bfc As Double, ByVal j As Double) As Double
-            Dim Sy As Double = (2 * (3 * j * Hc ^ 3) + (3 * tw * j ^ 3 + tw * j * (Hc / 2) ^ 2) * 2) / (Hc / 2)
-            Return Sy
+            Return (2 * (3 * j * Hc ^ 3) + (3 * tw * j ^ 3 + tw * j * (Hc / 2) ^ 2) * 2) / (Hc / 2)
         End Function
         Public Function StressinBasePlateWeld(ByRef CON As SteelConnection.ConnectionInput, ByVal Hc As Double, ByVal bfc As Double, ByVal Vu As Double, ByVal fv As Double, ByVal j As Double, ByVal bft As Double) As Double
             Dim FyPlate As Double = 36
@@ -120,8 +116,7 @@ Partial Module StiffenerDesignModule
             Dim MvX As Double = fv * bft * W * h + fv * bft * W * h / 2
             Dim fv1 As Double = MvX / ((bft * h / 2) ^ (1 / 2) * h / 46)
             Dim fh1 As Double = MvY / ((bft * h / 2) ^ (1 / 2) * W / 46)
-            Dim FpReq As Double = (fv1 ^ 1.5 + fh1 ^ 1.5) ^ (1 / 1.5) * FyPlate
-            Return FpReq
+            Return (fv1 ^ 1.5 + fh1 ^ 1.5) ^ (1 / 1.5) * FyPlate
         End Function
         Public Function NbearBasePlate(ByRef CON As SteelConnection.ConnectionInput, ByVal BLP As Double) As Double
             Dim Nbearint As Double

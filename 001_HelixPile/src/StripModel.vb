@@ -580,8 +580,7 @@ ModifyCoordinates:
             For Each r As PlacedRebar In PlacedTop
                 ReinforcementForce += r.Rebar.SteelArea
             Next
-            Dim RATIOREQ = (ReinforcementForce) / (devl * Width * CountryLookup.GeneralInfo().x)
-            Return RATIOREQ
+            Return (ReinforcementForce) / (devl * Width * CountryLookup.GeneralInfo().x)
         End Function
         Public Function ReturnBotReinforcementRatio(ByRef devl As Double) As Double
             Dim ReinforcementForce As Double = 0
@@ -589,8 +588,7 @@ ModifyCoordinates:
             For Each r As PlacedRebar In PlacedBottom
                 ReinforcementForce += r.Rebar.SteelArea
             Next
-            Dim RATIOREQ = (ReinforcementForce) / (devl * Width * CountryLookup.GeneralInfo().x)
-            Return RATIOREQ
+            Return (ReinforcementForce) / (devl * Width * CountryLookup.GeneralInfo().x)
         End Function
 
     End Class

@@ -561,9 +561,7 @@ Partial Module StrutHelpers
             ' a nonzero plan length. Example: end Z of 0 and 6, plan length 10 and a projection 5
             ' in give Z 3.
             WallIntersectionPos.Z = mNurbsList.Item(0).Z + ((mNurbsList.Item(1).Z - mNurbsList.Item(0).Z) * KaEndLengthP / TBB)
-            Dim HBBB As Double = GeometryHelpers.Node_Distance(mNurbsList.Item(0), WallIntersectionPos)
-
-            Return HBBB
+            Return GeometryHelpers.Node_Distance(mNurbsList.Item(0), WallIntersectionPos)
 
 
         End Function

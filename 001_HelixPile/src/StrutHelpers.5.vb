@@ -445,8 +445,7 @@ Partial Module StrutHelpers
 
         Public Function Return_Length(ByRef GF As CountryLookup.ProjectModel) As Double
             Dim N_Nodes As List(Of NodeTools.Node) = GetStartEndNodes(0, GF.Nodes, GF.GeneralInfo, GF.Walers, False, GF, False, False)
-            Dim L As Double = GeometryHelpers.Node_Distance(N_Nodes(0), N_Nodes(1))
-            Return L
+            Return GeometryHelpers.Node_Distance(N_Nodes(0), N_Nodes(1))
         End Function
 
 

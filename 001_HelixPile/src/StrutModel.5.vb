@@ -272,8 +272,7 @@ Partial Module StrutModel
             'L = bar Length
             'Atotal = bar Area
             'E = bar E
-            Dim kbar As Double = E * Atotal / L
-            Return kbar
+            Return E * Atotal / L
         End Function
 
         Private Function EquivStiffnessTwoSprings(ByRef ks As Double, ByRef kb As Double) As Double

@@ -29,11 +29,11 @@ Partial Module SummaryTableBuilder
         Dim MaxStressCheck As Double
         Dim MaxPileCheck As Double
         Dim LastSupportIndex As Integer
-        Dim Max_FS_BasalFin As Double
-        Dim Max_FS_BasalConv As Double
-        Dim Max_FS_RotBase As Double
-        Dim Max_FS_Penetration As Double
-        Dim Max_FS_CircStab As Double
+        Dim Min_FS_BasalFin As Double
+        Dim Min_FS_BasalConv As Double
+        Dim Min_FS_RotBase As Double
+        Dim Min_FS_Penetration As Double
+        Dim Min_FS_CircStab As Double
         Dim MaxStageDisplacement As Double
         Dim MinSlopeFS As Double
         Dim MinRingFS As Double
@@ -672,7 +672,7 @@ Partial Module SummaryTableBuilder
                     'Basal stability
                     Try
 
-                        Max_FS_BasalFin = 100000
+                        Min_FS_BasalFin = 100000
                         tmpMyReportLine = tmpMyReportLine + 1
                         oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
 
@@ -683,7 +683,7 @@ Partial Module SummaryTableBuilder
                             For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
                                 If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Calculate_BasalFS And MyWallsArray(jjj).Walls(iWalls).Stages(iStages).SD_z_FSfirstWallBaseStability AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FS_BasalStability) Then
-                                    Max_FS_BasalFin = Math.Min(Max_FS_BasalFin, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FS_BasalStability)
+                                    Min_FS_BasalFin = Math.Min(Min_FS_BasalFin, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FS_BasalStability)
 
                                 End If
 
@@ -691,8 +691,8 @@ Partial Module SummaryTableBuilder
 
                         Next
 
-                        If Max_FS_BasalFin <> 100000 Then
-                            oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_BasalFin, 2)
+                        If Min_FS_BasalFin <> 100000 Then
+                            oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_BasalFin, 2)
 
                         End If
 
@@ -706,7 +706,7 @@ Partial Module SummaryTableBuilder
                         'Basal Stability Check. Conventional.
                         Try
 
-                            Max_FS_BasalConv = 100000
+                            Min_FS_BasalConv = 100000
                             tmpMyReportLine = tmpMyReportLine + 1
                             oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
 
@@ -717,15 +717,15 @@ Partial Module SummaryTableBuilder
                                 For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
                                     If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_PAS AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage) Then
-                                        Max_FS_BasalConv = Math.Min(Max_FS_BasalConv, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage)
+                                        Min_FS_BasalConv = Math.Min(Min_FS_BasalConv, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage)
                                     End If
 
                                 Next
 
                             Next
 
-                            If Max_FS_BasalConv <> 100000 Then
-                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_BasalConv, 2)
+                            If Min_FS_BasalConv <> 100000 Then
+                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_BasalConv, 2)
 
                             End If
 
@@ -735,7 +735,7 @@ Partial Module SummaryTableBuilder
 
                         Try
 
-                            Max_FS_RotBase = 100000
+                            Min_FS_RotBase = 100000
                             tmpMyReportLine = tmpMyReportLine + 1
                             oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
                             tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
@@ -745,7 +745,7 @@ Partial Module SummaryTableBuilder
                                 For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
                                     If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_ROT AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).BasalStabilityRotationalBasalSlidingFS_ROT) Then
-                                        Max_FS_RotBase = Math.Min(Max_FS_RotBase, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).BasalStabilityRotationalBasalSlidingFS_ROT)
+                                        Min_FS_RotBase = Math.Min(Min_FS_RotBase, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).BasalStabilityRotationalBasalSlidingFS_ROT)
 
                                     End If
 
@@ -753,8 +753,8 @@ Partial Module SummaryTableBuilder
 
                             Next
 
-                            If Max_FS_RotBase <> 100000 Then
-                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_RotBase, 2)
+                            If Min_FS_RotBase <> 100000 Then
+                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_RotBase, 2)
 
                             End If
 
@@ -764,7 +764,7 @@ Partial Module SummaryTableBuilder
 
                         Try
 
-                            Max_FS_Penetration = 100000
+                            Min_FS_Penetration = 100000
                             tmpMyReportLine = tmpMyReportLine + 1
                             oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
                             tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
@@ -775,7 +775,7 @@ Partial Module SummaryTableBuilder
 
 
                                     If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_Embed AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Embed_FS_Embed) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Embed_FS_Embed)
+                                        Min_FS_Penetration = Math.Min(Min_FS_Penetration, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Embed_FS_Embed)
 
                                     End If
 
@@ -783,8 +783,8 @@ Partial Module SummaryTableBuilder
 
                             Next
 
-                            If Max_FS_Penetration <> 100000 Then
-                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_Penetration, 2)
+                            If Min_FS_Penetration <> 100000 Then
+                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_Penetration, 2)
 
                             End If
 
@@ -837,7 +837,7 @@ Partial Module SummaryTableBuilder
 
                         Try
 
-                            Max_FS_Penetration = 100000
+                            Min_FS_Penetration = 100000
                             tmpMyReportLine = tmpMyReportLine + 1
                             oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
                             tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
@@ -846,21 +846,21 @@ Partial Module SummaryTableBuilder
 
                                 If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated Then
                                     If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).Stages(iStages).FSrotBasAnchorAtTheBeginning) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSrotBasAnchorAtTheBeginning)
+                                        Min_FS_Penetration = Math.Min(Min_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSrotBasAnchorAtTheBeginning)
                                     End If
 
                                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
                                         If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).Stages(iStages).FSrotBasAnchorAtTheBeginning) Then
-                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSrotBasAnchorAtTheBeginning)
+                                            Min_FS_Penetration = Math.Min(Min_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSrotBasAnchorAtTheBeginning)
                                         End If
                                     End If
 
                                 End If
                             Next
 
-                            If Max_FS_Penetration <> 100000 Then
-                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_Penetration, 2)
+                            If Min_FS_Penetration <> 100000 Then
+                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_Penetration, 2)
 
                             End If
 
@@ -870,7 +870,7 @@ Partial Module SummaryTableBuilder
 
                         Try
 
-                            Max_FS_Penetration = 100000
+                            Min_FS_Penetration = 100000
                             tmpMyReportLine = tmpMyReportLine + 1
                             oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
                             tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
@@ -879,25 +879,25 @@ Partial Module SummaryTableBuilder
 
                                 If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated Then
                                     If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).Stages(iStages).FSvert) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSvert)
+                                        Min_FS_Penetration = Math.Min(Min_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSvert)
                                     End If
 
                                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
                                         If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).Stages(iStages).FSvert) Then
-                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSvert)
+                                            Min_FS_Penetration = Math.Min(Min_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSvert)
                                         End If
                                     End If
 
                                 End If
                             Next
 
-                            If Max_FS_Penetration <> 100000 Then
-                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_Penetration, 2)
+                            If Min_FS_Penetration <> 100000 Then
+                                oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_Penetration, 2)
 
                             End If
 
-                            If Max_FS_Penetration = -1 Then
+                            If Min_FS_Penetration = -1 Then
 
                                 If UnitConversions.StageCount = 1 Then
                                     oSummaryArray(tmpMyReportLine, jjj) = "N/A, No NVL - STR"
@@ -929,7 +929,7 @@ Partial Module SummaryTableBuilder
                 'Local circular stability.
                 Try
 
-                    Max_FS_CircStab = 100000
+                    Min_FS_CircStab = 100000
                     tmpMyReportLine = tmpMyReportLine + 1
                     oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58296)
                     tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
@@ -938,13 +938,13 @@ Partial Module SummaryTableBuilder
 
                         For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
                             If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_CircularStabilityCheck AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_FS_Circular) Then
-                                Max_FS_CircStab = Math.Min(Max_FS_CircStab, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_FS_Circular)
+                                Min_FS_CircStab = Math.Min(Min_FS_CircStab, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_FS_Circular)
                             End If
                         Next
                     Next
 
-                    If Max_FS_CircStab <> 100000 Then
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Max_FS_CircStab, 2)
+                    If Min_FS_CircStab <> 100000 Then
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(Min_FS_CircStab, 2)
 
                     End If
 

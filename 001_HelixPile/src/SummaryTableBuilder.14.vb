@@ -194,7 +194,7 @@ Partial Module SummaryTableBuilder
                     Catch ex As Exception
                         MySoilArray(nDS, i) = "Error"
                     End Try
-                    Dim MinAnchorStressCheck As Double = 0.0
+                    Dim MaxAnchorStressCheck As Double = 0.0
                     nDS += 1
                     CountAnchor = -1
                     Try
@@ -202,11 +202,11 @@ Partial Module SummaryTableBuilder
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 If MySoil.Supports2(Jsa).Type <= 2 Or MySoil.Supports2(Jsa).Type = 17 Then
-                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).StressCheck(i))
+                                    MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, MySoil.Supports2(Jsa).StressCheck(i))
                                 End If
                             End If
                         Next
-                        If MinAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
+                        If MaxAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
                     Catch ex As Exception
                         MySoilArray(nDS, i) = "Error"
                     End Try
@@ -220,9 +220,9 @@ Partial Module SummaryTableBuilder
                             End If
                         End If
                         If pil >= 0.0F Then
-                            MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, pil)
-                            If MinAnchorStressCheck >= 0.0F Then
-                                MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2)
+                            MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, pil)
+                            If MaxAnchorStressCheck >= 0.0F Then
+                                MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2)
                             Else
                                 MySoilArray(nDS, i) = "Nay"
                             End If
@@ -230,18 +230,18 @@ Partial Module SummaryTableBuilder
                     Catch ex As Exception
                     End Try
                     'Stress Check Piles Pshear
-                    MinAnchorStressCheck = 0.0F
+                    MaxAnchorStressCheck = 0.0F
                     nDS += 1
                     Try
                         If MySoil.Supports2.Count - 1 < 0 Then Throw New Exception()
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 If MySoil.Supports2(Jsa).Type <= 2 Or MySoil.Supports2(Jsa).Type = 17 Then
-                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).UtilizationStr(i))
+                                    MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, MySoil.Supports2(Jsa).UtilizationStr(i))
                                 End If
                             End If
                         Next
-                        If MinAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
+                        If MaxAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
                     Catch ex As Exception
                         MySoilArray(nDS, i) = "Error"
                     End Try
@@ -255,9 +255,9 @@ Partial Module SummaryTableBuilder
                             End If
                         End If
                         If pil >= 0.0F Then
-                            MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, pil)
-                            If MinAnchorStressCheck >= 0.0F Then
-                                MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2)
+                            MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, pil)
+                            If MaxAnchorStressCheck >= 0.0F Then
+                                MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2)
                             Else
                                 MySoilArray(nDS, i) = "Nay"
                             End If
@@ -265,18 +265,18 @@ Partial Module SummaryTableBuilder
                     Catch ex As Exception
                     End Try
                     'Stress Check Piles Geo
-                    MinAnchorStressCheck = 0.0F
+                    MaxAnchorStressCheck = 0.0F
                     nDS += 1
                     Try
                         If MySoil.Supports2.Count - 1 < 0 Then Throw New Exception()
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 If MySoil.Supports2(Jsa).Type = 0 Then
-                                    MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, MySoil.Supports2(Jsa).StressCheck(i))
+                                    MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, MySoil.Supports2(Jsa).StressCheck(i))
                                 End If
                             End If
                         Next
-                        If MinAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
+                        If MaxAnchorStressCheck >= 0.0F Then MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2) Else MySoilArray(nDS, i) = "Nay"
                     Catch ex As Exception
                         MySoilArray(nDS, i) = "Error"
                     End Try
@@ -290,9 +290,9 @@ Partial Module SummaryTableBuilder
                             End If
                         End If
                         If pil >= 0.0F Then
-                            MinAnchorStressCheck = Math.Max(MinAnchorStressCheck, pil)
-                            If MinAnchorStressCheck >= 0.0F Then
-                                MySoilArray(nDS, i) = Math.Round(MinAnchorStressCheck, 2)
+                            MaxAnchorStressCheck = Math.Max(MaxAnchorStressCheck, pil)
+                            If MaxAnchorStressCheck >= 0.0F Then
+                                MySoilArray(nDS, i) = Math.Round(MaxAnchorStressCheck, 2)
                             Else
                                 MySoilArray(nDS, i) = "Nay"
                             End If

@@ -7,7 +7,7 @@ Partial Module SummaryTableBuilder
     ''' categories run.
     ''' </summary>
     Public Sub RemoveSecondWallItems(ByRef ws As DesignSection, ByRef stageindex As Integer, ByRef modelview As CountryLookup.ProjectModel)
-def:
+RestartSupports2:
         Try
             Dim count As Integer = ws.Supports2.Count - BinaryResources.GetInt(0)
             If count >= BinaryResources.GetInt(1) Then
@@ -17,7 +17,7 @@ def:
                 For jj = count To BinaryResources.GetInt(1) Step -1
                     If ws.Supports2.Item(jj).WallIndexEnd = BinaryResources.GetInt(0) Or ws.Supports2.Item(jj).WallIndex = BinaryResources.GetInt(0) Then
                         Erase_Support(jj, ws.Supports2, ws, CBool(BinaryResources.GetInt(0)), modelview)
-                        GoTo def
+                        GoTo RestartSupports2
 
                     End If
                 Next
@@ -36,51 +36,51 @@ def:
             Next
         Catch ex As Exception
         End Try
-ok:
+RestartSurcharges:
         Try
             Dim count As Integer = ws.Surcharges.Count - BinaryResources.GetInt(0)
             For jj = count To BinaryResources.GetInt(1) Step -1
                 If ws.Surcharges.Item(jj).IsOnWall And ws.Surcharges.Item(jj).WallIndex = BinaryResources.GetInt(0) Then
                     Erase_Surcharge(jj, ws.Surcharges)
-                    GoTo ok
+                    GoTo RestartSurcharges
                 End If
             Next
         Catch ex As Exception
         End Try
-kk:
+RestartAnchors2:
         Try
             ' An empty list jumps straight to the moment loads.
-            If ws.Anchors2.Count = 0 Then GoTo jfgh
+            If ws.Anchors2.Count = 0 Then GoTo MomentLoadsStart
             Dim count As Integer = ws.Anchors2.Count - BinaryResources.GetInt(0)
             For jj = count To BinaryResources.GetInt(1) Step -1
 
                 If ws.Anchors2.Item(jj).WallIndex = BinaryResources.GetInt(0) Then
                     PrescribedLoads.PrescribedLoad.Delete_PrescribedLoad(ws.Anchors2, jj)
-                    GoTo kk
+                    GoTo RestartAnchors2
 
                 End If
             Next
         Catch ex As Exception
         End Try
-jfgh:
-kdk:
+MomentLoadsStart:
+RestartMomentLoads:
         Try
-            If ws.MomentLoads.Count = 0 Then GoTo jfhh
+            If ws.MomentLoads.Count = 0 Then GoTo AnchorsStart
             Dim countx As Integer = ws.MomentLoads.Count - BinaryResources.GetInt(0)
             For jj = countx To BinaryResources.GetInt(1) Step -1
 
                 If ws.MomentLoads.Item(jj).WallIndex = BinaryResources.GetInt(0) Then
                     MomentLoads2.MomentLoad.DeleteMomentLoad(ws.MomentLoads, jj)
-                    GoTo kdk
+                    GoTo RestartMomentLoads
 
                 End If
             Next
         Catch ex As Exception
         End Try
-jfhh:
+AnchorsStart:
 
 
-fgjfasf:
+RestartAnchors:
         Try
             Dim count As Integer = ws.Anchors.Count - BinaryResources.GetInt(0)
             For jj = count To BinaryResources.GetInt(1) Step -1
@@ -88,7 +88,7 @@ fgjfasf:
                 If ws.Anchors.Item(jj).WallIndex = BinaryResources.GetInt(0) Then
                     BeamDrawing.DeleteWallElement(modelview, ws.Anchors, jj, ws, stageindex)
 
-                    GoTo fgjfasf
+                    GoTo RestartAnchors
 
                 End If
             Next

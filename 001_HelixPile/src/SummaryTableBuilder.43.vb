@@ -29,7 +29,7 @@ Partial Module SummaryTableBuilder
             Dim use_bond As Boolean
             Dim Factor_double_line As Integer
             Dim CorrFactKf As Double
-            Dim TanPhi As Double
+            Dim Theta As Double
             Dim UR_anch As Integer
             ' If Supports2 is Nothing, Count throws. UR_anch then becomes −1 and the method
             ' changes nothing.
@@ -155,10 +155,10 @@ Partial Module SummaryTableBuilder
                         ' The friction angle gets the same scaling as the anchor angle, because
                         ' Math trig functions work in radians.
                         Fh = soil.FrictionAngle * BinaryResources.GetDouble(Code10) / BinaryResources.GetDouble(90)
-                        ' This is an angle passed to Math.Tan at 159. It is saved in TanPhi_tbKp_a
+                        ' This is an angle passed to Math.Tan at 159. It is saved in Theta_tbKp_a
                         ' because Fh is overwritten with Yt inside the loop.
-                        TanPhi = BinaryResources.GetDouble(231) - Fh / BinaryResources.GetDouble(Code11)
-                        Dim TanPhi_tbKp_a = TanPhi
+                        Theta = BinaryResources.GetDouble(231) - Fh / BinaryResources.GetDouble(Code11)
+                        Dim Theta_tbKp_a = Theta
                         For i = 0 To NtbList
                             Dim itb As Integer
                             itb = LpossibleStages(i)
@@ -172,7 +172,7 @@ Partial Module SummaryTableBuilder
                                 TiebackDy = Me.Supports2(itb).Elevation - ytall
                                 ' Fh is reused here to hold the retained height Yt.
                                 Fh = Yt
-                                TanPhi = TanPhi_tbKp_a
+                                Theta = Theta_tbKp_a
                                 If use_bond = False Then
 
                                     ' cos² / |cos| reduces to |cos α|.
@@ -181,7 +181,7 @@ Partial Module SummaryTableBuilder
                                     ' Free length is Kf·H + (dy + Htb) / (sin α + |cos α| / tan
                                     ' θ), with θ the angle from 142. With Kf 0.2, H 6, dy 2, Htb
                                     ' 9, α 15° and tan θ 1.0, this gives 1.2 + 11 / 1.225 = 10.18.
-                                    Lfree = CorrFactKf * Fh + (TiebackDy + Lfree_allow) / (b1 + GR / Math.Tan(TanPhi))
+                                    Lfree = CorrFactKf * Fh + (TiebackDy + Lfree_allow) / (b1 + GR / Math.Tan(Theta))
                                     ' The length is floored at the unit minimum before rounding,
                                     ' so no result is shorter than UnitLength.
                                     Lfree = Math.Max(Lfree, UnitLength)
@@ -226,7 +226,7 @@ Partial Module SummaryTableBuilder
             Dim Lf As Double
             Dim iFactor_double_line As Integer, jFactor_double_line As Integer
             Dim CorrFactKf As Double
-            Dim TanPhi As Double
+            Dim Theta As Double
             Dim sb As Double
 
             'Set Trace points for tieback anchors
@@ -327,11 +327,11 @@ Partial Module SummaryTableBuilder
                     For j = 0 To Me.Supports2.Count - 1
                         Lfree(j) = BinaryResources.GetDouble(3)
                     Next
-                    TanPhi = BinaryResources.GetDouble(231) - Fh0 / BinaryResources.GetDouble(Code11)
-                    Dim TanPhi_tbKp_a0 = TanPhi
-                    Dim TanPhi_tbKpal As Double
+                    Theta = BinaryResources.GetDouble(231) - Fh0 / BinaryResources.GetDouble(Code11)
+                    Dim Theta_tbKp_a0 = Theta
+                    Dim Theta_tbKpal As Double
                     If UseRightWall Then
-                        TanPhi_tbKpal = BinaryResources.GetDouble(231) - Fh1 / BinaryResources.GetDouble(Code11)
+                        Theta_tbKpal = BinaryResources.GetDouble(231) - Fh1 / BinaryResources.GetDouble(Code11)
                     End If
 
                     For j = 0 To NtbList
@@ -344,21 +344,21 @@ Partial Module SummaryTableBuilder
                                 Lfree_allow = Htb0
                                 TiebackDy = Me.Supports2(k).Elevation - ytall0
                                 Fh = Yt0
-                                TanPhi = TanPhi_tbKp_a0
+                                Theta = Theta_tbKp_a0
 
                             ElseIf Me.Supports2(k).WallIndex = 1 Then
                                 Me.Walls(1).MyWall.WallWidth()
                                 Lfree_allow = Htb1
                                 TiebackDy = Me.Supports2(k).Elevation - ytall1
                                 Fh = Yt1
-                                TanPhi = TanPhi_tbKpal
+                                Theta = Theta_tbKpal
                             End If
 
                             GR = (Math.Cos(TiebackAlpha) * Math.Cos(TiebackAlpha)) / (Math.Abs(Math.Cos(TiebackAlpha)))
                             b1 = Math.Sin(TiebackAlpha)
                             ' This is the same formula as AutoSizeTiebackSupports, with no
                             ' bond-elevation mode.
-                            Lf = CorrFactKf * Fh + (TiebackDy + Lfree_allow) / (b1 + GR / Math.Tan(TanPhi))
+                            Lf = CorrFactKf * Fh + (TiebackDy + Lfree_allow) / (b1 + GR / Math.Tan(Theta))
                             Lf = Math.Max(Lf, UnitLength)
                             Lf = Math.Round(Lf, 2)
                             Lf = Math.Round(Lf, 2)

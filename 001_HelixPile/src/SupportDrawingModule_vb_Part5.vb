@@ -55,7 +55,7 @@ Partial Friend Module SupportDrawingModule
 				End If
 
 				Dim y_surface_left As Double = SurfaceCalculations.Y_SurfaceNoWalls(x2, CORE)
-				Dim lfactor As Double = BinaryResources.GetDouble(12)
+				Dim waveAngle As Double = BinaryResources.GetDouble(12)
 				' This is never set False, so DrawWaveBetweenCoordinates always replaces the
 				' stored wavelength with its fixed drawing length.
 				Dim speedleft As Boolean = True
@@ -70,11 +70,11 @@ Partial Friend Module SupportDrawingModule
 						' its phase begins at the wall.
 						ismajor = False
 						If start_first = -1 Then
-							lfactor = BinaryResources.GetDouble(84)
+							waveAngle = BinaryResources.GetDouble(84)
 						End If
 
-						' lfactor is passed as the starting phase angle, not as a length factor.
-						DrawWaveBetweenCoordinates(speedleft, g, expar, x, z, CORE, x1, x2, sel.Z, ismajor, DrawingData, lfactor)
+						' waveAngle is passed as the starting phase angle.
+						DrawWaveBetweenCoordinates(speedleft, g, expar, x, z, CORE, x1, x2, sel.Z, ismajor, DrawingData, waveAngle)
 
 					End If
 
@@ -86,15 +86,15 @@ Partial Friend Module SupportDrawingModule
 					If start_first <> 0 Then
 
 						ismajor = True
-						' lfactor is reset in both branches because the left side may already have
+						' waveAngle is reset in both branches because the left side may already have
 						' changed it.
 						If start_first = -1 Then
-							lfactor = BinaryResources.GetDouble(84)
+							waveAngle = BinaryResources.GetDouble(84)
 						Else
-							lfactor = BinaryResources.GetDouble(12)
+							waveAngle = BinaryResources.GetDouble(12)
 						End If
 
-						DrawWaveBetweenCoordinates(speedleft, g, expar, x, z, CORE, x2right, x_right, sel.Z, ismajor, DrawingData, lfactor)
+						DrawWaveBetweenCoordinates(speedleft, g, expar, x, z, CORE, x2right, x_right, sel.Z, ismajor, DrawingData, waveAngle)
 
 					End If
 

@@ -69,13 +69,13 @@ Module SupportElements
         Public Function GetDescription(ByRef f As CountryLookup.ProjectModel) As String
 
             Select Case Type
-                Case 0
+                Case TypeTieback
                     Return "Tieback " & Name & " from section " & f.Slots(SectionIndex).Name & " with S=" & Math.Round(Spacing, 3) & f.GeneralInfo.Panel
-                Case 1
+                Case TypeRaker
                     Return "Raker " & Name & " from section " & f.Corners(SectionIndex).name & " with S=" & Math.Round(Spacing, 3) & f.GeneralInfo.Panel
-                Case 2
+                Case TypeSlab
                     Return "Slab " & Name & " from section " & f.Slabs(SectionIndex).Name & " with S=" & Math.Round(Spacing, 3) & f.GeneralInfo.Panel
-                Case 4
+                Case TypePile
 
                     Return "Anchor " & Name
 
@@ -119,11 +119,11 @@ Module SupportElements
 
             Select Case Type
 
-                Case 0
+                Case TypeTieback
                     MySupport.Type = 0
-                Case 1
+                Case TypeRaker
                     MySupport.Type = 2
-                Case 2
+                Case TypeSlab
                     MySupport.Type = 3
             End Select
 
@@ -234,20 +234,20 @@ Module SupportElements
 
             Select Case Type
 
-                Case 0
+                Case TypeTieback
 
                     SupportDrawingModule.BoringSectionRenderer.DrawTieback(g, MySupport, f.Slots(SectionIndex), radSup, UX, UY, Tr, sectionUnity, doTransparent, alpha, ShowStress, LWeight, Font, ShowIDs, Mylabel)
 
-                Case 1
+                Case TypeRaker
 
                     SupportDrawingModule.BoringSectionRenderer.DrawRaker(g, MySupport, f.Corners(SectionIndex), radSup, UX, UY, Tr, sectionUnity, doTransparent, alpha, ShowStress, LWeight, Font, Mylabel)
 
-                Case 2
+                Case TypeSlab
 
                     DrawConcreteElem(g, MySupport, f.Slabs(SectionIndex), radSup, UX, UY, Tr, sectionUnity, doTransparent, alpha, ShowStress, LWeight, Font, Mylabel)
                     DrawSurcharge(g, radSup, UX, UY, Tr, sectionUnity, totLoads, doTransparent, alpha, UnitConversions.LabelFont, Color.Green)
 
-                Case 4
+                Case TypePile
 
                     'draws the center line of the pile and the numbered section and small text
                     Footing.DrawSide(g, Tr, radSup, UX, UY, sectionUnity, f.NonHelicalSections, f.ExtraSettings, doTransparent, alpha, Font, LWeight, CInt(IsActive(radSup)), False)
@@ -744,7 +744,7 @@ Module SupportElements
 
             Select Case Type
 
-                Case 0
+                Case TypeTieback
 
                     MySupport.Spacing = Spacing             'the form shows the support
                     MySupport.Angle = Angle                 'so it must match the key parameters
@@ -805,7 +805,7 @@ Module SupportElements
                     End If
 
 
-                Case 1, 2
+                Case TypeRaker, TypeSlab
                     MySupport.Spacing = Spacing
                     MySupport.Angle = Angle
                     MySupport.Lfree = Lfree
@@ -849,7 +849,7 @@ Module SupportElements
                         txtExtra &= ", Coordinate of connected item=" & Math.Round(Ss2.Elevation, 3)
                     End If
 
-                    Dim Dummy As New SlabReinforcement.SlabPoint With {.X = EndX(), .Z = EndZ()}
+                    Dim PreviousEnd As New SlabReinforcement.SlabPoint With {.X = EndX(), .Z = EndZ()}
 
                     Dim CreateSup As New HelixPile.FRM_ModSupport(js, SelS, SelG, nn, onExcavationLine, fraz, fraz3, fraz1, False, txtExtra)
 
@@ -897,13 +897,13 @@ Module SupportElements
                         End If
 
                         If Me.ConnectEndItemTag = "" Then CheckCoordinates(f, Nothing)
-                        CheckCoordinatesConnectedElements(Tag, f, Dummy) 'because we have computed the new coordinates
+                        CheckCoordinatesConnectedElements(Tag, f, PreviousEnd) 'because we have computed the new coordinates
 
                         If ForceList = True Then CheckCoordinates3D(CountryLookup.Project3D)
 
                     End If
 
-                Case 4
+                Case TypePile
 
                     MySupport.Spacing = Spacing
                     MySupport.Angle = Angle
@@ -944,7 +944,7 @@ Module SupportElements
                                             Dim S As SupportElement = ReturnFromTag(f.Surcharges2, ConnectStartItemTag)
                                             If S IsNot Nothing Then
                                                 Select Case S.Type
-                                                    Case 2
+                                                    Case TypeSlab
                                                         Dim DeltaZtieback = S.MySupport.Elevation + Math.Sin(ToRadians(S.Angle)) * LOff1
                                                         StartNode.Z = DeltaZtieback
                                                         Me.Footing.Element.MyPile.Z = DeltaZtieback
@@ -980,7 +980,7 @@ Module SupportElements
             End Select
 
         End Sub
-        Public Sub CheckCoordinates(ByRef f As SummaryTableBuilder.DesignSection, Optional ByVal Dummy As SlabReinforcement.SlabPoint = Nothing)
+        Public Sub CheckCoordinates(ByRef f As SummaryTableBuilder.DesignSection, Optional ByVal PreviousEnd As SlabReinforcement.SlabPoint = Nothing)
 
             Select Case ConnectionTypeStart
                 Case 33     'whole element connected to a connection point
@@ -1041,18 +1041,18 @@ Module SupportElements
                     If f Is Nothing = False Then
                         Dim Sjk As SupportElement = f.CalculationOptions.ReturnSupportElementFromTag(f, ConnectEndItemTag)
                         If Sjk Is Nothing = False Then
-                            If Dummy Is Nothing Then
+                            If PreviousEnd Is Nothing Then
                                 EndNode.X = Sjk.StartX() + LOff2 * Math.Cos(ToRadians(Sjk.Angle))
                                 EndNode.Z = Sjk.StartZ() + LOff2 * Math.Sin(ToRadians(Sjk.Angle))
 
                             Else
                                 If Sjk.Tag = ConnectEndItemTag Then
-                                    Dim onGrip As Double = Math.Sqrt((EndX() - Dummy.X) ^ 2 + (EndZ() - Dummy.Z) ^ 2)
+                                    Dim onGrip As Double = Math.Sqrt((EndX() - PreviousEnd.X) ^ 2 + (EndZ() - PreviousEnd.Z) ^ 2)
                                     EndNode.X = Sjk.EndX() + onGrip * Math.Cos(ToRadians(Sjk.Angle))
                                     EndNode.Z = Sjk.EndZ() + onGrip * Math.Sin(ToRadians(Sjk.Angle))
                                     Me.LOff2 = Math.Sqrt((Sjk.StartX() - EndX()) ^ 2 + (Sjk.StartZ() - EndZ()) ^ 2)
                                 Else
-                                    Dim onGrip As Double = Math.Sqrt((StartX() - Dummy.X) ^ 2 + (StartZ() - Dummy.Z) ^ 2)
+                                    Dim onGrip As Double = Math.Sqrt((StartX() - PreviousEnd.X) ^ 2 + (StartZ() - PreviousEnd.Z) ^ 2)
                                     EndNode.X = Sjk.EndX() + onGrip * Math.Cos(ToRadians(Sjk.Angle))
                                     EndNode.Z = Sjk.EndZ() + onGrip * Math.Sin(ToRadians(Sjk.Angle))
                                     Me.LOff2 = Math.Sqrt((Sjk.StartX() - EndX()) ^ 2 + (Sjk.StartZ() - EndZ()) ^ 2)
@@ -1079,7 +1079,7 @@ Module SupportElements
             End Select
 
         End Sub
-        Public Sub RecheckLoffset1(ByRef f As SummaryTableBuilder.DesignSection, Optional ByVal Dummy As SlabReinforcement.SlabPoint = Nothing)
+        Public Sub RecheckLoffset1(ByRef f As SummaryTableBuilder.DesignSection, Optional ByVal PreviousEnd As SlabReinforcement.SlabPoint = Nothing)
 
             Select Case ConnectionTypeStart
                 Case 33     'whole element connected to a connection point
@@ -1123,17 +1123,17 @@ Module SupportElements
                     End If
 
                     Select Case Type
-                        Case 0
+                        Case TypeTieback
                             If MySupport IsNot Nothing Then
                                 MySupport.Elevation = StartNode.Z
                             End If
 
-                        Case 4
+                        Case TypePile
                             If Footing.Element IsNot Nothing Then
                                 Footing.Element.MyPile.Z = StartNode.Z
                             End If
 
-                        Case 1
+                        Case TypeRaker
                             If MySupport IsNot Nothing Then
                                 MySupport.Elevation = StartNode.Z
                             End If
@@ -1143,7 +1143,7 @@ Module SupportElements
                 Case -1
 
                     Select Case Type
-                        Case 4
+                        Case TypePile
 
                             If Footing.Element IsNot Nothing Then
 
@@ -1212,7 +1212,7 @@ Module SupportElements
                     If R IsNot Nothing Then
                         EndNode.Z = R.GetCenterElevation(f.TopoSurfaces, f)
 
-                        If Me.Type = 1 Then
+                        If Me.Type = TypeRaker Then
 
                             Dim Lfree As Double = Math.Round((Me.StartNode.Z - Me.EndNode.Z) * Math.Sin(ToRadians(MySupport.Angle)), 6)
 
@@ -1230,11 +1230,11 @@ Module SupportElements
                 Case -1
 
                     Select Case Type
-                        Case 0
+                        Case TypeTieback
                             EndNode.X = StartNode.X + Math.Cos(ToRadians(Footing.localROT)) * (Lfree + Lfix) * Math.Cos(ToRadians(Footing.Element.Angle()))
                             EndNode.Y = StartNode.Y + Math.Sin(ToRadians(Footing.localROT)) * (Lfree + Lfix) * Math.Cos(ToRadians(Footing.Element.Angle()))
                             EndNode.Z = StartNode.Z - (Lfree + Lfix) * Math.Sin(ToRadians(Footing.Element.Angle()))
-                        Case 4
+                        Case TypePile
                             EndNode.X = StartNode.X + Math.Cos(ToRadians(Footing.localROT)) * (Lfree + Lfix) * Math.Cos(ToRadians(Footing.Element.Angle()))
                             EndNode.Y = StartNode.Y + Math.Sin(ToRadians(Footing.localROT)) * (Lfree + Lfix) * Math.Cos(ToRadians(Footing.Element.Angle()))
                             EndNode.Z = StartNode.Z - (Lfree + Lfix) * Math.Sin(ToRadians(Footing.Element.Angle()))
@@ -1326,8 +1326,8 @@ Module SupportElements
 
         End Function
 
-        Public Shared Sub CheckCoordinatesConnectedElements(ByRef Tag As String, ByRef f1 As SummaryTableBuilder.DesignSection, Optional ByVal Dummy As SlabReinforcement.SlabPoint = Nothing)
-            'Dummy carries the previous end coordinates of the element that was modified
+        Public Shared Sub CheckCoordinatesConnectedElements(ByRef Tag As String, ByRef f1 As SummaryTableBuilder.DesignSection, Optional ByVal PreviousEnd As SlabReinforcement.SlabPoint = Nothing)
+            'PreviousEnd carries the previous end coordinates of the element that was modified
 
             For Each Tiex In f1.Surcharges2
 
@@ -1338,7 +1338,7 @@ Module SupportElements
                 If Tiex.ConnectionTypeEnd = 34 AndAlso Tiex.ConnectEndItemTag = Tag Then Go = True
 
                 If Go Then 'we do not want to cycle coordinate checking for everyone
-                    Tiex.CheckCoordinates(f1, Dummy)
+                    Tiex.CheckCoordinates(f1, PreviousEnd)
 
                 End If
 
@@ -1550,7 +1550,7 @@ Module SupportElements
             Select Case Type
 
 
-                Case 4
+                Case TypePile
 
                     If Footing.Element.MyPile.BottomEnd Is Nothing Then Footing.Element.MyPile.BottomEnd = New PathDetection.PathShape
                     Return Footing.Element.MyPile.BottomEnd
@@ -1625,7 +1625,7 @@ Module SupportElements
 
             Select Case Type
 
-                Case 4
+                Case TypePile
 
                     If MySupport IsNot Nothing Then
 

@@ -439,7 +439,7 @@ Module SurchargeCalculations
                                 , ByRef WL As StageListHelpers.StageSettings _
                                 , ByRef wv As SummaryTableBuilder.DesignSection _
                                 , ByRef STG As Integer _
-                                , ByVal Ka As Double _
+                                , ByVal BetaDeg As Double _
                                 , ByRef k As Double _
                                 , ByRef IncludesOCR As Boolean _
                                 , ByRef kCH As Double _
@@ -474,13 +474,13 @@ Module SurchargeCalculations
                                               , WL _
                                               , wv _
                                               , STG _
-                                              , Ka _
+                                              , BetaDeg _
                                               , k _
                                               , DataPoints_SEGMENTWISE)
                 Exit Sub
             End If
             If ld = BinaryResources.GetInt(18) Then IncludeExcavationZone = True
-            Call StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(S, SB, WL, wv, STG, Ka, k _
+            Call StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(S, SB, WL, wv, STG, BetaDeg, k _
                                                          , kCH, OCR_ _
                                                          , DataPoints_SEGMENTWISE, IncludeExcavationZone, gi)
         Else
@@ -494,7 +494,7 @@ Module SurchargeCalculations
                                         , ByRef WL As StageListHelpers.StageSettings _
                                         , ByRef wv As SummaryTableBuilder.DesignSection _
                                         , ByRef STG As Integer _
-                                        , ByVal Ka As Double _
+                                        , ByVal BetaDeg As Double _
                                         , ByRef k As Double _
                                         , ByRef DataPoints_SEGMENTWISE As WallAnalysis.RetainingWall)
         'Made June 07, 2012
@@ -508,10 +508,10 @@ Module SurchargeCalculations
 
         Dim X1 As Double = WL.LeftSurface(0).X
         Dim X2 As Double = WL.RightSurface(WL.RightSurface.GetUpperBound(0)).X
-        Dim LoadFaqtxuh As Double = 90 - Ka
-        LoadFaqtxuh *= Math.PI / 180
+        Dim DistributionAngle As Double = 90 - BetaDeg
+        DistributionAngle *= Math.PI / 180
 
-        Call StripSurcharge_ApplyToVerticalStress(a, SB, WL, wv, STG, X1, X2, SVL, SVR, LoadFaqtxuh, k)
+        Call StripSurcharge_ApplyToVerticalStress(a, SB, WL, wv, STG, X1, X2, SVL, SVR, DistributionAngle, k)
         GeometryHelpers.Array_Copy(SVL, SVLINc, -1)
         GeometryHelpers.Array_Copy(SVR, SVRINC, -1)
 
@@ -540,7 +540,7 @@ Module SurchargeCalculations
                                                  , ByRef WL As StageListHelpers.StageSettings _
                                                  , ByRef wv As SummaryTableBuilder.DesignSection _
                                                  , ByRef STG As Integer _
-                                                 , ByVal Ka As Double _
+                                                 , ByVal BetaDeg As Double _
                                                  , ByRef k As Double _
                                                  , ByRef kCHECK As Double _
                                                  , ByRef SP As SoilCodeDefaults.SoilCodeSet _
@@ -556,8 +556,8 @@ Module SurchargeCalculations
 
         Dim X1 As Double = WL.LeftSurface(0).X
         Dim X2 As Double = WL.RightSurface(WL.RightSurface.GetUpperBound(0)).X
-        Dim LoadFaqtxuh As Double = 90 - Ka
-        LoadFaqtxuh *= Math.PI / 180
+        Dim DistributionAngle As Double = 90 - BetaDeg
+        DistributionAngle *= Math.PI / 180
 
         Dim XRef As Double = SB.RES.x
         If S.GetX(0) > WL.RightSurface(0).X Then
@@ -565,7 +565,7 @@ Module SurchargeCalculations
         End If
 
         Call StripSurcharge_ApplyToVerticalOneDirection(S, STG, XRef, WL, wv _
-                                                , X1, X2, LoadFaqtxuh, SB.RES.EL, SVLINc _
+                                                , X1, X2, DistributionAngle, SB.RES.EL, SVLINc _
                                                 , SVL, SVRINC, SVR, k, kCHECK, SP, gi)
 
         If IncludeExcavationZoneForExternalWalls Then
@@ -1102,7 +1102,7 @@ Module SurchargeCalculations
                                            , ByRef WL As StageListHelpers.StageSettings _
                                            , ByRef wv As SummaryTableBuilder.DesignSection _
                                            , ByRef IEP As Integer _
-                                           , ByVal Percent As Double _
+                                           , ByVal BetaDeg As Double _
                                            , ByRef k As Double _
                                            , ByRef kCH As Double _
                                            , ByRef OCR_ As SoilCodeDefaults.SoilCodeSet _
@@ -1139,7 +1139,7 @@ Module SurchargeCalculations
         TemporarySTGinput.Stages(IEP).qZ1 = Q.PzLoads(IEP) / Di
         TemporarySTGinput.Stages(IEP).qZ2 = TemporarySTGinput.GetStageZ(0, IEP)
 
-        Call StripSurcharges_ApplyFromVerticalStressAndKa(TemporarySTGinput, SB, WL, wv, IEP, Percent, k, True, kCH _
+        Call StripSurcharges_ApplyFromVerticalStressAndKa(TemporarySTGinput, SB, WL, wv, IEP, BetaDeg, k, True, kCH _
                     , OCR_, ClaySpringConstants, BoringList, custloaddist, ld, DatapointSegmentWise, gi)
 
     End Sub

@@ -498,8 +498,8 @@ Partial Friend Module SurfaceLineModule
             sgb = MyProject.SurfaceLines.Count - 1
             Dim ELm(0) As Double
             Dim PositionInLayer(0) As Integer
-            ' Despite its name, LineIndexes receives the elevations where each line crosses ChX.
-            Dim LineIndexes() As Double
+            ' CrossingElevations receives the elevations where each line crosses ChX.
+            Dim CrossingElevations() As Double
             Dim OCRm(0) As Double
             i = 0
 
@@ -510,9 +510,9 @@ Partial Friend Module SurfaceLineModule
             OCRm(0) = System.Math.Max(MyProject.SurfaceLines(i).OCR, 1)
             For i = 0 To sgb
 
-                If Y_Line(MyProject.SurfaceLines(i), ChX, LineIndexes) Then
+                If Y_Line(MyProject.SurfaceLines(i), ChX, CrossingElevations) Then
                     j = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-                    InsertMultizone(ELm, PositionInLayer, LineIndexes, j, OCRm, MyProject.SurfaceLines(i).OCR)
+                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, MyProject.SurfaceLines(i).OCR)
                 End If
             Next i
 
@@ -557,7 +557,7 @@ Partial Friend Module SurfaceLineModule
             sgb = MyProject.SurfaceLines.Count - 1
             Dim ELm(0) As Double
             Dim PositionInLayer(0) As Integer
-            Dim LineIndexes() As Double
+            Dim CrossingElevations() As Double
             Dim OCRm(0) As Double
             i = 0
 
@@ -566,9 +566,9 @@ Partial Friend Module SurfaceLineModule
             OCRm(0) = System.Math.Max(MyProject.SurfaceLines(i).OCR, 1)
             For i = 0 To sgb
 
-                If Y_Line(MyProject.SurfaceLines(i), ChX, LineIndexes) Then
+                If Y_Line(MyProject.SurfaceLines(i), ChX, CrossingElevations) Then
                     j = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-                    InsertMultizone(ELm, PositionInLayer, LineIndexes, j, OCRm, MyProject.SurfaceLines(i).OCR)
+                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, MyProject.SurfaceLines(i).OCR)
                 End If
             Next i
 

@@ -39,12 +39,12 @@ Friend Module TestDataModule
         End Sub
 
 #Region "Static Methods"
-        Public Shared Function ReturnListBasedOnCriteria(ByRef rwfe As List(Of TestRecord2), Optional ByVal typ As Integer = -1,
+        Public Shared Function ReturnListBasedOnCriteria(ByRef records As List(Of TestRecord2), Optional ByVal typ As Integer = -1,
                                                          Optional ByVal BoringIndex As Integer = -1, Optional ByVal SoilIndex As Integer = -1) As List(Of TestRecord2)
-            If rwfe.Count = 0 Then Return Nothing
-            Dim rwfewd As New List(Of TestRecord2)
+            If records.Count = 0 Then Return Nothing
+            Dim matches As New List(Of TestRecord2)
             Dim qualify As Boolean
-            For Each var In rwfe
+            For Each var In records
                 qualify = True
                 If typ >= 0 Then
                     If var.TestType <> typ Then qualify = False 'move on to the next one
@@ -55,12 +55,12 @@ Friend Module TestDataModule
                 If SoilIndex >= 0 Then
                     If var.SoilIndex <> SoilIndex Then qualify = False 'move on to the next one
                 End If
-                If qualify = True Then rwfewd.Add(var)
+                If qualify = True Then matches.Add(var)
             Next
-            Return rwfewd
+            Return matches
         End Function
-        Public Shared Function ReturnTestBasedOnType(ByRef rwfe As List(Of TestRecord2), ByRef typ As Integer) As TestRecord2
-            For Each var In rwfe
+        Public Shared Function ReturnTestBasedOnType(ByRef records As List(Of TestRecord2), ByRef typ As Integer) As TestRecord2
+            For Each var In records
                 If var.TestType = typ Then
                     Return var
                 End If
@@ -338,9 +338,9 @@ Friend Module TestDataModule
         End Sub
 
 #Region "Generic Methods"
-        Public Shared Function GenerateObjectList(ByRef rwfe As List(Of TestRecord2)) As List(Of Object)
+        Public Shared Function GenerateObjectList(ByRef records As List(Of TestRecord2)) As List(Of Object)
             Dim o As List(Of Object) = New List(Of Object)
-            o.AddRange(rwfe)
+            o.AddRange(records)
             Return o
         End Function
         Public Shared Function ReturnMaxValInput(ByRef gky As List(Of TestRecord2), ByRef ofof As Integer) As Double

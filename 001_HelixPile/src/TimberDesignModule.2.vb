@@ -81,8 +81,7 @@ Partial Module TimberDesignModule
 
         Public Function PnRect(ByRef A As Double, ByRef FcMonom As Double, ByRef Emin As Double, ByRef d As Double, ByVal Lx As Double, ByRef projectManagerUnit As ProjectInfoHelper.ProjectInfo2, ByRef ke As Double, ByRef c As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef theLoc As String) As Double
             Dim St As Double = AASHTO_Cp(FcMonom, ke, Emin, d, Lx, projectManagerUnit, c, report, theLoc)
-            Dim Pn As Double = NominalAxialStrength(A, FcMonom, projectManagerUnit, St, report, theLoc)
-            Return Pn
+            Return NominalAxialStrength(A, FcMonom, projectManagerUnit, St, report, theLoc)
         End Function
         Public Function ReturnKce(ByRef section As Integer, ByRef report As FormulaFormatting.FractionBuilder) As Double
 
@@ -145,8 +144,7 @@ Partial Module TimberDesignModule
             Dim e As Double = BinaryResources.GetDouble(251)
             Dim kc As Double = BinaryResources.GetDouble(979)
             Dim St As Double = AASHTO_Cp(FcMonom, kc, Emin, k, Dmax, projectManagerUnit, e, report, theLOcat)
-            Dim Pn As Double = NominalAxialStrength(A, FcMonom, projectManagerUnit, St, report, theLOcat)
-            Return Pn
+            Return NominalAxialStrength(A, FcMonom, projectManagerUnit, St, report, theLOcat)
         End Function
         Public Function NominalAxialStrength(ByRef A As Double, ByRef Fc As Double, ByRef projectManagerUnit As ProjectInfoHelper.ProjectInfo2, ByRef Cp As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef theLoc As String) As Double
             NominalAxialStrength = A * Fc * Cp * projectManagerUnit.Ratio

@@ -186,16 +186,14 @@ Partial Module TunnelData
                 Try
                     Dim p1 As SlabReinforcement.SlabPoint = Points.Item(MinXIndex)
                     Dim p2 As SlabReinforcement.SlabPoint = Points.Item(EndIndex)
-                    Dim Ang As Double = FindAnglefromX(p1, p2)
-                    Return Ang
+                    Return FindAnglefromX(p1, p2)
                 Catch ex As Exception
 
                 End Try
             Else
                 Dim p10 As SlabReinforcement.SlabPoint = Points.Item(0)
                 Dim p20 As SlabReinforcement.SlabPoint = Points.Item(CInt(Points.Count / 3))
-                Dim Ang10 As Double = FindAnglefromX(p10, p20)
-                Return Ang10
+                Return FindAnglefromX(p10, p20)
             End If
             Return 0
 

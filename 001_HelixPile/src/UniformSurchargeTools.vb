@@ -1125,8 +1125,8 @@ Module UniformSurchargeTools
             ListofUniformALSurcharges = Nothing
             Dim SURnum As Integer = -1
             For Each oNode As Xml.XmlNode In defList
-                Dim sValmfsdName As String = oNode.LocalName
-                Select Case sValmfsdName
+                Dim sNodeName As String = oNode.LocalName
+                Select Case sNodeName
                     Case p.LG_anoDEFstring(54)
                         Dim count_ As Integer = CInt(oNode.InnerText) 'number of values
                         If count_ >= 0 Then

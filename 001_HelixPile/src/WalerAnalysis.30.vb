@@ -673,9 +673,9 @@ NextSegment:
                 Dim Fi As Double = GeometryHelpers.FindAnglefromX(Dy, DY1, X0, Y0)
 
                 'Take a test point along the bisector of the two wall segments
-                Dim FI_Eq As Double = 1000.0#
-                Dim xE As Double = MidNode.X + FI_Eq * Math.Cos(Fi)
-                Dim yE As Double = MidNode.Y + FI_Eq * Math.Sin(Fi)
+                Dim TestDistance As Double = 1000.0#
+                Dim xE As Double = MidNode.X + TestDistance * Math.Cos(Fi)
+                Dim yE As Double = MidNode.Y + TestDistance * Math.Sin(Fi)
 
                 Return WList.Perimeters(desWallPerimeters(Me.WP_Index).PER_Index).PointIsWithinPerimeter(desNodes, desKeepOutLocations, xE, yE)
             Else

@@ -73,8 +73,7 @@ Module WallAnalysis
 
         Public Function WallType() As Integer
             If UseRT_Wall = False Then
-                Dim Result = CountryLookup.Project3D.Walls(MyWallIndex).WallType
-                Return Result
+                Return CountryLookup.Project3D.Walls(MyWallIndex).WallType
             Else
                 Return 18
             End If
@@ -590,15 +589,11 @@ Module WallAnalysis
 
 
         Public Function GetNd() As Integer
-            Dim Result As Integer
-            Result = RES.ElementLengths.GetUpperBound(0)
-            Return Result
+            Return RES.ElementLengths.GetUpperBound(0)
         End Function
 
         Public Function NodeCount() As Integer
-            Dim Result As Integer
-            Result = RES.ElementLengths.GetUpperBound(0)
-            Return Result
+            Return RES.ElementLengths.GetUpperBound(0)
         End Function
 
         ' the largest and smallest wall displacement over all nodes and stages
@@ -612,38 +607,27 @@ Module WallAnalysis
             Return DisplacementDx.Cast(Of Double).Min()
         End Function
         Public Function Top() As Double
-            Dim Result = RES.Top
-            Return Result
+            Return RES.Top
         End Function
 
         Public Function XCoordinate() As Double
-            Dim Result As Double
-            Result = RES.X
-            Return Result
+            Return RES.X
         End Function
 
         Public Function YCoordinate() As Double
-            Dim Result As Double
-            Result = RES.Y
-            Return Result
+            Return RES.Y
         End Function
 
         Public Function Width() As Double
-            Dim Result As Double
-            Result = RES.W
-            Return Result
+            Return RES.W
         End Function
 
         Public Function Length() As Double
-            Dim Result As Double
-            Result = RES.L
-            Return Result
+            Return RES.L
         End Function
 
         Public Function ReturnBottom() As Double
-            Dim Result As Double
-            Result = RES.Top - RES.L
-            Return Result
+            Return RES.Top - RES.L
         End Function
 
         Public Function Find_iAtEL(ByVal EL As Double) As Integer
@@ -668,8 +652,8 @@ Module WallAnalysis
 
             Dim iA As Integer = 0
             Dim iB As Integer = RES.Moment.GetUpperBound(1)
-            If lastStage >= 0 Then iB = CInt(lastStage)
-            If firstStage >= 0 Then iA = CInt(firstStage)
+            If lastStage >= 0 Then iB = lastStage
+            If firstStage >= 0 Then iA = firstStage
 
             Dim ei As Integer = RES.Moment.GetUpperBound(0)
             minM = New Double(ei + 0) {}
@@ -695,8 +679,8 @@ Module WallAnalysis
 
             Dim iA As Integer = 0
             Dim iB As Integer = RES.Moment.GetUpperBound(1)
-            If lastStage >= 0 Then iB = CInt(lastStage)
-            If firstStage >= 0 Then iA = CInt(firstStage)
+            If lastStage >= 0 Then iB = lastStage
+            If firstStage >= 0 Then iA = firstStage
 
             Dim ei As Integer = RES.Moment.GetUpperBound(0)
             maxVT = New Double(ei + 0) {}

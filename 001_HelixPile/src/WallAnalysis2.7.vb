@@ -182,7 +182,7 @@ Partial Module WallAnalysis2
             Dim PK1 As Integer = GetInt(831)
 
             Dim KP As Integer
-            Dim nteta, IIiluhTEta, Ilih_Gamma, fsrSUM As Double
+            Dim nteta, AcceptanceTeta, Cooling_Gamma, fsrSUM As Double
             Dim MiniIteration As Integer
             Dim UpperPT, jaScenaR, TaMinHaND, TaMaxHaND As Integer
             Dim Subs_uv, Subs_W, nsucc_u, SiloviZnam, Temperatura, MoveVu, MoveVw As Double
@@ -232,7 +232,7 @@ Partial Module WallAnalysis2
                 End If
 
                 nteta = d0 * HeatFactor
-                IIiluhTEta = e0 * HeatFactor
+                AcceptanceTeta = e0 * HeatFactor
 
                 For MiniIteration = GetInt(0) To CInt(nR_Width * (GetDouble(17) + GetDouble(17) / Max(Temp_d, GetDouble(17)))) Step GetInt(0)
                     Try
@@ -319,7 +319,7 @@ Partial Module WallAnalysis2
                                     px_Surfaces(jaScenaR) = px_Surfaces(jaScenaR) + GetInt(0)
                                 End If
                             Else
-                                Zadovolstvo = Exp(-DeltaSDelta / IIiluhTEta)
+                                Zadovolstvo = Exp(-DeltaSDelta / AcceptanceTeta)
                                 If Rnd() < Zadovolstvo Then
                                     Varchot_RB = CBool(GetInt(0))
                                 End If
@@ -365,9 +365,9 @@ Partial Module WallAnalysis2
                     e0 = e0 * GetDouble(239)
                 End If
 
-                Ilih_Gamma = R_Width * (GetDouble(11) - Temp_d)
-                d0 = Zamrqzvane * Exp(-Ilih_Gamma * Pow(KP, GetDouble(9) / nP_1))
-                e0 = Max(e0 * Exp(-Ilih_Gamma * Pow(KP, GetDouble(9) / nP_1)), GetDouble(677))
+                Cooling_Gamma = R_Width * (GetDouble(11) - Temp_d)
+                d0 = Zamrqzvane * Exp(-Cooling_Gamma * Pow(KP, GetDouble(9) / nP_1))
+                e0 = Max(e0 * Exp(-Cooling_Gamma * Pow(KP, GetDouble(9) / nP_1)), GetDouble(677))
 
                 US_Palka_B = US_Palka_B + GetInt(0)
 

@@ -347,7 +347,7 @@ Partial Module WallDesign
                             End If
                         End If
                     End If
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 1
                     VSheetPile_Wall(wall, stage, unitSystem, design, section, design.ReturnSteelCheckASDOverstress(codeSet.Cases(BinaryResources.GetInt(1))))
@@ -359,7 +359,7 @@ Partial Module WallDesign
                             End If
                         End If
                     End If
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 11
                     'vinyl sheetpile
@@ -371,7 +371,7 @@ Partial Module WallDesign
                         End If
                     End If
                     VvinylSheetPile_Wall(wall, stage, unitSystem, design, section, vinylFlag, vinylFactor)
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 2
                     If wall.UseReinforcement = False Then
@@ -412,7 +412,7 @@ Partial Module WallDesign
                             End If
                         End If
                     End If
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 3
                     If wall.UseReinforcement = False Then
@@ -441,7 +441,7 @@ Partial Module WallDesign
                             End If
                         End If
                     End If
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 4
                     shearFactor = factor
@@ -457,7 +457,7 @@ Partial Module WallDesign
                         End If
                     End If
                     RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case 5
                     VSP_Wall(section, stage, unitSystem, design, CBool(BinaryResources.GetInt(1)), wall, design.ReturnSteelCheckASDOverstress(codeSet.Cases(BinaryResources.GetInt(1))))
@@ -469,10 +469,10 @@ Partial Module WallDesign
                             End If
                         End If
                     End If
-                    GoTo eee
+                    GoTo ShearSpacingCheck
 
                 Case Else
-                    GoTo eee
+                    GoTo ShearSpacingCheck
             End Select
         End If
 
@@ -486,7 +486,7 @@ Partial Module WallDesign
             End If
         End If
 
-        GoTo eee
+        GoTo ShearSpacingCheck
 
 
 VV2:
@@ -505,7 +505,7 @@ VV2:
             RequiresCheckSpacing = CBool(BinaryResources.GetInt(1))
         End If
 
-        GoTo eee
+        GoTo ShearSpacingCheck
 VBox:
         VBoxSheetPile_Wall(wall, stage, unitSystem, design, section)
         If applyFactor = True Then
@@ -515,7 +515,7 @@ VBox:
                 End If
             End If
         End If
-        GoTo eee
+        GoTo ShearSpacingCheck
 V8:
         If wall.WallTypeClassIndex = BinaryResources.GetInt(174) Then
             VSPsteelPlate_Wall(project, section, stage, unitSystem, design, CBool(BinaryResources.GetInt(1)), wall, CBool(BinaryResources.GetInt(0)))
@@ -537,7 +537,7 @@ V8:
                 End If
             End If
         End If
-        GoTo eee
+        GoTo ShearSpacingCheck
 VV3:
         'Corrugated wall
         Dim corrugatedFactor As Double = BinaryResources.GetDouble(9)
@@ -549,7 +549,7 @@ VV3:
         VcorrugatedSheetPile_Wall(wall, stage, design, section, corrugatedFactor)
 
 
-eee:
+ShearSpacingCheck:
         Try
 
             If RequiresCheckSpacing Then

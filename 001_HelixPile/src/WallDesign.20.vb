@@ -235,7 +235,7 @@ Partial Module WallDesign
                 GeneralInfo.Walls(0).Stages(i).fr = False
                 GeneralInfo.Walls(0).Settings.RES.z(i) = zero
                 GeneralInfo.Walls(0).Settings.RES.wHoop(i) = zero
-                GeneralInfo.Walls(0).Stages(i).fs = 100.0
+                GeneralInfo.Walls(0).Stages(i).fs = maxFoSHoopSymmetry
                 GeneralInfo.Walls(0).Settings.RES.aa = zero
                 GeneralInfo.Walls(0).Settings.RES.ab = zero
                 GeneralInfo.Walls(0).Settings.RES.ac = zero
@@ -275,7 +275,7 @@ Partial Module WallDesign
             GeneralInfo.Walls(0).Settings.RES.ad = zero
             For i = 0 To GeneralInfo.GetNumberOfStages
                 GeneralInfo.Walls(0).Stages(i).fr = False
-                GeneralInfo.Walls(0).Stages(i).fs = 100.0
+                GeneralInfo.Walls(0).Stages(i).fs = maxFoSHoopSymmetry
                 GeneralInfo.Walls(0).Settings.RES.z(i) = zero
                 GeneralInfo.Walls(0).Settings.RES.wHoop(i) = zero
             Next
@@ -283,7 +283,7 @@ Partial Module WallDesign
     End Sub
     Public Sub SetDefaultWallTolerances(ByRef ToleranceResults As UnitConversions.ProfilePoint, ByRef UnitsNew As ProjectInfoHelper.ProjectInfo2)
         ToleranceResults.SoilIndex = 0
-        ToleranceResults.Pressure = 3.0
+        ToleranceResults.Pressure = ToleranceOfZerolevel_mm
         ToleranceResults.Elevation = maxFoSHoopSymmetry
         If UnitsNew.UnitSystem > SegmentalJointTools.eUnitSystem.si Then ToleranceResults.Pressure = ToleranceOfZerolevel_mm * UnitConversions.MaterialTable(SegmentalJointTools.eUnitSystem.si).Dx / UnitConversions.MaterialTable(UnitsNew.UnitSystem - 1).Dx
     End Sub
@@ -361,7 +361,7 @@ Partial Module WallDesign
                     RES.RES.z(Stage_Number) = MaxLimit_Allowed_Force * MinLdc / L
                 End If
             Else
-                Hoop.fs = 100.0
+                Hoop.fs = maxFoSHoopSymmetry
                 Hoop.fr = False
             End If
         Else
@@ -394,7 +394,7 @@ Partial Module WallDesign
                     RES.RES.z(Stage_Number) = MaxLimit_Allowed_Force * MinLdc / L
                 End If
             Else
-                Hoop.fs = 100.0
+                Hoop.fs = maxFoSHoopSymmetry
                 Hoop.fr = False
             End If
         End If

@@ -366,8 +366,7 @@ Partial Module WallModel
             Dim ik As NodeTools.Node = Me.GetStartVertexDX(TR, tri)
             Dim em As NodeTools.Node = Me.GetEndVertexDX(TR, tri)
             GeometryHelpers.Projection_PointToLine(ik.X, ik.Y, em.X, em.Y, a, b, kk.X, kk.Y)
-            Dim ic As Double = Math.Sqrt((kk.X - ik.X) ^ 2 + (kk.Y - ik.Y) ^ 2)
-            Return ic
+            Return Math.Sqrt((kk.X - ik.X) ^ 2 + (kk.Y - ik.Y) ^ 2)
         End Function
 
         Public Function ReturnWallSegmentWallSectionIndex(ByRef sd As WallModel.WallPerimeter, ByRef DA() As SummaryTableBuilder.DesignSection) As Integer

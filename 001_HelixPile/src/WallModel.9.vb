@@ -276,9 +276,9 @@ Partial Friend Module WallModel
             w.WriteElementString("LengthMode", CStr(Me.LengthMode))
 
             w.WriteElementString("TOP_CONNECTION_TYPE", CStr(Me.TOP_CONNECTION_TYPE))
-            w.WriteElementString("TOP_CONNECTED_ITEM_TAG", CStr(Me.TOP_CONNECTED_ITEM_TAG))
+            w.WriteElementString("TOP_CONNECTED_ITEM_TAG", Me.TOP_CONNECTED_ITEM_TAG)
             w.WriteElementString("BOT_CONNECTION_TYPE", CStr(Me.BOT_CONNECTION_TYPE))
-            w.WriteElementString("BOT_CONNECTED_ITEM_TAG", CStr(Me.BOT_CONNECTED_ITEM_TAG))
+            w.WriteElementString("BOT_CONNECTED_ITEM_TAG", Me.BOT_CONNECTED_ITEM_TAG)
             w.WriteElementString("ConnectionBotFixityType", CStr(Me.ConnectionBotFixityType))
             w.WriteElementString("ConnectionTopFixityType", CStr(Me.ConnectionTopFixityType))
 

@@ -155,14 +155,14 @@ Partial Module WallStressCalculator
                                     dhw = wma.adhesionPerSu / BinaryResources.GetDouble(88)
                                 End If
 
-                                ' Despite the names, zMax belongs to node u and zmin to the next
+                                ' stressU belongs to node u and stressNext to the next
                                 ' node, and either may be larger. Each is the larger of the sxi
                                 ' and sxj stresses at its own node.
-                                Dim zMax As Double = Math.Max(wall.LineSegments(j).sxi(u, mm), wall.LineSegments(j).sxj(u, mm))
-                                Dim zmin As Double = Math.Max(wall.LineSegments(j).sxi(u + BinaryResources.GetInt(0), mm), wall.LineSegments(j).sxj(u + BinaryResources.GetInt(0), mm))
+                                Dim stressU As Double = Math.Max(wall.LineSegments(j).sxi(u, mm), wall.LineSegments(j).sxj(u, mm))
+                                Dim stressNext As Double = Math.Max(wall.LineSegments(j).sxi(u + BinaryResources.GetInt(0), mm), wall.LineSegments(j).sxj(u + BinaryResources.GetInt(0), mm))
                                 ' Horizontal soil stress acts on the vertical projection dy, so a
                                 ' flat piece of boundary adds no horizontal soil force.
-                                P_h = BinaryResources.GetDouble(17) * (zMax + zmin) * dy
+                                P_h = BinaryResources.GetDouble(17) * (stressU + stressNext) * dy
 
                                 ' Zz starts at the midpoint height and moves to the
                                 ' pressure-weighted point only when the piece has vertical extent.
@@ -179,13 +179,13 @@ Partial Module WallStressCalculator
                                         dZret = wall.LineSegments(j).xp(u + BinaryResources.GetInt(0)) - wall.LineSegments(j).xp(u)
                                         ' The helper's result is added to x0, so it is an offset
                                         ' measured from node u along the signed run dZret.
-                                        Rx = x0 + GeometryHelpers.TrapezoidRight_Center(dZret, zMax, zmin)
+                                        Rx = x0 + GeometryHelpers.TrapezoidRight_Center(dZret, stressU, stressNext)
                                     End If
                                 End If
                                 If wall.LineSegments(j).yp(u) <> wall.LineSegments(j).yp(u + BinaryResources.GetInt(0)) Then
                                     Dim z0 As Double = wall.LineSegments(j).yp(u)
                                     dZret = wall.LineSegments(j).yp(u + BinaryResources.GetInt(0)) - wall.LineSegments(j).yp(u)
-                                    Zz = z0 + GeometryHelpers.TrapezoidRight_Center(dZret, zMax, zmin)
+                                    Zz = z0 + GeometryHelpers.TrapezoidRight_Center(dZret, stressU, stressNext)
                                 End If
 
                                 ' Which face counts as active depends on side. For side up to

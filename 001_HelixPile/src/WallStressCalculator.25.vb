@@ -66,7 +66,7 @@ Partial Friend Module WallStressCalculator
                                     xnj = CInt(x0 + (wall.LineSegments(iseries).xp(indexv) - view.Xmin) * smallfac - Math.Abs(wall.LineSegments(iseries).sxj(indexv, iStage)) * stressScale * wall.LineSegments(iseries).xDir(indexv))
                                     gr.DrawLine(Pe, xn, yn, xnj, yn)
                                     xs = xnj
-                                    ys = CInt(yn)
+                                    ys = yn
                                     If ANpos = iposMax Then
                                         xe = CInt(x0 + (wall.LineSegments(iseries).xp(indexv) - view.Xmin) * smallfac)
                                         ye = ys
@@ -113,7 +113,7 @@ Partial Friend Module WallStressCalculator
                                     gr.DrawLine(Pe, xn, yn, xnj, yn)
 
                                     xs = xn
-                                    ys = CInt(yn)
+                                    ys = yn
                                     If ANpos = iposMax Then
                                         xe = CInt(x0 + (wall.LineSegments(iseries).xp(indexv) - view.Xmin) * smallfac)
                                         ye = ys
@@ -190,7 +190,7 @@ Partial Friend Module WallStressCalculator
                         xnj = CInt(x1 + (aPo2.xp(iCurEl) - view.Xmin) * xScale - Math.Abs(aPo2.sxi(iCurEl, iStage)) * stressScale * aPo2.xDir(iCurEl))
                         gr.DrawLine(Pe, xn, yn, xnj, yn)
                         xs = xn
-                        ys = CInt(yn)
+                        ys = yn
                         If ANpos = iposMax Then
                             xe = CInt(x1 + (aPo2.xp(iCurEl) - view.Xmin) * xScale)
                             ye = ys
@@ -237,7 +237,7 @@ Partial Friend Module WallStressCalculator
                         gr.DrawLine(Pe, xn, yn, xnj, yn)
 
                         xs = xn
-                        ys = CInt(yn)
+                        ys = yn
                         If ANpos = iposMax Then
                             xe = CInt(x1 + (aPo2.xp(iCurEl) - view.Xmin) * xScale)
                             ye = ys

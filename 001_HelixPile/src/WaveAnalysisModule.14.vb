@@ -342,8 +342,7 @@ Partial Module WaveAnalysisModule
             ' Window width: a share of the profile's X span, at least the given minimum.
             Dim firstX As Double = points(0).X
             Dim span As Double = Math.Abs(points(UBound(points)).X - firstX)
-            Dim width As Double = Math.Max(0.1 * span, 1.0 * minimumWidth)
-            Return width
+            Return Math.Max(0.1 * span, 1.0 * minimumWidth)
         End Function
 
         ''' <summary>

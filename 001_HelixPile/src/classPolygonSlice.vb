@@ -409,9 +409,7 @@ Public Class classPolygonSliceBase
 
 
     Private Function Distance(ByRef a As sNodeCl, ByRef b As sNodeCl) As Double
-        Dim d As Double
-        d = Math.Sqrt(Math.Pow(b.x - a.x, 2) + Math.Pow(b.y - a.y, 2))
-        Return d
+        Return Math.Sqrt(Math.Pow(b.x - a.x, 2) + Math.Pow(b.y - a.y, 2))
     End Function
 End Class
 

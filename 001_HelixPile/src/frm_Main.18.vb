@@ -279,10 +279,10 @@ Partial Public Class FRM_Main
                 CountryLookup.Project3D.DesignSections(zIparent).TorqueFactorProfile = mystage
                 TorqueFactorBox.Text = TorqueFactorBox.Items(mystage + 1)
                 If CountryLookup.DesignSections().GetUpperBound(0) > 0 Then
-                    Dim vbvbvb As String
-                    vbvbvb = "This update to the Torque Factor Profile is to apply to All Design Sections?"
+                    Dim QuestionText As String
+                    QuestionText = "This update to the Torque Factor Profile is to apply to All Design Sections?"
 
-                    If MsgBox((vbvbvb), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
+                    If MsgBox((QuestionText), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
 
 
                         For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
@@ -318,10 +318,10 @@ Partial Public Class FRM_Main
             CountryLookup.Project3D.DesignSections(zIparent).Anchors3(0).MyPile.CalculateTorqueCapacityWithFactorLimit = False
 
             If CountryLookup.DesignSections().GetUpperBound(0) > 0 Then
-                Dim vbvbvb As String
-                vbvbvb = "This Assumption is to apply to All Design Sections?"
+                Dim QuestionText As String
+                QuestionText = "This Assumption is to apply to All Design Sections?"
 
-                If MsgBox((vbvbvb), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
+                If MsgBox((QuestionText), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
 
                     For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                         CountryLookup.Project3D.DesignSections(i).UseCpt = CountryLookup.Project3D.DesignSections(zIparent).UseCpt
