@@ -617,11 +617,10 @@ Partial Module MODsoils
     Public Function Coulomb_Ka(ByVal FR As Double, ByVal Bwall As Double, ByVal aSUR As Double, ByVal DFR As Double, ByVal IsRad As Boolean, ByVal ToHorizontalB As Boolean) As Double
 
         If Not IsRad Then
-            ' 0.017453292519943295 is PI / 180.
-            FR = FR * 0.017453292519943295
-            DFR = DFR * 0.017453292519943295
-            Bwall = Bwall * 0.017453292519943295
-            aSUR = aSUR * 0.017453292519943295
+            FR = FR * (Math.PI / 180)
+            DFR = DFR * (Math.PI / 180)
+            Bwall = Bwall * (Math.PI / 180)
+            aSUR = aSUR * (Math.PI / 180)
         End If
 
         ' The backfill slope is clamped to the range -FR to +FR, which keeps sin(FR - aSUR) from

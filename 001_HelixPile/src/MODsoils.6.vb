@@ -172,8 +172,7 @@ Partial Module MODsoils
 
     Function Estimate_KoOCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef FR As Double, ByRef SL As EarthPressure.SoilLayer2, ByRef SVeff1 As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim OCR As Double = Estimate_OCR_FrictionalSoils_Mayne_SPT(N160, SL, SVeff1, MyI)
-        Dim Ko As Double = Ko_MayneKullhawy_1982_Sands(OCR, FR, IsRAD)
-        Return Ko
+        Return Ko_MayneKullhawy_1982_Sands(OCR, FR, IsRAD)
     End Function
 
     Function Estimate_OCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef SL As EarthPressure.SoilLayer2, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double

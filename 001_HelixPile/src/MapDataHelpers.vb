@@ -828,10 +828,10 @@ Friend Module MapDataHelpers
             Dim Lngu As Double = (360 * ((mElLocalvar.X / Ku) - 0.5))
             Dim expogle As Double = Math.Exp(4 * Math.PI * (0.5 - mElLocalvar.Y / Ku))
             Dim larg1 As Double = (expogle - 1) / (expogle + 1)
-            Dim latou As Double = 180 * Math.Asin(larg1) / Math.PI
+            Dim latitudeDeg As Double = 180 * Math.Asin(larg1) / Math.PI
 
             Dim Op As GraphDrawing2.DataPoint
-            Op.X = latou
+            Op.X = latitudeDeg
             Op.Y = Lngu
 
             Return Op

@@ -169,9 +169,9 @@ Module MaterialLibrary
             M.Type = Type
             M.ShearModulus = ShearModulus
             For Each itm As Ply In Plies
-                Dim mitm As New Ply
-                itm.CopyTo(mitm)
-                M.Plies.Add(mitm)
+                Dim plyCopy As New Ply
+                itm.CopyTo(plyCopy)
+                M.Plies.Add(plyCopy)
             Next
             Call M.ResetDfys()
             Return M

@@ -314,20 +314,20 @@ Module MathReport
         Dim myEncoder As System.Drawing.Imaging.Encoder
         Dim myEncoderParameters As System.Drawing.Imaging.EncoderParameters
         Dim myEncoderParameter As System.Drawing.Imaging.EncoderParameter
-        Dim jgpformt As Imaging.ImageCodecInfo
+        Dim jpegCodec As Imaging.ImageCodecInfo
         Dim indx As Integer = 0
         myEncoder = System.Drawing.Imaging.Encoder.Quality
         myEncoderParameters = New System.Drawing.Imaging.EncoderParameters(1)
         ' A JPEG quality of 100 gives the least compression.
         myEncoderParameter = New System.Drawing.Imaging.EncoderParameter(myEncoder, 100)
-        jgpformt = GetEncoder(Imaging.ImageFormat.Jpeg)
+        jpegCodec = GetEncoder(Imaging.ImageFormat.Jpeg)
         myEncoderParameters.Param(0) = myEncoderParameter
 
         For Each Mitem In mathImg
             indx += 1
             ' Files are numbered from 1 in list order. The page links them by relative name, so it
             ' must stay in the same folder as the images.
-            Mitem.Save("tmp/" & indx & ".jpg", jgpformt, myEncoderParameters)
+            Mitem.Save("tmp/" & indx & ".jpg", jpegCodec, myEncoderParameters)
             intro += "<img src='" & indx & ".jpg' /><br/>"
 
         Next

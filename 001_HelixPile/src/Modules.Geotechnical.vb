@@ -1,7 +1,7 @@
 Partial Module BasalFootingCalculator
 
     Public Function Calculate_BasalFSIndex_Prandtl(ByRef i_wall As Integer, ByRef wW As WallAnalysis.WallSolver, _
-                                                   ByVal rRsl As BoringHelpers.Boring, _
+                                                   ByVal boringData As BoringHelpers.Boring, _
                                                    ByRef Cb1 As StageListHelpers.StageSettings, ByRef Cb2 As StageListHelpers.StageSettings, _
                                                    ByRef oOpt As FlowBoundaryHelpers.AnalysisOptions, _
                                                    ByRef gu As ProjectInfoHelper.ProjectInfo2, _
@@ -15,10 +15,10 @@ Partial Module BasalFootingCalculator
                                                    ByRef ShowOut As Boolean, _
                                                    ByRef rpt As FormulaFormatting.FractionBuilder, _
                                                    ByRef oWall As WallAnalysis.RetainingWall, _
-                                                   ByRef stgVar As CountryLookup.ProjectModel) As Double
+                                                   ByRef project As CountryLookup.ProjectModel) As Double
 
         If UseEquivBoring Then
-            SL.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(i_wall, wW.RES.x, SL, rRsl, Lusers, stgVar)
+            SL.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(i_wall, wW.RES.x, SL, boringData, Lusers, project)
         End If
 
         Dim i_dc As Integer, i_dAA As Integer
@@ -81,7 +81,7 @@ Partial Module BasalFootingCalculator
                     z_d_s = Cb1.WallBottomActive - i_dc * di
                     Zqu(i_dc) = z_d_s
 
-                    d_coord = UnitConversions.SoilAt_XYZ(i_wall, wW.RES.x, z_d_s, Cb1, rRsl, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, stgVar.Slabs, stgVar, BinaryResources.GetDouble(8))
+                    d_coord = UnitConversions.SoilAt_XYZ(i_wall, wW.RES.x, z_d_s, Cb1, boringData, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project.Slabs, project, BinaryResources.GetDouble(8))
 
                     cZ(i_dc) = d_coord.Cohesion
                     phiZ(i_dc) = d_coord.FrictionAngle
@@ -105,8 +105,8 @@ Partial Module BasalFootingCalculator
                     z_d_s = Cb1.WallBottomActive - i_dc * di
                     Zqu(i_dc) = z_d_s
 
-                    d_coord = UnitConversions.SoilAt_XYZ(i_wall, wW.RES.x, z_d_s, Cb1, rRsl, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, stgVar.Slabs, stgVar, BinaryResources.GetDouble(8))
-                    d_coord_1 = UnitConversions.SoilAt_XYZ(i_wall, Cb1.RightSurface(BinaryResources.GetInt(1)).X, z_d_s, Cb1, rRsl, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, stgVar.Slabs, stgVar, BinaryResources.GetDouble(8))
+                    d_coord = UnitConversions.SoilAt_XYZ(i_wall, wW.RES.x, z_d_s, Cb1, boringData, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project.Slabs, project, BinaryResources.GetDouble(8))
+                    d_coord_1 = UnitConversions.SoilAt_XYZ(i_wall, Cb1.RightSurface(BinaryResources.GetInt(1)).X, z_d_s, Cb1, boringData, oWall, Lusers, oCodes, BinaryResources.GetInt(1) <> 0, SL, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project.Slabs, project, BinaryResources.GetDouble(8))
 
                     cZ(i_dc) = BinaryResources.GetDouble(17) * (d_coord.Cohesion + d_coord_1.Cohesion)
                     phiZ(i_dc) = BinaryResources.GetDouble(17) * (d_coord.FrictionAngle + d_coord_1.FrictionAngle)
@@ -128,7 +128,7 @@ Partial Module BasalFootingCalculator
             If i_d = -1 Then
                 fs_KeX = BinaryResources.GetDouble(86)
             Else
-                SetVerticalStressesForBasal(dicb, Cb1.WallBottomActive, i_wall, Cb1, SL, wW, DporA, rRsl, Lusers, gu, oCodes, d_a, d_b, rpt, ShowOut, d_sigv, d_gapwater, d_ko, KhKo, oWall, stgVar)
+                SetVerticalStressesForBasal(dicb, Cb1.WallBottomActive, i_wall, Cb1, SL, wW, DporA, boringData, Lusers, gu, oCodes, d_a, d_b, rpt, ShowOut, d_sigv, d_gapwater, d_ko, KhKo, oWall, project)
 
                 If d_sigv = BinaryResources.GetDouble(8) Then
                     fs_KeX = BinaryResources.GetDouble(8)

@@ -300,12 +300,12 @@ Module PileAnalysisModule
                 outputCurve.Fx(ss) = section.AxialForces(ss)
 
             Next
-            Dim piinde As Integer = section.WallIndex
+            Dim wallIndex As Integer = section.WallIndex
             For i = 0 To ActiveStage
                 If section.IsActive(i) Then
                     Try
 
-                        Dim bhindex As Integer = wall.Walls(piinde).Stages(i).DR_Side
+                        Dim bhindex As Integer = wall.Walls(wallIndex).Stages(i).DR_Side
                         NHbar.AnalyzeOneStageDeepEX(pr, i, BH, wall, section.Footing.Element.MyPile, AP.Options, outputCurve, bhh, LoadGroup, wbh, True, False, Nothing, bhindex)
                     Catch ex As Exception
 

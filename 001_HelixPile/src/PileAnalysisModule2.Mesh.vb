@@ -14,27 +14,27 @@ Partial Module PileAnalysisModule2
         ''' matid (two p-y materials per node, then one t-z material per node, then the bearing
         ''' elements), and section ids follow sectionid; both are advanced by ModelTclPilegroup.
         ''' </summary>
-        Public Sub ParseMeshPilegroup(ByRef nodeid As Integer, ByRef matid As Integer, ByRef elemid As Integer, ByRef sectionid As Integer, ByRef Mesh As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As MOD_Helical.HelicPlateResults, ByRef Plates() As MOD_Helical.HelicPlateResults, ByRef helicalToe As Boolean)
+        Public Sub ParseMeshPilegroup(ByRef nodeid As Integer, ByRef matid As Integer, ByRef elemid As Integer, ByRef sectionid As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As MOD_Helical.HelicPlateResults, ByRef Plates() As MOD_Helical.HelicPlateResults, ByRef helicalToe As Boolean)
             clearMesh()
             SoilElements.Clear()
             BeamElements.Clear()
             NodeLayers.Clear()
 
-            Dim n As Integer = Mesh.Z.GetUpperBound(0)
+            Dim n As Integer = stressPoint.Z.GetUpperBound(0)
 
             ' pile nodes and their fixed soil nodes, with the distance from the head
             Dim lTop As Double = 0
             For i As Integer = 0 To n
-                Dim node As New meshNodePY(nodeid + i + 1, Mesh.X(i), Mesh.Y(i), Mesh.Z(i))
-                Dim dPile As Double = Mesh.D_Shaft(i)
-                If Mesh.D_FINS IsNot Nothing Then dPile = Math.Max(dPile, Mesh.D_FINS(i))
+                Dim node As New meshNodePY(nodeid + i + 1, stressPoint.X(i), stressPoint.Y(i), stressPoint.Z(i))
+                Dim dPile As Double = stressPoint.D_Shaft(i)
+                If stressPoint.D_FINS IsNot Nothing Then dPile = Math.Max(dPile, stressPoint.D_FINS(i))
                 node.D = dPile
                 node.DeflectionX = dPile
                 node.DeflectionY = dPile
                 If i > 0 Then lTop += node.DistanceFromNode(Nodes(i - 1))
                 node.LfromTOP = lTop
                 Nodes.Add(node)
-                FixedNodes.Add(New meshNodePY(nodeid + n + i + 2, Mesh.X(i), Mesh.Y(i), Mesh.Z(i)))
+                FixedNodes.Add(New meshNodePY(nodeid + n + i + 2, stressPoint.X(i), stressPoint.Y(i), stressPoint.Z(i)))
             Next
             ' each node's springs act over half of each segment beside it
             For i As Integer = 0 To n
@@ -51,7 +51,7 @@ Partial Module PileAnalysisModule2
                 beam.LocalY = Nodes(i - 1).id
                 beam.LocalZ = Nodes(i).id
                 Dim iSec As Integer = 0
-                If Mesh.Lid IsNot Nothing Then iSec = Mesh.Lid(i - 1)
+                If stressPoint.Lid IsNot Nothing Then iSec = stressPoint.Lid(i - 1)
                 beam.Kind = sectionid + Math.Max(0, Math.Min(iSec, _sections.Count - 1))
                 Elements.Add(beam)
             Next
@@ -70,8 +70,8 @@ Partial Module PileAnalysisModule2
                 tz.LocalY = Nodes(i).id
                 tz.LocalZ = FixedNodes(i).id
                 tz.matId = matid + 2 * (n + 1) + i + 1
-                If Mesh.AxialSpring IsNot Nothing Then tz.Profile = Mesh.AxialSpring(i)
-                If Mesh.AxialSpringTension IsNot Nothing Then tz.Counterpart = Mesh.AxialSpringTension(i)
+                If stressPoint.AxialSpring IsNot Nothing Then tz.Profile = stressPoint.AxialSpring(i)
+                If stressPoint.AxialSpringTension IsNot Nothing Then tz.Counterpart = stressPoint.AxialSpringTension(i)
                 SoilElements.Add(tz)
             Next
 
@@ -86,7 +86,7 @@ Partial Module PileAnalysisModule2
 
             ' the soil of each stress point, for p-y materials taken from the stress points
             For i As Integer = 0 To n
-                NodeLayers.Add(getSPTlayer(CSng(Mesh.SVtot(i)), Mesh.SL(i), CSng(Mesh.Z(i) - GroundLevel)))
+                NodeLayers.Add(getSPTlayer(CSng(stressPoint.SVtot(i)), stressPoint.SL(i), CSng(stressPoint.Z(i) - GroundLevel)))
             Next
 
             ' point loads on the nearest node, distributed loads on the elements they cover

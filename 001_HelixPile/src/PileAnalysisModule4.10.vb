@@ -1,40 +1,40 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef Stage As Integer, ByRef WaveDynamicResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Taz As DeformationPlotHelpers.PileRecord, ByRef tw0 As Double, ByVal AutoFindTawo As Boolean, ByRef tawo As Double)
+        Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef Stage As Integer, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Taz As DeformationPlotHelpers.PileRecord, ByRef tw0 As Double, ByVal AutoFindTawo As Boolean, ByRef tawo As Double)
 
             Dim coun As Integer
 
-            For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
-                WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
-                WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
+            For coun = 0 To pileResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
+                pileResults.StressPoints(Stage).uWaveX(coun) = 0
+                pileResults.StressPoints(Stage).uWaveY(coun) = 0
             Next
 
 
             If AutoFindTawo = False Then
 
-                For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
+                For coun = 0 To pileResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
 
 
-                    If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
-                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
+                    If pileResults.StressPoints(Stage).SVeff(coun) > 0 Then
+                        pileResults.StressPoints(Stage).uWaveX(coun) = 0
+                        pileResults.StressPoints(Stage).uWaveY(coun) = 0
                         Exit For
                     End If
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
+                    If pileResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And pileResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(pileResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                        pileResults.StressPoints(Stage).uWaveX(coun) += pileResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                        pileResults.StressPoints(Stage).uWaveY(coun) += pileResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
-                    ElseIf WaveDynamicResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
+                    ElseIf pileResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And pileResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(pileResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                        pileResults.StressPoints(Stage).uWaveX(coun) += pileResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                        pileResults.StressPoints(Stage).uWaveY(coun) += pileResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
                     Else
 
@@ -45,30 +45,30 @@ Partial Module PileAnalysisModule4
 
             Else
 
-                For coun = 0 To WaveDynamicResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
+                For coun = 0 To pileResults.StressPoints(Stage).uWaveX.GetUpperBound(0)
 
-                    If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StressPoints(Stage).uWaveX(coun) = 0
-                        WaveDynamicResults.StressPoints(Stage).uWaveY(coun) = 0
+                    If pileResults.StressPoints(Stage).SVeff(coun) > 0 Then
+                        pileResults.StressPoints(Stage).uWaveX(coun) = 0
+                        pileResults.StressPoints(Stage).uWaveY(coun) = 0
                         Exit For
                     End If
 
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StressPoints(Stage).Z(coun) <= tawo Then
+                    If pileResults.StressPoints(Stage).Z(coun) <= tawo Then
 
-                        If WaveDynamicResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
+                        If pileResults.StressPoints(Stage).Z(coun) <= Taz.Depth = True And pileResults.StressPoints(Stage).Z(coun) >= Taz.Spacing = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                            WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(pileResults.StressPoints(Stage).Z(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                            pileResults.StressPoints(Stage).uWaveX(coun) += pileResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                            pileResults.StressPoints(Stage).uWaveY(coun) += pileResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
-                        ElseIf WaveDynamicResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
+                        ElseIf pileResults.StressPoints(Stage).Z(coun) < Taz.Spacing = True And pileResults.StressPoints(Stage).Z(coun) >= Taz.Height = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                            WaveDynamicResults.StressPoints(Stage).uWaveX(coun) += WaveDynamicResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StressPoints(Stage).uWaveY(coun) += WaveDynamicResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(pileResults.StressPoints(Stage).Z(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                            pileResults.StressPoints(Stage).uWaveX(coun) += pileResults.StressPoints(Stage).xWidth(coun) * TawEff * Math.Cos(tw0)
+                            pileResults.StressPoints(Stage).uWaveY(coun) += pileResults.StressPoints(Stage).yWidth(coun) * TawEff * Math.Sin(tw0)
 
                         Else
 
@@ -81,7 +81,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef WaveGlobal As MOD_HelicalPileResults.StressPoint, ByRef Piles As MOD_Helical.Helical_Pile, ByRef lg As SummaryTableBuilder.DesignSection, ByRef Stage As Integer) As SummaryTableBuilder.LoadCalculator
+        Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef Piles As MOD_Helical.Helical_Pile, ByRef lg As SummaryTableBuilder.DesignSection, ByRef Stage As Integer) As SummaryTableBuilder.LoadCalculator
 
             Dim WaveLoads As New SummaryTableBuilder.LoadCalculator
 
@@ -93,29 +93,29 @@ Partial Module PileAnalysisModule4
             End If
 
 
-            For i As Integer = 1 To WaveGlobal.uWaveX.GetUpperBound(0)
+            For i As Integer = 1 To stressPoint.uWaveX.GetUpperBound(0)
 
 
                 Dim NewTrapLoad As New Loads.StagedLoad
                 NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
                 NewTrapLoad.ResetStages(lg.GetNumberOfStages)
 
-                If WaveGlobal.uWaveX(i) = 0 = False Or WaveGlobal.uWaveY(i) = 0 = False Or WaveGlobal.uFlowX(i) = 0 = False Or WaveGlobal.uFlowY(i) = 0 = False Or
-                   WaveGlobal.uWaveX(i - 1) = 0 = False Or WaveGlobal.uWaveY(i - 1) = 0 = False Or WaveGlobal.uFlowX(i - 1) = 0 = False Or WaveGlobal.uFlowY(i - 1) = 0 = False Then
+                If stressPoint.uWaveX(i) = 0 = False Or stressPoint.uWaveY(i) = 0 = False Or stressPoint.uFlowX(i) = 0 = False Or stressPoint.uFlowY(i) = 0 = False Or
+                   stressPoint.uWaveX(i - 1) = 0 = False Or stressPoint.uWaveY(i - 1) = 0 = False Or stressPoint.uFlowX(i - 1) = 0 = False Or stressPoint.uFlowY(i - 1) = 0 = False Then
 
                     NewTrapLoad.IsActive(Stage) = True
                     NewTrapLoad.name = "Stress Load on Node " & i
                     NewTrapLoad.IsSameAllStages = False
 
-                    NewTrapLoad.Qxs(Stage) = WaveGlobal.uWaveX(i - 1) + WaveGlobal.uFlowX(i - 1)
-                    NewTrapLoad.Qxf(Stage) = WaveGlobal.uWaveX(i) + WaveGlobal.uFlowX(i)
-                    NewTrapLoad.Qys(Stage) = WaveGlobal.uWaveY(i - 1) + WaveGlobal.uFlowY(i - 1)
-                    NewTrapLoad.Qyf(Stage) = WaveGlobal.uWaveY(i) + WaveGlobal.uFlowY(i)
+                    NewTrapLoad.Qxs(Stage) = stressPoint.uWaveX(i - 1) + stressPoint.uFlowX(i - 1)
+                    NewTrapLoad.Qxf(Stage) = stressPoint.uWaveX(i) + stressPoint.uFlowX(i)
+                    NewTrapLoad.Qys(Stage) = stressPoint.uWaveY(i - 1) + stressPoint.uFlowY(i - 1)
+                    NewTrapLoad.Qyf(Stage) = stressPoint.uWaveY(i) + stressPoint.uFlowY(i)
 
                     Dim Lsi, Lfi As Double
 
-                    Lsi = DistanceBetweenStressNodes(0, i - 1, WaveGlobal)
-                    Lfi = DistanceBetweenStressNodes(0, i, WaveGlobal)
+                    Lsi = DistanceBetweenStressNodes(0, i - 1, stressPoint)
+                    Lfi = DistanceBetweenStressNodes(0, i, stressPoint)
 
                     GeometryHelpers.ArraySetVal(NewTrapLoad.Li, Lsi)
                     GeometryHelpers.ArraySetVal(NewTrapLoad.Lf, Lfi)
@@ -135,9 +135,9 @@ Partial Module PileAnalysisModule4
             Return WaveLoads
 
         End Function
-        Public Shared Function DistanceBetweenStressNodes(ByRef NodeStart As Integer, ByRef NodeEnd As Integer, ByRef WaveGlobal As MOD_HelicalPileResults.StressPoint) As Double
+        Public Shared Function DistanceBetweenStressNodes(ByRef NodeStart As Integer, ByRef NodeEnd As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint) As Double
 
-            Return Math.Sqrt((WaveGlobal.X(NodeEnd) - WaveGlobal.X(NodeStart)) ^ 2 + (WaveGlobal.Y(NodeEnd) - WaveGlobal.Y(NodeStart)) ^ 2 + (WaveGlobal.Z(NodeEnd) - WaveGlobal.Z(NodeStart)) ^ 2)
+            Return Math.Sqrt((stressPoint.X(NodeEnd) - stressPoint.X(NodeStart)) ^ 2 + (stressPoint.Y(NodeEnd) - stressPoint.Y(NodeStart)) ^ 2 + (stressPoint.Z(NodeEnd) - stressPoint.Z(NodeStart)) ^ 2)
 
         End Function
 
@@ -191,7 +191,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Function
-        Public Sub CalculateSupportCapacityDepthAnalysis(ByRef lel As List(Of EarthPressure.SoilLayer2), ByRef Piles As MOD_Helical.Helical_Pile, ByRef EmbSTART As Double, ByRef EmbOffset As Double, ByRef Analize As MOD_HelicalPileResults.HelicalPileResults, ByRef MC As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef lg As SummaryTableBuilder.DesignSection, ByRef LC As Loads.LoadGroup, ByRef FrictionArt As Boolean, ByRef ds As CountryLookup.ProjectModel, ByRef WaveTrapLoadsForLateralAnalysis As SummaryTableBuilder.LoadCalculator, ByVal justcapacity As Boolean)
+        Public Sub CalculateSupportCapacityDepthAnalysis(ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef Piles As MOD_Helical.Helical_Pile, ByRef EmbSTART As Double, ByRef EmbOffset As Double, ByRef Analize As MOD_HelicalPileResults.HelicalPileResults, ByRef MC As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef lg As SummaryTableBuilder.DesignSection, ByRef LC As Loads.LoadGroup, ByRef FrictionArt As Boolean, ByRef ds As CountryLookup.ProjectModel, ByRef WaveTrapLoadsForLateralAnalysis As SummaryTableBuilder.LoadCalculator, ByVal justcapacity As Boolean)
 
             Dim LF As Double = Piles.Lfree
             Dim Lstart As Double = 0
@@ -236,7 +236,7 @@ Partial Module PileAnalysisModule4
                 For i As Double = Lstart To H Step EmbOffset
 
                     Piles.Lfix = i
-                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), soilLayers, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
                     ReDim Preserve Analize.FdepthCOMP(coun2)
@@ -251,7 +251,7 @@ Partial Module PileAnalysisModule4
                     Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
                     Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
-                    Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
+                    Call PerformSettlementAnalysis(soilLayers, Piles, lg, MC, Analize, justcapacity, ds)
 
                     SettlementAnalysis_PassCriticalValuesToDS(Analize, MC)
                     SetStressRatios_PYresponseList(lg, Analize, LC)
@@ -272,7 +272,7 @@ Partial Module PileAnalysisModule4
 
                     Piles.Lfix = Otp
 
-                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), soilLayers, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
                     ReDim Preserve Analize.FdepthCOMP(coun2)
@@ -287,7 +287,7 @@ Partial Module PileAnalysisModule4
                     Analize.FdepthTEN(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEOtension)
                     Analize.FdepthTEN_ULT(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEOtension)
 
-                    Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
+                    Call PerformSettlementAnalysis(soilLayers, Piles, lg, MC, Analize, justcapacity, ds)
 
                     SettlementAnalysis_PassCriticalValuesToDS(Analize, MC)
                     SetStressRatios_PYresponseList(lg, Analize, LC)
@@ -308,7 +308,7 @@ Partial Module PileAnalysisModule4
                 For i As Double = Lstart To H Step EmbOffset
 
                     Piles.Lfix = i
-                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), soilLayers, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
                     ReDim Preserve Analize.FdepthCOMP(coun2)
@@ -331,7 +331,7 @@ Partial Module PileAnalysisModule4
 
                     Piles.Lfix = Otp
 
-                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), soilLayers, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
                     ReDim Preserve Analize.FdepthCOMP(coun2)
@@ -381,7 +381,7 @@ Partial Module PileAnalysisModule4
 
                     Piles.Lfix = Analize.Zdepth(i) - LF
 
-                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, Analize.MyXML, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), soilLayers, Analize.MyXML, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     If GeometryHelpers.Array_FindMin(Analize.PallGEOtension) > 0 Then
                         Exit For

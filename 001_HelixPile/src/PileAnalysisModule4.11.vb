@@ -3,9 +3,9 @@ Partial Module PileAnalysisModule4
 
         ''' <summary>
         ''' Sweeps the embedded length of a helical pile from the span its helices occupy up to
-        ''' LfreeMax. The results handed back are GW.TorqueLengths and GW.InstallationTorque.
+        ''' LfreeMax. The results handed back are pileResults.TorqueLengths and pileResults.InstallationTorque.
         ''' </summary>
-        Public Sub CalculateInstallationTorqueDepthAnalysis(ByRef F As SummaryTableBuilder.DesignSection, ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef UW As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef GW As MOD_HelicalPileResults.HelicalPileResults, ByRef UseNkIgnoreShaftResistance As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef FactorSet As SummaryTableBuilder.LoadCalculator)
+        Public Sub CalculateInstallationTorqueDepthAnalysis(ByRef F As SummaryTableBuilder.DesignSection, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef UW As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef UseNkIgnoreShaftResistance As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef FactorSet As SummaryTableBuilder.LoadCalculator)
 
             ' All length changes are made on oPile; Pile is not given a new Lfix here.
             Dim oPile As New MOD_Helical.Helical_Pile
@@ -29,7 +29,7 @@ Partial Module PileAnalysisModule4
             H.FdepthCOMP = Nothing
             H.FdepthTEN = Nothing
             H.Zdepth = Nothing
-            GW.Ztorque = Nothing
+            pileResults.Ztorque = Nothing
             Dim i As Integer
             ' With different plates, the spacings of every helix after the first are summed.
             If CountryLookup.HelicalAnchors(oPile.Index).UseDifferentPlates Then
@@ -58,7 +58,7 @@ Partial Module PileAnalysisModule4
                 ' A failure at one length does not stop the sweep; that length is still recorded
                 ' from whatever H holds after the failed call.
                 Try
-                    CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oPile, UW, H, UseNkIgnoreShaftResistance)
+                    CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oPile, UW, H, UseNkIgnoreShaftResistance)
 
                 Catch EX As Exception
                 End Try
@@ -67,7 +67,7 @@ Partial Module PileAnalysisModule4
                 ReDim Preserve H.FdepthCOMP(i)
                 ReDim Preserve H.FdepthTEN(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.TtorqueCalc(i)
+                ReDim Preserve pileResults.TtorqueCalc(i)
 
                 ' Stored as total length, free plus embedded.
                 PileLength(i) = LfreeInitial + Lsystem
@@ -75,7 +75,7 @@ Partial Module PileAnalysisModule4
                 H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
                 H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
                 Try
-                    GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
+                    pileResults.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
                 Catch EX As Exception
                 End Try
 
@@ -92,24 +92,24 @@ Partial Module PileAnalysisModule4
             If PileLength(N) < LfreeMaxHere Then
                 oPile.Lfix = LfixInitial
 
-                CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oPile, UW, H, UseNkIgnoreShaftResistance)
+                CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oPile, UW, H, UseNkIgnoreShaftResistance)
                 i += 1
                 ReDim Preserve H.FdepthCOMP(i)
                 ReDim Preserve H.FdepthTEN(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.TtorqueCalc(i)
+                ReDim Preserve pileResults.TtorqueCalc(i)
 
                 PileLength(i) = LfixInitial
                 H.FdepthCOMP(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
                 H.FdepthTEN(i) = GeometryHelpers.Array_FindMin(H.PallGEOtension)
-                GW.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
+                pileResults.TtorqueCalc(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StressPoints(0), oPile, UW, H)
             End If
 
-            ReDim GW.Ztorque(N)
+            ReDim pileResults.Ztorque(N)
 
             For i = 0 To N
-                GW.Ztorque(i) = PileLength(i)
-                GW.TtorqueCalc(i) = GW.TtorqueCalc(i)
+                pileResults.Ztorque(i) = PileLength(i)
+                pileResults.TtorqueCalc(i) = pileResults.TtorqueCalc(i)
             Next
 
         End Sub
@@ -120,7 +120,7 @@ Partial Module PileAnalysisModule4
         ''' and stores governing capacities per total length in CriticalValues. It then re-analyses
         ''' the first length meeting the required axial loads. DeltaL must be greater than zero.
         ''' </summary>
-        Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef PYdata As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef CriticalValues As MOD_HelicalPileResults.HelicalPileResults, ByRef FactorSet As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
+        Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef Pile As MOD_Helical.Helical_Pile, ByRef LfreeMax As Double, ByRef DeltaL As Double, ByRef CriticalValues As MOD_HelicalPileResults.HelicalPileResults, ByRef FactorSet As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
             ByRef F As SummaryTableBuilder.DesignSection, ByRef LoadsAtElevation As Loads.LoadGroup, ByRef FEMdisp As Boolean, ByRef D As CountryLookup.ProjectModel, ByRef Flags As SummaryTableBuilder.LoadCalculator)
 
             Dim Pshear() As Double
@@ -162,7 +162,7 @@ Partial Module PileAnalysisModule4
                     ' writes.
                     Pile.Lfix = Lsystem
 
-                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
                     j += 1
 
                     ReDim Preserve CriticalValues.FdepthCOMP(j)
@@ -180,7 +180,7 @@ Partial Module PileAnalysisModule4
                     CriticalValues.FdepthTEN(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension)
                     CriticalValues.FdepthTEN_ULT(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEOtension)
 
-                    PerformSettlementAnalysis(PYdata, Pile, F, FactorSet, CriticalValues, False, D)
+                    PerformSettlementAnalysis(soilLayers, Pile, F, FactorSet, CriticalValues, False, D)
 
                     SettlementAnalysis_PassCriticalValuesToDS(CriticalValues, FactorSet)
                     SetStressRatios_PYresponseList(F, CriticalValues, LoadsAtElevation)
@@ -210,9 +210,9 @@ Partial Module PileAnalysisModule4
 
                     Pile.Lfix = LfreeHere
 
-                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
-                    PerformSettlementAnalysis(PYdata, Pile, F, FactorSet, CriticalValues, False, D)
+                    PerformSettlementAnalysis(soilLayers, Pile, F, FactorSet, CriticalValues, False, D)
 
                     SettlementAnalysis_PassCriticalValuesToDS(CriticalValues, FactorSet)
                     SetStressRatios_PYresponseList(F, CriticalValues, LoadsAtElevation)
@@ -250,7 +250,7 @@ Partial Module PileAnalysisModule4
 
                     Pile.Lfix = Lsystem
 
-                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
                     ReDim Preserve CriticalValues.FdepthCOMP(j)
@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule4
 
                     Pile.Lfix = LfreeHere
 
-                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                    CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
                     ReDim Preserve CriticalValues.FdepthCOMP(j)
@@ -353,7 +353,7 @@ Partial Module PileAnalysisModule4
                             TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         End If
 
-                        CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                        CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
                         If GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension) > 0 Then Exit For
                     End If
                 Next
@@ -371,7 +371,7 @@ Partial Module PileAnalysisModule4
                             TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Zdepth(j) - Lfree_Helical0)
                         End If
 
-                        CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
+                        CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), soilLayers, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
                         If GeometryHelpers.Array_FindMin(CriticalValues.PallGEOtension) > 0 Then Exit For
                     End If
                 Next

@@ -276,9 +276,7 @@ Partial Module PileAnalysisModule4
 
             ' All parts are already scaled by Span or Offset here, so they are summed without
             ' further conversion.
-            Dim totalTorque As Double = tipCohesion + tipFriction + (cohesionSum + frictionSum) + shaftTorque + (plateCohesion + plateFriction)
-
-            Return totalTorque
+            Return tipCohesion + tipFriction + (cohesionSum + frictionSum) + shaftTorque + (plateCohesion + plateFriction)
         End Function
 
         ' The pile's unbraced length above the ground surface at a stage (moved from the twin PileAnalysisCalculator)

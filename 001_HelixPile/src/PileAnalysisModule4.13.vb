@@ -4,15 +4,15 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal converganceMethod As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef pStressAnalysis As List(Of EarthPressure.SoilLayer2), ByRef pileLayers As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As MOD_HelicalPileResults.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef ExcavateStr As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef Qs_codes As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileAllow As MOD_HelicalPileResults.HelicalPileResults, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
+        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal boringData As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As MOD_HelicalPileResults.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileAllow As MOD_HelicalPileResults.HelicalPileResults, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
             Dim detailedOutput As Integer = BinaryResources.GetInt(1)
             If project.ModelType = BinaryResources.GetInt(0) Then
-                SetStressPointBasicProperties(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
             Else
-                SetStressPointBasicProperties(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
             End If
             If pile.PileInstallMethod = BinaryResources.GetInt(2) Or pile.PileInstallMethod = BinaryResources.GetInt(0) Or pile.PileInstallMethod = BinaryResources.GetInt(16) Then
-                DrilledPile_AdjustSideForBonds(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, Qs_codes, pile)
+                DrilledPile_AdjustSideForBonds(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, analysisSettings, pile)
             End If
             Dim Consider_FSshaft As Boolean = BinaryResources.GetInt(1) <> 0
 
@@ -24,13 +24,13 @@ Partial Friend Module PileAnalysisModule4
                 End If
             End If
 
-            CalculateStressPointDesignShearNH(pns, pile_step_number, converganceMethod, converganceSubStep, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, ExcavateStr, pile, Qs_codes, pileAllow, IncloudQp, Consider_FSshaft, BinaryResources.GetInt(1) <> 0)
+            CalculateStressPointDesignShearNH(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, IncloudQp, Consider_FSshaft, BinaryResources.GetInt(1) <> 0)
 
 
             If pile.GeneralType = 0 Then
                 If PileCanBePlugged(pile) And pile.PileTipPlugCondition = BinaryResources.GetInt(3) Then
                     If pile.PileInstallMethod = BinaryResources.GetInt(3) Then
-                        AdjustTipResistanceForDrivenOpenPilesAuto(pns, pile_step_number, converganceMethod, converganceSubStep, pStressAnalysis, pileLayers, project, BinaryResources.GetInt(1) <> 0, IsVesic, IsMeyerhof, Unit, stressPt, ExcavateStr, pile, Qs_codes, pileAllow, BinaryResources.GetInt(0) <> 0)
+                        AdjustTipResistanceForDrivenOpenPilesAuto(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, project, BinaryResources.GetInt(1) <> 0, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, BinaryResources.GetInt(0) <> 0)
                     End If
                 End If
             End If
@@ -39,7 +39,7 @@ Partial Friend Module PileAnalysisModule4
             pileAllow.FXshaftGEO_ULT(pile_step_number) = ShaftGEO
             '1)___________ultimate____________________
             If pile.GeneralType = BinaryResources.GetInt(3) Then
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61540))
+                report.Add_SimpleText(TextDecoder.Decode("", 61540))
                 pileAllow.FXshaftGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
@@ -50,37 +50,37 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
+            report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
 
             If pile.GeneralType = BinaryResources.GetInt(3) Then
                 pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 59562), TextDecoder.Decode("", 57410), CStr(Math.Round(qpStressFraction, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().LengthUnit, TextDecoder.Decode("", 59641))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 59562), TextDecoder.Decode("", 57410), CStr(Math.Round(qpStressFraction, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().LengthUnit, TextDecoder.Decode("", 59641))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
             End If
 
             pileAllow.FXcylinderGEO_ULT(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
             End If
 
             '2)___________WithFS___________________________
             pileAllow.FXcylinderGEO(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXcylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                report.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXcylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXcylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
             pileAllow.FXcylinderGEO_Tension(pile_step_number) = pileAllow.FXcylinderGEO(pile_step_number)
 
             ' _______Allowable_Pile_Head_Loads______________
             pileAllow.FXshaftGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) / QsF
-            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+            report.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
 
             pileAllow.FXshaftCylinderGEO(pile_step_number) = pileAllow.FXshaftCylinderGEO_ULT(pile_step_number) / QsF
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftCylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                report.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.FXshaftCylinderGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.FXshaftCylinderGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
             pileAllow.FXshaftTensionGEO(pile_step_number) = pileAllow.FXshaftGEO(pile_step_number)
@@ -94,27 +94,27 @@ Partial Friend Module PileAnalysisModule4
 
             '5)Uplift
             Dim Pall, Pult, PultShaft, PultPoint As Double
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60251))
+            report.Add_SimpleText(TextDecoder.Decode("", 60251))
             pileAllow.FXindividualPlate(pile_step_number) = Pall + pileAllow.FXshaftGEO(pile_step_number) + pileAllow.MyTipPlate.CAPGEO(pile_step_number)
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58202))
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.FXindividualPlate(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEO(pile_step_number), pns.GeneralInfo.FractionDigits))
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62230))
+            report.Add_SimpleText(TextDecoder.Decode("", 58202))
+            report.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.FXindividualPlate(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEO(pile_step_number), pns.GeneralInfo.FractionDigits))
+            report.Add_SimpleText(TextDecoder.Decode("", 62230))
 
             pileAllow.FXindividualPlate_ULT(pile_step_number) = Pult + pileAllow.FXshaftGEO_ULT(pile_step_number) + pileAllow.MyTipPlate.CAPGEOULT(pile_step_number)
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60604))
+            report.Add_SimpleText(TextDecoder.Decode("", 60604))
 
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.FXindividualPlate_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEOULT(pile_step_number), pns.GeneralInfo.FractionDigits))
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58572))
+            report.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.FXindividualPlate_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.FXshaftGEO_ULT(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.MyTipPlate.CAPGEOULT(pile_step_number), pns.GeneralInfo.FractionDigits))
+            report.Add_SimpleText(TextDecoder.Decode("", 58572))
 
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59274))
+            report.Add_SimpleText(TextDecoder.Decode("", 59274))
             pileAllow.FXindividualPlateTension(pile_step_number) = PultShaft + pileAllow.FXshaftTensionGEO(pile_step_number)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.FXindividualPlateTension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59160))
+            report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.FXindividualPlateTension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            report.Add_SimpleText(TextDecoder.Decode("", 59160))
             pileAllow.FXindividualPlateTension_ULT(pile_step_number) = PultPoint + pileAllow.FXshaftGEO_ULT(pile_step_number)
 
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.FXindividualPlateTension_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.FXindividualPlateTension_ULT(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
-            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63334))
+            report.Add_SimpleText(TextDecoder.Decode("", 63334))
             pileAllow.FXcylinderMethod(pile_step_number) = pileAllow.FXindividualPlate(pile_step_number) + BinaryResources.GetDouble(240)
             pileAllow.FXcylinderMethod_ULT(pile_step_number) = pileAllow.FXindividualPlate_ULT(pile_step_number) + BinaryResources.GetDouble(240)
             pileAllow.FXcylinderMethod_Tension(pile_step_number) = pileAllow.FXindividualPlateTension(pile_step_number) + BinaryResources.GetDouble(240)
@@ -126,12 +126,12 @@ Partial Friend Module PileAnalysisModule4
             Dim FSqpf As Double = BinaryResources.GetDouble(9)
             Dim FS_qsf2, FSqpf2, FS_qsf3, FSqpf3 As Double
 
-            If pileLayers.IsActive6 Then
+            If soilCodes.IsActive6 Then
                 Dim AASHTOpileType As Integer = pile.ReturnAASHTOpileType()
-                Dim FrictionMethod As Integer = Qs_codes.Shaft_Friction_Method
-                ReturnEquivalentPhi_AASHTOtype(FS_qsf, FSqpf, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod)
-                ReturnEquivalentPhi_AASHTOtype(FS_qsf2, FSqpf2, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
-                ReturnEquivalentPhi_AASHTOtype(FS_qsf3, FSqpf3, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
+                Dim FrictionMethod As Integer = analysisSettings.Shaft_Friction_Method
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf, FSqpf, stressPt, soilCodes.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod)
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf2, FSqpf2, stressPt, soilCodes.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf3, FSqpf3, stressPt, soilCodes.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
 
                 pileAllow.FXshaftGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) * FS_qsf
                 pileAllow.FXshaftTensionGEO(pile_step_number) = pileAllow.FXshaftGEO_ULT(pile_step_number) * FSqpf
@@ -155,23 +155,23 @@ Partial Friend Module PileAnalysisModule4
             pileAllow.PultGEOtension(pile_step_number) = Math.Min(pileAllow.FXindividualPlateTension_ULT(pile_step_number), pileAllow.FXcylinderMethod_Tension_ULT(pile_step_number))
 
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 57389))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58899))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60472))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 59515))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 57389))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 58899))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 60472))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             Else
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61689))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63435))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62179))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 59515))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 61689))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 63435))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_SimpleText(TextDecoder.Decode("", 62179))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             End If
 
             If pileAllow.PallGEO(pile_step_number) > BinaryResources.GetDouble(8) Then
@@ -181,27 +181,27 @@ Partial Friend Module PileAnalysisModule4
             End If
             ''Pile Weight
             pile.PileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), project.ProjectInfo, pile, pileAllow, pns)
-            If Qs_codes.IncludePileWeight > BinaryResources.GetInt(1) Then
-                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59371))
+            If analysisSettings.IncludePileWeight > BinaryResources.GetInt(1) Then
+                report.Add_SimpleText(TextDecoder.Decode("", 59371))
                 Dim Lp_favor As Double = QsF
 
                 If project.Stages(pile_step_number).SoilCode_Use Or project.Stages(pile_step_number).UseMultipleCodes Then
-                    Dim LP As Double = pileLayers.Cases(BinaryResources.GetInt(1)).F_LP
-                    Lp_favor = pileLayers.Cases(BinaryResources.GetInt(1)).F_LPfavor
+                    Dim LP As Double = soilCodes.Cases(BinaryResources.GetInt(1)).F_LP
+                    Lp_favor = soilCodes.Cases(BinaryResources.GetInt(1)).F_LPfavor
 
-                    If pileLayers.IsActive6 Then
-                        Dim d_LP As Double = pileLayers.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMax
-                        Lp_favor = pileLayers.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMin
+                    If soilCodes.IsActive6 Then
+                        Dim d_LP As Double = soilCodes.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMax
+                        Lp_favor = soilCodes.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMin
                     End If
                 End If
 
 
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.PileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
+                report.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.PileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
                 pileAllow.PultGEOtension(pile_step_number) += pile.PileWeight
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 pileAllow.PallGEOtension(pile_step_number) += pile.PileWeight / Lp_favor
 
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                report.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PallGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
 
             End If

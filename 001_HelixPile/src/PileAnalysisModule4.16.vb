@@ -4,7 +4,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Sub SetStressPointBasicProperties(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByVal zo As Integer, ByRef layerHint As Integer, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef NoGWlayer_selected_as_candidate As SoilCodeDefaults.SoilCodeSet, ByRef soilLayering As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, forNegativeResistance As Boolean, ByRef projInfo As MOD_Helical.Helical_Pile, ByRef ps_ As MOD_HelicalPileResults.HelicalPileResults, TrueDistributionSetMode As Boolean, legacyDrag As Double, ByRef CempStruct As CountryLookup.ProjectModel)
+        Sub SetStressPointBasicProperties(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByVal zo As Integer, ByRef layerHint As Integer, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, forNegativeResistance As Boolean, ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef ps_ As MOD_HelicalPileResults.HelicalPileResults, TrueDistributionSetMode As Boolean, legacyDrag As Double, ByRef project As CountryLookup.ProjectModel)
 
             ReDim z.c(zo + GetInt(0) - 1) ' points along pile length (and depth below top of pile!!!)
             ReDim z.X(zo + GetInt(0) - 1)
@@ -66,18 +66,18 @@ Partial Friend Module PileAnalysisModule4
             pileBetaAlpha = GetDouble(86)
             Dim Diameter As Double
             If layerHint = GetInt(0) Then
-                pileBetaAlpha = GetDouble(9) / soilLayering.ProjectInfo.Offset
+                pileBetaAlpha = GetDouble(9) / designSection.ProjectInfo.Offset
                 Diameter = GetDouble(235)
             Else
-                pileBetaAlpha = GetDouble(9) / soilLayering.ProjectInfo.Offset
-                Diameter = soilLayering.ProjectInfo.Offset
-                If layerHint = GetInt(16) Then Diameter = soilLayering.ProjectInfo.Offset * GetDouble(236)
+                pileBetaAlpha = GetDouble(9) / designSection.ProjectInfo.Offset
+                Diameter = designSection.ProjectInfo.Offset
+                If layerHint = GetInt(16) Then Diameter = designSection.ProjectInfo.Offset * GetDouble(236)
             End If
-            Dim BORI As Double = projInfo.Angle * GetDouble(10) / GetDouble(90)
-            SetStressPointMesh(z, zo, projInfo, legacyDrag, ps_)
+            Dim BORI As Double = helicalPile.Angle * GetDouble(10) / GetDouble(90)
+            SetStressPointMesh(z, zo, helicalPile, legacyDrag, ps_)
 
 
-            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, projInfo.X, soilLayering)
+            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, helicalPile.X, designSection)
             Dim i As Integer, j As Integer
             Dim waterElevation As Double
             Dim DistAboveGround As Integer
@@ -87,15 +87,15 @@ Partial Friend Module PileAnalysisModule4
 
             If TrueDistributionSetMode Then
                 i = GetInt(1)
-                waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.X(i), soilLayering, DistAboveGround)
-                Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, soilLayering, z.X(i), z.Z(i), GetDouble(8), soilLayering.ProjectInfo)
+                waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.X(i), designSection, DistAboveGround)
+                Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, designSection, z.X(i), z.Z(i), GetDouble(8), designSection.ProjectInfo)
                 SV_E_zero = SurfaceCalculations.SVE(nodeStep, z.X(i), z.Z(i), waterElevation, Water_u, InputSoilData,
-                                CBool(GetInt(1)), layerHint, layers, soilLayering,
+                                CBool(GetInt(1)), layerHint, layers, designSection,
                                 CBool(GetInt(0)),
                                 CBool(GetInt(1)),
                                 SoilCodeDefaults.Columns(GetInt(1)),
                                 CBool(GetInt(1)),
-                                CempStruct)
+                                project)
             End If
 
             Try
@@ -103,20 +103,20 @@ Partial Friend Module PileAnalysisModule4
                     z.N60_NotDepthCorrected(i) = GetDouble(3)
                     z.MyXML(i) = New FormulaFormatting.FractionBuilder
                     Dim water_EL_i As Double = z.Z(i)
-                    waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.X(i), soilLayering, DistAboveGround)
-                    Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, soilLayering, z.X(i), z.Z(i), GetDouble(8), soilLayering.ProjectInfo)
+                    waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.X(i), designSection, DistAboveGround)
+                    Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, designSection, z.X(i), z.Z(i), GetDouble(8), designSection.ProjectInfo)
                     z.U(i) = Water_u
 
                     If ShaftitoIsAcrossInterface Then
-                        soilLayering.SurfaceLines(GetInt(1)).GenerateEquivalentBoringAtX(nodeStep, z.X(i), soilLayering, InputSoilData, layers, CempStruct)
+                        designSection.SurfaceLines(GetInt(1)).GenerateEquivalentBoringAtX(nodeStep, z.X(i), designSection, InputSoilData, layers, project)
                     End If
 
-                    z.SVeff(i) = SurfaceCalculations.SVE(nodeStep, z.X(i), z.Z(i), waterElevation, Water_u, InputSoilData, CBool(GetInt(0)), layerHint, layers, soilLayering, CBool(GetInt(0)), CBool(GetInt(1)), SoilCodeDefaults.Columns(GetInt(1)), CBool(GetInt(1)), CempStruct) - SV_E_zero
+                    z.SVeff(i) = SurfaceCalculations.SVE(nodeStep, z.X(i), z.Z(i), waterElevation, Water_u, InputSoilData, CBool(GetInt(0)), layerHint, layers, designSection, CBool(GetInt(0)), CBool(GetInt(1)), SoilCodeDefaults.Columns(GetInt(1)), CBool(GetInt(1)), project) - SV_E_zero
                     z.SVtot(i) = z.SVeff(i) + Water_u
 
 
-                    z.SL(i) = UnitConversions.SoilAt_XYZ(nodeStep, z.X(i), z.Z(i), soilLayering, InputSoilData, layers, NoGWlayer_selected_as_candidate, CBool(GetInt(1)), CBool(GetInt(1)), ShaftinoIsAcrossInterface, CBool(GetInt(1)), CempStruct)
-                    layerIndex = UnitConversions.LayerAt_XYZ(nodeStep, z.X(i), z.Z(i), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
+                    z.SL(i) = UnitConversions.SoilAt_XYZ(nodeStep, z.X(i), z.Z(i), designSection, InputSoilData, layers, soilCodes, CBool(GetInt(1)), CBool(GetInt(1)), ShaftinoIsAcrossInterface, CBool(GetInt(1)), project)
+                    layerIndex = UnitConversions.LayerAt_XYZ(nodeStep, z.X(i), z.Z(i), designSection.Stages(nodeStep), InputSoilData, designSection, CBool(GetInt(1)))
 
                     If layerIndex >= GetInt(1) Then
                         z.OCR(i) = InputSoilData.OCR(layerIndex)
@@ -158,38 +158,38 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Function
 
-        Sub DrilledPile_AdjustSideForBonds(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByVal zo As Integer, ByRef layerHint As Integer, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef NoGWlayer_selected_as_candidate As SoilCodeDefaults.SoilCodeSet, ByRef soilLayering As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, ByRef pyci_ As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef projInfo As MOD_Helical.Helical_Pile)
+        Sub DrilledPile_AdjustSideForBonds(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByVal zo As Integer, ByRef layerHint As Integer, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef helicalPile As MOD_Helical.Helical_Pile)
             Dim i As Integer
             Dim intervalStressPtUpperBound As Integer = z.X.GetUpperBound(GetInt(1))
             Dim Diameter As Double
-            If projInfo.PileInstallMethod = GetInt(2) Or projInfo.PileInstallMethod = GetInt(0) Or projInfo.PileInstallMethod = GetInt(16) Then
+            If helicalPile.PileInstallMethod = GetInt(2) Or helicalPile.PileInstallMethod = GetInt(0) Or helicalPile.PileInstallMethod = GetInt(16) Then
                 If layerHint = GetInt(0) Then
                     Diameter = GetDouble(235)
                 Else
-                    Diameter = soilLayering.ProjectInfo.Offset
-                    If layerHint = GetInt(16) Then Diameter = soilLayering.ProjectInfo.Offset * GetDouble(236)
+                    Diameter = designSection.ProjectInfo.Offset
+                    If layerHint = GetInt(16) Then Diameter = designSection.ProjectInfo.Offset * GetDouble(236)
                 End If
                 For i = GetInt(1) To intervalStressPtUpperBound Step GetInt(0)
                     Dim zi As Double = StressPointDistanceFromStart(i, z)
                     Dim lpi As Integer
-                    For j As Integer = GetInt(0) To projInfo.Li.Count Step GetInt(0)
-                        If projInfo.Li(j - GetInt(0)).isWithIn(zi) Then
+                    For j As Integer = GetInt(0) To helicalPile.Li.Count Step GetInt(0)
+                        If helicalPile.Li(j - GetInt(0)).isWithIn(zi) Then
                             lpi = j - GetInt(0)
                             Exit For
                         End If
                     Next
                     If z.SL(i).SoilType = GetInt(16) Then
                         Dim IsRockBond As Boolean
-                        If CallByName(CountryLookup.NonHelicalSections(projInfo.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(1) Then
+                        If CallByName(CountryLookup.NonHelicalSections(helicalPile.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(1) Then
                             IsRockBond = CBool(GetInt(1))
-                        ElseIf CallByName(CountryLookup.NonHelicalSections(projInfo.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(3) Then
+                        ElseIf CallByName(CountryLookup.NonHelicalSections(helicalPile.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(3) Then
                             IsRockBond = CBool(GetInt(1))
-                        ElseIf CallByName(CountryLookup.NonHelicalSections(projInfo.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(0) Then
+                        ElseIf CallByName(CountryLookup.NonHelicalSections(helicalPile.Li(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(0) Then
                             IsRockBond = CBool(GetInt(0))
                         End If
 
                         If IsRockBond Then
-                            Select Case pyci_.DrilledPile_MethodSideRock
+                            Select Case analysisSettings.DrilledPile_MethodSideRock
                                 Case 0
                                     'NOTHING
                                 Case 1
@@ -200,7 +200,7 @@ Partial Friend Module PileAnalysisModule4
                                     IsRockBond = CBool(GetInt(0))
                                     Dim rok As New PileCapacityMethods.PileCapacity
                                     Dim Qu As Double = z.SL(i).RockQu
-                                    Dim QSIDEfactor As Double = rok.FHWA_Rock_Fsn(Qu, pyci_.DrilledPile_Cfactor_Rock, CountryLookup.Project3D.GeneralInfo, z.SL(i).RQD, z.SL(i).Rock_JointsOpen)
+                                    Dim QSIDEfactor As Double = rok.FHWA_Rock_Fsn(Qu, analysisSettings.DrilledPile_Cfactor_Rock, CountryLookup.Project3D.GeneralInfo, z.SL(i).RQD, z.SL(i).Rock_JointsOpen)
                                     z.c(i) = QSIDEfactor
                                     z.fr(i) = GetDouble(8)
                                 Case 3 ' RECO tool
@@ -221,7 +221,7 @@ Partial Friend Module PileAnalysisModule4
                                     z.c(i) = z.SL(i).Bond * Diameter
                                     z.fr(i) = GetDouble(8)
 
-                                    Dim DrillingRateExchange As Double = SoilFormulas.BearingFormulas.Fs_RockSalman2024FromQu(z.SL(i), z.SL(i).RQD, z.SL(i).REC, CountryLookup.Project3D.GeneralInfo, z.MyXML(i), pyci_.SalmanDontLimitTCPto2INCH)
+                                    Dim DrillingRateExchange As Double = SoilFormulas.BearingFormulas.Fs_RockSalman2024FromQu(z.SL(i), z.SL(i).RQD, z.SL(i).REC, CountryLookup.Project3D.GeneralInfo, z.MyXML(i), analysisSettings.SalmanDontLimitTCPto2INCH)
                                     If DrillingRateExchange >= GetDouble(8) Then
                                         z.c(i) = DrillingRateExchange
                                     End If
@@ -231,13 +231,13 @@ Partial Friend Module PileAnalysisModule4
                                     z.c(i) = z.SL(i).Bond * Diameter
                                     z.fr(i) = GetDouble(8)
                                     If z.SL(i).RockExactType = GetInt(0) Then ' LIME STONE OPTION USED
-                                        If soilLayering.SPTindex >= GetInt(1) AndAlso soilLayering.SPTindex <= CountryLookup.Project3D.SptRecords.Count - GetInt(0) Then
+                                        If designSection.SPTindex >= GetInt(1) AndAlso designSection.SPTindex <= CountryLookup.Project3D.SptRecords.Count - GetInt(0) Then
                                             Dim relElev_sp As Double = InputSoilData.Layers(GetInt(0)).EL - z.Z(i)
 
                                             If relElev_sp > GetDouble(8) Then
-                                                CountryLookup.Project3D.SptRecords(soilLayering.SPTindex).GetRQDatDepth(relElev_sp)
+                                                CountryLookup.Project3D.SptRecords(designSection.SPTindex).GetRQDatDepth(relElev_sp)
 
-                                                Dim InitialRECfromBH As Double = CountryLookup.Project3D.SptRecords(soilLayering.SPTindex).GetRECatDepth(relElev_sp)
+                                                Dim InitialRECfromBH As Double = CountryLookup.Project3D.SptRecords(designSection.SPTindex).GetRECatDepth(relElev_sp)
                                                 If InitialRECfromBH > GetDouble(8) Then z.SL(i).REC = InitialRECfromBH
                                             End If
                                         End If
@@ -253,14 +253,14 @@ Partial Friend Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Sub SetStressPointMesh(ByRef z As MOD_HelicalPileResults.StressPoint, ByRef zo As Integer, ByRef projInfo As MOD_Helical.Helical_Pile, legacyDrag As Double, ByRef ps_ As MOD_HelicalPileResults.HelicalPileResults)
-            Dim BORI As Double = projInfo.Lfix + projInfo.Lfree
-            Dim beta As Double = projInfo.Angle * GetDouble(10) / GetDouble(90)
+        Sub SetStressPointMesh(ByRef z As MOD_HelicalPileResults.StressPoint, ByRef zo As Integer, ByRef helicalPile As MOD_Helical.Helical_Pile, legacyDrag As Double, ByRef ps_ As MOD_HelicalPileResults.HelicalPileResults)
+            Dim BORI As Double = helicalPile.Lfix + helicalPile.Lfree
+            Dim beta As Double = helicalPile.Angle * GetDouble(10) / GetDouble(90)
             Dim gamma As Double = legacyDrag * GetDouble(10) / GetDouble(90)
 
-            z.X(GetInt(1)) = projInfo.X
-            z.Z(GetInt(1)) = projInfo.Z
-            z.Y(GetInt(1)) = projInfo.Y
+            z.X(GetInt(1)) = helicalPile.X
+            z.Z(GetInt(1)) = helicalPile.Z
+            z.Y(GetInt(1)) = helicalPile.Y
             Dim j As Integer
             For j = GetInt(1) To zo Step GetInt(0)
                 z.X(j) = z.X(GetInt(1)) - BORI * Cos(beta) * Cos(gamma) * j / zo
@@ -269,24 +269,24 @@ Partial Friend Module PileAnalysisModule4
             Next
 
             Dim bi As Double, bj As Double
-            If projInfo.Lfree > GetDouble(8) Then
+            If helicalPile.Lfree > GetDouble(8) Then
                 For j = GetInt(0) To zo Step GetInt(0)
                     bi = Sqrt(Pow((z.X(j) - z.X(GetInt(1))), GetDouble(11)) + Pow((z.Y(j) - z.Y(GetInt(1))), GetDouble(11)) + Pow((z.Z(j) - z.Z(GetInt(1))), GetDouble(11)))
-                    If bi = projInfo.Lfree Then
+                    If bi = helicalPile.Lfree Then
                         Exit For
 
-                    ElseIf bi > projInfo.Lfree Then
+                    ElseIf bi > helicalPile.Lfree Then
                         If j <= GetInt(0) Then Exit For
                         Dim shift_From_j_Minus_one As Integer
-                        If Abs(bi - projInfo.Lfree) <= Abs(bj - projInfo.Lfree) Then
+                        If Abs(bi - helicalPile.Lfree) <= Abs(bj - helicalPile.Lfree) Then
                             shift_From_j_Minus_one = j
                         Else
                             shift_From_j_Minus_one = j - GetInt(0)
                         End If
 
-                        z.X(shift_From_j_Minus_one) = z.X(GetInt(1)) - projInfo.Lfree * Cos(beta) * Cos(gamma)
-                        z.Z(shift_From_j_Minus_one) = z.Z(GetInt(1)) - projInfo.Lfree * Sin(beta)
-                        z.Y(shift_From_j_Minus_one) = z.Y(GetInt(1)) - projInfo.Lfree * Cos(beta) * Sin(gamma)
+                        z.X(shift_From_j_Minus_one) = z.X(GetInt(1)) - helicalPile.Lfree * Cos(beta) * Cos(gamma)
+                        z.Z(shift_From_j_Minus_one) = z.Z(GetInt(1)) - helicalPile.Lfree * Sin(beta)
+                        z.Y(shift_From_j_Minus_one) = z.Y(GetInt(1)) - helicalPile.Lfree * Cos(beta) * Sin(gamma)
                         Exit For
 
                     End If
@@ -295,7 +295,7 @@ Partial Friend Module PileAnalysisModule4
 
             End If
 
-            If projInfo.IsHelical Then
+            If helicalPile.IsHelical Then
                 Dim aj As Double
                 Dim bc As Double
                 For l As Integer = GetInt(1) To ps_.MyPlates.GetUpperBound(GetInt(1)) Step GetInt(0)
@@ -334,11 +334,11 @@ Partial Friend Module PileAnalysisModule4
             ReDim z.PYpileRES(zo + GetInt(0) - 1)
         End Sub
 
-        Sub SetStressPointSHeffect(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef NoGWlayer_selected_as_candidate As SoilCodeDefaults.SoilCodeSet, ByRef soilLayering As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, forNegativeResistance As Boolean, ByRef indexOfLayerOfHeighestMovement As Integer, ByRef projInfo As MOD_Helical.Helical_Pile, ByRef pyci_ As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef loopIndex As Integer)
+        Sub SetStressPointSHeffect(nodeStep As Integer, InputSoilData As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef StillLoadingFlag_for_Warning As Boolean, ByRef ShaftinoIsAcrossInterface As Boolean, ByRef ShaftitoIsAcrossInterface As Boolean, ByRef direction As String, ByRef z As MOD_HelicalPileResults.StressPoint, forNegativeResistance As Boolean, ByRef indexOfLayerOfHeighestMovement As Integer, ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef loopIndex As Integer)
 
             Dim pileKey As Integer
             Dim layerHint As Integer
-            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, projInfo.X, soilLayering)
+            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, helicalPile.X, designSection)
             Dim dispValue As Double
             Dim prevailCalcType As Boolean = CBool(GetInt(1))
             Dim NHpileLayerArray As New List(Of Boolean)
@@ -358,42 +358,42 @@ Partial Friend Module PileAnalysisModule4
             lastRlincrement = z.Z(PileTipRL)
             For j As Integer = GetInt(1) To PileTipRL Step GetInt(0) ' stressDeformationIncrements
                 dispValue = PileQwaterBelowGWT - z.Z(j)
-                layerHint = UnitConversions.LayerAt_XYZ(nodeStep, z.X(j), z.Z(j), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
+                layerHint = UnitConversions.LayerAt_XYZ(nodeStep, z.X(j), z.Z(j), designSection.Stages(nodeStep), InputSoilData, designSection, CBool(GetInt(1)))
                 If forNegativeResistance Then
-                    z.z(j) = setSoilDisplacedVolumeV(z, j, prevailCalcType, soilLayering.ProjectInfo)
+                    z.z(j) = setSoilDisplacedVolumeV(z, j, prevailCalcType, designSection.ProjectInfo)
                     z.HasExternalCasing(j) = CBool(GetInt(0))
                 Else
-                    z.NHsectionID(j) = setNHsectionIDS(z, j, soilLayering.ProjectInfo, projInfo)
+                    z.NHsectionID(j) = setNHsectionIDS(z, j, designSection.ProjectInfo, helicalPile)
                     z.HasExternalCasing(j) = NHpileLayerArray(z.NHsectionID(j))
-                    z.percentageL(j) = setPercentagesL(z, j, soilLayering.ProjectInfo, projInfo)
-                    z.Lid(j) = setLid(z, j, projInfo.PileTipIsPlugged, soilLayering.ProjectInfo, projInfo)
-                    z.PER(j) = setPerimeterNH(z, j, soilLayering.ProjectInfo, projInfo)
-                    z.Omega(j) = setOmegaNH(z, j, soilLayering.ProjectInfo, projInfo)
+                    z.percentageL(j) = setPercentagesL(z, j, designSection.ProjectInfo, helicalPile)
+                    z.Lid(j) = setLid(z, j, helicalPile.PileTipIsPlugged, designSection.ProjectInfo, helicalPile)
+                    z.PER(j) = setPerimeterNH(z, j, designSection.ProjectInfo, helicalPile)
+                    z.Omega(j) = setOmegaNH(z, j, designSection.ProjectInfo, helicalPile)
                     Dim ignoreRed_OF_z As Boolean
                     If z.Omega(j) > GetDouble(8) Then ignoreRed_OF_z = CBool(GetInt(0))
-                    pileKey = ReturnNorlundPileType(z.NHsectionID(j), ignoreRed_OF_z, projInfo)
+                    pileKey = ReturnNorlundPileType(z.NHsectionID(j), ignoreRed_OF_z, helicalPile)
 
-                    If pyci_.NorlandAdjustmentMethod = GetInt(3) Then
-                        Dim probetip_isplugged As Boolean = projInfo.PileTipIsPlugged
+                    If analysisSettings.NorlandAdjustmentMethod = GetInt(3) Then
+                        Dim probetip_isplugged As Boolean = helicalPile.PileTipIsPlugged
                         If pileKey = GetInt(16) Then
                             If z.Z(j) < GetDouble(2737) Then j = j
                             If probetip_isplugged Then
-                                Dim OutOfTheGround As Double = (CType(CountryLookup.NonHelicalSections(z.NHsectionID(j)), BeamElement).Beam.D * soilLayering.ProjectInfo.Span)
+                                Dim OutOfTheGround As Double = (CType(CountryLookup.NonHelicalSections(z.NHsectionID(j)), BeamElement).Beam.D * designSection.ProjectInfo.Span)
                                 If z.Z(j) - lastRlincrement > OutOfTheGround * GetDouble(60) Then
                                     probetip_isplugged = CBool(GetInt(1))
                                 End If
                             End If
                         End If
 
-                        z.z(j) = setSoilDisplacedVolumeVNH(z, j, probetip_isplugged, soilLayering.ProjectInfo, projInfo)
+                        z.z(j) = setSoilDisplacedVolumeVNH(z, j, probetip_isplugged, designSection.ProjectInfo, helicalPile)
                     Else
-                        z.z(j) = setSoilDisplacedVolumeVNH(z, j, projInfo.PileTipIsPlugged, soilLayering.ProjectInfo, projInfo)
+                        z.z(j) = setSoilDisplacedVolumeVNH(z, j, helicalPile.PileTipIsPlugged, designSection.ProjectInfo, helicalPile)
                     End If
                 End If
 
-                z.KhLat(j) = Set_StressPointLateralStress_K(pyci_, InputSoilData,
+                z.KhLat(j) = Set_StressPointLateralStress_K(analysisSettings, InputSoilData,
                 layerHint, z.SL(j), z.N60(j), dispValue, z.z(j), z.Omega(j), pileKey,
-                indexOfLayerOfHeighestMovement, z.OCR(j), z.SVeff(j), z.N60_NotDepthCorrected(j), projInfo, z.HasExternalCasing(j), loopIndex)
+                indexOfLayerOfHeighestMovement, z.OCR(j), z.SVeff(j), z.N60_NotDepthCorrected(j), helicalPile, z.HasExternalCasing(j), loopIndex)
 
                 z.SHeff(j) = z.SVeff(j) * z.KhLat(j)
             Next

@@ -7,7 +7,7 @@ Partial Module PileAnalysisModule4
         ''' selected shaft friction method. Angles arrive in degrees.
         ''' </summary>
         Public Function Set_StressPointLateralStress_K(ByVal methodsSetting As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-                                                       ByRef Eo As BoringHelpers.Boring,
+                                                       ByRef boringData As BoringHelpers.Boring,
                                                        ByRef LayerIndex As Integer,
                                                        ByRef Sample As EarthPressure.SoilLayer2,
                                                        ByRef EffStress As Double,
@@ -19,7 +19,7 @@ Partial Module PileAnalysisModule4
                                                        ByRef PassiveCone As Double,
                                                        ByRef ActiveCone As Double,
                                                        ByRef RoughCoeff As Double,
-                                                       ByRef Position As MOD_Helical.Helical_Pile,
+                                                       ByRef helicalPile As MOD_Helical.Helical_Pile,
                                                        ByRef CalculatedBeta As Boolean,
                                                        ByRef AskBetaCSV As Integer) As Double
 
@@ -33,7 +33,7 @@ Partial Module PileAnalysisModule4
                     ' Each case first takes Ko from the boring layer and then may overwrite it. A
                     ' negative LayerIndex leaves the value at 0 unless a later step sets it.
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     ' The Mayne-Kulhawy value replaces Ko only for sandy layers and only when OCR
@@ -56,13 +56,13 @@ Partial Module PileAnalysisModule4
                         Set_StressPointLateralStress_K = 0.67 * Math.Exp(-0.246 * Sample.FrictionAngle) / Math.Tan(GeometryHelpers.ToRadians(Sample.FrictionAngle))
                     Else
                         If LayerIndex >= 0 Then
-                            Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                            Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                         End If
                     End If
 
                 Case HelixPile.ShaftFrictionMethods.HQburst_Carter
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     If Sample.FrictionAngle > 0 And RoughCoeff >= 0 And QC_OCR >= 0 And Distance >= 0 Then
@@ -77,7 +77,7 @@ Partial Module PileAnalysisModule4
 
                 Case HelixPile.ShaftFrictionMethods.HQburst_Cor_Gravel_Initial_Set
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     ' For Sand and SandSilt the FHWA value always replaces Ko. SiltSand is
@@ -100,7 +100,7 @@ Partial Module PileAnalysisModule4
 
                     'Note to set OCR in Ksands_n60 Initial Ksands*
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     If Sample.FrictionAngle > 0 And RoughCoeff >= 0 And QC_OCR >= 0 And Distance >= 0 Then
@@ -118,7 +118,7 @@ Partial Module PileAnalysisModule4
 
                 Case HelixPile.ShaftFrictionMethods.USER_PROGRAMMED
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     If Distance >= 0 And methodsSetting.Soil_EstimateOCR_FromSPT = True Then
@@ -129,7 +129,7 @@ Partial Module PileAnalysisModule4
 
                 Case HelixPile.ShaftFrictionMethods.Caltrans_AverageLines
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     If Distance >= 0 Then
@@ -150,7 +150,7 @@ Partial Module PileAnalysisModule4
                 Case HelixPile.ShaftFrictionMethods.Norlund
 
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     Select Case methodsSetting.NorlandAdjustmentMethod
@@ -162,7 +162,7 @@ Partial Module PileAnalysisModule4
                                 Dim Nordlund As New PileAdhesionModule.PileCalculator
                                 Dim Kdsq, Cd As Double
                                 Dim Delta As Double = Nordlund.Norlund_DeltaByFriction_for_PileType(RF_OCR, NDFR, CountryLookup.Project3D.GeneralInfo)
-                                Kdsq = Nordlund.getKdvalues(Position, Sample.FrictionAngle, NDFR, RF_OCR, DFR, CountryLookup.Project3D.GeneralInfo)
+                                Kdsq = Nordlund.getKdvalues(helicalPile, Sample.FrictionAngle, NDFR, RF_OCR, DFR, CountryLookup.Project3D.GeneralInfo)
                                 ' A Delta of exactly 1.0 skips the Cd lookup and uses Cd = 1.
                                 If Delta <> 1.0 Then
                                     Cd = Nordlund.getCdValues(Sample.FrictionAngle, Delta, CountryLookup.Project3D.GeneralInfo)
@@ -177,7 +177,7 @@ Partial Module PileAnalysisModule4
                                 Dim Nordlund As New PileAdhesionModule.PileCalculator
                                 Dim Kdsq, Cd As Double
                                 Dim Delta As Double = Nordlund.Norlund_DeltaByFriction_for_PileType(RF_OCR, NDFR, CountryLookup.Project3D.GeneralInfo)
-                                Kdsq = Nordlund.getKdvalues(Position, Sample.FrictionAngle, NDFR, RF_OCR, DFR, CountryLookup.Project3D.GeneralInfo)
+                                Kdsq = Nordlund.getKdvalues(helicalPile, Sample.FrictionAngle, NDFR, RF_OCR, DFR, CountryLookup.Project3D.GeneralInfo)
                                 If Delta <> 1.0 Then
                                     Select Case NDFR
 
@@ -246,7 +246,7 @@ Partial Module PileAnalysisModule4
                                 ro *= Cdo ^ 0.2
 
                                 Delta = Nordlund.Norlund_DeltaByFriction_for_PileType(ro, NDFR, CountryLookup.Project3D.GeneralInfo)
-                                Kd = Nordlund.getKdvalues(Position, Sample.FrictionAngle, NDFR, ro, DFR, CountryLookup.Project3D.GeneralInfo)
+                                Kd = Nordlund.getKdvalues(helicalPile, Sample.FrictionAngle, NDFR, ro, DFR, CountryLookup.Project3D.GeneralInfo)
                                 Dim ReducedKd As Double
                                 If Delta <> 1.0 Then
                                     Select Case NDFR
@@ -288,22 +288,22 @@ Partial Module PileAnalysisModule4
                     End Select
                 Case HelixPile.ShaftFrictionMethods.Caltrans_Cohesionless
                     If LayerIndex >= 0 Then
-                        Set_StressPointLateralStress_K = Eo.Ko(LayerIndex)
+                        Set_StressPointLateralStress_K = boringData.Ko(LayerIndex)
                     End If
 
                     If Distance >= 0 Then
 
-                        Dim halem As New PileCapacityMethods.PileCapacity
+                        Dim capacityMethods As New PileCapacityMethods.PileCapacity
                         If Sample.SoilType = geo.SoilTypes.Sand Or Sample.SoilType = geo.SoilTypes.SandSilt Or Sample.SoilType = geo.SoilTypes.SiltSand Then
 
                             ' This branch is taken when CalculatedBeta is False, and it is the
                             ' only one that uses EffStress.
                             If CalculatedBeta = False = True Then
-                                Set_StressPointLateralStress_K = halem.CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(ActiveCone, CountryLookup.Project3D.GeneralInfo, QC_OCR, EffStress, Sample.SoilType)
+                                Set_StressPointLateralStress_K = capacityMethods.CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(ActiveCone, CountryLookup.Project3D.GeneralInfo, QC_OCR, EffStress, Sample.SoilType)
                             Else
                                 If Sample.SoilType = geo.SoilTypes.Sand Or Sample.SoilType = geo.SoilTypes.SandSilt Or Sample.SoilType = geo.SoilTypes.SiltSand Then
 
-                                    Set_StressPointLateralStress_K = halem.FHWA_1999_BetaSands(RoughCoeff, LayerIndex, CountryLookup.Project3D.GeneralInfo, Sample.SoilType, CalculatedBeta, Sample.PercentGravel)
+                                    Set_StressPointLateralStress_K = capacityMethods.FHWA_1999_BetaSands(RoughCoeff, LayerIndex, CountryLookup.Project3D.GeneralInfo, Sample.SoilType, CalculatedBeta, Sample.PercentGravel)
                                 End If
 
                             End If

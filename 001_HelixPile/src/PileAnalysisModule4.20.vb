@@ -2,7 +2,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetStressPointDesignShear(ByRef pileIndex As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef applyGroutBond As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef sReport As String, ByRef PLib_Pile As MOD_Helical.Helical_Anchor, ByRef Report_1 As FormulaFormatting.FractionBuilder, ByRef ShaftInfo As MOD_Helical.Helical_Pile)
+        Public Sub SetStressPointDesignShear(ByRef pileIndex As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef applyGroutBond As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef sReport As String, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef Report_1 As FormulaFormatting.FractionBuilder, ByRef ShaftInfo As MOD_Helical.Helical_Pile)
             Dim PilePerim As Double
             Dim StartDistance As Double
             Dim DepthRatio As Double
@@ -39,8 +39,8 @@ Partial Friend Module PileAnalysisModule4
             Report_1.Add_SimpleText(TextDecoder.Decode("", 63469) & CStr(pileIndex))
             If ShaftInfo.ShaftIsGrouted Then
                 Report_1.Add_SimpleEqual(TextDecoder.Decode("", 61330), TextDecoder.Decode("", 62493), Math.Round(ShaftInfo.ShaftGroutDiameter, CountryLookup.Project3D.GeneralInfo.ah), CountryLookup.Project3D.GeneralInfo.d)
-                If ShaftInfo.ShaftGroutDiameter > PLib_Pile.Dp Then
-                    Report_1.Add_SimpleEqual(TextDecoder.Decode("", 63237), TextDecoder.Decode("", 60285), Math.Round(PLib_Pile.Dp, CountryLookup.Project3D.GeneralInfo.ah), CountryLookup.Project3D.GeneralInfo.d)
+                If ShaftInfo.ShaftGroutDiameter > anchor.Dp Then
+                    Report_1.Add_SimpleEqual(TextDecoder.Decode("", 63237), TextDecoder.Decode("", 60285), Math.Round(anchor.Dp, CountryLookup.Project3D.GeneralInfo.ah), CountryLookup.Project3D.GeneralInfo.d)
                     If ShaftInfo.ShaftGroutLimitLength Then Report_1.Add_SimpleEqual(TextDecoder.Decode("", 57517), TextDecoder.Decode("", 62877), Math.Round(ShaftInfo.ShaftGrout_Offset, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & TextDecoder.Decode("", 61383))
                     UseExternalPipe = BinaryResources.GetInt(0)
                 End If
@@ -165,7 +165,7 @@ Partial Friend Module PileAnalysisModule4
                 If ShaftInfo.ShaftIsGrouted = False Then 'if pile shaft is not grouted use pipe DFRcoefficient
                     FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                 Else
-                    If ShaftInfo.ShaftGroutDiameter > PLib_Pile.Dp Then
+                    If ShaftInfo.ShaftGroutDiameter > anchor.Dp Then
                         FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
                     Else
                         FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
@@ -174,11 +174,11 @@ Partial Friend Module PileAnalysisModule4
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If DistanceFromPileStart > ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                     End If
-                    If PLib_Pile.HasExternalPipe Then
+                    If anchor.HasExternalPipe Then
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If (DistanceFromPileStart > ShaftInfo.Lexternal) = False Then
                             If DistanceFromPileStart < ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then
-                                If ShaftInfo.ShaftGroutDiameter < PLib_Pile.ExternalPipe.Dp Then
+                                If ShaftInfo.ShaftGroutDiameter < anchor.ExternalPipe.Dp Then
                                     FrictionMultiply = pileSettings.DFRP / BinaryResources.GetDouble(88)
                                 Else
                                     FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
@@ -186,7 +186,7 @@ Partial Friend Module PileAnalysisModule4
                             End If
                         End If
                     End If
-                    If PLib_Pile.HasExternalRC Then
+                    If anchor.HasExternalRC Then
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If (DistanceFromPileStart > ShaftInfo.Lexternal) = False Then
                             If DistanceFromPileStart < ShaftInfo.Lexternal Then FrictionMultiply = pileSettings.DFRC / BinaryResources.GetDouble(88)
@@ -199,9 +199,9 @@ Partial Friend Module PileAnalysisModule4
             'accounts for grouted piles
             Dim HeightOfGrout As Double
             If ShaftInfo.ShaftIsGrouted Then
-                If (PLib_Pile.HasExternalPipe = False) Then
+                If (anchor.HasExternalPipe = False) Then
                     If ShaftInfo.ShaftGroutLimitLength = False Then
-                        If PLib_Pile.Dp > ShaftInfo.ShaftGroutDiameter Then
+                        If anchor.Dp > ShaftInfo.ShaftGroutDiameter Then
                             ' do nothing (no munipulation base on assigned values in RVS)
                         Else
                             If applyGroutBond Then
@@ -217,7 +217,7 @@ Partial Friend Module PileAnalysisModule4
                             End If
                         End If
                     Else 'If grt is limited
-                        If PLib_Pile.Dp > ShaftInfo.ShaftGroutDiameter Then
+                        If anchor.Dp > ShaftInfo.ShaftGroutDiameter Then
                             ' do nothing (no munipulation base on assigned values in RVS)
                         Else
                             If applyGroutBond Then
@@ -238,7 +238,7 @@ Partial Friend Module PileAnalysisModule4
                         End If
                     End If
                 Else 'if pile shaft is grouted but has external pipe
-                    If PLib_Pile.Dp > ShaftInfo.ShaftGroutDiameter Then
+                    If anchor.Dp > ShaftInfo.ShaftGroutDiameter Then
                     Else
                         HeightOfGrout = ShaftInfo.Lfix + ShaftInfo.Lfree
                         If ShaftInfo.ShaftGroutLimitLength Then HeightOfGrout = HeightOfGrout - ShaftInfo.ShaftGrout_Offset
@@ -251,7 +251,7 @@ Partial Friend Module PileAnalysisModule4
                                         stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
-                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.Dp Then
+                                        If ShaftInfo.ShaftGroutDiameter > anchor.ExternalPipe.Dp Then
                                             stressPoint.tf_shaft(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                         End If
                                     End If
@@ -268,7 +268,7 @@ Partial Friend Module PileAnalysisModule4
                                         stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
-                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.Dp Then
+                                        If ShaftInfo.ShaftGroutDiameter > anchor.ExternalPipe.Dp Then
                                             stressPoint.q(LayerIndex) = pileSettings.MyTB.Pressure
                                             stressPoint.tf_shaft(LayerIndex) = pileSettings.MyTB.Pressure * PilePerim
                                         End If
@@ -281,7 +281,7 @@ Partial Friend Module PileAnalysisModule4
                 End If
             End If
             'for pile with external pipe. Calculates interaction with pipe
-            If PLib_Pile.HasExternalRC And applyGroutBond Then
+            If anchor.HasExternalRC And applyGroutBond Then
                 For LayerIndex = BinaryResources.GetInt(1) To UpperIndex
                     DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                     If DistanceFromPileStart < ShaftInfo.Lexternal Then

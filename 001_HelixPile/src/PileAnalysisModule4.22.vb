@@ -11,34 +11,34 @@ Partial Module PileAnalysisModule4
         ''' <param name="PileDiameter"></param>
         ''' <param name="Lseries"></param>
         ''' <param name="FinConfigs"></param>
-        ''' <param name="Zalluv"></param>
-        ''' <param name="Pile"></param>
+        ''' <param name="projectInfo"></param>
+        ''' <param name="stressPoint"></param>
         ''' <param name="stressIndex"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetPerimeterForDfinsNH(ByRef PileDiameter As Double, ByRef Lseries As List(Of Double), ByRef FinConfigs As List(Of PileFinModule.PileFinConfiguration), ByRef Zalluv As ProjectInfoHelper.ProjectInfo2, ByRef Pile As MOD_HelicalPileResults.StressPoint, ByRef stressIndex As Integer)
+        Public Function GetPerimeterForDfinsNH(ByRef PileDiameter As Double, ByRef Lseries As List(Of Double), ByRef FinConfigs As List(Of PileFinModule.PileFinConfiguration), ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef stressIndex As Integer)
             Dim i As Integer
-            Dim select_L As Double = PileAnalysisModule4.StressPointDistanceFromStart(stressIndex, Pile)
-            i = PileFinModule.PileFinConfiguration.ReturnFinConfigIndexAtLength(Lseries, FinConfigs, select_L, Zalluv)
+            Dim select_L As Double = PileAnalysisModule4.StressPointDistanceFromStart(stressIndex, stressPoint)
+            i = PileFinModule.PileFinConfiguration.ReturnFinConfigIndexAtLength(Lseries, FinConfigs, select_L, projectInfo)
 
-            Dim pwe As Double = FinConfigs(i).ReturnFinAtDepth(select_L, Zalluv.Scale, Lseries(i), True)
-            Dim PEXT As Double = FinConfigs(i).ReturnPerimeterFullNH(PileDiameter, pwe, Zalluv)
-            Dim Pfins As Double = FinConfigs(i).ReturnPerimeterArroundFinsNH(PileDiameter, pwe, Zalluv)
+            Dim pwe As Double = FinConfigs(i).ReturnFinAtDepth(select_L, projectInfo.Scale, Lseries(i), True)
+            Dim PEXT As Double = FinConfigs(i).ReturnPerimeterFullNH(PileDiameter, pwe, projectInfo)
+            Dim Pfins As Double = FinConfigs(i).ReturnPerimeterArroundFinsNH(PileDiameter, pwe, projectInfo)
 
             Return Math.Min(PEXT, Pfins)
 
         End Function
 
-        Public Function Return_ShaftGEO(ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
+        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
             Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
-            If lunit.SectionType <> 0 Then
-                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            If anchor.SectionType <> 0 Then
+                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
             End If
             Dim IGNORE_LENGTH As Boolean = True
             If uSHAFT.ShaftIsGrouted Then
@@ -46,13 +46,13 @@ Partial Module PileAnalysisModule4
                     IGNORE_LENGTH = False
                 End If
             End If
-            If lunit.HasExternalPipe = True Then IGNORE_LENGTH = False
-            If lunit.HasExternalRC = True Then IGNORE_LENGTH = False
+            If anchor.HasExternalPipe = True Then IGNORE_LENGTH = False
+            If anchor.HasExternalRC = True Then IGNORE_LENGTH = False
 
             'CHECK FOR FINS AT TOP OF PILE
             Dim CheckPfin As Integer = -1
-            If lunit.HasFins Then
-                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
+            If anchor.HasFins Then
+                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
                 End If
@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
                 If uSHAFT.ShaftIsGrouted Then
                     dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
                     Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
-                ElseIf lunit.SectionType <> 0 Then
+                ElseIf anchor.SectionType <> 0 Then
                     Af_bot = Af_top
                 End If
 
@@ -84,10 +84,10 @@ Partial Module PileAnalysisModule4
                 'CALCULATE SURFACE AREAS 
                 Dim PtopCurrent As Double = 0.0, finconfig As PileFinModule.PileFinConfiguration = Nothing
                 If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
-                Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
+                Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, finconfig)
                 'do for stress points after fix length
                 For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
+                    PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, finconfig)
                     surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                     Qbot = PtopCurrent
                     Stotal += surfAreaPerLength
@@ -104,7 +104,7 @@ Partial Module PileAnalysisModule4
         ''' <summary>
         ''' Shaft surface area up to a given distance from the start of the pile
         ''' </summary>
-        ''' <param name="lunit"></param>
+        ''' <param name="anchor"></param>
         ''' <param name="uPROJECT"></param>
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
@@ -112,21 +112,21 @@ Partial Module PileAnalysisModule4
         ''' <param name="FinningCalculationsOn"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function Return_ShaftGEO(ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
+        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
             Dim Stotal As Double = 0
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
             Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
-            If lunit.SectionType <> 0 Then
-                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            If anchor.SectionType <> 0 Then
+                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
             End If
             Dim IGNORE_LENGTH As Boolean = True
             If uSHAFT.ShaftIsGrouted AndAlso uSHAFT.ShaftGroutLimitLength Then IGNORE_LENGTH = False
-            If lunit.HasExternalPipe = True Then IGNORE_LENGTH = False
-            If lunit.HasExternalRC = True Then IGNORE_LENGTH = False
+            If anchor.HasExternalPipe = True Then IGNORE_LENGTH = False
+            If anchor.HasExternalRC = True Then IGNORE_LENGTH = False
 
             Dim surfAreaPerLength As Double, i As Integer, Ai As Double
 
@@ -135,8 +135,8 @@ Partial Module PileAnalysisModule4
 
             'CHECK FOR FINS AT TOP OF PILE
             Dim finconfig As PileFinModule.PileFinConfiguration = Nothing
-            If FinningCalculationsOn AndAlso lunit.HasFins Then
-                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
+            If FinningCalculationsOn AndAlso anchor.HasFins Then
+                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
                     finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
@@ -148,7 +148,7 @@ Partial Module PileAnalysisModule4
                 If uSHAFT.ShaftIsGrouted Then
                     dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
                     Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
-                ElseIf lunit.SectionType <> 0 Then
+                ElseIf anchor.SectionType <> 0 Then
                     Af_bot = Af_top
                 End If
 
@@ -164,21 +164,21 @@ Partial Module PileAnalysisModule4
                 'CALCULATE SURFACE AREAS 
                 Dim PtopCurrent As Double, Qbot As Double
                 If finconfig Is Nothing Then
-                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, Nothing)
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, Nothing)
                     'do for stress points after fix length
                     For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
-                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, Nothing)
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, Nothing)
                         surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
                     Next
                 Else
-                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, finconfig)
                     'do for stress points after fix length
                     For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
-                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, finconfig)
                         surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
@@ -199,31 +199,31 @@ Partial Module PileAnalysisModule4
         ''' </summary>
         ''' <param name="Pz"></param>
         ''' <param name="i"></param>
-        ''' <param name="lunit"></param>
+        ''' <param name="anchor"></param>
         ''' <param name="uSHAFT"></param>
         ''' <param name="uPROJECT"></param>
         ''' <returns></returns>
         ''' <remarks>
         ''' </remarks>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled
+            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled
             Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
 
             If ExtRC = True Then
-                If lunit.HasExternalRC = True Then
+                If anchor.HasExternalRC = True Then
                     If soz <= uSHAFT.Lexternal Then
-                        dps = Math.Max(dps, lunit.RC.Height * uPROJECT.ProjectInfo.Span)
+                        dps = Math.Max(dps, anchor.RC.Height * uPROJECT.ProjectInfo.Span)
                     End If
                 End If
             End If
 
-            If lunit.HasExternalPipe = True Then
+            If anchor.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = Math.Max(dps, lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, anchor.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 
@@ -240,13 +240,13 @@ Partial Module PileAnalysisModule4
             End If
 
 
-            If lunit.HasFins Then
+            If anchor.HasFins Then
                 If FinConfig IsNot Nothing Then
                     Dim L = uSHAFT.GetLength
-                    Dim pinStart As Double = lunit.MyFin.GetLstart(L, BinaryResources.GetInt(8))
+                    Dim pinStart As Double = anchor.MyFin.GetLstart(L, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
                         If soz >= pinStart And soz <= pinStart + FinConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
-                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, lunit.MyFin.Offset, False)
+                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, anchor.MyFin.Offset, False)
                             Dim PEXT As Double = FinConfig.ReturnPerimeterFull(dps, pwe)
                             Dim Pfins As Double = FinConfig.ReturnPerimeterArroundFins(dps, pwe)
 
@@ -261,10 +261,10 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
             Dim dif As Double = 0
             Dim L = GeoLenths
-            Dim pinStart As Double = lunit.MyFin.GetLstart(L, BinaryResources.GetInt(8))
+            Dim pinStart As Double = anchor.MyFin.GetLstart(L, BinaryResources.GetInt(8))
             If pinStart >= BinaryResources.GetInt(8) Then
                 If soz >= pinStart And soz <= pinStart + pFin.GetLength(uPROJECT.Span) Then
                     Dim pwe As Double = pFin.ReturnFinAtDepth(soz, uPROJECT.Scale, pinStart, True)
@@ -299,23 +299,23 @@ Partial Module PileAnalysisModule4
             Return dif
 
         End Function
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = lunit.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
-            Dim Af_top As Double = lunit.Dp * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
-            If lunit.SectionType <> 0 Then
-                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = anchor.Dp * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            If anchor.SectionType <> 0 Then
+                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
             End If
             Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
             If uSHAFT.ShaftIsGrouted = True Then
                 If uSHAFT.ShaftGroutLimitLength = False Then
                     dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
-                    If lunit.SectionType <> 0 Then
-                        If lunit.Dp >= uSHAFT.ShaftGroutDiameter Then
-                            Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+                    If anchor.SectionType <> 0 Then
+                        If anchor.Dp >= uSHAFT.ShaftGroutDiameter Then
+                            Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
                         End If
                     Else
                         Af_top = dps * BinaryResources.GetDouble(10)
@@ -326,9 +326,9 @@ Partial Module PileAnalysisModule4
                     Dim LimitL As Double = uSHAFT.Lfix + uSHAFT.Lfree - uSHAFT.ShaftGrout_Offset
                     If soz <= LimitL Then
                         dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
-                        If lunit.SectionType <> 0 Then
-                            If lunit.Dp >= uSHAFT.ShaftGroutDiameter Then
-                                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+                        If anchor.SectionType <> 0 Then
+                            If anchor.Dp >= uSHAFT.ShaftGroutDiameter Then
+                                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
                             Else
                                 Af_top = dps * BinaryResources.GetDouble(10)
                             End If
@@ -339,21 +339,21 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            If lunit.HasExternalPipe = True Then
+            If anchor.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = lunit.ExternalPipe.Dp
-                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    dps = anchor.ExternalPipe.Dp
+                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * anchor.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 
-            If lunit.HasExternalRC = True Then
+            If anchor.HasExternalRC = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = lunit.RC.Height
-                    Af_top = lunit.RC.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
+                    dps = anchor.RC.Height
+                    Af_top = anchor.RC.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
                 End If
             End If
 
-            If lunit.HasFins Then
+            If anchor.HasFins Then
                 If finConfig IsNot Nothing Then
 
 
@@ -361,7 +361,7 @@ Partial Module PileAnalysisModule4
 
 
                     Dim LshaftGeo = uSHAFT.GetLength
-                    Dim pinStart As Double = lunit.MyFin.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
+                    Dim pinStart As Double = anchor.MyFin.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
                         If soz >= pinStart And soz <= pinStart + finConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
                             Dim pwe As Double = finConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, pinStart, False)
@@ -418,7 +418,7 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_XYwidthsStressPointsNH(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+        Public Sub Set_XYwidthsStressPointsNH(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim DopennCalc As New List(Of Double)
@@ -430,31 +430,31 @@ Partial Module PileAnalysisModule4
 
                     Select Case sread.Type
                         Case geo_LibCPP.shapeTypes.ArbitraryFromFile
-                            Dim BFw = sread.FlangeWidth * Zalluv.Span
-                            Dim H = sread.Height * Zalluv.Span
+                            Dim BFw = sread.FlangeWidth * projectInfo.Span
+                            Dim H = sread.Height * projectInfo.Span
                             DopennCalc.Add(BFw)
                             HopenCalc.Add(H)
 
                         Case geo_LibCPP.shapeTypes.RectangleHollow
-                            Dim BFw = sread.FlangeWidth * Zalluv.Span
-                            Dim H = sread.Height * Zalluv.Span
+                            Dim BFw = sread.FlangeWidth * projectInfo.Span
+                            Dim H = sread.Height * projectInfo.Span
                             DopennCalc.Add(BFw)
                             HopenCalc.Add(H)
                         Case geo_LibCPP.shapeTypes.HSectionExtruded
                             If sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.Type = DeepEx.BiMaterialSectionType.Circular Or sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.Type = DeepEx.BiMaterialSectionType.CircularHollow Then
-                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
-                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * projectInfo.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * projectInfo.Span
                                 DopennCalc.Add(BFw)
                                 HopenCalc.Add(H)
                             Else
-                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.bf * Zalluv.Span
-                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.bf * projectInfo.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * projectInfo.Span
                                 DopennCalc.Add(BFw)
                                 HopenCalc.Add(H)
                             End If
                         Case Else
-                            Dim BFw = sread.Height * Zalluv.Span
-                            Dim H = sread.Height * Zalluv.Span
+                            Dim BFw = sread.Height * projectInfo.Span
+                            Dim H = sread.Height * projectInfo.Span
                             DopennCalc.Add(BFw)
                             HopenCalc.Add(H)
                     End Select
@@ -607,7 +607,7 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim DopennCalc As New List(Of Double)
@@ -660,36 +660,36 @@ Partial Module PileAnalysisModule4
         ''' Sets shaft diameter or shaft grout diameter at any given stress point
         ''' </summary>
         ''' <param name="Pz"></param>
-        ''' <param name="lunit"></param>
+        ''' <param name="anchor"></param>
         ''' <param name="uSHAFT"></param>
         ''' <param name="uPROJECT"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef lunit As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
+        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
             Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
-            If lunit.HasFins And FinningCalculationsOn Then
-                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.MyFin.ConfigTag)
+            If anchor.HasFins And FinningCalculationsOn Then
+                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                 Finconfig = CountryLookup.Project3D.PileFinConfigs(iFinConfig)
             End If
 
             If Finconfig Is Nothing Then
                 For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
-                    Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                    Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
                     Pz.D_FINS(i) = BinaryResources.GetDouble(8)
                     Pz.xWidth(i) = Pz.D_Shaft(i)
                     Pz.yWidth(i) = Pz.D_Shaft(i)
                 Next
             Else
                 Dim ShaftLength = uSHAFT.GetLength
-                Dim pinStart As Double = lunit.MyFin.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
+                Dim pinStart As Double = anchor.MyFin.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
                 Dim pinEN As Double = pinStart + Finconfig.GetLength(uPROJECT.ProjectInfo.Span)
                 If pinStart >= BinaryResources.GetDouble(8) Then
 
 
                     For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                         Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
-                        Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                        Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
                         Pz.D_FINS(i) = BinaryResources.GetDouble(8)
                         If soz < pinStart Or Not soz < pinEN Then
                             Pz.xWidth(i) = Pz.D_Shaft(i)
@@ -699,17 +699,17 @@ Partial Module PileAnalysisModule4
 
                             Pz.xWidth(i) = Pz.D_Shaft(i)
                             Pz.yWidth(i) = Pz.D_Shaft(i)
-                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, lunit, uPROJECT.ProjectInfo, Pz.D_Shaft(i), ShaftLength)
-                            Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Finconfig)
+                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, anchor, uPROJECT.ProjectInfo, Pz.D_Shaft(i), ShaftLength)
+                            Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Finconfig)
                             Pz.D_FINS(i) = I_V * uPROJECT.ProjectInfo.Scale
                             If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
                                 Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.D_Shaft(i)
-                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(lunit.MyFin.THETA_DEG)))
-                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(lunit.MyFin.THETA_DEG)))
+                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(anchor.MyFin.THETA_DEG)))
+                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(anchor.MyFin.THETA_DEG)))
                                 Pz.xWidth(i) = Math.Max(Pz.xWidth(i), fy_x)
                                 Pz.yWidth(i) = Math.Max(Pz.yWidth(i), fx_y)
                             Else
-                                Dim Ostart As Double = ToRadians(lunit.MyFin.THETA_DEG)
+                                Dim Ostart As Double = ToRadians(anchor.MyFin.THETA_DEG)
                                 Dim angleStep As Double = BinaryResources.GetDouble(397) / Finconfig.NPLATES
                                 Dim M_X As Double = 0.0
                                 Dim M_Y As Double = 0.0

@@ -159,30 +159,30 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Function SetTipPlate_StrengthsNH(
-                ByRef pile As CountryLookup.ProjectModel,
+                ByRef project As CountryLookup.ProjectModel,
                 ByVal i3 As Integer,
-                ByRef SoilData As StageListHelpers.StageSettings,
+                ByRef stageSettings As StageListHelpers.StageSettings,
                 ByRef SoilParameters As Calculations.Tieback,
                 ByRef ModelPileInfo As MOD_Helical.Helical_Pile,
-                ByRef PileType As BoringHelpers.Boring,
-                ByRef ZoneData As FlowBoundaryHelpers.AnalysisOptions,
+                ByRef boringData As BoringHelpers.Boring,
+                ByRef analysisOptions As FlowBoundaryHelpers.AnalysisOptions,
                 ByVal ZoneCounter As Integer,
-                ByRef ZoneFailureWedgeSoilAtLayerInfo As List(Of EarthPressure.SoilLayer2),
-                ByRef ObliqueLoadFactors As SoilCodeDefaults.SoilCodeSet,
+                ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
+                ByRef soilCodes As SoilCodeDefaults.SoilCodeSet,
                 ByRef ro As SummaryTableBuilder.DesignSection,
                 ByRef AtoCritical As Double,
                 ByRef DisturbConst As Double,
                 ByRef RembSoil As Double,
                 ByRef NominalLoadRotated As Boolean,
                 ByRef IsRemoldedParameters As Boolean,
-                ByRef ULTFEMAnalysis As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                 ByRef PileFEMResults As MOD_HelicalPileResults.HelicalPileResults,
                 Optional ByVal ULU_Reduction_Factor As Double = 1.0) As Double
 
             Dim Ntipb As Double
             Dim Alpha As Double
 
-            ModelPileInfo.IncludeShaftFriction = ULTFEMAnalysis.IncludeShaftFriction
+            ModelPileInfo.IncludeShaftFriction = analysisSettings.IncludeShaftFriction
             Ntipb = Exp(PI * Tan(Alpha))
 
             Dim PileAngle As Double
@@ -230,14 +230,14 @@ Partial Module PileAnalysisModule4
 
             Dim TipPressure As Double
 
-            If ULTFEMAnalysis.IncludeTipResistance = True Then
+            If analysisSettings.IncludeTipResistance = True Then
 
-                PileFEMResults.MyTipPlate.CAPGEOULT(i3) = CalculatePlateCapGEO_ULT(PileFEMResults.MyTipPlate, i3, SoilData, ZoneData, PileType, ZoneFailureWedgeSoilAtLayerInfo, ObliqueLoadFactors, ro, NominalLoadRotated, ModelPileInfo, TipPressure, PileFEMResults.MyTipPlate.MyXML(i3), "", ULTFEMAnalysis, ModelPileInfo, False, 1, pile)
+                PileFEMResults.MyTipPlate.CAPGEOULT(i3) = CalculatePlateCapGEO_ULT(PileFEMResults.MyTipPlate, i3, stageSettings, analysisOptions, boringData, soilLayers, soilCodes, ro, NominalLoadRotated, ModelPileInfo, TipPressure, PileFEMResults.MyTipPlate.MyXML(i3), "", analysisSettings, ModelPileInfo, False, 1, project)
 
-                If ObliqueLoadFactors.IsActive6 And ObliqueLoadFactors.Cases(0).RiskBasedMethodForPileCapacity = 0 Then
+                If soilCodes.IsActive6 And soilCodes.Cases(0).RiskBasedMethodForPileCapacity = 0 Then
                     Dim itempSoilCodePileType As Integer = ro.Return_SoilCodePileType(i3, ro, ModelPileInfo.PileInstallMethod)
 
-                    CurrentTipLoad = 1.0 / ObliqueLoadFactors.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.MyTipPlate.MySL(i3).SoilType, itempSoilCodePileType)
+                    CurrentTipLoad = 1.0 / soilCodes.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.MyTipPlate.MySL(i3).SoilType, itempSoilCodePileType)
 
                     PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(CurrentTipLoad, 2)), PileFEMResults.MyTipPlate.MySL(i3).Name)
 
@@ -264,13 +264,13 @@ Partial Module PileAnalysisModule4
                 PileFEMResults.MyTipPlate.CAPGEOULT(i3) = 0.0
             End If
 
-            If ULTFEMAnalysis.ConsiderCustomTipResponse Then
+            If analysisSettings.ConsiderCustomTipResponse Then
 
                 Dim Multiply As Double = 1.0
                 Dim MultiplyExt As Double = 1.0
 
-                Multiply = ULTFEMAnalysis.mTipBaseResistance
-                MultiplyExt = ULTFEMAnalysis.mTipBaseResistance
+                Multiply = analysisSettings.mTipBaseResistance
+                MultiplyExt = analysisSettings.mTipBaseResistance
 
                 If Multiply <> 1.0 Then
                     PileFEMResults.MyTipPlate.MyXML(i3).Add_SimpleText("User Defined Factor of tip load")
@@ -282,7 +282,7 @@ Partial Module PileAnalysisModule4
                     PileFEMResults.MyTipPlate.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.MyTipPlate.CAPGEOULT(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
                 End If
 
-            ElseIf ULTFEMAnalysis.ConsiderDisturbanceEffects Then
+            ElseIf analysisSettings.ConsiderDisturbanceEffects Then
                 If CodeTables.PileHandler IsNot Nothing Then
                     Dim Multiply As Double = 1.0
                     Dim MultiplyExt As Double = 1.0
@@ -315,7 +315,7 @@ Partial Module PileAnalysisModule4
                 PileFEMResults.MyTipPlate.CAPGEOULT_TENS(i3) *= ULU_Reduction_Factor
             End If
 
-            If ULTFEMAnalysis.IncludeTipResistance = True Then PileFEMResults.MyTipPlate.CAPGEO(i3) = PileFEMResults.MyTipPlate.CAPGEOULT(i3) / CurrentTipLoad
+            If analysisSettings.IncludeTipResistance = True Then PileFEMResults.MyTipPlate.CAPGEO(i3) = PileFEMResults.MyTipPlate.CAPGEOULT(i3) / CurrentTipLoad
             RembSoil = PileFEMResults.MyTipPlate.CAPGEO(i3)
             SetTipPlate_StrengthsNH = RembSoil
 

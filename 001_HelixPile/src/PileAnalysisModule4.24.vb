@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Function SetPlate_Strengths(ByVal a As Integer, ByRef b As StageListHelpers.StageSettings, ByRef c As MOD_Helical.Helical_Anchor, ByRef d As Calculations.Tieback, ByRef e As MOD_Helical.Helical_Pile, ByRef f As BoringHelpers.Boring, ByRef g As FlowBoundaryHelpers.AnalysisOptions, ByVal h As Integer, ByRef i As List(Of EarthPressure.SoilLayer2), ByRef j As SoilCodeDefaults.SoilCodeSet, ByRef k As SummaryTableBuilder.DesignSection, ByRef l As Double, ByRef m As Double, ByRef n As Double, ByRef o As Boolean, ByRef p As Boolean, ByRef q As MOD_Helical.Helical_Pile, ByRef r As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef s As MOD_HelicalPileResults.HelicalPileResults, ByRef t As CountryLookup.ProjectModel, ByVal u As Boolean) As Double
+        Public Function SetPlate_Strengths(ByVal a As Integer, ByRef b As StageListHelpers.StageSettings, ByRef c As MOD_Helical.Helical_Anchor, ByRef d As Calculations.Tieback, ByRef e As MOD_Helical.Helical_Pile, ByRef f As BoringHelpers.Boring, ByRef analysisOptions As FlowBoundaryHelpers.AnalysisOptions, ByVal h As Integer, ByRef i As List(Of EarthPressure.SoilLayer2), ByRef j As SoilCodeDefaults.SoilCodeSet, ByRef k As SummaryTableBuilder.DesignSection, ByRef l As Double, ByRef m As Double, ByRef n As Double, ByRef o As Boolean, ByRef p As Boolean, ByRef q As MOD_Helical.Helical_Pile, ByRef r As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef s As MOD_HelicalPileResults.HelicalPileResults, ByRef t As CountryLookup.ProjectModel, ByVal u As Boolean) As Double
             Dim AccumDepth As Double = 0.0
             Dim pl As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             e.IncludeShaftFriction = r.IncludeShaftFriction
@@ -57,7 +57,7 @@ Partial Module PileAnalysisModule4
 
                 If r.IncludeTipResistance = True Then
                     Dim StrOption As String = TextDecoder.Decode("", 63652)
-                    s.MyTipPlate.CAPGEOULT(a) = CalculatePlateCapGEO_ULT(s.MyTipPlate, a, b, g, f, i, j, k, o, e, AccumDepth, s.MyTipPlate.MyXML(a), StrOption, r, q, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), t)
+                    s.MyTipPlate.CAPGEOULT(a) = CalculatePlateCapGEO_ULT(s.MyTipPlate, a, b, analysisOptions, f, i, j, k, o, e, AccumDepth, s.MyTipPlate.MyXML(a), StrOption, r, q, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), t)
 
                     If j.IsActive6 = True Then
                         dblQPT = BinaryResources.GetDouble(9) / j.Reinforcements(BinaryResources.GetInt(0)).Return_TipResist(pl.SoilType, BinaryResources.GetInt(0))
@@ -191,13 +191,13 @@ Partial Module PileAnalysisModule4
                             Ttip = BinaryResources.GetInt(1) <> 0
                         End If
 
-                        Dim qComp As Double = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, BinaryResources.GetInt(1), t)
+                        Dim qComp As Double = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, analysisOptions, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, BinaryResources.GetInt(1), t)
                         Dim qTensAlt As Double = qTens
                         If GonIfTIP And vb = BinaryResources.GetInt(0) Then
                             s.MyPlates(vbIndex).MyXML(a).Add_SimpleText(TextDecoder.Decode("", 58505))
-                            qTensAlt = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, BinaryResources.GetInt(0) <> 0, -1, t)
+                            qTensAlt = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, analysisOptions, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, BinaryResources.GetInt(0) <> 0, -1, t)
                         ElseIf r.BearingCapEquation = BinaryResources.GetInt(22) Then
-                            qTensAlt = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, -1, t)
+                            qTensAlt = CalculatePlateCapGEO_ULT(s.MyPlates(vbIndex), a, b, analysisOptions, f, i, j, k, o, e, qTens, s.MyPlates(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, -1, t)
                             qTens = qTensAlt
                         End If
                         If AhelixEffective > BinaryResources.GetDouble(8) And Adesnity < AhelixEffective Then
@@ -242,16 +242,16 @@ Partial Module PileAnalysisModule4
                         If r.UpliftConeMethod >= BinaryResources.GetInt(1) AndAlso vbInital = c.Nhelix - BinaryResources.GetInt(0) Then
                             s.MyPlates(vbIndex).MyXML(a).Add_SimpleText("Axial Capacity using the Uplift Equation")
 
-                            Dim SMSRSMSRExt As Double
-                            SMSRSMSRExt = ConeWedgeWeightResistance(s.MyPlates(vbIndex), q, k, a, i, j, r, t)
+                            Dim coneWedgeResistance As Double
+                            coneWedgeResistance = ConeWedgeWeightResistance(s.MyPlates(vbIndex), q, k, a, i, j, r, t)
 
                             If r.UpliftDiameterMethod > BinaryResources.GetInt(1) Then
                                 s.MyPlates(vbIndex).MyXML(a).Add_SimpleText("Soil plug diameter is set equals to " & r.UpliftDiameterLimit & " times the axial maximum bearing.")
                             End If
 
-                            s.MyPlates(vbIndex).MyXML(a).Add_SimpleEqual("Design KF", "Qtf", Math.Round(SMSRSMSRExt, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "kips")
-                            If SMSRSMSRExt < qTens Then s.MyPlates(vbIndex).CAPGEOULT_TENS(a) = SMSRSMSRExt
-                            qTens = Math.Min(qTens, SMSRSMSRExt)
+                            s.MyPlates(vbIndex).MyXML(a).Add_SimpleEqual("Design KF", "Qtf", Math.Round(coneWedgeResistance, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "kips")
+                            If coneWedgeResistance < qTens Then s.MyPlates(vbIndex).CAPGEOULT_TENS(a) = coneWedgeResistance
+                            qTens = Math.Min(qTens, coneWedgeResistance)
 
                             s.MyPlates(vbIndex).MyXML(a).Add_TwoParameterMinComma("Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qtf", Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "MIN (Qtf, Qcfs) kips")
                         End If

@@ -101,15 +101,15 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Function CalculatePlateCapGEO_ULT(ByRef _HelixPile As MOD_Helical.HelicPlateResults, ByRef s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef checkLayers As Boolean, ByRef criticalPile As MOD_Helical.Helical_Pile, ByRef tipValue As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef noteText As String, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tipPile As MOD_Helical.Helical_Pile, ByRef useEquations As Boolean, ByVal ClayLayerIndex As Integer, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef checkLayers As Boolean, ByRef criticalPile As MOD_Helical.Helical_Pile, ByRef tipValue As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef noteText As String, ByRef pileSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tipPile As MOD_Helical.Helical_Pile, ByRef useEquations As Boolean, ByVal ClayLayerIndex As Integer, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim MyXML As FormulaFormatting.FractionBuilder = report
             Dim STR As String() = New String(BinaryResources.GetInt(19) - 1) {}
             STR(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59313)
-            STR(BinaryResources.GetInt(0)) = Math.Round(_HelixPile.Z, BinaryResources.GetInt(2))
+            STR(BinaryResources.GetInt(0)) = Math.Round(plateResults.Z, BinaryResources.GetInt(2))
             STR(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             STR(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 61199)
-            STR(BinaryResources.GetInt(15)) = Math.Round(_HelixPile.X, BinaryResources.GetInt(2))
+            STR(BinaryResources.GetInt(15)) = Math.Round(plateResults.X, BinaryResources.GetInt(2))
             STR(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             STR(BinaryResources.GetInt(17)) = TextDecoder.Decode("", 62730)
             STR(BinaryResources.GetInt(18)) = stageInfo.Name
@@ -117,29 +117,29 @@ Partial Module PileAnalysisModule4
 
             If (If(pileSettings.BearingCapEquation = BinaryResources.GetInt(3), 1, 0) = BinaryResources.GetInt(1)) And (If(pileSettings.BearingCapEquation = BinaryResources.GetInt(18), 1, 0) = BinaryResources.GetInt(1)) Then
                 MyXML.Add_SimpleText(TextDecoder.Decode("", 60911))
-                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_BearingEquations(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, tipValue, report, pileSettings, useEquations, ClayLayerIndex, project)
+                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_BearingEquations(plateResults, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, tipValue, report, pileSettings, useEquations, ClayLayerIndex, project)
 
             ElseIf pileSettings.BearingCapEquation = BinaryResources.GetInt(3) Then
                 MyXML.Add_SimpleText(TextDecoder.Decode("", 63531))
-                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_SPT(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.SptRecords(designSection.SPTindex), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
+                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_SPT(plateResults, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.SptRecords(designSection.SPTindex), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
 
             ElseIf pileSettings.BearingCapEquation = BinaryResources.GetInt(18) Then
                 MyXML.Add_SimpleText(TextDecoder.Decode("", 63633))
-                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_TexasCone(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.SptRecords(designSection.SPTindex), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
+                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_TexasCone(plateResults, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.SptRecords(designSection.SPTindex), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
 
             End If
 
             If pileSettings.BearingCapEquation = BinaryResources.GetInt(20) Then
                 If designSection.DCP_Index >= BinaryResources.GetInt(1) AndAlso designSection.DCP_Index <= project.DCP_Records.Count - BinaryResources.GetInt(0) Then
-                    CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_DCP(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.DCP_Records(designSection.DCP_Index), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
+                    CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_DCP(plateResults, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.DCP_Records(designSection.DCP_Index), SptAnalysis.Analysis, tipValue, report, noteText, pileSettings, project)
                 End If
             End If
             If pileSettings.BearingCapEquation = BinaryResources.GetInt(2) Then
-                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_CPT(_HelixPile, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.CptRecords(designSection.CPTindex), tipValue, report, noteText, CalculatePlateCapGEO_ULT, tipValue, _HelixPile.Esoil(s), tipPile, pileSettings, project)       'from CPT section
+                CalculatePlateCapGEO_ULT = CalculatePlateCapGEO_ULT_CPT(plateResults, s, stageInfo, analysisOpts, boringData, soilLayers, codeSet, designSection, checkLayers, criticalPile, project.CptRecords(designSection.CPTindex), tipValue, report, noteText, CalculatePlateCapGEO_ULT, tipValue, plateResults.Esoil(s), tipPile, pileSettings, project)       'from CPT section
             End If
 
             If pileSettings.UseMaximumUpliftQultAsPercentageOfSVE = True Then
-                LimitTensionToPercentOfVerticalEffectiveStress(_HelixPile, s, pileSettings, report)
+                LimitTensionToPercentOfVerticalEffectiveStress(plateResults, s, pileSettings, report)
 
             End If
 

@@ -4,8 +4,8 @@ Partial Module PileAnalysisModule4
 
 #Region "Bearing Equations"
 
-        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef Point As MOD_Helical.HelicPlateResults, ByRef iStage As Integer, ByRef iFnd As StageListHelpers.StageSettings, ByRef iTSearch As FlowBoundaryHelpers.AnalysisOptions, ByRef sFndGeom As BoringHelpers.Boring, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SS As SoilCodeDefaults.SoilCodeSet, ByRef iFndProperties As SummaryTableBuilder.DesignSection, ByRef bSPTNCOUNT_USE As Boolean,
-                                                                  ByRef iMass As MOD_Helical.Helical_Pile, ByRef zDf As Double, ByRef Messages As FormulaFormatting.FractionBuilder, ByRef LatCapacConst As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef LoadMsgs As Boolean, iWant As Integer, ByRef PathFinder As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef iStage As Integer, ByRef iFnd As StageListHelpers.StageSettings, ByRef iTSearch As FlowBoundaryHelpers.AnalysisOptions, ByRef boringData As BoringHelpers.Boring, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef SS As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef bSPTNCOUNT_USE As Boolean,
+                                                                  ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef zDf As Double, ByRef Messages As FormulaFormatting.FractionBuilder, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef LoadMsgs As Boolean, iWant As Integer, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim Fb, BetaInteriorNc As Double
             Dim eEL_GWT_override As Integer
@@ -18,36 +18,36 @@ Partial Module PileAnalysisModule4
 
             Dim scalerA As Double = BinaryResources.GetDouble(86)
             Dim scalerI As Double = BinaryResources.GetDouble(95)
-            If iFndProperties.ProjectInfo.UnitSystem >= BinaryResources.GetInt(3) Then
+            If designSection.ProjectInfo.UnitSystem >= BinaryResources.GetInt(3) Then
                 scalerA = CountryLookup.GeneralInfo().w
                 scalerI = CountryLookup.GeneralInfo().z
             End If
             Dim TSF As Double
-            If iFndProperties.ProjectInfo.UnitSystem = BinaryResources.GetInt(0) Then
+            If designSection.ProjectInfo.UnitSystem = BinaryResources.GetInt(0) Then
                 TSF = BinaryResources.GetDouble(235)
             Else
-                TSF = iFndProperties.ProjectInfo.Offset
-                If iFndProperties.ProjectInfo.UnitSystem = BinaryResources.GetInt(16) Then
+                TSF = designSection.ProjectInfo.Offset
+                If designSection.ProjectInfo.UnitSystem = BinaryResources.GetInt(16) Then
                     TSF *= BinaryResources.GetDouble(236)
                 End If
             End If
             Dim UseUndrained As Boolean = BinaryResources.GetInt(1) <> 0
 
-            sLayerAtZbase = UnitConversions.SoilAt_XYZ(iStage, Point.X, Point.Z, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
+            sLayerAtZbase = UnitConversions.SoilAt_XYZ(iStage, plateResults.X, plateResults.Z, designSection, boringData, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project)
 
-            If UnitConversions.LayerAt_XYZ(iStage, Point.X, Point.Z, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE) > BinaryResources.GetInt(1) Then
-                sLayerAtZbase.OCR = UnitConversions.LayerOCR_At_XYZ(iStage, Point.X, Point.Z, iFndProperties.Stages(iStage), sFndGeom, iFndProperties, bSPTNCOUNT_USE)
+            If UnitConversions.LayerAt_XYZ(iStage, plateResults.X, plateResults.Z, designSection.Stages(iStage), boringData, designSection, bSPTNCOUNT_USE) > BinaryResources.GetInt(1) Then
+                sLayerAtZbase.OCR = UnitConversions.LayerOCR_At_XYZ(iStage, plateResults.X, plateResults.Z, designSection.Stages(iStage), boringData, designSection, bSPTNCOUNT_USE)
             End If
 
             'smooth the undrained strength below the tip
-            If iFndProperties.SuProfileTags.Count > BinaryResources.GetInt(1) AndAlso sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
-                Dim gCa As Double = Point.D * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
+            If designSection.SuProfileTags.Count > BinaryResources.GetInt(1) AndAlso sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
+                Dim gCa As Double = plateResults.D * designSection.ProjectInfo.Span / BinaryResources.GetDouble(11)
                 Dim smoothDataU As New List(Of Double)
                 smoothDataU.Add(sLayerAtZbase.Cohesion)
                 Dim iSu As Integer = BinaryResources.GetInt(0)
                 Do
-                    Dim dz As Double = Point.Z - gCa * iSu
-                    Dim sLayerAtZbase2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iStage, Point.X, dz, iFndProperties, sFndGeom, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, PathFinder)
+                    Dim dz As Double = plateResults.Z - gCa * iSu
+                    Dim sLayerAtZbase2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iStage, plateResults.X, dz, designSection, boringData, Layers, SS, BinaryResources.GetInt(1) <> 0, bSPTNCOUNT_USE, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project)
                     If sLayerAtZbase2.SoilType = BinaryResources.GetInt(0) Then smoothDataU.Add(sLayerAtZbase2.Cohesion)
                     iSu += BinaryResources.GetInt(0)
                 Loop While iSu <= BinaryResources.GetInt(3)
@@ -58,10 +58,10 @@ Partial Module PileAnalysisModule4
                 sLayerAtZbase.Cohesion = Math.Min(avgU, sLayerAtZbase.Cohesion)
             End If
 
-            Dim Pw_Construct As Double = FlowBoundaryHelpers.Water_UatXYZ(iStage, iFndProperties, Point.X, Point.Z, BinaryResources.GetDouble(8), iFndProperties.ProjectInfo)
-            Dim El_GWT_Construct As Double = FlowBoundaryHelpers.Water_EL(iStage, Point.X, iFndProperties, eEL_GWT_override)
+            Dim Pw_Construct As Double = FlowBoundaryHelpers.Water_UatXYZ(iStage, designSection, plateResults.X, plateResults.Z, BinaryResources.GetDouble(8), designSection.ProjectInfo)
+            Dim El_GWT_Construct As Double = FlowBoundaryHelpers.Water_EL(iStage, plateResults.X, designSection, eEL_GWT_override)
 
-            Dim SvE As Double = SurfaceCalculations.SVE(iStage, Point.X, Point.Z, El_GWT_Construct, Pw_Construct, sFndGeom, CBool(BinaryResources.GetInt(0)), iFndProperties.ProjectInfo.UnitSystem, Layers, iFndProperties, BinaryResources.GetInt(0) <> 0, bSPTNCOUNT_USE, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, PathFinder)
+            Dim SvE As Double = SurfaceCalculations.SVE(iStage, plateResults.X, plateResults.Z, El_GWT_Construct, Pw_Construct, boringData, CBool(BinaryResources.GetInt(0)), designSection.ProjectInfo.UnitSystem, Layers, designSection, BinaryResources.GetInt(0) <> 0, bSPTNCOUNT_USE, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, project)
 
             Messages.Add_SimpleEqual(TextDecoder.Decode("", 59316), TextDecoder.Decode("", 59824), CStr(Math.Round(El_GWT_Construct, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.pan)
             Messages.Add_SimpleEqual(TextDecoder.Decode("", 63715), "", CStr(Math.Round(Pw_Construct, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
@@ -74,27 +74,27 @@ Partial Module PileAnalysisModule4
 
             'SPT average at the tip
             Dim Fr_Avg As Double = BinaryResources.GetDouble(8)
-            If iFndProperties.SPTindex >= BinaryResources.GetInt(1) Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                ZtipSPT -= Point.Z
+            If designSection.SPTindex >= BinaryResources.GetInt(1) Then
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                ZtipSPT -= plateResults.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
-                Dim WidthSPT As Double = Point.D * iFndProperties.ProjectInfo.Span / BinaryResources.GetDouble(11)
-                Dim SPT_avg As Double = PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT) + PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT + WidthSPT)
-                Fr_Avg = SPT_avg + PathFinder.SptRecords(iFndProperties.SPTindex).GetSPTatDepth(ZtipSPT + BinaryResources.GetDouble(11) * WidthSPT)
+                Dim WidthSPT As Double = plateResults.D * designSection.ProjectInfo.Span / BinaryResources.GetDouble(11)
+                Dim SPT_avg As Double = project.SptRecords(designSection.SPTindex).GetSPTatDepth(ZtipSPT) + project.SptRecords(designSection.SPTindex).GetSPTatDepth(ZtipSPT + WidthSPT)
+                Fr_Avg = SPT_avg + project.SptRecords(designSection.SPTindex).GetSPTatDepth(ZtipSPT + BinaryResources.GetDouble(11) * WidthSPT)
                 Fr_Avg *= BinaryResources.GetDouble(430)
             End If
 
             'OCR Est from SPT
-            If LatCapacConst.Soil_EstimateOCR_FromSPT And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) AndAlso (sLayerAtZbase.SoilType = BinaryResources.GetInt(1) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(3) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(2)) AndAlso PathFinder.SptRecords(iFndProperties.SPTindex).Points IsNot Nothing Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                ZtipSPT -= Point.Z
+            If analysisSettings.Soil_EstimateOCR_FromSPT And If(designSection.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) AndAlso (sLayerAtZbase.SoilType = BinaryResources.GetInt(1) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(3) Or sLayerAtZbase.SoilType = BinaryResources.GetInt(2)) AndAlso project.SptRecords(designSection.SPTindex).Points IsNot Nothing Then
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                ZtipSPT -= plateResults.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
-                sLayerAtZbase.OCR = PathFinder.SptRecords(iFndProperties.SPTindex).SetOCRatElevation(ZtipSPT, sLayerAtZbase, SvE, Fr_Avg, SvE, iFndProperties.ProjectInfo)
+                sLayerAtZbase.OCR = project.SptRecords(designSection.SPTindex).SetOCRatElevation(ZtipSPT, sLayerAtZbase, SvE, Fr_Avg, SvE, designSection.ProjectInfo)
             End If
 
             'Undrained Strength estimate from SPT
-            If LatCapacConst.Soil_EstimateSu_FromSPT And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) AndAlso sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
-                Select Case iFndProperties.Stages(iStage).UndrainedAnalysis
+            If analysisSettings.Soil_EstimateSu_FromSPT And If(designSection.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) AndAlso sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
+                Select Case designSection.Stages(iStage).UndrainedAnalysis
                     Case 0
                         UseUndrained = BinaryResources.GetInt(1) <> 0
                     Case 1
@@ -104,10 +104,10 @@ Partial Module PileAnalysisModule4
                 End Select
 
                 If UseUndrained Then
-                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                    ZtipSPT -= Point.Z
+                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                    ZtipSPT -= plateResults.Z
                     ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
-                    sLayerAtZbase.Cohesion = PathFinder.SptRecords(iFndProperties.SPTindex).SetUndrainedStrengthAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, Messages, iFndProperties.ProjectInfo)
+                    sLayerAtZbase.Cohesion = project.SptRecords(designSection.SPTindex).SetUndrainedStrengthAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, Messages, designSection.ProjectInfo)
                     sLayerAtZbase.Cohesion *= scalerA
 
                     bAssessFBFSqB = BinaryResources.GetInt(0) <> 0
@@ -115,45 +115,45 @@ Partial Module PileAnalysisModule4
             End If
 
             'effective frictional resistance from SPT
-            If LatCapacConst.SoilFrictionFromSPT > BinaryResources.GetInt(1) And If(sLayerAtZbase.SoilType = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
-                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                ZtipSPT -= Point.Z
+            If analysisSettings.SoilFrictionFromSPT > BinaryResources.GetInt(1) And If(sLayerAtZbase.SoilType = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) And If(designSection.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
+                Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                ZtipSPT -= plateResults.Z
                 ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
 
-                sLayerAtZbase.FrictionAngle = PathFinder.SptRecords(iFndProperties.SPTindex).SetFrictionAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, LatCapacConst.SoilFrictionFromSPT, BinaryResources.GetInt(1) <> 0, iFndProperties.ProjectInfo, Messages, MaxNFactor, a_Factor_SVE, Submerged2, LatCapacConst.Shaft_Friction_Method)
+                sLayerAtZbase.FrictionAngle = project.SptRecords(designSection.SPTindex).SetFrictionAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS, analysisSettings.SoilFrictionFromSPT, BinaryResources.GetInt(1) <> 0, designSection.ProjectInfo, Messages, MaxNFactor, a_Factor_SVE, Submerged2, analysisSettings.Shaft_Friction_Method)
 
                 Dim iSubmerged As Integer = CInt(Submerged2)
-                SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(sLayerAtZbase, iSubmerged, iFndProperties.ProjectInfo, SS, Math.Abs(sLayerAtZbase.Cohesion))
+                SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(sLayerAtZbase, iSubmerged, designSection.ProjectInfo, SS, Math.Abs(sLayerAtZbase.Cohesion))
                 Submerged2 = iSubmerged
 
                 bFrictionAssessed = BinaryResources.GetInt(0) <> 0
             End If
 
             'tip properties from CPT
-            If PathFinder.CptRecords.Count > BinaryResources.GetInt(1) And If(iFndProperties.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And LatCapacConst.CPT_EstTipProperties Then
-                Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                ZtipCPT -= Point.Z
+            If project.CptRecords.Count > BinaryResources.GetInt(1) And If(designSection.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And analysisSettings.CPT_EstTipProperties Then
+                Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                ZtipCPT -= plateResults.Z
                 ZtipCPT = Math.Max(ZtipCPT, BinaryResources.GetDouble(8))
-                Dim ZbaseCPT As Double = ZtipCPT + Point.D * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
-                If LatCapacConst.SoilFrictionFromSPT > BinaryResources.GetInt(1) Then
-                    If PathFinder.CptRecords(iFndProperties.CPTindex).FindAveragePHI(ZtipCPT, ZbaseCPT, PHI_Use, BinaryResources.GetInt(1) <> 0, SS, iFnd.UndrainedAnalysis) Then
+                Dim ZbaseCPT As Double = ZtipCPT + plateResults.D * designSection.ProjectInfo.Span * BinaryResources.GetDouble(11)
+                If analysisSettings.SoilFrictionFromSPT > BinaryResources.GetInt(1) Then
+                    If project.CptRecords(designSection.CPTindex).FindAveragePHI(ZtipCPT, ZbaseCPT, PHI_Use, BinaryResources.GetInt(1) <> 0, SS, iFnd.UndrainedAnalysis) Then
                         sLayerAtZbase.FrictionAngle = PHI_Use
                     End If
                 End If
 
-                If LatCapacConst.Soil_EstimateSu_FromSPT AndAlso PathFinder.CptRecords(iFndProperties.CPTindex).FindAverageSU(ZtipCPT, ZbaseCPT, Su, SS, iFnd.UndrainedAnalysis) Then
+                If analysisSettings.Soil_EstimateSu_FromSPT AndAlso project.CptRecords(designSection.CPTindex).FindAverageSU(ZtipCPT, ZbaseCPT, Su, SS, iFnd.UndrainedAnalysis) Then
                     sLayerAtZbase.Cohesion = Su
                 End If
             End If
 
             Dim AdhesionFactor As Double = BinaryResources.GetDouble(9)
-            Dim PlugLnght As Double = Math.Sqrt((iMass.X - Point.X) ^ BinaryResources.GetDouble(11) + (iMass.Y - Point.Y) ^ BinaryResources.GetDouble(11) + (iMass.Z - Point.Z) ^ BinaryResources.GetDouble(11))
-            Dim Zsurfacehigher As Double = SurfaceCalculations.Y_SurfaceGeneral(iStage, iMass.X, iFndProperties)
-            Dim LayerTrued_DigDepth As Double = Math.Max(iMass.Z - Zsurfacehigher, BinaryResources.GetDouble(8))
+            Dim PlugLnght As Double = Math.Sqrt((helicalPile.X - plateResults.X) ^ BinaryResources.GetDouble(11) + (helicalPile.Y - plateResults.Y) ^ BinaryResources.GetDouble(11) + (helicalPile.Z - plateResults.Z) ^ BinaryResources.GetDouble(11))
+            Dim Zsurfacehigher As Double = SurfaceCalculations.Y_SurfaceGeneral(iStage, helicalPile.X, designSection)
+            Dim LayerTrued_DigDepth As Double = Math.Max(helicalPile.Z - Zsurfacehigher, BinaryResources.GetDouble(8))
             PlugLnght = Math.Max(PlugLnght - LayerTrued_DigDepth, BinaryResources.GetDouble(9))
             Dim EmbedRatio As Double
-            If Point.D > BinaryResources.GetDouble(8) Then
-                EmbedRatio = PlugLnght / (Point.D * CountryLookup.Project3D.GeneralInfo.x)
+            If plateResults.D > BinaryResources.GetDouble(8) Then
+                EmbedRatio = PlugLnght / (plateResults.D * CountryLookup.Project3D.GeneralInfo.x)
             Else
                 EmbedRatio = BinaryResources.GetDouble(85)
             End If
@@ -163,10 +163,10 @@ Partial Module PileAnalysisModule4
             If LoadMsgs And sLayerAtZbase.SoilType = BinaryResources.GetInt(0) Then
                 Messages.Add_SimpleText(TextDecoder.Decode("", 60227))
                 Messages.Add_SimpleText(TextDecoder.Decode("", 63632))
-                AdhesionFactor = Calculations.Tieback.TB_AdhesionTB(LatCapacConst.MyTB, Cu_BaseGeol, BinaryResources.GetInt(3), EmbedRatio, sLayerAtZbase, PlugLnght, SvE, -1, bAdhesionLimited)
+                AdhesionFactor = Calculations.Tieback.TB_AdhesionTB(analysisSettings.MyTB, Cu_BaseGeol, BinaryResources.GetInt(3), EmbedRatio, sLayerAtZbase, PlugLnght, SvE, -1, bAdhesionLimited)
                 AdhesionFactor = Math.Min(AdhesionFactor, BinaryResources.GetDouble(9))
                 Messages.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59479), CStr(Math.Round(AdhesionFactor, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59819))
-                Messages.Add_SimpleEqual(TextDecoder.Decode("", 59479), TextDecoder.Decode("", 62288), CStr(Math.Round(Cu_BaseGeol, iFndProperties.ProjectInfo.Style + BinaryResources.GetInt(0))), iFndProperties.ProjectInfo.Grade & TextDecoder.Decode("", 57891))
+                Messages.Add_SimpleEqual(TextDecoder.Decode("", 59479), TextDecoder.Decode("", 62288), CStr(Math.Round(Cu_BaseGeol, designSection.ProjectInfo.Style + BinaryResources.GetInt(0))), designSection.ProjectInfo.Grade & TextDecoder.Decode("", 57891))
                 Cu_BaseGeol *= AdhesionFactor
                 sLayerAtZbase.Cohesion *= AdhesionFactor
                 sLayerAtZbase.UndrainedShearStrength *= AdhesionFactor
@@ -189,20 +189,20 @@ Partial Module PileAnalysisModule4
             End If
 
             Try
-                Point.MySL(iStage) = sLayerAtZbase
+                plateResults.MySL(iStage) = sLayerAtZbase
             Catch ex As Exception
             End Try
 
-            Point.Esoil(iStage) = EarthPressure.SoilModel_ReturnE(sLayerAtZbase, SvE, BinaryResources.GetInt(1) <> 0)
-            Point.Gsoil(iStage) = Point.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
+            plateResults.Esoil(iStage) = EarthPressure.SoilModel_ReturnE(sLayerAtZbase, SvE, BinaryResources.GetInt(1) <> 0)
+            plateResults.Gsoil(iStage) = plateResults.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
 
-            If LatCapacConst.BearingCapacityFormulation = BinaryResources.GetInt(17) Then
+            If analysisSettings.BearingCapacityFormulation = BinaryResources.GetInt(17) Then
                 Fb = sLayerAtZbase.qBearingULT
-                Messages.Add_SimpleEqual(TextDecoder.Decode("", 63583), TextDecoder.Decode("", 58842), CStr(Math.Round(Fb, iFndProperties.ProjectInfo.Style)), TextDecoder.Decode("", 60104) & sLayerAtZbase.Name)
+                Messages.Add_SimpleEqual(TextDecoder.Decode("", 63583), TextDecoder.Decode("", 58842), CStr(Math.Round(Fb, designSection.ProjectInfo.Style)), TextDecoder.Decode("", 60104) & sLayerAtZbase.Name)
             Else
 
                 'Nq
-                Select Case LatCapacConst.BearingCapEquation
+                Select Case analysisSettings.BearingCapEquation
                     Case 0, 3, 8
                         BetaInteriorNc = BinaryResources.GetDouble(17) * (sLayerAtZbase.FrictionAngle * BinaryResources.GetDouble(95)) ^ (sLayerAtZbase.FrictionAngle / BinaryResources.GetDouble(698))
                         Messages.Add_TwoParameterMultiplyLastParenthesesPower(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 63036), "", TextDecoder.Decode("", 61629), "", GeometryHelpers.ConfigTextTwo, "", TextDecoder.Decode("", 60563), "", TextDecoder.Decode("", 61629) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59747), CStr(Math.Round(BetaInteriorNc, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61302))
@@ -210,7 +210,7 @@ Partial Module PileAnalysisModule4
                         BetaInteriorNc = BinaryResources.GetDouble(193) ^ (BinaryResources.GetDouble(10) * Math.Tan(Fr)) * Math.Tan(BinaryResources.GetDouble(231) + Fr / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11)
                         Messages.Add_ThreeParameterMergePower(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 63005), "", "", "", "", "", "", TextDecoder.Decode("", 58975), "", GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59677) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59810), "", TextDecoder.Decode("", 58933) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 62757) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59063), "", TextDecoder.Decode("", 62177), "", CStr(Math.Round(BetaInteriorNc, BinaryResources.GetInt(2))), TextDecoder.Decode("", 60457))
                     Case 10
-                        BetaInteriorNc = Nq_IS_2911_2010_FULL(iMass, Fr, BinaryResources.GetInt(0) <> 0, Messages)
+                        BetaInteriorNc = Nq_IS_2911_2010_FULL(helicalPile, Fr, BinaryResources.GetInt(0) <> 0, Messages)
                     Case 11
                         BetaInteriorNc = BinaryResources.GetDouble(2740) * Math.Exp(BinaryResources.GetDouble(2741) * GeometryHelpers.DEG(Fr))
                         Messages.Add_TwoParameterLastParenthesesPower(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 63742), "", TextDecoder.Decode("", 58975), "", TextDecoder.Decode("", 58873) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59810), CStr(Math.Round(BetaInteriorNc, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59678))
@@ -219,39 +219,39 @@ Partial Module PileAnalysisModule4
                 Dim SoilEffects_Multiplier As Double = BinaryResources.GetDouble(9)
 
                 'elasticity from SPT
-                If LatCapacConst.Soil_EstimateE_FromSPT And If(iFndProperties.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
-                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                    ZtipSPT -= Point.Z
+                If analysisSettings.Soil_EstimateE_FromSPT And If(designSection.SPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
+                    Dim ZtipSPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                    ZtipSPT -= plateResults.Z
                     ZtipSPT = Math.Max(ZtipSPT, BinaryResources.GetDouble(8))
                     If sLayerAtZbase.SoilType <> BinaryResources.GetInt(16) Then
-                        Point.Esoil(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).SetElasticityAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS)
+                        plateResults.Esoil(iStage) = project.SptRecords(designSection.SPTindex).SetElasticityAtElevation(ZtipSPT, sLayerAtZbase, SvE, SS)
                     End If
                 End If
 
                 'elasticity from CPT
-                If PathFinder.CptRecords.Count > BinaryResources.GetInt(1) And If(iFndProperties.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And LatCapacConst.CPT_EstTipProperties AndAlso LatCapacConst.Soil_EstimateE_FromSPT Then
-                    Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                    ZtipCPT -= Point.Z
+                If project.CptRecords.Count > BinaryResources.GetInt(1) And If(designSection.CPTindex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And analysisSettings.CPT_EstTipProperties AndAlso analysisSettings.Soil_EstimateE_FromSPT Then
+                    Dim ZtipCPT As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                    ZtipCPT -= plateResults.Z
                     ZtipCPT = Math.Max(ZtipCPT, BinaryResources.GetDouble(8))
-                    Dim ZbaseCPT As Double = ZtipCPT + Point.D * iFndProperties.ProjectInfo.Span * BinaryResources.GetDouble(11)
-                    If PathFinder.CptRecords(iFndProperties.CPTindex).FindAverageE(ZtipCPT, ZbaseCPT, E_CPT) Then
-                        Point.Esoil(iStage) = E_CPT
+                    Dim ZbaseCPT As Double = ZtipCPT + plateResults.D * designSection.ProjectInfo.Span * BinaryResources.GetDouble(11)
+                    If project.CptRecords(designSection.CPTindex).FindAverageE(ZtipCPT, ZbaseCPT, E_CPT) Then
+                        plateResults.Esoil(iStage) = E_CPT
                     End If
                 End If
 
                 Dim Nc_Interior As Double = BinaryResources.GetDouble(690)
-                Point.Gsoil(iStage) = Point.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
+                plateResults.Gsoil(iStage) = plateResults.Esoil(iStage) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + sLayerAtZbase.PoissonRatio))
 
-                If LatCapacConst.UseLimitingEffectiveStress Then
-                    SvE = Math.Min(SvE, LatCapacConst.LimitSVE)
-                    Messages.Add_SimpleEqual(TextDecoder.Decode("", 60187) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 58314), CStr(Math.Round(LatCapacConst.LimitSVE, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
+                If analysisSettings.UseLimitingEffectiveStress Then
+                    SvE = Math.Min(SvE, analysisSettings.LimitSVE)
+                    Messages.Add_SimpleEqual(TextDecoder.Decode("", 60187) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 58314), CStr(Math.Round(analysisSettings.LimitSVE, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
                 End If
                 Messages.Add_SimpleEqual(TextDecoder.Decode("", 63259) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61508), CStr(Math.Round(SvE, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
 
                 'N gamma
                 Dim Ngamma As Double = (BetaInteriorNc - BinaryResources.GetDouble(9)) * Math.Tan(BinaryResources.GetDouble(52) * Fr)
-                If LatCapacConst.UseBearingEQ_Ngamma Then
-                    Select Case LatCapacConst.BearingCapEquation
+                If analysisSettings.UseBearingEQ_Ngamma Then
+                    Select Case analysisSettings.BearingCapEquation
                         Case 0, 8
                             Ngamma = BinaryResources.GetDouble(11) * (BetaInteriorNc + BinaryResources.GetDouble(9)) * Math.Tan(Fr)
                             Messages.Add_ThreeParameterMerge(TextDecoder.Decode("", 61752), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 59870), TextDecoder.Decode("", 63005), "", TextDecoder.Decode("", 60874), "", TextDecoder.Decode("", 63413), "", "", "", TextDecoder.Decode("", 57351) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59810), "", "", "", CStr(Math.Round(Ngamma, BinaryResources.GetInt(2))), TextDecoder.Decode("", 63604))
@@ -279,26 +279,26 @@ Partial Module PileAnalysisModule4
 
                 'unit weight, buoyant below the water table
                 Dim AdjustedMass As Double = sLayerAtZbase.UnitWeightDry
-                If Point.Z <= El_GWT_Construct Then
-                    AdjustedMass = sLayerAtZbase.UnitWeightTotal - iFndProperties.Water().Height
+                If plateResults.Z <= El_GWT_Construct Then
+                    AdjustedMass = sLayerAtZbase.UnitWeightTotal - designSection.Water().Height
                     Messages.Add_TwoParameterSubtract(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 61552), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 62509), CStr(Math.Round(AdjustedMass, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.e)
                 Else
                     Messages.Add_SimpleEqual(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), CStr(Math.Round(AdjustedMass, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.e & TextDecoder.Decode("", 63270))
                 End If
 
-                If LatCapacConst.BearingCapEquation <> BinaryResources.GetInt(22) Then
+                If analysisSettings.BearingCapEquation <> BinaryResources.GetInt(22) Then
                     BetaInteriorNc = Math.Max(BetaInteriorNc, BinaryResources.GetDouble(9))
                 Else
                     BetaInteriorNc = Math.Max(BetaInteriorNc, BinaryResources.GetDouble(8))
                 End If
 
-                Select Case LatCapacConst.BearingCapacityFormulation
+                Select Case analysisSettings.BearingCapacityFormulation
                     Case 0
                         Fb = Nc_Interior * Cu_BaseGeol + SoilEffects_Multiplier * (BetaInteriorNc - BinaryResources.GetDouble(9)) * SvE
 
-                        AdjustedMass *= iFndProperties.ProjectInfo.Gap
+                        AdjustedMass *= designSection.ProjectInfo.Gap
 
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * plateResults.D * Ngamma * designSection.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 0"
@@ -363,10 +363,10 @@ Partial Module PileAnalysisModule4
                             BetaInteriorNc = BinaryResources.GetDouble(8)
                         End If
                         Fb = Nc_Interior * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
-                        AdjustedMass *= iFndProperties.ProjectInfo.Gap
+                        AdjustedMass *= designSection.ProjectInfo.Gap
 
                         If Fr > BinaryResources.GetDouble(8) Then
-                            Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
+                            Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * plateResults.D * Ngamma * designSection.ProjectInfo.Span
                             Fb += Term3
 
 #Region "report 10"
@@ -395,11 +395,11 @@ Partial Module PileAnalysisModule4
 
                     Case 11
                         Dim Nc_Deep As Double = BinaryResources.GetDouble(690)
-                        Dim SvE_Use_MID As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                        SvE_Use_MID -= Point.Z
+                        Dim SvE_Use_MID As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                        SvE_Use_MID -= plateResults.Z
                         SvE_Use_MID = Math.Max(SvE_Use_MID, BinaryResources.GetDouble(8))
-                        Dim C1D As Double = Point.D * iFndProperties.ProjectInfo.Span
-                        Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(SvE_Use_MID, BinaryResources.GetInt(2))), iFndProperties.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
+                        Dim C1D As Double = plateResults.D * designSection.ProjectInfo.Span
+                        Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(SvE_Use_MID, BinaryResources.GetInt(2))), designSection.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
 
                         Dim Nc_Shallow As Double = Nc_Deep
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 63728), TextDecoder.Decode("", 59477), TextDecoder.Decode("", 63461))
@@ -449,8 +449,8 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Fhwa As New FhwaPileCapacity.FhwaCalculator()
-                        Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
-                        Nc_FHWA = Fhwa.NcFactorByUnits(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                        Dim zRatio As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
+                        Nc_FHWA = Fhwa.NcFactorByUnits(plateResults.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                         Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
 #Region "report 3"
@@ -475,12 +475,12 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                        If plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(16) And analysisSettings.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = analysisSettings.DrilledPile_NcrRock * plateResults.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(analysisSettings.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(plateResults.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
-                            Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
-                            Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                            Dim zRatio As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
+                            Nc_FHWA = Rqn.BearingFactorNc(plateResults.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                             Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
 #Region "report 4"
@@ -506,19 +506,19 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                        If plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(16) And analysisSettings.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = analysisSettings.DrilledPile_NcrRock * plateResults.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 57976), CStr(Math.Round(analysisSettings.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(plateResults.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
                             Dim bTipFound As Boolean = BinaryResources.GetInt(0) <> 0
-                            If iFndProperties.SPTindex >= BinaryResources.GetInt(1) AndAlso Point.MySL(iStage).FrictionAngle > BinaryResources.GetDouble(8) Then
-                                Dim ElBottom As Double = Point.Z - Point.D * BinaryResources.GetDouble(11) * CountryLookup.GeneralInfo().x
-                                Point.MyNSPT(iStage) = PathFinder.SptRecords(iFndProperties.SPTindex).GetAverageSPTfrom_EL1_To_EL2(sFndGeom, Point.Z, ElBottom)
-                                Dim iSoilType As Integer = Point.MySL(iStage).SoilType
+                            If designSection.SPTindex >= BinaryResources.GetInt(1) AndAlso plateResults.MySL(iStage).FrictionAngle > BinaryResources.GetDouble(8) Then
+                                Dim ElBottom As Double = plateResults.Z - plateResults.D * BinaryResources.GetDouble(11) * CountryLookup.GeneralInfo().x
+                                plateResults.MyNSPT(iStage) = project.SptRecords(designSection.SPTindex).GetAverageSPTfrom_EL1_To_EL2(boringData, plateResults.Z, ElBottom)
+                                Dim iSoilType As Integer = plateResults.MySL(iStage).SoilType
                                 If iSoilType = 0 OrElse (iSoilType - BinaryResources.GetInt(3) >= 0 AndAlso iSoilType - BinaryResources.GetInt(3) <= BinaryResources.GetInt(3)) Then
-                                    If Point.MyNSPT(iStage) > BinaryResources.GetDouble(8) Then
-                                        Dim N60 As Double = Point.MyNSPT(iStage) * PathFinder.SptRecords(iFndProperties.SPTindex).nEfficiency / BinaryResources.GetDouble(98)
-                                        Dim QpSPT As Double = Rqn.FHWA_1999_TipResistanceSPT(N60, SvE, Point.MySL(iStage), CountryLookup.Project3D.GeneralInfo)
+                                    If plateResults.MyNSPT(iStage) > BinaryResources.GetDouble(8) Then
+                                        Dim N60 As Double = plateResults.MyNSPT(iStage) * project.SptRecords(designSection.SPTindex).nEfficiency / BinaryResources.GetDouble(98)
+                                        Dim QpSPT As Double = Rqn.FHWA_1999_TipResistanceSPT(N60, SvE, plateResults.MySL(iStage), CountryLookup.Project3D.GeneralInfo)
                                         If QpSPT > BinaryResources.GetDouble(8) Then
                                             Fb = QpSPT
                                             bTipFound = BinaryResources.GetInt(1) <> 0
@@ -527,9 +527,9 @@ Partial Module PileAnalysisModule4
                                 End If
                             End If
 
-                            If (Point.MySL(iStage).SoilType = BinaryResources.GetInt(0) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(3)) AndAlso Point.MySL(iStage).FrictionAngle = BinaryResources.GetDouble(8) Then
-                                Dim zRatioClay As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
-                                Dim QpClay As Double = Rqn.FHWA_1999_qtipClays(zRatioClay, Point.MySL(iStage).Cohesion, CountryLookup.Project3D.GeneralInfo)
+                            If (plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(0) Or plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(3)) AndAlso plateResults.MySL(iStage).FrictionAngle = BinaryResources.GetDouble(8) Then
+                                Dim zRatioClay As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
+                                Dim QpClay As Double = Rqn.FHWA_1999_qtipClays(zRatioClay, plateResults.MySL(iStage).Cohesion, CountryLookup.Project3D.GeneralInfo)
                                 If QpClay > BinaryResources.GetDouble(8) Then
                                     Fb = QpClay
                                     bTipFound = BinaryResources.GetInt(1) <> 0
@@ -537,8 +537,8 @@ Partial Module PileAnalysisModule4
                             End If
 
                             If bTipFound Then
-                                Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
-                                Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                                Dim zRatio As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
+                                Nc_FHWA = Rqn.BearingFactorNc(plateResults.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                                 Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
                                 Dim unitsub1 As String() = New String(BinaryResources.GetInt(3) - 1) {}
@@ -558,29 +558,29 @@ Partial Module PileAnalysisModule4
                     Case 5
                         Fb = BinaryResources.GetDouble(690) * Cu_BaseGeol + SoilEffects_Multiplier * (BetaInteriorNc - BinaryResources.GetDouble(9)) * SvE
 
-                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(1) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(2) Or Point.MySL(iStage).SoilType = BinaryResources.GetInt(3) Then
+                        If plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(1) Or plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(2) Or plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(3) Then
                             Dim Acoef As Double = BinaryResources.GetDouble(9)
                             Messages.Add_SimpleText(TextDecoder.Decode("", 61322))
                             Dim PhiLimit As Double = BinaryResources.GetDouble(97)
-                            If Point.MySL(iStage).FrictionAngle < PhiLimit Then
+                            If plateResults.MySL(iStage).FrictionAngle < PhiLimit Then
                                 Messages.Add_SimpleText(TextDecoder.Decode("", 58373))
                             Else
-                                Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
+                                Dim zRatio As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
                                 Messages.Add_TwoParameterFraction(TextDecoder.Decode("", 62955), "", TextDecoder.Decode("", 60674), "", TextDecoder.Decode("", 62912), "", CStr(Math.Round(zRatio, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61811))
                                 Dim AdhesionCalc As New PileAdhesionModule.PileCalculator()
                                 Dim NcApi As Double = CDbl(AdhesionCalc.getNc(sLayerAtZbase.FrictionAngle))
-                                Acoef = CDbl(AdhesionCalc.getAcoefficient(sLayerAtZbase.FrictionAngle, iMass))
+                                Acoef = CDbl(AdhesionCalc.getAcoefficient(sLayerAtZbase.FrictionAngle, helicalPile))
                                 Messages.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59711), CStr(Math.Round(Acoef, BinaryResources.GetInt(2))), TextDecoder.Decode("", 63072))
                                 Messages.Add_SimpleEqual(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 63229), CStr(Math.Round(NcApi, BinaryResources.GetInt(2))), TextDecoder.Decode("", 63650))
                             End If
                         End If
 
                     Case 8
-                        Dim DepthBelowSurface As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                        DepthBelowSurface -= Point.Z
+                        Dim DepthBelowSurface As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                        DepthBelowSurface -= plateResults.Z
                         DepthBelowSurface = Math.Max(DepthBelowSurface, BinaryResources.GetDouble(8))
-                        Dim Bwidth As Double = Point.D * iFndProperties.ProjectInfo.Span
-                        Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(DepthBelowSurface, BinaryResources.GetInt(2))), iFndProperties.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
+                        Dim Bwidth As Double = plateResults.D * designSection.ProjectInfo.Span
+                        Messages.Add_SimpleEqual(TextDecoder.Decode("", 60697), "", CStr(Math.Round(DepthBelowSurface, BinaryResources.GetInt(2))), designSection.ProjectInfo.Panel & TextDecoder.Decode("", 61882))
 
                         Dim NqVesic As Double = BinaryResources.GetDouble(446)
                         If Fr > BinaryResources.GetDouble(8) Then
@@ -603,8 +603,8 @@ Partial Module PileAnalysisModule4
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 60629), TextDecoder.Decode("", 62094), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 60874), TextDecoder.Decode("", 59054) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59810), "", TextDecoder.Decode("", 60674), "", CStr(Math.Round(sq, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58938))
 
                         Fb = dc * sc * NqVesic * Cu_BaseGeol + dq * sq * (BetaInteriorNc - BinaryResources.GetDouble(9)) * SvE
-                        AdjustedMass *= iFndProperties.ProjectInfo.Gap
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * Ngamma * iFndProperties.ProjectInfo.Span
+                        AdjustedMass *= designSection.ProjectInfo.Gap
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * plateResults.D * Ngamma * designSection.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 8"
@@ -635,25 +635,25 @@ Partial Module PileAnalysisModule4
 
                         Dim Nc_FHWA As Double = BinaryResources.GetDouble(690)
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
-                        If Point.MySL(iStage).SoilType = BinaryResources.GetInt(0) And Fr = BinaryResources.GetDouble(8) Then
+                        If plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(0) And Fr = BinaryResources.GetDouble(8) Then
                             Messages.Add_SimpleText(TextDecoder.Decode("", 60368))
                             Dim Fk As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS()
 
-                            Dim LayerDB As Integer = SurfaceLineModule.LayerIndexAtEL(sFndGeom, Point.Z)
+                            Dim LayerDB As Integer = SurfaceLineModule.LayerIndexAtEL(boringData, plateResults.Z)
                             LayerDB = Math.Max(LayerDB, BinaryResources.GetInt(0))
 
-                            Dim ZsurfaceLayer As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), Point.X, iFndProperties)
-                            Dim cTipave As Double = Math.Min(sFndGeom.EL(LayerDB), ZsurfaceLayer) - Point.Z
+                            Dim ZsurfaceLayer As Double = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), plateResults.X, designSection)
+                            Dim cTipave As Double = Math.Min(boringData.EL(LayerDB), ZsurfaceLayer) - plateResults.Z
                             cTipave = Math.Max(cTipave, BinaryResources.GetDouble(8))
                             Messages.Add_SimpleEqual(TextDecoder.Decode("", 57805), TextDecoder.Decode("", 61060), CStr(Math.Round(cTipave, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.pan & TextDecoder.Decode("", 57359))
 
-                            Fb = Fk.CALTRANS8_Qu_Clays(Cu_BaseGeol, cTipave, Point.D, CountryLookup.Project3D.GeneralInfo, Messages)
-                        ElseIf Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) And LatCapacConst.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
-                            Fb = LatCapacConst.DrilledPile_NcrRock * Point.MySL(iStage).RockQu
-                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61785), CStr(Math.Round(LatCapacConst.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(Point.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
+                            Fb = Fk.CALTRANS8_Qu_Clays(Cu_BaseGeol, cTipave, plateResults.D, CountryLookup.Project3D.GeneralInfo, Messages)
+                        ElseIf plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(16) And analysisSettings.DrilledPile_QRockMethod = BinaryResources.GetInt(0) Then
+                            Fb = analysisSettings.DrilledPile_NcrRock * plateResults.MySL(iStage).RockQu
+                            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 58513), TextDecoder.Decode("", 57711), TextDecoder.Decode("", 62844), CStr(Math.Round(Fb, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 61785), CStr(Math.Round(analysisSettings.DrilledPile_NcrRock, BinaryResources.GetInt(2))), CStr(Math.Round(plateResults.MySL(iStage).RockQu, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().q)
                         Else
-                            Dim zRatio As Double = Math.Max((iMass.Z - Point.Z) * CountryLookup.GeneralInfo().z / Point.D, BinaryResources.GetDouble(8))
-                            Nc_FHWA = Rqn.BearingFactorNc(Point.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
+                            Dim zRatio As Double = Math.Max((helicalPile.Z - plateResults.Z) * CountryLookup.GeneralInfo().z / plateResults.D, BinaryResources.GetDouble(8))
+                            Nc_FHWA = Rqn.BearingFactorNc(plateResults.Esoil(iStage), Cu_BaseGeol, zRatio, CountryLookup.Project3D.GeneralInfo)
                             Fb = Nc_FHWA * Cu_BaseGeol + SoilEffects_Multiplier * BetaInteriorNc * SvE
 
                             Dim unitsub1 As String() = New String(BinaryResources.GetInt(3) - 1) {}
@@ -683,17 +683,17 @@ Partial Module PileAnalysisModule4
                         End If
                         Messages.Add_SimpleText(TextDecoder.Decode("", 61054))
 
-                        sc_Shape = BinaryResources.GetDouble(9) + BetaInteriorNc / Nc_Interior * (Point.D * iFndProperties.ProjectInfo.Span / PlugLnght)
+                        sc_Shape = BinaryResources.GetDouble(9) + BetaInteriorNc / Nc_Interior * (plateResults.D * designSection.ProjectInfo.Span / PlugLnght)
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 63728), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 60874), TextDecoder.Decode("", 57513), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 61341), TextDecoder.Decode("", 63728), CStr(Math.Round(sc_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        sq_Shape = BinaryResources.GetDouble(9) + Point.D * iFndProperties.ProjectInfo.Span / PlugLnght * Math.Tan(Fr)
+                        sq_Shape = BinaryResources.GetDouble(9) + plateResults.D * designSection.ProjectInfo.Span / PlugLnght * Math.Tan(Fr)
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 60874), TextDecoder.Decode("", 62162), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 61219), "", CStr(Math.Round(sq_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        sg_Shape = BinaryResources.GetDouble(9) - BinaryResources.GetDouble(22) * (Point.D * iFndProperties.ProjectInfo.Span / PlugLnght)
+                        sg_Shape = BinaryResources.GetDouble(9) - BinaryResources.GetDouble(22) * (plateResults.D * designSection.ProjectInfo.Span / PlugLnght)
                         sq_Shape = Math.Max(sq_Shape, BinaryResources.GetDouble(8))
                         Messages.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 57837), TextDecoder.Decode("", 60909), TextDecoder.Decode("", 58457), "", TextDecoder.Decode("", 61087), TextDecoder.Decode("", 63679), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 61219), "", CStr(Math.Round(sg_Shape, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62688))
 
-                        Dim kDepth As Double = Math.Atan(PlugLnght / (Point.D * iFndProperties.ProjectInfo.Span))
+                        Dim kDepth As Double = Math.Atan(PlugLnght / (plateResults.D * designSection.ProjectInfo.Span))
                         Messages.Add_SimpleEqual(TextDecoder.Decode("", 57862), "", TextDecoder.Decode("", 58672) & CStr(Math.Round(kDepth, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58589))
 
                         dc_Depth = BinaryResources.GetDouble(9) + BinaryResources.GetDouble(22) * kDepth
@@ -713,8 +713,8 @@ Partial Module PileAnalysisModule4
                         Messages.Add_ThreeParameterMultiply(TextDecoder.Decode("", 61752), TextDecoder.Decode("", 60350), TextDecoder.Decode("", 61752), TextDecoder.Decode("", 60909), TextDecoder.Decode("", 57837), TextDecoder.Decode("", 60909), TextDecoder.Decode("", 60697), TextDecoder.Decode("", 60909), CStr(Math.Round(NgTerm, BinaryResources.GetInt(2))), TextDecoder.Decode("", 57962))
 
                         Fb = NcTerm * Cu_BaseGeol + (NqTerm - BinaryResources.GetDouble(9)) * SvE
-                        AdjustedMass *= iFndProperties.ProjectInfo.Gap
-                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * Point.D * NgTerm * iFndProperties.ProjectInfo.Span
+                        AdjustedMass *= designSection.ProjectInfo.Gap
+                        Dim Term3 As Double = BinaryResources.GetDouble(17) * AdjustedMass * plateResults.D * NgTerm * designSection.ProjectInfo.Span
                         Fb += Term3
 
 #Region "report 12"
@@ -739,33 +739,33 @@ Partial Module PileAnalysisModule4
                 End Select
 
                 'limit on the D gamma term
-                If LatCapacConst.OptionLimitBearingDgamma AndAlso sLayerAtZbase.SoilType <> BinaryResources.GetInt(0) Then
-                    Dim FbLimit As Double = AdjustedMass * LatCapacConst.LimitFactorBearingDgamma * (BetaInteriorNc - BinaryResources.GetDouble(9)) * Point.D / scalerI
+                If analysisSettings.OptionLimitBearingDgamma AndAlso sLayerAtZbase.SoilType <> BinaryResources.GetInt(0) Then
+                    Dim FbLimit As Double = AdjustedMass * analysisSettings.LimitFactorBearingDgamma * (BetaInteriorNc - BinaryResources.GetDouble(9)) * plateResults.D / scalerI
                     Messages.Add_SimpleText(TextDecoder.Decode("", 60513))
-                    Messages.Add_ThreeParameterMerge(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60042), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), "", "", "", CStr(LatCapacConst.LimitFactorBearingDgamma) & TextDecoder.Decode("", 61580), TextDecoder.Decode("", 63005), "", "", TextDecoder.Decode("", 58648), TextDecoder.Decode("", 57545), "", "", CStr(Math.Round(FbLimit, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
+                    Messages.Add_ThreeParameterMerge(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60042), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), "", "", "", CStr(analysisSettings.LimitFactorBearingDgamma) & TextDecoder.Decode("", 61580), TextDecoder.Decode("", 63005), "", "", TextDecoder.Decode("", 58648), TextDecoder.Decode("", 57545), "", "", CStr(Math.Round(FbLimit, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
                     Fb = Math.Min(Fb, FbLimit)
                     Messages.Add_SimpleEqual(TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
                 End If
             End If
 
             Dim FbUnit As Double = Fb
-            Fb *= Point.Ah
-            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
+            Fb *= plateResults.Ah
+            Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(plateResults.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
 
-            Point.PHI(iStage) = Math.Round(Fr * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            Point.c(iStage) = Cu_BaseGeol
-            Point.nQ(iStage) = BetaInteriorNc
-            Point.V_SVE(iStage) = SvE
+            plateResults.PHI(iStage) = Math.Round(Fr * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            plateResults.c(iStage) = Cu_BaseGeol
+            plateResults.nQ(iStage) = BetaInteriorNc
+            plateResults.V_SVE(iStage) = SvE
 
             'rock tip from unconfined strength
-            If LatCapacConst.BearingCapEquation = BinaryResources.GetInt(19) Then
-                If Point.MySL(iStage).SoilType = BinaryResources.GetInt(16) Then
-                    Dim QgrossQult As Double = SoilFormulas.BearingFormulas.Fb_RockSalman2024FromQu(Point.MySL(iStage), Point.MySL(iStage).RQD, Point.MySL(iStage).REC, CountryLookup.Project3D.GeneralInfo, Messages, LatCapacConst.SalmanDontLimitTCPto2INCH)
+            If analysisSettings.BearingCapEquation = BinaryResources.GetInt(19) Then
+                If plateResults.MySL(iStage).SoilType = BinaryResources.GetInt(16) Then
+                    Dim QgrossQult As Double = SoilFormulas.BearingFormulas.Fb_RockSalman2024FromQu(plateResults.MySL(iStage), plateResults.MySL(iStage).RQD, plateResults.MySL(iStage).REC, CountryLookup.Project3D.GeneralInfo, Messages, analysisSettings.SalmanDontLimitTCPto2INCH)
 
                     If QgrossQult >= BinaryResources.GetDouble(8) Then
                         Messages.Add_SimpleText(TextDecoder.Decode("", 63212))
-                        Fb = QgrossQult * Point.Ah
-                        Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60579), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(Point.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
+                        Fb = QgrossQult * plateResults.Ah
+                        Messages.Add_TwoParameterMultiply(TextDecoder.Decode("", 57711), TextDecoder.Decode("", 59286), TextDecoder.Decode("", 63005), TextDecoder.Decode("", 60579), TextDecoder.Decode("", 62169), TextDecoder.Decode("", 57825), CStr(Math.Round(Fb, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.b, CStr(Math.Round(FbUnit, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().c, CStr(Math.Round(plateResults.Ah, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62177))
                     Else
                         Messages.Add_SimpleText(TextDecoder.Decode("", 61231))
                     End If
@@ -774,8 +774,8 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            If iWant = BinaryResources.GetInt(1) Or iWant = BinaryResources.GetInt(0) Then Point.CAPGEOULT(iStage) = Fb
-            If iWant = BinaryResources.GetInt(1) Or iWant = -1 Then Point.CAPGEOULT_TENS(iStage) = Fb
+            If iWant = BinaryResources.GetInt(1) Or iWant = BinaryResources.GetInt(0) Then plateResults.CAPGEOULT(iStage) = Fb
+            If iWant = BinaryResources.GetInt(1) Or iWant = -1 Then plateResults.CAPGEOULT_TENS(iStage) = Fb
 
             zDf = Fb
 

@@ -1,15 +1,15 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Function CalculatePlateCapGEO_ULT_SPT(ByRef gPT As MOD_Helical.HelicPlateResults, ByRef ipile As Integer,
+        Public Function CalculatePlateCapGEO_ULT_SPT(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef ipile As Integer,
                                                      ByRef parent As StageListHelpers.StageSettings, ByRef x As FlowBoundaryHelpers.AnalysisOptions,
-                                                     ByRef bSoils As BoringHelpers.Boring, ByRef gSITE As List(Of EarthPressure.SoilLayer2),
+                                                     ByRef bSoils As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
                                                      ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef project3d As SummaryTableBuilder.DesignSection,
                                                      ByRef useorientations As Boolean,
                                                      ByRef theMeanPile As MOD_Helical.Helical_Pile, ByRef SoilRow As SptAnalysis.BoringRecord,
                                                      ByRef spt_bearing_analysis_method As SptAnalysis.SPT_Bearing_Analysis,
                                                      ByRef sumpres_at_tip As Double, ByRef myProgressReport As FormulaFormatting.FractionBuilder,
-                                                     ByRef PileNotes As String, ByRef gproject As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                     ByRef PileNotes As String, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                      ByRef units_info As CountryLookup.ProjectModel) As Double
             sumpres_at_tip = BinaryResources.GetDouble(8)
             Dim qult_plate_net As Double
@@ -36,7 +36,7 @@ Partial Module PileAnalysisModule4
             Dim qult_plate_spt_bearing_bot_base As Double
             Dim cap As Double
 
-            Soil = UnitConversions.SoilAt_XYZ(ipile, gPT.X, gPT.Z, project3d, bSoils, gSITE, codeSet,
+            Soil = UnitConversions.SoilAt_XYZ(ipile, plateResults.X, plateResults.Z, project3d, bSoils, soilLayers, codeSet,
                                               BinaryResources.GetInt(1) <> 0, useorientations,
                                               BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, units_info)
 
@@ -44,13 +44,13 @@ Partial Module PileAnalysisModule4
             FR_Tip = Soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             Try
-                gPT.MySL(ipile) = Soil
+                plateResults.MySL(ipile) = Soil
             Catch ex As Exception
 
             End Try
 
-            uat_pile = FlowBoundaryHelpers.Water_UatXYZ(ipile, project3d, gPT.X, gPT.Z, BinaryResources.GetDouble(8), project3d.ProjectInfo)
-            uw_el_pile = FlowBoundaryHelpers.Water_EL(ipile, gPT.X, project3d, iwater)
+            uat_pile = FlowBoundaryHelpers.Water_UatXYZ(ipile, project3d, plateResults.X, plateResults.Z, BinaryResources.GetDouble(8), project3d.ProjectInfo)
+            uw_el_pile = FlowBoundaryHelpers.Water_EL(ipile, plateResults.X, project3d, iwater)
 
             FS_mobilization = BinaryResources.GetDouble(11)
 
@@ -58,44 +58,44 @@ Partial Module PileAnalysisModule4
                 FS_mobilization = BinaryResources.GetDouble(83)
             End If
 
-            Helix_Width_ft_total = gPT.D * project3d.ProjectInfo.x * FS_mobilization
+            Helix_Width_ft_total = plateResults.D * project3d.ProjectInfo.x * FS_mobilization
 
-            qult_up = SurfaceCalculations.SVE(ipile, gPT.X, gPT.Z, uw_el_pile, uat_pile,
+            qult_up = SurfaceCalculations.SVE(ipile, plateResults.X, plateResults.Z, uw_el_pile, uat_pile,
                                               bSoils, BinaryResources.GetInt(0) <> 0, project3d.ProjectInfo.UnitSystem,
-                                              gSITE, project3d, BinaryResources.GetInt(0) <> 0, useorientations,
+                                              soilLayers, project3d, BinaryResources.GetInt(0) <> 0, useorientations,
                                               SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, units_info)
 
             Dim pointText As String() = New String(BinaryResources.GetInt(17) - 1) {}
             pointText(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 61169)
-            pointText(BinaryResources.GetInt(0)) = CStr(Math.Round(gPT.Z, BinaryResources.GetInt(2)))
+            pointText(BinaryResources.GetInt(0)) = CStr(Math.Round(plateResults.Z, BinaryResources.GetInt(2)))
             pointText(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             pointText(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 60283)
-            pointText(BinaryResources.GetInt(15)) = CStr(Math.Round(gPT.Z - Helix_Width_ft_total, BinaryResources.GetInt(2)))
+            pointText(BinaryResources.GetInt(15)) = CStr(Math.Round(plateResults.Z - Helix_Width_ft_total, BinaryResources.GetInt(2)))
             pointText(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             Dim reportText As String = String.Concat(pointText)
             myProgressReport.Add_SimpleText(reportText)
 
-            qult_plate_net = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, gSITE, codeSet, spt_bearing_analysis_method,
-                                                           gPT.Z, gPT.X, BinaryResources.GetDouble(11), Helix_Width_ft_total,
+            qult_plate_net = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, soilLayers, codeSet, spt_bearing_analysis_method,
+                                                           plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), Helix_Width_ft_total,
                                                            useorientations, BinaryResources.GetInt(0) <> 0,
                                                            qult_plate_spt_bearing_tip_top, qult_plate_spt_bearing_tip_base,
-                                                           gPT.MyNSPT(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
+                                                           plateResults.MyNSPT(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
 
             Dim pointText2 As String() = New String(BinaryResources.GetInt(17) - 1) {}
             pointText2(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59044)
-            pointText2(BinaryResources.GetInt(0)) = CStr(Math.Round(gPT.Z, BinaryResources.GetInt(2)))
+            pointText2(BinaryResources.GetInt(0)) = CStr(Math.Round(plateResults.Z, BinaryResources.GetInt(2)))
             pointText2(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             pointText2(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 60283)
-            pointText2(BinaryResources.GetInt(15)) = CStr(Math.Round(gPT.Z + Helix_Width_ft_total, BinaryResources.GetInt(2)))
+            pointText2(BinaryResources.GetInt(15)) = CStr(Math.Round(plateResults.Z + Helix_Width_ft_total, BinaryResources.GetInt(2)))
             pointText2(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             reportText = String.Concat(pointText2)
             myProgressReport.Add_SimpleText(reportText)
 
-            sumpres_at_tip = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, gSITE, codeSet, spt_bearing_analysis_method,
-                                                           gPT.Z, gPT.X, BinaryResources.GetDouble(11), -Helix_Width_ft_total,
+            sumpres_at_tip = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, soilLayers, codeSet, spt_bearing_analysis_method,
+                                                           plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), -Helix_Width_ft_total,
                                                            useorientations, BinaryResources.GetInt(0) <> 0,
                                                            qult_plate_spt_bearing_bot_top, qult_plate_spt_bearing_bot_base,
-                                                           gPT.MyNSPT_TENS(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
+                                                           plateResults.MyNSPT_TENS(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
 
             If qult_up > BinaryResources.GetDouble(8) Then
                 geoMaxPressure = qult_plate_net / qult_up + BinaryResources.GetDouble(9)
@@ -113,8 +113,8 @@ Partial Module PileAnalysisModule4
                 sumpres_at_tip = BinaryResources.GetDouble(8)
             End If
 
-            qult_plate_net *= gPT.Ah
-            sumpres_at_tip *= gPT.Ah
+            qult_plate_net *= plateResults.Ah
+            sumpres_at_tip *= plateResults.Ah
 
             myProgressReport.Add_TwoParameterMultiply(TextDecoder.Decode("", 60154), PileNotes & TextDecoder.Decode("", 58279),
                                                       TextDecoder.Decode("", 60567), TextDecoder.Decode("", 60972),
@@ -128,27 +128,27 @@ Partial Module PileAnalysisModule4
                                                       CStr(Math.Round(sumpres_at_tip, BinaryResources.GetInt(2))),
                                                       CountryLookup.Project3D.GeneralInfo.UnitName)
 
-            gPT.Esoil(ipile) = qult_plate_spt_bearing_tip_top
-            gPT.Gsoil(ipile) = qult_plate_spt_bearing_tip_base
-            gPT.MySL(ipile).EurRatio = cap
-            gPT.PHI(ipile) = Math.Round(FR_Tip * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            gPT.c(ipile) = FS_Tip
-            gPT.nQ(ipile) = geoMaxPressure
-            gPT.V_SVE(ipile) = qult_up
-            gPT.CAPGEOULT(ipile) = qult_plate_net
-            gPT.CAPGEOULT_TENS(ipile) = sumpres_at_tip
+            plateResults.Esoil(ipile) = qult_plate_spt_bearing_tip_top
+            plateResults.Gsoil(ipile) = qult_plate_spt_bearing_tip_base
+            plateResults.MySL(ipile).EurRatio = cap
+            plateResults.PHI(ipile) = Math.Round(FR_Tip * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            plateResults.c(ipile) = FS_Tip
+            plateResults.nQ(ipile) = geoMaxPressure
+            plateResults.V_SVE(ipile) = qult_up
+            plateResults.CAPGEOULT(ipile) = qult_plate_net
+            plateResults.CAPGEOULT_TENS(ipile) = sumpres_at_tip
 
             Return qult_plate_net
         End Function
-        Public Function CalculatePlateCapGEO_ULT_TexasCone(ByRef gPT As MOD_Helical.HelicPlateResults, ByRef ipile As Integer,
+        Public Function CalculatePlateCapGEO_ULT_TexasCone(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef ipile As Integer,
                                                            ByRef parent As StageListHelpers.StageSettings, ByRef x As FlowBoundaryHelpers.AnalysisOptions,
-                                                           ByRef bSoils As BoringHelpers.Boring, ByRef gSITE As List(Of EarthPressure.SoilLayer2),
+                                                           ByRef bSoils As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
                                                            ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef project3d As SummaryTableBuilder.DesignSection,
                                                            ByRef useorientations As Boolean,
                                                            ByRef theMeanPile As MOD_Helical.Helical_Pile, ByRef SoilRow As SptAnalysis.BoringRecord,
                                                            ByRef spt_bearing_analysis_method As SptAnalysis.SPT_Bearing_Analysis,
                                                            ByRef sumpres_at_tip As Double, ByRef myProgressReport As FormulaFormatting.FractionBuilder,
-                                                           ByRef PileNotes As String, ByRef gproject As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                           ByRef PileNotes As String, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                            ByRef units_info As CountryLookup.ProjectModel) As Double
             sumpres_at_tip = BinaryResources.GetDouble(8)
             Dim qult_plate_net As Double
@@ -176,7 +176,7 @@ Partial Module PileAnalysisModule4
             Dim cap As Double
             Dim unit_conversion_point_bearing As Double
 
-            Soil = UnitConversions.SoilAt_XYZ(ipile, gPT.X, gPT.Z, project3d, bSoils, gSITE, codeSet,
+            Soil = UnitConversions.SoilAt_XYZ(ipile, plateResults.X, plateResults.Z, project3d, bSoils, soilLayers, codeSet,
                                               BinaryResources.GetInt(1) <> 0, useorientations,
                                               BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, units_info)
 
@@ -184,13 +184,13 @@ Partial Module PileAnalysisModule4
             FR_Tip = Soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             Try
-                gPT.MySL(ipile) = Soil
+                plateResults.MySL(ipile) = Soil
             Catch ex As Exception
 
             End Try
 
-            uat_pile = FlowBoundaryHelpers.Water_UatXYZ(ipile, project3d, gPT.X, gPT.Z, BinaryResources.GetDouble(8), project3d.ProjectInfo)
-            uw_el_pile = FlowBoundaryHelpers.Water_EL(ipile, gPT.X, project3d, iwater)
+            uat_pile = FlowBoundaryHelpers.Water_UatXYZ(ipile, project3d, plateResults.X, plateResults.Z, BinaryResources.GetDouble(8), project3d.ProjectInfo)
+            uw_el_pile = FlowBoundaryHelpers.Water_EL(ipile, plateResults.X, project3d, iwater)
 
             FS_mobilization = BinaryResources.GetDouble(11)
 
@@ -198,93 +198,93 @@ Partial Module PileAnalysisModule4
                 FS_mobilization = BinaryResources.GetDouble(83)
             End If
 
-            Helix_Width_ft_total = gPT.D * project3d.ProjectInfo.x * FS_mobilization
+            Helix_Width_ft_total = plateResults.D * project3d.ProjectInfo.x * FS_mobilization
 
-            qult_up = SurfaceCalculations.SVE(ipile, gPT.X, gPT.Z, uw_el_pile, uat_pile,
+            qult_up = SurfaceCalculations.SVE(ipile, plateResults.X, plateResults.Z, uw_el_pile, uat_pile,
                                               bSoils, BinaryResources.GetInt(0) <> 0, project3d.ProjectInfo.UnitSystem,
-                                              gSITE, project3d, BinaryResources.GetInt(0) <> 0, useorientations,
+                                              soilLayers, project3d, BinaryResources.GetInt(0) <> 0, useorientations,
                                               SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0, units_info)
 
             Dim pointText As String() = New String(BinaryResources.GetInt(17) - 1) {}
             pointText(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59649)
-            pointText(BinaryResources.GetInt(0)) = CStr(Math.Round(gPT.Z, BinaryResources.GetInt(2)))
+            pointText(BinaryResources.GetInt(0)) = CStr(Math.Round(plateResults.Z, BinaryResources.GetInt(2)))
             pointText(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             pointText(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 59847)
-            pointText(BinaryResources.GetInt(15)) = CStr(Math.Round(gPT.Z - Helix_Width_ft_total, BinaryResources.GetInt(2)))
+            pointText(BinaryResources.GetInt(15)) = CStr(Math.Round(plateResults.Z - Helix_Width_ft_total, BinaryResources.GetInt(2)))
             pointText(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             Dim reportText As String = String.Concat(pointText)
             myProgressReport.Add_SimpleText(reportText)
 
-            qult_plate_net = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, gSITE, codeSet, spt_bearing_analysis_method,
-                                                           gPT.Z, gPT.X, BinaryResources.GetDouble(11), Helix_Width_ft_total,
+            qult_plate_net = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, soilLayers, codeSet, spt_bearing_analysis_method,
+                                                           plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), Helix_Width_ft_total,
                                                            useorientations, BinaryResources.GetInt(0) <> 0,
                                                            qult_plate_spt_bearing_tip_top, qult_plate_spt_bearing_tip_base,
-                                                           gPT.MyNSPT(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
+                                                           plateResults.MyNSPT(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
 
             unit_conversion_point_bearing = UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(0), project3d.ProjectInfo.UnitSystem)
 
-            Select Case gproject.TXdotMethod
+            Select Case analysisSettings.TXdotMethod
                 Case 0
 
-                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearing(gPT.MySL(ipile), gPT.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport)
+                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearing(plateResults.MySL(ipile), plateResults.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport)
 
                 Case 1
 
-                    Dim capDepth As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), gPT.X, project3d.Stages(BinaryResources.GetInt(1))) - gPT.Z, BinaryResources.GetDouble(8))
+                    Dim capDepth As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), plateResults.X, project3d.Stages(BinaryResources.GetInt(1))) - plateResults.Z, BinaryResources.GetDouble(8))
 
                     Dim RQBASE As Double = SoilRow.GetRQDatDepth(capDepth)
 
-                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearingSalman(gPT.MySL(ipile), gPT.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE, gproject.ForceHardShale)
+                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearingSalman(plateResults.MySL(ipile), plateResults.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE, analysisSettings.ForceHardShale)
 
                 Case 2
-                    Dim capDepth2 As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), gPT.X, project3d.Stages(BinaryResources.GetInt(1))) - gPT.Z, BinaryResources.GetDouble(8))
+                    Dim capDepth2 As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), plateResults.X, project3d.Stages(BinaryResources.GetInt(1))) - plateResults.Z, BinaryResources.GetDouble(8))
 
                     Dim RQBASE2 As Double = SoilRow.GetRQDatDepth(capDepth2)
                     Dim REBASE As Double = SoilRow.GetRECatDepth(capDepth2)
 
-                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearingSalman2024(gPT.MySL(ipile), gPT.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE2, REBASE,
-                                                                                         gproject.SalmanUseRockQU,
+                    qult_plate_net = SoilFormulas.BearingFormulas.PointBearingSalman2024(plateResults.MySL(ipile), plateResults.MyNSPT(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE2, REBASE,
+                                                                                         analysisSettings.SalmanUseRockQU,
                                                                                          project3d.ProjectInfo,
-                                                                                         gproject.SalmanDontLimitTCPto2INCH)
+                                                                                         analysisSettings.SalmanDontLimitTCPto2INCH)
             End Select
 
             Dim pointText2 As String() = New String(BinaryResources.GetInt(17) - 1) {}
             pointText2(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58143)
-            pointText2(BinaryResources.GetInt(0)) = CStr(Math.Round(gPT.Z, BinaryResources.GetInt(2)))
+            pointText2(BinaryResources.GetInt(0)) = CStr(Math.Round(plateResults.Z, BinaryResources.GetInt(2)))
             pointText2(BinaryResources.GetInt(3)) = CountryLookup.GeneralInfo().pan
             pointText2(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 59847)
-            pointText2(BinaryResources.GetInt(15)) = CStr(Math.Round(gPT.Z + Helix_Width_ft_total, BinaryResources.GetInt(2)))
+            pointText2(BinaryResources.GetInt(15)) = CStr(Math.Round(plateResults.Z + Helix_Width_ft_total, BinaryResources.GetInt(2)))
             pointText2(BinaryResources.GetInt(16)) = CountryLookup.GeneralInfo().pan
             reportText = String.Concat(pointText2)
             myProgressReport.Add_SimpleText(reportText)
 
-            sumpres_at_tip = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, gSITE, codeSet, spt_bearing_analysis_method,
-                                                           gPT.Z, gPT.X, BinaryResources.GetDouble(11), -Helix_Width_ft_total,
+            sumpres_at_tip = SoilRow.GetLowBearingPressure(ipile, project3d, parent, bSoils, soilLayers, codeSet, spt_bearing_analysis_method,
+                                                           plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), -Helix_Width_ft_total,
                                                            useorientations, BinaryResources.GetInt(0) <> 0,
                                                            qult_plate_spt_bearing_bot_top, qult_plate_spt_bearing_bot_base,
-                                                           gPT.MyNSPT_TENS(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
+                                                           plateResults.MyNSPT_TENS(ipile), myProgressReport, theMeanPile.PileInstallMethod, cap, units_info)
 
-            Select Case gproject.TXdotMethod
+            Select Case analysisSettings.TXdotMethod
                 Case 0
 
-                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearing(gPT.MySL(ipile), gPT.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport)
+                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearing(plateResults.MySL(ipile), plateResults.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport)
 
                 Case 1
-                    Dim capDepth As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), gPT.X, project3d.Stages(BinaryResources.GetInt(1))) - gPT.Z, BinaryResources.GetDouble(8))
+                    Dim capDepth As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), plateResults.X, project3d.Stages(BinaryResources.GetInt(1))) - plateResults.Z, BinaryResources.GetDouble(8))
 
                     Dim RQBASE As Double = SoilRow.GetRQDatDepth(capDepth)
 
-                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearingSalman(gPT.MySL(ipile), gPT.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE, gproject.ForceHardShale)
+                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearingSalman(plateResults.MySL(ipile), plateResults.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE, analysisSettings.ForceHardShale)
                 Case 2
-                    Dim capDepth2 As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), gPT.X, project3d.Stages(BinaryResources.GetInt(1))) - gPT.Z, BinaryResources.GetDouble(8))
+                    Dim capDepth2 As Double = Math.Max(SurfaceCalculations.Y_SurfaceNoWalls(BinaryResources.GetInt(1), plateResults.X, project3d.Stages(BinaryResources.GetInt(1))) - plateResults.Z, BinaryResources.GetDouble(8))
 
                     Dim RQBASE2 As Double = SoilRow.GetRQDatDepth(capDepth2)
                     Dim REBASE As Double = SoilRow.GetRECatDepth(capDepth2)
 
-                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearingSalman2024(gPT.MySL(ipile), gPT.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE2, REBASE,
-                                                                                         gproject.SalmanUseRockQU,
+                    sumpres_at_tip = SoilFormulas.BearingFormulas.PointBearingSalman2024(plateResults.MySL(ipile), plateResults.MyNSPT_TENS(ipile), unit_conversion_point_bearing, myProgressReport, RQBASE2, REBASE,
+                                                                                         analysisSettings.SalmanUseRockQU,
                                                                                          project3d.ProjectInfo,
-                                                                                         gproject.SalmanDontLimitTCPto2INCH)
+                                                                                         analysisSettings.SalmanDontLimitTCPto2INCH)
             End Select
 
             If qult_up > BinaryResources.GetDouble(8) Then
@@ -303,8 +303,8 @@ Partial Module PileAnalysisModule4
                 sumpres_at_tip = BinaryResources.GetDouble(8)
             End If
 
-            qult_plate_net *= gPT.Ah
-            sumpres_at_tip *= gPT.Ah
+            qult_plate_net *= plateResults.Ah
+            sumpres_at_tip *= plateResults.Ah
 
             myProgressReport.Add_TwoParameterMultiply(TextDecoder.Decode("", 60860), PileNotes & TextDecoder.Decode("", 57443),
                                                       TextDecoder.Decode("", 57423), TextDecoder.Decode("", 60449),
@@ -318,15 +318,15 @@ Partial Module PileAnalysisModule4
                                                       CStr(Math.Round(sumpres_at_tip, BinaryResources.GetInt(2))),
                                                       CountryLookup.Project3D.GeneralInfo.UnitName)
 
-            gPT.Esoil(ipile) = qult_plate_spt_bearing_tip_top
-            gPT.Gsoil(ipile) = qult_plate_spt_bearing_tip_base
-            gPT.MySL(ipile).EurRatio = cap
-            gPT.PHI(ipile) = Math.Round(FR_Tip * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            gPT.c(ipile) = FS_Tip
-            gPT.nQ(ipile) = geoMaxPressure
-            gPT.V_SVE(ipile) = qult_up
-            gPT.CAPGEOULT(ipile) = qult_plate_net
-            gPT.CAPGEOULT_TENS(ipile) = sumpres_at_tip
+            plateResults.Esoil(ipile) = qult_plate_spt_bearing_tip_top
+            plateResults.Gsoil(ipile) = qult_plate_spt_bearing_tip_base
+            plateResults.MySL(ipile).EurRatio = cap
+            plateResults.PHI(ipile) = Math.Round(FR_Tip * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            plateResults.c(ipile) = FS_Tip
+            plateResults.nQ(ipile) = geoMaxPressure
+            plateResults.V_SVE(ipile) = qult_up
+            plateResults.CAPGEOULT(ipile) = qult_plate_net
+            plateResults.CAPGEOULT_TENS(ipile) = sumpres_at_tip
 
             Return qult_plate_net
         End Function

@@ -4,10 +4,10 @@ Partial Module PileAnalysisModule4
 #Region "General Geotechnical Capacity"
 
 #Region "Principles of Geotechnical Engineering"
-        Public Function CalculatePlateCapGEO_ULT_CPT(ByRef pile As MOD_Helical.HelicPlateResults, ByRef N As Integer, ByRef SoilData As StageListHelpers.StageSettings, ByRef GeoProfile As FlowBoundaryHelpers.AnalysisOptions,
-                                                    ByRef e_Ex As BoringHelpers.Boring, ByRef CPTLayers As List(Of EarthPressure.SoilLayer2), ByRef analysis As SoilCodeDefaults.SoilCodeSet, ByRef Model As SummaryTableBuilder.DesignSection, ByRef AutomaticSoil As Boolean,
-                                                   ByRef water As MOD_Helical.Helical_Pile, ByRef CalcCPTTable As CptAnalysis.CptSounding, ByRef Qa_ref As Double, ByRef _3DFEM_SoilInput As FormulaFormatting.FractionBuilder, ByRef RefText As String,
-                                                   ByRef Gamma_MQL As Double, ByRef Gamma_MQS_E As Double, ByRef Gamma_MQS_P As Double, ByRef debug_file As MOD_Helical.Helical_Pile, ByRef sseSetting As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef _ThreadLockSoilgen As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_CPT(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef N As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef analysisOptions As FlowBoundaryHelpers.AnalysisOptions,
+                                                    ByRef boringData As BoringHelpers.Boring, ByRef CPTLayers As List(Of EarthPressure.SoilLayer2), ByRef analysis As SoilCodeDefaults.SoilCodeSet, ByRef Model As SummaryTableBuilder.DesignSection, ByRef AutomaticSoil As Boolean,
+                                                   ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef CalcCPTTable As CptAnalysis.CptSounding, ByRef Qa_ref As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef RefText As String,
+                                                   ByRef Gamma_MQL As Double, ByRef Gamma_MQS_E As Double, ByRef Gamma_MQS_P As Double, ByRef debug_file As MOD_Helical.Helical_Pile, ByRef sseSetting As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
             Dim EsSPT As Double
             Dim EsSPT_Shaft As Double
             Qa_ref = BinaryResources.GetDouble(8)
@@ -19,19 +19,19 @@ Partial Module PileAnalysisModule4
                 CountryLookup.GeneralInfo()
             End If
 
-            DeepEx_PointSoil = UnitConversions.SoilAt_XYZ(N, pile.X, pile.Z, Model, e_Ex, CPTLayers, analysis, False, AutomaticSoil, False, False, _ThreadLockSoilgen)
+            DeepEx_PointSoil = UnitConversions.SoilAt_XYZ(N, plateResults.X, plateResults.Z, Model, boringData, CPTLayers, analysis, False, AutomaticSoil, False, False, project)
             Dim param1 As Double = DeepEx_PointSoil.Cohesion / Pa_ref
             Dim param2 As Double = DeepEx_PointSoil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             Try
-                pile.MySL(N) = DeepEx_PointSoil
+                plateResults.MySL(N) = DeepEx_PointSoil
             Catch ex As Exception
 
             End Try
 
             ' Pore pressure at pile point:
-            FlowBoundaryHelpers.Water_UatXYZ(N, Model, pile.X, pile.Z, BinaryResources.GetDouble(8), Model.ProjectInfo)
+            FlowBoundaryHelpers.Water_UatXYZ(N, Model, plateResults.X, plateResults.Z, BinaryResources.GetDouble(8), Model.ProjectInfo)
             Dim NEL As Integer
-            FlowBoundaryHelpers.Water_EL(N, pile.X, Model, NEL)
+            FlowBoundaryHelpers.Water_EL(N, plateResults.X, Model, NEL)
             ' Water head above pile tip
 
             ' capacity _____________________________________________________________________________________________________
@@ -42,8 +42,8 @@ Partial Module PileAnalysisModule4
             Dim TipSearchValid As Boolean = False
             Dim ShaftSearchValid As Boolean = False
 
-            Dim Zmax As Double = _ThreadLockSoilgen.Borings(Model.BoringIndex).Layers(1).EL
-            Dim z_Pile_tip As Double = pile.Z
+            Dim Zmax As Double = project.Borings(Model.BoringIndex).Layers(1).EL
+            Dim z_Pile_tip As Double = plateResults.Z
 
             Select Case sseSetting.CPT_TipSearchMethod
                 Case 0 ' Use pile width to search
@@ -53,21 +53,21 @@ Partial Module PileAnalysisModule4
                     EndSearchfromTip = sseSetting.CPT_SearchD_belowTip ' m
 
                 Case 2 ' include Fellenius & Eslami (+EGS 2019)
-                    Dim z_ground = SurfaceCalculations.Y_SurfaceGeneral(N, pile.X, Model) - pile.Z
-                    Dim z_Tip = e_Ex.EL(1) - pile.Z
+                    Dim z_ground = SurfaceCalculations.Y_SurfaceGeneral(N, plateResults.X, Model) - plateResults.Z
+                    Dim z_Tip = boringData.EL(1) - plateResults.Z
                     Dim _z1 As Double
                     Dim _z2 As Double
-                    GetCPT_EslamiFellenius_DepthAboveAndBelowTip(CalcCPTTable, pile, Model.ProjectInfo, z_Tip, _z1, _z2, debug_file)
-                    StartSearchfromTip = (z_ground - Math.Min(_z1, z_Tip)) / (pile.D * Model.ProjectInfo.Span)
-                    EndSearchfromTip = (_z2 - z_ground) / (pile.D * Model.ProjectInfo.Span)
+                    GetCPT_EslamiFellenius_DepthAboveAndBelowTip(CalcCPTTable, plateResults, Model.ProjectInfo, z_Tip, _z1, _z2, debug_file)
+                    StartSearchfromTip = (z_ground - Math.Min(_z1, z_Tip)) / (plateResults.D * Model.ProjectInfo.Span)
+                    EndSearchfromTip = (_z2 - z_ground) / (plateResults.D * Model.ProjectInfo.Span)
 
             End Select
 
             ' search tip of pile
-            Dim TopSearchTipDepth As Double = Math.Max(e_Ex.EL(1) - pile.Z - pile.D * Model.ProjectInfo.Span * StartSearchfromTip, BinaryResources.GetDouble(69))
+            Dim TopSearchTipDepth As Double = Math.Max(boringData.EL(1) - plateResults.Z - plateResults.D * Model.ProjectInfo.Span * StartSearchfromTip, BinaryResources.GetDouble(69))
 
-            Dim BottomSearchTipDepth As Double = pile.D * Model.ProjectInfo.Span * EndSearchfromTip
-            Dim Tip_helix_z As Double = e_Ex.EL(1) - pile.Z + BottomSearchTipDepth * Math.Abs(Math.Sin(debug_file.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)))
+            Dim BottomSearchTipDepth As Double = plateResults.D * Model.ProjectInfo.Span * EndSearchfromTip
+            Dim Tip_helix_z As Double = boringData.EL(1) - plateResults.Z + BottomSearchTipDepth * Math.Abs(Math.Sin(debug_file.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)))
 
             Dim SoilHeight_Index1 As Integer = CalcCPTTable.FindIndexAtDepth(TopSearchTipDepth)
             Dim SoilHeight_Index2 As Integer = CalcCPTTable.FindIndexAtDepth(Tip_helix_z)
@@ -124,7 +124,7 @@ Partial Module PileAnalysisModule4
 
                         Qult_helix = GeometryHelpers.ReturnValBetweenLowAveHigh(a_tip_min, Qult_helix, A_tip_max, sseSetting.CPT_fs_PercentToUpper)
 
-                        Qult_helix = Qult_helix * pile.Ah
+                        Qult_helix = Qult_helix * plateResults.Ah
 
                     Case 2 ' Lee 1988
 
@@ -158,23 +158,23 @@ Partial Module PileAnalysisModule4
                         End If
 
                         Qult_helix = GeometryHelpers.ReturnValBetweenLowAveHigh(a_tip_min, Qult_helix, A_tip_max, sseSetting.CPT_fs_PercentToUpper)
-                        Qult_helix = Qult_helix * pile.Ah
+                        Qult_helix = Qult_helix * plateResults.Ah
 
                     Case 3 ' Projecte Eslami Fellenius qult
 
                         Dim Gof As New PileCapacityCalculations.PileCapacity
-                        Dim pile_Diamter As Double = pile.D * Model.ProjectInfo.Span
+                        Dim pile_Diamter As Double = plateResults.D * Model.ProjectInfo.Span
                         Dim Bell_Diamter As Double = CDbl(CallByName(CountryLookup.NonHelicalSections()(debug_file.Li(0).NonHelicalIndex), TextDecoder.Decode("", 57389), CallType.Get))
                         Bell_Diamter *= Model.ProjectInfo.Span
 
                         Dim RuptHeight As Double = BinaryResources.GetDouble(8)
-                        If water.UseBelledCaisson = True Then
-                            RuptHeight = water.BelledHeight
+                        If helicalPile.UseBelledCaisson = True Then
+                            RuptHeight = helicalPile.BelledHeight
                         End If
                         If debug_file.IsHelical() Then
                             RuptHeight = BinaryResources.GetDouble(8)
                         End If
-                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, pile.X, Model) - pile.Z
+                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, plateResults.X, Model) - plateResults.Z
                         Dim SoilHeight_Index As Integer = CalcCPTTable.FindIndexAtDepth(Zhelix_top)
 
                         Dim N_tip_eq As Integer = -1
@@ -205,8 +205,8 @@ Partial Module PileAnalysisModule4
                                     If qt_lowest = True And qt_average_upper = True Then
                                         N_tip_eq += 1
                                         ReDim Preserve Tip_Qults(N_tip_eq)
-                                        Tip_Qults(N_tip_eq) = Gof.Return_qUlt(debug_file.PileInstallMethod, pile.MySL(N).SoilType, qt_low_value, qt_average_value,
-                                                                              qt_average_deep, Model.ProjectInfo, pile.MySL(N).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Lf_D, RuptHeight, Bell_Diamter, pile_Diamter)
+                                        Tip_Qults(N_tip_eq) = Gof.Return_qUlt(debug_file.PileInstallMethod, plateResults.MySL(N).SoilType, qt_low_value, qt_average_value,
+                                                                              qt_average_deep, Model.ProjectInfo, plateResults.MySL(N).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Lf_D, RuptHeight, Bell_Diamter, pile_Diamter)
 
                                     End If
                                 End If
@@ -232,7 +232,7 @@ Partial Module PileAnalysisModule4
                                 Next
                             End If
 
-                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * pile.Ah
+                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * plateResults.Ah
 
                         Else
                         End If
@@ -272,15 +272,15 @@ Partial Module PileAnalysisModule4
                         End If
 
                         Qult_helix = GeometryHelpers.ReturnValBetweenLowAveHigh(a_tip_min, Qult_helix, A_tip_max, sseSetting.CPT_fs_PercentToUpper)
-                        Qult_helix = Qult_helix * pile.Ah
+                        Qult_helix = Qult_helix * plateResults.Ah
 
                     Case 5 ' Lehane 2017
 
                         Dim GOf As New CapacityFormulas.ShaftCapacity
-                        Dim z_ground = SurfaceCalculations.Y_SurfaceGeneral(N, pile.X, Model) - pile.Z
+                        Dim z_ground = SurfaceCalculations.Y_SurfaceGeneral(N, plateResults.X, Model) - plateResults.Z
                         Dim Ztop As Double
                         Dim Zbottom As Double
-                        GetCPT_EslamiFellenius_DepthAboveAndBelowTip(CalcCPTTable, pile, Model.ProjectInfo, z_ground, Ztop, Zbottom, debug_file)
+                        GetCPT_EslamiFellenius_DepthAboveAndBelowTip(CalcCPTTable, plateResults, Model.ProjectInfo, z_ground, Ztop, Zbottom, debug_file)
 
                         Dim SoilHeight_Index_Top As Integer = CalcCPTTable.FindIndexAtDepth(Ztop)
                         Dim SoilHeight_Index_Bot As Integer = CalcCPTTable.FindIndexAtDepth(Zbottom)
@@ -311,9 +311,9 @@ Partial Module PileAnalysisModule4
                                 End If
                             Next
                             Dim su_av As Double = GeometryHelpers.Array_FindGeometricAverage(su)
-                            Qult_helix = GOf.Return_Qult(su_av, sseSetting.CPT_fsSideMethod, pile.D, Model.ProjectInfo)
+                            Qult_helix = GOf.Return_Qult(su_av, sseSetting.CPT_fsSideMethod, plateResults.D, Model.ProjectInfo)
 
-                            Qult_helix = Qult_helix * pile.Ah
+                            Qult_helix = Qult_helix * plateResults.Ah
 
                         Else
                         End If
@@ -321,18 +321,18 @@ Partial Module PileAnalysisModule4
                     Case 6 ' Duan Liu
 
                         Dim Gof As New PileCapacityStatic.PileCapacityCalculator
-                        Dim pile_Diamter As Double = pile.D * Model.ProjectInfo.Span
+                        Dim pile_Diamter As Double = plateResults.D * Model.ProjectInfo.Span
                         Dim Bell_Diamter As Double = CDbl(CallByName(CountryLookup.NonHelicalSections()(debug_file.Li(0).NonHelicalIndex), TextDecoder.Decode("", 57389), CallType.Get))
                         Bell_Diamter *= Model.ProjectInfo.Span
 
                         Dim RuptHeight As Double = BinaryResources.GetDouble(8)
-                        If water.UseBelledCaisson = True Then
-                            RuptHeight = water.BelledHeight
+                        If helicalPile.UseBelledCaisson = True Then
+                            RuptHeight = helicalPile.BelledHeight
                         End If
                         If debug_file.IsHelical() Then
                             RuptHeight = BinaryResources.GetDouble(8)
                         End If
-                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, pile.X, Model) - pile.Z
+                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, plateResults.X, Model) - plateResults.Z
                         Dim SoilHeight_Index As Integer = CalcCPTTable.FindIndexAtDepth(Zhelix_top)
 
                         Dim N_tip_eq As Integer = -1
@@ -363,7 +363,7 @@ Partial Module PileAnalysisModule4
                                     If qt_lowest = True And qt_average_upper = True Then
                                         N_tip_eq += 1
                                         ReDim Preserve Tip_Qults(N_tip_eq)
-                                        Tip_Qults(N_tip_eq) = Gof.Return_Qult(pile.MySL(N).SoilType, qt_low_value, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper, Zhelix_top, pile.V_SVE(N))
+                                        Tip_Qults(N_tip_eq) = Gof.Return_Qult(plateResults.MySL(N).SoilType, qt_low_value, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper, Zhelix_top, plateResults.V_SVE(N))
 
                                     End If
                                 End If
@@ -389,24 +389,24 @@ Partial Module PileAnalysisModule4
                                 Next
                             End If
 
-                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * pile.Ah
+                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * plateResults.Ah
 
                         Else
                         End If
                     Case 7 '  Lehane
 
-                        Dim pile_Diamter As Double = pile.D * Model.ProjectInfo.Span
+                        Dim pile_Diamter As Double = plateResults.D * Model.ProjectInfo.Span
                         Dim Bell_Diamter As Double = CDbl(CallByName(CountryLookup.NonHelicalSections()(debug_file.Li(0).NonHelicalIndex), TextDecoder.Decode("", 57389), CallType.Get))
                         Bell_Diamter *= Model.ProjectInfo.Span
 
                         Dim RuptHeight As Double = BinaryResources.GetDouble(8)
-                        If water.UseBelledCaisson = True Then
-                            RuptHeight = water.BelledHeight
+                        If helicalPile.UseBelledCaisson = True Then
+                            RuptHeight = helicalPile.BelledHeight
                         End If
                         If debug_file.IsHelical() Then
                             RuptHeight = BinaryResources.GetDouble(8)
                         End If
-                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, pile.X, Model) - pile.Z
+                        Dim Zhelix_top As Double = SurfaceCalculations.Y_SurfaceGeneral(N, plateResults.X, Model) - plateResults.Z
 
                         Dim SoilHeight_Index As Integer = CalcCPTTable.FindIndexAtDepth(Zhelix_top)
                         Dim N_tip_eq As Integer = -1
@@ -433,8 +433,8 @@ Partial Module PileAnalysisModule4
                                     tip_clay = True
                                 End If
                             Else ' pile tips in first layer
-                                If pile.MySL(N).SoilType = 0 Then
-                                    su_tip = pile.MySL(N).UndrainedShearStrength
+                                If plateResults.MySL(N).SoilType = 0 Then
+                                    su_tip = plateResults.MySL(N).UndrainedShearStrength
                                     tip_clay = True
                                 End If
                             End If
@@ -454,8 +454,8 @@ Partial Module PileAnalysisModule4
                                         N_tip_eq += 1
                                         ReDim Preserve Tip_Qults(N_tip_eq)
                                         Tip_Qults(N_tip_eq) = PileResistanceTables.PileResistanceCalculator.Return_qUlt(debug_file.PileInstallMethod, tip_clay, qt_low_value, qt_average_value,
-                                                                                    qt_average_deep, Model.ProjectInfo, pile.MySL(N).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Lf_D, RuptHeight, Bell_Diamter, pile_Diamter, DoBell, DoDefrene,
-                                                                                    sseSetting.CPT_fs_PercentToUpper, Tip_depth, water.UseBelledCaisson, su_tip, False)
+                                                                                    qt_average_deep, Model.ProjectInfo, plateResults.MySL(N).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Lf_D, RuptHeight, Bell_Diamter, pile_Diamter, DoBell, DoDefrene,
+                                                                                    sseSetting.CPT_fs_PercentToUpper, Tip_depth, helicalPile.UseBelledCaisson, su_tip, False)
                                     End If
                                 End If
 
@@ -481,7 +481,7 @@ Partial Module PileAnalysisModule4
                                 Next
                             End If
 
-                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * pile.Ah
+                            Qult_helix = GeometryHelpers.Array_FindMin(Tip_Qults) * plateResults.Ah
 
                         End If
 
@@ -491,7 +491,7 @@ Partial Module PileAnalysisModule4
                 End If
 
                 If sseSetting.Soil_EstimateOCR_FromSPT = True And OCR_tip_SubTips IsNot Nothing Then
-                    pile.MySL(N).OCR = GeometryHelpers.Array_FindAverage(OCR_tip_SubTips)
+                    plateResults.MySL(N).OCR = GeometryHelpers.Array_FindAverage(OCR_tip_SubTips)
                 End If
 
             Else
@@ -502,9 +502,9 @@ Partial Module PileAnalysisModule4
 
             ' Search shaft for weaker layer than helix vertical line
 
-            SoilHeight_Index2 = CalcCPTTable.FindIndexAtDepth(e_Ex.EL(1) - pile.Z)
+            SoilHeight_Index2 = CalcCPTTable.FindIndexAtDepth(boringData.EL(1) - plateResults.Z)
 
-            Tip_helix_z = e_Ex.EL(1) - pile.Z - BottomSearchTipDepth * Math.Abs(Math.Sin(debug_file.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)))
+            Tip_helix_z = boringData.EL(1) - plateResults.Z - BottomSearchTipDepth * Math.Abs(Math.Sin(debug_file.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)))
             Tip_helix_z = Math.Max(Tip_helix_z, BinaryResources.GetDouble(1))
             SoilHeight_Index1 = CalcCPTTable.FindIndexAtDepth(Tip_helix_z)
 
@@ -541,7 +541,7 @@ Partial Module PileAnalysisModule4
                                 Shaft_Es(shaft) = CalcCPTTable.LogPoints(subshaft).MeanEs
                             End If
                         Next
-                        Qa_ref = GeometryHelpers.Array_FindAverage(Shaft_Qult) * pile.Ah
+                        Qa_ref = GeometryHelpers.Array_FindAverage(Shaft_Qult) * plateResults.Ah
 
                     Case 2 ' Lee 1988
                         Dim Gof As New FhwaGec8Module.FhwaGec8Pile
@@ -555,7 +555,7 @@ Partial Module PileAnalysisModule4
                                 Shaft_Es(shaft) = CalcCPTTable.LogPoints(subshaft).MeanEs
                             End If
                         Next
-                        Qa_ref = GeometryHelpers.Array_FindAverage(Shaft_Qult) * pile.Ah
+                        Qa_ref = GeometryHelpers.Array_FindAverage(Shaft_Qult) * plateResults.Ah
 
                     Case 3 ' Projecte Eslami Fellenius qult
                         Qa_ref = BinaryResources.GetDouble(8)
@@ -571,23 +571,23 @@ Partial Module PileAnalysisModule4
             End If
 
             ' Add to soil profile
-            _3DFEM_SoilInput.Add_TwoParameterMultiply(TextDecoder.Decode("", 61256), RefText & TextDecoder.Decode("", 61824), TextDecoder.Decode("", 63062), TextDecoder.Decode("", 60544), TextDecoder.Decode("", 63674), TextDecoder.Decode("", 58399),
+            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 61256), RefText & TextDecoder.Decode("", 61824), TextDecoder.Decode("", 63062), TextDecoder.Decode("", 60544), TextDecoder.Decode("", 63674), TextDecoder.Decode("", 58399),
                                                        CStr(Math.Round(Qult_helix, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
 
-            _3DFEM_SoilInput.Add_TwoParameterMultiply(TextDecoder.Decode("", 61256), RefText & TextDecoder.Decode("", 59360), TextDecoder.Decode("", 63062), TextDecoder.Decode("", 61930), TextDecoder.Decode("", 63674), TextDecoder.Decode("", 58399),
+            report.Add_TwoParameterMultiply(TextDecoder.Decode("", 61256), RefText & TextDecoder.Decode("", 59360), TextDecoder.Decode("", 63062), TextDecoder.Decode("", 61930), TextDecoder.Decode("", 63674), TextDecoder.Decode("", 58399),
                                                        CStr(Math.Round(Qa_ref, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.UnitName)
 
             If sseSetting.Soil_EstimateE_FromSPT = True Then
-                pile.Esoil(N) = EsSPT
+                plateResults.Esoil(N) = EsSPT
                 If Gamma_MQS_P > BinaryResources.GetDouble(8) Then
-                    pile.Gsoil(N) = EsSPT_Shaft * EsSPT / Gamma_MQS_P
+                    plateResults.Gsoil(N) = EsSPT_Shaft * EsSPT / Gamma_MQS_P
                 Else
-                    pile.Gsoil(N) = EsSPT / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + DeepEx_PointSoil.PoissonRatio))
+                    plateResults.Gsoil(N) = EsSPT / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + DeepEx_PointSoil.PoissonRatio))
                 End If
             End If
 
-            pile.CAPGEOULT(N) = Qult_helix
-            pile.CAPGEOULT_TENS(N) = Qa_ref
+            plateResults.CAPGEOULT(N) = Qult_helix
+            plateResults.CAPGEOULT_TENS(N) = Qa_ref
 
             Return Qult_helix
 

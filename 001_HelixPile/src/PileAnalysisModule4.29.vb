@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef stage As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef boring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef useCustomLineMode As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef borehole As MOD_DCP.DCP_Record, ByRef sptBearing As SptAnalysis.SPT_Bearing_Analysis, ByRef upliftPressure As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef label As String, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef boring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef useCustomLineMode As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef borehole As MOD_DCP.DCP_Record, ByRef sptBearing As SptAnalysis.SPT_Bearing_Analysis, ByRef upliftPressure As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef label As String, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
             upliftPressure = BinaryResources.GetDouble(8)
             Dim bearingPressure As Double
             Dim layer As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
@@ -20,33 +20,33 @@ Partial Module PileAnalysisModule4
             Dim offsetBelow As Double
             Dim eurRatio As Double
 
-            layer = UnitConversions.SoilAt_XYZ(stageIndex, stage.X, stage.Z, section, boring, soilLayers, designCode, CBool(BinaryResources.GetInt(1)), useCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project) 'get corresponding soil layer at X,Y,Z
+            layer = UnitConversions.SoilAt_XYZ(stageIndex, plateResults.X, plateResults.Z, section, boring, soilLayers, designCode, CBool(BinaryResources.GetInt(1)), useCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project) 'get corresponding soil layer at X,Y,Z
             cohesionRatio = layer.Cohesion / unitFactor
             frictionRadians = layer.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             Try
-                stage.MySL(stageIndex) = layer
+                plateResults.MySL(stageIndex) = layer
             Catch ex As Exception
             End Try
             'get pore pressure
-            Dim porePressure As Double = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, section, stage.X, stage.Z, BinaryResources.GetDouble(8), section.ProjectInfo)
+            Dim porePressure As Double = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, section, plateResults.X, plateResults.Z, BinaryResources.GetDouble(8), section.ProjectInfo)
             Dim waterIndex As Integer
-            Dim waterElevation As Double = FlowBoundaryHelpers.Water_EL(stageIndex, stage.X, section, waterIndex) 'get water surface elevation
+            Dim waterElevation As Double = FlowBoundaryHelpers.Water_EL(stageIndex, plateResults.X, section, waterIndex) 'get water surface elevation
             Dim offsetFactor As Double = BinaryResources.GetDouble(11)
             If pile.IsHelical() Then
                 offsetFactor = BinaryResources.GetDouble(83)
             End If
 
-            Dim flangeOffset As Double = stage.D * section.ProjectInfo.Span * offsetFactor
-            Dim verticalStress As Double = SurfaceCalculations.SVE(stageIndex, stage.X, stage.Z, waterElevation, porePressure, boring, BinaryResources.GetInt(0), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(0)), useCustomLineMode, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project)
-            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.Z - flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
+            Dim flangeOffset As Double = plateResults.D * section.ProjectInfo.Span * offsetFactor
+            Dim verticalStress As Double = SurfaceCalculations.SVE(stageIndex, plateResults.X, plateResults.Z, waterElevation, porePressure, boring, BinaryResources.GetInt(0), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(0)), useCustomLineMode, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project)
+            report.Add_SimpleText("Soil layer elevation = " & Math.Round(plateResults.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(plateResults.Z - flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
 
-            bearingPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.Z, stage.X, BinaryResources.GetDouble(11), flangeOffset,
-                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioAbove, offsetAbove, stage.MyNSPT(stageIndex),
+            bearingPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), flangeOffset,
+                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioAbove, offsetAbove, plateResults.MyNSPT(stageIndex),
                                                report, pile.PileInstallMethod, eurRatio, project)
 
-            report.Add_SimpleText("Soil layer elevation = " & Math.Round(stage.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(stage.Z + flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
-            upliftPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, stage.Z, stage.X, BinaryResources.GetDouble(11), -flangeOffset,
-                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioBelow, offsetBelow, stage.MyNSPT_TENS(stageIndex),
+            report.Add_SimpleText("Soil layer elevation = " & Math.Round(plateResults.Z, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 62929) & Math.Round(plateResults.Z + flangeOffset, BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().pan)
+            upliftPressure = borehole.GetAverageBearingPressure(stageIndex, section, stageSettings, boring, soilLayers, designCode, sptBearing, plateResults.Z, plateResults.X, BinaryResources.GetDouble(11), -flangeOffset,
+                                               useCustomLineMode, CBool(BinaryResources.GetInt(0)), ratioBelow, offsetBelow, plateResults.MyNSPT_TENS(stageIndex),
                                                report, pile.PileInstallMethod, eurRatio, project)
             If verticalStress > BinaryResources.GetDouble(8) Then
                 stressRatio = bearingPressure / verticalStress + BinaryResources.GetDouble(9)
@@ -55,39 +55,39 @@ Partial Module PileAnalysisModule4
                 bearingPressure = BinaryResources.GetDouble(8)
                 upliftPressure = BinaryResources.GetDouble(8)
             End If
-            bearingPressure = bearingPressure * stage.Ah
-            upliftPressure = upliftPressure * stage.Ah
+            bearingPressure = bearingPressure * plateResults.Ah
+            upliftPressure = upliftPressure * plateResults.Ah
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 60691), label & "Soil Friction Angle (Deg) = ", TextDecoder.Decode("", 57681), TextDecoder.Decode("", 59997), TextDecoder.Decode("", 63299), TextDecoder.Decode("", 61404), Math.Round(bearingPressure, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.UnitName)
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 60691), label & "Soil Friction Angle (Deg) = ", TextDecoder.Decode("", 57681), TextDecoder.Decode("", 59850), TextDecoder.Decode("", 63299), TextDecoder.Decode("", 61404), Math.Round(upliftPressure, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.UnitName)
 
-            stage.Esoil(stageIndex) = ratioAbove
-            stage.Gsoil(stageIndex) = offsetAbove
-            stage.MySL(stageIndex).EurRatio = eurRatio
-            stage.PHI(stageIndex) = Math.Round(frictionRadians * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
-            stage.c(stageIndex) = cohesionRatio
-            stage.nQ(stageIndex) = stressRatio
-            stage.V_SVE(stageIndex) = verticalStress
-            stage.CAPGEOULT(stageIndex) = bearingPressure
-            stage.CAPGEOULT_TENS(stageIndex) = upliftPressure
+            plateResults.Esoil(stageIndex) = ratioAbove
+            plateResults.Gsoil(stageIndex) = offsetAbove
+            plateResults.MySL(stageIndex).EurRatio = eurRatio
+            plateResults.PHI(stageIndex) = Math.Round(frictionRadians * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), BinaryResources.GetInt(2))
+            plateResults.c(stageIndex) = cohesionRatio
+            plateResults.nQ(stageIndex) = stressRatio
+            plateResults.V_SVE(stageIndex) = verticalStress
+            plateResults.CAPGEOULT(stageIndex) = bearingPressure
+            plateResults.CAPGEOULT_TENS(stageIndex) = upliftPressure
             Return bearingPressure
         End Function
 
-        Public Sub LimitTensionToPercentOfVerticalEffectiveStress(ByRef stage As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef report As FormulaFormatting.FractionBuilder)
+        Public Sub LimitTensionToPercentOfVerticalEffectiveStress(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef stageIndex As Integer, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef report As FormulaFormatting.FractionBuilder)
 
             Dim stressLimit As Double, tensionLimit As Double
-            stressLimit = stage.V_SVE(stageIndex) * settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88) 'apply the max ratio factor
+            stressLimit = plateResults.V_SVE(stageIndex) * settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88) 'apply the max ratio factor
             report.Add_SimpleText(TextDecoder.Decode("", 59805))
-            report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(stage.V_SVE(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
+            report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(plateResults.V_SVE(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 59893), TextDecoder.Decode("", 61141), Math.Round(settings.PercentMaxUpliftSVE / BinaryResources.GetDouble(88), BinaryResources.GetInt(2)), "", GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61280), Math.Round(stressLimit, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(3)), CountryLookup.Project3D.GeneralInfo.UnitName)
-            tensionLimit = stage.Ah * stressLimit
+            tensionLimit = plateResults.Ah * stressLimit
             report.Add_TwoParameterMultiply(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 61141), TextDecoder.Decode("", 58042), TextDecoder.Decode("", 58596), TextDecoder.Decode("", 59893), TextDecoder.Decode("", 61141), Math.Round(tensionLimit, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
-            stage.CAPGEOULT_TENS(stageIndex) = Math.Min(stage.CAPGEOULT_TENS(stageIndex), tensionLimit)
-            report.Add_SimpleEqual(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 57436), Math.Round(stage.CAPGEOULT_TENS(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+            plateResults.CAPGEOULT_TENS(stageIndex) = Math.Min(plateResults.CAPGEOULT_TENS(stageIndex), tensionLimit)
+            report.Add_SimpleEqual(TextDecoder.Decode("", 63132), TextDecoder.Decode("", 57436), Math.Round(plateResults.CAPGEOULT_TENS(stageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
 
         End Sub
 
-        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef sounding As CptAnalysis.CptSounding, ByRef stage As MOD_Helical.HelicPlateResults, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef tipDepth As Double, ByRef upperDepth As Double, ByRef lowerDepth As Double, ByRef pile As MOD_Helical.Helical_Pile)
-            Dim diameter As Double = stage.D * projectInfo.Span
+        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef sounding As CptAnalysis.CptSounding, ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef tipDepth As Double, ByRef upperDepth As Double, ByRef lowerDepth As Double, ByRef pile As MOD_Helical.Helical_Pile)
+            Dim diameter As Double = plateResults.D * projectInfo.Span
             Dim distanceFactor As Double = BinaryResources.GetDouble(93)
             upperDepth = Math.Max(BinaryResources.GetDouble(8), tipDepth - distanceFactor * diameter * Math.Abs(Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))))
             lowerDepth = Math.Max(BinaryResources.GetDouble(8), tipDepth + BinaryResources.GetDouble(15) * diameter * Math.Abs(Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))))
@@ -239,13 +239,13 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function ConeWedgeWeightResistance(ByRef stage As MOD_Helical.HelicPlateResults, ByRef pile As MOD_Helical.Helical_Pile, ByRef section As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
+        Public Function ConeWedgeWeightResistance(ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef pile As MOD_Helical.Helical_Pile, ByRef section As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designCode As SoilCodeDefaults.SoilCodeSet, ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim result As Double
             Dim intersectX As Double
             Dim intersectZ As Double
             Dim totalWeight As Double
-            Dim waterLevel As Double = FlowBoundaryHelpers.Y_water(stageIndex, section.Stages(stageIndex).WaterData, stage.X, stage.X)
+            Dim waterLevel As Double = FlowBoundaryHelpers.Y_water(stageIndex, section.Stages(stageIndex).WaterData, plateResults.X, plateResults.X)
             Dim porePressure As Double = BinaryResources.GetDouble(8)
             Dim tangent As Double
             Dim diameter As Double
@@ -258,29 +258,29 @@ Partial Module PileAnalysisModule4
             Dim walkZ As Double
             Dim sliceWeight As Double
             Dim verticalStress As Double
-            verticalStress = SurfaceCalculations.SVE(stageIndex, stage.X, stage.Z, waterLevel, porePressure, project.Borings(section.BoringIndex), BinaryResources.GetInt(1), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(1)),
+            verticalStress = SurfaceCalculations.SVE(stageIndex, plateResults.X, plateResults.Z, waterLevel, porePressure, project.Borings(section.BoringIndex), BinaryResources.GetInt(1), section.ProjectInfo.UnitSystem, soilLayers, section, CBool(BinaryResources.GetInt(1)),
                         section.UseCustomLineMode, designCode, CBool(BinaryResources.GetInt(1)), project)
             If verticalStress <= BinaryResources.GetDouble(8) Then result = BinaryResources.GetDouble(8) : GoTo Done
 
             If Math.Round(Math.Sin(GeometryHelpers.ToRadians(pile.Angle)), BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9) Then
-                intersectX = stage.X
-                intersectZ = SurfaceCalculations.Y_SurfaceGeneral(stageIndex, stage.X, section)
+                intersectX = plateResults.X
+                intersectZ = SurfaceCalculations.Y_SurfaceGeneral(stageIndex, plateResults.X, section)
             Else
                 tangent = Math.Tan(GeometryHelpers.ToRadians(pile.Angle))
-                If StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), stage.X, stage.Z, tangent, section.Stages(stageIndex), intersectX, intersectZ) = False Then result = BinaryResources.GetDouble(8) : GoTo Done
+                If StageArrayUtils.Find_Line_StageIntersection(BinaryResources.GetInt(0), plateResults.X, plateResults.Z, tangent, section.Stages(stageIndex), intersectX, intersectZ) = False Then result = BinaryResources.GetDouble(8) : GoTo Done
             End If
-            If intersectZ <= stage.Z Then result = BinaryResources.GetDouble(8) : GoTo Done
+            If intersectZ <= plateResults.Z Then result = BinaryResources.GetDouble(8) : GoTo Done
 
-            diameter = stage.D * section.ProjectInfo.Span
+            diameter = plateResults.D * section.ProjectInfo.Span
             maxWidth = BinaryResources.GetDouble(86) * diameter
             If settings.UpliftDiameterMethod = BinaryResources.GetInt(0) Then maxWidth = settings.UpliftDiameterLimit * diameter
             stepLength = BinaryResources.GetDouble(17)
             If section.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then stepLength = BinaryResources.GetDouble(1)
             widthIncrement = stepLength
-            walkX = stage.X
-            walkZ = stage.Z
+            walkX = plateResults.X
+            walkZ = plateResults.Z
             coneWidth = diameter
-            unitWeight = verticalStress / Math.Abs(intersectZ - stage.Z)
+            unitWeight = verticalStress / Math.Abs(intersectZ - plateResults.Z)
             Do While unitWeight > BinaryResources.GetDouble(8)
                 Dim layer As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
 

@@ -3,11 +3,11 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         ' Analyze all stages of a zalreRel
-        Public Function Analyze_FEM3D_DEEPEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing) As Integer
+        Public Function Analyze_FEM3D_DEEPEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing) As Integer
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
-            For q = 0 To UserStages.Count - 1
+            For q = 0 To soilLayers.Count - 1
                 myUserStageS.Add(New EarthPressure.SoilLayer2(False))
-                UserStages(q).CopyTo(myUserStageS(q), False, False)
+                soilLayers(q).CopyTo(myUserStageS(q), False, False)
             Next
             Dim Nstages As Integer = STR2DFEM.MaxNumberOfStages()
 
@@ -31,7 +31,7 @@ Partial Module PileAnalysisModule4
             AllLoads.MyLoads = New List(Of Loads.BasicLoad)
             AllLoads.MyLoads.Add(New Loads.BasicLoad)
             EachLoad.CopyTo(AllLoads.MyLoads(0))
-            AllLoads.CalculateAllLoadsAllStages(MyStages, Nstages)
+            AllLoads.CalculateAllLoadsAllStages(designSection, Nstages)
 
             Dim n1 As Double()
             Dim T12 As Double()
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
                     GeometryHelpers.Array_Copy(Me.Moments, n1)
                     GeometryHelpers.Array_Copy(Me.Deflections, T12)
                 Else
-                    CalculateNHsectionMNenvelopes(MyStages, n1, T12, STR2DFEM, False)
+                    CalculateNHsectionMNenvelopes(designSection, n1, T12, STR2DFEM, False)
                 End If
             End If
 
@@ -50,10 +50,10 @@ Partial Module PileAnalysisModule4
             Results.FdepthTEN_ULT = Nothing
             Results.Zdepth = Nothing
             If CurMultiSupport.IsHelical() Then
-                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, AllLoads, Ls)
+                CalculateStructuralCapAllStages(CurMultiSupport, designSection, STR2DFEM.ExtraSettings, Results, AllLoads, Ls)
             End If
 
-            CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, MyStages, False, CurMultiSupport, Results, Ls, Ftbl)
+            CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, designSection, False, CurMultiSupport, Results, Ls, Ftbl)
             Results.DetermineCriticalLoadsAndStages()
 
             Me.IsCalculated = True
@@ -61,7 +61,7 @@ Partial Module PileAnalysisModule4
             For ia = 0 To Results.IsActive.GetUpperBound(0)
                 Results.Redim_LateralStageResults(Results.LateralPY(ia), UserInput)
                 If Results.IsActive(ia) Then
-                    CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
+                    CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, designSection, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
                 End If
             Next
 
@@ -69,55 +69,55 @@ Partial Module PileAnalysisModule4
                 For i4 = 0 To Nstages
                     Results.DetermineCriticalStructuralCheck(i4)
                 Next
-                CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, MyStages, True, CurMultiSupport, Results, Ls, Ftbl)
-                SetStressRatios_PYresponseList(MyStages, Results, AllLoads)
+                CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, designSection, True, CurMultiSupport, Results, Ls, Ftbl)
+                SetStressRatios_PYresponseList(designSection, Results, AllLoads)
             End If
             Results.DetermineCriticalLoadsAndStages()
             Results.SetMaxMinValuesFromAllStages()
         End Function
 
 
-        Public Function AnalyzeOneStageDeepEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef IDstage As Integer, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal ix As Integer = 0) As Integer
+        Public Function AnalyzeOneStageDeepEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef IDstage As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal ix As Integer = 0) As Integer
 
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
-            For q = 0 To UserStages.Count - 1
+            For q = 0 To soilLayers.Count - 1
                 myUserStageS.Add(New EarthPressure.SoilLayer2(False))
-                UserStages(q).CopyTo(myUserStageS(q), False, False)
+                soilLayers(q).CopyTo(myUserStageS(q), False, False)
             Next
-            Dim Ls As Integer = MyStages.GetNumberOfStages()
+            Dim Ls As Integer = designSection.GetNumberOfStages()
             Me.IsCalculated = False
-            EachLoad.CalculateAllLoadsAllStages(MyStages, -1)
-            Dim Cvkd As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
-            Cvkd.Add(UserInput)
+            EachLoad.CalculateAllLoadsAllStages(designSection, -1)
+            Dim analysisSettingsList As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+            analysisSettingsList.Add(UserInput)
             Dim IsFREEHEAD As Boolean = True
             Dim T32 As Double()
             Dim n1 As Double()
-            If PerformFREEheadAnalysis Then CalculateNHsectionMNenvelopes(MyStages, T32, n1, STR2DFEM, False)
+            If PerformFREEheadAnalysis Then CalculateNHsectionMNenvelopes(designSection, T32, n1, STR2DFEM, False)
 
             If Not UserInput.PerformDepthAnalysis Then
-                CalculateSupportCapacities(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, UserInput, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, IsFREEHEAD, True)
+                CalculateSupportCapacities(designSection, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, UserInput, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, IsFREEHEAD, True)
             Else
-                CalculateSupportCapacitiesDepthAnalysis(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, Cvkd, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, IsFREEHEAD)
+                CalculateSupportCapacitiesDepthAnalysis(designSection, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, analysisSettingsList, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, IsFREEHEAD)
             End If
             If CurMultiSupport.IsHelical() Then
-                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, EachLoad, Cvkd)
+                CalculateStructuralCapAllStages(CurMultiSupport, designSection, STR2DFEM.ExtraSettings, Results, EachLoad, analysisSettingsList)
             End If
 
-            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, False, CurMultiSupport, Results, Cvkd, Ftbl)
+            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, designSection, False, CurMultiSupport, Results, analysisSettingsList, Ftbl)
             Results.DetermineCriticalLoadsAndStages()
             Me.IsCalculated = True
 
             If Not Me.IsGrouted Then
-                PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, Cvkd, Results, IsFREEHEAD, STR2DFEM)
-                SettlementAnalysis_PassCriticalValuesToDS(Results, Cvkd)
-                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+                PerformSettlementAnalysis(myUserStageS, CurMultiSupport, designSection, analysisSettingsList, Results, IsFREEHEAD, STR2DFEM)
+                SettlementAnalysis_PassCriticalValuesToDS(Results, analysisSettingsList)
+                SetStressRatios_PYresponseList(designSection, Results, EachLoad)
 
             End If
 
             Results.TorqueIsCalculated = False
             If CurMultiSupport.IsHelical() Then
                 If Not (UserInput.TorqueFactorProfile < 0) And UserInput.PerformTorqueAnalysis Then
-                    CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, UserInput, Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Nothing)
+                    CalculateInstallationTorqueDepthAnalysis(designSection, myUserStageS, CurMultiSupport, UserInput, Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Nothing)
                 End If
             End If
 
@@ -127,27 +127,27 @@ Partial Module PileAnalysisModule4
                 If Results.IsActive(i4) Then
                     FemtoPileresults(i4, Results.StressPoints(i4))
 
-                    Dim SaveOrigInput As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(MyStages.ProjectInfo)
+                    Dim SaveOrigInput As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(designSection.ProjectInfo)
                     UserInput.CopyTo(UserInput)
 
                     SaveOrigInput.UseMobAxialForSTRcheckAxial = True
 
-                    CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
+                    CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, designSection, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
                 End If
             Else
                 Results.Redim_LateralStageResults(Results.LateralPY(i4), UserInput)
                 If Results.IsActive(i4) Then
                     Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(SoilC1)
-                    MyStages.Return_TempUserCode(i4, MyStages.Return_UserCodeIndex(), SoilC1)
+                    designSection.Return_TempUserCode(i4, designSection.Return_UserCodeIndex(), SoilC1)
                     If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                         Dim LatCalcs1 As Integer
                         LatCalcs1 = UserInput.LateralAssume.AnalysisType
                         AdjustPYfactorsForLatAnalysis(mm, UserInput, i4, CurMultiSupport.GetLength())
                         If UserInput.LateralAssume.AnalysisType = 1 OrElse UserInput.LateralAssume.AnalysisType = BinaryResources.GetInt(15) Then
-                            AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, UserInput.LateralAssume.AnalysisType, MyStages, SoilC1.Cases(0).F_RES, 0, False, STR2DFEM, True)
+                            AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, UserInput.LateralAssume.AnalysisType, designSection, SoilC1.Cases(0).F_RES, 0, False, STR2DFEM, True)
                         End If
-                        AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, 0, MyStages, SoilC1.Cases(0).F_RES, 0, True, STR2DFEM, True)
+                        AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, 0, designSection, SoilC1.Cases(0).F_RES, 0, True, STR2DFEM, True)
                         UserInput.LateralAssume.AnalysisType = LatCalcs1
                     End If
                 End If
@@ -155,9 +155,9 @@ Partial Module PileAnalysisModule4
 
             If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 Results.DetermineCriticalStructuralCheck(i4)
-                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, True, CurMultiSupport, Results, Cvkd, Ftbl)
+                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, designSection, True, CurMultiSupport, Results, analysisSettingsList, Ftbl)
 
-                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+                SetStressRatios_PYresponseList(designSection, Results, EachLoad)
             End If
 
             Results.DetermineCriticalLoadsAndStages()
@@ -165,11 +165,11 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Sub InitializeResultsetc(ByRef AnchorElement As MOD_Helical.Helical_Pile, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilStagecollection As SummaryTableBuilder.DesignSection)
+        Public Sub InitializeResultsetc(ByRef AnchorElement As MOD_Helical.Helical_Pile, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef designSection As SummaryTableBuilder.DesignSection)
             Dim JJr20 As Integer = -1
 
             Dim NoOfStages As Integer
-            NoOfStages = SoilStagecollection.GetNumberOfStages()
+            NoOfStages = designSection.GetNumberOfStages()
 
 
             If AnchorElement.IsHelical() Then
@@ -184,7 +184,7 @@ Partial Module PileAnalysisModule4
 
             For ia = 0 To NoOfStages
                 Results.IsActive(ia) = AnchorElement.IsActive(ia)
-                If SoilStagecollection.ModelType = 1 Then
+                If designSection.ModelType = 1 Then
                     Results.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
@@ -200,16 +200,16 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub FEMprerequisitesSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+        Public Sub FEMprerequisitesSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
             Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
             Dim PerformFREEheadAnalysis As Boolean = True
-            For q = 0 To UserStages.Count - 1
+            For q = 0 To soilLayers.Count - 1
                 myUserStageS.Add(New EarthPressure.SoilLayer2(False))
-                UserStages(q).CopyTo(myUserStageS(q), False, False)
+                soilLayers(q).CopyTo(myUserStageS(q), False, False)
             Next
-            Dim Nstages As Integer = MyStages.GetNumberOfStages()
+            Dim Nstages As Integer = designSection.GetNumberOfStages()
             Me.IsCalculated = False
-            EachLoad.CalculateAllLoadsAllStages(MyStages, -1)
+            EachLoad.CalculateAllLoadsAllStages(designSection, -1)
 
             Dim T20 As Integer = -1
 
@@ -225,7 +225,7 @@ Partial Module PileAnalysisModule4
 
             For ia = 0 To Nstages
                 Results.IsActive(ia) = CurMultiSupport.IsActive(ia)
-                If MyStages.ModelType = 1 Then
+                If designSection.ModelType = 1 Then
                     Results.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
@@ -233,42 +233,42 @@ Partial Module PileAnalysisModule4
 
             If Not StageDividers(0).PerformDepthAnalysis Then
                 FileUtilities.DefaultLog.WriteMSG("Analysing Anchor support through static capacity equations or static pullout analysis")
-                CalculateSupportCapacities(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, IncludeAnchorStiffnessInLateralAnalysis, pic, pic2, STR2DFEM, PerformFREEheadAnalysis, True)
+                CalculateSupportCapacities(designSection, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, IncludeAnchorStiffnessInLateralAnalysis, pic, pic2, STR2DFEM, PerformFREEheadAnalysis, True)
             Else
                 FileUtilities.DefaultLog.WriteMSG("Analysing Anchor support through depth analysis of equilibrium equations")
-                CalculateSupportCapacitiesDepthAnalysis(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
+                CalculateSupportCapacitiesDepthAnalysis(designSection, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
             End If
 
 
             If CurMultiSupport.IsHelical() Then
                 FileUtilities.DefaultLog.WriteMSG("Combination of Pile Forces and Pile Stiffness")
-                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, CountryLookup.HelicalAnchors(), Results, EachLoad, StageDividers)
+                CalculateStructuralCapAllStages(CurMultiSupport, designSection, CountryLookup.HelicalAnchors(), Results, EachLoad, StageDividers)
             End If
             FileUtilities.DefaultLog.WriteMSG("External forces Calculations")
-            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, False, CurMultiSupport, Results, StageDividers, Ftbl)
+            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, designSection, False, CurMultiSupport, Results, StageDividers, Ftbl)
             FileUtilities.DefaultLog.WriteMSG("Determine Critical Load Stages")
             Results.DetermineCriticalLoadsAndStages()
             Me.IsCalculated = True
             For ia = 0 To Nstages
-                MyStages.Stages(ia).IsCalculated = True
+                designSection.Stages(ia).IsCalculated = True
             Next
 
             FileUtilities.DefaultLog.WriteMSG("Settlement Analysis")
-            PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, StageDividers, Results, PerformFREEheadAnalysis, STR2DFEM)
+            PerformSettlementAnalysis(myUserStageS, CurMultiSupport, designSection, StageDividers, Results, PerformFREEheadAnalysis, STR2DFEM)
             SettlementAnalysis_PassCriticalValuesToDS(Results, StageDividers)
-            SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+            SetStressRatios_PYresponseList(designSection, Results, EachLoad)
             Results.TorqueIsCalculated = False
             If CurMultiSupport.IsHelical() Then
                 If Not (StageDividers(0).TorqueFactorProfile < 0) And StageDividers(0).PerformTorqueAnalysis Then
                     FileUtilities.DefaultLog.WriteMSG("Net Installation Torque Analysis")
-                    CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, StageDividers(0), Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+                    CalculateInstallationTorqueDepthAnalysis(designSection, myUserStageS, CurMultiSupport, StageDividers(0), Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
                 End If
             End If
 
             For ia = 0 To Results.IsActive.GetUpperBound(0)
                 Dim FaultCheck As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(FaultCheck)
-                MyStages.Return_TempUserCode(ia, MyStages.Return_UserCodeIndex(), FaultCheck)
+                designSection.Return_TempUserCode(ia, designSection.Return_UserCodeIndex(), FaultCheck)
                 Results.Redim_LateralStageResults(Results.LateralPY(ia), StageDividers(ia))
                 Results.Redim_LateralStageResults(Results.LateralPY_YY(ia), StageDividers(ia))
                 If Results.IsActive(ia) Then
@@ -278,7 +278,7 @@ Partial Module PileAnalysisModule4
 
                         Dim asa13 As New SummaryTableBuilder.LoadCalculator
                         DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(Results.StressPoints(ia))
-                        Call DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(StageDividers(ia).DownDragSettings, Results.StressPoints(ia), True, DWN, Results, ia, Me, MyStages, CurMultiSupport, StageDividers(ia), EachLoad, Ftbl, FaultCheck, STR2DFEM)
+                        Call DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(StageDividers(ia).DownDragSettings, Results.StressPoints(ia), True, DWN, Results, ia, Me, designSection, CurMultiSupport, StageDividers(ia), EachLoad, Ftbl, FaultCheck, STR2DFEM)
 
                     End If
 
@@ -286,23 +286,23 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub FEMpostanalysisDesignSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+        Public Sub FEMpostanalysisDesignSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef StageDividers As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
 
-            Dim Nstages As Integer = MyStages.GetNumberOfStages()
+            Dim Nstages As Integer = designSection.GetNumberOfStages()
 
             Results.SetCombinedStressPointResults()
 
             For IA = 0 To Nstages
 
-                CalculateStructuralCapacityWithCodesStressPoints(IA, CurMultiSupport, MyStages, CountryLookup.HelicalAnchors(), Results.StressPoints(IA), StageDividers(IA), Results, EachLoad, True, True, STR2DFEM)
+                CalculateStructuralCapacityWithCodesStressPoints(IA, CurMultiSupport, designSection, CountryLookup.HelicalAnchors(), Results.StressPoints(IA), StageDividers(IA), Results, EachLoad, True, True, STR2DFEM)
             Next
 
             If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis Then
                 For IA = 0 To Nstages
                     Results.DetermineCriticalStructuralCheck(IA)
                 Next
-                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, True, CurMultiSupport, Results, StageDividers, Ftbl)
-                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, designSection, True, CurMultiSupport, Results, StageDividers, Ftbl)
+                SetStressRatios_PYresponseList(designSection, Results, EachLoad)
             End If
             Results.DetermineCriticalLoadsAndStages()
 
@@ -363,7 +363,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
 
-        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+        Public Sub CalculateSupportCapacities(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
             Results.FdepthCOMP = Nothing
             Results.FdepthCOMP_ULT = Nothing
@@ -372,11 +372,11 @@ Partial Module PileAnalysisModule4
             Results.Zdepth = Nothing
 
 
-            CalculateCapacitiesBase(STR2DFEM, MyStages, CountryLookup.HelicalAnchors(), SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, UserInput, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, LateralLoadsX, LateralLoadsY, InitialValue)
+            CalculateCapacitiesBase(STR2DFEM, designSection, CountryLookup.HelicalAnchors(), SoilColumn, soilLayers, WA, CurMultiSupport, Results, Nstages, UserInput, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, LateralLoadsX, LateralLoadsY, InitialValue)
 
         End Sub
 
-        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+        Public Sub CalculateSupportCapacities(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
             Results.FdepthCOMP = Nothing
             Results.FdepthCOMP_ULT = Nothing
@@ -385,11 +385,11 @@ Partial Module PileAnalysisModule4
             Results.Zdepth = Nothing
 
 
-            CalculateCapacitiesBase(STR2DFEM, MyStages, STR2DFEM.ExtraSettings, SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
+            CalculateCapacitiesBase(STR2DFEM, designSection, STR2DFEM.ExtraSettings, SoilColumn, soilLayers, WA, CurMultiSupport, Results, Nstages, New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
 
         End Sub
 
-        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
+        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As MOD_Helical.Helical_Pile, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As MOD_HelicalPileResults.HelicalPileResults, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
 
             Results.FdepthCOMP = Nothing
             Results.FdepthCOMP_ULT = Nothing
@@ -398,11 +398,11 @@ Partial Module PileAnalysisModule4
             Results.Zdepth = Nothing
             Select Case CurMultiSupport.GeneralType
                 Case 1
-                    CalculateSupportCapacityDepthAnalysis(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
+                    CalculateSupportCapacityDepthAnalysis(soilLayers, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, designSection, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
                 Case 0
-                    CalculateSupportCapacityDepthAnalysisNH(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+                    CalculateSupportCapacityDepthAnalysisNH(soilLayers, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, designSection, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
                 Case 2
-                    CalculateSupportCapacityDepthAnalysisNH(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+                    CalculateSupportCapacityDepthAnalysisNH(soilLayers, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, designSection, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
 
             End Select
 

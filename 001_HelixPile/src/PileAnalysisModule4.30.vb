@@ -7,26 +7,26 @@ Partial Module PileAnalysisModule4
         ''' from the section's Fx and deflection and then runs the routine for the pile's
         ''' GeneralType. A GeneralType with no matching case is skipped.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis(ByRef A As List(Of EarthPressure.SoilLayer2), ByRef L As MOD_Helical.Helical_Pile, ByRef AL As SummaryTableBuilder.DesignSection,
-                                ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByVal Tension As Boolean, ByRef AF As CountryLookup.ProjectModel)
+        Public Sub PerformSettlementAnalysis(ByRef A As List(Of EarthPressure.SoilLayer2), ByRef L As MOD_Helical.Helical_Pile, ByRef designSection As SummaryTableBuilder.DesignSection,
+                                ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal Tension As Boolean, ByRef AF As CountryLookup.ProjectModel)
 
             Dim ui = New SoilCodeDefaults.SoilCodeSet : SoilCodeDefaults.Reset_SoilCode(ui)
             Dim Cylinder_Detailed_Mode As Boolean
-            Dim cki As Integer = AL.Return_UserCodeIndex
-            For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If bh.IsActive(c) Then
+            Dim cki As Integer = designSection.Return_UserCodeIndex
+            For c As Integer = BinaryResources.GetInt(1) To pileResults.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If pileResults.IsActive(c) Then
                     'Section used in Design Criteria
-                    AL.Return_TempUserCode(c, cki, ui)
+                    designSection.Return_TempUserCode(c, cki, ui)
                     ' The index is clamped to the settings list, so sections past its end reuse
                     ' the settings at the clamp.
                     Dim MI As Integer = Math.Min(c, Mypiles.Count - BinaryResources.GetInt(0))
                     If Mypiles(MI).PerformSettlementAnalysis Then
                         ' An Fx at or above the threshold selects detailed mode. Exactly at the
                         ' threshold, a deflection below it switches back.
-                        If bh.Fx(c) >= BinaryResources.GetDouble(8) Then
+                        If pileResults.Fx(c) >= BinaryResources.GetDouble(8) Then
                             Cylinder_Detailed_Mode = BinaryResources.GetInt(1) <> 0
-                            If bh.Fx(c) = BinaryResources.GetDouble(8) Then
-                                If bh.FxTension(c) < BinaryResources.GetDouble(8) Then
+                            If pileResults.Fx(c) = BinaryResources.GetDouble(8) Then
+                                If pileResults.FxTension(c) < BinaryResources.GetDouble(8) Then
                                     Cylinder_Detailed_Mode = BinaryResources.GetInt(0) <> 0
                                 End If
                             End If
@@ -37,15 +37,15 @@ Partial Module PileAnalysisModule4
                             Case 1 'Helical pile
                                 ' Exceptions from the helical path reach the caller. The NH and
                                 ' stone column calls below discard theirs.
-                                PerformSettlementAnalysisHelical(c, AL, ui, AF.Borings(AL.BoringIndex), A, AF.ExtraSettings(L.Index), Cylinder_Detailed_Mode, bh, Mypiles(MI), L, Tension, AF)
+                                PerformSettlementAnalysisHelical(c, designSection, ui, AF.Borings(designSection.BoringIndex), A, AF.ExtraSettings(L.Index), Cylinder_Detailed_Mode, pileResults, Mypiles(MI), L, Tension, AF)
                             Case 0 'NH pile
                                 Try
-                                    PerformSettlementAnalysisNH(c, AL, ui, AF.Borings(AL.BoringIndex), A, Cylinder_Detailed_Mode, bh, Mypiles(MI), L, AF)
+                                    PerformSettlementAnalysisNH(c, designSection, ui, AF.Borings(designSection.BoringIndex), A, Cylinder_Detailed_Mode, pileResults, Mypiles(MI), L, AF)
                                 Catch ex As Exception
                                 End Try
                             Case 2 'Stone Column
                                 Try
-                                    PerformSettlementAnalysisStoneColumn(c, AL, ui, AF.Borings(AL.BoringIndex), A, Cylinder_Detailed_Mode, bh, Mypiles(MI), L, AF)
+                                    PerformSettlementAnalysisStoneColumn(c, designSection, ui, AF.Borings(designSection.BoringIndex), A, Cylinder_Detailed_Mode, pileResults, Mypiles(MI), L, AF)
                                 Catch ex As Exception
                                 End Try
 
@@ -59,25 +59,25 @@ Partial Module PileAnalysisModule4
         ''' criterion. Its c, Pall and d are copied with it so the four values always come from one
         ''' entry. If nothing qualifies, ck, cl, cm and cn keep the reset values.
         ''' </summary>
-        Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
-            bh.RmaxComp_PY = BinaryResources.GetDouble(3) : bh.RallComp_PY = BinaryResources.GetDouble(3) : bh.YallComp_PY = BinaryResources.GetDouble(8) : bh.YmaxComp_PY = BinaryResources.GetDouble(8)
-            If bh.PYcriteria IsNot Nothing Then
+        Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Mypiles As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings))
+            pileResults.RmaxComp_PY = BinaryResources.GetDouble(3) : pileResults.RallComp_PY = BinaryResources.GetDouble(3) : pileResults.YallComp_PY = BinaryResources.GetDouble(8) : pileResults.YmaxComp_PY = BinaryResources.GetDouble(8)
+            If pileResults.PYcriteria IsNot Nothing Then
                 Dim FirstRun As Boolean
-                For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                For c As Integer = BinaryResources.GetInt(1) To pileResults.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If Mypiles(c).PerformSettlementAnalysis = True Then
-                        If bh.PYcriteria(c).HasPult IsNot Nothing Then
-                            For A As Integer = BinaryResources.GetInt(1) To bh.PYcriteria(c).HasPult.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If pileResults.PYcriteria(c).HasPult IsNot Nothing Then
+                            For A As Integer = BinaryResources.GetInt(1) To pileResults.PYcriteria(c).HasPult.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                 ' Both the section flag in b and the global criterion flag must be
                                 ' set.
-                                If bh.PYcriteria(c).HasPult(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
+                                If pileResults.PYcriteria(c).HasPult(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
                                     If FirstRun = False Then
-                                        bh.RmaxComp_PY = bh.PYcriteria(c).Pult(A) : bh.YmaxComp_PY = bh.PYcriteria(c).yUlt(A) : bh.RallComp_PY = bh.PYcriteria(c).Pall(A) : bh.YallComp_PY = bh.PYcriteria(c).yAll(A)
+                                        pileResults.RmaxComp_PY = pileResults.PYcriteria(c).Pult(A) : pileResults.YmaxComp_PY = pileResults.PYcriteria(c).yUlt(A) : pileResults.RallComp_PY = pileResults.PYcriteria(c).Pall(A) : pileResults.YallComp_PY = pileResults.PYcriteria(c).yAll(A)
                                         FirstRun = CBool(BinaryResources.GetInt(0))
                                     Else
                                         ' With strict less-than, a tie keeps the entry found
                                         ' first.
-                                        If bh.PYcriteria(c).Pult(A) < bh.RmaxComp_PY Then
-                                            bh.RmaxComp_PY = bh.PYcriteria(c).Pult(A) : bh.YmaxComp_PY = bh.PYcriteria(c).yUlt(A) : bh.RallComp_PY = bh.PYcriteria(c).Pall(A) : bh.YallComp_PY = bh.PYcriteria(c).yAll(A)
+                                        If pileResults.PYcriteria(c).Pult(A) < pileResults.RmaxComp_PY Then
+                                            pileResults.RmaxComp_PY = pileResults.PYcriteria(c).Pult(A) : pileResults.YmaxComp_PY = pileResults.PYcriteria(c).yUlt(A) : pileResults.RallComp_PY = pileResults.PYcriteria(c).Pall(A) : pileResults.YallComp_PY = pileResults.PYcriteria(c).yAll(A)
                                         End If
                                     End If
                                 End If
@@ -92,74 +92,74 @@ Partial Module PileAnalysisModule4
         ''' MyL becomes the smaller of the two lengths compared (bg and bc, or be and ba). Which one
         ''' is smaller also picks the analysis path.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByVal Cylinder_Detailed_Mode As Boolean,
-                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
+        Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByVal Cylinder_Detailed_Mode As Boolean,
+                                           ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
             Dim MyL As Double
             If Cylinder_Detailed_Mode Then
-                If bh.FXcylinderMethod_Tension_ULT(i) <= bh.FXindividualPlateTension_ULT(i) Then
-                    MyL = bh.FXcylinderMethod_Tension_ULT(i)
-                    PerformSettlementAnalysis_CylinderDetailedModeTension(i, AL, ui, Bor, NL, Au, L, AD, bh, Tens)
+                If pileResults.FXcylinderMethod_Tension_ULT(i) <= pileResults.FXindividualPlateTension_ULT(i) Then
+                    MyL = pileResults.FXcylinderMethod_Tension_ULT(i)
+                    PerformSettlementAnalysis_CylinderDetailedModeTension(i, designSection, ui, Bor, NL, Au, L, AD, pileResults, Tens)
                 Else
-                    MyL = bh.FXindividualPlateTension_ULT(i)
-                    PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
+                    MyL = pileResults.FXindividualPlateTension_ULT(i)
+                    PerformSettlementAnalysis_PlateMode(i, designSection, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, pileResults, Tens)
                 End If
             Else 'Plate Mode
-                If bh.FXcylinderMethod_ULT(i) <= bh.FXindividualPlate_ULT(i) Then
-                    MyL = bh.FXcylinderMethod_ULT(i)
-                    PerformSettlementAnalysis_CylinderDetailedMode(i, AL, ui, Bor, NL, Au, L, bh, AD, Tens)
+                If pileResults.FXcylinderMethod_ULT(i) <= pileResults.FXindividualPlate_ULT(i) Then
+                    MyL = pileResults.FXcylinderMethod_ULT(i)
+                    PerformSettlementAnalysis_CylinderDetailedMode(i, designSection, ui, Bor, NL, Au, L, pileResults, AD, Tens)
                 Else
-                    MyL = bh.FXindividualPlate_ULT(i)
-                    PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
+                    MyL = pileResults.FXindividualPlate_ULT(i)
+                    PerformSettlementAnalysis_PlateMode(i, designSection, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, pileResults, Tens)
                 End If
             End If
             ' In the tension branch, trimming uses the negated settlement limit.
             If Cylinder_Detailed_Mode = False Then
-                SettlementPYtrim(bh.PYresponse(i), AL.ProjectInfo, AD.Settlement_Ymax)
+                SettlementPYtrim(pileResults.PYresponse(i), designSection.ProjectInfo, AD.Settlement_Ymax)
             Else
-                SettlementPYtrimTension(bh.PYresponse(i), AL.ProjectInfo, -AD.Settlement_Ymax)
+                SettlementPYtrimTension(pileResults.PYresponse(i), designSection.ProjectInfo, -AD.Settlement_Ymax)
             End If
-            ' The acceptance tests run after the trim, so they see the trimmed curve in bh.br.
+            ' The acceptance tests run after the trim, so they see the trimmed curve in pileResults.br.
             If L.IsHelical Then
-                PerformAcceptanceTests(i, MyL, Au, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, bh, L, Cylinder_Detailed_Mode)
+                PerformAcceptanceTests(i, MyL, Au, designSection.ProjectInfo, CodeTables.PileSettlementCriteria, AD, designSection, pileResults, L, Cylinder_Detailed_Mode)
             Else
-                PerformAcceptanceTestsNH(i, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, Cylinder_Detailed_Mode)
+                PerformAcceptanceTestsNH(i, AF, MyL, designSection.ProjectInfo, CodeTables.PileSettlementCriteria, AD, designSection, L, pileResults, Cylinder_Detailed_Mode)
             End If
             ' Design loads are set from the curve only when capacity is defined by settlement, and
             ' only after the tests above.
             If AD.DefineCapFromSettlement Then
-                SetDesignLoads_PYresponseList(i, CodeTables.PileSettlementCriteria, bh)
+                SetDesignLoads_PYresponseList(i, CodeTables.PileSettlementCriteria, pileResults)
             End If
         End Sub
-        Public Sub PerformSettlementAnalysisNH(ByRef ii As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByVal Cylinder_Detailed_Mode As Boolean,
-                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByRef AF As CountryLookup.ProjectModel)
+        Public Sub PerformSettlementAnalysisNH(ByRef ii As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByVal Cylinder_Detailed_Mode As Boolean,
+                                           ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef L As MOD_Helical.Helical_Pile, ByRef AF As CountryLookup.ProjectModel)
             Dim MyL As Double
             If Cylinder_Detailed_Mode Then
-                MyL = bh.FXindividualPlateTension_ULT(ii)
+                MyL = pileResults.FXindividualPlateTension_ULT(ii)
                 ' Both branches call the same routine. Only the MyL source differs.
-                PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
+                PerformSettlementAnalysis_PlateModeNH(ii, designSection, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, pileResults, AF)
             Else
-                MyL = bh.FXindividualPlate_ULT(ii)
-                PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
+                MyL = pileResults.FXindividualPlate_ULT(ii)
+                PerformSettlementAnalysis_PlateModeNH(ii, designSection, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, pileResults, AF)
             End If
             If Cylinder_Detailed_Mode = False Then
-                SettlementPYtrim(bh.PYresponse(ii), AL.ProjectInfo, AD.Settlement_Ymax)
+                SettlementPYtrim(pileResults.PYresponse(ii), designSection.ProjectInfo, AD.Settlement_Ymax)
             Else
-                SettlementPYtrimTension(bh.PYresponse(ii), AL.ProjectInfo, -AD.Settlement_Ymax)
+                SettlementPYtrimTension(pileResults.PYresponse(ii), designSection.ProjectInfo, -AD.Settlement_Ymax)
             End If
             ' This reads the last pressure of the trimmed curve, so it must stay after the trim.
             ' The Pressure array must not be empty.
-            MyL = Math.Min(MyL, BinaryResources.GetDouble(50) * bh.PYresponse(ii).P(bh.PYresponse(ii).P.GetUpperBound(BinaryResources.GetInt(1))))
-            PerformAcceptanceTestsNH(ii, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, Cylinder_Detailed_Mode)
+            MyL = Math.Min(MyL, BinaryResources.GetDouble(50) * pileResults.PYresponse(ii).P(pileResults.PYresponse(ii).P.GetUpperBound(BinaryResources.GetInt(1))))
+            PerformAcceptanceTestsNH(ii, AF, MyL, designSection.ProjectInfo, CodeTables.PileSettlementCriteria, AD, designSection, L, pileResults, Cylinder_Detailed_Mode)
             If AD.DefineCapFromSettlement Then
-                SetDesignLoads_PYresponseList(ii, CodeTables.PileSettlementCriteria, bh)
+                SetDesignLoads_PYresponseList(ii, CodeTables.PileSettlementCriteria, pileResults)
             End If
         End Sub
         ''' <summary>
         ''' Builds p-y curves for the plates and for each shaft segment, then iterates them into one
-        ''' settlement curve in bh.br(i).
+        ''' settlement curve in pileResults.br(i).
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByRef L As MOD_Helical.Helical_Pile,
-                                           ByRef bh As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Tens As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As MOD_Helical.Helical_Anchor, ByRef L As MOD_Helical.Helical_Pile,
+                                           ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef AD As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal Tens As Boolean)
             ' XXt, YXt and ZXt form a reference point offset from the pile coordinates by
             ' Lfree+Lfix along the axis given by Angle and AnglePlan. Every POS below is a
             ' straight-line distance from this point.
@@ -169,16 +169,16 @@ Partial Module PileAnalysisModule4
             Dim NP As Integer = BinaryResources.GetInt(21)
             Dim LastPlate As Integer = L.MyPlates.GetUpperBound(BinaryResources.GetInt(1))
             ' The first plate's curve carries the combined stage capacity and correction factor of
-            ' ar and bh.
-            Dim PlateLoad As Double = bh.MyPlates(BinaryResources.GetInt(1)).CAPGEOULT(i) + bh.MyTipPlate.CAPGEOULT(i)
-            Dim PlateA As Double = bh.MyTipPlate.Ah + bh.MyPlates(BinaryResources.GetInt(1)).Ah
+            ' ar and pileResults.
+            Dim PlateLoad As Double = pileResults.MyPlates(BinaryResources.GetInt(1)).CAPGEOULT(i) + pileResults.MyTipPlate.CAPGEOULT(i)
+            Dim PlateA As Double = pileResults.MyTipPlate.Ah + pileResults.MyPlates(BinaryResources.GetInt(1)).Ah
             Dim Rem_dn As Double = AD.Settlement_Shaft_EXP
             Dim Rem_c As Double = AD.Settlement_Shaft_RM
             Dim PYMode As Integer = BinaryResources.GetInt(2)
             Dim PlatePY(LastPlate + BinaryResources.GetInt(0) - 1) As MOD_HelicalPileResults.PYresponse
-            Dim NetP As Double = bh.MyPlates(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
+            Dim NetP As Double = pileResults.MyPlates(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
             PassPtoPYresponse(PlatePY(BinaryResources.GetInt(1)), PlateLoad, NP, BinaryResources.GetDouble(478), BinaryResources.GetInt(0) <> 0, NetP, BinaryResources.GetDouble(9))
-            SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), bh.MyPlates(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
+            SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), pileResults.MyPlates(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
             PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.MyPlates(0).X - XXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(0).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.MyPlates(0).Y - YXt) ^ BinaryResources.GetDouble(11))
             ' The remaining plates get a POS only. Their curves are not built here.
             If LastPlate > BinaryResources.GetInt(1) Then
@@ -189,14 +189,14 @@ Partial Module PileAnalysisModule4
             'Develve Side Shear distribution
             Dim Dia As Double = Au.Dp
             If L.ShaftIsGrouted Then Dia = L.ShaftGroutDiameter
-            Dim Perimeter = BinaryResources.GetDouble(10) * Dia * AL.ProjectInfo.Span
+            Dim Perimeter = BinaryResources.GetDouble(10) * Dia * designSection.ProjectInfo.Span
             ' A grouted shaft whose SectionType is above the threshold uses the user perimeter
             ' instead of the diameter-based one.
-            If If(L.ShaftIsGrouted, 1, 0) = BinaryResources.GetInt(1) And Au.SectionType > BinaryResources.GetInt(1) Then Perimeter = Au.PerimeterUser * AL.ProjectInfo.Span
+            If If(L.ShaftIsGrouted, 1, 0) = BinaryResources.GetInt(1) And Au.SectionType > BinaryResources.GetInt(1) Then Perimeter = Au.PerimeterUser * designSection.ProjectInfo.Span
 
-            Dim ShaftPY(bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As MOD_HelicalPileResults.PYresponse
+            Dim ShaftPY(pileResults.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As MOD_HelicalPileResults.PYresponse
             Dim LI As Integer = -1
-            Dim KAi(bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
+            Dim KAi(pileResults.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
             Dim AXIAL As Double = BinaryResources.GetDouble(8)        'Axial Force
             Dim CVAXIAL As Double = BinaryResources.GetDouble(8)          'Axial Force
             Dim ShaftAXIAL, CylAXIAL As Double
@@ -211,12 +211,12 @@ Partial Module PileAnalysisModule4
             If L.GeneralType = 0 Then If L.MyFins IsNot Nothing Then If L.MyFins.Count > BinaryResources.GetInt(1) Then GroutVer = CBool(BinaryResources.GetInt(0))
             ' The loop walks stress points from last to first while LI counts up. This means
             ' ShaftPY and KAi run in reverse order to ZCoord.
-            For m = bh.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
+            For m = pileResults.StressPoints(i).Z.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
                 LI += BinaryResources.GetInt(0)
                 Dim SL As Double = BinaryResources.GetDouble(8)
                 Dim Sc As Double = BinaryResources.GetDouble(8)        'Local shear at a point 
 
-                ShaftPY(LI).POS = Math.Sqrt((bh.StressPoints(i).X(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).Z(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).Y(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
+                ShaftPY(LI).POS = Math.Sqrt((pileResults.StressPoints(i).X(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (pileResults.StressPoints(i).Z(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (pileResults.StressPoints(i).Y(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
 
 
                 Dim OUTOFGROUTARE As Boolean = CBool(BinaryResources.GetInt(1))
@@ -227,12 +227,12 @@ Partial Module PileAnalysisModule4
                     SL = BinaryResources.GetDouble(8)
                     ' Perimeter is not reset per segment, so without GroutVer the value from above
                     ' is kept.
-                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
-                    SL = IntegrateStressPointsShaftFriction(bh.StressPoints(i), m - BinaryResources.GetInt(0), m, Perimeter, Sc)
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(i), m - BinaryResources.GetInt(0), Au, designSection, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(i), m, Au, designSection, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsShaftFriction(pileResults.StressPoints(i), m - BinaryResources.GetInt(0), m, Perimeter, Sc)
                     ShaftAXIAL += SL
                 Else
-                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
-                    SL = IntegrateStressPointsCylinderFriction(bh.StressPoints(i), m - BinaryResources.GetInt(0), m, Sc, AL.ProjectInfo) : CylAXIAL += SL
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(i), m - BinaryResources.GetInt(0), Au, designSection, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(i), m, Au, designSection, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsCylinderFriction(pileResults.StressPoints(i), m - BinaryResources.GetInt(0), m, Sc, designSection.ProjectInfo) : CylAXIAL += SL
                     OUTOFGROUTARE = CBool(BinaryResources.GetInt(0))
                 End If
                 AXIAL += SL
@@ -244,39 +244,39 @@ Partial Module PileAnalysisModule4
                 If SL > BinaryResources.GetDouble(8) Then
                     ' Model is derived from the layer's E at the effective vertical stress and its
                     ' Poisson ratio v.
-                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SL(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SL(m).PoissonRatio)
+                    Model = EarthPressure.SoilModel_ReturnE(pileResults.StressPoints(i).SL(m), pileResults.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + pileResults.StressPoints(i).SL(m).PoissonRatio)
                     'Create PY response for the pile
                     If OUTOFGROUTARE = 0 Then
                         If GroutVer Then
-                            Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(bh.StressPoints(i), m, Au, AL, L, Tens)
+                            Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(pileResults.StressPoints(i), m, Au, designSection, L, Tens)
                             ' The grout diameter is never taken below the value in j at this
                             ' point.
-                            Dia1 = Math.Max(Dia1, bh.StressPoints(i).D_FINS(m))
-                            Dim Perimeter1 = Dia1 / AL.ProjectInfo.Span
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), Perimeter1, AD, L)
+                            Dia1 = Math.Max(Dia1, pileResults.StressPoints(i).D_FINS(m))
+                            Dim Perimeter1 = Dia1 / designSection.ProjectInfo.Span
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, designSection.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, pileResults.StressPoints(i).SL(m).Model, pileResults.StressPoints(i).SL(m).UseStrainSoftening, pileResults.StressPoints(i).SL(m), Perimeter1, AD, L)
                         Else
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), Dia, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, designSection.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, pileResults.StressPoints(i).SL(m).Model, pileResults.StressPoints(i).SL(m).UseStrainSoftening, pileResults.StressPoints(i).SL(m), Dia, AD, L)
                         End If
                     Else
-                        Dim myP As Double = bh.StressPoints(i).D_Cylinder(LI)
-                        Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * AL.ProjectInfo.Span
-                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SL(m).Model, bh.StressPoints(i).SL(m).UseStrainSoftening, bh.StressPoints(i).SL(m), myP, AD, L)
+                        Dim myP As Double = pileResults.StressPoints(i).D_Cylinder(LI)
+                        Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * designSection.ProjectInfo.Span
+                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, designSection.ProjectInfo, L.MyPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, pileResults.StressPoints(i).SL(m).Model, pileResults.StressPoints(i).SL(m).UseStrainSoftening, pileResults.StressPoints(i).SL(m), myP, AD, L)
                     End If
                 End If
 
                 ' KAi entries for segments with Sc not above the threshold stay at zero.
-                If Sc > BinaryResources.GetDouble(8) Then KAi(LI) = Kaxial_Shaft(i, Au, Sc, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, StressPointDistanceFromPileStart(L, bh.StressPoints(i), m - BinaryResources.GetInt(0)), L, bh)
+                If Sc > BinaryResources.GetDouble(8) Then KAi(LI) = Kaxial_Shaft(i, Au, Sc, AD, designSection.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, StressPointDistanceFromPileStart(L, pileResults.StressPoints(i), m - BinaryResources.GetInt(0)), L, pileResults)
             Next
             'Shaft Axialspring - End Bearing
-            Dim KA As Double = Kaxial_Shaft(i, Au, L.Lfree, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, L.Lfree - BinaryResources.GetDouble(9), L, bh)
+            Dim KA As Double = Kaxial_Shaft(i, Au, L.Lfree, AD, designSection.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, L.Lfree - BinaryResources.GetDouble(9), L, pileResults)
             ' ReDim Preserve keeps the leading plate curves and drops the rest before iteration.
             ReDim Preserve PlatePY(BinaryResources.GetInt(0) - 1)
             Dim P As Integer = BinaryResources.GetInt(21)
             Dim Yi() As Double
             SetYinputForPYresponse(PlatePY, ShaftPY, P, Yi)
-            ' Writes the combined load-settlement curve into bh.br(i), which the caller then
+            ' Writes the combined load-settlement curve into pileResults.br(i), which the caller then
             ' trims.
-            IterateSettlementsDetailedMethod(bh.PYresponse(i), PlatePY, ShaftPY, KAi, KA, Yi, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(pileResults.PYresponse(i), PlatePY, ShaftPY, KAi, KA, Yi, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(71))
 
         End Sub
     End Class

@@ -9,7 +9,7 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Shared Function Kaxial_NH(ByRef SectionResults As Object, ByRef RF As CountryLookup.ProjectModel, ByRef E As Double, ByRef PY As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Function Kaxial_NH(ByRef SectionResults As Object, ByRef RF As CountryLookup.ProjectModel, ByRef E As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                          ByRef NumberOfReinforcementLayers As Integer,
                                          Optional ByVal ConsiderFcForConcrete As Boolean = False, Optional ByVal Fc As Single = 1) As Double
 
@@ -25,11 +25,11 @@ Partial Friend Module PileAnalysisModule4
             If S.RebarMatIndex > CountryLookup.Project3D.RebarSteel.GetUpperBound(0) Then S.RebarMatIndex = CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
             If S.ConcMatIndex > CountryLookup.Project3D.Concrete.GetUpperBound(0) Then S.ConcMatIndex = CountryLookup.Project3D.Concrete.GetUpperBound(0)
             If S.TimberMatIndex > CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0) Then S.TimberMatIndex = CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0)
-            Dim EA = S.GetEA(PY, NumberOfReinforcementLayers, RF)
-            Return EA / (E * PY.Scale)
+            Dim EA = S.GetEA(projectInfo, NumberOfReinforcementLayers, RF)
+            Return EA / (E * projectInfo.Scale)
         End Function
 
-        Public Shared Function Get_EA(ByRef SectionResults As Object, ByRef RF As CountryLookup.ProjectModel, ByRef PY As ProjectInfoHelper.ProjectInfo2, ByRef NumberOfReinforcementLayers As Integer, Optional ByVal ConsiderFcForConcrete As Boolean = False, Optional ByVal Fc As Single = 1, Optional ByVal S As SectionModule.ConcreteSection = Nothing) As Double
+        Public Shared Function Get_EA(ByRef SectionResults As Object, ByRef RF As CountryLookup.ProjectModel, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef NumberOfReinforcementLayers As Integer, Optional ByVal ConsiderFcForConcrete As Boolean = False, Optional ByVal Fc As Single = 1, Optional ByVal S As SectionModule.ConcreteSection = Nothing) As Double
 
             Dim _S As New SectionModule.ConcreteSection(0)
             If ConsiderFcForConcrete Then
@@ -43,7 +43,7 @@ Partial Friend Module PileAnalysisModule4
             If _S.RebarMatIndex > CountryLookup.Project3D.RebarSteel.GetUpperBound(0) Then _S.RebarMatIndex = CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
             If _S.ConcMatIndex > CountryLookup.Project3D.Concrete.GetUpperBound(0) Then _S.ConcMatIndex = CountryLookup.Project3D.Concrete.GetUpperBound(0)
             If _S.TimberMatIndex > CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0) Then _S.TimberMatIndex = CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0)
-            Dim EA As Double = _S.GetEA(PY, NumberOfReinforcementLayers, RF)
+            Dim EA As Double = _S.GetEA(projectInfo, NumberOfReinforcementLayers, RF)
 
             S = New SectionModule.ConcreteSection(0) : _S.Copy(S)
 
@@ -51,7 +51,7 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef anl As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As MOD_Helical.Helical_Anchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
+        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As MOD_Helical.Helical_Anchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
 
             Dim Zpoint_Shaft = pier.Z - (pier.Lfree + pier.Lfix) * System.Math.Sin(pier.Angle * Math.PI / 180)
             Dim Xpoint_Shaft = pier.X - (pier.Lfree + pier.Lfix) * System.Math.Cos(pier.Angle * Math.PI / 180)

@@ -3,27 +3,27 @@ Imports System.Math
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             ' Spring j spans nodes j - 1 and j, so entry 0 is not filled here. The scaling loop
             ' below still runs from 0 and skips a curve with no Displacement array.
-            For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To pileResults.StressPoints(i).AxialSpring.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, analysisSettings, pileResults)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpring(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To pileResults.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    PYresponseModifyYunit(pileResults.StressPoints(i).AxialSpring(j), designSection.ProjectInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
             Dim isFirstZone As Boolean
-            If rebarMeshes.FXcylinderMethod_ULT(i) < rebarMeshes.FXindividualPlate_ULT(i) Then
+            If pileResults.FXcylinderMethod_ULT(i) < pileResults.FXindividualPlate_ULT(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
-                If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.MyFin.ConfigTag)
+                If anchor.HasFins Then
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
@@ -44,8 +44,8 @@ Partial Module PileAnalysisModule4
                     ' Li is measured in the X–Z plane only, from that point to the last helix
                     ' plate, while Ln below also includes the Y offset.
                     Li = Sqrt((.MyPlates(imax).X - Yi) ^ 2 + (.MyPlates(imax).Z - Zi) ^ 2)
-                    For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).X(j - 1) - Yi) ^ 2 + (rebarMeshes.StressPoints(i).Z(j - 1) - Zi) ^ 2 + (rebarMeshes.StressPoints(i).Y(j - 1) - Xi) ^ 2)
+                    For j As Integer = 1 To pileResults.StressPoints(i).AxialSpring.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((pileResults.StressPoints(i).X(j - 1) - Yi) ^ 2 + (pileResults.StressPoints(i).Z(j - 1) - Zi) ^ 2 + (pileResults.StressPoints(i).Y(j - 1) - Xi) ^ 2)
 
                         Dim igbetweenA1 As Boolean = True
                         ' A node at exactly Li still counts as inside.
@@ -54,35 +54,35 @@ Partial Module PileAnalysisModule4
                         End If
 
 
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, igbetweenA1, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpring(j), isAutomate, igbetweenA1, countSection, ActivePile, analysisSettings, pileResults, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To pileResults.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpring(j), isAutomate, False, countSection, ActivePile, analysisSettings, pileResults, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpring.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpring(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To pileResults.StressPoints(i).AxialSpring.GetUpperBound(0)
+                    PYresponseModifyYunit(pileResults.StressPoints(i).AxialSpring(j), designSection.ProjectInfo)
                 Next
             End If
 
         End Sub
-        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
+        Public Sub SetPYshaftSpringsTension(ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
 
             ' The tension path always passes -1 in the slot where the compression path passes
             ' countSection.
             Dim Tshaft As Double = -1
             Dim isFirstZone As Boolean
-            If rebarMeshes.FXcylinderMethod_Tension_ULT(i) < rebarMeshes.FXindividualPlateTension_ULT(i) Then
+            If pileResults.FXcylinderMethod_Tension_ULT(i) < pileResults.FXindividualPlateTension_ULT(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
-                If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.MyFin.ConfigTag)
+                If anchor.HasFins Then
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
@@ -100,36 +100,36 @@ Partial Module PileAnalysisModule4
                     Li = Sqrt((.MyPlates(imax).X - Xi) ^ 2 + (.MyPlates(imax).Z - Zi) ^ 2)
 
 
-                    For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).X(j - 1) - Xi) ^ 2 + (rebarMeshes.StressPoints(i).Z(j - 1) - Zi) ^ 2)
+                    For j As Integer = 1 To pileResults.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((pileResults.StressPoints(i).X(j - 1) - Xi) ^ 2 + (pileResults.StressPoints(i).Z(j - 1) - Zi) ^ 2)
 
                         Dim IsLastPoint As Boolean = True
                         If Ln > Li Then
                             IsLastPoint = False
                         End If
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, IsLastPoint, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpringTension(j), False, IsLastPoint, Tshaft, ActivePile, analysisSettings, pileResults, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To pileResults.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, analysisSettings, pileResults, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpringTension(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To pileResults.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    PYresponseModifyYunit(pileResults.StressPoints(i).AxialSpringTension(j), designSection.ProjectInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As MOD_Helical.Helical_Anchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarSpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Dim Tshaft As Double = -1
-            For j As Integer = 1 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To pileResults.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, anchor, designSection, iW, pileResults.StressPoints(i).AxialSpringTension(j), False, False, Tshaft, ActivePile, analysisSettings, pileResults)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.StressPoints(i).AxialSpringTension.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).AxialSpringTension(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To pileResults.StressPoints(i).AxialSpringTension.GetUpperBound(0)
+                    PYresponseModifyYunit(pileResults.StressPoints(i).AxialSpringTension(j), designSection.ProjectInfo)
                 Next
             End If
         End Sub
@@ -144,21 +144,21 @@ Partial Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer)
+        Private Sub SetPYresponse_ShaftFriction(ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer)
 
             ' Needs at least two pressure points and a Displacement array as long as Pressure.
             ' With fewer points, index i1 - 1 falls outside the array.
-            Dim i1 As Integer = (StressPoint.P.GetUpperBound(0))
+            Dim i1 As Integer = (pyCurve.P.GetUpperBound(0))
             For i2 As Integer = 0 To i1 - 1
-                StressPoint.y(i2) = VerticalSoilSpringSettlement(Mstress, StressPoint.P(i2), z, dSum, Vstress, Pmax, oneil, Ufactor, wtd, PressureReturn)
+                pyCurve.y(i2) = VerticalSoilSpringSettlement(Mstress, pyCurve.P(i2), z, dSum, Vstress, Pmax, oneil, Ufactor, wtd, PressureReturn)
             Next
             ' The closing point sits at whichever is larger: the previous displacement times fmax,
             ' or 10 % of midpointDepth. Example: previous 2.0, fmax 1.5 and midpointDepth 40 give
             ' Max(3.0, 4.0) = 4.0. Pressure there is forced to dSum.
-            StressPoint.y(i1) = Max(StressPoint.y(i1 - 1) * fmax, midpointDepth * 0.1)
-            StressPoint.P(i1) = dSum
+            pyCurve.y(i1) = Max(pyCurve.y(i1 - 1) * fmax, midpointDepth * 0.1)
+            pyCurve.P(i1) = dSum
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef StressPoint As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer, ByRef IsAutomate As Boolean, ByRef SoilSoft As EarthPressure.SoilLayer2, ByRef pResidual As Double, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef helixInstallation As MOD_Helical.Helical_Pile)
+        Private Sub SetPYresponse_ShaftFriction(ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef Vstress As Double, ByRef Mstress As Double, ByRef z As Double, ByRef fmax As Double, ByRef dSum As Double, ByRef Pmax As Double, ByRef oneil As ProjectInfoHelper.ProjectInfo2, ByRef midpointDepth As Double, ByRef wtd As Double, ByRef Ufactor As Double, ByRef PressureReturn As Integer, ByRef IsAutomate As Boolean, ByRef SoilSoft As EarthPressure.SoilLayer2, ByRef pResidual As Double, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef helixInstallation As MOD_Helical.Helical_Pile)
             Dim NST As Integer = 0
             Dim Nr As Integer = analysisSettings.SettlementAnalysisCurves
             If Nr = 1 Then
@@ -176,15 +176,15 @@ Partial Module PileAnalysisModule4
                 End If
             End If
             If NST = 0 Then
-                SetPYresponse_ShaftFriction(StressPoint, Vstress, Mstress, z, fmax, dSum, Pmax, oneil, midpointDepth, wtd, Ufactor, PressureReturn)
+                SetPYresponse_ShaftFriction(pyCurve, Vstress, Mstress, z, fmax, dSum, Pmax, oneil, midpointDepth, wtd, Ufactor, PressureReturn)
                 If IsAutomate Then
                     ' Percent inputs are divided by 100 here, so the soil layer stores them as
                     ' percentages.
-                    AdjustPYresponseSoftening(StressPoint, dSum, SoilSoft.RatioResidualReduce / 100, SoilSoft.ePeak / 100, SoilSoft.eResidual / 100, pResidual, 21)
+                    AdjustPYresponseSoftening(pyCurve, dSum, SoilSoft.RatioResidualReduce / 100, SoilSoft.ePeak / 100, SoilSoft.eResidual / 100, pResidual, 21)
                 End If
 
             ElseIf NST = 1 Then
-                PileCapacityMethods.PileCapacity.OneilReeseSetPYsideCurve(StressPoint, dSum, pResidual, SoilSoft, CountryLookup.Project3D.GeneralInfo)
+                PileCapacityMethods.PileCapacity.OneilReeseSetPYsideCurve(pyCurve, dSum, pResidual, SoilSoft, CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         ''' <summary>
@@ -197,7 +197,7 @@ Partial Module PileAnalysisModule4
             p.y(1) = wtd / 2
             p.P(1) = 806
         End Sub
-        Public Sub SetPileAxialPYspringsForOpenSees(ByRef i As Integer, ByRef LG As Loads.LoadGroup, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
+        Public Sub SetPileAxialPYspringsForOpenSees(ByRef i As Integer, ByRef LG As Loads.LoadGroup, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal addFins As Boolean)
             Dim MaxRmva As Double = 43
             Dim Iuplift As Boolean
             Dim is1stSlice As Integer = 1
@@ -214,12 +214,12 @@ Partial Module PileAnalysisModule4
             ' negative primary horizontal value.
             Dim isCompressionZone As Boolean = 1
 
-            PassSectionTypeToStressPoints(rebarMeshes.StressPoints(i), i, CountryLookup.HelicalAnchors(ActivePile.Index), ActivePile)
+            PassSectionTypeToStressPoints(pileResults.StressPoints(i), i, CountryLookup.HelicalAnchors(ActivePile.Index), ActivePile)
             Dim isTension As Boolean = 0
             If LG.HorizontalXPrimary(i) < 0 Then
                 isTension = 1
             End If
-            SetStressPointSurfaceAngles(rebarMeshes.StressPoints(i), i, supportFemInfo, isTension, ActivePile)
+            SetStressPointSurfaceAngles(pileResults.StressPoints(i), i, designSection, isTension, ActivePile)
 
             Dim CountSectionAxial As Integer = 21
             ' Stays False through every call below, since none of them assigns it. The Span
@@ -227,32 +227,32 @@ Partial Module PileAnalysisModule4
             Dim isFirstZone As Boolean = False
             If ActivePile.IsHelical Then
                 is1stSlice = 1
-                SetPYshaftSprings(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes, addFins)
-                SetPYshaftSpringsTension(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes, addFins)
+                SetPYshaftSprings(i, CountryLookup.HelicalAnchors(ActivePile.Index), designSection, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, pileResults, addFins)
+                SetPYshaftSpringsTension(i, CountryLookup.HelicalAnchors(ActivePile.Index), designSection, CountSectionAxial, isFirstZone, ActivePile, SpringSets, pileResults, addFins)
                 is1stSpringInPairs = 1
-                SetPlatePYresponses(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile, rebarMeshes)
-                SetPlatePYresponsesTension(i, SpringSets, isFirstZone, MaxRmva, Iuplift, isFirstZone, 0, ActivePile, rebarMeshes)
+                SetPlatePYresponses(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile, pileResults)
+                SetPlatePYresponsesTension(i, SpringSets, isFirstZone, MaxRmva, Iuplift, isFirstZone, 0, ActivePile, pileResults)
             Else
                 is1stSlice = 1
-                SetPYshaftSpringsNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes)
-                SetPYshaftSpringsTensionNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes)
+                SetPYshaftSpringsNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), designSection, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, pileResults)
+                SetPYshaftSpringsTensionNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), designSection, CountSectionAxial, isFirstZone, ActivePile, SpringSets, pileResults)
                 is1stSpringInPairs = 1
-                SetPlatePYresponsesNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, rebarMeshes, ActivePile)
-                SetPlatePYresponsesTensionNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, rebarMeshes, ActivePile)
+                SetPlatePYresponsesNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, pileResults, ActivePile)
+                SetPlatePYresponsesTensionNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, pileResults, ActivePile)
             End If
 
 
         End Sub
-        Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
-            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPY(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+        Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
+            SetPlatePYresponse(i, pileResults.MyTipPlate.MyPY(i), pileResults.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(pileResults.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
-        Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             ' The tip passes 0 as its tension factor, so any tension branch built for the tip has
             ' zero pressure. Its compression branch keeps factor 1.
-            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPY(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+            SetPlatePYresponse(i, pileResults.MyTipPlate.MyPY(i), pileResults.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
@@ -268,7 +268,7 @@ Partial Module PileAnalysisModule4
                 ' zone only plate 0 keeps compression, and in the first tension zone only the last
                 ' plate keeps tension. Example: with plates 0 to 2 and both zones first,
                 ' compression comes from plate 0 alone and tension from plate 2 alone.
-                SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, rebarMeshes)
+                SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, pileResults)
                 Dim Iuplift2 As Boolean
                 ' Only the first plate takes the caller's zone flag; every deeper plate is always
                 ' treated as True.
@@ -277,27 +277,27 @@ Partial Module PileAnalysisModule4
                 Else
                     Iuplift2 = True
                 End If
-                SetPlatePYresponse(i, rebarMeshes.MyPlates(j).MyPY(i), rebarMeshes.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
+                SetPlatePYresponse(i, pileResults.MyPlates(j).MyPY(i), pileResults.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(pileResults.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                    PYresponseModifyYunit(pileResults.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPlatePYresponsesTensionNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
+        Public Sub SetPlatePYresponsesTensionNH(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef ActivePile As MOD_Helical.Helical_Pile)
             Dim ColumnIndex As Integer = -1
-            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPYtension(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            SetPlatePYresponse(i, pileResults.MyTipPlate.MyPYtension(i), pileResults.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(pileResults.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
-        Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Dim ColumnIndex As Integer = -1
             ' Called with ColumnIndex -1, so the tip builds only a tension curve, and the factor 0
             ' leaves every pressure in it at zero.
-            SetPlatePYresponse(i, rebarMeshes.MyTipPlate.MyPYtension(i), rebarMeshes.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            SetPlatePYresponse(i, pileResults.MyTipPlate.MyPYtension(i), pileResults.MyTipPlate, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
@@ -307,17 +307,17 @@ Partial Module PileAnalysisModule4
                     TensileFactor = CodeTables.PileHandler.Return_Installation_Distrurbance(j)
                     PlasticFactor = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(j)
                 End If
-                SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, rebarMeshes)
-                SetPlatePYresponse(i, rebarMeshes.MyPlates(j).MyPYtension(i), rebarMeshes.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+                SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, pileResults)
+                SetPlatePYresponse(i, pileResults.MyPlates(j).MyPYtension(i), pileResults.MyPlates(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(pileResults.MyTipPlate.MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.MyPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
+                    PYresponseModifyYunit(pileResults.MyPlates(j).MyPY(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
-        Public Sub SetPlatePYresponse(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef rebarMesh As MOD_Helical.HelicPlateResults, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef TensileFactor As Double, ByRef PlasticFactor As Double, ByRef DemFactor As Double, ByRef Temp2factor As Double, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef ColumnIndex As Integer, ByRef Iuplift As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile)
+        Public Sub SetPlatePYresponse(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef SpringSets As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef TensileFactor As Double, ByRef PlasticFactor As Double, ByRef DemFactor As Double, ByRef Temp2factor As Double, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef ColumnIndex As Integer, ByRef Iuplift As Boolean, ByRef ActivePile As MOD_Helical.Helical_Pile)
             Dim PassCount As Integer = 21
             Dim P1, P2 As MOD_HelicalPileResults.PYresponse
             Dim Ocr As Double
@@ -327,18 +327,18 @@ Partial Module PileAnalysisModule4
             ' the past-pressure flag is True; otherwise it stays 0.
             If ColumnIndex >= 0 Then
                 If Iuplift Then
-                    Ocr = rebarMesh.ReturnNetPastPressure(i)
+                    Ocr = plateResults.ReturnNetPastPressure(i)
                 End If
 
-                PassPtoPYresponse(P1, rebarMesh.CAPGEOULT(i), PassCount, BinaryResources.GetDouble(478), Iuplift, Ocr, 1)
-                SetPYresponse_Plate(i, P1, rebarMesh, rebarMesh.CAPGEOULT(i), 0, TensileFactor, SpringSets, MaxRmva, isCompressionZone, Iuplift, Ocr, ActivePile)
+                PassPtoPYresponse(P1, plateResults.CAPGEOULT(i), PassCount, BinaryResources.GetDouble(478), Iuplift, Ocr, 1)
+                SetPYresponse_Plate(i, P1, plateResults, plateResults.CAPGEOULT(i), 0, TensileFactor, SpringSets, MaxRmva, isCompressionZone, Iuplift, Ocr, ActivePile)
                 MultiplyPY(P1, DemFactor)
             End If
             If ColumnIndex <= 0 Then
                 ' The tension curve always gets False and 0 for the past-pressure inputs, so OCR
                 ' never alters it.
-                PassPtoPYresponse(P2, rebarMesh.CAPGEOULT_TENS(i), PassCount, BinaryResources.GetDouble(478), False, 0, 1)
-                SetPYresponse_Plate(i, P2, rebarMesh, rebarMesh.CAPGEOULT_TENS(i), 0, PlasticFactor, SpringSets, MaxRmva, isCompressionZone, False, 0, ActivePile)
+                PassPtoPYresponse(P2, plateResults.CAPGEOULT_TENS(i), PassCount, BinaryResources.GetDouble(478), False, 0, 1)
+                SetPYresponse_Plate(i, P2, plateResults, plateResults.CAPGEOULT_TENS(i), 0, PlasticFactor, SpringSets, MaxRmva, isCompressionZone, False, 0, ActivePile)
                 MultiplyPY(P2, Temp2factor)
             End If
 
@@ -427,7 +427,7 @@ Partial Module PileAnalysisModule4
         ''' Both factors are ByRef outputs and are set to 1 before any early exit, so a caller
         ''' always receives a defined value.
         ''' </summary>
-        Public Sub SetActiveFactorsForPYplateResponse(ByRef i As Integer, ByRef j As Integer, ByRef Temp1factor As Double, ByRef Temp2factor As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef rebarMeshes As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetActiveFactorsForPYplateResponse(ByRef i As Integer, ByRef j As Integer, ByRef Temp1factor As Double, ByRef Temp2factor As Double, ByRef ActivePile As MOD_Helical.Helical_Pile, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Temp1factor = 1
             Temp2factor = 1
             ' A pile with a single plate keeps both factors at 1, so that plate carries
@@ -435,39 +435,39 @@ Partial Module PileAnalysisModule4
             If ActivePile.MyPlates.GetUpperBound(0) = 0 Then Exit Sub
 
             Dim ZmaxIndex As Integer = ActivePile.MyPlates.GetUpperBound(0)
-            If rebarMeshes.FXcylinderMethod_ULT(i) < rebarMeshes.FXindividualPlate_ULT(i) Then
+            If pileResults.FXcylinderMethod_ULT(i) < pileResults.FXindividualPlate_ULT(i) Then
                 If j > 0 Then
                     Temp1factor = 0
                 End If
             End If
-            If rebarMeshes.FXcylinderMethod_Tension_ULT(i) < rebarMeshes.FXindividualPlateTension_ULT(i) Then
+            If pileResults.FXcylinderMethod_Tension_ULT(i) < pileResults.FXindividualPlateTension_ULT(i) Then
                 If j < ZmaxIndex Then
                     Temp2factor = 0
                 End If
             End If
         End Sub
-        Private Sub SetPYresponse_Plate(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef rebarMesh As MOD_Helical.HelicPlateResults, ByRef sigmaStress As Double, ByRef dSum As Double, ByRef TensileFactor As Double, ByRef SoilSprings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef Iuplift As Boolean, ByRef Ocr As Double, ByRef ActivePile As MOD_Helical.Helical_Pile)
-            Dim Kr As Double = rebarMesh.Esoil(i)
+        Private Sub SetPYresponse_Plate(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef plateResults As MOD_Helical.HelicPlateResults, ByRef sigmaStress As Double, ByRef dSum As Double, ByRef TensileFactor As Double, ByRef SoilSprings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MaxRmva As Double, ByRef isCompressionZone As Boolean, ByRef Iuplift As Boolean, ByRef Ocr As Double, ByRef ActivePile As MOD_Helical.Helical_Pile)
+            Dim Kr As Double = plateResults.Esoil(i)
             ' Disturbance scales Kr before rEur is derived from it, so both values carry the
             ' factor.
             Kr *= TensileFactor
-            Dim rEur As Double = Kr * rebarMesh.MySL(i).EurRatio
-            Dim v As Double = rebarMesh.MySL(i).PoissonRatio
+            Dim rEur As Double = Kr * plateResults.MySL(i).EurRatio
+            Dim v As Double = plateResults.MySL(i).PoissonRatio
             ' Callers pass 0 for dSum, so in practice sigmav equals CorrectionFactor.
-            Dim sigmav As Double = rebarMesh.Ah + dSum
-            Dim Depth As Double = rebarMesh.D
-            Dim Pref As Double = rebarMesh.MySL(i).Pref
-            Dim fmax As Double = rebarMesh.V_SVE(i)
+            Dim sigmav As Double = plateResults.Ah + dSum
+            Dim Depth As Double = plateResults.D
+            Dim Pref As Double = plateResults.MySL(i).Pref
+            Dim fmax As Double = plateResults.V_SVE(i)
 
-            Dim SofteningModel As Integer = rebarMesh.MySL(i).Model
+            Dim SofteningModel As Integer = plateResults.MySL(i).Model
             Dim Exponent As Double = SoilSprings.Settlement_EXP_Rf
-            Dim eRF As Double = rebarMesh.MySL(i).eRF
-            Dim rF As Double = rebarMesh.MySL(i).rF
+            Dim eRF As Double = plateResults.MySL(i).eRF
+            Dim rF As Double = plateResults.MySL(i).rF
             Dim TransferProfile As Integer = 0
             Dim Nr As Integer = SoilSprings.SettlementAnalysisCurves
             If Nr = 1 Then
                 If ActivePile.PileInstallMethod = 2 Or ActivePile.PileInstallMethod = 1 Or ActivePile.PileInstallMethod = 16 Then
-                    If rebarMesh.MySL(i).SoilType <> 16 Then
+                    If plateResults.MySL(i).SoilType <> 16 Then
                         TransferProfile = 1
                     End If
                 End If
@@ -476,7 +476,7 @@ Partial Module PileAnalysisModule4
             If TransferProfile = 0 Then
                 SetPYresponse_PlateBase(i, P, SofteningModel, sigmaStress, Kr, MaxRmva, fmax, Pref, sigmav, Depth, v, Exponent, eRF, rF, isCompressionZone, Iuplift, Ocr, rEur)
             ElseIf TransferProfile = 1 Then
-                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, rebarMesh.MySL(i), CountryLookup.Project3D.GeneralInfo)
+                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, plateResults.MySL(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Private Sub SetPYresponse_PlateBase(ByRef i As Integer, ByRef P As MOD_HelicalPileResults.PYresponse, ByRef SofteningModel As Integer, ByRef sigmaStress As Double, ByRef Kr As Double, ByRef fmax As Double, ByRef dsum As Double, ByRef Pref As Double, ByRef sigmav As Double, ByRef Depth As Double, ByRef v As Double, ByRef Exponent As Double, ByRef eRF As Double, ByRef rF As Double, ByRef IsCompressed As Boolean, ByRef ISpast As Boolean, ByRef Ocr As Double, ByVal Seta As Double)

@@ -239,7 +239,7 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Sub
 
-        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As MOD_Helical.Helical_Anchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByVal MultiplePYmethods As Boolean)
+        Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As MOD_Helical.Helical_Anchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByVal MultiplePYmethods As Boolean)
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
             LoadResults.PYcriteria(StagesIndex).PY = New MOD_HelicalPileResults.PYresponse(CriteriaCount) {}
             Dim FSj As Double
@@ -249,8 +249,8 @@ Partial Friend Module PileAnalysisModule4
                     If Criteria(j).IsUltimateCriterion Then
                         LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
                         If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
-                            fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
-                            FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
+                            designSection.Return_FS_ShaftHelical(StagesIndex, designSection, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
+                            FSj = designSection.Return_FS_BearingHelical(StagesIndex, designSection, ProjectDesignCases)
                             LoadResults.PYcriteria(StagesIndex).Pall(j) = LoadResults.PYcriteria(StagesIndex).Pult(j) / FSj
                             LoadResults.PYcriteria(StagesIndex).yAll(j) = ReturnYatP(LoadResults.PYresponse(StagesIndex), LoadResults.PYcriteria(StagesIndex).Pall(j))
                         End If
@@ -263,8 +263,8 @@ Partial Friend Module PileAnalysisModule4
                     If Criteria(j).IsUltimateCriterion Then
                         LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
                         If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
-                            fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
-                            FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
+                            designSection.Return_FS_ShaftHelical(StagesIndex, designSection, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
+                            FSj = designSection.Return_FS_BearingHelical(StagesIndex, designSection, ProjectDesignCases)
                             LoadResults.PYcriteria(StagesIndex).Pall(j) = LoadResults.PYcriteria(StagesIndex).Pult(j) / FSj
                             LoadResults.PYcriteria(StagesIndex).yAll(j) = ReturnYatP(LoadResults.PYresponse(StagesIndex), LoadResults.PYcriteria(StagesIndex).Pall(j))
                         End If
@@ -273,7 +273,7 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Sub
 
-        Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal MultiplePYmethods As Boolean = False)
+        Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal MultiplePYmethods As Boolean = False)
             If Criteria Is Nothing Then Return
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
             LoadResults.PYcriteria(StagesIndex).PY = New MOD_HelicalPileResults.PYresponse(CriteriaCount) {}
@@ -292,9 +292,9 @@ Partial Friend Module PileAnalysisModule4
                 If Criteria(j).IsUltimateCriterion Then
                     LoadResults.PYcriteria(StagesIndex).HasPult(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.PYresponse(StagesIndex), Criteria(j), LoadResults.PYcriteria(StagesIndex).PY(j), LoadResults.PYcriteria(StagesIndex).yUlt(j), LoadResults.PYcriteria(StagesIndex).Pult(j))
                     If LoadResults.PYcriteria(StagesIndex).HasPult(j) Then
-                        fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
-                        FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
-                        If fsData.Stages(StagesIndex).SoilCode_Use Or fsData.Stages(StagesIndex).UseMultipleCodes Then
+                        designSection.Return_FS_ShaftHelical(StagesIndex, designSection, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
+                        FSj = designSection.Return_FS_BearingHelical(StagesIndex, designSection, ProjectDesignCases)
+                        If designSection.Stages(StagesIndex).SoilCode_Use Or designSection.Stages(StagesIndex).UseMultipleCodes Then
                             If LoadResults.Fx(StagesIndex) >= BinaryResources.GetDouble(8) Then
                                 If LoadResults.PallGEO(StagesIndex) > BinaryResources.GetDouble(8) Then
                                     FSj = LoadResults.PultGEO(StagesIndex) / LoadResults.PallGEO(StagesIndex)
@@ -399,7 +399,7 @@ Partial Friend Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressRatios_PYresponseList(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup)
+        Public Sub SetStressRatios_PYresponseList(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup)
             If LoadResults.PYcriteria IsNot Nothing Then
                 Dim StressRatio As Double
                 Dim StagesCount As Integer = LoadResults.PYcriteria.GetUpperBound(0)
@@ -414,7 +414,7 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Function PYresponseList_CriticalPallGEO(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef MinPultGEO As Double, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup) As Boolean
+        Public Function PYresponseList_CriticalPallGEO(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef MinPultGEO As Double, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef LoadCase As Loads.LoadGroup) As Boolean
             Dim SettlementRatioCritical As Double
             If LoadResults.PYcriteria IsNot Nothing Then
                 Dim StressRatio As Double
@@ -432,8 +432,8 @@ Partial Friend Module PileAnalysisModule4
             End If
         End Function
 
-        Public Sub PerformSettlementAnalysisStoneColumn(ByRef StagesIndex As Integer, ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef cCase As SoilCodeDefaults.SoilCodeSet,
-                                                  ByRef BoringData As BoringHelpers.Boring, ByRef UseFilSoil As List(Of EarthPressure.SoilLayer2), ByVal ShaftIsGrouted As Boolean, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults,
+        Public Sub PerformSettlementAnalysisStoneColumn(ByRef StagesIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef cCase As SoilCodeDefaults.SoilCodeSet,
+                                                  ByRef BoringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByVal ShaftIsGrouted As Boolean, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults,
                                                   ByRef ProjectDesignCases As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef PileProject As CountryLookup.ProjectModel)
             Dim Fy_Used As Double
             If ShaftIsGrouted Then
@@ -441,22 +441,22 @@ Partial Friend Module PileAnalysisModule4
             Else
                 Fy_Used = LoadResults.Fy(StagesIndex)
             End If
-            PerformSettlementAnalysis_NonLinearPileSection(StagesIndex, ProjectFile, cCase, BoringData, UseFilSoil, ShaftIsGrouted, HelixGeo, ProjectDesignCases, LoadResults)
-            SettlementPYtrim(LoadResults.PYresponse(StagesIndex), ProjectFile.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
+            PerformSettlementAnalysis_NonLinearPileSection(StagesIndex, designSection, cCase, BoringData, soilLayers, ShaftIsGrouted, HelixGeo, ProjectDesignCases, LoadResults)
+            SettlementPYtrim(LoadResults.PYresponse(StagesIndex), designSection.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
             Fy_Used = Math.Min(Fy_Used, BinaryResources.GetDouble(50) * LoadResults.PYresponse(StagesIndex).P(LoadResults.PYresponse(StagesIndex).P.GetUpperBound(0)))
-            PerformAcceptanceTestsNH(StagesIndex, PileProject, Fy_Used, ProjectFile.ProjectInfo, CodeTables.PileSettlementCriteria, ProjectDesignCases, ProjectFile, HelixGeo, LoadResults)
+            PerformAcceptanceTestsNH(StagesIndex, PileProject, Fy_Used, designSection.ProjectInfo, CodeTables.PileSettlementCriteria, ProjectDesignCases, designSection, HelixGeo, LoadResults)
             If ProjectDesignCases.DefineCapFromSettlement Then SetDesignLoads_PYresponseList(StagesIndex, CodeTables.PileSettlementCriteria, LoadResults)
         End Sub
 
-        Public Shared Function PileWeight_NH(ByRef StagesIndex As Integer, ByRef UI_Opt As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Materials As CountryLookup.ProjectModel) As Double
+        Public Shared Function PileWeight_NH(ByRef StagesIndex As Integer, ByRef UI_Opt As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HelixGeo As MOD_Helical.Helical_Pile, ByRef LoadResults As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel) As Double
             Dim NHSectionWeights As New List(Of Double)
             For i As Integer = 1 To HelixGeo.Li.Count
                 Dim NHSection As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(HelixGeo.Li(i - 1).NonHelicalIndex), TextDecoder.Decode("", 59228), CallType.Get), SectionModule.ConcreteSection)
                 NHSection.ConcMatIndex = Math.Max(NHSection.ConcMatIndex, 0)
                 NHSection.RebarMatIndex = Math.Max(NHSection.RebarMatIndex, 0)
-                NHSectionWeights.Add(NHSection.GetWeight(ProjectInfo, Materials.Concrete, Materials.StructuralMaterials, Materials.Steel, Materials.RebarSteel))
+                NHSectionWeights.Add(NHSection.GetWeight(ProjectInfo, project.Concrete, project.StructuralMaterials, project.Steel, project.RebarSteel))
             Next
-            Return CalculatePileWeightOnStressPoints(LoadResults.StressPoints(StagesIndex), NHSectionWeights, UI_Opt, ProjectInfo, Nothing, Materials.Concrete, Materials.Steel, Materials.StructuralMaterials, HelixGeo, Materials)
+            Return CalculatePileWeightOnStressPoints(LoadResults.StressPoints(StagesIndex), NHSectionWeights, UI_Opt, ProjectInfo, Nothing, project.Concrete, project.Steel, project.StructuralMaterials, HelixGeo, project)
         End Function
     End Class
 End Module

@@ -1,21 +1,21 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Shared Function CalculatePileWeightOnStressPoints(ByRef MyPile As MOD_HelicalPileResults.StressPoint, ByVal PileLengths As List(Of Double), ByRef PileAxialLengths_Number As Integer, ByRef bw As ProjectInfoHelper.ProjectInfo2, ByRef Ubase_Soil As FormulaFormatting.FractionBuilder, ByRef VerticalRebars As MaterialRoutines.Material(), ByRef HorizontalRebars As MaterialRoutines.Material(), ByRef ConfiningRebars As MaterialRoutines.Material(), ByRef SectionGeometry As MOD_Helical.Helical_Pile, ByRef ProExtraInfo As CountryLookup.ProjectModel) As Double
+        Public Shared Function CalculatePileWeightOnStressPoints(ByRef MyPile As MOD_HelicalPileResults.StressPoint, ByVal PileLengths As List(Of Double), ByRef PileAxialLengths_Number As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder, ByRef VerticalRebars As MaterialRoutines.Material(), ByRef HorizontalRebars As MaterialRoutines.Material(), ByRef ConfiningRebars As MaterialRoutines.Material(), ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef ProExtraInfo As CountryLookup.ProjectModel) As Double
             Dim StressPointStructurePile_Weight(MyPile.X.GetUpperBound(0)) As Double
             Dim myCurrentPile_Weight As Double
             For i = 1 To MyPile.X.GetUpperBound(0) + 1
-                For j = 1 To SectionGeometry.Li.Count
-                    If SectionGeometry.Li(j - 1).NonHelicalIndex = MyPile.NHsectionID(i - 1) Then
-                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - SectionGeometry.Li(j - 1).ArcLength) / -SectionGeometry.Li(j - 1).Increment
-                        If SectionGeometry.Li(j - 1).IsTampered Then
-                            If CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav() = 4 Then
-                                Dim MyAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, 0, True, SectionGeometry.Li(j - 1).PreviousSection)
-                                Dim MyCurrentAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, dL, True, SectionGeometry.Li(j - 1).PreviousSection)
+                For j = 1 To helicalPile.Li.Count
+                    If helicalPile.Li(j - 1).NonHelicalIndex = MyPile.NHsectionID(i - 1) Then
+                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - helicalPile.Li(j - 1).ArcLength) / -helicalPile.Li(j - 1).Increment
+                        If helicalPile.Li(j - 1).IsTampered Then
+                            If CountryLookup.NonHelicalSections(helicalPile.Li(j - 1).NonHelicalIndex).ShapeExcav() = 4 Then
+                                Dim MyAxialArea As Object = CountryLookup.NonHelicalSections(helicalPile.Li(j - 1).NonHelicalIndex).ShapeExcav(helicalPile.PileTipIsPlugged, 0, True, helicalPile.Li(j - 1).PreviousSection)
+                                Dim MyCurrentAxialArea As Object = CountryLookup.NonHelicalSections(helicalPile.Li(j - 1).NonHelicalIndex).ShapeExcav(helicalPile.PileTipIsPlugged, dL, True, helicalPile.Li(j - 1).PreviousSection)
                                 StressPointStructurePile_Weight(i - 1) = PileLengths(j - 1) * MyCurrentAxialArea / MyAxialArea
-                            ElseIf CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).ShapeExcav() = 2 Then
-                                Dim RoundShawft As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(SectionGeometry.Li(j - 1).NonHelicalIndex).RoundTube_Concrete
-                                StressPointStructurePile_Weight(i - 1) = RoundShawft.GetWeight(bw, VerticalRebars, ConfiningRebars, HorizontalRebars, ProExtraInfo.RebarSteel)
+                            ElseIf CountryLookup.NonHelicalSections(helicalPile.Li(j - 1).NonHelicalIndex).ShapeExcav() = 2 Then
+                                Dim RoundShawft As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(helicalPile.Li(j - 1).NonHelicalIndex).RoundTube_Concrete
+                                StressPointStructurePile_Weight(i - 1) = RoundShawft.GetWeight(projectInfo, VerticalRebars, ConfiningRebars, HorizontalRebars, ProExtraInfo.RebarSteel)
                             End If
                         Else
                             StressPointStructurePile_Weight(i - 1) = PileLengths(j - 1)

@@ -6,7 +6,7 @@ Partial Module PileAnalysisModule4
                                                                     ByRef pile As MOD_Helical.Helical_Pile,
                                                                     ByRef project As SummaryTableBuilder.DesignSection,
                                                                     ByRef anchors() As MOD_Helical.Helical_Anchor,
-                                                                    ByRef pileResults As MOD_HelicalPileResults.StressPoint,
+                                                                    ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
                                                                     ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                                     ByRef analysis As MOD_HelicalPileResults.HelicalPileResults,
                                                                     ByRef loadGroup As Loads.LoadGroup,
@@ -14,7 +14,7 @@ Partial Module PileAnalysisModule4
                                                                     ByVal findCritical As Boolean,
                                                                     ByRef model As CountryLookup.ProjectModel)
 
-            Dim upperBound As Integer = pileResults.PYpileRES.GetUpperBound(0)
+            Dim upperBound As Integer = stressPoint.PYpileRES.GetUpperBound(0)
             Dim reports() As FormulaFormatting.FractionBuilder
             ReDim reports(0 To upperBound)
 
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
                         reports(i1) = New FormulaFormatting.FractionBuilder
                     Next
 
-                    CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(loadIndex, pile, project, anchors, reports, pileResults,
+                    CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(loadIndex, pile, project, anchors, reports, stressPoint,
                                                                      settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, settings, model)
 
                     If settings.PileSTRcode >= 0 Then
@@ -57,7 +57,7 @@ Partial Module PileAnalysisModule4
                     If settings.UseMobAxialForSTRcheckAxial = True Then
                         Dim PallSTR_mob As Double
                         analysis.MyXML(loadIndex).Add_SimpleText("Structural Checks for MOBILIZED Axial Capacity")
-                        Dim PASS As Double = PerformSTRcheckMOBILIZED(pileResults, PallSTR_mob)
+                        Dim PASS As Double = PerformSTRcheckMOBILIZED(stressPoint, PallSTR_mob)
 
                         analysis.PallSTR(loadIndex) = PallSTR_mob
 
@@ -81,7 +81,7 @@ Partial Module PileAnalysisModule4
 
                     For a1 = 0 To upperBound
                         reports(a1) = New FormulaFormatting.FractionBuilder
-                        CalculateStructuralCapacityWithCodesStressPoint(loadIndex, pile, project, anchors, reports(a1), pileResults, a1, loadGroup, analysis)
+                        CalculateStructuralCapacityWithCodesStressPoint(loadIndex, pile, project, anchors, reports(a1), stressPoint, a1, loadGroup, analysis)
                     Next
                 Case 2 'in case we want to check only capacities of the piles
                     analysis.MyXML(loadIndex).Add_SimpleText("Check only axial capacity - That means the LOADGROUPS are in terms of pile axial capacity...")
@@ -92,9 +92,9 @@ Partial Module PileAnalysisModule4
                 Dim index As Integer = -1
                 Dim mybig As Double
                 For a1 = 0 To upperBound
-                    If pileResults.PYpileRES(a1).StressCheck > mybig Then
+                    If stressPoint.PYpileRES(a1).StressCheck > mybig Then
                         index = a1
-                        mybig = pileResults.PYpileRES(a1).StressCheck
+                        mybig = stressPoint.PYpileRES(a1).StressCheck
                     End If
                 Next
                 If index >= 0 Then
@@ -112,7 +112,7 @@ Partial Module PileAnalysisModule4
                                                                    ByRef project As SummaryTableBuilder.DesignSection,
                                                                    ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                    ByRef report As FormulaFormatting.FractionBuilder,
-                                                                   ByRef pileResults As MOD_HelicalPileResults.StressPoint,
+                                                                   ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
                                                                    ByRef pointIndex As Integer,
                                                                    ByRef loadGroup As Loads.LoadGroup,
                                                                    ByRef analysis As MOD_HelicalPileResults.HelicalPileResults)
@@ -121,20 +121,20 @@ Partial Module PileAnalysisModule4
             Dim checkData As SteelBeamXml.BeamCheckData = Nothing
             Dim beamSection As SteelBeamXml.SteelBeamSection = Nothing
 
-            report.Add_SimpleText("Stress Check Elevation (beta loading condition) Z = " & Math.Round(pileResults.Z(pointIndex), 2) & " Counter:" & pointIndex)
+            report.Add_SimpleText("Stress Check Elevation (beta loading condition) Z = " & Math.Round(stressPoint.Z(pointIndex), 2) & " Counter:" & pointIndex)
 
             'steel
-            PassToSteelBeam(beamSection, anchors(pile.Index), loadIndex, pileResults.PYpileRES(pointIndex).SECTION_TYPE, analysis)
+            PassToSteelBeam(beamSection, anchors(pile.Index), loadIndex, stressPoint.PYpileRES(pointIndex).SECTION_TYPE, analysis)
 
             If loadGroup.AxialPrimary(loadIndex) > BinaryResources.GetDouble(8) Then
                 report.Add_SimpleText("PWPR resultant Load Group: " & loadIndex)
                 report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
                 PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, False)
 
-                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_XX)))
-                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_YY))
-                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_XX), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_XX))
-                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_YY))
+                beamLoad.MomentX = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(stressPoint.PYpileRES(pointIndex).MBOT_XX)))
+                beamLoad.MomentY = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).MTOP_YY), Math.Abs(stressPoint.PYpileRES(pointIndex).MBOT_YY))
+                beamLoad.ShearX = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).VTOP_XX), Math.Abs(stressPoint.PYpileRES(pointIndex).VBOT_XX))
+                beamLoad.ShearY = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).VTOP_YY), Math.Abs(stressPoint.PYpileRES(pointIndex).VBOT_YY))
 
             Else
 
@@ -142,10 +142,10 @@ Partial Module PileAnalysisModule4
                 report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(-loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
                 PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, True)
 
-                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_XX)))
-                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).MBOT_YY))
-                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_XX), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_XX))
-                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).VTOP_YY), Math.Abs(pileResults.PYpileRES(pointIndex).VBOT_YY))
+                beamLoad.MomentX = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(stressPoint.PYpileRES(pointIndex).MBOT_XX)))
+                beamLoad.MomentY = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).MTOP_YY), Math.Abs(stressPoint.PYpileRES(pointIndex).MBOT_YY))
+                beamLoad.ShearX = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).VTOP_XX), Math.Abs(stressPoint.PYpileRES(pointIndex).VBOT_XX))
+                beamLoad.ShearY = Math.Max(Math.Abs(stressPoint.PYpileRES(pointIndex).VTOP_YY), Math.Abs(stressPoint.PYpileRES(pointIndex).VBOT_YY))
 
             End If
 
@@ -161,7 +161,7 @@ Partial Module PileAnalysisModule4
 
             Dim useUnbraced As Boolean = False
             If anchors(pile.Index).HasExternalPipe And pile.UnbracedMainShaftDoNotUse Then
-                Select Case pileResults.PYpileRES(pointIndex).SECTION_TYPE
+                Select Case stressPoint.PYpileRES(pointIndex).SECTION_TYPE
                     Case 0
                         useUnbraced = True
 
@@ -185,7 +185,7 @@ Partial Module PileAnalysisModule4
             Dim bPASS As Boolean = True
             If anchors(pile.Index).HasExternalRC = True Then
 
-                If pileResults.PYpileRES(pointIndex).SECTION_TYPE = 16 Or pileResults.PYpileRES(pointIndex).SECTION_TYPE = 17 Then
+                If stressPoint.PYpileRES(pointIndex).SECTION_TYPE = 16 Or stressPoint.PYpileRES(pointIndex).SECTION_TYPE = 17 Then
                     bPASS = False
                 End If
             End If
@@ -201,28 +201,28 @@ Partial Module PileAnalysisModule4
                 beamChecker.Analyze_SteelBeamComb(beamSection, beamLoad, checkData, checkLog, SteelCodes.CodeRecords(project.SteelCodeIndex), project.ProjectInfo.UnitSystem, 0, False, report, project.ProjectInfo)
                 NA = checkData.StressCheck
 
-                pileResults.PYpileRES(pointIndex).McapXX = beamChecker.Mall_SteelBeam(beamSection, SteelCodes.CodeRecords(project.SteelCodeIndex), checkData, beamLoad.AxialForce, project.ProjectInfo.UnitSystem, beamLoad.MomentX, beamLoad.MomentY, False, 0, report, beamLoad.ShearX, project.ProjectInfo, beamLoad.ShearY)
+                stressPoint.PYpileRES(pointIndex).McapXX = beamChecker.Mall_SteelBeam(beamSection, SteelCodes.CodeRecords(project.SteelCodeIndex), checkData, beamLoad.AxialForce, project.ProjectInfo.UnitSystem, beamLoad.MomentX, beamLoad.MomentY, False, 0, report, beamLoad.ShearX, project.ProjectInfo, beamLoad.ShearY)
                 If pile.IsHelical = True Then checkData.TorsionalDemand = checkData.SlendernessRatio
 
-                pileResults.PYpileRES(pointIndex).McapYY = checkData.TorsionalDemand
-                pileResults.PYpileRES(pointIndex).Pcap = checkData.Pa
-                pileResults.PYpileRES(pointIndex).VcapBOT = checkData.Utilization
-                pileResults.PYpileRES(pointIndex).VcapTOP = checkData.Utilization
-                pileResults.PYpileRES(pointIndex).VcapBOTYY = checkData.Deflection
-                pileResults.PYpileRES(pointIndex).VcapTOPYY = checkData.Deflection
+                stressPoint.PYpileRES(pointIndex).McapYY = checkData.TorsionalDemand
+                stressPoint.PYpileRES(pointIndex).Pcap = checkData.Pa
+                stressPoint.PYpileRES(pointIndex).VcapBOT = checkData.Utilization
+                stressPoint.PYpileRES(pointIndex).VcapTOP = checkData.Utilization
+                stressPoint.PYpileRES(pointIndex).VcapBOTYY = checkData.Deflection
+                stressPoint.PYpileRES(pointIndex).VcapTOPYY = checkData.Deflection
 
                 If safetyFactor <> BinaryResources.GetDouble(9) Then
-                    pileResults.PYpileRES(pointIndex).McapXX *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).McapYY *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).Pcap *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).VcapBOT *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).VcapTOP = pileResults.PYpileRES(pointIndex).VcapBOT
-                    pileResults.PYpileRES(pointIndex).VcapBOTYY *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).VcapTOPYY = pileResults.PYpileRES(pointIndex).VcapBOTYY
+                    stressPoint.PYpileRES(pointIndex).McapXX *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    stressPoint.PYpileRES(pointIndex).McapYY *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    stressPoint.PYpileRES(pointIndex).Pcap *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    stressPoint.PYpileRES(pointIndex).VcapBOT *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    stressPoint.PYpileRES(pointIndex).VcapTOP = stressPoint.PYpileRES(pointIndex).VcapBOT
+                    stressPoint.PYpileRES(pointIndex).VcapBOTYY *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    stressPoint.PYpileRES(pointIndex).VcapTOPYY = stressPoint.PYpileRES(pointIndex).VcapBOTYY
                 End If
 
 
-                pileResults.PYpileRES(pointIndex).StressCheck = Math.Max(checkData.StressCheck, NA)
+                stressPoint.PYpileRES(pointIndex).StressCheck = Math.Max(checkData.StressCheck, NA)
                 analysis.StressCheckSTR(loadIndex) = Math.Max(Math.Max(analysis.StressCheckSTR(loadIndex), checkData.StressCheck), NA)
 
                 Exit Sub
@@ -230,7 +230,7 @@ Partial Module PileAnalysisModule4
 
             Dim NASTR As Double = BinaryResources.GetDouble(8)
             Dim NASTRshear As Double = BinaryResources.GetDouble(8)
-            CheckStressPointForConcreteSection(loadIndex, beamLoad, pileResults, pointIndex, project, report, anchors(pile.Index).RC, anchors(pile.Index).DetailedSection, anchors(pile.Index).DetailedSectionYY, NASTR, NASTRshear, analysis)
+            CheckStressPointForConcreteSection(loadIndex, beamLoad, stressPoint, pointIndex, project, report, anchors(pile.Index).RC, anchors(pile.Index).DetailedSection, anchors(pile.Index).DetailedSectionYY, NASTR, NASTRshear, analysis)
 
         End Sub
 
@@ -239,16 +239,16 @@ Partial Module PileAnalysisModule4
                                                                             ByRef project As SummaryTableBuilder.DesignSection,
                                                                             ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                             ByRef reports() As FormulaFormatting.FractionBuilder,
-                                                                            ByRef pileResults As MOD_HelicalPileResults.StressPoint,
+                                                                            ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
                                                                             ByVal useMobilized As Boolean,
                                                                             ByRef analysis As MOD_HelicalPileResults.HelicalPileResults,
                                                                             ByRef loadGroup As Loads.LoadGroup,
                                                                             ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef model As CountryLookup.ProjectModel)
 
-            For i1 As Integer = 0 To pileResults.X.GetUpperBound(0)
+            For i1 As Integer = 0 To stressPoint.X.GetUpperBound(0)
                 reports(i1) = New FormulaFormatting.FractionBuilder
 
-                CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, project, anchors, reports(i1), pileResults, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)
+                CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, project, anchors, reports(i1), stressPoint, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)
             Next
         End Sub
 

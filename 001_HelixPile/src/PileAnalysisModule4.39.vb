@@ -11,20 +11,20 @@ Partial Module PileAnalysisModule4
 
         ''' <summary> Στη συνάρτηση αυτή βάζουμε τα αποτελέσματα τους ελέγχους που κάνουμε στη βάση και για τις διαφορες μη-συνεχείς διατομές του σκυροδέματος</summary>
         ''' <remarks>Στο σήμερα καλούμε μόνο τους ελέγχους στη βάση του</remarks>
-        Public Shared Sub CalculateNHsectionMNenvelopes(ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef BasicMrd() As Double, ByRef BasicNrd() As Double, ByRef ResultsFromCPTs As CountryLookup.ProjectModel, Optional ByVal ConcreteIsBrittle As Boolean = False)
+        Public Shared Sub CalculateNHsectionMNenvelopes(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef BasicMrd() As Double, ByRef BasicNrd() As Double, ByRef ResultsFromCPTs As CountryLookup.ProjectModel, Optional ByVal ConcreteIsBrittle As Boolean = False)
             Dim k As Integer = ResultsFromCPTs.NonHelicalSections.Count - 1
             ReDim BasicMrd(k)
             ReDim BasicNrd(k)
             For i As Integer = 0 To k
                 If Not (ResultsFromCPTs.NonHelicalSections(i).Type = 2 Or ResultsFromCPTs.NonHelicalSections(i).Type = 15) Then
-                    If Not ConcreteIsBrittle Then ResultsFromCPTs.NonHelicalSections(i).GetDesignStressBlock_and_ConcreteCodeIndex(ConcreteCapacity.ConcCodeIndex)
+                    If Not ConcreteIsBrittle Then ResultsFromCPTs.NonHelicalSections(i).GetDesignStressBlock_and_ConcreteCodeIndex(designSection.ConcCodeIndex)
                 End If
                 If Not (ResultsFromCPTs.NonHelicalSections(i).Type = 2 OrElse ResultsFromCPTs.NonHelicalSections(i).Type = 15) Then
                     Dim SourceSection As SectionModule.ConcreteSection = CType(ResultsFromCPTs.NonHelicalSections(i).Section, SectionModule.ConcreteSection)
                     Dim SectionCopy As SectionModule.ConcreteSection
                     SectionCopy = New SectionModule.ConcreteSection(0)
                     SourceSection.Copy(SectionCopy)
-                    ShearDesign.ShearCalculator.GetMplsMpl(SectionCopy, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), BasicNrd(i), BasicMrd(i), ResultsFromCPTs.RebarSteel, ResultsFromCPTs.Concrete, ResultsFromCPTs.GeneralInfo, ResultsFromCPTs)
+                    ShearDesign.ShearCalculator.GetMplsMpl(SectionCopy, SlabDesign.MaterialCodes(designSection.ConcCodeIndex), BasicNrd(i), BasicMrd(i), ResultsFromCPTs.RebarSteel, ResultsFromCPTs.Concrete, ResultsFromCPTs.GeneralInfo, ResultsFromCPTs)
                 End If
             Next
 
@@ -32,10 +32,10 @@ Partial Module PileAnalysisModule4
         End Sub
 
         ''' <summary> We have first to check for Bending moments and then using the Beton Kalender function for Shear force. Finally we combine the Moment-Shear check results to find stress appplied</summary>
-        Public Sub CheckStressPointForConcreteSection(ByRef gwp As Integer, ByRef ResultPileBeamLoads As BeamLoadFunctions.BeamLoad, ByRef cpts As MOD_HelicalPileResults.StressPoint, ByRef cp As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef Comments As FormulaFormatting.FractionBuilder, ByRef StagingLoads As SectionModule.ConcreteSection, ByRef UltimateLimitCases As SectionAnalysis.SectionState, ByRef ServiceabilityLimitCases As SectionAnalysis.SectionState, ByRef Localv As Double, ByRef LocalMz As Double, ByRef Fint As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CheckStressPointForConcreteSection(ByRef gwp As Integer, ByRef ResultPileBeamLoads As BeamLoadFunctions.BeamLoad, ByRef cpts As MOD_HelicalPileResults.StressPoint, ByRef cp As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Comments As FormulaFormatting.FractionBuilder, ByRef concreteSection As SectionModule.ConcreteSection, ByRef UltimateLimitCases As SectionAnalysis.SectionState, ByRef ServiceabilityLimitCases As SectionAnalysis.SectionState, ByRef Localv As Double, ByRef LocalMz As Double, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Dim PileFSstr As Double = 1
-            If ConcreteCapacity.Stages(gwp).UseWallFS Then
-                PileFSstr = ConcreteCapacity.Stages(gwp).FS_STR_Wall
+            If designSection.Stages(gwp).UseWallFS Then
+                PileFSstr = designSection.Stages(gwp).FS_STR_Wall
                 Comments.Add_SimpleEqual(ReportText(544), ReportText(941), CStr(Round(PileFSstr, 2)), "CNTR-MS Lat.Val.")
             End If
             Dim Checks(0) As SlabDesign.ConcreteCheckResults
@@ -58,7 +58,7 @@ Partial Module PileAnalysisModule4
                 PointsInverse(0).ShearX = 999
             End If
             Dim ThereAreNoShearTubesAswell As Boolean = False
-            If StagingLoads.Type = 15 Then
+            If concreteSection.Type = 15 Then
                 If UltimateLimitCases.Slices.Count = 0 And UltimateLimitCases.Rebars Is Nothing Then
                     ThereAreNoShearTubesAswell = True
                 Else
@@ -87,7 +87,7 @@ Partial Module PileAnalysisModule4
             'the procedure below can be normally used in concrete sections
             Dim TestSigma As New FormulaFormatting.FractionBuilder
             Dim ShearFlag As Boolean
-            cpts.PYpileRES(cp).VcapXX = CalcShearCapConcreteSection(StagingLoads, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), Points(0), TestSigma, True, ConcreteCapacity.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
+            cpts.PYpileRES(cp).VcapXX = CalcShearCapConcreteSection(concreteSection, SlabDesign.MaterialCodes(designSection.ConcCodeIndex), Points(0), TestSigma, True, designSection.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
 
             cpts.PYpileRES(cp).VcapXX *= 1 / PileFSstr
             cpts.PYpileRES(cp).VcapBOT = cpts.PYpileRES(cp).VcapXX
@@ -118,13 +118,13 @@ Partial Module PileAnalysisModule4
 
             End If
 
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), Checks(0).StressCheck)
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), Checks(0).StressCheckV)
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), ChecksInverse(0).StressCheck)
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), ChecksInverse(0).StressCheckV)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), Checks(0).StressCheck)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), Checks(0).StressCheckV)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), ChecksInverse(0).StressCheck)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), ChecksInverse(0).StressCheckV)
 
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheck)
-            Fint.StressCheckSTR(gwp) = Max(Fint.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheckV)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheck)
+            pileResults.StressCheckSTR(gwp) = Max(pileResults.StressCheckSTR(gwp), cpts.PYpileRES(cp).StressCheckV)
 
         End Sub
 
@@ -150,43 +150,43 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults, ByRef CorrosionCheckResults As MOD_Helical.Helical_Pile)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef helicalPile As MOD_Helical.Helical_Pile)
 
 
             Beam.Type = 1
-            Beam.D = SteelPipeProperties.Dp
+            Beam.D = anchor.Dp
             Beam.E = 210000
 
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
                 Beam.E *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).E
             End If
 
-            Beam.tP = SteelPipeProperties.Tp
-            Beam.A = SteelPipeProperties.A
+            Beam.tP = anchor.Tp
+            Beam.A = anchor.A
 
-            Beam.Ixx = SteelPipeProperties.I
+            Beam.Ixx = anchor.I
             Beam.Iyy = Beam.Ixx
 
-            Beam.J = SteelPipeProperties.J
+            Beam.J = anchor.J
 
-            Beam.Sxx = SteelPipeProperties.Sxx
+            Beam.Sxx = anchor.Sxx
             Beam.Syy = Beam.Sxx
 
-            Beam.Zxx = SteelPipeProperties.Zxx
-            Beam.Zyy = SteelPipeProperties.Zxx
+            Beam.Zxx = anchor.Zxx
+            Beam.Zyy = anchor.Zxx
 
-            Beam.Fy = SteelPipeProperties.Fy
-            Beam.rT = SteelPipeProperties.r
+            Beam.Fy = anchor.Fy
+            Beam.rT = anchor.r
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.TlossSteel(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.TlossSteel(sectionIndex) / 2
-                Beam.tP -= AxialForces.TlossSteel(sectionIndex)
+            If pileResults.TlossSteel(sectionIndex) > 0 Then
+                Beam.D -= pileResults.TlossSteel(sectionIndex) / 2
+                Beam.tP -= pileResults.TlossSteel(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
-            Select Case SteelPipeProperties.SectionType
+            Select Case anchor.SectionType
                 Case 1
                     Beam.tw = Beam.D / 2
                     Beam.tf = Beam.tw
@@ -197,38 +197,38 @@ Partial Module PileAnalysisModule4
                     Beam.bf = Beam.D
             End Select
 
-            If SteelPipeProperties.HasExternalPipe And CorrosionCheckResults.Lexternal > 0 Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.A
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.Dp
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.Tp
-                Dim Iext As Double = SteelPipeProperties.ExternalPipe.I
-                If AxialForces.TlossSteel(sectionIndex) > 0 Then
-                    tPext -= AxialForces.TlossSteel(sectionIndex) / 2
+            If anchor.HasExternalPipe And helicalPile.Lexternal > 0 Then
+                Dim Aext As Double = anchor.ExternalPipe.A
+                Dim DpExt As Double = anchor.ExternalPipe.Dp
+                Dim tPext As Double = anchor.ExternalPipe.Tp
+                Dim Iext As Double = anchor.ExternalPipe.I
+                If pileResults.TlossSteel(sectionIndex) > 0 Then
+                    tPext -= pileResults.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.TlossSteel(sectionIndex)
+                    DpExt -= pileResults.TlossSteel(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
                 End If
-                Beam.A = SteelPipeProperties.A + Aext
+                Beam.A = anchor.A + Aext
 
-                If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
+                If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - anchor.A) * anchor.Ec / Beam.E
 
-                Beam.Ixx = Iext + SteelPipeProperties.I
+                Beam.Ixx = Iext + anchor.I
                 Beam.Iyy = Beam.Ixx
                 Beam.J = Beam.Ixx + Beam.Iyy
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.Zxx)
+                Beam.Zxx = Max(Beam.Sxx, anchor.ExternalPipe.Zxx)
                 Beam.Zyy = Beam.Zxx
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
 
-            ElseIf AxialForces.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
-                If SteelPipeProperties.SectionType <> 0 Then Exit Sub
+            ElseIf pileResults.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+                If anchor.SectionType <> 0 Then Exit Sub
                 Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                 Beam.Iyy = Beam.Ixx
                 Beam.Sxx = Beam.Ixx / (0.5 * Beam.D)
@@ -239,7 +239,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByRef FoundationType As Integer, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Dim UseExternalPipe, IncreaseRadius As Boolean
             Select Case FoundationType
                 Case 2
@@ -254,47 +254,47 @@ Partial Module PileAnalysisModule4
                 Case 0
             End Select
 
-            PassToSteelBeam(Beam, SteelPipeProperties, sectionIndex, UseExternalPipe, IncreaseRadius, AxialForces)
+            PassToSteelBeam(Beam, anchor, sectionIndex, UseExternalPipe, IncreaseRadius, pileResults)
 
         End Sub
 
-        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef SteelPipeProperties As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef AxialForces As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef Beam As SteelBeamXml.SteelBeamSection, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef sectionIndex As Integer, ByVal UseExternalPipe As Boolean, ByVal IncreaseRadius As Boolean, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
 
 
             Beam.Type = 1
-            Beam.D = SteelPipeProperties.Dp
+            Beam.D = anchor.Dp
             Beam.E = 210000
 
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
                 Beam.E *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).E
             End If
 
-            Beam.tP = SteelPipeProperties.Tp
-            Beam.A = SteelPipeProperties.A
+            Beam.tP = anchor.Tp
+            Beam.A = anchor.A
 
-            Beam.Ixx = SteelPipeProperties.I
+            Beam.Ixx = anchor.I
             Beam.Iyy = Beam.Ixx
 
-            Beam.J = SteelPipeProperties.J
+            Beam.J = anchor.J
 
-            Beam.Sxx = SteelPipeProperties.Sxx
+            Beam.Sxx = anchor.Sxx
             Beam.Syy = Beam.Sxx
 
-            Beam.Zxx = SteelPipeProperties.Zxx
-            Beam.Zyy = SteelPipeProperties.Zxx
+            Beam.Zxx = anchor.Zxx
+            Beam.Zyy = anchor.Zxx
 
-            Beam.Fy = SteelPipeProperties.Fy
-            Beam.rT = SteelPipeProperties.r
+            Beam.Fy = anchor.Fy
+            Beam.rT = anchor.r
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.TlossSteel(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.TlossSteel(sectionIndex) / 2
-                Beam.tP -= AxialForces.TlossSteel(sectionIndex)
+            If pileResults.TlossSteel(sectionIndex) > 0 Then
+                Beam.D -= pileResults.TlossSteel(sectionIndex) / 2
+                Beam.tP -= pileResults.TlossSteel(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
-            Select Case SteelPipeProperties.SectionType
+            Select Case anchor.SectionType
                 Case 1
                     Beam.tw = Beam.D / 2
                     Beam.tf = Beam.tw
@@ -306,22 +306,22 @@ Partial Module PileAnalysisModule4
             End Select
 
             If UseExternalPipe Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.A
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.Dp
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.Tp
-                Dim Iext As Double = SteelPipeProperties.ExternalPipe.I
-                If AxialForces.TlossSteel(sectionIndex) > 0 Then
-                    tPext -= AxialForces.TlossSteel(sectionIndex) / 2
+                Dim Aext As Double = anchor.ExternalPipe.A
+                Dim DpExt As Double = anchor.ExternalPipe.Dp
+                Dim tPext As Double = anchor.ExternalPipe.Tp
+                Dim Iext As Double = anchor.ExternalPipe.I
+                If pileResults.TlossSteel(sectionIndex) > 0 Then
+                    tPext -= pileResults.TlossSteel(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.TlossSteel(sectionIndex)
+                    DpExt -= pileResults.TlossSteel(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
                 End If
                 If IncreaseRadius Then
-                    Beam.A = SteelPipeProperties.A + Aext
-                    If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - SteelPipeProperties.A) * SteelPipeProperties.Ec / Beam.E
-                    Beam.Ixx = Iext + SteelPipeProperties.I
+                    Beam.A = anchor.A + Aext
+                    If tPext > 0 Then Beam.A += (PI / 4 * (DpExt - 2 * tPext) ^ 2 - anchor.A) * anchor.Ec / Beam.E
+                    Beam.Ixx = Iext + anchor.I
                 Else
                     Beam.A = Aext
                     Beam.Ixx = Iext
@@ -331,15 +331,15 @@ Partial Module PileAnalysisModule4
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.Zxx)
+                Beam.Zxx = Max(Beam.Sxx, anchor.ExternalPipe.Zxx)
                 Beam.Zyy = Beam.Zxx
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
                 Exit Sub
-            ElseIf AxialForces.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
-                If SteelPipeProperties.SectionType = 0 Then
+            ElseIf pileResults.TlossSteel(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+                If anchor.SectionType = 0 Then
                     Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                     Beam.Iyy = Beam.Ixx
                     Beam.Sxx = Beam.Ixx / (0.5 * Beam.D)
@@ -350,10 +350,10 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            If SteelPipeProperties.SectionType = 0 Then
+            If anchor.SectionType = 0 Then
                 If IncreaseRadius Then
-                    Dim Ai As Double = PI / 4 * (SteelPipeProperties.Dp - SteelPipeProperties.Tp * 2) ^ 2
-                    Beam.A = SteelPipeProperties.A + Ai / BinaryResources.GetDouble(93)
+                    Dim Ai As Double = PI / 4 * (anchor.Dp - anchor.Tp * 2) ^ 2
+                    Beam.A = anchor.A + Ai / BinaryResources.GetDouble(93)
                 End If
 
             End If
@@ -408,9 +408,9 @@ Partial Module PileAnalysisModule4
             X.ShearY = X.ShearY * Factor
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef SteelDesign As SteelBeamXml.BeamCheckData, ByRef i As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef ResultsFromCPTs As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassBeamCheckOptions(ByRef SteelDesign As SteelBeamXml.BeamCheckData, ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
 
-            SteelDesign.Ltotal = ResultsFromCPTs.Lunbraced(i)
+            SteelDesign.Ltotal = pileResults.Lunbraced(i)
             SteelDesign.Ltotal = Max(SteelDesign.Ltotal, 279.5)
             SteelDesign.Ly = SteelDesign.Ltotal
             SteelDesign.Lx = SteelDesign.Ltotal
@@ -419,7 +419,7 @@ Partial Module PileAnalysisModule4
             SteelDesign.Ky = 1
             SteelDesign.IsSwayFrame = False
 
-            SteelDesign.GoverningClause = ConcreteCapacity.SteelCodeIndex
+            SteelDesign.GoverningClause = designSection.SteelCodeIndex
             SteelDesign.CheckCode = 0
             SteelDesign.IsBraced = False
             SteelDesign.AppliedLoad = 0

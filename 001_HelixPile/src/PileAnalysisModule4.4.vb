@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         ''' Computes capacities for every stage from 0 to nHor. The branch taken depends on
         ''' pile.GeneralType, and each stage gets its own correlation builder.
         ''' </summary>
-        Public Sub CalculateCapacitiesBase(ByRef seismicity As CountryLookup.ProjectModel,
+        Public Sub CalculateCapacitiesBase(ByRef project As CountryLookup.ProjectModel,
                                   ByRef geotech As SummaryTableBuilder.DesignSection, ByRef corrosion() As MOD_Helical.Helical_Anchor,
                                   ByRef stratigraphy As BoringHelpers.Boring, ByRef soilParams As List(Of EarthPressure.SoilLayer2),
                                   ByRef correlations() As FormulaFormatting.FractionBuilder,
@@ -29,7 +29,7 @@ Partial Module PileAnalysisModule4
             If pile.IsHelical Then
                 ' Plate positions must exist before the upper bound is read and before the result
                 ' arrays are sized.
-                pile.GeneratePlatePositions(calculateQc, seismicity.ExtraSettings)
+                pile.GeneratePlatePositions(calculateQc, project.ExtraSettings)
                 nPipes_Checked = pile.MyPlates.GetUpperBound(0)
             End If
             ' When this is False, the anchor result arrays keep their current size and contents.
@@ -60,7 +60,7 @@ Partial Module PileAnalysisModule4
                         ' capacities.
                         CalculateCorrosionThickness(i, corrosion(pile.Index), NSPTs(Math.Min(i, stageVariabile)), pile, anchor)
 
-                        CalculateCapacities_Helical(seismicity, geotech, pile, NSPTs(Math.Min(i, stageVariabile)), i, corrosion, stratigraphy, soilParams, correlations(i), anchor, applyStepLoad, False,
+                        CalculateCapacities_Helical(project, geotech, pile, NSPTs(Math.Min(i, stageVariabile)), i, corrosion, stratigraphy, soilParams, correlations(i), anchor, applyStepLoad, False,
                                                     tauOvrd,
                                                     qOvrd)
                     Next
@@ -75,7 +75,7 @@ Partial Module PileAnalysisModule4
                             qOvrd = overridingLowerTipElevation(i)
                         End If
 
-                        CalculateCapacities_NH(seismicity, geotech, i, corrosion, stratigraphy, soilParams, correlations(i), NSPTs(Math.Min(i, stageVariabile)), pile, anchor, applyStepLoad, tauOvrd, qOvrd)
+                        CalculateCapacities_NH(project, geotech, i, corrosion, stratigraphy, soilParams, correlations(i), NSPTs(Math.Min(i, stageVariabile)), pile, anchor, applyStepLoad, tauOvrd, qOvrd)
                     Next
                 Case enums.GeneralPileType.DS
                     For i = 0 To deepestLevelPassed
@@ -89,7 +89,7 @@ Partial Module PileAnalysisModule4
                         If overridingLowerTipElevation IsNot Nothing Then
                             qOvrd = overridingLowerTipElevation(i)
                         End If
-                        CalculateCapacities_StoneColumn(seismicity, geotech, i, corrosion, stratigraphy, soilParams, correlations(i), NSPTs(Math.Min(i, stageVariabile)), pile, anchor, applyStepLoad, tauOvrd, qOvrd)
+                        CalculateCapacities_StoneColumn(project, geotech, i, corrosion, stratigraphy, soilParams, correlations(i), NSPTs(Math.Min(i, stageVariabile)), pile, anchor, applyStepLoad, tauOvrd, qOvrd)
                     Next
             End Select
         End Sub
@@ -97,15 +97,15 @@ Partial Module PileAnalysisModule4
         ''' <summary>
         ''' Computes a single stage-0 helical capacity for torque checks, with no tip overrides.
         ''' </summary>
-        Public Sub CalculateCapacitiesForTorque(ByRef seismicity As CountryLookup.ProjectModel,
+        Public Sub CalculateCapacitiesForTorque(ByRef project As CountryLookup.ProjectModel,
                                                 ByRef Index As Integer, ByRef geotech As SummaryTableBuilder.DesignSection,
                                                 ByRef corrosion() As MOD_Helical.Helical_Anchor,
                                                 ByRef stratigraphy As BoringHelpers.Boring,
                                                 ByRef soilParameters As List(Of EarthPressure.SoilLayer2),
-                                                ByRef pile As MOD_Helical.Helical_Pile, ByRef nspt As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByVal applyStepLoad As Boolean)
+                                                ByRef pile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef anchor As MOD_HelicalPileResults.HelicalPileResults, ByVal applyStepLoad As Boolean)
             Dim nPipes_Checked As Integer = -1
             If pile.IsHelical Then
-                pile.GeneratePlatePositions(False, seismicity.ExtraSettings)
+                pile.GeneratePlatePositions(False, project.ExtraSettings)
                 ' The plate count comes from the anchor table by pile.Index. Subtracting 1 gives
                 ' the upper bound that Redim_ResultsNstages expects.
                 nPipes_Checked = CountryLookup.HelicalAnchors(pile.Index).GetNumberOfPlates() - 1
@@ -118,11 +118,11 @@ Partial Module PileAnalysisModule4
             anchor.Redim_ResultsNstages(0, True, nPipes_Checked)
             CalculateUnbracedLengths(geotech, DeepestLevelPassed, pile, anchor)
 
-            CalculateCorrosionThickness(0, corrosion(pile.Index), nspt, pile, anchor)
+            CalculateCorrosionThickness(0, corrosion(pile.Index), analysisSettings, pile, anchor)
 
             ' A throwaway builder, since the caller gets no correlation output.
             Dim supportEl As New FormulaFormatting.FractionBuilder
-            CalculateCapacities_Helical(seismicity, geotech, pile, nspt, 0, corrosion, stratigraphy, soilParameters, supportEl, anchor, applyStepLoad, True, BinaryResources.GetDouble(9), BinaryResources.GetDouble(9))
+            CalculateCapacities_Helical(project, geotech, pile, analysisSettings, 0, corrosion, stratigraphy, soilParameters, supportEl, anchor, applyStepLoad, True, BinaryResources.GetDouble(9), BinaryResources.GetDouble(9))
 
         End Sub
 

@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.CompilerServices
 Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CheckMechanicalStrength(ByRef pile As MOD_Helical.Helical_Pile, ByRef sup As MOD_Helical.Helical_Anchor, ByRef i As Integer, ByRef geotechparam As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As MOD_HelicalPileResults.HelicalPileResults, ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub CheckMechanicalStrength(ByRef pile As MOD_Helical.Helical_Pile, ByRef sup As MOD_Helical.Helical_Anchor, ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef pResults As SteelCodes.SteelCode, ByRef TextBlock As FormulaFormatting.FractionBuilder, ByRef G As MOD_HelicalPileResults.HelicalPileResults, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Shear load due  to the mechanical connection of central pile
             Dim PeakForceX As Double, QmechSTR As Double, PmechSTR As Double
             If Not (G.Fx(i) >= BinaryResources.GetDouble(8)) AndAlso sup.HasMechanicalConnection Then
@@ -14,7 +14,7 @@ Partial Friend Module PileAnalysisModule4
                                           CStr(System.Math.Round(PeakForceX, CountryLookup.Project3D.GeneralInfo.RoundingDigits)),
                                           CountryLookup.Project3D.GeneralInfo.SepChar)
                 PmechSTR = pResults.Yield
-                PmechSTR = Loads.MyTB.AllSTR
+                PmechSTR = analysisSettings.MyTB.AllSTR
                 TextBlock.Add_SimpleEqual("P = " & "α(z;Lfix"" + dz)" & " = " & GeometryHelpers.ConfigTextSeven, "Tn", CStr(System.Math.Round(PmechSTR, 3)), " or ")
                 PmechSTR = System.Math.Min(PmechSTR, BinaryResources.GetDouble(9))
                 QmechSTR = PmechSTR * sup.QyMechanical
@@ -37,8 +37,8 @@ Partial Friend Module PileAnalysisModule4
                                                             ByRef NodeIndex As Integer,
                                                             ByRef GeoCode As ConcreteCodeDefaults.ConcreteCode,
                                                             ByRef geotechparam As SteelCodes.SteelCode,
-                                                            ByRef ConstCode As ProjectInfoHelper.ProjectInfo2,
-                                                            ByRef soilData As SectionModule.ConcreteSection,
+                                                            ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
+                                                            ByRef concreteSection As SectionModule.ConcreteSection,
                                                             ByRef GeneralInfo As CountryLookup.ProjectModel) As Double
             '*************************************************
             'CSEC accepted axial capacity for models of horizontal interface and
@@ -48,38 +48,38 @@ Partial Friend Module PileAnalysisModule4
             Dim cLs As Integer
             Dim Qtot As Double
             'Consider now adjustment for all components
-            Dim Ast As Double = soilData.ReturnTotalLongBarArea
-            Dim Ac As Double = soilData.ReturnNetConcreteArea(Ast, GeneralInfo)
+            Dim Ast As Double = concreteSection.ReturnTotalLongBarArea
+            Dim Ac As Double = concreteSection.ReturnNetConcreteArea(Ast, GeneralInfo)
             'Check if SoilSection Aggregated FY and FC should be modified.
             Dim phiReduced As Boolean = False
             If GeoCode.IsAS3600_2018 AndAlso NodeIndex >= 0 Then
                 phiReduced = True
             End If
-            GeoCode.ReturnDesignFyFc(soilData.ConcreteStrength, fy, soilData.SteelYieldStrength, FyBars, False, 6, phiReduced)
+            GeoCode.ReturnDesignFyFc(concreteSection.ConcreteStrength, fy, concreteSection.SteelYieldStrength, FyBars, False, 6, phiReduced)
             If GeoCode.IsAS3600_2018 Then
-                Dim alpha1 As Double = ShearDesign.ShearCalculator.AS3600_2018_ReturnAlpha1(soilData.ConcreteStrength, ConstCode)
+                Dim alpha1 As Double = ShearDesign.ShearCalculator.AS3600_2018_ReturnAlpha1(concreteSection.ConcreteStrength, projectInfo)
                 fy *= alpha1
             End If
             If NodeIndex >= 0 Then
-                Li = soilData.Height
-                If soilData.Type = 0 Then
-                    Li = soilData.Height
+                Li = concreteSection.Height
+                If concreteSection.Type = 0 Then
+                    Li = concreteSection.Height
                 End If
                 cLs = pile.PileInstallMethod
-                Qtot += fy * Ac * ConstCode.Ratio
+                Qtot += fy * Ac * projectInfo.Ratio
 
             End If
-            If soilData.HasSteelBeams Then
-                If soilData.SteelBeams.Count > 0 Then
-                    For k = 0 To soilData.SteelBeams.Count - 1
-                        If (Not soilData.SteelBeams(k).IsInterior) Then
-                            Dim FyDesign As Double = (soilData.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness)
-                            Dim AreaSteel As Double = soilData.SteelBeams(k).SteelSection.A
-                            Qtot += FyDesign * AreaSteel * ConstCode.Ratio
+            If concreteSection.HasSteelBeams Then
+                If concreteSection.SteelBeams.Count > 0 Then
+                    For k = 0 To concreteSection.SteelBeams.Count - 1
+                        If (Not concreteSection.SteelBeams(k).IsInterior) Then
+                            Dim FyDesign As Double = (concreteSection.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness)
+                            Dim AreaSteel As Double = concreteSection.SteelBeams(k).SteelSection.A
+                            Qtot += FyDesign * AreaSteel * projectInfo.Ratio
                         Else
-                            Dim FyDesign As Double = soilData.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness
-                            Dim AreaSteel As Double = soilData.SteelBeams(k).SteelSection.A
-                            Qtot += FyDesign * AreaSteel * ConstCode.Ratio
+                            Dim FyDesign As Double = concreteSection.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness
+                            Dim AreaSteel As Double = concreteSection.SteelBeams(k).SteelSection.A
+                            Qtot += FyDesign * AreaSteel * projectInfo.Ratio
                         End If
                     Next
 
@@ -87,23 +87,23 @@ Partial Friend Module PileAnalysisModule4
             End If
             'Rebar prestress and threadbar
             If Ast > BinaryResources.GetDouble(8) Then
-                Qtot += FyBars * Ast * ConstCode.Ratio
+                Qtot += FyBars * Ast * projectInfo.Ratio
             End If
-            If soilData.PrestressType > 0 Then
-                Dim Qcrackprestress As Double = soilData.returnTotalprestressForce
+            If concreteSection.PrestressType > 0 Then
+                Dim Qcrackprestress As Double = concreteSection.returnTotalprestressForce
                 If NodeIndex >= 0 Then
                     Qtot -= Qcrackprestress
                 ElseIf pile.Type = 2 Then
                     If Not GeoCode.UsesStrengthDesign Then
-                        Qtot += soilData.ReturnTotalprestressTensionCap * GeoCode.AllowTension
+                        Qtot += concreteSection.ReturnTotalprestressTensionCap * GeoCode.AllowTension
                     Else
-                        Qtot += soilData.ReturnTotalprestressTensionCap / GeoCode.gSteel
+                        Qtot += concreteSection.ReturnTotalprestressTensionCap / GeoCode.gSteel
                     End If
                 Else
                     If Not GeoCode.UsesStrengthDesign Then
-                        Qtot += soilData.ReturnTotalprestressTensionCap * GeoCode.AllowTension
+                        Qtot += concreteSection.ReturnTotalprestressTensionCap * GeoCode.AllowTension
                     Else
-                        Qtot += soilData.ReturnTotalprestressTensionCap / GeoCode.gSteel
+                        Qtot += concreteSection.ReturnTotalprestressTensionCap / GeoCode.gSteel
                     End If
 
                     Qtot -= Qcrackprestress
@@ -116,17 +116,17 @@ Partial Friend Module PileAnalysisModule4
                                                         ByRef iSoilLayer As Integer,
                                                         ByRef i As Integer,
                                                         ByRef geoCode As BuildingCodeTables.CodeSet,
-                                                        ByRef constCode As ProjectInfoHelper.ProjectInfo2,
+                                                        ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                         ByRef TextBlock As FormulaFormatting.FractionBuilder,
                                                         ByRef DoApplyConcreteStress As Boolean,
                                                         ByRef G As MOD_HelicalPileResults.HelicalPileResults,
-                                                        ByRef Loads As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                        ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                         ByRef GeneralInfo As CountryLookup.ProjectModel) As Double
             Dim MinAxBearing As Double
             Dim AxBearing As New List(Of Double)
             For j As Integer = 1 To pile.Li.Count
                 TextBlock.Add_SimpleText("Subsegment " & j)
-                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Li(j - 1).LowerBound, 3)) & constCode.Panel & ", Lf = " & CStr(System.Math.Round(pile.Li(j - 1).UpperBound, 3)) & constCode.Panel)
+                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Li(j - 1).LowerBound, 3)) & projectInfo.Panel & ", Lf = " & CStr(System.Math.Round(pile.Li(j - 1).UpperBound, 3)) & projectInfo.Panel)
                 Dim Li As Double = pile.Li(j - 1).LowerBound + BinaryResources.GetDouble(240)
                 Dim Lf As Double = pile.Li(j - 1).UpperBound - BinaryResources.GetDouble(240)
                 If CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).soilid = 3 Then
@@ -139,9 +139,9 @@ Partial Friend Module PileAnalysisModule4
                         Dim ConcreteExtArea As Double = soilData.SteelSection_ExternalConcreteArea
                         Dim ConcreteIntArea As Double = soilData.SteelSection_InternalConcreteArea
                         Check = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
-                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock, ConcreteIntArea, ConcreteExtArea, soilData.ConcreteStrength, Check))
+                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, projectInfo, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock, ConcreteIntArea, ConcreteExtArea, soilData.ConcreteStrength, Check))
                     Else
-                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock))
+                        AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, projectInfo, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).IsFilled, TextBlock))
                     End If
                 Else
                     Dim IsConfined As Boolean = False
@@ -149,10 +149,10 @@ Partial Friend Module PileAnalysisModule4
                     Dim NodeB As Integer
                     GetNodeIndexes(NodeA, NodeB, G.StressPoints(iSoilLayer), Li, Lf)
                     IsConfined = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
-                    AxBearing.Add(AxialCapacityWithPileSTRcodeConcTimb(GeneralInfo, Loads, pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).ConcreteData, TextBlock, IsConfined, BinaryResources.GetFloat(20)))
+                    AxBearing.Add(AxialCapacityWithPileSTRcodeConcTimb(GeneralInfo, analysisSettings, pile, i, geoCode, projectInfo, CountryLookup.NonHelicalSections(pile.Li(j - 1).NonHelicalIndex).ConcreteData, TextBlock, IsConfined, BinaryResources.GetFloat(20)))
                 End If
             Next
-            If DoApplyConcreteStress Then CalculatePcapOnStressPoints(G.StressPoints(iSoilLayer), AxBearing, i, geoCode, constCode, TextBlock, pile, Loads, GeneralInfo)
+            If DoApplyConcreteStress Then CalculatePcapOnStressPoints(G.StressPoints(iSoilLayer), AxBearing, i, geoCode, projectInfo, TextBlock, pile, analysisSettings, GeneralInfo)
             MinAxBearing = AxBearing(0)
             For k = 2 To AxBearing.Count
                 MinAxBearing = System.Math.Min(MinAxBearing, AxBearing(k - 1))

@@ -258,12 +258,12 @@ Partial Friend Module PileAnalysisModule4
             Return bt
         End Function
 
-        Public Sub GetNodeIndexes(ByRef UppNode_Ind As Integer, ByRef LowNode_Ind As Integer, ByRef SilLayDataEx As MOD_HelicalPileResults.StressPoint, ByVal upper_range As Single, ByVal lower_range As Single)
-            UppNode_Ind = SilLayDataEx.Z.GetUpperBound(BinaryResources.GetInt(1))
+        Public Sub GetNodeIndexes(ByRef UppNode_Ind As Integer, ByRef LowNode_Ind As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByVal upper_range As Single, ByVal lower_range As Single)
+            UppNode_Ind = stressPoint.Z.GetUpperBound(BinaryResources.GetInt(1))
             LowNode_Ind = BinaryResources.GetInt(1)
 
-            For j As Integer = BinaryResources.GetInt(1) To SilLayDataEx.Z.GetUpperBound(BinaryResources.GetInt(1))
-                Dim zplus As Single = StressPointDistanceFromStart(j, SilLayDataEx)
+            For j As Integer = BinaryResources.GetInt(1) To stressPoint.Z.GetUpperBound(BinaryResources.GetInt(1))
+                Dim zplus As Single = StressPointDistanceFromStart(j, stressPoint)
                 If zplus > upper_range And zplus < lower_range Then
                     UppNode_Ind = System.Math.Min(UppNode_Ind, j)
                     LowNode_Ind = System.Math.Max(LowNode_Ind, j)

@@ -2,14 +2,14 @@ Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
 #Region "Adjust Stress Design Shear"
-        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityFormula As New CapacityFormulas.ShaftCapacity()
-            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(0)), TextDecoder.Decode("", 57438), CallType.Get))
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(0)), TextDecoder.Decode("", 57438), CallType.Get))
             Dim pp As Double
 
-            For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
-                If CLateralFoundation.SVeff(sp) > BinaryResources.GetDouble(8) Then
+            For sp As Integer = 1 To stressPoint.SVeff.GetUpperBound(0)
+                If stressPoint.SVeff(sp) > BinaryResources.GetDouble(8) Then
                     Dim sampleindex As Integer = sp - 1
                     Exit For
                 End If
@@ -17,24 +17,24 @@ Partial Friend Module PileAnalysisModule4
 
             WorkingBoundary *= CProject.ProjectInfo.x
 
-            For s As Integer = 0 To CLateralFoundation.SL.GetUpperBound(0)
-                If CLateralFoundation.SL(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(s), CProject) - CLateralFoundation.Z(s)
+            For s As Integer = 0 To stressPoint.SL.GetUpperBound(0)
+                If stressPoint.SL(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), CProject) - stressPoint.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        CLateralFoundation.tf_shaft(s) = capacityFormula.Returnfs(CLateralFoundation.SL(s).qS, CLateralFoundation.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
+                        stressPoint.tf_shaft(s) = capacityFormula.Returnfs(stressPoint.SL(s).qS, stressPoint.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
                     End If
                 End If
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityCalculator As New PileCapacityStatic.PileCapacityCalculator()
-            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(0)), TextDecoder.Decode("", 58906), CallType.Get))
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(0)), TextDecoder.Decode("", 58906), CallType.Get))
             Dim pp As Double
 
-            For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
-                If CLateralFoundation.SVeff(sp) > BinaryResources.GetDouble(8) Then
+            For sp As Integer = 1 To stressPoint.SVeff.GetUpperBound(0)
+                If stressPoint.SVeff(sp) > BinaryResources.GetDouble(8) Then
                     Dim sampleindex As Integer = sp - 1
                     Exit For
                 End If
@@ -42,11 +42,11 @@ Partial Friend Module PileAnalysisModule4
 
             WorkingBoundary *= CProject.ProjectInfo.x
 
-            For s As Integer = 0 To CLateralFoundation.SL.GetUpperBound(0)
-                If CLateralFoundation.SL(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(s), CProject) - CLateralFoundation.Z(s)
+            For s As Integer = 0 To stressPoint.SL.GetUpperBound(0)
+                If stressPoint.SL(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), CProject) - stressPoint.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        CLateralFoundation.tf_shaft(s) = capacityCalculator.Returnfs(CLateralFoundation.SL(s).SoilType, CLateralFoundation.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, CLateralFoundation.SL(s).SVeff)
+                        stressPoint.tf_shaft(s) = capacityCalculator.Returnfs(stressPoint.SL(s).SoilType, stressPoint.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, stressPoint.SL(s).SVeff)
                     End If
                 End If
             Next
@@ -55,15 +55,15 @@ Partial Friend Module PileAnalysisModule4
         ''' <summary>
         ''' Adjust supported soil shear stress for each soil layer of the pile element
         ''' </summary>
-        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As MOD_HelicalPileResults.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
 
             Dim i As Integer
 
-            For i = 0 To CLateralFoundation.SL.GetUpperBound(0)
-                If CLateralFoundation.SL(i).qC >= BinaryResources.GetDouble(8) Then
-                    Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.NHsectionID(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
-                    Dim su As Double = CLateralFoundation.SL(i).UndrainedShearStrength
-                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.X(i), CProject) - CLateralFoundation.Z(i)
+            For i = 0 To stressPoint.SL.GetUpperBound(0)
+                If stressPoint.SL(i).qC >= BinaryResources.GetDouble(8) Then
+                    Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
+                    Dim su As Double = stressPoint.SL(i).UndrainedShearStrength
+                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(i), CProject) - stressPoint.Z(i)
                     Dim sampleIndex As Integer = CSoilModel.FindIndexAtDepth(pp)
                     Dim isCohesive As Boolean = False
                     If sampleIndex >= 0 Then
@@ -71,17 +71,17 @@ Partial Friend Module PileAnalysisModule4
                         If su > BinaryResources.GetDouble(8) Then
                             isCohesive = True
                         End If
-                    ElseIf CLateralFoundation.SL(i).SoilType = 1 Then
+                    ElseIf stressPoint.SL(i).SoilType = 1 Then
                         isCohesive = True
                     End If
-                    CLateralFoundation.tf_shaft(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SL(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
+                    stressPoint.tf_shaft(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, stressPoint.SL(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
                 End If
             Next
 
         End Sub
 #End Region
 
-        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As MOD_Helical.Helical_Anchor, ByRef CLateralDesignStandard As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CAnchor As MOD_Helical.Helical_Pile, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef CLateralDesignStandard As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef CAnchor As MOD_Helical.Helical_Pile, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim TGalvonized As Double = CAnchor.Tgalvanize
 
@@ -134,7 +134,7 @@ Partial Friend Module PileAnalysisModule4
 
             End Select
 
-            If CLateralFoundation.SectionType = 1 Then
+            If anchor.SectionType = 1 Then
                 CorrosionLoss /= BinaryResources.GetDouble(11)
             End If
 
@@ -149,21 +149,21 @@ Partial Friend Module PileAnalysisModule4
             LaterCalcAnchor.TlossProtect(CalculatedPhase) = ThLoss
         End Sub
 
-        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As MOD_Helical.Helical_Anchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim DsbL As Double = CAnchor.Tp 'Not corroded section
             Dim DL As Double = CAnchor.Dp 'Not corroded section
-            a_CSectionProcess.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
+            report.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
             DL -= LaterCalcAnchor.TlossSteel(CalculatedPhase) * BinaryResources.GetDouble(17)
-            a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Dp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
-            a_CSectionProcess.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
+            report.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Dp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+            report.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
 
             If CAnchor.SectionType = 1 Then
                 DsbL = DL / BinaryResources.GetDouble(11)
             Else
                 DsbL -= LaterCalcAnchor.TlossSteel(CalculatedPhase)
-                a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Tp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
-                a_CSectionProcess.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
+                report.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.Tp, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+                report.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
             End If
 
             If DsbL <= BinaryResources.GetDouble(8) Then
@@ -176,15 +176,15 @@ Partial Friend Module PileAnalysisModule4
             Select Case CAnchor.SectionType
                 Case 1
                     WorkStructureReductionFactor = (DL / CAnchor.Dp) ^ BinaryResources.GetDouble(11)
-                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", "Tp,current", "Tp,current-2*AnchorCorrosionLoss", "- 1.0mm", "Tp,current", "Dp-CorrosionLoss*2)", "- 1.0mm", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+                    report.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", "Tp,current", "Tp,current-2*AnchorCorrosionLoss", "- 1.0mm", "Tp,current", "Dp-CorrosionLoss*2)", "- 1.0mm", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
                 Case 0
                     WorkStructureReductionFactor = Math.Max(StrutFunctions.PipeA(DL, DsbL, BinaryResources.GetInt(17)), BinaryResources.GetDouble(8)) / CAnchor.A
-                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+                    report.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
                 Case 2
                     WorkStructureReductionFactor = Math.Max(DL ^ BinaryResources.GetDouble(11) - (DL - BinaryResources.GetDouble(11) * DsbL) ^ BinaryResources.GetDouble(11), BinaryResources.GetDouble(8)) / CAnchor.A
-                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+                    report.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
 
             End Select
 
@@ -192,8 +192,8 @@ Partial Friend Module PileAnalysisModule4
             Dim PallSTR0 As Double = LaterCalcAnchor.PallSTR(CalculatedPhase)
             LaterCalcAnchor.PultSTR(CalculatedPhase) *= WorkStructureReductionFactor
             LaterCalcAnchor.PallSTR(CalculatedPhase) *= WorkStructureReductionFactor
-            a_CSectionProcess.Add_TwoParameterMultiply("Pult,n", "Pult,0", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "Tp,current", Math.Round(LaterCalcAnchor.PultSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material, Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
-            a_CSectionProcess.Add_TwoParameterMultiply("Pult,n", "W_studs,n", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "(Pall,0)", Math.Round(LaterCalcAnchor.PallSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 63468), Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
+            report.Add_TwoParameterMultiply("Pult,n", "Pult,0", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "Tp,current", Math.Round(LaterCalcAnchor.PultSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material, Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
+            report.Add_TwoParameterMultiply("Pult,n", "W_studs,n", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "(Pall,0)", Math.Round(LaterCalcAnchor.PallSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 63468), Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
         End Sub
 
         Public Function ThicknessLoss_ICC_AC358(ByRef ProtectionType As Integer, ByRef TimeTl As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double

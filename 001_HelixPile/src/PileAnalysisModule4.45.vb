@@ -127,16 +127,16 @@ Partial Module PileAnalysisModule4
             Return existcode
 
         End Function
-        Public Sub AnalyzePileCapComplete(ByRef Capi As FootingModule.Footing, ByRef P As SummaryTableBuilder.DesignSection,
-                ByRef istage As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Optimize As Boolean, ByRef stagesLoad As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadFactors As CountryLookup.ProjectModel)
+        Public Sub AnalyzePileCapComplete(ByRef footing As FootingModule.Footing, ByRef P As SummaryTableBuilder.DesignSection,
+                ByRef istage As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Optimize As Boolean, ByRef stagesLoad As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef project As CountryLookup.ProjectModel)
             Dim nstages = P.GetNumberOfStages
             Dim current_stage = P.GetNumberOfStages
-            Dim nPiles = Capi.Piles.Count - BinaryResources.GetInt(0)
-            If nPiles < BinaryResources.GetInt(1) And (If(Capi.TreatAsPileRaft, 1, 0) = BinaryResources.GetInt(1)) Then
+            Dim nPiles = footing.Piles.Count - BinaryResources.GetInt(0)
+            If nPiles < BinaryResources.GetInt(1) And (If(footing.TreatAsPileRaft, 1, 0) = BinaryResources.GetInt(1)) Then
                 MsgBox(TextDecoder.Decode("", 59370), CType(BinaryResources.GetInt(174), MsgBoxStyle))
                 Exit Sub
             End If
-            Capi.RES.Reset(current_stage)
+            footing.RES.Reset(current_stage)
             Dim FrictionAngle As Double = BinaryResources.GetDouble(16)
             Dim TanDelta As Double = BinaryResources.GetDouble(1)
             Dim TaperAngle As Double = BinaryResources.GetDouble(383)
@@ -144,11 +144,11 @@ Partial Module PileAnalysisModule4
 
             Dim Px(nPiles + BinaryResources.GetInt(0) - 1), Py(nPiles + BinaryResources.GetInt(0) - 1), Pz(nPiles + BinaryResources.GetInt(0) - 1) As LoadAnalysis.LoadSeries
 
-            Call CalculatePXPYlateralInteractionFactors(Capi, Py, Pz, Px, nstages,
+            Call CalculatePXPYlateralInteractionFactors(footing, Py, Pz, Px, nstages,
                         Pa, FrictionAngle, TanDelta, TaperAngle, P)
             Dim p_x(nPiles + BinaryResources.GetInt(0) - 1), p_y(nPiles + BinaryResources.GetInt(0) - 1) As LoadAnalysis.LoadSeries
-            Call CalculatePZaxialInteractiorFactors(Capi, p_x, p_y, nstages, P, Soils, LoadFactors)
-            Dim bvres As MOD_HelicalPileResults.PYresponse
+            Call CalculatePZaxialInteractiorFactors(footing, p_x, p_y, nstages, P, Soils, project)
+            Dim pqResponse As MOD_HelicalPileResults.PYresponse
             Dim P_Q As SoilStressUpdater.SettlementCalculator
             Dim Qult As Double
 
@@ -158,12 +158,12 @@ Partial Module PileAnalysisModule4
             Dim LimitingZ3D As Double = BinaryResources.GetDouble(82)
             Dim intMax As Boolean = BinaryResources.GetInt(0) <> 0
             Dim Nstrips As Integer = BinaryResources.GetInt(1)
-            If Capi.TreatAsPileRaft Then
+            If footing.TreatAsPileRaft Then
                 Try
-                    bvres = P_Q.SetPQresponse(Capi, BinaryResources.GetInt(1), Capi.CenterX, Capi.CenterY, Soils, Qult, LimitingZ3D,
+                    pqResponse = P_Q.SetPQresponse(footing, BinaryResources.GetInt(1), footing.CenterX, footing.CenterY, Soils, Qult, LimitingZ3D,
                     P, intMax, Nstrips, Flag2D3D, BinaryResources.GetInt(42))
                     Dim zeroCapacity As Boolean = BinaryResources.GetInt(1) <> 0
-                    With bvres
+                    With pqResponse
                         For i = BinaryResources.GetInt(1) To .P.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                             If .P(i) <> BinaryResources.GetDouble(8) Then zeroCapacity = BinaryResources.GetInt(0) <> 0
                         Next
@@ -186,19 +186,19 @@ Partial Module PileAnalysisModule4
             Dim BeamElementloadlist As New List(Of SummaryTableBuilder.LoadCalculator)
             Dim sp = New List(Of MOD_Helical.Helical_Pile)
             Dim stResults As PileProfileModule.AnalysisProfile
-            For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Capi.Piles(i).Element.MyRes.MyTipPlate.RedimStages(current_stage)
+            For i = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                footing.Piles(i).Element.MyRes.MyTipPlate.RedimStages(current_stage)
                 If Optimize Then
-                    stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
+                    stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(footing.Piles(i).Element.MyPile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
                 End If
                 If (If(Optimize, 1, 0) = BinaryResources.GetInt(1)) Or (stResults Is Nothing) Then
                     stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
                     stResults.Options = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(P.ProjectInfo)
-                    stResults.MethodCodes.Add(Capi.Piles(i).Element.MyPile.PileInstallMethod)
+                    stResults.MethodCodes.Add(footing.Piles(i).Element.MyPile.PileInstallMethod)
                     P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options)
                 End If
                 stResults.Options.LateralAssume.AnalysisType = BinaryResources.GetInt(1)
-                stResults.Options.LateralAssume.HeadIsFixedForRotation = Capi.PilesAreFixed
+                stResults.Options.LateralAssume.HeadIsFixedForRotation = footing.PilesAreFixed
                 stResults.Options.LateralAssume.SetDefaultDX(P.ProjectInfo)
                 stResults.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                 Piloadlist.Add(New Loads.LoadGroup)
@@ -206,92 +206,92 @@ Partial Module PileAnalysisModule4
                 Piloadlist(i).CalculateAllLoadsAllStages(P, -1)
                 BeamElementloadlist.Add(New SummaryTableBuilder.LoadCalculator)
                 Dim Fy As New MOD_Helical.Helical_Pile
-                Capi.Piles(i).Element.MyPile.CopySupport(Capi.Piles(i).Element.MyPile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
+                footing.Piles(i).Element.MyPile.CopySupport(footing.Piles(i).Element.MyPile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
                 For j = BinaryResources.GetInt(1) To Fy.Li.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Fy.Z = Capi.BaseElevation
+                    Fy.Z = footing.BaseElevation
                 Next
                 sp.Add(Fy)
                 stlists.Add(stResults.Options)
-                Capi.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
+                footing.Piles(i).Element.MyPile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
             Next
             Dim bo1 As New PileAnalyzer
             MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(1) <> 0
-            If Capi.Piles.Count > BinaryResources.GetInt(0) Then
-                For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Capi.Piles(i).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+            If footing.Piles.Count > BinaryResources.GetInt(0) Then
+                For i = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    footing.Piles(i).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
-            For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Dim Length1 = Capi.Piles(i).Element.nPlates()
-                Capi.Piles(i).Element.MyRes.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
+            For i = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                Dim Length1 = footing.Piles(i).Element.nPlates()
+                footing.Piles(i).Element.MyRes.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Capi.Piles(i).Element.MyRes.IsActive(j) = Capi.IsActive(j)
+                    footing.Piles(i).Element.MyRes.IsActive(j) = footing.IsActive(j)
                 Next
 
-                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.X(), BinaryResources.GetInt(1), Soils)
+                Dim BH As BoringHelpers.Boring = P.BoringAtX(footing.Piles(i).Element.X(), BinaryResources.GetInt(1), Soils)
 
-                Dim st = SetPileGroupHelicalAssumptionsListForFTpile(Capi.Piles(i), Capi, P, Optimize)
+                Dim st = SetPileGroupHelicalAssumptionsListForFTpile(footing.Piles(i), footing, P, Optimize)
 
-                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.MyPile, st, Capi.Piles(i).Element.MyRes, BH, Piloadlist(i), BeamElementloadlist(i),
+                Call bo1.Analyze(project, Soils, P, istage, footing.Piles(i).Element.MyPile, st, footing.Piles(i).Element.MyRes, BH, Piloadlist(i), BeamElementloadlist(i),
                                  BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
 
-                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.MyRes.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
+                footing.Piles(i).Element.MyRes.LateralCritical_COMB.DX = BinaryResources.GetDouble(8)
+                footing.Piles(i).Element.MyRes.LateralCritical_COMB.M = BinaryResources.GetDouble(8)
+                footing.Piles(i).Element.MyRes.LateralCritical_COMB.Fx = BinaryResources.GetDouble(8)
 
 
-                ReDim Preserve Capi.Piles(i).Element.MyRes.LateralPY(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Preserve footing.Piles(i).Element.MyRes.LateralPY(nstages + BinaryResources.GetInt(0) - 1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Call Capi.Piles(i).Element.MyRes.Redim_LateralStageResults(Capi.Piles(i).Element.MyRes.LateralPY(j), st(j))
-                    Call Capi.Piles(i).Element.MyRes.Redim_LateralStageResults(Capi.Piles(i).Element.MyRes.LateralPY_YY(j), st(j))
+                    Call footing.Piles(i).Element.MyRes.Redim_LateralStageResults(footing.Piles(i).Element.MyRes.LateralPY(j), st(j))
+                    Call footing.Piles(i).Element.MyRes.Redim_LateralStageResults(footing.Piles(i).Element.MyRes.LateralPY_YY(j), st(j))
 
                 Next
 
             Next
             MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = BinaryResources.GetInt(0) <> 0
-            Capi.PileSprings.Clear()
-            Capi.PileSpringGroups.Clear()
-            Capi.DeformModels.Clear()
+            footing.PileSprings.Clear()
+            footing.PileSpringGroups.Clear()
+            footing.DeformModels.Clear()
             Dim noOfBC As Integer
-            noOfBC = Capi.RestrainSlabSprings.Count - BinaryResources.GetInt(0)
+            noOfBC = footing.RestrainSlabSprings.Count - BinaryResources.GetInt(0)
             For i = BinaryResources.GetInt(1) To noOfBC Step BinaryResources.GetInt(0)
-                ReDim Capi.RestrainSlabSprings(i).Rx(nstages + BinaryResources.GetInt(0) - 1)
-                ReDim Capi.RestrainSlabSprings(i).Ry(nstages + BinaryResources.GetInt(0) - 1)
-                ReDim Capi.RestrainSlabSprings(i).Rz(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim footing.RestrainSlabSprings(i).Rx(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim footing.RestrainSlabSprings(i).Ry(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim footing.RestrainSlabSprings(i).Rz(nstages + BinaryResources.GetInt(0) - 1)
             Next i
-            SoilSpringSetup.MseCalculator.SetSideWallResultsForFooting(P, Capi, LoadFactors)
-            CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P, Capi, Capi.RES, LoadFactors, BinaryResources.GetInt(0) <> 0)
+            SoilSpringSetup.MseCalculator.SetSideWallResultsForFooting(P, footing, project)
+            CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P, footing, footing.RES, project, BinaryResources.GetInt(0) <> 0)
             If P.ModelType = 0 Then
-                SoilSpringSetup.MseCalculator.SetPileCapSideWallPressures(Capi, P, LoadFactors)
+                SoilSpringSetup.MseCalculator.SetPileCapSideWallPressures(footing, P, project)
             End If
-            Capi.FeSlabs.Clear()
-            Capi.ShellCoordinators.Clear()
+            footing.FeSlabs.Clear()
+            footing.ShellCoordinators.Clear()
             For i = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                Capi.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
-                Capi.PileSpringGroups.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
-                Capi.DeformModels.Add(New DeformationPlotHelpers.PileGraphicsData)
+                footing.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
+                footing.PileSpringGroups.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
+                footing.DeformModels.Add(New DeformationPlotHelpers.PileGraphicsData)
 
-                If Capi.IsActive(i) Then
-                    Dim st = SetPileGroupHelicalAssumptionsListForFTstage(i, Capi, P, Optimize)
-                    SetTrapLoadsForPileWavesGroupAnalysis(Capi, P, i, BeamElementloadlist)
+                If footing.IsActive(i) Then
+                    Dim st = SetPileGroupHelicalAssumptionsListForFTstage(i, footing, P, Optimize)
+                    SetTrapLoadsForPileWavesGroupAnalysis(footing, P, i, BeamElementloadlist)
                     Select Case P.ModelType
                         Case 0
-                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
-                                    BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D, LoadFactors)
+                            bo1.PerformPYAnalysisPilegroup(footing, i, P.Stages(i).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, footing.Piles, st, Piloadlist,
+                                    BeamElementloadlist, Px, p_x, p_y, Py, Pz, pqResponse, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D, project)
                     End Select
                 End If
             Next i
             If P.ModelType = BinaryResources.GetInt(0) Then
-                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
+                bo1.PerformFEMAnalysisPilegroup(footing, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).GeneralInfo.LateralAssume.AnalysisType, BinaryResources.GetInt(1) <> 0, P, footing.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, pqResponse, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
             End If
-            Call SetPileCombinedDXallStages(Capi.Piles)
+            Call SetPileCombinedDXallStages(footing.Piles)
 
-            SetCombinedMomentsAllStages(Capi.Piles)
-            CalculatePileCapsAndChecksAllStages(Capi, P, Optimize, BinaryResources.GetInt(0) <> 0, LoadFactors)
-            Call Set3DgraphCapResults(Capi)
+            SetCombinedMomentsAllStages(footing.Piles)
+            CalculatePileCapsAndChecksAllStages(footing, P, Optimize, BinaryResources.GetInt(0) <> 0, project)
+            Call Set3DgraphCapResults(footing)
 
-            Call SummarizeCriticalLateralPileResultsFooting(Capi)
-            Call SetCriticalSummaryResults(Capi.RES.Axial, Capi)
+            Call SummarizeCriticalLateralPileResultsFooting(footing)
+            Call SetCriticalSummaryResults(footing.RES.Axial, footing)
         End Sub
     End Class
 End Module

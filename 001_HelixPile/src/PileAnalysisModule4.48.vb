@@ -2,11 +2,11 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         ''' <summary>
-        ''' Builds one lateral/axial pile model per pile for design section g. Struc.Piles, MyPiles,
+        ''' Builds one lateral/axial pile model per pile for design section g. footing.Piles, MyPiles,
         ''' SoilProperties, MyLoads, MyAppliedLoads and N11 through T22 are all indexed by the same
-        ''' pile position, so each must hold at least as many entries as Struc.Piles.
+        ''' pile position, so each must hold at least as many entries as footing.Piles.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroupold(ByRef Struc As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef SoilProperties As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As MOD_HelicalPileResults.PYresponse, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
+        Public Sub PerformFEMAnalysisPilegroupold(ByRef footing As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByVal hasCap As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef SoilProperties As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
 
             Dim MyProgram As New List(Of PileAnalysisModule2.PileModel)
 
@@ -14,40 +14,40 @@ Partial Module PileAnalysisModule4
             Dim MySoilCode As New SoilCodeDefaults.SoilCodeSet
             SoilCodeDefaults.Reset_SoilCode(MySoilCode)
 
-            Boring.Return_TempUserCode(g, Boring.Return_UserCodeIndex, MySoilCode)
-            Boring.Return_EQx(g, MySoilCode)
-            Boring.Return_EQy(g, MySoilCode)
-            Boring.Return_EQz(g, MySoilCode)
+            designSection.Return_TempUserCode(g, designSection.Return_UserCodeIndex, MySoilCode)
+            designSection.Return_EQx(g, MySoilCode)
+            designSection.Return_EQy(g, MySoilCode)
+            designSection.Return_EQz(g, MySoilCode)
 
             Dim ini As Integer
 
             ' The IsNotRedundant flag is written to every pile only when the pile count exceeds
             ' the threshold. Smaller groups keep whatever flag they already had.
-            If Struc.Piles.Count > BinaryResources.GetInt(0) Then
-                For ini = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Struc.Piles(ini).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+            If footing.Piles.Count > BinaryResources.GetInt(0) Then
+                For ini = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    footing.Piles(ini).Element.MyPile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
 
-            For mpi As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+            For mpi As Integer = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
 
                 AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.MyPile.GetLength)
 
                 Dim MyLayer As Integer
                 Dim hrn As Double = MyPiles(mpi).Element.MyPile.X
-                Dim op As Point = MyPiles(mpi).Element.MyPile.PileSurfaceIntersect(g, Boring)
+                Dim op As Point = MyPiles(mpi).Element.MyPile.PileSurfaceIntersect(g, designSection)
                 ' The boring is sampled where the pile crosses the ground surface, not at the
                 ' pile's head X.
                 hrn = op.X
 
-                Dim s As BoringHelpers.Boring = Boring.BoringAtX(hrn, g, CinaticLayers)
+                Dim s As BoringHelpers.Boring = designSection.BoringAtX(hrn, g, soilLayers)
 
                 Dim id As Integer = MyPiles(mpi).Element.MyPile.Index
 
                 If MyPiles(mpi).Element.MyPile.IsHelical = False Then id = BinaryResources.GetInt(1)
 
-                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), Boring, MyPiles(mpi).Element.MyPile, SoilProperties(mpi), MyPiles(mpi).Element.MyRes, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), designSection, MyPiles(mpi).Element.MyPile, SoilProperties(mpi), MyPiles(mpi).Element.MyRes, BinaryResources.GetInt(0) <> 0)
 
                 ' A valid N22 series puts the constant divided by the stage value into the third
                 ' slot. Otherwise the raw stage value goes into the second slot.
@@ -160,8 +160,8 @@ Partial Module PileAnalysisModule4
                 Dim lamba_table As Integer
                 Dim watertable_multiplier As Double
                 ' The water elevation is taken at the same X used for the boring, for stage g.
-                watertable_multiplier = FlowBoundaryHelpers.Water_EL(g, hrn, Boring, lamba_table)
-                TimorProgram.addWaterTable(watertable_multiplier, Boring.Water.Height, Boring.ProjectInfo)
+                watertable_multiplier = FlowBoundaryHelpers.Water_EL(g, hrn, designSection, lamba_table)
+                TimorProgram.addWaterTable(watertable_multiplier, designSection.Water.Height, designSection.ProjectInfo)
 
                 ' The loop includes Nlayers itself. Each layer's top is the next layer's bottom
                 ' elevation, and the last layer is capped by a fixed bound.
@@ -175,7 +175,7 @@ Partial Module PileAnalysisModule4
                     End If
                     ' Layer properties are looked up through s.Layers(MyLayer).a, not by the loop
                     ' index.
-                    TimorProgram.addSoilLayer(CinaticLayers(s.Layers(MyLayer).SoilTypeIndex), tL, tU)
+                    TimorProgram.addSoilLayer(soilLayers(s.Layers(MyLayer).SoilTypeIndex), tL, tU)
                 Next
 
                 If SoilProperties(mpi).LateralAssume.IgnoreGeorgiadisCorrect = False Then
@@ -187,9 +187,9 @@ Partial Module PileAnalysisModule4
                 TimorProgram.addPileProperties(CountryLookup.HelicalAnchors(id), MyPiles(mpi).Element.MyPile, MyPiles(mpi).Element.MyRes)
                 TimorProgram.addPointLoads(MyLoads(mpi), g)
                 TimorProgram.addPointDynamicLoads(MyLoads(mpi), g)
-                ' Prestress is read from Struc.Piles while the other properties come from MyPiles,
+                ' Prestress is read from footing.Piles while the other properties come from MyPiles,
                 ' so both lists must describe the same pile at each index.
-                TimorProgram.addPrestress(Struc.Piles(mpi).Element.MyPile.IsPrestressed(g), Struc.Piles(mpi).Element.MyPile.Prestress(g), Struc.Piles(mpi).Element.MyPile.Lfree)
+                TimorProgram.addPrestress(footing.Piles(mpi).Element.MyPile.IsPrestressed(g), footing.Piles(mpi).Element.MyPile.Prestress(g), footing.Piles(mpi).Element.MyPile.Lfree)
                 TimorProgram.addTrapezoidLoads(MyAppliedLoads(mpi), g)
                 TimorProgram.CenterX = MyPiles(mpi).Element.MyPile.X
                 TimorProgram.BaselineValue = MyPiles(mpi).Element.MyPile.Y
@@ -201,58 +201,58 @@ Partial Module PileAnalysisModule4
                 MyProgram.Add(TimorProgram)
             Next
 
-            For id As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+            For id As Integer = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
                 ' Each call appends one entry per pile, so these lists grow with every call and
                 ' stage.
-                Struc.Piles(id).Element.MyRes.Px_Group.Values.Add(T22(id).Values(g))
-                Struc.Piles(id).Element.MyRes.Py_Group.Values.Add(T12(id).Values(g))
-                Struc.Piles(id).Element.MyRes.Pz_Group.Values.Add(N22(id).Values(g))
-                Struc.Piles(id).Element.MyRes.Pz_Bearing_Group.Values.Add(T11(id).Values(g))
+                footing.Piles(id).Element.MyRes.Px_Group.Values.Add(T22(id).Values(g))
+                footing.Piles(id).Element.MyRes.Py_Group.Values.Add(T12(id).Values(g))
+                footing.Piles(id).Element.MyRes.Pz_Group.Values.Add(N22(id).Values(g))
+                footing.Piles(id).Element.MyRes.Pz_Bearing_Group.Values.Add(T11(id).Values(g))
 
             Next
 
             Dim xHelixJoint As New List(Of Single)
             Dim yHelixJoint As New List(Of Single)
 
-            For q As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                xHelixJoint.Add(Struc.Piles(q).Element.X)
-                yHelixJoint.Add(Struc.Piles(q).Element.Y)
+            For q As Integer = BinaryResources.GetInt(1) To footing.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                xHelixJoint.Add(footing.Piles(q).Element.X)
+                yHelixJoint.Add(footing.Piles(q).Element.Y)
             Next
 
-            If Struc.LoadType = BinaryResources.GetInt(0) Then
-                For Each LLT As Loads.LoadGroup In Struc.MyLoads
+            If footing.LoadType = BinaryResources.GetInt(0) Then
+                For Each LLT As Loads.LoadGroup In footing.MyLoads
                     ' Loads are recalculated for every stage, but only for this load type.
-                    LLT.CalculateAllLoadsAllStages(Boring, -1)
+                    LLT.CalculateAllLoadsAllStages(designSection, -1)
                 Next
             End If
 
         End Sub
 
         ''' <summary>
-        ''' Creates a new FE model for design section g with h stages. Any model already on Boring
+        ''' Creates a new FE model for design section g with h stages. Any model already on designSection
         ''' is replaced.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroup(ByRef HeliPile As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByRef z_stage As Integer, ByVal hasCap As Boolean, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef MyResizingElement As MOD_HelicalPileResults.PYresponse, ByRef CinaticLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
+        Public Sub PerformFEMAnalysisPilegroup(ByRef footing As FootingModule.Footing, ByRef g As Integer, ByRef h As Integer, ByRef z_stage As Integer, ByVal hasCap As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef MyPiles As List(Of FootingModule.FootingPile), ByRef MyLoads As List(Of Loads.LoadGroup), ByRef MyAppliedLoads As List(Of SummaryTableBuilder.LoadCalculator), ByRef N11 As LoadAnalysis.LoadSeries(), ByRef N22 As LoadAnalysis.LoadSeries(), ByRef T11 As LoadAnalysis.LoadSeries(), ByRef T22 As LoadAnalysis.LoadSeries(), ByRef T12 As LoadAnalysis.LoadSeries(), ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef MyFoundationAnkourage As SoilStressUpdater.SettlementCalculator, ByRef MaxgsapFS As Double, ByRef Messages As Boolean, ByRef i As Integer, ByRef MaxIterations As Integer)
 
             ' mini_be is the first wall's c.g of the first design section multiplied by
             ' GeneralInfo.v.
             Dim mini_be As Double = CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.v
-            Boring.FemModel = New FeModelImporter(mini_be, h)
-            Boring.FemModel.DSindex = g
-            Boring.FemModel.Project = CountryLookup.Project3D
+            designSection.FemModel = New FeModelImporter(mini_be, h)
+            designSection.FemModel.DSindex = g
+            designSection.FemModel.Project = CountryLookup.Project3D
 
             ' Every stage gets the Krylov algorithm and the same sub-step relative tolerance. This
             ' overrides whatever the constructor set.
-            For stageid As Integer = BinaryResources.GetInt(1) To Boring.FemModel.StageProperties.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Boring.FemModel.StageProperties(stageid).Algorithm = Boring.FemModel.StageProperties(stageid).Algorithm_Krylov
-                Boring.FemModel.StageProperties(stageid).FE_SubStepRelativeTolerance = BinaryResources.GetDouble(134)
+            For stageid As Integer = BinaryResources.GetInt(1) To designSection.FemModel.StageProperties.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                designSection.FemModel.StageProperties(stageid).Algorithm = designSection.FemModel.StageProperties(stageid).Algorithm_Krylov
+                designSection.FemModel.StageProperties(stageid).FE_SubStepRelativeTolerance = BinaryResources.GetDouble(134)
             Next
 
 
             ' VB sizes arrays by upper bound, so this array holds h plus the offset entries.
-            Boring.FemModel.Displacements = New Double(h + BinaryResources.GetInt(0) - 1) {}
-            Boring.FemModel.addBoxDimensions(CountryLookup.Project3D.ModelProperties.Xmin, CountryLookup.Project3D.ModelProperties.Ymin, CountryLookup.Project3D.ModelProperties.Zmin, CountryLookup.Project3D.ModelProperties.Xmax, CountryLookup.Project3D.ModelProperties.Ymax)
+            designSection.FemModel.Displacements = New Double(h + BinaryResources.GetInt(0) - 1) {}
+            designSection.FemModel.addBoxDimensions(CountryLookup.Project3D.ModelProperties.Xmin, CountryLookup.Project3D.ModelProperties.Ymin, CountryLookup.Project3D.ModelProperties.Zmin, CountryLookup.Project3D.ModelProperties.Xmax, CountryLookup.Project3D.ModelProperties.Ymax)
 
 
             ' One base surface is added per stage, in stage order, so position in Surfaces follows
@@ -260,23 +260,23 @@ Partial Module PileAnalysisModule4
             ' the boring's first-layer elevation.
             For xl As Integer = BinaryResources.GetInt(1) To h Step BinaryResources.GetInt(0)
                 Dim s_base_surface As New HelixPile.FEsurface3D
-                Dim surfEL As BoringHelpers.Boring = Boring.BoringAtX((CountryLookup.Project3D.ModelProperties.Xmin + CountryLookup.Project3D.ModelProperties.Xmax) / BinaryResources.GetDouble(11), xl, CinaticLayers)
+                Dim surfEL As BoringHelpers.Boring = designSection.BoringAtX((CountryLookup.Project3D.ModelProperties.Xmin + CountryLookup.Project3D.ModelProperties.Xmax) / BinaryResources.GetDouble(11), xl, soilLayers)
 
 
                 s_base_surface.addHorizontalBaseSurface(CountryLookup.Project3D.ModelProperties.Xmin, CountryLookup.Project3D.ModelProperties.Xmax, CountryLookup.Project3D.ModelProperties.Ymin, CountryLookup.Project3D.ModelProperties.Ymax, CountryLookup.Project3D.ModelProperties.Zmin, surfEL.EL(BinaryResources.GetInt(1)))
-                Boring.FemModel.Surfaces.Add(s_base_surface)
+                designSection.FemModel.Surfaces.Add(s_base_surface)
             Next
 
-            Boring.FemModel._isTransient = BinaryResources.GetInt(1) <> 0
+            designSection.FemModel._isTransient = BinaryResources.GetInt(1) <> 0
 
             For xl As Integer = BinaryResources.GetInt(1) To h Step BinaryResources.GetInt(0)
                 Dim s_base_surface As New HelixPile.FEsurface3D
                 Dim WL_ As Integer
                 ' The water surface for each stage uses the same X as the base surfaces, so both
                 ' sets refer to the same boring location.
-                Dim WaterEL As Double = FlowBoundaryHelpers.Water_EL(xl, (CountryLookup.Project3D.ModelProperties.Xmin + CountryLookup.Project3D.ModelProperties.Xmax) / BinaryResources.GetDouble(11), Boring, WL_)
+                Dim WaterEL As Double = FlowBoundaryHelpers.Water_EL(xl, (CountryLookup.Project3D.ModelProperties.Xmin + CountryLookup.Project3D.ModelProperties.Xmax) / BinaryResources.GetDouble(11), designSection, WL_)
                 s_base_surface.addHorizontalBaseSurface(CountryLookup.Project3D.ModelProperties.Xmin, CountryLookup.Project3D.ModelProperties.Xmax, CountryLookup.Project3D.ModelProperties.Ymin, CountryLookup.Project3D.ModelProperties.Ymax, CountryLookup.Project3D.ModelProperties.Zmin, WaterEL)
-                Boring.FemModel.WaterSurfaces.Add(s_base_surface)
+                designSection.FemModel.WaterSurfaces.Add(s_base_surface)
             Next
 
         End Sub

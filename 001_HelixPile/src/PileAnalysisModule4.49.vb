@@ -5,8 +5,8 @@ Partial Module PileAnalysisModule4
                                        ByRef nli As Integer, ByVal PerformLateralAnalysis As Boolean, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef Piles As List(Of FootingModule.FootingPile),
                                    ByRef xlsSoils As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadingGroups As List(Of Loads.LoadGroup), ByRef TrapeziodalLoadingGroups As List(Of SummaryTableBuilder.LoadCalculator),
                                             ByRef UserCodePX() As LoadAnalysis.LoadSeries, ByRef UserCodePY() As LoadAnalysis.LoadSeries, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef UserCodeMX_Plan() As LoadAnalysis.LoadSeries,
-                                            ByRef UserCodeMY_Plan() As LoadAnalysis.LoadSeries, ByRef M11_Interaction As MOD_HelicalPileResults.PYresponse, ByRef VR As List(Of EarthPressure.SoilLayer2),
-                                        ByRef ProfileSummary As SoilStressUpdater.SettlementCalculator, ByRef LateralKpileCap As Double, ByRef TreatAsPileRaft As Boolean, ByRef NpileX As Integer, ByRef NpileY As Integer, ByRef Nslab_X As Integer, ByRef Nslab_Y As Integer, ByRef iStageLateral As Integer, ByRef RakIndex As Integer, ByRef iDirection As Integer, ByRef MyPileEffCode As CountryLookup.ProjectModel)
+                                            ByRef UserCodeMY_Plan() As LoadAnalysis.LoadSeries, ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
+                                        ByRef ProfileSummary As SoilStressUpdater.SettlementCalculator, ByRef LateralKpileCap As Double, ByRef TreatAsPileRaft As Boolean, ByRef NpileX As Integer, ByRef NpileY As Integer, ByRef Nslab_X As Integer, ByRef Nslab_Y As Integer, ByRef iStageLateral As Integer, ByRef RakIndex As Integer, ByRef iDirection As Integer, ByRef project As CountryLookup.ProjectModel)
 
 
             Dim vPath() As Double
@@ -14,7 +14,7 @@ Partial Module PileAnalysisModule4
             Dim waterOption As Integer
             Dim pileRaftK As Double
 
-            Dim analpy As New List(Of PileAnalysisModule2.PileModel)
+            Dim pileModels As New List(Of PileAnalysisModule2.PileModel)
 
 
             ' Marks each pile's IsNotRedundant flag, but only when the pile count passes this
@@ -41,7 +41,7 @@ Partial Module PileAnalysisModule4
             Dim eqz As Double = GeotechProject.Return_EQz(SerialKey, myCode)
 
 
-            If theFooting.TreatAsPileRaft Then SetFreeLengthForInternalPilesAuto(SerialKey, theFooting, GeotechProject, VR, UserCodePY, MyPileEffCode)
+            If theFooting.TreatAsPileRaft Then SetFreeLengthForInternalPilesAuto(SerialKey, theFooting, GeotechProject, soilLayers, UserCodePY, project)
             ' Piles, UserCodePX/PY/PZ, UserCodeMX_Plan/MY_Plan, xlsSoils, LoadingGroups and
             ' TrapeziodalLoadingGroups are all indexed by lc1. They must be the same length and in
             ' the same order as theFooting.Piles, or the wrong factors and loads attach to a pile.
@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
                 'determine pilecap interaction
                 Dim pntInt As Point = Piles(lc1).Element.MyPile.PileSurfaceIntersect(SerialKey, GeotechProject)
                 X = pntInt.X
-                Dim bor As BoringHelpers.Boring = GeotechProject.BoringAtX(X, SerialKey, VR)
+                Dim bor As BoringHelpers.Boring = GeotechProject.BoringAtX(X, SerialKey, soilLayers)
                 Dim casenum As Integer = Piles(lc1).Element.MyPile.Index
                 ' Non-helical piles all share one fixed entry of CountryLookup.HelicalAnchors.
                 ' Only helical piles use their own Index.
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
                     Else
                         bot_ = bor.EL(lcrow + BinaryResources.GetInt(0))
                     End If
-                    clsa.addSoilLayer(VR(bor.Layers(lcrow).SoilTypeIndex), top_, bot_)
+                    clsa.addSoilLayer(soilLayers(bor.Layers(lcrow).SoilTypeIndex), top_, bot_)
                 Next
 
                 ' The correction is referenced to the top elevation of the boring.
@@ -176,7 +176,7 @@ Partial Module PileAnalysisModule4
                 ' lists must refer to the same piles in the same order.
                 clsa.addPrestress(theFooting.Piles(lc1).Element.MyPile.IsPrestressed(SerialKey), theFooting.Piles(lc1).Element.MyPile.Prestress(SerialKey), theFooting.Piles(lc1).Element.MyPile.Lfree)
                 clsa.addTrapezoidLoads(TrapeziodalLoadingGroups(lc1), SerialKey)
-                analpy.Add(clsa)
+                pileModels.Add(clsa)
             Next
 
             ' These lists are appended on every call, not replaced. Each run adds one entry per
@@ -197,7 +197,7 @@ Partial Module PileAnalysisModule4
             Dim Pilex_singlep As New List(Of Single)
 
 
-            ' Pile plan coordinates are added in the same order as the analpy models, so position
+            ' Pile plan coordinates are added in the same order as the pileModels models, so position
             ' i here belongs to pile model i.
             For lc3 = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 Pilex_singlep.Add(CSng(theFooting.Piles(lc3).localX))
@@ -269,7 +269,7 @@ Partial Module PileAnalysisModule4
                 Kslab = CountryLookup.Steel(theFooting.SteelMatIndex).v
                 Gslab = CountryLookup.Steel(theFooting.SteelMatIndex).g
             End If
-            theFooting.SoilProfile.DefineSlabandPiles(VproppertyModifierEslab, fempts, theFooting.Thickness, theFooting.CenterX, theFooting.CenterY, theFooting.BaseElevation, unitFact * Eslab, Kslab, Gslab, analpy, Pilex_singlep, Piley_singlep, theFooting.IgnorePileCapWeight, theFooting.RigidPerimeterConnection, theFooting.THETA)
+            theFooting.SoilProfile.DefineSlabandPiles(VproppertyModifierEslab, fempts, theFooting.Thickness, theFooting.CenterX, theFooting.CenterY, theFooting.BaseElevation, unitFact * Eslab, Kslab, Gslab, pileModels, Pilex_singlep, Piley_singlep, theFooting.IgnorePileCapWeight, theFooting.RigidPerimeterConnection, theFooting.THETA)
             ' Post-processing needs the slab and piles already defined, so it must follow
             ' DefineSlabandPiles.
             theFooting.SoilProfile.AddSlabPostProcessing(theFooting, fempts, SerialKey)
@@ -281,14 +281,14 @@ Partial Module PileAnalysisModule4
 
                     Case 0
                         Dim PropC As Double
-                        PropC = ProfileSummary.SetLateralK(theFooting, SerialKey, theFooting.CenterX, theFooting.CenterY, VR, GeotechProject)
-                        theFooting.SoilProfile.addraftproperties(M11_Interaction, theFooting, PropC)
+                        PropC = ProfileSummary.SetLateralK(theFooting, SerialKey, theFooting.CenterX, theFooting.CenterY, soilLayers, GeotechProject)
+                        theFooting.SoilProfile.addraftproperties(pyCurve, theFooting, PropC)
                     Case BinaryResources.GetInt(0)
                         ' If raft properties fail, a message box shows the exception and it is
                         ' raised again, so no model is written without those raft springs.
                         Try
 
-                            theFooting.SoilProfile.addraftpropertiesAtEachPT(ProfileSummary, theFooting, VR, pileRaftK, LateralKpileCap, GeotechProject, TreatAsPileRaft, NpileX, NpileY, SerialKey)
+                            theFooting.SoilProfile.addraftpropertiesAtEachPT(ProfileSummary, theFooting, soilLayers, pileRaftK, LateralKpileCap, GeotechProject, TreatAsPileRaft, NpileX, NpileY, SerialKey)
 
                         Catch ex As Exception
 
@@ -326,13 +326,13 @@ Partial Module PileAnalysisModule4
         ''' Returns one factor per stage, in stage order. When LateralGroupMode is the excluded
         ''' value, every stage gets the fixed default instead.
         ''' </summary>
-        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef theFooting As FootingModule.Footing, ByRef numstages As Integer, ByRef colIndex As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11 As Double, ByRef GeotechProject As ProjectInfoHelper.ProjectInfo2, ByRef MyPileEffCode As CountryLookup.ProjectModel) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef theFooting As FootingModule.Footing, ByRef numstages As Integer, ByRef colIndex As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11 As Double, ByRef GeotechProject As ProjectInfoHelper.ProjectInfo2, ByRef project As CountryLookup.ProjectModel) As List(Of Double)
             Dim UserCodePM2 As New List(Of Double)
             For QQQ = BinaryResources.GetInt(1) To numstages Step BinaryResources.GetInt(0)
 
                 Dim toM11 As Double = BinaryResources.GetDouble(9)
                 If theFooting.LateralGroupMode <> BinaryResources.GetInt(0) Then
-                    toM11 = GenerateLateralInteractionFactorForPilesAtStage(theFooting, QQQ, colIndex, eqx, eqy, eqz, M11, GeotechProject, MyPileEffCode)
+                    toM11 = GenerateLateralInteractionFactorForPilesAtStage(theFooting, QQQ, colIndex, eqx, eqy, eqz, M11, GeotechProject, project)
                 End If
 
                 UserCodePM2.Add(toM11)
@@ -344,7 +344,7 @@ Partial Module PileAnalysisModule4
         ''' <summary>
         ''' Returns the lateral interaction factor for a pile within a stage.
         ''' </summary>
-        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef theFooting As FootingModule.Footing, ByRef stage As Integer, ByRef colIndex As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11 As Double, ByRef GeotechProject As ProjectInfoHelper.ProjectInfo2, ByRef MyPileEffCode As CountryLookup.ProjectModel) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef theFooting As FootingModule.Footing, ByRef stage As Integer, ByRef colIndex As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11 As Double, ByRef GeotechProject As ProjectInfoHelper.ProjectInfo2, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim stageInd = stage
             ' The stage is clamped to IsActive's upper bound, so stages beyond it reuse the last
@@ -363,7 +363,7 @@ Partial Module PileAnalysisModule4
             End If
             Dim loadingAngle As Double = GeometryHelpers.FindAnglefromX(X, Y, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Dim M11num As New FootingPileAnalysis.PileGroupLoadCalculator
-            Return M11num.CalculateInteractionEffectBetweenPileAndPileList(theFooting.Piles(colIndex).Element.MyPile, theFooting.Piles, colIndex, loadingAngle, eqx, eqy, eqz, M11, GeotechProject, MyPileEffCode)
+            Return M11num.CalculateInteractionEffectBetweenPileAndPileList(theFooting.Piles(colIndex).Element.MyPile, theFooting.Piles, colIndex, loadingAngle, eqx, eqy, eqz, M11, GeotechProject, project)
 
         End Function
 
@@ -431,7 +431,7 @@ Partial Module PileAnalysisModule4
         ''' ReDim without Preserve discards any earlier contents of both arrays. Every pile entry is
         ''' rebuilt here.
         ''' </summary>
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef M11_pz() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef VR As List(Of EarthPressure.SoilLayer2), ByRef MyPileEffCode As CountryLookup.ProjectModel)
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef M11_pz() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef project As CountryLookup.ProjectModel)
             Dim nit As Integer = theFooting.Piles.Count - BinaryResources.GetInt(0)
             ReDim UserCodePZ(nit + BinaryResources.GetInt(0) - 1)
             ReDim M11_pz(nit + BinaryResources.GetInt(0) - 1)
@@ -439,9 +439,9 @@ Partial Module PileAnalysisModule4
 
 
                 UserCodePZ(lc1) = New LoadAnalysis.LoadSeries
-                UserCodePZ(lc1).Values = GenerateAxialInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, VR, MyPileEffCode)
+                UserCodePZ(lc1).Values = GenerateAxialInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, soilLayers, project)
                 M11_pz(lc1) = New LoadAnalysis.LoadSeries
-                M11_pz(lc1).Values = GenerateBearingInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, VR, MyPileEffCode)
+                M11_pz(lc1).Values = GenerateBearingInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, soilLayers, project)
                 ' In this mode both series are flagged invalid. PerformPYAnalysisPilegroupLORNETIA
                 ' then applies the PZ factor directly rather than as a reciprocal.
                 Select Case theFooting.VerticalGroupMode

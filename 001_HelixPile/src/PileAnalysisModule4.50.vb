@@ -217,17 +217,17 @@ Partial Friend Module PileAnalysisModule4
             Return myList
 
         End Function
-        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As List(Of Double)
             Dim pinteractionfactor As Double
             Dim myList As New List(Of Double)
             For iStage As Integer = 0 To iNumberOfStages
-                pinteractionfactor = GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(myFooting, iStage, iPileID, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, Angle)
+                pinteractionfactor = GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(myFooting, iStage, iPileID, dx, dy, DefaultDiameter, Spacing, projectInfo, Angle)
                 myList.Add(pinteractionfactor)
             Next
             Return myList
         End Function
 
-        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As Double
             Dim pinteractionfactor As Double
 
             Dim iMaxiStage As Integer = iStage
@@ -237,7 +237,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 Dim myInteraction As New FootingPileAnalysis.PileGroupLoadCalculator
 
-                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.MyPile, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
+                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.MyPile, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, projectInfo, CountryLookup.Project3D)
             End If
 
             Return pinteractionfactor
@@ -286,13 +286,13 @@ Partial Friend Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub CalculatePileCapsAndChecksAllStages(ByRef myFooting As FootingModule.Footing, ByRef modelMessaging As SummaryTableBuilder.DesignSection, ByRef probabilisticAnalysis As Boolean, ProbabilisticORSLS As Boolean, ByRef smemberResultsLists As CountryLookup.ProjectModel)
+        Public Sub CalculatePileCapsAndChecksAllStages(ByRef myFooting As FootingModule.Footing, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef probabilisticAnalysis As Boolean, ProbabilisticORSLS As Boolean, ByRef project As CountryLookup.ProjectModel)
             Dim msectionCheck As New PileAnalyzer
-            Dim iNumberOfStages As Integer = modelMessaging.GetNumberOfStages()
+            Dim iNumberOfStages As Integer = designSection.GetNumberOfStages()
             For iSect As Integer = 1 To CountryLookup.NonHelicalSections().Count
                 If Not (CountryLookup.NonHelicalSections(iSect - 1).shape = Shapes3D_constants.Shape3D_ExternalCasing Or CountryLookup.NonHelicalSections(iSect - 1).shape = Shapes3D_constants.Shape3D_Empty) Then
 
-                    CountryLookup.NonHelicalSections(iSect - 1).CalculateSectionParameter(modelMessaging.ConcCodeIndex)
+                    CountryLookup.NonHelicalSections(iSect - 1).CalculateSectionParameter(designSection.ConcCodeIndex)
                 End If
             Next
 
@@ -300,10 +300,10 @@ Partial Friend Module PileAnalysisModule4
                 Dim MemberNodeLoads As New Loads.LoadGroup
                 Dim myPileHelicalAssumptionsList As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
-                myPileHelicalAssumptionsList = SetPileGroupHelicalAssumptionsListForFTpile(myFooting.Piles(i), myFooting, modelMessaging, probabilisticAnalysis)
+                myPileHelicalAssumptionsList = SetPileGroupHelicalAssumptionsListForFTpile(myFooting.Piles(i), myFooting, designSection, probabilisticAnalysis)
 
                 MemberNodeLoads.AddLoad(iNumberOfStages)
-                MemberNodeLoads.ResizeResults(modelMessaging)
+                MemberNodeLoads.ResizeResults(designSection)
                 For jstage As Integer = 0 To iNumberOfStages
                     MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.MyRes.StressPoints(jstage).PYpileRES(0).Paxial
                     If MemberNodeLoads.MyLoads(0).FZ(jstage) >= 0 Then
@@ -315,28 +315,28 @@ Partial Friend Module PileAnalysisModule4
                         MemberNodeLoads.AxialSecondary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     End If
                 Next
-                If Not modelMessaging.Stages(0).SoilCode_Use Then MemberNodeLoads.CalculateAllLoadsAllStages(modelMessaging, -1)
+                If Not designSection.Stages(0).SoilCode_Use Then MemberNodeLoads.CalculateAllLoadsAllStages(designSection, -1)
 
                 For jstage As Integer = 0 To iNumberOfStages
                     myFooting.Piles(i).Element.MyRes.Beta(jstage) = 0
 
-                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.MyPile, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.MyRes, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
+                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.MyPile, designSection, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.MyRes, MemberNodeLoads, False, ProbabilisticORSLS, project)
 
                     If myFooting.Piles(i).Element.MyRes.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
 
-                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.MyPile, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.MyXML(jstage), myFooting.Piles(i).Element.MyRes, smemberResultsLists)
+                        SetAxialStructuralCapacity(designSection, myFooting.Piles(i).Element.MyPile, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.MyRes.MyXML(jstage), myFooting.Piles(i).Element.MyRes, project)
                     End If
 
                     myFooting.Piles(i).Element.MyRes.DetermineCriticalStructuralCheck(jstage)
                 Next
 
-                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.MyRes.MyXML, modelMessaging, True, myFooting.Piles(i).Element.MyPile, myFooting.Piles(i).Element.MyRes, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.myLoadsTrap)
-                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.MyRes, MemberNodeLoads)
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.MyRes.MyXML, designSection, True, myFooting.Piles(i).Element.MyPile, myFooting.Piles(i).Element.MyRes, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.myLoadsTrap)
+                msectionCheck.SetStressRatios_PYresponseList(designSection, myFooting.Piles(i).Element.MyRes, MemberNodeLoads)
                 myFooting.Piles(i).Element.MyRes.DetermineCriticalLoadsAndStages()
             Next
         End Sub
 
-        Public Function CalcShearCap(ByRef msection As Object, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef myConcreteShearCapacity_linear_strains As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
+        Public Function CalcShearCap(ByRef msection As Object, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef report As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
             Dim analysisconcrete As New ShearDesign.ShearCalculator
             Dim p As Integer = modelProjectSettings.Index
             Dim mycg As Integer
@@ -364,9 +364,9 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             msectionL.SetReinforcementLayerAreas()
-            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, myConcreteShearCapacity_linear_strains, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
+            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, report, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
         End Function
-        Public Function CalcShearCapConcreteSection(ByRef msectionL As SectionModule.ConcreteSection, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef myConcreteShearCapacity_linear_strains As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
+        Public Function CalcShearCapConcreteSection(ByRef msectionL As SectionModule.ConcreteSection, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef report As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
             Dim analysisconcrete As New ShearDesign.ShearCalculator
             Dim p As Integer = modelProjectSettings.Index
             Dim mycg As Integer
@@ -391,7 +391,7 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             msectionL.SetReinforcementLayerAreas()
-            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, myConcreteShearCapacity_linear_strains, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
+            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, report, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
         End Function
 
         Public Sub SetPileCombinedDXallStages(ByRef pileList As List(Of FootingModule.FootingPile))
@@ -406,10 +406,10 @@ Partial Friend Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Public Sub SetCombinedDX(ByRef mystageResults As MOD_HelicalPileResults.StressPoint)
-            If Not mystageResults.PYpileRES Is Nothing Then
-                For iSoilResistanceNode As Integer = 0 To mystageResults.PYpileRES.GetUpperBound(0)
-                    mystageResults.PYpileRES(iSoilResistanceNode).DxMax = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
+        Public Sub SetCombinedDX(ByRef stressPoint As MOD_HelicalPileResults.StressPoint)
+            If Not stressPoint.PYpileRES Is Nothing Then
+                For iSoilResistanceNode As Integer = 0 To stressPoint.PYpileRES.GetUpperBound(0)
+                    stressPoint.PYpileRES(iSoilResistanceNode).DxMax = Math.Sqrt(stressPoint.PYpileRES(iSoilResistanceNode).DY ^ 2 + stressPoint.PYpileRES(iSoilResistanceNode).DX ^ 2)
                 Next
             End If
         End Sub
@@ -419,7 +419,7 @@ Partial Friend Module PileAnalysisModule4
             Next
 
         End Sub
-        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef iPileId As Integer, ByRef Model As SummaryTableBuilder.DesignSection, ByRef listOfSoilsprings As List(Of EarthPressure.SoilLayer2), ByRef helicalSectionsType As CountryLookup.ProjectModel) As List(Of Double)
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef iPileId As Integer, ByRef Model As SummaryTableBuilder.DesignSection, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef project As CountryLookup.ProjectModel) As List(Of Double)
 
 
             Dim pinteractionfactor As Double
@@ -428,24 +428,24 @@ Partial Friend Module PileAnalysisModule4
                 pinteractionfactor = 1.0
                 Select Case myFooting.VerticalGroupMode
                     Case FootingVerticalGroupMode.LinearTransfer
-                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStage(myFooting, iStage, iPileId, SoilAnalysis, helicalSectionsType)
+                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStage(myFooting, iStage, iPileId, projectInfo, project)
                     Case FootingVerticalGroupMode.SimpleNumerical
                         pinteractionfactor = myFooting.Piles(iPileId).PyGroup.ThirdFactor
                     Case FootingVerticalGroupMode.PoulosApproximate
-                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(myFooting, iStage, iPileId, SoilAnalysis, Model, listOfSoilsprings, helicalSectionsType)
+                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(myFooting, iStage, iPileId, projectInfo, Model, soilLayers, project)
                 End Select
 
                 myList.Add(pinteractionfactor)
             Next
             Return myList
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileId As Integer, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef helicalSectionsType As CountryLookup.ProjectModel) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileId As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef project As CountryLookup.ProjectModel) As Double
             Dim pinteractionfactor As Double
             Dim iMaxiStage As Integer = Math.Min(myFooting.IsActive.GetUpperBound(0), iStage)
             If Not myFooting.IsActive(iMaxiStage) Then
                 pinteractionfactor = 1
             Else
-                pinteractionfactor = CalculateAxialInteractionEffectBetweenPileAndPileListBearing(myFooting.Piles(iPileId), myFooting.Piles, iPileId, SoilAnalysis, helicalSectionsType)
+                pinteractionfactor = CalculateAxialInteractionEffectBetweenPileAndPileListBearing(myFooting.Piles(iPileId), myFooting.Piles, iPileId, projectInfo, project)
             End If
 
             Return pinteractionfactor

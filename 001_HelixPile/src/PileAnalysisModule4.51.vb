@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef TargetPile As FootingModule.FootingPile,
                                                                                 ByRef Piles As List(Of FootingModule.FootingPile),
                                                                                 ByRef TargetPileIndex As Integer,
-                                                                                ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                                ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                                 ByRef oP As CountryLookup.ProjectModel) As Double
             Dim R As Double = 1.0
             If Piles.Count <= 1 Then
@@ -13,7 +13,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(Piles(k), TargetPile, SoilDef, oP)
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(Piles(k), TargetPile, projectInfo, oP)
                         R += -(1 - xr)
                     End If
                 Next
@@ -23,14 +23,14 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef ActiveFooting As FootingModule.Footing, ByRef stage As Integer, ByRef PileIndex As Integer,
-                                                                             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                             ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                              ByRef oP As CountryLookup.ProjectModel) As Double
             Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
             If ActiveFooting.IsActive(StageIndex) = False Then
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, projectInfo, oP)
             End If
 
         End Function
@@ -40,8 +40,8 @@ Partial Module PileAnalysisModule4
             ByRef ActiveFooting As FootingModule.Footing,
             ByRef stage As Integer,
             ByRef PileIndex As Integer,
-            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
-            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
+            ByRef designSection As SummaryTableBuilder.DesignSection,
             ByRef Layers As List(Of EarthPressure.SoilLayer2),
             ByRef oP As CountryLookup.ProjectModel) As Double
             Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
@@ -49,26 +49,26 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, projectInfo, designSection, Layers, oP)
             End If
 
         End Function
 
 
         Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef FootingPiles As List(Of FootingModule.FootingPile),
-                                                                       ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                       ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                        ByRef oP As CountryLookup.ProjectModel) As List(Of Double)
             Dim R As New List(Of Double)
 
             For i = 0 To FootingPiles.Count - 1
-                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.MyPile, FootingPiles, i, SoilDef, oP))
+                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.MyPile, FootingPiles, i, projectInfo, oP))
             Next
 
             Return R
         End Function
 
         Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As MOD_Helical.Helical_Pile, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
-                                                                              ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                              ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                               ByRef oP As CountryLookup.ProjectModel) As Double
             Dim R As Double = 1.0
             If Piles.Count <= 1 Then
@@ -76,7 +76,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, SoilDef, oP)
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, projectInfo, oP)
                         R += -(1 - xr)
 
                     End If
@@ -91,8 +91,8 @@ Partial Module PileAnalysisModule4
             ByRef RefPile As MOD_Helical.Helical_Pile,
             ByRef Piles As List(Of FootingModule.FootingPile),
             ByRef TargetPileIndex As Integer,
-            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
-            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
+            ByRef designSection As SummaryTableBuilder.DesignSection,
             ByRef Layers As List(Of EarthPressure.SoilLayer2),
             ByRef oP As CountryLookup.ProjectModel) As Double
             Dim R As Double = 1.0
@@ -107,16 +107,16 @@ Partial Module PileAnalysisModule4
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
                         L_i = Piles(k).Element.MyPile.Lfree + Piles(k).Element.MyPile.Lfix
-                        s = L_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef)
+                        s = L_i / Piles(k).Element.MyPile.GetDiameterBasic(0, projectInfo)
                         Dim r_i = Math.Sqrt((RefPile.X - Piles(k).Element.MyPile.X) ^ 2 + (RefPile.Y - Piles(k).Element.MyPile.Y) ^ 2)
-                        sfig = r_i / Piles(k).Element.MyPile.GetDiameterBasic(0, SoilDef)
-                        Lj = Math.Max(RefPile.Z - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
+                        sfig = r_i / Piles(k).Element.MyPile.GetDiameterBasic(0, projectInfo)
+                        Lj = Math.Max(RefPile.Z - projectInfo.Bottom, RefPile.Lfix + RefPile.Lfree)
 
                         dj = RefPile.X
-                        SurfacePoint = RefPile.PileSurfaceIntersect(Stage, Boring)
+                        SurfacePoint = RefPile.PileSurfaceIntersect(Stage, designSection)
                         dj = SurfacePoint.X
 
-                        Dim myboring As BoringHelpers.Boring = Boring.BoringAtX(dj, Stage, Layers)
+                        Dim myboring As BoringHelpers.Boring = designSection.BoringAtX(dj, Stage, Layers)
                         For i = 0 To myboring.Nlayers
                             Kv = 0.0
                             Dim lenT = RefPile.Lfree + RefPile.Lfix
@@ -173,11 +173,11 @@ Partial Module PileAnalysisModule4
             End If
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                        ByRef oP As CountryLookup.ProjectModel) As Double
             Dim Ai, An, x, du, dn As Double
-            Ai = PileThis.GetDiameterBasic(0, SoilDef) * 4.0
-            An = PileThat.GetDiameterBasic(0, SoilDef) * 4.0
+            Ai = PileThis.GetDiameterBasic(0, projectInfo) * 4.0
+            An = PileThat.GetDiameterBasic(0, projectInfo) * 4.0
             x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.X, PileThis.Y, PileThat.X, PileThat.Y)
 
             If x = 0.0 Then
@@ -190,18 +190,18 @@ Partial Module PileAnalysisModule4
             Return 2748 * Math.Log(dn) + 1
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
             If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.MyPile.Li.Count - 1
-            Dim Ai = PileThis.Element.MyPile.GetDiameterBasic(i_, SoilDef) * 4.0
+            Dim Ai = PileThis.Element.MyPile.GetDiameterBasic(i_, projectInfo) * 4.0
             If Not PileThis.Element.IsHelical Then
                 If PileThis.Element.MyPile.UseBelledCaisson Then
                     Ai = PileThis.Element.MyPile.BelledDiam
                 End If
             End If
             If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.MyPile.Li.Count - 1
-            Dim An = PileThat.Element.MyPile.GetDiameterBasic(i_, SoilDef) * 4.0
+            Dim An = PileThat.Element.MyPile.GetDiameterBasic(i_, projectInfo) * 4.0
             If Not PileThat.Element.IsHelical Then
                 If PileThat.Element.MyPile.UseBelledCaisson Then
                     An = PileThat.Element.MyPile.BelledDiam
@@ -239,9 +239,9 @@ Partial Module PileAnalysisModule4
         Public Function GenerateBearingInteractionListForFootingPilesAllStages(
             ByRef ActiveFooting As FootingModule.Footing,
             ByRef countXI As Integer,
-            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+            ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
             ByRef ActiveBId As Integer,
-            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef designSection As SummaryTableBuilder.DesignSection,
             ByRef Layers As List(Of EarthPressure.SoilLayer2),
             ByRef oP As CountryLookup.ProjectModel) As List(Of Double)
             Dim R As New List(Of Double)
@@ -250,11 +250,11 @@ Partial Module PileAnalysisModule4
                 Dim Interaction As Double = 1.0
                 Select Case ActiveFooting.VerticalGroupMode
                     Case MOD_PileSettlementAnalysis.FootingGroupMode.Group_using_Z
-                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ActiveFooting, i, ActiveBId, SoilDef, oP)
+                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ActiveFooting, i, ActiveBId, projectInfo, oP)
                     Case MOD_PileSettlementAnalysis.FootingGroupMode.User_defined_py_pz
                         Interaction = ActiveFooting.Piles(i).PyGroup.ThirdFactor
                     Case MOD_PileSettlementAnalysis.FootingGroupMode.Poulos_elastic_theory
-                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ActiveFooting, i, ActiveBId, SoilDef, Boring, Layers, oP)
+                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ActiveFooting, i, ActiveBId, projectInfo, designSection, Layers, oP)
                 End Select
                 R.Add(Interaction)
             Next
@@ -267,26 +267,26 @@ Partial Module PileAnalysisModule4
             ByRef ActiveFooting As FootingModule.Footing,
             ByRef stage As Integer,
             ByRef PileIndex As Integer,
-            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+            ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
             If ActiveFooting.IsActive(StageIndex) = False Then
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, SoilDef)
+                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.MyPile, ActiveFooting.Piles, PileIndex, projectInfo)
             End If
 
         End Function
 
         Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As MOD_Helical.Helical_Pile, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
-                                                                                ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+                                                                                ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim R1 As Double = 1.0
             If Piles.Count <= 1 Then
                 Return R1 'the single pile factor.... only a single pile is supplied
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, SoilDef)
+                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.MyPile, TargetPile, projectInfo)
                         R1 += -(1 - xr)
 
                     End If
@@ -296,10 +296,10 @@ Partial Module PileAnalysisModule4
             End If
         End Function
 
-        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef PileThis As MOD_Helical.Helical_Pile, ByRef PileThat As MOD_Helical.Helical_Pile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Ai, An, x, du, dn As Double
-            Ai = PileThis.GetBearingDiameterBasic(0, SoilDef) * 4.0
-            An = PileThat.GetBearingDiameterBasic(0, SoilDef) * 4.0
+            Ai = PileThis.GetBearingDiameterBasic(0, projectInfo) * 4.0
+            An = PileThat.GetBearingDiameterBasic(0, projectInfo) * 4.0
             x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.X, PileThis.Y, PileThat.X, PileThat.Y)
 
             If x = 0.0 Then
@@ -378,10 +378,10 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef Footing As FeModelImporter)
+        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef importer As FeModelImporter)
             'Foundation slab results
             Critical = New DeformationPlotHelpers.AxialCapacityTotals
-            Dim r1 = Footing.ShellResults
+            Dim r1 = importer.ShellResults
             Critical.Dmax = Math.Max(Critical.Dmax, r1.Dmax)
             Critical.Dxmax = Math.Max(Critical.Dxmax, r1.Dxmax)
             Critical.MinDx = Math.Min(Critical.MinDx, r1.Dxmin)
@@ -456,14 +456,14 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub SetFreeLengthForInternalPilesAuto(ByRef Stage As Integer, ByRef ActiveFooting As FootingModule.Footing, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Series As LoadAnalysis.LoadSeries(), ByRef Dates As CountryLookup.ProjectModel)
+        Public Sub SetFreeLengthForInternalPilesAuto(ByRef Stage As Integer, ByRef ActiveFooting As FootingModule.Footing, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Series As LoadAnalysis.LoadSeries(), ByRef project As CountryLookup.ProjectModel)
             Dim boolPointsOf As New List(Of Boolean)
             Dim d, d1, ilo As Double, arr As New List(Of Double)
-            Dim oilopro As New SoilCodeDefaults.SoilCodeSet
-            SoilCodeDefaults.Reset_SoilCode(oilopro)
+            Dim soilCodes As New SoilCodeDefaults.SoilCodeSet
+            SoilCodeDefaults.Reset_SoilCode(soilCodes)
             Dim il As Integer = -1
             For Each Pile In ActiveFooting.Piles
-                d1 = Pile.Element.MyPile.GetDiameterBasic(0, Dates.GeneralInfo) * 0.2
+                d1 = Pile.Element.MyPile.GetDiameterBasic(0, project.GeneralInfo) * 0.2
                 boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
                 il += 1
                 arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))
@@ -473,7 +473,7 @@ Partial Module PileAnalysisModule4
                     Dim SoilAtTip As New EarthPressure.SoilLayer2(False)
                     With ActiveFooting.Piles(il)
                         Dim TipElevation = .GetPileTipElevation()
-                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
+                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, designSection, project.Borings(designSection.BoringIndex), Layers, soilCodes, True, designSection.UseCustomLineMode, False, False, project)
                         ilo = arr(il) * 1.02 / Math.Tan(Math.PI / 4 - SoilAtTip.FrictionAngle / 2.0)
                         If .Element.MyPile.IsHelical() Then
                             ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.MyPile.Index).Return_MinFixedLength())

@@ -30,7 +30,7 @@ Partial Module PileAnalysisModule4
         End Function
 
         'calculates the stiffness of the spring only
-        Public Function SetStructuralKsprings(ByRef S As MOD_HelicalPileResults.HelicalPileResults, ByRef PileIndex As Integer, ByRef h As MOD_Helical.Helical_Pile, ByRef Soils As ProjectInfoHelper.ProjectInfo2, ByRef cm As CountryLookup.ProjectModel) As Double()
+        Public Function SetStructuralKsprings(ByRef S As MOD_HelicalPileResults.HelicalPileResults, ByRef PileIndex As Integer, ByRef h As MOD_Helical.Helical_Pile, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef cm As CountryLookup.ProjectModel) As Double()
             'set the stiffness of the spring linked to each pile element
             Dim UB As Integer = S.StressPoints(PileIndex).Z.GetUpperBound(0)
             Dim G As Integer = -1
@@ -46,9 +46,9 @@ Partial Module PileAnalysisModule4
                     Call StressPointDistanceFromPileStart(h, S.StressPoints(PileIndex), j - 1)
                     If h.Li.Item(S.StressPoints(PileIndex).NHsectionID(j - 1)).IsTampered Then
                         Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).NHsectionID(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).percentageL(j - 1), h.Li.Item(S.StressPoints(PileIndex).NHsectionID(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).NHsectionID(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, projectInfo, JJ, True, Ratio)
                     Else
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, Soils, JJ, False)
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).NHsectionID(j - 1)), cm, zAvg, projectInfo, JJ, False)
                     End If
                 End If
             Next j
@@ -139,7 +139,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub SetStoneColumnChecks(ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef cm As CountryLookup.ProjectModel, ByRef g As StageListHelpers.StageSettings, ByRef iStage As Integer, ByRef PR As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub SetStoneColumnChecks(ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef cm As CountryLookup.ProjectModel, ByRef stageSettings As StageListHelpers.StageSettings, ByRef iStage As Integer, ByRef PR As MOD_HelicalPileResults.HelicalPileResults)
             Dim Unity As Integer = 1
             Dim MinPcap As Double = noValue
             Dim MinPult As Double = noValue
@@ -148,26 +148,26 @@ Partial Module PileAnalysisModule4
             Dim MinUnityPlastic As Double
 
             'calculate pcap and compare with max simulation external force
-            For kk As Integer = 0 To LeadPile.Z.GetUpperBound(0)
+            For kk As Integer = 0 To stressPoint.Z.GetUpperBound(0)
                 'check axial
-                If LeadPile.FRADIAL(kk).P Is Nothing = False Then
-                    LeadPile.PYpileRES(kk).Fradial = ReturnYatP(LeadPile.FRADIAL(kk), LeadPile.PYpileRES(kk).Paxial)
+                If stressPoint.FRADIAL(kk).P Is Nothing = False Then
+                    stressPoint.PYpileRES(kk).Fradial = ReturnYatP(stressPoint.FRADIAL(kk), stressPoint.PYpileRES(kk).Paxial)
 
-                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.NHsectionID(kk))
+                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(stressPoint.NHsectionID(kk))
                     Unity = CType(SC.GeosyntheticStrengthMode, Integer)
                     Dim GCSTRobbject As ReinforcementLists.GeoTextile = ReinforcementLists.GeoTextile.ReturnFromTag(SC.GeosyntheticTag, cm.GeoTextiles)
                     If GCSTRobbject Is Nothing = False Then
                         Dim TultGEOSYNTHETIC As Double = GCSTRobbject.ReturnStrength(Unity)
                         ValidCheck = True
-                        Dim PHIfs As Double = g.SoilLayerData.ReturnRfactor()
-                        Dim Pult As Double = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC) '  kilonewtons
+                        Dim PHIfs As Double = stageSettings.SoilLayerData.ReturnRfactor()
+                        Dim Pult As Double = ReturnPatY(stressPoint.FRADIAL(kk), TultGEOSYNTHETIC) '  kilonewtons
                         TultGEOSYNTHETIC *= PHIfs
-                        LeadPile.PYpileRES(kk).StressCheckP = LeadPile.PYpileRES(kk).Fradial / TultGEOSYNTHETIC
-                        Dim Pcap = ReturnPatY(LeadPile.FRADIAL(kk), TultGEOSYNTHETIC)
-                        LeadPile.PYpileRES(kk).Pcap = Pcap
+                        stressPoint.PYpileRES(kk).StressCheckP = stressPoint.PYpileRES(kk).Fradial / TultGEOSYNTHETIC
+                        Dim Pcap = ReturnPatY(stressPoint.FRADIAL(kk), TultGEOSYNTHETIC)
+                        stressPoint.PYpileRES(kk).Pcap = Pcap
                         MinPcap = Math.Min(MinPcap, Pcap)
                         MinPult = Math.Min(MinPult, Pult)
-                        StressCheckMax = Math.Max(StressCheckMax, LeadPile.PYpileRES(kk).StressCheckP)
+                        StressCheckMax = Math.Max(StressCheckMax, stressPoint.PYpileRES(kk).StressCheckP)
                     End If
                 End If
             Next
@@ -195,7 +195,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef LeadPile As MOD_HelicalPileResults.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef CPT As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StrType As String, ByRef critsoil As MOD_Helical.Helical_Anchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As MOD_Helical.Helical_Pile, ByRef nlbNcor As MOD_DCP.DCP_Record)
+        Public Sub SetStressPointDesignShearTRM_DIP(ByRef N As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef p As SummaryTableBuilder.DesignSection, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StrType As String, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef TableResults As FormulaFormatting.FractionBuilder, ByRef h As MOD_Helical.Helical_Pile, ByRef nlbNcor As MOD_DCP.DCP_Record)
 
             'grab the assumed depth of the bottom of the DIP
             'For further scour, the group contribution is probably the worst case because it is possible that the last few piles are at the elevation of the cap with no DIP... the scour increases the likelihood
@@ -207,17 +207,17 @@ Partial Module PileAnalysisModule4
             Dim UnitX As Integer = 1
             UnitConversions.DetermineUnitConvertor(UnitX, p.ProjectInfo.UnitSystem)
             'if there is N10 data, then calculate the fs values within the DIP
-            Dim UB As Integer = LeadPile.tf_shaft.GetUpperBound(0)
+            Dim UB As Integer = stressPoint.tf_shaft.GetUpperBound(0)
             Dim fObject As New CalculationModule2.StressCalculator
             For II As Integer = 0 To UB
-                If LeadPile.SVeff(II) > 0 Then
-                    Dim DistanceFromPileTop As Double = TRMYsurface - LeadPile.Z(II)
+                If stressPoint.SVeff(II) > 0 Then
+                    Dim DistanceFromPileTop As Double = TRMYsurface - stressPoint.Z(II)
                     If DistanceFromPileTop > 0 Then
                         Dim Nc As Double = nlbNcor.GetN10atDepth(DistanceFromPileTop)
                         If Nc > 0 Then
-                            LeadPile.tf_shaft(II) = fObject.Returnfs(LeadPile.SL(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
-                            LeadPile.tf_shaftForTorque(II) = LeadPile.tf_shaft(II)
-                            LeadPile.tf_cylinder(II) = LeadPile.tf_shaft(II)
+                            stressPoint.tf_shaft(II) = fObject.Returnfs(stressPoint.SL(II).SoilType, Nc, p.ProjectInfo, analysisSettings.CPT_fs_PercentToUpper, DistanceFromPileTop, stressPoint.SVeff(II))
+                            stressPoint.tf_shaftForTorque(II) = stressPoint.tf_shaft(II)
+                            stressPoint.tf_cylinder(II) = stressPoint.tf_shaft(II)
 
                         End If
                     End If
@@ -226,13 +226,13 @@ Partial Module PileAnalysisModule4
 
             'added Nov 2018 for FLM stress checks... otherwise no data is stored at the stress points in the free length
             For II As Integer = 0 To UB
-                Dim DeltaD As Double = StressPointDistanceFromPileStart(h, LeadPile, II)
+                Dim DeltaD As Double = StressPointDistanceFromPileStart(h, stressPoint, II)
                 If DeltaD < h.Lfree Then
-                    LeadPile.q(II) = 0
-                    LeadPile.tf_shaft(II) = 0
-                    LeadPile.tf_shaftForTorque(II) = 0
-                    LeadPile.tf_cylinder(II) = 0
-                    LeadPile.q(II) = 0
+                    stressPoint.q(II) = 0
+                    stressPoint.tf_shaft(II) = 0
+                    stressPoint.tf_shaftForTorque(II) = 0
+                    stressPoint.tf_cylinder(II) = 0
+                    stressPoint.q(II) = 0
                 End If
 
             Next

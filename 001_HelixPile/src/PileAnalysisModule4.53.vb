@@ -4,7 +4,7 @@ Partial Module PileAnalysisModule4
         Private Const INC_2_CM As Double = 2.54 ' inch to centimetre
         Private Const INC_2_MM As Double = 25.4 ' inch to millimetre
 
-        Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean)
+        Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef report As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean)
             Dim fsni = PILE_DSGN.Li(PILE_DSGN.Li.Count - 1).NonHelicalIndex
             Dim a1 As Double = CDbl(CountryLookup.NonHelicalSections(fsni).PileTipNetAreaRatio(PILE_DSGN.PileTipIsPlugged()) * (CountryLookup.GeneralInfo().Span ^ 2))
             Dim dn As Double = CDbl(CountryLookup.NonHelicalSections(fsni).R(True) * (CountryLookup.GeneralInfo().Span ^ 2))
@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
 
                         If st = BeamSectionTypes.WIDE_FLANGE_SECTION Then
 
-                            Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
+                            Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, report, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
                             Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
@@ -90,7 +90,7 @@ Partial Module PileAnalysisModule4
 
                         ElseIf st = BeamSectionTypes.HSS_ROUND OrElse st = BeamSectionTypes.RECTANGULAR Then
 
-                            Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
+                            Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, report, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
                             Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
@@ -110,7 +110,7 @@ Partial Module PileAnalysisModule4
 
                     Case 1
 
-                        Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
+                        Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, report, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
                         Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
 
                     Case 2
 
-                        Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
+                        Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, report, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
                         Dim GssDr = pileRes.MyTipPlate.CAPGEOULT(i) / PILE_DSGN.MyTipPlate.peu
 
@@ -154,7 +154,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
 
-        Function CalculatePlugInnerResistance(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean) As Object
+        Function CalculatePlugInnerResistance(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As MOD_HelicalPileResults.StressPoint, ByRef report As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As MOD_Helical.Helical_Pile, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileRes As MOD_HelicalPileResults.HelicalPileResults, vvf As Boolean) As Object
 
             Dim A1 = 0
             Dim t1 As MOD_HelicalPileResults.StressPoint = SetInnerPlugStressPoints(i, Pp.Stages(i), stpnt, PILE_DSGN, A1, Pp.ProjectInfo)
@@ -185,9 +185,7 @@ Partial Module PileAnalysisModule4
                 t1.KhLat(j) *= Kq
             Next
 
-            Dim result As Double = Return_ShaftGEoNH(Pp, t1, PILE_DSGN)
-
-            Return result
+            Return Return_ShaftGEoNH(Pp, t1, PILE_DSGN)
 
         End Function
 
@@ -327,14 +325,14 @@ Partial Module PileAnalysisModule4
             Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsKu)
         End Function
 
-        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As MOD_Helical.Helical_Pile, ByRef stp As MOD_HelicalPileResults.HelicalPileResults, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef np As Integer, ByRef j As MOD_Helical.Helical_Anchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
+        Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As MOD_Helical.Helical_Pile, ByRef stp As MOD_HelicalPileResults.HelicalPileResults, ByRef settingsFDN0 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef np As Integer, ByRef j As MOD_Helical.Helical_Anchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef report As FormulaFormatting.FractionBuilder)
 
             If ((p0.IsHelical() AndAlso settingsFDN0.BearingCapEquation = SOIL_SPRINGS_METHODS.COYLE_CASTELLO2.AZARI_GADDESHAH_1994_COMBINED) AndAlso Not (b And j.HasExternalRC)) Then
 
                 Dim a0 = p0.MyPlates.GetUpperBound(0)
                 Dim ib = j.MyPlates.GetUpperBound(0)
 
-                Dim hpnx = j.MyPlates(ib)
+                Dim lastPlate = j.MyPlates(ib)
 
                 'Length from Tip to Down-most Helical
                 Dim L As Double = Math.Sqrt(((p0.X - p0.MyPlates(a0).X) ^ 2) + ((p0.MyPlates(a0).Y - p0.Y) ^ 2) + ((p0.MyPlates(a0).Z - p0.Z) ^ 2))
@@ -354,7 +352,7 @@ Partial Module PileAnalysisModule4
                 Dim Q0 = stp.MyPlates(a0).CAPGEOULT_TENS(np)
                 Dim qr = (stp.MyPlates(a0).CAPGEOULT_TENS(np) / stp.MyPlates(a0).CAPGEO_TENS(np))
 
-                Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.StressPoints(np), b6, np, hpnx, prjInfo, piledsgn0)
+                Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.StressPoints(np), b6, np, lastPlate, prjInfo, report)
 
                 If x < Q0 Then
 

@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Shared Function UpliftResistanceMeyerhoffAdams(ByRef Inout1 As MOD_Helical.Helical_Pile, ByRef DEEP As MOD_HelicalPileResults.StressPoint, ByRef StressPointNumber As Integer, ByRef NP As Integer, ByRef AnchorType As MOD_Helical.Helical_Plate, ByRef SectionDisplayUnits As ProjectInfoHelper.ProjectInfo2, ByRef MyReport As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function UpliftResistanceMeyerhoffAdams(ByRef helicalPile As MOD_Helical.Helical_Pile, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef StressPointNumber As Integer, ByRef NP As Integer, ByRef AnchorType As MOD_Helical.Helical_Plate, ByRef SectionDisplayUnits As ProjectInfoHelper.ProjectInfo2, ByRef MyReport As FormulaFormatting.FractionBuilder) As Double
             'Anchor Properties
             Dim AnchorHoleD As Double = AnchorType.Dh * SectionDisplayUnits.Span
             Dim AnchorPerimeter As Double = AnchorType.ReturnPerimeter(SectionDisplayUnits)
@@ -16,23 +16,23 @@ Partial Module PileAnalysisModule4
 
             Dim AnchorEndLevelStress As Integer = BinaryResources.GetInt(1)
             For i As Integer = StressPointNumber To BinaryResources.GetInt(1) Step -1
-                If DEEP.SVeff(i) < BinaryResources.GetDouble(8) Then
+                If stressPoint.SVeff(i) < BinaryResources.GetDouble(8) Then
                     AnchorEndLevelStress = i + BinaryResources.GetInt(0)
                     Exit For
-                ElseIf DEEP.SVeff(i) = BinaryResources.GetDouble(8) Then
+                ElseIf stressPoint.SVeff(i) = BinaryResources.GetDouble(8) Then
                     AnchorEndLevelStress = i
                     Exit For
                 End If
             Next
             Dim ALL_SUB As New List(Of Double)
             Dim ALL_PHI As New List(Of Double)
-            ALL_SUB.Add(DEEP.fr(StressPointNumber))
-            ALL_PHI.Add(DEEP.c(StressPointNumber))
+            ALL_SUB.Add(stressPoint.fr(StressPointNumber))
+            ALL_PHI.Add(stressPoint.c(StressPointNumber))
 
             For i As Integer = StressPointNumber - BinaryResources.GetInt(0) To AnchorEndLevelStress Step -1
-                If StressPointDistanceFromNodes(StressPointNumber, i, DEEP) > BinaryResources.GetDouble(83) * AnchorHoleD Then Exit For
-                ALL_SUB.Add(DEEP.fr(i))
-                ALL_PHI.Add(DEEP.c(i))
+                If StressPointDistanceFromNodes(StressPointNumber, i, stressPoint) > BinaryResources.GetDouble(83) * AnchorHoleD Then Exit For
+                ALL_SUB.Add(stressPoint.fr(i))
+                ALL_PHI.Add(stressPoint.c(i))
             Next i
 
             Dim fr As Double = List_FindAverage(ALL_SUB)
@@ -41,13 +41,13 @@ Partial Module PileAnalysisModule4
             MyReport.Add_SimpleEqual(TextDecoder.Decode("", 57506), TextDecoder.Decode("", 60782), Math.Round(c, BinaryResources.GetInt(2)), SectionDisplayUnits.Grade & TextDecoder.Decode("", 59698))
             'Check if Maximum stress point is at ground level
             Dim OVERBURDEN_INCLUSIVE As Boolean = BinaryResources.GetInt(1) <> 0
-            If DEEP.SL(StressPointNumber).SoilType = BinaryResources.GetInt(0) AndAlso DEEP.fr(StressPointNumber) = BinaryResources.GetDouble(8) Then OVERBURDEN_INCLUSIVE = BinaryResources.GetInt(0) <> 0 : MyReport.Add_SimpleText(TextDecoder.Decode("", 60953))
+            If stressPoint.SL(StressPointNumber).SoilType = BinaryResources.GetInt(0) AndAlso stressPoint.fr(StressPointNumber) = BinaryResources.GetDouble(8) Then OVERBURDEN_INCLUSIVE = BinaryResources.GetInt(0) <> 0 : MyReport.Add_SimpleText(TextDecoder.Decode("", 60953))
 
 
-            Dim AnchorTopOverburdenThickness As Double = StressPointDistanceFromNodes(StressPointNumber, AnchorEndLevelStress, DEEP)
+            Dim AnchorTopOverburdenThickness As Double = StressPointDistanceFromNodes(StressPointNumber, AnchorEndLevelStress, stressPoint)
             MyReport.Add_SimpleEqual(TextDecoder.Decode("", 61822), "", Math.Round(AnchorTopOverburdenThickness, BinaryResources.GetInt(2)), SectionDisplayUnits.Panel)
 
-            Dim PHI_Block As Double = ToRadians(Inout1.Angle)
+            Dim PHI_Block As Double = ToRadians(helicalPile.Angle)
 
             Dim CF As Double = Meyerhoff_H_by_Diam(fr, BinaryResources.GetInt(1) <> 0)
             MyReport.Add_SimpleText(TextDecoder.Decode("", 62576))
@@ -65,19 +65,19 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            Dim Meyerhoff_m_r As Double = Meyerhoff_m(DEEP.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
-            Dim Meyerhoff_maxS_r As Double = Meyerhoff_maxS(DEEP.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
-            Dim TURN_r_1 As Double = DEEP.SVeff(StressPointNumber) * Meyrhoff_Ku(DEEP.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
-            Dim PHI_r_1 As Double = ToRadians(DEEP.fr(StressPointNumber))
+            Dim Meyerhoff_m_r As Double = Meyerhoff_m(stressPoint.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
+            Dim Meyerhoff_maxS_r As Double = Meyerhoff_maxS(stressPoint.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
+            Dim TURN_r_1 As Double = stressPoint.SVeff(StressPointNumber) * Meyrhoff_Ku(stressPoint.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
+            Dim PHI_r_1 As Double = ToRadians(stressPoint.fr(StressPointNumber))
             Dim PHI_r As Double = PHI_r_1
             Dim TURN_r As Double = BinaryResources.GetDouble(8)
-            Dim sur_r_1 As Double = DEEP.c(StressPointNumber)
+            Dim sur_r_1 As Double = stressPoint.c(StressPointNumber)
             Dim sur_r As Double = BinaryResources.GetDouble(8)
             Dim Uplift_Resistance As Double = BinaryResources.GetDouble(8)
             Dim DIFF_POINT_DIS_r As Double = BinaryResources.GetDouble(16)
             Dim DIFF_OVERBURDEN_r As Double = BinaryResources.GetDouble(8)
             Dim Meyerhoff_Kp0_r As Double
-            Dim Meyerhoff_Kp0_min = Meyrhoff_Ku(DEEP.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
+            Dim Meyerhoff_Kp0_min = Meyrhoff_Ku(stressPoint.fr(StressPointNumber), BinaryResources.GetInt(1) <> 0)
             Dim Meyerhoff_Kp0_max = Meyerhoff_Kp0_min
             MyReport.Add_SimpleEqual(TextDecoder.Decode("", 58846), TextDecoder.Decode("", 61297), Math.Round(Meyerhoff_Kp0_min, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61826))
             MyReport.Add_SimpleEqual(TextDecoder.Decode("", 59260), "", Math.Round(Meyerhoff_m_r, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57699))
@@ -93,23 +93,23 @@ Partial Module PileAnalysisModule4
                 TURN_r_1 = TURN_r_1 * Meyerhoff_maxS_t
                 For j As Integer = StressPointNumber - BinaryResources.GetInt(0) To AnchorEndLevelStress Step -1
                     Dim JPLUS1 As Integer = j + BinaryResources.GetInt(0)
-                    DIFF_POINT_DIS_r = StressPointDistanceFromNodes(j, JPLUS1, DEEP)
+                    DIFF_POINT_DIS_r = StressPointDistanceFromNodes(j, JPLUS1, stressPoint)
 
-                    Meyerhoff_Kp0_r = Meyrhoff_Ku(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    Meyerhoff_Kp0_r = Meyrhoff_Ku(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
                     Meyerhoff_Kp0_min = Math.Min(Meyerhoff_Kp0_r, Meyerhoff_Kp0_min)
                     Meyerhoff_Kp0_max = Math.Max(Meyerhoff_Kp0_r, Meyerhoff_Kp0_max)
 
-                    Meyerhoff_m_r = Meyerhoff_m(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    Meyerhoff_m_r = Meyerhoff_m(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
                     Meyerhoff_m_t = BinaryResources.GetDouble(9) + Meyerhoff_m_r * AnchorTopOverburdenThickness / AnchorHoleD
-                    Meyerhoff_maxS_r = Meyerhoff_maxS(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    Meyerhoff_maxS_r = Meyerhoff_maxS(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
 
                     Meyerhoff_maxS_t = Math.Min(Meyerhoff_m_t, Meyerhoff_maxS_r) 'For all other levels, find the minimum between points
-                    TURN_r = DEEP.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
-                    sur_r = DEEP.c(j)
-                    PHI_r = ToRadians(DEEP.fr(j))
+                    TURN_r = stressPoint.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
+                    sur_r = stressPoint.c(j)
+                    PHI_r = ToRadians(stressPoint.fr(j))
                     Uplift_Resistance += DIFF_POINT_DIS_r * BinaryResources.GetDouble(17) * (sur_r + sur_r_1) + DIFF_POINT_DIS_r * (BinaryResources.GetDouble(17) * (TURN_r_1 * Math.Tan(PHI_r_1) + TURN_r * Math.Tan(PHI_r))) * AnchorPerimeter
 
-                    DIFF_OVERBURDEN_r = (DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
+                    DIFF_OVERBURDEN_r = (stressPoint.SVeff(j) - stressPoint.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(stressPoint.SVeff(j) - stressPoint.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
                     Uplift_Resistance += DIFF_OVERBURDEN_r
 
                     sur_r_1 = sur_r
@@ -129,27 +129,27 @@ Partial Module PileAnalysisModule4
                 TURN_r_1 = TURN_r_1 * Meyerhoff_maxS_t
                 For j As Integer = StressPointNumber - BinaryResources.GetInt(0) To AnchorEndLevelStress Step -1
 
-                    If StressPointDistanceFromNodes(StressPointNumber, j, DEEP) > Hmax Then
+                    If StressPointDistanceFromNodes(StressPointNumber, j, stressPoint) > Hmax Then
                         Exit For
                     End If
                     TempPoint = j
                     Dim JPLUS1 As Integer = j + BinaryResources.GetInt(0)
-                    DIFF_POINT_DIS_r = StressPointDistanceFromNodes(j, JPLUS1, DEEP)
-                    Meyerhoff_Kp0_r = Meyrhoff_Ku(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    DIFF_POINT_DIS_r = StressPointDistanceFromNodes(j, JPLUS1, stressPoint)
+                    Meyerhoff_Kp0_r = Meyrhoff_Ku(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
                     Meyerhoff_Kp0_min = Math.Min(Meyerhoff_Kp0_r, Meyerhoff_Kp0_min)
                     Meyerhoff_Kp0_max = Math.Max(Meyerhoff_Kp0_r, Meyerhoff_Kp0_max)
-                    Meyerhoff_m_r = Meyerhoff_m(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    Meyerhoff_m_r = Meyerhoff_m(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
 
                     'For current point, recalculate the critical ratio
                     Meyerhoff_m_t = BinaryResources.GetDouble(9) + Meyerhoff_m_r * AnchorTopOverburdenThickness / AnchorHoleD
-                    Meyerhoff_maxS_r = Meyerhoff_maxS(DEEP.fr(j), BinaryResources.GetInt(1) <> 0)
+                    Meyerhoff_maxS_r = Meyerhoff_maxS(stressPoint.fr(j), BinaryResources.GetInt(1) <> 0)
                     Meyerhoff_maxS_t = Math.Min(Meyerhoff_m_t, Meyerhoff_maxS_r)
-                    TURN_r = DEEP.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
-                    sur_r = DEEP.c(j)
-                    PHI_r = ToRadians(DEEP.fr(j))
+                    TURN_r = stressPoint.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
+                    sur_r = stressPoint.c(j)
+                    PHI_r = ToRadians(stressPoint.fr(j))
                     Uplift_Resistance += DIFF_POINT_DIS_r * BinaryResources.GetDouble(17) * (sur_r + sur_r_1) + DIFF_POINT_DIS_r * (BinaryResources.GetDouble(17) * (TURN_r_1 * Math.Tan(PHI_r_1) + TURN_r * Math.Tan(PHI_r))) * AnchorPerimeter
 
-                    DIFF_OVERBURDEN_r = (DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
+                    DIFF_OVERBURDEN_r = (stressPoint.SVeff(j) - stressPoint.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(stressPoint.SVeff(j) - stressPoint.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
                     Uplift_Resistance += DIFF_OVERBURDEN_r
 
                     sur_r_1 = sur_r
@@ -157,8 +157,8 @@ Partial Module PileAnalysisModule4
                     TURN_r_1 = TURN_r
 
                 Next j
-                PHI_r = ToRadians(DEEP.fr(AnchorEndLevelStress))
-                DIFF_OVERBURDEN_r = (DEEP.SVeff(TempPoint) - DEEP.SVeff(AnchorEndLevelStress)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(TempPoint) - DEEP.SVeff(AnchorEndLevelStress)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
+                PHI_r = ToRadians(stressPoint.fr(AnchorEndLevelStress))
+                DIFF_OVERBURDEN_r = (stressPoint.SVeff(TempPoint) - stressPoint.SVeff(AnchorEndLevelStress)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(stressPoint.SVeff(TempPoint) - stressPoint.SVeff(AnchorEndLevelStress)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
                 Uplift_Resistance += DIFF_OVERBURDEN_r
             End If
 

@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         Public Sub CalculateCapacities_StoneColumn(ByRef p_Project As CountryLookup.ProjectModel, ByRef projSt As SummaryTableBuilder.DesignSection, ByRef i As Integer, ByRef XAremv() As MOD_Helical.Helical_Anchor, ByRef p_Boring As BoringHelpers.Boring,
-                                                   ByRef ListOfSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Output As FormulaFormatting.FractionBuilder, ByRef LREFDpileInfo As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                   ByRef ListOfSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Output As FormulaFormatting.FractionBuilder, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                    ByRef p_Pile As MOD_Helical.Helical_Pile, ByRef LREFDPileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef Reduction As Boolean,
                                                    Optional ByRef FSreduce As Double = 1, Optional ByRef Multi_VieAdwin As Double = 1)
             Dim tipTieback As Calculations.Tieback
@@ -31,8 +31,8 @@ Partial Module PileAnalysisModule4
              p_Boring, ListOfSoilLayers, codeSet, BinaryResources.GetInt(0) <> 0, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, p_Project)
 
             If LREFDPileResults.Fx(i) < BinaryResources.GetDouble(8) Then ZposFictitious = BinaryResources.GetInt(0) <> 0
-            Qf_UpperClay = projSt.Return_FS_Shaft(i, projSt, BinaryResources.GetInt(1) <> 0, p_Pile.PileInstallMethod, ZposFictitious, LREFDpileInfo)
-            Qfront = projSt.Return_FS_Bearing(i, projSt, p_Pile.PileInstallMethod, DLine, LREFDpileInfo)
+            Qf_UpperClay = projSt.Return_FS_Shaft(i, projSt, BinaryResources.GetInt(1) <> 0, p_Pile.PileInstallMethod, ZposFictitious, analysisSettings)
+            Qfront = projSt.Return_FS_Bearing(i, projSt, p_Pile.PileInstallMethod, DLine, analysisSettings)
             Output.Add_SimpleText(TextDecoder.Decode("", 57582) & projSt.Stages(i).Name)
             Output.Add_SimpleEqual(TextDecoder.Decode("", 60979), TextDecoder.Decode("", 61589), Math.Round(Qf_UpperClay, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63567))
             Output.Add_SimpleEqual(TextDecoder.Decode("", 60979), TextDecoder.Decode("", 63040), Math.Round(Qfront, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60744))
@@ -48,19 +48,19 @@ Partial Module PileAnalysisModule4
             If projSt.ModelType = BinaryResources.GetInt(0) Then NplotPointY = p_Pile.Count
 
             If LREFDPileResults.IsActive(i) = True Then
-                If LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(3) Or
-LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(18) Then
+                If analysisSettings.BearingCapEquation = BinaryResources.GetInt(3) Or
+analysisSettings.BearingCapEquation = BinaryResources.GetInt(18) Then
                     If projSt.SPTindex < BinaryResources.GetInt(1) Then
                         MsgBox("SPT values at " & projSt.Name & " not defined!", BinaryResources.GetInt(1), TextDecoder.Decode("", 58575))
                         Output.Add_SimpleText("SPT values at " & projSt.Name & " not defined!")
-                        LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(0)
+                        analysisSettings.BearingCapEquation = BinaryResources.GetInt(0)
                     End If
                 End If
-                If LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(2) Then
+                If analysisSettings.BearingCapEquation = BinaryResources.GetInt(2) Then
                     If projSt.CPTindex < BinaryResources.GetInt(1) Or projSt.CPTindex > p_Project.CptRecords.Count - BinaryResources.GetInt(0) Or p_Project.CptRecords.Count = BinaryResources.GetInt(1) Then
                         MsgBox("CPT values at " & projSt.Name & " not defined!", BinaryResources.GetInt(1), TextDecoder.Decode("", 58575))
                         Output.Add_SimpleText("CPT values at " & projSt.Name & " not defined!")
-                        LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(0)
+                        analysisSettings.BearingCapEquation = BinaryResources.GetInt(0)
                     End If
                 End If
                 projSt.Return_TempUserCode(i, OrgUserDefCodeIndex, codeSet)
@@ -74,11 +74,11 @@ LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(18) Then
                 End If
 
                 SetTipPlate_StrengthsStoneC(p_Project, i, projSt.Stages(i), tipTieback, p_Pile, p_Boring, projSt.Stages(i).WaterData, projSt.ProjectInfo.UnitSystem, ListOfSoilLayers, codeSet, projSt, Qfront, Qf_UpperClay,
-LREFDPileResults.PallGEO(i), projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, LREFDpileInfo, LREFDPileResults, FSreduce)
+LREFDPileResults.PallGEO(i), projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, analysisSettings, LREFDPileResults, FSreduce)
                 LREFDPileResults.MyTipPlate.CAPGEOULT_TENS(i) = BinaryResources.GetDouble(8)
                 LREFDPileResults.MyTipPlate.CAPGEO_TENS(i) = BinaryResources.GetDouble(8)
-                SetAllStressPointsNH(p_Project, i, p_Boring, NplotPointY, ListOfSoilLayers, codeSet, projSt, LREFDpileInfo.UseSoilBonds, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PulloutV,
-LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpileInfo, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
+                SetAllStressPointsNH(p_Project, i, p_Boring, NplotPointY, ListOfSoilLayers, codeSet, projSt, analysisSettings.UseSoilBonds, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PulloutV,
+LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, analysisSettings, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
                 Dim Settlement_ConfiningPressure As Double = BinaryResources.GetDouble(92)
                 If p_Project.GeneralInfo.UnitSystem > BinaryResources.GetInt(0) Then Settlement_ConfiningPressure = ListOfSoilLayers(BinaryResources.GetInt(0)).Pref * BinaryResources.GetDouble(43)
                 Dim Steps As Double = BinaryResources.GetDouble(103)
@@ -101,7 +101,7 @@ SteelCodes.CodeRecords(projSt.MySupportSteelCodeULT), projSt.ProjectInfo, Timber
 SteelCodes.CodeRecords(projSt.MySupportSteelCodeULT), projSt.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), p_Project)
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' might lose precision.
 
-                If LREFDpileInfo.UseMobAxialForSTRcheckAxial = True Then Output.Add_SimpleText(TextDecoder.Decode("", 57628))
+                If analysisSettings.UseMobAxialForSTRcheckAxial = True Then Output.Add_SimpleText(TextDecoder.Decode("", 57628))
                 LREFDPileResults.Pall(i) = LREFDPileResults.PallGEO(i)
                 LREFDPileResults.Pult(i) = LREFDPileResults.PultGEO(i)
                 LREFDPileResults.PallSTR(i) = LREFDPileResults.PallGEO(i)

@@ -570,19 +570,19 @@ Partial Module PileDesignMethods
         Public ValMin As Double
         Public Function ReturnVal(ByRef PressVal As Double, ByRef objCongig As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Res As Double
-            Dim RRR As Double = BinaryResources.GetDouble(9)
-            Dim YYValu As Double = PressVal
+            Dim unitFactor As Double = BinaryResources.GetDouble(9)
+            Dim convertedPress As Double = PressVal
             If objCongig.UnitSystem <> UnitSystem Then
-                RRR = UnitConversions.MaterialTable(objCongig.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(UnitSystem - BinaryResources.GetInt(0)).SectionModulus
-                YYValu *= RRR
+                unitFactor = UnitConversions.MaterialTable(objCongig.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                convertedPress *= unitFactor
             End If
             If UsePathModel Then
-                Res = ReturnValPath(YYValu)
+                Res = ReturnValPath(convertedPress)
             Else
-                Res = ReturnValEquation(YYValu)
+                Res = ReturnValEquation(convertedPress)
             End If
 
-            If Not RRR = BinaryResources.GetDouble(9) Then Res *= BinaryResources.GetDouble(9) / RRR
+            If Not unitFactor = BinaryResources.GetDouble(9) Then Res *= BinaryResources.GetDouble(9) / unitFactor
             Return Res
         End Function
         Public Function ReturnValEquation(ByRef PressVal As Double) As Double

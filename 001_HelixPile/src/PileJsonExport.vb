@@ -147,12 +147,10 @@ Partial Module PileJsonExport
                 '-------------------standard version:
                 Try
                     ' Serialize the dictionary to JSON
-                    Dim result As String = System.Text.Json.JsonSerializer.Serialize(pileData, options)
-                    Return result
+                    Return System.Text.Json.JsonSerializer.Serialize(pileData, options)
                 Catch ex As Exception
                     Dim sanitizedData As Object = JsonDataSanitizer.ValidateAndCleanDataForJSON(pileData, True)
-                    Dim sanitizedJson = System.Text.Json.JsonSerializer.Serialize(sanitizedData, options)
-                    Return sanitizedJson
+                    Return System.Text.Json.JsonSerializer.Serialize(sanitizedData, options)
                 End Try
             Catch ex As Exception
                 Return $"Error generating JSON: {ex.Message}"

@@ -7,7 +7,7 @@ Partial Friend Module CylinderDrawings
                     ByVal LeftCorner As Integer,
                     ByVal UpCorner As Integer,
                     ByRef V As GraphDrawing2.GraphSettings,
-                    ByVal LoadingAngle As ProjectInfoHelper.ProjectInfo2,
+                    ByVal projectInfo As ProjectInfoHelper.ProjectInfo2,
                     ByRef InclinedLoads3dIsSet As Boolean,
                     ByRef baseLoadGroup As Integer,
                     ByRef IsFullColor As Boolean,

@@ -17,19 +17,19 @@ Module PileSlabAnalysis
         Public SlabDepth As Double
         Public Sub DefineSlabandPiles(ByVal slabName As String, ByVal boundaryNodes As List(Of HelixPile.MeshNode), ByVal modulus As Double, ByVal posX As Double, ByVal posY As Double, ByVal posZ As Double,
             ByVal poissonRatio As Double, ByVal thickness As Double, ByVal unitWeight As Double, ByVal piles As List(Of PileAnalysisModule2.PileModel), ByVal pileXs As List(Of Single), ByVal pileYs As List(Of Single), ByVal firstOption As Boolean, ByVal secondOption As Boolean, Optional ByVal extraValue As Double = 0)
-            Dim doa As Double
+            Dim gravityAccel As Double
             For i1 As Integer = 0 To pileXs.Count - 1
                 'Added the values of x and y as they have been defined in the dialog through DefineSlabandPiles()
                 Me.PileX.Add(pileXs(i1))
                 Me.PileY.Add(pileYs(i1))
             Next
 
-            doa = 9.81
+            gravityAccel = 9.81
             If CountryLookup.Project3D.GeneralInfo.UnitSystem = 1 Then
-                doa = 32.2
+                gravityAccel = 32.2
             End If
 
-            slab.modify(modulus, poissonRatio, thickness, CountryLookup.Project3D.GeneralInfo.v * unitWeight, CountryLookup.Project3D.GeneralInfo.v * unitWeight / doa, boundaryNodes, Me.PileX, Me.PileY, piles, firstOption, secondOption)
+            slab.modify(modulus, poissonRatio, thickness, CountryLookup.Project3D.GeneralInfo.v * unitWeight, CountryLookup.Project3D.GeneralInfo.v * unitWeight / gravityAccel, boundaryNodes, Me.PileX, Me.PileY, piles, firstOption, secondOption)
             slab.PosX = posX
             slab.PosY = posY
             slab.SampleCursor = posZ 'for correct z of the slab in OSP model

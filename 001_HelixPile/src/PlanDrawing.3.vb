@@ -9,7 +9,7 @@ Partial Module PlanDrawing
         ''' </summary>
         Public Shared Sub DrawPlan_Anchor_Reactions(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics,
                                                     ByRef MyAnchors As List(Of AnchorModule2.Anchor),
-                                                    ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2,
+                                                    ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                     ByRef myLoadcases As List(Of WalerAnalysis.Waler),
                                                     ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef isWorkingOnStages As Boolean,
                                                     ByRef StageIndex As Integer,
@@ -20,7 +20,7 @@ Partial Module PlanDrawing
             ' The base scale depends on the unit system; UnitSystem 1 uses a different stored
             ' value.
             Dim my_scale As Double = BinaryResources.GetDouble(43)
-            If MyCds.UnitSystem = 1 Then
+            If projectInfo.UnitSystem = 1 Then
                 my_scale = BinaryResources.GetDouble(85)
             End If
             Dim mySupportScale As Double
@@ -40,7 +40,7 @@ Partial Module PlanDrawing
                 For Each item As Integer In DeepExcavation.VisibleAnchors
                     Dim myAnchor = MyAnchors(item)
                     myAnchor.Draw_Reaction(myView, DeepExcavation.DesignSections, DeepExcavation.Nodes,
-                                           0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, MyCds, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
+                                           0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, projectInfo, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
                 Next
             ElseIf isWorkingOnStages Then
                 ' Only this branch tolerates a missing anchor list. The other branches index
@@ -50,7 +50,7 @@ Partial Module PlanDrawing
                         WorkingWaler = Math.Min(PhaseIndex, MyAnchors(i).IsActive.GetUpperBound(0))
                         If MyAnchors(i).IsActive(WorkingWaler) Then
                             MyAnchors(i).Draw_Reaction(myView, DeepExcavation.DesignSections, DeepExcavation.Nodes,
-                                                       0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, MyCds, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
+                                                       0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, projectInfo, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
                         End If
 
                     Next
@@ -89,7 +89,7 @@ Partial Module PlanDrawing
                             End If
                             If mustPaint Then
                                 MyAnchors(i).Draw_Reaction(myView, DeepExcavation.DesignSections, DeepExcavation.Nodes,
-                                                           0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, MyCds, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
+                                                           0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, projectInfo, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)
                             End If
 
                         End If
@@ -153,14 +153,14 @@ Partial Module PlanDrawing
         ''' Result values are drawn only when all sections are reset. Each enabled result type is
         ''' stacked below the previous one.
         ''' </summary>
-        Public Shared Sub DrawPlan_Results(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef ShowRealWaterTable() As Boolean, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, activeClient As Boolean)
+        Public Shared Sub DrawPlan_Results(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef ShowRealWaterTable() As Boolean, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, activeClient As Boolean)
             ' Each enabled result below adds TextSpacing to shiftY. The order of these checks is
             ' therefore the order of the stacked labels: moments, line load, axial, shears,
             ' displacements.
             Dim shiftY As Double = BinaryResources.GetDouble(8)
             Dim TextSpacing As Double = BinaryResources.GetDouble(381)
             ' Unit systems above 1 use a different line spacing.
-            If MyCds.UnitSystem > 1 Then
+            If projectInfo.UnitSystem > 1 Then
                 TextSpacing = BinaryResources.GetDouble(382)
             End If
             Dim bCheckWale As Boolean
@@ -171,7 +171,7 @@ Partial Module PlanDrawing
                     bCheckWale = True
                 End If
                 If bCheckWale Then
-                    DrawPlan_WalerStressChecks(myView, MyScreen, MyCds, MyWale,
+                    DrawPlan_WalerStressChecks(myView, MyScreen, projectInfo, MyWale,
                                                PhaseIndex, MyDa.DesignSections, UsNo, ScNo, ShowStageConstruction, MyStageIndex, MyDa)
                 End If
                 bKeepDecimalsInStagesView = UnitConversions.ShowMeshLines
@@ -183,37 +183,37 @@ Partial Module PlanDrawing
 
                     If ShowRealWaterTable(BinaryResources.GetInt(19)) Then
                         DrawPlan_Results_Moments(PhaseIndex, myView, MyDa.Walers, MyScreen,
-                                                 MyCds, UsNo, ScNo, shiftY, ShowStageConstruction,
+                                                 projectInfo, UsNo, ScNo, shiftY, ShowStageConstruction,
                                                  MyStageIndex, MyDa, bKeepDecimalsInStagesView, activeClient)
                         shiftY = shiftY + TextSpacing
                     End If
                     If ShowRealWaterTable(BinaryResources.GetInt(2)) Then
                         DrawPlan_Results_LineLoad(PhaseIndex, myView, MyDa.Walers, MyScreen,
-                                                  MyCds, UsNo, ScNo, shiftY, ShowStageConstruction,
+                                                  projectInfo, UsNo, ScNo, shiftY, ShowStageConstruction,
                                                   MyStageIndex, MyDa, bKeepDecimalsInStagesView, activeClient)
                         shiftY = shiftY + TextSpacing
                     End If
                     If ShowRealWaterTable(BinaryResources.GetInt(74)) Then
                         DrawPlan_Results_Axial(PhaseIndex, myView, MyDa.Walers, MyScreen,
-                                               MyCds, UsNo, ScNo, shiftY, ShowStageConstruction,
+                                               projectInfo, UsNo, ScNo, shiftY, ShowStageConstruction,
                                                MyStageIndex, MyDa, bKeepDecimalsInStagesView, activeClient)
                         shiftY = shiftY + TextSpacing
                     End If
                     If ShowRealWaterTable(BinaryResources.GetInt(20)) Then
                         DrawPlan_Results_Shears(PhaseIndex, myView, MyDa.Walers, MyScreen,
-                                                MyCds, UsNo, ScNo, shiftY, ShowStageConstruction,
+                                                projectInfo, UsNo, ScNo, shiftY, ShowStageConstruction,
                                                 MyStageIndex, MyDa, bKeepDecimalsInStagesView, activeClient)
                         shiftY = shiftY + TextSpacing
                     End If
                     If ShowRealWaterTable(BinaryResources.GetInt(21)) Then
                         DrawPlan_Results_Displacements(PhaseIndex, myView, MyDa.Walers, MyScreen,
-                                                       MyCds, UsNo, ScNo, shiftY, ShowStageConstruction,
+                                                       projectInfo, UsNo, ScNo, shiftY, ShowStageConstruction,
                                                        MyStageIndex, MyDa, bKeepDecimalsInStagesView, activeClient)
                         shiftY = shiftY + TextSpacing
                     End If
                     If ShowRealWaterTable(BinaryResources.GetInt(24)) Then
                         ' Support reactions and pile reactions do not advance shiftY.
-                        DrawPlan_Support_Reactions(PhaseIndex, myView, MyDa.Struts, MyDa.Anchors, MyScreen, MyCds, MyDa.Walers,
+                        DrawPlan_Support_Reactions(PhaseIndex, myView, MyDa.Struts, MyDa.Anchors, MyScreen, projectInfo, MyDa.Walers,
                                                    UsNo, ScNo, ShowStageConstruction, MyStageIndex, MyDa.WallPerimeters,
                                                    MyDa, activeClient)
 
@@ -237,49 +237,49 @@ Partial Module PlanDrawing
 
         ' The result rows that DrawPlan_Results stacks beside the walers: each active waler's results of the phase drawn
         ' along it, shiftY off its line, scaled to one row of the stack, as the walers' horizontal stack report draws them.
-        Public Shared Sub DrawPlan_Results_Moments(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
-            DrawPlan_WalerResultRow(WalerResultMoments, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        Public Shared Sub DrawPlan_Results_Moments(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultMoments, PhaseIndex, myView, MyWale, MyScreen, projectInfo, UsNo, ScNo, shiftY, KeepDecimals)
         End Sub
-        Public Shared Sub DrawPlan_Results_LineLoad(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
-            DrawPlan_WalerResultRow(WalerResultLineLoad, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        Public Shared Sub DrawPlan_Results_LineLoad(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultLineLoad, PhaseIndex, myView, MyWale, MyScreen, projectInfo, UsNo, ScNo, shiftY, KeepDecimals)
         End Sub
-        Public Shared Sub DrawPlan_Results_Axial(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
-            DrawPlan_WalerResultRow(WalerResultAxial, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        Public Shared Sub DrawPlan_Results_Axial(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultAxial, PhaseIndex, myView, MyWale, MyScreen, projectInfo, UsNo, ScNo, shiftY, KeepDecimals)
         End Sub
-        Public Shared Sub DrawPlan_Results_Shears(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
-            DrawPlan_WalerResultRow(WalerResultShears, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        Public Shared Sub DrawPlan_Results_Shears(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultShears, PhaseIndex, myView, MyWale, MyScreen, projectInfo, UsNo, ScNo, shiftY, KeepDecimals)
         End Sub
-        Public Shared Sub DrawPlan_Results_Displacements(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
-            DrawPlan_WalerResultRow(WalerResultDisplacements, PhaseIndex, myView, MyWale, MyScreen, MyCds, UsNo, ScNo, shiftY, KeepDecimals)
+        Public Shared Sub DrawPlan_Results_Displacements(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByRef ShowStageConstruction As Boolean, ByRef MyStageIndex As Integer, ByRef MyDa As CountryLookup.ProjectModel, ByRef KeepDecimals As Boolean, activeClient As Boolean)
+            DrawPlan_WalerResultRow(WalerResultDisplacements, PhaseIndex, myView, MyWale, MyScreen, projectInfo, UsNo, ScNo, shiftY, KeepDecimals)
         End Sub
 
         Private Const WalerResultMoments As Integer = 0, WalerResultLineLoad As Integer = 1, WalerResultAxial As Integer = 2, WalerResultShears As Integer = 3, WalerResultDisplacements As Integer = 4
 
-        Private Shared Sub DrawPlan_WalerResultRow(ByVal kind As Integer, ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByVal KeepDecimals As Boolean)
+        Private Shared Sub DrawPlan_WalerResultRow(ByVal kind As Integer, ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef MyWale As List(Of WalerAnalysis.Waler), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef shiftY As Double, ByVal KeepDecimals As Boolean)
             If MyWale Is Nothing OrElse MyWale.Count = 0 Then Exit Sub
             ' one row of the stack, the spacing DrawPlan_Results gives its rows
             Dim rowHeight As Double = BinaryResources.GetDouble(381)
-            If MyCds.UnitSystem > 1 Then rowHeight = BinaryResources.GetDouble(382)
+            If projectInfo.UnitSystem > 1 Then rowHeight = BinaryResources.GetDouble(382)
             rowHeight = Math.Abs(rowHeight)
             Dim decimals As Integer = 0
-            If KeepDecimals Then decimals = MyCds.Style
+            If KeepDecimals Then decimals = projectInfo.Style
             Dim valueScale As Double
             Dim brush As SolidBrush
             Select Case kind
                 Case WalerResultMoments
-                    valueScale = MyWale(0).DrawScale_Moment(MyWale, MyCds, MyScreen, rowHeight)
+                    valueScale = MyWale(0).DrawScale_Moment(MyWale, projectInfo, MyScreen, rowHeight)
                     brush = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush
                 Case WalerResultLineLoad
-                    valueScale = MyWale(0).DrawScale_LineLoad(MyWale, MyCds, MyScreen, rowHeight)
+                    valueScale = MyWale(0).DrawScale_LineLoad(MyWale, projectInfo, MyScreen, rowHeight)
                     brush = UnitConversions.GroundLayers(BinaryResources.GetInt(2)).FillBrush
                 Case WalerResultAxial
-                    valueScale = MyWale(0).DrawScale_axial(MyWale, MyCds, MyScreen, rowHeight)
+                    valueScale = MyWale(0).DrawScale_axial(MyWale, projectInfo, MyScreen, rowHeight)
                     brush = UnitConversions.GroundLayers(BinaryResources.GetInt(74)).FillBrush
                 Case WalerResultShears
-                    valueScale = MyWale(0).DrawScale_Shears(MyWale, MyCds, MyScreen, rowHeight)
+                    valueScale = MyWale(0).DrawScale_Shears(MyWale, projectInfo, MyScreen, rowHeight)
                     brush = UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush
                 Case Else
-                    valueScale = MyWale(0).DrawScale_Displacement(MyWale, MyCds, MyScreen, rowHeight)
+                    valueScale = MyWale(0).DrawScale_Displacement(MyWale, projectInfo, MyScreen, rowHeight)
                     brush = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush
             End Select
             For Each waler As WalerAnalysis.Waler In MyWale
@@ -292,11 +292,11 @@ Partial Module PlanDrawing
                         Case WalerResultMoments
                             waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.MI, stageResults.MJ, decimals, "", True, True)
                         Case WalerResultLineLoad
-                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.WeightI, stageResults.WeightJ, decimals, MyCds.Pigment, True, True)
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.WeightI, stageResults.WeightJ, decimals, projectInfo.Pigment, True, True)
                         Case WalerResultAxial
-                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.PI, stageResults.PJ, decimals, MyCds.Material, True, True)
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.PI, stageResults.PJ, decimals, projectInfo.Material, True, True)
                         Case WalerResultShears
-                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.VI, stageResults.VJ, decimals, MyCds.Material, True, True)
+                            waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.VI, stageResults.VJ, decimals, projectInfo.Material, True, True)
                         Case Else
                             waler.Draw_Along_Points(myView, waler.Results, MyScreen, valueScale, UsNo, ScNo, brush, Pens.Black, shiftY, stageResults.DYI, stageResults.DYJ, decimals, "", True, True)
                     End Select
@@ -305,7 +305,7 @@ Partial Module PlanDrawing
             Next
         End Sub
 
-        Public Shared Sub DrawPlan_3Dsurfaces(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef DesignSections As List(Of NodeTools.Node), ByRef SlSections As List(Of GeometryHelpers.NodeWithLayers), ByRef TunnSections As List(Of Perimeters2.Perimeter), ByRef MySurfaces As List(Of SurfaceModel.Surface3D), ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef Text_Scale As Double)
+        Public Shared Sub DrawPlan_3Dsurfaces(ByRef PhaseIndex As Integer, ByRef myView As System.Drawing.Graphics, ByRef DesignSections As List(Of NodeTools.Node), ByRef SlSections As List(Of GeometryHelpers.NodeWithLayers), ByRef TunnSections As List(Of Perimeters2.Perimeter), ByRef MySurfaces As List(Of SurfaceModel.Surface3D), ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Text_Scale As Double)
             Try
                 Dim i, WorkingIndex As Integer
                 'Draw 3DSurfaces
@@ -315,7 +315,7 @@ Partial Module PlanDrawing
                     If MySurfaces(i).IsActive(WorkingIndex) Then
                         ' Only surfaces of Type 1 are drawn in plan.
                         If MySurfaces(i).Type = 1 Then
-                            MySurfaces(i).DrawPlan(myView, DesignSections, SlSections, TunnSections, UsNo, ScNo, MyScreen, MyCds, Text_Scale)
+                            MySurfaces(i).DrawPlan(myView, DesignSections, SlSections, TunnSections, UsNo, ScNo, MyScreen, projectInfo, Text_Scale)
                         End If
                     End If
                 Next
@@ -324,7 +324,7 @@ Partial Module PlanDrawing
             End Try
         End Sub
 
-        Public Shared Sub DrawPlan_3DSlabs(ByRef myView As System.Drawing.Graphics, ByRef PhaseIndex As Integer, ByRef MyBases As List(Of SlabHelpers.Slab), ByRef MySheets As List(Of NodeTools.Node), ByRef SlSections As List(Of GeometryHelpers.NodeWithLayers), ByRef TunnSections As List(Of Perimeters2.Perimeter), ByRef MySurfaces As List(Of SurfaceModel.Surface3D), ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef Text_Scale As Double, ByRef DeepExcavation As CountryLookup.ProjectModel)
+        Public Shared Sub DrawPlan_3DSlabs(ByRef myView As System.Drawing.Graphics, ByRef PhaseIndex As Integer, ByRef MyBases As List(Of SlabHelpers.Slab), ByRef MySheets As List(Of NodeTools.Node), ByRef SlSections As List(Of GeometryHelpers.NodeWithLayers), ByRef TunnSections As List(Of Perimeters2.Perimeter), ByRef MySurfaces As List(Of SurfaceModel.Surface3D), ByRef UsNo As Integer, ByRef ScNo As Integer, ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Text_Scale As Double, ByRef DeepExcavation As CountryLookup.ProjectModel)
             Dim j, IsActiveWorkingIndex As Integer
             Dim IsActive As Boolean
             Dim DSIndex, SLIndex As Integer
@@ -357,7 +357,7 @@ Partial Module PlanDrawing
                         IsActive = MyBases(j).IsActive(IsActiveWorkingIndex)
                     End If
                     If IsActive Then
-                        MyBases(j).DrawPlan(myView, MySheets, SlSections, TunnSections, MySurfaces, UsNo, ScNo, MyScreen, MyCds, Text_Scale)
+                        MyBases(j).DrawPlan(myView, MySheets, SlSections, TunnSections, MySurfaces, UsNo, ScNo, MyScreen, projectInfo, Text_Scale)
                     End If
                 Next
             Catch ex As Exception
@@ -371,7 +371,7 @@ Partial Module PlanDrawing
         ''' Repeats each support symbol along the wall at its Spacing, drawing only the copies
         ''' inside the screen window.
         ''' </summary>
-        Public Shared Sub DrawPlan_Supports(ByRef myView As System.Drawing.Graphics, ByRef PhaseIndex As Integer, ByRef MySupports As List(Of SoilReinforcement.Support), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef MyCds As ProjectInfoHelper.ProjectInfo2, ByRef HF_X As Integer, ByRef HF_Y As Integer, ByRef Level_DifferenceX As Double, ByRef Level_DifferenceY As Double, ByRef ActiveDS As SummaryTableBuilder.DesignSection, ByRef DeepExcavation As CountryLookup.ProjectModel)
+        Public Shared Sub DrawPlan_Supports(ByRef myView As System.Drawing.Graphics, ByRef PhaseIndex As Integer, ByRef MySupports As List(Of SoilReinforcement.Support), ByRef MyScreen As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HF_X As Integer, ByRef HF_Y As Integer, ByRef Level_DifferenceX As Double, ByRef Level_DifferenceY As Double, ByRef ActiveDS As SummaryTableBuilder.DesignSection, ByRef DeepExcavation As CountryLookup.ProjectModel)
             Dim i As Integer = 0
             Dim UsedLevel As Double
             Dim iStartDrawing, iStopDrawing As Integer
@@ -407,20 +407,20 @@ Partial Module PlanDrawing
                                 Select Case MySupports(i).Type
                                     Case 0
                                         Calculations.Tieback.DrawPlan_Tieback(myView, MySupports(i), DeepExcavation.Slots(MySupports(i).Index), PhaseIndex,
-                                                                              HF_X, HF_Y, UsedLevel, MyScreen, MyCds,
+                                                                              HF_X, HF_Y, UsedLevel, MyScreen, projectInfo,
                                                                               MySupports(i).BaseOffset, BinaryResources.GetDouble(10))
                                     Case 1
-                                        DrawPlan_Strut(myView, MySupports(i), DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, MyCds, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
+                                        DrawPlan_Strut(myView, MySupports(i), DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, projectInfo, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
                                     Case 2
-                                        DrawPlan_Raker(myView, MySupports(i), DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, MyCds, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
+                                        DrawPlan_Raker(myView, MySupports(i), DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, projectInfo, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
                                     Case 3
                                         SlabReportHelpers.DrawPlan_FloorSlab(myView, MySupports(i), DeepExcavation.Slabs(MySupports(i).Index), PhaseIndex, HF_X, HF_Y, UsedLevel,
-                                                                             MyScreen, MyCds, Level_DifferenceX, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
+                                                                             MyScreen, projectInfo, Level_DifferenceX, MySupports(i).BaseOffset, BinaryResources.GetDouble(10), DeepExcavation)
                                     Case 4
-                                        DrawPlan_FixedSupport(myView, MySupports(i), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, MyCds, MySupports(i).BaseOffset, BinaryResources.GetDouble(10))
+                                        DrawPlan_FixedSupport(myView, MySupports(i), PhaseIndex, HF_X, HF_Y, UsedLevel, MyScreen, projectInfo, MySupports(i).BaseOffset, BinaryResources.GetDouble(10))
                                     Case 5
                                         DrawPlan_SpringSupport(myView, MySupports(i), PhaseIndex, HF_X, HF_Y, UsedLevel,
-                                                               MyScreen, MyCds, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10))
+                                                               MyScreen, projectInfo, ActiveDS, MySupports(i).BaseOffset, BinaryResources.GetDouble(10))
                                 End Select
                             End If
                         End If
@@ -499,24 +499,24 @@ Partial Module PlanDrawing
                             Select Case MySupports(i).Type
                                 Case 0
                                     Calculations.Tieback.DrawPlan_Tieback(myView, MySupports(i), DeepExcavation.Slots(MySupports(i).Index), PhaseIndex,
-                                                                          HF_X, HF_Y, UsedLevel, MyScreen, MyCds, myX2, mRotation)
+                                                                          HF_X, HF_Y, UsedLevel, MyScreen, projectInfo, myX2, mRotation)
                                 Case 1
                                     DrawPlan_Strut(myView, MySupports(i),
                                                    DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y,
-                                                   UsedLevel, MyScreen, MyCds, ActiveDS, myX2, mRotation, DeepExcavation)
+                                                   UsedLevel, MyScreen, projectInfo, ActiveDS, myX2, mRotation, DeepExcavation)
                                 Case 2
                                     DrawPlan_Raker(myView, MySupports(i),
                                                    DeepExcavation.Corners(MySupports(i).Index), PhaseIndex, HF_X, HF_Y,
-                                                   UsedLevel, MyScreen, MyCds, ActiveDS, myX2, mRotation, DeepExcavation)
+                                                   UsedLevel, MyScreen, projectInfo, ActiveDS, myX2, mRotation, DeepExcavation)
                                 Case 3
                                     SlabReportHelpers.DrawPlan_FloorSlab(myView, MySupports(i), DeepExcavation.Slabs(MySupports(i).Index), PhaseIndex, HF_X, HF_Y,
-                                                                         UsedLevel, MyScreen, MyCds, Level_DifferenceX, myX2, mRotation, DeepExcavation)
+                                                                         UsedLevel, MyScreen, projectInfo, Level_DifferenceX, myX2, mRotation, DeepExcavation)
                                 Case 4
                                     DrawPlan_FixedSupport(myView, MySupports(i), PhaseIndex, HF_X, HF_Y,
-                                                          UsedLevel, MyScreen, MyCds, myX2, mRotation)
+                                                          UsedLevel, MyScreen, projectInfo, myX2, mRotation)
                                 Case 5
                                     DrawPlan_SpringSupport(myView, MySupports(i), PhaseIndex, HF_X, HF_Y,
-                                                           UsedLevel, MyScreen, MyCds, ActiveDS, myX2, mRotation)
+                                                           UsedLevel, MyScreen, projectInfo, ActiveDS, myX2, mRotation)
                             End Select
                         Next
                     End If

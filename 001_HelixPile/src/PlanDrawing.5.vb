@@ -6,7 +6,7 @@ Partial Module PlanDrawing
     Partial Public Class PlanRenderer
 
 
-        Public Shared Sub DrawPlan_3DAnchors(ByRef g As System.Drawing.Graphics, ByRef DrawIndex As Integer, ByRef supp As List(Of AnchorModule2.Anchor), ByRef PR() As Calculations.Tieback, ByRef SP() As SummaryTableBuilder.DesignSection, ByRef WP As List(Of WallModel.WallPerimeter), ByRef WS As List(Of WalerAnalysis.Waler), ByRef IDSpace As List(Of NodeTools.Node), ByRef X_Start As Integer, ByRef Y_start As Integer, ByRef scale As Integer, ByRef textsize As GraphDrawing2.GraphSettings, ByVal TempDisplay As ProjectInfoHelper.ProjectInfo2, ByRef SegmentPoints As List(Of GeometryHelpers.NodeWithLayers), ByRef Selected() As Boolean, ByRef FindMinimum_SelectedSupport As Boolean, ByRef CutZ As Double, ByRef ProjInfo As CountryLookup.ProjectModel, ByRef DRAW_3D_Support_Anchors As Boolean)
+        Public Shared Sub DrawPlan_3DAnchors(ByRef g As System.Drawing.Graphics, ByRef DrawIndex As Integer, ByRef supp As List(Of AnchorModule2.Anchor), ByRef PR() As Calculations.Tieback, ByRef SP() As SummaryTableBuilder.DesignSection, ByRef WP As List(Of WallModel.WallPerimeter), ByRef WS As List(Of WalerAnalysis.Waler), ByRef IDSpace As List(Of NodeTools.Node), ByRef X_Start As Integer, ByRef Y_start As Integer, ByRef scale As Integer, ByRef textsize As GraphDrawing2.GraphSettings, ByVal projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef SegmentPoints As List(Of GeometryHelpers.NodeWithLayers), ByRef Selected() As Boolean, ByRef FindMinimum_SelectedSupport As Boolean, ByRef CutZ As Double, ByRef ProjInfo As CountryLookup.ProjectModel, ByRef DRAW_3D_Support_Anchors As Boolean)
 
             Dim CAP As SlabDesign.Rebar
 
@@ -48,7 +48,7 @@ Partial Module PlanDrawing
                         Dim anchor As AnchorModule2.Anchor = ProjInfo.Anchors(anchorIndex)
                         SimpleTester = Math.Min(DrawIndex, anchor.IsActive.GetUpperBound(0))
                         If anchor.IsActive(SimpleTester) Then
-                            anchor.DrawPlan(g, PR, SP, IDSpace, 0, WS, DrawIndex, Y_start, scale, textsize, TempDisplay, SimpleTester, Selected, WP, ProjInfo)
+                            anchor.DrawPlan(g, PR, SP, IDSpace, 0, WS, DrawIndex, Y_start, scale, textsize, projectInfo, SimpleTester, Selected, WP, ProjInfo)
                         End If
                     Next
 
@@ -105,7 +105,7 @@ Partial Module PlanDrawing
                                             intervalYline(k) = WS(supp(j).WS_Index1).Elevation
                                             intervalYEND(k) = WS(supp(j).WS_Index2).Elevation
 
-                                            WallStressCalculator.Draw_Reinforcement(g, textsize, CAP, XPath_interval1(k), XPath_interval2(k), YPath_interval1(k), YPath_interval2(k), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Y_start, scale, TempDisplay.UnitSystem, TempDisplay)
+                                            WallStressCalculator.Draw_Reinforcement(g, textsize, CAP, XPath_interval1(k), XPath_interval2(k), YPath_interval1(k), YPath_interval2(k), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Y_start, scale, projectInfo.UnitSystem, projectInfo)
 
                                         Next
 
@@ -159,7 +159,7 @@ Partial Module PlanDrawing
                                             SimpleTester = Math.Min(DrawIndex, supp(j).IsActive.GetUpperBound(0))
 
                                             For i = Secondary_START To Primary_END
-                                                supp(j).DrawPlan(g, PR, SP, IDSpace, i, WS, DrawIndex, Y_start, scale, textsize, TempDisplay, SimpleTester, Selected, WP, ProjInfo)
+                                                supp(j).DrawPlan(g, PR, SP, IDSpace, i, WS, DrawIndex, Y_start, scale, textsize, projectInfo, SimpleTester, Selected, WP, ProjInfo)
                                             Next
 
                                         Else
@@ -250,7 +250,7 @@ Partial Module PlanDrawing
 
                                                     For i = Secondary_START To Primary_END
 
-                                                        supp(j).DrawPlan_Single(g, PR, SP, C0, C1, i, WS, DrawIndex, Y_start, scale, textsize, TempDisplay, ProjInfo)
+                                                        supp(j).DrawPlan_Single(g, PR, SP, C0, C1, i, WS, DrawIndex, Y_start, scale, textsize, projectInfo, ProjInfo)
 
                                                     Next
                                                 Next
@@ -264,7 +264,7 @@ Partial Module PlanDrawing
                                     Else
 
                                         SimpleTester = Math.Min(DrawIndex, supp(j).IsActive.GetUpperBound(0))
-                                        supp(j).DrawPlan(g, PR, SP, IDSpace, 0, WS, DrawIndex, Y_start, scale, textsize, TempDisplay, SimpleTester, Selected, WP, ProjInfo)
+                                        supp(j).DrawPlan(g, PR, SP, IDSpace, 0, WS, DrawIndex, Y_start, scale, textsize, projectInfo, SimpleTester, Selected, WP, ProjInfo)
 
                                     End If
 
@@ -283,7 +283,7 @@ Partial Module PlanDrawing
             End Try
         End Sub
 
-        Public Shared Sub DrawPlan_Raker(ByRef g As System.Drawing.Graphics, ByRef supp As SoilReinforcement.Support, ByRef BMbase As StrutFunctions.StrutSection, ByRef index_stage As Integer, ByVal X_Start As Integer, ByVal Y_Start As Integer, ByRef y As Double, ByRef tx As GraphDrawing2.GraphSettings, ByRef TempDisplay As ProjectInfoHelper.ProjectInfo2, ByRef r As SummaryTableBuilder.DesignSection, ByRef x As Double, ByRef PlanAngle As Double, ByRef UNITS As CountryLookup.ProjectModel)
+        Public Shared Sub DrawPlan_Raker(ByRef g As System.Drawing.Graphics, ByRef supp As SoilReinforcement.Support, ByRef BMbase As StrutFunctions.StrutSection, ByRef index_stage As Integer, ByVal X_Start As Integer, ByVal Y_Start As Integer, ByRef y As Double, ByRef tx As GraphDrawing2.GraphSettings, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef r As SummaryTableBuilder.DesignSection, ByRef x As Double, ByRef PlanAngle As Double, ByRef project As CountryLookup.ProjectModel)
 
             Dim StrutIndex As Integer
 
@@ -334,7 +334,7 @@ Partial Module PlanDrawing
 
 
             Dim xi, xc As Double
-            Dim SCL As Double = TempDisplay.Span
+            Dim SCL As Double = projectInfo.Span
             Dim beamX As Double
             Dim beamY As Double
             Dim ds_p As SteelBeamXml.SteelBeamSection
@@ -356,11 +356,11 @@ Partial Module PlanDrawing
                 scaleX = tx.XScale
                 scaleSpan = scaleX * SCL
 
-                StrutFunctions.Pass_Strut_To_Beam(UNITS.Corners(StrutIndex), ds_p)
-                ang = UNITS.Corners(StrutIndex).BeamData.Rotation
+                StrutFunctions.Pass_Strut_To_Beam(project.Corners(StrutIndex), ds_p)
+                ang = project.Corners(StrutIndex).BeamData.Rotation
 
 
-                If Not UNITS.Corners(StrutIndex).IsDoubleMember Then
+                If Not project.Corners(StrutIndex).IsDoubleMember Then
 
                     Point2.X = x + supp.Lfree * Math.Cos(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                     Point2.Y = y + supp.Lfree * Math.Sin(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
@@ -370,24 +370,24 @@ Partial Module PlanDrawing
                 Else
                     'double strut: draw both members offset from the centre line
 
-                    Point1.X = x + UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
-                    Point1.Y = y - UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
+                    Point1.X = x + project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
+                    Point1.Y = y - project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
 
 
-                    Point2.X = x + supp.Lfree * Math.Cos(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
-                    Point2.Y = y + supp.Lfree * Math.Sin(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
+                    Point2.X = x + supp.Lfree * Math.Cos(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
+                    Point2.Y = y + supp.Lfree * Math.Sin(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
                     PlanRenderer2.DrawPlan_Beam(g, ds_p, X_Start, Y_Start, tx, scaleX, scaleSpan, Point1, Point2, ang, BinaryResources.GetDouble(8), False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Nothing, System.Drawing.Brushes.Crimson, True)
 
 
-                    Center_Point1.X = x - UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
-                    Center_Point1.Y = y + UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
+                    Center_Point1.X = x - project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
+                    Center_Point1.Y = y + project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
 
 
-                    Center_Point2.X = x + supp.Lfree * Math.Cos(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
-                    Center_Point2.Y = y + supp.Lfree * Math.Sin(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + UNITS.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
+                    Center_Point2.X = x + supp.Lfree * Math.Cos(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Sin(PlanAngle)
+                    Center_Point2.Y = y + supp.Lfree * Math.Sin(PlanAngle) * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) + project.Corners(StrutIndex).Hspace * BinaryResources.GetDouble(17) * Math.Cos(PlanAngle)
                     PlanRenderer2.DrawPlan_Beam(g, ds_p, X_Start, Y_Start, tx, scaleX, scaleSpan, Center_Point1, Center_Point2, ang, BinaryResources.GetDouble(8), False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Nothing, System.Drawing.Brushes.Crimson, True)
 
-                    DrawPlan_StrutFlangeBracesDoubleStrut(g, UNITS.Corners(StrutIndex), X_Start, Y_Start, tx, scaleX, scaleSpan, Point1, Point2, Center_Point1, Center_Point2)
+                    DrawPlan_StrutFlangeBracesDoubleStrut(g, project.Corners(StrutIndex), X_Start, Y_Start, tx, scaleX, scaleSpan, Point1, Point2, Center_Point1, Center_Point2)
 
                 End If
 

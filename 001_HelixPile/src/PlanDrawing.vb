@@ -320,10 +320,10 @@ KZouKZ:
                 BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, bevre3, Bevre4, False, UnitConversions.CutoffDepth, prj.GeneralInfo)
             End If
             For Each lp In prj.Pipes
-                Dim GRXL As New Pen(Color.Orange)
-                GRXL.DashStyle = DashStyle.Dash
+                Dim pipePen As New Pen(Color.Orange)
+                pipePen.DashStyle = DashStyle.Dash
                 Try
-                    lp.DrawPlan(GRXL, gra, PL, bevre3, Bevre4)
+                    lp.DrawPlan(pipePen, gra, PL, bevre3, Bevre4)
                 Catch ex As Exception
                 End Try
             Next

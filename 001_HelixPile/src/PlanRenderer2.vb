@@ -11,12 +11,12 @@ Module PlanRenderer2
 #Region "___ Fundation_Plan_Drawing ____"
     Public Sub DrawPlan(ByRef G As Graphics, ByRef MyPlan As GraphDrawing2.GraphSettings, ByRef Color As Integer,
                         ByRef FootingList As List(Of FootingModule.Footing),
-                        ByRef Grid As StageListHelpers.StageSettings,
+                        ByRef stageSettings As StageListHelpers.StageSettings,
                         ByRef re As FlowBoundaryHelpers.AnalysisOptions, ByRef REINF() As SoilReinforcement.Support,
                         ByRef xper As Double, ByRef yper As Double, ByRef Scale As Double, ByRef UnitScale As Double,
                         ByRef GS As ProjectInfoHelper.ProjectInfo2, ByRef OffsetX As Integer, ByRef OffSetY As Integer,
                         ByRef ScaleX As Integer, ByRef ScaleY As Integer,
-                        ByRef ShowDimensions As Boolean, ByRef showMarksX As Boolean, ByRef BG As SummaryTableBuilder.DesignSection,
+                        ByRef ShowDimensions As Boolean, ByRef showMarksX As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef IsFinSec As Boolean, ByVal ShowSelected As Boolean, ByRef MaxNoOfStages As Integer, ByRef select_stage As Integer)
 
         Dim MCol As System.Drawing.Color = System.Drawing.Color.Empty
@@ -48,7 +48,7 @@ Module PlanRenderer2
                             If V2 <= MyPlan.Ymax Then
                                 If V2 >= MyPlan.Ymin Then
                                     FootingList(d).DrawPlan(G, System.Drawing.Color.LightGray, Color, MyPlan, OffsetX, OffSetY, Scale,
-                                                            ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, BG, select_stage,
+                                                            ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, designSection, select_stage,
                                                             LateralPileDrawing.DrawingSettings.ShowEnvelope,
                                                             FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar,
                                                             LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames,
@@ -64,13 +64,13 @@ Module PlanRenderer2
         End Try
 
         Try
-            If BG.Footings IsNot Nothing Then
-                For d = 0 To BG.Footings.Count - 1
-                    V1 = BG.Footings(d).CenterX
-                    V2 = BG.Footings(d).CenterY
+            If designSection.Footings IsNot Nothing Then
+                For d = 0 To designSection.Footings.Count - 1
+                    V1 = designSection.Footings(d).CenterX
+                    V2 = designSection.Footings(d).CenterY
 
-                    BG.Footings(d).DrawPlan(G, System.Drawing.Color.LightGray, Color, MyPlan, OffsetX, OffSetY, Scale,
-                                            ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, BG, select_stage,
+                    designSection.Footings(d).DrawPlan(G, System.Drawing.Color.LightGray, Color, MyPlan, OffsetX, OffSetY, Scale,
+                                            ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, designSection, select_stage,
                                             LateralPileDrawing.DrawingSettings.ShowEnvelope,
                                             FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar,
                                             LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames,
@@ -522,14 +522,14 @@ Module PlanRenderer2
 
     Public Sub DetectPlan_MouseDown(ByRef Button As Integer, ByRef X As Double, ByRef Y As Double, ByRef GS As ProjectInfoHelper.ProjectInfo2,
                                     ByRef SelType As Integer, ByRef SelFooting As Integer, ByRef SelItem As Integer, ByRef SelSubItem As Integer,
-                                    ByVal IsShift As Boolean, ByVal Stage As Integer, ByRef BG As SummaryTableBuilder.DesignSection, ByRef MousePt As Point)
+                                    ByVal IsShift As Boolean, ByVal Stage As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef MousePt As Point)
         SelType = -1
         Dim i, j As Integer
         'piles
         Try
-            For i = 0 To BG.Footings.Count - 1
-                For j = 0 To BG.Footings(i).Piles.Count - 1
-                    If BG.Footings(i).Piles(j).Element.MyPile.BottomEnd.IsDetected(MousePt.X, MousePt.Y) Then
+            For i = 0 To designSection.Footings.Count - 1
+                For j = 0 To designSection.Footings(i).Piles.Count - 1
+                    If designSection.Footings(i).Piles(j).Element.MyPile.BottomEnd.IsDetected(MousePt.X, MousePt.Y) Then
                         SelType = BinaryResources.GetInt(3)
                         SelItem = j
                         SelSubItem = -1
@@ -542,8 +542,8 @@ Module PlanRenderer2
         End Try
         'footings
         Try
-            For i = 0 To BG.Footings.Count - 1
-                If BG.Footings(i).BaseSoil.IsDetected(MousePt.X, MousePt.Y) Then
+            For i = 0 To designSection.Footings.Count - 1
+                If designSection.Footings(i).BaseSoil.IsDetected(MousePt.X, MousePt.Y) Then
                     SelType = 1
                     SelItem = -1
                     SelSubItem = -1
@@ -607,7 +607,7 @@ Module PlanRenderer2
         Return Math.Sqrt((N2.X - N1.X) ^ BinaryResources.GetDouble(11) + (N2.Y - N1.Y) ^ BinaryResources.GetDouble(11) + (N2.Z - N1.Z) ^ BinaryResources.GetDouble(11))
     End Function
 
-    Public Sub Draw_ProjectPlan(ByRef G As Graphics, ByVal Color As Integer, ByRef BG As SummaryTableBuilder.DesignSection,
+    Public Sub Draw_ProjectPlan(ByRef G As Graphics, ByVal Color As Integer, ByRef designSection As SummaryTableBuilder.DesignSection,
                                 ByRef Footings As List(Of FootingModule.Footing), ByRef GS As ProjectInfoHelper.ProjectInfo2,
                                 ByRef MyPlan As GraphDrawing2.GraphSettings, ByRef ScaleY As Integer, ByRef ScaleX As Integer,
                                 ByRef OffsetX As Integer, ByRef OffsetY As Integer,
@@ -630,7 +630,7 @@ Module PlanRenderer2
                 V1 = Footings(d).CenterX
                 V2 = Footings(d).CenterY
                 Footings(d).DrawPlan(G, System.Drawing.Color.LightGray, Color, MyPlan, OffsetX, OffsetY, Scale,
-                                     ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, BG, select_stage,
+                                     ShowDimensions, showMarksX, GS, ShowSelected, MaxNoOfStages, designSection, select_stage,
                                      LateralPileDrawing.DrawingSettings.ShowEnvelope,
                                      FootingModule.Footing.ShowSecondaryRebar, FootingModule.Footing.ShowMainRebar,
                                      LateralPileDrawing.DrawingSettings.NoSelection, FootingModule.Footing.ShowBotRebarNames,
@@ -1082,7 +1082,7 @@ Module PlanRenderer2
                                                 ByRef Nodes() As NodeTools.Node,
                                                 ByRef VarNode() As GeometryHelpers.NodeWithLayers,
                                                 ByRef MyPlan As GraphDrawing2.GraphSettings,
-                                                ByRef Grid As ProjectInfoHelper.ProjectInfo2,
+                                                ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                 ByRef ScrX0 As Integer,
                                                 ByRef ScrY0 As Integer,
                                                 ByRef Scale As Double,
@@ -1136,7 +1136,7 @@ Module PlanRenderer2
                                                 ByRef Nodes As List(Of NodeTools.Node),
                                                 ByRef VarNode As List(Of GeometryHelpers.NodeWithLayers),
                                                 ByRef MyPlan As GraphDrawing2.GraphSettings,
-                                                ByRef Grid As ProjectInfoHelper.ProjectInfo2,
+                                                ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                                 ByRef ScrX0 As Integer,
                                                 ByRef ScrY0 As Integer,
                                                 ByRef Scale As Double,
@@ -1269,7 +1269,7 @@ Module PlanRenderer2
     End Function
 #End Region
 
-    Public Sub DrawPlan_Results(ByRef sx As Integer, ByRef G As Graphics, ByRef Grid As GraphDrawing2.GraphSettings, ByRef GS As ProjectInfoHelper.ProjectInfo2,
+    Public Sub DrawPlan_Results(ByRef sx As Integer, ByRef G As Graphics, ByRef graphSettings As GraphDrawing2.GraphSettings, ByRef GS As ProjectInfoHelper.ProjectInfo2,
                                 ByRef ScaleY As Integer, ByRef ScaleX As Integer,
                                 ByRef VX() As Boolean, ByRef DrawPrintLabel As Boolean, ByRef OffSetX As Integer)
         Dim s As Double = BinaryResources.GetDouble(8)

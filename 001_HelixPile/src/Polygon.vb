@@ -181,7 +181,7 @@ Partial Class Polygon
     End Sub
 
     Friend Sub sDrawPolygon(ByVal bluePen As Pen, ByRef g As Graphics, ByRef x0 As Integer, ByRef y0 As Integer,
-                                   ByRef scf As Double, ByRef maxz As ProjectInfoHelper.ProjectInfo2, ByRef gr As GraphicsPath)
+                                   ByRef scf As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef gr As GraphicsPath)
 
 
         Dim br As Object
@@ -194,8 +194,8 @@ Partial Class Polygon
         Dim path As GraphicsPath = New GraphicsPath
 
         For i As Integer = 0 To Nodes.Count - 1
-            path.AddLine(CSng((x0 + (Nodes(i).x - maxz.Left) * scf)), CSng((y0 + (maxz.Top - Nodes(i).y) * scf)),
-                         CSng((x0 + (Nodes(Nodes(i).NextIndex).x - maxz.Left) * scf)), CSng((y0 + (maxz.Top - Nodes(Nodes(i).NextIndex).y) * scf)))
+            path.AddLine(CSng((x0 + (Nodes(i).x - projectInfo.Left) * scf)), CSng((y0 + (projectInfo.Top - Nodes(i).y) * scf)),
+                         CSng((x0 + (Nodes(Nodes(i).NextIndex).x - projectInfo.Left) * scf)), CSng((y0 + (projectInfo.Top - Nodes(Nodes(i).NextIndex).y) * scf)))
         Next
 
         path.CloseFigure()
@@ -206,7 +206,7 @@ Partial Class Polygon
     End Sub
 
     Friend Sub sDrawPolygonCustomScale(ByVal bluePen As Pen, ByRef g As Graphics, ByRef x0 As Integer, ByRef y0 As Integer,
-                                       ByRef scf As Double, ByRef maxz As ProjectInfoHelper.ProjectInfo2, ByRef gr As GraphicsPath, ByRef dx As Double, ByRef dy As Double, ByRef zo As Double)
+                                       ByRef scf As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef gr As GraphicsPath, ByRef dx As Double, ByRef dy As Double, ByRef zo As Double)
 
         Dim br As Object
         If Color.SaddleBrown = Me.FillColor Then
@@ -219,8 +219,8 @@ Partial Class Polygon
 
         For i As Integer = 0 To Nodes.Count - 1
 
-            path.AddLine(CSng((x0 + (Nodes(i).x * zo + dx - maxz.Left) * scf)), CSng((y0 + (maxz.Top - (Nodes(i).y * zo + dy)) * scf)),
-                         CSng((x0 + (Nodes(Nodes(i).NextIndex).x * zo + dx - maxz.Left) * scf)), CSng((y0 + (maxz.Top - (Nodes(Nodes(i).NextIndex).y * zo + dy)) * scf)))
+            path.AddLine(CSng((x0 + (Nodes(i).x * zo + dx - projectInfo.Left) * scf)), CSng((y0 + (projectInfo.Top - (Nodes(i).y * zo + dy)) * scf)),
+                         CSng((x0 + (Nodes(Nodes(i).NextIndex).x * zo + dx - projectInfo.Left) * scf)), CSng((y0 + (projectInfo.Top - (Nodes(Nodes(i).NextIndex).y * zo + dy)) * scf)))
         Next
 
         path.CloseFigure()

@@ -81,16 +81,16 @@ Partial Friend Class PolygonArea
 
             If WriteAllNodes = True Then
                 Dim thexsectarea = (triangles(i).area) / ((1000) ^ 2)
-                Dim excite As Integer = 1
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node1.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node2.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node3.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                Dim fileNumber As Integer = 1
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node1.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node2.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node3.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
             ElseIf isInArea(triangles(i).CentroidX, triangles(i).CentroidY) Then
                 Dim thexsectarea = (triangles(i).area) / ((1000) ^ 2)
-                Dim excite As Integer = 1
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node1.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node2.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
-                FileSystem.PrintLine(excite, "load " & triangles(i).Node3.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                Dim fileNumber As Integer = 1
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node1.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node2.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
+                FileSystem.PrintLine(fileNumber, "load " & triangles(i).Node3.id & "" & 0 & "" & 0 & "" & -thexsectarea * Thickness & "" & 0 & "" & 0 & "" & 0)
             End If
 
         Next

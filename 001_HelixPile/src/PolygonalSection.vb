@@ -141,8 +141,7 @@ Public Class PolygonalSection
     ''' This is the sum of the two axis moments, so it inherits their reference point and weighting.
     ''' </summary>
     Function CalculatePolarInertia()
-        Dim tol = CalculateInertiaZ() + CalculateInertiaX()
-        Return tol
+        Return CalculateInertiaZ() + CalculateInertiaX()
     End Function
 
     Function getTopY()

@@ -47,14 +47,14 @@ Module ProfileModel
             ReDim result.Rotation(CoordinateCount)
         End Sub
 
-        Public Sub Draw(ByRef stage As Integer, ByRef g As Graphics, ByRef f As GraphDrawing2.GraphSettings, ByRef xbox As Double, ByRef ybox As Double, ByRef IsItemVisible As Boolean(), ByRef scaleThickness As Double, ByRef scaleQuantity As Double, ByRef ShearType As Double, ByRef AxialStart As Double, ByRef stageOptions As ProjectInfoHelper.ProjectInfo2)
+        Public Sub Draw(ByRef stage As Integer, ByRef g As Graphics, ByRef f As GraphDrawing2.GraphSettings, ByRef xbox As Double, ByRef ybox As Double, ByRef IsItemVisible As Boolean(), ByRef scaleThickness As Double, ByRef scaleQuantity As Double, ByRef ShearType As Double, ByRef AxialStart As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             If IsItemVisible(BinaryResources.GetInt(70)) = True And ShearType <> 0 Then
-                Draw_Along_PointsSingle(g, f, ShearType, xbox, ybox, UnitConversions.GroundLayers(BinaryResources.GetInt(70)).FillBrush, UnitConversions.GroundLayers(BinaryResources.GetInt(70)).LinePen, 0, RES(stage).Rotation, stageOptions.Alignment, stageOptions.Finish, False, BinaryResources.GetInt(45))
+                Draw_Along_PointsSingle(g, f, ShearType, xbox, ybox, UnitConversions.GroundLayers(BinaryResources.GetInt(70)).FillBrush, UnitConversions.GroundLayers(BinaryResources.GetInt(70)).LinePen, 0, RES(stage).Rotation, projectInfo.Alignment, projectInfo.Finish, False, BinaryResources.GetInt(45))
             End If
 
             If AxialStart <> 0 Then
-                Draw_Along_PointsSingle(g, f, AxialStart, xbox, ybox, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0, RES(stage).Load, stageOptions.Style + 2, stageOptions.Grade, True, BinaryResources.GetInt(54))
+                Draw_Along_PointsSingle(g, f, AxialStart, xbox, ybox, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0, RES(stage).Load, projectInfo.Style + 2, projectInfo.Grade, True, BinaryResources.GetInt(54))
             End If
         End Sub
         Public Sub Draw_Along_PointsSingle(ByRef g As Graphics, ByVal f As GraphDrawing2.GraphSettings, ByVal diagramScale As Double, ByVal xbox As Double, ByVal ybox As Double, ByRef myBrush As SolidBrush, ByVal mypen As Pen, ByRef prevX As Double, ByRef quantityvariable() As Double, ByVal xAxisThickness As Integer, ByVal yAxisThckness As String, Optional ByVal DrawMax As Boolean = False, Optional ByVal countDigits As Integer = 100)

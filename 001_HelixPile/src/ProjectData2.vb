@@ -24,7 +24,7 @@ Friend Class ProjectData2
     Public Sub New(ByRef p_owner As ProjectDrawingView, ByRef p_viewItems() As SummaryTableBuilder.DesignSection, ByRef p_frameItems() As Calculations.Tieback,
                    ByRef p_sectionItems() As StrutFunctions.StrutSection, ByRef p_dimensionItems() As SectionModule.ConcreteSection, ByRef p_materialItems() As UnitConversions.NamedSeries,
                    ByRef p_layerItems As List(Of WaleSectionModule.WaleSection), ByRef p_wallItems() As WallDesign.Wall, ByRef p_symbolItems() As LaggingDesign.TimberLagging,
-                   ByRef p_blockItems() As LaggingDesign.ConcreteLagging, ByRef p_textItems As List(Of BoringHelpers.Boring), ByRef p_hatchItems As List(Of EarthPressure.SoilLayer2),
+                   ByRef p_blockItems() As LaggingDesign.ConcreteLagging, ByRef p_textItems As List(Of BoringHelpers.Boring), ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
                    ByRef p_imageItems As List(Of StrutModel.Strut), ByRef p_styleItems() As GraphDrawing2.SeriesStyle, ByRef p_sourceName As String, ByRef p_toleranceItems As List(Of TimberSectionLibrary.TimberSection))
         Owner = p_owner
         ViewItems = p_viewItems
@@ -37,7 +37,7 @@ Friend Class ProjectData2
         SymbolItems = p_symbolItems
         BlockItems = p_blockItems
         TextItems.AddRange(p_textItems)
-        HatchItems = p_hatchItems
+        HatchItems = soilLayers
         ImageItems = p_imageItems
         StyleItems = p_styleItems
         SourceName = p_sourceName

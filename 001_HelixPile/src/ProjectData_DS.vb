@@ -186,7 +186,7 @@ Public Class ProjectData_DS
         End Try
     End Sub
 
-    Private Sub SetProjectData(ByRef frm As ProjectData_DS, ByVal info As ProjectInfoHelper.ProjectInfo2, ByRef linkInfo As ProjectInfoHelper.ProjectInfo2, ByRef sectionIndex As Int32)
+    Private Sub SetProjectData(ByRef frm As ProjectData_DS, ByVal info As ProjectInfoHelper.ProjectInfo2, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef sectionIndex As Int32)
         If info.UnitSystem = 1 Then frm.EnglishRadio.Checked = True
         If info.UnitSystem = 2 Then frm.MetricRadio.Checked = True
         If info.UnitSystem = 3 Then frm.Metric1Radio.Checked = True

@@ -627,9 +627,9 @@ Module ProjectExportHelpers
                                     v1.id = wallDTM.vertexList.Count
                                     Dim v1A As ObbeNiaMark2.Dtm.sDtmVertexL = v1
                                     wallDTM.vertexList.Add(v1A)
-                                    Dim nexvi As Integer = (vi + 1) Mod IniinerExtrusion.vertex.Count
+                                    Dim nextVertexIndex As Integer = (vi + 1) Mod IniinerExtrusion.vertex.Count
                                     Dim v2 As New ObbeNiaMark2.Dtm.sDtmVertexL
-                                    v2.x = IniinerExtrusion.vertex(nexvi).x : v2.y = IniinerExtrusion.vertex(nexvi).y : v2.z = listinnerPerimeters(i).Elevation
+                                    v2.x = IniinerExtrusion.vertex(nextVertexIndex).x : v2.y = IniinerExtrusion.vertex(nextVertexIndex).y : v2.z = listinnerPerimeters(i).Elevation
                                     v2.id = wallDTM.vertexList.Count
                                     Dim v2A As ObbeNiaMark2.Dtm.sDtmVertexL = v2
                                     wallDTM.vertexList.Add(v2A)
@@ -773,9 +773,7 @@ Module ProjectExportHelpers
             stream.Position = 0
             Dim xmlSer2 As New System.Xml.Serialization.XmlSerializer(GetType(ObbeNiaMark2.Dtm.sDtmLite))
             Dim xmlreader As New IO.StreamReader(stream)
-            Dim ndInit As ObbeNiaMark2.Dtm.sDtmLite = CType(xmlSer2.Deserialize(xmlreader), ObbeNiaMark2.Dtm.sDtmLite)
-
-            Return ndInit
+            Return CType(xmlSer2.Deserialize(xmlreader), ObbeNiaMark2.Dtm.sDtmLite)
         End Function
 
         Private Function GenerateDTMwithFilesObsolete(ByRef generator As ObbeNia.deepSectionGenerator, ByVal suffix As Integer) As ObbeNiaMark2.Dtm.sDtmLite
@@ -1074,11 +1072,11 @@ Module ProjectExportHelpers
                 extractedSec.OuterPerimeter = holoOuter
 
                 For Each holocut As TunnelData.ExtractionPerimeter In sectionHolo.Cuts
-                    Dim chole As New DeepExLink.Polyline3D
+                    Dim holePolyline As New DeepExLink.Polyline3D
                     For Each nHolo As SlabReinforcement.SlabPoint In holocut.Plan.Points
-                        chole.AddVertex(Node3DToVertexDX(nHolo))
+                        holePolyline.AddVertex(Node3DToVertexDX(nHolo))
                     Next
-                    extractedSec.InnerPerimeters.Add(chole)
+                    extractedSec.InnerPerimeters.Add(holePolyline)
                 Next
                 nodeDX.extractedSectionList.Add(extractedSec)
             Next
@@ -2266,41 +2264,41 @@ Module ProjectExportHelpers
 
         End Sub
 
-        Public Shared Function GetFootingDXfromFooting3D(ByRef fdHolo As FootingModule.Footing, ByRef deepMain As ProjectModel) As DeepExLink.FootingsDx
+        Public Shared Function GetFootingDXfromFooting3D(ByRef footing As FootingModule.Footing, ByRef deepMain As ProjectModel) As DeepExLink.FootingsDx
             Dim FootDX As New DeepExLink.FootingsDx()
-            FootDX.Tag = fdHolo.TAG : FootDX.Name = fdHolo.Name
-            FootDX.FootingSlab.Dimension.x = fdHolo.BaseWidthX
-            FootDX.FootingSlab.Dimension.y = fdHolo.BaseWidthY
-            FootDX.FootingSlab.Dimension.z = fdHolo.Thickness
+            FootDX.Tag = footing.TAG : FootDX.Name = footing.Name
+            FootDX.FootingSlab.Dimension.x = footing.BaseWidthX
+            FootDX.FootingSlab.Dimension.y = footing.BaseWidthY
+            FootDX.FootingSlab.Dimension.z = footing.Thickness
             FootDX.FootingSlab.Transform.Position = New Vertex(0, 0, 0)
-            FootDX.Transform.Position = New Vertex(fdHolo.CenterX, fdHolo.CenterY, fdHolo.BaseElevation + fdHolo.Thickness)
-            FootDX.Transform.Rotation.z = fdHolo.THETA
+            FootDX.Transform.Position = New Vertex(footing.CenterX, footing.CenterY, footing.BaseElevation + footing.Thickness)
+            FootDX.Transform.Rotation.z = footing.THETA
             FootDX.Columns.Clear()
-            If fdHolo.Length > 0 Then
+            If footing.Length > 0 Then
                 Dim columnItem As New WallItemDx
-                columnItem.Dimension.x = fdHolo.Length * BinaryResources.GetDouble(82)
-                columnItem.Dimension.y = fdHolo.Length * BinaryResources.GetDouble(82)
-                columnItem.Dimension.z = fdHolo.Length
+                columnItem.Dimension.x = footing.Length * BinaryResources.GetDouble(82)
+                columnItem.Dimension.y = footing.Length * BinaryResources.GetDouble(82)
+                columnItem.Dimension.z = footing.Length
                 columnItem.useLocalDef = True
                 columnItem.Transform.Position = New Vertex(0, 0, 0)
                 FootDX.Columns.Add(columnItem)
             End If
-            If fdHolo.Piles.Count > 0 Then
-                For vpoles As Integer = 0 To fdHolo.Piles.Count - 1
+            If footing.Piles.Count > 0 Then
+                For vpoles As Integer = 0 To footing.Piles.Count - 1
                     Dim polItem As New WallItemDx
-                    polItem.Dimension.x = fdHolo.Piles(vpoles).Element.MyPile.GetDiameterBasic(0, CountryLookup.Project3D.GeneralInfo)
+                    polItem.Dimension.x = footing.Piles(vpoles).Element.MyPile.GetDiameterBasic(0, CountryLookup.Project3D.GeneralInfo)
                     polItem.Dimension.y = polItem.Dimension.x
-                    polItem.Dimension.z = fdHolo.Piles(vpoles).Element.GetLength()
+                    polItem.Dimension.z = footing.Piles(vpoles).Element.GetLength()
                     polItem.useLocalDef = True
-                    polItem.Transform.Position = New Vertex(fdHolo.Piles(vpoles).localX, fdHolo.Piles(vpoles).localY, -fdHolo.Piles(vpoles).Element.GetLength() - fdHolo.Thickness)
+                    polItem.Transform.Position = New Vertex(footing.Piles(vpoles).localX, footing.Piles(vpoles).localY, -footing.Piles(vpoles).Element.GetLength() - footing.Thickness)
                     FootDX.Columns.Add(polItem)
 
                 Next
 
             End If
-            Dim maxColLoad As Integer = fdHolo.Pressures.GetUpperBound(0)
+            Dim maxColLoad As Integer = footing.Pressures.GetUpperBound(0)
             For i As Integer = 0 To maxColLoad
-                FootDX.AxialLoad.Add(fdHolo.Pressures(i))
+                FootDX.AxialLoad.Add(footing.Pressures(i))
             Next
             Return FootDX
         End Function
@@ -2322,8 +2320,7 @@ Module ProjectExportHelpers
 
         Public Shared Function ConvertDtmLite1to2(oldPlite As HelixPile.ObbeNia.sDtmLite) As ObbeNiaMark2.Dtm.sDtmLite
             Dim xmlOldDtm As String = DeepExLink.Utilities.XML.ExportToXMLstream(oldPlite)
-            Dim newDtmLite As ObbeNiaMark2.Dtm.sDtmLite = DeepExLink.Utilities.XML.ImportFromXMLstream(Of ObbeNiaMark2.Dtm.sDtmLite)(xmlOldDtm)
-            Return newDtmLite
+            Return DeepExLink.Utilities.XML.ImportFromXMLstream(Of ObbeNiaMark2.Dtm.sDtmLite)(xmlOldDtm)
         End Function
 
         Public Class SurfacePerimeter

@@ -100,10 +100,10 @@ Module ProjectModels
         ''' <summary>
         ''' Copy summary information from the heavy (not filter) project data (with all methods, edits, etc)
         ''' </summary>
-        Public Sub GenerateSummarysFromGeoTest(ByRef project As ProjectTests, ByRef Borings As List(Of BoringHelpers.Boring), ByRef SPTs As List(Of SptAnalysis.BoringRecord), ByRef Cones As List(Of CptSounding), ByRef Details As ProjectInfoHelper.ProjectInfo2, localProject As Boolean)
-            Me.Name = Details.Name
-            Me.UnitSystem = Details.UnitSystem
-            If localProject Then Me.ProjectID = Details.FileNumber
+        Public Sub GenerateSummarysFromGeoTest(ByRef project As ProjectTests, ByRef Borings As List(Of BoringHelpers.Boring), ByRef SPTs As List(Of SptAnalysis.BoringRecord), ByRef Cones As List(Of CptSounding), ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, localProject As Boolean)
+            Me.Name = projectInfo.Name
+            Me.UnitSystem = projectInfo.UnitSystem
+            If localProject Then Me.ProjectID = projectInfo.FileNumber
             Me.NumberBoringLogs = Borings.Count - 1
             Me.NumberSPT = SPTs.Count
             Me.NumberCPT = Cones.Count

@@ -91,10 +91,10 @@ Partial Module MOD_PyPile
         Public Sub addmesh()
 
         End Sub
-        Public Sub ParseMeshsingle3D(ByRef Mesh As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As HelicPlateResults, ByRef Plates() As HelicPlateResults, ByRef UseCylinderModeB As Boolean)
+        Public Sub ParseMeshsingle3D(ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByVal ist As Integer, ByRef TipPlate As HelicPlateResults, ByRef Plates() As HelicPlateResults, ByRef UseCylinderModeB As Boolean)
             ' The three counters start at zero, and their updated values are not used afterwards.
             Dim i, jid, kid As Integer
-            ParseMeshPilegroup(i, jid, kid, 0, Mesh, ist, TipPlate, Plates, UseCylinderModeB)
+            ParseMeshPilegroup(i, jid, kid, 0, stressPoint, ist, TipPlate, Plates, UseCylinderModeB)
         End Sub
 
         ''' <summary>

@@ -357,7 +357,7 @@ Module RailwayModel
 
             Next
         End Sub
-        Public Sub FindEmbankmentBasePoints(ByRef PS As SummaryTableBuilder.DesignSection, ByRef iStage As Integer, ByRef PTSBase As List(Of GraphDrawing2.DataPoint), ByRef UGSSmooth As CountryLookup.ProjectModel)
+        Public Sub FindEmbankmentBasePoints(ByRef PS As SummaryTableBuilder.DesignSection, ByRef iStage As Integer, ByRef PTSBase As List(Of GraphDrawing2.DataPoint), ByRef project As CountryLookup.ProjectModel)
             Dim X As Double()
             Dim Y As Double()
             Dim pThisSide As GraphDrawing2.DataPoint
@@ -455,7 +455,7 @@ Module RailwayModel
             Next
             Dim p1 As New GraphDrawing2.DataPoint
             p1.X = Me.CenterX - Me.Embank_TopWidth / 2
-            p1.Y = SurfaceCalculations.Y_SurfaceGeneral(iStage, p1.X, PS, UGSSmooth)
+            p1.Y = SurfaceCalculations.Y_SurfaceGeneral(iStage, p1.X, PS, project)
             For i = 0 To PTSBase.Count - 2
                 If p1.X > PTSBase(i).X And p1.X < PTSBase(i + 1).X Then
                     PTSBase.Insert(i + 1, p1)
@@ -464,7 +464,7 @@ Module RailwayModel
                 End If
             Next i
             p1.X = Me.CenterX + Me.Embank_TopWidth / 2
-            p1.Y = SurfaceCalculations.Y_SurfaceGeneral(iStage, p1.X, PS, UGSSmooth)
+            p1.Y = SurfaceCalculations.Y_SurfaceGeneral(iStage, p1.X, PS, project)
             For i = 0 To PTSBase.Count - 2
                 If p1.X > PTSBase(i).X And p1.X < PTSBase(i + 1).X Then
                     PTSBase.Insert(i + 1, p1)
@@ -526,11 +526,11 @@ Module RailwayModel
                 r = XmlReader.Create(New StringReader(xml))
 
                 ' Load the xml file to dom
-                Dim xrlb As New XmlDocument
+                Dim trainsDoc As New XmlDocument
 
-                xrlb.Load(r)
-                Dim frlb As XmlNodeList = xrlb.SelectNodes("Input/TrainsList")
-                For Each nxr As XmlNode In frlb
+                trainsDoc.Load(r)
+                Dim trainsNodes As XmlNodeList = trainsDoc.SelectNodes("Input/TrainsList")
+                For Each nxr As XmlNode In trainsNodes
                     Select Case nxr.LocalName
                         Case "TrainList"
                             ReadTrainsFromXML(nxr, Trains)
@@ -943,11 +943,11 @@ Module RailwayModel
         Public Shared Sub Draw2DDS(ByRef g As System.Drawing.Graphics,
                                    ByRef u As GraphDrawing2.GraphSettings, ByRef iStage As Integer, ByRef PGS As SummaryTableBuilder.DesignSection, ByRef GammaWTOx As Double,
                                    ByRef imagePanelBasex As Integer, ByRef imagePanelBasey As Integer,
-                                   ByRef TrainSectionList As List(Of TrainSection), ByRef UGSSmooth As CountryLookup.ProjectModel)
+                                   ByRef TrainSectionList As List(Of TrainSection), ByRef project As CountryLookup.ProjectModel)
             If PGS.Trains.Count <= 0 Then Return
             For i = 0 To PGS.Trains.Count - 1
                 Try
-                    Draw2D(g, u, iStage, PGS, PGS.Trains(i), GammaWTOx, imagePanelBasex, imagePanelBasey, TrainSectionList, UGSSmooth)
+                    Draw2D(g, u, iStage, PGS, PGS.Trains(i), GammaWTOx, imagePanelBasex, imagePanelBasey, TrainSectionList, project)
                 Catch ex As Exception
                 End Try
 
@@ -957,7 +957,7 @@ Module RailwayModel
                                  ByRef u As GraphDrawing2.GraphSettings, ByRef iStage As Integer, ByRef PGS As SummaryTableBuilder.DesignSection,
                                  ByRef lc As TrackConfiguration, ByRef GammaWTOx As Double,
                                  ByRef imagePanelBasex As Integer, ByRef imagePanelBasey As Integer,
-                                 ByRef TrainSectionList As List(Of TrainSection), ByRef UGSSmooth As CountryLookup.ProjectModel)
+                                 ByRef TrainSectionList As List(Of TrainSection), ByRef project As CountryLookup.ProjectModel)
             Dim iStageL As Integer = Math.Min(iStage, lc.IsActive.Count - 1)
 
             Dim pbRed6 As New System.Drawing.Pen(Drawing.Color.Gray, BinaryResources.GetFloat(0))
@@ -1020,12 +1020,12 @@ Module RailwayModel
                     Dim ts As TrainSection = TrainSection.GetTrainSectionByTag(lc.Trains(j).TagName, TrainSectionList)
                     Dim Y_N As Double
                     If ts IsNot Nothing Then
-                        Y_N = SurfaceCalculations.Y_SurfaceGeneral(iStage, 0.5 * (ListX(0) + ListX(1)), PGS, UGSSmooth)
+                        Y_N = SurfaceCalculations.Y_SurfaceGeneral(iStage, 0.5 * (ListX(0) + ListX(1)), PGS, project)
                         DrawTrainSectionAtXY(g, u, ts, 0.5 * (ListX(0) + ListX(1)), Y_N, imagePanelBasex, imagePanelBasey, pbRed6P, lc.LoadModel.Path, lc.Trains(j).LabelText)
                     End If
                     For k = 0 To ListX.Count - 1
                         Dim iLOAD_x As Integer = CInt(imagePanelBasex + (ListX(k) - u.Xmin) * u.XScale)
-                        Y_N = SurfaceCalculations.Y_SurfaceGeneral(iStage, ListX(k), PGS, UGSSmooth)
+                        Y_N = SurfaceCalculations.Y_SurfaceGeneral(iStage, ListX(k), PGS, project)
                         Dim iLOAD_y As Integer = CInt(imagePanelBasey + (u.Ymax - Y_N) * u.YScale)
                         GraphDrawing2.DrawLeaderTo(g, iLOAD_x, iLOAD_y, lc.Trains(j).LoadValue * GammaWTOx, BinaryResources.GetDouble(12), BinaryResources.GetDouble(85), 0, CStr(Math.Round(lc.Trains(j).LoadValue, PGS.ProjectInfo.Style)), pbRed6, UnitConversions.TitleFont, 0)
                     Next
@@ -1040,12 +1040,12 @@ Module RailwayModel
             Dim graphicsPathObstacle As New System.Drawing.Drawing2D.GraphicsPath()
 
 
-            Dim nZpcd As Integer = ts.Points.Count - 1
-            Dim PTS(nZpcd) As System.Drawing.PointF
+            Dim lastPointIndex As Integer = ts.Points.Count - 1
+            Dim PTS(lastPointIndex) As System.Drawing.PointF
 
 
             Dim TopY As Integer
-            For j = 0 To nZpcd
+            For j = 0 To lastPointIndex
                 PTS(j).X = CSng(imagePanelBasex + (CenterX + ts.Points(j).X - u.Xmin) * u.XScale)
                 PTS(j).Y = CSng(imagePanelBasey + (u.Ymax - (CenterY + ts.Points(j).Y)) * u.YScale)
             Next j
@@ -1057,7 +1057,7 @@ Module RailwayModel
 
 
             TopY = CInt(PTS(0).Y)
-            For j = 1 To nZpcd
+            For j = 1 To lastPointIndex
                 TopY = CInt(Math.Min(CSng(TopY), PTS(j).Y))
             Next j
             Dim IposterEL As Integer = CInt(imagePanelBasex + (CenterX - u.Xmin) * u.XScale - g.MeasureString(s, UnitConversions.TitleFont).Width / 2)

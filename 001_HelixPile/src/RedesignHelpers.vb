@@ -1256,7 +1256,7 @@ L0:
         Dim rLm As Double
         Dim bi = CType(s(c1c).GetWallSection(c1s, AllProjectInfo), [Wall])
         Dim Cup As Boolean
-        Dim cCC As Boolean = WallUsesRConcrete(bi, Cup, rLm, s(c1c).ProjectInfo)
+        Dim usesRConcrete As Boolean = WallUsesRConcrete(bi, Cup, rLm, s(c1c).ProjectInfo)
         Dim C0Listsl As Integer = c1c
         Dim C0Lists As Integer = c1s
         If rM0 < rM1 Then
@@ -1264,7 +1264,7 @@ L0:
             C0Lists = c0ssl
         End If
 
-        If cCC = True Then
+        If usesRConcrete = True Then
             If rLm <= 0 Then
                 RedesignMessage &= vbNewLine & "Section with No Concrete."
             Else
@@ -1307,24 +1307,24 @@ L0:
             Dim CDtE As Double = wL.RES.bm
             Dim i As Integer = 0
             Dim BarDT(3) As Double
-            Dim rbmx(2) As SlabDesign.Rebar
+            Dim candidateRebars(2) As SlabDesign.Rebar
             If ProjInfo.UnitSystem = RedesignUnitSystem.CH_KN_M Then
                 BarDT(0) = BinaryResources.GetDouble(15)
                 BarDT(1) = BinaryResources.GetDouble(92)
                 BarDT(2) = BinaryResources.GetDouble(93)
                 BarDT(3) = BinaryResources.GetDouble(95)
-                rbmx(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2Ø28 [m=9.87kg/m ; A=12.32cm²]")
-                rbmx(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø30/20 [Q-212 ; 8.48cm²]")
-                rbmx(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø34 [m=6.81kg/m ; A=9.08cm²]")
+                candidateRebars(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2Ø28 [m=9.87kg/m ; A=12.32cm²]")
+                candidateRebars(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø30/20 [Q-212 ; 8.48cm²]")
+                candidateRebars(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø34 [m=6.81kg/m ; A=9.08cm²]")
             Else
                 Dim CF As Integer = CInt(MaterialTable(1).Dx / MaterialTable(ProjInfo.UnitSystem - 1).Dx)
                 BarDT(0) = 10 * CF
                 BarDT(1) = BinaryResources.GetDouble(494) * CF
                 BarDT(2) = 15 * CF
                 BarDT(3) = BinaryResources.GetInt(76) * CF
-                rbmx(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#8(25mm) [m=3.31lb/ft ; A=2.47in²]")
-                rbmx(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#4(13mm)/W10(W-D5) [m=0.02lb/ft ; A=0.10in²]")
-                rbmx(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#5(16mm) [m=2.27lb/ft ; A=1.82in²]")
+                candidateRebars(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#8(25mm) [m=3.31lb/ft ; A=2.47in²]")
+                candidateRebars(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#4(13mm)/W10(W-D5) [m=0.02lb/ft ; A=0.10in²]")
+                candidateRebars(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#5(16mm) [m=2.27lb/ft ; A=1.82in²]")
             End If
             Dim OptBarDT() As Double
             Dim OptModulus() As Double
@@ -1334,10 +1334,10 @@ L0:
             For i = 0 To BarDT.GetUpperBound(0)
                 If BarDT(i) >= wL.RES.bn Then
                     If BarDT(i) <= wL.RES.bm Then
-                        For kkk = 0 To rbmx.GetUpperBound(0)
-                            If rbmx(kkk).Diameter >= wL.RES.bp Then
+                        For kkk = 0 To candidateRebars.GetUpperBound(0)
+                            If candidateRebars(kkk).Diameter >= wL.RES.bp Then
 
-                                ModulusOFE = rbmx(kkk).SteelArea
+                                ModulusOFE = candidateRebars(kkk).SteelArea
                                 Select Case bi.WallType
                                     Case WallEnum.CompositeWall, WallEnum.RCWall, WallEnum.SheetPile 'Not SoilNails
                                         ModulusOFE *= 2
@@ -1351,7 +1351,7 @@ L0:
                                     ModulusOFEIndex += 1
                                     ReDim Preserve OptBarDT(ModulusOFEIndex), OptRebars(ModulusOFEIndex), OptModulus(ModulusOFEIndex)
                                     OptBarDT(ModulusOFEIndex) = BarDT(i)
-                                    OptRebars(ModulusOFEIndex) = rbmx(kkk)
+                                    OptRebars(ModulusOFEIndex) = candidateRebars(kkk)
                                     OptModulus(ModulusOFEIndex) = ModulusOFE
                                 End If
 

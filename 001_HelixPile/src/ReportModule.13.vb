@@ -53,7 +53,7 @@ Partial Module ReportModule
             _doc.addImage(0, b3)
         End Sub
 
-        Public Shared Function Helicals(ByVal _fin As MOD_Helical.Helical_Anchor) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function Helicals(ByVal anchor As MOD_Helical.Helical_Anchor) As DevExpress.XtraReports.UI.XtraReport
             Dim _doc As New Reports.XtraReportBuilder
             Try
                 Dim psize As Integer = 0
@@ -98,42 +98,42 @@ Partial Module ReportModule
                 cell0(14, 1) = "Qp[" & CountryLookup.GeneralInfo.Material & "]"
                 cell0(15, 1) = "Nhelix"
                 For i = 0 To psize
-                    cell0(0, i + 2) = _fin.Name
-                    cell0(1, i + 2) = Math.Round(_fin.Fy, 2).ToString
-                    cell0(2, i + 2) = Math.Round(_fin.Fu, 2).ToString
-                    cell0(3, i + 2) = Math.Round(_fin.Dp, 2).ToString
-                    cell0(4, i + 2) = Math.Round(_fin.Tp, 2).ToString
-                    If _fin.SectionType = eSectionType.Tap Then
+                    cell0(0, i + 2) = anchor.Name
+                    cell0(1, i + 2) = Math.Round(anchor.Fy, 2).ToString
+                    cell0(2, i + 2) = Math.Round(anchor.Fu, 2).ToString
+                    cell0(3, i + 2) = Math.Round(anchor.Dp, 2).ToString
+                    cell0(4, i + 2) = Math.Round(anchor.Tp, 2).ToString
+                    If anchor.SectionType = eSectionType.Tap Then
                         cell0(4, i + 2) = "Tapered"
                     End If
-                    cell0(5, i + 2) = Math.Round(_fin.A, 2).ToString
-                    cell0(6, i + 2) = Math.Round(_fin.I, 2).ToString
-                    cell0(7, i + 2) = Math.Round(_fin.Sxx, 2).ToString
-                    cell0(8, i + 2) = Math.Round(_fin.Zxx, 1).ToString
-                    cell0(9, i + 2) = Math.Round(_fin.J, 1).ToString
-                    cell0(10, i + 2) = Math.Round(_fin.r, 2).ToString
-                    cell0(11, i + 2) = Math.Round(_fin.Ty, 2).ToString
-                    cell0(12, i + 2) = Math.Round(_fin.Tplastic, 2).ToString
-                    cell0(13, i + 2) = Math.Round(_fin.Qshaft, 1).ToString
-                    cell0(14, i + 2) = Math.Round(_fin.QuT, 1).ToString
-                    If _fin.HasMechanicalConnection Then
-                        cell0(14, i + 2) = Math.Round(Math.Min(_fin.QuT, _fin.QyMechanical), 1).ToString
+                    cell0(5, i + 2) = Math.Round(anchor.A, 2).ToString
+                    cell0(6, i + 2) = Math.Round(anchor.I, 2).ToString
+                    cell0(7, i + 2) = Math.Round(anchor.Sxx, 2).ToString
+                    cell0(8, i + 2) = Math.Round(anchor.Zxx, 1).ToString
+                    cell0(9, i + 2) = Math.Round(anchor.J, 1).ToString
+                    cell0(10, i + 2) = Math.Round(anchor.r, 2).ToString
+                    cell0(11, i + 2) = Math.Round(anchor.Ty, 2).ToString
+                    cell0(12, i + 2) = Math.Round(anchor.Tplastic, 2).ToString
+                    cell0(13, i + 2) = Math.Round(anchor.Qshaft, 1).ToString
+                    cell0(14, i + 2) = Math.Round(anchor.QuT, 1).ToString
+                    If anchor.HasMechanicalConnection Then
+                        cell0(14, i + 2) = Math.Round(Math.Min(anchor.QuT, anchor.QyMechanical), 1).ToString
                     End If
-                    cell0(15, i + 2) = Math.Round(CDec(_fin.Nhelix), 1).ToString
+                    cell0(15, i + 2) = Math.Round(CDec(anchor.Nhelix), 1).ToString
                 Next
                 _doc.addTable(0, "헬리컬 파일 제원", W1, cell0, DevExpress.XtraPrinting.BorderSide.All, TableFont, 2, True)
                 W1 = New Integer() {290, 290, 290, 290, 290}
                 Dim hts As Integer
                 For i = 0 To psize
 
-                    If _fin.UseDifferentPlates Then
+                    If anchor.UseDifferentPlates Then
 
-                        _doc.addLine(0, "[" & _fin.Name & "]블록상세", BodyFont)
-                        hts = _fin.MyPlates.GetUpperBound(0)
+                        _doc.addLine(0, "[" & anchor.Name & "]블록상세", BodyFont)
+                        hts = anchor.MyPlates.GetUpperBound(0)
                     Else
                         'all plates are the same...
                         hts = 0
-                        _doc.addLine(0, "[" & _fin.Name & "]개발블록[" & _fin.Nhelix & "개]간격", BodyFont)
+                        _doc.addLine(0, "[" & anchor.Name & "]개발블록[" & anchor.Nhelix & "개]간격", BodyFont)
                     End If
                     Dim cell1(4, 2 + hts) As String
                     cell1(0, 0) = "블록번호"
@@ -148,36 +148,36 @@ Partial Module ReportModule
                     cell1(4, 1) = "Qs[" & CountryLookup.GeneralInfo.Material & "]"
                     For j = 0 To hts
                         cell1(0, j + 2) = j + 1
-                        cell1(1, j + 2) = Math.Round(_fin.MyPlates(j).Dh, 2).ToString
-                        cell1(2, j + 2) = Math.Round(_fin.MyPlates(j).S, 2).ToString
-                        cell1(3, j + 2) = Math.Round(_fin.MyPlates(j).AhelixEffective, 3).ToString
-                        cell1(4, j + 2) = Math.Round(_fin.MyPlates(j).Qs, 1).ToString
+                        cell1(1, j + 2) = Math.Round(anchor.MyPlates(j).Dh, 2).ToString
+                        cell1(2, j + 2) = Math.Round(anchor.MyPlates(j).S, 2).ToString
+                        cell1(3, j + 2) = Math.Round(anchor.MyPlates(j).AhelixEffective, 3).ToString
+                        cell1(4, j + 2) = Math.Round(anchor.MyPlates(j).Qs, 1).ToString
                     Next
                     _doc.addTable(0, W1, cell1, DevExpress.XtraPrinting.BorderSide.All, TableFont, 2, True)
                     _doc.addLine(0, "자유장 설명", BodyFont)
-                    _doc.addLine(0, "프로젝트명:" & _fin.MAN, BodyFont)
+                    _doc.addLine(0, "프로젝트명:" & anchor.MAN, BodyFont)
                     _doc.addLines(0, "설명:", BodyFont)
-                    _doc.addLines(0, "En. Tensile strength[Ty]:" & Math.Round(_fin.Ty, 3) & "[" & CountryLookup.GeneralInfo.Packaging, BodyFont)
-                    _doc.addLines(0, "Nhelix design strength[Qult]:" & Math.Round(_fin.kT, 3) & "[" & CountryLookup.GeneralInfo.Material, BodyFont)
+                    _doc.addLines(0, "En. Tensile strength[Ty]:" & Math.Round(anchor.Ty, 3) & "[" & CountryLookup.GeneralInfo.Packaging, BodyFont)
+                    _doc.addLines(0, "Nhelix design strength[Qult]:" & Math.Round(anchor.kT, 3) & "[" & CountryLookup.GeneralInfo.Material, BodyFont)
 
                 Next
-                If _fin.HasExternalRC Then
+                If anchor.HasExternalRC Then
                     _doc.addLine(0, "콘크리트", BodyFont)
-                    _doc.addSubreport(0, ConcSectionRep(_fin.RC, False, Nothing))
-                    If _fin.DetailedSection IsNot Nothing Then
-                        AddDetaileSectionEnvelopeToReport(_doc, _fin.DetailedSection, "Derived SLC from Tensile Capacity")
+                    _doc.addSubreport(0, ConcSectionRep(anchor.RC, False, Nothing))
+                    If anchor.DetailedSection IsNot Nothing Then
+                        AddDetaileSectionEnvelopeToReport(_doc, anchor.DetailedSection, "Derived SLC from Tensile Capacity")
                     End If
                 End If
 
 
                 _doc.addLines(0, TextBlocks.getBlock("HELICALS", "ANALYSIS"), BodyFont)
 
-                If _fin.HasFins Then
+                If anchor.HasFins Then
 
-                    _doc.addText(0, "핀 설치간격:" & Math.Round(_fin.MyFin.Offset, 3) & CountryLookup.Project3D.GeneralInfo.Panel, BodyFont)
-                    _doc.addText(0, "핀 설치각도:" & Math.Round(_fin.MyFin.THETA_DEG, 3) & "[도]", BodyFont)
+                    _doc.addText(0, "핀 설치간격:" & Math.Round(anchor.MyFin.Offset, 3) & CountryLookup.Project3D.GeneralInfo.Panel, BodyFont)
+                    _doc.addText(0, "핀 설치각도:" & Math.Round(anchor.MyFin.THETA_DEG, 3) & "[도]", BodyFont)
 
-                    Dim fin_conf_index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _fin.MyFin.ConfigTag)
+                    Dim fin_conf_index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.MyFin.ConfigTag)
                     If fin_conf_index >= 0 Then
                         Dim fin_cofg As PileFinModule.PileFinConfiguration = CountryLookup.Project3D.PileFinConfigs(fin_conf_index)
 

@@ -121,11 +121,11 @@ Partial Module ReportModule
                         r.addLine(0, TextDecoder.Decode("", 58283) & lst(i).MyPile.X & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62075) & lst(i).MyPile.Z & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 62775) & lst(i).MyPile.S & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
 
                         If lst(i).MyPile.Type = 0 Then
-                            Dim bbb As String = TextDecoder.Decode("", 62323) & Math.Round(lst(i).MyPile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 61594) & Math.Round(lst(i).MyPile.Lfix, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan
+                            Dim pileLine As String = TextDecoder.Decode("", 62323) & Math.Round(lst(i).MyPile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan & TextDecoder.Decode("", 61594) & Math.Round(lst(i).MyPile.Lfix, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan
                             If section.Stages(0).UseSprings Then
-                                bbb &= TextDecoder.Decode("", 58201) & lst(i).MyPile.Rfix & TextDecoder.Decode("", 63140)
+                                pileLine &= TextDecoder.Decode("", 58201) & lst(i).MyPile.Rfix & TextDecoder.Decode("", 63140)
                             End If
-                            r.addLine(0, bbb, BodyFont)
+                            r.addLine(0, pileLine, BodyFont)
                         ElseIf (lst(i).MyPile.Type = 1 Or lst(i).MyPile.Type = 2 Or lst(i).MyPile.Type = 3) Then
                             r.addLine(0, TextDecoder.Decode("", 62947) & Math.Round(lst(i).MyPile.Lfree, 3) & TextDecoder.Decode("", 58426) & CountryLookup.GeneralInfo.pan, BodyFont)
                         End If

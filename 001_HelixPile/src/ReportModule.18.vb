@@ -15,12 +15,12 @@ Partial Module ReportModule
 
                 Rd.addLines(BinaryResources.GetInt(1), TextBlocks.getBlock("شماره مرحله", "stage number"), BodyFont)
 
-                Dim sctin = CountryLookup.DesignSections(sectionIndex)
+                Dim designSection = CountryLookup.DesignSections(sectionIndex)
 
 
                 For C As Integer = BinaryResources.GetInt(1) To BinaryResources.GetInt(1) Step BinaryResources.GetInt(0)
 
-                    Dim myStages As List(Of StageListHelpers.StageSettings) = sctin.Stages
+                    Dim myStages As List(Of StageListHelpers.StageSettings) = designSection.Stages
                     Dim columnsWidth(BinaryResources.GetInt(18) - 1) As Integer
                     columnsWidth(BinaryResources.GetInt(1)) = BinaryResources.GetInt(364)
                     columnsWidth(BinaryResources.GetInt(0)) = BinaryResources.GetInt(364)

@@ -194,11 +194,11 @@ Partial Module Reports
                 'LOCAL ASSUMPTION SECTION
                 If OptionIncludeLocal Then
 
-                    Dim rhds As New XRSubreport
+                    Dim headingSubreport As New XRSubreport
                     ' The section heading is added only when local content is requested, so a
                     ' global-only report carries no section heading.
-                    rhds.ReportSource = SubReport.dsHeading(dsIndex)
-                    rh.Controls.Add(rhds)
+                    headingSubreport.ReportSource = SubReport.dsHeading(dsIndex)
+                    rh.Controls.Add(headingSubreport)
 
                     ' Second pass over the same template list. Global kinds do not match here, so
                     ' the template order is kept within each part.

@@ -133,7 +133,7 @@ Module ResultModels
                 MaxDamageLengthProduct = Math.Max(MaxDamageLengthProduct, p.DamageLengthProduct)
             Next
         End Sub
-        Public Function GenerateTableWithMaxResultsAllStages(ByRef myTools As ProjectInfoHelper.ProjectInfo2) As String(,)
+        Public Function GenerateTableWithMaxResultsAllStages(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim FinalColumn As Integer = RES.Count + 2
             Dim TB(10, FinalColumn) As String
             Dim Col As Integer = 0
@@ -150,10 +150,10 @@ Module ResultModels
             TB(10, Col) = "Rod Damage"
             Col += 1
             TB(0, Col) = "Value"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = myTools.Finish
-            TB(3, Col) = myTools.Finish
-            TB(4, Col) = myTools.Finish
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = projectInfo.Finish
+            TB(3, Col) = projectInfo.Finish
+            TB(4, Col) = projectInfo.Finish
             TB(5, Col) = GeometryHelpers.ConfigTextFifteen & "Ex.10ˆ3" & GeometryHelpers.ConfigTextTwelve
             TB(6, Col) = "x 10-3"
             TB(7, Col) = "x 10-3"
@@ -165,10 +165,10 @@ Module ResultModels
                 Col += 1
                 CountSTG += 1
                 TB(0, Col) = CountSTG
-                TB(1, Col) = Math.Round(P.MaxResults.Dxyz, myTools.Alignment + 1)
-                TB(2, Col) = Math.Round(P.MaxResults.Dxy, myTools.Alignment + 1)
-                TB(3, Col) = Math.Round(P.MaxResults.Displacement.Z, myTools.Alignment + 1)
-                TB(4, Col) = Math.Round(P.MaxResults.AxialDX, myTools.Alignment + 1)
+                TB(1, Col) = Math.Round(P.MaxResults.Dxyz, projectInfo.Alignment + 1)
+                TB(2, Col) = Math.Round(P.MaxResults.Dxy, projectInfo.Alignment + 1)
+                TB(3, Col) = Math.Round(P.MaxResults.Displacement.Z, projectInfo.Alignment + 1)
+                TB(4, Col) = Math.Round(P.MaxResults.AxialDX, projectInfo.Alignment + 1)
                 TB(5, Col) = Math.Round(P.MaxResults.StrainAxial * BinaryResources.GetDouble(320), 1)
                 TB(6, Col) = Math.Round(P.MaxResults.ShearStrainCOMB * BinaryResources.GetDouble(88), 3) 'x10-3
                 TB(7, Col) = Math.Round(P.MaxResults.ShearStrainZ * BinaryResources.GetDouble(88), 3) 'x.10-3
@@ -178,10 +178,10 @@ Module ResultModels
             'Adding MAX FOR ALL STAGES
             Col += 1
             TB(0, Col) = "MAX"
-            TB(1, Col) = Math.Round(MaxResults.Dxyz, myTools.Alignment + 1)
-            TB(2, Col) = Math.Round(MaxResults.Dxy, myTools.Alignment + 1)
-            TB(3, Col) = Math.Round(MaxResults.Displacement.Z, myTools.Alignment + 1)
-            TB(4, Col) = Math.Round(MaxResults.AxialDX, myTools.Alignment + 1)
+            TB(1, Col) = Math.Round(MaxResults.Dxyz, projectInfo.Alignment + 1)
+            TB(2, Col) = Math.Round(MaxResults.Dxy, projectInfo.Alignment + 1)
+            TB(3, Col) = Math.Round(MaxResults.Displacement.Z, projectInfo.Alignment + 1)
+            TB(4, Col) = Math.Round(MaxResults.AxialDX, projectInfo.Alignment + 1)
             TB(5, Col) = Math.Round(MaxResults.StrainAxial * BinaryResources.GetDouble(320), 1)
             TB(6, Col) = Math.Round(MaxResults.ShearStrainCOMB * BinaryResources.GetDouble(88), 3) 'x10-3
             TB(7, Col) = Math.Round(MaxResults.ShearStrainZ * BinaryResources.GetDouble(88), 3) 'x.10-3
@@ -234,7 +234,7 @@ Module ResultModels
             Return OUTLIST
         End Function
         Public Shared Function GenerateTableWithMaxResultsList(ByRef LISTc As List(Of OwnerResult),
-                                                               ByRef myTools As ProjectInfoHelper.ProjectInfo2) As String(,)
+                                                               ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim FinalColumn As Integer = LISTc.Count + 1
             Dim TB(10, FinalColumn) As String
             Dim Col As Integer = 0
@@ -251,10 +251,10 @@ Module ResultModels
             TB(10, Col) = "Rod Damage"
             Col += 1
             TB(0, Col) = "Value"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = myTools.Finish
-            TB(3, Col) = myTools.Finish
-            TB(4, Col) = myTools.Finish
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = projectInfo.Finish
+            TB(3, Col) = projectInfo.Finish
+            TB(4, Col) = projectInfo.Finish
             TB(5, Col) = GeometryHelpers.ConfigTextFifteen & "Ex.10ˆ3" & GeometryHelpers.ConfigTextTwelve
             TB(6, Col) = "x 10-3"
             TB(7, Col) = "x 10-3"
@@ -266,10 +266,10 @@ Module ResultModels
                 Col += 1
                 CountLNS += 1
                 TB(0, Col) = P.OwnerNameRef
-                TB(1, Col) = Math.Round(P.MaxResults.Dxyz, myTools.Alignment + 1)
-                TB(2, Col) = Math.Round(P.MaxResults.Dxy, myTools.Alignment + 1)
-                TB(3, Col) = Math.Round(P.MaxResults.Displacement.Z, myTools.Alignment + 1)
-                TB(4, Col) = Math.Round(P.MaxResults.AxialDX, myTools.Alignment + 1)
+                TB(1, Col) = Math.Round(P.MaxResults.Dxyz, projectInfo.Alignment + 1)
+                TB(2, Col) = Math.Round(P.MaxResults.Dxy, projectInfo.Alignment + 1)
+                TB(3, Col) = Math.Round(P.MaxResults.Displacement.Z, projectInfo.Alignment + 1)
+                TB(4, Col) = Math.Round(P.MaxResults.AxialDX, projectInfo.Alignment + 1)
                 TB(5, Col) = Math.Round(P.MaxResults.StrainAxial * BinaryResources.GetDouble(320), 1)
                 TB(6, Col) = Math.Round(P.MaxResults.ShearStrainCOMB * BinaryResources.GetDouble(88), 3) 'x10-3
                 TB(7, Col) = Math.Round(P.MaxResults.ShearStrainZ * BinaryResources.GetDouble(88), 3) 'x.10-3
@@ -280,7 +280,7 @@ Module ResultModels
             Return TB
         End Function
         Public Shared Function GenerateTableWithMaxDamageCostsList(ByRef LISTc As List(Of OwnerResult),
-                                                              ByRef myTools As ProjectInfoHelper.ProjectInfo2) As String(,)
+                                                              ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim FinalColumn As Integer = LISTc.Count + 1
             Dim TB(6, FinalColumn) As String
             Dim Col As Integer = 0
@@ -391,7 +391,7 @@ Module ResultModels
                 End Select
             Next
         End Sub
-        Public Function GenerateResultArray(ByRef Index As Integer, ByRef myTools As ProjectInfoHelper.ProjectInfo2) As List(Of GraphDrawing2.DataPoint)
+        Public Function GenerateResultArray(ByRef Index As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As List(Of GraphDrawing2.DataPoint)
             Dim Items As Integer = RES.Count - 1
             Dim L As New List(Of GraphDrawing2.DataPoint)
             Dim LSUM As Double
@@ -453,9 +453,9 @@ Module ResultModels
                     Next
                 Case 11
                     For iv = 0 To RES.Count - 1
-                        LSUM += GeometryHelpers.Node_Distance(RES(iv).ReturnDisplacedNode(myTools),
-                               RES(Math.Max(iv - 1, 0)).ReturnDisplacedNode(myTools))
-                        L.Add(New GraphDrawing2.DataPoint With {.X = LSUM, .Y = RES(iv).ReturnDisplacedNode(myTools).Z})
+                        LSUM += GeometryHelpers.Node_Distance(RES(iv).ReturnDisplacedNode(projectInfo),
+                               RES(Math.Max(iv - 1, 0)).ReturnDisplacedNode(projectInfo))
+                        L.Add(New GraphDrawing2.DataPoint With {.X = LSUM, .Y = RES(iv).ReturnDisplacedNode(projectInfo).Z})
                     Next
                 Case 12
                     For iv = 0 To RES.Count - 1
@@ -465,21 +465,21 @@ Module ResultModels
             End Select
             Return L
         End Function
-        Public Shared Function GetResultYaxis(ByRef IND As Integer, ByRef myTools As ProjectInfoHelper.ProjectInfo2) As String
+        Public Shared Function GetResultYaxis(ByRef IND As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As String
             Dim S As String = "STRESS"
             Select Case IND
-                Case 0 : Return GeometryHelpers.ConfigTextTen & "Dxyz" & myTools.Finish & ""
-                Case 1 : Return "Dz" & myTools.Finish & ""
-                Case 2 : Return GeometryHelpers.ConfigTextTen & "Dxy" & myTools.Finish & ""
-                Case 3 : Return GeometryHelpers.ConfigTextTen & "DX" & myTools.Finish & ""
-                Case 4 : Return GeometryHelpers.ConfigTextTen & "DY" & myTools.Finish & ""
+                Case 0 : Return GeometryHelpers.ConfigTextTen & "Dxyz" & projectInfo.Finish & ""
+                Case 1 : Return "Dz" & projectInfo.Finish & ""
+                Case 2 : Return GeometryHelpers.ConfigTextTen & "Dxy" & projectInfo.Finish & ""
+                Case 3 : Return GeometryHelpers.ConfigTextTen & "DX" & projectInfo.Finish & ""
+                Case 4 : Return GeometryHelpers.ConfigTextTen & "DY" & projectInfo.Finish & ""
                 Case 5 : Return GeometryHelpers.ConfigTextTwelve & "Ex"
-                Case 6 : Return GeometryHelpers.ConfigTextTen & "DAX" & myTools.Finish & ""
+                Case 6 : Return GeometryHelpers.ConfigTextTen & "DAX" & projectInfo.Finish & ""
                 Case 7 : Return GeometryHelpers.ConfigTextNine & "Exz"
                 Case 8 : Return GeometryHelpers.ConfigTextNine & "Ex"
                 Case 9 : Return GeometryHelpers.ConfigTextNine & "Ez"
-                Case 10 : Return "Z" & myTools.Panel & ""
-                Case 11 : Return "Z" & myTools.Panel & ""
+                Case 10 : Return "Z" & projectInfo.Panel & ""
+                Case 11 : Return "Z" & projectInfo.Panel & ""
                 Case 12 : Return "Safety Score"
                 Case Else : Return S
             End Select
@@ -514,16 +514,16 @@ Module ResultModels
         Public CategoryScore As Double
         Public DamageCost As Double
         Public DamageReplacementCost As Double
-        Public Function ReturnDisplacedNode(ByRef myTools As ProjectInfoHelper.ProjectInfo2) As SlabReinforcement.SlabPoint
+        Public Function ReturnDisplacedNode(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As SlabReinforcement.SlabPoint
             Dim P As New SlabReinforcement.SlabPoint
             P = POS.Clone
             If Dxyz > 0 Then
                 If Displacement.X = 0 And Displacement.Y = 0 Then
-                    P.Z = P.Z - Displacement.Z * myTools.Span
+                    P.Z = P.Z - Displacement.Z * projectInfo.Span
                 Else
-                    P.X = P.X + Displacement.X * myTools.Span
-                    P.Y = P.Y + Displacement.Y * myTools.Span
-                    P.Z = P.Z - Displacement.Z * myTools.Span
+                    P.X = P.X + Displacement.X * projectInfo.Span
+                    P.Y = P.Y + Displacement.Y * projectInfo.Span
+                    P.Z = P.Z - Displacement.Z * projectInfo.Span
                 End If
             End If
             Return P
@@ -567,7 +567,7 @@ Module ResultModels
                 End Select
             Next
         End Sub
-        Public Function GenerateTable(ByRef myTools As ProjectInfoHelper.ProjectInfo2, Optional ExtraValue As Double = -1) As String(,)
+        Public Function GenerateTable(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, Optional ExtraValue As Double = -1) As String(,)
             Dim FinalColumn As Integer = 9
             If ExtraValue >= 0 Then FinalColumn += 1
             Dim TB(2, FinalColumn) As String
@@ -581,20 +581,20 @@ Module ResultModels
             TB(2, Col) = Math.Round(CategoryScore, 3)
             Col += 1
             TB(0, Col) = GeometryHelpers.ConfigTextTen & "Dxyz"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = Math.Round(Dxyz, myTools.Alignment + 1)
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = Math.Round(Dxyz, projectInfo.Alignment + 1)
             Col += 1
             TB(0, Col) = GeometryHelpers.ConfigTextTen & "Dxy"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = Math.Round(Dxy, myTools.Alignment + 1)
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = Math.Round(Dxy, projectInfo.Alignment + 1)
             Col += 1
             TB(0, Col) = ChrW(916) & "z"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = Math.Round(Displacement.Z, myTools.Alignment + 1)
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = Math.Round(Displacement.Z, projectInfo.Alignment + 1)
             Col += 1
             TB(0, Col) = GeometryHelpers.ConfigTextTen & "DX"
-            TB(1, Col) = myTools.Finish
-            TB(2, Col) = Math.Round(AxialDX, myTools.Alignment + 1)
+            TB(1, Col) = projectInfo.Finish
+            TB(2, Col) = Math.Round(AxialDX, projectInfo.Alignment + 1)
             Col += 1
             TB(0, Col) = GeometryHelpers.ConfigTextTwelve & "Ex.10ˆ3"
             TB(1, Col) = "x 10-3"
@@ -614,7 +614,7 @@ Module ResultModels
             If FinalColumn = 10 Then
                 Col += 1
                 TB(0, Col) = "Extra"
-                TB(1, Col) = myTools.Panel
+                TB(1, Col) = projectInfo.Panel
                 TB(2, Col) = Math.Round(ExtraValue, 1)
             End If
             Return TB

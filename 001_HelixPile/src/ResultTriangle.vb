@@ -172,7 +172,7 @@ Public Class ResultTriangle
 
     Function PointInTriangle(ByVal vx, vy)
         Dim coef1 As Double, coef2 As Double, coef3 As Double
-        Dim erre As Double = 0.00001
+        Dim tolerance As Double = 0.00001
 
         ' These are barycentric weights: coef1 for Nodei, coef2 for SecondNode and coef3 for
         ' nodek. In a zero-area triangle the division gives NaN or infinity, every test below
@@ -183,7 +183,7 @@ Public Class ResultTriangle
 
         ' The tolerance counts a point on an edge, or just past it through rounding, as inside. A
         ' point on a shared edge can therefore match two triangles.
-        If coef1 >= -erre And coef2 >= -erre And coef3 >= -erre Then
+        If coef1 >= -tolerance And coef2 >= -tolerance And coef3 >= -tolerance Then
             Return True
         End If
 

@@ -78,12 +78,12 @@ Partial Friend Module RoadNetwork
             Next
             Return tempPoint
         End Function
-        Public Sub ImportFromDXF(ByRef GotTpoRef As ProjectInfoHelper.ProjectInfo2, ByRef Master As CountryLookup.ProjectModel, ByRef Poitnlist5 As List(Of NodeTools.Node), ByRef poinlist13 As List(Of NodeTools.Node))
+        Public Sub ImportFromDXF(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Master As CountryLookup.ProjectModel, ByRef Poitnlist5 As List(Of NodeTools.Node), ByRef poinlist13 As List(Of NodeTools.Node))
 
             Dim templistfunction As List(Of NodeTools.Node) = Poitnlist5
             Me.Points = GenerateProjectVertices(templistfunction, CountryLookup.Project3D.MapRef.RefLatitude, CountryLookup.Project3D.MapRef.RefLongitude, CountryLookup.Project3D.GeneralInfo)
 
-            SetDefaultLoads(GotTpoRef, RoadType)
+            SetDefaultLoads(projectInfo, RoadType)
             Select Case RoadType
                 Case 0
                     Name = "Primary_Road"
@@ -98,16 +98,16 @@ Partial Friend Module RoadNetwork
             End If
 
         End Sub
-        Public Shared Function GenerateProjectVertices(ByRef VertexList As List(Of NodeTools.Node), ByRef Lat As Double, ByRef Lon As Double, ByRef GeocodingInfo As ProjectInfoHelper.ProjectInfo2) As List(Of NodeTools.Node)
+        Public Shared Function GenerateProjectVertices(ByRef VertexList As List(Of NodeTools.Node), ByRef Lat As Double, ByRef Lon As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As List(Of NodeTools.Node)
 
             Dim templist As New List(Of NodeTools.Node)
             Dim BaseMultidy1 As Double
-            MapDataHelpers.MapData.LongitudeToLength(Lon, GeocodingInfo, Lat)
-            BaseMultidy1 = MapDataHelpers.MapData.LatitudeToLength(Lat, GeocodingInfo)
+            MapDataHelpers.MapData.LongitudeToLength(Lon, projectInfo, Lat)
+            BaseMultidy1 = MapDataHelpers.MapData.LatitudeToLength(Lat, projectInfo)
             For Each vertices1 As NodeTools.Node In VertexList
                 Dim Ts2 As New NodeTools.Node(False)
-                Ts2.X = MapDataHelpers.MapData.LongitudeToLength(vertices1.X - Lon, GeocodingInfo, vertices1.Y)
-                Ts2.Y = MapDataHelpers.MapData.LatitudeToLength(vertices1.Y, GeocodingInfo) - BaseMultidy1
+                Ts2.X = MapDataHelpers.MapData.LongitudeToLength(vertices1.X - Lon, projectInfo, vertices1.Y)
+                Ts2.Y = MapDataHelpers.MapData.LatitudeToLength(vertices1.Y, projectInfo) - BaseMultidy1
 
                 Ts2.Z = vertices1.Z
                 templist.Add(Ts2)

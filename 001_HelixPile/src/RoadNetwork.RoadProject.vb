@@ -691,9 +691,9 @@ Partial Friend Module RoadNetwork
         End Function
         Public Function GetIntersectionFromROad(ByRef RoadIndex As Integer, ByRef RoadPoint As SlabReinforcement.SlabPoint)
             For k = 0 To Intersections.Count - 1
-                Dim cibt = Intersections(k)
-                For u = 0 To cibt.RoadIndices.Count - 1
-                    If cibt.RoadIndices(u) = RoadIndex And Intersections(k).Center.X = RoadPoint.X And Intersections(k).Center.Y = RoadPoint.Y Then
+                Dim intersection = Intersections(k)
+                For u = 0 To intersection.RoadIndices.Count - 1
+                    If intersection.RoadIndices(u) = RoadIndex And Intersections(k).Center.X = RoadPoint.X And Intersections(k).Center.Y = RoadPoint.Y Then
                         Return k
                     End If
                 Next
@@ -704,7 +704,7 @@ Partial Friend Module RoadNetwork
         Public Function createnodesfromlist(ByRef intersectionIndexes As List(Of Integer))
             If intersectionIndexes.Count > 0 Then
 
-                Dim tempivv As New List(Of SlabReinforcement.SlabPoint)
+                Dim routePoints As New List(Of SlabReinforcement.SlabPoint)
                 For i = 1 To intersectionIndexes.Count - 1
                     Dim tempLits As List(Of NodeTools.Node) = getNodesFromIntersections(intersectionIndexes(i - 1), intersectionIndexes(i))
                     If tempLits IsNot Nothing Then
@@ -712,12 +712,12 @@ Partial Friend Module RoadNetwork
                             Dim tempNode As New SlabReinforcement.SlabPoint
                             tempNode.X = tempLits(j).X
                             tempNode.Y = tempLits(j).Y
-                            tempivv.Add(tempNode)
+                            routePoints.Add(tempNode)
                         Next j
                     End If
                 Next i
-                If tempivv.Count > 0 Then
-                    Return tempivv
+                If routePoints.Count > 0 Then
+                    Return routePoints
                 End If
 
             End If
@@ -739,10 +739,10 @@ Partial Friend Module RoadNetwork
 
             If p.Count > 0 Then
                 For i = 0 To p.Count - 1
-                    Dim weriwi As New SlabReinforcement.SlabPoint
-                    weriwi.X = Intersections(p(i)).Center.X
-                    weriwi.Y = Intersections(p(i)).Center.Y
-                    t.Add(weriwi)
+                    Dim centerPoint As New SlabReinforcement.SlabPoint
+                    centerPoint.X = Intersections(p(i)).Center.X
+                    centerPoint.Y = Intersections(p(i)).Center.Y
+                    t.Add(centerPoint)
                 Next
             End If
             If t.Count > 0 Then
@@ -829,16 +829,16 @@ ProcessRoute:
                 Dim finalPonts As New List(Of NodeTools.Node)
                 finalPonts.Add(Road1EndPoint)
                 For i = 0 To finalPointls.Count - 1
-                    Dim wer111 = CheckIsInsideLine(Road1StartPoint, Road1EndPoint, finalPointls(i)) = False
-                    If wer111 And CheckIsInsideLine(Road2StartPoint, Road2EndPoint, finalPointls(i)) = False Then
+                    Dim outsideRoad1 = CheckIsInsideLine(Road1StartPoint, Road1EndPoint, finalPointls(i)) = False
+                    If outsideRoad1 And CheckIsInsideLine(Road2StartPoint, Road2EndPoint, finalPointls(i)) = False Then
                         finalPonts.Add(finalPointls(i))
                     End If
                 Next
                 finalPonts.Add(Road2StartPoint)
                 t2points.Add(finalPonts(0))
                 For i = 1 To finalPonts.Count - 1
-                    Dim dsdf = getdistance(finalPonts(i), finalPonts(i - 1), BinaryResources.GetDouble(88))
-                    If dsdf Then
+                    Dim isFarEnough = getdistance(finalPonts(i), finalPonts(i - 1), BinaryResources.GetDouble(88))
+                    If isFarEnough Then
                         t2points.Add(finalPonts(i))
                     End If
                 Next
@@ -847,11 +847,11 @@ ProcessRoute:
             Return Nothing
         End Function
         Public Function getdistance(ByRef PointA As NodeTools.Node, ByRef PointB As NodeTools.Node, ByRef MinDistance As Double)
-            Dim tr11 As Boolean = False
+            Dim isFarther As Boolean = False
             If Math.Sqrt((PointA.X - PointB.X) ^ 2 + (PointA.Y - PointB.Y) ^ 2) > MinDistance Then
-                tr11 = True
+                isFarther = True
             End If
-            Return tr11
+            Return isFarther
         End Function
         Public Function CheckIsInsideLine(ByRef StartNode As NodeTools.Node, ByRef EndNode As NodeTools.Node, ByRef TestNode As NodeTools.Node)
             Dim tester As Boolean = False
@@ -1198,7 +1198,7 @@ ProcessRoute:
             Return ListResult
 
         End Function
-        Public Function convert_vertices(ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal RCSS As CountryLookup.ProjectModel)
+        Public Function convert_vertices(ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal project As CountryLookup.ProjectModel)
             Dim temr As New List(Of RoadSegment)
             Dim tm As ObbeNiaMark2.Entities.sTopoPoint
             Dim templst52 As New List(Of ObbeNiaMark2.Entities.sTopoPoint)
@@ -1244,7 +1244,7 @@ ProcessRoute:
                 Next
                 Dim ab As New RoadSegment
                 ab.Points = templist36
-                ab.ImportFromDXF(RCSS.GeneralInfo, RCSS, ff4, templist36)
+                ab.ImportFromDXF(project.GeneralInfo, project, ff4, templist36)
                 ab.RoadType = tempRoadType
                 If ab.Points.Count > 1 Then
                     temr.Add(ab)
@@ -1252,9 +1252,9 @@ ProcessRoute:
             Next L
             Return temr
         End Function
-        Public Sub ConvertCoordinatesRoadsAndImport(ByVal ras As List(Of ObbeNiaMark2.Dtm.sDtmLite), ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal LineType As String, ByVal RCSS As CountryLookup.ProjectModel, ByVal UnitsOfUs As Integer, ByVal groundlevel As Double)
+        Public Sub ConvertCoordinatesRoadsAndImport(ByVal ras As List(Of ObbeNiaMark2.Dtm.sDtmLite), ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal LineType As String, ByVal project As CountryLookup.ProjectModel, ByVal UnitsOfUs As Integer, ByVal groundlevel As Double)
             Dim basemult As Double = 1
-            If RCSS.GeneralInfo.UnitSystem = 1 Then
+            If project.GeneralInfo.UnitSystem = 1 Then
                 basemult = BinaryResources.GetDouble(448)
             End If
 
@@ -1330,7 +1330,7 @@ ProcessRoute:
 
                 Try
                     Dim tr As New RoadSegment
-                    tr.ImportFromDXF(RCSS.GeneralInfo, RCSS, tempVer, templist36)
+                    tr.ImportFromDXF(project.GeneralInfo, project, tempVer, templist36)
                     Roads.Add(tr)
                 Catch ex As Exception
                     MsgBox(ex.ToString)
@@ -1457,10 +1457,10 @@ ProcessRoute:
                             Y5 = Slope2 * X2 + Intercept2
 
                             If (Y4 < Y5 And Y5 < Y3) Or (Y4 > Y5 And Y5 > Y3) Then
-                                Dim tdeid As New NodeTools.Node(False)
-                                tdeid.X = X5
-                                tdeid.Y = Y5
-                                crossPoints.Add(tdeid)
+                                Dim crossPoint As New NodeTools.Node(False)
+                                crossPoint.X = X5
+                                crossPoint.Y = Y5
+                                crossPoints.Add(crossPoint)
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X1, Y1, X2, Y2))
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X3, Y3, X4, Y4))
                                 line1IndexEx.Add(PairIndexes(0))
@@ -1474,10 +1474,10 @@ ProcessRoute:
                         Else
                             Y5 = Slope2 * X3 + Intercept2
                             If (Y2 < Y5 And Y5 < Y1) Or (Y2 > Y5 And Y5 > Y1) Then
-                                Dim tdeid As New NodeTools.Node(False)
-                                tdeid.X = X5
-                                tdeid.Y = Y5
-                                crossPoints.Add(tdeid)
+                                Dim crossPoint As New NodeTools.Node(False)
+                                crossPoint.X = X5
+                                crossPoint.Y = Y5
+                                crossPoints.Add(crossPoint)
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X1, Y1, X2, Y2))
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X3, Y3, X4, Y4))
                                 line1IndexEx.Add(PairIndexes(0))
@@ -1488,10 +1488,10 @@ ProcessRoute:
                     Else
                         If ((X1 < X5 + Tolerance And X5 < X2 + Tolerance) Or (X1 + Tolerance > X5 And X5 + Tolerance > X2)) And ((X3 < X5 + Tolerance And X5 < X4 + Tolerance) Or (X3 + Tolerance > X5 And X5 + Tolerance > X4)) And ListNoI = False Then
                             If ((Y1 < Y5 + Tolerance And Y5 < Y2 + Tolerance) Or (Y1 + Tolerance > Y5 And Y5 + Tolerance > Y2)) And ((Y3 < Y5 + Tolerance And Y5 < Y4 + Tolerance) Or (Y3 + Tolerance > Y5 And Y5 + Tolerance > Y4)) Then
-                                Dim tdeid As New NodeTools.Node(False)
-                                tdeid.X = X5
-                                tdeid.Y = Y5
-                                crossPoints.Add(tdeid)
+                                Dim crossPoint As New NodeTools.Node(False)
+                                crossPoint.X = X5
+                                crossPoint.Y = Y5
+                                crossPoints.Add(crossPoint)
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X1, Y1, X2, Y2))
                                 AngleList.Add(GeometryHelpers.FindAnglefromX(X3, Y3, X4, Y4))
                                 line1IndexEx.Add(PairIndexes(0))

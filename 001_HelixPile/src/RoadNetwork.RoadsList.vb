@@ -158,14 +158,14 @@ Partial Friend Module RoadNetwork
                             For g = 0 To Stations(j(f)).Connections.Count - 1
                                 For h = 0 To Stations(j(f)).Connections(g).Routes.Count - 1
                                     If Stations(i(e)).StationId = Stations(j(f)).Connections(g).Routes(g).ToIndex Then
-                                        Dim oyut As New List(Of Integer)
+                                        Dim routePath As New List(Of Integer)
                                         If e > 0 Then
                                             For o = 0 To e - 1
                                                 For k = 0 To Stations(i(o)).Connections.Count - 1
                                                     For l = 0 To Stations(i(o)).Connections(k).Routes.Count - 1
                                                         If Stations(i(o)).Connections(k).Routes(l).ToIndex = Stations(i(o + 1)).StationId Then
                                                             For Each e7 In Stations(i(o)).Connections(k).Routes(l).RouteIndices
-                                                                oyut.Add(e7)
+                                                                routePath.Add(e7)
                                                             Next
                                                         End If
                                                     Next
@@ -173,7 +173,7 @@ Partial Friend Module RoadNetwork
                                             Next
                                         End If
                                         For Each e7 In Stations(j(f)).Connections(g).Routes(g).RouteIndices
-                                            oyut.Add(e7)
+                                            routePath.Add(e7)
                                         Next
                                         If f > 0 Then
                                             For t = 0 To f - 1
@@ -182,7 +182,7 @@ Partial Friend Module RoadNetwork
                                                         If Stations(j(t)).Connections(k).Routes(l).ToIndex = Stations(j(t + 1)).StationId Then
                                                             For i2 = 0 To Stations(j(t)).Connections(k).Routes(l).RouteIndices.Count - 1
                                                                 Dim e9 = Stations(j(t)).Connections(k).Routes(l).RouteIndices(Stations(j(t)).Connections(k).Routes(l).RouteIndices.Count - 1 - i2)
-                                                                oyut.Add(e9)
+                                                                routePath.Add(e9)
                                                             Next
                                                         End If
                                                     Next
@@ -192,7 +192,7 @@ Partial Friend Module RoadNetwork
                                         End If
 
 
-                                        Otup3.Add(oyut)
+                                        Otup3.Add(routePath)
                                         GoTo NextStartList
                                     End If
                                 Next
@@ -203,33 +203,33 @@ Partial Friend Module RoadNetwork
 NextStartList:
             Next
 
-            Dim xksk As New List(Of List(Of Integer))
+            Dim uniqueRoutes As New List(Of List(Of Integer))
             For Each rs In Otup3
 
-                Dim PeD As New List(Of Integer)
+                Dim uniqueIndices As New List(Of Integer)
                 For i = 0 To rs.Count - 1
                     Dim adder As Boolean = True
-                    If PeD.Count > 0 Then
-                        For j = 0 To PeD.Count - 1
-                            If PeD(j) = rs(i) Then
+                    If uniqueIndices.Count > 0 Then
+                        For j = 0 To uniqueIndices.Count - 1
+                            If uniqueIndices(j) = rs(i) Then
                                 adder = False
                             End If
                         Next
                     End If
                     If adder = True Then
-                        PeD.Add(rs(i))
+                        uniqueIndices.Add(rs(i))
 
                     End If
                 Next
-                xksk.Add(PeD)
+                uniqueRoutes.Add(uniqueIndices)
             Next
-            For Each rs In xksk
+            For Each rs In uniqueRoutes
 
-                Dim zld As List(Of SlabReinforcement.SlabPoint) = g1.RoadProject.getNodesFromIntersections2(rs)
+                Dim routeNodes As List(Of SlabReinforcement.SlabPoint) = g1.RoadProject.getNodesFromIntersections2(rs)
 
-                If zld IsNot Nothing Then
+                If routeNodes IsNot Nothing Then
                     Dim aservices As New AlignmentModule.Alignment
-                    For Each eg In zld
+                    For Each eg In routeNodes
                         Dim hj As New AlignmentModule.AlignmentPoint
                         hj.Point = eg
                         aservices.Points.Add(hj)
@@ -258,9 +258,9 @@ NextStartList:
                                 Dim ecp2 As AlignmentModule.Station = teg2.Segments(h)
                                 Dim Angle1 As Double = GeometryHelpers.FindAnglefromX(teg.Obstacles(k), teg.Nodes(k))
                                 Dim Angle2 As Double = GeometryHelpers.FindAnglefromX(teg2.Obstacles(h), teg2.Nodes(h))
-                                Dim fgdf As Integer = AnglesAreCompatibleInsideRoad(Angle1, Angle2, ecp.PointOfRef, ecp2.PointOfRef, angleRange)
-                                If fgdf > 0 Then
-                                    addIndex(ek.RoadProject, fgdf, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, teg.RoadRefs(k), teg2.RoadRefs(h))
+                                Dim compatibility As Integer = AnglesAreCompatibleInsideRoad(Angle1, Angle2, ecp.PointOfRef, ecp2.PointOfRef, angleRange)
+                                If compatibility > 0 Then
+                                    addIndex(ek.RoadProject, compatibility, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, teg.RoadRefs(k), teg2.RoadRefs(h))
                                 End If
                             Next
                         Next
@@ -351,31 +351,31 @@ BreakFor:
         End Sub
         Public Function AnglesAreCompatibleInsideRoad(ByRef Angle1 As Double, ByRef Angle2 As Double, ByRef StartNode As SlabReinforcement.SlabPoint, ByRef EndNode As SlabReinforcement.SlabPoint, Optional ByVal AngleRange As Double = Math.PI / 8) As Integer
 
-            Dim temodto As Integer = 0
+            Dim compatibility As Integer = 0
             Dim LineAngle = GeometryHelpers.FindAnglefromX(StartNode, EndNode)
             Dim LineAngleDegrees = GeometryHelpers.FindAnglefromX(StartNode, EndNode) + BinaryResources.GetDouble(10)
-            Dim tempOnitial1 = AnglesWithinSelected(Angle1, Angle2, AngleRange)
-            If tempOnitial1 = True Then
-                If tempOnitial1 = True Then
+            Dim anglesMatch = AnglesWithinSelected(Angle1, Angle2, AngleRange)
+            If anglesMatch = True Then
+                If anglesMatch = True Then
                     If AnglesWithinSelected(Angle1, LineAngle, AngleRange) = True Then
-                        temodto = 1
+                        compatibility = 1
 
                     ElseIf AnglesWithinSelected(Angle1, LineAngleDegrees, AngleRange) = True Then
-                        temodto = 1
+                        compatibility = 1
 
                     End If
                 End If
             ElseIf AnglesWithinSelected(Angle1, Angle2 + BinaryResources.GetDouble(10), AngleRange) = True Then
                 If AnglesWithinSelected(Angle1, LineAngle, AngleRange) = True Then
-                    temodto = 2
+                    compatibility = 2
 
                 ElseIf AnglesWithinSelected(Angle1, LineAngleDegrees, AngleRange) = True Then
-                    temodto = 2
+                    compatibility = 2
                 End If
             End If
 
 
-            Return temodto
+            Return compatibility
         End Function
         Public Function AnglesWithinSelected(ByRef Angle1 As Double, ByRef Angle2 As Double, Optional ByVal AngleRange As Double = Math.PI / 8) As Boolean
             Angle1 = Angle1 Mod BinaryResources.GetDouble(397)

@@ -5,25 +5,25 @@ Module RoweCalculations
         ''' The factor from ROWE_ReductionMethod starts at the same default it returns when no chart
         ''' applies, so moments change only when a chart gave a smaller value.
         ''' </summary>
-        Sub ApplyRowesMethod_Cantilever(ByRef stageinf As WallAnalysis.WallSolver, ByRef i As Integer, ByRef WP As StageListHelpers.StageSettings, ByRef j As Integer, ByRef projinf As SummaryTableBuilder.DesignSection, ByRef SoilData As List(Of EarthPressure.SoilLayer2))
+        Sub ApplyRowesMethod_Cantilever(ByRef wallSolver As WallAnalysis.WallSolver, ByRef i As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef j As Integer, ByRef projinf As SummaryTableBuilder.DesignSection, ByRef SoilData As List(Of EarthPressure.SoilLayer2))
             Dim dc As Double = Find_Hexc(j, i, projinf)
 
-            Dim HL As Double = Math.Max(WP.LeftSurface(WP.LeftSurface.GetUpperBound(0)).Y, WP.RightSurface(0).Y)
-            Dim LL As Double = Math.Min(WP.LeftSurface(WP.LeftSurface.GetUpperBound(0)).Y, WP.RightSurface(0).Y)
-            Dim PS As Double = WP.WallBottomActive
+            Dim HL As Double = Math.Max(stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y, stageSettings.RightSurface(0).Y)
+            Dim LL As Double = Math.Min(stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y, stageSettings.RightSurface(0).Y)
+            Dim PS As Double = stageSettings.WallBottomActive
             ' Depth from the lower of the two ground surfaces down to the wall bottom. For
             ' example, LL = 10 and WallBottomActive = 2 give p0 = 8.
             Dim p0 As Double = LL - PS
 
-            If WP.UseWallFRA = False AndAlso WP.UseWallFRP = False Then
+            If stageSettings.UseWallFRA = False AndAlso stageSettings.UseWallFRP = False Then
                 'this is called at cantilever cases only
                 Dim DM_magnified As Double = BinaryResources.GetDouble(9)
-                DM_magnified = ROWE_ReductionMethod(stageinf, i, projinf.ProjectInfo, dc, p0, WP.DR_Side, WP, SoilData)
+                DM_magnified = ROWE_ReductionMethod(wallSolver, i, projinf.ProjectInfo, dc, p0, stageSettings.DR_Side, stageSettings, SoilData)
                 ' A factor equal to or above the default leaves the moments untouched, so this
                 ' step can only lower them.
                 If DM_magnified < BinaryResources.GetDouble(9) Then
                     'now we need to multiply the moment
-                    Multiply_WallM(stageinf, i, DM_magnified)
+                    Multiply_WallM(wallSolver, i, DM_magnified)
                 End If
             End If
         End Sub
@@ -33,7 +33,7 @@ Module RoweCalculations
         ''' loaded spring is sand or silt, or every loaded spring is clay. Sand is tested first, so
         ''' a profile that passes both tests is treated as sand.
         ''' </summary>
-        Function ROWE_ReductionMethod(ByRef stageinf As WallAnalysis.WallSolver, ByRef i As Integer, ByRef projinf As ProjectInfoHelper.ProjectInfo2, ByRef dc As Double, ByRef p0 As Double, ByRef SIDE As Integer, ByRef WP As StageListHelpers.StageSettings, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Double
+        Function ROWE_ReductionMethod(ByRef wallSolver As WallAnalysis.WallSolver, ByRef i As Integer, ByRef projinf As ProjectInfoHelper.ProjectInfo2, ByRef dc As Double, ByRef p0 As Double, ByRef SIDE As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Double
             ROWE_ReductionMethod = BinaryResources.GetDouble(9)
             Dim ROWEINDEX_5th_Root_Pi As Double = BinaryResources.GetDouble(86)
             If dc > BinaryResources.GetDouble(8) AndAlso p0 > BinaryResources.GetDouble(8) Then
@@ -46,7 +46,7 @@ Module RoweCalculations
                 Dim p As Double
                 ' Wall stiffness per unit run: the flexural stiffness of element i divided by the
                 ' wall spacing.
-                PRz = stageinf.FlexuralStiffness(0, i) / stageinf.Spacing
+                PRz = wallSolver.FlexuralStiffness(0, i) / wallSolver.Spacing
                 ' For any unit system other than the first, stiffness and both lengths are
                 ' converted to the units of MaterialTable(0). The chart bounds below only make
                 ' sense in those units. dcs uses UC.L while p0s uses UC.D.
@@ -72,22 +72,22 @@ Module RoweCalculations
                 ' Each test overwrites ReductionCheck. If the sand test fails, the clay test
                 ' starts it again from its own initial value, so a partial sand sum never reaches
                 ' the clay branch.
-                If SandProfileApplies(stageinf, i, ReductionCheck, SoilData) Then
+                If SandProfileApplies(wallSolver, i, ReductionCheck, SoilData) Then
                     ROWE_ReductionMethod = Rowe_InterpolateSand(ReductionCheck, p_H)
-                ElseIf ClayProfileApplies(stageinf, i, ReductionCheck, SoilData) Then
-                    Dim LAST_NOTE_EL As Double = Find_iAtEL(stageinf, stageinf.RES.bb(i))
-                    Dim HL As Double = Math.Max(WP.LeftSurface(WP.LeftSurface.GetUpperBound(0)).Y, WP.RightSurface(0).Y)
-                    Dim PS As Double = WP.WallBottomActive
+                ElseIf ClayProfileApplies(wallSolver, i, ReductionCheck, SoilData) Then
+                    Dim LAST_NOTE_EL As Double = Find_iAtEL(wallSolver, wallSolver.RES.bb(i))
+                    Dim HL As Double = Math.Max(stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y, stageSettings.RightSurface(0).Y)
+                    Dim PS As Double = stageSettings.WallBottomActive
                     ' CInt rounds the node position to the nearest index, using banker's rounding
                     ' at .5.
-                    Dim iPS As Double = Find_iAtEL(stageinf, PS)
+                    Dim iPS As Double = Find_iAtEL(wallSolver, PS)
                     Dim Cp As Double
                     ' SIDE <= 0 reads AtRestV and any positive SIDE reads ResultsRa. These are the
                     ' same arrays the profile tests use to decide whether a spring carries load.
                     If SIDE <= 0 Then
-                        Cp = stageinf.AtRestV(CInt(iPS), i)
+                        Cp = wallSolver.AtRestV(CInt(iPS), i)
                     Else
-                        Cp = stageinf.ResultsRa(CInt(iPS), i)
+                        Cp = wallSolver.ResultsRa(CInt(iPS), i)
                     End If
                     ' Uses the unconverted p0 and dc. As a ratio of two lengths in the same unit,
                     ' the conversion cancels. For example, p0 = 6 and dc = 4 give 0.6. This value
@@ -423,42 +423,42 @@ Module RoweCalculations
         ''' ResultsRa. With no loaded springs at all it still returns True and leaves phir at its
         ''' initial value.
         ''' </summary>
-        Private Function SandProfileApplies(ByRef stageinf As WallAnalysis.WallSolver, ByRef i As Integer, ByRef phir As Double, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Boolean
+        Private Function SandProfileApplies(ByRef wallSolver As WallAnalysis.WallSolver, ByRef i As Integer, ByRef phir As Double, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Boolean
             SandProfileApplies = False
             phir = BinaryResources.GetDouble(8)
             Dim Ns As Integer
-            For j = 0 To stageinf.RES.EL.GetUpperBound(0)
-                If stageinf.ActiveSpringsA(j).IsActive(i) And stageinf.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
+            For j = 0 To wallSolver.RES.EL.GetUpperBound(0)
+                If wallSolver.ActiveSpringsA(j).IsActive(i) And wallSolver.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
                     ' Returns at the first loaded spring of another soil type. phir then holds a
                     ' partial sum, so callers must discard it when the result is False.
-                    If Not SoilSpringIsSandOrSilt(stageinf.ActiveSpringsA(j), SoilData, i) Then
+                    If Not SoilSpringIsSandOrSilt(wallSolver.ActiveSpringsA(j), SoilData, i) Then
                         Exit Function
                     End If
-                    phir += stageinf.ActiveSpringsA(j).VoidRatio(i)
+                    phir += wallSolver.ActiveSpringsA(j).VoidRatio(i)
                     Ns += 1
                 End If
 
-                If stageinf.ActiveSpringsB(j).IsActive(i) And stageinf.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsSandOrSilt(stageinf.ActiveSpringsB(j), SoilData, i) Then
+                If wallSolver.ActiveSpringsB(j).IsActive(i) And wallSolver.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsSandOrSilt(wallSolver.ActiveSpringsB(j), SoilData, i) Then
                         Exit Function
                     End If
-                    phir += stageinf.ActiveSpringsB(j).VoidRatio(i)
+                    phir += wallSolver.ActiveSpringsB(j).VoidRatio(i)
                     Ns += 1
                 End If
 
-                If stageinf.PassiveSpringsA(j).IsActive(i) And stageinf.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsSandOrSilt(stageinf.PassiveSpringsA(j), SoilData, i) Then
+                If wallSolver.PassiveSpringsA(j).IsActive(i) And wallSolver.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsSandOrSilt(wallSolver.PassiveSpringsA(j), SoilData, i) Then
                         Exit Function
                     End If
-                    phir += stageinf.PassiveSpringsA(j).VoidRatio(i)
+                    phir += wallSolver.PassiveSpringsA(j).VoidRatio(i)
                     Ns += 1
                 End If
 
-                If stageinf.PassiveSpringsB(j).IsActive(i) And stageinf.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsSandOrSilt(stageinf.PassiveSpringsB(j), SoilData, i) Then
+                If wallSolver.PassiveSpringsB(j).IsActive(i) And wallSolver.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsSandOrSilt(wallSolver.PassiveSpringsB(j), SoilData, i) Then
                         Exit Function
                     End If
-                    phir += stageinf.PassiveSpringsB(j).VoidRatio(i)
+                    phir += wallSolver.PassiveSpringsB(j).VoidRatio(i)
                     Ns += 1
                 End If
             Next
@@ -476,40 +476,40 @@ Module RoweCalculations
         ''' Clay counterpart of SandProfileApplies with the same load tests and early exit. It
         ''' averages Cohesion instead of VoidRatio.
         ''' </summary>
-        Private Function ClayProfileApplies(ByRef stageinf As WallAnalysis.WallSolver, ByRef i As Integer, ByRef cpm As Double, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Boolean
+        Private Function ClayProfileApplies(ByRef wallSolver As WallAnalysis.WallSolver, ByRef i As Integer, ByRef cpm As Double, ByRef SoilData As List(Of EarthPressure.SoilLayer2)) As Boolean
             ClayProfileApplies = False
             cpm = BinaryResources.GetDouble(8)
             Dim Nc As Integer
-            For j = 0 To stageinf.RES.EL.GetUpperBound(0)
-                If stageinf.ActiveSpringsA(j).IsActive(i) And stageinf.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsClay(stageinf.ActiveSpringsA(j), SoilData, i) Then
+            For j = 0 To wallSolver.RES.EL.GetUpperBound(0)
+                If wallSolver.ActiveSpringsA(j).IsActive(i) And wallSolver.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsClay(wallSolver.ActiveSpringsA(j), SoilData, i) Then
                         Exit Function
                     End If
-                    cpm += stageinf.ActiveSpringsA(j).Cohesion(i)
+                    cpm += wallSolver.ActiveSpringsA(j).Cohesion(i)
                     Nc += 1
                 End If
 
-                If stageinf.ActiveSpringsB(j).IsActive(i) And stageinf.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsClay(stageinf.ActiveSpringsB(j), SoilData, i) Then
+                If wallSolver.ActiveSpringsB(j).IsActive(i) And wallSolver.AtRestV(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsClay(wallSolver.ActiveSpringsB(j), SoilData, i) Then
                         Exit Function
                     End If
-                    cpm += stageinf.ActiveSpringsB(j).Cohesion(i)
+                    cpm += wallSolver.ActiveSpringsB(j).Cohesion(i)
                     Nc += 1
                 End If
 
-                If stageinf.PassiveSpringsA(j).IsActive(i) And stageinf.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsClay(stageinf.PassiveSpringsA(j), SoilData, i) Then
+                If wallSolver.PassiveSpringsA(j).IsActive(i) And wallSolver.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsClay(wallSolver.PassiveSpringsA(j), SoilData, i) Then
                         Exit Function
                     End If
-                    cpm += stageinf.PassiveSpringsA(j).Cohesion(i)
+                    cpm += wallSolver.PassiveSpringsA(j).Cohesion(i)
                     Nc += 1
                 End If
 
-                If stageinf.PassiveSpringsB(j).IsActive(i) And stageinf.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
-                    If Not SoilSpringIsClay(stageinf.PassiveSpringsB(j), SoilData, i) Then
+                If wallSolver.PassiveSpringsB(j).IsActive(i) And wallSolver.ResultsRa(j, i) > BinaryResources.GetDouble(8) Then
+                    If Not SoilSpringIsClay(wallSolver.PassiveSpringsB(j), SoilData, i) Then
                         Exit Function
                     End If
-                    cpm += stageinf.PassiveSpringsB(j).Cohesion(i)
+                    cpm += wallSolver.PassiveSpringsB(j).Cohesion(i)
                     Nc += 1
                 End If
             Next

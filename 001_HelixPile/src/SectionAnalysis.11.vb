@@ -127,11 +127,11 @@ Partial Module SectionAnalysis
 
         End Function
 
-        Sub CalculatePolySteelStressStrainPlastic(ByRef pSlice As classPolygonSlice, ByRef bSteelMat As MaterialRoutines.Material, ByRef CodeT As ConcreteCodeDefaults.ConcreteCode, ByRef sectionDepth As Double, ByRef NodalDistance As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef NeutralAxisValue As Double, ByRef TransformedSectionM As ProjectInfoHelper.ProjectInfo2, ByRef PlasticOriginPoint As sNodeCl)
+        Sub CalculatePolySteelStressStrainPlastic(ByRef pSlice As classPolygonSlice, ByRef bSteelMat As MaterialRoutines.Material, ByRef CodeT As ConcreteCodeDefaults.ConcreteCode, ByRef sectionDepth As Double, ByRef NodalDistance As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef NeutralAxisValue As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef PlasticOriginPoint As sNodeCl)
 
             If pSlice.SlicedContours IsNot Nothing Then
                 For i = 0 To pSlice.SlicedContours.Count - 1
-                    CalculatePolySliceSteelStressStrainPlastic(pSlice.SlicedContours(i), bSteelMat, CodeT, sectionDepth, NodalDistance, aLineP, bLineP, NeutralAxisValue, TransformedSectionM, PlasticOriginPoint)
+                    CalculatePolySliceSteelStressStrainPlastic(pSlice.SlicedContours(i), bSteelMat, CodeT, sectionDepth, NodalDistance, aLineP, bLineP, NeutralAxisValue, projectInfo, PlasticOriginPoint)
                 Next
             End If
 
@@ -211,7 +211,7 @@ Partial Module SectionAnalysis
         End Function
 
 
-        Function ReturnPlasticMomentStrengths(ByRef sMat() As MaterialRoutines.Material, ByRef cMat() As MaterialRoutines.Material, ByRef TypeMT As SectionModule.ConcreteSection, ByRef CodeT As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef Tsection As ProjectInfoHelper.ProjectInfo2, ByRef ResultantForce As Double, ByRef ResultantMoment As Double, Optional FireNode As Boolean = False) As Double
+        Function ReturnPlasticMomentStrengths(ByRef sMat() As MaterialRoutines.Material, ByRef cMat() As MaterialRoutines.Material, ByRef concreteSection As SectionModule.ConcreteSection, ByRef CodeT As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef ResultantForce As Double, ByRef ResultantMoment As Double, Optional FireNode As Boolean = False) As Double
             'handle rebar stress first:
             Dim RebarStressDesign As Double = sMat(RebarMatIndex).UltimateStrain
             RebarStressDesign = CodeT.MaxStrain / BinaryResources.GetDouble(86)
@@ -223,10 +223,10 @@ Partial Module SectionAnalysis
             If CodeT.IsACI Then ConcreteStressDesign = BinaryResources.GetDouble(1841)
             If CodeT.IsEC2 Then ConcreteStressDesign = BinaryResources.GetDouble(1688)
 
-            If TypeMT.HasExternalCasing() Then
-                ReturnPlasticMoment(Area, -RebarStressDesign, RebarStressDesign, cMat(ConcMatIndex), sMat(RebarMatIndex), CodeT, ConcreteAtSteelRebarStress, TypeMT, cMat, sMat, Tsection, ResultantForce, ResultantMoment)
+            If concreteSection.HasExternalCasing() Then
+                ReturnPlasticMoment(Area, -RebarStressDesign, RebarStressDesign, cMat(ConcMatIndex), sMat(RebarMatIndex), CodeT, ConcreteAtSteelRebarStress, concreteSection, cMat, sMat, projectInfo, ResultantForce, ResultantMoment)
             Else
-                ReturnPlasticMoment(Area, -ConcreteStressDesign, RebarStressDesign, cMat(ConcMatIndex), sMat(RebarMatIndex), CodeT, ConcreteAtSteelRebarStress, TypeMT, cMat, sMat, Tsection, ResultantForce, ResultantMoment)
+                ReturnPlasticMoment(Area, -ConcreteStressDesign, RebarStressDesign, cMat(ConcMatIndex), sMat(RebarMatIndex), CodeT, ConcreteAtSteelRebarStress, concreteSection, cMat, sMat, projectInfo, ResultantForce, ResultantMoment)
             End If
 
             Return Math.Min(Math.Abs(ResultantForce), Math.Abs(ResultantMoment))
@@ -240,21 +240,21 @@ Partial Module SectionAnalysis
                                               ByRef PlasticOriginPoint As sNodeCl, ByRef StripWidth As Double, ByRef PlasticSlope As Double, ByRef AxialForce As Double,
                                               ByRef ResultantPoint As sNodeCl, ByRef ResultantForceValue As Double, ByRef ResultantMomentValue As Double,
                                               ByRef ZeroFound As Boolean, ByRef CodeT As ConcreteCodeDefaults.ConcreteCode, ByRef ConcreteAtSteelRebarStressOvercome As Boolean, ByRef PHIfactor As Double,
-                                              ByRef TypeMT As SectionModule.ConcreteSection, ByRef cMat As MaterialRoutines.Material, ByRef sMat() As MaterialRoutines.Material,
-                                              ByRef Tsection As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl) As Double
+                                              ByRef concreteSection As SectionModule.ConcreteSection, ByRef cMat As MaterialRoutines.Material, ByRef sMat() As MaterialRoutines.Material,
+                                              ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl) As Double
 
             PHIfactor = BinaryResources.GetDouble(9)
             ZeroFound = False
             ResultantForceValue = 0
             ResultantPoint = PlasticPoint.clone
             Dim RecalculateN As Double = Area
-            Call GenerateAllSectionStressStrainsPlastic(cMat, sMat(RebarMatIndex), CodeT, MaxLength, MaxStrip, aLineP, PlasticOriginPoint, RecalculateN, TypeMT, Tsection, oProjectionPointToSteelRebarLine)
+            Call GenerateAllSectionStressStrainsPlastic(cMat, sMat(RebarMatIndex), CodeT, MaxLength, MaxStrip, aLineP, PlasticOriginPoint, RecalculateN, concreteSection, projectInfo, oProjectionPointToSteelRebarLine)
             ZeroFound = GeometryHelpers.Find_ZeroValFromNodes(aLineP, PlasticOriginPoint, MaxLength, MaxStrip, oProjectionPointToSteelRebarLine)
             ResultantPoint = PlasticPoint.clone
             ResultantForceValue = IntegrateDetermineResultantForce(ResultantPoint)
 
             'finaly integrates moments all available strips:
-            ResultantMomentValue = IntegrateMoments(Tsection)
+            ResultantMomentValue = IntegrateMoments(projectInfo)
 
             If Me.Rebars IsNot Nothing Then
 
@@ -279,18 +279,18 @@ exitThisLoop:
                 Dim PHI As Double
                 Dim ey As Double
 
-                If TypeMT.Prestress.PrestressType = 0 Then
+                If concreteSection.Prestress.PrestressType = 0 Then
                     'yielding strain
                     ey = sMat(RebarMatIndex).BaseStrength / sMat(RebarMatIndex).ElasticModulus
                     'reduction factor
                     PHI = ACI_ReturnPHI(MaxStrip, ey, CodeT, ConcreteAtSteelRebarStressOvercome)
                     PHIfactor = PHI
-                ElseIf TypeMT.Prestress.PrestressType = 1 Then
-                    PHI = LRFD_ReturnPHIprestress(TypeMT.Prestress.PrestressMatType, MaxStrip, MaxLength, BinaryResources.GetDouble(249))
+                ElseIf concreteSection.Prestress.PrestressType = 1 Then
+                    PHI = LRFD_ReturnPHIprestress(concreteSection.Prestress.PrestressMatType, MaxStrip, MaxLength, BinaryResources.GetDouble(249))
                     PHIfactor = PHI
-                ElseIf TypeMT.Prestress.PrestressType = 3 Then
+                ElseIf concreteSection.Prestress.PrestressType = 3 Then
                     ey = sMat(RebarMatIndex).BaseStrength / sMat(RebarMatIndex).ElasticModulus
-                    PHI = Math.Min(ACI_ReturnPHI(MaxStrip, ey, CodeT, ConcreteAtSteelRebarStressOvercome), LRFD_ReturnPHIprestress(TypeMT.Prestress.PrestressMatType, MaxStrip, MaxLength, BinaryResources.GetDouble(249)))
+                    PHI = Math.Min(ACI_ReturnPHI(MaxStrip, ey, CodeT, ConcreteAtSteelRebarStressOvercome), LRFD_ReturnPHIprestress(concreteSection.Prestress.PrestressMatType, MaxStrip, MaxLength, BinaryResources.GetDouble(249)))
                     PHIfactor = PHI
                 End If
 
@@ -298,15 +298,15 @@ exitThisLoop:
                 ResultantMomentValue *= PHI
 
 
-                PHIcompression = ACI_ReturnMaxCompression(cMat.CompressiveStrength, sMat(RebarMatIndex).BaseStrength, ConcreteAtSteelRebarStressOvercome, TypeMT)
+                PHIcompression = ACI_ReturnMaxCompression(cMat.CompressiveStrength, sMat(RebarMatIndex).BaseStrength, ConcreteAtSteelRebarStressOvercome, concreteSection)
                 nMaxCompression = PHIcompression
 
                 If CodeT.IsCSA Then
-                    PHIcompression = CSA_ReturnMaxCompression(cMat.CompressiveStrength, sMat(RebarMatIndex).BaseStrength, ConcreteAtSteelRebarStressOvercome, TypeMT, Tsection)
+                    PHIcompression = CSA_ReturnMaxCompression(cMat.CompressiveStrength, sMat(RebarMatIndex).BaseStrength, ConcreteAtSteelRebarStressOvercome, concreteSection, projectInfo)
                     nMaxCompression = PHIcompression
 
                 End If
-                If TypeMT.Prestress.PrestressType <> 0 Then
+                If concreteSection.Prestress.PrestressType <> 0 Then
                     Dim PHIpl As Double = LRFD_ReturnPHIprestress(Type, BinaryResources.GetDouble(680), BinaryResources.GetDouble(680), BinaryResources.GetDouble(249))
                     ResultantForceValue = Math.Max(ResultantForceValue, -(PHIpl * nMaxCompression))
 
@@ -319,11 +319,11 @@ exitThisLoop:
 
         End Function
 
-        Sub GenerateAllSectionStressStrainsPlastic(ByRef cMAT As MaterialRoutines.Material, ByRef sMat As MaterialRoutines.Material, ByRef tBB As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef MaxStrip As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef PlasticZOffset As Double, ByRef TypeMT As SectionModule.ConcreteSection, ByRef TransformedSectionM As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl)
+        Sub GenerateAllSectionStressStrainsPlastic(ByRef cMAT As MaterialRoutines.Material, ByRef sMat As MaterialRoutines.Material, ByRef tBB As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef MaxStrip As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef PlasticZOffset As Double, ByRef concreteSection As SectionModule.ConcreteSection, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl)
             Dim StDiaX As Double
             Dim StDia As Double
             Dim kj As Integer = 0
-            Call Set_BlockStress_Parameters(StDia, StDiaX, cMAT.CompressiveStrength, tBB, TransformedSectionM, TypeMT.Type)
+            Call Set_BlockStress_Parameters(StDia, StDiaX, cMAT.CompressiveStrength, tBB, projectInfo, concreteSection.Type)
             If tBB.IsACI Then
                 kj = 3
             End If
@@ -331,26 +331,26 @@ exitThisLoop:
                 sMat.UltimateStrain = BinaryResources.GetDouble(1840)
             End If
 
-            GenerateAllSliceStressStrainsPlastic(cMAT, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, StDiaX, StDia, kj, TransformedSectionM, oProjectionPointToSteelRebarLine)
+            GenerateAllSliceStressStrainsPlastic(cMAT, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, StDiaX, StDia, kj, projectInfo, oProjectionPointToSteelRebarLine)
 
-            CalculateAllRebarStressesAndStrainsPlastic(sMat, cMAT, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, StDiaX, StDia, kj, TransformedSectionM, oProjectionPointToSteelRebarLine)
+            CalculateAllRebarStressesAndStrainsPlastic(sMat, cMAT, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, StDiaX, StDia, kj, projectInfo, oProjectionPointToSteelRebarLine)
 
             'rebar stresses:
 
             If Me.Slices IsNot Nothing Then
                 Dim dd As New MaterialRoutines.Material
                 For i = 0 To Slices.Count - 1
-                    dd.ElasticModulus = TypeMT.SteelBeams(i).SteelSection.E
-                    dd.BaseStrength = TypeMT.SteelBeams(i).SteelSection.Fy
+                    dd.ElasticModulus = concreteSection.SteelBeams(i).SteelSection.E
+                    dd.BaseStrength = concreteSection.SteelBeams(i).SteelSection.Fy
                     dd.UltimateStrain = BinaryResources.GetDouble(1840)
 
-                    CalculatePolySteelStressStrainPlastic(Slices(i), dd, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, TransformedSectionM, oProjectionPointToSteelRebarLine)
+                    CalculatePolySteelStressStrainPlastic(Slices(i), dd, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, projectInfo, oProjectionPointToSteelRebarLine)
 
                 Next
             End If
         End Sub
 
-        Sub GenerateAllSliceStressStrainsPlastic(ByRef cMat As MaterialRoutines.Material, ByRef BB As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef MaxStrip As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef PlasticZOffset As Double, ByRef DiagramZHeight As Double, ByRef DiagramShift As Double, ByRef DirectOrder As Integer, ByRef sTransformedSectionM As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl)
+        Sub GenerateAllSliceStressStrainsPlastic(ByRef cMat As MaterialRoutines.Material, ByRef BB As ConcreteCodeDefaults.ConcreteCode, ByRef MaxLength As Double, ByRef MaxStrip As Double, ByRef aLineP As sNodeCl, ByRef bLineP As sNodeCl, ByRef PlasticZOffset As Double, ByRef DiagramZHeight As Double, ByRef DiagramShift As Double, ByRef DirectOrder As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef oProjectionPointToSteelRebarLine As sNodeCl)
             Dim NAH As Double
 
             NAH = PlasticZOffset + BinaryResources.GetDouble(12)

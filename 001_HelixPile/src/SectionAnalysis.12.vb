@@ -432,13 +432,13 @@ Partial Module SectionAnalysis
         End Function
 
         Public Sub AS3600_2018_AdjustForPHI(ByRef PT As sNodeCl, ByRef MOCTCC As sNodeCl, ByRef MOCLCC As sNodeCl, ByRef MOCRCC As sNodeCl, ByRef MOCBCC As sNodeCl,
-                                            ByRef Tlflag As Boolean, ByRef Tlfbg As Boolean, ByRef Mym As MaterialRoutines.Material, ByRef Mzm As MaterialRoutines.Material,
+                                            ByRef Tlflag As Boolean, ByRef Tlfbg As Boolean, ByRef Mym As MaterialRoutines.Material, ByRef material As MaterialRoutines.Material,
                                             ByRef Code As ConcreteCodeDefaults.ConcreteCode, ByRef Section As SectionModule.ConcreteSection,
                                             ByRef Project As ProjectInfoHelper.ProjectInfo2)
 
             If Me.Capacities IsNot Nothing Then
-                Dim PtTo As Double = PTensionMax(Mym, Mzm, Code, Section, Project)
-                Dim PtAx As Double = PaxialMax(Mym, Mzm, Code, Section, Project)
+                Dim PtTo As Double = PTensionMax(Mym, material, Code, Section, Project)
+                Dim PtAx As Double = PaxialMax(Mym, material, Code, Section, Project)
                 AS3600_2018_Kuo(PT, MOCTCC, MOCLCC, MOCRCC, MOCBCC, Tlflag, Tlfbg)
                 Dim pndx As Double, AxDst As Double = GeometryHelpers.Node_DistancePlan(MOCTCC, MOCBCC)
                 Dim EndDst As Double = GeometryHelpers.Node_DistancePlan(MOCTCC, MOCBCC), WidLin As Double = GeometryHelpers.Node_DistancePlan(MOCTCC, MOCLCC)

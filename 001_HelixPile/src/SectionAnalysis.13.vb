@@ -4,7 +4,7 @@ Imports System.Math
 Partial Module SectionAnalysis
     Partial Public Class SectionState
 
-        Function AS3600_2018_ReturnNuo(ByRef fpc As Double, ByRef Fy As Double, ByRef i As Double, ByRef Section As SectionModule.ConcreteSection, ByRef ConcLibIndex As ProjectInfoHelper.ProjectInfo2) As Double
+        Function AS3600_2018_ReturnNuo(ByRef fpc As Double, ByRef Fy As Double, ByRef i As Double, ByRef Section As SectionModule.ConcreteSection, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Agc As Double = Me.Slice.Contours(1).calcArea
 
             If Section.Type = BinaryResources.GetInt(15) Then
@@ -38,7 +38,7 @@ Partial Module SectionAnalysis
                 Next
             End If
 
-            Dim Bt1 = ShearDesign.ShearCalculator.AS3600_2018_ReturnAlpha1(fpc, ConcLibIndex)
+            Dim Bt1 = ShearDesign.ShearCalculator.AS3600_2018_ReturnAlpha1(fpc, projectInfo)
             Dim Alpha = BinaryResources.GetDouble(58)
             If i = BinaryResources.GetDouble(3) Then
                 Alpha = BinaryResources.GetDouble(58)
@@ -87,7 +87,7 @@ Partial Module SectionAnalysis
             Return EI
         End Function
 
-        Sub calculateLosesLFRD(ByRef PrestressingChainCLibIndex As MaterialRoutines.Material, ByRef n1 As sNodeCl, ByRef nE As sNodeCl, ByRef Section As SectionModule.ConcreteSection, ByRef PCLibentrylist() As MaterialRoutines.Material, ByRef ConcLibIndex As ProjectInfoHelper.ProjectInfo2)
+        Sub calculateLosesLFRD(ByRef prestressMaterial As MaterialRoutines.Material, ByRef n1 As sNodeCl, ByRef nE As sNodeCl, ByRef Section As SectionModule.ConcreteSection, ByRef PCLibentrylist() As MaterialRoutines.Material, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             Dim SteelProps As MaterialRoutines.Material = New MaterialRoutines.Material
             SteelProps.ElasticModulus = Me.SecondaryRebars(0).Moment
             SteelProps.CompressiveStrength = Me.SecondaryRebars(0).Weight / Me.SecondaryRebars(0).NodeMaterial.SteelArea
@@ -108,7 +108,7 @@ Partial Module SectionAnalysis
             Dim Fc As Double = PCLibentrylist(ConcMatIndex).CompressiveStrength
 
             Dim FcAtJacking As Double = Fc * Section.Prestress.StrengthPercentAtJacking / BinaryResources.GetDouble(88)
-            Dim Ec As Double = ComputeConcreteModulusLRFD(PCLibentrylist(ConcMatIndex).UnitWeight, FcAtJacking, ConcLibIndex)
+            Dim Ec As Double = ComputeConcreteModulusLRFD(PCLibentrylist(ConcMatIndex).UnitWeight, FcAtJacking, projectInfo)
 
             For n = 0 To Me.SecondaryRebars.GetUpperBound(0)
                 Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.SteelArea
@@ -119,10 +119,10 @@ Partial Module SectionAnalysis
                                                              Section.Prestress.ConcreteEfficiency,
                                                              Ast,
                                                              Ac,
-                                                             PrestressingChainCLibIndex.ElasticModulus,
+                                                             prestressMaterial.ElasticModulus,
                                                              Ec,
                                                              SteelProps.ElasticModulus,
-                                                             PrestressingChainCLibIndex.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43),
+                                                             prestressMaterial.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43),
                                                              p,
                                                              SteelProps.CompressiveStrength,
                                                              Abs(Icug),
@@ -137,7 +137,7 @@ Partial Module SectionAnalysis
             Next
         End Sub
 
-        Sub calculateLosesLFRD(ByRef PrestressingChainCLibIndex As MaterialRoutines.Material, ByRef n1 As sNodeCl, ByRef nE As sNodeCl, ByRef Section As SectionModule.ConcreteSection)
+        Sub calculateLosesLFRD(ByRef prestressMaterial As MaterialRoutines.Material, ByRef n1 As sNodeCl, ByRef nE As sNodeCl, ByRef Section As SectionModule.ConcreteSection)
             Dim UnitsConvert1 As New UnitConversions.UnitConversion
             If CountryLookup.GeneralInfo.UnitSystem > 1 Then
                 UnitsConvert1 = UnitConversions.DetermineUnitConvertor(CountryLookup.GeneralInfo.UnitSystem, 1)
@@ -174,10 +174,10 @@ Partial Module SectionAnalysis
                                                              Section.Prestress.ConcreteEfficiency,
                                                              Ast,
                                                              Ac,
-                                                             PrestressingChainCLibIndex.ElasticModulus,
+                                                             prestressMaterial.ElasticModulus,
                                                              Ec,
                                                              SteelProps.ElasticModulus,
-                                                             PrestressingChainCLibIndex.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43),
+                                                             prestressMaterial.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43),
                                                              p,
                                                              SteelProps.CompressiveStrength,
                                                              Abs(Icug),
@@ -197,10 +197,10 @@ Partial Module SectionAnalysis
                                                              Section.Prestress.ConcreteEfficiency,
                                                              Ast * UnitsConvert1.CrossSectionArea,
                                                              Ac * UnitsConvert1.CrossSectionArea,
-                                                             PrestressingChainCLibIndex.ElasticModulus * UnitsConvert1.E,
+                                                             prestressMaterial.ElasticModulus * UnitsConvert1.E,
                                                              Ec * UnitsConvert1.E,
                                                              SteelProps.ElasticModulus * UnitsConvert1.E,
-                                                             PrestressingChainCLibIndex.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43) * UnitsConvert1.DensityFactor,
+                                                             prestressMaterial.CompressiveStrength * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43) * UnitsConvert1.DensityFactor,
                                                              p * UnitsConvert1.PoissonRatio / UnitsConvert1.CrossSectionArea,
                                                              SteelProps.CompressiveStrength * UnitsConvert1.PoissonRatio / UnitsConvert1.CrossSectionArea,
                                                              Abs(Icug) * UnitsConvert1.SecondMoment,
@@ -397,8 +397,8 @@ Partial Module SectionAnalysis
             de = (-JKL - GHI2 * dn) / GHI1
         End Sub
 
-        Sub GenerateEnvelopeGFRP(ByRef ConcLib As MaterialRoutines.Material, ByRef TensionSteelProps As MaterialLibrary.Laminate, ByRef PL As Double, ByRef dtnc As ConcreteCodeDefaults.ConcreteCode, ByRef ConcHasTension As Boolean, ByRef FRPMatType As SectionModule.ConcreteSection, ByRef SSSectionCentroid As Double)
-            IterateStrainsGFRP(PL, -ConcLib.UltimateStrain, ConcLib, TensionSteelProps, dtnc, ConcHasTension, FRPMatType, SSSectionCentroid)
+        Sub GenerateEnvelopeGFRP(ByRef ConcLib As MaterialRoutines.Material, ByRef TensionSteelProps As MaterialLibrary.Laminate, ByRef PL As Double, ByRef dtnc As ConcreteCodeDefaults.ConcreteCode, ByRef ConcHasTension As Boolean, ByRef concreteSection As SectionModule.ConcreteSection, ByRef SSSectionCentroid As Double)
+            IterateStrainsGFRP(PL, -ConcLib.UltimateStrain, ConcLib, TensionSteelProps, dtnc, ConcHasTension, concreteSection, SSSectionCentroid)
         End Sub
 
     End Class

@@ -194,15 +194,15 @@ Partial Module SectionAnalysis
             hasTop = BinaryResources.GetInt(1) : hasBot = BinaryResources.GetInt(1)
             Dim top As Boolean, bot As Boolean
             ' The first contour of Slice gives the concrete extremes.
-            Dim PolLrg As sNodeCl() = Me.Slice.Contours(BinaryResources.GetInt(0)).Nodes.ToArray
-            ExtremeNodesFromAxis(PolLrg, origin, angle, concTop, concBot, top, bot)
+            Dim contourNodes As sNodeCl() = Me.Slice.Contours(BinaryResources.GetInt(0)).Nodes.ToArray
+            ExtremeNodesFromAxis(contourNodes, origin, angle, concTop, concBot, top, bot)
 
             If Not IsNothing(Me.Rebars) Then ExtremeReinforcementNodesFromAxisGFRP(Me.Rebars, origin, angle, barTop, barBot, hasTop, hasBot, maxStrain, stressFactor, laminate)
             ' Later slices are measured into the bar outputs, not the concrete ones.
             If Me.Slices.Count > BinaryResources.GetInt(1) Then
                 For c0 = BinaryResources.GetInt(1) To Me.Slices.Count - BinaryResources.GetInt(0)
-                    PolLrg = Me.Slices(c0).Contours(BinaryResources.GetInt(0)).Nodes.ToArray
-                    ExtremeNodesFromAxis(PolLrg, origin, angle, barTop, barBot, hasTop, hasBot)
+                    contourNodes = Me.Slices(c0).Contours(BinaryResources.GetInt(0)).Nodes.ToArray
+                    ExtremeNodesFromAxis(contourNodes, origin, angle, barTop, barBot, hasTop, hasBot)
                 Next
             End If
 

@@ -403,7 +403,7 @@ Partial Module SectionAnalysis
             End If
         End Sub
 
-        Public Function SetDrawScale_Slab(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef ImageBounds As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function SetDrawScale_Slab(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             'Calculates the drawing scale factor based on the largest available width and height
             Dim MaxP As HelixPile.sNodeCl
             Dim MinP As HelixPile.sNodeCl
@@ -422,13 +422,13 @@ Partial Module SectionAnalysis
             End If
             If ScaleFactor = 0 Then ScaleFactor = 1
 
-            ImageBounds.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
-            ImageBounds.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
-            ImageBounds.Bottom = ImageBounds.Top - MaxImageHeight / ScaleFactor
-            ImageBounds.Right = ImageBounds.Left + MaxImageWidth / ScaleFactor
+            projectInfo.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
+            projectInfo.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
+            projectInfo.Bottom = projectInfo.Top - MaxImageHeight / ScaleFactor
+            projectInfo.Right = projectInfo.Left + MaxImageWidth / ScaleFactor
             Return ScaleFactor
         End Function
-        Public Function SetDrawScale(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef ImageBounds As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function SetDrawScale(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             'Calculates the drawing scale factor based on the largest available width and height
             Dim MaxP As HelixPile.sNodeCl = New HelixPile.sNodeCl
             Dim MinP As HelixPile.sNodeCl = New HelixPile.sNodeCl
@@ -474,13 +474,13 @@ Partial Module SectionAnalysis
             End If
             If ScaleFactor = 0 Then ScaleFactor = 1
 
-            ImageBounds.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
-            ImageBounds.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
-            ImageBounds.Bottom = ImageBounds.Top - MaxImageHeight / ScaleFactor
-            ImageBounds.Right = ImageBounds.Left + MaxImageWidth / ScaleFactor
+            projectInfo.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
+            projectInfo.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
+            projectInfo.Bottom = projectInfo.Top - MaxImageHeight / ScaleFactor
+            projectInfo.Right = projectInfo.Left + MaxImageWidth / ScaleFactor
             Return ScaleFactor
         End Function
-        Public Function SetDrawScale(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef ImageBounds As ProjectInfoHelper.ProjectInfo2, ByRef lastword As Integer) As Double
+        Public Function SetDrawScale(ByRef LeftWord As Integer, ByRef TopWord As Integer, ByRef MaxImageHeight As Integer, ByRef MaxImageWidth As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef lastword As Integer) As Double
             'Calculates the drawing scale factor based on the largest available width and height
             Dim MaxP As HelixPile.sNodeCl
             Dim MinP As HelixPile.sNodeCl
@@ -497,8 +497,8 @@ Partial Module SectionAnalysis
             End If
             If ScaleFactor = 0 Then ScaleFactor = 1
 
-            ImageBounds.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
-            ImageBounds.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
+            projectInfo.Top = (MaxP.Y + MinP.Y) * 0.5 + 0.5 * MaxImageHeight / ScaleFactor
+            projectInfo.Left = (MaxP.X + MinP.X) / 2 - 0.5 * MaxImageWidth / ScaleFactor
             Return ScaleFactor
         End Function
 

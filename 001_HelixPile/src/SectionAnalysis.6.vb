@@ -5,7 +5,7 @@ Partial Friend Module SectionAnalysis
     Partial Public Class SectionState
 
         Public Sub DrawDimensions(ByRef g As Graphics, ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, _
-                                   ByRef backgroundImageCutFactor As Double, ByRef BackImageBox As ProjectInfoHelper.ProjectInfo2)
+                                   ByRef backgroundImageCutFactor As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim R As Integer = BinaryResources.GetInt(19)
             Dim fnt As New Font(TextDecoder.Decode("", 62255), R)
@@ -19,10 +19,10 @@ Partial Friend Module SectionAnalysis
             Select Case Type
                 Case 0
                     ls = TextDecoder.Decode("", 58526) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                 Case 4, 7, 8
                     nd1 = Slice.armax(Slice.Contours(BinaryResources.GetInt(0)).Nodes)
@@ -32,51 +32,51 @@ Partial Friend Module SectionAnalysis
                     ls = TextDecoder.Decode("", 57788) & CStr(Math.Round(Abs(dx * l), BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
 
                     nd2.Y = nd1.Y
-                    Call GraphDrawing2.DrawDimension(g, nd2, nd1, R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, nd2, nd1, R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                 Case 1
                     ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), R, BinaryResources.GetInt(175) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), R, BinaryResources.GetInt(175) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
                     ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                 Case 2
                     ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(3) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(3) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
                     ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), nd2, R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), nd2, R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                 Case 3
 
                     ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                     ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
 
                     nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
                     ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, projectInfo)
 
                 Case 5
 
@@ -153,7 +153,7 @@ Partial Friend Module SectionAnalysis
         ''' Draws Shear Links Shapes from Shear Reinforcement
         ''' </summary>
         Public Sub DrawShearRebar(ByRef g As Graphics, ByRef ShearReinf As SliceGroup, ByRef Border As Boolean, ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, _
-                                  ByRef backgroundImageCutFactor As Double, ByRef Scaling As Double, ByRef BackImageBox As ProjectInfoHelper.ProjectInfo2)
+                                  ByRef backgroundImageCutFactor As Double, ByRef Scaling As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim x As Integer
             Dim oldX As Integer
@@ -164,12 +164,12 @@ Partial Friend Module SectionAnalysis
 
             ShearReinf.Boundary.Reset()
 
-            oldX = CInt(backgroundImageLeft + (ShearReinf.POS(0).X - BackImageBox.Left) * backgroundImageCutFactor)
-            oldY = CInt(backgroundImageTop + (BackImageBox.Top - ShearReinf.POS(0).Y) * backgroundImageCutFactor)
+            oldX = CInt(backgroundImageLeft + (ShearReinf.POS(0).X - projectInfo.Left) * backgroundImageCutFactor)
+            oldY = CInt(backgroundImageTop + (projectInfo.Top - ShearReinf.POS(0).Y) * backgroundImageCutFactor)
 
             For j = BinaryResources.GetInt(0) To ShearReinf.POS.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                x = CInt(backgroundImageLeft + (ShearReinf.POS(j).X - BackImageBox.Left) * backgroundImageCutFactor)
-                y = CInt(backgroundImageTop + (BackImageBox.Top - ShearReinf.POS(j).Y) * backgroundImageCutFactor)
+                x = CInt(backgroundImageLeft + (ShearReinf.POS(j).X - projectInfo.Left) * backgroundImageCutFactor)
+                y = CInt(backgroundImageTop + (projectInfo.Top - ShearReinf.POS(j).Y) * backgroundImageCutFactor)
 
                 ShearReinf.Boundary.AddLine(oldX, oldY, x, y)
                 oldX = x : oldY = y
@@ -239,12 +239,12 @@ Partial Friend Module SectionAnalysis
         End Sub
 
         Public Sub DrawMomentAxis(ByRef g As Graphics, ByRef backgroundImageCutFactor As Double, _
-                                  ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, ByRef BackImageBox As ProjectInfoHelper.ProjectInfo2)
+                                  ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim nx As Double = Me.Area
 
-            Dim pox As Single = CSng(backgroundImageLeft + (Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.X - BackImageBox.Left) * backgroundImageCutFactor)
-            Dim poy As Single = CSng(backgroundImageTop + (BackImageBox.Top - Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.Y) * backgroundImageCutFactor)
+            Dim pox As Single = CSng(backgroundImageLeft + (Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.X - projectInfo.Left) * backgroundImageCutFactor)
+            Dim poy As Single = CSng(backgroundImageTop + (projectInfo.Top - Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.Y) * backgroundImageCutFactor)
 
             Dim pst As New Pen(Color.Red, BinaryResources.GetFloat(2))
             pst.DashStyle = CType(BinaryResources.GetInt(0), Drawing2D.DashStyle)
@@ -291,7 +291,7 @@ Partial Friend Module SectionAnalysis
         ''' <param name="backgroundImageLeft">the current left of the background image</param>
         ''' <param name="backgroundImageTop">the current top of the background image</param>
         ''' <param name="backgroundImageCutFactor">the current cutfactor for the background image</param>
-        Public Sub DrawNA_Axis(ByRef g As Graphics, ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, ByRef backgroundImageCutFactor As Double, ByRef BackImageBox As ProjectInfoHelper.ProjectInfo2, ByRef Neutro As sNodeCl, _
+        Public Sub DrawNA_Axis(ByRef g As Graphics, ByRef backgroundImageLeft As Integer, ByRef backgroundImageTop As Integer, ByRef backgroundImageCutFactor As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Neutro As sNodeCl, _
                                ByRef plastNA As Integer, ByRef Clr As Color, ByRef Clr1 As Color)
 
 
@@ -301,8 +301,8 @@ Partial Friend Module SectionAnalysis
             Dim NAbr As New SolidBrush(Clr)
             Dim NAbr1 As New SolidBrush(Clr1)
 
-            Dim Nnx As Single = CSng(backgroundImageLeft + (Neutro.X - BackImageBox.Left) * backgroundImageCutFactor)
-            Dim Nny As Single = CSng(backgroundImageTop + (BackImageBox.Top - Neutro.Y) * backgroundImageCutFactor)
+            Dim Nnx As Single = CSng(backgroundImageLeft + (Neutro.X - projectInfo.Left) * backgroundImageCutFactor)
+            Dim Nny As Single = CSng(backgroundImageTop + (projectInfo.Top - Neutro.Y) * backgroundImageCutFactor)
             Dim nx As Double = Me.Area
             Dim angl As Double = nx * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10)
 
@@ -385,10 +385,10 @@ Partial Friend Module SectionAnalysis
         ''' </summary>
         Public Sub GenerateEnvelope(ByRef REbarMat As MaterialRoutines.Material(), _
                                     ByRef Concmat As MaterialRoutines.Material(), _
-                                    ByRef gGmb As SectionModule.ConcreteSection, _
+                                    ByRef concreteSection As SectionModule.ConcreteSection, _
                                     ByRef Fm As ConcreteCodeDefaults.ConcreteCode, _
                                     ByRef spr As Double, _
-                                    ByRef env As ProjectInfoHelper.ProjectInfo2, Optional ByVal OverideStrain As Boolean = False, _
+                                    ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, Optional ByVal OverideStrain As Boolean = False, _
                                     Optional ByVal OvrStrnVal As Boolean = False, _
                                     Optional ByVal eru As Double = 0)
 
@@ -407,21 +407,21 @@ Partial Friend Module SectionAnalysis
             If OvrStrnVal Then sprx = eru
             Dim Ga0shk As Boolean = (BinaryResources.GetInt(1) And &HFF) <> 0
             Dim SteelMat As MaterialRoutines.Material
-            If gGmb.HasSteelBeams Then
+            If concreteSection.HasSteelBeams Then
 
                 MaterialRoutines.Copy_Material(Concmat(ConcMatIndex), SteelMat)
                 If OverideStrain Then SteelMat.CompressiveStrength = BinaryResources.GetDouble(240)
                 If OverideStrain Then SteelMat.fckcube = BinaryResources.GetDouble(240)
-                IterateStrainsWithSteelSections(Me.Area, -ConcEru, rebareru, SteelMat, REbarMat(RebarMatIndex), Fm, gamm, gGmb, SteelMat, env)
+                IterateStrainsWithSteelSections(Me.Area, -ConcEru, rebareru, SteelMat, REbarMat(RebarMatIndex), Fm, gamm, concreteSection, SteelMat, projectInfo)
             Else
-                If Not gGmb.UseGFRP Then
+                If Not concreteSection.UseGFRP Then
                     If Ga0shk Then
-                        IterateStrainsProgressive(sprx, -ConcEru, rebareru, Concmat(ConcMatIndex), REbarMat(RebarMatIndex), Fm, gamm, gGmb, Concmat, REbarMat, env)
+                        IterateStrainsProgressive(sprx, -ConcEru, rebareru, Concmat(ConcMatIndex), REbarMat(RebarMatIndex), Fm, gamm, concreteSection, Concmat, REbarMat, projectInfo)
                     Else
-                        IterateStrains(sprx, -ConcEru, rebareru, Concmat(ConcMatIndex), REbarMat(RebarMatIndex), Fm, gamm, gGmb, Concmat, REbarMat, env)
+                        IterateStrains(sprx, -ConcEru, rebareru, Concmat(ConcMatIndex), REbarMat(RebarMatIndex), Fm, gamm, concreteSection, Concmat, REbarMat, projectInfo)
                     End If
                 Else
-                    IterateStrainsGFRP(sprx, -ConcEru, Concmat(ConcMatIndex), CountryLookup.Project3D.GFRP_Materials(gGmb.GFRPmatIndex), Fm, gamm, gGmb, spr)
+                    IterateStrainsGFRP(sprx, -ConcEru, Concmat(ConcMatIndex), CountryLookup.Project3D.GFRP_Materials(concreteSection.GFRPmatIndex), Fm, gamm, concreteSection, spr)
                 End If
             End If
 
@@ -441,12 +441,12 @@ Partial Friend Module SectionAnalysis
                                     ByRef spr As Double, _
                                    ByRef Fm As ConcreteCodeDefaults.ConcreteCode, _
                                    ByRef gamm As Boolean, _
-                                   ByRef gGmb As SectionModule.ConcreteSection, _
+                                   ByRef concreteSection As SectionModule.ConcreteSection, _
                                    ByRef Refrebar As MaterialRoutines.Material(), ByRef Refmat As MaterialRoutines.Material(), _
-                                   ByRef env As ProjectInfoHelper.ProjectInfo2)
+                                   ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             Call IterateStrains(spr, -Concmat.UltimateStrain, REbarMat.UltimateStrain, _
-                                   Concmat, REbarMat, Fm, gamm, gGmb, Refmat, Refrebar, env)
+                                   Concmat, REbarMat, Fm, gamm, concreteSection, Refmat, Refrebar, projectInfo)
 
         End Sub
 

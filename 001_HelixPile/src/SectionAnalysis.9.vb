@@ -423,7 +423,7 @@ Partial Friend Module SectionAnalysis
         ''' factored steel strength, scaled by o.Ratio. Steel beams add A*Fy*Ratio and tendon
         ''' compression is subtracted.
         ''' </summary>
-        Function PaxialMax(ByRef fc As MaterialRoutines.Material, ByRef fbBA As MaterialRoutines.Material, ByRef LF As ConcreteCodeDefaults.ConcreteCode, ByRef v As SectionModule.ConcreteSection, ByRef o As ProjectInfoHelper.ProjectInfo2) As Double
+        Function PaxialMax(ByRef fc As MaterialRoutines.Material, ByRef material As MaterialRoutines.Material, ByRef LF As ConcreteCodeDefaults.ConcreteCode, ByRef v As SectionModule.ConcreteSection, ByRef o As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' Contour 1 is taken as the whole section.
             Dim tAc As Double = Me.Slice.Contours(1).area 'total area
@@ -431,7 +431,7 @@ Partial Friend Module SectionAnalysis
             Dim tAsD As Double = 0
 
             Dim tgc As Double = fc.CompressiveStrength / LF.gConc
-            Dim tgs As Double = fbBA.BaseStrength / LF.gSteel
+            Dim tgs As Double = material.BaseStrength / LF.gSteel
             Dim tfs As Double = 0
 
             If Not (Me.Rebars Is Nothing) Then

@@ -65,7 +65,7 @@ Partial Module SectionAnalysis
                                       ByRef Criticalrebar As Boolean, ByRef IsHollow As Boolean, ByRef IsVertical As Boolean,
                                       ByRef VertRebarVertCount As Integer, ByRef UpdateSect As Boolean, ByRef RebarMode As Integer,
                                       ByRef Fcds() As MaterialRoutines.Material, ByRef Fyds() As MaterialRoutines.Material,
-                                      ByRef LinkShear As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel)
+                                      ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel)
 
             'RECOMPUTE
             Dim CriticalRebars As Boolean = Criticalrebar
@@ -179,7 +179,7 @@ Partial Module SectionAnalysis
                                       ByRef Criticalrebar As Boolean, ByRef IsHollow As Boolean, ByRef IsVertical As Boolean,
                                       ByRef VertRebarVertCount As Integer, ByRef UpdateSect As Boolean, ByRef RebarMode As Integer,
                                       ByRef Fcds() As MaterialRoutines.Material, ByRef Fyds() As MaterialRoutines.Material,
-                                      ByRef LinkShear As ProjectInfoHelper.ProjectInfo2)
+                                      ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
             Dim CriticalRebars As Boolean = Criticalrebar
             Dim UseUserLines As Boolean = BinaryResources.GetInt(0) <> 0
@@ -283,7 +283,7 @@ Partial Module SectionAnalysis
 
             Call ResetRebarConnections()
 
-            Me.Label = Me.ReturnSectionInfo(VertRebarVertCount, Fcds, Fyds, LinkShear)
+            Me.Label = Me.ReturnSectionInfo(VertRebarVertCount, Fcds, Fyds, projectInfo)
             Me.Divisions = BinaryResources.GetInt(831)
 
             Me.PlasticPoint = Me.ReturnPlasticCentroid(mysection.ConcreteDesignStrength, mysection.DesignSteelYield)

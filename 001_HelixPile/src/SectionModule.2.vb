@@ -498,7 +498,7 @@ Partial Friend Module SectionModule
 
     Public Function Slab_GetFromREString_RC(ByRef this As ConcreteSection, _
                                ByRef re As String, _
-                               ByRef result As ProjectInfoHelper.ProjectInfo2)
+                               ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
 
         Try
             re = re.ToUpper

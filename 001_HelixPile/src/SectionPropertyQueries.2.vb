@@ -80,7 +80,7 @@ Partial Module SectionPropertyQueries
     ' Default boring top elevation when the project gives none (the same 0.0 that CreateBoringsFromFHWA starts from).
     Private Const defBoringTopElevation As Double = 0.0
 
-    Public Sub ImportBoringDataFromFHWAEnhanced(pExplorationData As FhwaProject, ByRef pBoringData As CountryLookup.ProjectModel)
+    Public Sub ImportBoringDataFromFHWAEnhanced(pExplorationData As FhwaProject, ByRef project As CountryLookup.ProjectModel)
 
         If pExplorationData Is Nothing Then
             Exit Sub
@@ -100,13 +100,13 @@ Partial Module SectionPropertyQueries
             End If
 
             ' Create soils from the boring data
-            CreateSoilsFromFHWADataFixed(pExplorationData, pBoringData, boringElevation)
+            CreateSoilsFromFHWADataFixed(pExplorationData, project, boringElevation)
 
             ' Create borings from the exploration data
-            CreateBoringsFromFHWADataFixed(pExplorationData, pBoringData, boringElevation)
+            CreateBoringsFromFHWADataFixed(pExplorationData, project, boringElevation)
 
             ' Simplify soil names
-            EarthPressure.SoilLayer2.SimplifyLongSoilNames(pBoringData.Sleeves)
+            EarthPressure.SoilLayer2.SimplifyLongSoilNames(project.Sleeves)
 
         Catch ex As Exception
             Throw New Exception($"Error exporting boring data fromFHWA: {ex.Message}", ex)
@@ -114,9 +114,9 @@ Partial Module SectionPropertyQueries
     End Sub
 
 
-    Private Sub CreateSoilsFromFHWADataFixed(pExplorationData As FhwaProject, ByRef pBoringData As CountryLookup.ProjectModel, boringTopElevation As Double)
+    Private Sub CreateSoilsFromFHWADataFixed(pExplorationData As FhwaProject, ByRef project As CountryLookup.ProjectModel, boringTopElevation As Double)
         ' Initialize the soil database
-        EarthPressure.SoilLayer2.ResizeList(pBoringData.Sleeves, 0)
+        EarthPressure.SoilLayer2.ResizeList(project.Sleeves, 0)
 
         ' Create a dictionary of unique soil layers
         Dim uniqueSoils As New Dictionary(Of String, FhwaProperties)()
@@ -139,11 +139,11 @@ Partial Module SectionPropertyQueries
         ' Create soils for each unique layer
         For Each kvp In uniqueSoils
             Try
-                Dim soil As EarthPressure.SoilLayer2 = CreateSoilFromFHWALayerFixed(kvp.Value, pExplorationData, boringTopElevation, pBoringData)
+                Dim soil As EarthPressure.SoilLayer2 = CreateSoilFromFHWALayerFixed(kvp.Value, pExplorationData, boringTopElevation, project)
                 If soil IsNot Nothing Then
                     soil.Pref = 1.0 ' Default reference pressure
                     soil.UseInVariation = True
-                    pBoringData.Sleeves.Add(soil)
+                    project.Sleeves.Add(soil)
                 End If
             Catch ex As Exception
                 Console.WriteLine($"Error creating soil from layer: {ex.Message}")
@@ -157,7 +157,7 @@ Partial Module SectionPropertyQueries
     Private Function CreateSoilFromFHWALayerFixed(pLayer As FhwaProperties,
                                                  pExplorationData As FhwaProject,
                                                  boringElevation As Double,
-                                                 ByRef pBoringData As CountryLookup.ProjectModel) As EarthPressure.SoilLayer2
+                                                 ByRef project As CountryLookup.ProjectModel) As EarthPressure.SoilLayer2
 
         ' Create new soil
         Dim pSoil As New EarthPressure.SoilLayer2(False)
@@ -242,7 +242,7 @@ Partial Module SectionPropertyQueries
             End If
 
             ' Apply FHWA properties (SPT/CPT data, etc.)
-            ApplyFHWAPropertiesToSoilFixed(pSoil, pLayer, pBoringData)
+            ApplyFHWAPropertiesToSoilFixed(pSoil, pLayer, project)
 
             ' Enhance soil Su if from description (for NC clay might be higher)
             If foundSoil IsNot Nothing AndAlso foundSoil.SoilType = 1 AndAlso foundSoil.UndrainedShearStrength > 1.5 * pSoil.UndrainedShearStrength Then
@@ -267,16 +267,16 @@ Partial Module SectionPropertyQueries
         Catch ex As Exception
             Console.WriteLine($"Error creating soil from FHWA layer {pSoil.Name}: {ex.Message}")
             ' Return a default soil if creation fails
-            Return CreateDefaultSoil(pBoringData)
+            Return CreateDefaultSoil(project)
         End Try
     End Function
 
     ''' <summary>
     ''' Creates borings from the FHWA exploration layers
     ''' </summary>
-    Public Sub CreateBoringsFromFHWADataFixed(pExplorationData As FhwaProject, ByRef pBoringData As CountryLookup.ProjectModel, boringTopElevation As Double)
-        pBoringData.Borings.Clear()
-        pBoringData.Borings.Add(New BoringHelpers.Boring(False, False))
+    Public Sub CreateBoringsFromFHWADataFixed(pExplorationData As FhwaProject, ByRef project As CountryLookup.ProjectModel, boringTopElevation As Double)
+        project.Borings.Clear()
+        project.Borings.Add(New BoringHelpers.Boring(False, False))
 
         ' Group exploration layers by boring ID
         Dim layersByBoring = pExplorationData.Inspections.GroupBy(Function(l) l.ElementCode)
@@ -330,7 +330,7 @@ Partial Module SectionPropertyQueries
                         pBoring.Z = boringElevation
                     End If
                 Else
-                    pBoring.X = pBoringData.Borings.Count * 10
+                    pBoring.X = project.Borings.Count * 10
                     pBoring.Y = 0.0
                     pBoring.Z = boringElevation
                 End If
@@ -346,14 +346,14 @@ Partial Module SectionPropertyQueries
 
                     ' Find or create soil type
                     Dim soilKey As String = CreateSoilKeyFromExplorationLayer(layer)
-                    Dim soilIndex As Integer = EarthPressure.SoilLayer2.returnIndexFromName(pBoringData.Sleeves, soilKey, layer.ElementStatus)
+                    Dim soilIndex As Integer = EarthPressure.SoilLayer2.returnIndexFromName(project.Sleeves, soilKey, layer.ElementStatus)
 
                     If soilIndex < 0 Then
                         ' Create new soil if not found
-                        Dim newSoil As EarthPressure.SoilLayer2 = CreateSoilFromExplorationLayerFixed(layer, pExplorationData, boringTopElevation, pBoringData)
+                        Dim newSoil As EarthPressure.SoilLayer2 = CreateSoilFromExplorationLayerFixed(layer, pExplorationData, boringTopElevation, project)
                         If Not newSoil Is Nothing Then
-                            pBoringData.Sleeves.Add(newSoil)
-                            soilIndex = pBoringData.Sleeves.Count - 1
+                            project.Sleeves.Add(newSoil)
+                            soilIndex = project.Sleeves.Count - 1
                         End If
                     End If
 
@@ -390,8 +390,8 @@ Partial Module SectionPropertyQueries
                             pLayer.OCR = Math.Max(1.0, layer.Velocity.Value)
                         Else
                             ' Use the OCR of the soil if no explicit data
-                            pLayer.OCR = Math.Max(1.0, pBoringData.Sleeves(soilIndex).OCR)
-                            pBoringData.Sleeves(soilIndex).KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.ToRadians(pBoringData.Sleeves(soilIndex).FrictionAngle))
+                            pLayer.OCR = Math.Max(1.0, project.Sleeves(soilIndex).OCR)
+                            project.Sleeves(soilIndex).KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.ToRadians(project.Sleeves(soilIndex).FrictionAngle))
                         End If
 
                         ' Ko from the layer data
@@ -399,8 +399,8 @@ Partial Module SectionPropertyQueries
                             pLayer.Ko = layer.Pressure.Value
                         Else
                             ' Calculate Ko from OCR
-                            pLayer.Ko = ComputeRestingLateralCoefficient(pBoringData.Sleeves(soilIndex), pLayer.OCR)
-                            pBoringData.Sleeves(soilIndex).KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.ToRadians(pBoringData.Sleeves(soilIndex).FrictionAngle))
+                            pLayer.Ko = ComputeRestingLateralCoefficient(project.Sleeves(soilIndex), pLayer.OCR)
+                            project.Sleeves(soilIndex).KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.ToRadians(project.Sleeves(soilIndex).FrictionAngle))
                         End If
 
                         pLayer.EL = System.Math.Round(pLayer.EL, 3)
@@ -428,7 +428,7 @@ Partial Module SectionPropertyQueries
 
                     pBoring.Layers(0).EL = pBoring.Z
 
-                    pBoringData.Borings.Add(pBoring)
+                    project.Borings.Add(pBoring)
 
                 End If
 
@@ -437,9 +437,9 @@ Partial Module SectionPropertyQueries
             End Try
         Next
 
-        For i = 1 To pBoringData.Borings.Count - 1 Step 1
-            If pBoringData.Borings(i).Layers.Count > 3 Then
-                pBoringData.Borings(i).ExplodeBoringLayers(pBoringData.Sleeves)
+        For i = 1 To project.Borings.Count - 1 Step 1
+            If project.Borings(i).Layers.Count > 3 Then
+                project.Borings(i).ExplodeBoringLayers(project.Sleeves)
             End If
         Next
 

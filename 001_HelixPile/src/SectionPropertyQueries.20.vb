@@ -265,8 +265,7 @@ Partial Friend Module SectionPropertyQueries
                     Return valueInGov
                 End If
 
-                Dim valueInPgv As Double = valueInGov / _conversionFactors(gov)
-                Return valueInPgv
+                Return valueInGov / _conversionFactors(gov)
 
             Catch ex As Exception
                 Console.WriteLine($"ConvertToDeepFNDMetric failed for value {value} {ov} ({ptiu}): {ex.Message}. Returning original value.")

@@ -21,7 +21,7 @@ Partial Friend Module SectionPropertyQueries
     Private Function CreateSoilFromExplorationLayerFixed(layer As ElementRecord,
                                                 globalCorrelations As FhwaProject,
                                                 waterTableDepth As Double,
-                                                ByRef soilList As CountryLookup.ProjectModel) As EarthPressure.SoilLayer2
+                                                ByRef project As CountryLookup.ProjectModel) As EarthPressure.SoilLayer2
         Dim newSoil As New EarthPressure.SoilLayer2(False)
         Try
 
@@ -105,7 +105,7 @@ Partial Friend Module SectionPropertyQueries
             End If
 
             ' Apply exploration properties (merge with existing)
-            ApplyExplorationPropertiesToSoilFixed(newSoil, layer, soilList)
+            ApplyExplorationPropertiesToSoilFixed(newSoil, layer, project)
 
             ' Recalculate stress properties with correct unit weight
             Dim curDepth = DeepExMathFunctions.GetMean(layer.DepthTop, layer.DepthBottom)
@@ -134,7 +134,7 @@ Partial Friend Module SectionPropertyQueries
 
         Catch ex As Exception
             Debug.WriteLine($"Error creating soil from layer {newSoil.Name}: {ex.Message}")
-            Return CreateDefaultSoil(soilList)
+            Return CreateDefaultSoil(project)
         End Try
     End Function
     Private Function CreateSoilKey(borehole As String, layerCode As String) As String
@@ -305,7 +305,7 @@ Partial Friend Module SectionPropertyQueries
 
         If soil.UnitWeightDry <= 1.0 AndAlso soil.UnitWeightTotal > 1.0 Then soil.UnitWeightDry = soil.UnitWeightTotal - 10
     End Sub
-    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef newSoil As EarthPressure.SoilLayer2, fhwaProps As FhwaProperties, ByRef soilList As CountryLookup.ProjectModel)
+    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef newSoil As EarthPressure.SoilLayer2, fhwaProps As FhwaProperties, ByRef project As CountryLookup.ProjectModel)
 
         ' Apply unit weight with conversion
         If fhwaProps.Minimum.HasValue Then
@@ -362,7 +362,7 @@ Partial Friend Module SectionPropertyQueries
 
         ' Default unit weight if still not set from FHWA or description
         If (newSoil.UnitWeightTotal <= 1.0) Then
-            SetDefaultSoilProperties(newSoil, soilList)
+            SetDefaultSoilProperties(newSoil, project)
         End If
 
     End Sub

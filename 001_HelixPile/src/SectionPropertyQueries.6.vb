@@ -401,7 +401,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.ConcreteGrade)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.ConcreteGrade)
                     End If
 
                 End If
@@ -416,7 +416,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Slump)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.Slump)
                     End If
 
                 End If
@@ -439,7 +439,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Pressure)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.Pressure)
                     End If
 
                 End If
@@ -454,7 +454,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Rate)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.Rate)
                     End If
 
                 End If
@@ -470,7 +470,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Depth5)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.Depth5)
                     End If
 
 
@@ -487,7 +487,7 @@ Partial Module SectionPropertyQueries
                     Else
                         Dim nStr As String = nVal.ToString()
 
-                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Weight)
+                        Dim parsedOk As Boolean = Double.TryParse(nStr, sourcePile.Weight)
                     End If
 
                 End If

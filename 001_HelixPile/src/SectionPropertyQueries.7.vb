@@ -78,7 +78,7 @@ Partial Module SectionPropertyQueries
 
     End Sub
 
-    Private Function FindMatchForCircularConcreteWithDiameterRatio(ByRef profileShaftToMatch As SectionModule.ConcreteSection,
+    Private Function FindMatchForCircularConcreteWithDiameterRatio(ByRef concreteSection As SectionModule.ConcreteSection,
                                                                            ByRef diameterRatio As Double,
                                                                            ByRef ListofSections As List(Of Object)) As Integer
         ' Assume that the main shaft has a diameter * Ratio diameter shaft Square concrete section
@@ -90,7 +90,7 @@ Partial Module SectionPropertyQueries
             Try
                 Dim reinforcedConcreteSection As SectionModule.ConcreteSection = profShaft.GetSection()
                 ' Find Matchs
-                If reinforcedConcreteSection.Type = BinaryResources.GetInt(15) AndAlso (Math.Round(reinforcedConcreteSection.Height, BinaryResources.GetInt(2)) = Math.Round(profileShaftToMatch.Height * BinaryResources.GetDouble(1763), BinaryResources.GetInt(2))) Then
+                If reinforcedConcreteSection.Type = BinaryResources.GetInt(15) AndAlso (Math.Round(reinforcedConcreteSection.Height, BinaryResources.GetInt(2)) = Math.Round(concreteSection.Height * BinaryResources.GetDouble(1763), BinaryResources.GetInt(2))) Then
                     Return SectionIndex
                 End If
             Catch ex As Exception

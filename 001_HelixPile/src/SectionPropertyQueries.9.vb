@@ -136,7 +136,7 @@ Partial Module SectionPropertyQueries
 
     End Sub
 
-    Private Function CreateDrilledShaftSection(ByRef aBoreholeTestData As CountryLookup.ProjectModel, ByVal aPMaterial As PileRecord, ByVal aRadioButton As Integer, ByRef concMatIndex As Integer, Optional Daia As Double = -1) As SectionModule.ConcreteSection
+    Private Function CreateDrilledShaftSection(ByRef project As CountryLookup.ProjectModel, ByVal aPMaterial As PileRecord, ByVal aRadioButton As Integer, ByRef concMatIndex As Integer, Optional Daia As Double = -1) As SectionModule.ConcreteSection
 
 
         Try
@@ -170,7 +170,7 @@ Partial Module SectionPropertyQueries
             aCRSection.ShearSpacingVertical = BinaryResources.GetDouble(96)
             aCRSection.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(3))
             '' default value.
-            aCRSection.ConcMatIndex = SetFHWAConcreteMaterialFixed(aPMaterial, concMatIndex, aBoreholeTestData)
+            aCRSection.ConcMatIndex = SetFHWAConcreteMaterialFixed(aPMaterial, concMatIndex, project)
 
 
             If Not aPMaterial.ExtraData Is Nothing Then
@@ -210,10 +210,10 @@ Partial Module SectionPropertyQueries
         End Try
     End Function
 
-    Private Function CreateAugerCastSection(ByVal aPMaterial As PileRecord, ByVal iRadioButton As Integer, ByRef concMatIndex As Integer, ByRef aBoreHoleTestData As CountryLookup.ProjectModel) As SectionModule.ConcreteSection
+    Private Function CreateAugerCastSection(ByVal aPMaterial As PileRecord, ByVal iRadioButton As Integer, ByRef concMatIndex As Integer, ByRef project As CountryLookup.ProjectModel) As SectionModule.ConcreteSection
 
 
-        Dim s As SectionModule.ConcreteSection = (CreateDrilledShaftSection(aBoreHoleTestData, aPMaterial, iRadioButton, concMatIndex, BinaryResources.GetDouble(3)))
+        Dim s As SectionModule.ConcreteSection = (CreateDrilledShaftSection(project, aPMaterial, iRadioButton, concMatIndex, BinaryResources.GetDouble(3)))
         If Not s Is Nothing Then
             s.Name = s.Name.Replace(GeometryHelpers.ConfigTextTwo, "-CCP")
             s.RStop(BinaryResources.GetInt(1)).Position2 = Math.Max(BinaryResources.GetInt(15), CLng(s.RStop(BinaryResources.GetInt(1)).Position2) \ BinaryResources.GetInt(3))

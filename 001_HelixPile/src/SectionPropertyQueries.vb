@@ -499,8 +499,7 @@ Partial Module SectionPropertyQueries
             End If
 
             ' Create the new color directly using HSV
-            Dim newColor = HSVToColor(h, newSat, newV)
-            Return newColor
+            Return HSVToColor(h, newSat, newV)
         Catch
             ' Fallback if the conversion fails
             Dim brightness = factor / Math.Max(GetColorBrightness(color), 0.01)

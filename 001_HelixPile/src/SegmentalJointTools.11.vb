@@ -88,7 +88,7 @@ Partial Module SegmentalJointTools
             DataSetCount += 1
             Return "TBM_" & DataSetCount
         End Function
-        Public Sub SetTypicalEPB(ByRef criteria As ProjectInfoHelper.ProjectInfo2)
+        Public Sub SetTypicalEPB(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             MyUnitSystem = 3
 
             HasEPB = True
@@ -113,10 +113,10 @@ Partial Module SegmentalJointTools
             RamShoeInnerWidth = 2005
             RamShoeThickness = 135
             ShieldLength = 6500
-            If criteria.UnitSystem <> 3 Then
+            If projectInfo.UnitSystem <> 3 Then
                 Dim U As New UnitConversions.UnitConversion
-                U = UnitConversions.DetermineUnitConvertor(3, criteria.UnitSystem)
-                ModifyUnits(U, True, criteria.UnitSystem)
+                U = UnitConversions.DetermineUnitConvertor(3, projectInfo.UnitSystem)
+                ModifyUnits(U, True, projectInfo.UnitSystem)
             End If
         End Sub
 
@@ -162,7 +162,7 @@ Partial Module SegmentalJointTools
                 RamShoeThickness = Math.Round(RamShoeThickness, U.j)
             End If
         End Sub
-        Public Sub SetTypicalHardRock(ByRef criteria As ProjectInfoHelper.ProjectInfo2)
+        Public Sub SetTypicalHardRock(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             MyUnitSystem = 3
 
             HasEPB = False
@@ -187,10 +187,10 @@ Partial Module SegmentalJointTools
             RamShoeInnerWidth = 2005
             RamShoeThickness = 135
 
-            If criteria.UnitSystem <> 3 Then
+            If projectInfo.UnitSystem <> 3 Then
                 Dim U As New UnitConversions.UnitConversion
-                U = UnitConversions.DetermineUnitConvertor(3, criteria.UnitSystem)
-                ModifyUnits(U, True, criteria.UnitSystem)
+                U = UnitConversions.DetermineUnitConvertor(3, projectInfo.UnitSystem)
+                ModifyUnits(U, True, projectInfo.UnitSystem)
             End If
         End Sub
 

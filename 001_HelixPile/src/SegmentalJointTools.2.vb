@@ -8,7 +8,7 @@ Partial Module SegmentalJointTools
         ''' </summary>
         Public Sub WriteToXML(ByRef w As Xml.XmlWriter, ByRef ID As String, Optional ByRef GENNAME As String = "TunnelRingTemplate")
             w.WriteStartElement(GENNAME)
-            w.WriteAttributeString(TextDecoder.Decode("ID", 63426), CStr(ID))
+            w.WriteAttributeString(TextDecoder.Decode("ID", 63426), ID)
             w.WriteElementString(TextDecoder.Decode("NAME", 58719), NAME)
             w.WriteElementString(TextDecoder.Decode("TAG", 59795), TAG)
             w.WriteElementString(TextDecoder.Decode("L", 62439), CStr(Length))
@@ -231,7 +231,7 @@ Partial Module SegmentalJointTools
         End Function
         Public Sub WriteXML(ByRef w As Xml.XmlWriter, ByRef ID As String, Optional ByRef GENNAME As String = "SegmentalLiningPositioned")
             w.WriteStartElement(GENNAME)
-            w.WriteAttributeString(TextDecoder.Decode("", 60071), CStr(ID))
+            w.WriteAttributeString(TextDecoder.Decode("", 60071), ID)
             w.WriteElementString(TextDecoder.Decode("NAME", 63506), NAME)
             w.WriteElementString(TextDecoder.Decode("THETA_REF", 60333), CStr(THETA_REF))
             w.WriteElementString(TextDecoder.Decode("THETA", 61649), CStr(THETA))

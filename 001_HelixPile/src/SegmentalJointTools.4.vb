@@ -200,25 +200,25 @@ Partial Module SegmentalJointTools
             End If
         End Function
 
-        Public Function GetOuterRadius(ByRef uMat As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GetOuterRadius(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
 
             GetOuterRadius = 0.0#
             Select Case RADIUS_TYPE
                 Case RadiusFixed
                     GetOuterRadius = Me.BaseRadius
                 Case 2
-                    GetOuterRadius = Me.BaseRadius + Me.Thickness * uMat.Span / 2.0#
+                    GetOuterRadius = Me.BaseRadius + Me.Thickness * projectInfo.Span / 2.0#
                 Case RadiusVariable
-                    GetOuterRadius = Me.BaseRadius + Me.Thickness * uMat.Span
+                    GetOuterRadius = Me.BaseRadius + Me.Thickness * projectInfo.Span
 
             End Select
         End Function
 
-        Public Function GetWeight(ByRef AreaCoeff As Double, ByRef Mat As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function GetWeight(ByRef AreaCoeff As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim fi As Double = GeometryHelpers.ToRadians(Me.THETA_DEG)
-            Dim r As Double = Me.GetOuterRadius(Mat)
-            Dim r_1 As Double = r - Me.Thickness * Mat.Span
-            GetWeight = 0.5# * fi * (r ^ 2.0# - r_1 ^ 2.0#) * AreaCoeff * Me.width * Mat.Span
+            Dim r As Double = Me.GetOuterRadius(projectInfo)
+            Dim r_1 As Double = r - Me.Thickness * projectInfo.Span
+            GetWeight = 0.5# * fi * (r ^ 2.0# - r_1 ^ 2.0#) * AreaCoeff * Me.width * projectInfo.Span
         End Function
 
     End Class

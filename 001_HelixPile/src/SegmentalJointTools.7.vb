@@ -13,7 +13,7 @@ Partial Module SegmentalJointTools
         ''' </summary>
         ''' <param name="PANELS">The list with all the segment sections</param>
         ''' <param name="D">the outer control diameter</param>
-        ''' <param name="jnt">the deafult joint dimensions</param>
+        ''' <param name="projectInfo">the deafult joint dimensions</param>
         ''' <param name="th">the thickness of the segments in mm</param>
         ''' <param name="tgapfliner">the gap between the face fo the forms and the final liner in mm assumed 5cm by default</param>
         ''' <param name="SECTAG_MAINSEG">the main segment section tand</param>
@@ -21,7 +21,7 @@ Partial Module SegmentalJointTools
         ''' <param name="SECTAG_COUNTER1">the second counter segment near the invertwhich usually has the extremities (left,right)</param>
         ''' <param name="MaxTaper">the maximum axial taper of the segment at the extremeties in the end elevations</param>
         ''' <param name="startcount">the id to start counting panel names like 1,2,3on</param>
-        Public Shared Function GenerateStartRingRectWithOneKeyTwoCountersWithVerticalTaperAndSections(ByRef PANELS As List(Of Panel2), ByRef D As Double, ByRef jnt As ProjectInfoHelper.ProjectInfo2, ByRef th As Double, ByRef SECTAG_KEYSEG As String, ByRef SECTAG_MAINSEG As String, ByRef SECTAG_COUNTER1 As String, ByRef MaxTaper As Double, ByRef SECTAG_COUNTER2 As String, ByRef startcount As Integer, Optional ByVal tgapfliner As Double = -1) As RingTemplate2
+        Public Shared Function GenerateStartRingRectWithOneKeyTwoCountersWithVerticalTaperAndSections(ByRef PANELS As List(Of Panel2), ByRef D As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef th As Double, ByRef SECTAG_KEYSEG As String, ByRef SECTAG_MAINSEG As String, ByRef SECTAG_COUNTER1 As String, ByRef MaxTaper As Double, ByRef SECTAG_COUNTER2 As String, ByRef startcount As Integer, Optional ByVal tgapfliner As Double = -1) As RingTemplate2
 
 
             '##################################################################################
@@ -39,18 +39,18 @@ Partial Module SegmentalJointTools
             Dim COUNTER2 As Panel2 = Panel2.ReturnFromTag(PANELS, SECTAG_COUNTER2)
 
             If (KeySec Is Nothing) Then
-                KeySec = GenerateKeySegmentQuick(D, th, jnt, BinaryResources.GetDouble(901), tgapfliner)
+                KeySec = GenerateKeySegmentQuick(D, th, projectInfo, BinaryResources.GetDouble(901), tgapfliner)
             End If
             If (MainSec Is Nothing) Then
-                MainSec = GeneraterMainSegmentQuick(D, th, jnt, B, tgapfliner)
+                MainSec = GeneraterMainSegmentQuick(D, th, projectInfo, B, tgapfliner)
             End If
 
             If (COUNTER1 Is Nothing) Then
-                COUNTER1 = GenerateCounterSegmentOneSide(D, th, jnt, B, KeySec.taperOffsetRight, tgapfliner)
+                COUNTER1 = GenerateCounterSegmentOneSide(D, th, projectInfo, B, KeySec.taperOffsetRight, tgapfliner)
             End If
 
             If (COUNTER2 Is Nothing) Then
-                COUNTER2 = GenerateCounterSegmentOneSideMirror(D, th, jnt, B, KeySec.taperOffsetRight, tgapfliner)
+                COUNTER2 = GenerateCounterSegmentOneSideMirror(D, th, projectInfo, B, KeySec.taperOffsetRight, tgapfliner)
             End If
             '##################################################################################
             '##################################################################################
@@ -124,7 +124,7 @@ Partial Module SegmentalJointTools
             'we would like to generate tapered sections in the longitudinal direction and then 
             'we just need to calculate the 
             Dim RX As Double = MaxTaper / 2
-            Dim Rz As Double = D * jnt.Scale / 2
+            Dim Rz As Double = D * projectInfo.Scale / 2
             Dim WKEY As Double = KeySec.width
 
             '##################################################################################
@@ -159,8 +159,8 @@ Partial Module SegmentalJointTools
 
                 End If
                 'adjust the tapers width and offsets
-                Dim TAPER_I As Double = Math.Round(e1 - e2, jnt.Alignment + 1)
-                Dim TAPER_R As Double = Math.Round(eREF - e2, jnt.Alignment + 1)
+                Dim TAPER_I As Double = Math.Round(e1 - e2, projectInfo.Alignment + 1)
+                Dim TAPER_R As Double = Math.Round(eREF - e2, projectInfo.Alignment + 1)
 
                 pn.taperLongStart = TAPER_I
                 pn.taperLongEnd = TAPER_R
@@ -207,7 +207,7 @@ Partial Module SegmentalJointTools
 
         End Function
 
-        Public Shared Function GenerateStartRingRectWithRhombusVerticalTaperAndSections(ByRef PANELS As List(Of Panel2), ByRef D As Double, ByRef jnt As ProjectInfoHelper.ProjectInfo2, ByRef th As Double, ByRef SECTAG_KEYSEG As String, ByRef MaxTaper As Double, ByRef startcount As Integer, Optional ByVal tgapfliner As Double = 60, Optional ByVal MAX_SPAN_TH As Double = -1) As RingTemplate2
+        Public Shared Function GenerateStartRingRectWithRhombusVerticalTaperAndSections(ByRef PANELS As List(Of Panel2), ByRef D As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef th As Double, ByRef SECTAG_KEYSEG As String, ByRef MaxTaper As Double, ByRef startcount As Integer, Optional ByVal tgapfliner As Double = 60, Optional ByVal MAX_SPAN_TH As Double = -1) As RingTemplate2
 
 
             Dim RING As New RingTemplate2(True)
@@ -215,7 +215,7 @@ Partial Module SegmentalJointTools
             '##################################################################################
             Dim KeySec As Panel2 = Panel2.ReturnFromTag(PANELS, SECTAG_KEYSEG)
             If (KeySec Is Nothing) Then
-                KeySec = GenerateRhombusSegmentOneSideQuick(D, th, jnt, tgapfliner, MaxTaper, MAX_SPAN_TH)
+                KeySec = GenerateRhombusSegmentOneSideQuick(D, th, projectInfo, tgapfliner, MaxTaper, MAX_SPAN_TH)
             End If
             '##################################################################################
             '##################################################################################
@@ -242,7 +242,7 @@ Partial Module SegmentalJointTools
             End If
 
             Dim RX As Double = MaxTaper / 2
-            Dim Rz As Double = D * jnt.Scale / 2
+            Dim Rz As Double = D * projectInfo.Scale / 2
             Dim WKEY As Double = KeySec.width
 
             '##################################################################################
@@ -270,8 +270,8 @@ Partial Module SegmentalJointTools
                 pn.GroupId = startcount
                 NewSection = True
                 'adjust the tapers width and offsets
-                Dim TAPER_I As Double = Math.Round(e1 - e2, jnt.Alignment + 1)
-                Dim TAPER_R As Double = Math.Round(eREF - e2, jnt.Alignment + 1)
+                Dim TAPER_I As Double = Math.Round(e1 - e2, projectInfo.Alignment + 1)
+                Dim TAPER_R As Double = Math.Round(eREF - e2, projectInfo.Alignment + 1)
 
                 pn.taperLongStart = TAPER_I
                 pn.taperLongEnd = TAPER_R

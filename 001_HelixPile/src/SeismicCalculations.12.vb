@@ -3,7 +3,7 @@ Imports System.Math
 Partial Friend Module SeismicCalculations
     Partial Public Class EquilibriumSolver
 
-        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef StageIndex As Integer, ByRef CalcType As Integer, ByRef PV As WallAnalysis.WallSolver, ByRef EXstr As StageListHelpers.StageSettings, ByRef _Prc As FlowBoundaryHelpers.FlowSettings, ByRef _Inf As ProjectInfoHelper.ProjectInfo2, ByRef WhatToDoWithDryUnitWeightsUnderWater As Integer, ByRef WaterContribution As Double, ByRef POUT As String, ByRef LGT As String, ByRef LOG_ As Boolean, ByRef LOG_EXT As FormulaFormatting.FractionBuilder, ByRef SoilParams As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef StageIndex As Integer, ByRef CalcType As Integer, ByRef PV As WallAnalysis.WallSolver, ByRef stageSettings As StageListHelpers.StageSettings, ByRef _Prc As FlowBoundaryHelpers.FlowSettings, ByRef _Inf As ProjectInfoHelper.ProjectInfo2, ByRef WhatToDoWithDryUnitWeightsUnderWater As Integer, ByRef WaterContribution As Double, ByRef POUT As String, ByRef LGT As String, ByRef LOG_ As Boolean, ByRef LOG_EXT As FormulaFormatting.FractionBuilder, ByRef SoilParams As List(Of EarthPressure.SoilLayer2))
 
             Dim q As Integer
             Dim PhiImA2 As Double
@@ -25,12 +25,12 @@ Partial Friend Module SeismicCalculations
             If CalcType <= 0 Then
                 iAtBottom = q
             Else
-                iAtBottom = EXstr.LeftSurface.GetUpperBound(0)
+                iAtBottom = stageSettings.LeftSurface.GetUpperBound(0)
                 iAtBottom = q
             End If
 
             'For Hexcavation only
-            If EXstr.EQ_Hexc Then
+            If stageSettings.EQ_Hexc Then
                 q = iAtBottom
                 If q < 0 Then Exit Sub
                 STR_SIGMAI = "               Level = " & Math.Round(PV.RES.EL(q), 3) & _Inf.Panel
@@ -39,8 +39,8 @@ Partial Friend Module SeismicCalculations
             Dim z1 As Integer = PV.RES.bc(StageIndex)
             Dim YminWall As Double 'down left
             Dim YMaxwall As Double 'down right
-            YminWall = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x, EXstr)
-            YMaxwall = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, EXstr)
+            YminWall = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x, stageSettings)
+            YMaxwall = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, stageSettings)
 
             Select Case CalcType
                 Case Is = -1
@@ -56,7 +56,7 @@ Partial Friend Module SeismicCalculations
             STR_SIGMAII = "               Level = " & Math.Round(PV.RES.EL(z1), 3) & _Inf.Panel
 
             Dim iRock As Integer
-            If EXstr.EQ_MO_TO_ROCK Then
+            If stageSettings.EQ_MO_TO_ROCK Then
                 iRock = -1
                 Select Case CalcType
                     Case Is = -1
@@ -115,12 +115,12 @@ Partial Friend Module SeismicCalculations
 
             GAMAWATER = _Prc.Height * _Inf.Gap
 
-            GAMAWtop = FlowBoundaryHelpers.Y_water(StageIndex, EXstr.WaterData, PV.RES.x, PV.RES.x)
+            GAMAWtop = FlowBoundaryHelpers.Y_water(StageIndex, stageSettings.WaterData, PV.RES.x, PV.RES.x)
 
-            GAMAWbot = FlowBoundaryHelpers.Y_water(StageIndex, EXstr.WaterData, PV.RES.x + PV.RES.W, PV.RES.x + PV.RES.W)
+            GAMAWbot = FlowBoundaryHelpers.Y_water(StageIndex, stageSettings.WaterData, PV.RES.x + PV.RES.W, PV.RES.x + PV.RES.W)
 
-            _EQ_Ah = Abs(EXstr.EQ_ax)
-            _EQ_Av = EXstr.EQ_az
+            _EQ_Ah = Abs(stageSettings.EQ_ax)
+            _EQ_Av = stageSettings.EQ_az
 
             POUT = POUT & "  " & LGT & "" & STR_SIGMAII & "  "
             POUT = POUT & LGT & "" & STR_SIGMAI & "  "
@@ -136,7 +136,7 @@ Partial Friend Module SeismicCalculations
                 Case Is <= 0
 
                     Dim YS As Double
-                    YS = SurfaceCalculations.Y_SurfaceNoWalls(PV.XCoordinate(), EXstr)
+                    YS = SurfaceCalculations.Y_SurfaceNoWalls(PV.XCoordinate(), stageSettings)
                     For Depth = 0 To q
 
                         If PV.AtRestV(Depth, StageIndex) >= BinaryResources.GetDouble(8) Then
@@ -165,8 +165,8 @@ Partial Friend Module SeismicCalculations
                             '--------------------------------------------------
                             '                  WALL FRICTION
                             WP = BinaryResources.GetDouble(8)
-                            If EXstr.UseWallFRA Then
-                                WP = EXstr.Return_ActiveWallFrictionDeltaRAD(PERG)
+                            If stageSettings.UseWallFRA Then
+                                WP = stageSettings.Return_ActiveWallFrictionDeltaRAD(PERG)
                             End If
                             '-------------------------------------------------------------
                             'CLAC the earth pressure coefficient
@@ -260,8 +260,8 @@ Partial Friend Module SeismicCalculations
                             '--------------------------------------------------
                             '                  WALL FRICTION
                             WP = BinaryResources.GetDouble(8)
-                            If EXstr.UseWallFRA Then
-                                WP = EXstr.Return_ActiveWallFrictionDeltaRAD(PERG)
+                            If stageSettings.UseWallFRA Then
+                                WP = stageSettings.Return_ActiveWallFrictionDeltaRAD(PERG)
                             End If
                             '-------------------------------------------------------------
                             'CLAC the earth pressure coefficient
@@ -312,7 +312,7 @@ Partial Friend Module SeismicCalculations
                 Case Else
 
                     Dim YmaxS As Double
-                    YmaxS = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, EXstr)
+                    YmaxS = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, stageSettings)
                     For Depth = 0 To q
 
                         If PV.ResultsRa(Depth, StageIndex) >= BinaryResources.GetDouble(8) Then
@@ -341,8 +341,8 @@ Partial Friend Module SeismicCalculations
                             '--------------------------------------------------
                             '                  WALL FRICTION
                             WP = BinaryResources.GetDouble(8)
-                            If EXstr.UseWallFRA Then
-                                WP = EXstr.Return_ActiveWallFrictionDeltaRAD(PERG)
+                            If stageSettings.UseWallFRA Then
+                                WP = stageSettings.Return_ActiveWallFrictionDeltaRAD(PERG)
                             End If
                             '-------------------------------------------------------------
                             'CLAC the earth pressure coefficient
@@ -433,8 +433,8 @@ Partial Friend Module SeismicCalculations
                             '--------------------------------------------------
                             '                  WALL FRICTION
                             WP = BinaryResources.GetDouble(8)
-                            If EXstr.UseWallFRA Then
-                                WP = EXstr.Return_ActiveWallFrictionDeltaRAD(PERG)
+                            If stageSettings.UseWallFRA Then
+                                WP = stageSettings.Return_ActiveWallFrictionDeltaRAD(PERG)
                             End If
                             '-------------------------------------------------------------
 
@@ -499,13 +499,13 @@ Partial Friend Module SeismicCalculations
 
             End If
 
-            EQ_DistributeTrapezoid(EXstr, PV, z1, SigmaRobel, SigmaVSurfTotalSUB, q, iAtBottom, POUT, LGT, SigSur, SigSurSub, _Inf, LOG_, LOG_EXT)
+            EQ_DistributeTrapezoid(stageSettings, PV, z1, SigmaRobel, SigmaVSurfTotalSUB, q, iAtBottom, POUT, LGT, SigSur, SigSurSub, _Inf, LOG_, LOG_EXT)
 
             GAMAWATER = _Prc.Height * _Inf.Gap
             GRAV = BinaryResources.GetDouble(9)
 
             If CalcType = -1 Then
-                YNULL = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x, EXstr)
+                YNULL = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x, stageSettings)
                 PV.NodeCount()
 
                 WaterAtWall = GAMAWtop
@@ -515,7 +515,7 @@ Partial Friend Module SeismicCalculations
 
             ElseIf CalcType = 1 Then
 
-                YNULL = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, EXstr)
+                YNULL = SurfaceCalculations.Y_SurfaceNoWalls(PV.RES.x + PV.RES.W, stageSettings)
                 PV.NodeCount()
 
                 WaterAtWall = GAMAWbot
@@ -535,7 +535,7 @@ Partial Friend Module SeismicCalculations
             Next
 
 PassToWall:
-            EQ_PassToWall(PV, StageIndex, CalcType, SigmaHSurf, SigmaHSurfLostSUB, EXstr, q)
+            EQ_PassToWall(PV, StageIndex, CalcType, SigmaHSurf, SigmaHSurfLostSUB, stageSettings, q)
 
         End Sub
 

@@ -3,11 +3,11 @@ Imports System.Math
 Partial Module SeismicCalculations
 
     Partial Public Class EquilibriumSolver
-        Public Shared Function CALC_EQ_FX_FromAutoSearch(ByRef DesignSectionIndex As Integer, ByRef ByActiveOrPassive As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef sgv As StageListHelpers.StageSettings, ByRef SectionLinePassiveName As String, ByRef SectionLineActiveName As String, _
+        Public Shared Function CALC_EQ_FX_FromAutoSearch(ByRef DesignSectionIndex As Integer, ByRef ByActiveOrPassive As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef stageSettings As StageListHelpers.StageSettings, ByRef SectionLinePassiveName As String, ByRef SectionLineActiveName As String, _
                                                     ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef CALCS As Boolean, ByRef sw As FormulaFormatting.FractionBuilder) As Boolean
             CALC_EQ_FX_FromAutoSearch = False
-            If sgv.FactorSettingsLeft.Candidates Is Nothing Then Exit Function
-            With sgv
+            If stageSettings.FactorSettingsLeft.Candidates Is Nothing Then Exit Function
+            With stageSettings
                 sw.Add_SimpleText(TextDecoder.Decode("", 61173))
                 Dim Max_Plength As Double
                 Dim lastdz As Integer
@@ -35,10 +35,10 @@ Partial Module SeismicCalculations
                 Dim WallBottomText As String = TextDecoder.Decode("Wall Bottom Elev = ", 62281) & Math.Round(Uw.RES.EL(BI), 3) & units.Panel
                 Dim WTIndex As Integer
                 If ByActiveOrPassive <= 0 Then
-                    WTIndex = WallDesign.Find_iAtEL(Uw, sgv.RightSurface(0).Y)
+                    WTIndex = WallDesign.Find_iAtEL(Uw, stageSettings.RightSurface(0).Y)
                 Else
-                    Dim lastu = sgv.LeftSurface.GetUpperBound(0)
-                    WTIndex = WallDesign.Find_iAtEL(Uw, sgv.LeftSurface(lastu).Y)
+                    Dim lastu = stageSettings.LeftSurface.GetUpperBound(0)
+                    WTIndex = WallDesign.Find_iAtEL(Uw, stageSettings.LeftSurface(lastu).Y)
                 End If
                 If .EQ_Hexc Then
                     BI = WTIndex
@@ -48,18 +48,18 @@ Partial Module SeismicCalculations
                     Dim WaterSurfaceText As String = TextDecoder.Decode("Water Surface Elev = ", 62804) & Math.Round(Uw.RES.EL(BI), 3) & units.Panel
                 End If
                 Dim WLIndex As Integer = Uw.RES.bc(DesignSectionIndex)
-                Dim WTEL As Double = sgv.LeftSurface(sgv.LeftSurface.GetUpperBound(0)).Y
-                Dim WBEL As Double = sgv.RightSurface(0).Y
+                Dim WTEL As Double = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y
+                Dim WBEL As Double = stageSettings.RightSurface(0).Y
                 Select Case ByActiveOrPassive
                     Case -1
                         If WBEL > WTEL Then
                             WLIndex = WallDesign.Find_iAtEL(Uw, WTEL)
-                            BI = WallDesign.Find_iAtEL(Uw, sgv.WallBottomActive)
+                            BI = WallDesign.Find_iAtEL(Uw, stageSettings.WallBottomActive)
                         End If
                     Case 1
                         If WBEL < WTEL Then
                             WLIndex = WallDesign.Find_iAtEL(Uw, WBEL)
-                            BI = WallDesign.Find_iAtEL(Uw, sgv.WallBottomActive)
+                            BI = WallDesign.Find_iAtEL(Uw, stageSettings.WallBottomActive)
                         End If
                 End Select
                 Dim WaterLevelText As String = TextDecoder.Decode("Water Surface Elev = ", 57945) & Math.Round(Uw.RES.EL(WLIndex), 3) & units.Panel
@@ -92,19 +92,19 @@ Partial Module SeismicCalculations
                 Dim TrapezSurafce(lastdz) As Double
                 Dim TotalTraphezHeight = Uw.RES.EL(WLIndex) - Uw.RES.EL(BI)
 
-                EQ_DistributeTrapezoid(sgv, Uw, WLIndex, TotalTraphezHeight, Max_Plength, BI, WTIndex, SectionLinePassiveName, SectionLineActiveName, Plength, TrapezSurafce, units, CALCS, sw)
-                EQ_PassToWall(Uw, DesignSectionIndex, ByActiveOrPassive, Plength, TrapezSurafce, sgv, BI)
+                EQ_DistributeTrapezoid(stageSettings, Uw, WLIndex, TotalTraphezHeight, Max_Plength, BI, WTIndex, SectionLinePassiveName, SectionLineActiveName, Plength, TrapezSurafce, units, CALCS, sw)
+                EQ_PassToWall(Uw, DesignSectionIndex, ByActiveOrPassive, Plength, TrapezSurafce, stageSettings, BI)
                 CALC_EQ_FX_FromAutoSearch = True
             End With
         End Function
-        Public Shared Sub CALC_EQ_Hydrodynamic(ByRef DesignSectionIndex As Integer, ByRef ViewActivePassiveIndex As Integer, ByRef IsBasementEQ As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef sgv As StageListHelpers.StageSettings, ByRef grueff As FlowBoundaryHelpers.FlowSettings, ByRef units As ProjectInfoHelper.ProjectInfo2, ByVal RedLine As BoringHelpers.Boring, _
-                                               ByRef rnd As SoilCodeDefaults.SoilCodeSet, ByRef HydroStatic() As Double, ByRef DynSoilPressure() As Double, ByRef GetColor As Boolean, ByRef SoilLineName As String, _
-                                               ByRef TotalDeepSoilList As List(Of EarthPressure.SoilLayer2), ByRef sf As SummaryTableBuilder.DesignSection, ByRef InsideSegment As Boolean, ByRef IncludeInLongCalc As Boolean, ByRef sw As FormulaFormatting.FractionBuilder, ByRef ByRefValue As CountryLookup.ProjectModel)
+        Public Shared Sub CALC_EQ_Hydrodynamic(ByRef DesignSectionIndex As Integer, ByRef ViewActivePassiveIndex As Integer, ByRef IsBasementEQ As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef stageSettings As StageListHelpers.StageSettings, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef units As ProjectInfoHelper.ProjectInfo2, ByVal equivalentBoring As BoringHelpers.Boring, _
+                                               ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef HydroStatic() As Double, ByRef DynSoilPressure() As Double, ByRef useWestergaard As Boolean, ByRef SoilLineName As String, _
+                                               ByRef TotalDeepSoilList As List(Of EarthPressure.SoilLayer2), ByRef sf As SummaryTableBuilder.DesignSection, ByRef InsideSegment As Boolean, ByRef IncludeInLongCalc As Boolean, ByRef sw As FormulaFormatting.FractionBuilder, ByRef project As CountryLookup.ProjectModel)
             If InsideSegment Then
                 If IsBasementEQ <= 0 Then
-                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.RES.x, sf, RedLine, TotalDeepSoilList, ByRefValue)
+                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.RES.x, sf, equivalentBoring, TotalDeepSoilList, project)
                 Else
-                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.XCoordinate() + Uw.RES.W, sf, RedLine, TotalDeepSoilList, ByRefValue)
+                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.XCoordinate() + Uw.RES.W, sf, equivalentBoring, TotalDeepSoilList, project)
                 End If
             End If
             Dim EQ_limit_Water = BinaryResources.GetDouble(454)
@@ -113,9 +113,9 @@ Partial Module SeismicCalculations
                 sw.Add_SimpleEqual(TextDecoder.Decode("Pressure Limit for difference soil types", 59982), TextDecoder.Decode("", 58686), Math.Round(EQ_limit_Water, BinaryResources.GetInt(20)), units.Panel & TextDecoder.Decode("g/(m*s2)", 60414))
             End If
             Dim WaterIndex = Uw.NodeCount()
-            If sgv.EQ_Hexc Then WaterIndex = Uw.RES.bb(DesignSectionIndex)
+            If stageSettings.EQ_Hexc Then WaterIndex = Uw.RES.bb(DesignSectionIndex)
             Dim PressEndi = Uw.NodeCount()
-            If sgv.EQ_Hexc Then
+            If stageSettings.EQ_Hexc Then
                 WaterIndex = PressEndi
                 Select Case WaterIndex
                     Case Is < 0
@@ -123,7 +123,7 @@ Partial Module SeismicCalculations
                 End Select
             End If
             ReDim HydroStatic(WaterIndex), DynSoilPressure(WaterIndex)
-            If sgv.EQ_IgnoreFreeWaterHydrodynamic Then
+            If stageSettings.EQ_IgnoreFreeWaterHydrodynamic Then
                 If IncludeInLongCalc Then sw.Add_SimpleText(TextDecoder.Decode("Calculations for hygrodynamic pressure are not performed because they are assumed to be small due to the short duration of the earthquake (very high Impulse in short time).", 59262))
                 Exit Sub
             End If
@@ -135,31 +135,31 @@ Partial Module SeismicCalculations
             Dim RightMaxSurface As Double
             Dim Elev As Double
             If IsBasementEQ <= 0 Then
-                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, sgv)
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, stageSettings)
                 ActualRight = Uw.ReturnBottom()
                 PressEndi = Uw.NodeCount()
             Else
                 PressEndi = CInt(Uw.ReturnBottom())
-                RightMaxSurface = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), sgv)
+                RightMaxSurface = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), stageSettings)
             End If
             If IsBasementEQ <= 0 Then
-                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), sgv)
-                Elev = sgv.WaterData.Z
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), stageSettings)
+                Elev = stageSettings.WaterData.Z
                 RightMaxSurface = MaxElS
             Else
-                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, sgv)
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, stageSettings)
                 ES = Uw.Find_iAtEL(MaxElS)
-                Elev = sgv.WaterData.PrimaryValue
+                Elev = stageSettings.WaterData.PrimaryValue
                 ActualRight = MaxElS
 
             End If
             ES = Max(ES, 0)
-            sgv.GetLeftRightWaterElev(SurfaceElevLeft, SurfaceElevRight, Uw)
+            stageSettings.GetLeftRightWaterElev(SurfaceElevLeft, SurfaceElevRight, Uw)
             Dim PBEndL As Double = Max(SurfaceElevLeft - Uw.RES.EL(WaterIndex), BinaryResources.GetDouble(8))
             Dim PBEndR As Double = Max(SurfaceElevRight - Uw.RES.EL(WaterIndex), BinaryResources.GetDouble(8))
             Dim G As Double = BinaryResources.GetDouble(9)
-            Dim p0 As Double = grueff.Height * units.Gap
-            Dim aOverG = Abs(sgv.EQ_ax)
+            Dim p0 As Double = flowSettings.Height * units.Gap
+            Dim aOverG = Abs(stageSettings.EQ_ax)
             Dim PBMax As Double = aOverG * G
             Dim GoBackElev As Integer = -1
             Dim PressureAt_y As Double
@@ -167,14 +167,14 @@ Partial Module SeismicCalculations
             For y = 0 To WaterIndex
                 If Uw.RES.EL(y) < SurfaceElevLeft Then
                     WriteDetails = False
-                    If sgv.fm Then
+                    If stageSettings.fm Then
                         If Uw.RES.EL(y) >= RightMaxSurface Then GoTo L1
                     End If
-                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), GetColor, Uw.WaterPressureO(y, DesignSectionIndex))
+                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), useWestergaard, Uw.WaterPressureO(y, DesignSectionIndex))
                     If IncludeInLongCalc Then
                         If GoBackElev <> Uw.ActiveSpringsA(y).SoilIndex(DesignSectionIndex) Or y = WaterIndex Or y = PressEndi Then
                             sw.Add_SimpleText(TextDecoder.Decode("Elevation for PW=", 62506) & Math.Round(Uw.RES.EL(y), 3))
-                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), GetColor, Uw.WaterPressureO(y, DesignSectionIndex), sw, units)
+                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), useWestergaard, Uw.WaterPressureO(y, DesignSectionIndex), sw, units)
                             GoBackElev = Uw.ActiveSpringsA(y).SoilIndex(DesignSectionIndex)
                             WriteDetails = True
                         End If
@@ -184,12 +184,12 @@ Partial Module SeismicCalculations
                     GoTo L1
                 End If
                 'Closer look
-                If Uw.RES.EL(y) >= RightMaxSurface And sgv.WallTopActive > RightMaxSurface Then
+                If Uw.RES.EL(y) >= RightMaxSurface And stageSettings.WallTopActive > RightMaxSurface Then
                 Else
                     Select Case ViewActivePassiveIndex
                         Case -1
                             If Uw.RES.EL(y) <= RightMaxSurface Then
-                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), sgv, RedLine, ByRefValue.Sleeves, rnd, False, sf, False, False, False, ByRefValue).ShearStiffnessX
+                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), stageSettings, equivalentBoring, project.Sleeves, soilCodes, False, sf, False, False, False, project).ShearStiffnessX
                                 If kp < EQ_limit_Water Then
                                     PressureAt_y = BinaryResources.GetDouble(8)
                                     If IncludeInLongCalc Then
@@ -233,14 +233,14 @@ L1:
             For y = 0 To WaterIndex
                 If Uw.RES.EL(y) < SurfaceElevRight Then
                     WriteDetails = False
-                    If sgv.fn Then
+                    If stageSettings.fn Then
                         If Uw.RES.EL(y) >= ActualRight Then GoTo L2
                     End If
-                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), GetColor, Uw.WaterPressureP(y, DesignSectionIndex))
+                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), useWestergaard, Uw.WaterPressureP(y, DesignSectionIndex))
                     If IncludeInLongCalc Then
                         If GoBackElev <> Uw.PassiveSpringsA(y).SoilIndex(DesignSectionIndex) Or y = WaterIndex Or y = PressEndi Then
                             sw.Add_SimpleText(TextDecoder.Decode("Elevation for PW=", 63478) & Math.Round(Uw.RES.EL(y), 3))
-                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), GetColor, Uw.WaterPressureP(y, DesignSectionIndex), sw, units)
+                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), useWestergaard, Uw.WaterPressureP(y, DesignSectionIndex), sw, units)
                             GoBackElev = Uw.PassiveSpringsA(y).SoilIndex(DesignSectionIndex)
                             WriteDetails = True
                         End If
@@ -250,12 +250,12 @@ L1:
                     GoTo L2
                 End If
                 'Closer look
-                If Uw.RES.EL(y) >= ActualRight And sgv.WallTopActive > ActualRight Then
+                If Uw.RES.EL(y) >= ActualRight And stageSettings.WallTopActive > ActualRight Then
                 Else
                     Select Case ViewActivePassiveIndex
                         Case -1
                             If Uw.RES.EL(y) <= ActualRight Then
-                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), sgv, RedLine, ByRefValue.Sleeves, rnd, False, sf, False, False, False, ByRefValue).ShearStiffnessX
+                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), stageSettings, equivalentBoring, project.Sleeves, soilCodes, False, sf, False, False, False, project).ShearStiffnessX
                                 If kp < EQ_limit_Water Then
                                     PressureAt_y = BinaryResources.GetDouble(8)
                                     If IncludeInLongCalc Then

@@ -1,6 +1,6 @@
 Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
-        Public Shared Sub CALC_EQ_Hydrodynamic(ByRef StageIndex As Integer, ByRef KMethod As Integer, ByRef Side As Integer, ByRef CS As WallAnalysis.WallSolver, ByRef Stage As StageListHelpers.StageSettings, ByRef Soil As FlowBoundaryHelpers.FlowSettings, ByRef Info As ProjectInfoHelper.ProjectInfo2, ByVal SourceBoring As BoringHelpers.Boring, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef Pwall_Left As Double(), ByRef Pwall_Right As Double(), ByRef UseWestergaard As Boolean, ByRef TitleString As String, ByRef SoilParams As List(Of EarthPressure.SoilLayer2), ByRef Section As SummaryTableBuilder.DesignSection, ByRef UseEquivalentBoring As Boolean, ByRef IsQonWall As Boolean, ByRef Rw_Left As FormulaFormatting.FractionBuilder, ByRef Rw_Right As WallAnalysis.RetainingWall, ByRef Normals As CountryLookup.ProjectModel)
+        Public Shared Sub CALC_EQ_Hydrodynamic(ByRef StageIndex As Integer, ByRef KMethod As Integer, ByRef Side As Integer, ByRef CS As WallAnalysis.WallSolver, ByRef Stage As StageListHelpers.StageSettings, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef Info As ProjectInfoHelper.ProjectInfo2, ByVal SourceBoring As BoringHelpers.Boring, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef Pwall_Left As Double(), ByRef Pwall_Right As Double(), ByRef UseWestergaard As Boolean, ByRef TitleString As String, ByRef SoilParams As List(Of EarthPressure.SoilLayer2), ByRef Section As SummaryTableBuilder.DesignSection, ByRef UseEquivalentBoring As Boolean, ByRef IsQonWall As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef Rw_Right As WallAnalysis.RetainingWall, ByRef project As CountryLookup.ProjectModel)
             Dim EL_Excavation As Double = CS.RES.x
             Dim C1 As Double
             Dim Kx As Double
@@ -20,9 +20,9 @@ Partial Module SeismicCalculations
 
             If UseEquivalentBoring = True Then
                 If Side <= BinaryResources.GetInt(1) Then
-                    Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(StageIndex, CS.RES.x, Section, WorkBoring, SoilParams, Normals)
+                    Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(StageIndex, CS.RES.x, Section, WorkBoring, SoilParams, project)
                 Else
-                    Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(StageIndex, Stage.RightSurface(BinaryResources.GetInt(1)).X, Section, WorkBoring, SoilParams, Normals)
+                    Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(StageIndex, Stage.RightSurface(BinaryResources.GetInt(1)).X, Section, WorkBoring, SoilParams, project)
                 End If
             End If
             If Side = BinaryResources.GetInt(0) Then
@@ -36,7 +36,7 @@ Partial Module SeismicCalculations
             k_min *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(Info.UnitSystem - BinaryResources.GetInt(0)).L
 
             If IsQonWall = True And KMethod = -1 Then
-                Rw_Left.Add_SimpleEqual("Dynamic earth pressures" + ChrW(160), "Minimum admissible hydraulic conductivity" + ChrW(160), CStr(Math.Round(k_min, BinaryResources.GetInt(20))), Info.Panel & "/sec")
+                report.Add_SimpleEqual("Dynamic earth pressures" + ChrW(160), "Minimum admissible hydraulic conductivity" + ChrW(160), CStr(Math.Round(k_min, BinaryResources.GetInt(20))), Info.Panel & "/sec")
             End If
 
             MinimumIndex = WallDesign.Find_iAtEL(CS, Stage.WallBottomActive)
@@ -59,7 +59,7 @@ Partial Module SeismicCalculations
             ReDim Pwall_Left(MinimumIndex)
             ReDim Pwall_Right(MinimumIndex)
             If Stage.EQ_IgnoreFreeWaterHydrodynamic = True Then
-                If IsQonWall = True Then Rw_Left.Add_SimpleText("There is no free water")
+                If IsQonWall = True Then report.Add_SimpleText("There is no free water")
                 Exit Sub
             End If
 
@@ -124,7 +124,7 @@ Partial Module SeismicCalculations
             ElMin_Left = Math.Max(Y_Left - CS.RES.EL(MinimumIndex), BinaryResources.GetDouble(8))
             ElMin_Right = Math.Max(Y_Right - CS.RES.EL(MinimumIndex), BinaryResources.GetDouble(8))
             C1 = BinaryResources.GetDouble(9)
-            a1 = Soil.Height * Info.Gap
+            a1 = flowSettings.Height * Info.Gap
             b1 = omega * C1
             'Print Side
             PreviousColorIndex = -1
@@ -137,8 +137,8 @@ Partial Module SeismicCalculations
                     TEMP_P = DynamicWaterPressure(a1, b1, ElMin_Left, Y_Left, CS.RES.EL(i1), UseWestergaard, CS.WaterPressureO(i1, StageIndex))
 
                     If IsQonWall = True AndAlso (If(PreviousColorIndex = CS.ActiveSpringsA(i1).SoilIndex(StageIndex), 1, 0) = BinaryResources.GetInt(1) Or i1 = MinimumIndex Or i1 = MaxIMin_Left) Then
-                        Rw_Left.Add_SimpleText("Z = " & CStr(Math.Round(CS.RES.EL(i1), BinaryResources.GetInt(2))))
-                        TEMP_P = DynamicWaterPressure(a1, b1, ElMin_Left, Y_Left, CS.RES.EL(i1), UseWestergaard, CS.WaterPressureO(i1, StageIndex), Rw_Left, Info)
+                        report.Add_SimpleText("Z = " & CStr(Math.Round(CS.RES.EL(i1), BinaryResources.GetInt(2))))
+                        TEMP_P = DynamicWaterPressure(a1, b1, ElMin_Left, Y_Left, CS.RES.EL(i1), UseWestergaard, CS.WaterPressureO(i1, StageIndex), report, Info)
                         PreviousColorIndex = CS.ActiveSpringsA(i1).SoilIndex(StageIndex)
                         PrintEquationFlag = CBool(BinaryResources.GetInt(0))
                     End If
@@ -152,13 +152,13 @@ Partial Module SeismicCalculations
                     Select Case KMethod
                         Case -1
                             If CS.RES.EL(i1) <= Y_Left_e Then
-                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).ShearStiffnessX
+                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, project.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project.Slabs, project, BinaryResources.GetDouble(8)).ShearStiffnessX
                                 If Kx < k_min Then
                                     TEMP_P = BinaryResources.GetDouble(8)
                                     If IsQonWall = True Then
                                         If PrintEquationFlag = True Then
-                                            Rw_Left.Add_SimpleEqual("Actual hydraulic conductivity" + ChrW(160), "k" + ChrW(160), CStr(Math.Round(Kx, BinaryResources.GetInt(19))), Info.Panel & "/sec")
-                                            Rw_Left.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
+                                            report.Add_SimpleEqual("Actual hydraulic conductivity" + ChrW(160), "k" + ChrW(160), CStr(Math.Round(Kx, BinaryResources.GetInt(19))), Info.Panel & "/sec")
+                                            report.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
                                             PrintEquationFlag = CBool(BinaryResources.GetInt(1))
                                         End If
                                     End If
@@ -168,7 +168,7 @@ Partial Module SeismicCalculations
                             TEMP_P = BinaryResources.GetDouble(8) 'min_q
                             If IsQonWall = True Then
                                 If PrintEquationFlag = True Then
-                                    Rw_Left.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
+                                    report.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
                                     PrintEquationFlag = CBool(BinaryResources.GetInt(1))
                                 End If
                             End If
@@ -201,8 +201,8 @@ fw:
 
 
                     If IsQonWall = True AndAlso (If(PreviousColorIndex = CS.PassiveSpringsA(i1).SoilIndex(StageIndex), 1, 0) = BinaryResources.GetInt(1) Or i1 = MinimumIndex Or i1 = MaxIMin_Left) Then
-                        Rw_Left.Add_SimpleText("Z = " & CStr(Math.Round(CS.RES.EL(i1), BinaryResources.GetInt(2))))
-                        TEMP_P = DynamicWaterPressure(a1, b1, ElMin_Right, Y_Right, CS.RES.EL(i1), UseWestergaard, CS.WaterPressureP(i1, StageIndex), Rw_Left, Info)
+                        report.Add_SimpleText("Z = " & CStr(Math.Round(CS.RES.EL(i1), BinaryResources.GetInt(2))))
+                        TEMP_P = DynamicWaterPressure(a1, b1, ElMin_Right, Y_Right, CS.RES.EL(i1), UseWestergaard, CS.WaterPressureP(i1, StageIndex), report, Info)
                         PreviousColorIndex = CS.PassiveSpringsA(i1).SoilIndex(StageIndex)
                         PrintEquationFlag = CBool(BinaryResources.GetInt(0))
                     End If
@@ -217,13 +217,13 @@ fw:
                     Select Case KMethod
                         Case -1
                             If CS.RES.EL(i1) <= Y_Left_i Then
-                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).ShearStiffnessX
+                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, project.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project.Slabs, project, BinaryResources.GetDouble(8)).ShearStiffnessX
                                 If Kx < k_min Then
                                     TEMP_P = BinaryResources.GetDouble(8)
                                     If IsQonWall = True Then
                                         If PrintEquationFlag = True Then
-                                            Rw_Left.Add_SimpleEqual("Actual hydraulic conductivity" + ChrW(160), "k" + ChrW(160), CStr(Math.Round(Kx, BinaryResources.GetInt(19))), Info.Panel & "/sec")
-                                            Rw_Left.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
+                                            report.Add_SimpleEqual("Actual hydraulic conductivity" + ChrW(160), "k" + ChrW(160), CStr(Math.Round(Kx, BinaryResources.GetInt(19))), Info.Panel & "/sec")
+                                            report.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
                                             PrintEquationFlag = CBool(BinaryResources.GetInt(1))
                                         End If
 
@@ -234,7 +234,7 @@ fw:
                             TEMP_P = BinaryResources.GetDouble(8) 'min_q
                             If IsQonWall = True Then
                                 If PrintEquationFlag = True Then
-                                    Rw_Left.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
+                                    report.Add_SimpleEqual(ChrW(8594) + "because " + ChrW(160), "k" + ChrW(160), "<", Info.Grade & "k_min")
                                     PrintEquationFlag = CBool(BinaryResources.GetInt(1))
                                 End If
                             End If
@@ -281,7 +281,7 @@ fe:
             Return e
         End Function
 
-        Public Shared Function DynamicWaterPressure(ByRef gw As Double, ByRef kh As Double, ByRef hw As Double, ByRef ho As Double, ByRef Z As Double, ByRef DynamicWaterPressureByWestergaard As Boolean, ByRef b As Double, ByRef Rw_Left As FormulaFormatting.FractionBuilder, ByRef Normals As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Shared Function DynamicWaterPressure(ByRef gw As Double, ByRef kh As Double, ByRef hw As Double, ByRef ho As Double, ByRef Z As Double, ByRef DynamicWaterPressureByWestergaard As Boolean, ByRef b As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim e As Double
             Dim hw2 As Double
             Try
@@ -291,20 +291,20 @@ fe:
                 If DynamicWaterPressureByWestergaard = False Then
                     e = BinaryResources.GetDouble(94) * kh * gw * Math.Sqrt(hw * hw2) / BinaryResources.GetDouble(93)
                     Terms = New String(BinaryResources.GetInt(15) - 1) {}
-                    Terms(BinaryResources.GetInt(1)) = Rw_Left.Return_OneParameter(CStr(Math.Round(BinaryResources.GetDouble(442), BinaryResources.GetInt(15))) & TextDecoder.Decode("", 59487), TextDecoder.Decode("", 60029), "")
-                    Terms(BinaryResources.GetInt(0)) = Rw_Left.Return_OneParameter(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63117), "")
-                    Terms(BinaryResources.GetInt(3)) = Rw_Left.Return_OneParameter(TextDecoder.Decode("", 58006), TextDecoder.Decode("", 63117), "")
-                    Terms(BinaryResources.GetInt(2)) = Rw_Left.Return_OneParameter(TextDecoder.Decode("", 59887), "", TextDecoder.Decode("", 61941))
-                    Rw_Left.Add_GenericEquations(TextDecoder.Decode("", 58845), "Dynamic water pressure", Terms, CStr(Math.Round(e, BinaryResources.GetInt(2))), Normals.Grade & " [14*]")
+                    Terms(BinaryResources.GetInt(1)) = report.Return_OneParameter(CStr(Math.Round(BinaryResources.GetDouble(442), BinaryResources.GetInt(15))) & TextDecoder.Decode("", 59487), TextDecoder.Decode("", 60029), "")
+                    Terms(BinaryResources.GetInt(0)) = report.Return_OneParameter(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63117), "")
+                    Terms(BinaryResources.GetInt(3)) = report.Return_OneParameter(TextDecoder.Decode("", 58006), TextDecoder.Decode("", 63117), "")
+                    Terms(BinaryResources.GetInt(2)) = report.Return_OneParameter(TextDecoder.Decode("", 59887), "", TextDecoder.Decode("", 61941))
+                    report.Add_GenericEquations(TextDecoder.Decode("", 58845), "Dynamic water pressure", Terms, CStr(Math.Round(e, BinaryResources.GetInt(2))), projectInfo.Grade & " [14*]")
 
                 Else
                     e = BinaryResources.GetDouble(94) * kh * Math.Sqrt(gw * b * hw) / BinaryResources.GetDouble(93)
                     Terms = New String(BinaryResources.GetInt(15) - 1) {}
-                    Terms(BinaryResources.GetInt(1)) = Rw_Left.Return_OneParameter(CStr(Math.Round(BinaryResources.GetDouble(442), BinaryResources.GetInt(15))) & TextDecoder.Decode("", 59487), TextDecoder.Decode("", 60029), "")
-                    Terms(BinaryResources.GetInt(0)) = Rw_Left.Return_OneParameter(TextDecoder.Decode("", 63358) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63117), "")
-                    Terms(BinaryResources.GetInt(3)) = Rw_Left.Return_OneParameter(TextDecoder.Decode("", 63589), TextDecoder.Decode("", 63117), "")
-                    Terms(BinaryResources.GetInt(2)) = Rw_Left.Return_OneParameter(TextDecoder.Decode("", 59887), "", TextDecoder.Decode("", 61941))
-                    Rw_Left.Add_GenericEquations(TextDecoder.Decode("", 58845), "Dynamic water pressure", Terms, CStr(Math.Round(e, BinaryResources.GetInt(2))), Normals.Grade & TextDecoder.Decode("", 59577))
+                    Terms(BinaryResources.GetInt(1)) = report.Return_OneParameter(CStr(Math.Round(BinaryResources.GetDouble(442), BinaryResources.GetInt(15))) & TextDecoder.Decode("", 59487), TextDecoder.Decode("", 60029), "")
+                    Terms(BinaryResources.GetInt(0)) = report.Return_OneParameter(TextDecoder.Decode("", 63358) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 63117), "")
+                    Terms(BinaryResources.GetInt(3)) = report.Return_OneParameter(TextDecoder.Decode("", 63589), TextDecoder.Decode("", 63117), "")
+                    Terms(BinaryResources.GetInt(2)) = report.Return_OneParameter(TextDecoder.Decode("", 59887), "", TextDecoder.Decode("", 61941))
+                    report.Add_GenericEquations(TextDecoder.Decode("", 58845), "Dynamic water pressure", Terms, CStr(Math.Round(e, BinaryResources.GetInt(2))), projectInfo.Grade & TextDecoder.Decode("", 59577))
 
                 End If
 
@@ -316,9 +316,9 @@ fe:
             Return e
         End Function
 
-        Public Shared Function SoilIsDynamicallyPerviousEC8(ByRef Kx As Double, ByRef Soil As ProjectInfoHelper.ProjectInfo2) As Boolean
+        Public Shared Function SoilIsDynamicallyPerviousEC8(ByRef Kx As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Boolean
             Dim k_min As Double = BinaryResources.GetDouble(454)
-            k_min *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(Soil.UnitSystem - BinaryResources.GetInt(0)).L
+            k_min *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(projectInfo.UnitSystem - BinaryResources.GetInt(0)).L
             Dim IsPervious As Boolean = CBool(BinaryResources.GetInt(0))
             If Kx < k_min Then IsPervious = CBool(BinaryResources.GetInt(1))
             Return IsPervious

@@ -84,7 +84,7 @@ Partial Module SeismicCalculations
 
         End Function
 
-        Public Shared Sub Seismic_AddWallInertiaEffects(ByRef WallNumber As Integer, ByRef SubGroupAcceleration As Double, ByRef WallSubGroupNumber As Integer, ByRef DSM As WallAnalysis.WallSolver, ByRef Lvl As ProjectInfoHelper.ProjectInfo2, ByRef TDSM As StageListHelpers.StageSettings, ByRef Formula As String, ByRef o_LoadCase As Boolean, ByRef o_LoadCombination As Boolean, ByRef LoadSigmaFunction As FormulaFormatting.FractionBuilder, ByRef Wall As WallDesign.Wall, ByRef Soil As WallAnalysis.RetainingWall, ByRef ModelTheStructure As CountryLookup.ProjectModel)
+        Public Shared Sub Seismic_AddWallInertiaEffects(ByRef WallNumber As Integer, ByRef SubGroupAcceleration As Double, ByRef WallSubGroupNumber As Integer, ByRef DSM As WallAnalysis.WallSolver, ByRef Lvl As ProjectInfoHelper.ProjectInfo2, ByRef stageSettings As StageListHelpers.StageSettings, ByRef Formula As String, ByRef o_LoadCase As Boolean, ByRef o_LoadCombination As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef Wall As WallDesign.Wall, ByRef retainingWall As WallAnalysis.RetainingWall, ByRef ModelTheStructure As CountryLookup.ProjectModel)
 
             Try
                 Dim DeadWeight As Double = Calculate_WallLinearWeight(Wall, Lvl, ModelTheStructure.Steel, ModelTheStructure.Concrete, ModelTheStructure.RebarSteel, ModelTheStructure.StructuralMaterials)
@@ -93,8 +93,8 @@ Partial Module SeismicCalculations
                 Formula &= "Fsubgroup = " & Round(SubGroupLinearWeight, 5) & " " & Lvl.Pigment & vbNewLine
                 If o_LoadCombination Then
 
-                    LoadSigmaFunction.Add_SimpleEqual("Subgroup [" & Soil.Name & "] DeadWeight", "W" & Soil.Name, CStr(Round(DeadWeight, 3)), Lvl.Pigment)
-                    LoadSigmaFunction.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextEleven & " x Masses on Wall ", "Fsub" & Soil.Name, "0.375", "W" & Soil.Name, "g", "9.81", CStr(Round(SubGroupLinearWeight, 3)), Lvl.Grade)
+                    report.Add_SimpleEqual("Subgroup [" & retainingWall.Name & "] DeadWeight", "W" & retainingWall.Name, CStr(Round(DeadWeight, 3)), Lvl.Pigment)
+                    report.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextEleven & " x Masses on Wall ", "Fsub" & retainingWall.Name, "0.375", "W" & retainingWall.Name, "g", "9.81", CStr(Round(SubGroupLinearWeight, 3)), Lvl.Grade)
                 End If
                 Dim SubGroupValueMultiplier As Double = BinaryResources.GetDouble(9)
                 If WallSubGroupNumber > 0 Then
@@ -102,9 +102,9 @@ Partial Module SeismicCalculations
                 End If
                 SubGroupLinearWeight *= SubGroupValueMultiplier
                 Dim EndWallNotch As Integer = DSM.NodeCount()
-                If TDSM.EQ_Hexc Then
-                    Dim Y As Double = TDSM.LeftSurface(TDSM.LeftSurface.GetUpperBound(0)).Y
-                    Dim YTmp As Double = TDSM.RightSurface(0).Y
+                If stageSettings.EQ_Hexc Then
+                    Dim Y As Double = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y
+                    Dim YTmp As Double = stageSettings.RightSurface(0).Y
                     Dim YEnd As Double = Min(Y, YTmp)
                     If YEnd <= DSM.RES.Top And YEnd >= DSM.RES.Top - DSM.RES.L Then
                         EndWallNotch = WallDesign.Find_iAtEL(DSM, YEnd)
@@ -135,7 +135,7 @@ Partial Module SeismicCalculations
             End Try
         End Sub
 
-        Public Shared Sub Seismic_AddWallElementInertiaEffects(ByRef Element As BeamDrawing.WallElement, ByRef WallNumber As Integer, ByRef SubGroupAcceleration As Double, ByRef WallSubGroupNumber As Integer, ByRef DSM As WallAnalysis.WallSolver, ByRef Lvl As ProjectInfoHelper.ProjectInfo2, ByRef TDSM As StageListHelpers.StageSettings, ByRef Formula As String, ByRef o_LoadCase As Boolean, ByRef LoadCaseNumber As Integer, ByRef Wall() As WallDesign.Wall, ByRef o_LoadCombination As Boolean, ByRef LoadSigmaFunction As FormulaFormatting.FractionBuilder, ByRef ModelTheStructure As CountryLookup.ProjectModel)
+        Public Shared Sub Seismic_AddWallElementInertiaEffects(ByRef Element As BeamDrawing.WallElement, ByRef WallNumber As Integer, ByRef SubGroupAcceleration As Double, ByRef WallSubGroupNumber As Integer, ByRef DSM As WallAnalysis.WallSolver, ByRef Lvl As ProjectInfoHelper.ProjectInfo2, ByRef stageSettings As StageListHelpers.StageSettings, ByRef Formula As String, ByRef o_LoadCase As Boolean, ByRef LoadCaseNumber As Integer, ByRef Wall() As WallDesign.Wall, ByRef o_LoadCombination As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef ModelTheStructure As CountryLookup.ProjectModel)
 
             Try
                 Dim DeadWeight As Double = Calculate_WallLinearWeight(Wall(Element.WallProperty(WallNumber)), Lvl, ModelTheStructure.Steel, ModelTheStructure.Concrete, ModelTheStructure.RebarSteel, ModelTheStructure.StructuralMaterials)
@@ -143,9 +143,9 @@ Partial Module SeismicCalculations
                 Formula &= TextDecoder.Decode("", 57476) & Element.Name & " W_ = " & Round(DeadWeight, 5) & " " & Lvl.Pigment & vbNewLine
                 Formula &= "Fsubgroup_ = " & Round(SubGroupLinearWeight, 5) & " " & Lvl.Pigment & vbNewLine
                 If o_LoadCombination Then
-                    LoadSigmaFunction.Add_SimpleText("Subgroup [" & Element.Name & "]   Self Weight" & Wall(Element.WallProperty(WallNumber)).Name & TextDecoder.Decode("", 59532) & TDSM.Name)
-                    LoadSigmaFunction.Add_SimpleEqual("Subgroup [" & Element.Name & "]   ", "W" & Element.Name, CStr(Round(DeadWeight, 3)), Lvl.Pigment)
-                    LoadSigmaFunction.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextEleven & " x Mass ", "Fsub" & Element.Name, "0.375", "W" & Element.Name, "g", "9.81", CStr(Round(SubGroupLinearWeight, 3)), Lvl.Grade)
+                    report.Add_SimpleText("Subgroup [" & Element.Name & "]   Self Weight" & Wall(Element.WallProperty(WallNumber)).Name & TextDecoder.Decode("", 59532) & stageSettings.Name)
+                    report.Add_SimpleEqual("Subgroup [" & Element.Name & "]   ", "W" & Element.Name, CStr(Round(DeadWeight, 3)), Lvl.Pigment)
+                    report.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextEleven & " x Mass ", "Fsub" & Element.Name, "0.375", "W" & Element.Name, "g", "9.81", CStr(Round(SubGroupLinearWeight, 3)), Lvl.Grade)
                 End If
                 Dim SubGroupValueMultiplier As Double = BinaryResources.GetDouble(9)
                 If WallSubGroupNumber > 0 Then
@@ -154,9 +154,9 @@ Partial Module SeismicCalculations
                 SubGroupLinearWeight *= SubGroupValueMultiplier
                 Dim WallWidth_Top_Index As Integer = WallDesign.Find_iAtEL(DSM, Element.Bottom)
                 WallWidth_Top_Index = Min(WallWidth_Top_Index, DSM.RES.EL.GetUpperBound(0))
-                If TDSM.EQ_Hexc Then
-                    Dim Y As Double = TDSM.LeftSurface(TDSM.LeftSurface.GetUpperBound(0)).Y
-                    Dim YTmp As Double = TDSM.RightSurface(0).Y
+                If stageSettings.EQ_Hexc Then
+                    Dim Y As Double = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y
+                    Dim YTmp As Double = stageSettings.RightSurface(0).Y
                     Dim YStart As Double = Min(Y, YTmp)
                     YStart = Max(YStart, Element.Bottom)
                     If YStart <= DSM.RES.EL(0) And YStart >= DSM.RES.Top - DSM.RES.L Then
@@ -264,12 +264,12 @@ Partial Module SeismicCalculations
             Return DeadWeight_Wall / Wall.S
         End Function
 
-        Public Shared Function SeismicParatieDoNotUse(ByRef a_FND As SummaryTableBuilder.DesignSection, ByRef SoilArray As BoringHelpers.Boring, ByRef SoilSeparators As List(Of EarthPressure.SoilLayer2)) As Boolean
+        Public Shared Function SeismicParatieDoNotUse(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2)) As Boolean
             Dim ok As Boolean = False
             Dim EstimateIt As Boolean = False
-            If a_FND.UseSprings Then
-                For i1 = 1 To SoilArray.Nlayers()
-                    If SoilSeparators.Item(SoilArray.Layers(i1).SoilTypeIndex).SoilType = 1 Then
+            If designSection.UseSprings Then
+                For i1 = 1 To boringData.Nlayers()
+                    If soilLayers.Item(boringData.Layers(i1).SoilTypeIndex).SoilType = 1 Then
                         EstimateIt = True
                         Exit For
                     End If

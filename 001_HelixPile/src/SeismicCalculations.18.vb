@@ -1,6 +1,6 @@
 Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
-        Public Shared Function Return_KaEQ(ByVal phi As Double, ByRef inRadians As Boolean, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal useWallFriction As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef soil As ProjectInfoHelper.ProjectInfo2, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByVal wallAngle As Double, ByRef beta As Double, ByRef success As Boolean, ByRef report As String, ByRef header As String, ByRef extraOption As Boolean, ByRef formula As FormulaFormatting.FractionBuilder, ByRef wall As WallAnalysis.RetainingWall, ByRef stage As StageListHelpers.StageSettings) As Double
+        Public Shared Function Return_KaEQ(ByVal phi As Double, ByRef inRadians As Boolean, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal useWallFriction As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByVal wallAngle As Double, ByRef beta As Double, ByRef success As Boolean, ByRef report As String, ByRef header As String, ByRef extraOption As Boolean, ByRef formula As FormulaFormatting.FractionBuilder, ByRef wall As WallAnalysis.RetainingWall, ByRef stage As StageListHelpers.StageSettings) As Double
             Dim result As Double
             If Not inRadians Then
                 phi = phi * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -8,7 +8,7 @@ Partial Module SeismicCalculations
             Dim pervious As Boolean
             Select Case perviousMode
                 Case -1
-                    pervious = SoilIsDynamicallyPerviousEC8(permeability, soil)
+                    pervious = SoilIsDynamicallyPerviousEC8(permeability, projectInfo)
                 Case 1
                     pervious = True
                 Case 0
@@ -52,7 +52,7 @@ Partial Module SeismicCalculations
             Return result
         End Function
 
-        Public Shared Function Return_KpEQ(ByVal phi As Double, ByRef inRadians As Boolean, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal useWallFriction As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef soil As ProjectInfoHelper.ProjectInfo2, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByVal wallAngle As Double, ByRef beta As Double, ByRef success As Boolean, ByRef useLancellotta As Boolean, ByRef report As String, ByRef header As String, ByRef wall As WallAnalysis.RetainingWall) As Double
+        Public Shared Function Return_KpEQ(ByVal phi As Double, ByRef inRadians As Boolean, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal useWallFriction As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByVal wallAngle As Double, ByRef beta As Double, ByRef success As Boolean, ByRef useLancellotta As Boolean, ByRef report As String, ByRef header As String, ByRef wall As WallAnalysis.RetainingWall) As Double
             Dim result As Double
             Dim pervious As Boolean
             Dim note As String
@@ -62,7 +62,7 @@ Partial Module SeismicCalculations
 
             Select Case perviousMode
                 Case -1
-                    pervious = SoilIsDynamicallyPerviousEC8(permeability, soil)
+                    pervious = SoilIsDynamicallyPerviousEC8(permeability, projectInfo)
 
                 Case 1
                     pervious = True
@@ -90,9 +90,9 @@ Partial Module SeismicCalculations
 
             Try
                 If Not useLancellotta Then
-                    result = Coulomb_KpEQ(phi, beta, wallAngle, deltaRad, True, True, kh, kv, belowWater, perviousMode, permeability, gammaSat, gammaDry, gammaWater, soil, note)
+                    result = Coulomb_KpEQ(phi, beta, wallAngle, deltaRad, True, True, kh, kv, belowWater, perviousMode, permeability, gammaSat, gammaDry, gammaWater, projectInfo, note)
                 Else
-                    result = Lancellota_KpEQ(phi, beta, deltaRad, True, True, kh, kv, belowWater, perviousMode, permeability, gammaSat, gammaDry, gammaWater, soil, pervious, note)
+                    result = Lancellota_KpEQ(phi, beta, deltaRad, True, True, kh, kv, belowWater, perviousMode, permeability, gammaSat, gammaDry, gammaWater, projectInfo, pervious, note)
                 End If
                 success = True
             Catch ex As Exception
@@ -136,7 +136,7 @@ Partial Module SeismicCalculations
             Return result
         End Function
 
-        Public Shared Function Coulomb_KpEQ(ByRef phi As Double, ByRef beta As Double, ByRef wallAngle As Double, ByRef delta As Double, ByRef inRadians As Boolean, ByRef horizontalComponent As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal soil As ProjectInfoHelper.ProjectInfo2, ByRef note As String) As Double
+        Public Shared Function Coulomb_KpEQ(ByRef phi As Double, ByRef beta As Double, ByRef wallAngle As Double, ByRef delta As Double, ByRef inRadians As Boolean, ByRef horizontalComponent As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef note As String) As Double
             Dim result As Double
             Dim wallRad As Double
             Dim phiRad As Double = phi
@@ -147,7 +147,7 @@ Partial Module SeismicCalculations
             Dim pervious As Boolean = True
             Select Case perviousMode
                 Case -1
-                    pervious = SoilIsDynamicallyPerviousEC8(permeability, soil)
+                    pervious = SoilIsDynamicallyPerviousEC8(permeability, projectInfo)
                 Case 1
                     pervious = True
                 Case 0
@@ -189,7 +189,7 @@ Partial Module SeismicCalculations
             Return result
         End Function
 
-        Public Shared Function Lancellota_KpEQ(ByRef phi As Double, ByRef beta As Double, ByRef delta As Double, ByRef inRadians As Boolean, ByRef horizontalComponent As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal soil As ProjectInfoHelper.ProjectInfo2, ByRef pervious As Boolean, ByRef note As String) As Double
+        Public Shared Function Lancellota_KpEQ(ByRef phi As Double, ByRef beta As Double, ByRef delta As Double, ByRef inRadians As Boolean, ByRef horizontalComponent As Boolean, ByRef kh As Double, ByRef kv As Double, ByRef belowWater As Boolean, ByRef perviousMode As Integer, ByRef permeability As Double, ByRef gammaSat As Double, ByRef gammaDry As Double, ByRef gammaWater As Double, ByVal projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef pervious As Boolean, ByRef note As String) As Double
             Dim result As Double
             Dim wallRad As Double
             Dim phiRad As Double = phi

@@ -3,7 +3,7 @@ Imports System.Math
 Partial Module SeismicCalculations
 
     Partial Public Class EquilibriumSolver
-        Public Shared Function CALC_EQ_R_MononobeEC8_RT_LINE(ByRef cLSNo As Int32, ByRef CurSoilColumn As Integer, ByRef Col As SectionGeometry.RtLine, ByRef WALL As StageListHelpers.StageSettings, ByRef SoilSE As FlowBoundaryHelpers.FlowSettings, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef CurStage As Int32, ByRef GW As Double, ByRef CalcString As String, ByRef CalcStringShort As String, ByRef MakeReport As Boolean, ByRef TheText As FormulaFormatting.FractionBuilder, ByRef WALLFR As WallAnalysis.RetainingWall, ByRef vSoilColsWallEmbedment As List(Of EarthPressure.SoilLayer2)) As Double
+        Public Shared Function CALC_EQ_R_MononobeEC8_RT_LINE(ByRef cLSNo As Int32, ByRef CurSoilColumn As Integer, ByRef Col As SectionGeometry.RtLine, ByRef stageSettings As StageListHelpers.StageSettings, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef CurStage As Int32, ByRef GW As Double, ByRef CalcString As String, ByRef CalcStringShort As String, ByRef MakeReport As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef WALLFR As WallAnalysis.RetainingWall, ByRef vSoilColsWallEmbedment As List(Of EarthPressure.SoilLayer2)) As Double
             Dim StartSE As Integer
             Dim B As Double
             Dim IsSAtR As Boolean
@@ -20,8 +20,8 @@ Partial Module SeismicCalculations
             s0 = TextDecoder.Decode("", 59978) & Math.Round(Col.yp(LastN), 3) & ProjInfo.Panel
             Dim Dtr As Double = 0
             Dim EndS As Integer = 0
-            Dim LeftLast = WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(0))
-            Dim RightFirst = WALL.RightSurface(0)
+            Dim LeftLast = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0))
+            Dim RightFirst = stageSettings.RightSurface(0)
             s1 = TextDecoder.Decode("", 57417) & Math.Round(Col.yp(EndS), 3) & ProjInfo.Panel
             Dim Kae() As Double, Kaw() As Double, KA() As Double, KP() As Double
             Dim IsPerv() As Boolean
@@ -29,7 +29,7 @@ Partial Module SeismicCalculations
             Dim SumL() As Double, SumR() As Double, DSAt() As Double, DSub() As Double
             Dim IsNotAtR As Boolean
             Dim DPw As Double, DHP As Double, GammaW As Double, VSigma As Double
-            If WALL.EQ_MO_TO_ROCK = True Then
+            If stageSettings.EQ_MO_TO_ROCK = True Then
                 SoileColumn = -1
                 For SE = EndS To LastN
                     If Col.SoilType(SE) = 5 Then
@@ -40,7 +40,7 @@ Partial Module SeismicCalculations
                     LastN = SoileColumn
                     CalcString = CalcString & CalcStringShort & TextDecoder.Decode("", 62571) & Math.Round(Col.yp(SoileColumn), 3) & TextDecoder.Decode("", 60142)
                     If MakeReport = True Then
-                        TheText.Add_SimpleText(TextDecoder.Decode("", 62571) & Math.Round(Col.yp(SoileColumn), 3))
+                        report.Add_SimpleText(TextDecoder.Decode("", 62571) & Math.Round(Col.yp(SoileColumn), 3))
                     End If
                 End If
             End If
@@ -48,7 +48,7 @@ Partial Module SeismicCalculations
             ReDim IsPerv(LastN)
             ReDim SumL(LastN), SumR(LastN), DSAt(EndSE), DSub(EndSE)
             IsNotAtR = False
-            GammaW = SoilSE.Height * ProjInfo.Gap
+            GammaW = flowSettings.Height * ProjInfo.Gap
             DHP = Col.yp(0) - Col.yp(LastN)
             YLev = Col.yp(LastN)
             For SE = 1 To LastN
@@ -57,8 +57,8 @@ Partial Module SeismicCalculations
                     Exit For
                 End If
             Next
-            fii = Abs(WALL.EQ_ax)
-            fiiV = WALL.EQ_ay
+            fii = Abs(stageSettings.EQ_ax)
+            fiiV = stageSettings.EQ_ay
             CalcString = CalcString & TextDecoder.Decode("", 60142) & CalcStringShort & TextDecoder.Decode("", 60940) & s1 & TextDecoder.Decode("", 60142)
             CalcString = CalcString & CalcStringShort & TextDecoder.Decode("", 60940) & s0 & TextDecoder.Decode("", 60142)
             CalcString = CalcString & CalcStringShort & "gw.hw =  " & Math.Round(fii, 3) & TextDecoder.Decode("", 63634) & Math.Round(fiiV, 3) & TextDecoder.Decode("", 62315) &
@@ -80,10 +80,10 @@ Partial Module SeismicCalculations
                     End Select
                     If IsPerv(SE) = True Then VSigma = Col.sve(SE, cLSNo)
                     St = Col.fri(SE) : Sw = 0
-                    If WALL.UseWallFRA = True Then Sw = SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(WALLFR, St)
+                    If stageSettings.UseWallFRA = True Then Sw = SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(WALLFR, St)
                     IsNotCons = False
                     If Col.up(SE, cLSNo) > 0.0 Then IsNotCons = True
-                    Kae(SE) = Mononobe_Kae(fii, fiiV, IsPerv(SE), IsNotCons, Col.gt(SE), Col.gd(SE), GammaW, B, St, Sw, GW, True, True, IsSAtR, False, TheText)
+                    Kae(SE) = Mononobe_Kae(fii, fiiV, IsPerv(SE), IsNotCons, Col.gt(SE), Col.gd(SE), GammaW, B, St, Sw, GW, True, True, IsSAtR, False, report)
                     KA(SE) = EarthPressure.Coulomb_Ka(St, B, GW, Sw, True, True)
                     If IsSAtR = False And IsNotAtR = False Then
                         s0 = "q = " & CStr(cLSNo)
@@ -105,8 +105,8 @@ Partial Module SeismicCalculations
                     End Select
                     If IsPerv(SE) = True Then VSigma = Col.sve(SE, cLSNo)
                     St = Col.frj(SE) : Sw = 0
-                    If WALL.UseWallFRA = True Then Sw = SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(WALLFR, St)
-                    Kaw(SE) = Mononobe_Kae(fii, fiiV, IsPerv(SE), IsNotCons, Col.gt(SE), Col.gd(SE), GammaW, B, St, Sw, GW, True, True, IsSAtR, False, TheText)
+                    If stageSettings.UseWallFRA = True Then Sw = SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(WALLFR, St)
+                    Kaw(SE) = Mononobe_Kae(fii, fiiV, IsPerv(SE), IsNotCons, Col.gt(SE), Col.gd(SE), GammaW, B, St, Sw, GW, True, True, IsSAtR, False, report)
                     KP(SE) = EarthPressure.Coulomb_Ka(St, B, GW, Sw, True, True)
                     If IsSAtR = False And IsNotAtR = False Then
                         s0 = "q = " & CStr(cLSNo)
@@ -128,23 +128,23 @@ Partial Module SeismicCalculations
             Next
             CalcString = CalcString & CalcStringShort & TextDecoder.Decode("", 63003) & Math.Round(Dtr, 3) & ProjInfo.Pigment & TextDecoder.Decode("", 60142)
             If MakeReport = True Then
-                TheText.Add_SimpleEqual(TextDecoder.Decode("", 60399), TextDecoder.Decode("", 59808), CStr(Math.Round(Dtr, ProjInfo.Style)), ProjInfo.Material & TextDecoder.Decode("", 60769) & ProjInfo.Panel & TextDecoder.Decode("", 62113))
-                TheText.Add_SimpleEqual(TextDecoder.Decode("", 62377), "", CStr(Math.Round(DHP, 3)), ProjInfo.Panel)
+                report.Add_SimpleEqual(TextDecoder.Decode("", 60399), TextDecoder.Decode("", 59808), CStr(Math.Round(Dtr, ProjInfo.Style)), ProjInfo.Material & TextDecoder.Decode("", 60769) & ProjInfo.Panel & TextDecoder.Decode("", 62113))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 62377), "", CStr(Math.Round(DHP, 3)), ProjInfo.Panel)
             End If
-            EQ_DistributeTrapezoidRTline(WALL, Col, EndS, DHP, Dtr, LastN, StartSE, CalcString, CalcStringShort, DSAt, DSub, ProjInfo, MakeReport, TheText)
-            GammaW = SoilSE.Height * ProjInfo.Gap
-            WALL.GetLeftRightWaterElev(WVX, WVY, Col.xp(EndSE))
+            EQ_DistributeTrapezoidRTline(stageSettings, Col, EndS, DHP, Dtr, LastN, StartSE, CalcString, CalcStringShort, DSAt, DSub, ProjInfo, MakeReport, report)
+            GammaW = flowSettings.Height * ProjInfo.Gap
+            stageSettings.GetLeftRightWaterElev(WVX, WVY, Col.xp(EndSE))
             If CurSoilColumn <= 0 Then
-                MXSSE = WALL.LeftSurface.GetUpperBound(0)
-                mxy = WALL.LeftSurface(MXSSE).Y
+                MXSSE = stageSettings.LeftSurface.GetUpperBound(0)
+                mxy = stageSettings.LeftSurface(MXSSE).Y
                 mxs = YLev
                 HR4 = WVY
-                mxyR = WALL.RightSurface(0).Y
+                mxyR = stageSettings.RightSurface(0).Y
             ElseIf CurSoilColumn = 1 Then
                 MXSSE = 0
-                mxy = WALL.RightSurface(MXSSE).Y
-                MXSSE = WALL.LeftSurface.GetUpperBound(0)
-                mxyR = WALL.LeftSurface(MXSSE).Y
+                mxy = stageSettings.RightSurface(MXSSE).Y
+                MXSSE = stageSettings.LeftSurface.GetUpperBound(0)
+                mxyR = stageSettings.LeftSurface(MXSSE).Y
                 mxs = YLev
                 HR4 = WVY
             End If

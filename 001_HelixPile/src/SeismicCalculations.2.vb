@@ -5,7 +5,7 @@ Partial Module SeismicCalculations
         ' Half the sum of the pressures at a layer's two ends: the trapezoid rule of the seismic thrust (as MOD_Seismic sums it)
         Private Const EQ_Wall_density As Double = 0.5
 #Region "CALCULATE SEISMIC PRESSURES ON WALL GRID OF BASE/COMBINE"
-        Public Shared Sub Calculate_Seismic_PresBase(ByRef i_Input1 As Integer, ByRef i_Input2 As Integer, ByRef c As WallAnalysis.WallSolver, ByRef d_Wall As StageListHelpers.StageSettings, ByRef f As FlowBoundaryHelpers.FlowSettings, ByRef ic As ProjectInfoHelper.ProjectInfo2, ByRef hb As BoringHelpers.Boring, ByRef h As SoilCodeDefaults.SoilCodeSet, ByVal CalculateSeismicPressure As Boolean, ByRef s_MSG As String, ByVal i_BaseCombine_flg As Boolean, ByRef j As SummaryTableBuilder.DesignSection, ByRef b_ShowCalcHandlers As Boolean, ByRef ThisLayerSeismic As List(Of EarthPressure.SoilLayer2), ByRef s_MSG_AddSpace As String, ByRef b_CollectDeltas As Boolean, ByRef e As FormulaFormatting.FractionBuilder, ByRef Kwritter As FileUtilities.LogFile, ByRef d As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_Seismic_PresBase(ByRef i_Input1 As Integer, ByRef i_Input2 As Integer, ByRef c As WallAnalysis.WallSolver, ByRef stageSettings As StageListHelpers.StageSettings, ByRef f As FlowBoundaryHelpers.FlowSettings, ByRef ic As ProjectInfoHelper.ProjectInfo2, ByRef hb As BoringHelpers.Boring, ByRef h As SoilCodeDefaults.SoilCodeSet, ByVal CalculateSeismicPressure As Boolean, ByRef s_MSG As String, ByVal i_BaseCombine_flg As Boolean, ByRef j As SummaryTableBuilder.DesignSection, ByRef b_ShowCalcHandlers As Boolean, ByRef ThisLayerSeismic As List(Of EarthPressure.SoilLayer2), ByRef s_MSG_AddSpace As String, ByRef b_CollectDeltas As Boolean, ByRef e As FormulaFormatting.FractionBuilder, ByRef Kwritter As FileUtilities.LogFile, ByRef d As CountryLookup.ProjectModel)
             'Calculate Earthquake loads
             Dim d_Factor As Double, D1() As Double, A4() As Double, l_layers As Integer
             Dim d_KaPr As Double
@@ -16,24 +16,24 @@ Partial Module SeismicCalculations
             Dim ff As Double
 
             If i_BaseCombine_flg = True Then    'Combine Base 
-                d_Wall.Res_EQ_Pe = 0.0
-                d_Wall.EQ_Pe = 0.0
+                stageSettings.Res_EQ_Pe = 0.0
+                stageSettings.EQ_Pe = 0.0
             End If
 
-            eqKFlag = d_Wall.EQ_kFlag
+            eqKFlag = stageSettings.EQ_kFlag
 
-            If d_Wall.EQ_Use = True Then
-                If d_Wall.EQ_WallIsRigid = False Then
+            If stageSettings.EQ_Use = True Then
+                If stageSettings.EQ_WallIsRigid = False Then
                     'Wall Is Not Rigid,Yielding Wall
-                    If d_Wall.EQ_UseCodeAx = True Then
-                        Seismic_BuildingCodeAx(c, d_Wall, ic.UnitSystem, d_Wall.EQ_CodeIndex)
+                    If stageSettings.EQ_UseCodeAx = True Then
+                        Seismic_BuildingCodeAx(c, stageSettings, ic.UnitSystem, stageSettings.EQ_CodeIndex)
                     End If
-                    s_MSG = s_MSG & s_MSG_AddSpace & "STAGE-" & i_Input1 & ",GRIDPOINT=" & c.RES.x & ":" & "Α1=ax*α=" & Math.Round(d_Wall.EQ_ax, 5) & ",Α2=az*α=" & Math.Round(d_Wall.EQ_az, 5) & ""
+                    s_MSG = s_MSG & s_MSG_AddSpace & "STAGE-" & i_Input1 & ",GRIDPOINT=" & c.RES.x & ":" & "Α1=ax*α=" & Math.Round(stageSettings.EQ_ax, 5) & ",Α2=az*α=" & Math.Round(stageSettings.EQ_az, 5) & ""
                     If b_CollectDeltas = True Then
                         e.Add_SimpleText("YIELDING WALL-AxADJUSTED")
-                        e.Add_SimpleText("STAGE-" & d_Wall.Name & ",GRIDPOINT=" & c.RES.x)
-                        e.Add_SimpleEqual("Α1", "=ax*α", Math.Round(d_Wall.EQ_ax, 5), "")
-                        e.Add_SimpleEqual("Α2", "=az*α", Math.Round(d_Wall.EQ_az, 5), "")
+                        e.Add_SimpleText("STAGE-" & stageSettings.Name & ",GRIDPOINT=" & c.RES.x)
+                        e.Add_SimpleEqual("Α1", "=ax*α", Math.Round(stageSettings.EQ_ax, 5), "")
+                        e.Add_SimpleEqual("Α2", "=az*α", Math.Round(stageSettings.EQ_az, 5), "")
                     End If
                     If CalculateSeismicPressure = True Then
                         For kk = 0 To c.EarthquakeAc.GetUpperBound(0)
@@ -42,7 +42,7 @@ Partial Module SeismicCalculations
                         Next
                         GoTo 52
                     End If
-                    Select Case d_Wall.EQ_Method
+                    Select Case stageSettings.EQ_Method
                         Case 4
                             'KO-FILL
                         Case 5
@@ -62,7 +62,7 @@ Partial Module SeismicCalculations
                             If b_CollectDeltas = True Then
                                 e.Add_SimpleText("SEMIRIGID ASSUMPTION")
                             End If
-                            Seismic_SEMIRIGID(i_Input1, i_Input2, c, d_Wall, f, ic, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e)
+                            Seismic_SEMIRIGID(i_Input1, i_Input2, c, stageSettings, f, ic, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e)
                             eqKFlag = 0
                             GoTo 52
                         Case 1 'OKABE
@@ -71,12 +71,12 @@ Partial Module SeismicCalculations
                             If b_CollectDeltas = True Then
                                 e.Add_SimpleText("OKABE METHOD")
                             End If
-                            CALC_EQ_R_SHI(i_Input1, i_Input2, c, d_Wall, f, ic, s_MSG, s_MSG_AddSpace)
+                            CALC_EQ_R_SHI(i_Input1, i_Input2, c, stageSettings, f, ic, s_MSG, s_MSG_AddSpace)
                             GoTo 52
                         Case 3 'USER PRESSURES
                             s_MSG = s_MSG & s_MSG_AddSpace & "USER PRESSURES"
                             If b_CollectDeltas = True Then e.Add_SimpleText("USER PRESSURES")
-                            CALC_EQ_USER(i_Input1, i_Input2, c, d_Wall, b_CollectDeltas, e, ic)
+                            CALC_EQ_USER(i_Input1, i_Input2, c, stageSettings, b_CollectDeltas, e, ic)
                             GoTo 52
                         Case Else
                             GoTo 52
@@ -88,7 +88,7 @@ Partial Module SeismicCalculations
                 If b_CollectDeltas = True Then
                     e.Add_SimpleText("KO-FILL METHOD")
                 End If
-                CALC_EQ_Wood(i_Input1, i_Input2, c, d_Wall, f, ic, hb, h, SeismicStepSoilHeight, s_MSG, j, b_ShowCalcHandlers, s_MSG_AddSpace, b_CollectDeltas, e, d)
+                CALC_EQ_Wood(i_Input1, i_Input2, c, stageSettings, f, ic, hb, h, SeismicStepSoilHeight, s_MSG, j, b_ShowCalcHandlers, s_MSG_AddSpace, b_CollectDeltas, e, d)
                 GoTo 52
 
 100:            'YIELDING WALL ,TOTAL STIFFNESS METHODS
@@ -98,13 +98,13 @@ Partial Module SeismicCalculations
                 End If
                 Dim b_KaFound As Boolean
                 If i_Input2 <= 0 Then
-                    b_KaFound = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, d_Wall, True)
+                    b_KaFound = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, stageSettings, True)
                 Else
-                    b_KaFound = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, d_Wall, False)
+                    b_KaFound = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, stageSettings, False)
                 End If
 
                 If b_CollectDeltas = True Then
-                    Select Case d_Wall.EQ_kFlag
+                    Select Case stageSettings.EQ_kFlag
                         Case -1
                             e.Add_SimpleText("SLOPING BACKFILL")
                         Case 0
@@ -115,30 +115,30 @@ Partial Module SeismicCalculations
                 End If
 
                 If b_KaFound = False Then
-                    d_KaPr = CDbl(Seismic_ReturnAverageKaAngle(i_Input1, d_Wall, c, i_Input2))
+                    d_KaPr = CDbl(Seismic_ReturnAverageKaAngle(i_Input1, stageSettings, c, i_Input2))
                     If b_CollectDeltas = True Then
                         e.Add_SimpleEqual("α0" & GeometryHelpers.ConfigTextSeven, ChrW(61), Math.Round(d_KaPr * 90 / 10, 3), "")
                     End If
                 End If
 
-                Select Case d_Wall.MononobeFormulation
+                Select Case stageSettings.MononobeFormulation
                     Case 0
                         'MONONOBE E.C.8
-                        CALC_EQ_R_MononobeEC8(i_Input1, i_Input2, c, d_Wall, f, ic, d_Wall.EQ_kFlag, d_KaPr, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e, d.Sleeves)
+                        CALC_EQ_R_MononobeEC8(i_Input1, i_Input2, c, stageSettings, f, ic, stageSettings.EQ_kFlag, d_KaPr, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e, d.Sleeves)
                     Case 1
                         'MONONOBE KRAEMER
-                        CALC_EQ_R_MononobeKraemer(i_Input1, i_Input2, c, d_Wall, f, ic, d_Wall.EQ_kFlag, d_KaPr, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e, d.Sleeves)
+                        CALC_EQ_R_MononobeKraemer(i_Input1, i_Input2, c, stageSettings, f, ic, stageSettings.EQ_kFlag, d_KaPr, s_MSG, s_MSG_AddSpace, b_CollectDeltas, e, d.Sleeves)
                 End Select
                 GoTo 52
 300:            'USER PRESSURES
                 s_MSG = s_MSG & s_MSG_AddSpace & "USER PRESSURES"
                 If b_CollectDeltas = True Then e.Add_SimpleText("USER PRESSURES")
-                CALC_EQ_USER(i_Input1, i_Input2, c, d_Wall, b_CollectDeltas, e, ic)
+                CALC_EQ_USER(i_Input1, i_Input2, c, stageSettings, b_CollectDeltas, e, ic)
                 GoTo 52
 500:            'CUSTOM PRESSURE CONSTANT
                 s_MSG = s_MSG & s_MSG_AddSpace & "CUSTOM PRESSURE"
                 If b_CollectDeltas = True Then e.Add_SimpleText("CUSTOM PRESSURE")
-                Calc_EQ_Custom(i_Input1, i_Input2, c, d_Wall)
+                Calc_EQ_Custom(i_Input1, i_Input2, c, stageSettings)
                 GoTo 52
 200:            'POS
                 If b_CollectDeltas = True Then
@@ -146,18 +146,18 @@ Partial Module SeismicCalculations
                 End If
                 Dim b_KaFoundPOS As Boolean
                 If i_Input2 <= 0 Then
-                    b_KaFoundPOS = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, d_Wall, True)
+                    b_KaFoundPOS = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, stageSettings, True)
                 Else
-                    b_KaFoundPOS = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, d_Wall, False)
+                    b_KaFoundPOS = SoilSpringSetup.SingleStageSurfaceAlpha(d_KaPr, stageSettings, False)
                 End If
                 If b_KaFoundPOS = False Then
-                    d_KaPr = CDbl(Seismic_ReturnAverageKaAngle(i_Input1, d_Wall, c, i_Input2))
+                    d_KaPr = CDbl(Seismic_ReturnAverageKaAngle(i_Input1, stageSettings, c, i_Input2))
                     If b_CollectDeltas = True Then
                         e.Add_SimpleEqual("α0" & GeometryHelpers.ConfigTextSeven, ChrW(61), Math.Round(d_KaPr * 90 / 10, 3), "")
                     End If
                 End If
 
-                SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(i_Input1, i_Input2, c, d_Wall, f, ic, s_MSG, s_MSG_AddSpace, d_KaPr, b_CollectDeltas, e)
+                SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(i_Input1, i_Input2, c, stageSettings, f, ic, s_MSG, s_MSG_AddSpace, d_KaPr, b_CollectDeltas, e)
 52:
                 If b_CollectDeltas = True Then e.Add_SimpleText("")
 
@@ -177,7 +177,7 @@ Partial Module SeismicCalculations
                             e.Add_SimpleText("DYNAMIC +STATIC PRESSURES ARE USED")
                         End If
                 End Select
-                CALC_EQ_Hydrodynamic(i_Input1, eqKFlag, i_Input2, c, d_Wall, f, ic, hb, h, D1, A4, d_Wall.EQ_HydroDynamic_UsePressures, s_MSG, ThisLayerSeismic, j, b_ShowCalcHandlers, b_CollectDeltas, e, d)
+                CALC_EQ_Hydrodynamic(i_Input1, eqKFlag, i_Input2, c, stageSettings, f, ic, hb, h, D1, A4, stageSettings.EQ_HydroDynamic_UsePressures, s_MSG, ThisLayerSeismic, j, b_ShowCalcHandlers, b_CollectDeltas, e, d)
 
                 d_Factor = 9.0
                 Try
@@ -198,8 +198,8 @@ Partial Module SeismicCalculations
                             'THRUST DIAGRAM
                             ff = ff + ((Math.Abs(c.EarthquakeAd(kk, i_Input1) + c.EarthquakeAc(kk + 1, i_Input1)) * d_Factor * EQ_Wall_density * (c.RES.EL(kk) - c.RES.EL(kk + 1))))
                         Next
-                        d_Wall.Res_EQ_Pe = ff
-                        d_Wall.EQ_Pe = d_Pe
+                        stageSettings.Res_EQ_Pe = ff
+                        stageSettings.EQ_Pe = d_Pe
                         If b_CollectDeltas = True Then
                             e.Add_SimpleEqual("D1", ChrW(61), Math.Round(ff, ic.Style), ic.Grade & "")
                             e.Add_SimpleEqual("D2", ChrW(61), Math.Round(d_Pe, ic.Style), ic.Grade & "")

@@ -1,9 +1,9 @@
 Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
         Public Shared Sub Calculate_Seismic_Pres(ByRef ii As Integer, ByRef Case_Type As Integer,
-                ByRef LSet As WallAnalysis.WallSolver, ByRef [Case] As StageListHelpers.StageSettings, ByRef DataLnk As FlowBoundaryHelpers.FlowSettings, ByRef Input As ProjectInfoHelper.ProjectInfo2, ByRef StrStr As BoringHelpers.Boring,
+                ByRef LSet As WallAnalysis.WallSolver, ByRef [Case] As StageListHelpers.StageSettings, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef Input As ProjectInfoHelper.ProjectInfo2, ByRef StrStr As BoringHelpers.Boring,
                 ByRef bs As SoilCodeDefaults.SoilCodeSet, ByVal Use_Equivalent_Pressures As Boolean, ByRef errmssg As String, ByVal Use_Optimized_Kqy As Boolean,
-                ByVal HasPWP As Boolean, ByRef ast As SummaryTableBuilder.DesignSection, ByRef wPi As Integer, ByRef HasCalcError As Boolean, ByRef dismissList As List(Of EarthPressure.SoilLayer2), ByRef BridgeStr As String, ByRef LogWrite As Boolean, ByRef ST As FormulaFormatting.FractionBuilder, ByRef WriteMSG As FileUtilities.LogFile, ByRef AsyncReports As CountryLookup.ProjectModel)
+                ByVal HasPWP As Boolean, ByRef ast As SummaryTableBuilder.DesignSection, ByRef wPi As Integer, ByRef HasCalcError As Boolean, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef BridgeStr As String, ByRef LogWrite As Boolean, ByRef ST As FormulaFormatting.FractionBuilder, ByRef WriteMSG As FileUtilities.LogFile, ByRef project As CountryLookup.ProjectModel)
             Dim HydroCoefB(), HydroCoefA() As Double, ky As Double, jj As Integer, Pae As Double, Pps As Double
             Dim kFlag As Double = BinaryResources.GetDouble(9), Counter As Integer
             Dim Use_PseudoDynamic As Boolean = True
@@ -12,7 +12,7 @@ Partial Module SeismicCalculations
                 [Case].EQ_pp = BinaryResources.GetDouble(8)
             End If
             Dim ibg As WallAnalysis.RetainingWall = ast.Walls(wPi).MyWall
-            Dim wallSection As WallDesign.Wall = ast.GetWallSection(wPi, AsyncReports)
+            Dim wallSection As WallDesign.Wall = ast.GetWallSection(wPi, project)
             kFlag = [Case].EQ_kFlag
 
 
@@ -58,14 +58,14 @@ Partial Module SeismicCalculations
                                         End Select
                                     End If
                                     If Not HasSurfaceAlpha Then
-                                        ky = CDbl(Seismic_ReturnAverageKaAngle(ii, [Case], LSet, Case_Type, ibg, AsyncReports))
+                                        ky = CDbl(Seismic_ReturnAverageKaAngle(ii, [Case], LSet, Case_Type, ibg, project))
                                         If LogWrite Then ST.Add_SimpleEqual(TextDecoder.Decode("", 58452) & GeometryHelpers.ConfigTextSeven, "δ<SUB>EQ,R</SUB>", CStr(Math.Round(ky * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), 3)), "°")
                                     End If
                                     Select Case [Case].MononobeFormulation
                                         Case 0
-                                            Call CALC_EQ_R_MononobeEC8(ii, Case_Type, LSet, [Case], DataLnk, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, AsyncReports.Sleeves)
+                                            Call CALC_EQ_R_MononobeEC8(ii, Case_Type, LSet, [Case], flowSettings, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, project.Sleeves)
                                         Case 1
-                                            Call CALC_EQ_R_MononobeKraemer(ii, Case_Type, LSet, [Case], DataLnk, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, ibg, AsyncReports.Sleeves)
+                                            Call CALC_EQ_R_MononobeKraemer(ii, Case_Type, LSet, [Case], flowSettings, Input, [Case].EQ_kFlag, ky, errmssg, BridgeStr, LogWrite, ST, ibg, project.Sleeves)
                                     End Select
                                 End If
                             Case 6
@@ -85,20 +85,20 @@ Partial Module SeismicCalculations
                                     Result = SoilSpringSetup.SingleStageSurfaceAlpha(ky, [Case], False)
                                 End If
                                 If Not Result Then
-                                    ky = CDbl(Seismic_ReturnAverageKaAngle(ii, [Case], LSet, Case_Type, ibg, AsyncReports))
+                                    ky = CDbl(Seismic_ReturnAverageKaAngle(ii, [Case], LSet, Case_Type, ibg, project))
                                     If LogWrite Then ST.Add_SimpleEqual(TextDecoder.Decode("", 58452) & GeometryHelpers.ConfigTextSeven, "δ<SUB>EQ,R</SUB>", CStr(Math.Round(ky * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), 3)), "°")
                                 End If
-                                Call SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(ii, Case_Type, LSet, [Case], DataLnk, Input, errmssg, BridgeStr, ky, LogWrite, ST)
+                                Call SeismicCalculations.EquilibriumSolver.CALC_EQ_R_Machairas_Iskander(ii, Case_Type, LSet, [Case], flowSettings, Input, errmssg, BridgeStr, ky, LogWrite, ST)
                             Case 0
                                 errmssg = errmssg & BridgeStr & "Estimating Magnitude of Earthquake Force based on Wood's Theorem."
                                 If LogWrite Then ST.Add_SimpleText("Estimating Magnitude of Earthquake Force based on Wood's Theorem.")
-                                Call Seismic_SEMIRIGID(ii, Case_Type, LSet, [Case], DataLnk, Input, errmssg, BridgeStr, LogWrite, ST)
+                                Call Seismic_SEMIRIGID(ii, Case_Type, LSet, [Case], flowSettings, Input, errmssg, BridgeStr, LogWrite, ST)
                                 kFlag = BinaryResources.GetDouble(8)
                             Case 1
                                 errmssg = errmssg & BridgeStr & "Estimating Magnitude of Earthquake Force based on Steadman's Theorem."
                                 errmssg = errmssg & BridgeStr & "Op.Cit., Design Seismic Force Distribution From Wall-Anchored Scaffolding System | Paul A. Steadman, P.E. | 2010 |" & " PASC"
                                 If LogWrite Then ST.Add_SimpleText("Estimating Magnitude of Earthquake Force based on Steadman's Theorem.")
-                                Call CALC_EQ_R_SHI(ii, Case_Type, LSet, [Case], DataLnk, Input, errmssg, BridgeStr)
+                                Call CALC_EQ_R_SHI(ii, Case_Type, LSet, [Case], flowSettings, Input, errmssg, BridgeStr)
                             Case 3
                                 errmssg = errmssg & BridgeStr & "Estimating Magnitude of Earthquake Force based on User Provided Kqy."
                                 If LogWrite Then ST.Add_SimpleText("Estimating Magnitude of Earthquake Force based on User Provided Kqy.")
@@ -108,7 +108,7 @@ Partial Module SeismicCalculations
                 Else
                     errmssg = errmssg & BridgeStr & "Rigid Wall Analysis."
                     If LogWrite Then ST.Add_SimpleText("Rigid Wall Analysis.")
-                    Call CALC_EQ_Wood(ii, Case_Type, LSet, [Case], DataLnk, Input, StrStr, bs, Use_PseudoDynamic, errmssg, ast, HasCalcError, BridgeStr, LogWrite, ST, ibg, AsyncReports)
+                    Call CALC_EQ_Wood(ii, Case_Type, LSet, [Case], flowSettings, Input, StrStr, bs, Use_PseudoDynamic, errmssg, ast, HasCalcError, BridgeStr, LogWrite, ST, ibg, project)
                 End If
 
                 If LogWrite Then ST.Add_SimpleText(TextDecoder.Decode("", 60267))
@@ -124,7 +124,7 @@ Partial Module SeismicCalculations
                         If LogWrite Then ST.Add_SimpleText(TextDecoder.Decode("", 58032))
                 End Select
 
-                Call CALC_EQ_Hydrodynamic(ii, kFlag, Case_Type, LSet, [Case], DataLnk, Input, StrStr, bs, HydroCoefA, HydroCoefB, [Case].EQ_HydroDynamic_UsePressures, errmssg, dismissList, ast, HasCalcError, LogWrite, ST, ibg, AsyncReports)
+                Call CALC_EQ_Hydrodynamic(ii, kFlag, Case_Type, LSet, [Case], flowSettings, Input, StrStr, bs, HydroCoefA, HydroCoefB, [Case].EQ_HydroDynamic_UsePressures, errmssg, soilLayers, ast, HasCalcError, LogWrite, ST, ibg, project)
 
                 FTheta = BinaryResources.GetDouble(9)
                 Try
@@ -164,10 +164,10 @@ Partial Module SeismicCalculations
                 End Try
 
                 If [Case].EQ_UseWallInertia Then
-                    Call Seismic_AddWallInertiaEffects(ii, [Case].EQ_ax, Case_Type, LSet, Input, [Case], errmssg, HasPWP, LogWrite, ST, wallSection, ibg, AsyncReports)
+                    Call Seismic_AddWallInertiaEffects(ii, [Case].EQ_ax, Case_Type, LSet, Input, [Case], errmssg, HasPWP, LogWrite, ST, wallSection, ibg, project)
                     Try
                         For jj = 0 To ast.Anchors.Count - 1
-                            If ast.Anchors(jj).IsActive(ii) And ast.Anchors(jj).WallIndex = wPi Then Call Seismic_AddWallElementInertiaEffects(ast.Anchors(jj), ii, [Case].EQ_ax, Case_Type, LSet, Input, [Case], errmssg, HasPWP, wPi, AsyncReports.Walls, LogWrite, ST, AsyncReports)
+                            If ast.Anchors(jj).IsActive(ii) And ast.Anchors(jj).WallIndex = wPi Then Call Seismic_AddWallElementInertiaEffects(ast.Anchors(jj), ii, [Case].EQ_ax, Case_Type, LSet, Input, [Case], errmssg, HasPWP, wPi, project.Walls, LogWrite, ST, project)
 
                         Next
                     Catch ex As Exception

@@ -3,10 +3,10 @@ Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
         Private Shared ReadOnly ip As New IpStringTable
 
-        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef ia As Integer, ByRef aPntsSrfc As StageListHelpers.StageSettings, ByRef aRes As WallAnalysis.WallSolver, ByVal iCase As Integer) As Object
+        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef ia As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef aRes As WallAnalysis.WallSolver, ByVal iCase As Integer) As Object
 
 
-            Dim nMaxDistBelow As Double = Math.Max(Math.Abs(SurfaceCalculations.Y_SurfaceNoWalls(aRes.ForceAg, aPntsSrfc) - (aRes.RES.Top - aRes.RES.L)), BinaryResources.GetDouble(16))
+            Dim nMaxDistBelow As Double = Math.Max(Math.Abs(SurfaceCalculations.Y_SurfaceNoWalls(aRes.ForceAg, stageSettings) - (aRes.RES.Top - aRes.RES.L)), BinaryResources.GetDouble(16))
             Dim ySt As Double = aRes.RES.Top
             Dim kNorm As Double = aRes.RES.L
             Dim kTang As Double
@@ -27,17 +27,17 @@ Partial Module SeismicCalculations
                 xat = aRes.RES.x + aRes.RES.W
             End If
 
-            Return SurfaceCalculations.SurfaceAngle_AtX(ia, aPntsSrfc, Slide, xat, CountryLookup.Project3D)
+            Return SurfaceCalculations.SurfaceAngle_AtX(ia, stageSettings, Slide, xat, CountryLookup.Project3D)
 
         End Function
 
-        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef ia As Integer, ByRef aPntsSrfc As StageListHelpers.StageSettings, ByRef aRes As WallAnalysis.WallSolver, ByVal iCase As Integer,
-                                                            ByRef Pnts As WallAnalysis.RetainingWall, ByRef Lines As CountryLookup.ProjectModel) As Object
+        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef ia As Integer, ByRef stageSettings As StageListHelpers.StageSettings, ByRef aRes As WallAnalysis.WallSolver, ByVal iCase As Integer,
+                                                            ByRef Pnts As WallAnalysis.RetainingWall, ByRef project As CountryLookup.ProjectModel) As Object
 
-            Dim NHeight2 As Double = aPntsSrfc.LeftSurface(aPntsSrfc.LeftSurface.GetUpperBound(0)).Y - aPntsSrfc.RightSurface(0).Y
+            Dim NHeight2 As Double = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y - stageSettings.RightSurface(0).Y
             NHeight2 = Math.Abs(NHeight2)
             NHeight2 = Math.Max(NHeight2, BinaryResources.GetDouble(16))
-            Dim Ynorm As Double = Math.Min(aPntsSrfc.LeftSurface(aPntsSrfc.LeftSurface.GetUpperBound(0)).Y, aPntsSrfc.RightSurface(0).Y)
+            Dim Ynorm As Double = Math.Min(stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).Y, stageSettings.RightSurface(0).Y)
             Dim kNorm As Double
             Dim iLayer As Integer = WallDesign.Find_iAtEL(aRes, Ynorm)
             If iCase <= 0 Then
@@ -50,12 +50,12 @@ Partial Module SeismicCalculations
             Dim Slide As Boolean
             If iCase <= 0 Then
                 Slide = True
-                xat = aPntsSrfc.LeftSurface(aPntsSrfc.LeftSurface.GetUpperBound(0)).X - NHeight2 * Math.Tan(AngTang)
+                xat = stageSettings.LeftSurface(stageSettings.LeftSurface.GetUpperBound(0)).X - NHeight2 * Math.Tan(AngTang)
             Else
-                xat = aPntsSrfc.RightSurface(0).X + NHeight2 * Math.Tan(AngTang)
+                xat = stageSettings.RightSurface(0).X + NHeight2 * Math.Tan(AngTang)
             End If
 
-            Return SurfaceCalculations.SurfaceAngle_AtX(ia, Pnts, aPntsSrfc, Slide, xat, Lines)
+            Return SurfaceCalculations.SurfaceAngle_AtX(ia, Pnts, stageSettings, Slide, xat, project)
 
         End Function
         Public Shared Function KAE_R_SHI(ByRef ThetaYesters As Double, ByRef qp As Double, ByRef C1 As Double, ByRef Z As Double, ByRef Exposure As Double, ByRef Slide As Boolean) As Double

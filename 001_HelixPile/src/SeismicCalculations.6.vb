@@ -5,7 +5,7 @@ Partial Module SeismicCalculations
         '------------------------------------------------------------------
         'Computes the seismic nodal loads on the wall (for flexible or semi-rigid diaphragms)
 
-        Public Shared Sub Seismic_SEMIRIGID(ByRef index_level As Integer, ByRef load_index As Integer, ByRef La As WallAnalysis.WallSolver, ByRef EQ As StageListHelpers.StageSettings, ByRef sing As FlowBoundaryHelpers.FlowSettings, ByRef LengthUnits As ProjectInfoHelper.ProjectInfo2, ByRef str As String, ByRef str_end As String, ByRef print_Txt As Boolean, ByRef MyEq As FormulaFormatting.FractionBuilder)
+        Public Shared Sub Seismic_SEMIRIGID(ByRef index_level As Integer, ByRef load_index As Integer, ByRef La As WallAnalysis.WallSolver, ByRef EQ As StageListHelpers.StageSettings, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef LengthUnits As ProjectInfoHelper.ProjectInfo2, ByRef str As String, ByRef str_end As String, ByRef print_Txt As Boolean, ByRef MyEq As FormulaFormatting.FractionBuilder)
             Dim i As Integer, nls As Integer
             nls = La.NodeCount()
             Dim nzones As Integer

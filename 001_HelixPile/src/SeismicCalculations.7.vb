@@ -183,17 +183,17 @@ Partial Module SeismicCalculations
                                         ByRef EQUALIZE_INCIDENCE As Boolean, _
                                         ByRef INCIDENCE_CASE As String, _
                                         ByRef noBackfill As Boolean, _
-                                        ByRef SRXON As FormulaFormatting.FractionBuilder, _
-                                        ByRef DXFX As CountryLookup.ProjectModel) 'Ag 20160804
+                                        ByRef report As FormulaFormatting.FractionBuilder, _
+                                        ByRef project As CountryLookup.ProjectModel) 'Ag 20160804
             Try
 
                 Select Case EQC.EQ_kFlag
                     Case 0 'user impervious
-                        CALC_EQ_Wood_Impervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, SRXON)
+                        CALC_EQ_Wood_Impervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, report)
                     Case 1 'user pervious
-                        CALC_EQ_Wood_Pervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, SRXON)
+                        CALC_EQ_Wood_Pervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, report)
                     Case -1 'automatic
-                        CALC_EQ_Wood_Automatic(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, GC, GU, Base_Skin_Friction, BL, OBJ, EQUALIZE_INCIDENCE, INCIDENCE_CASE, noBackfill, SRXON, DXFX)
+                        CALC_EQ_Wood_Automatic(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, GC, GU, Base_Skin_Friction, BL, OBJ, EQUALIZE_INCIDENCE, INCIDENCE_CASE, noBackfill, report, project)
                 End Select
             Catch ex As Exception
             End Try
@@ -213,18 +213,18 @@ Partial Module SeismicCalculations
                                ByRef EQUALIZE_INCIDENCE As Boolean, _
                                ByRef INCIDENCE_CASE As String, _
                                ByRef noBackfill As Boolean, _
-                               ByRef SRXON As FormulaFormatting.FractionBuilder, _
+                               ByRef report As FormulaFormatting.FractionBuilder, _
                                ByRef RUN_DATA As WallAnalysis.RetainingWall, _
-                               ByRef DXFX As CountryLookup.ProjectModel) 'Ag 20160804
+                               ByRef project As CountryLookup.ProjectModel) 'Ag 20160804
             Try
 
                 Select Case EQC.EQ_kFlag
                     Case 0 'user impervious
-                        CALC_EQ_Wood_Impervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, SRXON)
+                        CALC_EQ_Wood_Impervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, report)
                     Case 1 'user pervious
-                        CALC_EQ_Wood_Pervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, SRXON)
+                        CALC_EQ_Wood_Pervious(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, noBackfill, report)
                     Case -1 'automatic
-                        CALC_EQ_Wood_Automatic(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, GC, GU, Base_Skin_Friction, BL, OBJ, EQUALIZE_INCIDENCE, INCIDENCE_CASE, noBackfill, SRXON, RUN_DATA, DXFX)
+                        CALC_EQ_Wood_Automatic(Xsection_Index, Direction, WD, EQC, DXSEC, SETTS, GC, GU, Base_Skin_Friction, BL, OBJ, EQUALIZE_INCIDENCE, INCIDENCE_CASE, noBackfill, report, RUN_DATA, project)
                 End Select
             Catch ex As Exception
             End Try
@@ -237,7 +237,7 @@ Partial Module SeismicCalculations
                                                   ByRef DXSEC As FlowBoundaryHelpers.FlowSettings, _
                                                   ByRef SETTS As ProjectInfoHelper.ProjectInfo2, _
                                                    ByRef noBackfill As Boolean, _
-                                                   ByRef SRXON As FormulaFormatting.FractionBuilder) 'Aj 20160804
+                                                   ByRef report As FormulaFormatting.FractionBuilder) 'Aj 20160804
             Dim j, fnI As Integer
             fnI = WD.NodeCount
             Dim UL, UR As Double 'Ab 20110329
@@ -256,7 +256,7 @@ Partial Module SeismicCalculations
             Dim Ysurf As Double
             Dim Uside As Double
             If noBackfill = True Then
-                SRXON.Add_SimpleText(TextDecoder.Decode("", 59100))
+                report.Add_SimpleText(TextDecoder.Decode("", 59100))
             End If
             EQC.GetLeftRightWaterElev(UL, UR, WD) 'Ac 20110329
 
@@ -272,7 +272,7 @@ Partial Module SeismicCalculations
             If EQC.EQ_Hexc = True Then
                 fnI = Ntot
                 If noBackfill = True Then
-                    SRXON.Add_SimpleText("Calculate for the bottom of the cantilever @ El." & Math.Round(WD.RES.EL(fnI), BinaryResources.GetInt(2)) & SETTS.Panel)
+                    report.Add_SimpleText("Calculate for the bottom of the cantilever @ El." & Math.Round(WD.RES.EL(fnI), BinaryResources.GetInt(2)) & SETTS.Panel)
                 End If
             End If
 
@@ -294,8 +294,8 @@ Partial Module SeismicCalculations
 
                 Dim diff As Double = WD.AtRestT(fnI, Xsection_Index) - WD.AtRestT(Ntip, Xsection_Index)
                 If noBackfill = True Then
-                    SRXON.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, "= ", CStr(Math.Round(WD.AtRestT(fnI, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
-                    SRXON.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, " = " & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", CStr(Math.Round(WD.AtRestT(Ntip, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
+                    report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, "= ", CStr(Math.Round(WD.AtRestT(fnI, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
+                    report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, " = " & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", CStr(Math.Round(WD.AtRestT(Ntip, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
                 End If
 
                 Af = diff * Y * QD
@@ -307,8 +307,8 @@ Partial Module SeismicCalculations
                 Dim diff As Double = (WD.AtRestU(fnI, Xsection_Index) - WD.AtRestU(Ntip, Xsection_Index))
 
                 If noBackfill = True Then
-                    SRXON.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, "= ", CStr(Math.Round(WD.AtRestU(fnI, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
-                    SRXON.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, " = " & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", CStr(Math.Round(WD.AtRestU(Ntip, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
+                    report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, "= ", CStr(Math.Round(WD.AtRestU(fnI, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
+                    report.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, " = " & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", CStr(Math.Round(WD.AtRestU(Ntip, Xsection_Index), BinaryResources.GetInt(2))), SETTS.Grade)
                 End If
                 Af = diff * Y * QD
                 Uside = UR
@@ -316,13 +316,13 @@ Partial Module SeismicCalculations
             If noBackfill = True Then
                 Dim GENERIC_EQ(BinaryResources.GetInt(15) - 1) As String
 
-                GENERIC_EQ(BinaryResources.GetInt(1)) = SRXON.Return_OneParameter(TextDecoder.Decode("", 59508) & GeometryHelpers.ConfigTextFour, "= ", "")
-                GENERIC_EQ(BinaryResources.GetInt(0)) = SRXON.Return_OneParameter(TextDecoder.Decode("", 62613) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59231) & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", "")
-                GENERIC_EQ(BinaryResources.GetInt(3)) = SRXON.Return_OneParameter(TextDecoder.Decode("", 62230), TextDecoder.Decode("", 58323), "")
-                GENERIC_EQ(BinaryResources.GetInt(2)) = SRXON.Return_OneParameter(TextDecoder.Decode("", 60271), TextDecoder.Decode("", 63672), "")
+                GENERIC_EQ(BinaryResources.GetInt(1)) = report.Return_OneParameter(TextDecoder.Decode("", 59508) & GeometryHelpers.ConfigTextFour, "= ", "")
+                GENERIC_EQ(BinaryResources.GetInt(0)) = report.Return_OneParameter(TextDecoder.Decode("", 62613) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59231) & Math.Round(Ysurf, BinaryResources.GetInt(2)) & " m - ", "")
+                GENERIC_EQ(BinaryResources.GetInt(3)) = report.Return_OneParameter(TextDecoder.Decode("", 62230), TextDecoder.Decode("", 58323), "")
+                GENERIC_EQ(BinaryResources.GetInt(2)) = report.Return_OneParameter(TextDecoder.Decode("", 60271), TextDecoder.Decode("", 63672), "")
 
 
-                SRXON.Add_GenericEquations(TextDecoder.Decode("", 59601), TextDecoder.Decode("", 59774), GENERIC_EQ, CStr(Math.Round(Af, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 58382))
+                report.Add_GenericEquations(TextDecoder.Decode("", 59601), TextDecoder.Decode("", 59774), GENERIC_EQ, CStr(Math.Round(Af, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 58382))
             End If
             Dim NoBackfillLeff As Double = Math.Max(Uside - Ysurf, BinaryResources.GetDouble(8))
             Dim NoBackfillReff As Double = Math.Max(dt - dTi, BinaryResources.GetDouble(8))
@@ -378,10 +378,10 @@ Partial Module SeismicCalculations
             Catch ex As Exception
             End Try
             If noBackfill = True Then
-                SRXON.Add_SimpleEqual(TextDecoder.Decode("", 59963), TextDecoder.Decode("", 58612), CStr(Math.Round(EQC.EQ_Utop, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 62705))
-                SRXON.Add_SimpleEqual(TextDecoder.Decode("", 61757), TextDecoder.Decode("", 58612), CStr(Math.Round(EQC.EQ_Ztop, BinaryResources.GetInt(2))), SETTS.Panel & TextDecoder.Decode("", 62011))
-                SRXON.Add_SimpleEqual(TextDecoder.Decode("", 59963), TextDecoder.Decode("", 61718), CStr(Math.Round(EQC.EQ_Ubot, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 61047))
-                SRXON.Add_SimpleEqual(TextDecoder.Decode("", 61757), TextDecoder.Decode("", 61718), CStr(Math.Round(EQC.EQ_Zbot, BinaryResources.GetInt(2))), SETTS.Panel & TextDecoder.Decode("", 61291))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 59963), TextDecoder.Decode("", 58612), CStr(Math.Round(EQC.EQ_Utop, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 62705))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 61757), TextDecoder.Decode("", 58612), CStr(Math.Round(EQC.EQ_Ztop, BinaryResources.GetInt(2))), SETTS.Panel & TextDecoder.Decode("", 62011))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 59963), TextDecoder.Decode("", 61718), CStr(Math.Round(EQC.EQ_Ubot, BinaryResources.GetInt(2))), SETTS.Grade & TextDecoder.Decode("", 61047))
+                report.Add_SimpleEqual(TextDecoder.Decode("", 61757), TextDecoder.Decode("", 61718), CStr(Math.Round(EQC.EQ_Zbot, BinaryResources.GetInt(2))), SETTS.Panel & TextDecoder.Decode("", 61291))
             End If
         End Sub
     End Class

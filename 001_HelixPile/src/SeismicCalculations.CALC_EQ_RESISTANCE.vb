@@ -5,7 +5,7 @@ Partial Module SeismicCalculations
                                          ByRef WallSide As Integer,
                                          ByRef xSec As WallAnalysis.WallSolver,
                                          ByRef xStage As StageListHelpers.StageSettings,
-                                         ByRef GAMMA_MO As FlowBoundaryHelpers.FlowSettings,
+                                         ByRef flowSettings As FlowBoundaryHelpers.FlowSettings,
                                          ByRef UnitSystem As ProjectInfoHelper.ProjectInfo2,
                                          ByRef Method_EQ_WATER As Integer,
                                          ByRef slices_1m_Length As Double,
@@ -106,7 +106,7 @@ Partial Module SeismicCalculations
             Dim Flag_Bottom_Active_Ground = False
             Dim SoilRho(BottomIActive) As Double
 
-            Dim g = GAMMA_MO.Height * UnitSystem.Gap
+            Dim g = flowSettings.Height * UnitSystem.Gap
             Dim PWsl, PWsr As Double
             xStage.GetLeftRightWaterElev(PWsl, PWsr, xSec.RES.x)
 
@@ -388,7 +388,7 @@ Partial Module SeismicCalculations
             End If
             EQ_DistributeTrapezoid(xStage, xSec, i_TopEl, q_Top, EarthPc, BottomIActive, BottomIndex, Eq1, Eq1_title, PWs, PWs_ews, UnitSystem, REPORT, REPORT_OUT)
 
-            g = GAMMA_MO.Height * UnitSystem.Gap
+            g = flowSettings.Height * UnitSystem.Gap
             Dim PaseG As Double = 1
             If WallSide <= 0 Then
                 MaxD2 = xStage.LeftSurface.GetUpperBound(0)

@@ -102,25 +102,25 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Return Settlement - balance
         End Function
         ''' <summary>
-        ''' Rebuilds ColLoc.PYResponsesS as one curve for sectionIndex followed by one per iz. The
-        ''' callee also writes each point's data into ColLoc.PYResponsesAt.
+        ''' Rebuilds stressPoint.PYResponsesS as one curve for sectionIndex followed by one per iz. The
+        ''' callee also writes each point's data into stressPoint.PYResponsesAt.
         ''' </summary>
-        Public Sub ColumnSettlementForStressPoints(ByRef ik As Integer, ByRef ColLoc As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
+        Public Sub ColumnSettlementForStressPoints(ByRef ik As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
 
-            ColLoc.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
+            stressPoint.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim sectionIndex As Integer = BinaryResources.GetInt(0)
             Dim ColSec As New StoneColumnCalculator.StoneColumn
-            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(sectionIndex))
-            ColLoc.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
+            ColSec = CountryLookup.Project3D.StoneColumnSections(stressPoint.NHsectionID(sectionIndex))
+            stressPoint.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, stressPoint, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
 
-            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For iz As Integer = BinaryResources.GetInt(0) To stressPoint.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                 Dim ColSec2 As New StoneColumnCalculator.StoneColumn
-                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(iz))
-                ' The section's diameter is replaced with the point's value from ColLoc.i before
+                ColSec2 = CountryLookup.Project3D.StoneColumnSections(stressPoint.NHsectionID(iz))
+                ' The section's diameter is replaced with the point's value from stressPoint.i before
                 ' the curve is computed.
-                ColSec2.Diameter = ColLoc.D_Shaft(iz)
-                ColLoc.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
+                ColSec2.Diameter = stressPoint.D_Shaft(iz)
+                stressPoint.PYpileSTR.Add(ColumnSettlementForStressPoint(ik, stressPoint, ColSec2, iz, QwVal, ld, Poisson, lSoils))
             Next
 
         End Sub
@@ -128,20 +128,20 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
         ''' Same layout as ColumnSettlementForStressPoints, but each curve comes from
         ''' ColumnSettlementForStressPointRadialIncrease.
         ''' </summary>
-        Public Sub ColumnSettlementForStressPoints_DK(ByRef ik As Integer, ByRef ColLoc As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
+        Public Sub ColumnSettlementForStressPoints_DK(ByRef ik As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef ld As ProjectInfoHelper.ProjectInfo2, ByRef QwVal As Double, ByRef Poisson As Double, ByRef lSoils As List(Of EarthPressure.SoilLayer2))
 
-            ColLoc.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
+            stressPoint.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim sectionIndex As Integer = BinaryResources.GetInt(0)
             Dim ColSec As New StoneColumnCalculator.StoneColumn
-            ColSec = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(sectionIndex))
-            ColLoc.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
+            ColSec = CountryLookup.Project3D.StoneColumnSections(stressPoint.NHsectionID(sectionIndex))
+            stressPoint.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, stressPoint, ColSec, sectionIndex, QwVal, ld, Poisson, lSoils))
 
-            For iz As Integer = BinaryResources.GetInt(0) To ColLoc.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For iz As Integer = BinaryResources.GetInt(0) To stressPoint.Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                 Dim ColSec2 As New StoneColumnCalculator.StoneColumn
-                ColSec2 = CountryLookup.Project3D.StoneColumnSections(ColLoc.NHsectionID(iz))
-                ColSec2.Diameter = ColLoc.D_Shaft(iz)
-                ColLoc.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, ColLoc, ColSec2, iz, QwVal, ld, Poisson, lSoils))
+                ColSec2 = CountryLookup.Project3D.StoneColumnSections(stressPoint.NHsectionID(iz))
+                ColSec2.Diameter = stressPoint.D_Shaft(iz)
+                stressPoint.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(ik, stressPoint, ColSec2, iz, QwVal, ld, Poisson, lSoils))
             Next
 
         End Sub

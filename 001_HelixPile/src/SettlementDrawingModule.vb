@@ -305,13 +305,13 @@ Module SettlementDrawingModule
             End If
         End Sub
 
-        Public Shared Sub DamageScorePoints_Coloring(ByRef polyList As List(Of ResultModels.OwnerResult), ByRef setOnStage As Int32, ByRef g As Graphics, ByRef sliceValues As GraphDrawing2.GraphSettings, ByRef Originx As Int32, ByRef Originy As Int32, ByRef cbar As ProjectInfoHelper.ProjectInfo2, Optional ByVal WhiteColor As Boolean = False)
+        Public Shared Sub DamageScorePoints_Coloring(ByRef polyList As List(Of ResultModels.OwnerResult), ByRef setOnStage As Int32, ByRef g As Graphics, ByRef sliceValues As GraphDrawing2.GraphSettings, ByRef Originx As Int32, ByRef Originy As Int32, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, Optional ByVal WhiteColor As Boolean = False)
             If polyList Is Nothing Then Exit Sub
             If polyList.Count = 0 Then Exit Sub
 
             For Each p As ResultModels.OwnerResult In polyList
                 Dim pss As ResultModels.StageResult = p.ReturnSetOnStage(setOnStage)
-                Dim PenWidth_ As Double = p.DiamDX * cbar.Span
+                Dim PenWidth_ As Double = p.DiamDX * projectInfo.Span
                 If pss IsNot Nothing Then
                     DrawDamageScorePoints(pss, g, sliceValues, Originx, Originy, PenWidth_, WhiteColor)
                 End If

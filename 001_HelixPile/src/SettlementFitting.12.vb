@@ -670,15 +670,15 @@ Partial Module SettlementFitting
         ''' <summary>
         ''' Check if soil interacts with pile body
         ''' </summary>
-        Private Function SoilInteractsWithPile(ByRef area_Check As EarthPressure.SoilLayer2, ByVal neu_outpt As BoringHelpers.Boring, ByVal moving_node As SummaryTableBuilder.DesignSection, ByVal steelPile_Cross_EI As Double, ByRef neu_Segs As List(Of EarthPressure.SoilLayer2)) As Boolean
+        Private Function SoilInteractsWithPile(ByRef area_Check As EarthPressure.SoilLayer2, ByVal boringData As BoringHelpers.Boring, ByVal designSection As SummaryTableBuilder.DesignSection, ByVal steelPile_Cross_EI As Double, ByRef soilLayers As List(Of EarthPressure.SoilLayer2)) As Boolean
             ' Find the soil segment's top and bottom
             Dim area_pileTop As Double = BinaryResources.GetDouble(8), area_pileBottom As Double = BinaryResources.GetDouble(672), endZ As Double = BinaryResources.GetDouble(672)
 
-            For i As Integer = BinaryResources.GetInt(0) To neu_outpt.Layers.Count - BinaryResources.GetInt(0)
-                If neu_Segs(neu_outpt.Layers(i).SoilTypeIndex).Name = area_Check.Name Then
-                    area_pileTop = neu_outpt.Layers(i).EL
-                    If i < neu_outpt.Layers.Count - BinaryResources.GetInt(0) Then
-                        area_pileBottom = neu_outpt.Layers(i + BinaryResources.GetInt(0)).EL
+            For i As Integer = BinaryResources.GetInt(0) To boringData.Layers.Count - BinaryResources.GetInt(0)
+                If soilLayers(boringData.Layers(i).SoilTypeIndex).Name = area_Check.Name Then
+                    area_pileTop = boringData.Layers(i).EL
+                    If i < boringData.Layers.Count - BinaryResources.GetInt(0) Then
+                        area_pileBottom = boringData.Layers(i + BinaryResources.GetInt(0)).EL
                         Exit For
                     Else
                         area_pileBottom = endZ
@@ -687,7 +687,7 @@ Partial Module SettlementFitting
                 End If
             Next
 
-            Dim pileZ As Double = moving_node.Anchors3(BinaryResources.GetInt(1)).Z()
+            Dim pileZ As Double = designSection.Anchors3(BinaryResources.GetInt(1)).Z()
 
             ' Determine if it intersects
             If area_pileTop >= steelPile_Cross_EI AndAlso area_pileBottom <= pileZ Then

@@ -8,7 +8,7 @@ Partial Module SettlementFitting
         ''' - Su (undrained strength): Always mutated in Ground-Only (no penalty for increase)
         ''' - Bond (shaft resistance): Always mutated in Ground-Only (no penalty for increase)
         ''' </summary>
-        Private Sub MutateStrengthOnly(ByVal solutions As List(Of EarthPressure.SoilLayer2), ByVal ntvdic As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, isGroundOnly As Boolean, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing, Optional ByVal epsilon As Double = 0.1)
+        Private Sub MutateStrengthOnly(ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal boringData As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, isGroundOnly As Boolean, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing, Optional ByVal epsilon As Double = 0.1)
 
             '  Mutate the strength parameters (FR, c) for Sand/Clay/Glacial Till/Marl/Chalk and Su and Boundary(Bond) based on the specified layerID.
             ' Adaptive scale factors based on epsilon (finer mutation as epsilon decreases)
@@ -58,13 +58,13 @@ Partial Module SettlementFitting
                 layersToMutate.AddRange(layersWithConstraint)
             Else
                 ' Alternative 1: Using XYZ coordinates directly
-                Dim layerAboveID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, groundLevel - BinaryResources.GetDouble(241), ntvdic, FEMmodel)
-                If layerAboveID >= 0 Then layersToMutate.Add(ntvdic.Layers(layerAboveID).SoilTypeIndex)
-                Dim layerUnderID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, sandThreshold, ntvdic, FEMmodel)
-                If layerUnderID >= 0 AndAlso Not layersToMutate.Contains(ntvdic.Layers(layerUnderID).SoilTypeIndex) Then layersToMutate.Add(ntvdic.Layers(layerUnderID).SoilTypeIndex)
-                For i = 1 To ntvdic.Layers.Count - 1
-                    If ntvdic.Layers(i).EL >= groundLevel = False And ntvdic.Layers(i).EL < groundLevel Then
-                        If layersToMutate.Contains(ntvdic.Layers(i).SoilTypeIndex) = False Then layersToMutate.Add(ntvdic.Layers(i).SoilTypeIndex)
+                Dim layerAboveID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, groundLevel - BinaryResources.GetDouble(241), boringData, FEMmodel)
+                If layerAboveID >= 0 Then layersToMutate.Add(boringData.Layers(layerAboveID).SoilTypeIndex)
+                Dim layerUnderID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, sandThreshold, boringData, FEMmodel)
+                If layerUnderID >= 0 AndAlso Not layersToMutate.Contains(boringData.Layers(layerUnderID).SoilTypeIndex) Then layersToMutate.Add(boringData.Layers(layerUnderID).SoilTypeIndex)
+                For i = 1 To boringData.Layers.Count - 1
+                    If boringData.Layers(i).EL >= groundLevel = False And boringData.Layers(i).EL < groundLevel Then
+                        If layersToMutate.Contains(boringData.Layers(i).SoilTypeIndex) = False Then layersToMutate.Add(boringData.Layers(i).SoilTypeIndex)
                     End If
                 Next i
             End If
@@ -72,11 +72,11 @@ Partial Module SettlementFitting
             For Each m As Integer In layersToMutate
 
                 ' Mutate the strength parameters (FR, c) for Sand/Clay/Glacial Till/Marl/Chalk and Su based on the specified layerID.
-                If m > 0 AndAlso m < solutions.Count AndAlso solutions(m).UseInVariation AndAlso Not mutatedSolutions.Contains(m) Then
-                    ' Fix deserialized solutions that have rEur=0 (from older project files)
-                    If solutions(m).EurRatio = 0 Then solutions(m).EurRatio = BinaryResources.GetDouble(43)
+                If m > 0 AndAlso m < soilLayers.Count AndAlso soilLayers(m).UseInVariation AndAlso Not mutatedSolutions.Contains(m) Then
+                    ' Fix deserialized soilLayers that have rEur=0 (from older project files)
+                    If soilLayers(m).EurRatio = 0 Then soilLayers(m).EurRatio = BinaryResources.GetDouble(43)
 
-                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = solutions(m)
+                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = soilLayers(m)
                     Dim isAcceseptedTmp1 As Boolean = False
                     Dim mutationRange As Double
                     mutationRange = If(isGroundOnly = True, BinaryResources.GetDouble(9), BinaryResources.GetDouble(3))
@@ -195,7 +195,7 @@ Partial Module SettlementFitting
         ''' - E: Always mutated
         ''' - m: Mutated with a chance scaled from the mutation rate
         ''' </summary>
-        Private Sub MutateStiffnessOnly(ByVal solutions As List(Of EarthPressure.SoilLayer2), ByVal ntvdic As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing)
+        Private Sub MutateStiffnessOnly(ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal boringData As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing)
 
             ' Mutate the stiffness parameter (E) for Sand/Clay/Glacial Till/Marl/Chalk and Boundary based on the specified layerID.
 
@@ -223,11 +223,11 @@ Partial Module SettlementFitting
             Else
                 Dim stepSize As Double = If(useImperialG, BinaryResources.GetDouble(9), BinaryResources.GetDouble(5)) ' feet for Imperial, meters for Metric
                 For elevation As Double = groundLevel To sandThreshold Step -stepSize
-                    Dim tempLayerID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, elevation, ntvdic, FEMmodel)
+                    Dim tempLayerID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, elevation, boringData, FEMmodel)
 
                     If tempLayerID > 0 Then
-                        Dim foundLayerID As Integer = ntvdic.Layers(tempLayerID).SoilTypeIndex
-                        If foundLayerID >= 0 AndAlso foundLayerID < solutions.Count AndAlso solutions(foundLayerID).UseInVariation AndAlso Not layersToMutate.Contains(foundLayerID) Then
+                        Dim foundLayerID As Integer = boringData.Layers(tempLayerID).SoilTypeIndex
+                        If foundLayerID >= 0 AndAlso foundLayerID < soilLayers.Count AndAlso soilLayers(foundLayerID).UseInVariation AndAlso Not layersToMutate.Contains(foundLayerID) Then
                             layersToMutate.Add(foundLayerID)
                         End If
                     End If
@@ -235,8 +235,8 @@ Partial Module SettlementFitting
             End If
 
             For Each m As Integer In layersToMutate
-                If m >= 0 AndAlso m < solutions.Count AndAlso solutions(m).UseInVariation AndAlso Not mutatedSolutions.Contains(m) Then
-                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = solutions(m)
+                If m >= 0 AndAlso m < soilLayers.Count AndAlso soilLayers(m).UseInVariation AndAlso Not mutatedSolutions.Contains(m) Then
+                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = soilLayers(m)
                     If rng.NextDouble() <= mutationRate Then
 
 

@@ -139,11 +139,11 @@ Partial Friend Module SettlementFitting
 #End Region
 
 #Region "Main Calibration Sub"
-        Private Sub MutateStiffnessOnly(ByVal soilList As List(Of EarthPressure.SoilLayer2), ByVal layers As BoringHelpers.Boring, ByVal CDict As SummaryTableBuilder.DesignSection, ByVal pointIndex As Integer, ByVal rnd As Random, ByVal mutationChance As Double, Optional ByVal isStrengthMutation As Boolean? = Nothing, Optional ByVal maxChangePct As Double = 0.15, Optional ByVal layersToSpecificallyMutate As List(Of Integer) = Nothing)
-            Dim zGW As Double = CDict.Anchors3(0).Z
-            Dim zBot As Double = CDict.Anchors3(0).Lfree + CDict.Anchors3(0).Lfix
+        Private Sub MutateStiffnessOnly(ByVal soilList As List(Of EarthPressure.SoilLayer2), ByVal layers As BoringHelpers.Boring, ByVal designSection As SummaryTableBuilder.DesignSection, ByVal pointIndex As Integer, ByVal rnd As Random, ByVal mutationChance As Double, Optional ByVal isStrengthMutation As Boolean? = Nothing, Optional ByVal maxChangePct As Double = 0.15, Optional ByVal layersToSpecificallyMutate As List(Of Integer) = Nothing)
+            Dim zGW As Double = designSection.Anchors3(0).Z
+            Dim zBot As Double = designSection.Anchors3(0).Lfree + designSection.Anchors3(0).Lfix
             Dim Z As Double = zGW - zBot
-            Dim useEnglish As Boolean = (CDict.ProjectInfo.UnitSystem = 1)
+            Dim useEnglish As Boolean = (designSection.ProjectInfo.UnitSystem = 1)
 
             'Bounds of the adjustment factor, chosen by the size of the allowed change
             Dim minAdjustFact As Double
@@ -176,19 +176,19 @@ Partial Friend Module SettlementFitting
             Dim soilsMutatedThisCPT As New HashSet(Of Integer)
 
             Dim UnitConvertor As Double
-            UnitConvertor = UnitConversions.DetermineUnitConvertorStress(1, CDict.ProjectInfo.UnitSystem)
+            UnitConvertor = UnitConversions.DetermineUnitConvertorStress(1, designSection.ProjectInfo.UnitSystem)
 
             'Part 1. Identify the soil record(s) to change (the variable layersToMutate)
             Dim layersToMutate As New List(Of Integer)
             If layersToSpecificallyMutate IsNot Nothing Then
                 layersToMutate.AddRange(layersToSpecificallyMutate)
             Else
-                Dim layerAbove = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), zGW - BinaryResources.GetDouble(241), layers, CDict)
+                Dim layerAbove = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), zGW - BinaryResources.GetDouble(241), layers, designSection)
                 If layerAbove >= 0 Then
                     layersToMutate.Add(layers.Layers(layerAbove).SoilTypeIndex)
                 End If
 
-                Dim layer = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), Z, layers, CDict)
+                Dim layer = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), Z, layers, designSection)
                 If layer >= 0 Then
                     If Not layersToMutate.Contains(layers.Layers(layer).SoilTypeIndex) Then
                         layersToMutate.Add(layers.Layers(layer).SoilTypeIndex)

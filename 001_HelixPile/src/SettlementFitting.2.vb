@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Private Function FitSPTParametersCascaded(ByVal GroundwaterTable As Double, ByVal RefGroundModel As MOD_HelicalPileResults.PYresponse, ByRef RefBoreholes As PileAnalysisModule4.PileAnalyzer, ByRef RefSPT As CountryLookup.ProjectModel, ByVal RefSoilTests As BoringHelpers.Boring, ByVal RefStageModels As SummaryTableBuilder.DesignSection, ByVal RefCalculationObjects As MOD_Helical.Helical_Pile, ByVal RefProject As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal SPTCorrelations As List(Of EarthPressure.SoilLayer2), ByVal RefCPT As MOD_HelicalPileResults.HelicalPileResults, ByVal LayerIndex As Integer, ByVal SPTVaraibles As CurveOptions) As List(Of EarthPressure.SoilLayer2)
+        Private Function FitSPTParametersCascaded(ByVal GroundwaterTable As Double, ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal boringData As BoringHelpers.Boring, ByVal designSection As SummaryTableBuilder.DesignSection, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal LayerIndex As Integer, ByVal SPTVaraibles As CurveOptions) As List(Of EarthPressure.SoilLayer2)
             'Find the required SPT number assuming an elastic response. That is, such SPT number value that will give a Cu value that matches the target one. 
             'Then estimate the tip base resistance and, if still needed, the tip elastic response so that the target is matched.
 
@@ -13,7 +13,7 @@ Partial Module SettlementFitting
             System.Console.WriteLine("         : Compare against the maximum available SPT")
 
 
-            Dim NumberOfStages As Integer = RefStageModels.GetNumberOfStages()
+            Dim NumberOfStages As Integer = designSection.GetNumberOfStages()
             Dim SoilStiffnessParams As New OptimizationInput(NumberOfStages) 'This is where the stiffness parameters will be stored.
 
             Dim TargetValue As Double = BinaryResources.GetDouble(9)
@@ -32,26 +32,26 @@ Partial Module SettlementFitting
             Dim SortedDepthForDisp As New FitState
             Dim SortedDisplacement As New List(Of DisplacementPoint)
             'Store the values from GroundModel
-            For n As Integer = 0 To RefGroundModel.P.GetUpperBound(0)
-                SortedDisplacement.Add(New DisplacementPoint With {.Load = RefGroundModel.P(n), .Displacement = RefGroundModel.y(n)})
+            For n As Integer = 0 To pyCurve.P.GetUpperBound(0)
+                SortedDisplacement.Add(New DisplacementPoint With {.Load = pyCurve.P(n), .Displacement = pyCurve.y(n)})
             Next
 
             'Find if elastic and plastic part of the curve.
             SortedDepthForDisp.PlungeLength = BinaryResources.GetDouble(17)
-            If RefStageModels.ProjectInfo.UnitSystem > 1 Then
-                SortedDepthForDisp.PlungeLength = BinaryResources.GetDouble(626) * RefStageModels.ProjectInfo.z
+            If designSection.ProjectInfo.UnitSystem > 1 Then
+                SortedDepthForDisp.PlungeLength = BinaryResources.GetDouble(626) * designSection.ProjectInfo.z
             End If
             Dim IsFailure As Boolean = SortedDepthForDisp.IsPlungingFailure(SortedDisplacement)
             Dim PrevProfileNumber As Double = BinaryResources.GetDouble(3)
 
-            Dim InitialFitness As Double = EvaluateSPTFitness(RefSPT, SoilStiffnessParams, RefGroundModel, RefCalculationObjects, RefStageModels, RefProject, RefCPT, LayerIndex, RefBoreholes, SPTCorrelations, PrevProfileNumber, IsFailure)
+            Dim InitialFitness As Double = EvaluateSPTFitness(project, SoilStiffnessParams, pyCurve, helicalPile, designSection, analysisSettings, pileResults, LayerIndex, analyzer, soilLayers, PrevProfileNumber, IsFailure)
             Console.WriteLine("Previous profile number: " & PrevProfileNumber.ToString("0.000"))
 
             Dim CurrentProfileNumber As Double = PrevProfileNumber
             Dim i As Integer = 1
             Console.WriteLine("")
             Console.WriteLine("***** Optimizing PHI Side *****")
-            Dim SideSearchOutput As OptimizationResult = OptimizeSPTPHISide(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT, RefSPT, RefGroundModel, RefCalculationObjects, RefStageModels, RefProject, RefCPT, LayerIndex, RefBoreholes, SPTCorrelations, i, IsFailure)
+            Dim SideSearchOutput As OptimizationResult = OptimizeSPTPHISide(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT, project, pyCurve, helicalPile, designSection, analysisSettings, pileResults, LayerIndex, analyzer, soilLayers, i, IsFailure)
             'we suppose that we have the same SPT number distribution over the whole depth therefore we can assign the same values in all places. 
             For j As Integer = 0 To NumberOfStages
                 SoilStiffnessParams.Values(j) = SideSearchOutput.Minimum
@@ -74,7 +74,7 @@ Partial Module SettlementFitting
                 Console.WriteLine("Total iterations: " & CStr(i))
 
                 SPTVaraibles.Tolerance = CurrentProfileNumber
-                FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, SPTCorrelations, RefStageModels, LayerIndex, RefCalculationObjects, RefProject)
+                FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, soilLayers, designSection, LayerIndex, helicalPile, analysisSettings)
                 Exit Function
             End If
 
@@ -84,7 +84,7 @@ Partial Module SettlementFitting
             Console.WriteLine("Reference fit = " & CurrentProfileNumber.ToString("0.000") & " against requirement : " & TargetValue.ToString("0.000") & ".")
 
             'So we stop searching the PHI side and we start searching the tip base resistance.
-            Dim TipBaseSearchOutput As OptimizationResult = OptimizeSPTTipBase(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT - i, RefSPT, RefGroundModel, RefCalculationObjects, RefStageModels, RefProject, RefCPT, LayerIndex, RefBoreholes, SPTCorrelations, i, IsFailure)
+            Dim TipBaseSearchOutput As OptimizationResult = OptimizeSPTTipBase(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT - i, project, pyCurve, helicalPile, designSection, analysisSettings, pileResults, LayerIndex, analyzer, soilLayers, i, IsFailure)
             SoilStiffnessParams.mTipBaseResistance = TipBaseSearchOutput.Maximum
             CurrentProfileNumber = TipBaseSearchOutput.Deviation
             CurrentCommentResult = TipBaseSearchOutput.Lower
@@ -101,7 +101,7 @@ Partial Module SettlementFitting
                 Console.WriteLine("Total iterations: " & CStr(i))
 
                 SPTVaraibles.Tolerance = CurrentProfileNumber
-                FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, SPTCorrelations, RefStageModels, LayerIndex, RefCalculationObjects, RefProject)
+                FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, soilLayers, designSection, LayerIndex, helicalPile, analysisSettings)
                 Exit Function
             End If
 
@@ -111,7 +111,7 @@ Partial Module SettlementFitting
 
             'Now we stop searching also the tip base resistance. We move to searching the elastic resistance. 
             'The elastic part of the pile tip resistance takes care of the elastic response of the tip.
-            Dim TipElasticFitOutput As OptimizationResult = OptimizeSPTTipElastic(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT - i, RefSPT, RefGroundModel, RefCalculationObjects, RefStageModels, RefProject, RefCPT, LayerIndex, RefBoreholes, SPTCorrelations, i, IsFailure)
+            Dim TipElasticFitOutput As OptimizationResult = OptimizeSPTTipElastic(SoilStiffnessParams, TargetValue, Tolerance, MaxSPT - i, project, pyCurve, helicalPile, designSection, analysisSettings, pileResults, LayerIndex, analyzer, soilLayers, i, IsFailure)
             SoilStiffnessParams.mTipElasticResponse = TipElasticFitOutput.Mean
             CurrentProfileNumber = TipElasticFitOutput.Deviation
             CurrentCommentResult = TipElasticFitOutput.Lower
@@ -133,7 +133,7 @@ Partial Module SettlementFitting
             Console.WriteLine("Total iterations: " & CStr(i) & "")
             Console.WriteLine("Total amount of tip base resistance : " & (BinaryResources.GetDouble(653) / i).ToString("0.000") & " displacement will be filled with tip base resistance.")
             SPTVaraibles.Tolerance = CurrentProfileNumber
-            FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, SPTCorrelations, RefStageModels, LayerIndex, RefCalculationObjects, RefProject)
+            FitSPTParametersCascaded = ApplySPTParameters(SoilStiffnessParams, soilLayers, designSection, LayerIndex, helicalPile, analysisSettings)
         End Function
 
     End Class

@@ -8,13 +8,13 @@ Partial Friend Module SettlementFitting
         ''' and returns a copy of the soil layers.
         ''' </summary>
         Private Function ApplySPTParameters(ByVal mSoilParams As OptimizationInput,
-                               ByVal pSoilLayers As List(Of EarthPressure.SoilLayer2), ByVal mPile As SummaryTableBuilder.DesignSection, ByVal iStage As Integer, ByVal mResults As MOD_Helical.Helical_Pile, ByVal pSettlementInfoBACKUP As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As List(Of EarthPressure.SoilLayer2)
+                               ByVal pSoilLayers As List(Of EarthPressure.SoilLayer2), ByVal mPile As SummaryTableBuilder.DesignSection, ByVal iStage As Integer, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings) As List(Of EarthPressure.SoilLayer2)
 
             mPile.Stages(iStage).GeneralInfo.PHI_SIDE_LOADTESTFIT = mSoilParams.Values(iStage)
 
             'create a new soil params object with the sptResults.
-            pSettlementInfoBACKUP.mTipBaseResistance = mSoilParams.mTipBaseResistance
-            pSettlementInfoBACKUP.mTipElasticResponse = mSoilParams.mTipElasticResponse
+            analysisSettings.mTipBaseResistance = mSoilParams.mTipBaseResistance
+            analysisSettings.mTipElasticResponse = mSoilParams.mTipElasticResponse
 
             Dim pSoilLayersReturned As New List(Of EarthPressure.SoilLayer2)
             EarthPressure.SoilLayer2.CopyArray(pSoilLayers, pSoilLayersReturned, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)

@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal GeosResult As MOD_HelicalPileResults.PYresponse, ByRef GeoStudioMaterials As PileAnalysisModule4.PileAnalyzer, ByRef GeoStudioMeshes As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal Importer As MOD_Helical.Helical_Pile, ByVal GSTempFiles As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal BestGeosAssignmentList As List(Of EarthPressure.SoilLayer2), ByVal SoilProfile As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
+        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
 
             ' Define GA parameters with default values
             Dim populationSize As Integer = BinaryResources.GetInt(76)
@@ -23,13 +23,13 @@ Partial Module SettlementFitting
             Console.WriteLine("Population Size: " & populationSize & vbCrLf & "Max Generations: " & maxGenerations & vbCrLf & "Mutation Probability: " & mutationProbability.ToString() & vbCrLf & "Max Elite Individuals: " & maxEliteIndice & vbCrLf & "Elite Proportion: " & eliteProportion.ToString())
 
             Dim levelGeosAssignmentList As List(Of EarthPressure.SoilLayer2) = New List(Of EarthPressure.SoilLayer2)
-            EarthPressure.SoilLayer2.CopyArray(BestGeosAssignmentList, levelGeosAssignmentList, True, True)
+            EarthPressure.SoilLayer2.CopyArray(soilLayers, levelGeosAssignmentList, True, True)
 
             ' Pre-process: Convert ESI curve to format expected by fitness evaluation
             Dim designCurve As New FitState()
             Dim esiCurvePoints As New List(Of DisplacementPoint)
-            For i As Integer = 0 To GeosResult.P.GetUpperBound(0)
-                esiCurvePoints.Add(New DisplacementPoint() With {.Load = GeosResult.P(i), .Displacement = GeosResult.y(i)})
+            For i As Integer = 0 To pyCurve.P.GetUpperBound(0)
+                esiCurvePoints.Add(New DisplacementPoint() With {.Load = pyCurve.P(i), .Displacement = pyCurve.y(i)})
             Next
             designCurve.Multiplier = BinaryResources.GetDouble(17)
             If ProjectInfo.ProjectInfo.UnitSystem > 0 Then designCurve.Multiplier = BinaryResources.GetDouble(626) * ProjectInfo.ProjectInfo.UnitFactor
@@ -51,7 +51,7 @@ Partial Module SettlementFitting
                 AnalysisFileIO.SuppressMessages = True
 
                 ' Auto-calibrate mutation ratio based on the initial displacement ratio
-                Dim initialRatio As Double = ReturnInitialRatio(ProjectInfo, GeosResult, targetSize)
+                Dim initialRatio As Double = ReturnInitialRatio(ProjectInfo, pyCurve, targetSize)
                 If initialRatio > BinaryResources.GetDouble(8) Then
                     If initialRatio < BinaryResources.GetDouble(234) Or initialRatio > BinaryResources.GetDouble(50) Then
                         mutationProbability = BinaryResources.GetDouble(17)
@@ -102,9 +102,9 @@ Partial Module SettlementFitting
                             ' Update step sizer before each individual evaluation
                             adaptiveStepSizer.AdjustStepSize(fitnessValues(i))
 
-                            fitnessValues(i) = CDbl(EvaluateFitness(GeoStudioMeshes, currentPopulation(i), GeosResult, Importer, ProjectInfo, GSTempFiles, SoilProfile, targetSize, restrictToSoilDepthLayerRange, GeoStudioMaterials, correctedDispResults(i), esiHasInitialPlungingFailure, Nothing, Nothing))
+                            fitnessValues(i) = CDbl(EvaluateFitness(project, currentPopulation(i), pyCurve, helicalPile, ProjectInfo, analysisSettings, pileResults, targetSize, restrictToSoilDepthLayerRange, analyzer, correctedDispResults(i), esiHasInitialPlungingFailure, Nothing, Nothing))
 
-                            correctedR2Results(i) = CalculateR2ForFailureZone(SoilProfile.PYresponse(targetSize), GeosResult, esiHasInitialPlungingFailure, BinaryResources.GetDouble(8), BinaryResources.GetInt(42))
+                            correctedR2Results(i) = CalculateR2ForFailureZone(pileResults.PYresponse(targetSize), pyCurve, esiHasInitialPlungingFailure, BinaryResources.GetDouble(8), BinaryResources.GetInt(42))
 
                             Dim distanceFromRatio As Double = Math.Abs(correctedDispResults(i) - BinaryResources.GetDouble(9))
                             If distanceFromRatio < lastOutputImprovementInRatio Then

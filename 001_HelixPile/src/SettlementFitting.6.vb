@@ -6,8 +6,7 @@ Partial Module SettlementFitting
         Private Function CalculateStdDev(ByVal values() As Double) As Double
             If values.Length <= 1 Then Return 0.0
             Dim mean As Double = values.Average()
-            Dim stdDev As Double = Math.Sqrt(values.Select(Function(v) (v - mean) * (v - mean)).Average())
-            Return stdDev
+            Return Math.Sqrt(values.Select(Function(v) (v - mean) * (v - mean)).Average())
         End Function
 
         ''' <summary>
@@ -69,13 +68,13 @@ Partial Module SettlementFitting
         End Function
 
 
-        Private Function CreateIndividual(ByVal Individual As List(Of EarthPressure.SoilLayer2),
+        Private Function CreateIndividual(ByVal soilLayers As List(Of EarthPressure.SoilLayer2),
                                           ByVal Borings As BoringHelpers.Boring, ByVal Project As SummaryTableBuilder.DesignSection,
                                           ByVal BoringNumber As Integer,
                                           ByVal LayerElevation As Double, ByVal rnd As Random, ByVal IsDly As Boolean, Optional p As Double = -1) As List(Of EarthPressure.SoilLayer2)
 
             Dim TestSoil As New List(Of EarthPressure.SoilLayer2)
-            For Each Layer In Individual
+            For Each Layer In soilLayers
                 TestSoil.Add(Layer.Clone(False, False))
             Next
 
@@ -242,9 +241,9 @@ Partial Module SettlementFitting
 
 
         Private Function EvaluateFitness(ByRef PileGroup As CountryLookup.ProjectModel, ByVal TestSoil As List(Of EarthPressure.SoilLayer2),
-                ByVal FFEM As MOD_HelicalPileResults.PYresponse, ByVal MyLoadCase As MOD_Helical.Helical_Pile, ByVal Project As SummaryTableBuilder.DesignSection,
-                 ByVal oPile As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal FF As MOD_HelicalPileResults.HelicalPileResults,
-                      ByVal PileIndex As Integer, ByVal stage_LatExp As Boolean, ByRef tYY As PileAnalysisModule4.PileAnalyzer,
+                ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal Project As SummaryTableBuilder.DesignSection,
+                 ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults,
+                      ByVal PileIndex As Integer, ByVal stage_LatExp As Boolean, ByRef analyzer As PileAnalysisModule4.PileAnalyzer,
                                                    ByRef PultStrength As Double, ByRef PassedPile As Boolean,
                                                    Optional ByVal AllWorstResids As List(Of GraphDrawing2.DataPoint) = Nothing,
                                                    Optional ByVal AllWorst_p_multipliers As List(Of Double) = Nothing)
@@ -278,63 +277,63 @@ Partial Module SettlementFitting
                 OuterStagesList.Add(ohu)
             Next
 
-            oPile.CopyTo(OuterStagesList(PileIndex))
+            analysisSettings.CopyTo(OuterStagesList(PileIndex))
 
-            Dim LastLoadIndex As Integer = FFEM.y.Count - 1
+            Dim LastLoadIndex As Integer = pyCurve.y.Count - 1
 
             Dim CalibratedYMAX As Double = 0.0
             If LastLoadIndex >= 1 Then
-                OuterStagesList(PileIndex).Settlement_Ymax = Math.Abs(FFEM.y(LastLoadIndex))
-                CalibratedYMAX = FFEM.y(LastLoadIndex)
+                OuterStagesList(PileIndex).Settlement_Ymax = Math.Abs(pyCurve.y(LastLoadIndex))
+                CalibratedYMAX = pyCurve.y(LastLoadIndex)
                 If PassedPile Then OuterStagesList(PileIndex).Settlement_Ymax = System.Math.Max(OuterStagesList(PileIndex).Settlement_Ymax, SettlementImposedYmax)
             End If
             Dim Borings As BoringHelpers.Boring = PileGroup.Borings(Project.BoringIndex)
             Borings.CopyTo(Bor, False, False)
 
             Dim ZSecond As Integer = -1
-            If MyLoadCase.IsHelical Then
-                ZSecond = PileGroup.ExtraSettings(MyLoadCase.Index).MyPlates.GetUpperBound(0)
+            If helicalPile.IsHelical Then
+                ZSecond = PileGroup.ExtraSettings(helicalPile.Index).MyPlates.GetUpperBound(0)
 
-                If PileGroup.ExtraSettings(MyLoadCase.Index).HasExternalPipe Then ZSecond += 1
+                If PileGroup.ExtraSettings(helicalPile.Index).HasExternalPipe Then ZSecond += 1
 
             End If
 
 
             ' Run the analysis again
             Try
-                tYY.InitializeResultsetc(MyLoadCase, FF, Project)
+                analyzer.InitializeResultsetc(helicalPile, pileResults, Project)
 
                 Project.Anchors3(0).MyLoads.CalculateAllLoadsAllStages(Project, -1)
 
-                FF.Redim_ResultsNstages(nStages, True, ZSecond)
+                pileResults.Redim_ResultsNstages(nStages, True, ZSecond)
 
                 If Math.Abs(Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)) >= Math.Abs(Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)) Then
-                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
-                    FF.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    pileResults.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
+                    pileResults.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 Else
-                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
-                    FF.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    pileResults.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    pileResults.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 End If
 
-                tYY.CalculateSupportCapacities(Project, MyLoadCase, TestSoil1,
-                                               FF.MyXML, FF, Bor, nStages, OuterStagesList, False, Nothing, Nothing,
+                analyzer.CalculateSupportCapacities(Project, helicalPile, TestSoil1,
+                                               pileResults.MyXML, pileResults, Bor, nStages, OuterStagesList, False, Nothing, Nothing,
                                                PileGroup,
                                                stage_LatExp,
                                                False)
 
-                tYY.PerformSettlementAnalysis(TestSoil1, MyLoadCase, Project, OuterStagesList, FF, stage_LatExp, PileGroup)
+                analyzer.PerformSettlementAnalysis(TestSoil1, helicalPile, Project, OuterStagesList, pileResults, stage_LatExp, PileGroup)
             Catch ex As Exception
                 Console.WriteLine("z. Șubă. " & ex.Message)
                 PultStrength = BinaryResources.GetDouble(3)
                 Return BinaryResources.GetDouble(202)
             End Try
 
-            Dim LastLayerNum As Integer = FF.PYresponse(PileIndex).P.GetUpperBound(0)
+            Dim LastLayerNum As Integer = pileResults.PYresponse(PileIndex).P.GetUpperBound(0)
 
-            Dim PultGeoStrength As Double = FF.PYresponse(PileIndex).P(LastLayerNum)
+            Dim PultGeoStrength As Double = pileResults.PYresponse(PileIndex).P(LastLayerNum)
             Dim SettlementImposedYF As Double = BinaryResources.GetDouble(286)
 
-            FF.PultGEO(PileIndex) = Math.Abs(PultGeoStrength)
+            pileResults.PultGEO(PileIndex) = Math.Abs(PultGeoStrength)
 
 
             If PassedPile Then
@@ -343,15 +342,15 @@ Partial Module SettlementFitting
 
                 If Not ForceNormalTrimming Then
                     ' Apply the normal (downward) trimming.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(FF.PYresponse(PileIndex), Project.ProjectInfo, CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(pileResults.PYresponse(PileIndex), Project.ProjectInfo, CalibratedYMAX)
                 Else
                     ' Apply the upward trimming required for uplift/negative settlement.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(FF.PYresponse(PileIndex), Project.ProjectInfo, -CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(pileResults.PYresponse(PileIndex), Project.ProjectInfo, -CalibratedYMAX)
                 End If
             End If
 
             If Project.ProjectInfo.UnitSystem > 1 Then SettlementImposedYF = BinaryResources.GetDouble(1688) * Project.ProjectInfo.Scale
-            Return CalculateSettlementFitness(FF.PYresponse(PileIndex), FFEM, PileIndex, PultStrength, PassedPile, PultGeoStrength, SettlementImposedYF, AllWorstResids, AllWorst_p_multipliers, BinaryResources.GetDouble(134))
+            Return CalculateSettlementFitness(pileResults.PYresponse(PileIndex), pyCurve, PileIndex, PultStrength, PassedPile, PultGeoStrength, SettlementImposedYF, AllWorstResids, AllWorst_p_multipliers, BinaryResources.GetDouble(134))
         End Function
 
 

@@ -282,9 +282,7 @@ Partial Module SettlementFitting
             Dim randStdNormal As Double = Math.Sqrt(GetDouble(192) * Math.Log(U1)) * Math.Sin(GetDouble(397) * U2)
 
             ' Transform the random number to have the desired mean and standard deviation.
-            Dim randNormal As Double = mean + standardDeviation * randStdNormal
-
-            Return randNormal
+            Return mean + standardDeviation * randStdNormal
         End Function
         Private Shared Function FindLoadAtDisplacement(ByVal x() As Double, ByVal y() As Double, ByVal targetDisplacement As Double) As Double
             ' Find the index of the nearest displacement to the target displacement
@@ -331,12 +329,12 @@ Partial Module SettlementFitting
             Return OutP
         End Function
 
-        Public Shared Function ReturnInitialRatio(ByRef WorkResult As SummaryTableBuilder.DesignSection, ByRef ObservedCurve As MOD_HelicalPileResults.PYresponse, ByRef pointID As Integer) As Double
+        Public Shared Function ReturnInitialRatio(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ObservedCurve As MOD_HelicalPileResults.PYresponse, ByRef pointID As Integer) As Double
             Dim retVal As Double
-            If Not WorkResult.IsCalculated Then
+            If Not designSection.IsCalculated Then
                 retVal = GetDouble(3)
             Else
-                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).MyRes.PYresponse(pointID), ObservedCurve)
+                retVal = ReturnInitialRatio(designSection.Anchors3(GetInt(1)).MyRes.PYresponse(pointID), ObservedCurve)
             End If
             Return retVal
         End Function

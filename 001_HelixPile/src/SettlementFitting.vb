@@ -8,11 +8,11 @@ Partial Module SettlementFitting
         ''' </summary>
         Private Function OptimizeCPTPercentage(ByRef PopulationMember As CptCandidate, StressBar As Double,
                                                FilterCoefficient As Double, tmax As Integer,
-                                               ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal myXML As MOD_Helical.Helical_Pile,
+                                               ByRef project As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal helicalPile As MOD_Helical.Helical_Pile,
                                                ByRef SupportStructure As SummaryTableBuilder.DesignSection,
-                                               ByVal stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-                                               ByVal PredictiveModel As MOD_HelicalPileResults.HelicalPileResults,
-                                               ByVal BoringIndex As Integer, ByRef ram As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
+                                               ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                               ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults,
+                                               ByVal BoringIndex As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
                                                ByRef Terminate As Boolean) As OptimizationResult2
 
             Dim result As New OptimizationResult2() '' results returned
@@ -22,7 +22,7 @@ Partial Module SettlementFitting
             result.Iterations = ProgressStep
 
             Dim PredictionValue As Double = BinaryResources.GetDouble(3)
-            EvaluateCPTFitness(_SupportedStructureSoilParams, PopulationMember, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionValue, Terminate)
+            EvaluateCPTFitness(project, PopulationMember, SupportSystemModel, helicalPile, SupportStructure, analysisSettings, pileResults, BoringIndex, analyzer, plist, PredictionValue, Terminate)
             result.Offset = PredictionValue
             result.Step = PredictionValue
             Console.WriteLine("CPT Fs Percent " & PopulationMember.CPT_fs_PercentToUpper.ToString("f0") & vbTab & "Predicted " & PredictionValue.ToString("f2") & " Stress Bar ")
@@ -68,7 +68,7 @@ Partial Module SettlementFitting
                 Dim testMember As CptCandidate = PopulationMember.Clone()
                 testMember.CPT_fs_PercentToUpper = testValue
                 Dim PredictionVal As Double = BinaryResources.GetDouble(3)
-                Dim fitness As Double = EvaluateCPTFitness(_SupportedStructureSoilParams, testMember, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionVal, Terminate)
+                Dim fitness As Double = EvaluateCPTFitness(project, testMember, SupportSystemModel, helicalPile, SupportStructure, analysisSettings, pileResults, BoringIndex, analyzer, plist, PredictionVal, Terminate)
                 ProgressStep += 1
 
                 Console.WriteLine("CPT Fs Percent " & testValue.ToString("f0") & vbTab & "Predicted " & PredictionVal.ToString("f2") &
@@ -99,7 +99,7 @@ Partial Module SettlementFitting
             ' Store final results
             If ProgressStep < tmax - 5 And Math.Abs(result.Step - StressBar) > FilterCoefficient Then
                 Console.WriteLine("Starting Newton-Raphson refinement")
-                result = RefineWithNewtonRaphson(result, PopulationMember, StressBar, FilterCoefficient, _SupportedStructureSoilParams, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, ProgressStep, tmax, Terminate)
+                result = RefineWithNewtonRaphson(result, PopulationMember, StressBar, FilterCoefficient, project, SupportSystemModel, helicalPile, SupportStructure, analysisSettings, pileResults, BoringIndex, analyzer, plist, ProgressStep, tmax, Terminate)
             End If
 
             result.Iterations = ProgressStep
@@ -114,11 +114,11 @@ Partial Module SettlementFitting
 
         Private Function OptimizePHISide(ByRef PopulationMember As CptCandidate, StressBar As Double,
                                          FilterCoefficient As Double, tmax As Integer,
-                                         ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal myXML As MOD_Helical.Helical_Pile,
+                                         ByRef project As CountryLookup.ProjectModel, ByVal SupportSystemModel As MOD_HelicalPileResults.PYresponse, ByVal helicalPile As MOD_Helical.Helical_Pile,
                                          ByRef SupportStructure As SummaryTableBuilder.DesignSection,
-                                         ByVal stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-                                         ByVal PredictiveModel As MOD_HelicalPileResults.HelicalPileResults,
-                                         ByVal BoringIndex As Integer, ByRef ram As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
+                                         ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                         ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults,
+                                         ByVal BoringIndex As Integer, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByVal plist As List(Of EarthPressure.SoilLayer2), ByRef ProgressStep As Integer,
                                          ByRef Terminate As Boolean) As OptimizationResult2
 
             Dim result As New OptimizationResult2() '' results returned
@@ -128,7 +128,7 @@ Partial Module SettlementFitting
             result.Iterations = ProgressStep
 
             Dim PredictionValue As Double = BinaryResources.GetDouble(3)
-            EvaluateCPTFitness(_SupportedStructureSoilParams, PopulationMember, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionValue, Terminate)
+            EvaluateCPTFitness(project, PopulationMember, SupportSystemModel, helicalPile, SupportStructure, analysisSettings, pileResults, BoringIndex, analyzer, plist, PredictionValue, Terminate)
             result.Offset = PredictionValue
             result.Step = PredictionValue
             Console.WriteLine("CPT ψ   " & PopulationMember.Values(BoringIndex).ToString("f2") & vbTab & "Predicted " & PredictionValue.ToString("f2") & " Stress Bar ")
@@ -176,7 +176,7 @@ Partial Module SettlementFitting
                     testMember.Values(i) = testValue
                 Next
                 Dim PredictionVal As Double = BinaryResources.GetDouble(3)
-                Dim fitness As Double = EvaluateCPTFitness(_SupportedStructureSoilParams, testMember, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionVal, Terminate)
+                Dim fitness As Double = EvaluateCPTFitness(project, testMember, SupportSystemModel, helicalPile, SupportStructure, analysisSettings, pileResults, BoringIndex, analyzer, plist, PredictionVal, Terminate)
                 ProgressStep += 1
 
                 Console.WriteLine("CPT ψ   " & testValue.ToString("f2") & vbTab & "Predicted " & PredictionVal.ToString("f2") & vbTab & "Difference " & Math.Abs(PredictionVal - StressBar).ToString("f2"))
@@ -215,12 +215,12 @@ Partial Module SettlementFitting
         ''' Refine optimization with the Newton-Raphson method for significantly more accuracy
         ''' </summary>
         Private Function RefineWithNewtonRaphson(result As OptimizationResult2, ByRef PopulationMember As CptCandidate, targetValue As Double,
-                                                 FilterCoefficient As Double, ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel,
+                                                 FilterCoefficient As Double, ByRef project As CountryLookup.ProjectModel,
                                                  SupportSystemModel As MOD_HelicalPileResults.PYresponse, myXML As MOD_Helical.Helical_Pile,
                                                  ByRef SupportStructure As SummaryTableBuilder.DesignSection,
                                                  stressBarTable3 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                  PredictiveModel As MOD_HelicalPileResults.HelicalPileResults, BoringIndex As Integer,
-                                                 ByRef ram As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2),
+                                                 ByRef analyzer As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2),
                                                  ByRef ProgressStep As Integer, tmax As Integer, ByRef Terminate As Boolean) As OptimizationResult2
 
             Dim refinedResult As OptimizationResult2 = result
@@ -246,8 +246,8 @@ Partial Module SettlementFitting
 
                 Dim PredictionVal1 As Double = BinaryResources.GetDouble(3)
                 Dim PredictionVal2 As Double = BinaryResources.GetDouble(3)
-                EvaluateCPTFitness(_SupportedStructureSoilParams, x1, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionVal1, Terminate)
-                EvaluateCPTFitness(_SupportedStructureSoilParams, x2, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, ram, plist, PredictionVal2, Terminate)
+                EvaluateCPTFitness(project, x1, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, analyzer, plist, PredictionVal1, Terminate)
+                EvaluateCPTFitness(project, x2, SupportSystemModel, myXML, SupportStructure, stressBarTable3, PredictiveModel, BoringIndex, analyzer, plist, PredictionVal2, Terminate)
                 ProgressStep += 2
 
                 If PredictionVal1 <= BinaryResources.GetDouble(8) Or PredictionVal2 <= BinaryResources.GetDouble(8) Then
@@ -290,9 +290,9 @@ Partial Module SettlementFitting
                 Dim fitness As Double
 
                 Dim PredictionVal As Double = BinaryResources.GetDouble(3)
-                fitness = EvaluateCPTFitness(_SupportedStructureSoilParams, xNext, SupportSystemModel, myXML, SupportStructure,
+                fitness = EvaluateCPTFitness(project, xNext, SupportSystemModel, myXML, SupportStructure,
                                              stressBarTable3, PredictiveModel, BoringIndex,
-                                             ram, plist, PredictionVal, Terminate)
+                                             analyzer, plist, PredictionVal, Terminate)
                 ProgressStep += 1
 
                 ' Check if this is better than the current best
@@ -335,24 +335,24 @@ Partial Module SettlementFitting
 
         End Function
 
-        Private Function EvaluateCPTFitness(ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, PopulationMember As CptCandidate, _SupportSystemModel As MOD_HelicalPileResults.PYresponse, XMLResults As MOD_Helical.Helical_Pile, ByRef _StructureModel As SummaryTableBuilder.DesignSection, stressBarTable1 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, _PredictiveModel As MOD_HelicalPileResults.HelicalPileResults, BoringIndex As Integer, ByRef resul As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2), ByRef PredictionValue As Double, ByVal Terminate As Boolean) As Double
+        Private Function EvaluateCPTFitness(ByRef project As CountryLookup.ProjectModel, PopulationMember As CptCandidate, _SupportSystemModel As MOD_HelicalPileResults.PYresponse, XMLResults As MOD_Helical.Helical_Pile, ByRef designSection As SummaryTableBuilder.DesignSection, stressBarTable1 As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, _PredictiveModel As MOD_HelicalPileResults.HelicalPileResults, BoringIndex As Integer, ByRef resul As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2), ByRef PredictionValue As Double, ByVal Terminate As Boolean) As Double
             Try
-                _StructureModel.Stages(BoringIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
-                _StructureModel.Stages(BoringIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT = PopulationMember.Values(BoringIndex)
+                designSection.Stages(BoringIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
+                designSection.Stages(BoringIndex).GeneralInfo.PHI_SIDE_LOADTESTFIT = PopulationMember.Values(BoringIndex)
                 Dim idn As New List(Of Double)
-                For i = 0 To _StructureModel.Stages.Count - 1
+                For i = 0 To designSection.Stages.Count - 1
                     idn.Add(PopulationMember.Values(i))
                 Next
 
                 Dim NewModel = New List(Of EarthPressure.SoilLayer2)
                 EarthPressure.SoilLayer2.CopyArray(plist, NewModel, True, True)
 
-                Dim NumberOfNodes = _StructureModel.GetNumberOfStages
+                Dim NumberOfNodes = designSection.GetNumberOfStages
 
                 Dim __StressBarTable As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
                 For _nodeID = 0 To NumberOfNodes
-                    Dim _StressBarTable As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(_StructureModel.ProjectInfo)
-                    _StructureModel.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable)
+                    Dim _StressBarTable As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(designSection.ProjectInfo)
+                    designSection.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable)
                     _StressBarTable.PerformTorqueAnalysis = False
                     _StressBarTable.TorqueFactorProfile = 0
                     _StressBarTable.PerformDepthAnalysis = False
@@ -361,17 +361,17 @@ Partial Module SettlementFitting
                 stressBarTable1.CopyTo(__StressBarTable(BoringIndex))
 
                 Dim __DataSeries1 As New BoringHelpers.Boring(False, False)
-                _SupportedStructureSoilParams.Borings(_StructureModel.BoringIndex).CopyTo(__DataSeries1, False, False)
+                project.Borings(designSection.BoringIndex).CopyTo(__DataSeries1, False, False)
 
-                resul.InitializeResultsetc(XMLResults, _PredictiveModel, _StructureModel)
+                resul.InitializeResultsetc(XMLResults, _PredictiveModel, designSection)
 
-                resul.CalculateSupportCapacities(_StructureModel, XMLResults, NewModel, _PredictiveModel.MyXML, _PredictiveModel, __DataSeries1, NumberOfNodes, __StressBarTable, False, idn, idn, _SupportedStructureSoilParams, True, True)
-                resul.PerformSettlementAnalysis(NewModel, XMLResults, _StructureModel, __StressBarTable, _PredictiveModel, True, _SupportedStructureSoilParams)
+                resul.CalculateSupportCapacities(designSection, XMLResults, NewModel, _PredictiveModel.MyXML, _PredictiveModel, __DataSeries1, NumberOfNodes, __StressBarTable, False, idn, idn, project, True, True)
+                resul.PerformSettlementAnalysis(NewModel, XMLResults, designSection, __StressBarTable, _PredictiveModel, True, project)
 
                 Dim PultGEO = _PredictiveModel.PultGEO(BoringIndex)
 
                 Dim CmaxValue As Double = BinaryResources.GetDouble(286)
-                If _StructureModel.ProjectInfo.UnitSystem > 1 Then CmaxValue = BinaryResources.GetDouble(1688) * _StructureModel.ProjectInfo.z
+                If designSection.ProjectInfo.UnitSystem > 1 Then CmaxValue = BinaryResources.GetDouble(1688) * designSection.ProjectInfo.z
 
                 Return CalculateSettlementFitness(_PredictiveModel.PYresponse(BoringIndex), _SupportSystemModel, BoringIndex, PredictionValue, Terminate, PultGEO, CmaxValue, Nothing, Nothing, BinaryResources.GetDouble(134))
             Catch ex As Exception

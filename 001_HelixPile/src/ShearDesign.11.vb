@@ -16,7 +16,7 @@ Partial Module ShearDesign
         ''' <summary>
         ''' min shear reinf by ShearRebar at dist on L points
         ''' </summary>
-        Public Function Return_minimum_shear_reinf_String_Columns(ByRef RC_Col As SectionModule.ConcreteSection, ByRef ReturnASwProvided As Double, ByRef ReturnAsbProvidedTrue As Double, ByRef Sv As Double, ByRef Sv_true As Double, ByRef fdfe As Double, ByRef Tempstr As String, ByRef new_oa_load_Platform As ProjectInfoHelper.ProjectInfo2, ByRef e_femOut_el_dg As FormulaFormatting.FractionBuilder) As String
+        Public Function Return_minimum_shear_reinf_String_Columns(ByRef RC_Col As SectionModule.ConcreteSection, ByRef ReturnASwProvided As Double, ByRef ReturnAsbProvidedTrue As Double, ByRef Sv As Double, ByRef Sv_true As Double, ByRef fdfe As Double, ByRef Tempstr As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder) As String
 
             Dim AsTemp As Double = RC_Col.RSbot(0).Bar.Diameter * 0.85
 
@@ -26,35 +26,35 @@ Partial Module ShearDesign
             Sv_true = Int(Sv_true / 0.85)
 
             Dim stri As String = RC_Col.ShearRebar.Name & " 8 / " & Sv * 0.85
-            Dim straa As String = RC_Col.ShearRebar.Name & " 8 / " & Sv_true * 0.85
+            Dim minShearRebarText As String = RC_Col.ShearRebar.Name & " 8 / " & Sv_true * 0.85
             Dim Temp_Str As String
 
-            Tempstr = Tempstr & vbNewLine & "Minimum Shear reinforcement (9.6.3.4)" & vbNewLine & straa & vbNewLine
+            Tempstr = Tempstr & vbNewLine & "Minimum Shear reinforcement (9.6.3.4)" & vbNewLine & minShearRebarText & vbNewLine
             Tempstr = Tempstr & vbNewLine & stri & vbNewLine
 
 
             If IsActive Then
                 Temp_Str = "" & ReportModule.SelectConfigTextByIndex(2868) & ""
                 Temp_Str = Temp_Str & " " & RC_Col.ShearRebar.Name & " / " & Sv_true * 0.85 & "mm" & " Max Spacing"
-                e_femOut_el_dg.Formulas.Add(Temp_Str)
+                report.Formulas.Add(Temp_Str)
                 Temp_Str = "" & ReportModule.SelectConfigTextByIndex(2869) & ""
                 Temp_Str = Temp_Str & " " & RC_Col.ShearRebar.Name & " / " & Sv * 0.85 & "mm" & " Max Spacing"
-                e_femOut_el_dg.Formulas.Add(Temp_Str)
+                report.Formulas.Add(Temp_Str)
             End If
 
 
-            Return straa
+            Return minShearRebarText
         End Function
 
 
         ''' <summary>
         ''' min shear reinf by ShearRebar at dist on l points
         ''' </summary>
-        Public Function Return_minimum_shear_reinf_String_Beams(ByRef RC_Beam As SectionModule.ConcreteSection, ByRef ReturnASw As Double, ByRef ReturnAsbProvidedTrue As Double, ByRef Sv As Double, ByRef Tempstr As String, ByRef oa_load_Platform As ProjectInfoHelper.ProjectInfo2, ByRef e_femOut_el_dg As FormulaFormatting.FractionBuilder) As String
+        Public Function Return_minimum_shear_reinf_String_Beams(ByRef RC_Beam As SectionModule.ConcreteSection, ByRef ReturnASw As Double, ByRef ReturnAsbProvidedTrue As Double, ByRef Sv As Double, ByRef Tempstr As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder) As String
 
             Dim D As Double = Return_D(RC_Beam)
 
-            ReturnASw = 0.0625 * D * oa_load_Platform.Span / oa_load_Platform.Clearance
+            ReturnASw = 0.0625 * D * projectInfo.Span / projectInfo.Clearance
 
             ReturnAsbProvidedTrue = ReturnASw
 
@@ -63,27 +63,27 @@ Partial Module ShearDesign
 
 
             Dim stri As String = RC_Beam.ShearRebar.Name & " 8 / " & ReturnASw * 0.85
-            Dim straa As String = RC_Beam.ShearRebar.Name & " 8 / " & ReturnAsbProvidedTrue * 0.85
+            Dim minShearRebarText As String = RC_Beam.ShearRebar.Name & " 8 / " & ReturnAsbProvidedTrue * 0.85
             Dim Temp_Str As String
 
-            Tempstr = Tempstr & vbNewLine & "Minimum Shear reinforcement (11.4.6.3)" & vbNewLine & straa & vbNewLine
+            Tempstr = Tempstr & vbNewLine & "Minimum Shear reinforcement (11.4.6.3)" & vbNewLine & minShearRebarText & vbNewLine
             Tempstr = Tempstr & vbNewLine & stri & vbNewLine
 
 
             If IsActive Then
                 Temp_Str = "" & ReportModule.SelectConfigTextByIndex(2867) & ""
                 Temp_Str = Temp_Str & " " & RC_Beam.ShearRebar.Name & " / " & ReturnAsbProvidedTrue * 0.85 & "mm" & " Max Spacing"
-                e_femOut_el_dg.Formulas.Add(Temp_Str)
+                report.Formulas.Add(Temp_Str)
 
             End If
 
-            Return straa
+            Return minShearRebarText
         End Function
 
 
 #End Region
 
-        Public Sub Calculate_Shear_Reinforcement_for_Beam(ByRef Span_i As SectionXmlHelper.ConcreteElement, ByRef e_femOut_el As FormulaFormatting.FractionBuilder, ByRef PPN As ConcreteCodeDefaults.ConcreteCode, ByRef new_oa_load_Platform As ProjectInfoHelper.ProjectInfo2)
+        Public Sub Calculate_Shear_Reinforcement_for_Beam(ByRef Span_i As SectionXmlHelper.ConcreteElement, ByRef report As FormulaFormatting.FractionBuilder, ByRef PPN As ConcreteCodeDefaults.ConcreteCode, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             ReportPrimary = "Shear Reinforcement Force : Center"
 
             ReportPrimary &= vbNewLine & "Is there Shear reinforcement ?"
@@ -94,17 +94,17 @@ Partial Module ShearDesign
 
             ReportPrimary &= vbNewLine & "Is the shear reinforcement at center at least the minimum shear reinforcement ?"
 
-            e_femOut_el.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
-            e_femOut_el.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2870) & "")
-            e_femOut_el.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
+            report.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
+            report.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2870) & "")
+            report.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
 
-            e_femOut_el.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
-            e_femOut_el.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2871) & "")
-            e_femOut_el.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
+            report.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
+            report.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2871) & "")
+            report.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
 
             'Shear Reinforcement Force : Start
             Dim NEd(2) As Boolean
-            Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(0), ReportPrimary, new_oa_load_Platform, PPN, e_femOut_el, NEd(0), True, Return_Ned(Span_i, 0), Return_VED(Span_i, 0), Return_VE1(Span_i, 0), Span_i.Type, Return_MedZ(Span_i, 0))
+            Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(0), ReportPrimary, projectInfo, PPN, report, NEd(0), True, Return_Ned(Span_i, 0), Return_VED(Span_i, 0), Return_VE1(Span_i, 0), Span_i.Type, Return_MedZ(Span_i, 0))
 
             'Shear Reinforcement Force : End
             ReportSecondary = "Shear Reinforcement Force : End"
@@ -117,11 +117,11 @@ Partial Module ShearDesign
 
             ReportSecondary &= vbNewLine & "Is the shear reinforcement at End at least the minimum shear reinforcement ?"
 
-            e_femOut_el.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
-            e_femOut_el.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2872) & "")
-            e_femOut_el.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
+            report.Formulas.Add("EQU 0 = 1  ; Is there Shear reinforcement ? = No ")
+            report.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(2872) & "")
+            report.Formulas.Add("6.2.3 (7) Minimum shear reinforcement can be omitted in members of minor importance, as defined in the National Annex")
 
-            Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(2), ReportSecondary, new_oa_load_Platform, PPN, e_femOut_el, NEd(2), True, Return_Ned(Span_i, 2), Return_VED(Span_i, 2), Return_VE1(Span_i, 2), Span_i.Type, Return_MedZ(Span_i, 2))
+            Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(2), ReportSecondary, projectInfo, PPN, report, NEd(2), True, Return_Ned(Span_i, 2), Return_VED(Span_i, 2), Return_VE1(Span_i, 2), Span_i.Type, Return_MedZ(Span_i, 2))
 
             Span_i.ConcreteSections(0).Shear_Spacing = Int(Span_i.ConcreteSections(0).ShearSpacingVertical)
             Span_i.ConcreteSections(0).Shear_Spacing_Critical = Int(Span_i.ConcreteSections(0).Sv_crit)
@@ -137,7 +137,7 @@ Partial Module ShearDesign
                 Dim VEc As Double = Return_VED(Span_i, 1)
                 Span_i.BottomLoads(1).c = AcrosL_C
 
-                Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(1), ReportCritical, new_oa_load_Platform, PPN, e_femOut_el, NEd(1), False, NEdC, VEc, 0, Span_i.Type, Return_MedZ(Span_i, 1))
+                Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(1), ReportCritical, projectInfo, PPN, report, NEd(1), False, NEdC, VEc, 0, Span_i.Type, Return_MedZ(Span_i, 1))
 
                 Span_i.ConcreteSections(1).Shear_Spacing = Int(Span_i.ConcreteSections(1).ShearSpacingVertical)
             Else
@@ -162,8 +162,8 @@ Partial Module ShearDesign
             Next
 
             If NEdagree = False Then
-                e_femOut_el.Add_SimpleText("Return Shear Reinforcement Table")
-                e_femOut_el.Add_SimpleText("No Shear reinforcement is required")
+                report.Add_SimpleText("Return Shear Reinforcement Table")
+                report.Add_SimpleText("No Shear reinforcement is required")
                 Span_i.Offsets = Nothing
                 Exit Sub
             End If
@@ -179,9 +179,9 @@ Partial Module ShearDesign
             If PPN.IsACI Then
                 d = Return_D(Span_i, 0)
 
-                e_femOut_el.Add_SimpleText("Critical Length Lc = 2*d")
+                report.Add_SimpleText("Critical Length Lc = 2*d")
 
-                ACI_ShearBeam_ReturnCriticalCenterLengths(Span_i, Ln, LL, e_femOut_el, new_oa_load_Platform)
+                ACI_ShearBeam_ReturnCriticalCenterLengths(Span_i, Ln, LL, report, projectInfo)
 
                 Lneed = LL - Ln
 
@@ -200,8 +200,8 @@ Partial Module ShearDesign
                     Span_i.Lcrit_Start = dist * (Int(Span_i.Lcrit_Start / dist) + 1)
                     Span_i.Lcrit_End = dist * (Int(Span_i.Lcrit_End / dist) + 1)
 
-                    e_femOut_el.Add_SimpleEqual("mesages361", "mesages356", CStr(Math.Round(Span_i.Lcrit_Start, 3)), new_oa_load_Platform.Panel)
-                    e_femOut_el.Add_SimpleEqual("mesages362", "mesages356", CStr(Math.Round(Span_i.Lcrit_End, 3)), new_oa_load_Platform.Panel)
+                    report.Add_SimpleEqual("mesages361", "mesages356", CStr(Math.Round(Span_i.Lcrit_Start, 3)), projectInfo.Panel)
+                    report.Add_SimpleEqual("mesages362", "mesages356", CStr(Math.Round(Span_i.Lcrit_End, 3)), projectInfo.Panel)
 
 
                     Lneed = Span_i.Length - Span_i.Lcrit_Start - Span_i.Lcrit_End
@@ -221,12 +221,12 @@ Partial Module ShearDesign
 
             If PPN.IsACI = False Then
 
-                Calculate_Shear_reinf_possitions_Table_Beams(Span_i, L, d, Lneed, new_oa_load_Platform)
+                Calculate_Shear_reinf_possitions_Table_Beams(Span_i, L, d, Lneed, projectInfo)
 
             Else
 
 
-                Calculate_Shear_reinf_possitions_Table_Beams(Span_i, L, Span_i.Lcrit_Start, Span_i.Lcrit_End, Lneed, new_oa_load_Platform)
+                Calculate_Shear_reinf_possitions_Table_Beams(Span_i, L, Span_i.Lcrit_Start, Span_i.Lcrit_End, Lneed, projectInfo)
 
             End If
 

@@ -125,18 +125,18 @@ Partial Friend Module ShearDesign
 
         End Function
 
-        Public Function Return_d_div_h(ByRef B As SectionModule.ConcreteSection, ByRef H As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef CoDobj As FormulaFormatting.FractionBuilder) As Double
+        Public Function Return_d_div_h(ByRef B As SectionModule.ConcreteSection, ByRef H As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Double
             Dim X As Double = B.RSbot(BinaryResources.GetInt(1)).CentreCoord / H
 
             If B.Type = BinaryResources.GetInt(IndexFifteen) Then
                 section_check += TextDecoder.Decode("                        Bottom Bar (a2/h2) = ", 63655) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 61453)
                 If ocify Then
-                    CoDobj.Formulas.Add(TextDecoder.Decode("a2/h2= ", 63257) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
+                    report.Formulas.Add(TextDecoder.Decode("a2/h2= ", 63257) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
                 End If
             Else
                 section_check += TextDecoder.Decode("                        Bottom Bar (a2/h2) = ", 60504) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 61453)
                 If ocify Then
-                    CoDobj.Formulas.Add(TextDecoder.Decode("a2/h2= ", 61079) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
+                    report.Formulas.Add(TextDecoder.Decode("a2/h2= ", 61079) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
                 End If
             End If
 
@@ -171,16 +171,16 @@ Partial Friend Module ShearDesign
             End Select
         End Function
 
-        Public Function Return_Comp_Moment(ByRef Myy As Double, ByRef Mzz As Double, ByRef O As ProjectInfoHelper.ProjectInfo2, ByRef CoDobj As FormulaFormatting.FractionBuilder) As Double
+        Public Function Return_Comp_Moment(ByRef Myy As Double, ByRef Mzz As Double, ByRef O As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder) As Double
             Dim M As Double = Math.Sqrt(Math.Pow(Myy, BinaryResources.GetDouble(DepthDivisor)) + Math.Pow(Mzz, BinaryResources.GetDouble(DepthDivisor)))
             If ShearDesign.IsActive Then
-                CoDobj.Formulas.Add(TextDecoder.Decode("", 59652) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2873)) & TextDecoder.Decode(" )", 58919))
-                CoDobj.Formulas.Add(TextDecoder.Decode("Medx = SQRT(MyEd^2 + MzEd^2)= ", 60861) & Math.Round(M, BinaryResources.GetInt(2)) & TextDecoder.Decode(" kN.m ( ", 62291) & O.Packaging & TextDecoder.Decode(" )", 58919))
+                report.Formulas.Add(TextDecoder.Decode("", 59652) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2873)) & TextDecoder.Decode(" )", 58919))
+                report.Formulas.Add(TextDecoder.Decode("Medx = SQRT(MyEd^2 + MzEd^2)= ", 60861) & Math.Round(M, BinaryResources.GetInt(2)) & TextDecoder.Decode(" kN.m ( ", 62291) & O.Packaging & TextDecoder.Decode(" )", 58919))
             End If
             Return M
         End Function
 
-        Public Function Return_v_col(ByRef B As SectionModule.ConcreteSection, ByRef Ved As Double, ByRef bw As Double, ByRef d As Double, ByRef Lamda As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef CoDobj As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function Return_v_col(ByRef B As SectionModule.ConcreteSection, ByRef Ved As Double, ByRef bw As Double, ByRef d As Double, ByRef Lamda As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
             Dim X As Double
 
             If B.Type = BinaryResources.GetInt(IndexFifteen) Then
@@ -193,26 +193,26 @@ Partial Friend Module ShearDesign
             section_check += TextDecoder.Decode("Stress of Concrete Rod :", 63497) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa", 62430)
 
             If ocify Then
-                CoDobj.Formulas.Add(TextDecoder.Decode("Calc V2,Ed ", 61304) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2874)) & TextDecoder.Decode("≤ vRd,max ", 62649))
+                report.Formulas.Add(TextDecoder.Decode("Calc V2,Ed ", 61304) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2874)) & TextDecoder.Decode("≤ vRd,max ", 62649))
                 If B.Type = BinaryResources.GetInt(IndexFifteen) Then
-                    CoDobj.Formulas.Add(TextDecoder.Decode("Stress of Concrete Rod = ", 62728) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa ", 62649))
+                    report.Formulas.Add(TextDecoder.Decode("Stress of Concrete Rod = ", 62728) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa ", 62649))
                 Else
-                    CoDobj.Formulas.Add(TextDecoder.Decode("Stress of Concrete Rod = ", 57603) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa ", 62649))
+                    report.Formulas.Add(TextDecoder.Decode("Stress of Concrete Rod = ", 57603) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa ", 62649))
                 End If
             End If
 
             Return X
         End Function
 
-        Public Function Return_mm_circ_col(ByRef Ved As Double, ByRef Rcirc As Double, ByRef fck As Double, ByRef d As Double, ByRef section_check As String, ByRef CoDobj As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function Return_mm_circ_col(ByRef Ved As Double, ByRef Rcirc As Double, ByRef fck As Double, ByRef d As Double, ByRef section_check As String, ByRef report As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
             Dim X As Double = Math.Abs(Ved * O.Scale) / (BinaryResources.GetDouble(397) * Math.Pow(fck, BinaryResources.GetDouble(43)) * d * O.Ratio)
 
             section_check += TextDecoder.Decode("✓ Stress of Th cylinder within the limits       ", 62926)
             section_check += TextDecoder.Decode("Stress of Concrete cylinder pipe= ", 62472) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  N/mm^2", 57367)
 
             If ShearDesign.IsActive Then
-                CoDobj.Formulas.Add(TextDecoder.Decode("check max Stress of Concrete", 61601) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2875)) & TextDecoder.Decode("                                           ✓ ok", 61909))
-                CoDobj.Formulas.Add(TextDecoder.Decode("Stress of Concrete cylinder pipe= ", 58971) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  N/mm^2", 61902))
+                report.Formulas.Add(TextDecoder.Decode("check max Stress of Concrete", 61601) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2875)) & TextDecoder.Decode("                                           ✓ ok", 61909))
+                report.Formulas.Add(TextDecoder.Decode("Stress of Concrete cylinder pipe= ", 58971) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  N/mm^2", 61902))
             End If
 
             Return X

@@ -16,7 +16,7 @@ Partial Module ShearDesign
         ''' <param name="d">Στατικό ύψος διατομής σε m</param>
         ''' <param name="MatName">Ονομασία Υλικού με το οποίο αποθηκεύονται τα αποτελέσματα σε string</param>
         ''' <returns>Ελάχιστο εμβαδόν οπλισμού σε τ.μ</returns>
-        Public Function Return_As_col_min(ByRef ConcrSect As SectionModule.ConcreteSection, ByRef h As Double, ByRef b As Double, ByRef Ned As Double, ByRef d As Double, ByRef MatName As String, ByRef ConcreteMat As ProjectInfoHelper.ProjectInfo2, ByRef Mat As FormulaFormatting.FractionBuilder, ByRef i As ConcreteCodeDefaults.ConcreteCode) As Double
+        Public Function Return_As_col_min(ByRef ConcrSect As SectionModule.ConcreteSection, ByRef h As Double, ByRef b As Double, ByRef Ned As Double, ByRef d As Double, ByRef MatName As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder, ByRef i As ConcreteCodeDefaults.ConcreteCode) As Double
 
             Dim Ast_min_col As Double
 
@@ -29,7 +29,7 @@ Partial Module ShearDesign
                 'Άρθρο 9.5.2(3)
                 'Συνιστώμενο ελάχιστο ποσοστό οπλισμού Β500c
                 Dim ro_min1 As Double
-                ro_min1 = BinaryResources.GetDouble(IndexSixteen) * d / (Ned * ConcreteMat.Ratio)
+                ro_min1 = BinaryResources.GetDouble(IndexSixteen) * d / (Ned * projectInfo.Ratio)
                 'Συνιστώμενο ελάχιστο ποσοστό οπλισμού Β500σ
                 Dim ro_min2 As Double
                 If ConcrSect.Type = BinaryResources.GetInt(IndexFifteen) Then
@@ -44,26 +44,26 @@ Partial Module ShearDesign
                 parts(BinaryResources.GetInt(0)) = " As,min= "
                 parts(BinaryResources.GetInt(3)) = CStr(Math.Round(Ast_min_col, BinaryResources.GetInt(2)))
                 parts(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 58352)
-                parts(BinaryResources.GetInt(IndexFifteen)) = ConcreteMat.Texture
+                parts(BinaryResources.GetInt(IndexFifteen)) = projectInfo.Texture
                 parts(BinaryResources.GetInt(IndexSixteen)) = TextDecoder.Decode("", 58283)
                 MatName = String.Concat(parts)
                 If IsActive Then
-                    Mat.Formulas.Add("Amin  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2879)) & "m2.")
+                    report.Formulas.Add("Amin  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2879)) & "m2.")
                     Dim stx As String = "Ελάχιστο Εμβαδόν οπλισμού: As,min  = "
                     stx = stx & TextDecoder.Decode("", 60086) & CStr(Math.Round(Ast_min_col, BinaryResources.GetInt(2))) & " m2."
-                    Mat.Formulas.Add(stx)
+                    report.Formulas.Add(stx)
                 End If
 
             ElseIf i.IsACI() Then
 
-                Ast_min_col = ACI_Column_MinimumReinforcement(ConcrSect, Mat, ConcreteMat)
+                Ast_min_col = ACI_Column_MinimumReinforcement(ConcrSect, report, projectInfo)
 
             End If
 
             Return Ast_min_col
 
         End Function
-        Public Function Return_As_col_min_EC8(ByRef seismicBeam As SectionXmlHelper.ConcreteElement, ByRef ielem As Integer, ByRef b1 As Double, ByRef h1 As Double, ByRef d1 As Double, ByRef d2 As Double, ByRef MatName As String, ByRef ConcreteMat As ProjectInfoHelper.ProjectInfo2, ByRef Mat As FormulaFormatting.FractionBuilder) As Double
+        Public Function Return_As_col_min_EC8(ByRef seismicBeam As SectionXmlHelper.ConcreteElement, ByRef ielem As Integer, ByRef b1 As Double, ByRef h1 As Double, ByRef d1 As Double, ByRef d2 As Double, ByRef MatName As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder) As Double
             Dim Ast_min_col As Double
 
             'Άρθρο 5.4.3.2.1
@@ -82,13 +82,13 @@ Partial Module ShearDesign
             parts(BinaryResources.GetInt(0)) = " As,min= "
             parts(BinaryResources.GetInt(3)) = CStr(Math.Round(Ast_min_col, BinaryResources.GetInt(2)))
             parts(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 57590)
-            parts(BinaryResources.GetInt(IndexFifteen)) = ConcreteMat.Texture
+            parts(BinaryResources.GetInt(IndexFifteen)) = projectInfo.Texture
             parts(BinaryResources.GetInt(IndexSixteen)) = TextDecoder.Decode("", 61018)
             MatName = String.Concat(parts)
             If IsActive Then
-                Mat.Formulas.Add("Amin  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2879)) & "m2.")
+                report.Formulas.Add("Amin  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2879)) & "m2.")
                 Dim stx As String = "Ελάχιστο Εμβαδόν οπλισμού: As,min  = " & CStr(Math.Round(Ast_min_col, BinaryResources.GetInt(3))) & " m2."
-                Mat.Formulas.Add(stx)
+                report.Formulas.Add(stx)
             End If
             Return Ast_min_col
         End Function
@@ -100,7 +100,7 @@ Partial Module ShearDesign
         ''' <param name="b">Πλάτος διατομής σε m</param>
         ''' <param name="MatName">Ονομασία Υλικού με το οποίο αποθηκεύονται τα αποτελέσματα σε string</param>
         ''' <returns>Μέγιστο εμβαδόν οπλισμού σε τ.μ</returns>
-        Public Function Return_As_col_max(ByRef ConcrSect As SectionModule.ConcreteSection, ByRef h As Double, ByRef b As Double, ByRef MatName As String, ByRef ConcreteMat As ProjectInfoHelper.ProjectInfo2, ByRef Mat As FormulaFormatting.FractionBuilder, ByRef i As ConcreteCodeDefaults.ConcreteCode) As Double
+        Public Function Return_As_col_max(ByRef ConcrSect As SectionModule.ConcreteSection, ByRef h As Double, ByRef b As Double, ByRef MatName As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder, ByRef i As ConcreteCodeDefaults.ConcreteCode) As Double
 
             Dim Ast_max_col As Double
 
@@ -118,19 +118,19 @@ Partial Module ShearDesign
                 parts(BinaryResources.GetInt(0)) = " As,max= "
                 parts(BinaryResources.GetInt(3)) = CStr(Math.Round(Ast_max_col, BinaryResources.GetInt(2)))
                 parts(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 59260)
-                parts(BinaryResources.GetInt(IndexFifteen)) = ConcreteMat.Texture
+                parts(BinaryResources.GetInt(IndexFifteen)) = projectInfo.Texture
                 parts(BinaryResources.GetInt(IndexSixteen)) = TextDecoder.Decode("", 59597)
                 MatName = String.Concat(parts)
 
                 If IsActive Then
-                    Mat.Formulas.Add("Amax  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2880)) & "m2.")
+                    report.Formulas.Add("Amax  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2880)) & "m2.")
                     Dim stx As String = "Εμβαδόν οπλισμού: As,max  = " & CStr(Math.Round(Ast_max_col, BinaryResources.GetInt(3))) & " m2."
-                    Mat.Formulas.Add(stx)
+                    report.Formulas.Add(stx)
                 End If
 
             Else
 
-                Ast_max_col = ACI_Column_MaximumReinforcement(ConcrSect, Mat, ConcreteMat)
+                Ast_max_col = ACI_Column_MaximumReinforcement(ConcrSect, report, projectInfo)
 
             End If
 
@@ -151,7 +151,7 @@ Partial Module ShearDesign
         Public Function Return_Graph_Omega(ByRef ConcrSect As SectionModule.ConcreteSection, ByRef ypa As Integer, ByRef h1 As Double, ByRef b1 As Double, ByRef Ned As Double, ByRef Nrd As Double, ByRef Omega As Double, ByRef Rst_param As String) As Boolean
 
             Dim bIsInterpolationSuccesfullyApplied As Boolean
-            Dim pino As System.Drawing.Image
+            Dim sectorImage As System.Drawing.Image
             Dim stx, sty As String
             Dim i1 As Integer
             Dim rst1 As New PlotHelpers.SectorScale
@@ -218,13 +218,13 @@ Partial Module ShearDesign
 
             rst1.ReadXML(sty, il1)
 
-            pino = System.Drawing.Image.FromFile(stx)
+            sectorImage = System.Drawing.Image.FromFile(stx)
 
             If isSquare = False Then
-                bIsInterpolationSuccesfullyApplied = rst1.ReturnValueFromSectorVal(pino, Ned, hmax, hmin, il1, DefaultSuffix, Omega)
+                bIsInterpolationSuccesfullyApplied = rst1.ReturnValueFromSectorVal(sectorImage, Ned, hmax, hmin, il1, DefaultSuffix, Omega)
             Else
                 Dim H_eq As Double = Sqrt(hmax ^ BinaryResources.GetDouble(DepthDivisor) + hmin ^ BinaryResources.GetDouble(DepthDivisor))
-                bIsInterpolationSuccesfullyApplied = rst1.ReturnValueFromSectorVal(pino, BinaryResources.GetDouble(8), H_eq, Ned, il1, DefaultSuffix, Omega)
+                bIsInterpolationSuccesfullyApplied = rst1.ReturnValueFromSectorVal(sectorImage, BinaryResources.GetDouble(8), H_eq, Ned, il1, DefaultSuffix, Omega)
             End If
 
             If bIsInterpolationSuccesfullyApplied = True Then
@@ -276,16 +276,16 @@ Partial Module ShearDesign
         ''' <param name="Ji">Εμβαδόν ράβδου σε m²</param>
         ''' <param name="nbars">Αριθμός ράβδων</param>
         ''' <param name="MatName">Ονομασία Υλικού με το οποίο αποθηκεύονται τα αποτελέσματα σε string.</param>
-        ''' <param name="ConcreteMat">Κλάση Υλικού</param>
+        ''' <param name="projectInfo">Κλάση Υλικού</param>
         ''' <returns>Αξονική αντοχή ιδανικής διατομής</returns>
-        Public Function Return_Nrd(ByRef SeismicBeam As SectionXmlHelper.ConcreteElement, ByRef ielem As Integer, ByRef b1 As Double, ByRef h1 As Double, ByRef Ji As Double, ByRef nbars As Double, ByRef fyd As Double, ByRef MatName As String, ByRef ConcreteMat As ProjectInfoHelper.ProjectInfo2, ByRef Mat As FormulaFormatting.FractionBuilder) As Double
+        Public Function Return_Nrd(ByRef SeismicBeam As SectionXmlHelper.ConcreteElement, ByRef ielem As Integer, ByRef b1 As Double, ByRef h1 As Double, ByRef Ji As Double, ByRef nbars As Double, ByRef fyd As Double, ByRef MatName As String, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder) As Double
 
             'Ιδανικός Οπλισμός υποστυλώματος
             'Άρθρο 2.b2.3.2.1(1) 5.4.3.2.2 Ικανοτικός σχεδιασμός υποστυλωμάτων
 
             Dim Nrd As Double
 
-            Nrd = b1 * h1 * Ji * ConcreteMat.Ratio + fyd * nbars * ConcreteMat.Ratio
+            Nrd = b1 * h1 * Ji * projectInfo.Ratio + fyd * nbars * projectInfo.Ratio
 
             MatName &= TextDecoder.Decode("", 62672)
             Dim parts As String() = New String(BinaryResources.GetInt(IndexSeventeen) - 1) {}
@@ -293,13 +293,13 @@ Partial Module ShearDesign
             parts(BinaryResources.GetInt(0)) = " Nrd = "
             parts(BinaryResources.GetInt(3)) = CStr(Math.Round(Nrd, BinaryResources.GetInt(2)))
             parts(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 62249)
-            parts(BinaryResources.GetInt(IndexFifteen)) = ConcreteMat.Material
+            parts(BinaryResources.GetInt(IndexFifteen)) = projectInfo.Material
             parts(BinaryResources.GetInt(IndexSixteen)) = TextDecoder.Decode("", 58682)
             MatName = String.Concat(parts)
             If IsActive Then
-                Mat.Formulas.Add("Nrd  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2881)) & "kN.")
+                report.Formulas.Add("Nrd  = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2881)) & "kN.")
                 Dim stx As String = TextDecoder.Decode("", 57968) & CStr(Math.Round(Nrd, BinaryResources.GetInt(2))) & "kN."
-                Mat.Formulas.Add(stx)
+                report.Formulas.Add(stx)
             End If
             Return Nrd
 

@@ -333,21 +333,21 @@ Public Class sTextType
         Dim retmx As System.Drawing.Drawing2D.Matrix
         retmx = g.Transform
         Dim bru As System.Drawing.SolidBrush
-        Dim priceTaxtFont As Font
-        priceTaxtFont = entColl.getFont(Height * 1)
+        Dim textFont As Font
+        textFont = entColl.getFont(Height * 1)
         g.TranslateTransform(Position.X, -Position.Y)
         If Rotation <> 0 Then g.RotateTransform(-Val(Rotation))
         bru = entColl.getBrushFromColor(color, layer)
-        Dim fff As SizeF
-        fff = g.MeasureString(text, priceTaxtFont, New PointF(0, 0), StringFormat.GenericTypographic)
-        Dim xxx As Single = 0 'justify left from this point
+        Dim textSize As SizeF
+        textSize = g.MeasureString(text, textFont, New PointF(0, 0), StringFormat.GenericTypographic)
+        Dim xOffset As Single = 0 'justify left from this point
         If Alignment = TextModeA Then
-            xxx = -fff.Width / 2
+            xOffset = -textSize.Width / 2
         ElseIf Alignment = TextModeB Then 'destra
-            xxx = -fff.Width
+            xOffset = -textSize.Width
         End If
         Try
-            g.DrawString(text, priceTaxtFont, bru, xxx, -fff.Height * 0.37)
+            g.DrawString(text, textFont, bru, xOffset, -textSize.Height * 0.37)
         Catch Excep As Exception
 
         End Try
@@ -427,15 +427,15 @@ Public Class sArcType
     Friend Overrides Function Draw(ByRef g As System.Drawing.Graphics, ByRef entColl As classEntitiesCollection, ByRef k As Double) As Boolean
         Draw = False
         Dim pn = entColl.getPenFromAttributes(Me, k)
-        Dim asd As Single
+        Dim arcStartAngle As Single
         Dim delta As Single
-        asd = 90 - StartAngle
+        arcStartAngle = 90 - StartAngle
         delta = EndAngle - StartAngle
-        If (asd < 0) Then asd += 360
+        If (arcStartAngle < 0) Then arcStartAngle += 360
         If (delta < 0) Then delta += 360
         Dim rect = getBoundBox()
         Try
-            g.DrawArc(pn, rect.X, -rect.Y, rect.Width, rect.Height, asd, delta)
+            g.DrawArc(pn, rect.X, -rect.Y, rect.Width, rect.Height, arcStartAngle, delta)
         Catch Excep As Exception
         End Try
     End Function

@@ -49,8 +49,7 @@ Class classProject
     End Function
 
     Friend Function getMaxSectionIndex() As Integer
-        Dim index As Integer = 0
-        Return index
+        Return 0
 
     End Function
 

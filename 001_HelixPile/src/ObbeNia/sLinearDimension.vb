@@ -80,8 +80,7 @@ Namespace ObbeNia
         End Function
 
         Function length() As Double
-            Dim l As Double = _vertices(0).distanceToVertex(_vertices(1))
-            Return l
+            Return _vertices(0).distanceToVertex(_vertices(1))
         End Function
 
         Function getMidPoint() As sVertexType
