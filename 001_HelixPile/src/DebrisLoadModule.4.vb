@@ -296,7 +296,7 @@ Partial Friend Module DebrisLoadModule
         End Function
 
         Public Shared Function DebrisImpactSmallVessel(ByRef job As ProjectInfoHelper.ProjectInfo2, ByRef scalculs As FormulaFormatting.FractionBuilder) As Double
-            Dim VesselDebrisDesignImpactForce As Double = 1000 * 9.81 * (1.2 / 1.5)
+            Dim VesselDebrisDesignImpactForce As Double = 1000 * gravity * (1.2 / 1.5)
             If job.UnitSystem > 0 Then
                 VesselDebrisDesignImpactForce *= UnitConversions.DetermineUnitConvertorForce(0, job.UnitSystem)
             End If
