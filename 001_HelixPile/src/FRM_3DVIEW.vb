@@ -631,7 +631,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).SoilTypeIndex).Color)
+                PlotRenderer.renderBox(xmid, ymid, yt0, BoxLength, BoxWidth, yt0 - yb0, 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).SoilTypeIndex).Color)
 
             Next
 
@@ -663,7 +663,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).SoilTypeIndex).Color)
+                PlotRenderer.renderBox(xmid, ymid, yt0, BoxLength, BoxWidth, yt0 - yb0, 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).SoilTypeIndex).Color)
 
             Next
 

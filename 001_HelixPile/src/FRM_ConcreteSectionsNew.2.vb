@@ -14,10 +14,10 @@ Partial Public Class FRM_ConcreteSectionsNew
     ''' These start values are read from BinaryResources, so changing them means changing the
     ''' resource entries, not these lines.
     ''' </summary>
-    Private _rowCount As Integer = BinaryResources.GetInt(1)
-    Private _columnCount As Integer = BinaryResources.GetInt(0)
-    Private _selectedIndex As Integer = BinaryResources.GetInt(3)
-    Private _layerCount As Integer = BinaryResources.GetInt(2)
+    Private _addMode As Integer = BinaryResources.GetInt(1)
+    Private _addModeLine As Integer = BinaryResources.GetInt(0)
+    Private _addModeSingle As Integer = BinaryResources.GetInt(3)
+    Private _addModeCircular As Integer = BinaryResources.GetInt(2)
     ''' <summary>
     ''' These are instance fields, so each open form gets its own pair of node objects.
     ''' </summary>

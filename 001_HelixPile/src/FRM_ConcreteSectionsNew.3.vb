@@ -31,7 +31,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         ReinforcementComboBox.SelectedIndex = 0
 
 
-        Me._pendingCount = nW
+        Me._formType = nW
         Select Case nW
             Case 0
                 GoTo 1
@@ -162,7 +162,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         ReinforcementComboBox.SelectedIndex = 0
         DetailsGroupBox.Enabled = False
         NameTextBox.Enabled = False
-        Me._pendingCount = myTYPE
+        Me._formType = myTYPE
         Select Case myTYPE
             Case 0
                 Me._isLoaded = True
@@ -250,7 +250,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         ReinforcementComboBox.SelectedIndex = 0
         DetailsGroupBox.Enabled = True
         NameTextBox.Enabled = True
-        Me._pendingCount = nWaleIndicator
+        Me._formType = nWaleIndicator
         Select Case nWaleIndicator
             Case 0
                 Me._isLoaded = True

@@ -127,7 +127,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             If tmpIndex >= 0 Then
                 UpdateMyWaleForm(_sections(tmpIndex))
             End If
-            Me._thresholdValue = Me._rebarGroups(tmpIndex).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, _elementKey)
+            Me._drawScale = Me._rebarGroups(tmpIndex).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, _elementKey)
             Me.Invalidate()
         Catch
         End Try
@@ -196,7 +196,7 @@ Salto:
             _sections(tmpIndex).RStop(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
             _sections(tmpIndex).RStop(0).Bar.SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Bar.SteelArea, 2)
             _sections(tmpIndex).RStop(0).SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Position2 * _sections(tmpIndex).RStop(0).Bar.SteelArea, 2)
-            If _pendingCount = 1 Then
+            If _formType = 1 Then
                 _sections(tmpIndex).RSbot(0).Bar = _sections(tmpIndex).RStop(0).Bar
                 _sections(tmpIndex).RSbot(0).Position2 = _sections(tmpIndex).RStop(0).Position2
                 _sections(tmpIndex).RSbot(0).SteelArea = _sections(tmpIndex).RStop(0).SteelArea

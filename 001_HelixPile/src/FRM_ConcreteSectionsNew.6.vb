@@ -102,9 +102,9 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
     Private Sub TOG_Add_Line_PressedChanged(sender As System.Object, e As System.EventArgs) Handles LineToggle.Click
-        _rowCount = 0
+        _addMode = 0
         If LineToggle.Pressed Then
-            _rowCount = _columnCount
+            _addMode = _addModeLine
             SingleToggle.Pressed = False
             CircularToggle.Pressed = False
             _barSets = Nothing
@@ -112,9 +112,9 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
     Private Sub TOG_Add_Single_PressedChanged(sender As System.Object, e As System.EventArgs) Handles SingleToggle.Click
-        _rowCount = 0
+        _addMode = 0
         If SingleToggle.Pressed Then
-            _rowCount = _selectedIndex
+            _addMode = _addModeSingle
             LineToggle.Pressed = False
             CircularToggle.Pressed = False
             _barSets = Nothing
@@ -122,9 +122,9 @@ Partial Public Class FRM_ConcreteSectionsNew
     End Sub
 
     Private Sub TOG_Add_Circular_PressedChanged(sender As System.Object, e As System.EventArgs) Handles CircularToggle.Click
-        _rowCount = 0
+        _addMode = 0
         If CircularToggle.Pressed Then
-            _rowCount = _layerCount
+            _addMode = _addModeCircular
             LineToggle.Pressed = False
             SingleToggle.Pressed = False
             _barSets = Nothing
@@ -135,7 +135,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         CircularToggle.Pressed = False
         LineToggle.Pressed = False
         SingleToggle.Pressed = False
-        _rowCount = 0
+        _addMode = 0
     End Sub
 
     Private Sub ShowOrHideShearBarNumbers(ByRef section As SectionModule.ConcreteSection)
@@ -155,7 +155,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         Dim i = SectionList.SelectedIndex
         Me._sections(i).HasSteelBeams = HasSteelSectionsCheckBox.Checked
         i = SectionList.SelectedIndex
-        Me._thresholdValue = Me._rebarGroups(i).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, Me._elementKey)
+        Me._drawScale = Me._rebarGroups(i).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, Me._elementKey)
         Invalidate()
         DrawPictureBox.Invalidate()
 
@@ -301,7 +301,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         Me._sections(i).SteelSecHasConc = SteelSecHasConcCheckBox.Checked
 
         i = SectionList.SelectedIndex
-        Me._thresholdValue = Me._rebarGroups(i).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, Me._elementKey)
+        Me._drawScale = Me._rebarGroups(i).SetDrawScale(0, 0, DrawPictureBox.Height, DrawPictureBox.Width, Me._elementKey)
         Invalidate()
         DrawPictureBox.Invalidate()
 
@@ -427,7 +427,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             Me._sections(i).Prestress.PrestressBarIndex = Math.Max(MaterialTypeComboBox.SelectedIndex, 0)
             If MaterialTypeComboBox.SelectedIndex < 3 Then
                 Me._sections(i).Prestress.PrestressMatType = 3
-            ElseIf MaterialTypeComboBox.SelectedIndex < CInt(PTFORESTALE) Then
+            ElseIf MaterialTypeComboBox.SelectedIndex < PTFORESTALE Then
                 Me._sections(i).Prestress.PrestressMatType = 1
             Else
                 Me._sections(i).Prestress.PrestressMatType = 0

@@ -66,8 +66,8 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             If m1 > BinaryResources.GetDouble(88) Then HBox.Text = "0"
-            Dim hdeg As Double = HBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.Height = hdeg
+            Dim prestressHeight As Double = HBox.Text
+            _sections(SectionList.SelectedIndex).Prestress.Height = prestressHeight
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)
@@ -89,8 +89,8 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             If m1 > BinaryResources.GetDouble(88) Then JackMaxPTextBox.Text = "0"
-            Dim hdeg As Double = JackMaxPTextBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.jackPercentage = hdeg
+            Dim jackPercentage As Double = JackMaxPTextBox.Text
+            _sections(SectionList.SelectedIndex).Prestress.jackPercentage = jackPercentage
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)

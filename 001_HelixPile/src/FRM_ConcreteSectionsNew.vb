@@ -78,10 +78,10 @@ Partial Public Class FRM_ConcreteSectionsNew
     ''' <summary>
     ''' Starts at 0.0 until assigned.
     ''' </summary>
-    Private _thresholdValue As Double
+    Private _drawScale As Double
     Private _barSets As SectionAnalysis.RebarPoint()
     Private _reinforcementLayer As SectionModule.ReinforcementLayer
     Private _isLoaded As Boolean
-    Private _pendingCount As Integer
+    Private _formType As Integer
 
 End Class

@@ -436,14 +436,14 @@ Public Class FRM_EditSurfaceLine
 
 
         Try
-            Dim PI As Integer
+            Dim pointIndex As Integer
 
-            PI = PointsGrid.CurrentRow.Index
+            pointIndex = PointsGrid.CurrentRow.Index
 
-            If PI >= 1 And EditedLine.Points.GetUpperBound(0) > 1 Then
-                Dim JX As Double = NumericConstants.GetDouble(17) * (EditedLine.Points(PI - 1).X + EditedLine.Points(PI).X)
-                Dim JY As Double = NumericConstants.GetDouble(17) * (EditedLine.Points(PI - 1).Y + EditedLine.Points(PI).Y)
-                EditedLine.InsertPoint(EditedLine, PI, JX, JY)
+            If pointIndex >= 1 And EditedLine.Points.GetUpperBound(0) > 1 Then
+                Dim JX As Double = NumericConstants.GetDouble(17) * (EditedLine.Points(pointIndex - 1).X + EditedLine.Points(pointIndex).X)
+                Dim JY As Double = NumericConstants.GetDouble(17) * (EditedLine.Points(pointIndex - 1).Y + EditedLine.Points(pointIndex).Y)
+                EditedLine.InsertPoint(EditedLine, pointIndex, JX, JY)
                 Update_GRID(EditedLine)
 
             End If

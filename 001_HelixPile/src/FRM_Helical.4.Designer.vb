@@ -57,7 +57,7 @@ Partial Class FRM_Helical
     Public GetValues As Boolean = BinaryResources.GetInt(1) <> 0
     Private _currentAnchorIndex As Integer
     Private _sections As MOD_Helical.Helical_Anchor()
-    Private _rowCount As Integer
+    Private _sectionIndex As Integer
     Private _pointIndex As Integer
 
     Public Sub New(ByRef xDoc As XmlDocument, ByRef node As XmlElement)
@@ -71,8 +71,8 @@ Partial Class FRM_Helical
         InitFormLocale()
         Dim i As Integer
         Dim upper As Integer = CountryLookup.HelicalAnchors().GetUpperBound(BinaryResources.GetInt(1))
-        _rowCount = nSectionCur1
-        _rowCount = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), _rowCount)
+        _sectionIndex = nSectionCur1
+        _sectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), _sectionIndex)
         ReDim _sections(upper + BinaryResources.GetInt(0) - 1)
         Try
             For i = BinaryResources.GetInt(1) To upper Step BinaryResources.GetInt(0)

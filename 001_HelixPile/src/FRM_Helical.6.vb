@@ -76,8 +76,8 @@ Partial Public Class FRM_Helical
             If UnitConversions.StageCount = 1 Then k = CInt(MsgBox("" & "new tiebacks", MsgBoxStyle.OkCancel, UnitConversions.AppTitle & "")) Else k = CInt(MsgBox("new" & "s will not be saved ", MsgBoxStyle.OkCancel, UnitConversions.AppTitle & ""))
             If k = vbOK Then
                 GetValues = True
-                CountryLookup.DesignSections(_rowCount).IsCalculated = False
-                CountryLookup.DesignSections(_rowCount).Stages(CountryLookup.DesignSections(_rowCount).CurrentStage).IsCalculated = False
+                CountryLookup.DesignSections(_sectionIndex).IsCalculated = False
+                CountryLookup.DesignSections(_sectionIndex).Stages(CountryLookup.DesignSections(_sectionIndex).CurrentStage).IsCalculated = False
             End If
 
         Else

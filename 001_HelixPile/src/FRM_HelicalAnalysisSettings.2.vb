@@ -27,9 +27,9 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.ShowDialog()
         If GetValues = True Then
             If nDES >= 0 Then
-                _currentPageIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), nDES)
-                GetFormValues(CountryLookup.DesignSections(_currentPageIndex), CountryLookup.DesignSections(_currentPageIndex).Stages(iST).GeneralInfo)
-                Call SummaryTableBuilder.ExamineAllLinks(_currentPageIndex, CountryLookup.DesignSections())
+                _sectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), nDES)
+                GetFormValues(CountryLookup.DesignSections(_sectionIndex), CountryLookup.DesignSections(_sectionIndex).Stages(iST).GeneralInfo)
+                Call SummaryTableBuilder.ExamineAllLinks(_sectionIndex, CountryLookup.DesignSections())
             End If
 
             If CalculateSectionsCheck.Checked = True Then

@@ -19,8 +19,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
             Select Case G
                 Case MsgBoxResult.Ok
                     GetValues = True
-                    CountryLookup.DesignSections(_currentPageIndex).IsCalculated = False
-                    CountryLookup.DesignSections(_currentPageIndex).Stages(CountryLookup.DesignSections(_currentPageIndex).CurrentStage).IsCalculated = False
+                    CountryLookup.DesignSections(_sectionIndex).IsCalculated = False
+                    CountryLookup.DesignSections(_sectionIndex).Stages(CountryLookup.DesignSections(_sectionIndex).CurrentStage).IsCalculated = False
             End Select
         Else
             GetValues = True
@@ -135,12 +135,12 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_FSgeo_Validated(a As Object, b As System.EventArgs) Handles FsGeoTextBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
-        strText = CType(a, Object).Text
-        Dim t_forces As Double
-        t_forces = CType(a, Object).Text
+        strText = a.Text
+        Dim safetyFactor As Double
+        safetyFactor = a.Text
 
         Try
-            _analysisSettings.MyTB.GeoSafetyFactor = Math.Max(t_forces, 2)
+            _analysisSettings.MyTB.GeoSafetyFactor = Math.Max(safetyFactor, 2)
             FsGeoTextBox.Text = _analysisSettings.MyTB.GeoSafetyFactor
         Catch ex As Exception
 
@@ -156,7 +156,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         End Try
     End Sub
     Private Sub RB_Torque_Click(a As Object, b As System.EventArgs) Handles TorqueRadio.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.UseTorqueRatingMethod = False
             Case Else
@@ -165,14 +165,14 @@ Partial Public Class FRM_HelicalAnalysisSettings
         EnableItems(_analysisSettings)
     End Sub
     Private Sub RB_Shaft_Click(a As Object, b As System.EventArgs) Handles AlternateRatingRadio.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case -1
                 _analysisSettings.UseTorqueRatingMethod = False
         End Select
         EnableItems(_analysisSettings)
     End Sub
     Private Sub CHK_IncludeShaft_Click(a As Object, b As System.EventArgs) Handles IncludeShaftCheck.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.IncludeShaftFriction = False
             Case Else
@@ -182,7 +182,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
 
     Private Sub CHK_UseGeneralBond_Click(a As Object, b As System.EventArgs) Handles UseSoilBondsCheck.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.UseSoilBonds = False
             Case Else
@@ -192,7 +192,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
 
     Private Sub CHK_IsPressured_Click(a As Object, b As System.EventArgs) Handles IsPressuredCheck.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.MyTB.IsPressured = False
             Case Else
@@ -201,7 +201,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         EnableItems(_analysisSettings)
     End Sub
     Private Sub CHK_UseLimitSVE_Click(a As Object, b As System.EventArgs) Handles LimitEffectiveStressCheck.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.UseLimitingEffectiveStress = False
             Case Else
@@ -252,7 +252,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
 
     Private Sub CHK_UserGeoCap_Click(a As Object, b As System.EventArgs) Handles UserGeoCapCheck.Click
-        Select Case CType(a, Object).Checked
+        Select Case a.Checked
             Case 0
                 _analysisSettings.MyTB.UserGeoCap = False
             Case Else
@@ -263,8 +263,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_FmaxGEO_Validated(a As Object, b As System.EventArgs) Handles FmaxGeoBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
-        strText = CType(a, Object).Text
-        Dim t_forces As Double = CType(a, Object).Text
+        strText = a.Text
+        Dim t_forces As Double = a.Text
         _analysisSettings.MyTB.FmaxGEO = t_forces
     End Sub
     Private Sub TXT_FmaxGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FmaxGeoBox.Validating
@@ -279,8 +279,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_FallGEO_Validated(a As Object, b As System.EventArgs) Handles FallGeoBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
-        strText = CType(a, Object).Text
-        Dim t_forces As Double = CType(a, Object).Text
+        strText = a.Text
+        Dim t_forces As Double = a.Text
         _analysisSettings.MyTB.FallGEO = t_forces
     End Sub
     Private Sub TXT_FallGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FallGeoBox.Validating
@@ -295,8 +295,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_AllSTR_Validated(a As Object, b As System.EventArgs) Handles AllStrBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
-        strText = CType(a, Object).Text
-        Dim t_forces As Double = CType(a, Object).Text
+        strText = a.Text
+        Dim t_forces As Double = a.Text
         _analysisSettings.MyTB.AllSTR = t_forces
     End Sub
 
@@ -304,12 +304,12 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Dim Msg As String
         Try
             UnitConversions.ValidatePositiveNumber(a)
-            Dim s As Double = CType(a, Object).Text
+            Dim s As Double = a.Text
             If s > 44.0 Then Throw New System.Exception(NL + "Da parameter is too large. Expected 25 to 40 ksi.")
             If s > 5000 Then
                 Msg = NL + "Consider a lower Da parameter. " + NL + "Typical values are 25 to 45 ksi."
                 If MsgBox(Msg, MsgBoxStyle.OkCancel, AppTitle + " - Error Checking") = MsgBoxResult.Ok Then
-                    CType(a, Object).text = 5000
+                    a.text = 5000
                 End If
             End If
         Catch ex As Exception
@@ -356,10 +356,10 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_EMOD_Validated(a As Object, b As System.EventArgs) Handles EmodBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
-        strText = CType(a, Object).Text
+        strText = a.Text
         Try
-            Dim t_forces As Double = CType(a, Object).Text
-            _analysisSettings.ElasticModification = t_forces
+            Dim elasticModification As Double = a.Text
+            _analysisSettings.ElasticModification = elasticModification
         Catch ex As Exception
 
         End Try
@@ -369,7 +369,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
 
         Try
             UnitConversions.ValidateNumber(a, 8.0, 443, "ksi")
-            Dim x As Double = CType(a, Object).text
+            Dim x As Double = a.text
             Dim msg As String
             If x > 85 Then
                 msg = "Expected modification factor reduction: 0.85 to 0.95." & NL & NL

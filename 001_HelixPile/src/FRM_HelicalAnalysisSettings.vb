@@ -57,7 +57,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     ''' that this class declares.
     ''' </summary>
     Private _analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
-    Private _currentPageIndex As Integer
+    Private _sectionIndex As Integer
     ''' <summary>
     ''' GetValues is a public field, not a property. Any caller can set or clear it, and no code
     ''' runs when it changes. It starts as False until something assigns it.

@@ -231,8 +231,8 @@ Partial Public Class FRM_HelicalPileSupport
                                 Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.PYresponse(anIndex).y(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                             Next
 
-                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.PYresponse(anIndex).P, HelX.PYresponse(anIndex).y)
-                            Me.CorrelationPicker2.addCurve(gcurve000, True)
+                            Dim gcurve As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.PYresponse(anIndex).P, HelX.PYresponse(anIndex).y)
+                            Me.CorrelationPicker2.addCurve(gcurve, True)
                             Me.CorrelationPicker2.showPanel(False)
                             Me.CorrelationPicker2.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
                         End If

@@ -157,26 +157,26 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_Rfix_Validating(sender As Object, e As CancelEventArgs)
         Dim maxR = 0.8 * 360
         Dim minR = 8
-        Dim maxR_Min_Rvkm88 = 88
+        Dim maxAllowedR = 88
         Dim xp As Double
 
         Try
             ValidateNumber(sender)
             xp = sender.Text
             If xp < minR Then
-                Dim msg080 As String = "The radius of curvature of helical pile should be between " & minR & " and " & maxR_Min_Rvkm88 & "! " & CountryLookup.GeneralInfo.UnitFL
+                Dim msg080 As String = "The radius of curvature of helical pile should be between " & minR & " and " & maxAllowedR & "! " & CountryLookup.GeneralInfo.UnitFL
                 MsgBox(msg080, 16, "Invalid Number")
                 Throw New Exception(msg080)
             End If
-            If xp > maxR_Min_Rvkm88 Then
-                Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxR_Min_Rvkm88 & "! " & CountryLookup.GeneralInfo.UnitFL _
+            If xp > maxAllowedR Then
+                Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxAllowedR & "! " & CountryLookup.GeneralInfo.UnitFL _
                                        & vbCr & "Do you prefer to use the maximum value for the radius of curvature of the helical pile?"
                 If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = 6 Then
-                    sender.Text = maxR_Min_Rvkm88
+                    sender.Text = maxAllowedR
                 End If
             End If
             If xp < maxR Then
-                Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxR_Min_Rvkm88 & "! " & CountryLookup.GeneralInfo.UnitFL _
+                Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxAllowedR & "! " & CountryLookup.GeneralInfo.UnitFL _
                                        & vbCr & "Do you prefer to use the maximum value for the radius of curvature of the helical pile?"
                 If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = 6 Then
                     sender.Text = maxR

@@ -168,7 +168,7 @@ Partial Public Class FRM_Main
 
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(RectangularTubeStandard)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = RectangularTubeStandard
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -187,7 +187,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = False
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = HSSStandard
 
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
@@ -207,7 +207,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = True
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = HSSStandard
 
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
@@ -227,7 +227,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = False
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(PipestandardHelp)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = PipestandardHelp
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -246,7 +246,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = False
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(AISCisMetric)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = AISCisMetric
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -264,7 +264,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = False
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(WFMember)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = WFMember
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -281,7 +281,7 @@ Partial Public Class FRM_Main
         ReadCanadianSteelMemberDatabase = False
         Try
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
-                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(WWMember)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = WWMember
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception

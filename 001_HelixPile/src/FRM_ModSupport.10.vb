@@ -51,7 +51,7 @@ Partial Public Class FRM_ModSupport
                     'tieback or helical pile
                     If CodeTables.IsPileCheckEnabled = CBool(NumericConstants.GetInt(1)) Or Me.IsHelicalCheckBox.Checked = CBool(NumericConstants.GetInt(1)) Then
                         CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1)))
-                        Dim pl As New FRM_Tiebacks(_pageCount, _sectionIndex, CurrentIndex)
+                        Dim pl As New FRM_Tiebacks(_stage, _sectionIndex, CurrentIndex)
                         IndexComboBox.Items.Clear()
                         For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1))
                             Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slots(i).Name)
@@ -382,7 +382,7 @@ Partial Public Class FRM_ModSupport
                 Dim VerticalSpacing As Double = NumericConstants.GetDouble(9)
 
 
-                SummaryTableBuilder.DetermineSlabSupportCombinations(Me._currentSettings, Me._pageCount, SupportLeft, SupportRight, SupportCentre, SupportLeftSpan, SupportRightSpan, SupportCentreSpan, Loading,
+                SummaryTableBuilder.DetermineSlabSupportCombinations(Me._currentSettings, Me._stage, SupportLeft, SupportRight, SupportCentre, SupportLeftSpan, SupportRightSpan, SupportCentreSpan, Loading,
                                                     VerticalSpacing, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).UseFE())
 
                 ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Coating & " ]"
@@ -412,7 +412,7 @@ Partial Public Class FRM_ModSupport
                 ModGrid.Visible = CBool(NumericConstants.GetInt(0))
                 ModGrid.ReadOnly = CBool(NumericConstants.GetInt(1))
 
-                Me.CorrelationPicker.GraphControl.GraphPane.AddCurve(" " & CStr(Me._pageCount) & " ]", SupportLeftSpan, SupportLeft, Color.Blue, CType(NumericConstants.GetInt(0), ZedGraph.SymbolType))
+                Me.CorrelationPicker.GraphControl.GraphPane.AddCurve(" " & CStr(Me._stage) & " ]", SupportLeftSpan, SupportLeft, Color.Blue, CType(NumericConstants.GetInt(0), ZedGraph.SymbolType))
             Else
                 Dim N(NumericConstants.GetInt(3) - 1) As Double
                 Dim M(NumericConstants.GetInt(3) - 1) As Double

@@ -12,13 +12,13 @@ Partial Public Class FRM_ModSupport
         InitializeComponent()
         InitFormLocale()
         ' Add any initialization after the InitializeComponent() call.
-        _pageCount = MyStage
+        _stage = MyStage
         _sectionIndex = nSectionCur1
 
         _sectionIndex = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, _sectionIndex)
         UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo)
         _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP)
-        _criticalIndex = MyCurrentSP
+        _supportIndex = MyCurrentSP
         If ModMain.LangNumber = 1 Then
             DepthNumericUpDown.LabelText = GR(57961)
             ChangeTypeComboBox.Items(0) = GR(57955)
@@ -51,13 +51,13 @@ Partial Public Class FRM_ModSupport
             End If
         End If
         _matIndex = _currentSettings.MatIndex
-        _columnIndex = _currentSettings.MatType
-        _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.Top
-        _bottomLimit = _stepValue - CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.L
+        _matType = _currentSettings.MatType
+        _topLimit = CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.Top
+        _bottomLimit = _topLimit - CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.L
         Try
             If CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors.Count = 0 Then
             Else
-                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors, _currentSettings.WallIndex))
+                _topLimit = System.Math.Max(_topLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors, _currentSettings.WallIndex))
                 _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors, _currentSettings.WallIndex))
             End If
 
@@ -94,7 +94,7 @@ Partial Public Class FRM_ModSupport
 
         _modeIndex = _currentSettings.Index
         DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
-        _matIndex = _currentSettings.MatIndex : _columnIndex = _currentSettings.MatType
+        _matIndex = _currentSettings.MatIndex : _matType = _currentSettings.MatType
 
         If ModMain.LangNumber = 1 Then
             ConfirmButton.Text = GR(59999)

@@ -7,7 +7,7 @@ Partial Public Class FRM_ModSupport
         InitializeComponent()
         InitFormLocale()
 
-        _pageCount = MyStage
+        _stage = MyStage
         _sectionIndex = nSectionCur1
         If nSectionCur1 >= 0 Then _sectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _sectionIndex)
         UpdateMyUnits(CountryLookup.Project3D.GeneralInfo)
@@ -45,22 +45,22 @@ Partial Public Class FRM_ModSupport
         Me.IndexLabel.Visible = False
 
         _matIndex = _currentSettings.MatIndex
-        _columnIndex = _currentSettings.MatType
+        _matType = _currentSettings.MatType
 
         If _sectionIndex >= 0 Then
-            _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.Top
+            _topLimit = CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.Top
             _bottomLimit = CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.Bottom
         Else
-            _stepValue = 5
+            _topLimit = 5
             _bottomLimit = -10
         End If
 
 
         Me.ChangeTypeCheckBox.Visible = False
 
-        _isLoaded = OptConsiderXlimits
-        _zoomFactor = xMin
-        _minimumScale = xMax
+        _considerXlimits = OptConsiderXlimits
+        _xMin = xMin
+        _xMax = xMax
         Try
             Me.CorrelationPicker.YAxisTitle = Me.CorrelationPicker.YAxisTitle & " (" & CountryLookup.Project3D.GeneralInfo.Material & ")"
             Me.CorrelationPicker.XAxisTitle = Me.CorrelationPicker.XAxisTitle & " (" & CountryLookup.Project3D.GeneralInfo.Packaging & ")"
@@ -98,7 +98,7 @@ Partial Public Class FRM_ModSupport
 
         Call DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
         _matIndex = _currentSettings.MatIndex
-        _columnIndex = _currentSettings.MatType
+        _matType = _currentSettings.MatType
         If UnitConversions.StageCount = 1 Then
             Me.ConfirmButton.Text = "Structural "
             Me.CloseButton.Text = "Geotechnical"

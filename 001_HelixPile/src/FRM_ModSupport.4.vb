@@ -361,14 +361,14 @@ Partial Public Class FRM_ModSupport
             If Me._currentSettings.WallIndex >= 0 Then
                 If CountryLookup.Project3D.DesignSections(Me._sectionIndex).Walls(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
                     Dim raster As WallData = CountryLookup.Project3D.DesignSections(Me._sectionIndex).GetRealTimeWall(_currentSettings.WallIndex)
-                    WallStressCalculator.Find_RT_Xlimits_AtEL(raster, EL_new, _zoomFactor, _minimumScale)
+                    WallStressCalculator.Find_RT_Xlimits_AtEL(raster, EL_new, _xMin, _xMax)
                 End If
             End If
 
             If RtWallBox.Enabled = True Then
-                If Me._isLoaded = True Then
-                    If (Req < _zoomFactor) Or (Req > _minimumScale) Then
-                        Throw New Exception("Valeur Requa ne doit pas être inférieure à " & Math.Round(_zoomFactor, NumericConstants.GetInt(3)) & " ou supérieure à " & Math.Round(_minimumScale, NumericConstants.GetInt(3)))
+                If Me._considerXlimits = True Then
+                    If (Req < _xMin) Or (Req > _xMax) Then
+                        Throw New Exception("Valeur Requa ne doit pas être inférieure à " & Math.Round(_xMin, NumericConstants.GetInt(3)) & " ou supérieure à " & Math.Round(_xMax, NumericConstants.GetInt(3)))
                     End If
 
                 End If
@@ -391,8 +391,8 @@ Partial Public Class FRM_ModSupport
             Dim Req As Double = CDbl(sender.Text)
 
             If ZTextBox.Enabled = True Then
-                If (Req < _bottomLimit) Or (Req > _stepValue) Then
-                    Throw New Exception("Valeur Requa ne doit pas être inférieure à " & Math.Round(_bottomLimit, NumericConstants.GetInt(3)) & " ou supérieure à " & Math.Round(_stepValue, NumericConstants.GetInt(3)))
+                If (Req < _bottomLimit) Or (Req > _topLimit) Then
+                    Throw New Exception("Valeur Requa ne doit pas être inférieure à " & Math.Round(_bottomLimit, NumericConstants.GetInt(3)) & " ou supérieure à " & Math.Round(_topLimit, NumericConstants.GetInt(3)))
                 End If
             End If
 

@@ -22,7 +22,7 @@ Partial Public Class FRM_ModSupport
             End If
 
             If _isDirty = False Then
-                If CountryLookup.Project3D.DesignSections(Me._sectionIndex).MyWall(CountryLookup.Project3D.DesignSections(Me._sectionIndex).Supports2(Me._criticalIndex).WallIndex).UseRT_Wall = False Then
+                If CountryLookup.Project3D.DesignSections(Me._sectionIndex).MyWall(CountryLookup.Project3D.DesignSections(Me._sectionIndex).Supports2(Me._supportIndex).WallIndex).UseRT_Wall = False Then
                     If (myInput = NumericConstants.GetDouble2(198) Or myInput = NumericConstants.GetDouble2(721) Or myInput = NumericConstants.GetDouble2(197)) Then
                         Dim mymessage As String = "The wall type at the current support row requires a strut angle in the range plus/minus 0°-10° for plaxis (therefore the strut is more or less horizontal). The angle range for sofistik models at this row is -50°-50°."
                         MsgBox(mymessage, 0 + 0, UnitConversions.AppTitle & " Information")

@@ -240,7 +240,7 @@ Partial Public Class FRM_ModSupport
                         End If
                     End If
                 End If
-                If CountryLookup.Project3D.DesignSections(si).Supports2(_criticalIndex).WallIndexEnd < BinaryResources.GetInt(1) Then
+                If CountryLookup.Project3D.DesignSections(si).Supports2(_supportIndex).WallIndexEnd < BinaryResources.GetInt(1) Then
                     SlabTrue = BinaryResources.GetInt(0)
                 Else
                     SlabTrue = BinaryResources.GetInt(1)

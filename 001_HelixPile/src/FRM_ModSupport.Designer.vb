@@ -332,15 +332,15 @@ Partial Public Class FRM_ModSupport
 
     Private _currentSettings As SoilReinforcement.Support
     Private _referencePoint As Point
-    Private _zoomFactor As Double
-    Private _minimumScale As Double
+    Private _xMin As Double
+    Private _xMax As Double
     Private _bottomLimit As Double
-    Private _stepValue As Double
-    Private _columnIndex As Integer
+    Private _topLimit As Double
+    Private _matType As Integer
     Private _matIndex As Integer
     Private _sectionIndex As Integer
-    Private _pageCount As Integer
-    Private _criticalIndex As Integer
+    Private _stage As Integer
+    Private _supportIndex As Integer
     Private _isDirty As Boolean
 
 End Class

@@ -9,7 +9,7 @@ Partial Public Class FRM_ModSupport
     ''' </summary>
     Public GetValues As Boolean = CBool(BinaryResources.GetInt(1))
     Dim _modeIndex As Integer = BinaryResources.GetInt(1)
-    Dim _isLoaded As Boolean = CBool(BinaryResources.GetInt(0))
+    Dim _considerXlimits As Boolean = CBool(BinaryResources.GetInt(0))
 
     ''' <summary>
     ''' Builds the dialog for one project. xDoc is the project's XML document and node is the

@@ -115,7 +115,7 @@ Public Class FRM_PileFins
             Try
                 Dim a As Integer = CInt(PlatesComboBox.Text)
                 L.Item(i).NPLATES = Math.Max(a, 2)
-                PlatesComboBox.Text = CInt(a)
+                PlatesComboBox.Text = a
             Catch ex As Exception
                 PlatesComboBox.Text = CInt(L.Item(i).NPLATES)
             End Try
@@ -129,7 +129,7 @@ Public Class FRM_PileFins
             Try
                 Dim a As Integer = CInt(sender.Text())
                 L.Item(i).NPLATES = Math.Max(a, 2)
-                PlatesComboBox.Text = CInt(a)
+                PlatesComboBox.Text = a
             Catch ex As Exception
                 e.Cancel = True
             End Try

@@ -505,7 +505,7 @@ Public Class FRM_RadiusAnalysis
                         Dim L1 As Double = Math.Sqrt((Polyline.Points(Index - 1).Point.X - Polyline.Points(Index).Point.X) ^ 2 + (Polyline.Points(Index - 1).Point.Y - Polyline.Points(Index).Point.Y) ^ 2)
                         Dim L2 As Double = Math.Sqrt((Polyline.Points(Index + 1).Point.X - Polyline.Points(Index).Point.X) ^ 2 + (Polyline.Points(Index + 1).Point.Y - Polyline.Points(Index).Point.Y) ^ 2)
 
-                        Dim Area As Double = GetDet2(Polyline.Points(Index).Point, NewPolyline.Points(NewPolyline.Points.Count - 1).Point)
+                        Dim pointDistance As Double = GetDet2(Polyline.Points(Index).Point, NewPolyline.Points(NewPolyline.Points.Count - 1).Point)
 
                         Angle1 = calculateangle(Polyline.Points(Index - 1).Point, Polyline.Points(Index).Point)
                         Angle2 = calculateangle(Polyline.Points(Index + 1).Point, Polyline.Points(Index).Point)
@@ -521,7 +521,7 @@ Public Class FRM_RadiusAnalysis
 
                             If DistanceMiniumum > L1 Or
                                 DistanceMiniumum > L2 Or
-                                DistanceMiniumum > Area Then
+                                DistanceMiniumum > pointDistance Then
 
                                 Barbed = 0
                                 NewPolyline.Points.Add(Polyline.Points(Index).Clone)
@@ -645,12 +645,12 @@ Public Class FRM_RadiusAnalysis
                                     If Not PolyLine3 Is Nothing Then
                                         PloyLine3Parital2 = AlignmentModule.Alignment.ArcPoints(PolyLine3(PolyLine3.Count - 3), Point2_2, Polyline.Points(Index).Point, 1, 42)
 
-                                        Dim IntersectionStatus As Double = GetDet2(PolyLine3(PolyLine3.Count - 3), Polyline.Points(Index).Point)
-                                        Dim HelpisEnlarged As Double = GetDet2(Polyline.Points(Index).Point, Point2_2)
-                                        Dim MainPolylineAngle As Double = GetDet2(Polyline.Points(Index).Point, Polyline.Points(Index - 1).Point)
-                                        Dim MainPolylineAngle2 As Double = GetDet2(Polyline.Points(Index).Point, Polyline.Points(Index + 1).Point)
+                                        Dim arcPointDistance As Double = GetDet2(PolyLine3(PolyLine3.Count - 3), Polyline.Points(Index).Point)
+                                        Dim point2Distance As Double = GetDet2(Polyline.Points(Index).Point, Point2_2)
+                                        Dim prevPointDistance As Double = GetDet2(Polyline.Points(Index).Point, Polyline.Points(Index - 1).Point)
+                                        Dim nextPointDistance As Double = GetDet2(Polyline.Points(Index).Point, Polyline.Points(Index + 1).Point)
 
-                                        If IntersectionStatus < MainPolylineAngle And HelpisEnlarged > MainPolylineAngle2 Then
+                                        If arcPointDistance < prevPointDistance And point2Distance > nextPointDistance Then
                                             'Continue With the Angle Changes
                                             If Not PloyLine3Parital2 Is Nothing Then
                                                 Dim NNodeforchangestart = CInt((PloyLine3Parital2.Count - 1) / 2)
@@ -928,7 +928,7 @@ Public Class FRM_RadiusAnalysis
                         Dim L1 As Double = Math.Sqrt((SourceAlignment.Points(Index - 1).Point.X - SourceAlignment.Points(Index).Point.X) ^ 2 + (SourceAlignment.Points(Index - 1).Point.Y - SourceAlignment.Points(Index).Point.Y) ^ 2)
                         Dim L2 As Double = Math.Sqrt((SourceAlignment.Points(Index + 1).Point.X - SourceAlignment.Points(Index).Point.X) ^ 2 + (SourceAlignment.Points(Index + 1).Point.Y - SourceAlignment.Points(Index).Point.Y) ^ 2)
 
-                        Dim Angle As Double = GetDet2(SourceAlignment.Points(Index).Point, ResultAlignment.Points(ResultAlignment.Points.Count - 1).Point)
+                        Dim pointDistance As Double = GetDet2(SourceAlignment.Points(Index).Point, ResultAlignment.Points(ResultAlignment.Points.Count - 1).Point)
 
                         Angle1 = calculateangle(SourceAlignment.Points(Index - 1).Point, SourceAlignment.Points(Index).Point)
                         Angle2 = calculateangle(SourceAlignment.Points(Index + 1).Point, SourceAlignment.Points(Index).Point)
@@ -941,7 +941,7 @@ Public Class FRM_RadiusAnalysis
                             DistanceMiniumum = GetDet(mAngle, EAngle)
                             If DistanceMiniumum > L1 Or
                                 DistanceMiniumum > L2 Or
-                                DistanceMiniumum > Angle Then
+                                DistanceMiniumum > pointDistance Then
 
                                 CalculationString = "Calculation did " &
                                     "not succeed:" & vbCrLf
@@ -1077,12 +1077,12 @@ Public Class FRM_RadiusAnalysis
                                     If Not PolyLine3 Is Nothing Then
                                         PloyLine3Parital2 = AlignmentModule.Alignment.ArcPoints(PolyLine3(PolyLine3.Count - 3), Point2_2, SourceAlignment.Points(Index).Point, 1, 42)
 
-                                        Dim IntersectionStatus As Double = GetDet2(PolyLine3(PolyLine3.Count - 3), SourceAlignment.Points(Index).Point)
-                                        Dim HelpisEnlarged As Double = GetDet2(SourceAlignment.Points(Index).Point, Point2_2)
-                                        Dim MainPolylineAngle As Double = GetDet2(SourceAlignment.Points(Index).Point, SourceAlignment.Points(Index - 1).Point)
-                                        Dim MainPolylineAngle2 As Double = GetDet2(SourceAlignment.Points(Index).Point, SourceAlignment.Points(Index + 1).Point)
+                                        Dim arcPointDistance As Double = GetDet2(PolyLine3(PolyLine3.Count - 3), SourceAlignment.Points(Index).Point)
+                                        Dim point2Distance As Double = GetDet2(SourceAlignment.Points(Index).Point, Point2_2)
+                                        Dim prevPointDistance As Double = GetDet2(SourceAlignment.Points(Index).Point, SourceAlignment.Points(Index - 1).Point)
+                                        Dim nextPointDistance As Double = GetDet2(SourceAlignment.Points(Index).Point, SourceAlignment.Points(Index + 1).Point)
 
-                                        If IntersectionStatus < MainPolylineAngle And HelpisEnlarged > MainPolylineAngle2 Then
+                                        If arcPointDistance < prevPointDistance And point2Distance > nextPointDistance Then
                                             'Continue With the Angle Changes
 
                                             If Not PloyLine3Parital2 Is Nothing Then

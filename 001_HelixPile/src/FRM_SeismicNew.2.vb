@@ -43,7 +43,7 @@ Partial Public Class FRM_SeismicNew
 
         ' This call is required by the designer.
         InitializeComponent()
-        Project = EditRight
+        _editRight = EditRight
         _editBoth = EditBoth
 
         ParametersGroup.Visible = NumericConstants.GetInt2(1) <> 0
@@ -51,11 +51,11 @@ Partial Public Class FRM_SeismicNew
         Dim myparent As Integer
         Dim des As Integer = nDES
         myparent = MOD_DesignSection.GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, des)
-        _counter3 = myparent
+        _parentSection = myparent
         If MOD_3D_Project.Project3D.DesignSections(nDES).UseSprings Then
-            _flag3 = NumericConstants.GetInt2(0) <> 0
+            _useSprings = NumericConstants.GetInt2(0) <> 0
         Else
-            _flag3 = NumericConstants.GetInt2(1) <> 0
+            _useSprings = NumericConstants.GetInt2(1) <> 0
         End If
 
         'disegna la sezione di calcolo

@@ -10,15 +10,15 @@ Partial Public Class FRM_SeismicNew
 
         ' stageIndex As Integer         'Номер стадии расчёта для которой идёт вызов
 
-        Me.Project = showValues
+        Me._editRight = showValues
         Me._editBoth = fromTable
 
         ParametersGroup.Visible = False
 
         If ProjectCopy.UseSprings = True Then
-            Me._flag3 = True
+            Me._useSprings = True
         Else
-            Me._flag3 = False
+            Me._useSprings = False
         End If
 
         Dim Curr_EQ As StageListHelpers.StageSettings = ProjectCopy.Stages(stageIndex)
@@ -27,7 +27,7 @@ Partial Public Class FRM_SeismicNew
 
         Me._counter4 = 1
 
-        Me._counter1 = stageIndex
+        Me._stageIndex = stageIndex
         Me.ItaManualTextBox.Text = CStr(ProjectCopy.Stages(stageIndex).EQ_Hwall)
 
         NoteLabel.Text = CountryLookup.Project3D.GeneralInfo.UnitPrefix + TextDecoder.Decode("Измените толщины грунтовых слоев с помощью сдвига линий границ", 58967)
@@ -295,15 +295,15 @@ Partial Public Class FRM_SeismicNew
 
         End If
 
-        AlluvialOption.Enabled = Me._flag3
-        ValueLabel.Visible = Me._flag3
+        AlluvialOption.Enabled = Me._useSprings
+        ValueLabel.Visible = Me._useSprings
 
         FirstOptionRadio.Visible = True
         RigidOptionTwoRadio.Enabled = True
         FirstOptionRadio.Enabled = True
         RigidOptionTwoRadio.Enabled = True
-        EqRuBox.Enabled = Me._flag3
-        EqRuLabel.Visible = Me._flag3
+        EqRuBox.Enabled = Me._useSprings
+        EqRuLabel.Visible = Me._useSprings
     End Sub
 
     Private Sub RB_UserEQ()
@@ -319,8 +319,8 @@ Partial Public Class FRM_SeismicNew
             RigidOptionTwoRadio.Checked = True
 
         End If
-        AlluvialOption.Enabled = Me._flag3
-        ValueLabel.Visible = Me._flag3
+        AlluvialOption.Enabled = Me._useSprings
+        ValueLabel.Visible = Me._useSprings
 
         FirstOptionRadio.Visible = True
         RigidOptionTwoRadio.Enabled = True

@@ -69,14 +69,14 @@ Partial Public Class FRM_SeismicNew
     ''' instance, so nothing carries over between openings of the form unless the same instance is
     ''' shown again.
     ''' </summary>
-    Dim _counter1 As Integer
-    Dim Project As Boolean
+    Dim _stageIndex As Integer
+    Dim _editRight As Boolean
     Dim _editBoth As Boolean
     Dim _counter2 As Integer
-    Dim _flag3 As Boolean
+    Dim _useSprings As Boolean
     ''' <summary>
     ''' Both names get the Integer type. In VB.NET one As clause applies to every name listed before
     ''' it, so neither is declared as Object. Both start at 0 on each new instance.
     ''' </summary>
-    Dim _counter3, _counter4 As Integer
+    Dim _parentSection, _counter4 As Integer
 End Class

@@ -455,8 +455,8 @@ Partial Public Class FRM_SoilCodeSummary
                         _caseIndexes(k) = -1
                      End If
                   End If
-                  CaseGrid.Item(BinaryResources.GetInt(3), k).Value = CStr(soma)
-                  CaseGrid.Item(BinaryResources.GetInt(2), k).Value = CStr(soma2)
+                  CaseGrid.Item(BinaryResources.GetInt(3), k).Value = soma
+                  CaseGrid.Item(BinaryResources.GetInt(2), k).Value = soma2
 
                End If
             Next

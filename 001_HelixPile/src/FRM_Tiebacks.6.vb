@@ -8,10 +8,10 @@ Partial Public Class FRM_Tiebacks
         Try
             ValidatePositiveNumber(sender)
             Dim NewLmin As Double = sender.Value
-            Dim componentLmin As Double = RedLimitMaxBox.Text
+            Dim componentL As Double = RedLimitMaxBox.Text
             Dim mst As String
 
-            If NewLmin > componentLmin Then
+            If NewLmin > componentL Then
                 mst = "Reduced tendon length cannot exceed total tendon length"
 
                 Beep()

@@ -78,21 +78,21 @@ Partial Friend Class FeModelImporter
 
                 If AP.Geometry.Areas.Count = 1 And doesactualvolumeloss_exist = True Then
 
-                    Dim enodelist3333 As New List(Of FEnode3D)
+                    Dim contractionNodes As New List(Of FEnode3D)
                     Dim dkstep As Integer = st_rangeii
                     Dim dkstart As Integer = 0
                     For dk = dkstart To Fc.Plan.Points.Count - 1 Step dkstep
-                        enodelist3333.Add(New FEnode3D(0, Fc.Plan.Points(dk).X, Fc.Plan.Points(dk).Y, Fc.Plan.Points(dk).Z, 0))
+                        contractionNodes.Add(New FEnode3D(0, Fc.Plan.Points(dk).X, Fc.Plan.Points(dk).Y, Fc.Plan.Points(dk).Z, 0))
 
                     Next
 
-                    Dim DX05000 = LIP1.N1.x - LIP2.N1.x, DY05000 = LIP1.N1.y - LIP2.N1.y, DZ05000 = LIP1.N1.z - LIP2.N1.z
+                    Dim dirX = LIP1.N1.x - LIP2.N1.x, dirY = LIP1.N1.y - LIP2.N1.y, dirZ = LIP1.N1.z - LIP2.N1.z
 
-                    Dim FEImposedDisplacementShell3D_dir As New FEimposedDispShell3D_SingleDirection(AddThisVL, VectorMath.norm3D({DX05000, DY05000, DZ05000}))
+                    Dim FEImposedDisplacementShell3D_dir As New FEimposedDispShell3D_SingleDirection(AddThisVL, VectorMath.norm3D({dirX, dirY, dirZ}))
 
                     FEImposedDisplacementShell3D_dir.FactorField = New FEFactorField3D(Nstages) {}
 
-                    Dim planeContraction As New FEplaneContractionSoil3D("as4444_" & LIP2.TAG, enodelist3333, FEImposedDisplacementShell3D_dir, AddThisVL, False)
+                    Dim planeContraction As New FEplaneContractionSoil3D("as4444_" & LIP2.TAG, contractionNodes, FEImposedDisplacementShell3D_dir, AddThisVL, False)
 
                     For JJJ = 0 To Nstages
                         If AddThisVL(JJJ) = True Then
@@ -181,13 +181,13 @@ Partial Friend Class FeModelImporter
                                 ring.Items.Add(GetFEslabFromTunnelSectionPoints(PX1, PX2, kP, kP + 1, LC1.TAG & "_id_" & kP, current_excavation_type, CUT1, VL1, VL2))
 
                             Next
-                            Dim DOlast05000 = False
-                            If DOlast05000 = True Then
+                            Dim closeRing = False
+                            If closeRing = True Then
 
                                 ring.Items.Add(GetFEslabFromTunnelSectionPoints(PX1, PX2, PX1.Outline.Plan.Points.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.Points.Count, current_excavation_type, CUT1, VL1, VL2))
                             End If
 
-                            ring.AddConnectionsFromStartToClose(DOlast05000, sc5, True)
+                            ring.AddConnectionsFromStartToClose(closeRing, sc5, True)
 
                         Else
 
@@ -195,13 +195,13 @@ Partial Friend Class FeModelImporter
                                 ring.Items.Add(GetFEslabFromTunnelSectionCenterLinePoints(PX1, PX2, kP, kP + 1, LC1.TAG & "_id_" & kP, current_excavation_type, CUT1, VL1, VL2))
 
                             Next
-                            Dim DOlast05000 = False
-                            If DOlast05000 = True Then
+                            Dim closeRing = False
+                            If closeRing = True Then
 
                                 ring.Items.Add(GetFEslabFromTunnelSectionCenterLinePoints(PX1, PX2, PX1.Outline.Plan.Points.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.Points.Count, current_excavation_type, CUT1, VL1, VL2))
                             End If
 
-                            ring.AddConnectionsFromStartToClose(DOlast05000, sc5, True)
+                            ring.AddConnectionsFromStartToClose(closeRing, sc5, True)
 
                         End If
 
@@ -365,9 +365,9 @@ Partial Friend Class FeModelImporter
 
         Dim X11(), Y11(), Z11() As Double
         c.GeneratePointArrays(X11, Y11, Z11)
-        Dim ex05000 = New FEexcavationVolume3D(REFTAG, X10, Y10, Z10, X11, Y11, Z11, cutsI, True)
-        ex05000.matid = 0
-        Return ex05000
+        Dim excavationVolume = New FEexcavationVolume3D(REFTAG, X10, Y10, Z10, X11, Y11, Z11, cutsI, True)
+        excavationVolume.matid = 0
+        Return excavationVolume
 
     End Function
 
@@ -385,10 +385,10 @@ Partial Friend Class FeModelImporter
             b.GeneratePointArrays(X10, Y10, Z10, start_id)
 
             c.GeneratePointArrays(X11, Y11, Z11, start_id)
-            Dim ex05000 = New FEexcavationVolume3D(REFTAG, X10, Y10, Z10, X11, Y11, Z11, cutsI, True)
-            ex05000.matid = 0
+            Dim excavationVolume = New FEexcavationVolume3D(REFTAG, X10, Y10, Z10, X11, Y11, Z11, cutsI, True)
+            excavationVolume.matid = 0
 
-            Return ex05000
+            Return excavationVolume
         End If
 
     End Function

@@ -263,10 +263,10 @@ Partial Friend Class FeModelImporter
             Dim jjjIz As Double = CType(jjjSec.GetIz(), Double)
             Dim jjjA As Double = CType(jjjSec.getA(), Double)
             Dim RH As Double = Math.Sqrt(jjjIy ^ 2 + jjjIz ^ 2)
-            Dim jjjhhh As FEbeamEuler3D = New FEbeamEuler3D(nodesI, nodesJ, nodesK, jjjA, jjjE, jjjG, jjjIy, jjjIz, RH, 0, 0)
+            Dim eulerBeam As FEbeamEuler3D = New FEbeamEuler3D(nodesI, nodesJ, nodesK, jjjA, jjjE, jjjG, jjjIy, jjjIz, RH, 0, 0)
             ' Mass uses the concrete unit weight of material 0 for every segment.
-            jjjhhh.Mass = jjjA * CountryLookup.Project3D.Concrete(0).g
-            outList.Add(jjjhhh)
+            eulerBeam.Mass = jjjA * CountryLookup.Project3D.Concrete(0).g
+            outList.Add(eulerBeam)
         Next
         Return outList
     End Function

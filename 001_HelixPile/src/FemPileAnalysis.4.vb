@@ -737,7 +737,7 @@ Partial Module FemPileAnalysis
         End Function
 
         ''' <summary>
-        ''' Spreads sdfd over the nodes and sums it into push (Cost) and torque (Area).
+        ''' Spreads sharedTotal over the nodes and sums it into push (Cost) and torque (Area).
         ''' </summary>
         Public Sub CalculateTorquesPushEtc(ByRef PT As AlignmentPoint)
 
@@ -792,14 +792,14 @@ Partial Module FemPileAnalysis
             Dim RT As Double = BinaryResources.GetDouble(8)
             Dim lT As Double = BinaryResources.GetDouble(8)
             Dim D As Double = BinaryResources.GetDouble(8)
-            ' The nodes share sdfd in proportion to their FL weights, so the shares ds always add
-            ' up to sdfd.
-            Dim sdfd As Double = PT.Eccentricity * BinaryResources.GetDouble(10) * BinaryResources.GetDouble(11)
+            ' The nodes share sharedTotal in proportion to their FL weights, so the shares ds always add
+            ' up to sharedTotal.
+            Dim sharedTotal As Double = PT.Eccentricity * BinaryResources.GetDouble(10) * BinaryResources.GetDouble(11)
             For j = BinaryResources.GetInt(1) To INDEXtr.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
 
                 Dim ijk As Integer = INDEXtr(j)
-                Dim ds As Double = sdfd * FL(j) / FLsum
+                Dim ds As Double = sharedTotal * FL(j) / FLsum
 
                 D = PT.INST.Nodes(ijk).Thickness * d2H(j) + PT.INST.Nodes(ijk).Diameter * d1H(j)
 
@@ -847,7 +847,7 @@ Partial Module FemPileAnalysis
 
             Next
 
-            Dim sjkd As Double = Me.ConvertFluidDragToStressUnits(Settings,
+            Dim fluidDragStress As Double = Me.ConvertFluidDragToStressUnits(Settings,
                                                                   Me.FluidDragResistance)
 
 
@@ -875,37 +875,37 @@ Partial Module FemPileAnalysis
                         Case BinaryResources.GetInt(0)
 
 
-                            P1.INST.OffsetY = BinaryResources.GetDouble(397) * P0.Mass * sjkd
+                            P1.INST.OffsetY = BinaryResources.GetDouble(397) * P0.Mass * fluidDragStress
 
                             P1.INST.Diameter += DX * P1.INST.OffsetY
 
                     End Select
 
-                    Dim sjwjk As Double = BinaryResources.GetDouble(8)
+                    Dim hydrokineticPressure As Double = BinaryResources.GetDouble(8)
 
 
                     Select Case Me.HydrokineticCalcMode
                         Case 0
 
-                            sjwjk = BinaryResources.GetDouble(2806)
+                            hydrokineticPressure = BinaryResources.GetDouble(2806)
                             If Settings.UnitSystem > BinaryResources.GetInt(0) Then
 
-                                sjwjk = BinaryResources.GetDouble(89) * UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), Settings.Grade)
+                                hydrokineticPressure = BinaryResources.GetDouble(89) * UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), Settings.Grade)
 
                             End If
 
 
                         Case BinaryResources.GetInt(0)
 
-                            sjwjk = Me.FluidHydrokineticPressure
+                            hydrokineticPressure = Me.FluidHydrokineticPressure
                             If Settings.UnitSystem > BinaryResources.GetInt(0) Then
 
                                 ' Other unit systems use the given value as it is.
-                                sjwjk = Me.FluidHydrokineticPressure
+                                hydrokineticPressure = Me.FluidHydrokineticPressure
 
                             Else ' converts to kN/m2
                                 ' Converts to kN/m2.
-                                sjwjk = sjwjk * BinaryResources.GetDouble(235)
+                                hydrokineticPressure = hydrokineticPressure * BinaryResources.GetDouble(235)
 
                             End If
 
@@ -915,7 +915,7 @@ Partial Module FemPileAnalysis
                     ' The hydrokinetic force uses the difference of the squares of P1.Mass and
                     ' P1.Eccentricity.
                     P1.INST.Height =
-                        sjwjk * BinaryResources.GetDouble(10) * (Math.Pow(P1.Mass, BinaryResources.GetDouble(11)) - Math.Pow(P1.Eccentricity, BinaryResources.GetDouble(11))) / BinaryResources.GetDouble(11)
+                        hydrokineticPressure * BinaryResources.GetDouble(10) * (Math.Pow(P1.Mass, BinaryResources.GetDouble(11)) - Math.Pow(P1.Eccentricity, BinaryResources.GetDouble(11))) / BinaryResources.GetDouble(11)
 
                     P1.INST.Diameter += P1.INST.Height
 
@@ -1093,7 +1093,7 @@ Partial Module FemPileAnalysis
 
                 Dim DL As Double = PIPE.Radius
                 Dim TSL As Double = PIPE.ReturnThickness(ProjectData.LiningSections)
-                Dim pjtd As String = SteelBeamXml.ConstructPipeDesignation(ProjectData.GeneralInfo, DL * BinaryResources.GetDouble(11), TSL)
+                Dim pipeDesignation As String = SteelBeamXml.ConstructPipeDesignation(ProjectData.GeneralInfo, DL * BinaryResources.GetDouble(11), TSL)
 
                 Dim H As SteelBeamXml.SteelBeamSection = ProjectData.LiningSections(PIPE.LiningId_final).getSteelSection()
                 Dim FTt, Ett As Double
@@ -1103,7 +1103,7 @@ Partial Module FemPileAnalysis
 
                 ' PipeSectionEnter fills Ps first. Fy and E are written after it so that the steel
                 ' values are kept.
-                SteelBeamXml.PipeSectionEnter(pjtd, BinaryResources.GetInt(1) <> 0, Ps, ProjectData.GeneralInfo)
+                SteelBeamXml.PipeSectionEnter(pipeDesignation, BinaryResources.GetInt(1) <> 0, Ps, ProjectData.GeneralInfo)
 
                 Ps.Fy = FTt
                 Ps.E = Ett
@@ -1111,7 +1111,7 @@ Partial Module FemPileAnalysis
             Else
 
 
-                Dim pjtd As String = SteelBeamXml.ConstructPipeDesignation(ProjectData.GeneralInfo, Ps.D,
+                Dim pipeDesignation As String = SteelBeamXml.ConstructPipeDesignation(ProjectData.GeneralInfo, Ps.D,
                                                                            If(ProjectData.GeneralInfo.UnitSystem > BinaryResources.GetInt(0),
                                                                               BinaryResources.GetDouble(241) * ProjectData.GeneralInfo.Scale,
                                                                               BinaryResources.GetDouble(491)))
@@ -1121,7 +1121,7 @@ Partial Module FemPileAnalysis
                 FTt = ProjectData.Steel(BinaryResources.GetInt(1)).Ft(BinaryResources.GetInt(1))
                 Ett = ProjectData.Steel(BinaryResources.GetInt(1)).E
 
-                SteelBeamXml.PipeSectionEnter(pjtd, BinaryResources.GetInt(1) <> 0, Ps, ProjectData.GeneralInfo)
+                SteelBeamXml.PipeSectionEnter(pipeDesignation, BinaryResources.GetInt(1) <> 0, Ps, ProjectData.GeneralInfo)
 
                 Ps.Fy = FTt
                 Ps.E = Ett

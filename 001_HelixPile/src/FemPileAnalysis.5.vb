@@ -871,13 +871,13 @@ Partial Module FemPileAnalysis
                 Dim BuoyantDef As Double = HDPE_BoyantDeformationPercent(FluidDensityFactor * Weight, MyMB.Section.D, SDRusing, PVhdpeSHORT_ELBOWlfrontDBABLE, BorePipeECON)
                 Dim FtInstall As Double = HDPE_ft(Pv_pipe.Temperature, InstallFactor, PHIallow)
                 Dim zst As Double = HDPE_PercentOvality(BPi.INST.Eccentricity, SDRusing, PVhdpeSHORT_ELBOWlfrontDBABLE)
-                Dim ymyst As Double = HDPE_OvalityReissnerEffect(MyMB.Section.D, p.ReferenceModulus, MyMB.Section.tP, BPi.INST.Length, BorePipeECON)
+                Dim reissnerEffect As Double = HDPE_OvalityReissnerEffect(MyMB.Section.D, p.ReferenceModulus, MyMB.Section.tP, BPi.INST.Length, BorePipeECON)
 
                 BPi.INST.Zone = BuoyantDef
-                BPi.INST.Alpha = ymyst
-                ' Gamma is the sum zst + ymyst + BuoyantDef, and it sets the compensation factor
+                BPi.INST.Alpha = reissnerEffect
+                ' Gamma is the sum zst + reissnerEffect + BuoyantDef, and it sets the compensation factor
                 ' Beta.
-                BPi.INST.Gamma = zst + ymyst + BuoyantDef
+                BPi.INST.Gamma = zst + reissnerEffect + BuoyantDef
 
                 Dim EoE_ec_t As Double = HDPE_OvalityCompensationFactor_So(BPi.INST.Gamma)
                 BPi.INST.Beta = EoE_ec_t

@@ -194,14 +194,14 @@ Partial Friend Module FemPileAnalysis
 
             If TypeOfResults.Contains(BinaryResources.GetInt(1)) Then
 
-                Dim dsfds = TextDecoder.Decode("", 62693)
+                Dim temperatureCalcText = TextDecoder.Decode("", 62693)
                 Select Case TemperatureCalc
                     Case BinaryResources.GetInt(0)
-                        dsfds = TextDecoder.Decode("", 62631)
+                        temperatureCalcText = TextDecoder.Decode("", 62631)
                 End Select
 
 
-                ListOfData.Add(New ReportPrinting.HeaderText With {.Header = TextDecoder.Decode("", 59473), .Text = dsfds})
+                ListOfData.Add(New ReportPrinting.HeaderText With {.Header = TextDecoder.Decode("", 59473), .Text = temperatureCalcText})
             End If
 
             If SettlementMode > BinaryResources.GetInt(1) Then

@@ -269,50 +269,50 @@ Partial Module FlowBoundaryHelpers
         ' level. This runs only when a neighbour resolution is given and no custom water surface
         ' exists.
         If ResolutionY > BinaryResources.GetDouble(8) AndAlso Not Stage.WaterData.UseWaterLine Then
-            Dim DLDL As New List(Of Double)
+            Dim waterLevels As New List(Of Double)
 
             'GET ALL NEIBOUR BORINGS DEPTHS AND ORDER FROM UP TO DOWN
             For In1 As Int32 = BinaryResources.GetInt(1) To Section.GetNumberOfWalls()
-                DLDL.Add(Section.Walls(In1).Stages(iP_zone).WaterData.Z - ResolutionY)
+                waterLevels.Add(Section.Walls(In1).Stages(iP_zone).WaterData.Z - ResolutionY)
             Next
 
-            DLDL.Add(Section.Walls(Section.GetNumberOfWalls()).Stages(iP_zone).WaterData.PrimaryValue - ResolutionY)
+            waterLevels.Add(Section.Walls(Section.GetNumberOfWalls()).Stages(iP_zone).WaterData.PrimaryValue - ResolutionY)
 
             'FIRST ROUND VALUES
-            For In2 As Int32 = BinaryResources.GetInt(1) To DLDL.Count - BinaryResources.GetInt(0)
-                DLDL(In2) = Math.Round(DLDL(In2), BinaryResources.GetInt(16))
+            For In2 As Int32 = BinaryResources.GetInt(1) To waterLevels.Count - BinaryResources.GetInt(0)
+                waterLevels(In2) = Math.Round(waterLevels(In2), BinaryResources.GetInt(16))
             Next
 
             'REMOVE REPEATED VALUES
-            For In2 As Int32 = DLDL.Count - BinaryResources.GetInt(0) To BinaryResources.GetInt(0) Step -1
+            For In2 As Int32 = waterLevels.Count - BinaryResources.GetInt(0) To BinaryResources.GetInt(0) Step -1
                 For In3 As Int32 = In2 - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
                     ' Levels equal after rounding are removed so the same level is not inserted
                     ' twice.
-                    If Math.Round(DLDL(In2), BinaryResources.GetInt(2)) = Math.Round(DLDL(In3), BinaryResources.GetInt(2)) Then
-                        DLDL.RemoveAt(In2)
+                    If Math.Round(waterLevels(In2), BinaryResources.GetInt(2)) = Math.Round(waterLevels(In3), BinaryResources.GetInt(2)) Then
+                        waterLevels.RemoveAt(In2)
                         Exit For
-                    ElseIf DLDL.Count <= BinaryResources.GetInt(0) Then
+                    ElseIf waterLevels.Count <= BinaryResources.GetInt(0) Then
                         Exit For
                     End If
                 Next
             Next
 
             'NOW THE GRID IN Y
-            For In2 As Int32 = DLDL.Count - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
+            For In2 As Int32 = waterLevels.Count - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
                 For In3 As Int32 = BinaryResources.GetInt(1) To Grid.GetUpperBound(BinaryResources.GetInt(0))
                     ' Levels that already match a row in the first column are removed so
                     ' Insert_GWProw does not create a duplicate row.
-                    If Math.Round(DLDL(In2), BinaryResources.GetInt(2)) = Math.Round(Grid(BinaryResources.GetInt(1), In3).Y, BinaryResources.GetInt(2)) Then
-                        DLDL.RemoveAt(In2)
+                    If Math.Round(waterLevels(In2), BinaryResources.GetInt(2)) = Math.Round(Grid(BinaryResources.GetInt(1), In3).Y, BinaryResources.GetInt(2)) Then
+                        waterLevels.RemoveAt(In2)
                         Exit For
-                    ElseIf DLDL.Count <= BinaryResources.GetInt(1) Then
+                    ElseIf waterLevels.Count <= BinaryResources.GetInt(1) Then
                         Exit For
                     End If
                 Next
             Next
 
             'INSERT NEW ROWS
-            For Each value In DLDL
+            For Each value In waterLevels
                 Insert_GWProw(Grid, value)
             Next
 
@@ -321,7 +321,7 @@ Partial Module FlowBoundaryHelpers
 
             ' New rows shift the row indices already stored in WaterRows, so the water rows are
             ' recomputed.
-            If DLDL.Count > BinaryResources.GetInt(1) Then SetWaterNyA(iP_zone, Grid, RetWall, Stage, Project, WaterRows)
+            If waterLevels.Count > BinaryResources.GetInt(1) Then SetWaterNyA(iP_zone, Grid, RetWall, Stage, Project, WaterRows)
 
         End If
 
@@ -343,14 +343,14 @@ Partial Module FlowBoundaryHelpers
                     ' Only nodes at or below the ground surface receive soil properties.
                     If Grid(I2d, j2d).Y <= DL3 Then
                         'SET THE SOIL PPT
-                        Dim xy123 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iP_zone, Grid(I2d, j2d).X, Grid(I2d, j2d).Y,
+                        Dim soilAtPoint As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iP_zone, Grid(I2d, j2d).X, Grid(I2d, j2d).Y,
                                                  Stage, BoringData, RetWall, Soils, SoilCodes, BinaryResources.GetInt(1) <> 0, Section, BinaryResources.GetInt(1) <> 0,
                                                   BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Project.Slabs, Project, BinaryResources.GetDouble(8))
 
-                        Grid(I2d, j2d).SoilType = xy123.SoilType
-                        Grid(I2d, j2d).kx = xy123.ShearStiffnessX
-                        Grid(I2d, j2d).ky = xy123.ShearStiffnessZ
-                        Grid(I2d, j2d).Weight = xy123.PoissonRatio
+                        Grid(I2d, j2d).SoilType = soilAtPoint.SoilType
+                        Grid(I2d, j2d).kx = soilAtPoint.ShearStiffnessX
+                        Grid(I2d, j2d).ky = soilAtPoint.ShearStiffnessZ
+                        Grid(I2d, j2d).Weight = soilAtPoint.PoissonRatio
 
                     End If
                 Next
@@ -371,13 +371,13 @@ Partial Module FlowBoundaryHelpers
 
                     If Grid(I2d, j2d).Y <= DL3 Then
                         'SET THE SOIL PPT
-                        Dim xy1234 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iP_zone, Grid(I2d, j2d).X, Grid(I2d, j2d).Y, Stage, Copy_CL, RetWall, Soils, SoilCodes, BinaryResources.GetInt(1) <> 0, Section, BinaryResources.GetInt(1) <> 0,
+                        Dim soilAtPoint As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(iP_zone, Grid(I2d, j2d).X, Grid(I2d, j2d).Y, Stage, Copy_CL, RetWall, Soils, SoilCodes, BinaryResources.GetInt(1) <> 0, Section, BinaryResources.GetInt(1) <> 0,
                                                                    BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Project.Slabs, Project, BinaryResources.GetDouble(8))
 
-                        Grid(I2d, j2d).SoilType = xy1234.SoilType
-                        Grid(I2d, j2d).kx = xy1234.ShearStiffnessX
-                        Grid(I2d, j2d).ky = xy1234.ShearStiffnessZ
-                        Grid(I2d, j2d).Weight = xy1234.PoissonRatio
+                        Grid(I2d, j2d).SoilType = soilAtPoint.SoilType
+                        Grid(I2d, j2d).kx = soilAtPoint.ShearStiffnessX
+                        Grid(I2d, j2d).ky = soilAtPoint.ShearStiffnessZ
+                        Grid(I2d, j2d).Weight = soilAtPoint.PoissonRatio
 
                     End If
 

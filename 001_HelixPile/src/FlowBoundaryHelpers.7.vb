@@ -30,7 +30,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
         Dim SUM As Double
         Dim tpa_l_upsl As Integer
         Dim tpa_r_upsl As Integer
-        Dim tpa_r_dnsl As Integer
+        Dim rightLayerCount As Integer
         Dim t1 As Integer
         Dim i As Integer
 
@@ -192,11 +192,11 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
             'Find top and bottom of wB
 
-            tpa_r_dnsl = esRight.Nlayers()
+            rightLayerCount = esRight.Nlayers()
 
             'find configuration
 
-            For i = GetInt(0) To tpa_r_dnsl - GetInt(0)
+            For i = GetInt(0) To rightLayerCount - GetInt(0)
 
                 If Math.Min(wB, tpa_r_utopEL) <= esRight.Layers(i).EL And Math.Min(wB, tpa_r_utopEL) > esRight.Layers(i + GetInt(0)).EL Then
                     tpa_r_upsl = i
@@ -205,7 +205,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
             Next
 
-            i = tpa_r_dnsl
+            i = rightLayerCount
 
 
             If Math.Min(wB, tpa_r_utopEL) <= esRight.Layers(i).EL Then
@@ -240,7 +240,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
             End If
 
-            If tpa_r_dnsl = GetInt(0) Then
+            If rightLayerCount = GetInt(0) Then
 
                 tpa_r_upsl = GetInt(1)
 
@@ -335,9 +335,9 @@ Partial Module FlowBoundaryHelpers 'Water Module
             End If
 
 
-            If tpa_r_dnsl > GetInt(0) Then
+            If rightLayerCount > GetInt(0) Then
 
-                For i = GetInt(0) To tpa_r_dnsl - GetInt(0)
+                For i = GetInt(0) To rightLayerCount - GetInt(0)
 
                     If wB <= tpa_r_utopEL Then
 
@@ -403,8 +403,8 @@ Partial Module FlowBoundaryHelpers 'Water Module
                 End If
 
                 If wB >= wtzRight Then
-                    If (wtzRight < esRight.Layers(tpa_r_dnsl).EL) And wB > wtzRight Then
-                        PRight(tpa_r_dnsl) = Math.Min(esRight.Layers(tpa_r_dnsl).EL, Math.Min(wB, tpa_r_utopEL)) - wtzRight
+                    If (wtzRight < esRight.Layers(rightLayerCount).EL) And wB > wtzRight Then
+                        PRight(rightLayerCount) = Math.Min(esRight.Layers(rightLayerCount).EL, Math.Min(wB, tpa_r_utopEL)) - wtzRight
                     End If
 
                 End If
@@ -417,7 +417,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
                 SUM += PLeft(i) / wg(esLeft.Layers(i).SoilTypeIndex).ShearStiffnessZ
             Next
 
-            For i = GetInt(0) To tpa_r_dnsl
+            For i = GetInt(0) To rightLayerCount
                 SUM += PRight(i) / wg(esRight.Layers(i).SoilTypeIndex).ShearStiffnessZ
             Next
 
@@ -640,7 +640,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                     For i = GetInt(0) To SO.NodeCount()
 
-                        If ((layer + GetInt(0)) <= tpa_r_dnsl) Then
+                        If ((layer + GetInt(0)) <= rightLayerCount) Then
 
                             If SO.RES.EL(i) < esRight.Layers(layer + GetInt(0)).EL Then
 
@@ -651,7 +651,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
                         End If
 
                         'Layer cannot exceed the last layer
-                        If layer > tpa_r_dnsl Then layer = tpa_r_dnsl
+                        If layer > rightLayerCount Then layer = rightLayerCount
 
                         If wB <= SO.RES.EL(i) Then SO.WaterPressureP(i, stage) = GetDouble(8)
 

@@ -191,10 +191,10 @@ Partial Module FootingModule
             End If
 
         End Sub
-        Public Sub CIRIA_METHOD(ByRef HRES As WallAnalysis.WallSolver, ByRef cnode As Integer, ByRef Npath As StageListHelpers.StageSettings, ByRef iBoring As SummaryTableBuilder.DesignSection, ByRef wsbd As Integer, ByRef jSoil As List(Of EarthPressure.SoilLayer2), ByRef Sur As Double, ByRef RankineStatus As SoilCodeDefaults.SoilCodeSet, ByRef bk As WallAnalysis.RetainingWall, ByRef AL As CountryLookup.ProjectModel)
+        Public Sub CIRIA_METHOD(ByRef HRES As WallAnalysis.WallSolver, ByRef cnode As Integer, ByRef Npath As StageListHelpers.StageSettings, ByRef iBoring As SummaryTableBuilder.DesignSection, ByRef wallIndex As Integer, ByRef jSoil As List(Of EarthPressure.SoilLayer2), ByRef Sur As Double, ByRef RankineStatus As SoilCodeDefaults.SoilCodeSet, ByRef bk As WallAnalysis.RetainingWall, ByRef AL As CountryLookup.ProjectModel)
 
             Dim cnde As Integer = Min(cnode, Pressures.GetUpperBound(0))
-            Dim wd = iBoring.PointIsOnSide(cnde, CenterX, CenterY, wsbd)
+            Dim wd = iBoring.PointIsOnSide(cnde, CenterX, CenterY, wallIndex)
 
             Dim P1 As New SectionAnalysis.NodePoint, P2 As New SectionAnalysis.NodePoint, PGR As New SectionAnalysis.NodePoint
 
@@ -331,8 +331,7 @@ Partial Module FootingModule
         End Function
         Public Function CIRIA_Pn_Footing(ByRef QU As Double, ByRef B As Double, ByRef DS As Double, ByRef DEP_h As Double, ByRef DEP_w As Double, ByRef fr As Double) As Double
             Dim KA As Double = EarthPressure.Rankine_Ka(fr, True)
-            Dim B_PL As Double = BinaryResources.GetDouble(15) * QU * KA ^ 2 / (2 + (1 + KA ^ 2) * B / DS)
-            Return B_PL
+            Return BinaryResources.GetDouble(15) * QU * KA ^ 2 / (2 + (1 + KA ^ 2) * B / DS)
         End Function
         Public Function CIRIA_Pn_Footing_Svo(ByRef QU As Double, ByRef B As Double, ByRef DS As Double, ByRef DEP_h As Double, ByRef DEP_w As Double, ByRef fr As Double) As Double
             Dim B_PL As Double = CIRIA_Pn_Footing(QU, B, DS, DEP_h, DEP_w, fr)

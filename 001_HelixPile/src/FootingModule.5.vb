@@ -12,7 +12,7 @@ Partial Module FootingModule
             Dim fontheight As Integer = 19
             Dim D As Double
             Dim secLoadwidth As Double
-            Dim Loadwidth As Double = CDbl(Scale)
+            Dim Loadwidth As Double = Scale
             'DECLARATIONS
 
             Dim Apen As New Pen(Color.DimGray)

@@ -32,7 +32,7 @@ Partial Public Class FormMainNew
 
     Private Sub Form_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
         If UnitConversions.ShowExpertOptions Then
-            CachedStageIndex = -1
+            ClickCount = -1
             UnitConversions.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
         End If
 
@@ -51,7 +51,7 @@ Partial Public Class FormMainNew
 
     Private Sub Form_Invalidate(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Invalidated
         If UnitConversions.ShowExpertOptions Then
-            CachedStageIndex = -1
+            ClickCount = -1
             UnitConversions.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
         End If
     End Sub
@@ -84,20 +84,20 @@ Partial Public Class FormMainNew
                     Dim t1 = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
                     Update_TBstages(CountryLookup.Project3D.DesignSections(nSectionCur), SectionTabs)
                     SectionTabs.SelectedIndex = t1
-                    ' The drawing area is the form size less HitIndex across and HitColumn
-                    ' plus BottomMargin down, e.g. Width 800 with HitIndex 100 gives 700.
-                    DrawProject(g, CInt(Me.Width - HitIndex), CInt(Me.Height - HitColumn - BottomMargin), nSectionCur)
+                    ' The drawing area is the form size less DrawOriginX across and DrawOriginY
+                    ' plus BottomMargin down, e.g. Width 800 with DrawOriginX 100 gives 700.
+                    DrawProject(g, CInt(Me.Width - DrawOriginX), CInt(Me.Height - DrawOriginY - BottomMargin), nSectionCur)
                     Me.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Name
                     MainToolBar.Top = CInt(Me.Height - NumericConstants.GetInt2(306))
                 Else
-                    DrawProject(g, CInt(Me.Width - HitIndex), CInt(Me.Height - HitColumn - BottomMargin), nSectionCur)
+                    DrawProject(g, CInt(Me.Width - DrawOriginX), CInt(Me.Height - DrawOriginY - BottomMargin), nSectionCur)
                     Me.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Name
                 End If
 
                 ' The first detection-path error is shown in a message box but does not stop the track
                 ' drawing or the Render.
                 Try
-                    UpdateMyDetectionPaths(HitIndex, HitColumn, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, UnitConversions.LabelFont, AppState.CommonFont, DetectionScale)
+                    UpdateMyDetectionPaths(DrawOriginX, DrawOriginY, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, UnitConversions.LabelFont, AppState.CommonFont, DetectionScale)
                 Catch ex As Exception
                     If Not DetectionErrorShown Then
                         DetectionErrorShown = True

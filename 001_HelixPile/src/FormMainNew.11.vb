@@ -397,7 +397,7 @@ Partial Public Class FormMainNew
                 Call TempLineLoad_Redim(False, False)
             End Try
         ElseIf DeepCommandManager.IsActive("Surcharge") Then
-            If CachedStageIndex = 1 Then
+            If ClickCount = 1 Then
                 Try
                     Call TempSurcharge_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
                 Catch ex As Exception
@@ -405,7 +405,7 @@ Partial Public Class FormMainNew
             End If
 
         ElseIf DeepCommandManager.IsActive("Add a Wall Surcharge") Then
-            If CachedStageIndex = 1 Then
+            If ClickCount = 1 Then
                 Try
                     Structures.IsOnWall = True
                     Structures.Stages(NewId).IsActive = True
@@ -415,7 +415,7 @@ Partial Public Class FormMainNew
             End If
 
         ElseIf DeepCommandManager.IsActive("Add a Helical Support") Then
-            If CachedStageIndex = 1 Then
+            If ClickCount = 1 Then
                 Try
                     Call TempHelicalSupport_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
                 Catch ex As Exception

@@ -133,7 +133,7 @@ Partial Public Class FormMainNew
 
     Private Sub TempHelicalSupport_Draw(ByRef g As Graphics,
                                         ByRef proj As SummaryTableBuilder.DesignSection, ByRef iSt As Integer, ByVal XY As GraphDrawing2.GraphSettings, ByRef off2X As Integer, ByRef off2Y As Integer, ByRef k As Double)
-        If CachedStageIndex >= 1 Then
+        If ClickCount >= 1 Then
             Dim dL As Double
             Dim Ang As Double
             Try

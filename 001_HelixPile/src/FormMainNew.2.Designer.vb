@@ -3,13 +3,13 @@ Partial Class FormMainNew
 
     Private components As System.ComponentModel.IContainer
 
-    Public HitIndex As Integer = NumericConstants.GetInt(290)
-    Public HitColumn As Integer = NumericConstants.GetInt(290)
+    Public DrawOriginX As Integer = NumericConstants.GetInt(290)
+    Public DrawOriginY As Integer = NumericConstants.GetInt(290)
     Public BottomMargin As Integer = NumericConstants.GetInt(42)
     Public DetectionScaleX As Double = NumericConstants.GetDouble(97)
-    Private _marginTop As Double = NumericConstants.GetDouble(97)
+    Private _plateLoadScale As Double = NumericConstants.GetDouble(97)
     Public DetectionScale As Double = NumericConstants.GetDouble(97)
-    Public CachedStageIndex As Integer = NumericConstants.GetInt(1)
+    Public ClickCount As Integer = NumericConstants.GetInt(1)
     Public HelicalEnabled As Boolean = NumericConstants.GetInt(1) <> 0
     Public ShowContextMenu As Boolean = NumericConstants.GetInt(1) <> 0
     Public HelicalPending As Boolean = NumericConstants.GetInt(1) <> 0

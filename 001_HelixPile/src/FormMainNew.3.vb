@@ -399,14 +399,14 @@ Partial Public Class FormMainNew
                         OptionFlag = True
                         IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                         If IsPoint Then
-                            If CachedStageIndex = 0 Then
+                            If ClickCount = 0 Then
                                 UnitConversions.IsSymmetric = True
                             End If
-                            ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex)
-                            ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex)
-                            UnitConversions.NodalLoads(CachedStageIndex) = px
-                            UnitConversions.NodalDisplacements(CachedStageIndex) = py
-                            CachedStageIndex += 1
+                            ReDim Preserve UnitConversions.NodalLoads(ClickCount)
+                            ReDim Preserve UnitConversions.NodalDisplacements(ClickCount)
+                            UnitConversions.NodalLoads(ClickCount) = px
+                            UnitConversions.NodalDisplacements(ClickCount) = py
+                            ClickCount += 1
                             CommandInput.Text = ""
                             GoTo SkipKEys
                         End If
@@ -426,7 +426,7 @@ Partial Public Class FormMainNew
                             End If
                             UnitConversions.IsCalculated = False
                             CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).IsCalculated = False
-                            CachedStageIndex = 0
+                            ClickCount = 0
                             StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
                             SummaryTableBuilder.PerformExcavation(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                             SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
@@ -436,7 +436,7 @@ Partial Public Class FormMainNew
                             UnitConversions.ShowNews = True
                             GoTo SkipKEys
                         End If
-                        CachedStageIndex = 0
+                        ClickCount = 0
                         UnitConversions.IsCalculated = False
                         CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).IsCalculated = False
                         StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
@@ -456,14 +456,14 @@ AfterExcavation:
                         OptionFlag = True
                         IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                         If IsPoint Then
-                            If CachedStageIndex = 0 Then
+                            If ClickCount = 0 Then
                                 UnitConversions.IsSymmetric = True
                             End If
-                            ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex)
-                            ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex)
-                            UnitConversions.NodalLoads(CachedStageIndex) = px
-                            UnitConversions.NodalDisplacements(CachedStageIndex) = py
-                            CachedStageIndex += 1
+                            ReDim Preserve UnitConversions.NodalLoads(ClickCount)
+                            ReDim Preserve UnitConversions.NodalDisplacements(ClickCount)
+                            UnitConversions.NodalLoads(ClickCount) = px
+                            UnitConversions.NodalDisplacements(ClickCount) = py
+                            ClickCount += 1
                             CommandInput.Text = ""
                             GoTo SkipKEys
                         End If
@@ -481,7 +481,7 @@ AfterExcavation:
                             If MyAnswer <> MsgBoxResult.Ok Then
                                 GoTo AfterBackfill
                             End If
-                            CachedStageIndex = 0
+                            ClickCount = 0
                             UnitConversions.IsCalculated = False
                             MyDSSstageIsCalculated = False
                             StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
@@ -493,7 +493,7 @@ AfterExcavation:
                             UnitConversions.ShowNews = True
                             GoTo SkipKEys
                         End If
-                        CachedStageIndex = 0
+                        ClickCount = 0
                         StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
                         SummaryTableBuilder.PerformBackfill(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                         SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
@@ -511,14 +511,14 @@ AfterBackfill:
                         OptionFlag = True
                         IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                         If IsPoint Then
-                            If CachedStageIndex = 0 Then
+                            If ClickCount = 0 Then
                                 UnitConversions.IsSymmetric = True
                             End If
-                            ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex)
-                            ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex)
-                            UnitConversions.NodalLoads(CachedStageIndex) = px
-                            UnitConversions.NodalDisplacements(CachedStageIndex) = py
-                            CachedStageIndex += 1
+                            ReDim Preserve UnitConversions.NodalLoads(ClickCount)
+                            ReDim Preserve UnitConversions.NodalDisplacements(ClickCount)
+                            UnitConversions.NodalLoads(ClickCount) = px
+                            UnitConversions.NodalDisplacements(ClickCount) = py
+                            ClickCount += 1
                             CommandInput.Text = ""
                         Else
                             MyAnswer = 1
@@ -535,7 +535,7 @@ AfterBackfill:
                                 MyAnswer = MsgBox(StrTemp, MsgBoxStyle.OkCancel, sTitle)
                             End If
                             If MyAnswer = MsgBoxResult.Ok Then
-                                CachedStageIndex = 0
+                                ClickCount = 0
                                 UnitConversions.IsCalculated = False
                                 MyDSSstageIsCalculated = False
                                 CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine()
@@ -557,7 +557,7 @@ AfterBackfill:
                                 End If
                             End If
                             DeepCommandManager.ResetAllCommand()
-                            CachedStageIndex = 0
+                            ClickCount = 0
                             DoNotLoadSurfaceLoadings = True
                             UnitConversions.FlagFe = False
                             UnitConversions.FirstDigit = 0
@@ -569,14 +569,14 @@ AfterBackfill:
                         OptionFlag = True
                         IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                         If IsPoint Then
-                            If CachedStageIndex = 0 Then
+                            If ClickCount = 0 Then
                                 UnitConversions.IsSymmetric = True
                             End If
-                            ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex)
-                            ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex)
-                            UnitConversions.NodalLoads(CachedStageIndex) = px
-                            UnitConversions.NodalDisplacements(CachedStageIndex) = py
-                            CachedStageIndex += 1
+                            ReDim Preserve UnitConversions.NodalLoads(ClickCount)
+                            ReDim Preserve UnitConversions.NodalDisplacements(ClickCount)
+                            UnitConversions.NodalLoads(ClickCount) = px
+                            UnitConversions.NodalDisplacements(ClickCount) = py
+                            ClickCount += 1
                         Else
                             MyAnswer = 1
                             If MyDSisCalculated Or MyDSSstageIsCalculated Then
@@ -596,7 +596,7 @@ AfterBackfill:
                                 Dim SurfaceSpacing As Double
                                 Dim LayerIndex As Integer
                                 Dim LastStage As Integer
-                                CachedStageIndex = 0
+                                ClickCount = 0
                                 UnitConversions.IsCalculated = False
                                 MyDSSstageIsCalculated = False
                                 NewSurfaceLine = New SurfaceLineModule.SurfaceLine()
@@ -621,7 +621,7 @@ AfterBackfill:
                                 SummaryTableBuilder.ExamineAllLinks(DS_Parent, CountryLookup.Project3D.DesignSections)
                             End If
                             DeepCommandManager.ResetAllCommand()
-                            CachedStageIndex = 0
+                            ClickCount = 0
                             DoNotLoadSurfaceLoadings = True
                             UnitConversions.FlagFe = False
                             UnitConversions.FirstDigit = 0
@@ -634,8 +634,8 @@ AfterBackfill:
                             OptionFlag = True
                             IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                             If IsPoint Then
-                                CachedStageIndex += 1
-                                If CachedStageIndex = 1 Then
+                                ClickCount += 1
+                                If ClickCount = 1 Then
                                     MouseX = px
                                     MouseY = py
                                     _clickXs(1) = px
@@ -643,7 +643,7 @@ AfterBackfill:
                                     GoTo SkipKEys
                                 End If
                             End If
-                            If CachedStageIndex >= 2 Then
+                            If ClickCount >= 2 Then
                                 MouseX = px
                                 MouseY = py
                                 _clickXs(2) = px
@@ -652,7 +652,7 @@ AfterBackfill:
                                     SummaryTableBuilder.AddNewSurfaceSurcharge(CountryLookup.Project3D.DesignSections(DS_Parent).Surcharges, _clickXs(1), _clickYs(1), _clickXs(2), _clickYs(2), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), DS_Parent)
                                 Catch ex1 As Exception
                                 End Try
-                                CachedStageIndex = 0
+                                ClickCount = 0
                                 DrawRoutines123()
                                 DeepCommandManager.ResetAllCommand()
                                 DoNotLoadSurfaceLoadings = True
@@ -668,8 +668,8 @@ AfterBackfill:
                             OptionFlag = True
                             IsPoint = UnitConversions.TEXT_ToCoordinates(MyText, px, py, pz, Separator, False, OptionFlag)
                             If IsPoint Then
-                                CachedStageIndex += 1
-                                If CachedStageIndex = 1 Then
+                                ClickCount += 1
+                                If ClickCount = 1 Then
                                     MouseX = px
                                     MouseY = py
                                     _clickXs(1) = px
@@ -680,10 +680,10 @@ AfterBackfill:
                                     UnitConversions.ShowNews = True
                                     Try
                                         SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(DS_Parent).LineLoads, False, _clickXs(1), _clickYs(1), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), DS_Parent)
-                                        CachedStageIndex = 0
+                                        ClickCount = 0
                                         DeepCommandManager.ResetAllCommand()
                                     Catch ex1 As Exception
-                                        CachedStageIndex = 0
+                                        ClickCount = 0
                                         Dim StageTop As Integer = CountryLookup.Project3D.DesignSections(DS_Parent).Stages.Count - 1
                                         SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(DS_Parent).LineLoads, StageTop)
                                         SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(DS_Parent).LineLoads, True, _clickXs(1), _clickYs(1), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), DS_Parent)

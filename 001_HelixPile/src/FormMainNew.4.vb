@@ -55,7 +55,7 @@ Partial Public Class FormMainNew
 
         If n = 73 Then
             DeepCommandManager.PushButton(StringResources.Decode("", 59495), False)
-            Me.CachedStageIndex = 0
+            Me.ClickCount = 0
 
         Else
 
@@ -75,8 +75,8 @@ Partial Public Class FormMainNew
 
                     DefaultValue = CommandInput.Text
                     If UnitConversions.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
-                        Me.CachedStageIndex += 1
-                        If Me.CachedStageIndex = 1 Then  '...first click
+                        Me.ClickCount += 1
+                        If Me.ClickCount = 1 Then  '...first click
 
                             Me.MouseX = at
                             Me.MouseY = my
@@ -84,7 +84,7 @@ Partial Public Class FormMainNew
                             Me._clickXs(1) = at
                             Me._clickYs(1) = my
 
-                        ElseIf Me.CachedStageIndex >= 4 Then '...second click
+                        ElseIf Me.ClickCount >= 4 Then '...second click
                             Me.MouseX = at
                             Me.MouseY = my
                             Me._clickXs(4) = at
@@ -99,7 +99,7 @@ Partial Public Class FormMainNew
 
                             SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
 
-                            Me.CachedStageIndex = 0
+                            Me.ClickCount = 0
 
                             DrawRoutines123()
                         End If
@@ -109,8 +109,8 @@ Partial Public Class FormMainNew
 
                     DefaultValue = CommandInput.Text
                     If UnitConversions.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
-                        Me.CachedStageIndex += 1
-                        If Me.CachedStageIndex = 1 Then  '...first click
+                        Me.ClickCount += 1
+                        If Me.ClickCount = 1 Then  '...first click
 
                             Me.MouseX = at
                             Me.MouseY = my
@@ -123,10 +123,10 @@ Partial Public Class FormMainNew
                                                          Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
 
                                 SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
-                                Me.CachedStageIndex = 0
+                                Me.ClickCount = 0
                             Catch ex1 As Exception
 
-                                Me.CachedStageIndex = 0
+                                Me.ClickCount = 0
                                 SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(iq).LineLoads, _
                                                     CountryLookup.Project3D.DesignSections(iq).Stages.Count - 1)
                                 SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LineLoads, True, _
@@ -188,8 +188,8 @@ Partial Public Class FormMainNew
             Me.AnchorPoint.X = e.X
             Me.AnchorPoint.Y = e.Y
 
-            Me.MouseX = (Me.MouseX - Me.HitIndex) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.XScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Xmin
-            Me.MouseY = (Me.HitColumn - Me.MouseY) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Ymax
+            Me.MouseX = (Me.MouseX - Me.DrawOriginX) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.XScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Xmin
+            Me.MouseY = (Me.DrawOriginY - Me.MouseY) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Ymax
 
 
             If Me.MouseX < CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left Then Me.MouseX = CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left
@@ -260,19 +260,19 @@ Partial Public Class FormMainNew
 
                 DrawRoutines123()
             ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 60595)) _
-                    AndAlso Me.CachedStageIndex > 0 Then
+                    AndAlso Me.ClickCount > 0 Then
 
                 DrawRoutines123()
             ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 63227)) _
-                AndAlso Me.CachedStageIndex > 0 Then
+                AndAlso Me.ClickCount > 0 Then
 
                 DrawRoutines123()
             ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 62549)) _
-                    AndAlso Me.CachedStageIndex > 0 Then
+                    AndAlso Me.ClickCount > 0 Then
 
                 DrawRoutines123()
             ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 58862)) _
-                    AndAlso Me.CachedStageIndex > 0 Then
+                    AndAlso Me.ClickCount > 0 Then
 
                 DrawRoutines123()
             ElseIf rs Then

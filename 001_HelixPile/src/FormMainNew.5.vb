@@ -65,7 +65,7 @@ Partial Public Class FormMainNew
         End Try
         Try
             If Not UnitConversions.DrawButtonsArePushed() Then
-                CachedStageIndex = BinaryResources.GetInt(1)
+                ClickCount = BinaryResources.GetInt(1)
             End If
             If DeepCommandManager.IsActive(TextDecoder.Decode("", 62182)) Then
                 ActionCode = -1
@@ -234,8 +234,8 @@ Partial Public Class FormMainNew
                 If closenessNode >= BinaryResources.GetInt(1) Then
                     foundIndex = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
                     If DeepCommandManager.IsActive(TextDecoder.Decode("", 58893)) Then
-                        CachedStageIndex += BinaryResources.GetInt(0)
-                        If CachedStageIndex = BinaryResources.GetInt(0) Then
+                        ClickCount += BinaryResources.GetInt(0)
+                        If ClickCount = BinaryResources.GetInt(0) Then
                             If closenessNode >= BinaryResources.GetInt(1) Then
                                 _clickXs(BinaryResources.GetInt(0)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).X
                                 _clickYs(BinaryResources.GetInt(0)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).Y
@@ -244,7 +244,7 @@ Partial Public Class FormMainNew
                                 Try
                                     SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(sectionIndex).LineLoads, BinaryResources.GetInt(1) <> 0, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), nSectionCur)
                                 Catch ex As Exception
-                                    CachedStageIndex = BinaryResources.GetInt(1)
+                                    ClickCount = BinaryResources.GetInt(1)
                                     SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(sectionIndex).LineLoads, CountryLookup.Project3D.DesignSections(sectionIndex).Nstages)
                                     SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(sectionIndex).LineLoads, BinaryResources.GetInt(0) <> 0, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), nSectionCur)
                                 End Try
@@ -256,23 +256,23 @@ Partial Public Class FormMainNew
                                 DeepCommandManager.ResetAllCommand()
                                 GoTo extrabjump18
                             End If
-                            CachedStageIndex = BinaryResources.GetInt(1)
+                            ClickCount = BinaryResources.GetInt(1)
                             GoTo extrabjump18
                         End If
                     End If
                     If DeepCommandManager.IsActive(TextDecoder.Decode("", 60090)) Then
-                        CachedStageIndex += BinaryResources.GetInt(0)
-                        If CachedStageIndex = BinaryResources.GetInt(0) Then
+                        ClickCount += BinaryResources.GetInt(0)
+                        If ClickCount = BinaryResources.GetInt(0) Then
                             If closenessNode >= BinaryResources.GetInt(1) Then
                                 _clickXs(BinaryResources.GetInt(0)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).X
                                 _clickYs(BinaryResources.GetInt(0)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).Y
                                 TempSurcharge_PassFirstPoint(CountryLookup.Project3D.DesignSections(sectionIndex), stageIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
                                 GoTo extrabjump18
                             End If
-                            CachedStageIndex = BinaryResources.GetInt(1)
+                            ClickCount = BinaryResources.GetInt(1)
                             GoTo extrabjump18
                         End If
-                        If CachedStageIndex < BinaryResources.GetInt(3) Then GoTo extrabjump18
+                        If ClickCount < BinaryResources.GetInt(3) Then GoTo extrabjump18
                         _clickXs(BinaryResources.GetInt(3)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).X
                         _clickYs(BinaryResources.GetInt(3)) = CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).LeftSurface(closenessNode).Y
                         MouseX = _clickXs(BinaryResources.GetInt(3))
@@ -280,7 +280,7 @@ Partial Public Class FormMainNew
                             SummaryTableBuilder.AddNewSurfaceSurcharge(CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), _clickXs(BinaryResources.GetInt(3)), _clickYs(BinaryResources.GetInt(3)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), nSectionCur)
                         Catch ex As Exception
                         End Try
-                        CachedStageIndex = BinaryResources.GetInt(1)
+                        ClickCount = BinaryResources.GetInt(1)
                         SummaryTableBuilder.ExamineAllLinks(sectionIndex, CountryLookup.Project3D.DesignSections)
                         Dim surfaceLoadForm As New FRM_EditSurfaceLoad(CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges.Count - BinaryResources.GetInt(0), stageIndex, sectionIndex)
                         UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
@@ -523,9 +523,9 @@ adjustloads6:
                     End If
                 End If
                 If DeepCommandManager.IsActive(TextDecoder.Decode("", 58589)) Then
-                    CachedStageIndex += BinaryResources.GetInt(0)
-                    If CachedStageIndex < BinaryResources.GetInt(0) Then GoTo extrabjump18
-                    CachedStageIndex = BinaryResources.GetInt(1)
+                    ClickCount += BinaryResources.GetInt(0)
+                    If ClickCount < BinaryResources.GetInt(0) Then GoTo extrabjump18
+                    ClickCount = BinaryResources.GetInt(1)
                     GoTo extrabjump18
                 End If
                 If DeepCommandManager.IsActive(TextDecoder.Decode("", 60712)) Or IsDeleteMode Then
@@ -580,90 +580,90 @@ deleteLineLoad:
                 End If
                 If DeepCommandManager.IsActive(TextDecoder.Decode("", 58833)) Then
 addStagePoint1:
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 59803)) Then
 addStagePoint2:
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 60383)) Then
 addStagePoint3:
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 61237)) Then
 addStagePoint4:
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 58702)) Then
 addStagePoint5:
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 62611)) Then
-                    If CachedStageIndex = 0 Then
+                    If ClickCount = 0 Then
                         UnitConversions.IsSymmetric = BinaryResources.GetInt(0) <> 0
                     End If
-                    ReDim Preserve UnitConversions.NodalLoads(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    ReDim Preserve UnitConversions.NodalDisplacements(CachedStageIndex + BinaryResources.GetInt(0) - 1)
-                    UnitConversions.NodalLoads(CachedStageIndex) = MouseX
-                    UnitConversions.NodalDisplacements(CachedStageIndex) = MouseY
-                    CachedStageIndex += BinaryResources.GetInt(0)
+                    ReDim Preserve UnitConversions.NodalLoads(ClickCount + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve UnitConversions.NodalDisplacements(ClickCount + BinaryResources.GetInt(0) - 1)
+                    UnitConversions.NodalLoads(ClickCount) = MouseX
+                    UnitConversions.NodalDisplacements(ClickCount) = MouseY
+                    ClickCount += BinaryResources.GetInt(0)
                     CountryLookup.Project3D.DesignSections(sectionIndex).IsPrecast = BinaryResources.GetInt(0) <> 0
                 ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 60090)) Then
-                    CachedStageIndex += BinaryResources.GetInt(0)
-                    If CachedStageIndex = BinaryResources.GetInt(0) Then
+                    ClickCount += BinaryResources.GetInt(0)
+                    If ClickCount = BinaryResources.GetInt(0) Then
                         _clickXs(BinaryResources.GetInt(0)) = MouseX
                         _clickYs(BinaryResources.GetInt(0)) = MouseY
                         TempSurcharge_PassFirstPoint(CountryLookup.Project3D.DesignSections(sectionIndex), stageIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0)
-                    ElseIf CachedStageIndex >= BinaryResources.GetInt(3) Then
+                    ElseIf ClickCount >= BinaryResources.GetInt(3) Then
                         _clickXs(BinaryResources.GetInt(3)) = MouseX
                         _clickYs(BinaryResources.GetInt(3)) = _clickYs(BinaryResources.GetInt(0))
                         Try
                             CalculationModule.DefaultHandler.AddNewSurfaceSurchargeWithForm(CountryLookup.Project3D.DesignSections, sectionIndex, _clickXs(BinaryResources.GetInt(0)), _clickYs(BinaryResources.GetInt(0)), _clickXs(BinaryResources.GetInt(3)), _clickYs(BinaryResources.GetInt(3)), BinaryResources.GetDouble(9), BinaryResources.GetDouble(8), stageIndex, BinaryResources.GetInt(0) <> 0)
                         Catch ex As Exception
                         End Try
-                        CachedStageIndex = BinaryResources.GetInt(1)
+                        ClickCount = BinaryResources.GetInt(1)
                         SummaryTableBuilder.ExamineAllLinks(sectionIndex, CountryLookup.Project3D.DesignSections)
                         UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
                         UnitConversions.FirstDigit = BinaryResources.GetInt(1)
                         refreshNeeded = BinaryResources.GetInt(0) <> 0
                         DeepCommandManager.ResetAllCommand()
                     Else
-                        CachedStageIndex = BinaryResources.GetInt(1)
+                        ClickCount = BinaryResources.GetInt(1)
                     End If
                 Else
                     Try
@@ -705,11 +705,11 @@ addStagePoint5:
                             End If
                         End If
                     End If
-                    CachedStageIndex = BinaryResources.GetInt(1)
+                    ClickCount = BinaryResources.GetInt(1)
                 End If
             End If
 extrabjump18:
-            UnitConversions.ActiveTab = CachedStageIndex
+            UnitConversions.ActiveTab = ClickCount
         Catch ex As Exception
         End Try
 skipcode:

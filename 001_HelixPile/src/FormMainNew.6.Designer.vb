@@ -39,7 +39,7 @@ Partial Public Class FormMainNew
         Dim MyLoadLegendY As Integer = MyLegendStartY
         Dim LegendsOnSide As Boolean = False
         Dim MyDegOfUnitySummary As String
-        Dim MySoilLayerLegendY As Integer = Me.HitColumn - 290
+        Dim MySoilLayerLegendY As Integer = Me.DrawOriginY - 290
         Dim MySoilLayerLegendHeight As Integer = 7
         Dim MySoilLayerLegendPosition As Point = New Point
         Dim MyGWlegendPosition As Point = New Point
@@ -88,7 +88,7 @@ Partial Public Class FormMainNew
 
 
         Dim MyWidthAvailable As Integer = MyWidth, MySoilLayerLegendWidth As Integer = 899
-        MyHeight = Me.Height - Me.BottomMargin - Me.HitColumn
+        MyHeight = Me.Height - Me.BottomMargin - Me.DrawOriginY
         DrawLegendsOnSide = False
 
         If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
@@ -163,13 +163,13 @@ Partial Public Class FormMainNew
         End If
 
         'Make font smaller if the available height is small
-        If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso MyHeight - Me.HitColumn < 809 Then
+        If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso MyHeight - Me.DrawOriginY < 809 Then
             Dim nLegendLines As Integer = 77
             If CountryLookup.Project3D.DesignSections(nSection).Stages(0).UseConventional = False Then nLegendLines -= 5
             If CountryLookup.Project3D.DesignSections(nSection).Stages(0).UseSprings = False Then nLegendLines -= 5
             If CountryLookup.Project3D.DesignSections(nSection).Stages(0).EQ_Use Then nLegendLines += 5
             nLegendLines += 1
-            Dim fontSize As Double = (MyHeight - Me.HitColumn - SectionTabs.Height - InfoStatusBar.Height) / nLegendLines
+            Dim fontSize As Double = (MyHeight - Me.DrawOriginY - SectionTabs.Height - InfoStatusBar.Height) / nLegendLines
             fontSize = Int(fontSize)
             fontSize = Math.Max(fontSize, 7)
             SideTableFont = New Font(UnitConversions.LabelFont.FontFamily, CSng(fontSize), FontStyle.Regular, GraphicsUnit.Pixel)
@@ -180,12 +180,12 @@ Partial Public Class FormMainNew
             If UnitConversions.ShowHingeSymbols Then
                 MySoilLayerLegendY = MyGWlegendPosition.Y + 307
             Else
-                MySoilLayerLegendY = Me.HitColumn
+                MySoilLayerLegendY = Me.DrawOriginY
             End If
         End If
         MySoilLayerLegendPosition.X = MyWidthAvailable + 42
         MyGWlegendPosition.X = MySoilLayerLegendPosition.X
-        MyGWlegendPosition.Y = Me.HitColumn - 42
+        MyGWlegendPosition.Y = Me.DrawOriginY - 42
 
 
         'check to see if the space is enough to draw both legends. Otherwise move things to the left
@@ -196,15 +196,15 @@ Partial Public Class FormMainNew
 
             MySoilLayerLegendPosition.X = MyWidthAvailable + 364
             MyGWlegendPosition.X = MyWidthAvailable + 42
-            MyGWlegendPosition.Y = Me.HitColumn
-            MySoilLayerLegendY = Me.HitColumn - 42
+            MyGWlegendPosition.Y = Me.DrawOriginY
+            MySoilLayerLegendY = Me.DrawOriginY - 42
         End If
 
 
-        GraphDrawing2.SetDrawingScales(CountryLookup.Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn)
+        GraphDrawing2.SetDrawingScales(CountryLookup.Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.DrawOriginX, Me.DrawOriginY)
         If UnitConversions.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, CountryLookup.Project3D.DesignSections(nSection).GroundProfile, CountryLookup.Project3D.GeneralInfo, UnitConversions.DefaultSpacing)
         Me.DetectionScaleX = UnitConversions.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, False, True)
-        Me._marginTop = UnitConversions.DeterminePlateLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile)
+        Me._plateLoadScale = UnitConversions.DeterminePlateLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile)
         Me.DetectionScale = UnitConversions.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, True, False)
         Me.DetectionScale *= 68 * 0.75
 
@@ -231,7 +231,7 @@ Partial Public Class FormMainNew
             If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
 
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
 
             End If
         Catch ex As Exception
@@ -243,7 +243,7 @@ Partial Public Class FormMainNew
             Try
 
 
-                SummaryTableBuilder.DrawLayers(g, MyWidth, MyHeight, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsProj, dsData, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex, LegendsOnSide, MyLegendStartY, CountryLookup.Project3D.DesignSections(nSectionD).UseRightWall, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo.Bottom, CountryLookup.Project3D)
+                SummaryTableBuilder.DrawLayers(g, MyWidth, MyHeight, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY, CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex, LegendsOnSide, MyLegendStartY, CountryLookup.Project3D.DesignSections(nSectionD).UseRightWall, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo.Bottom, CountryLookup.Project3D)
 
 
             Catch ex As Exception
@@ -253,8 +253,8 @@ Partial Public Class FormMainNew
 
         Try
             If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
-                SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, CountryLookup.Project3D.DesignSections(nSectionD), Me.HitIndex, Me.HitColumn, LegendsOnSide, MyLegendStartY)
-                SummaryTableBuilder.DrawCustomLayerLines(g, CountryLookup.Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, UnitConversions.TitleFont)
+                SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, CountryLookup.Project3D.DesignSections(nSectionD), Me.DrawOriginX, Me.DrawOriginY, LegendsOnSide, MyLegendStartY)
+                SummaryTableBuilder.DrawCustomLayerLines(g, CountryLookup.Project3D.DesignSections(nSectionD), dsProj, Me.DrawOriginX, Me.DrawOriginY, UnitConversions.TitleFont)
             End If
         Catch ex As Exception
 
@@ -263,7 +263,7 @@ Partial Public Class FormMainNew
         Try
             If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
 
             End If
         Catch ex As Exception
@@ -274,25 +274,25 @@ Partial Public Class FormMainNew
         Try
             If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CPTindex >= 0 Then
                 Dim CPTrqdPosition As Integer = 0
-                Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.DrawOriginX
                 If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
                 If CptAnalysis.UseLegacyFormat Then
-                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(260) Then
-                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(173) Then
-                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(261) Then
-                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                 End If
 
             End If
@@ -326,10 +326,10 @@ Partial Public Class FormMainNew
                 If DrawSPT = True Or UnitConversions.HasUnsavedChanges Then
                     If CountryLookup.Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
                         Dim SPTrqdPosition As Integer = 0
-                        Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                        Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).X() - dsProj.Xmin) * dsProj.XScale - 26 - Me.DrawOriginX
                         If dSoilLayerLegendOffset < 91 Then SPTrqdPosition = 290
-                        CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
-                        If CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
+                        CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
+                        If CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
 
 
                     End If
@@ -342,7 +342,7 @@ Partial Public Class FormMainNew
 
         'Draw the stage surface
         Try
-            SummaryTableBuilder.DrawStageSurface(g, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsData, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SoilCodeFont)
+            SummaryTableBuilder.DrawStageSurface(g, Me.DrawOriginX, Me.DrawOriginY, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsData, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SoilCodeFont)
         Catch ex As Exception
 
         End Try
@@ -351,7 +351,7 @@ Partial Public Class FormMainNew
         'draw groundwater grid data
         If CountryLookup.Project3D.DesignSections(nSection).IsCalculated AndAlso (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And UnitConversions.MemberFlags(25)) Then
             Try
-                FlowBoundaryHelpers.DrawGroundWaterGrid(g, CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.HitIndex, Me.HitColumn)
+                FlowBoundaryHelpers.DrawGroundWaterGrid(g, CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY)
             Catch ex As Exception
 
             End Try
@@ -360,14 +360,14 @@ Partial Public Class FormMainNew
 
         'draw groundwater table
         Try
-            FlowBoundaryHelpers.DrawGroundWaterTable(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, True, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Right, LegendsOnSide, MyLegendStartY, SoilCodeFont)
+            FlowBoundaryHelpers.DrawGroundWaterTable(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, True, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Right, LegendsOnSide, MyLegendStartY, SoilCodeFont)
         Catch ex As Exception
 
         End Try
 
         'draw waves
         Try
-            SupportDrawingModule.BoringSectionRenderer.DrawWaves(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), Me.HitIndex, Me.HitColumn, dsProj, dsData, False, 8, 8, SoilCodeFont, CountryLookup.Project3D.DesignSections(nSectionCur), Me.DetectionOffsetX, Me.DetectionOffsetY)
+            SupportDrawingModule.BoringSectionRenderer.DrawWaves(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, False, 8, 8, SoilCodeFont, CountryLookup.Project3D.DesignSections(nSectionCur), Me.DetectionOffsetX, Me.DetectionOffsetY)
         Catch ex As Exception
 
         End Try
@@ -377,13 +377,13 @@ Partial Public Class FormMainNew
         'draw surcharges
 
         Try
-            SummaryTableBuilder.DrawSurcharges(g, CountryLookup.Project3D.DesignSections(nSectionD).Surcharges, CountryLookup.Project3D.DesignSections(nSectionD).Stages(), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScaleX, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+            SummaryTableBuilder.DrawSurcharges(g, CountryLookup.Project3D.DesignSections(nSectionD).Surcharges, CountryLookup.Project3D.DesignSections(nSectionD).Stages(), iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, Me.DetectionScaleX, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
         Catch ex As Exception
 
         End Try
 
         Try
-            SummaryTableBuilder.DrawLineLoads(g, CountryLookup.Project3D.DesignSections(nSectionD).LineLoads, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+            SummaryTableBuilder.DrawLineLoads(g, CountryLookup.Project3D.DesignSections(nSectionD).LineLoads, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, Me.DetectionScale, LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
         Catch ex As Exception
 
         End Try
@@ -420,9 +420,9 @@ Partial Public Class FormMainNew
 
 
             If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
-                SummaryTableBuilder.DrawPileSupports(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection))
+                SummaryTableBuilder.DrawPileSupports(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3, dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY, Me._plateLoadScale, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection))
             Else
-                SummaryTableBuilder.DrawPileCaps(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Footings, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection), True, MyStartX, myendx)
+                SummaryTableBuilder.DrawPileCaps(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Footings, dsProj, dsData, Me.DrawOriginX, Me.DrawOriginY, Me._plateLoadScale, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection), True, MyStartX, myendx)
             End If
 
         Catch ex As Exception
@@ -440,9 +440,9 @@ Partial Public Class FormMainNew
             Try
                 If CountryLookup.Project3D.DesignSections(nSectionD).Anchors3.Count <> 0 Then
                     Dim LoadDirection As Boolean = CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, CountryLookup.Project3D.DesignSections(MyDSsectionIndex), CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).myLoadsTrap.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup)
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.HitIndex, Me.HitColumn, dsData, Me.DetectionScale, SoilCodeFont)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).myLoadsTrap.Draw(g, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyPile, LoadDirection, UsePrintPageSetup)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.DrawOriginX, Me.DrawOriginY, dsData, Me.DetectionScale, SoilCodeFont)
                 End If
             Catch ex As Exception
 
@@ -468,7 +468,7 @@ Partial Public Class FormMainNew
                         'axial transfer
                         LateralAnalysisResultMyWidth = 290
 
-                        CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawDepthCapGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD))
+                        CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawDepthCapGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD))
                     End If
                 End If
             Catch ex As Exception
@@ -479,7 +479,7 @@ Partial Public Class FormMainNew
             Try
                 If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes.TorqueIsCalculated Then
                     Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyRes.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
                 End If
             Catch ex As Exception
 
@@ -489,7 +489,7 @@ Partial Public Class FormMainNew
             Try
                 If UnitConversions.MemberFlags(70) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
 
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.DrawOriginX, Me.DrawOriginY, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
                 End If
             Catch ex As Exception
 
@@ -528,7 +528,7 @@ Partial Public Class FormMainNew
             Try
                 If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
 
-                    CountryLookup.Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, CountryLookup.Project3D.DesignSections(nSection).Anchors3(0), UnitConversions.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, CountryLookup.Project3D.DesignSections(nSection).Anchors3(0), UnitConversions.MemberFlags, dsProj, Me.DrawOriginX, Me.DrawOriginY, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
                 End If
             Catch ex As Exception
@@ -540,7 +540,7 @@ Partial Public Class FormMainNew
         If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 1 Then
             Dim dLineLoadDrawingScaleForCaps As Double = MyStartX
             Dim dLineLoadDrawingScaleForCaps2 As Double = myendx
-            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, UnitConversions.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, CountryLookup.Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, UnitConversions.MemberFlags, dsProj, Me.DrawOriginX, Me.DrawOriginY, 26, 25, CountryLookup.Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
             If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 Try
@@ -557,9 +557,9 @@ Partial Public Class FormMainNew
 
 
                     For Each F As FootingModule.Footing In CountryLookup.Project3D.DesignSections(nSection).Footings
-                        dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation - F.Thickness / 22) * dsProj.YScale
-                        If UnitConversions.ActiveLayer = 19 Then dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
-                        F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.HitIndex, Me.HitColumn, dsProj, UnitConversions.ShowMeshLines, UnitConversions.ActiveLayer, caplegendwidth, dActLegendPosY)
+                        dActLegendPosY = Me.DrawOriginY + (dsProj.Ymax - F.BaseElevation - F.Thickness / 22) * dsProj.YScale
+                        If UnitConversions.ActiveLayer = 19 Then dActLegendPosY = Me.DrawOriginY + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
+                        F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.DrawOriginX, Me.DrawOriginY, dsProj, UnitConversions.ShowMeshLines, UnitConversions.ActiveLayer, caplegendwidth, dActLegendPosY)
 
                     Next
 
@@ -618,35 +618,35 @@ Partial Public Class FormMainNew
             If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
 
                 If UnitConversions.HasUnsavedChanges AndAlso Not (CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And UnitConversions.ShowProgress) Then
-                    Dim CustomSoilLineTableX = Me.HitIndex + 42
-                    Dim CustomSoilLineTableY = Me.HitColumn + 21
+                    Dim CustomSoilLineTableX = Me.DrawOriginX + 42
+                    Dim CustomSoilLineTableY = Me.DrawOriginY + 21
                     Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
                         Case 1
-                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableX = Me.DrawOriginX + (dsData.Right - dsData.Left) * dsProj.XScale - 85
                         Case 2
-                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
-                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                            CustomSoilLineTableX = Me.DrawOriginX + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableY = Me.DrawOriginY + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                         Case 3
-                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                            CustomSoilLineTableY = Me.DrawOriginY + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
                     CountryLookup.Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Sleeves)
 
                 End If
             Else
                 If UnitConversions.HasUnsavedChanges And Not (CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
-                    Dim CustomSoilLineTableX = Me.HitIndex + 45
-                    Dim CustomSoilLineTableY = Me.HitColumn + 21
+                    Dim CustomSoilLineTableX = Me.DrawOriginX + 45
+                    Dim CustomSoilLineTableY = Me.DrawOriginY + 21
                     Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
                         Case 0
-                            CustomSoilLineTableX = Me.HitIndex + 21
-                            CustomSoilLineTableY = Me.HitColumn - 76
+                            CustomSoilLineTableX = Me.DrawOriginX + 21
+                            CustomSoilLineTableY = Me.DrawOriginY - 76
                         Case 1
-                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableX = Me.DrawOriginX + (dsData.Right - dsData.Left) * dsProj.XScale - 85
                         Case 2
-                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
-                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                            CustomSoilLineTableX = Me.DrawOriginX + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableY = Me.DrawOriginY + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                         Case 3
-                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                            CustomSoilLineTableY = Me.DrawOriginY + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
                     SurfaceLineModule.DrawSoilPropertyTableBoring(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Borings, CountryLookup.Project3D.Sleeves)
                 End If
@@ -661,7 +661,7 @@ Partial Public Class FormMainNew
         If UnitConversions.HasChanges Then
             Try
 
-                GraphDrawing2.DrawGraphAxes(g, Me.HitIndex, Me.HitColumn, dsProj, GeneralLegendFont, GeneralLegendFont)
+                GraphDrawing2.DrawGraphAxes(g, Me.DrawOriginX, Me.DrawOriginY, dsProj, GeneralLegendFont, GeneralLegendFont)
             Catch ex As Exception
 
             End Try
@@ -670,11 +670,11 @@ Partial Public Class FormMainNew
         'draw the section name on the graph, if entered
         Try
             If Not (CountryLookup.Project3D.DesignSections(nSection).LinkToDesignSection) Then
-                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSection).Name, FontTab4)
+                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.DrawOriginX, Me.DrawOriginY, CountryLookup.Project3D.DesignSections(nSection).Name, FontTab4)
             Else
                 MyDegOfUnitySummary = CountryLookup.Project3D.DesignSections(nSection).Name
                 MyDegOfUnitySummary &= " Linked to " & CountryLookup.Project3D.DesignSections(CountryLookup.Project3D.DesignSections(nSection).LinkIndex).Name & "."
-                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, MyDegOfUnitySummary, FontTab4)
+                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.DrawOriginX, Me.DrawOriginY, MyDegOfUnitySummary, FontTab4)
 
             End If
         Catch ex As Exception
@@ -682,7 +682,7 @@ Partial Public Class FormMainNew
         End Try
 
         'draw comment about demo mode
-        If ResultsAreShown Then UnitConversions.DrawGeneralDemoModeNote(g, dsProj, Me.HitIndex, Me.HitColumn, dsData)
+        If ResultsAreShown Then UnitConversions.DrawGeneralDemoModeNote(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, dsData)
 
         'draw result legends
         Try
@@ -690,8 +690,8 @@ Partial Public Class FormMainNew
                 If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).IsCalculated) Then
                     Dim DSSnapLegendListAllPermAnchors As Boolean = ListAllItems
                     Dim DSSnapLegendOnSide_TempTable As Integer = 0
-                    If UnitConversions.MemberFlags(74) And UnitConversions.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.HitIndex
-                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, UnitConversions.MemberFlags, UnitConversions.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, CountryLookup.Project3D.DesignSections(nSection))
+                    If UnitConversions.MemberFlags(74) And UnitConversions.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.DrawOriginX
+                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, MySoilLayerLegendPosition.X, UnitConversions.MemberFlags, UnitConversions.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, CountryLookup.Project3D.DesignSections(nSection))
                 End If
             End If
         Catch ex As Exception
@@ -701,79 +701,79 @@ Partial Public Class FormMainNew
 
 
         Try
-            If DeepCommandManager.IsActive("57774") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            If DeepCommandManager.IsActive("57774") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Black)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("58633") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            If DeepCommandManager.IsActive("58633") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Black)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("57580") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
+            If DeepCommandManager.IsActive("57580") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Blue)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("62576") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
+            If DeepCommandManager.IsActive("62576") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Blue)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("63196") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            If DeepCommandManager.IsActive("63196") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Black)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("63687") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            If DeepCommandManager.IsActive("63687") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Black)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("59834") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
+            If DeepCommandManager.IsActive("59834") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Red)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If DeepCommandManager.IsActive("61647") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
-                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
+            If DeepCommandManager.IsActive("61647") And Me.ClickCount > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.DrawOriginX, Me.DrawOriginY, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
+                TempLineDraw(g, dsProj, Me.DrawOriginX, Me.DrawOriginY, Pens.Red)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            DrawTemporaryItems(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, dsProj, Me.HitIndex, Me.HitColumn, Me.DetectionScaleX, Me.DetectionScale)
+            DrawTemporaryItems(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, dsProj, Me.DrawOriginX, Me.DrawOriginY, Me.DetectionScaleX, Me.DetectionScale)
         Catch ex As Exception
 
         End Try

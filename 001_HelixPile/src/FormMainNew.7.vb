@@ -10,11 +10,11 @@ Partial Public Class FormMainNew
         End If
 
         If (DeepCommandManager.IsActive(TextDecoder.Decode("", 58866))) Then
-            CachedStageIndex = BinaryResources.GetInt(1)
+            ClickCount = BinaryResources.GetInt(1)
             S = TextDecoder.Decode("", 59875)
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58974))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 58846)
                 Case Is = BinaryResources.GetInt(0)
@@ -27,8 +27,8 @@ Partial Public Class FormMainNew
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 63425))) Then
             S = TextDecoder.Decode("", 63263)
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 57645))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 58579)
                 Case Is = 1
@@ -37,8 +37,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 60969))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 57608)
                 Case Is = 1
@@ -47,8 +47,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 62024))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 59974)
                 Case Is = 1
@@ -57,8 +57,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 57970))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 62513)
                 Case Is = 1
@@ -67,8 +67,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58717))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 59160)
                 Case Is = 1
@@ -77,8 +77,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 57994))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 62587)
                 Case Is = 1
@@ -87,16 +87,16 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58489))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 63105)
                 Case Is >= BinaryResources.GetInt(0)
                     S = TextDecoder.Decode("", 61696) & (UnitConversions.NodalLoads.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(3)) & TextDecoder.Decode("", 60608)
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58717))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 58417)
                 Case Is = 1
@@ -107,8 +107,8 @@ Partial Public Class FormMainNew
                     S = TextDecoder.Decode("", 59831)
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 60464))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 60665)
                 Case Is = 1
@@ -117,8 +117,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 59887))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 58638)
                 Case Is = 1
@@ -127,8 +127,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 60090))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 60723)
                 Case Is = 1
@@ -141,8 +141,8 @@ Partial Public Class FormMainNew
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 59050))) Then
             S = TextDecoder.Decode("", 57817)
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 60027))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 58146)
                 Case Is = 1
@@ -151,8 +151,8 @@ Partial Public Class FormMainNew
                     S = ""
             End Select
         ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 57756))) Then
-            If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-            Select Case CachedStageIndex
+            If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+            Select Case ClickCount
                 Case Is = 0
                     S = TextDecoder.Decode("", 60584)
                 Case Is = 1
@@ -174,42 +174,42 @@ Partial Public Class FormMainNew
             If (DeepCommandManager.IsActive(TextDecoder.Decode("", 57907))) Then
                 S = TextDecoder.Decode("", 61383)
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 57404))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 62130)
                     Case Is > BinaryResources.GetInt(1)
                         S = TextDecoder.Decode("", 57508)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 63055))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 62922)
                     Case Is > BinaryResources.GetInt(1)
                         S = TextDecoder.Decode("", 62427)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58331))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 62035)
                     Case Is > BinaryResources.GetInt(1)
                         S = TextDecoder.Decode("", 58296)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 59624))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 58013)
                     Case Is > BinaryResources.GetInt(1)
                         S = TextDecoder.Decode("", 60116)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 59683))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 62711)
                     Case Is > BinaryResources.GetInt(1)
                         S = TextDecoder.Decode("", 62903)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 63228))) Then
-                Select Case CachedStageIndex
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 58997)
                     Case Is > BinaryResources.GetInt(1)
@@ -224,8 +224,8 @@ Partial Public Class FormMainNew
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58689))) Then
                 S = TextDecoder.Decode("", 58603)
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58896))) Then
-                If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-                Select Case CachedStageIndex
+                If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 63084)
                     Case Is = 1
@@ -234,8 +234,8 @@ Partial Public Class FormMainNew
                         S = ""
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 61518))) Then
-                If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-                Select Case CachedStageIndex
+                If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 59178)
                     Case Is = 1
@@ -244,24 +244,24 @@ Partial Public Class FormMainNew
                         S = ""
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 59197))) Then
-                If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-                Select Case CachedStageIndex
+                If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 58470)
                     Case Is = BinaryResources.GetInt(0)
                         S = TextDecoder.Decode("", 62823)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 58516))) Then
-                If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-                Select Case CachedStageIndex
+                If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 61664)
                     Case Is = BinaryResources.GetInt(0)
                         S = TextDecoder.Decode("", 59116)
                 End Select
             ElseIf (DeepCommandManager.IsActive(TextDecoder.Decode("", 60393))) Then
-                If CachedStageIndex < BinaryResources.GetInt(1) Then CachedStageIndex = BinaryResources.GetInt(1)
-                Select Case CachedStageIndex
+                If ClickCount < BinaryResources.GetInt(1) Then ClickCount = BinaryResources.GetInt(1)
+                Select Case ClickCount
                     Case Is = 0
                         S = TextDecoder.Decode("", 58605)
                     Case Is = BinaryResources.GetInt(0)

@@ -32,7 +32,7 @@ Partial Public Class FormMainNew
 
 
         If UnitConversions.ShowExpertOptions Then
-            CachedStageIndex = -1
+            ClickCount = -1
             UnitConversions.ShowExpertOptions = False
             Call DrawRoutines123()
         End If

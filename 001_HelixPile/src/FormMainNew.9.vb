@@ -70,7 +70,7 @@ Partial Public Class FormMainNew
     Public Sub Me_MouseRollerDrag(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
 
         If UnitConversions.ShowExpertOptions Then
-            Me.CachedStageIndex = -1
+            Me.ClickCount = -1
             UnitConversions.ShowExpertOptions = False
         End If
 
@@ -93,13 +93,13 @@ Partial Public Class FormMainNew
         End If
 
         If DeepCommandManager.IsActive("DrawLine") Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive("DrawLineM") Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
@@ -113,50 +113,50 @@ Partial Public Class FormMainNew
             Return
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 63243)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 61929)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 61112)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 57555)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 63724)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive(TextDecoder.Decode("", 60213)) Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive("AddKeepOutArea") Then
-            If Me.CachedStageIndex <= 0 Then
+            If Me.ClickCount <= 0 Then
                 TempSupport_AddFirstPoint(CountryLookup.Project3D.DesignSections(nSectionCur), CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, False, False, 0, BinaryResources.GetInt(15))
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive("AddDistrLoad") Then
-            If Me.CachedStageIndex <= 0 Then
+            If Me.ClickCount <= 0 Then
                 TempSupport_AddFirstPoint(CountryLookup.Project3D.DesignSections(nSectionCur), CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, False, False, 0, BinaryResources.GetInt(16))
                 DrawRoutines123()
                 Return
@@ -179,19 +179,19 @@ Partial Public Class FormMainNew
             Return
 
         ElseIf DeepCommandManager.IsActive("StageNL") Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive("StageNa") Then
-            If Me.CachedStageIndex = 1 Then
+            If Me.ClickCount = 1 Then
                 DrawRoutines123()
                 Return
             End If
 
         ElseIf DeepCommandManager.IsActive("Stage_StageLine") Then
-            If Me.CachedStageIndex = 0 Then
+            If Me.ClickCount = 0 Then
                 DrawRoutines123()
                 Return
             End If

@@ -25,7 +25,7 @@ Partial Public Class FRM_ModSupport
         If CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated = True Then
 
             Try
-                Dim Paging As New FRM_XMLcalcReview(SelectedLoadCase, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Supports2(Me._criticalIndex).GetXMLcriticalResults(Me._pageCount), UnitConversions.HeaderText, "GetXMLcriticalResults")
+                Dim Paging As New FRM_XMLcalcReview(SelectedLoadCase, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Supports2(Me._supportIndex).GetXMLcriticalResults(Me._stage), UnitConversions.HeaderText, "GetXMLcriticalResults")
 
             Catch ex As Exception
 
