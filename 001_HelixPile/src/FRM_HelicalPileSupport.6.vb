@@ -136,15 +136,15 @@ Partial Public Class FRM_HelicalPileSupport
             End If
             If xp > 88 And xp < 324 Then
                 If MsgBox("This application is designed to design a helical pile installed in a vertical orientation. The forces will be applied always at the bottom of grout sleeve. We strongly recommend that the user follow this design orientation. Using ElleVo to design horizontal or obtuse installation angles is NOT recommended and is done by the user’s consent." & vbCr & vbCr &
-                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> 6 Then Throw New Exception("Invalid the installation angle!")
+                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> MsgBoxResult.Yes Then Throw New Exception("Invalid the installation angle!")
             End If
             If xp > 479 And xp < 722 Then
                 If MsgBox("This application is designed to design a helical pile installed in a vertical orientation. The forces will be applied always at the bottom of grout sleeve. We strongly recommend that the user follow this design orientation. Using ElleVo to design horizontal or obtuse installation angles is NOT recommended and is done by the user’s consent." & vbCr & vbCr &
-                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> 6 Then Throw New Exception("Invalid the installation angle!")
+                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> MsgBoxResult.Yes Then Throw New Exception("Invalid the installation angle!")
             End If
             If xp > 723 And xp < 724 Then
                 If MsgBox("This application is designed to design a helical pile installed in a vertical orientation. The forces will be applied always at the bottom of grout sleeve. We strongly recommend that the user follow this design orientation. Using ElleVo to design horizontal or obtuse installation angles is NOT recommended and is done by the user’s consent." & vbCr & vbCr &
-                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> 6 Then Throw New Exception("Invalid the installation angle!")
+                              "Click Yes to approve and continue." & vbCr & "Click No to cancel." & vbCr & vbCr, vbYesNo + vbCritical, "Important Notice!") <> MsgBoxResult.Yes Then Throw New Exception("Invalid the installation angle!")
             End If
         Catch ex As Exception
             e.Cancel = 0
@@ -171,14 +171,14 @@ Partial Public Class FRM_HelicalPileSupport
             If xp > maxAllowedR Then
                 Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxAllowedR & "! " & CountryLookup.GeneralInfo.UnitFL _
                                        & vbCr & "Do you prefer to use the maximum value for the radius of curvature of the helical pile?"
-                If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = 6 Then
+                If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = MsgBoxResult.Yes Then
                     sender.Text = maxAllowedR
                 End If
             End If
             If xp < maxR Then
                 Dim msg080 As String = "The radius of curvature of helical pile should be between " & maxR & " and " & maxAllowedR & "! " & CountryLookup.GeneralInfo.UnitFL _
                                        & vbCr & "Do you prefer to use the maximum value for the radius of curvature of the helical pile?"
-                If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = 6 Then
+                If MsgBox(msg080, 256 + vbYesNo, "Invalid Number") = MsgBoxResult.Yes Then
                     sender.Text = maxR
                 End If
             End If

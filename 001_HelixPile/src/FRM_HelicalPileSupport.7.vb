@@ -89,7 +89,7 @@ Partial Public Class FRM_HelicalPileSupport
                 DESC = "CANNOT find an existing section with the same label. Proceed ?"
             End If
 
-            If MsgBox(DESC, 1, MSGTITLE) = 1 Then
+            If MsgBox(DESC, 1, MSGTITLE) = MsgBoxResult.Ok Then
                 GetValues = True
 
 

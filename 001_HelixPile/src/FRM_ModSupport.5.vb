@@ -13,23 +13,23 @@ Partial Public Class FRM_ModSupport
 
             If CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 0 Then
                 If S < 60 And ModeSelector.SelectedIndex = 1 Then
-                    If MsgBox("S=60" & " Not recomend", 4 + 16) = 7 Then
+                    If MsgBox("S=60" & " Not recomend", 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 16
                     End If
                 End If
                 If S < 85 And ModeSelector.SelectedIndex = 0 Then
-                    If MsgBox("S=85" & " Not recomend", 4 + 16) = 7 Then
+                    If MsgBox("S=85" & " Not recomend", 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 21
                     End If
                 End If
             Else
                 If S < 83 And ModeSelector.SelectedIndex = 1 Then
-                    If MsgBox("S=3" & " Not recomend", 4 + 16) = 7 Then
+                    If MsgBox("S=3" & " Not recomend", 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 83
                     End If
                 End If
                 If S < 43 And ModeSelector.SelectedIndex = 0 Then
-                    If MsgBox("S=43" & " Not recomend", 4 + 16) = 7 Then
+                    If MsgBox("S=43" & " Not recomend", 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 2
                     End If
                 End If
@@ -62,7 +62,7 @@ Partial Public Class FRM_ModSupport
                         Message = "Borehole Lfree=3"
                         Message = Message & " Not recomend"
                     End If
-                    If MsgBox(Message, 4 + 16, tName) = 7 Then
+                    If MsgBox(Message, 4 + 16, tName) = MsgBoxResult.No Then
                         sender.Text = 26
                     End If
                 End If
@@ -74,7 +74,7 @@ Partial Public Class FRM_ModSupport
                         Message = "Borehole Lfree=1,5"
                         Message = Message & " Not recomend"
                     End If
-                    If MsgBox(Message, 4 + 16, tName) = 7 Then
+                    If MsgBox(Message, 4 + 16, tName) = MsgBoxResult.No Then
                         sender.Text = 16
                     End If
                 End If
@@ -106,7 +106,7 @@ Partial Public Class FRM_ModSupport
                         Message = "Borehole Lfix=3"
                         Message = Message & " Not recomend"
                     End If
-                    If MsgBox(Message, 4 + 16) = 7 Then
+                    If MsgBox(Message, 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 26
                     End If
                 End If
@@ -118,7 +118,7 @@ Partial Public Class FRM_ModSupport
                         Message = "Borehole Lfix=1,5"
                         Message = Message & " Not recomend"
                     End If
-                    If MsgBox(Message, 4 + 16) = 7 Then
+                    If MsgBox(Message, 4 + 16) = MsgBoxResult.No Then
                         sender.Text = 16
                     End If
                 End If

@@ -132,14 +132,14 @@ Partial Friend Class FootingDesignForm
             If myTEXT < MinD Then
                 myString = "strip wall tickness cannot be less than " & MinD & " " & myUnits
                 myString &= vbNewLine & "Do you want to adjust automatically to " & MinD & " " & myUnits & " ?"
-                If MsgBox(myString, vbYesNo, "Critical warning") = 6 Then
+                If MsgBox(myString, vbYesNo, "Critical warning") = MsgBoxResult.Yes Then
                     sender.Text = MinD
                 Else : Throw New Exception(myString) : End If
             End If
             If myTEXT > maxD Then
                 myString = "strip wall tickness cannot be greater than " & maxD & " " & myUnits
                 myString &= vbNewLine & "Do you want to adjust automatically to " & maxD & " " & myUnits & " ?"
-                If MsgBox(myString, MsgBoxStyle.YesNo, "Critical warning") = 6 Then
+                If MsgBox(myString, MsgBoxStyle.YesNo, "Critical warning") = MsgBoxResult.Yes Then
                     sender.Text = maxD
                 End If
             End If

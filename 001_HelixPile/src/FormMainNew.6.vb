@@ -33,7 +33,7 @@ Partial Public Class FormMainNew
                 str = str & "OK for change, Cancel for undo"
                 If ActionCode >= 0 Then '<---ActionCode was assigned in MouseDown event
                     If IsCalculated Then
-                        If MsgBox(str, 1, "Attention") <> 1 Then
+                        If MsgBox(str, 1, "Attention") <> MsgBoxResult.Ok Then
                             ActionCode = -1 : RedrawPending = False : Exit Sub
                         Else
                             Dim nspectemp = MOD_3D_Project.Project3D.DesignSections(iDS).Stages

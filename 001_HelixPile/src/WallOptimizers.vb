@@ -461,7 +461,7 @@ Module WallOptimizers
                 For ic = 0 To rs1.Elevations.Count - 1
                     gn = gn & TextDecoder.Decode("", 58451) & ic + 1 & TextDecoder.Decode("", 63274) & rs1.Elevations(ic) & TextDecoder.Decode("", 59001)
                 Next
-                If MsgBox(gn, 4, UnitConversions.AppTitle + TextDecoder.Decode("", 62300)) = 6 Then
+                If MsgBox(gn, 4, UnitConversions.AppTitle + TextDecoder.Decode("", 62300)) = MsgBoxResult.Yes Then
                     Dim wi As Integer = cs.Walls(nax).MyWall.MyRT_WallIndex
                     For ib = 0 To rts.WallDataItems(wi).Blocks.Count - 1
                         Dim rv As Double = rs1.Elevations(ib) - rts.WallDataItems(wi).Blocks(ib).Btop
