@@ -5,14 +5,14 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 projects=(
-  003_RobotOM/src/RobotOM.csproj
-  002_FEMengine/src/FEMengine.vbproj
-  001_HelixPile/src/HelixPile.vbproj
+  RobotOM/src/RobotOM.csproj
+  FEMengine/src/FEMengine.vbproj
+  HelixPile/src/HelixPile.vbproj
 )
 tests=(
-  003_RobotOM/tests/RobotOM.Tests.csproj
-  002_FEMengine/tests/FEMengine.Tests.vbproj
-  001_HelixPile/tests/HelixPile.Tests.vbproj
+  RobotOM/tests/RobotOM.Tests.csproj
+  FEMengine/tests/FEMengine.Tests.vbproj
+  HelixPile/tests/HelixPile.Tests.vbproj
 )
 for p in "${projects[@]}" "${tests[@]}"; do
   [ -f "$p" ] || continue

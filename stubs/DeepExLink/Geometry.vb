@@ -1,6 +1,6 @@
 ' Part of the stand-in for the companion link library (DeepExLink) that exchanges the project's model
 ' with the outside 3D modeller. It is NOT that library: no folder here holds it, so these plain
-' data classes are written from their callers in 001_HelixPile with only the members they use.
+' data classes are written from their callers in HelixPile with only the members they use.
 ' This file: the point (Vertex), the placement (TransformDx) and polylines.
 
 Namespace Global.DeepExLink

@@ -1,5 +1,5 @@
 ' RobotHost: a plain stand-in for the application object model of the outside structural-analysis
-' host (namespace RobotOM) that 001_HelixPile drives to import support reactions
+' host (namespace RobotOM) that HelixPile drives to import support reactions
 ' (RobotGetBaseReactionsNew in LoadImportData.vb and MOD_ExternalLoadImporter.vb). It is not the
 ' host program and not its library, and it does no analysis: Project.Open reads a plain text model
 ' file that holds the nodes, supports, load cases, units and reactions, and the calls return them as
