@@ -74,40 +74,40 @@ Partial Module ShearDesign
             Calculate_shear_reinf_possition_table_columns(Section, Lclear, Lcrit, hc, Design)
 
         End Sub
-        Public Function Calculate_Shear_CAP_Section_EC2(ByRef gAssemblica As SectionModule.ConcreteSection, ByRef gPhase As String, ByRef gVEd As Double,
+        Public Function Calculate_Shear_CAP_Section_EC2(ByRef gSection As SectionModule.ConcreteSection, ByRef gPhase As String, ByRef gVEd As Double,
     ByRef Design As ProjectInfoHelper.ProjectInfo2, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef gSteel As FormulaFormatting.FractionBuilder, ByRef Minimum_Plastic_Rotation_Only_on_Beam As Boolean) As Object
 
 
             Dim kt As Double = Return_kt(Design, gConc)
             Dim alfan As Double
             Dim CRDC As Double = Return_CRDC(BinaryResources.GetDouble(83), gPhase, Design, gSteel)
-            Dim k As Double = Return_k_shear_beams(gAssemblica, gPhase, Design, gSteel)
-            Dim pl As Double = Return_pl(gAssemblica, gPhase, Design, gSteel, Minimum_Plastic_Rotation_Only_on_Beam)
-            Dim scp As Double = return_SCP(gAssemblica, gPhase, Design, gSteel, gVEd)
-            Dim D As Double = Return_D(gAssemblica)
+            Dim k As Double = Return_k_shear_beams(gSection, gPhase, Design, gSteel)
+            Dim pl As Double = Return_pl(gSection, gPhase, Design, gSteel, Minimum_Plastic_Rotation_Only_on_Beam)
+            Dim scp As Double = return_SCP(gSection, gPhase, Design, gSteel, gVEd)
+            Dim D As Double = Return_D(gSection)
             Dim Tw As Double
-            If gAssemblica.Type = BinaryResources.GetInt(IndexFifteen) Then
-                Tw = gAssemblica.Height / BinaryResources.GetDouble(DepthDivisor)
+            If gSection.Type = BinaryResources.GetInt(IndexFifteen) Then
+                Tw = gSection.Height / BinaryResources.GetDouble(DepthDivisor)
             Else
-                Tw = gAssemblica.WebThickness
+                Tw = gSection.WebThickness
             End If
 
-            Dim FC As Double = gAssemblica.ConcreteStrength
-            Dim z As Double = Return_Z(gAssemblica, gPhase, Design, gSteel)
-            Dim V1 As Double = Return_V1(gAssemblica, gPhase, Design, gSteel, gConc)
-            Dim Fcd As Double = Return_Fcd(gAssemblica, gConc.gConc, gConc.TensionStrength, kt)
+            Dim FC As Double = gSection.ConcreteStrength
+            Dim z As Double = Return_Z(gSection, gPhase, Design, gSteel)
+            Dim V1 As Double = Return_V1(gSection, gPhase, Design, gSteel, gConc)
+            Dim Fcd As Double = Return_Fcd(gSection, gConc.gConc, gConc.TensionStrength, kt)
             Dim VRDmax As Double
-            Dim VRD1 As Double = Return_VRD1(gAssemblica, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), gPhase, Design, gSteel)
-            Dim VRD2 As Double = Return_VRD2(gAssemblica, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), gPhase, Design, gSteel)
+            Dim VRD1 As Double = Return_VRD1(gSection, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), gPhase, Design, gSteel)
+            Dim VRD2 As Double = Return_VRD2(gSection, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), gPhase, Design, gSteel)
             Dim VRDC As Double = Return_VRDC(VRD1, VRD2, gPhase, Design, gSteel)
-            VRDmax = Return_VRDmax(gAssemblica, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), gPhase, Design, gSteel)
+            VRDmax = Return_VRDmax(gSection, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), gPhase, Design, gSteel)
             Dim VR As Double = Math.Min(VRDC, VRDmax)
-            Dim Asw As Double = Return_Asw(gAssemblica, gPhase, Design, gSteel)
+            Dim Asw As Double = Return_Asw(gSection, gPhase, Design, gSteel)
             Dim VRDsteel As Double
 
             If Asw > BinaryResources.GetDouble(8) Then
-                VRDsteel = VR_Steel(Asw, alfan, gAssemblica.ShearSpacingHorizontal, D, Design)
-                Dim pw_min As Double = Return_pw_min(gAssemblica, gPhase, Design, gSteel)
+                VRDsteel = VR_Steel(Asw, alfan, gSection.ShearSpacingHorizontal, D, Design)
+                Dim pw_min As Double = Return_pw_min(gSection, gPhase, Design, gSteel)
                 VR = Math.Max(VRDsteel, VRDC)
             End If
             Return VR
@@ -119,11 +119,11 @@ Partial Module ShearDesign
             End If
 
         End Function
-        Public Function EC2_Column_Shear_Capacity(ByRef Assemblica As SectionModule.ConcreteSection, ByRef special As Boolean, ByRef design As ProjectInfoHelper.ProjectInfo2, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef gSteel As FormulaFormatting.FractionBuilder, ByRef b_stirrup As Boolean, ByRef stirrup_amount As Double) As Double
+        Public Function EC2_Column_Shear_Capacity(ByRef concSection As SectionModule.ConcreteSection, ByRef special As Boolean, ByRef design As ProjectInfoHelper.ProjectInfo2, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef gSteel As FormulaFormatting.FractionBuilder, ByRef b_stirrup As Boolean, ByRef stirrup_amount As Double) As Double
             Dim VRDC, VRDmax, Ast_or_Asw, VRDsteel As Double
             Dim alfan As Double = BinaryResources.GetDouble(8)
             If b_stirrup Then alfan = stirrup_amount
-            Dim theta As Double = Assemblica.Theta
+            Dim theta As Double = concSection.Theta
             theta *= BinaryResources.GetDouble(242)
             theta = Math.Max(theta, BinaryResources.GetDouble(1870))
             theta = Math.Min(theta, BinaryResources.GetDouble(231))
@@ -131,37 +131,37 @@ Partial Module ShearDesign
             gSteel.Add_SimpleEqual("", "", Math.Round(kt, BinaryResources.GetInt(2)), "")
             Dim PhaseColumn As String
             Dim CRDC As Double = Return_CRDC(gConc.gConc, PhaseColumn, design, gSteel)
-            Dim k As Double = Return_k_shear_beams(Assemblica, PhaseColumn, design, gSteel)
-            Dim pl As Double = Return_pl(Assemblica, PhaseColumn, design, gSteel, CBool(BinaryResources.GetInt(0)))
-            Dim scp As Double = return_SCP(Assemblica, PhaseColumn, design, gSteel, alfan)
-            Dim D As Double = Return_D(Assemblica)
+            Dim k As Double = Return_k_shear_beams(concSection, PhaseColumn, design, gSteel)
+            Dim pl As Double = Return_pl(concSection, PhaseColumn, design, gSteel, CBool(BinaryResources.GetInt(0)))
+            Dim scp As Double = return_SCP(concSection, PhaseColumn, design, gSteel, alfan)
+            Dim D As Double = Return_D(concSection)
             Dim Tw As Double
-            If Assemblica.Type = BinaryResources.GetInt(IndexFifteen) Then
-                Tw = Assemblica.Height / BinaryResources.GetDouble(DepthDivisor)
-                gSteel.Add_SimpleEqual("", "", Math.Round(Assemblica.Height, design.Alignment), design.Finish)
+            If concSection.Type = BinaryResources.GetInt(IndexFifteen) Then
+                Tw = concSection.Height / BinaryResources.GetDouble(DepthDivisor)
+                gSteel.Add_SimpleEqual("", "", Math.Round(concSection.Height, design.Alignment), design.Finish)
                 gSteel.Add_TwoParameterMultiply("", "", "", "", "", "", Math.Round(Tw, design.Alignment), design.Finish)
 
             Else
-                Tw = Assemblica.WebThickness
-                gSteel.Add_SimpleEqual("", "", Math.Round(Assemblica.WebThickness, design.Alignment), design.Finish)
+                Tw = concSection.WebThickness
+                gSteel.Add_SimpleEqual("", "", Math.Round(concSection.WebThickness, design.Alignment), design.Finish)
             End If
-            Dim FC As Double = Assemblica.ConcreteStrength
+            Dim FC As Double = concSection.ConcreteStrength
             gSteel.Add_SimpleEqual("", "", Math.Round(FC, design.Style), design.Hardener)
-            Dim z As Double = Return_Z(Assemblica, PhaseColumn, design, gSteel)
-            Dim V1 As Double = Return_V1(Assemblica, PhaseColumn, design, gSteel, gConc)
-            Dim Fcd As Double = Return_Fcd(Assemblica, gConc.gConc, gConc.TensionStrength, kt, gSteel, design)
-            Dim Fyd As Double = Return_Fyd(gConc, Assemblica.SteelYieldStrength, gConc.gSteel, gSteel, design)
-            Dim VRD1 As Double = Return_VRD1(Assemblica, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
-            Dim VRD2 As Double = Return_VRD2(Assemblica, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
+            Dim z As Double = Return_Z(concSection, PhaseColumn, design, gSteel)
+            Dim V1 As Double = Return_V1(concSection, PhaseColumn, design, gSteel, gConc)
+            Dim Fcd As Double = Return_Fcd(concSection, gConc.gConc, gConc.TensionStrength, kt, gSteel, design)
+            Dim Fyd As Double = Return_Fyd(gConc, concSection.SteelYieldStrength, gConc.gSteel, gSteel, design)
+            Dim VRD1 As Double = Return_VRD1(concSection, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
+            Dim VRD2 As Double = Return_VRD2(concSection, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
             VRDC = Return_VRDC(VRD1, VRD2, PhaseColumn, design, gSteel)
-            VRDmax = Return_VRDmax(Assemblica, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), PhaseColumn, design, gSteel)
+            VRDmax = Return_VRDmax(concSection, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), PhaseColumn, design, gSteel)
             If Not special Then
-                Ast_or_Asw = Return_Asw(Assemblica, PhaseColumn, design, gSteel)
-            ElseIf Assemblica.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Or Assemblica.ShearSpacingVertical > BinaryResources.GetDouble(8) Then
-                Ast_or_Asw = Assemblica.ShearRebar.SteelArea * Assemblica.FlangeWidth / Assemblica.ShearSpacingVertical
+                Ast_or_Asw = Return_Asw(concSection, PhaseColumn, design, gSteel)
+            ElseIf concSection.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Or concSection.ShearSpacingVertical > BinaryResources.GetDouble(8) Then
+                Ast_or_Asw = concSection.ShearRebar.SteelArea * concSection.FlangeWidth / concSection.ShearSpacingVertical
             End If
             If Ast_or_Asw > BinaryResources.GetDouble(8) Then
-                VRDsteel = EC2_ShearCapacity_Steel(Ast_or_Asw, Assemblica.ShearSpacingHorizontal, D, Fyd, theta, gSteel, design)
+                VRDsteel = EC2_ShearCapacity_Steel(Ast_or_Asw, concSection.ShearSpacingHorizontal, D, Fyd, theta, gSteel, design)
             ElseIf special Then
                 VRDsteel = VRDC
             End If
@@ -178,11 +178,11 @@ Partial Module ShearDesign
             gSteel.Add_ThreeParameterMultiply("", "", "", "", "", "", "" & GeometryHelpers.ConfigTextThirteen & "", "", Math.Round(VRDsteel, Design.Style), Design.Material)
             Return VRDsteel
         End Function
-        Public Function EC2_vc(ByRef Assemblica As SectionModule.ConcreteSection, ByRef special As Boolean, ByRef design As ProjectInfoHelper.ProjectInfo2, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef gSteel As FormulaFormatting.FractionBuilder, ByRef b_stirrup As Boolean, ByRef stirrup_amount As Double) As Double
+        Public Function EC2_vc(ByRef concSection As SectionModule.ConcreteSection, ByRef special As Boolean, ByRef design As ProjectInfoHelper.ProjectInfo2, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef gSteel As FormulaFormatting.FractionBuilder, ByRef b_stirrup As Boolean, ByRef stirrup_amount As Double) As Double
             Dim VRDC, VRDmax As Double
             Dim alfan As Double = BinaryResources.GetDouble(8)
             If b_stirrup Then alfan = stirrup_amount
-            Dim theta As Double = Assemblica.Theta
+            Dim theta As Double = concSection.Theta
             theta *= BinaryResources.GetDouble(242)
             theta = Math.Max(theta, BinaryResources.GetDouble(1870))
             theta = Math.Min(theta, BinaryResources.GetDouble(231))
@@ -190,30 +190,30 @@ Partial Module ShearDesign
             gSteel.Add_SimpleEqual("", "", Math.Round(kt, BinaryResources.GetInt(2)), "")
             Dim PhaseColumn As String
             Dim CRDC As Double = Return_CRDC(gConc.gConc, PhaseColumn, design, gSteel)
-            Dim k As Double = Return_k_shear_beams(Assemblica, PhaseColumn, design, gSteel)
-            Dim pl As Double = Return_pl(Assemblica, PhaseColumn, design, gSteel, CBool(BinaryResources.GetInt(0)))
-            Dim scp As Double = return_SCP(Assemblica, PhaseColumn, design, gSteel, alfan)
-            Dim D As Double = Return_D(Assemblica)
+            Dim k As Double = Return_k_shear_beams(concSection, PhaseColumn, design, gSteel)
+            Dim pl As Double = Return_pl(concSection, PhaseColumn, design, gSteel, CBool(BinaryResources.GetInt(0)))
+            Dim scp As Double = return_SCP(concSection, PhaseColumn, design, gSteel, alfan)
+            Dim D As Double = Return_D(concSection)
             Dim Tw As Double
-            If Assemblica.Type = BinaryResources.GetInt(IndexFifteen) Then
-                Tw = Assemblica.Height / BinaryResources.GetDouble(DepthDivisor)
-                gSteel.Add_SimpleEqual("", "", Math.Round(Assemblica.Height, design.Alignment), design.Finish)
+            If concSection.Type = BinaryResources.GetInt(IndexFifteen) Then
+                Tw = concSection.Height / BinaryResources.GetDouble(DepthDivisor)
+                gSteel.Add_SimpleEqual("", "", Math.Round(concSection.Height, design.Alignment), design.Finish)
                 gSteel.Add_TwoParameterMultiply("", "", "", "", "", "", Math.Round(Tw, design.Alignment), design.Finish)
 
             Else
-                Tw = Assemblica.WebThickness
-                gSteel.Add_SimpleEqual("", "", Math.Round(Assemblica.WebThickness, design.Alignment), design.Finish)
+                Tw = concSection.WebThickness
+                gSteel.Add_SimpleEqual("", "", Math.Round(concSection.WebThickness, design.Alignment), design.Finish)
             End If
-            Dim FC As Double = Assemblica.ConcreteStrength
+            Dim FC As Double = concSection.ConcreteStrength
             gSteel.Add_SimpleEqual("", "", Math.Round(FC, design.Style), design.Hardener)
-            Dim z As Double = Return_Z(Assemblica, PhaseColumn, design, gSteel)
-            Dim V1 As Double = Return_V1(Assemblica, PhaseColumn, design, gSteel, gConc)
-            Dim Fcd As Double = Return_Fcd(Assemblica, gConc.gConc, gConc.TensionStrength, kt, gSteel, design)
-            Dim Fyd As Double = Return_Fyd(gConc, Assemblica.SteelYieldStrength, gConc.gSteel, gSteel, design)
-            Dim VRD1 As Double = Return_VRD1(Assemblica, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
-            Dim VRD2 As Double = Return_VRD2(Assemblica, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
+            Dim z As Double = Return_Z(concSection, PhaseColumn, design, gSteel)
+            Dim V1 As Double = Return_V1(concSection, PhaseColumn, design, gSteel, gConc)
+            Dim Fcd As Double = Return_Fcd(concSection, gConc.gConc, gConc.TensionStrength, kt, gSteel, design)
+            Dim Fyd As Double = Return_Fyd(gConc, concSection.SteelYieldStrength, gConc.gSteel, gSteel, design)
+            Dim VRD1 As Double = Return_VRD1(concSection, CRDC, k, pl, scp, D, Tw, FC, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
+            Dim VRD2 As Double = Return_VRD2(concSection, k, FC, scp, D, Tw, BinaryResources.GetDouble(286), PhaseColumn, design, gSteel)
             VRDC = Return_VRDC(VRD1, VRD2, PhaseColumn, design, gSteel)
-            VRDmax = Return_VRDmax(Assemblica, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), PhaseColumn, design, gSteel)
+            VRDmax = Return_VRDmax(concSection, Tw, z, Fcd, V1, BinaryResources.GetDouble(9), PhaseColumn, design, gSteel)
             VRDC = Math.Min(VRDmax, VRDC)
             Return VRDC
         End Function

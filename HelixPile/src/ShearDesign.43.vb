@@ -287,7 +287,7 @@ Partial Module ShearDesign
                                            ByRef Beton As MaterialRoutines.Material, ByRef steelMaterial As MaterialRoutines.Material,
                                            ByRef Code As ProjectInfoHelper.ProjectInfo2,
                                            ByRef M_Service As Double, ByRef Kappa As Double,
-                                           ByVal CrngL As Double, Optional ByRef Beta As Double = 1.0#,
+                                           ByVal isTop As Double, Optional ByRef Beta As Double = 1.0#,
                                            Optional ByVal ftcracksetup As Double = -1.0#) As Double
 
             Dim n As Double 'St / Cc
@@ -308,17 +308,17 @@ Partial Module ShearDesign
             End If
 
             Dim yTension As Double = Section.Height - hc
-            If CBool(CrngL) Then
+            If CBool(isTop) Then
                 yTension = hc
             End If
 
             Section.McrackingRECT(fctm_, IgrossXX, Code, BinaryResources.GetDouble(8), M_crakcing, yTension)
             Section.McrackingRECT(fctm_, IgrossXX, Code, M_Service, M_crakcing, yTension)
 
-            Dim x_na As Double = Section.FindNeutralAxisRectSimpleDepth(n, CrngL)
-            Section.RECT_IcrackXXSimple(n, CrngL, x_na)
+            Dim x_na As Double = Section.FindNeutralAxisRectSimpleDepth(n, isTop)
+            Section.RECT_IcrackXXSimple(n, isTop, x_na)
 
-            Dim fs_t As Double = Section.RECT_fsReinforcementSimple(n, Abs(Kappa * Code.Scale), CrngL, x_na)
+            Dim fs_t As Double = Section.RECT_fsReinforcementSimple(n, Abs(Kappa * Code.Scale), isTop, x_na)
             Dim fs_c_ As Double = BinaryResources.GetDouble(8)
             If M_Service <> BinaryResources.GetDouble(8) Then
 
@@ -332,7 +332,7 @@ Partial Module ShearDesign
             Dim dc_t, dc_c, plate_b As Double
 
 
-            If CBool(CrngL) Then
+            If CBool(isTop) Then
 
                 dc_t = Section.RStop(BinaryResources.GetInt(1)).CentreCoord
                 dc_c = Section.Height - Section.RStop(BinaryResources.GetInt(1)).CentreCoord

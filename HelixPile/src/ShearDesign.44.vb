@@ -8,25 +8,25 @@ Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
         'ACI318 Section And Reinforcement Functions
-        Public Function RECT_Simple_RebarStress(ByRef sec As SectionModule.ConcreteSection, ByRef fc As MaterialRoutines.Material, ByRef Stl As MaterialRoutines.Material, ByRef D As ProjectInfoHelper.ProjectInfo2, ByRef Asxx As Double, ByRef fy As Double, ByVal qcstt As Double, Optional ByRef CoeWCircle As Double = 1) As Double
+        Public Function RECT_Simple_RebarStress(ByRef sec As SectionModule.ConcreteSection, ByRef fc As MaterialRoutines.Material, ByRef Stl As MaterialRoutines.Material, ByRef D As ProjectInfoHelper.ProjectInfo2, ByRef Asxx As Double, ByRef fy As Double, ByVal isTop As Double, Optional ByRef CoeWCircle As Double = 1) As Double
             Dim Esh As Double = Stl.ElasticModulus / (fc.ElasticModulus * CoeWCircle)
             Dim IGxx As Double, Xcg As Double
             Dim Ixx As Double = sec.RECT_IgrossXX(Esh, Xcg, IGxx)
 
             Dim fctm As Double = ACI_318_fctm(fc.CompressiveStrength, D)
             Dim Ht As Double = sec.Height - Xcg
-            If qcstt Then Ht = Xcg
+            If isTop Then Ht = Xcg
             sec.McrackingRECT(fctm, Ixx, D, BinaryResources.GetDouble(8), IGxx, Ht)
             sec.McrackingRECT(fctm, Ixx, D, Asxx, IGxx, Ht)
 
             Dim Xc As Double
-            Xc = sec.FindNeutralAxisRectSimpleDepth(Esh, qcstt)
+            Xc = sec.FindNeutralAxisRectSimpleDepth(Esh, isTop)
 
             Dim Icr As Double
-            Icr = sec.RECT_IcrackXXSimple(Esh, qcstt, Xc)
+            Icr = sec.RECT_IcrackXXSimple(Esh, isTop, Xc)
 
             Dim fst As Double
-            fst = sec.RECT_fsReinforcementSimple(Esh, Math.Abs(fy * D.Scale), qcstt, Xc)
+            fst = sec.RECT_fsReinforcementSimple(Esh, Math.Abs(fy * D.Scale), isTop, Xc)
 
             Dim fe As Double = BinaryResources.GetDouble(8)
             If Asxx <> BinaryResources.GetDouble(8) Then fe = Asxx * Stl.ElasticModulus / (fc.ElasticModulus * CoeWCircle * IGxx)

@@ -677,14 +677,14 @@ Module SheetPileTools
         Next
 
     End Sub
-    Sub SheetPileToString(ByRef CppmaText As String, ByRef mSheetPileData As SheetPileSection, ByRef dlmchar As String)
+    Sub SheetPileToString(ByRef dataText As String, ByRef mSheetPileData As SheetPileSection, ByRef dlmchar As String)
 
         If mSheetPileData.Designation = "" Then mSheetPileData.Designation = "none"
-        CppmaText &= mSheetPileData.Designation & vbCrLf
+        dataText &= mSheetPileData.Designation & vbCrLf
         If mSheetPileData.Shape = "" Then mSheetPileData.Shape = "none"
-        CppmaText &= mSheetPileData.Shape & vbCrLf
+        dataText &= mSheetPileData.Shape & vbCrLf
 
-        CppmaText &= mSheetPileData.Area & dlmchar & mSheetPileData.FlangeWidth & dlmchar & mSheetPileData.Height & dlmchar &
+        dataText &= mSheetPileData.Area & dlmchar & mSheetPileData.FlangeWidth & dlmchar & mSheetPileData.Height & dlmchar &
             mSheetPileData.Ixx & dlmchar & mSheetPileData.Sxx & dlmchar & mSheetPileData.Tf & dlmchar &
             mSheetPileData.Tw & dlmchar & mSheetPileData.Mass & dlmchar
 
@@ -692,79 +692,79 @@ Module SheetPileTools
         If mSheetPileData.Manufacturer = "" Then mSheetPileData.Manufacturer = "none"
         If mSheetPileData.HotRolled = "" Then mSheetPileData.HotRolled = "none"
         If mSheetPileData.Interlock = "" Then mSheetPileData.Interlock = "none"
-        CppmaText &= mSheetPileData.Country & dlmchar & mSheetPileData.Manufacturer & dlmchar &
+        dataText &= mSheetPileData.Country & dlmchar & mSheetPileData.Manufacturer & dlmchar &
             mSheetPileData.HotRolled & dlmchar & mSheetPileData.Interlock & vbCrLf
 
-        CppmaText &= mSheetPileData.Alpha & vbCrLf
+        dataText &= mSheetPileData.Alpha & vbCrLf
 
     End Sub
-    Function StringToSheetPile(ByRef CppmaText As String, ByVal startIndex As Integer, ByRef mSheetPileData As SheetPileSection, ByRef dlmchar As String, ByRef vrsn As Double) As Integer
+    Function StringToSheetPile(ByRef dataText As String, ByVal startIndex As Integer, ByRef mSheetPileData As SheetPileSection, ByRef dlmchar As String, ByRef vrsn As Double) As Integer
 
         Dim tString As String
         Dim indLen As Integer
         Dim universalStart As Integer
 
-        indLen = CppmaText.Length - 1
+        indLen = dataText.Length - 1
         universalStart = startIndex
-        mSheetPileData.Designation = GetTextToChar(CppmaText, universalStart, indLen, "none", True)
+        mSheetPileData.Designation = GetTextToChar(dataText, universalStart, indLen, "none", True)
         tString = mSheetPileData.Designation.ToString
         universalStart += tString.Length + 2
 
-        mSheetPileData.Shape = GetTextToChar(CppmaText, universalStart, indLen, "none", True)
+        mSheetPileData.Shape = GetTextToChar(dataText, universalStart, indLen, "none", True)
         tString = mSheetPileData.Shape.ToString
         universalStart += tString.Length + 2
 
-        mSheetPileData.Area = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Area = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Area.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.FlangeWidth = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.FlangeWidth = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.FlangeWidth.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Height = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Height = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Height.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Ixx = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Ixx = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Ixx.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Sxx = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Sxx = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Sxx.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Tf = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Tf = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Tf.ToString
         universalStart += tString.Length + 1
 
-        Dim tString1 As String = GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True)
+        Dim tString1 As String = GetTextToChar(dataText, universalStart, indLen, dlmchar, True)
         mSheetPileData.Tw = CDbl(tString1)
         tString = tString1
         universalStart += tString.Length + 1
 
-        mSheetPileData.Mass = CDbl(GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True))
+        mSheetPileData.Mass = CDbl(GetTextToChar(dataText, universalStart, indLen, dlmchar, True))
         tString = mSheetPileData.Mass.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Country = GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True)
+        mSheetPileData.Country = GetTextToChar(dataText, universalStart, indLen, dlmchar, True)
         tString = mSheetPileData.Country.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Manufacturer = GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True)
+        mSheetPileData.Manufacturer = GetTextToChar(dataText, universalStart, indLen, dlmchar, True)
         tString = mSheetPileData.Manufacturer.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.HotRolled = GetTextToChar(CppmaText, universalStart, indLen, dlmchar, True)
+        mSheetPileData.HotRolled = GetTextToChar(dataText, universalStart, indLen, dlmchar, True)
         tString = mSheetPileData.HotRolled.ToString
         universalStart += tString.Length + 1
 
-        mSheetPileData.Interlock = GetTextToChar(CppmaText, universalStart, indLen, "none", True)
+        mSheetPileData.Interlock = GetTextToChar(dataText, universalStart, indLen, "none", True)
         tString = mSheetPileData.Interlock.ToString
         universalStart += tString.Length + 2
 
         If vrsn >= 1.03 Then
-            tString = GetTextToChar(CppmaText, universalStart, indLen, "none", True)
+            tString = GetTextToChar(dataText, universalStart, indLen, "none", True)
             mSheetPileData.Alpha = CDbl(tString)
             universalStart += tString.Length + 2
         Else
@@ -1154,52 +1154,52 @@ Module SheetPileTools
 
     Public Function CombinedSheetPileAdditionalData_ToString(ByRef mCombinedSheetPileAdditionalData As CombinedSheetPileData, ByRef Fp As Double, ByRef dlmchar As String) As String
 
-        Dim CppmaText As String = "CombinedSheetPileAdditionalData "
-        CppmaText &= mCombinedSheetPileAdditionalData.SystemWidth & "|"
+        Dim dataText As String = "CombinedSheetPileAdditionalData "
+        dataText &= mCombinedSheetPileAdditionalData.SystemWidth & "|"
 
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueOne & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueTwo & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueThree & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueFour & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueB & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueB1 & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueB2 & dlmchar
-        CppmaText &= mCombinedSheetPileAdditionalData.SectionValueB3 & "|"
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueOne & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueTwo & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueThree & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueFour & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueB & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueB1 & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueB2 & dlmchar
+        dataText &= mCombinedSheetPileAdditionalData.SectionValueB3 & "|"
 
-        CppmaText &= mCombinedSheetPileAdditionalData.Sxx1 & dlmchar & mCombinedSheetPileAdditionalData.Sxx2 & dlmchar & mCombinedSheetPileAdditionalData.SxxB2 & "|"
+        dataText &= mCombinedSheetPileAdditionalData.Sxx1 & dlmchar & mCombinedSheetPileAdditionalData.Sxx2 & dlmchar & mCombinedSheetPileAdditionalData.SxxB2 & "|"
 
-        CppmaText &= mCombinedSheetPileAdditionalData.SteelBeamIndexBeam & dlmchar & mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors & dlmchar & mCombinedSheetPileAdditionalData.SteelBeamIndexSheet & "|"
+        dataText &= mCombinedSheetPileAdditionalData.SteelBeamIndexBeam & dlmchar & mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors & dlmchar & mCombinedSheetPileAdditionalData.SteelBeamIndexSheet & "|"
 
-        CppmaText &= mCombinedSheetPileAdditionalData.Perimeter & dlmchar & mCombinedSheetPileAdditionalData.PerimeterAlt & "|"
-        CppmaText &= vbCrLf
+        dataText &= mCombinedSheetPileAdditionalData.Perimeter & dlmchar & mCombinedSheetPileAdditionalData.PerimeterAlt & "|"
+        dataText &= vbCrLf
 
-        Return CppmaText
+        Return dataText
 
     End Function
-    Public Sub CombinedSheetPileAdditionalData_FromString(ByRef CppmaText As String, ByRef mCombinedSheetPileAdditionalData As CombinedSheetPileData, ByRef Vrsn As Double, ByRef dlmchar As String, ByRef ends As Integer)
+    Public Sub CombinedSheetPileAdditionalData_FromString(ByRef dataText As String, ByRef mCombinedSheetPileAdditionalData As CombinedSheetPileData, ByRef Vrsn As Double, ByRef dlmchar As String, ByRef ends As Integer)
 
-        UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13))
-        mCombinedSheetPileAdditionalData.SystemWidth = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
-        mCombinedSheetPileAdditionalData.SectionValueOne = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueTwo = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueThree = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueFour = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB1 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB3 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13))
+        mCombinedSheetPileAdditionalData.SystemWidth = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.SectionValueOne = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueTwo = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueThree = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueFour = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB1 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB2 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB3 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.Sxx1 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.Sxx2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SxxB2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.Sxx1 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.Sxx2 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SxxB2 = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.SteelBeamIndexBeam = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SteelBeamIndexSheet = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexBeam = CInt(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors = CInt(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexSheet = CInt(UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.Perimeter = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.PerimeterAlt = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
-        UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13))
+        mCombinedSheetPileAdditionalData.Perimeter = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.PerimeterAlt = CDbl(UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13)))
+        UnitConversions.GetTextToCharNew(dataText, ends, ChrW(13))
 
     End Sub
     Public Function SheetPileMatches(ByRef aSheetPileData As SheetPileSection, ByRef bSheetPileData As SheetPileSection) As Boolean

@@ -29,7 +29,7 @@ Partial Public Class SlopeAnalysis
         ' and returns the starting value.
         If A.IsActive(i) AndAlso ReinfTypeC.SUP_Type <> BinaryResources.GetInt(2) Then
             Dim BaseHVertSupport As Double
-            Dim AddWtowedF As Boolean
+            Dim useSoilMassParams As Boolean
             Dim FSTRcomponent As Double = BinaryResources.GetDouble(8)
             Dim FxWall As Double = BinaryResources.GetDouble(8)
             ' Tb is the left x of the first slice and HW the right x of the last one. The range
@@ -103,16 +103,16 @@ Partial Public Class SlopeAnalysis
                             ' the angle argument. Any other value of InTiebackList leaves
                             ' TB_Resist_Moment unchanged.
                             If InTiebackList = 0 Then
-                                AddWtowedF = UseSoilMassParameters(FxTieback, FyTieback)
-                                SoilF_11 = UnitConversions.SoilAt_XYZ_DS(i, FxTieback, FyTieback, MyProfile, FGeo, MyStages, MyMaterials, BinaryResources.GetInt(0) <> 0, useSM, irrSoil, AddWtowedF, SlabSoil.Slabs, SlabSoil, BinaryResources.GetDouble(8))
+                                useSoilMassParams = UseSoilMassParameters(FxTieback, FyTieback)
+                                SoilF_11 = UnitConversions.SoilAt_XYZ_DS(i, FxTieback, FyTieback, MyProfile, FGeo, MyStages, MyMaterials, BinaryResources.GetInt(0) <> 0, useSM, irrSoil, useSoilMassParams, SlabSoil.Slabs, SlabSoil, BinaryResources.GetDouble(8))
                                 ' The moment is taken only when the soil found at the tieback
                                 ' point has a positive friction angle.
                                 If SoilF_11.FrictionAngle > BinaryResources.GetDouble(8) Then
                                     TB_Resist_Moment = SlopeStability2.Moment_ForceShearAtSlice(FxWall, A.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), FxTieback, FyTieback, F.X, F.Y, BinaryResources.GetDouble(12), SoilF_11.FrictionAngle)
                                 End If
                             ElseIf InTiebackList > BinaryResources.GetInt(1) Then
-                                AddWtowedF = UseSoilMassParameters(FxTieback, FyTieback)
-                                SoilF_11 = UnitConversions.SoilAt_XYZ_DS(i, FxTieback, FyTieback, MyProfile, FGeo, MyStages, MyMaterials, BinaryResources.GetInt(0) <> 0, useSM, irrSoil, AddWtowedF, SlabSoil.Slabs, SlabSoil, BinaryResources.GetDouble(8))
+                                useSoilMassParams = UseSoilMassParameters(FxTieback, FyTieback)
+                                SoilF_11 = UnitConversions.SoilAt_XYZ_DS(i, FxTieback, FyTieback, MyProfile, FGeo, MyStages, MyMaterials, BinaryResources.GetInt(0) <> 0, useSM, irrSoil, useSoilMassParams, SlabSoil.Slabs, SlabSoil, BinaryResources.GetDouble(8))
                                 If SoilF_11.FrictionAngle > BinaryResources.GetDouble(8) Then
                                     TB_Resist_Moment = SlopeStability2.Moment_ForceShearAtSlice(FxWall, A.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), FxTieback, FyTieback, F.X, F.Y, BinaryResources.GetDouble(14), SoilF_11.FrictionAngle)
                                 End If

@@ -13,7 +13,7 @@ Partial Module SlopeStability
     ''' <remarks>This method should add the elemts for the parametric ELPL templates that follows the actual CODE verification</remarks>
     Public Function PAR_GEN_ELPL_FromRakerTimber(colSect As String, rakerSect As String, ByRef rakerGroup As SoilReinforcement.Support, ByRef rakerMat As TimberSectionLibrary.TimberSection, ByRef rakerGroupName As String,
                                             PhaseIt As Integer, GroupEnumListIndex As Integer, ByRef rakerMaterial As ProjectInfoHelper.ProjectInfo2,
-                                            ByRef Elpl_Frames As String, ByRef Elpl_Template_Shell As String, ByRef revgr As SummaryTableBuilder.DesignSection,
+                                            ByRef Elpl_Frames As String, ByRef Elpl_Template_Shell As String, ByRef designSect As SummaryTableBuilder.DesignSection,
                          ByRef IsActive As Boolean, ByRef IsCreated As Boolean, ByRef rakerSupport As CountryLookup.ProjectModel) As String
 
 
@@ -108,7 +108,7 @@ Partial Module SlopeStability
         If IsCreated = True Then
 
             If rakerGroup.IsConnectedToHeelBlock = True Then
-                ForceOfRakerForELPL = RakersAdjustAbyL_ForHeelblocks(rakerGroup, revgr.FootingList(rakerGroup.HeelBlockConnectionIndex), RakerStiffness, revgr, Elpl_Frames, Elpl_Template_Shell, rakerSupport)
+                ForceOfRakerForELPL = RakersAdjustAbyL_ForHeelblocks(rakerGroup, designSect.FootingList(rakerGroup.HeelBlockConnectionIndex), RakerStiffness, designSect, Elpl_Frames, Elpl_Template_Shell, rakerSupport)
                 Str_ELPL_FromRaker = (Elpl_Template_Shell & TextDecoder.Decode("", 62312) & colSect & TextDecoder.Decode("", 60497) & rakerSect & TextDecoder.Decode("", 60497) & rakerGroup.Elevation & TextDecoder.Decode("", 60497) & rakerGroupName & TextDecoder.Decode("", 60497) & ForceOfRakerForELPL & TextDecoder.Decode("", 60497) & Norm_Prestress & TextDecoder.Decode("", 60497) & rakerGroup.Angle & TextDecoder.Decode("", 60497) & Puls & TextDecoder.Decode("", 60497) & Pres & SupString & TextDecoder.Decode("", 57387))
             Else
                 Str_ELPL_FromRaker = (Elpl_Template_Shell & TextDecoder.Decode("", 62312) & colSect & TextDecoder.Decode("", 60497) & rakerSect & TextDecoder.Decode("", 60497) & rakerGroup.Elevation & TextDecoder.Decode("", 60497) & rakerGroupName & TextDecoder.Decode("", 60497) & RakerStiffness & TextDecoder.Decode("", 60497) & Norm_Prestress & TextDecoder.Decode("", 60497) & rakerGroup.Angle & TextDecoder.Decode("", 60497) & Puls & TextDecoder.Decode("", 60497) & Pres & SupString & TextDecoder.Decode("", 57387))
@@ -116,7 +116,7 @@ Partial Module SlopeStability
         Else
 
             If rakerGroup.IsConnectedToHeelBlock = True Then
-                ForceOfRakerForELPL = RakersAdjustAbyL_ForHeelblocks(rakerGroup, revgr.FootingList(rakerGroup.HeelBlockConnectionIndex), RakerStiffness, revgr, Elpl_Frames, Elpl_Template_Shell, rakerSupport)
+                ForceOfRakerForELPL = RakersAdjustAbyL_ForHeelblocks(rakerGroup, designSect.FootingList(rakerGroup.HeelBlockConnectionIndex), RakerStiffness, designSect, Elpl_Frames, Elpl_Template_Shell, rakerSupport)
                 Str_ELPL_FromRaker = (Elpl_Template_Shell & TextDecoder.Decode("", 62000) & colSect & TextDecoder.Decode("", 60497) & rakerSect & TextDecoder.Decode("", 60497) & rakerGroup.Elevation & TextDecoder.Decode("", 60497) & rakerGroupName & TextDecoder.Decode("", 60497) & ForceOfRakerForELPL & TextDecoder.Decode("", 60497) & Norm_Prestress & TextDecoder.Decode("", 60497) & Puls & TextDecoder.Decode("", 60497) & Pres & TextDecoder.Decode("", 60497) & rakerGroup.Angle & SupString & TextDecoder.Decode("", 57387))
             Else
                 Str_ELPL_FromRaker = (Elpl_Template_Shell & TextDecoder.Decode("", 62000) & colSect & TextDecoder.Decode("", 60497) & rakerSect & TextDecoder.Decode("", 60497) & rakerGroup.Elevation & TextDecoder.Decode("", 60497) & rakerGroupName & TextDecoder.Decode("", 60497) & RakerStiffness & TextDecoder.Decode("", 60497) & Norm_Prestress & TextDecoder.Decode("", 60497) & Puls & TextDecoder.Decode("", 60497) & Pres & TextDecoder.Decode("", 60497) & rakerGroup.Angle & SupString & TextDecoder.Decode("", 57387))

@@ -19,7 +19,7 @@ Partial Friend Module SlopeStability
 
     End Sub
 
-    Public Function Find_AverageWedgeAngle(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef NodeIndex As Integer, ByRef Wall As RetainingWall, ByVal PassiveAngle As Double, ByRef Corrector As Double, ByRef ActiveGeometry As BoringHelpers.Boring, ByRef uMesh As ProjectInfoHelper.ProjectInfo2, ByRef Project As ProjectModel) As Double
+    Public Function Find_AverageWedgeAngle(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef NodeIndex As Integer, ByRef Wall As RetainingWall, ByVal PassiveAngle As Double, ByRef layerIndex As Double, ByRef ActiveGeometry As BoringHelpers.Boring, ByRef uMesh As ProjectInfoHelper.ProjectInfo2, ByRef Project As ProjectModel) As Double
 
         Dim Xint, Yint, DistSpalla As Double
         Dim rev As Boolean
@@ -39,10 +39,10 @@ Partial Friend Module SlopeStability
         End If
 
         Try
-            If ActiveGeometry.Nlayers() = Corrector Then
+            If ActiveGeometry.Nlayers() = layerIndex Then
                 FoundGwt = Stage.WallBottomActive
             Else
-                FoundGwt = ActiveGeometry.Layers(CInt(Corrector + 1)).EL
+                FoundGwt = ActiveGeometry.Layers(CInt(layerIndex + 1)).EL
             End If
             If FoundGwt >= Yo Then
                 Find_AverageWedgeAngle = 0

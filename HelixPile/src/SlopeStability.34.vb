@@ -22,7 +22,7 @@ Partial Module SlopeStability
         Dim v3 As Double
         Dim Fscr As Double
         Dim j As Integer
-        Dim TerangiDeviation As Double
+        Dim dxdzRatio As Double
         Dim k As Integer = BinaryResources.GetInt(3) 'k=Number of trapezoidal segments
         ' When AttackDist matches this resource value, no slicing is done. PM and nSeismic are
         ' then set straight from resource values.
@@ -144,7 +144,7 @@ Partial Module SlopeStability
             ' Xw varies linearly with Zp between the two end nodes. Example: if Xw goes from 2 to
             ' 6 while Zp goes from 0 to 8, the ratio is 0.5 and the node at Zp = 4 gets Xw = 4.
             ' When y equals x the denominator is zero and the ratio becomes infinite or NaN.
-            TerangiDeviation = (Xw(k) - Xw(BinaryResources.GetInt(1))) / (Zp(k) - Zp(BinaryResources.GetInt(1)))
+            dxdzRatio = (Xw(k) - Xw(BinaryResources.GetInt(1))) / (Zp(k) - Zp(BinaryResources.GetInt(1)))
             Ys(BinaryResources.GetInt(1)) = SurfaceCalculations.Y_Surface(ss, Zp(BinaryResources.GetInt(1)), BH, BC, DEEPSOIL, BinaryResources.GetInt(1) <> 0)
             QW(BinaryResources.GetInt(1)) = Max(BinaryResources.GetDouble(8), FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Zp(BinaryResources.GetInt(1)), Ys(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL))
             POaA(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_LineF(ss, D, BC, BH, Zp(BinaryResources.GetInt(1)), Xw(BinaryResources.GetInt(1)), Zp(BinaryResources.GetInt(1)), Ys(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL, BW)
@@ -154,7 +154,7 @@ Partial Module SlopeStability
             For j = BinaryResources.GetInt(0) To k - BinaryResources.GetInt(0)
                 M1 = j - BinaryResources.GetInt(0)
                 Zp(j) = Zp(BinaryResources.GetInt(1)) + AttackDist * j
-                Xw(j) = Xw(BinaryResources.GetInt(1)) + (Zp(j) - Zp(BinaryResources.GetInt(1))) * TerangiDeviation
+                Xw(j) = Xw(BinaryResources.GetInt(1)) + (Zp(j) - Zp(BinaryResources.GetInt(1))) * dxdzRatio
                 UDepth(j) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(j), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
                 SoilPt = UnitConversions.SoilAt_XYZ(ss, Zp(j), Xw(j), BH, ZS, BC, Vixn, water, BinaryResources.GetInt(1) <> 0, Proj, SVE_Use, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, DEEPSOIL.Slabs, DEEPSOIL, BinaryResources.GetDouble(8))
                 CC(j) = SoilPt.Cohesion / CohUnit

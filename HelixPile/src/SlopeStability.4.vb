@@ -21,10 +21,10 @@ Partial Module SlopeStability
         Return Nothing
     End Function
 
-    Public Function PAR_ADD_MAT(ByRef WallData As WallDesign.Wall, ByRef cncate As ProjectInfoHelper.ProjectInfo2, ByRef WallName As String, ByVal AnalysisType As Integer) As String
+    Public Function PAR_ADD_MAT(ByRef WallData As WallDesign.Wall, ByRef projInfo As ProjectInfoHelper.ProjectInfo2, ByRef WallName As String, ByVal AnalysisType As Integer) As String
         Dim tk As Double = BinaryResources.GetDouble(86)
         If AnalysisType = 0 Then tk = BinaryResources.GetDouble(305)
-        If AnalysisType > 2 Then tk = cncate.Width
+        If AnalysisType > 2 Then tk = projInfo.Width
         PAR_ADD_MAT = "(k=" & WallName & vbTab & WallData.Esteel * tk & "/in/ft)"
         PAR_ADD_MAT = PAR_ADD_MAT & "(k=" & WallName & "_C" & vbTab & WallData.Econc * tk & "/in/ft)"
 
@@ -38,7 +38,7 @@ Partial Module SlopeStability
     Public Function PAR_GEN_SLAB(ByRef SlabName As String, ByRef Sup As SoilReinforcement.Support,
                            ByRef Section As SectionModule.ConcreteSection, ByVal MomentID As Integer, ByVal IsInner As Boolean,
                            ByVal SpName As String, ByVal grade As Double, ByVal AnalysisType As Integer,
-                               ByRef cncate As ProjectInfoHelper.ProjectInfo2, ByRef o As String,
+                               ByRef projInfo As ProjectInfoHelper.ProjectInfo2, ByRef o As String,
                                ByRef Ident As String, ByRef gp As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Project As CountryLookup.ProjectModel) As String
         Dim EffSlabThk As Double = BinaryResources.GetDouble(305)
         Dim EffSlabInertia As Double = BinaryResources.GetDouble(891)
@@ -47,8 +47,8 @@ Partial Module SlopeStability
             EffSlabInertia = BinaryResources.GetDouble(308)
         End If
         If AnalysisType > 2 Then
-            EffSlabThk = 1 / cncate.Span ^ 2
-            EffSlabInertia = 1 / cncate.Span ^ 4
+            EffSlabThk = 1 / projInfo.Span ^ 2
+            EffSlabInertia = 1 / projInfo.Span ^ 4
         End If
         Dim EffColumnInertia As Double
         EffColumnInertia = (Section.MomentOfInertiaX / EffSlabInertia / Sup.Spacing) * (Section.ElasticModulus / grade)
@@ -58,12 +58,12 @@ Partial Module SlopeStability
         If Sup.AdjustStiffness = False Then StiffAdjustValue = 1
         EffColumnArea = EffColumnArea * StiffAdjustValue
         If Not FootingLoadFactors.IsEnabled Then
-            o = Ident & TextDecoder.Decode("", 63420) & Sup.Elevation & TextDecoder.Decode("", 58422) & cncate.Panel & TextDecoder.Decode("", 57900) & Section.Name & TextDecoder.Decode("", 63715)
+            o = Ident & TextDecoder.Decode("", 63420) & Sup.Elevation & TextDecoder.Decode("", 58422) & projInfo.Panel & TextDecoder.Decode("", 57900) & Section.Name & TextDecoder.Decode("", 63715)
             o = o & Ident & TextDecoder.Decode("", 60556)
-            o = o & Ident & " = (" & Round(StiffAdjustValue, 3) & "*" & Round(Section.Area, 4) & cncate.Texture & " / " & EffSlabThk & cncate.Texture &
-                TextDecoder.Decode("", 62378) & cncate.Panel & TextDecoder.Decode("", 61523) & Sup.Spacing & TextDecoder.Decode("", 58422) & cncate.Panel &
-                "*" & Section.ElasticModulus & TextDecoder.Decode("", 58422) & cncate.Hardener & " / " & grade & cncate.Hardener &
-                TextDecoder.Decode("", 63399) & Round(EffColumnArea, 6) & TextDecoder.Decode("", 58422) & cncate.Panel & TextDecoder.Decode("", 59705) & cncate.Panel & TextDecoder.Decode("", 63715)
+            o = o & Ident & " = (" & Round(StiffAdjustValue, 3) & "*" & Round(Section.Area, 4) & projInfo.Texture & " / " & EffSlabThk & projInfo.Texture &
+                TextDecoder.Decode("", 62378) & projInfo.Panel & TextDecoder.Decode("", 61523) & Sup.Spacing & TextDecoder.Decode("", 58422) & projInfo.Panel &
+                "*" & Section.ElasticModulus & TextDecoder.Decode("", 58422) & projInfo.Hardener & " / " & grade & projInfo.Hardener &
+                TextDecoder.Decode("", 63399) & Round(EffColumnArea, 6) & TextDecoder.Decode("", 58422) & projInfo.Panel & TextDecoder.Decode("", 59705) & projInfo.Panel & TextDecoder.Decode("", 63715)
         End If
         Dim ColumnWx As Double
         ColumnWx = Section.Weight
@@ -72,21 +72,21 @@ Partial Module SlopeStability
             If Not FootingLoadFactors.IsEnabled Then o = o & Ident & TextDecoder.Decode("", 59153)
         Else
             If Not FootingLoadFactors.IsEnabled Then
-                o = o & Ident & TextDecoder.Decode("", 61953) & Section.MomentOfInertiaX & cncate.Primer & " / " & EffSlabInertia & cncate.Primer &
-                    TextDecoder.Decode("", 62378) & Sup.Spacing & TextDecoder.Decode("", 58422) & cncate.Panel & "*" & Section.ElasticModulus &
-                    TextDecoder.Decode("", 58422) & cncate.Hardener & " / " & grade & cncate.Hardener & TextDecoder.Decode("", 61112) & Sup.MomentEffective &
-                    TextDecoder.Decode("", 59817) & EffColumnInertia & cncate.Panel & TextDecoder.Decode("", 58422) & cncate.Panel & TextDecoder.Decode("", 60933) & cncate.Panel & TextDecoder.Decode("", 63715)
+                o = o & Ident & TextDecoder.Decode("", 61953) & Section.MomentOfInertiaX & projInfo.Primer & " / " & EffSlabInertia & projInfo.Primer &
+                    TextDecoder.Decode("", 62378) & Sup.Spacing & TextDecoder.Decode("", 58422) & projInfo.Panel & "*" & Section.ElasticModulus &
+                    TextDecoder.Decode("", 58422) & projInfo.Hardener & " / " & grade & projInfo.Hardener & TextDecoder.Decode("", 61112) & Sup.MomentEffective &
+                    TextDecoder.Decode("", 59817) & EffColumnInertia & projInfo.Panel & TextDecoder.Decode("", 58422) & projInfo.Panel & TextDecoder.Decode("", 60933) & projInfo.Panel & TextDecoder.Decode("", 63715)
             End If
         End If
         If Sup.MomentEffective = 0 Then
             ColumnWx = 0
         End If
         If Not FootingLoadFactors.IsEnabled Then
-            o = o & Ident & TextDecoder.Decode("", 63344) & Sup.LiveLoads(MomentID) & TextDecoder.Decode("", 61843) & Round(Section.Weight, 3) & TextDecoder.Decode("", 61166) & Round(Section.FlangeWidth, 3) & cncate.Finish & TextDecoder.Decode("", 63715)
+            o = o & Ident & TextDecoder.Decode("", 63344) & Sup.LiveLoads(MomentID) & TextDecoder.Decode("", 61843) & Round(Section.Weight, 3) & TextDecoder.Decode("", 61166) & Round(Section.FlangeWidth, 3) & projInfo.Finish & TextDecoder.Decode("", 63715)
             If Not ColumnWx = 0 Then
-                ColumnWx = ColumnWx * Section.FlangeWidth * cncate.Span / Sup.Spacing
-                o = o & Ident & TextDecoder.Decode("", 58748) & Round(Section.Weight, 3) & TextDecoder.Decode("", 62043) & Round(Section.FlangeWidth * cncate.Span, 3) & cncate.Panel &
-                    TextDecoder.Decode("", 62616) & Round(Sup.Spacing, 3) & cncate.Panel & TextDecoder.Decode("", 58294) & Round(ColumnWx, 5) & TextDecoder.Decode("", 63715)
+                ColumnWx = ColumnWx * Section.FlangeWidth * projInfo.Span / Sup.Spacing
+                o = o & Ident & TextDecoder.Decode("", 58748) & Round(Section.Weight, 3) & TextDecoder.Decode("", 62043) & Round(Section.FlangeWidth * projInfo.Span, 3) & projInfo.Panel &
+                    TextDecoder.Decode("", 62616) & Round(Sup.Spacing, 3) & projInfo.Panel & TextDecoder.Decode("", 58294) & Round(ColumnWx, 5) & TextDecoder.Decode("", 63715)
             End If
             o = o & TextDecoder.Decode("", 62623) & Round(Sup.LiveLoads(MomentID) + ColumnWx, 5) & TextDecoder.Decode("", 57781)
             If Sup.MomentEffective = 0 Then
@@ -103,7 +103,7 @@ Partial Module SlopeStability
                     End If
                     Dim Kv As Double = Sup.ReturnBaseSubgradeModulus(SoilLayerID, gp, Layers, Project.Slabs, Project.Borings, Project)
 
-                    Dim mult As Double = Sup.SlabStiffnessChangeForSubgradeReactionSprings(Section, L_beam, Kv, cncate, dt, Ident)
+                    Dim mult As Double = Sup.SlabStiffnessChangeForSubgradeReactionSprings(Section, L_beam, Kv, projInfo, dt, Ident)
 
                     EffColumnInertia = EffColumnInertia * mult
                     If FootingLoadFactors.IsEnabled Then Exit For

@@ -13,7 +13,7 @@ Partial Module SlopeStability2
             Dim FSMMinNonConv As Double = BinaryResources.GetDouble(320)
             Dim S_aIs, S_aIs1, ia, ib, prBottom, DXB, DZB As Double
             Dim RotationFactor As Double
-            Dim PickTrixle1 = False
+            Dim hadResult = False
             Dim SA_act, SA_pass As Double
             Dim InterconnectionLine As Boolean
             Dim PT1, PT2 As GraphDrawing2.DataPoint
@@ -87,7 +87,7 @@ Partial Module SlopeStability2
 
             For ThrughSlopesNumber = BinaryResources.GetInt(1) To NumOfIntermediateSlopes Step BinaryResources.GetInt(0)
                 Try
-                    PickTrixle1 = HasResult
+                    hadResult = HasResult
                     tmpRect_pt2c_Myview_Z0Class = Gamma(i, j)
 
                     If PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).OptionStoreIntermediateSlopes = True Then
@@ -148,12 +148,12 @@ Partial Module SlopeStability2
 
                         End If
                     Else
-                        PickTrixle1 = PickTrixle1
+                        hadResult = hadResult
 
                     End If
 
                 Catch ex As Exception
-                    PickTrixle1 = PickTrixle1
+                    hadResult = hadResult
                 End Try
             Next
 

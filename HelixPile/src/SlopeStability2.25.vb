@@ -68,11 +68,11 @@ Partial Friend Module SlopeStability2
             Dim CKD As Double
             Dim WholeCkF As Double = BinaryResources.GetDouble(8)
 
-            Dim zbsl As Integer = DR_Slices.GetUpperBound(0)
+            Dim lastSliceIdx As Integer = DR_Slices.GetUpperBound(0)
             Dim cnr As Integer = BinaryResources.GetInt(0)
             If Me.DR_Side = BinaryResources.GetInt(0) Then
                 cnr = BinaryResources.GetInt(1)
-                Dim CntrZ As Integer = zbsl - BinaryResources.GetInt(0)
+                Dim CntrZ As Integer = lastSliceIdx - BinaryResources.GetInt(0)
             End If
             Dim MaxZvalue As Double = BinaryResources.GetDouble(8)
             Dim BsFctr As Double
@@ -83,7 +83,7 @@ Partial Friend Module SlopeStability2
             Dim AColumn() As Double
 
             If Is2Dimensional = False Then
-                For j = cnr To zbsl
+                For j = cnr To lastSliceIdx
                     Fctrs = Nothing : AColumn = Nothing
                     DR_Slices(j).GenerateSliceForcePolygonPathNew(DR_Slices(j), Fctrs, AColumn, SDM)
                     If Fctrs IsNot Nothing Then
@@ -96,7 +96,7 @@ Partial Friend Module SlopeStability2
                     End If
                 Next
             Else
-                For j = cnr To zbsl
+                For j = cnr To lastSliceIdx
                     If DR_Slices(j).IsBelowWall = False Then
                         Fctrs = Nothing : AColumn = Nothing
                         DR_Slices(j).GenerateSliceForcePolygonPathNew(DR_Slices(j), Fctrs, AColumn, SDM)
@@ -163,15 +163,15 @@ Partial Friend Module SlopeStability2
 
             Dim DRslct As Integer
             Dim Retrn As Double = BinaryResources.GetDouble(9)
-            Dim zbsl As Integer = DR_Slices.GetUpperBound(0)
-            Dim DR_HE(zbsl) As Double
-            Dim DR_FXun(zbsl) As Double
-            Dim DR_Ucosa(zbsl) As Double
+            Dim lastSliceIdx As Integer = DR_Slices.GetUpperBound(0)
+            Dim DR_HE(lastSliceIdx) As Double
+            Dim DR_FXun(lastSliceIdx) As Double
+            Dim DR_Ucosa(lastSliceIdx) As Double
             Dim sumNFXun As Double
             Dim sumNHE As Double
             Dim sumNUcosa As Double
 
-            For DRslct = BinaryResources.GetInt(1) To zbsl
+            For DRslct = BinaryResources.GetInt(1) To lastSliceIdx
                 DR_FXun(DRslct) = DR_Slices(DRslct).ForceXunbalance(SDM)
                 DR_HE(DRslct) = DR_Slices(DRslct).HorizontalDelta
                 DR_Ucosa(DRslct) = DR_Slices(DRslct).EffectiveForce * Math.Cos(DR_Slices(DRslct).Gap)
@@ -190,14 +190,14 @@ Partial Friend Module SlopeStability2
                                                          ByRef SDM As ProjectInfoHelper.ProjectInfo2) As Double
             Dim DRslct As Integer
             Dim Retrn As Double = BinaryResources.GetDouble(9)
-            Dim zbsl As Integer = DR_Slices.GetUpperBound(0)
-            Dim DR_HE(zbsl) As Double
-            Dim DR_FXun(zbsl) As Double
-            Dim DR_Ucosa(zbsl) As Double
+            Dim lastSliceIdx As Integer = DR_Slices.GetUpperBound(0)
+            Dim DR_HE(lastSliceIdx) As Double
+            Dim DR_FXun(lastSliceIdx) As Double
+            Dim DR_Ucosa(lastSliceIdx) As Double
             Dim sumNFXunMob As Double
             Dim sumNUcosa As Double
 
-            For DRslct = BinaryResources.GetInt(1) To zbsl
+            For DRslct = BinaryResources.GetInt(1) To lastSliceIdx
                 DR_FXun(DRslct) = DR_Slices(DRslct).ForceXunbalance(SDM)
                 DR_Ucosa(DRslct) = DR_Slices(DRslct).EffectiveForce * Math.Cos(DR_Slices(DRslct).Gap)
                 If DR_FXun(DRslct) <> Math.Round(NewYstar * DR_Ucosa(DRslct)) And DR_Slices(DRslct).IsBelowWall = True Then

@@ -8,7 +8,7 @@ Partial Module SlopeStability2
             Dim C = New SoilCodeDefaults.SoilCodeSet(id)
             SoilCodeDefaults.Reset_SoilCode(C)
             Dim List1 As New List(Of EarthPressure.SoilLayer2)
-            Dim stadirv As Integer
+            Dim stageIndex As Integer
             Dim j As Integer, ih As Integer
             boo1 = objA.Supports(BinaryResources.GetInt(1)).UseCustomSoilCode
             If objA.Walls(BinaryResources.GetInt(1)).Stages(i).g Then 'start slope analysis
@@ -17,7 +17,7 @@ Partial Module SlopeStability2
                         List1.Add(New EarthPressure.SoilLayer2(BinaryResources.GetInt(1)))
                         aNewSoilMaterial.Sleeves(iht).CopyTo(List1(iht), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                     Next
-                    stadirv = i
+                    stageIndex = i
                     If objA.Walls(BinaryResources.GetInt(1)).Stages(i).g Then
                         Dim Idx1 = StageOperations.StageSetting.GetObjectIndexFromStageNumber(objA.Anchorages, i)
                         Dim V As SlopeSearchSettings
@@ -28,11 +28,11 @@ Partial Module SlopeStability2
                         End If
                         boo1 = V.UseCustomSoilCode
                         If UnitConversions.ShowHeader Then 'driving side conversion
-                            Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(1)).Settings, objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Water(BinaryResources.GetInt(1), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(1), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(1)).MyWall, aNewSoilMaterial)
+                            Me.DR_Side = SoilSpringSetup.DrivingSide(stageIndex, objA.Walls(BinaryResources.GetInt(1)).Settings, objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Water(BinaryResources.GetInt(1), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(1), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(1)).MyWall, aNewSoilMaterial)
                             Try
                                 'making sure Driving-side (i.e. the critical side)
                                 If Me.DR_Side = BinaryResources.GetInt(1) And objA.UseRightWall Then
-                                    Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(0)).Settings, objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Water(BinaryResources.GetInt(0), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(0), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(0)).MyWall, aNewSoilMaterial)
+                                    Me.DR_Side = SoilSpringSetup.DrivingSide(stageIndex, objA.Walls(BinaryResources.GetInt(0)).Settings, objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Water(BinaryResources.GetInt(0), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(0), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(0)).MyWall, aNewSoilMaterial)
                                 End If
                                 'end of making sure Driving-side (i.e. the critical side)
                                 objA.Walls(BinaryResources.GetInt(1)).Stages(i).SoilProfileData = New SlopeAnalysis

@@ -33,7 +33,7 @@ Partial Module SlopeStability2
 
 
             Dim i1 As Integer
-            Dim Gefaellewinkel As Double
+            Dim groundElev As Double
             Dim stratiB As String = ""
 
             If UseCodeFactors = True Then
@@ -96,12 +96,12 @@ Load_Combination_Not_Available:
                 End Try
             End If
 
-            Gefaellewinkel = GroundElevation
+            groundElev = GroundElevation
 
 
             If stripindex <= 0 Then
 
-                If Building.X0 <= Gefaellewinkel Then
+                If Building.X0 <= groundElev Then
 
                     SF_factor_Slope = DesignLoadFactor_Slope
 
@@ -118,7 +118,7 @@ Load_Combination_Not_Available:
 
             Else 'not first band
 
-                If Building.X0 <= Gefaellewinkel Then
+                If Building.X0 <= groundElev Then
 
                     SF_factor_Slope = straf
 

@@ -232,10 +232,10 @@ Partial Module SlopeStability2
             'Compute the search velocity.
             '
             Dim N As Integer = p.Surface.Points.GetUpperBound(0)
-            ' With no _activeSurface and no NextSurface, the velocity is left unchanged.
+            ' With no _activeSurface and no BestSurface, the velocity is left unchanged.
             If Me._activeSurface Is Nothing OrElse (Me._activeSurface.Points Is Nothing) Then
-                If p.NextSurface Is Nothing OrElse (p.NextSurface.Points Is Nothing) Then Exit Sub
-                Me._activeSurface = p.NextSurface
+                If p.BestSurface Is Nothing OrElse (p.BestSurface.Points Is Nothing) Then Exit Sub
+                Me._activeSurface = p.BestSurface
             End If
             ' When _activeSurface has a different node count from this particle, it is rebuilt
             ' from the particle's own points. Its pull term is then zero for this update.
@@ -247,24 +247,24 @@ Partial Module SlopeStability2
                 Next j
             End If
             For j = 0 To N
-                Dim rl As Double = Me.CurrentForces.Start * p.PreviousSurface.Points(j).X
-                Dim rd As Double = Me.CurrentForces.[End] * Me._random.NextDouble * (p.NextSurface.Points(j).X - p.Surface.Points(j).X)
+                Dim rl As Double = Me.CurrentForces.Start * p.Velocity.Points(j).X
+                Dim rd As Double = Me.CurrentForces.[End] * Me._random.NextDouble * (p.BestSurface.Points(j).X - p.Surface.Points(j).X)
                 Dim rq As Double = Me.CurrentForces.Lower * Me._random.NextDouble * (Me._activeSurface.Points(j).X - p.Surface.Points(j).X)
-                ' PreviousSurface holds the velocity. It is inertia times the old velocity, plus
-                ' random pulls toward NextSurface and toward _activeSurface. Each term draws its
+                ' The velocity is inertia times the old velocity, plus
+                ' random pulls toward BestSurface and toward _activeSurface. Each term draws its
                 ' own random number per node and per axis.
-                p.PreviousSurface.Points(j).X = rl + rd + rq
+                p.Velocity.Points(j).X = rl + rd + rq
                 If j > 0 And j < N Then
-                    rl = Me.CurrentForces.Start * p.PreviousSurface.Points(j).Y
-                    rd = Me.CurrentForces.[End] * Me._random.NextDouble * (p.NextSurface.Points(j).Y - p.Surface.Points(j).Y)
+                    rl = Me.CurrentForces.Start * p.Velocity.Points(j).Y
+                    rd = Me.CurrentForces.[End] * Me._random.NextDouble * (p.BestSurface.Points(j).Y - p.Surface.Points(j).Y)
                     rq = Me.CurrentForces.Lower * Me._random.NextDouble * (Me._activeSurface.Points(j).Y - p.Surface.Points(j).Y)
-                    p.PreviousSurface.Points(j).Y = rl + rd + rq
+                    p.Velocity.Points(j).Y = rl + rd + rq
                 Else
                     ' End nodes get zero vertical velocity, so the entry and exit points slide
                     ' only along X. InitializeParticleVelocity applies the same rule.
-                    p.PreviousSurface.Points(j).Y = 0.0R
+                    p.Velocity.Points(j).Y = 0.0R
                 End If
-                ClampVelocity(p.PreviousSurface.Points(j))
+                ClampVelocity(p.Velocity.Points(j))
             Next j
             '
         End Sub
@@ -310,18 +310,18 @@ Partial Module SlopeStability2
         '
         Private Sub InitializeParticleVelocity(ByRef p As Particle, ByRef ry As SlopeSearchSettings)
             '
-            p.PreviousSurface = New SurfaceLineModule.SurfaceLine
+            p.Velocity = New SurfaceLineModule.SurfaceLine
             Dim N As Integer = p.Surface.Points.GetUpperBound(0)
-            ReDim p.PreviousSurface.Points(N)
+            ReDim p.Velocity.Points(N)
             Dim xmx As Double = BinaryResources.GetDouble(17)
             If ry.AUTO_DXi <> 0.0R Then xmx = ry.AUTO_DXi
             For j = 0 To N
-                p.PreviousSurface.Points(j) = New GraphDrawing2.DataPoint
+                p.Velocity.Points(j) = New GraphDrawing2.DataPoint
                 ' Components are random and scaled by AUTO_DXi when it is nonzero. End nodes get
                 ' zero vertical velocity to match UpdateParticleVelocity.
-                p.PreviousSurface.Points(j).X = (Me._random.NextDouble - BinaryResources.GetDouble(17)) * xmx
-                p.PreviousSurface.Points(j).Y = (Me._random.NextDouble - BinaryResources.GetDouble(17)) * xmx
-                If j = 0 Or j = N Then p.PreviousSurface.Points(j).Y = 0.0R
+                p.Velocity.Points(j).X = (Me._random.NextDouble - BinaryResources.GetDouble(17)) * xmx
+                p.Velocity.Points(j).Y = (Me._random.NextDouble - BinaryResources.GetDouble(17)) * xmx
+                If j = 0 Or j = N Then p.Velocity.Points(j).Y = 0.0R
             Next j
             '
         End Sub
@@ -331,9 +331,9 @@ Partial Module SlopeStability2
             '
             Try
                 p.IsValid = False
-                ' MaxX carries the factor of safety, and this resource value marks a failed or
+                ' FactorOfSafety carries the factor of safety, and this resource value marks a failed or
                 ' invalid evaluation.
-                p.MaxX = BinaryResources.GetDouble(320)
+                p.FactorOfSafety = BinaryResources.GetDouble(320)
                 If p.Surface IsNot Nothing Then
                     If p.Surface.Points IsNot Nothing Then
                         If SlopeSurfaceMeetsAngleLimitCriteria(p.Surface, Mtg, mbg, ry) Then
@@ -345,7 +345,7 @@ Partial Module SlopeStability2
                                 ' Values at or outside them are treated as a failed trial.
                                 If Q.FactorOfSafety > BinaryResources.GetDouble(17) AndAlso Q.FactorOfSafety < BinaryResources.GetDouble(85) Then
                                     'OK; trial achieved; surface meets requirements of geometry, etc
-                                    p.MaxX = Q.FactorOfSafety
+                                    p.FactorOfSafety = Q.FactorOfSafety
                                     p.IsValid = True
                                     ' MemberwiseClone is a shallow copy. Arrays and objects held
                                     ' by Q are therefore shared by OwnerSolver and by
@@ -367,14 +367,14 @@ Partial Module SlopeStability2
                     End If
                 End If
                 p.IsValid = False
-                p.MaxX = BinaryResources.GetDouble(320)
+                p.FactorOfSafety = BinaryResources.GetDouble(320)
                 ' Every failure path leaves OwnerSolver non-null with HasResult False.
                 If p.OwnerSolver Is Nothing Then p.OwnerSolver = New SlopeAnalysis
                 p.OwnerSolver.HasResult = False
             Catch ex As Exception
                 ' An exception during analysis is handled the same way as an invalid surface.
                 p.IsValid = False
-                p.MaxX = BinaryResources.GetDouble(320)
+                p.FactorOfSafety = BinaryResources.GetDouble(320)
                 If p.OwnerSolver Is Nothing Then p.OwnerSolver = New SlopeAnalysis
                 p.OwnerSolver.HasResult = False
             End Try

@@ -71,14 +71,14 @@ Partial Module SlopeStability2
                     'Initialize particle of the swarm
                     _particles(i) = New Particle
                     _particles(i).StartIndex = i
-                    _particles(i).MinX = BinaryResources.GetDouble(320)
-                    _particles(i).MaxX = BinaryResources.GetDouble(320)
+                    _particles(i).BestFactorOfSafety = BinaryResources.GetDouble(320)
+                    _particles(i).FactorOfSafety = BinaryResources.GetDouble(320)
                     _particles(i).IsValid = False
-                    _particles(i).EndIndex = 0
+                    _particles(i).StagnationCount = 0
                     _particles(i).OwnerSolver = New SlopeAnalysis()   'Each particle of the swarm is assigned sub-classes of current and local solution!
-                    _particles(i).SourceSolver = New SlopeAnalysis()
+                    _particles(i).BestSolver = New SlopeAnalysis()
                     _particles(i).OwnerSolver.HasResult = False
-                    _particles(i).SourceSolver.HasResult = False
+                    _particles(i).BestSolver.HasResult = False
 
                     'Create initial surface for each particle
                     If i >= remaining_i Then 'This part generates particles by scale transformation of the initial surfaces
@@ -86,9 +86,9 @@ Partial Module SlopeStability2
                         _particles(i).IsClosed = True
 
                         Dim r As Double = (i - remaining_i) / (n_iter_initial - 1)
-                        _particles(i).MinY = BinaryResources.GetDouble(248) + r * BinaryResources.GetDouble(16)
+                        _particles(i).ScaleFactor = BinaryResources.GetDouble(248) + r * BinaryResources.GetDouble(16)
 
-                        _particles(i).MaxY = (_random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(456)
+                        _particles(i).ScaleVelocity = (_random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(456)
 
                         Dim ssf As Integer = i Mod surList.Count
                         _particles(i).Reference = New SurfaceLineModule.SurfaceLine
@@ -97,10 +97,10 @@ Partial Module SlopeStability2
 
                         _particles(i).Surface = New SurfaceLineModule.SurfaceLine
                         ApplyScaleTransformation(_particles(i).Reference, _particles(i).Surface,
-                                                 _particles(i).MinY, sd, Xi, Yi)
+                                                 _particles(i).ScaleFactor, sd, Xi, Yi)
                     Else 'This part copies the detected or initial surfaces, with optional perturbation
                         _particles(i).IsClosed = False
-                        _particles(i).MinY = BinaryResources.GetDouble(9)
+                        _particles(i).ScaleFactor = BinaryResources.GetDouble(9)
 
                         Dim useDetected As Boolean = False  'To copy the detected surface instead of an initial one
                         Dim pert_ins As Double = BinaryResources.GetDouble(16)  'To control the level of perturbation
@@ -143,8 +143,8 @@ Partial Module SlopeStability2
 
                     InitializeParticleVelocity(_particles(i), ui)
 
-                    _particles(i).NextSurface = New SurfaceLineModule.SurfaceLine()
-                    _particles(i).Surface.Copy(_particles(i).Surface, _particles(i).NextSurface)
+                    _particles(i).BestSurface = New SurfaceLineModule.SurfaceLine()
+                    _particles(i).Surface.Copy(_particles(i).Surface, _particles(i).BestSurface)
 
                     InitializeParticleSearchSet(_particles(i), method, lem, sm, sd, gen, ng, ui, errMsg, nSides,
                                                 fsOption_FindCritical, Xi, Yi, hasWaterTable, ZW_U, ZW_d)
@@ -157,8 +157,8 @@ Partial Module SlopeStability2
                         validParticles += 1
                         'For initial particles, we need to put the current surface as his best surface to be consistent
 
-                        _particles(i).MinX = _particles(i).MaxX
-                        _particles(i).SourceSolver = CType(_particles(i).OwnerSolver.MemberwiseClone(), SlopeAnalysis)
+                        _particles(i).BestFactorOfSafety = _particles(i).FactorOfSafety
+                        _particles(i).BestSolver = CType(_particles(i).OwnerSolver.MemberwiseClone(), SlopeAnalysis)
                     End If
 
                 Next
@@ -484,28 +484,28 @@ Partial Module SlopeStability2
         ''' </summary>
 
         ''' <summary>
-        ''' After an evaluation: a particle whose factor (MaxX) is below its own best (MinX) takes
-        ''' it as its best, with its surface (NextSurface) and solver (SourceSolver), and its
-        ''' stagnation count (EndIndex) restarts; otherwise the count grows. The lowest best of the
+        ''' After an evaluation: a particle whose factor (FactorOfSafety) is below its own best (BestFactorOfSafety) takes
+        ''' it as its best, with its surface (BestSurface) and solver (BestSolver), and its
+        ''' stagnation count (StagnationCount) restarts; otherwise the count grows. The lowest best of the
         ''' swarm becomes the global one (LastFactorOfSafety, _activeSurface, ParentAnalysis).
         ''' </summary>
         Private Sub UpdateBestSolutions()
             For i As Integer = 0 To CurrentForces.Index2 - 1
                 If Not _particles(i).IsValid Then Continue For
-                If _particles(i).MaxX < _particles(i).MinX Then
-                    _particles(i).MinX = _particles(i).MaxX
-                    _particles(i).NextSurface = New SurfaceLineModule.SurfaceLine()
-                    _particles(i).Surface.Copy(_particles(i).Surface, _particles(i).NextSurface)
-                    If _particles(i).OwnerSolver IsNot Nothing Then _particles(i).SourceSolver = CType(_particles(i).OwnerSolver.MemberwiseClone(), SlopeAnalysis)
-                    _particles(i).EndIndex = 0
+                If _particles(i).FactorOfSafety < _particles(i).BestFactorOfSafety Then
+                    _particles(i).BestFactorOfSafety = _particles(i).FactorOfSafety
+                    _particles(i).BestSurface = New SurfaceLineModule.SurfaceLine()
+                    _particles(i).Surface.Copy(_particles(i).Surface, _particles(i).BestSurface)
+                    If _particles(i).OwnerSolver IsNot Nothing Then _particles(i).BestSolver = CType(_particles(i).OwnerSolver.MemberwiseClone(), SlopeAnalysis)
+                    _particles(i).StagnationCount = 0
                 Else
-                    _particles(i).EndIndex += 1
+                    _particles(i).StagnationCount += 1
                 End If
-                If _particles(i).MinX < LastFactorOfSafety Then
-                    LastFactorOfSafety = _particles(i).MinX
+                If _particles(i).BestFactorOfSafety < LastFactorOfSafety Then
+                    LastFactorOfSafety = _particles(i).BestFactorOfSafety
                     _activeSurface = New SurfaceLineModule.SurfaceLine()
-                    _particles(i).NextSurface.Copy(_particles(i).NextSurface, _activeSurface)
-                    If _particles(i).SourceSolver IsNot Nothing AndAlso _particles(i).SourceSolver.HasResult Then ParentAnalysis = CType(_particles(i).SourceSolver.MemberwiseClone(), SlopeAnalysis)
+                    _particles(i).BestSurface.Copy(_particles(i).BestSurface, _activeSurface)
+                    If _particles(i).BestSolver IsNot Nothing AndAlso _particles(i).BestSolver.HasResult Then ParentAnalysis = CType(_particles(i).BestSolver.MemberwiseClone(), SlopeAnalysis)
                 End If
             Next
         End Sub
@@ -521,8 +521,8 @@ Partial Module SlopeStability2
             For i As Integer = 0 To CurrentForces.Index2 - 1
                 If Not _particles(i).IsValid Then Continue For
                 valid += 1
-                sum += _particles(i).MaxX
-                If Math.Abs(_particles(i).MaxX - LastFactorOfSafety) < CurrentForces.Value Then hits += 1
+                sum += _particles(i).FactorOfSafety
+                If Math.Abs(_particles(i).FactorOfSafety - LastFactorOfSafety) < CurrentForces.Value Then hits += 1
             Next
             CurrentLoads.Misses = valid
             CurrentLoads.Hits = hits

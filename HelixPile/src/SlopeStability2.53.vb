@@ -293,29 +293,29 @@ Partial Module SlopeStability2
         ''' The velocity and the scale are limited, and the scale is then applied to the particle's surface.
         ''' </remarks>
         Private Sub UpdateScaleParticle(ByRef aSE As Particle, ByRef a_Side As Integer, ByRef a_initslices As Double(), ByRef a_minSlices As Double())
-            Dim n0 As Double = Me.CurrentForces.Start * aSE.MaxY ' inertial weight method approach
+            Dim n0 As Double = Me.CurrentForces.Start * aSE.ScaleVelocity ' inertial weight method approach
             Dim UpperBoundScale As Double = BinaryResources.GetDouble(9)
-            Dim c2 As Double = Me.CurrentForces.End * Me._random.NextDouble * (UpperBoundScale - aSE.MinY) * BinaryResources.GetDouble(16)
+            Dim c2 As Double = Me.CurrentForces.End * Me._random.NextDouble * (UpperBoundScale - aSE.ScaleFactor) * BinaryResources.GetDouble(16)
             Dim c1 As Double = BinaryResources.GetDouble(8)
             For A = 0 To Me.CurrentForces.Index2 - 1
                 ' Takes the first closed particle in index order that meets the condition, not the
                 ' lowest one. If none qualifies, c1 keeps its initial value from the line above.
-                If (Me._particles(A).IsClosed) AndAlso (Me._particles(A).MaxX < Me.LastFactorOfSafety * BinaryResources.GetDouble(1689)) Then
-                    c1 = Me.CurrentForces.Lower * Me._random.NextDouble * (Me._particles(A).MinY - aSE.MinY) * BinaryResources.GetDouble(69)
+                If (Me._particles(A).IsClosed) AndAlso (Me._particles(A).FactorOfSafety < Me.LastFactorOfSafety * BinaryResources.GetDouble(1689)) Then
+                    c1 = Me.CurrentForces.Lower * Me._random.NextDouble * (Me._particles(A).ScaleFactor - aSE.ScaleFactor) * BinaryResources.GetDouble(69)
                     Exit For
                 End If
             Next
-            ' MaxY holds the scale velocity and MinY the scale itself. The velocity is clamped
+            ' ScaleVelocity holds the scale velocity and ScaleFactor the scale itself. The velocity is clamped
             ' before it is added, then the scale is clamped to its own range before it is applied
             ' to the surface.
-            aSE.MaxY = n0 + c2 + c1 ' update equation of scale subsurface
-            If (Abs(aSE.MaxY) > BinaryResources.GetDouble(241)) Then aSE.MaxY = Sign(aSE.MaxY) * BinaryResources.GetDouble(241) ' limit velocity
-            aSE.MinY += aSE.MaxY
-            If (aSE.MinY < BinaryResources.GetDouble(670)) Then aSE.MinY = BinaryResources.GetDouble(670)
-            If (aSE.MinY > BinaryResources.GetDouble(3179)) Then aSE.MinY = BinaryResources.GetDouble(3179)
+            aSE.ScaleVelocity = n0 + c2 + c1 ' update equation of scale subsurface
+            If (Abs(aSE.ScaleVelocity) > BinaryResources.GetDouble(241)) Then aSE.ScaleVelocity = Sign(aSE.ScaleVelocity) * BinaryResources.GetDouble(241) ' limit velocity
+            aSE.ScaleFactor += aSE.ScaleVelocity
+            If (aSE.ScaleFactor < BinaryResources.GetDouble(670)) Then aSE.ScaleFactor = BinaryResources.GetDouble(670)
+            If (aSE.ScaleFactor > BinaryResources.GetDouble(3179)) Then aSE.ScaleFactor = BinaryResources.GetDouble(3179)
             ' Passes the class field DR_Side, not the a_Side argument, so the side used here is
             ' whatever the field currently holds.
-            ApplyScaleTransformation(aSE.Reference, aSE.Surface, aSE.MinY, DR_Side, a_initslices, a_minSlices)
+            ApplyScaleTransformation(aSE.Reference, aSE.Surface, aSE.ScaleFactor, DR_Side, a_initslices, a_minSlices)
         End Sub
 
         Private Sub ClampVelocity(ByRef v As GraphDrawing2.DataPoint)
@@ -339,11 +339,11 @@ Partial Module SlopeStability2
             Dim LC As Integer = aSE.Surface.Points.GetUpperBound(0)
             ' The repair call below uses the class field DR_Side, not an argument.
             For N2 As Integer = 0 To LC
-                ' PreviousSurface holds the per-point velocity, so it must have at least as many
+                ' Velocity holds the per-point velocity, so it must have at least as many
                 ' points as Surface. UpdateParticleVelocity has to run first so this step uses the
                 ' current velocity.
-                aSE.Surface.Points(N2).X += aSE.PreviousSurface.Points(N2).X
-                aSE.Surface.Points(N2).Y += aSE.PreviousSurface.Points(N2).Y
+                aSE.Surface.Points(N2).X += aSE.Velocity.Points(N2).X
+                aSE.Surface.Points(N2).Y += aSE.Velocity.Points(N2).Y
             Next
 
             ' Safeguard the updated surface by ensuring boundary points are located at the ends
@@ -356,8 +356,8 @@ Partial Module SlopeStability2
                 ' scaled step next time.
                 xFallBack.Copy(xFallBack, aSE.Surface)
                 For N2 As Integer = 0 To LC
-                    aSE.PreviousSurface.Points(N2).X *= BinaryResources.GetDouble(17)
-                    aSE.PreviousSurface.Points(N2).Y *= BinaryResources.GetDouble(17)
+                    aSE.Velocity.Points(N2).X *= BinaryResources.GetDouble(17)
+                    aSE.Velocity.Points(N2).Y *= BinaryResources.GetDouble(17)
                 Next
                 Exit Sub
             End If
@@ -503,16 +503,16 @@ Partial Module SlopeStability2
             Dim JC As Integer = 0 ' How many particles have stagnated? Stagnated particles are perturbed to increase diversity
 
             For I As Integer = 0 To Me.CurrentForces.Index2 - 1
-                If (Me._particles(I).EndIndex > BinaryResources.GetInt(23)) Then
+                If (Me._particles(I).StagnationCount > BinaryResources.GetInt(23)) Then
                     JC += 1
                     ' Particles 0 to 2 are counted as stagnant but are never perturbed or reset,
-                    ' so their EndIndex stays high and they are counted again on every later call.
+                    ' so their StagnationCount stays high and they are counted again on every later call.
                     If I > 2 Then
                         ' The settings and slice arrays are passed as Nothing, so this
                         ' perturbation runs without the angle-limit inputs used elsewhere.
                         PerturbSurface(Me._particles(I).Surface, Nothing, Nothing, Nothing, BinaryResources.GetDouble(5))
                         InitializeParticleVelocity(Me._particles(I), Nothing)
-                        Me._particles(I).EndIndex = 0
+                        Me._particles(I).StagnationCount = 0
                     End If
                 End If
             Next
@@ -524,8 +524,8 @@ Partial Module SlopeStability2
                 Dim LC As Integer = Me.CurrentForces.Index2 \ 2
                 For I As Integer = LC To Me.CurrentForces.Index2 - 1
                     For J As Integer = 0 To Me._particles(I).Surface.Points.GetUpperBound(0)
-                        Me._particles(I).PreviousSurface.Points(J).X += (Me._random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(17)
-                        Me._particles(I).PreviousSurface.Points(J).Y += (Me._random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(17)
+                        Me._particles(I).Velocity.Points(J).X += (Me._random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(17)
+                        Me._particles(I).Velocity.Points(J).Y += (Me._random.NextDouble - BinaryResources.GetDouble(17)) * BinaryResources.GetDouble(17)
                     Next
                 Next
             End If
@@ -548,10 +548,10 @@ Partial Module SlopeStability2
                 ' Look for the best available surface from all available valid particles
                 Dim BI As Integer = -1
                 For I As Integer = 0 To Me.CurrentForces.Index2 - 1
-                    ' Takes the first particle whose MinX lies within tolerance of the best
+                    ' Takes the first particle whose BestFactorOfSafety lies within tolerance of the best
                     ' factor, not necessarily the lowest one. The stored factor is then
                     ' overwritten with LastFactorOfSafety.
-                    If (Not Me._particles(I).OwnerSolver Is Nothing) AndAlso (Me._particles(I).MinX < BinaryResources.GetDouble(314)) AndAlso (Abs(Me._particles(I).MinX - Me.LastFactorOfSafety) < BinaryResources.GetDouble(426)) Then
+                    If (Not Me._particles(I).OwnerSolver Is Nothing) AndAlso (Me._particles(I).BestFactorOfSafety < BinaryResources.GetDouble(314)) AndAlso (Abs(Me._particles(I).BestFactorOfSafety - Me.LastFactorOfSafety) < BinaryResources.GetDouble(426)) Then
                         BI = I
                         Exit For
                     End If
@@ -582,7 +582,7 @@ Partial Module SlopeStability2
 
                     Dim VG As Particle = Nothing
                     For I As Integer = 0 To Me.CurrentForces.Index2 - 1
-                        If (Me._particles(I).IsValid) AndAlso (Abs(Me._particles(I).MaxX - Me.LastFactorOfSafety) < BinaryResources.GetDouble(426)) Then
+                        If (Me._particles(I).IsValid) AndAlso (Abs(Me._particles(I).FactorOfSafety - Me.LastFactorOfSafety) < BinaryResources.GetDouble(426)) Then
                             VG = Me._particles(I)
                             Exit For
                         End If

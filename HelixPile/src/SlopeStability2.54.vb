@@ -205,7 +205,7 @@ Partial Module SlopeStability2
                                                               ByRef Soil_List As SoilCodeDefaults.SoilCodeSet, ByRef clsSTB As BoringHelpers.Boring, _
                                                               ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef sgt As CountryLookup.ProjectModel,
                                                               ByVal min_bottom_to_Ys As Integer, _
-                                                              ByRef Brobjects As List(Of SurfaceLine), _
+                                                              ByRef foundSurfaces As List(Of SurfaceLine), _
                                                               ByVal XL As Double, ByVal XR As Double, _
                                                               ByVal y_Bottom As Double, _
                                                               ByRef river_points As Double(), _
@@ -237,7 +237,7 @@ Partial Module SlopeStability2
                         If GenerateDepthTargetedSurface(CC, DD, center_z_k, ZZ1, ZZ2, BenchNo, Project_File,
                                                         min_bottom_to_Ys, numCri, Soil_List, clsSTB, Boreholes, sur,
                                                          sgt, new_surf, river_points, river_pointsL) Then
-                            Brobjects.Add(new_surf)
+                            foundSurfaces.Add(new_surf)
                         End If
                     Catch ex As Exception
                         Continue For
@@ -420,7 +420,7 @@ Partial Module SlopeStability2
                                                           ByRef numCri As Integer, ByRef Soil_List As SoilCodeDefaults.SoilCodeSet, _
                                                           ByRef clsSTB As BoringHelpers.Boring, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), _
                                                           ByRef sgt As CountryLookup.ProjectModel, ByVal min_bottom_to_Ys As Integer, _
-                                                          ByRef Brobjects As List(Of SurfaceLine), _
+                                                          ByRef foundSurfaces As List(Of SurfaceLine), _
                                                           ByVal XL As Double, ByVal XR As Double, _
                                                           ByVal y_Bottom As Double, _
                                                           ByRef river_points As Double(), _
@@ -446,7 +446,7 @@ Partial Module SlopeStability2
                             Dim NewSurface As New SurfaceLine()
                             If GenerateDepthTargetedSurface(XLL, XRR, H_center, ZZ1, ZZ2, BenchNo, Project_File, min_bottom_to_Ys, numCri, Soil_List, clsSTB,
                                                   Boreholes, sur, sgt, NewSurface, river_points, river_pointsL) Then
-                                Brobjects.Add(NewSurface)
+                                foundSurfaces.Add(NewSurface)
                             End If
 
                         Catch ex As Exception

@@ -331,19 +331,19 @@ Partial Module SlopeStability2
         ''' </summary>
         Public Structure Particle
             Public Surface As SurfaceLineModule.SurfaceLine
-            Public PreviousSurface As SurfaceLineModule.SurfaceLine
-            Public NextSurface As SurfaceLineModule.SurfaceLine
-            Public MinX As Double
-            Public MaxX As Double
+            Public Velocity As SurfaceLineModule.SurfaceLine
+            Public BestSurface As SurfaceLineModule.SurfaceLine
+            Public BestFactorOfSafety As Double
+            Public FactorOfSafety As Double
             Public IsValid As Boolean
             Public Profile As NailAnalysisContext
             Public StartIndex As Integer
-            Public EndIndex As Integer
+            Public StagnationCount As Integer
             Public OwnerSolver As SlopeAnalysis
-            Public SourceSolver As SlopeAnalysis
+            Public BestSolver As SlopeAnalysis
             Public IsClosed As Boolean
-            Public MinY As Double
-            Public MaxY As Double
+            Public ScaleFactor As Double
+            Public ScaleVelocity As Double
             Public Reference As SurfaceLineModule.SurfaceLine
         End Structure
 

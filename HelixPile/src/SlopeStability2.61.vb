@@ -175,9 +175,9 @@ Partial Module SlopeStability2
 
                 If y <= Math.Max(LeftHead, RightHead) AndAlso y >= Math.Min(BottomLeftY, BottomLevel) Then
                     '----------------------------------
-                    Dim SLLavalatXP As Double = GeometryHelpers.Find_VALinBetweenX(x, LeftX, LeftHead, RightX, RightHead)
-                    Dim SLLevalatXP As Double = GeometryHelpers.Find_VALinBetweenX(x, LeftX, BottomLeftY, RightX, BottomLevel)
-                    If y <= SLLavalatXP = True AndAlso y >= SLLevalatXP = True Then
+                    Dim topYAtX As Double = GeometryHelpers.Find_VALinBetweenX(x, LeftX, LeftHead, RightX, RightHead)
+                    Dim bottomYAtX As Double = GeometryHelpers.Find_VALinBetweenX(x, LeftX, BottomLeftY, RightX, BottomLevel)
+                    If y <= topYAtX = True AndAlso y >= bottomYAtX = True Then
                         '---------------------------------- found the slice
                         PointInSlice = True
                     End If

@@ -1,7 +1,7 @@
 Imports DeepEx
 
 Partial Module SlopeStability2
-    Function PrintSlopeSliceResults(ByRef sl As SlopeStability2.SlopeSurfaceData, ByRef skms As SlopeStability2.SlipPoint, ByVal slcnt As Integer,
+    Function PrintSlopeSliceResults(ByRef sl As SlopeStability2.SlopeSurfaceData, ByRef slipCentre As SlopeStability2.SlipPoint, ByVal slcnt As Integer,
                                     ByRef ls_slice_L As Integer, ByRef ls_slice_N As Integer, ByRef i_slope As ReportPrinting.ReportData,
                                     ByVal xloc As Integer, ByVal yloc As Integer,
                                     ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByRef wks As SummaryTableBuilder.DesignSection) As Integer
@@ -97,7 +97,7 @@ Partial Module SlopeStability2
 
 
         table_font = New Font(DeepEx.g.Cambria, BinaryResources.GetFloat(8), FontStyle.Underline)
-        s = "Slope#: " & slcnt & " Xc: " & Math.Round(skms.X, 2) & " Yc: " & Math.Round(skms.Y, 2) & " Radius: " & Math.Round(skms.Offset, 2)
+        s = "Slope#: " & slcnt & " Xc: " & Math.Round(slipCentre.X, 2) & " Yc: " & Math.Round(slipCentre.Y, 2) & " Radius: " & Math.Round(slipCentre.Offset, 2)
         e.Graphics.DrawString(s, table_font, sb, xxx, yyy)
         yyy = yyy + BinaryResources.GetDouble(288)
         For ii = 1 To max_ROWS
@@ -137,7 +137,7 @@ Partial Module SlopeStability2
         Return CInt(ht + BinaryResources.GetInt(42) * max_print)
     End Function
 
-    Function GenerateSlopeSliceTable(ByRef table(,) As String, ByRef sl As SlopeStability2.SlopeSurfaceData, ByRef skms As SlopeStability2.SlipPoint, ByVal slcnt As Integer, ByRef ls_slice_L As Integer,
+    Function GenerateSlopeSliceTable(ByRef table(,) As String, ByRef sl As SlopeStability2.SlopeSurfaceData, ByRef slipCentre As SlopeStability2.SlipPoint, ByVal slcnt As Integer, ByRef ls_slice_L As Integer,
                                      ByRef ls_slice_N As Integer, ByRef wks As SummaryTableBuilder.DesignSection) As Integer
 
         Dim i, cnt, max_ROWS, max_COLS, j As Integer

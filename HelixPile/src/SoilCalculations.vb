@@ -359,23 +359,23 @@ Module SoilCalculations
 
                                 If estimationSet.TypeCodes.Count = 0 Then
 
-                                    Dim respfr1 As New List(Of SeriesTools.DataPoint)
+                                    Dim frictionPoints As New List(Of SeriesTools.DataPoint)
                                     Dim SoilIndex As Integer = estimationSet.ReturnDSindex(borenumber, sections, True)
                                     Dim wz As Double = FlowBoundaryHelpers.Water_EL(0, borings(borenumber).X, sections(SoilIndex))
 
-                                    respfr1 = GenerateFrictionSPT(sptRecords(sptID), borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), wz, sections(SoilIndex), False, -1, -1)
+                                    frictionPoints = GenerateFrictionSPT(sptRecords(sptID), borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), wz, sections(SoilIndex), False, -1, -1)
 
-                                    If respfr1.Count > 0 Then res_fr.Points.AddRange(respfr1)
+                                    If frictionPoints.Count > 0 Then res_fr.Points.AddRange(frictionPoints)
                                 Else
                                     For surchargeanalysis = 0 To estimationSet.TypeCodes.Count - 1
                                         Dim surchargecat As Integer = estimationSet.TypeCodes(surchargeanalysis)
 
-                                        Dim respfr1 As New List(Of SeriesTools.DataPoint)
+                                        Dim frictionPoints As New List(Of SeriesTools.DataPoint)
                                         Dim SoilIndex As Integer = estimationSet.ReturnDSindex(borenumber, sections, True)
                                         Dim wz As Double = FlowBoundaryHelpers.Water_EL(0, borings(borenumber).X, sections(SoilIndex))
 
-                                        respfr1 = GenerateFrictionSPT(sptRecords(sptID), borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), wz, sections(SoilIndex), False, -1, surchargecat)
-                                        If respfr1.Count > 0 Then res_fr.Points.AddRange(respfr1)
+                                        frictionPoints = GenerateFrictionSPT(sptRecords(sptID), borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), wz, sections(SoilIndex), False, -1, surchargecat)
+                                        If frictionPoints.Count > 0 Then res_fr.Points.AddRange(frictionPoints)
 
                                     Next
 
@@ -395,13 +395,13 @@ Module SoilCalculations
                             If resultsets.Count > 0 Then
 
                                 If estimationSet.TypeCodes.Count = 0 Then
-                                    Dim respfr1 As New List(Of SeriesTools.DataPoint)
+                                    Dim frictionPoints As New List(Of SeriesTools.DataPoint)
 
                                     estimationSet.ReturnDSindex(borenumber, sections, True)
 
-                                    respfr1 = GenerateFrictionAtterbergLimits(resultsets, borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), False, -1, -1)
+                                    frictionPoints = GenerateFrictionAtterbergLimits(resultsets, borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), False, -1, -1)
 
-                                    If respfr1.Count > 0 Then res_fr.Points.AddRange(respfr1)
+                                    If frictionPoints.Count > 0 Then res_fr.Points.AddRange(frictionPoints)
 
                                 Else
 
@@ -409,11 +409,11 @@ Module SoilCalculations
                                     For surchargeanalysis = 0 To estimationSet.TypeCodes.Count - 1
                                         Dim surchargecat As Integer = estimationSet.TypeCodes(surchargeanalysis)
 
-                                        Dim respfr1 As New List(Of SeriesTools.DataPoint)
+                                        Dim frictionPoints As New List(Of SeriesTools.DataPoint)
 
-                                        respfr1 = GenerateFrictionAtterbergLimits(resultsets, borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), False, -1, surchargecat)
+                                        frictionPoints = GenerateFrictionAtterbergLimits(resultsets, borings(borenumber), sections(0).ProjectInfo, soils, borenumber, estimationSet.GeneralTypes(analysis), False, -1, surchargecat)
 
-                                        If respfr1.Count > 0 Then res_fr.Points.AddRange(respfr1)
+                                        If frictionPoints.Count > 0 Then res_fr.Points.AddRange(frictionPoints)
 
                                     Next
 
@@ -2132,9 +2132,9 @@ Module SoilCalculations
 
 
             Dim ReturnVal As Double = BinaryResources.GetDouble(9)
-            Dim PrecediwthT As Double = Estimate_SigmaPast_FromSPT(N1_60_cs, soiltype, Sandcharacter, frmyxml, pinfo)
+            Dim sigmaPast As Double = Estimate_SigmaPast_FromSPT(N1_60_cs, soiltype, Sandcharacter, frmyxml, pinfo)
             If SVC > BinaryResources.GetDouble(8) Then
-                ReturnVal = PrecediwthT / SVC
+                ReturnVal = sigmaPast / SVC
                 ReturnVal = Math.Max(ReturnVal, BinaryResources.GetDouble(9))
 
             End If
@@ -2269,14 +2269,14 @@ Module SoilCalculations
                     If ValidData Then
 
                         Dim fr As New SeriesTools.DataPoint
-                        Dim qbtoop As Double = EstimatePLfromSPT(Boring_pa.Points(SPTlooop).SPT, pinfo.UnitSystem, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType)
+                        Dim plFromSpt As Double = EstimatePLfromSPT(Boring_pa.Points(SPTlooop).SPT, pinfo.UnitSystem, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType)
 
-                        If qbtoop > BinaryResources.GetDouble(8) Then
-                            qbr = EstimateBondResistanceFromEQ(EQnum, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter, qbtoop, pinfo)
+                        If plFromSpt > BinaryResources.GetDouble(8) Then
+                            qbr = EstimateBondResistanceFromEQ(EQnum, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter, plFromSpt, pinfo)
 
                         End If
 
-                        If qbr > BinaryResources.GetDouble(8) And qbtoop > BinaryResources.GetDouble(8) Then
+                        If qbr > BinaryResources.GetDouble(8) And plFromSpt > BinaryResources.GetDouble(8) Then
                             fr.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             fr.VAL = qbr
                             fr.OffsetX = boring.X
@@ -2292,7 +2292,7 @@ Module SoilCalculations
                             sptv.Type = 0
 
                             Dim plv As SeriesTools.InputValue
-                            plv.Amount = qbtoop
+                            plv.Amount = plFromSpt
                             plv.Type = BinaryResources.GetInt(23)
 
                             fr.Inputs.Add(sptv)

@@ -138,17 +138,17 @@ Partial Public Class SoilData
                     mydValue = Math.Round(mydValue, 1)
                 End If
                 If d1 > mydValue Then
-                    Dim strijtMSg As String = TextDecoder.Decode("", 57751)
-                    strijtMSg = String.Concat(strijtMSg,
+                    Dim promptText As String = TextDecoder.Decode("", 57751)
+                    promptText = String.Concat(promptText,
                                               TextDecoder.Decode("", 59701), CStr(mydValue), TextDecoder.Decode("", 63458), CountryLookup.GeneralInfo().f, TextDecoder.Decode("", 57741))
                     Dim strCPation As String = TextDecoder.Decode("", 60080)
                     If UnitConversions.StageCount = 1 Then
-                        strijtMSg = TextDecoder.Decode("", 58523)
-                        strijtMSg = String.Concat(strijtMSg,
+                        promptText = TextDecoder.Decode("", 58523)
+                        promptText = String.Concat(promptText,
                                        TextDecoder.Decode("", 59319), CStr(mydValue), TextDecoder.Decode("", 63458), CountryLookup.GeneralInfo().f, TextDecoder.Decode("", 57741))
                         strCPation = String.Concat(UnitConversions.AppTitle, TextDecoder.Decode("", 60395))
                     End If
-                    Dim strb As Integer = MsgBox(strijtMSg, vbYesNo, strCPation)
+                    Dim strb As Integer = MsgBox(promptText, vbYesNo, strCPation)
                     If strb = vbYes Then
                         sender.Text = mydValue
                     End If

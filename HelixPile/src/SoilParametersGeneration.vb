@@ -998,9 +998,9 @@ skip:
                             Dim similarity = FRM_Complete_Soil_Description.DescriptionCheckerFor2Soils(SoilList(I).Description, My_Project_SoilData_AI(j).Description)
 
 
-                            Dim malusable = SoilList(I).Type.ToLower
+                            Dim soilTypeName = SoilList(I).Type.ToLower
 
-                            Select Case malusable
+                            Select Case soilTypeName
                                 Case "rock"
                                     Dim s As Boolean = FRM_Complete_Soil_Description.NameStartsFromRockForSoil(SoilList(I).Type, SoilList(I).Description)
                                     Dim s1 As Boolean = FRM_Complete_Soil_Description.NameStartsFromRockForSoil(My_Project_SoilData_AI(j).Type, My_Project_SoilData_AI(j).Description)
@@ -1059,10 +1059,10 @@ skip:
                             Dim Adder_due_to_similarity1 = 0.0
                             Dim Adder_due_to_similarity2 = 0.0
                             Dim Adder_due_to_similarity3 = 0.0
-                            Dim malusable = SoilList(I).Type.ToLower
+                            Dim soilTypeName = SoilList(I).Type.ToLower
 
 
-                            Select Case malusable
+                            Select Case soilTypeName
                                 Case "rock"
                                     Dim s As Boolean = FRM_Complete_Soil_Description.NameStartsFromRockForSoil(SoilList(I).Type, SoilList(I).Description)
                                     Dim s1 As Boolean = FRM_Complete_Soil_Description.NameStartsFromRockForSoil(My_Project_SoilData_AI(j).Type, My_Project_SoilData_AI(j).Description)
@@ -1410,9 +1410,9 @@ skip:
                             Dim Adder_due_to_similarity1 = 0.0
                             Dim Adder_due_to_similarity2 = 0.0
                             Dim Adder_due_to_similarity3 = 0.0
-                            Dim malusable = fittedSoils(I).Type.ToLower
+                            Dim soilTypeName = fittedSoils(I).Type.ToLower
 
-                            Select Case malusable
+                            Select Case soilTypeName
                                 Case "bedrock", "asphalt", "concrete"
 
                                 Case "clay"

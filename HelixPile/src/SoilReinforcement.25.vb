@@ -7,9 +7,9 @@ Partial Module SoilReinforcement
             w.WriteStartElement(ID)
             w.WriteAttributeString("ID", "")
             Dim tid As Integer = -1
-            For Each agagagaga In List
+            For Each stage In List
                 tid += 1
-                agagagaga.WriteToXML(w, tid)
+                stage.WriteToXML(w, tid)
             Next
             w.WriteEndElement()
         End Sub

@@ -484,9 +484,9 @@ CodesChecked:
             Dim Wsur = SurfaceCalculations.Y_Surface(Wall.RES.x, s)
             Dim Wsur3 As Double
 
-            Dim Wrig As Double = 0
-            Wrig = Wall.RES.x + Wall.RES.W
-            Wsur3 = SurfaceCalculations.Y_Surface(Wrig, s)
+            Dim wallRightX As Double = 0
+            wallRightX = Wall.RES.x + Wall.RES.W
+            Wsur3 = SurfaceCalculations.Y_Surface(wallRightX, s)
 
             If Wsur >= Wsur3 Then
 
@@ -532,9 +532,9 @@ ppo:
             Dim Wsur = SurfaceCalculations.Y_SurfaceNoWalls(Wall.RES.x, s)
             Dim Wsur3 As Double
 
-            Dim Wrig As Double = 0
-            Wrig = Wall.RES.x + Wall.RES.W
-            Wsur3 = SurfaceCalculations.Y_SurfaceNoWalls(Wrig, s)
+            Dim wallRightX As Double = 0
+            wallRightX = Wall.RES.x + Wall.RES.W
+            Wsur3 = SurfaceCalculations.Y_SurfaceNoWalls(wallRightX, s)
 
             If Wsur >= Wsur3 Then
 

@@ -18,10 +18,10 @@ Partial Module SoilSpringSetup
 
                     Try
                         Dim Uscode As Integer = WallsInModel.Return_CurrentUserSoilCode()
-                        Dim strsg As New SoilCodeDefaults.SoilCodeSet
-                        WallsInModel.Return_TempUserCode(K, Uscode, strsg)
+                        Dim tempCodeSet As New SoilCodeDefaults.SoilCodeSet
+                        WallsInModel.Return_TempUserCode(K, Uscode, tempCodeSet)
                         BoreLogs = WallsInModel.BoringAtX(WallsInModel.Walls(J).MyWall.X, K, BoringsInModel.Sleeves, BoringsInModel.Borings, BoringsInModel, BinaryResources.GetInt(1) <> 0)
-                        ActingForce = DrivingSide(K, WallsInModel.Walls(J).Settings, WallsInModel.Walls(J).Stages(K), WallsInModel.Walls(BinaryResources.GetInt(1)).Stages(K), WallsInModel.Water(J, K), BoreLogs, WallsInModel.ProjectInfo.UnitSystem, BoringsInModel.Sleeves, strsg, WallsInModel, J, WallsInModel.UseCustomLineMode, WallsInModel.Walls(J).MyWall, BoringsInModel)
+                        ActingForce = DrivingSide(K, WallsInModel.Walls(J).Settings, WallsInModel.Walls(J).Stages(K), WallsInModel.Walls(BinaryResources.GetInt(1)).Stages(K), WallsInModel.Water(J, K), BoreLogs, WallsInModel.ProjectInfo.UnitSystem, BoringsInModel.Sleeves, tempCodeSet, WallsInModel, J, WallsInModel.UseCustomLineMode, WallsInModel.Walls(J).MyWall, BoringsInModel)
 
                     Catch exx As Exception
 

@@ -274,7 +274,7 @@ Partial Module SoilSpringSetup
                             If Not MyStageAnalysis.RES.Excluded(k, i) Then
                                 Dim WALLMpl As Double = Math.Max(MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
-                                Dim WALLMjn As Double = Math.Max(-MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
+                                Dim maxNegMoment As Double = Math.Max(-MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
                                 WALLMd = MyStageAnalysis.RES.CapacityPositive(k, i)
                                 WALLMc = MyStageAnalysis.RES.CapacityNegative(k, i)
@@ -302,12 +302,12 @@ Partial Module SoilSpringSetup
                                 End If
 
                                 Dim RtioM2 As Double = BinaryResources.GetDouble(8)
-                                If WALLMjn <> BinaryResources.GetDouble(8) Then
+                                If maxNegMoment <> BinaryResources.GetDouble(8) Then
                                     If WALLMc > BinaryResources.GetDouble(8) Then
-                                        RtioM2 = WALLMjn / WALLMc
+                                        RtioM2 = maxNegMoment / WALLMc
 
                                         If XMLSave Then
-                                            MyStageAnalysis.RES.MyXML(k, i).Add_TwoParameterFraction("MOMENT CHECK", "Max Negative Moment", CStr(Math.Round(WALLMjn, BinaryResources.GetInt(2))) & myResults.ProjectInfo.r_formula, "", CStr(Math.Round(WALLMc, BinaryResources.GetInt(2))) & StageComment.GeneralInfo.r_formula, "", CStr(Math.Round(RtioM2, BinaryResources.GetInt(2))), "<=1.00")
+                                            MyStageAnalysis.RES.MyXML(k, i).Add_TwoParameterFraction("MOMENT CHECK", "Max Negative Moment", CStr(Math.Round(maxNegMoment, BinaryResources.GetInt(2))) & myResults.ProjectInfo.r_formula, "", CStr(Math.Round(WALLMc, BinaryResources.GetInt(2))) & StageComment.GeneralInfo.r_formula, "", CStr(Math.Round(RtioM2, BinaryResources.GetInt(2))), "<=1.00")
                                         End If
                                     Else
                                         RtioM2 = BinaryResources.GetDouble(88)

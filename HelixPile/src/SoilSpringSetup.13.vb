@@ -34,14 +34,14 @@ Partial Module SoilSpringSetup
                              ByRef p_MaxEffectiveStressj As Double, ByRef p_pth1 As String, ByRef p_pth2a As String,
                              ByRef p_WordSection As FormulaFormatting.FractionBuilder, ByRef p_General As ProjectInfoHelper.ProjectInfo2)
 
-        Dim kaRepairj As Double = p_Section.Drive_TwoStep_RM1 * p_MaxEffectiveStressj
+        Dim deltaSigmaA0 As Double = p_Section.Drive_TwoStep_RM1 * p_MaxEffectiveStressj
         Dim k0RepairJ As Double = p_Section.Drive_TwoStep_RM2 * p_MaxEffectiveStressj
 
         '2) vẽ gia tăng áp lực 
         p_pth1 += p_pth2a & "Drive Two-Step method: Calculate the increasement of lateral earth pressure due to surcharge load: "
         p_pth1 = p_pth1 & p_pth2a & "For Ka type: ∆σa0 = Aq × qs = " _
             & Math.Round(p_Section.Drive_TwoStep_RM1, 5) & " × " & Math.Round(p_MaxEffectiveStressj, 4) _
-            & " = " & Math.Round(kaRepairj, 4) & " (kPa)"
+            & " = " & Math.Round(deltaSigmaA0, 4) & " (kPa)"
         p_pth1 = p_pth1 & p_pth2a & "For Ko type: ∆σ00 = A0q × qs = " _
             & Math.Round(p_Section.Drive_TwoStep_RM2, 5) & " × " & Math.Round(p_MaxEffectiveStressj, 4) _
             & " = " & Math.Round(k0RepairJ, 4) & " (kPa)"
@@ -51,7 +51,7 @@ Partial Module SoilSpringSetup
         p_WordSection.Add_SimpleEqual("qs", "=", Math.Round(p_MaxEffectiveStressj, 3), p_General.Panel)
         p_WordSection.Add_TwoParameterMultiply("For Ka type Height of Layer" & GeometryHelpers.ConfigTextFour, "=",
                           Math.Round(p_Section.Drive_TwoStep_RM1, 5), "",
-                                               "X", "=", Math.Round(kaRepairj, 4), p_General.Grade)
+                                               "X", "=", Math.Round(deltaSigmaA0, 4), p_General.Grade)
         p_WordSection.Add_TwoParameterMultiply("For Ko type Height of Layer" & GeometryHelpers.ConfigTextFour, "=",
                           Math.Round(p_Section.Drive_TwoStep_RM2, 5), "",
                                                "X", "=", Math.Round(k0RepairJ, 4), p_General.Grade)
@@ -74,12 +74,12 @@ Partial Module SoilSpringSetup
 
             For j = p_RWmember.RES.bc(p_i) To p_RWmember.NodeCount()
                 If p_RWmember.RES.EL(j) > tmp_EL_level Then
-                    p_RWmember.ActiveSpringsA(j).R(p_i) = kaRepairj
-                    p_RWmember.ActiveSpringsB(j).R(p_i) = kaRepairj
+                    p_RWmember.ActiveSpringsA(j).R(p_i) = deltaSigmaA0
+                    p_RWmember.ActiveSpringsB(j).R(p_i) = deltaSigmaA0
                 End If
                 If p_RWmember.RES.EL(j) = tmp_EL_level Then
 
-                    p_RWmember.ActiveSpringsA(j).R(p_i) = kaRepairj
+                    p_RWmember.ActiveSpringsA(j).R(p_i) = deltaSigmaA0
                     p_RWmember.ActiveSpringsB(j).R(p_i) = k0RepairJ
                 End If
 
@@ -104,12 +104,12 @@ Partial Module SoilSpringSetup
 
             For j = p_RWmember.RES.bc(p_i) To p_RWmember.NodeCount()
                 If p_RWmember.RES.EL(j) > tmp_EL_level Then
-                    p_RWmember.PassiveSpringsA(j).R(p_i) = kaRepairj
-                    p_RWmember.PassiveSpringsB(j).R(p_i) = kaRepairj
+                    p_RWmember.PassiveSpringsA(j).R(p_i) = deltaSigmaA0
+                    p_RWmember.PassiveSpringsB(j).R(p_i) = deltaSigmaA0
                 End If
                 If p_RWmember.RES.EL(j) = tmp_EL_level Then
 
-                    p_RWmember.PassiveSpringsA(j).R(p_i) = kaRepairj
+                    p_RWmember.PassiveSpringsA(j).R(p_i) = deltaSigmaA0
                     p_RWmember.PassiveSpringsB(j).R(p_i) = k0RepairJ
                 End If
 
@@ -165,13 +165,13 @@ Partial Module SoilSpringSetup
                              ByRef p_MaxEffectiveStressj As Double, ByRef p_pth1 As String, ByRef p_pth2 As String,
                              ByRef p_WordSection As FormulaFormatting.FractionBuilder, ByRef p_General As ProjectInfoHelper.ProjectInfo2)
 
-        Dim kaRepairj As Double = p_Section.Drive_TwoStep_RM1 * p_MaxEffectiveStressj
+        Dim deltaSigmaA0 As Double = p_Section.Drive_TwoStep_RM1 * p_MaxEffectiveStressj
         Dim k0RepairJ As Double = p_Section.Drive_TwoStep_RM2 * p_MaxEffectiveStressj
         Dim tmp_DeltaEF As Double = p_MaxEffectiveStressj * p_Section.k / BinaryResources.GetDouble(88)
 
         '2) vẽ gia tăng áp lực 
         p_pth1 += p_pth2 & "Drive Two-Step Mehtod with wall friction angle: "
-        p_pth1 += p_pth2 & "For Ka type: ∆σa0 = Aq × qs = " & Math.Round(p_Section.Drive_TwoStep_RM1, 5) & " × " & Math.Round(p_MaxEffectiveStressj, 4) & " = " & Math.Round(kaRepairj, 4) & " (kPa)"
+        p_pth1 += p_pth2 & "For Ka type: ∆σa0 = Aq × qs = " & Math.Round(p_Section.Drive_TwoStep_RM1, 5) & " × " & Math.Round(p_MaxEffectiveStressj, 4) & " = " & Math.Round(deltaSigmaA0, 4) & " (kPa)"
         p_pth1 += p_pth2 & "For Ko type, below depth " & Math.Round(tmp_DeltaEF, 3) & ": ∆σ00 = A0q × qs = " & Math.Round(p_Section.Drive_TwoStep_RM2, 5) & " × " & Math.Round(p_MaxEffectiveStressj, 4) & " = " & Math.Round(k0RepairJ, 4) & " (kPa)"
 
 
@@ -179,7 +179,7 @@ Partial Module SoilSpringSetup
         p_WordSection.Add_SimpleEqual("qs", "=", Math.Round(p_MaxEffectiveStressj, 3), p_General.Panel)
         p_WordSection.Add_TwoParameterMultiply("For Ka type Height of Layer " & Math.Round(tmp_DeltaEF, 3) & " m" & GeometryHelpers.ConfigTextFour, "=",
                           Math.Round(p_Section.Drive_TwoStep_RM1, 5), "",
-                                               "X", "=", Math.Round(kaRepairj, 4), p_General.Grade)
+                                               "X", "=", Math.Round(deltaSigmaA0, 4), p_General.Grade)
         p_WordSection.Add_TwoParameterMultiply("For Ko type Height of Layer " & Math.Round(tmp_DeltaEF, 3) & " m" & GeometryHelpers.ConfigTextFour, "=",
                           Math.Round(p_Section.Drive_TwoStep_RM2, 5), "",
                                                "X", "=", Math.Round(k0RepairJ, 4), p_General.Grade)
@@ -197,11 +197,11 @@ Partial Module SoilSpringSetup
 
             For j = p_RWmember.RES.bc(p_i) To p_RWmember.NodeCount()
                 If p_RWmember.RES.EL(j) > tmp_EL_user Then
-                    p_RWmember.ActiveSpringsA(j).R(p_i) = kaRepairj
-                    p_RWmember.ActiveSpringsB(j).R(p_i) = kaRepairj
+                    p_RWmember.ActiveSpringsA(j).R(p_i) = deltaSigmaA0
+                    p_RWmember.ActiveSpringsB(j).R(p_i) = deltaSigmaA0
                 End If
                 If p_RWmember.RES.EL(j) = tmp_EL_user Then
-                    p_RWmember.ActiveSpringsA(j).R(p_i) = kaRepairj
+                    p_RWmember.ActiveSpringsA(j).R(p_i) = deltaSigmaA0
                     p_RWmember.ActiveSpringsB(j).R(p_i) = k0RepairJ
                 End If
 
@@ -225,11 +225,11 @@ Partial Module SoilSpringSetup
 
             For j = p_RWmember.RES.bc(p_i) To p_RWmember.NodeCount()
                 If p_RWmember.RES.EL(j) > tmp_EL_user Then
-                    p_RWmember.PassiveSpringsA(j).R(p_i) = kaRepairj
-                    p_RWmember.PassiveSpringsB(j).R(p_i) = kaRepairj
+                    p_RWmember.PassiveSpringsA(j).R(p_i) = deltaSigmaA0
+                    p_RWmember.PassiveSpringsB(j).R(p_i) = deltaSigmaA0
                 End If
                 If p_RWmember.RES.EL(j) = tmp_EL_user Then
-                    p_RWmember.PassiveSpringsA(j).R(p_i) = kaRepairj
+                    p_RWmember.PassiveSpringsA(j).R(p_i) = deltaSigmaA0
                     p_RWmember.PassiveSpringsB(j).R(p_i) = k0RepairJ
                 End If
 

@@ -300,7 +300,7 @@ Partial Module SoilSpringSetup
 
             If Distance < 0.0R Then Exit Sub
 
-            Dim SomegaCfaso As Double = WallClass.STRIP_BETA
+            Dim betaAngle As Double = WallClass.STRIP_BETA
             If IsSolvedWithSheetPiles Then
                 Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, ProjectData, ActiveStage)
 
@@ -309,16 +309,16 @@ Partial Module SoilSpringSetup
 
                     BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, ProjectData, ActiveStage.Borings(ProjectData.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, ProjectData.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
 
-                    SomegaCfaso = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
+                    betaAngle = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
                 End If
             End If
-            SomegaCfaso *= PI / 180.0#
+            betaAngle *= PI / 180.0#
 
-            Dim Zm1 As Double = LFT.BaseElevation - Distance / Tan(SomegaCfaso)
-            Dim Zm2 As Double = LFT.BaseElevation - ((2.5 * Distance + Bx) / Tan(SomegaCfaso))
+            Dim Zm1 As Double = LFT.BaseElevation - Distance / Tan(betaAngle)
+            Dim Zm2 As Double = LFT.BaseElevation - ((2.5 * Distance + Bx) / Tan(betaAngle))
 
-            Dim Ym1 As Double = LFT.CenterY + 5.5 * By + Distance / Tan(SomegaCfaso)
-            Dim Ym2 As Double = LFT.CenterY - 5.5 * By - Distance / Tan(SomegaCfaso)
+            Dim Ym1 As Double = LFT.CenterY + 5.5 * By + Distance / Tan(betaAngle)
+            Dim Ym2 As Double = LFT.CenterY - 5.5 * By - Distance / Tan(betaAngle)
             If CIData.RES.y <= Ym1 AndAlso CIData.RES.y >= Ym2 Then
                 If Zm1 >= (WallClass.WallBottomActive) Then
 
@@ -408,7 +408,7 @@ Partial Module SoilSpringSetup
 
             If Distance < 0.0R Then Exit Sub
 
-            Dim SomegaCfaso As Double = WallClass.STRIP_BETA
+            Dim betaAngle As Double = WallClass.STRIP_BETA
             If IsSolvedWithSheetPiles Then
                 Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, ProjectData, ActiveStage)
 
@@ -417,16 +417,16 @@ Partial Module SoilSpringSetup
 
                     BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, ProjectData, ActiveStage.Borings(ProjectData.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, ProjectData.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
 
-                    SomegaCfaso = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
+                    betaAngle = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
                 End If
             End If
-            SomegaCfaso *= PI / 180.0#
+            betaAngle *= PI / 180.0#
 
-            Dim Zm1 As Double = LFT.BaseElevation - Distance / Tan(SomegaCfaso)
-            Dim Zm2 As Double = LFT.BaseElevation - ((2 * Distance + Bx) / Tan(SomegaCfaso))
+            Dim Zm1 As Double = LFT.BaseElevation - Distance / Tan(betaAngle)
+            Dim Zm2 As Double = LFT.BaseElevation - ((2 * Distance + Bx) / Tan(betaAngle))
 
-            Dim Ym1 As Double = LFT.CenterY + 5.5 * By + Distance / Tan(SomegaCfaso)
-            Dim Ym2 As Double = LFT.CenterY - 5.5 * By - Distance / Tan(SomegaCfaso)
+            Dim Ym1 As Double = LFT.CenterY + 5.5 * By + Distance / Tan(betaAngle)
+            Dim Ym2 As Double = LFT.CenterY - 5.5 * By - Distance / Tan(betaAngle)
             If CIData.RES.y <= Ym1 AndAlso CIData.RES.y >= Ym2 Then
                 If Zm1 >= (WallClass.WallBottomActive) Then
 

@@ -220,14 +220,14 @@ Partial Module SoilSpringSetup
                 Case 1
                     Kp_Value = EarthPressure.Kp_ButteeTable(Phi_z_effective, Delta_soil, GAD.VoidRatio(i), BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML)
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                     End If
                 Case 2
                     Kp_Value = EarthPressure.Caquot_Kp(GAD.VoidRatio(i), Delta_soil, Phi_z_effective, BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML)
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                     End If
                 Case 4
                     Kp_Value = EarthPressure.EurocodePassiveCoefficient(GAD.VoidRatio(i), Phi_z_effective, Alpha_slope, Delta_soil, BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML)
@@ -236,8 +236,8 @@ Partial Module SoilSpringSetup
                 Case 3
                     Kp_Value = EarthPressure.Lancellota_Kp(GAD.VoidRatio(i), Phi_z_effective, Delta_soil, BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML, Kp_breve_sum, Kp_Alpha_Sum)
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                     End If
             End Select
         Else
@@ -248,8 +248,8 @@ Partial Module SoilSpringSetup
                     Kp_Value = EarthPressure.Kp_ButteeTable(Phi_z_effective, Delta_soil, GAD.VoidRatio(i), BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML)
                     Z_Soil_Or_Rock_items.Add_SimpleEqual("         Public Property e As Double Update with: Kp,a,(Φ,β,δ) * [0,πÍ2]  ", "=", CStr(Math.Round(Kp_Value, BinaryResources.GetInt(2))), "")
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                         Z_Soil_Or_Rock_items.Add_SimpleEqual("         Public Property e As Double Update with: Kp,a,(Φ,β,δ) * [0,πÍ2]  ", "=", CStr(Math.Round(Kp_Value, BinaryResources.GetInt(2))), " &nbsp")
                     End If
                 Case 2
@@ -257,15 +257,15 @@ Partial Module SoilSpringSetup
 
 
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                     End If
                 Case 3
                     Kp_Value = EarthPressure.Lancellota_Kp(GAD.VoidRatio(i), Phi_z_effective, Delta_soil, BinaryResources.GetInt(0) <> 0, Calc_Passive_withXML, Kp_breve_sum, Kp_Alpha_Sum)
 
                     If Math.Round(Alpha_slope, BinaryResources.GetInt(15)) <> Math.Round(BinaryResources.GetDouble(12), BinaryResources.GetInt(15)) Then
-                        Dim AddLancel As New KpFactorModule.InclinedWallKpCalculator
-                        Kp_Value = AddLancel.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
+                        Dim kpCalculator As New KpFactorModule.InclinedWallKpCalculator
+                        Kp_Value = kpCalculator.Adjust_Kp_InclinedWall(Kp_Value, GAD.VoidRatio(i), Alpha_slope, BinaryResources.GetInt(0) <> 0)
                         Z_Soil_Or_Rock_items.Add_SimpleEqual("         Public Property e As Double Update with: Kp,a,(Φ,β,δ) * [0,πÍ2]  ", "=", CStr(Math.Round(Kp_Value, BinaryResources.GetInt(2))), " &nbsp")
                     End If
                 Case 4

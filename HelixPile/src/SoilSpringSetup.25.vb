@@ -281,16 +281,16 @@ Partial Module SoilSpringSetup
     ''' <param name="Ѳw">Teta w.</param>
     ''' <param name="sinДw">Receives Sin(Teta w - wall friction angle).</param>
     ''' <param name="IsActive">Indicates whether the calculation is for the active side.</param>
-    ''' <param name="Uselivkin">Indicates whether to use the active wall friction function.</param>
+    ''' <param name="useActiveWallFriction">Indicates whether to use the active wall friction function.</param>
     Public Function Return_WallFriction(ByRef uo As Double, ByRef s As WallAnalysis.RetainingWall, ByRef Ѳw As Double, Optional ByRef sinДw As Double = 0,
-                                        Optional ByRef IsActive As Boolean = True, Optional ByRef Uselivkin As Boolean = False) As Double
+                                        Optional ByRef IsActive As Boolean = True, Optional ByRef useActiveWallFriction As Boolean = False) As Double
 
         Dim Dw As Double
 
         ' On the passive side the angle is zero and sinДw is left as passed in.
         If IsActive Then 'apply for active side
 
-            If Uselivkin Then
+            If useActiveWallFriction Then
                 Dw = Return_ActiveWallFrictionDeltaRAD(s, uo)
                 sinDw_Assign(sinДw, Ѳw, Dw)
             Else 'static friction

@@ -24,11 +24,11 @@ Partial Module SoilSpringSetup
         ' depth loop fails on its first nodes lookup.
         Dim lastNode As Integer = nodes.Count - 1
         ' springIdx runs 0 To wall.NodeCount inclusive, so every spring list on both sides needs
-        ' NodeCount + 1 entries. EksarteLoop and EksarteLoopZ mark the side A and side B springs
+        ' NodeCount + 1 entries. soilType1A and soilType1B mark the side A and side B springs
         ' whose soil has SoilType 1. Only these take part in the undrained flags and the
         ' recompute.
-        Dim EksarteLoop(wall.NodeCount, lastNode) As Boolean
-        Dim EksarteLoopZ(wall.NodeCount, lastNode) As Boolean
+        Dim soilType1A(wall.NodeCount, lastNode) As Boolean
+        Dim soilType1B(wall.NodeCount, lastNode) As Boolean
         ' Any exception in the body is caught and dropped. Spring values written before the
         ' failure stay as written, and the caller gets no sign that the routine stopped early.
         Try
@@ -73,8 +73,8 @@ Partial Module SoilSpringSetup
                 For springIdx = 0 To wall.NodeCount
                     ' SoilIndex values are used as indices into X2ORActivexSoils_List, so each
                     ' must be a valid position in that list or the routine ends in the Catch.
-                    If X2ORActivexSoils_List(wall.ActiveSpringsA(springIdx).SoilIndex(nodeIdx)).SoilType = 1 Then EksarteLoop(springIdx, nodeIdx) = True
-                    If X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(nodeIdx)).SoilType = 1 Then EksarteLoopZ(springIdx, nodeIdx) = True
+                    If X2ORActivexSoils_List(wall.ActiveSpringsA(springIdx).SoilIndex(nodeIdx)).SoilType = 1 Then soilType1A(springIdx, nodeIdx) = True
+                    If X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(nodeIdx)).SoilType = 1 Then soilType1B(springIdx, nodeIdx) = True
                 Next
             Next
 
@@ -286,7 +286,7 @@ PRDACH2:
             ' leaves them False. Only SoilType 1 springs are set here.
             For nodeIdx = 0 To nodes.Count - 1
                 For springIdx = 0 To wall.NodeCount
-                    If EksarteLoop(springIdx, nodeIdx) Then
+                    If soilType1A(springIdx, nodeIdx) Then
                         Select Case nodes(nodeIdx).UndrainedAnalysis
                             Case 1
                                 UndrainedFixOnActivex(springIdx, nodeIdx) = True
@@ -298,7 +298,7 @@ PRDACH2:
                                 UndrainedFixOnActivez(springIdx, nodeIdx) = UndrainedFixOnActivex(springIdx, nodeIdx)
                         End Select
                     End If
-                    If EksarteLoopZ(springIdx, nodeIdx) Then
+                    If soilType1B(springIdx, nodeIdx) Then
                         Select Case nodes(nodeIdx).UndrainedAnalysis
                             Case 1
                                 UndrainedFixOnActivexZ(springIdx, nodeIdx) = True
@@ -316,7 +316,7 @@ PRDACH2:
             ' Pass three lets changes override the starting flags. VAR GetInt(22) clears a flag
             ' and GetInt(23) sets it. It runs after the starting setup, so a change wins over the
             ' node setting, and a later change in the list wins over an earlier one. Only springs
-            ' marked in EksarteLoop or EksarteLoopZ are touched.
+            ' marked in soilType1A or soilType1B are touched.
             For changeIdx = 0 To lastChange
                 If Change(changeIdx).VAR = BinaryResources.GetInt(22) Or Change(changeIdx).VAR = BinaryResources.GetInt(23) Then
                     If SoilChangeIsApplicableToWindex(wallIndex, Change(changeIdx)) Then
@@ -337,33 +337,33 @@ PRDACH2:
                                                 For springIdx = 0 To wall.NodeCount
                                                     ' Here the spring is matched by its SoilIndex at
                                                     ' each depth in the range, not at a node.
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                             Case 0
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                         UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                         UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
                                                 Next
                                             Case 1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                         End Select
                                     Case 0
                                         For springIdx = 0 To wall.NodeCount
-                                            If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                            If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                 UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                             End If
-                                            If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                            If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                 UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                             End If
@@ -372,24 +372,24 @@ PRDACH2:
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                             Case 0
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                         UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                         UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
                                                 Next
                                             Case 1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                         End Select
                                 End Select
@@ -406,33 +406,33 @@ PRDACH2:
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                             Case 0
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                         UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                         UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
                                                 Next
                                             Case 1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                         End Select
                                     Case 0
                                         For springIdx = 0 To wall.NodeCount
-                                            If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                            If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                 UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                             End If
-                                            If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                            If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                 UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                             End If
@@ -441,24 +441,24 @@ PRDACH2:
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                             Case 0
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                         UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivez(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then
                                                         UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                         UndrainedFixOnActivezZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                     End If
                                                 Next
                                             Case 1
                                                 For springIdx = 0 To wall.NodeCount
-                                                    If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
-                                                    If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivex(springIdx, depthIdx) = PosFixOnActive_Sign1
+                                                    If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).d(depthIdx) = Change(changeIdx).nLayer Then UndrainedFixOnActivexZ(springIdx, depthIdx) = PosFixOnActive_Sign1
                                                 Next
                                         End Select
                                 End Select
@@ -488,7 +488,7 @@ PRDACH2:
                     f12l = BinaryResources.GetDouble(9)
                     f1l = BinaryResources.GetDouble(9)
                     t1y = BinaryResources.GetDouble(9)
-                    If EksarteLoop(springIdx, depthIdx) Then
+                    If soilType1A(springIdx, depthIdx) Then
                         If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx)).UseInVariation Then
                             f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_Su
                             t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_C
@@ -537,7 +537,7 @@ PRDACH2:
                     f12l = BinaryResources.GetDouble(9)
                     f1l = BinaryResources.GetDouble(9)
                     t1y = BinaryResources.GetDouble(9)
-                    If EksarteLoopZ(springIdx, depthIdx) Then
+                    If soilType1B(springIdx, depthIdx) Then
                         If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).UseInVariation Then
                             f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_Su
                             t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_C
@@ -614,20 +614,20 @@ SoilFound1:
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
                                             Case 0
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -637,7 +637,7 @@ SoilFound1:
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -648,13 +648,13 @@ SoilFound1:
                                                     End If
                                                 End If
                                             Case 1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivez(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivezZ(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -662,7 +662,7 @@ SoilFound1:
                                                 End If
                                         End Select
                                     Case 0
-                                        If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                        If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                             If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                 wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                 wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -672,7 +672,7 @@ SoilFound1:
                                                 wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                             End If
                                         End If
-                                        If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                        If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                             If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                 wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                 wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -685,20 +685,20 @@ SoilFound1:
                                     Case 1
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivez(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivezZ(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsB(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
                                             Case 0
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -708,7 +708,7 @@ SoilFound1:
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -719,13 +719,13 @@ SoilFound1:
                                                     End If
                                                 End If
                                             Case 1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -771,20 +771,20 @@ SoilFound2:
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
                                             Case 0
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -794,7 +794,7 @@ SoilFound2:
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -805,13 +805,13 @@ SoilFound2:
                                                     End If
                                                 End If
                                             Case 1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivez(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivezZ(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -819,7 +819,7 @@ SoilFound2:
                                                 End If
                                         End Select
                                     Case 0
-                                        If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                        If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                             If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                 wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                 wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -829,7 +829,7 @@ SoilFound2:
                                                 wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                             End If
                                         End If
-                                        If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                        If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                             If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                 wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                 wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -842,20 +842,20 @@ SoilFound2:
                                     Case 1
                                         Select Case Modifierd_Actives(depthIdx)
                                             Case -1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivez(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivezZ(springIdx, depthIdx) Then
                                                         wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.PassiveSpringsB(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
                                             Case 0
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
@@ -865,7 +865,7 @@ SoilFound2:
                                                         wall.PassiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l
@@ -876,13 +876,13 @@ SoilFound2:
                                                     End If
                                                 End If
                                             Case 1
-                                                If EksarteLoop(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1A(springIdx, depthIdx) And wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivex(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsA(springIdx).c(depthIdx) = f1l
                                                     End If
                                                 End If
-                                                If EksarteLoopZ(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
+                                                If soilType1B(springIdx, depthIdx) And wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx) = Change(changeIdx).Soil_Index Then
                                                     If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
                                                         wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                                                         wall.ActiveSpringsB(springIdx).c(depthIdx) = f1l

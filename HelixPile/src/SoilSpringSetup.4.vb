@@ -17,7 +17,7 @@ Partial Module SoilSpringSetup
 
         ' An empty change list leaves all springs as they are.
         If soilChanges.Count = 0 Then Exit Sub
-        Dim Aerial(m.NodeCount()) As Boolean, Aerial2(m.NodeCount()) As Boolean
+        Dim soilType0A(m.NodeCount()) As Boolean, soilType0B(m.NodeCount()) As Boolean
         ' An exception anywhere in this block ends the update and is passed to the caller. Springs already
         ' recomputed keep their new values, and the remaining nodes and changes are not processed.
         Try
@@ -55,8 +55,8 @@ Partial Module SoilSpringSetup
             For i = 0 To m.NodeCount()
                 ' Indexes SOILS with each node's soil index at stage WIN; an index outside SOILS
                 ' raises, and the Catch below ends the whole update.
-                If SOILS(m.ActiveSpringsA(i).SoilIndex(WIN)).SoilType = 0 Then Aerial(i) = True
-                If SOILS(m.ActiveSpringsB(i).SoilIndex(WIN)).SoilType = 0 Then Aerial2(i) = True
+                If SOILS(m.ActiveSpringsA(i).SoilIndex(WIN)).SoilType = 0 Then soilType0A(i) = True
+                If SOILS(m.ActiveSpringsB(i).SoilIndex(WIN)).SoilType = 0 Then soilType0B(i) = True
             Next
 
             For i = 0 To iend
@@ -199,7 +199,7 @@ Partial Module SoilSpringSetup
     Public Sub MODIFY_WALLsprings_ChangeKa(ByRef Windex As Int32, ByRef m As WallAnalysis.WallSolver, ByRef WIN As Int32, ByRef soilChanges As List(Of SoilChangeFunctions.SoilChange), ByRef EP As StageListHelpers.StageSettings, ByRef Stage As Int32, ByRef SOILS As List(Of EarthPressure.SoilLayer2), ByRef IO As ProjectInfoHelper.ProjectInfo2, ByVal undrained As Boolean, ByRef sng As WallAnalysis.RetainingWall, Optional ByVal multiplier As Double = 1)
 
         If soilChanges.Count - 1 < 0 Then Exit Sub
-        Dim Aerial(m.NodeCount()) As Boolean, Aerial2(m.NodeCount()) As Boolean
+        Dim soilType0A(m.NodeCount()) As Boolean, soilType0B(m.NodeCount()) As Boolean
         Try
             'πρώτον πρέπει να προσδιοριστεί εαν έχουν προκύψει αλλαγές στο σύστημα αναρτήρων, 
             'για αυτό τον λόγο θα πρέπει να κοιτάξουμε τακινήσεις που είναι πριν από το συγκεκριμένο στάδιο
@@ -225,8 +225,8 @@ Partial Module SoilSpringSetup
             ReDim horizontal(m.NodeCount(), n), vertical(m.NodeCount(), n), starboard(m.NodeCount(), n), aft(m.NodeCount(), n)
 
             For i = 0 To m.NodeCount()
-                If SOILS(m.ActiveSpringsA(i).SoilIndex(WIN)).SoilType = 0 Then Aerial(i) = True
-                If SOILS(m.ActiveSpringsB(i).SoilIndex(WIN)).SoilType = 0 Then Aerial2(i) = True
+                If SOILS(m.ActiveSpringsA(i).SoilIndex(WIN)).SoilType = 0 Then soilType0A(i) = True
+                If SOILS(m.ActiveSpringsB(i).SoilIndex(WIN)).SoilType = 0 Then soilType0B(i) = True
             Next
 
             For i = 0 To iend

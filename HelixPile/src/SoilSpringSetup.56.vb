@@ -14,7 +14,7 @@ Partial Module SoilSpringSetup
                                   ByRef DikHeights() As Double, ByRef DikCoheExist As Boolean,
                                    ByRef DELTA As Double, ByRef Eps As Double,
                                  ByRef MCEQ As Boolean,
-                                 ByRef LAASAVEVBA As FileUtilities.LogFile,
+                                 ByRef analysisLog As FileUtilities.LogFile,
                                  ByRef ExtraOption As Boolean, ByRef Project As CountryLookup.ProjectModel,
                                  Optional Is_Show_Details_Rankine As Boolean = False, Optional UpdateExcel As Boolean = False) As Object
 
@@ -37,7 +37,7 @@ Partial Module SoilSpringSetup
             .AnalyzeActiveSurfaceAutoIterationFull(Ay, GWTable, gt, BinaryResources.GetInt(0), mSoil, startUpLoad, LineLoadsNo, LL,
                                                    TXTFoSFileOutput, Deltadistribution, IsKp, DikWidths,
                                                    DikHeights, BinaryResources.GetInt(1) <> 0, DELTA, Eps, Nothing, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, MCEQ, BinaryResources.GetInt(0) <> 0,
-                                                   SLL, LAASAVEVBA, BinaryResources.GetInt(1) <> 0, Project, Is_Show_Details_Rankine, UpdateExcel)
+                                                   SLL, analysisLog, BinaryResources.GetInt(1) <> 0, Project, Is_Show_Details_Rankine, UpdateExcel)
             ' Returns the analyzer's best force after the search, so the search call must come
             ' first.
             Return s.BestForce
@@ -53,7 +53,7 @@ Partial Module SoilSpringSetup
                                ByRef XX As Double, ByRef s As WallAnalysis2.ActiveSurfaceAnalyzer, ByRef GWTable As SummaryTableBuilder.DesignSection, ByRef gt As SoilCodeDefaults.SoilCodeSet,
                                ByRef bID As Integer,
                               ByRef mSoil As BoringHelpers.Boring,
-                               ByRef startUpLoad As List(Of EarthPressure.SoilLayer2), ByRef LineLoadsNo As Integer, ByRef TXTFoSFileOutput As TextBox, ByRef Deltadistribution As Integer, ByRef IsKp As Boolean, ByRef DikWidths() As Double, ByRef DikHeights() As Double, ByRef DikCoheExist As Boolean, ByRef DELTA As Double, ByRef Eps As Double, ByRef MCEQ As Boolean, ByRef LAASAVEVBA As FileUtilities.LogFile, ByRef ExtraOption As Boolean, ByRef Project As CountryLookup.ProjectModel, Optional Is_Show_Details_Rankine As Boolean = False, Optional UpdateExcel As Boolean = False) As Object
+                               ByRef startUpLoad As List(Of EarthPressure.SoilLayer2), ByRef LineLoadsNo As Integer, ByRef TXTFoSFileOutput As TextBox, ByRef Deltadistribution As Integer, ByRef IsKp As Boolean, ByRef DikWidths() As Double, ByRef DikHeights() As Double, ByRef DikCoheExist As Boolean, ByRef DELTA As Double, ByRef Eps As Double, ByRef MCEQ As Boolean, ByRef analysisLog As FileUtilities.LogFile, ByRef ExtraOption As Boolean, ByRef Project As CountryLookup.ProjectModel, Optional Is_Show_Details_Rankine As Boolean = False, Optional UpdateExcel As Boolean = False) As Object
         Dim SLL As New SurfaceLineModule.SurfaceLine
         ReDim SLL.Points(BinaryResources.GetInt(3) - 1)
         SLL.Points(BinaryResources.GetInt(0)) = New GraphDrawing2.DataPoint With {.X = elements.RES.x, .Y = elements.RES.EL(Ax)}
@@ -64,7 +64,7 @@ Partial Module SoilSpringSetup
         End With
 
         With s
-            .AnalyzeActiveSurfaceAutoIterationFull(Ay, GWTable, gt, -1, mSoil, startUpLoad, LineLoadsNo, LL, TXTFoSFileOutput, Deltadistribution, IsKp, DikWidths, DikHeights, BinaryResources.GetInt(1) <> 0, DELTA, Eps, Nothing, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, MCEQ, BinaryResources.GetInt(0) <> 0, SLL, LAASAVEVBA, BinaryResources.GetInt(1) <> 0, Project, Is_Show_Details_Rankine, UpdateExcel)
+            .AnalyzeActiveSurfaceAutoIterationFull(Ay, GWTable, gt, -1, mSoil, startUpLoad, LineLoadsNo, LL, TXTFoSFileOutput, Deltadistribution, IsKp, DikWidths, DikHeights, BinaryResources.GetInt(1) <> 0, DELTA, Eps, Nothing, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, MCEQ, BinaryResources.GetInt(0) <> 0, SLL, analysisLog, BinaryResources.GetInt(1) <> 0, Project, Is_Show_Details_Rankine, UpdateExcel)
             Return s.BestForce
         End With
     End Function

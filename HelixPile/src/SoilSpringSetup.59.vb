@@ -62,7 +62,7 @@ Partial Module SoilSpringSetup
         Dim CutoffDepth, SurfaceDistance, TestLS As Double
         Dim TotalSl, TotalS, iDepth, iSurfacePoint, iStaticModuliElasticTheory1 As Integer
         Dim TotalSl2, d, d1, WallToLoadDistance, HighestProfileLoadDepth, pseDum, pZ, iy, pextTemp1, pextTemp2 As Double
-        Dim sLFLDM, OriginalPrintUnitsString As String
+        Dim loadFactorText, OriginalPrintUnitsString As String
         PZHIGLF = 1
         HighestProfileLoadDepth = WallObject.LeftSurface(WallObject.LeftSurface.GetUpperBound(0)).Y - WallObject.WallBottomActive
         WallToLoadDistance = WallObject.RightSurface(0).Y - WallObject.WallBottomActive
@@ -72,11 +72,11 @@ Partial Module SoilSpringSetup
         PZHIGLF = 1
         If Line.IsActive(j) Then
             If TempData.ListOfWallsAtX(Line.XPosition, 0).Contains(i8) Then
-                sLFLDM = ""
-                PZHIGLF = FootingLoadFactors.LoadFactor_LineLoad(j, Line, iAnalysisCalculationStep, TempData, WallObject, SoilObject, iCntAnalysisStep, sLFLDM, ik, iCalculateKaOnly, STRIP_BETA, OriginalPrintUnitsString)
+                loadFactorText = ""
+                PZHIGLF = FootingLoadFactors.LoadFactor_LineLoad(j, Line, iAnalysisCalculationStep, TempData, WallObject, SoilObject, iCntAnalysisStep, loadFactorText, ik, iCalculateKaOnly, STRIP_BETA, OriginalPrintUnitsString)
 
-                sAnalysisStepD = sAnalysisStepD & sLFLDM
-                If AnalysisWorker IsNot Nothing Then AnalysisWorker.WriteMSG(OriginalPrintUnitsString & sLFLDM)
+                sAnalysisStepD = sAnalysisStepD & loadFactorText
+                If AnalysisWorker IsNot Nothing Then AnalysisWorker.WriteMSG(OriginalPrintUnitsString & loadFactorText)
                 If AnalysisWorker IsNot Nothing Then AnalysisWorker.WriteMSG(OriginalPrintUnitsString & "PZHIGLF=" & PZHIGLF)
                 TempLines.Add_SimpleText("Surcharge No: " & iAnalysisCalculationStep & "  with Identification: " & Line.name & "  at Step: " & j & "  with P factor " & System.Math.Round(PZHIGLF, 3))
                 If Not Line.IsOnWall Then

@@ -763,21 +763,21 @@ Friend Module SoilStressUpdater
         ''' up to the preconsolidation stress, and the virgin model applies beyond it.
         ''' </summary>
         Public Function ElementSettlement(ByRef soilcol As SoilElement, ByRef y_addtl As Double, ByRef expr As ProjectInfoHelper.ProjectInfo2, ByRef Soils As EarthPressure.SoilLayer2, ByRef ConsiderConsolidation As Boolean, ByRef UL As Integer, ByRef qult As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2)) As Double
-            Dim YZLsigrel As Double = soilcol.EffectiveStress + y_addtl
+            Dim finalEffectiveStress As Double = soilcol.EffectiveStress + y_addtl
             ' A final effective stress below the threshold gives the resource constant instead of
             ' a settlement.
-            If YZLsigrel < BinaryResources.GetDouble(8) Then Return BinaryResources.GetDouble(8)
+            If finalEffectiveStress < BinaryResources.GetDouble(8) Then Return BinaryResources.GetDouble(8)
             Dim temp_DeltaStern As Double
             Dim temp_DeltaElastic As Double
             ' Example: an effective stress of 100 plus an increase of 50 gives 150. With a
             ' preconsolidation stress of 120 this goes to the Else branch, and 30 of the increase
             ' is virgin loading.
-            If YZLsigrel <= soilcol.PreconsolidationStress Then
+            If finalEffectiveStress <= soilcol.PreconsolidationStress Then
                 temp_DeltaStern = DeltaElastic(soilcol, soilcol.ElasticStiffness, y_addtl, expr)
                 ' With consolidation, the increase is split at the ultimate-pass stress. The part
                 ' beyond it uses a stiffness scaled by the resource factor.
                 If ConsiderConsolidation Then
-                    If YZLsigrel > soilcol.EffectiveStress + soilcol.StressZIncrement Then
+                    If finalEffectiveStress > soilcol.EffectiveStress + soilcol.StressZIncrement Then
                         temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticStiffness, soilcol.EffectiveStress + soilcol.StressZIncrement - soilcol.EffectiveStress, expr)
                         temp_DeltaStern = temp_DeltaElastic
                         temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticStiffness * BinaryResources.GetDouble(241), y_addtl - soilcol.StressZIncrement, expr)
@@ -790,7 +790,7 @@ Friend Module SoilStressUpdater
                 ' The recompression segment spans the preconsolidation stress minus BaseStress,
                 ' not minus the current effective stress.
                 Dim ELLayer As Double = Math.Max(soilcol.PreconsolidationStress - soilcol.BaseStress, BinaryResources.GetDouble(8))
-                Dim ELElast As Double = YZLsigrel - soilcol.PreconsolidationStress
+                Dim ELElast As Double = finalEffectiveStress - soilcol.PreconsolidationStress
                 Dim DeltaStern1 As Double = DeltaElastic(soilcol, soilcol.ElasticStiffness, ELLayer, expr) * ElasticMC_poissonCalibration(soilcol.PoissonRatio)
                 Dim DeltaStern2 As Double
                 ' Model 0 uses the virgin modulus ElasticModulus for the part above
@@ -798,10 +798,10 @@ Friend Module SoilStressUpdater
                 If Soils.Model = 0 Then 'Elastic
                     DeltaStern2 = DeltaElastic(soilcol, soilcol.ElasticModulus, ELElast, expr)
                     If ConsiderConsolidation Then
-                        If YZLsigrel > soilcol.EffectiveStress + soilcol.StressZIncrement Then
+                        If finalEffectiveStress > soilcol.EffectiveStress + soilcol.StressZIncrement Then
                             temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus, soilcol.EffectiveStress + soilcol.StressZIncrement - soilcol.PreconsolidationStress, expr)
                             DeltaStern2 = temp_DeltaElastic
-                            temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus * BinaryResources.GetDouble(241), YZLsigrel - (soilcol.EffectiveStress + soilcol.StressZIncrement), expr)
+                            temp_DeltaElastic = DeltaElastic(soilcol, soilcol.ElasticModulus * BinaryResources.GetDouble(241), finalEffectiveStress - (soilcol.EffectiveStress + soilcol.StressZIncrement), expr)
                             DeltaStern2 += temp_DeltaElastic
                         End If
                     End If
