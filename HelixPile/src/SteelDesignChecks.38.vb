@@ -62,14 +62,14 @@ Partial Module SteelDesignChecks
 
         End Function
 
-        Public Function AASHTO_9TH_LAMDA_rw(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef Ialy As Double) As Double
+        Public Function AASHTO_9TH_LAMDA_rw(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef awc As Double) As Double
             Dim LamdaR, LamdaP As Double
 
 
             LamdaR = BinaryResources.GetDouble(1005) * Math.Sqrt(Section.E / Section.Fy)
             LamdaP = BinaryResources.GetDouble(445) * Math.Sqrt(Section.E / Section.Fy)
 
-            Return Math.Min(Math.Max((BinaryResources.GetDouble(1004) + BinaryResources.GetDouble(60) / Ialy) * Math.Sqrt(Section.E / Section.Fy), LamdaR), LamdaP)
+            Return Math.Min(Math.Max((BinaryResources.GetDouble(1004) + BinaryResources.GetDouble(60) / awc) * Math.Sqrt(Section.E / Section.Fy), LamdaR), LamdaP)
 
         End Function
 

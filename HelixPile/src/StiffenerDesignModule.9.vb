@@ -8,7 +8,7 @@ Partial Friend Module StiffenerDesignModule
             Dim b1 As Double
             Dim side As Double
             Dim Req_t As Double
-            Dim ttt As Double
+            Dim weldSize As Double
             Dim txt As String = ""
 
 
@@ -79,8 +79,8 @@ Partial Friend Module StiffenerDesignModule
                 'Check the Stiffener Thickness in the WebLocalStrength Eqautions of Chapter J10.
 
                 For i = 1 To 18
-                    ttt = 9 / 16 + 1 / 8 * i
-                    section.Stiffener.Weld = ttt
+                    weldSize = 9 / 16 + 1 / 8 * i
+                    section.Stiffener.Weld = weldSize
                     CheckStiffenerAISC_360_16(section, Vuz, Myy, DesignReport, outsidebound)
 
                     If DesignReport.StiffenerRes.OK = True Then
@@ -94,7 +94,7 @@ Partial Friend Module StiffenerDesignModule
                     End If
 
                 Next
-                DesignReport.StiffStageSummary.Twelds = ttt
+                DesignReport.StiffStageSummary.Twelds = weldSize
 
                 If DesignReport.StiffenerRes.OK = True Then
 
@@ -172,7 +172,7 @@ Partial Friend Module StiffenerDesignModule
             Dim b1 As Double
             Dim side As Double
             Dim Req_t As Double
-            Dim ttt As Double
+            Dim weldSize As Double
 
             Dim txt As String = ""
             DesignReport.UseStiffeners = True
@@ -241,8 +241,8 @@ Partial Friend Module StiffenerDesignModule
                 'Check the Stiffener Thickness 
 
                 For i = 1 To 18
-                    ttt = 9 / 16 + 1 / 8 * i
-                    section.Stiffener.Weld = ttt
+                    weldSize = 9 / 16 + 1 / 8 * i
+                    section.Stiffener.Weld = weldSize
                     CheckStiffenerLRFD(section, Vuz, Myy, DesignReport)
 
                     If DesignReport.StiffenerRes.OK = True Then

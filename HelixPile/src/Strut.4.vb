@@ -202,9 +202,9 @@ Partial Module StrutHelpers
         Public Function GetNodeAlongAxis(ByRef Perc As Double, ByRef Pr As CountryLookup.ProjectModel, ByVal GetClone As Boolean) As NodeTools.Node 'Returns "CLONNE" Not a real Node!
             Dim newNode As New NodeTools.Node(False)
             Dim Start As NodeTools.Node = PlanNodes(0).Clone(False)
-            Dim Stends As NodeTools.Node = PlanNodes(1).Clone(False)
+            Dim EndNode As NodeTools.Node = PlanNodes(1).Clone(False)
 
-            If Find_NodeBetweenNodes(Start, Stends, Perc, newNode, GetClone) Then
+            If Find_NodeBetweenNodes(Start, EndNode, Perc, newNode, GetClone) Then
                 Return newNode
             Else
                 Return Nothing

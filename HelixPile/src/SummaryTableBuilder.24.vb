@@ -137,8 +137,8 @@ Partial Module SummaryTableBuilder
                         .Nodes(0).Nodes(i).Nodes(1).SelectedImageIndex = im
 
                         Try
-                            Dim Subach As Integer = BMs(i).Anchors3.Count - 1
-                            For j = 0 To Subach
+                            Dim lastAnchor As Integer = BMs(i).Anchors3.Count - 1
+                            For j = 0 To lastAnchor
                                 Dim type As String = ""
                                 Dim SType As String
 
@@ -167,9 +167,9 @@ Partial Module SummaryTableBuilder
                         Try
 
 
-                            Dim Subach As Integer = BMs(i).Anchors3.Count - 1
+                            Dim lastAnchor As Integer = BMs(i).Anchors3.Count - 1
 
-                            For j = 0 To Subach
+                            For j = 0 To lastAnchor
                                 Dim SType As String
 
                                 SType = j & ") Sur Load = " & Math.Round(Math.Max(BMs(i).Anchors3(j).MyLoads.AxialPrimary(0), 0), 2) & CountryLookup.GeneralInfo.stress & ", " & Math.Round(Math.Abs(Math.Min(BMs(i).Anchors3(j).MyLoads.AxialSecondary(0), 0)), 2) & CountryLookup.GeneralInfo.stress

@@ -421,14 +421,14 @@ Partial Module SummaryTableBuilder
             Return maxY - minY
         End Function
         Private Function GetMaxHeight(ByVal a As List(Of GraphDrawing2.DataPoint)) As Double
-            Dim mixy As Double = a(0).Y
+            Dim miny As Double = a(0).Y
             Dim maxy As Double = a(0).Y
 
             For Each p In a
-                If p.Y < mixy Then mixy = p.Y
+                If p.Y < miny Then miny = p.Y
                 If maxy < p.Y Then maxy = p.Y
             Next
-            Return maxy - mixy
+            Return maxy - miny
         End Function
         'Backfill insert another surface coordinate between the wall
         '-------------------------------------------------------------------------------------
@@ -452,15 +452,15 @@ Partial Module SummaryTableBuilder
 
             If sp.Points Is Nothing OrElse sp.Points.Count = 0 Then Exit Sub
 
-            For iool As Integer = 0 To sp.Points.Count - 1
-                If Math.Round(SurfaceCalculations.Y_SurfaceGeneral(ip, sp.Points(iool).X, Me, tw), g) = Math.Round(sp.Points(iool).Y, g) Then
+            For iPoint As Integer = 0 To sp.Points.Count - 1
+                If Math.Round(SurfaceCalculations.Y_SurfaceGeneral(ip, sp.Points(iPoint).X, Me, tw), g) = Math.Round(sp.Points(iPoint).Y, g) Then
 
                     For i3 As Integer = 0 To GetNumberOfWalls()
-                        Me.Walls(i3).Stages(ip).InsertPointIfUnique(sp.Points(iool))
+                        Me.Walls(i3).Stages(ip).InsertPointIfUnique(sp.Points(iPoint))
                     Next i3
 
                 End If
-            Next iool
+            Next iPoint
 
         End Sub
         Public Sub SoilZoneInsertSurfacePointBetweenStartsEnd(ByRef sp As SoilModel.SoilZone, ByRef ip As Integer, ByRef tw As CountryLookup.ProjectModel, ByRef g As Integer)

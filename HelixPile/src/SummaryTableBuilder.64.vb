@@ -7,7 +7,7 @@ Partial Module SummaryTableBuilder
             Dim GroundSurfaceLevel_Right(), GroundSurfaceToSide_Right() As Double
             Dim SideSlope_Right, SideSlope_Left, newx, newz As Double
             Dim p, pr As GraphDrawing2.DataPoint
-            Dim aaa, bbb As Integer
+            Dim iP1, iP2 As Integer
             ' Fills the ground-surface arrays for eCN; both intersection searches below read them.
             SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(eCN, Me, GroundSurfaceToSide_Right, GroundSurfaceLevel_Right, True)
 
@@ -22,7 +22,7 @@ Partial Module SummaryTableBuilder
             newz = zzz
             If StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(newx, newz, SideSlope_Left, p.X, p.Y, GroundSurfaceToSide_Right,
                                                       GroundSurfaceLevel_Right, False,
-                                                      aaa, bbb) Then
+                                                      iP1, iP2) Then
             Else
                 ' With no ground intersection, the base point falls back to the crest edge itself.
                 p.X = newx
@@ -36,7 +36,7 @@ Partial Module SummaryTableBuilder
             ' The slope is negated so the right face mirrors the left one about the crest.
             If StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(newx, newz, -SideSlope_Right, pr.X, pr.Y, GroundSurfaceToSide_Right,
                                                       GroundSurfaceLevel_Right, True,
-                                                      aaa, bbb) Then
+                                                      iP1, iP2) Then
             Else
                 pr.X = newx
                 pr.Y = newz

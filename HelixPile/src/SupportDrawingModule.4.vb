@@ -133,7 +133,7 @@ Partial Module SupportDrawingModule
             Dim myBrush As SolidBrush = New SolidBrush(Color.Red)
             Dim Xsc As Double = DrawingArea.XScale
             Dim Ysc As Double = DrawingArea.YScale
-            Dim tr1 As Integer, tr4 As Integer, tr2 As Integer, tr5 As Integer, Tpicc As Integer, Tunic As Integer
+            Dim tr1 As Integer, tr4 As Integer, tr2 As Integer, tr5 As Integer, RectWidth As Integer, RectHeight As Integer
             Dim Xori As Double, Yori As Double, Xscdir As Integer, Yscdir As Integer
             If DrawingArea.ReverseXAxis = False Then
                 Xscdir = 1
@@ -154,14 +154,14 @@ Partial Module SupportDrawingModule
             End If
             tr2 = tr1 - ts / 2 - BASE / 2 - BinaryResources.GetDouble(9)
             tr5 = tr4 - LR / 2
-            Tpicc = ts / 2
-            Tunic = LR
-            g.FillRectangle(myBrush, tr2, tr5, Tpicc, Tunic)
-            g.DrawRectangle(myPen, tr2, tr5, Tpicc, Tunic)
+            RectWidth = ts / 2
+            RectHeight = LR
+            g.FillRectangle(myBrush, tr2, tr5, RectWidth, RectHeight)
+            g.DrawRectangle(myPen, tr2, tr5, RectWidth, RectHeight)
             tr2 = tr1 + BASE / 2 + BinaryResources.GetDouble(9)
             tr5 = tr4 - LR / 2
-            g.FillRectangle(myBrush, tr2, tr5, Tpicc, Tunic)
-            g.DrawRectangle(myPen, tr2, tr5, Tpicc, Tunic)
+            g.FillRectangle(myBrush, tr2, tr5, RectWidth, RectHeight)
+            g.DrawRectangle(myPen, tr2, tr5, RectWidth, RectHeight)
             tr1 = tr1 - BASE / 2
             tr4 = tr4 - BASE / 2
             myBrush.Color = Color.White

@@ -9,24 +9,24 @@ Partial Module SupportDrawingModule
             Dim b As New SolidBrush(Color.Black)
             Dim bval As New SolidBrush(Color.Black)
             Dim t As String
-            Dim pipp As Double = settings.YScale
+            Dim ScaleY As Double = settings.YScale
             Dim Nstrati As Integer = boring.Nlayers()
             Dim altint As Integer
             Dim w As Integer = BinaryResources.GetInt(21)
 
             If settings.DrawCurve Then
-                roww = CInt(y - (settings.Ymax - boring.Layers(BinaryResources.GetInt(0)).EL) * pipp)
-                rowbottom = CInt(Math.Abs(settings.Ymax - settings.Ymin) * pipp + y)
+                roww = CInt(y - (settings.Ymax - boring.Layers(BinaryResources.GetInt(0)).EL) * ScaleY)
+                rowbottom = CInt(Math.Abs(settings.Ymax - settings.Ymin) * ScaleY + y)
                 colw = CInt(x)
                 t = boring.Name
-                rowb2 = CInt(y + (settings.Ymax - boring.Layers(BinaryResources.GetInt(0)).EL) * pipp)
+                rowb2 = CInt(y + (settings.Ymax - boring.Layers(BinaryResources.GetInt(0)).EL) * ScaleY)
                 g.DrawString(t, fs, bval, colw + w / BinaryResources.GetDouble(11) - t.Length * BinaryResources.GetDouble(100), rowb2 - BinaryResources.GetInt(26))
                 For s As Integer = BinaryResources.GetInt(0) To Nstrati Step BinaryResources.GetInt(0)
-                    roww = CInt(y + (settings.Ymax - boring.Layers(s).EL) * pipp)
+                    roww = CInt(y + (settings.Ymax - boring.Layers(s).EL) * ScaleY)
                     b.Color = soilslist(boring.Layers(s).SoilTypeIndex).Color
                     If transparency Then b.Color = Color.FromArgb(alpha, b.Color.R, b.Color.G, b.Color.B)
                     If s < Nstrati Then
-                        altint = CInt(Math.Max(BinaryResources.GetDouble(8), (boring.Layers(s).EL - boring.Layers(s + BinaryResources.GetInt(0)).EL) * pipp))
+                        altint = CInt(Math.Max(BinaryResources.GetDouble(8), (boring.Layers(s).EL - boring.Layers(s + BinaryResources.GetInt(0)).EL) * ScaleY))
                         If boring.Layers(s).EL > settings.Ymin And boring.Layers(s + BinaryResources.GetInt(0)).EL < settings.Ymin Then
                             altint = CInt(Math.Max(BinaryResources.GetDouble(8), boring.Layers(s).EL - settings.Ymin))
                         End If

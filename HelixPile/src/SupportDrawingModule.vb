@@ -96,14 +96,14 @@ Partial Friend Module SupportDrawingModule
                             Dim b1 As Double = (Y3 - Y2)
                             Dim DL As Double = 1.2 'm
                             Dim N As Double = CInt(DL / 0.05)
-                            Dim Bays(10) As Single
-                            Dim Stars(10) As Single
-                            Bays(0) = X4
-                            Stars(0) = Y2
+                            Dim PointsX(10) As Single
+                            Dim PointsY(10) As Single
+                            PointsX(0) = X4
+                            PointsY(0) = Y2
                             Dim i As Integer
                             For i = 1 To 10
-                                Bays(i) = CSng(Bays(0) + (a1 * (i)) / N)
-                                Stars(i) = CSng(Stars(0) + (b1 * (i)) / N)
+                                PointsX(i) = CSng(PointsX(0) + (a1 * (i)) / N)
+                                PointsY(i) = CSng(PointsY(0) + (b1 * (i)) / N)
                             Next i
                             SupportPen.DashStyle = DashStyle.Solid
                             SupportPen.Color = System.Drawing.Color.Crimson
@@ -115,7 +115,7 @@ Partial Friend Module SupportDrawingModule
                             SupportPen.Color = System.Drawing.Color.Black
 
                             For i = 0 To 10
-                                graph.DrawEllipse(SupportPen, Bays(i), Stars(i), 1S, 1S)
+                                graph.DrawEllipse(SupportPen, PointsX(i), PointsY(i), 1S, 1S)
                             Next i
                             SupportPen.Color = System.Drawing.Color.Crimson
 
@@ -126,14 +126,14 @@ Partial Friend Module SupportDrawingModule
                         Dim b1 As Double = (Y3 - Y2)
                         Dim DL As Double = 1.2 'm
                         Dim N As Double = CInt(DL / 0.05)
-                        Dim Bays(10) As Single
-                        Dim Stars(10) As Single
-                        Bays(0) = X4
-                        Stars(0) = Y2
+                        Dim PointsX(10) As Single
+                        Dim PointsY(10) As Single
+                        PointsX(0) = X4
+                        PointsY(0) = Y2
                         Dim i As Integer
                         For i = 1 To 10
-                            Bays(i) = CSng(Bays(0) + (a1 * (i)) / N)
-                            Stars(i) = CSng(Stars(0) + (b1 * (i)) / N)
+                            PointsX(i) = CSng(PointsX(0) + (a1 * (i)) / N)
+                            PointsY(i) = CSng(PointsY(0) + (b1 * (i)) / N)
                         Next i
                         SupportPen.DashStyle = DashStyle.Solid
                         SupportPen.Color = System.Drawing.Color.DarkGray
@@ -145,7 +145,7 @@ Partial Friend Module SupportDrawingModule
                         graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                         SupportPen.Color = System.Drawing.Color.Black
                         For i = 0 To 10
-                            graph.DrawEllipse(SupportPen, Bays(i), Stars(i), 1S, 1S)
+                            graph.DrawEllipse(SupportPen, PointsX(i), PointsY(i), 1S, 1S)
                         Next i
                         SupportPen.Color = System.Drawing.Color.DarkGray
 

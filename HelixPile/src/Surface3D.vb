@@ -442,8 +442,8 @@ Partial Module SurfaceModel
                 kk = -1
                 For i = 0 To uu
                     Try
-                        Dim uuu As Integer = C.GetUpperBound(0)
-                        For j = 0 To uuu
+                        Dim ubC As Integer = C.GetUpperBound(0)
+                        For j = 0 To ubC
                             If C(j) = NFIX(i) Then
                                 NFIX(i) = j
                                 GoTo 1
@@ -473,8 +473,8 @@ Partial Module SurfaceModel
                 kk = -1
                 For i = 0 To uu
                     Try
-                        Dim uuu As Integer = C.GetUpperBound(0)
-                        For j = 0 To uuu
+                        Dim ubC As Integer = C.GetUpperBound(0)
+                        For j = 0 To ubC
                             If C(j) = Me.NVAR(i) Then
                                 NVAR(i) = j
                                 GoTo 2

@@ -36,7 +36,7 @@ Partial Module SurfaceLineModule
 
         Dim STR, SpringStr As String
         Dim Appo As String
-        Dim lghts As Double = Info.YScale
+        Dim ScaleY As Double = Info.YScale
         Dim Nlayers As Integer = boring.Nlayers
 
         Dim ix1 As Integer
@@ -46,24 +46,24 @@ Partial Module SurfaceLineModule
 
         If Info.DrawCurve = True Then
 
-            y1 = y0 - (Info.Ymax - boring.EL(BinaryResources.GetInt(0))) * lghts
-            hh = Math.Abs(Info.Ymax - Info.Ymin) * lghts + y0
+            y1 = y0 - (Info.Ymax - boring.EL(BinaryResources.GetInt(0))) * ScaleY
+            hh = Math.Abs(Info.Ymax - Info.Ymin) * ScaleY + y0
             x1 = x0
             STR = boring.Name
-            ix1 = y0 + (Info.Ymax - boring.EL(BinaryResources.GetInt(0))) * lghts
+            ix1 = y0 + (Info.Ymax - boring.EL(BinaryResources.GetInt(0))) * ScaleY
             g.DrawString(STR, StratiFont, bw, x1 + lw / BinaryResources.GetDouble(11) - STR.Length * BinaryResources.GetDouble(100), ix1 - BinaryResources.GetInt(26))
 
             For i = BinaryResources.GetInt(0) To Nlayers Step BinaryResources.GetInt(0)
-                y1 = y0 + (Info.Ymax - boring.EL(i)) * lghts
+                y1 = y0 + (Info.Ymax - boring.EL(i)) * ScaleY
                 br.Color = Soils.Item(boring.Layers(i).SoilTypeIndex).Color
                 If UseBackAlpha Then br.Color = Color.FromArgb(BackAlpha, CInt(br.Color.R), CInt(br.Color.G), CInt(br.Color.B))
 
                 Dim hs As Integer
 
                 If i < Nlayers Then
-                    hs = Math.Max(BinaryResources.GetDouble(8), (boring.EL(i) - boring.EL(i + BinaryResources.GetInt(0))) * lghts)
+                    hs = Math.Max(BinaryResources.GetDouble(8), (boring.EL(i) - boring.EL(i + BinaryResources.GetInt(0))) * ScaleY)
                     If boring.EL(i) > Info.Ymin And boring.EL(i + BinaryResources.GetInt(0)) < Info.Ymin Then
-                        hs = Math.Max(BinaryResources.GetDouble(8), (boring.EL(i) - Info.Ymin) * lghts)
+                        hs = Math.Max(BinaryResources.GetDouble(8), (boring.EL(i) - Info.Ymin) * ScaleY)
 
                     End If
                 Else

@@ -106,7 +106,7 @@ Friend Module TestDataModule
         Public Sub ResetSetBasedOnType()
             InputVal.Clear()
 
-            Dim hjk As SeriesTools.InputValue : hjk.Type = -1
+            Dim newInput As SeriesTools.InputValue : newInput.Type = -1
             Dim mn As SeriesTools.InputValue : mn.Type = -1
             Dim h As SeriesTools.InputValue : h.Type = -1
             Dim i As SeriesTools.InputValue : i.Type = -1
@@ -119,7 +119,7 @@ Friend Module TestDataModule
             Dim p As SeriesTools.InputValue : p.Type = -1
             Dim q As SeriesTools.InputValue : q.Type = -1
 
-            hjk.Amount = 0
+            newInput.Amount = 0
             mn.Amount = 0
             h.Amount = 0
             i.Amount = 0
@@ -134,11 +134,11 @@ Friend Module TestDataModule
 
             Select Case TestType
                 Case 0
-                    hjk.Type = 11
+                    newInput.Type = 11
                 Case 1
-                    hjk.Type = 10
+                    newInput.Type = 10
                 Case 6
-                    hjk.Type = 11 'thickness(ure in this case represents the length of the tip from the housing up tp the screen inlet
+                    newInput.Type = 11 'thickness(ure in this case represents the length of the tip from the housing up tp the screen inlet
                     mn.Type = 14 'water depth
                     h.Type = 10
                     i.Type = 27
@@ -146,7 +146,7 @@ Friend Module TestDataModule
                     k.Type = 18
                     l.Type = 19
                 Case 7
-                    hjk.Type = 15 'depth 
+                    newInput.Type = 15 'depth 
                     mn.Type = 51 'unit wt
                     h.Type = 19 ' unit wt
                     i.Type = 26 'cohesion
@@ -154,10 +154,10 @@ Friend Module TestDataModule
                     k.Type = 19
                     l.Type = 20
                 Case 3
-                    hjk.Type = 17 'depth
+                    newInput.Type = 17 'depth
                     mn.Type = 36
                 Case 11
-                    hjk.Type = 17 'depth
+                    newInput.Type = 17 'depth
                     mn.Type = 18 'thickness-height increment
                     h.Type = 34 'Cv
                     i.Type = 35 'Cv Design
@@ -165,14 +165,14 @@ Friend Module TestDataModule
                     k.Type = 19 'unit wt
                     l.Type = 26 'friction angle
                 Case 4
-                    hjk.Type = 17 'depth
+                    newInput.Type = 17 'depth
                 Case 13
-                    hjk.Type = 19
+                    newInput.Type = 19
                     mn.Type = 27
                     h.Type = 26
                     i.Type = 20
                 Case 2
-                    hjk.Type = 28
+                    newInput.Type = 28
                     mn.Type = 29
                     h.Type = 35
                     i.Type = 36
@@ -184,7 +184,7 @@ Friend Module TestDataModule
                     o.Type = 33
                     p.Type = 34
             End Select
-            If hjk.Type >= 0 Then InputVal.Add(hjk)
+            If newInput.Type >= 0 Then InputVal.Add(newInput)
             If mn.Type >= 0 Then InputVal.Add(mn)
             If h.Type >= 0 Then InputVal.Add(h)
             If i.Type >= 0 Then InputVal.Add(i)
@@ -343,11 +343,11 @@ Friend Module TestDataModule
             o.AddRange(records)
             Return o
         End Function
-        Public Shared Function ReturnMaxValInput(ByRef gky As List(Of TestRecord2), ByRef ofof As Integer) As Double
+        Public Shared Function ReturnMaxValInput(ByRef records As List(Of TestRecord2), ByRef inputType As Integer) As Double
             Dim f As Double = 0.0#
-            For Each var In gky
+            For Each var In records
                 For Each var2 In var.InputVal
-                    If var2.Type = ofof Then
+                    If var2.Type = inputType Then
                         f = Math.Max(f, var2.Amount)
                         GoTo nextvar
                     End If
@@ -356,9 +356,9 @@ nextvar:
             Next
             Return f
         End Function
-        Public Function GetValByType(ByRef ofof As Integer) As Double
+        Public Function GetValByType(ByRef inputType As Integer) As Double
             For Each var In InputVal
-                If var.Type = ofof Then
+                If var.Type = inputType Then
                     Return var.Amount
                 End If
             Next
@@ -382,50 +382,50 @@ nextvar:
             Next
         End Sub
         Public Shared Function SortOnDepth(ByRef rw As List(Of TestRecord2)) As List(Of TestRecord2)
-            Dim asd As New List(Of TestRecord2)
+            Dim sortedRecords As New List(Of TestRecord2)
             For Each var In rw
-                asd.Add(var.Clone(True))
+                sortedRecords.Add(var.Clone(True))
             Next
-            If rw.Count <= 0 Then Return asd
+            If rw.Count <= 0 Then Return sortedRecords
 
-            For i As Integer = 0 To asd.Count - 3 'Cant be minus 2 <<<<<<<<<<<<<<
-                For j As Integer = i + 1 To asd.Count - 1
-                    If asd(i).Position.Depth > asd(j).Position.Depth Then
+            For i As Integer = 0 To sortedRecords.Count - 3 'Cant be minus 2 <<<<<<<<<<<<<<
+                For j As Integer = i + 1 To sortedRecords.Count - 1
+                    If sortedRecords(i).Position.Depth > sortedRecords(j).Position.Depth Then
                         Dim mtr As New TestRecord2
-                        mtr = asd(i).Clone(True)
-                        asd(i) = asd(j).Clone(True)
-                        asd(j) = mtr
+                        mtr = sortedRecords(i).Clone(True)
+                        sortedRecords(i) = sortedRecords(j).Clone(True)
+                        sortedRecords(j) = mtr
                     End If
                 Next
             Next
 
-            Return asd
+            Return sortedRecords
         End Function
         Public Shared Function RemoveHigherDuplicatesOnSameDepth(ByRef rw As List(Of TestRecord2), ByRef typ As Integer) As List(Of TestRecord2)
-            Dim asd As New List(Of TestRecord2)
+            Dim validRecords As New List(Of TestRecord2)
             For Each var In rw
-                asd.Add(var.Clone(True))
+                validRecords.Add(var.Clone(True))
             Next
 
-            For idx As Integer = asd.Count - 1 To 0 Step -1
-                If asd(idx).GetValByType(typ) < 0.0# Then
-                    asd.RemoveAt(idx)
+            For idx As Integer = validRecords.Count - 1 To 0 Step -1
+                If validRecords(idx).GetValByType(typ) < 0.0# Then
+                    validRecords.RemoveAt(idx)
                 End If
             Next
 
-only1:      If asd.Count = 1 Then Return asd
-            For i As Integer = 0 To asd.Count - 3 'Cant be minus 2 <<<<<<<<<<<<<<<<<
-                If asd(i + 1).Position.Depth = asd(i).Position.Depth Then
-                    If asd(i + 1).GetValByType(typ) <= asd(i).GetValByType(typ) Then
-                        asd.RemoveAt(i + 1)
+only1:      If validRecords.Count = 1 Then Return validRecords
+            For i As Integer = 0 To validRecords.Count - 3 'Cant be minus 2 <<<<<<<<<<<<<<<<<
+                If validRecords(i + 1).Position.Depth = validRecords(i).Position.Depth Then
+                    If validRecords(i + 1).GetValByType(typ) <= validRecords(i).GetValByType(typ) Then
+                        validRecords.RemoveAt(i + 1)
                         GoTo only1
                     Else
-                        asd.RemoveAt(i)
+                        validRecords.RemoveAt(i)
                         GoTo only1
                     End If
                 End If
             Next
-            Return asd
+            Return validRecords
         End Function
         Public Shared Sub RemoveHigherDuplicatesOnSameDepth(ByRef y() As Double,
                                                             ByRef x() As Double)
@@ -446,25 +446,25 @@ only1:      For i As Integer = 0 To list1.Count - 3 'Cant be minus 2 <<<<<<<<<<<
                     End If
                 Next
             Next
-            Dim qwer As Integer = list1.Count - 1
-            ReDim y(qwer) : ReDim x(qwer)
-            For i As Integer = 0 To qwer
+            Dim lastIndex As Integer = list1.Count - 1
+            ReDim y(lastIndex) : ReDim x(lastIndex)
+            For i As Integer = 0 To lastIndex
                 y(i) = list1(i) : x(i) = list2(i)
             Next
         End Sub
 
         Public Shared Sub GenerateArrayDepthVal(ByRef rd As List(Of TestRecord2), ByRef soilinputval As Integer,
                                                     ByRef depths() As Double, ByRef vals() As Double)
-            Dim qwer As New List(Of TestRecord2)
-            qwer = TestRecord2.SortOnDepth(rd)
-            Dim servr As Integer
-            servr = qwer.Count - 1
-            If servr < 0 Then Exit Sub
-            ReDim depths(servr)
-            ReDim vals(servr)
-            For i As Integer = 0 To servr
-                depths(i) = qwer(i).Position.Depth
-                vals(i) = qwer(i).GetValByType(soilinputval)
+            Dim sorted As New List(Of TestRecord2)
+            sorted = TestRecord2.SortOnDepth(rd)
+            Dim lastIndex As Integer
+            lastIndex = sorted.Count - 1
+            If lastIndex < 0 Then Exit Sub
+            ReDim depths(lastIndex)
+            ReDim vals(lastIndex)
+            For i As Integer = 0 To lastIndex
+                depths(i) = sorted(i).Position.Depth
+                vals(i) = sorted(i).GetValByType(soilinputval)
             Next
         End Sub
         Public Shared Function ReturnValAtDepth(ByRef rw As List(Of TestRecord2), ByRef typ As Integer,

@@ -269,13 +269,13 @@ Friend Class TimberCirSec
 
     Function getConcreteSection(Optional ByVal istappered = False, Optional ByVal rescale = 1)
         If istappered Then
-            Dim lala As New ConcreteSection(1)
+            Dim scaledSection As New ConcreteSection(1)
             ' The tapered path rescales a copy, so the stored concrete section stays unchanged.
             ' The untapered path returns the stored instance itself, so a caller's edits reach
             ' this section.
-            Me.SectionConcreteSection.Copy(lala)
-            lala = lala.RescaleSection(rescale, False)
-            Return lala
+            Me.SectionConcreteSection.Copy(scaledSection)
+            scaledSection = scaledSection.RescaleSection(rescale, False)
+            Return scaledSection
         Else
             Return Me.SectionConcreteSection
         End If

@@ -128,11 +128,11 @@ Partial Module UnitConversions
 
     End Sub
 
-    Public Sub CopyStage_LineLoads(ByRef nveldem() As LineLoads.LineLoad, i As Integer, j As Integer)
+    Public Sub CopyStage_LineLoads(ByRef loads() As LineLoads.LineLoad, i As Integer, j As Integer)
 
-        For pp = 0 To nveldem.GetUpperBound(0)
+        For pp = 0 To loads.GetUpperBound(0)
 
-            With nveldem(pp)
+            With loads(pp)
                 .IsActive(j) = .IsActive(i)
                 .PxLoads(j) = .PxLoads(i)
                 .PzLoads(j) = .PzLoads(i)

@@ -100,7 +100,7 @@ Module VoiceCommands
         End Function
         Public Function AppendVoiceCommandActionResultForReasonChoices(ByRef InputStrings As List(Of String), ByRef Res As ReasonData, Optional ByRef UnslittedLowerCase As String = "") As Boolean
             Dim OutputRes As Boolean
-            Dim Possibis As New List(Of Integer)
+            Dim AddedCodes As New List(Of Integer)
             If Me.Choices.Count > 0 Then
                 If UnslittedLowerCase <> "" Then
                     Dim line0 As String = UnslittedLowerCase.ToLower
@@ -120,7 +120,7 @@ Module VoiceCommands
                                         End If
                                     End If
                                     Res.SupportCodes.Add(ActType)
-                                    Possibis.Add(ActType)
+                                    AddedCodes.Add(ActType)
                                     line0 = line0.Replace("reason option" & Me.Choices(k).Describe(ii).ToLower, "")
                                     Dim lineSpl() As String = line0.Split(vbTab)
                                     InputStrings.Clear()
@@ -134,7 +134,7 @@ Module VoiceCommands
                 For i As Integer = 0 To InputStrings.Count - 1
                     For k As Integer = 0 To Me.Choices.Count - 1
                         If Me.Choices(k).Describe.Contains(InputStrings(i).ToLower) Then
-                            If Not Possibis.Contains(Me.Choices(k).ReasonCode) Then
+                            If Not AddedCodes.Contains(Me.Choices(k).ReasonCode) Then
                                 Res.Names.Add(Me.Choices(k).ReturnSpokenActionString(InputStrings(i)))
                                 Res.SupportCodes.Add(Me.Choices(k).ReasonCode)
                                 OutputRes = True

@@ -214,17 +214,17 @@ Partial Module WalerAnalysis
                     For z As Integer = 1 To noBCtownRayl.Count - 1
                         If Results.SpanLength(P) > noBCtownRayl(z - 1) And Results.SpanLength(P) < noBCtownRayl(z) Then
 
-                            Dim jksk As Single(,) = r.elementlist(z - 1).evaluate(Results.SpanLength(P) - noBCtownRayl(z - 1))
+                            Dim Forces As Single(,) = r.elementlist(z - 1).evaluate(Results.SpanLength(P) - noBCtownRayl(z - 1))
 
-                            stageResults.VI(P) = jksk(2, 1)
+                            stageResults.VI(P) = Forces(2, 1)
 
                             Dim txm As Single(,) = r.elementlist(z - 1).evaluate(Results.SpanLength(P) - noBCtownRayl(z - 1))
 
                             stageResults.VJ(P) = txm(2, 1)
 
-                            stageResults.MI(P) = jksk(3, 1)
+                            stageResults.MI(P) = Forces(3, 1)
 
-                            stageResults.MJ(P) = jksk(3, 1)
+                            stageResults.MJ(P) = Forces(3, 1)
 
                             stageResults.DYI(P) = r.elementlist(z - 1).evaluate(Results.SpanLength(P) - noBCtownRayl(z - 1)) / SectionStiff
                             stageResults.DYJ(P) = stageResults.DYI(P)
@@ -232,10 +232,10 @@ Partial Module WalerAnalysis
                         Else
 
                             If Results.SpanLength(P) = noBCtownRayl(z - 1) Then
-                                Dim jksk As Single(,) = r.elementlist(z - 1).evaluate(0)
+                                Dim Forces As Single(,) = r.elementlist(z - 1).evaluate(0)
 
-                                stageResults.VJ(P) = jksk(2, 1)
-                                stageResults.MJ(P) = jksk(3, 1)
+                                stageResults.VJ(P) = Forces(2, 1)
+                                stageResults.MJ(P) = Forces(3, 1)
                                 stageResults.DYJ(P) = r.elementlist(z - 1).evaluate(0) / SectionStiff
 
                             End If

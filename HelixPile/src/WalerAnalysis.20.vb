@@ -318,37 +318,37 @@ Partial Module WalerAnalysis
             If StartWalerIndex >= 0 And StartWalerIndex <> WSubID Then
                 'This is a raker check to apply the start of the raker being connected to an horizontal waler
                 Dim nn = Math.Min(i, W2_List(StartWalerIndex).IsActive.GetUpperBound(0))
-                Dim wpifv As Double
+                Dim walerShear As Double
                 Dim wp = W2_List(StartWalerIndex).GetHorizontalAngleRAD(XSect.Nodes, XSect.Connectors, XSect.WallPerimeters, False)
                 wp = wp + BinaryResources.GetDouble(12) 'add intial rotation to get angle in correct coordinate system
                 ' A shared start node reads VJ at the first point, otherwise VI at the last point.
                 If StartNodeId() = W2_List(StartWalerIndex).StartNodeId() Then
-                    wpifv = W2_List(StartWalerIndex).Results.RES(nn).VJ(0)
+                    walerShear = W2_List(StartWalerIndex).Results.RES(nn).VJ(0)
                 Else
                     Dim ub = W2_List(StartWalerIndex).Results.CoordX.GetUpperBound(0)
-                    wpifv = W2_List(StartWalerIndex).Results.RES(nn).VI(ub)
+                    walerShear = W2_List(StartWalerIndex).Results.RES(nn).VI(ub)
                 End If
                 ' Abs drops the sign of the waler force, so the start connection always adds a
                 ' magnitude along the whole raker from point 0.
-                Dim sinTheta = Math.Abs(wpifv * Math.Sin(rakerAngle - wp))
+                Dim sinTheta = Math.Abs(walerShear * Math.Sin(rakerAngle - wp))
                 AddForceToAxialFromJnode(i, 0, sinTheta)
             End If
             If EndWalerIndex >= 0 And EndWalerIndex <> WSubID Then
                 'This is a raker end waler axial transfer
                 Dim nn = Math.Min(i, W2_List(EndWalerIndex).IsActive.GetUpperBound(0))
-                Dim wpifv As Double
+                Dim walerShear As Double
 
                 Dim wp = W2_List(EndWalerIndex).GetHorizontalAngleRAD(XSect.Nodes, XSect.Connectors, XSect.WallPerimeters, False)
                 wp = wp + BinaryResources.GetDouble(12) 'add intial rotation to get angle in correct coordinate system
                 If StartNodeId() = W2_List(EndWalerIndex).StartNodeId() Then
-                    wpifv = W2_List(EndWalerIndex).Results.RES(nn).VJ(0)
+                    walerShear = W2_List(EndWalerIndex).Results.RES(nn).VJ(0)
                 Else
                     Dim ub = W2_List(EndWalerIndex).Results.CoordX.GetUpperBound(0)
-                    wpifv = W2_List(EndWalerIndex).Results.RES(nn).VI(ub)
+                    walerShear = W2_List(EndWalerIndex).Results.RES(nn).VI(ub)
                 End If
                 ' The end connection uses the cosine component rather than the sine, and it
                 ' offsets only the raker's last point.
-                Dim cosTheta = Math.Abs(wpifv * Math.Cos(rakerAngle - wp))
+                Dim cosTheta = Math.Abs(walerShear * Math.Cos(rakerAngle - wp))
                 Dim l = Results.CoordX.GetUpperBound(0)
                 Results.RES(i).PJ(l) = Results.RES(i).PI(l) - cosTheta
             End If

@@ -141,49 +141,49 @@ DOIT:       If STRUTs IsNot Nothing Then
 
         End Sub
 
-        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef Alls As List(Of StrutHelpers.Strut))
-            If Alls.Count = 0 Then Exit Sub
-            For i = Alls.Count - 1 To 0 Step -1
-                Select Case Alls(i).GENERALTYPE
+        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef struts As List(Of StrutHelpers.Strut))
+            If struts.Count = 0 Then Exit Sub
+            For i = struts.Count - 1 To 0 Step -1
+                Select Case struts(i).GENERALTYPE
                     Case 3  'Strut to strut start
-                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
+                        If StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).EndConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
                         End If
                     Case 2
-                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
-                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).StartConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
+                        If StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).EndConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
+                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).StartConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
                         End If
                 End Select
 
             Next i
         End Sub
 
-        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef Alls As List(Of StrutHelpers.Strut), ByRef ConnTypeStrutsAtEnd As Integer)
-            If Alls.Count = 0 Then Exit Sub
-            For i = Alls.Count - 1 To 0 Step -1
-                If Alls(i).GENERALTYPE <> ConnTypeStrutsAtEnd Then Continue For
-                Select Case Alls(i).GENERALTYPE
+        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef struts As List(Of StrutHelpers.Strut), ByRef ConnTypeStrutsAtEnd As Integer)
+            If struts.Count = 0 Then Exit Sub
+            For i = struts.Count - 1 To 0 Step -1
+                If struts(i).GENERALTYPE <> ConnTypeStrutsAtEnd Then Continue For
+                Select Case struts(i).GENERALTYPE
                     Case 3  'Strut to strut start
-                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
+                        If StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).EndConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
                         End If
                     Case 2
-                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
-                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).StartConnectionItemTag) < 0 Then
-                            Alls.RemoveAt(i)
+                        If StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).EndConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
+                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(struts, struts(i).StartConnectionItemTag) < 0 Then
+                            struts.RemoveAt(i)
                         End If
                 End Select
 
             Next i
         End Sub
 
-        Public Shared Sub Delete_WaleSegment3D(ByRef Alls As List(Of Waler), ByRef WaleIndex As Integer, ByVal ReDefine As Boolean, ByRef Project As CountryLookup.ProjectModel, Optional ByVal SetAnchorsAfter As Boolean = True)
+        Public Shared Sub Delete_WaleSegment3D(ByRef walerList As List(Of Waler), ByRef WaleIndex As Integer, ByVal ReDefine As Boolean, ByRef Project As CountryLookup.ProjectModel, Optional ByVal SetAnchorsAfter As Boolean = True)
             Dim max As Integer
             Try
-                max = Alls.Count - 1
+                max = walerList.Count - 1
             Catch ex As Exception
                 max = -1
             End Try
@@ -192,9 +192,9 @@ DOIT:       If STRUTs IsNot Nothing Then
             If WaleIndex < 0 Then Exit Sub
 
 
-            Dim WaleTag As String = Alls(WaleIndex).Tag
-            Alls.RemoveAt(WaleIndex)
-            SetWalersConnectedToWalerIndexFree(Alls, WaleIndex, WaleTag, Project)
+            Dim WaleTag As String = walerList(WaleIndex).Tag
+            walerList.RemoveAt(WaleIndex)
+            SetWalersConnectedToWalerIndexFree(walerList, WaleIndex, WaleTag, Project)
 
             If SetAnchorsAfter Then Project.SetStrutAnchorIndexesFromTags()
         End Sub

@@ -69,19 +69,19 @@ Partial Friend Module WalerAnalysis
                     ' neighbours do not call back into one another. AndAlso stops a negative
                     ' index, which means no neighbour, from being used.
                     If WalerIndex >= 0 AndAlso g_Walers(WalerIndex).OffsetFromWallType > 0 Then
-                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
+                        Dim EndNodes As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
                         Dim NewNod As New NodeTools.Node(False)
                         ' When the two lines do not intersect, the end point stays where it is.
-                        If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(Coos(0), Coos(1), Node1, Node2, NewNod) = True Then
+                        If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(EndNodes(0), EndNodes(1), Node1, Node2, NewNod) = True Then
                             Node1.X = NewNod.X
                             Node1.Y = NewNod.Y
                         End If
                     End If
                     WalerIndex = EndWalerIndex
                     If WalerIndex >= 0 AndAlso g_Walers(WalerIndex).OffsetFromWallType > 0 Then
-                        Dim Coos As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
+                        Dim EndNodes As List(Of NodeTools.Node) = g_Walers(WalerIndex).GetStartEndNodesNoOffsetFromConnectedWalers(g_ALLNODES, g_BlueNodes, g_WallPerimeters, g_Walers, False)
                         Dim NewNod As New NodeTools.Node(False)
-                        If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(Coos(0), Coos(1), Node1, Node2, NewNod) = True Then
+                        If GeometryHelpers.LinesInfiniteIntersectWithNodeDef(EndNodes(0), EndNodes(1), Node1, Node2, NewNod) = True Then
                             Node2.X = NewNod.X
                             Node2.Y = NewNod.Y
                         End If

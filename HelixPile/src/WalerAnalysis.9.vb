@@ -340,8 +340,8 @@ Partial Module WalerAnalysis
                 Dim stz As List(Of NodeTools.Node) = GetStartEndNodes(projectData.Nodes, projectData.Connectors, walerSegments, projectData.Walers, False)
                 Dim stp As List(Of NodeTools.Node) = GetStartEndNodes(projectData.Nodes, projectData.Connectors, walerSegments, projectData.Walers, True)
 
-                Dim mtpk As Boolean = GeometryHelpers.NodesMatchPlan(stz(0), stp(0), True)
-                If Not mtpk Then
+                Dim endsMatch As Boolean = GeometryHelpers.NodesMatchPlan(stz(0), stp(0), True)
+                If Not endsMatch Then
                     lstr = GeometryHelpers.Node_DistancePlan(stp(0), stz(0))
                     GeometryHelpers.ListAddVal(lFrWaler, lstr)
                 End If

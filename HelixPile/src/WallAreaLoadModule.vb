@@ -33,10 +33,10 @@ Friend Module WallAreaLoadModule
         Public Shared Sub WriteXMLlist(ByRef _xmlw As Xml.XmlWriter, ByRef _Name As String, ByRef _list As List(Of WallAreaLoadItem))
             _xmlw.WriteStartElement(_Name)
             _xmlw.WriteAttributeString(TextDecoder.Decode("", 63443), TextDecoder.Decode("", 60127))
-            Dim alid As Integer = -1
+            Dim itemIndex As Integer = -1
             For Each item As WallAreaLoadItem In _list
-                alid += BinaryResources.GetInt(0)
-                item.WriteToXML(_xmlw, alid, TextDecoder.Decode("", 59135))
+                itemIndex += BinaryResources.GetInt(0)
+                item.WriteToXML(_xmlw, itemIndex, TextDecoder.Decode("", 59135))
             Next
             _xmlw.WriteEndElement()
         End Sub

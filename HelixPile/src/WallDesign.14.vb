@@ -196,7 +196,7 @@ Partial Module WallDesign
         Dim ZC As New SteelDesignChecks.BeamChecker
         Dim i As Integer
         Dim N2 As Integer
-        Dim Mana As String
+        Dim ManufacturerName As String
         Dim ITEMS As New List(Of String)
         Dim THICKS As New List(Of Double)
         Dim WEIGHTS As New List(Of Double)
@@ -209,9 +209,9 @@ Partial Module WallDesign
         Dim SBEAM1 As SteelBeamXml.SteelBeamSection
         Dim param As SheetPileTools.SheetPileSection
         Try
-            Mana = Sheet.Manufacturer
+            ManufacturerName = Sheet.Manufacturer
         Catch ex As Exception
-            Mana = "--"
+            ManufacturerName = "--"
         End Try
 
         SheetPileTools.UpdateSheetPileListFromDatabase_ARRAY(ITEMS, MANUFACTURERS, THICKS, AREAS, WEIGHTS, EnvelopeVariableCalculationMethod.UnitSystem, N)
@@ -223,7 +223,7 @@ Partial Module WallDesign
         SBEAM1 = Nothing
         param = Nothing
         N2 = N2 - 1
-        If CHECK = False Or Mana = "--" Then
+        If CHECK = False Or ManufacturerName = "--" Then
 
 
             For i = 0 To N2
@@ -250,7 +250,7 @@ Partial Module WallDesign
         Else
             'Search of an appropriate sheet that can carry the loads
             For i = 0 To N2
-                If MANUFACTURERS.Item(i).ToUpper = Mana.ToUpper Then
+                If MANUFACTURERS.Item(i).ToUpper = ManufacturerName.ToUpper Then
 
 
                     SheetPileTools.GetSheetPileFromDatabase(ITEMS(i), param, EnvelopeVariableCalculationMethod.UnitSystem, True, -1)

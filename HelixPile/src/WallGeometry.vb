@@ -143,7 +143,7 @@ Module WallGeometry
             Dim i As Integer
             Dim Dx1 As Double
             Dim Dy1 As Double
-            Dim kook As Double
+            Dim SegmentLength As Double
             Dim Angle As Double
             Dim angle2 As Double
             Dim DiagAngle As Double
@@ -173,7 +173,7 @@ Module WallGeometry
 
             Dx1 = p2.X - p1.X
             Dy1 = p1.Y - p2.Y
-            kook = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
+            SegmentLength = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
 
             Angle = GeometryHelpers.FindAnglefromX(p1.X, p1.Y, p2.X, p2.Y)
             angle2 = 35 * Math.PI / 180
@@ -184,7 +184,7 @@ Module WallGeometry
             StepX = Math.Cos(Angle) * BlockDiagLength
             StepY = Math.Abs(Math.Sin(Angle) * BlockDiagLength)
 
-            Nt = Int(kook / Math.Abs(BlockDiagLength))
+            Nt = Int(SegmentLength / Math.Abs(BlockDiagLength))
             Nt = Math.Max(Nt, 1)
 
             ReDim P1X(Nt)
@@ -271,7 +271,7 @@ Module WallGeometry
             Dim i As Integer
             Dim Dx1 As Double
             Dim Dy1 As Double
-            Dim kook As Double
+            Dim SegmentLength As Double
             Dim alpha As Double
             Dim Angle As Double
             Dim angle2 As Double
@@ -303,7 +303,7 @@ Module WallGeometry
 
             Dx1 = p2.X - p1.X
             Dy1 = p1.Y - p2.Y
-            kook = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
+            SegmentLength = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
 
             Angle = GeometryHelpers.FindAnglefromX(p1.X, p1.Y, p2.X, p2.Y)
             alpha = GeometryHelpers.FindAnglefromX(p3.X, p3.Y, p2.X, p2.Y)
@@ -323,7 +323,7 @@ Module WallGeometry
             StepX = Math.Cos(Angle) * x1
             StepY = Math.Abs(Math.Sin(Angle) * x1)
 
-            Nt = Int(kook / Math.Abs(x1))
+            Nt = Int(SegmentLength / Math.Abs(x1))
             Nt = Math.Max(Nt, 1)
 
             ReDim P1X(Nt)
@@ -446,7 +446,7 @@ Module WallGeometry
             Dim j As Integer
             Dim Dx1 As Double
             Dim Dy1 As Double
-            Dim kook As Double
+            Dim SegmentLength As Double
             Dim alpha As Double
             Dim Angle As Double
             Dim angle2 As Double
@@ -485,7 +485,7 @@ Module WallGeometry
 
             Dx1 = p2.X - p1.X
             Dy1 = p1.Y - p2.Y
-            kook = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
+            SegmentLength = Math.Sqrt(Dx1 ^ 2 + Dy1 ^ 2)
 
 
             Angle = GeometryHelpers.FindAnglefromX(p1.X, p1.Y, p2.X, p2.Y)
@@ -507,7 +507,7 @@ Module WallGeometry
 
             BlockDiagLength = Math.Abs(H_in / Math.Cos(angle2))
 
-            Nt = Int(kook / Math.Abs(BlockDiagLength))
+            Nt = Int(SegmentLength / Math.Abs(BlockDiagLength))
             Nt = Math.Max(Nt, 1)
 
             ReDim P1X(Nt)

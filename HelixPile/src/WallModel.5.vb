@@ -230,36 +230,36 @@ Partial Module WallModel
             Next
         End Sub
 
-        Public Function GetStartVertexDX(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As NodeTools.Node
+        Public Function GetStartVertexDX(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As NodeTools.Node
             Dim kk As New NodeTools.Node(False)
             If Me.IsVar1 = False Then
-                kk.X = ryu(Me.StartNodeId).X
-                kk.Y = ryu(Me.StartNodeId).Y
-                kk.Z = ryu(Me.StartNodeId).Z
-                kk.TAG = ryu(Me.StartNodeId).TAG
+                kk.X = nodeList(Me.StartNodeId).X
+                kk.Y = nodeList(Me.StartNodeId).Y
+                kk.Z = nodeList(Me.StartNodeId).Z
+                kk.TAG = nodeList(Me.StartNodeId).TAG
             Else
-                kk.X = asgs(Me.StartNodeId).X
-                kk.Y = asgs(Me.StartNodeId).Y
-                kk.Z = asgs(Me.StartNodeId).Z(0)
-                kk.TAG = asgs(Me.StartNodeId).TAG
+                kk.X = connectorList(Me.StartNodeId).X
+                kk.Y = connectorList(Me.StartNodeId).Y
+                kk.Z = connectorList(Me.StartNodeId).Z(0)
+                kk.TAG = connectorList(Me.StartNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.StartElevation
             Return kk
         End Function
 
-        Public Function GetStartVertexNode3D(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
+        Public Function GetStartVertexNode3D(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
             Dim kk As New SlabReinforcement.SlabPoint
             If Me.IsVar1 = False Then
-                kk.X = ryu(Me.StartNodeId).X
-                kk.Y = ryu(Me.StartNodeId).Y
-                kk.Z = ryu(Me.StartNodeId).Z
-                kk.TAG = ryu(Me.StartNodeId).TAG
+                kk.X = nodeList(Me.StartNodeId).X
+                kk.Y = nodeList(Me.StartNodeId).Y
+                kk.Z = nodeList(Me.StartNodeId).Z
+                kk.TAG = nodeList(Me.StartNodeId).TAG
             Else
-                kk.X = asgs(Me.StartNodeId).X
-                kk.Y = asgs(Me.StartNodeId).Y
-                kk.Z = asgs(Me.StartNodeId).Z(0)
-                kk.TAG = asgs(Me.StartNodeId).TAG
+                kk.X = connectorList(Me.StartNodeId).X
+                kk.Y = connectorList(Me.StartNodeId).Y
+                kk.Z = connectorList(Me.StartNodeId).Z(0)
+                kk.TAG = connectorList(Me.StartNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.StartElevation
@@ -267,19 +267,19 @@ Partial Module WallModel
         End Function
 
 
-        Public Function GetStartVertexDX(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers), ByVal AddItemsZ As Boolean, ByRef umq As CountryLookup.ProjectModel) As NodeTools.Node
+        Public Function GetStartVertexDX(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers), ByVal AddItemsZ As Boolean, ByRef umq As CountryLookup.ProjectModel) As NodeTools.Node
             Dim kk As New NodeTools.Node(False)
 
             If Me.IsVar1 = False Then
-                kk.X = ryu(Me.StartNodeId).X
-                kk.Y = ryu(Me.StartNodeId).Y
-                kk.Z = ryu(Me.StartNodeId).Z
-                kk.TAG = ryu(Me.StartNodeId).TAG
+                kk.X = nodeList(Me.StartNodeId).X
+                kk.Y = nodeList(Me.StartNodeId).Y
+                kk.Z = nodeList(Me.StartNodeId).Z
+                kk.TAG = nodeList(Me.StartNodeId).TAG
             Else
-                kk.X = asgs(Me.StartNodeId).X
-                kk.Y = asgs(Me.StartNodeId).Y
-                kk.Z = asgs(Me.StartNodeId).Z(0)
-                kk.TAG = asgs(Me.StartNodeId).TAG
+                kk.X = connectorList(Me.StartNodeId).X
+                kk.Y = connectorList(Me.StartNodeId).Y
+                kk.Z = connectorList(Me.StartNodeId).Z(0)
+                kk.TAG = connectorList(Me.StartNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.StartElevation
@@ -295,19 +295,19 @@ Partial Module WallModel
         End Function
 
 
-        Public Function GetEndVertexDX(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers), ByVal AdditemsZ As Boolean) As NodeTools.Node
+        Public Function GetEndVertexDX(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers), ByVal AdditemsZ As Boolean) As NodeTools.Node
             Dim kk As New NodeTools.Node(False)
 
             If Me.IsVar2 = False Then
-                kk.X = ryu(Me.EndNodeId).X
-                kk.Y = ryu(Me.EndNodeId).Y
-                kk.Z = ryu(Me.EndNodeId).Z
-                kk.TAG = ryu(Me.EndNodeId).TAG
+                kk.X = nodeList(Me.EndNodeId).X
+                kk.Y = nodeList(Me.EndNodeId).Y
+                kk.Z = nodeList(Me.EndNodeId).Z
+                kk.TAG = nodeList(Me.EndNodeId).TAG
             Else
-                kk.X = asgs(Me.EndNodeId).X
-                kk.Y = asgs(Me.EndNodeId).Y
-                kk.Z = asgs(Me.EndNodeId).Z(0)
-                kk.TAG = asgs(Me.EndNodeId).TAG
+                kk.X = connectorList(Me.EndNodeId).X
+                kk.Y = connectorList(Me.EndNodeId).Y
+                kk.Z = connectorList(Me.EndNodeId).Z(0)
+                kk.TAG = connectorList(Me.EndNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.EndElevation
@@ -322,38 +322,38 @@ Partial Module WallModel
             Return kk
         End Function
 
-        Public Function GetEndVertexDX(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As NodeTools.Node
+        Public Function GetEndVertexDX(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As NodeTools.Node
             Dim kk As New NodeTools.Node(False)
 
             If Me.IsVar2 = False Then
-                kk.X = ryu(Me.EndNodeId).X
-                kk.Y = ryu(Me.EndNodeId).Y
-                kk.Z = ryu(Me.EndNodeId).Z
-                kk.TAG = ryu(Me.EndNodeId).TAG
+                kk.X = nodeList(Me.EndNodeId).X
+                kk.Y = nodeList(Me.EndNodeId).Y
+                kk.Z = nodeList(Me.EndNodeId).Z
+                kk.TAG = nodeList(Me.EndNodeId).TAG
             Else
-                kk.X = asgs(Me.EndNodeId).X
-                kk.Y = asgs(Me.EndNodeId).Y
-                kk.Z = asgs(Me.EndNodeId).Z(0)
-                kk.TAG = asgs(Me.EndNodeId).TAG
+                kk.X = connectorList(Me.EndNodeId).X
+                kk.Y = connectorList(Me.EndNodeId).Y
+                kk.Z = connectorList(Me.EndNodeId).Z(0)
+                kk.TAG = connectorList(Me.EndNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.EndElevation
 
             Return kk
         End Function
-        Public Function GetEndVertexNode3D(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
+        Public Function GetEndVertexNode3D(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
             Dim kk As New SlabReinforcement.SlabPoint
 
             If Me.IsVar2 = False Then
-                kk.X = ryu(Me.EndNodeId).X
-                kk.Y = ryu(Me.EndNodeId).Y
-                kk.Z = ryu(Me.EndNodeId).Z
-                kk.TAG = ryu(Me.EndNodeId).TAG
+                kk.X = nodeList(Me.EndNodeId).X
+                kk.Y = nodeList(Me.EndNodeId).Y
+                kk.Z = nodeList(Me.EndNodeId).Z
+                kk.TAG = nodeList(Me.EndNodeId).TAG
             Else
-                kk.X = asgs(Me.EndNodeId).X
-                kk.Y = asgs(Me.EndNodeId).Y
-                kk.Z = asgs(Me.EndNodeId).Z(0)
-                kk.TAG = asgs(Me.EndNodeId).TAG
+                kk.X = connectorList(Me.EndNodeId).X
+                kk.Y = connectorList(Me.EndNodeId).Y
+                kk.Z = connectorList(Me.EndNodeId).Z(0)
+                kk.TAG = connectorList(Me.EndNodeId).TAG
             End If
 
             If Me.UseCustomElevationStart Then kk.Z = Me.EndElevation
@@ -434,22 +434,22 @@ Partial Module WallModel
             Return ar
         End Function
 
-        Public Function ReturnSegmentPlanLength(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As Double
-            Dim kA As NodeTools.Node = GetStartVertexDX(ryu, asgs)
-            Dim kE As NodeTools.Node = GetEndVertexDX(ryu, asgs)
+        Public Function ReturnSegmentPlanLength(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As Double
+            Dim kA As NodeTools.Node = GetStartVertexDX(nodeList, connectorList)
+            Dim kE As NodeTools.Node = GetEndVertexDX(nodeList, connectorList)
             Return Math.Sqrt((kA.X - kE.X) ^ 2 + (kA.Y - kE.Y) ^ 2)
         End Function
 
-        Public Function GetAngleFromXrad(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As Double
-            Dim kA As NodeTools.Node = GetStartVertexDX(ryu, asgs)
-            Dim kE As NodeTools.Node = GetEndVertexDX(ryu, asgs)
+        Public Function GetAngleFromXrad(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As Double
+            Dim kA As NodeTools.Node = GetStartVertexDX(nodeList, connectorList)
+            Dim kE As NodeTools.Node = GetEndVertexDX(nodeList, connectorList)
             GetAngleFromXrad = GeometryHelpers.FindAnglefromX(kA, kE)
         End Function
 
-        Public Function GetNormalVector(ByRef ryu As List(Of NodeTools.Node), ByRef asgs As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
+        Public Function GetNormalVector(ByRef nodeList As List(Of NodeTools.Node), ByRef connectorList As List(Of GeometryHelpers.NodeWithLayers)) As SlabReinforcement.SlabPoint
             Dim ang As Double
-            Dim kA As NodeTools.Node = GetStartVertexDX(ryu, asgs)
-            Dim kE As NodeTools.Node = GetEndVertexDX(ryu, asgs)
+            Dim kA As NodeTools.Node = GetStartVertexDX(nodeList, connectorList)
+            Dim kE As NodeTools.Node = GetEndVertexDX(nodeList, connectorList)
 
             ang = GeometryHelpers.FindAnglefromX(kA, kE)
 
@@ -567,10 +567,10 @@ Partial Module WallModel
             fStart = False
             fEnd = False
 
-            Dim lleh As Double = GeometryHelpers.Node_DistancePlan(VStart, VEnd)
+            Dim PlanLength As Double = GeometryHelpers.Node_DistancePlan(VStart, VEnd)
 
             If er(0).x = 0 Then fStart = True
-            If Math.Round(er(er.Count - 1).x, 2) = Math.Round(lleh, 2) Then fEnd = True
+            If Math.Round(er(er.Count - 1).x, 2) = Math.Round(PlanLength, 2) Then fEnd = True
 
             If Not ang = 0 Then
                 GeometryHelpers.Rotate_CoordinatesMult(lst, 0, 0, ang)

@@ -39,8 +39,8 @@ Partial Module WallStressCalculator
                         If r.LineSegments(i).IsAtBot Is Nothing = False Then
 
                             ETlayer = r.LineSegments(i).xp.GetUpperBound(0) - 1
-                            Dim Angasli = FindAnglefromX(r.LineSegments(i).xp(ETlayer), r.LineSegments(i).yp(ETlayer), r.LineSegments(i).xp(1), r.LineSegments(i).yp(1))
-                            Dim XCosLocal As Double = Math.Abs((Math.Cos(Angasli)))
+                            Dim SegmentAngle = FindAnglefromX(r.LineSegments(i).xp(ETlayer), r.LineSegments(i).yp(ETlayer), r.LineSegments(i).xp(1), r.LineSegments(i).yp(1))
+                            Dim XCosLocal As Double = Math.Abs((Math.Cos(SegmentAngle)))
                             For WALLLayer = 1 To r.LineSegments(i).xp.GetUpperBound(0) - 1
                                 If r.LineSegments(i).IsAtBot(WALLLayer) = True Then
 
@@ -67,7 +67,7 @@ Partial Module WallStressCalculator
                                     BaseShear = BaseShear + Stiff * XCosLocal
 
                                     If XCosLocal <> 1 Then
-                                        S_Pasive = 0.5 * (r.LineSegments(i).st(WALLLayer, LDIR) + r.LineSegments(i).st(WALLLayer + 1, LDIR)) * Math.Sin(Angasli)
+                                        S_Pasive = 0.5 * (r.LineSegments(i).st(WALLLayer, LDIR) + r.LineSegments(i).st(WALLLayer + 1, LDIR)) * Math.Sin(SegmentAngle)
                                         Stiff = AreaV * S_Pasive * f.DR_Side
                                         BaseShear = BaseShear + Stiff
                                     End If

@@ -306,16 +306,16 @@ Partial Module WallStressCalculator
     ''' </summary>
     Public Function Calc_RT_Wall_WeightStress_AtX(ByRef RTW As WallData, ByRef uWidth As Double, ByRef X As Double) As Double
         Dim yT, yB As Double
-        Dim Brolin As Boolean
+        Dim Crossed As Boolean
         Calc_RT_Wall_WeightStress_AtX = 0.0#
 
         Try
-            Brolin = Inter_ClosedPath_X(RTW.NodeX, RTW.NodeY, yT, yB, X)
+            Crossed = Inter_ClosedPath_X(RTW.NodeX, RTW.NodeY, yT, yB, X)
         Catch ex As Exception
 
         End Try
 
-        If Brolin Then
+        If Crossed Then
             Calc_RT_Wall_WeightStress_AtX = (yT - yB) * uWidth
         End If
     End Function

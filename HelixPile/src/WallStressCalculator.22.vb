@@ -103,7 +103,7 @@ Partial Module WallStressCalculator
             Exit Sub
         End If
         Dim kj As Double = BinaryResources.GetDouble(9) * (a.GetStageX(BinaryResources.GetInt(1), j) + a.GetStageX(BinaryResources.GetInt(0), j)) * Math.Abs(a.GetX(BinaryResources.GetInt(1)) - a.GetX(BinaryResources.GetInt(0))) / (y0 - yy)
-        Dim ersa = y0 - yy
+        Dim RangeHeight = y0 - yy
         If loadcom <= BinaryResources.GetInt(1) Then
             For y As Integer = BinaryResources.GetInt(1) To w.LineSegments.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 If w.LineSegments(y).xp Is Nothing = False Then
@@ -118,7 +118,7 @@ Partial Module WallStressCalculator
                         If w.LineSegments(y).yp(z) >= y0 Then
                             Exit Sub
                         End If
-                        Dim ru = kj * (w.LineSegments(y).yp(z) - yy) / ersa
+                        Dim ru = kj * (w.LineSegments(y).yp(z) - yy) / RangeHeight
                         w.LineSegments(y).qx(z, j) += ru
                     Next
                 End If
@@ -135,7 +135,7 @@ Partial Module WallStressCalculator
                             If w.LineSegments(y).yp(z) >= y0 Then
                                 Exit Sub
                             End If
-                            Dim ru = kj * (w.LineSegments(y).yp(z) - yy) / ersa
+                            Dim ru = kj * (w.LineSegments(y).yp(z) - yy) / RangeHeight
                             w.LineSegments(y).qx(z, j) += ru
                         Next
                     End If
@@ -180,11 +180,11 @@ Partial Module WallStressCalculator
             Exit Sub
         End If
         Dim kj As Double = BinaryResources.GetDouble(9) * (aj.GetStageX(BinaryResources.GetInt(1), j) + aj.GetStageX(BinaryResources.GetInt(0), j)) * Math.Abs(aj.GetX(BinaryResources.GetInt(1)) - aj.GetX(BinaryResources.GetInt(0))) / (y0 - yy)
-        Dim ersa = y0 - yy
+        Dim RangeHeight = y0 - yy
         If loadcom <= BinaryResources.GetInt(1) Then
             For z As Integer = BinaryResources.GetInt(1) To def.GetNd() Step BinaryResources.GetInt(0)
                 If def.RES.EL(z) <= y0 Then
-                    Dim ru = kj * (def.RES.EL(z) - yy) / ersa
+                    Dim ru = kj * (def.RES.EL(z) - yy) / RangeHeight
                     If def.ActiveSpringsA(z).IsActive(j) Then
                         def.SurchargeK(z, j) += ru
                     End If
@@ -196,7 +196,7 @@ Partial Module WallStressCalculator
         Else
             For z As Integer = BinaryResources.GetInt(1) To def.GetNd() Step BinaryResources.GetInt(0)
                 If def.RES.EL(z) <= y0 Then
-                    Dim ru = kj * (def.RES.EL(z) - yy) / ersa
+                    Dim ru = kj * (def.RES.EL(z) - yy) / RangeHeight
                     If def.PassiveSpringsA(z).IsActive(j) Then
                         def.SurchargeK(z, j) += -ru
                     End If

@@ -22,7 +22,7 @@ Partial Module WallStressCalculator
         Dim ISIPUNY As Boolean
         Dim NalanSayi As Integer
         Dim Hhj As Integer
-        Dim HALLS As Integer
+        Dim LastWall As Integer
         Dim FinX As Integer
 
         Dim kx As Double = D.XScale
@@ -110,10 +110,10 @@ Partial Module WallStressCalculator
 
         If H = True Then
             Hhj = 0
-            HALLS = K.GetNumberOfWalls()
+            LastWall = K.GetNumberOfWalls()
         Else
             Hhj = I
-            HALLS = I
+            LastWall = I
         End If
 
         Dim CST As Integer
@@ -122,7 +122,7 @@ Partial Module WallStressCalculator
         If NalanSayi >= 0 Then
             ReDim Preserve C(NalanSayi)
             For CST = 0 To NalanSayi Step 1
-                For t = Hhj To HALLS Step 1
+                For t = Hhj To LastWall Step 1
                     If K.Walls(t).Stages(B).fb Then
                         Select Case E(CST)
                             Case 0

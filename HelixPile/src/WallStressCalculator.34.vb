@@ -336,51 +336,51 @@ Partial Friend Module WallStressCalculator
         ReDim File(8, FinalRowNum + 2)
 
 
-        Dim Scawwe As Integer
+        Dim RowIndex As Integer
 
-        Scawwe = 0
+        RowIndex = 0
 
-        File(0, Scawwe) = "אפס"
-        File(1, Scawwe) = "מאמץ"
-
-
-        File(2, Scawwe) = "ממוצע"
-        File(3, Scawwe) = "מינימום"
-
-        File(4, Scawwe) = "מקדם בטיחות עומס"
-        File(5, Scawwe) = "מאמץ מקסימאלי"
-        File(6, Scawwe) = "מאמץ מינימאלי"
-
-        File(7, Scawwe) = "קובץ לTecto"
-        File(8, Scawwe) = ""
+        File(0, RowIndex) = "אפס"
+        File(1, RowIndex) = "מאמץ"
 
 
-        Scawwe += 1
-        File(0, Scawwe) = "אפס"
+        File(2, RowIndex) = "ממוצע"
+        File(3, RowIndex) = "מינימום"
 
-        File(1, Scawwe) = u.Packaging & " " & u.Panel
-        File(2, Scawwe) = File(1, Scawwe)
-        File(3, Scawwe) = File(1, Scawwe)
-        File(4, Scawwe) = File(1, Scawwe)
+        File(4, RowIndex) = "מקדם בטיחות עומס"
+        File(5, RowIndex) = "מאמץ מקסימאלי"
+        File(6, RowIndex) = "מאמץ מינימאלי"
 
-        File(5, Scawwe) = u.Material & " " & u.Panel
-        File(6, Scawwe) = File(5, Scawwe)
-        File(7, Scawwe) = File(5, Scawwe)
-        File(8, Scawwe) = File(5, Scawwe)
+        File(7, RowIndex) = "קובץ לTecto"
+        File(8, RowIndex) = ""
+
+
+        RowIndex += 1
+        File(0, RowIndex) = "אפס"
+
+        File(1, RowIndex) = u.Packaging & " " & u.Panel
+        File(2, RowIndex) = File(1, RowIndex)
+        File(3, RowIndex) = File(1, RowIndex)
+        File(4, RowIndex) = File(1, RowIndex)
+
+        File(5, RowIndex) = u.Material & " " & u.Panel
+        File(6, RowIndex) = File(5, RowIndex)
+        File(7, RowIndex) = File(5, RowIndex)
+        File(8, RowIndex) = File(5, RowIndex)
 
         For k = 0 To FinalRowNum
-            Scawwe += 1
+            RowIndex += 1
 
-            File(0, Scawwe) = r.Walls(0).Stages(k).Name
-            File(1, Scawwe) = CStr(System.Math.Round(WallsResult.ActiveForces(k), u.Flags))
-            File(2, Scawwe) = CStr(System.Math.Round(WallsResult.Moments(k), u.Flags))
-            File(3, Scawwe) = CStr(System.Math.Round(WallsResult.Forces(k), u.Flags))
-            File(4, Scawwe) = CStr(System.Math.Round(WallsResult.EffectiveStresses(k), u.Flags + 1))
-            File(5, Scawwe) = CStr(System.Math.Round(WallsResult.Heights2(k), u.Style + 1))
-            File(6, Scawwe) = CStr(System.Math.Round(WallsResult.Shears(k), u.Style + 1))
-            File(7, Scawwe) = CStr(System.Math.Round(WallsResult.AxialForces(k), u.Style + 1))
+            File(0, RowIndex) = r.Walls(0).Stages(k).Name
+            File(1, RowIndex) = CStr(System.Math.Round(WallsResult.ActiveForces(k), u.Flags))
+            File(2, RowIndex) = CStr(System.Math.Round(WallsResult.Moments(k), u.Flags))
+            File(3, RowIndex) = CStr(System.Math.Round(WallsResult.Forces(k), u.Flags))
+            File(4, RowIndex) = CStr(System.Math.Round(WallsResult.EffectiveStresses(k), u.Flags + 1))
+            File(5, RowIndex) = CStr(System.Math.Round(WallsResult.Heights2(k), u.Style + 1))
+            File(6, RowIndex) = CStr(System.Math.Round(WallsResult.Shears(k), u.Style + 1))
+            File(7, RowIndex) = CStr(System.Math.Round(WallsResult.AxialForces(k), u.Style + 1))
 
-            File(8, Scawwe) = CStr(System.Math.Round(WallsResult.FrictionAngles(k), u.Style + 1))
+            File(8, RowIndex) = CStr(System.Math.Round(WallsResult.FrictionAngles(k), u.Style + 1))
         Next
 
 

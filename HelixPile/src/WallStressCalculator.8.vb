@@ -366,8 +366,8 @@ Partial Module WallStressCalculator
 
             Dim MinY As Double = GeometryHelpers.Array_FindMin(cqx.NodeY)
 
-            Dim cqxz As New StageListHelpers.StageSettings
-            bb.Copy(cqxz, False, False, False, False)
+            Dim blockStage As New StageListHelpers.StageSettings
+            bb.Copy(blockStage, False, False, False, False)
             Dim InterestingWaterLevels As New List(Of SoilReinforcement.Support)
             If ob.Supports2.Count > 0 Then
                 For iw = 0 To ob.Supports2.Count - 1
@@ -381,13 +381,13 @@ Partial Module WallStressCalculator
                 bb.MyXML.Add_SimpleText("Calculation Of Block Number: " & k + 1 & "At minY = " & Math.Round(MinY, 2))
             End If
 
-            Calc_RT_Wall_Factors(i, cqx, cBr, w1, w4, cqxz, co, A, j, e, ob, Pile_NaturalPP_Blocks, Pile_Edge_Block, stc, Slice1, AlsoRedDragForce, Unsupported_Pile_Height, nn,
+            Calc_RT_Wall_Factors(i, cqx, cBr, w1, w4, blockStage, co, A, j, e, ob, Pile_NaturalPP_Blocks, Pile_Edge_Block, stc, Slice1, AlsoRedDragForce, Unsupported_Pile_Height, nn,
                                  Calc_PileKa_Kp_EarthPressure, stage, Piles, False, epp, False, MinY, lf, InterestingWaterLevels, False, k, bb.MyXML)
 
-            cBl.Anchors(k).PassFromStage(cqxz, cqx, i)
+            cBl.Anchors(k).PassFromStage(blockStage, cqx, i)
 
-            bb.bq = Math.Min(bb.bq, cqxz.bq)
-            bb.bn = Math.Min(bb.bn, cqxz.bn)
+            bb.bq = Math.Min(bb.bq, blockStage.bq)
+            bb.bn = Math.Min(bb.bn, blockStage.bn)
 
             bb.bt = Math.Min(bb.bq, bb.bn)
 

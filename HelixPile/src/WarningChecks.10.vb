@@ -112,9 +112,9 @@ Partial Module WarningChecks
 
                     Case "ms.Unused2"
 
-                        Dim lsms As New WarningItem
-                        lsms.ReadXML(xn.ChildNodes)
-                        lss.Add(lsms)
+                        Dim readWarning As New WarningItem
+                        readWarning.ReadXML(xn.ChildNodes)
+                        lss.Add(readWarning)
 
                 End Select
             Next

@@ -15,10 +15,10 @@ Partial Module WarningChecks
                             If DeepExCase.Supports2(j).PultGEO(i) > DeepExCase.Supports2(j).PultSTR(i) Then
 
                                 Dim ContextIndex = 1088
-                                Dim aaaa As Double = Math.Round(DeepExCase.Supports2(j).PultGEO(i), 3)
+                                Dim warningValue As Double = Math.Round(DeepExCase.Supports2(j).PultGEO(i), 3)
                                 Dim Title As String = "Tieback was designed for geotechncal allowable load (" & Math.Round(DeepExCase.Supports2(j).Elevation, 3) & ") less than structural (" & DeepExSet.Panel & ")" & i
 
-                                WarningsContext(ContextIndex).AddFromStandardWarning(WarningsList, WarningsContext(ContextIndex), WarningsCounter, DeepExCase.Supports2(j).WallIndex, -1, j, Title, aaaa, Title)
+                                WarningsContext(ContextIndex).AddFromStandardWarning(WarningsList, WarningsContext(ContextIndex), WarningsCounter, DeepExCase.Supports2(j).WallIndex, -1, j, Title, warningValue, Title)
 
                                 WarningsList(WarningsList.Count - 1).ValueRec = DeepExCase.Supports2(j).PultGEO(i)
 
@@ -50,9 +50,9 @@ Partial Module WarningChecks
                 If Resultv < 0.005 Then
 
                     Dim ContextIndex = 1087
-                    Dim aaaa As Double = Math.Round(Resultv, 2)
+                    Dim warningValue As Double = Math.Round(Resultv, 2)
                     Dim Title As String = "S.K. at top"
-                    WarningsContext(ContextIndex).AddFromStandardWarning(WarningsList, WarningsContext(ContextIndex), WarningsCounter, 1, -1, -1, Title, aaaa, Title)
+                    WarningsContext(ContextIndex).AddFromStandardWarning(WarningsList, WarningsContext(ContextIndex), WarningsCounter, 1, -1, -1, Title, warningValue, Title)
 
                     WarningsList(WarningsList.Count - 1).ValueRec = "Possibility of seismic instability"
 

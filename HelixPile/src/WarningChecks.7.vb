@@ -61,7 +61,7 @@ Partial Module WarningChecks
     End Sub
     Public Sub AddBasalFSWarningFromRequirements(ByRef wlr As List(Of WarningItem), ByRef wl As List(Of WarningItem), ByRef dx As StageListHelpers.StageSettings, ByRef dxl As EquationModule.Equation, ByRef shr As Integer, ByRef shs As Integer, ByRef wct As Integer)
         Dim spo As Double = BinaryResources.GetDouble(3)
-        Dim whch As String
+        Dim methodText As String
         Dim wst As String = TextOf.AtHeel
         If shr = BinaryResources.GetInt(0) Then wst = TextOf.AtToe
         Dim cgt As Integer = BinaryResources.GetInt(42)
@@ -70,25 +70,25 @@ Partial Module WarningChecks
         Dim rfs As SoilCodeDefaults.FsOption
         Select Case dxl.EquationType
             Case 0
-                whch = TextOf.Conventional
+                methodText = TextOf.Conventional
                 spo = dx.ToeFSvalWarning(dx.CodeSettings.FS_Basal, spo)
                 rfs = dx.CodeSettings.FS_Basal
             Case 3
-                whch = TextOf.ModifiedHandElementMethod
+                methodText = TextOf.ModifiedHandElementMethod
                 spo = dx.ToeFSvalWarning(dx.CodeSettings.FS_Basal_Prandtl, spo)
                 rfs = dx.CodeSettings.FS_Basal_Prandtl
             Case 1
-                whch = TextOf.ModifiedHand
+                methodText = TextOf.ModifiedHand
                 spo = dx.ToeFSvalWarning(dx.CodeSettings.FS_Basal_PrandtlCN, spo)
                 rfs = dx.CodeSettings.FS_Basal_PrandtlCN
             Case 2
-                whch = TextOf.CircularArcMethod
+                methodText = TextOf.CircularArcMethod
                 spo = dx.ToeFSvalWarning(dx.CodeSettings.FS_Basal_Circular, spo)
                 rfs = dx.CodeSettings.FS_Basal_Circular
         End Select
         If wl(cgt).CompareToValue(wl(cgt), vl, rfs) Then
-            Dim whgr As String = TextOf.BasalStabilityFosIsLessThanSufficient & " " & whch & TextDecoder.Decode("", 59508) & wst
-            wl(cgt).AddFromStandardWarning(wlr, wl(cgt), wct, shr, shs, shs, "", vl, whgr, rfs)
+            Dim warningText As String = TextOf.BasalStabilityFosIsLessThanSufficient & " " & methodText & TextDecoder.Decode("", 59508) & wst
+            wl(cgt).AddFromStandardWarning(wlr, wl(cgt), wct, shr, shs, shs, "", vl, warningText, rfs)
         End If
 
     End Sub

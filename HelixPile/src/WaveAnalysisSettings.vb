@@ -182,10 +182,10 @@ Partial Module WaveAnalysisModule
                         End If
                     Next
                 Case Else
-                    Dim UBnqu As Integer = DataSetX.LeftSurface.GetUpperBound(0)
+                    Dim ubSurface As Integer = DataSetX.LeftSurface.GetUpperBound(0)
                     Dim caseB_intZorQ As Double = SurfaceCalculations.Y_SurfaceNoWalls(dirID, xwallright, DataSetX)
-                    result = DataSetX.LeftSurface(UBnqu).X - xwallright
-                    For j As Integer = 1 To UBnqu - 1
+                    result = DataSetX.LeftSurface(ubSurface).X - xwallright
+                    For j As Integer = 1 To ubSurface - 1
                         If DataSetX.LeftSurface(j).X > xwallright AndAlso DataSetX.LeftSurface(j).Y < caseB_intZorQ Then
                             result = Math.Max(xwallright, DataSetX.LeftSurface(j - 1).X) - xwallright
                             Exit For
@@ -218,9 +218,9 @@ Partial Module WaveAnalysisModule
                 Case Else
 
                     'first, find the edge of the leftmost berm
-                    Dim UBnqu As Integer = DataSetX.RightSurface.GetUpperBound(0)
+                    Dim ubSurface As Integer = DataSetX.RightSurface.GetUpperBound(0)
                     Dim toe_height As Double = DataSetX.RightSurface(0).Y
-                    result = DataSetX.RightSurface(UBnqu).X - DataSetX.RightSurface(0).X
+                    result = DataSetX.RightSurface(ubSurface).X - DataSetX.RightSurface(0).X
 
                     For j As Integer = 1 To DataSetX.RightSurface.GetUpperBound(0)
                         If DataSetX.RightSurface(j).Y < toe_height Then

@@ -207,21 +207,21 @@ Partial Public Class FRM_ModSupport
     End Sub
 
     Private Sub CBX_MSE_ConnectStrengthType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ConnectStrengthTypeCombo.SelectedIndexChanged
-        Dim geopv As Boolean = False
-        Dim CinetP As Boolean = False
+        Dim showHingePanel As Boolean = False
+        Dim showFixedPanel As Boolean = False
         Select Case ConnectStrengthTypeCombo.SelectedIndex
             Case 1
 
-                geopv = True
+                showHingePanel = True
 
 
             Case 2
 
-                CinetP = True
+                showFixedPanel = True
             Case 0
         End Select
-        MseHingePanel.Visible = geopv
-        MseFixedPanel.Visible = CinetP
+        MseHingePanel.Visible = showHingePanel
+        MseFixedPanel.Visible = showFixedPanel
     End Sub
     Private Sub UpdateSharedSupList(ByRef SupCollection As List(Of SoilReinforcement.Support), ByRef UpdateCBX As ComboBox)
         Dim CBXCol As ComboBox.ObjectCollection = UpdateCBX.Items

@@ -281,8 +281,8 @@ Public Class layerGEO3D
                     For nn As Integer = 0 To 3
                         Dim Xcurr = Xmin + subwidth*iii + subwidth*mm/4
                         Dim Ycurr = Ymin + sublength*jjj + sublength*nn/4
-                        Dim dfg = TriangleBasicMesh.getZ(Xcurr, Ycurr)
-                        Dim tmpp As New surfacePoint(0, Xcurr, Ycurr, dfg)
+                        Dim surfaceZ = TriangleBasicMesh.getZ(Xcurr, Ycurr)
+                        Dim tmpp As New surfacePoint(0, Xcurr, Ycurr, surfaceZ)
                         pts.Add(tmpp)
                     Next
                 Next
@@ -292,18 +292,18 @@ Public Class layerGEO3D
         Next
     End Sub
     Function get_z(ByRef x As Double, ByRef y As Double)
-        For Each elll In CubicInterpolationPlains
-            If Not elll.Get_Z_for_XY(x, y) Is Nothing Then
-                Return CDbl(elll.Get_Z_for_XY(x, y))
+        For Each interpPlane In CubicInterpolationPlains
+            If Not interpPlane.Get_Z_for_XY(x, y) Is Nothing Then
+                Return CDbl(interpPlane.Get_Z_for_XY(x, y))
             End If
         Next
         Return Nothing
     End Function
     Public CubicMesh As New TriangleMeshGEO3D
     Sub CreateCubicTriangles()
-        For Each elll In CubicInterpolationPlains
-            For nn As Integer = 0 To elll.GenTriangles.Count - 1
-                CubicMesh.Triangles.Add(elll.GenTriangles(nn))
+        For Each interpPlane In CubicInterpolationPlains
+            For nn As Integer = 0 To interpPlane.GenTriangles.Count - 1
+                CubicMesh.Triangles.Add(interpPlane.GenTriangles(nn))
             Next
         Next
     End Sub
