@@ -14,7 +14,6 @@ Module MOD_CPT_GermanCodes
 		''' <summary>
 		''' German pile design guidelines
 		''' integrating pile design into FHWAs cvee program - cooperative agreement # 69A3552048102
-		''' Task 3.09: Conduct Literature Search on International Framework Chaps. 2 and 5
 		''' </summary>
 		''' <param name="PileInstallMethod">1-bored;2-dpis</param>
 		''' <param name="qc">cone resistance</param>

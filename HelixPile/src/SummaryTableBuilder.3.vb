@@ -108,7 +108,7 @@ Partial Module SummaryTableBuilder
 
             If skipStageCodes = False Then
 
-                'backup the code index and case to avoid their change in default global if they are not the same for the existing stage (bug 176)
+                'backup the code index and case to avoid their change in default global if they are not the same for the existing stage
                 Dim bcbb As Integer
                 Try
                     bcbb = target.Stages.Count - 1
